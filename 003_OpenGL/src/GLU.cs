@@ -1,0 +1,24 @@
+using System;
+
+namespace OpenGL
+{
+    public class GLU
+    {
+        public static void GLUPerspective(double fovy, double aspect, double zNear, double zFar)
+        {
+            // zNear must be greater than zero. fovy is in degrees and aspect is width over height,
+            // e.g. 800 / 600 ≈ 1.333.
+            OpenGL.Module1.gluPerspective(fovy, aspect, zNear, zFar);
+        }
+
+        public static void GLULookAt(double eye_x, double eye_y, double eye_z, double center_x, double center_y, double center_z, double up_x, double up_y, double up_z)
+        {
+            OpenGL.Module1.gluLookAt(eye_x, eye_y, eye_z, center_x, center_y, center_z, up_x, up_y, up_z);
+        }
+        public unsafe static void GLUBuild2DMipmaps(int target, int components, int width, int height, int format, int type, IntPtr pixels)
+        {
+            // Rescales non-power-of-two images and loads every mipmap level.
+            OpenGL.Module1.gluBuild2DMipmaps((uint)target, (int)components, (int)width, (int)height, (uint)format, (uint)type, pixels.ToPointer());
+        }
+    }
+}

@@ -1,0 +1,13 @@
+Imports Framework.DataModel.Types
+
+Namespace Animation2
+
+    ''' <summary>
+    ''' No is 0, so a default-initialised value reads as No.
+    ''' </summary>
+    Public Enum YesNoChoice
+        No
+        Yes
+    End Enum
+
+End Namespace

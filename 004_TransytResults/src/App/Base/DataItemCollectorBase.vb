@@ -1,0 +1,16 @@
+Namespace App.Base
+
+    ''' <summary>
+    ''' Default collector. Derived collectors add to or remove from the collection that method_2
+    ''' returns.
+    ''' </summary>
+    Friend Class DataItemCollectorBase
+
+        Protected Friend Sub New()
+        End Sub
+
+        Public Overridable Function CollectItems(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal dataObject As Core.IModelObject) As ICollection(Of Core.IDataItem)
+            Return Utilities.DataModelUtilities.UtilDataModelExploring.method_2(dataObject)
+        End Function
+    End Class
+End Namespace

@@ -1,0 +1,65 @@
+Namespace App.Base
+
+    ''' <summary>
+    ''' Layout keys for framework forms shared by all applications. Derived resolvers handle their
+    ''' own forms first and fall back here.
+    ''' </summary>
+    Friend Class FormNameResolverBase
+
+        Public Overridable Function GetFormName(ByVal i As Type) As String
+
+            ' As in derived resolvers, only the exact form type matches.
+            Select Case i
+
+                Case GetType(ns35.frmDataEditor)
+                    Return "FRAMEWORK_FORM_DataEditor"
+                Case GetType(ns35.frmDataOutline)
+                    Return "FRAMEWORK_FORM_DataOutline"
+                Case GetType(FrameworkGui.Forms.DataGrid.frmDataGrid)
+                    Return "FRAMEWORK_FORM_DataGrid"
+                Case GetType(ns40.frmDataFieldFinder)
+                    Return "FRAMEWORK_FORM_DataFieldFinder"
+                Case GetType(ns35.frmGridLayoutManager)
+                    Return "FRAMEWORK_FORM_GridLayourManager"
+                Case GetType(ns35.frmGlossary)
+                    Return "FRAMEWORK_FORM_Glossary"
+                Case GetType(FrameworkGui.Forms.frmWindowLayoutManager)
+                    Return "FRAMEWORK_FORM_WindowLayoutManager"
+                Case GetType(ns144.frmNewsFeeder)
+                    Return "FRAMEWORK_FORM_NewsFeeder"
+                Case GetType(ns41.frmGraph)
+                    Return "FRAMEWORK_FORM_Graph"
+                Case GetType(ns41.frmTimeGraph)
+                    Return "FRAMEWORK_FORM_GroupGraph"
+                Case GetType(OptimiserAnalysis.frmAnalyser)
+                    Return "FRAMEWORK_FORM_Optimiser"
+                Case GetType(OptimiserAnalysis.frmOptimiserResults)
+                    Return "FRAMEWORK_FORM_OptimiserResults"
+                Case GetType(ns42.frmReportViewer)
+                    Return "FRAMEWORK_FORM_ReportViewer"
+                Case GetType(ns43.frmTaskList)
+                    Return "FRAMEWORK_FORM_TaskList"
+                Case GetType(ns35.frmSummaryResults)
+                    Return "FRAMEWORK_FORM_SummaryResults"
+                Case GetType(ns142.frmComments_AuditTrail)
+                    Return "FRAMEWORK_FORM_AuditTrail_Comments"
+                Case GetType(FrameworkGui.Forms.AuditTrail.frmEventLogAuditTrail)
+                    Return "FRAMEWORK_FORM_AuditTrail_EventLog"
+                Case GetType(ns35.frmTranslator)
+                    Return "FRAMEWORK_FORM_Translator"
+                Case GetType(ns35.frmDataFileChangedDebug)
+                    Return "FRAMEWORK_FORM_DataFileChangedDebug"
+                Case Else
+                    ' Every form type must be mapped somewhere in the resolver chain. An unmapped
+                    ' type throws rather than receiving a default key.
+                    Throw New Exception("Unknown Form")
+
+            End Select
+
+
+        End Function
+
+    End Class
+
+
+End Namespace

@@ -1,0 +1,24 @@
+Namespace App.Labels
+
+    Friend Class CodeLabelBase
+        Inherits Utilities.DataModelTraversal
+
+    End Class
+
+    Friend Class LabelFormatter
+        Inherits Utilities.XPathResolver
+
+        Protected Overrides Function BuildNodeXPath(ByVal modelObject As Core.IModelObject, ByVal fullPath As Boolean) As String
+            Dim result As String
+            ' True gives the full path of the object; False gives only its element path.
+            If fullPath Then
+                result = TransytResults.PathResolver.GetFullPath(modelObject)
+            Else
+                result = TransytResults.PathResolver.GetElementPath(modelObject)
+            End If
+            Return result
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,8 @@
+Namespace App.PedestrianValidation
+''' <summary>
+''' Has no members and adds no checks.
+''' </summary>
+Friend Class NullValidator
+
+End Class
+End Namespace

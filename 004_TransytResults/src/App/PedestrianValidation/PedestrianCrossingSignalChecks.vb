@@ -1,0 +1,39 @@
+Namespace App.PedestrianValidation
+
+Partial Friend Class PedestrianCrossingSignalChecks
+
+    Public Shared Sub ValidateCrossingSignals(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
+        Dim controllerStream = dataFile.TransytData.Network.method_4(crossing.Signals.ControllerStream.Value)
+
+        ' With no controller stream, only smethod_1 runs and neither phase is looked up.
+        If controllerStream Is Nothing Then
+            smethod_1(issues, dataFile, crossing)
+        Else
+            Dim signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase
+            signalPhase = controllerStream(crossing.Signals.Phase.Value)
+
+            ' A phase value that gives Nothing goes to smethod_2 instead of smethod_4.
+            If signalPhase Is Nothing Then
+                smethod_2(issues, dataFile, crossing)
+            Else
+                smethod_4(issues, dataFile, crossing, signalPhase)
+            End If
+
+            ' Phase 2 is ignored unless Phase2Enabled is set. A resolved phase 2 goes through the
+            ' same smethod_4 as phase 1.
+            If crossing.Signals.Phase2Enabled.Value Then
+                Dim signalPhase2 As TRANSYTDataModel.TRANSYTData.SignalPhase
+                signalPhase2 = controllerStream(crossing.Signals.Phase2.Value)
+
+                If signalPhase2 Is Nothing Then
+                    smethod_3(issues, dataFile, crossing)
+                Else
+                    smethod_4(issues, dataFile, crossing, signalPhase2)
+                End If
+            End If
+        End If
+    End Sub
+
+End Class
+
+End Namespace

@@ -1,0 +1,58 @@
+Imports Localisation
+Imports TRANSYT.DataFileNS
+Imports TRANSYTDataModel.TRANSYTData
+
+Namespace App.PedestrianValidation
+Friend Class SignalTimingsValidator
+
+    ''' <summary>
+    ''' Checks every controller stream's references to stages, sequences and phases. Each reference
+    ''' is resolved only against that same stream, never against another.
+    ''' </summary>
+    Public Shared Sub ValidateSignalTimings(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As DataFileTransyt)
+        For Each stream As ControllerStream In dataFile.TransytData.Network.ControllerStreams.ControllerStreams
+            Dim streamId As String = stream.UniqueID.Value
+            For Each sequence As StageSequence In stream.StageSequences.StageSequences
+                Dim sequenceId As String = sequence.UniqueID.Value
+                ' Each stage ID in each sequence must exist in the stream's stage library.
+                For Each current As String In sequence.StageIDs.ValueCsv
+                    If stream.getLibraryStageObjByID(current) Is Nothing Then
+                        issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("Stage Sequence {0}: Library Stage {1} is missing."), sequenceId, current), "Signal Timings", sequence)
+                    End If
+                Next
+            Next
+
+            ' The sequence the stream is set to use must be one of its own sequences.
+            If stream.getStageSequenceObjByID(stream.UseSequence.Value) Is Nothing Then
+                issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("The specified stage sequence ({0}) is missing"), stream.UseSequence.Value), "Signal Timings", stream)
+            End If
+
+            For Each stage As LibraryStage In stream.StageLibrary.LibraryStages
+                For Each current2 As String In stage.PhasesInStage.ValueCsv
+                    If stream.phaseObj(current2) Is Nothing Then
+                        issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("Controller Stream {0}: The phase {1} specified in Library Stage {2} is missing"), streamId, current2, stage.UniqueID.Value), "Signal Timings", stage)
+                    End If
+                Next
+            Next
+
+            ' A delay's phase may be blank, but its from and to stages must always exist. Each
+            ' missing reference is reported separately, so one delay can give three errors.
+            For Each delay As PhaseDelay In stream.Delays.Delays
+                Dim value As String = delay.Phase.Value
+                Dim value2 As String = delay.FromStage.Value
+                Dim value3 As String = delay.ToStage.Value
+                If value <> "" AndAlso stream.phaseObj(value) Is Nothing Then
+                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; Phase ""{3}"" is missing"), New Object() {streamId, value2, value3, value}), "Signal Timings", delay)
+                End If
+                If stream.getLibraryStageObjByID(value2) Is Nothing Then
+                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; 'From' Stage ""{3}"" is missing"), New Object() {streamId, value2, value3, value2}), "Signal Timings", delay)
+                End If
+                If stream.getLibraryStageObjByID(value3) Is Nothing Then
+                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; 'To' Stage ""{3}"" is missing"), New Object() {streamId, value2, value3, value3}), "Signal Timings", delay)
+                End If
+            Next
+        Next
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,115 @@
+Namespace App.Presentation
+
+    ''' <summary>
+    ''' Maps TRANSYT form types to layout keys. Types not listed here go to the base, which throws
+    ''' for forms it does not know.
+    ''' </summary>
+    Friend Class TransytFormNameResolver
+        Inherits App.Base.FormNameResolverBase
+
+        Public Overrides Function GetFormName(ByVal i As System.Type) As String
+
+            ' Select Case on a Type matches the exact type only. A subclass of a listed form is
+            ' not matched here and falls through to the base.
+            Select Case i
+
+                Case GetType(App.Controls.frmNetConViewManager)
+                    ' The returned strings are layout keys, so changing one detaches the form from
+                    ' anything stored under the old key.
+                    Return "FRAMEWORK_FORM_DiagramViewManager"
+                Case GetType(App.Interaction.FrmNetcon)
+                    Return "FRAMEWORK_FORM_INVISIBLE1"
+                Case GetType(TRANSYT_GUI.Forms.AssignmentTool.frmAssignmentTool)
+                    Return "TRANSYT_FORM_FlowAssignmentTool"
+                Case GetType(TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)
+                    Return "TRANSYT_FORM_FlowAllocationTool"
+                Case GetType(TRANSYT_GUI.Forms.frmFileMerge)
+                    Return "TRANSYT_FORM_FileMerge"
+                Case GetType(ns28.frmAnimationControl)
+                    Return "TRANSYT_FORM_AnimationControl"
+                Case GetType(ns28.frmIntergreenMatrix)
+                    Return "TRANSYT_FORM_IntergreenMatrix"
+                ' The link timings grid deliberately returns the PhaseTimingsGrid key; changing it
+                ' moves the form to a different key.
+                Case GetType(ns37.frmLinkTimingsGrid)
+                    Return "TRANSYT_FORM_PhaseTimingsGrid"
+                Case GetType(ns37.frmPhaseTimingsDiagram)
+                    Return "TRANSYT_FORM_PhaseTimingsDiagram"
+                Case GetType(TRANSYT_GUI.Forms.StageSequenceDiagram.frmStageSequenceDiagram)
+                    Return "TRANSYT_FORM_StageSequenceDiagram"
+                Case GetType(TRANSYT_GUI.Forms.Graphs.frmCYOP)
+                    Return "TRANSYT_FORM_CycletimeOptimiser"
+                Case GetType(TRANSYT_GUI.Forms.Graphs.frmGraphFlow)
+                    Return "TRANSYT_FORM_GraphFlow"
+                Case GetType(ns30.frmGraphPIOffset)
+                    Return "TRANSYT_FORM_GraphPIOffset"
+                Case GetType(TRANSYT_GUI.Forms.Graphs.frmGraphSpatial)
+                    Return "TRANSYT_FORM_GraphSpatial"
+                Case GetType(ns30.frmGraphSpecialised)
+                    Return "TRANSYT_FORM_GraphSpecialised"
+                Case GetType(ns36.frmLinkFlowDiagram)
+                    Return "TRANSYT_FORM_FlowDiagram"
+                ' This summary results form has its own key, separate from the framework summary
+                ' results form mapped in the base.
+                Case GetType(ns28.frmSummaryResultsAPP)
+                    Return "TRANSYT_FORM_SummaryResults"
+                Case GetType(ns31.frmMainData)
+                    Return "TRANSYT_FORM_MainData"
+                Case GetType(ns31.frmFuelParameters)
+                    Return "TRANSYT_FORM_FuelParameters"
+                Case GetType(ns32.frmLinkData)
+                    Return "TRANSYT_FORM_LinksData"
+                Case GetType(ns34.frmControllerStreamData)
+                    Return "TRANSYT_FORM_SignalsData"
+                Case GetType(ns33.frmTrafficStreamData)
+                    Return "TRANSYT_FORM_TrafficStreamData"
+                Case GetType(ns32.frmPedestrianData)
+                    Return "TRANSYT_FORM_PedestrianData"
+                Case GetType(TRANSYT_GUI.Forms.TimeDistance.frmTimeDistance)
+                    Return "TRANSYT_FORM_TimeDistanceDiagram"
+                Case GetType(TRANSYTNetcon.Netcon.frmNetcon)
+                    Return "TRANSYT_FORM_Netcon"
+                Case GetType(TRANSYTNetcon.Netcon.frmNetconOptions)
+                    Return "TRANSYT_FORM_NetconOptions"
+                Case GetType(FlowOverlay.frmNetconFlythroughs)
+                    Return "TRANSYT_FORM_NetconFlythroughs"
+                Case GetType(FlowOverlay.frmFlowOptions)
+                    Return "TRANSYT_FORM_FlowOptions"
+                Case GetType(ns38.AIMSUN_settings)
+                    Return "TRANSYT_FORM_AIMSUNSettings"
+                Case GetType(App.VissimIntegration.VissimSettings)
+                    Return "TRANSYT_FORM_VISSIMSettings"
+                Case GetType(ns28.frmCommonTemplate)
+                    Return "TRANSYT_FORM_INVISIBLE2"
+                Case GetType(ns28.frmReportConfigurator)
+                    Return "TRANSYT_FORM_ReportConfigurator"
+                Case GetType(TRANSYT_GUI.Forms.frmAutomaticNamingTool)
+                    Return "TRANSYT_FORM_AutomaticNamingTool"
+                Case GetType(TRANSYT_GUI.Forms.frmAutomaticNamingPreview)
+                    Return "TRANSYT_FORM_AutomaticNamingPreview"
+                Case GetType(TRANSYT_GUI.Forms.frmRunAllStageSequences)
+                    Return "TRANSYT_FORM_RunAllStageSequences"
+                Case GetType(ns29.frmSimulation)
+                    Return "TRANSYT_FORM_LaneAnalysis"
+                Case GetType(TRANSYT_GUI.Forms.frmSignalsCheck)
+                    ' This key does not follow the "TRANSYT_FORM_" pattern of the others; lookups
+                    ' must use it exactly as written.
+                    Return "TRANSYT_FORMS_SIGNALSCHECK"
+                Case GetType(ns28.frmBatchRunner)
+                    Return "TRANSYT_FORM_BatchRun"
+                Case GetType(ns27.AnalysisForm)
+                    Return "TRANSYT_FORM_AnalysisTRANSYT"
+                Case GetType(ns28.frmExcelRefs)
+                    Return "TRANSYT_FORM_ExcelRefs"
+
+                Case Else
+                    ' Framework forms shared across applications are resolved by the base.
+                    Return MyBase.GetFormName(i)
+            End Select
+
+        End Function
+
+
+    End Class
+
+End Namespace

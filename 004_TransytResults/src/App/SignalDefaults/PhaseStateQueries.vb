@@ -1,0 +1,114 @@
+Imports Framework.FrameworkData
+Imports SignalModel
+Imports App.SignalDefaults
+Imports TransytSignals.Model
+Imports App.FileLoading
+
+Namespace App.SignalDefaults
+
+Friend Class PhaseStateQueries
+
+
+    ''' <summary>
+    ''' The order of tests sets the result. Green wins, then the pedestrian blackout, then amber,
+    ''' then red-with-amber for non-pedestrian phases, and otherwise const_0. An unknown phase gives
+    ''' const_4.
+    ''' </summary>
+    Public Shared Function GetPhaseState(model As SignalControllerModel, phase As String, displayTime As Integer) As Status
+
+        If Not model.Phases.ContainsKey(phase) Then
+            Return Status.const_4
+        End If
+        Dim phaseData As PlanPhase = model.Phases(phase)
+
+        For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
+            If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.StartTime, gp.EndTime)) Then
+                Return Status.const_1
+            End If
+        Next
+
+        If phaseData.PhaseType = MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian AndAlso phaseData.BlackoutTime > 0 Then
+            For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
+                If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.EndTime, gp.EndTime + phaseData.BlackoutTime)) Then
+                    Return Status.const_2
+                End If
+            Next
+        End If
+
+        If phaseData.Amber > 0 AndAlso phaseData.PhaseType <> MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Then
+            For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
+                If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.EndTime, gp.EndTime + phaseData.Amber)) Then
+                    Return Status.const_6
+                End If
+            Next
+        End If
+
+        If phaseData.StartingRedWithAmber > 0 AndAlso phaseData.PhaseType <> MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Then
+            For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
+                If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.StartTime - phaseData.StartingRedWithAmber, gp.StartTime)) Then
+                    Return Status.const_5
+                End If
+            Next
+        End If
+
+        Return Status.const_0
+
+    End Function
+
+    ''' <summary>
+    ''' Only the first green period's effective state is read. If that state is const_2 or const_1,
+    ''' the result is returned without looking at displayTime.
+    ''' </summary>
+    Public Shared Function GetEffectivePhaseState(model As SignalControllerModel, phase As String, displayTime As Integer) As Status
+        If Not model.Phases.ContainsKey(phase) Then
+            Return Status.const_4
+        End If
+        Dim phaseData As PlanPhase = model.Phases(phase)
+
+        For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
+            Dim greenState As Tier2 = gp.GetEffectiveGreenState
+            If (greenState = Tier2.const_2) Then
+                Return Status.const_1
+            ElseIf (greenState = Tier2.const_1) Then
+                Return Status.const_0
+            End If
+            Exit For
+        Next
+
+        For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
+            If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.StartTimeEffective, gp.EndTimeEffective)) Then
+                Return Status.const_1
+            End If
+        Next
+
+        Return Status.const_0
+    End Function
+
+    ''' <summary>
+    ''' Returns Nothing when no stage covers displayTime, so callers must handle Nothing.
+    ''' </summary>
+    Public Shared Function FindStageAt(model As SignalControllerModel, displayTime As Integer) As GuiResultantStage
+
+        For Each s In model.ResultantStages
+            If (CircularRangeMath.IsBetweenWrapping(displayTime, s.StartTime, s.EndTime)) Then
+                Return s
+            End If
+        Next
+
+        Return Nothing
+    End Function
+
+    Public Shared Function FindPreviousStageAt(model As SignalControllerModel, displayTime As Integer) As GuiResultantStage
+        For Each s In model.ResultantStages
+            ' The window runs from a stage's end to the next stage's start and is closed on the
+            ' right. A time equal to that start counts as still after the stage.
+            If (CircularRangeMath.IsBetweenWrappingRightClosed(displayTime, s.EndTime, s.FindNextStage(model.ResultantStages).StartTime)) Then
+                Return s
+            End If
+        Next
+
+        Return Nothing
+    End Function
+End Class
+
+End Namespace

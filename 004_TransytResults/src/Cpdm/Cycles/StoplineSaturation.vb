@@ -1,0 +1,43 @@
+Namespace Cpdm.Cycles
+    Public Class StoplineSaturation
+        Inherits App.Traffic.Flow.GivewayLinkModel
+        Public Sub New(networkIn As App.Network2.NetworkSimulator, inputDataIn As NetworkModel.CtmLink)
+            MyBase.New(networkIn, inputDataIn)
+        End Sub
+
+        Protected Overrides Sub ApplyFlowLimit()
+            PropagateFlow()
+        End Sub
+
+        ''' <summary>
+        ''' Summed queue over summed departures for the cycle. Both sums are divided by the cycle
+        ''' time, so it cancels. A zero queue gives 0. Zero departures gives 999999, and that check
+        ''' comes last so it wins when both are zero.
+        ''' </summary>
+        Protected Overrides Function ComputeDemandRatio() As Double
+            Dim m_0 As Double = 0.0
+            Dim avgDepRate As Double = 0.0
+
+            For i As Integer = 0 To Me._network.InputData.TimeSteps - 1
+                m_0 += Me.Timesteps(i).FlowSum
+            Next
+            avgDepRate = m_0 / Me._network.InputData.CycleTime.second
+
+            m_0 = 0.0
+            Dim intTotalTimeSteps As Integer = Me._network.InputData.TimeSteps
+            For Each obj As Cpdm.Approaches.GivewayController In Me.LinksPdm
+                For j As Integer = 0 To intTotalTimeSteps - 1
+                    m_0 += obj.States(j).QueuePcu
+                Next
+            Next
+            Dim avgQueueRate As Double = m_0 / Me._network.InputData.CycleTime.second
+            Dim PRR_Average As Double = avgQueueRate / avgDepRate
+            If avgQueueRate = 0 Then PRR_Average = 0.0
+            If avgDepRate = 0 Then PRR_Average = 999999D
+
+
+            ComputeDemandRatio = PRR_Average
+        End Function
+
+    End Class
+End Namespace

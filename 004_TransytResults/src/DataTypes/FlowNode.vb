@@ -1,0 +1,32 @@
+Imports Core
+Imports SchemaModel
+Imports Cpdm.Units
+
+Namespace DataTypes
+Public Class FlowNode
+    Inherits DoubleField
+
+    ''' <summary>
+    ''' The base double always holds the hourly rate. The setter takes value.hour and the getter
+    ''' rebuilds it with Kind.Hours.
+    ''' </summary>
+    Public Shadows Property Value() As ns179.FlowRate2
+        Get
+            Return New ns179.FlowRate2(MyBase.Value, Kind.Hours)
+        End Get
+        Set(value As ns179.FlowRate2)
+            MyBase.Value = value.hour
+        End Set
+    End Property
+
+    Public Sub New(ByVal parentIn As IModelObject, ByVal schemaNameIn As String)
+        MyBase.New(parentIn, schemaNameIn)
+    End Sub
+
+    Public Sub New(ByVal parentIn As IModelObject, ByVal schemaIn As SchemaElement)
+        MyBase.New(parentIn, schemaIn)
+    End Sub
+
+
+End Class
+End Namespace

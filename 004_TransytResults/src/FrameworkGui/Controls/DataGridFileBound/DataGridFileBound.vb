@@ -1,0 +1,657 @@
+Imports Localisation
+Imports Framework.DataFileNS
+Imports Core
+Imports Utilities
+Imports SchemaModel
+Imports CellFormatting
+Imports GridControls
+Imports DataGridLayouts
+Imports App.Base
+Imports App.Common
+Imports DataEditorFields
+Imports DataFileRules
+Imports ActiveDataNavigation
+Imports DataGridFiltering
+
+Namespace FrameworkGui.Controls.DataGridFileBound
+
+Partial Public Class DataGridFileBound
+    Inherits FrameworkGui.Controls.DataGrid.DataGrid
+
+#Region "DataMembers"
+
+    Private WithEvents _filteredItems As ActiveDataBase
+
+    Private _currentItemSet As FilteredGridItems
+    Private _datagridFields As FieldLayout
+
+    Private _allowShowTotalRow As Boolean = True
+    Private _containsComboField As Boolean
+
+#End Region
+#Region "Constr/Destr"
+
+    Public Sub New()
+        MyBase.New()
+        Me.InitializeComponent()
+    End Sub
+
+    Public Sub Bind(ByVal file As DataFile, ByVal itemSet As FilteredGridItems)
+        Me.method_2(file)
+        _currentItemSet = itemSet
+        ' Assigning the WithEvents field hooks ActiveDataItemsChanged on the new item set and
+        ' unhooks any previous one. Bind does not refresh the grid.
+        Me._filteredItems = Me._currentItemSet.FilteredItems
+    End Sub
+
+    Private Sub ReleaseBindings()
+        ' This runs from Dispose. The add-field items are unhooked first, and clearing the
+        ' WithEvents fields below detaches this control's handlers from the item set and the data
+        ' file.
+        Me.ResetAddFieldMenu()
+
+        Me._currentItemSet = Nothing
+        Me._datagridFields = Nothing
+        Me._filteredItems = Nothing
+        Me._dataFile = Nothing
+
+    End Sub
+#End Region
+#Region "Datagrid Configuration"
+#Region "Properties"
+
+    Public ReadOnly Property GetColumns() As DataGridViewColumnCollection
+        Get
+            Return Me._datagridview.Columns
+        End Get
+    End Property
+    Public ReadOnly Property DatagridFields() As FieldLayout
+        Get
+            Return Me._datagridFields
+        End Get
+    End Property
+
+    Public ReadOnly Property CurrentItemSet() As FilteredGridItems
+        Get
+            Return Me._currentItemSet
+        End Get
+    End Property
+
+    Public ReadOnly Property DatagridFieldsVisible() As FieldLayout
+        Get
+            If Me.DatagridFields Is Nothing Then
+                Return Me.DatagridFields
+            Else
+                Dim fields As New List(Of DataGridXmlField)()
+                ' In table mode the columns are items, so the whole layout is returned.
+                If Me.TableMode Then
+                    Return Me.DatagridFields
+                End If
+                ' The result follows field order, not column order. It is a new layout whose
+                ' Fields list is separate from the bound one.
+                For Each field As DataGridXmlField In Me.DatagridFields.Fields
+                    For Each column As DataGridViewColumn In Me.GetColumns
+                        If CType(column.Tag, SchemaColumn)._xPath = field.XPath Then
+                            fields.Add(field)
+                        End If
+                    Next
+                Next
+                Dim datagridtmp As New FieldLayout(Me._dataFile, Me.DatagridFields.xschema) With {
+                    .Fields = fields
+                }
+                Return datagridtmp
+            End If
+        End Get
+    End Property
+
+    Public Property AllowShowTotalRow() As Boolean
+        Get
+            Return Me._allowShowTotalRow
+        End Get
+        Set(ByVal value As Boolean)
+            Me._allowShowTotalRow = value
+        End Set
+    End Property
+
+    Public ReadOnly Property ContainsComboField() As Boolean
+        Get
+            Return Me._containsComboField
+        End Get
+    End Property
+
+#End Region
+
+    Public Sub SetDatagridFields(ByVal fields As FieldLayout)
+        Me._datagridFields = fields
+        ' The grid and its item set share one layout. Bind must be called first, since
+        ' _currentItemSet is used here.
+        Me._currentItemSet.DataGridFields = fields
+        Me.RefreshGridCore(True)
+    End Sub
+
+#End Region
+#Region "DATAGRID SETUP"
+
+
+    Private Sub ShowMultiRowContextMenu(ByVal nodes As List(Of IModelObject), ByVal mouseArgs As MouseEventArgs)
+        Dim toolStripItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Del")
+        Dim addItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Add")
+        Dim addNewItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_AddNew")
+        Dim list As New List(Of IModelObject)()
+        For Each entry3_Node As IModelObject In nodes
+            ' Each node is replaced by the last entry vmethod_1 returns, as in the single-row
+            ' menu. Nodes with an empty result, or that method_1 rejects, are left out.
+            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+            If list2.Count > 0 Then
+                Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
+                If RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node2) Then
+                    list.Add(entry3_Node2)
+                End If
+            End If
+        Next
+        ' The delete item's Tag holds a List, which CtxDel_Click tells apart from a single node.
+        Dim removeitems As Boolean = (list.Count > 0)
+        If Not removeitems Then
+            toolStripItem.Enabled = False
+            toolStripItem.Text = Translator.Translate("Unable to delete")
+            toolStripItem.Tag = Nothing
+        Else
+            toolStripItem.Enabled = True
+            toolStripItem.Text = Translator.Translate("Delete multiple")
+            toolStripItem.Tag = list
+        End If
+        ' Copy and add-new apply to one row only, so they are hidden for a multi-row selection.
+        addNewItem.Visible = False
+        addItem.Visible = False
+        Me._contextMenuRowHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+    End Sub
+
+    ''' <summary>
+    ''' Handles a right-click event in the Row Header by showing the row menu.
+    ''' Checks to see whether the rule protects against add-duplication etc
+    ''' </summary>
+    ''' <param name="entry3_Node"></param>
+    ''' <param name="mouseArgs"></param>
+    Private Sub ShowRowContextMenu(ByVal entry3_Node As IModelObject, ByVal mouseArgs As MouseEventArgs)
+        Dim toolStripItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Add")
+        Dim addNewItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_AddNew")
+        Dim toolStripItem2 As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Del")
+        Me.ConfigureRowMenuItems(entry3_Node, toolStripItem, addNewItem, toolStripItem2)
+
+        Me._contextMenuRowHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+
+    End Sub
+
+    Private Sub ConfigureRowMenuItems(ByVal entry3_Node As IModelObject, ByVal addItem As ToolStripItem, ByVal addNewItem As ToolStripItem, ByVal deleteItem As ToolStripItem)
+        'temporary fix until we get multiselect on row headers working
+        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+        If list.Count > 0 Then
+            ' An empty result leaves the clicked node unchanged.
+            entry3_Node = list.Item(list.Count - 1)
+        End If
+
+
+        Dim entry3_Schema As SchemaElement = entry3_Node.Schema
+        Dim text As String = DataModelUtilities.UtilDataModelDisplay.method_1(Me._dataFile, entry3_Node, True)
+        ' Both add items depend on method_0; only delete uses method_1.
+        Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.method_0(Me._dataFile, entry3_Node)
+        Dim flag As Boolean = RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node)
+        'Add a copy menu item
+
+        If copies_ok Then
+            addItem.Enabled = True
+            addItem.Visible = True
+            addItem.Text = String.Format(Translator.Translate("Add a copy of {0}"), text)
+            ' The Tag carries the node to the click handler and is Nothing whenever the item is
+            ' disabled.
+            addItem.Tag = entry3_Node
+        Else
+            addItem.Enabled = False
+            addItem.Visible = True
+            addItem.Text = Translator.Translate("Unable to add copy")
+            addItem.Tag = Nothing
+        End If
+
+        'Add a new item menu item
+        If copies_ok Then
+            addNewItem.Enabled = True
+            addNewItem.Visible = True
+            addNewItem.Text = String.Format(Translator.Translate("Add a new {0}"), entry3_Schema.DisplayName)
+            addNewItem.Tag = entry3_Node
+        Else
+            addNewItem.Enabled = False
+            addNewItem.Visible = True
+            addNewItem.Text = Translator.Translate("Unable to add new")
+            addNewItem.Tag = Nothing
+        End If
+
+        'Delete menu item
+        If flag Then
+            deleteItem.Enabled = True
+            deleteItem.Text = String.Format(Translator.Translate("Delete {0}"), text)
+            deleteItem.Tag = entry3_Node
+        Else
+            deleteItem.Enabled = False
+            deleteItem.Text = Translator.Translate("Unable to delete")
+            deleteItem.Tag = Nothing
+        End If
+    End Sub
+    Private Sub CtxAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxAdd.Click
+        Dim entry3_Node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
+        Dim copy_from As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.method_7(entry3_Node)
+        DataModelUtilities.UtilDataModelGenericModification.method_2(Me._dataFile, copy_from, False, True, True, True, Nothing)
+    End Sub
+    Private Sub CtxAddNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxAddNew.Click
+        Dim entry3_Node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
+        Dim entry3_Schema As SchemaElement = entry3_Node.Schema
+        DataModelUtilities.UtilDataModelGenericModification.method_3(Me._dataFile, entry3_Node.Parent, entry3_Schema, False, True)
+    End Sub
+
+    Private Sub CtxDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxDel.Click
+        Dim toolStripItem As ToolStripItem = DirectCast(sender, ToolStripItem)
+        ' The Tag is either one node from the single-row menu or a list from the multi-row menu.
+        Dim entry3_Node As IModelObject = TryCast(toolStripItem.Tag, IModelObject)
+        If entry3_Node IsNot Nothing Then
+            DataModelUtilities.UtilDataModelGenericModification.method_5(Me._dataFile, entry3_Node, False)
+        Else
+            Dim list As List(Of IModelObject) = TryCast(toolStripItem.Tag, List(Of IModelObject))
+            If list IsNot Nothing Then
+                DataModelUtilities.UtilDataModelGenericModification.method_4(Me._dataFile, list, False)
+            End If
+        End If
+    End Sub
+
+#End Region
+#Region "Column Management"
+
+
+    Private Sub ShowColumnContextMenu( _
+                           ByVal column As DataGridViewColumn, _
+                           ByVal mouseArgs As MouseEventArgs)
+
+        Dim toolStripItem As ToolStripItem = Me._contextMenuColumnHeader.Items.Item("ctx_DelField")
+        Dim menuItem2 As ToolStripMenuItem = CType(Me._contextMenuColumnHeader.Items.Item("ctx_AddField"), ToolStripMenuItem)
+
+        If Not column.Tag Is Nothing Then
+            Dim dataGridField As SchemaColumn = DirectCast(column.Tag, SchemaColumn)
+            ' A column with no field path has nothing to remove, so the item is hidden.
+            If dataGridField._xPath <> "" Then
+
+                Dim text As String = column.Name
+                ' The Tag holds the XPath that CtxDelField_Click passes to RemoveField.
+                toolStripItem.Tag = dataGridField._xPath
+                toolStripItem.Text = String.Format(Translator.Translate("Remove '{0}'"), dataGridField._title)
+                toolStripItem.Visible = True
+            Else
+                toolStripItem.Visible = False
+            End If
+        Else
+            toolStripItem.Visible = False
+        End If
+
+        ' The add menu is rebuilt on every open, after the previous items' handlers are unhooked.
+        Me.ResetAddFieldMenu()
+        Dim schema As SchemaElement = DatagridFields.xschema
+        Me.BuildAddFieldMenu(schema, True, Nothing, menuItem2)
+        'Define the "add new" column menu
+        menuItem2.Visible = UtilityRegistry.UtilDataGrid.vmethod_5(Me._dataFile)
+        Me._contextMenuColumnHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+
+    End Sub
+
+    Private Sub BuildAddFieldMenu(ByVal schema As SchemaElement, ByVal includeParent As Boolean, ByVal excludedChild As SchemaElement, ByVal parentMenu As ToolStripMenuItem)
+        'Should I show the parent tag in here?
+        If includeParent And Not schema.Parent Is Nothing Then
+            'Yes show it as an extra option
+            Dim toolStripMenuItem As ToolStripMenuItem = New ToolStripMenuItem()
+            toolStripMenuItem.Text = Translator.Translate("[Parent item]")
+            parentMenu.DropDownItems.Add(toolStripMenuItem)
+            ' The parent submenu passes the current schema as the excluded child, so it does not
+            ' list the branch the user came from. It goes on offering parents up to the root.
+            Me.BuildAddFieldMenu(schema.Parent, True, schema, toolStripMenuItem)
+        End If
+        For Each child As SchemaElement In schema.Children.Values
+            ' Elements with MinMaxPresent are never offered as columns.
+            If (Not child.MinMaxPresent AndAlso (Not child.Equals(excludedChild))) Then
+                If child.Children.Count > 0 Then
+                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.method_0(Me._dataFile, child)
+                    If rule_object.VisibleInReport Then
+                        Dim toolStripMenuItem2 As ToolStripMenuItem = New ToolStripMenuItem()
+                        toolStripMenuItem2.Text = rule_object.Heading
+                        parentMenu.DropDownItems.Add(toolStripMenuItem2)
+                        ' Child sections are built without a parent entry, so the recursion only
+                        ' moves down from here and cannot loop back up.
+                        Me.BuildAddFieldMenu(child, False, Nothing, toolStripMenuItem2)
+                    End If
+                Else
+                    Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_0(Me._dataFile, child)
+                    If rule_object.IsVisible Then
+                        Dim toolStripMenuItem3 As ToolStripMenuItem = New ToolStripMenuItem()
+                        toolStripMenuItem3.Text = String.Format(Translator.Translate("Add '{0}'"), rule_object.DisplayName)
+                        ' The Tag carries the schema element that AddFieldMenuItem_Click adds.
+                        toolStripMenuItem3.Tag = child
+                        parentMenu.DropDownItems.Add(toolStripMenuItem3)
+                        AddHandler toolStripMenuItem3.Click, AddressOf Me.AddFieldMenuItem_Click
+                    End If
+                End If
+            End If
+        Next
+    End Sub
+
+    Private Sub ResetAddFieldMenu()
+        Dim toolStripMenuItem As ToolStripMenuItem = CType(Me._contextMenuColumnHeader.Items.Item("ctx_AddField"), ToolStripMenuItem)
+        toolStripMenuItem.Text = Translator.Translate("Add")
+        Me.ClearAddFieldMenu(toolStripMenuItem)
+    End Sub
+
+    Private Sub ClearAddFieldMenu(ByVal parentMenu As ToolStripMenuItem)
+        'List of possible methods to add.
+        'Remove all of the toolstripmenuitems
+        If Not parentMenu Is Nothing Then
+            For Each toolStripMenuItem As ToolStripMenuItem In parentMenu.DropDownItems
+                If toolStripMenuItem.DropDownItems.Count > 0 Then
+                    Me.ClearAddFieldMenu(toolStripMenuItem)
+                Else
+                    ' Only leaf items were given a click handler, so only they are unhooked before
+                    ' the items are dropped. An empty section submenu also reaches here;
+                    ' RemoveHandler with no attached handler has no effect.
+                    RemoveHandler toolStripMenuItem.Click, AddressOf AddFieldMenuItem_Click
+                End If
+            Next
+            parentMenu.DropDownItems.Clear()
+        End If
+    End Sub
+
+    Private Sub CtxDelField_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxDelField.Click
+
+        Dim field As String = CStr(CType(sender, ToolStripItem).Tag)
+        Me._datagridFields.RemoveField(field)
+        Me.RefreshGrid()
+
+    End Sub
+
+    Private Sub AddFieldMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+
+        Dim schema As SchemaElement = DirectCast(CType(sender, ToolStripItem).Tag, SchemaElement)
+        Try
+            ' A failed add is reported, and the grid is refreshed anyway.
+            Me._datagridFields.AddSchemaElement(schema)
+        Catch ex As Exception
+            Dim exc As Exception = ex
+            MsgBox(exc.Message, MsgBoxStyle.Critical, Translator.Translate("Error Adding Field"))
+        End Try
+        Me.RefreshGrid()
+
+    End Sub
+
+#End Region
+#Region "Refresh"
+
+    Private Sub OnRefreshFileData(ByVal removeDetached As Boolean, ByVal source As Object) Handles _dataFile.RefreshFileData
+        ' While a paste is blocked the whole refresh is skipped, including the removal of detached
+        ' items.
+        If Not Me._pasteBlocked Then
+            ' The columns are rebuilt from the field list, so the current on-screen order is
+            ' written back first. Otherwise a column the user dragged would return to its old
+            ' place.
+            Me.OrderFieldsByColumns()
+            Me._currentItemSet.RemoveDetachedItems(removeDetached)
+            Me.RefreshGridCore(True)
+        End If
+    End Sub
+
+    Public Sub RefreshGrid()
+        Me.RefreshGridCore(True)
+    End Sub
+
+    Private Sub RefreshGridCore(ByVal fullRefresh As Boolean)
+
+        Dim list As New List(Of SchemaColumn)
+        Dim list2 As New List(Of DataNodeRow)
+        Dim showTotals As Boolean = False
+
+        ' With no layout, an empty grid is loaded and totals stay hidden.
+        If Not _datagridFields Is Nothing Then
+            For Each activeItem As ActiveElement In Me._currentItemSet.FilteredItems.ActiveDataItems
+                ' Only items of the layout's own schema become rows; other items in the filtered
+                ' set are ignored.
+                If activeItem.DataNode.Schema.Lookup = Me._datagridFields.xschema.Lookup Then
+                    list2.Add(New DataNodeRow(activeItem.DataNode))
+                End If
+            Next
+            For Each field As DataGridXmlField In Me._datagridFields.Fields
+                Dim text As String = Me._datagridFields.xschema.Lookup & "/" & field.XPath
+                Dim schema As SchemaElement = AppHost2.ElvitroApplication.Schema.method_8(text)
+                list.Add(New SchemaColumn(
+                                  _dataFile,
+                                  schema,
+                                  field.XPath,
+                                  field.Title
+                                 ))
+            Next
+            showTotals = UtilityRegistry.UtilGrid.vmethod_1(_datagridFields.xschema.Lookup)
+            If Not Me._datagridFields.ForceShow Then
+                ' Rows hidden by the section rules are dropped before columns are tested, so
+                ' hidden rows cannot keep a column alive. Looping over a copy lets items be
+                ' removed during the loop.
+                For Each item As DataNodeRow In New List(Of DataNodeRow)(list2)
+                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._dataFile, item.interface3_0)
+                    If Not rule_object.VisibleInReport Then
+                        list2.Remove(item)
+                    End If
+                Next
+                ' A column stays only if at least one remaining row shows that field as visible.
+                ' With no rows left, every column is removed unless ForceShow is set.
+                For Each column As SchemaColumn In New List(Of SchemaColumn)(list)
+                    Dim flag As Boolean = False
+                    For Each row As DataNodeRow In list2
+                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.method_3(row.interface3_0, column._xPath)
+                        Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_1(Me._dataFile, eNTRY3_Child)
+                        If rule_object.IsVisible Then
+                            flag = True
+                        End If
+                    Next
+                    If Not flag Then
+                        list.Remove(column)
+                    End If
+                Next
+            End If
+        End If
+
+
+        ' The totals row needs both the schema rule and AllowShowTotalRow. The second marker is
+        ' always HideTotals.
+        If showTotals And Me.AllowShowTotalRow Then
+            MyBase.LoadDataModel(list, list2, MarkerStyle.ShowTotals, MarkerStyle.HideTotals)
+        Else
+            MyBase.LoadDataModel(list, list2, MarkerStyle.HideTotals, MarkerStyle.HideTotals)
+        End If
+
+        ' This is worked out from the final column list, so columns removed above do not count.
+        Me._containsComboField = False
+        For Each column As SchemaColumn In list
+            If column._schema.GetInternalType = ReportKind.Combo Then
+                Me._containsComboField = True
+            End If
+        Next
+
+    End Sub
+
+    Private Sub OnFilteredItemsChanged(ByVal sender As Object) Handles _filteredItems.ActiveDataItemsChanged
+        'If the filter has changed, force a refresh of the grid. 
+        'This is essential for user selection filters to work.
+        Me._pendingRefresh = True 'FORCE REFRESH, eg when cell color changed
+        Me.RefreshGridCore(False)
+    End Sub
+
+#End Region
+
+#Region "Event Handlers"
+
+    ''' <summary>
+    ''' This handler and OnGridRowHeaderMouseUp both handle MouseUp, and each acts only on its own
+    ''' hit-test type. Nothing is shown while a paste is blocked.
+    ''' </summary>
+    Private Sub OnGridColumnHeaderMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _datagridview.MouseUp
+        If Me._pasteBlocked Then Exit Sub
+        If e.Button = MouseButtons.Right Then
+            Dim hti As DataGridView.HitTestInfo = DirectCast(sender, DataGridView).HitTest(e.X, e.Y)
+            If hti.Type = DataGridViewHitTestType.ColumnHeader Then
+                Dim index As Integer = hti.ColumnIndex
+                Dim column As DataGridViewColumn = Me._datagridview.Columns(index)
+                Me.ShowColumnContextMenu(column, e)
+            End If
+            If hti.Type = DataGridViewHitTestType.TopLeftHeader Then
+                'Display a right-click menu for the top left corner
+                Me.ShowTopLeftContextMenu(e)
+            End If
+        End If
+    End Sub
+    Private Sub ShowTopLeftContextMenu(ByVal mouseArgs As MouseEventArgs)
+        Me._contextMenuTopLeftHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+    End Sub
+
+    Private Sub OnGridRowHeaderMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _datagridview.MouseUp
+        If Me._pasteBlocked Then Exit Sub
+        If e.Button = MouseButtons.Right Then 'The datagridview in this case is called sender
+            Dim hti As DataGridView.HitTestInfo = DirectCast(sender, DataGridView).HitTest(e.X, e.Y)
+            If Me.TableMode Then
+
+                ' In table mode the items run across row 0: column c holds item c - 1, and column
+                ' 0 holds no item. For example, column 3 maps to item 2.
+                If hti.RowIndex = 0 And hti.ColumnIndex > 0 And hti.ColumnIndex <= Me._currentItemSet.FilteredItems.ActiveDataItems.Count Then
+                    Dim firstEntry3 As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(hti.ColumnIndex - 1).DataNode
+                    Me.ShowRowContextMenu(firstEntry3, e)
+                End If
+            Else
+                ' The row index is used directly as an index into ActiveDataItems, so grid rows
+                ' are expected to be in the same order as that list.
+                If hti.Type = DataGridViewHitTestType.RowHeader Then
+                    'Get the originating item
+                    Dim firstEntry3 As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(hti.RowIndex).DataNode
+                    'Is this part of a multiple section?
+                    Dim list As New List(Of IModelObject)
+                    For Each row As DataGridViewRow In DirectCast(sender, DataGridView).SelectedRows
+                        list.Add(DirectCast(row.Tag, DataNodeRow).interface3_0)
+                    Next
+                    ' The multi-row menu is used only when the clicked row is itself one of two or
+                    ' more selected rows. Otherwise the clicked row gets the single-row menu.
+                    If list.Count > 1 AndAlso list.Contains(firstEntry3) Then
+                        'Show a different context menu
+                        Me.ShowMultiRowContextMenu(list, e)
+                    Else
+                        Me.ShowRowContextMenu(firstEntry3, e)
+                    End If
+                End If
+            End If
+        End If
+    End Sub
+
+    Protected Sub OnSelectionChanged2(sender As Object, e As EventArgs) Handles _datagridview.SelectionChanged
+        ' Selection changes made while pasting, suppressed or updating the grid are not passed on
+        ' to the file's selection.
+        If Me._pasteBlocked OrElse Me._suppressSelection OrElse Me._updatingGrid Then Exit Sub
+        MyBase.OnSelectionChanged(sender, e)
+
+        If Me.TableMode Then
+            For Each dataGridViewCell As DataGridViewCell In Me._datagridview.SelectedCells
+                ' This uses the same mapping as the row menu: a row 0 cell in column c selects
+                ' item c - 1. Each matching cell sets the active node in turn, so the last one in
+                ' SelectedCells wins.
+                If dataGridViewCell.RowIndex = 0 And dataGridViewCell.ColumnIndex > 0 AndAlso Me._currentItemSet.ActiveDataItems.Count > dataGridViewCell.ColumnIndex - 1 Then
+                    Dim entry3_Node As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(dataGridViewCell.ColumnIndex - 1).DataNode
+                    If Me.AllowProgramUpdates Then
+                        Me._dataFile.SelectedItems.SetActiveDataNode(Me, entry3_Node)
+                    End If
+                End If
+            Next
+        End If
+    End Sub
+
+#End Region
+#Region "Alter Sort Order"
+
+    Public Sub OrderFieldsByColumns()
+        If Not Me.DatagridFields Is Nothing Then
+            ' In table mode the columns are items rather than fields, so there is no column order
+            ' to copy.
+            If Not Me.TableMode Then
+                Dim orderList As IList(Of GridItemOrder) = New List(Of GridItemOrder)
+                For Each field As DataGridXmlField In Me.DatagridFields.Fields
+                    For Each column As DataGridViewColumn In Me.GetColumns
+                        ' Every column must carry a SchemaColumn tag here; a column with no tag
+                        ' throws.
+                        If CType(column.Tag, SchemaColumn)._xPath = field.XPath Then
+                            orderList.Add(New GridItemOrder(field, column.DisplayIndex))
+                        End If
+                    Next
+                Next
+
+                ' Sorting by DisplayIndex puts the fields that have a column into on-screen order.
+                ' For example, fields A, B, C, D with columns for A, C and D at display indices 2,
+                ' 0 and 1 give C, D, A.
+                Dim list2 As List(Of DataGridXmlField) = (From k In orderList Order By k.Index Select k.Name).ToList()
+                ' Fields without a column go back in just after the last matched field, so they
+                ' keep their place next to their neighbours. In the example B follows A, and the
+                ' result is C, D, A, B. If the first field has no column it goes to position 0,
+                ' because index starts at -1.
+                Dim index As Integer = -1
+                For Each field As DataGridXmlField In Me.DatagridFields.Fields
+                    Dim found As Boolean = False
+                    For i As Integer = 0 To list2.Count - 1
+                        If list2(i).XPath.Equals(field.XPath) Then
+                            found = True
+                            index = i
+                            Exit For
+                        End If
+                    Next
+                    If Not found Then
+                        index += 1
+                        list2.Insert(index, field)
+                    End If
+                Next
+
+                If AppState.DebugMode Then
+                    ' The counts differ, for example, when one field matches more than one column
+                    ' and is added twice.
+                    If Me.DatagridFields.Fields.Count <> list2.Count Then
+                        Throw New System.Exception("SOME FIELDS HAVE GONE MISSING")
+                    End If
+                End If
+                Me.DatagridFields.Fields = list2
+
+            End If
+        End If
+    End Sub
+
+#End Region
+#Region "Copy Paste Code To Select"
+    Protected Overrides Function CanEditAll() As Boolean
+        If Me._pasteBlocked Then
+            Return False
+        ElseIf Me._datagridview.SelectedCells.Count <= 1 Then
+            Return False
+        End If
+        For Each dataGridViewCell As DataGridViewCell In Me._datagridview.SelectedCells
+            ' Editing several cells at once is allowed only within one field: the current cell's
+            ' row in table mode, its column otherwise. AndAlso binds tighter than OrElse, so each
+            ' mode test pairs with its own position test.
+            If Not (Me.TableMode AndAlso dataGridViewCell.RowIndex = Me._datagridview.CurrentCell.RowIndex OrElse Me.TableMode = False AndAlso dataGridViewCell.ColumnIndex = Me._datagridview.CurrentCell.ColumnIndex) Then
+                Return False
+            ElseIf TypeOf dataGridViewCell.Tag Is ValidatedCellFormatter Then
+                Dim formatter As ValidatedCellFormatter = DirectCast(dataGridViewCell.Tag, ValidatedCellFormatter)
+                ' Not binds tighter than Or, so any cell that is read-only, is a result, or has a
+                ' UniqueId schema blocks the edit. Cells without a ValidatedCellFormatter tag are
+                ' not checked.
+                If Not formatter.validator.State.IsEditable Or formatter.validator.State.IsResult Or formatter.validator.DataItem.Schema.UniqueId Then
+                    Return False
+                End If
+            End If
+        Next
+        Return True
+    End Function
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,463 @@
+Imports App.Base
+Imports App.Bootstrap
+Imports App.Common
+Imports AuditTrail
+Imports DataEditorFields
+Imports Framework.FrameworkData
+Imports Utilities
+
+Namespace FrameworkGui.Forms
+''' <summary>
+''' Dialog that copies or pastes the active screen across demand sets, time segments or both. It
+''' selects each set or segment in the data file in turn and passes text through the clipboard to
+''' the child form's CopyData and PasteData.
+''' </summary>
+Public Class frmCopyPasteAll
+
+    Private dataFile_0 As Framework.DataFileNS.DataFile
+    Private frmTemplateMDIChild_0 As frmTemplateMDIChild
+
+    Sub New(currentFileIn As Framework.DataFileNS.DataFile, currentFormIn As frmTemplateMDIChild)
+
+        ' This call is required by the Windows Form Designer.
+        Me.InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        Me.dataFile_0 = currentFileIn
+        Me.frmTemplateMDIChild_0 = currentFormIn
+    End Sub
+
+    ''' <summary>
+    ''' Pastes the clipboard into every demand set of the current time segment, using the layout
+    ''' method_1 writes.
+    ''' </summary>
+    Private Sub method_0()
+        If AppHost2.ElvitroApplication.Demo Then
+            DemoMode.ShowDemoMessage()
+            Return
+        End If
+
+        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+            ' Keep the user's clipboard text, because the loop overwrites the clipboard with each
+            ' block and the Finally puts it back.
+            Dim text As String = Clipboard.GetText()
+            ' The active screen's own copy is used only to count its lines, and every set is
+            ' assumed to take the same count. With 10 lines, each clipboard block is 2 header
+            ' lines, 10 data lines and 3 trailing lines.
+            Dim transYTInputFileDataInActiveForm As String = Me.frmTemplateMDIChild_0.CopyData(True)
+            Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
+            Dim num1 As Integer = 0
+            Do While Not (stringReader.ReadLine() Is Nothing)
+                num1 += 1
+            Loop
+            Dim stringReader1 As IO.StringReader = New IO.StringReader(text)
+            Try
+                ' Blocks are matched to demand sets by position, not by the "DEMAND SET:" name, so
+                ' the sets must come in the same order as when copied.
+                For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                    Dim text1 As String = ""
+                    stringReader1.ReadLine()
+                    stringReader1.ReadLine()
+                    Dim num2 As Integer = num1
+                    For num3 As Integer = 1 To num2
+                        text1 = text1 & stringReader1.ReadLine() & vbCrLf
+                    Next
+                    stringReader1.ReadLine()
+                    stringReader1.ReadLine()
+                    stringReader1.ReadLine()
+                    If text1 = "" Then
+                        MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
+                        Exit For
+                    Else
+                        ' Select this set and refresh before pasting, since PasteData works on the
+                        ' active screen.
+                        dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                        dataFile_0.RaiseRefresh(True, Me)
+                        Clipboard.SetText(text1)
+                        Me.frmTemplateMDIChild_0.PasteData(True)
+                    End If
+                Next
+                MsgBox(Localisation.Translator.Translate("Data has been pasted."), MsgBoxStyle.Information, Nothing)
+            Catch exception1 As Exception
+                MsgBox(Localisation.Translator.Translate("Unexpected clipboard format.  Cannot paste."), MsgBoxStyle.Critical, Nothing)
+            Finally
+                ' Clipboard.SetText throws on an empty string, so an empty original is not
+                ' restored and the last pasted block stays on the clipboard.
+                If text <> "" Then
+                    Clipboard.SetText(text)
+                End If
+            End Try
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Copies the active screen for every demand set into one clipboard text. Each set gets a
+    ''' "DEMAND SET:" line, a blank line, the data, then three line breaks.
+    ''' </summary>
+    Private Sub method_1()
+        If AppHost2.ElvitroApplication.Demo Then
+            DemoMode.ShowDemoMessage()
+            Return
+        End If
+
+        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+            Dim str As String = ""
+            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0)
+                str = str & vbCrLf & vbCrLf
+                ' Select each set and refresh before CopyData so the copy comes from that set.
+                dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                dataFile_0.RaiseRefresh(True, Me)
+                str = str & Me.frmTemplateMDIChild_0.CopyData(True)
+                str = str & vbCrLf & vbCrLf & vbCrLf
+            Next
+            Clipboard.SetText(str)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Builds, for the current demand set, each time segment's name line, a blank line, the
+    ''' screen's copy for that segment and three line breaks. It leaves the last segment selected.
+    ''' Returns an empty string when there is no child form.
+    ''' </summary>
+    Private Function method_2() As String
+        Dim str As String = "", _
+            timeSegmentShortName_ As String
+        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+            Dim numberOfTimeSegments As Integer = dataFile_0.TimeSegmentManager.NumberOfTimeSegments
+            For i As Integer = 1 To numberOfTimeSegments
+                timeSegmentShortName_ = dataFile_0.TimeSegmentManager.method_1(i, False)
+                str = str & timeSegmentShortName_
+                str = str & vbCrLf & vbCrLf
+                dataFile_0.TimeSegmentManager.method_0(i)
+                dataFile_0.RaiseRefresh(True, Me)
+                str = str & Me.frmTemplateMDIChild_0.CopyData(True)
+                str = str & vbCrLf & vbCrLf & vbCrLf
+            Next
+        End If
+
+        Return str
+    End Function
+
+    Private Sub method_3()
+        If AppHost2.ElvitroApplication.Demo Then
+            DemoMode.ShowDemoMessage()
+            Return
+        End If
+
+        Clipboard.SetText(Me.method_2())
+        ' method_2 leaves the last time segment selected, so go back to segment 1.
+        dataFile_0.TimeSegmentManager.method_0(1)
+        dataFile_0.RaiseRefresh(True, Me)
+    End Sub
+
+    ''' <summary>
+    ''' Pastes the clipboard into every time segment of the current demand set, using the layout
+    ''' method_2 writes.
+    ''' </summary>
+    Private Sub method_4()
+        If AppHost2.ElvitroApplication.Demo Then
+            DemoMode.ShowDemoMessage()
+            Return
+        End If
+
+        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+            Dim text As String = Clipboard.GetText()
+            Dim transYTInputFileDataInActiveForm As String = Me.frmTemplateMDIChild_0.CopyData(True)
+            Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
+            Dim num1 As Integer = 0
+            Do While Not (stringReader.ReadLine() Is Nothing)
+                num1 += 1
+            Loop
+            Dim stringReader1 As IO.StringReader = New IO.StringReader(text)
+            Try
+                Dim numberOfTimeSegments As Integer = dataFile_0.TimeSegmentManager.NumberOfTimeSegments
+                For i As Integer = 1 To numberOfTimeSegments
+                    Dim text1 As String = ""
+                    stringReader1.ReadLine()
+                    stringReader1.ReadLine()
+                    Dim num2 As Integer = num1
+                    For num3 As Integer = 1 To num2
+                        text1 = text1 & stringReader1.ReadLine() & vbCrLf
+                    Next
+                    stringReader1.ReadLine()
+                    stringReader1.ReadLine()
+                    stringReader1.ReadLine()
+                    If text1 = "" Then
+                        MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
+                        Exit For
+                    Else
+                        dataFile_0.TimeSegmentManager.method_0(i)
+                        dataFile_0.RaiseRefresh(True, Me)
+                        Clipboard.SetText(text1)
+                        Me.frmTemplateMDIChild_0.PasteData(True)
+                    End If
+                Next
+                MsgBox(Localisation.Translator.Translate("Data has been pasted."), MsgBoxStyle.Information, Nothing)
+            Catch exception1 As Exception
+                MsgBox(Localisation.Translator.Translate("Unexpected clipboard format.  Cannot paste."), MsgBoxStyle.Critical, Nothing)
+            Finally
+                If text <> "" Then
+                    Clipboard.SetText(text)
+                End If
+            End Try
+
+            ' Return to time segment 1 after pasting, even if the paste failed.
+            dataFile_0.TimeSegmentManager.method_0(1)
+            dataFile_0.RaiseRefresh(True, Me)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Copies every demand set and time segment, placing each demand set in its own column block
+    ''' side by side on the same rows.
+    ''' </summary>
+    Private Sub method_5()
+        If AppHost2.ElvitroApplication.Demo Then
+            DemoMode.ShowDemoMessage()
+            Return
+        End If
+
+        Dim num1 As Integer = 0
+        Dim num2 As Integer = 0
+        Dim collection_0 As List(Of List(Of String)) = New List(Of List(Of String))()
+        For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0), vbCrLf & vbCrLf & vbCrLf)
+            dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+            dataFile_0.RaiseRefresh(False, Me)
+            ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
+            ' blocks from method_2. It is split into lines so the sets can be laid out in parallel
+            ' columns.
+            Dim collection_0_ As List(Of String) = (str1 & Me.method_2()).Split(New String() {vbCrLf}, StringSplitOptions.None).ToList()
+            collection_0.Add(collection_0_)
+            For Each str2 As String In collection_0_
+                ' num1 is the widest tab-split line and num2 the longest line list over all sets.
+                ' Together they size the side-by-side grid built below.
+                num1 = System.Math.Max(num1, str2.Split(New [Char]() {Chr(9)}).Count)
+            Next
+            num2 = System.Math.Max(num2, collection_0_.Count)
+        Next
+
+        Dim text As String = ""
+        For i As Integer = 0 To num2 - 1
+            Dim str1 As String
+            For Each list As List(Of String) In collection_0
+                str1 = ""
+                If (i < list.Count) Then
+                    str1 = list(i)
+                End If
+
+                text = text & str1
+                Dim num3 As Integer = str1.Split(New [Char]() {Chr(9)}).Count
+                ' Pad each set's line to num1 fields and add one empty separator field, so every
+                ' set takes num1 + 1 columns. With num1 = 4, "a<tab>b" gets 2 padding tabs plus 2
+                ' more, 5 tabs in all.
+                For j As Integer = 1 To num1 - num3
+                    text = text & Chr(9)
+                Next
+                text = text & Chr(9) & Chr(9)
+            Next
+            text = text & vbCrLf
+        Next
+        Clipboard.SetText(text)
+    End Sub
+
+    ''' <summary>
+    ''' Pastes the layout written by method_5. Each time segment is one block of clipboard rows,
+    ''' split by columns into one paste per demand set.
+    ''' </summary>
+    Private Sub method_6()
+        If AppHost2.ElvitroApplication.Demo Then
+            DemoMode.ShowDemoMessage()
+            Return
+        End If
+
+        If Not Me.frmTemplateMDIChild_0 Is Nothing Then
+            Try
+                Dim text As String = Clipboard.GetText()
+                Dim transYTInputFileDataInActiveForm As String = Me.frmTemplateMDIChild_0.CopyData(True)
+                Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
+                Dim collection_0 As List(Of Integer) = New List(Of Integer)()
+                Dim text1 As String = stringReader.ReadLine()
+                ' For each item, count the screen's lines up to the next line containing "Local
+                ' Matrix ID", or to the end. These counts set how many clipboard rows each item
+                ' takes and how many fields each set gets on a row.
+                For i As Integer = 0 To Me.frmTemplateMDIChild_0.NumberOfItemsForCopyPaste - 1
+                    If Me.frmTemplateMDIChild_0.FormDataHasDescription Then
+                        text1 = stringReader.ReadLine()
+                        text1 = stringReader.ReadLine()
+                    End If
+                    Dim num1 As Integer = 0
+                    Do While Not (text1 Is Nothing)
+                        If (Not text1.Contains("Local Matrix ID")) Then
+                            num1 += 1
+                            text1 = stringReader.ReadLine()
+                        Else
+                            Exit Do
+                        End If
+                    Loop
+                    collection_0.Add(num1)
+                Next
+                Dim stringReader2 As IO.StringReader = New IO.StringReader(text)
+                ' Skip the row of demand set headers and the two blank rows written under it.
+                stringReader2.ReadLine()
+                stringReader2.ReadLine()
+                stringReader2.ReadLine()
+                Dim collection_ As Integer = 1
+                Do
+                    Dim dictionary_ As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)()
+                    ' Each segment block starts with its name line and a blank line.
+                    stringReader2.ReadLine()
+                    stringReader2.ReadLine()
+
+                    For i As Integer = 0 To Me.frmTemplateMDIChild_0.NumberOfItemsForCopyPaste - 1
+                        If (Me.frmTemplateMDIChild_0.FormDataHasDescription) Then
+                            stringReader2.ReadLine()
+                            stringReader2.ReadLine()
+                        End If
+
+                        Dim num2 As Integer = collection_0(i)
+                        For j As Integer = 1 To num2
+                            Dim str1 As String = stringReader2.ReadLine()
+
+                            ' Running out of clipboard lines is the only way out of this loop. A
+                            ' segment cut short here is dropped, because pasting only happens
+                            ' after a whole segment has been read.
+                            If str1 Is Nothing Then
+                                Exit Do
+                            End If
+
+                            Dim collection_0_ As List(Of String) = str1.Split(New [Char]() {Chr(9)}).ToList()
+                            Dim num3 As Integer = 0
+                            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                                Dim str2 As String = ""
+                                Dim num4 As Integer = collection_0(i)
+                                For num5 As Integer = 1 To num4
+                                    str2 = str2 & collection_0_(num3) & Chr(9)
+                                    num3 = num3 + 1
+                                Next
+
+                                ' Every demand set's block on a row is taken as (largest item row
+                                ' count + 1) fields wide. With counts {3, 5}, item 0 reads 3
+                                ' fields and then skips 5 - 3 + 1 = 3, so the next set starts 6
+                                ' fields later.
+                                Dim index_ As Integer = collection_0.OrderByDescending(Function(item) item).First()
+
+                                num3 = num3 + (index_ - collection_0(i) + 1)
+
+                                If Not dictionary_.ContainsKey(iFrameworkDemandSet.AttIndex.Value) Then
+                                    dictionary_.Add(iFrameworkDemandSet.AttIndex.Value, "")
+                                End If
+                                ' Rows are gathered per demand set, keyed by AttIndex, as
+                                ' tab-separated lines with a trailing tab.
+                                dictionary_(iFrameworkDemandSet.AttIndex.Value) = dictionary_(iFrameworkDemandSet.AttIndex.Value) & str2 & vbCrLf
+                            Next
+                        Next
+                    Next
+                    stringReader2.ReadLine()
+                    stringReader2.ReadLine()
+                    stringReader2.ReadLine()
+                    For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                        dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                        dataFile_0.RaiseRefresh(False, Me)
+                        AppState.StatusManager.method_2("Pasting.", True)
+                        ' Blocks for segments beyond NumberOfTimeSegments are read but not pasted.
+                        If (collection_ <= dataFile_0.TimeSegmentManager.NumberOfTimeSegments) Then
+                            dataFile_0.TimeSegmentManager.method_0(collection_)
+                            dataFile_0.RaiseRefresh(False, Me)
+                            AppState.StatusManager.method_2("Pasting...", True)
+                            Clipboard.SetText(dictionary_(iFrameworkDemandSet.AttIndex.Value))
+                            Me.frmTemplateMDIChild_0.PasteData(True)
+                        End If
+
+                    Next
+                    collection_ += 1
+                Loop
+
+                MsgBox(Localisation.Translator.Translate("Data has been pasted."), MsgBoxStyle.Information, Nothing)
+            Catch ex As ArgumentException
+                MsgBox(Localisation.Translator.Translate(ex.Message), MsgBoxStyle.OkOnly, MyServiceLocator.Application.Info.Title)
+            End Try
+
+            ' Always return to time segment 1, whatever the outcome.
+            dataFile_0.TimeSegmentManager.method_0(1)
+            dataFile_0.RaiseRefresh(True, Me)
+        End If
+
+        AppState.StatusManager.method_1()
+    End Sub
+
+    Private Sub method_7(sender As Object, e As EventArgs) Handles btnCancel.Click
+        MyBase.Close()
+    End Sub
+
+    Private Sub method_8(sender As Object, e As EventArgs) Handles btnOK.Click
+        Dim flag As Boolean = True
+        ' Disabled while an action runs so the buttons cannot be clicked again.
+        Me.Enabled = False
+        If (Not Me.chkCopy.Checked) Then
+            If MsgBox(Localisation.Translator.Translate("If pasting, you may not be able to undo afterwards.  If in doubt, cancel this screen and save the file first.  Do you want to continue anyway?"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, MyServiceLocator.Application.Info.Title) = MsgBoxResult.Ok Then
+                ' The paste is logged once here, before the screen's permission is checked.
+                EventLogHelper.LogEvent(dataFile_0, Localisation.Translator.Translate("Paste all"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+
+                If Me.chkDemandsets.Checked Then
+                    If (Me.frmTemplateMDIChild_0.CanPasteAllDemandSets) Then
+                        Me.method_0()
+                        flag = False
+                    End If
+                Else
+                    If Me.chkTimeSegments.Checked Then
+                        If (Me.frmTemplateMDIChild_0.CanPasteAllTimeSegments) Then
+                            Me.method_4()
+                            flag = False
+                        End If
+                    Else
+                        ' The combined option needs the screen to allow both demand-set and
+                        ' time-segment pasting.
+                        If Me.chkEverything.Checked AndAlso (Me.frmTemplateMDIChild_0.CanPasteAllDemandSets And Me.frmTemplateMDIChild_0.CanPasteAllTimeSegments) Then
+                            Me.method_6()
+                            flag = False
+                        End If
+                    End If
+                End If
+            End If
+        Else
+
+            If Me.chkDemandsets.Checked Then
+                If (Me.frmTemplateMDIChild_0.CanCopyAllDemandSets) Then
+                    Me.method_1()
+                    flag = False
+                End If
+            Else
+                If Me.chkTimeSegments.Checked Then
+                    If (Me.frmTemplateMDIChild_0.CanCopyAllTimeSegments) Then
+                        Me.method_3()
+                        flag = False
+                    End If
+                Else
+                    If (Me.chkEverything.Checked AndAlso (Me.frmTemplateMDIChild_0.CanCopyAllDemandSets And Me.frmTemplateMDIChild_0.CanCopyAllTimeSegments)) Then
+                        Me.method_5()
+                        flag = False
+                    End If
+                End If
+            End If
+        End If
+
+        Me.Enabled = True
+        Me.frmTemplateMDIChild_0.ResetFormState()
+        ' flag is still True when no action ran.
+        If (flag) Then
+            MsgBox(Localisation.Translator.Translate("The action you requested is not valid for the current screen or tab, or is not possible with the currently selected options."), MsgBoxStyle.Exclamation, MyServiceLocator.Application.Info.Title)
+        Else
+            If Me.chkCopy.Checked Then
+                UtilityRegistry.UtilUsageTracking.vmethod_1("Copy all demand sets/time segments", Nothing, Nothing)
+                MsgBox(Localisation.Translator.Translate("Data has been copied to the clipboard."), MsgBoxStyle.Information, MyServiceLocator.Application.Info.Title)
+            ElseIf (Me.chkPaste.Checked) Then
+                UtilityRegistry.UtilUsageTracking.vmethod_1("Paste all demand sets/time segments", Nothing, Nothing)
+            End If
+            MyBase.Close()
+        End If
+
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,342 @@
+Imports Framework.GenericClasses.Geometry
+Namespace Graphing
+Friend Class ctrGraphBar
+    Inherits ctrGraphBase
+
+    Protected BlockWidthValue As Integer = 50
+
+    Public Sub New()
+        MyBase.New()
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
+
+    Public Overrides Property GraphRectangle As Rectangle
+        Get
+            Return rectangle_0
+        End Get
+        Set(ByVal value As Rectangle)
+            rectangle_0 = value
+        End Set
+    End Property
+
+    Public Property BlockWidthPercentage As Integer
+        Get
+            Return BlockWidthValue
+        End Get
+        Set(ByVal value As Integer)
+            ' Both 0 and 100 are allowed.
+            If value < 0 OrElse value > 100 Then Throw New Exception("The percentage value must lie between 0 and 100")
+            BlockWidthValue = value
+        End Set
+    End Property
+
+    Public Sub RedrawGraph()
+        ' The collection must be a GraphSeriesList, or DirectCast throws.
+        RenderGraph(Title, XLabel, YLabel, DirectCast(GraphListCollection, GraphSeriesList))
+    End Sub
+
+    Public Sub RedrawWithItem(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal series As GroupedSeries)
+        Dim seriesList As New GraphSeriesList
+        seriesList.Add(series)
+        RenderGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList)
+    End Sub
+
+    Public Overridable Sub RenderGraph(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal seriesList As GraphSeriesList)
+        ' A Bitmap cannot have a zero dimension, so a collapsed control is skipped.
+        If picGraph.Width = 0 Or picGraph.Height = 0 Then Exit Sub
+        image_0 = New Bitmap(picGraph.Width, picGraph.Height)
+        Dim canvas As Graphics = Graphics.FromImage(image_0)
+        rectangle_0 = picGraph.ClientRectangle
+        DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, canvas)
+        vmethod_9(image_0)
+        picGraph.Image = image_1
+    End Sub
+
+    Public Sub DrawWithItem(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal series As GroupedSeries, ByVal gfx As Graphics)
+        Dim seriesList As New GraphSeriesList
+        seriesList.Add(series)
+        DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, gfx)
+    End Sub
+
+    Public Overridable Sub DrawGraph(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal seriesList As GraphSeriesList, ByVal gfx As Graphics)
+        ' This gives the rotated category labels a band of 13 + 65 = 78 px.
+        OffsetXAxisLabel = 65
+        Me.Enabled = True
+        If seriesList Is Nothing OrElse seriesList.Items.Count = 0 Then
+            Exit Sub
+        End If
+        string_1 = graphTitle
+        string_2 = xAxisTitle
+        string_3 = yAxisTitle
+        class776_0 = seriesList
+        gfx.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+        gfx.Clear(class574_0.GetColor)
+        ' This shrinks rectangle_0 in place, so rectangle_0 must be reset to the client area
+        ' before each draw, as RenderGraph and RenderToGraphics do.
+        ApplyLegendLayout(gfx, ShowKey)
+        If ShowKey Then method_8(gfx)
+        ' The legend margins can leave no plot area; nothing more is drawn then.
+        If rectangle_0.Height = 0 Or rectangle_0.Width = 0 Then
+            Exit Sub
+        End If
+        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), rectangle_0)
+        Dim minX As Double = 0
+        Dim minY As Double = 0
+        Dim maxX As Double = 0
+        Dim maxY As Double = 0
+        ' Without a Min or Max, the bounds stay at 0.
+        If seriesList.Min IsNot Nothing Then minX = seriesList.Min.x
+        If seriesList.Min IsNot Nothing Then minY = seriesList.Min.y
+        If seriesList.Max IsNot Nothing Then maxX = seriesList.Max.x
+        If seriesList.Max IsNot Nothing Then maxY = seriesList.Max.y
+        Dim xRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.const_0, minX, maxX)
+        Dim yRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.const_1, minY, maxY)
+        method_16(ctrGraphBase.AxisKind.const_0, xRange)
+        method_16(ctrGraphBase.AxisKind.const_1, yRange)
+        DrawCategoryLabels(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
+        method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, False, True, False)
+        method_9(gfx)
+        method_22(gfx)
+        method_6(gfx)
+        method_14(gfx)
+        DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
+        method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, False, False, True, True)
+    End Sub
+
+    Protected Overrides Sub DrawCategoryLabels(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D, Optional ByVal showGridLines As Boolean = True, Optional ByVal showTicks As Boolean = True, Optional ByVal showAxis As Boolean = True, Optional ByVal showLabels As Boolean = True)
+        Dim labelFormat As New StringFormat
+        Dim centre As New Point
+        labelFormat.Alignment = StringAlignment.Center
+        labelFormat.LineAlignment = StringAlignment.Center
+        labelFormat.FormatFlags = StringFormatFlags.NoClip
+        centre.X = CInt(GraphRectangle.Left + GraphRectangle.Width / 2)
+        centre.Y = GraphRectangle.Top + GraphRectangle.Height
+        Dim nodes As List(Of GraphGroup) = DirectCast(class776_0, GraphSeriesList).GetGroups
+        ' With no groups this is infinite, but the loop body never runs.
+        Dim barwidth As Double = GraphRectangle.Width / nodes.Count
+        Dim pitch As Double = barwidth
+        Dim index As Integer = 0
+        For Each node As GraphGroup In nodes
+            Dim basePoint As New PointF(GraphRectangle.Left, GraphRectangle.Top + GraphRectangle.Height)
+            basePoint.X += CInt(index * pitch)
+            Dim tickLength As Integer = 7
+            If showLabels Then
+                Dim labelWidth As Double = gfx.MeasureString(node.Name, New Font(fontFamily_0, 8.5)).Width
+                Dim labelOrigin As New Vector3D(basePoint.X, basePoint.Y)
+                gfx.TranslateTransform(CInt(labelOrigin.x), CInt(labelOrigin.y))
+                ' After the -90 turn, negative X points down the screen and Y points right. So
+                ' labelRect covers the column under the category: 13 + OffsetXAxisLabel px deep
+                ' and one bar width wide.
+                gfx.RotateTransform(-90)
+                Dim labelRect As New RectangleF
+                labelRect.Width = CSng(13 + OffsetXAxisLabel)
+                labelRect.X = -labelRect.Width
+                labelRect.Y = 0
+                labelRect.Height = CSng(barwidth)
+
+                gfx.DrawString(node.Name, New Font(fontFamily_0, 8), Brushes.Black, labelRect, labelFormat)
+                gfx.DrawRectangle(Pens.Silver, labelRect.X, labelRect.Y, labelRect.Width, labelRect.Height)
+                ' Transforms add up, so they must be reset before the next label is placed.
+                gfx.ResetTransform()
+            End If
+            ' At index 0 the black axis line below draws over this spot, so the grid line is
+            ' skipped there.
+            If showGridLines AndAlso index <> 0 Then
+                gfx.DrawLine(Pens.Silver, basePoint, basePoint + New Size(0, 0 - GraphRectangle.Height))
+            End If
+            If showTicks Then
+                gfx.DrawLine(Pens.Black, basePoint, basePoint + New Size(0, 0 - tickLength))
+            End If
+            If index = 0 Then
+                gfx.DrawLine(Pens.Black, basePoint, basePoint + New Size(0, 0 - GraphRectangle.Height))
+            End If
+            index += 1
+        Next
+
+        Dim rightEdge As New Vector3D(GraphRectangle.Left + GraphRectangle.Width, GraphRectangle.Top)
+        gfx.DrawLine(Pens.Silver, rightEdge.getPoint, Vector3D.Add(rightEdge, New Vector3D(0, GraphRectangle.Height)).getPoint)
+    End Sub
+
+    Protected Overrides Sub DrawBars(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D)
+        gfx.ExcludeClip(gfx.Clip)
+        ' Bars are clipped to the plot rectangle so they cannot spill over the labels or legend.
+        ' ResetClip at the end puts the full surface back.
+        gfx.SetClip(rectangle_0)
+
+        Dim maxData As Integer = 0
+        For Each dataseriesList As GraphSeries In GraphListCollection.Items
+            maxData = Math.Max(dataseriesList.Items.Count, maxData)
+        Next
+
+        Dim maxX As Double = maxData
+        If maxX = 0 Then maxX = 10
+        Dim diffY As Double = maxScale.y - minScale.y
+        If diffY = 0 Then diffY = 10
+
+        ' This is pixels per data unit. With width 300 and 5 items, one item is 60 px; with height
+        ' 200 and a range of 50, one unit is 4 px. The fallback of 10 for a zero span keeps the
+        ' division defined.
+        vector3D_4 = New Vector3D(GraphRectangle.Width / maxX, GraphRectangle.Height / diffY)
+        vector3D_5 = New Vector3D(0, 0)
+        If bool_10 Then
+            vector3D_3 = New Vector3D(GraphRectangle.Left - minScale.x * vector3D_4.x, GraphRectangle.Top + GraphRectangle.Height + minScale.y * vector3D_4.y)
+        Else
+            vector3D_3 = New Vector3D(GraphRectangle.Left - minScale.x * vector3D_4.x, GraphRectangle.Top + minScale.y * vector3D_4.y)
+        End If
+
+        Dim i As Integer = 0
+
+        For Each dataseriesList As GraphSeries In GraphListCollection.Items
+            Dim groupCount As Integer = Math.Max(1, DirectCast(GraphListCollection, GraphSeriesList).GetGroups.Count)
+            Dim groupwidth As Double = GraphRectangle.Width / groupCount
+            ' Each slot holds one bar of the longest series for each series. With 4 items and 3
+            ' series over 600 px, that gives 12 slots of 50 px. Max(1, ...) keeps the divisor
+            ' above zero.
+            Dim noOfBars As Integer = Math.Max(1, (maxData * GraphListCollection.Items.Count))
+            Dim barwidth As Double = GraphRectangle.Width / noOfBars
+            Dim pitch As Double
+
+            If dataseriesList.GraphType = Choice.const_1 Then
+                pitch = (barwidth * (BlockWidthValue / 100))
+            ElseIf dataseriesList.GraphType = Choice.const_0 Then
+                pitch = 0
+            Else
+                Throw New Exception("This graph type is not supported")
+            End If
+            ' Bars in a group sit side by side, pitch apart, starting half a group back. With
+            ' groupwidth 100, pitch 10 and 3 series, the offsets are -65, -55 and -45. For const_0
+            ' the pitch is 0, so every series starts at the same x.
+            Dim seriesOffset As New Vector3D(vector3D_5.x - groupwidth / 2 - pitch * GraphListCollection.Items.Count * 0.5 + pitch * i, vector3D_5.y)
+            dataseriesList.Draw(gfx, vector3D_3, vector3D_4, seriesOffset, minScale, barwidth * (BlockWidthValue / 100), maxScale)
+
+            i += 1
+        Next
+        gfx.ResetClip()
+    End Sub
+
+    Protected Overrides Sub OnGraphMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+
+        'if the right mouse button is clicked - show the context menu strip 
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            ' This runs on mouse move, so the menu opens while the right button is held, and no
+            ' cursor line is drawn.
+            contextMenuStrip_0.Show(Me.picGraph, New Point(e.X, e.Y))
+            Exit Sub
+        End If
+
+        Dim screenPoint As New Vector3D(e.X, e.Y)
+        Dim graphPoint As Vector3D = Me.method_24(screenPoint)
+
+        ' The scale stays zero until DrawBars has run, so no cursor is drawn before the first
+        ' render.
+        If vector3D_4.x = 0 Or vector3D_4.y = 0 Then Exit Sub
+        Dim canvas As Graphics = Graphics.FromImage(image_0)
+
+        Dim top As Double, bottom As Double
+
+        If bool_10 Then
+            top = vector3D_3.y - (MinAxisScale.y * vector3D_4.y)
+            bottom = (vector3D_3.y - (MaxAxisScale.y * vector3D_4.y))
+        Else
+            top = vector3D_3.y - (MinAxisScale.y * vector3D_4.y)
+            bottom = (vector3D_3.y + (MaxAxisScale.y * vector3D_4.y))
+        End If
+
+        Dim pointType As Choice
+        class69_0 = Me.method_28(screenPoint, pointType)
+
+        ' The whole graph is redrawn first so the previous cursor line is erased before the new
+        ' one is drawn.
+        RenderToGraphics(canvas, Nothing)
+        vmethod_9(image_0)
+
+        If Not class69_0 Is Nothing Then
+
+            If pointType = Choice.const_0 Then
+                ' The 6 px marker is offset by 3 so it is centred on the point.
+                canvas.FillEllipse(Brushes.Blue, CSng(vector3D_3.x + vector3D_5.x + class69_0.X1 * vector3D_4.x - 3), CSng(vector3D_3.y - vector3D_5.y - class69_0.Y1 * vector3D_4.y - 3), 6.0!, 6.0!)
+            End If
+            canvas.DrawLine(Pens.DarkBlue, CSng(class69_0.X1Screen), CSng(top), CSng(class69_0.X1Screen), CSng(bottom))
+        ElseIf graphPoint.x > CInt(MinAxisScale.x) And graphPoint.x < CInt(MaxAxisScale.x) Then
+            canvas.DrawLine(Pens.DarkBlue, CSng(e.X), CSng(top), CSng(e.X), CSng(bottom))
+        End If
+        picGraph.Image = image_1
+    End Sub
+
+    Protected Overrides Sub ApplyLegendLayout(ByVal gfx As Graphics, ByVal showLegend As Boolean)
+        If showLegend Then
+            Select Case enum6_0
+                Case ctrGraphBase.LegendPosition.const_0
+                    ' With a key 100 px wide, each side shrinks by 106 and the area moves right by
+                    ' 50. That leaves 156 px on the left and 56 px on the right.
+                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -78)
+                    rectangle_0.Offset(CInt(GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -30)
+                Case ctrGraphBase.LegendPosition.const_1
+                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -78)
+                    rectangle_0.Offset(CInt(-GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -30)
+                Case ctrGraphBase.LegendPosition.const_2
+                    Dim keyHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0))
+                    Dim lineHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
+                    ' This is half the key height less one line, never negative. For a 60 px key
+                    ' with 3 items, that is 30 - 20 = 10.
+                    Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
+                    rectangle_0.Inflate(-55, CInt(-78.1 - shift))
+                    rectangle_0.Offset(0, CInt(shift - 30))
+                Case ctrGraphBase.LegendPosition.const_3
+                    Dim keyHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0))
+                    Dim lineHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
+                    Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
+                    rectangle_0.Inflate(-55, CInt(-78.1 - shift))
+                    rectangle_0.Offset(0, -CInt(shift + 30))
+            End Select
+        Else
+            ' Without a legend the margins are 55 px on each side and 77 px top and bottom, with
+            ' the area moved up 30 px.
+            rectangle_0.Inflate(-55, -77)
+            rectangle_0.Offset(0, -30)
+        End If
+    End Sub
+
+    Protected Overrides Function CreateAxisScale(ByVal axis As ctrGraphBase.AxisKind, ByVal minValue As Double, ByVal maxValue As Double) As AxisRange
+        Dim obj As AxisRange = MyBase.CreateAxisScale(axis, minValue, maxValue)
+        Select Case axis
+            Case ctrGraphBase.AxisKind.const_0
+                ' The x axis always runs from 0 to the number of groups, so data x values do not
+                ' set its range.
+                obj.Min = 0
+                obj.Max = DirectCast(GraphListCollection, GraphSeriesList).GetGroups.Count
+        End Select
+        Return obj
+    End Function
+
+    Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Nullable(Of Rectangle) = Nothing)
+        rectangle_0 = picGraph.ClientRectangle
+        Me.DrawGraph(Title, XLabel, YLabel, DirectCast(GraphListCollection, GraphSeriesList), gfx)
+        picGraph.Refresh()
+    End Sub
+
+    Public Overrides Sub CommitBuffer()
+        ' This shares the reference, so later drawing on image_0 shows in image_1 as well.
+        image_1 = image_0
+    End Sub
+
+    Public Overrides Sub SetImage(ByVal gfx As Graphics, ByVal newImage As Image)
+        image_1 = newImage
+    End Sub
+
+    Protected Overrides Sub DrawOverlay(ByVal gfx As Graphics)
+    End Sub
+
+    Protected Overrides Sub DrawCursor(ByVal gfx As Graphics)
+    End Sub
+
+    Public Overrides Sub PaintSeries(ByVal gfx As Graphics)
+        'do nothing
+    End Sub
+
+
+End Class
+End Namespace

@@ -1,0 +1,36 @@
+Namespace NetworkModel
+
+    Public Enum SignalState
+        Red
+        Green
+    End Enum
+
+    Public Enum LinkKind
+        Normal
+        Bus
+        Pedestrian
+    End Enum
+
+    Public Enum StoplineKind
+        Normal
+        Flared
+        Bottleneck
+    End Enum
+
+    Public Enum FlowType2
+        Normal
+        Bus
+        Tram
+        Pedestrian
+    End Enum
+
+    Public Enum SideKind
+        ''' <summary>
+        ''' None is 0, so an unset side reads as None, not Entry.
+        ''' </summary>
+        None
+        Entry
+        Leaving
+    End Enum
+
+End Namespace

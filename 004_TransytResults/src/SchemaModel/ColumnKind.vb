@@ -1,0 +1,31 @@
+Namespace SchemaModel
+
+    Friend Enum ColumnKind
+        ''' <summary>
+        ''' None is 0, so an unset ColumnKind field reads as None.
+        ''' </summary>
+        None
+        dataSimple
+        paramini
+        node
+        link
+        otherSupport
+        Text
+        Number
+        Percentage
+        Time
+        Distance
+        Speed
+        Flow
+        Delay
+        Queue
+        Colour
+        Reference
+        List
+        Notes
+        Identifier
+        Hidden
+        Unknown
+    End Enum
+
+End Namespace

@@ -1,0 +1,15 @@
+Namespace SchemaModel
+
+    ''' <summary>
+    ''' Values are implicit from 0, so reordering members changes any stored numeric value.
+    ''' </summary>
+    Public Enum SortOrder2
+        dataSimple
+        paramIni
+        all
+        None
+        dataSimpleCheckedAgainstMatchingTemplate
+        parameterIniCheckedAgainstMatchingTemplate
+    End Enum
+
+End Namespace

@@ -1,0 +1,72 @@
+Imports System.Xml
+Imports App.Serialization
+
+Namespace Transyt.Defaults
+Friend Class TransytXmlUpgrader
+    Inherits UpgradeMessages2
+
+    Protected Overrides Sub UpgradeXml(node As XmlNode)
+        Dim version As String
+        version = node.SelectSingleNode("//@VersionLastSavedFrom").InnerText
+        If version.StartsWith("14.0.0") Then
+            For Each streamNode As XmlNode In node.SelectNodes("//Arms/Arm/TrafficStreams/TrafficStream")
+                ' The old weightings are copied into Normal before the Modelling ones are reset to
+                ' 100, so this order keeps the saved values. An existing Normal is left as is, but
+                ' the reset still runs.
+                If streamNode.SelectSingleNode("Normal") Is Nothing Then
+                    Dim stopW As Integer = XmlHelpers.UtilXmlIO.method_2(streamNode.SelectSingleNode("Modelling/StopWeighting"))
+                    Dim delayW As Integer = XmlHelpers.UtilXmlIO.method_2(streamNode.SelectSingleNode("Modelling/DelayWeighting"))
+                    streamNode.InnerXml &= String.Format("<Normal><StopWeighting>{0}</StopWeighting><DelayWeighting>{1}</DelayWeighting></Normal>", XmlHelpers.UtilXmlIO.method_8(stopW), XmlHelpers.UtilXmlIO.method_8(delayW))
+                End If
+                streamNode.SelectSingleNode("Modelling/StopWeighting").InnerText = XmlHelpers.UtilXmlIO.method_8(100)
+                streamNode.SelectSingleNode("Modelling/DelayWeighting").InnerText = XmlHelpers.UtilXmlIO.method_8(100)
+            Next
+        End If
+
+        For Each xmlNode2 As XmlNode In node.SelectNodes("//LaneStoplineTextMode")
+            ' Runs for every version. Renamed values no longer match, so a second pass changes
+            ' nothing.
+            If xmlNode2.InnerText = "Phase" Then
+                xmlNode2.InnerText = "SignalPhase"
+            End If
+        Next
+
+        If version <> "" Then
+            ' Reads the second and third dot-separated parts, and throws on fewer than three parts
+            ' or on non-numeric parts. Example: "14.0.2" and "14.1.0" pass, while "14.0.3" does
+            ' not.
+            Dim splitVersion = version.Split(New Char() {"."c})
+            Dim versionMajor As Integer = splitVersion(1)
+            Dim versionMinor As Integer = splitVersion(2)
+
+            If (versionMajor = 0 And versionMinor < 3) Or versionMajor > 0 Then
+                For Each xmlNode2 As XmlNode In node.SelectNodes("//TRANSYTNetwork/Arms/Arm")
+                    Dim netconNode As XmlNode = xmlNode2.SelectSingleNode("NetCon")
+
+                    ' Each lane's NetCon movements are overwritten with the arm's own values.
+                    For Each xmlNode3 As XmlNode In xmlNode2.SelectNodes("TrafficStreams/TrafficStream/Lanes/Lane/NetCon")
+                        xmlNode3.SelectSingleNode("LeftUserMovement").InnerText = netconNode.SelectSingleNode("LeftUserMovement").InnerText
+                        xmlNode3.SelectSingleNode("AheadUserMovement").InnerText = netconNode.SelectSingleNode("AheadUserMovement").InnerText
+                        xmlNode3.SelectSingleNode("RightUserMovement").InnerText = netconNode.SelectSingleNode("RightUserMovement").InnerText
+                    Next
+                Next
+            End If
+        End If
+
+        For Each xmlNode2 As XmlNode In node.SelectNodes("//ControllerStreams/ControllerStream/Phases/Phase")
+            ' Only the exact text "0" is replaced.
+            If xmlNode2.SelectSingleNode("AmberTime").InnerText = "0" Then
+                xmlNode2.SelectSingleNode("AmberTime").InnerText = "3"
+            End If
+        Next
+
+        If version.StartsWith("14.0.") Then
+            ' Only the first match is changed, and a missing node is skipped.
+            Dim node2 As XmlNode = node.SelectSingleNode("*/Netcon/Settings/Arms/Arm_Width")
+            If node2 IsNot Nothing Then
+                node2.InnerText = XmlHelpers.UtilXmlIO.method_8(6)
+            End If
+        End If
+    End Sub
+End Class
+End Namespace

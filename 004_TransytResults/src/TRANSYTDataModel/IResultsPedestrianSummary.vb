@@ -1,0 +1,6 @@
+Namespace TRANSYTDataModel
+Namespace TRANSYTData
+Partial Interface IResultsPedestrianSummary
+End Interface
+End Namespace
+End Namespace

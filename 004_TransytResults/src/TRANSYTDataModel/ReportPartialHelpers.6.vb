@@ -1,0 +1,66 @@
+Imports System.Drawing
+Imports System.Math
+Imports TRANSYTDataModel.TRANSYTData
+Imports System.Reflection
+
+Namespace TRANSYTDataModel
+Partial Public Module ReportPartialHelpers
+
+#Region "Priority"
+    ''' <summary>
+    ''' Flattens every roundabout's approaches into one array in roundabout order, skipping null
+    ''' approaches.
+    ''' </summary>
+    Public Function GetRoundaboutEntries2(network As Network) As ICollection(Of EntriesEntry)
+        Return (From rb In network.Priority.Roundabouts.Roundabouts, approach In rb.GetApproaches()
+                Where approach IsNot Nothing
+                Select approach).ToArray()
+
+    End Function
+
+    ''' <summary>
+    ''' Lists the exits, not the approaches, of every roundabout, skipping null exits.
+    ''' </summary>
+    Public Function GetRoundaboutEntriesSecondary(network As Network) As ICollection(Of EntriesEntry)
+        Return (From rb In network.Priority.Roundabouts.Roundabouts, [exit] In rb.GetExits()
+                Where [exit] IsNot Nothing
+                Select [exit]).ToArray()
+
+    End Function
+
+    ''' <summary>
+    ''' With the secondary list, every crossroad lands in exactly one list: at least one
+    ''' intersection item here, none there.
+    ''' </summary>
+    Public Function GetFilteredCrossRoads(network As Network) As IList(Of CrossRoad)
+        Return (From intersecion In network.Priority.CrossRoads.CrossRoads
+                Where intersecion.IntersectionItems.Count >= 1
+                Select intersecion).ToList()
+
+    End Function
+
+    Public Function GetFilteredCrossRoadsSecondary(network As Network) As IList(Of CrossRoad)
+        Return (From intersecion In network.Priority.CrossRoads.CrossRoads
+                Where intersecion.IntersectionItems.Count = 0
+                Select intersecion).ToList()
+
+    End Function
+#End Region
+
+    ''' <summary>
+    ''' Merges the locations of all matrices in matrix order; duplicates are kept.
+    ''' </summary>
+    Public Function GetAssignmentMatrixLocations(pNetwork As Network) As ICollection(Of AssignmentMatrixLocationsLocation)
+        Return (From matrix In pNetwork.AssignmentMatrices.AssignmentMatrixs,
+            location In matrix.Locations.Location
+             Select location).ToArray()
+    End Function
+
+    Public Function GetODMatrixLocations(pNetwork As Network) As ICollection(Of ODMatrixLocationsLocation)
+        Return (From matrix In pNetwork.ODMatrices.ODMatrixs,
+            location In matrix.Locations.Location
+             Select location).ToArray()
+    End Function
+
+End Module
+End Namespace

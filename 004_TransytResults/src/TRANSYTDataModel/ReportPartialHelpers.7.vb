@@ -1,0 +1,56 @@
+Imports Framework.DataModel.Types
+
+
+Namespace TRANSYTDataModel
+
+Partial Module ReportPartialHelpers
+
+    ''' <summary>
+    ''' Builds a new list on each call, in the order added below. Items without bends or locations
+    ''' add nothing.
+    ''' </summary>
+    Public Function GetNetworkMetaVectors(transytdata As TRANSYTDataModel.TRANSYTData.TRANSYTDATA) As ICollection(Of MetaVector)
+        Dim result As New List(Of MetaVector)
+
+        result.AddRange((From link In transytdata.Network.Links.Links 
+                         From bend In link.NetconBends.Bend 
+                         Select bend))
+        result.AddRange((From a In transytdata.Network.Arms.Arms 
+                         From bend In a.NetconBends.Bend
+                         Select bend))
+        result.AddRange((From node In transytdata.Network.TrafficNodes.TrafficNodes Select node))
+        result.AddRange((From s As TRANSYTData.ControllerStream In transytdata.Network.ControllerStreams.ControllerStreams Select s))
+        result.AddRange((From s As TRANSYTData.ControllerStream In transytdata.Network.ControllerStreams.ControllerStreams Select s))
+        result.AddRange((From matrix In transytdata.Network.ODMatrices.ODMatrixs Select matrix))
+        ' Each OD matrix goes into the list once on its own, and each of its locations goes in
+        ' separately after all the matrices.
+        result.AddRange((From matrix In transytdata.Network.ODMatrices.ODMatrixs
+                         From location In  matrix.Locations.Location
+                         Select location))
+        result.AddRange((From matrix In transytdata.Network.AssignmentMatrices.AssignmentMatrixs Select matrix))
+
+        result.AddRange((From matrix In transytdata.Network.AssignmentMatrices.AssignmentMatrixs
+                         From location In matrix.Locations.Location
+                         Select location))
+        result.AddRange((From l In transytdata.Network.Links.Links
+                         From s In l.Sources.Source
+                         From bend In s.NetconBends.Bend
+                         Select bend))
+        ' Arm sources sit under each traffic stream rather than directly on the arm, so this needs
+        ' one more level of flattening than the link sources above.
+        result.AddRange((From a In transytdata.Network.Arms.Arms
+                         From s In a.TrafficStreams
+                         From source In s.Sources.Source
+                         From bend In source.NetconBends.Bend
+                         Select bend))
+
+        result.AddRange((From c In transytdata.Network.PedestrianCrossings.PedestrianCrossings
+                         From bend In c.NetconBends.Bend
+                         Select bend))
+
+        Return result
+    End Function
+
+End Module
+
+End Namespace

@@ -1,0 +1,301 @@
+#Region "Imports"
+
+Imports System.ComponentModel
+Imports System.Drawing.Design
+Imports System.IO
+Imports System.Xml
+Imports Core
+Imports DataTypes
+Imports SchemaModel
+Imports Utilities
+Imports TransytResults
+Imports TRANSYTDataModel.DataModel
+Imports TRANSYTDataModel.TRANSYTEnums
+
+#End Region
+
+Namespace TRANSYTDataModel.TRANSYTData
+''' <summary>
+''' Holds the four distance settings and the analysis group of one major-road arm under a CrossRoad,
+''' and passes their change notices up to it.
+''' </summary>
+Public Class MajorRoadA
+    Implements IDisposable, IModelObject, IMembershipItem
+
+    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+
+#Region "Parent() As CrossRoad"
+    Private parentRoad As CrossRoad
+    Public ReadOnly Property Parent() As CrossRoad
+        Get
+            Return parentRoad
+        End Get
+    End Property
+    Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
+        Get
+            Return parentRoad
+        End Get
+    End Property
+
+
+#End Region
+
+#Region "Schema() As SchemaElement"
+    Private ReadOnly schemaValue As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement
+        Get
+            Return schemaValue
+        End Get
+    End Property
+#End Region
+
+#Region "IsInCollection() As Boolean"
+
+    Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
+        Get
+            Return isInCollectionValue
+        End Get
+        Set(value As Boolean)
+            isInCollectionValue = value
+        End Set
+    End Property
+    Private isInCollectionValue As Boolean = False
+#End Region
+
+#Region "Data exposed from this Class"
+
+    Private WithEvents _crjW As DistanceNode
+    <CollectionItem(True, False)> _
+    Public ReadOnly Property crjW As DistanceNode
+        Get
+            Return _crjW
+        End Get
+    End Property
+
+    Private WithEvents _crjWCR As DistanceNode
+    <CollectionItem(True, False)> _
+    Public ReadOnly Property crjWCR As DistanceNode
+        Get
+            Return _crjWCR
+        End Get
+    End Property
+
+    Private WithEvents _crjWAD As DistanceNode
+    <CollectionItem(True, False)> _
+    Public ReadOnly Property crjWAD As DistanceNode
+        Get
+            Return _crjWAD
+        End Get
+    End Property
+
+    Private WithEvents _crjVAD As DistanceNode
+    <CollectionItem(True, False)> _
+    Public ReadOnly Property crjVAD As DistanceNode
+        Get
+            Return _crjVAD
+        End Get
+    End Property
+
+    Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
+    <CollectionItem(True, False)> _
+    Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem
+        Get
+            Return _AnalysisSetDataGroup
+        End Get
+    End Property
+
+#End Region
+
+#Region "Constructors"
+
+    Public Sub New(parentIn As CrossRoad)
+        ' // -------------------------------------------------------------------------------------------------------
+        ' // Create a new instance of myClass, setting default values where appropriate.
+        ' //
+        Me.New(parentIn, True)
+    End Sub
+
+    Public Sub New(parentIn As CrossRoad, SetDefaults As Boolean)
+        ' // -------------------------------------------------------------------------------------------------------
+        ' // Create a new instance of myClass, optionally setting default values.  
+        ' //
+        parentRoad = parentIn
+
+        ' The schema is looked up by the name "MajorRoadA" among the parent's schema children, so
+        ' parentIn must not be Nothing and its schema must hold that entry.
+        schemaValue = parentRoad.Schema.Children.Item("MajorRoadA")
+
+        _crjW = New DistanceNode(Me, "crj_W")
+        _crjWCR = New DistanceNode(Me, "crj_WCR")
+        _crjWAD = New DistanceNode(Me, "crj_WAD")
+        _crjVAD = New DistanceNode(Me, "crj_VAD")
+        _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
+
+        ' Defaults go to the four distance nodes only; the analysis group is left as created.
+        If SetDefaults Then
+            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjW)
+            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjWCR)
+            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjWAD)
+            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjVAD)
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Only the schemas are taken from itemToClone, and the schema element itself is shared, not
+    ''' copied. No values are copied here, which is why Merge follows this with AddChild.
+    ''' </summary>
+    Public Sub New(parentIn As CrossRoad, itemToClone As MajorRoadA)
+        ' // -------------------------------------------------------------------------------------------------------
+        ' // Create a new instance of myClass, and setting values based on itemToClone
+        ' //
+        parentRoad = parentIn
+
+        schemaValue = itemToClone.Schema
+
+        _crjW = New DistanceNode(Me, itemToClone._crjW.Schema)
+        _crjWCR = New DistanceNode(Me, itemToClone._crjWCR.Schema)
+        _crjWAD = New DistanceNode(Me, itemToClone._crjWAD.Schema)
+        _crjVAD = New DistanceNode(Me, itemToClone._crjVAD.Schema)
+        _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
+
+    End Sub
+
+    Public ReadOnly Property IsDisposed As Boolean
+        Get
+            Return disposedValue
+        End Get
+    End Property
+    Private disposedValue As Boolean
+    ''' <summary>
+    ''' disposedValue is set even when disposing is False, so a second call does nothing. After
+    ''' disposal the child fields are Nothing, so other members that use them will throw.
+    ''' </summary>
+    Protected Overridable Sub Dispose(disposing As Boolean)
+        If Not Me.disposedValue Then
+            If disposing Then
+                Me._crjW.Dispose()
+                Me._crjW = Nothing
+                Me._crjWCR.Dispose()
+                Me._crjWCR = Nothing
+                Me._crjWAD.Dispose()
+                Me._crjWAD = Nothing
+                Me._crjVAD.Dispose()
+                Me._crjVAD = Nothing
+                Me._AnalysisSetDataGroup.Dispose()
+                Me._AnalysisSetDataGroup = Nothing
+
+                Me.parentRoad = Nothing
+            End If
+        End If
+        Me.disposedValue = True
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Me.Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+#End Region
+
+    ''' <summary>
+    ''' Builds a new arm under the new parent and fills it from this one, leaving this one
+    ''' unchanged. newParentItem must be a CrossRoad or the cast throws.
+    ''' </summary>
+    Public Function Merge(newParentItem As IModelObject) As IModelObject Implements IModelObject.Merge
+        Dim newParent As CrossRoad = DirectCast(newParentItem, CrossRoad)
+        Dim copy As MajorRoadA = New MajorRoadA(newParent, Me)
+        copy.AddChild(Me)
+        Return copy
+    End Function
+
+    ''' <summary>
+    ''' source must be a MajorRoadA. The distances are copied over, while the analysis group is
+    ''' handed to its own AddChild rather than copied.
+    ''' </summary>
+    Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
+        Dim other As MajorRoadA = DirectCast(source, MajorRoadA)
+        _crjW.CopyFrom(other._crjW)
+        _crjWCR.CopyFrom(other._crjWCR)
+        _crjWAD.CopyFrom(other._crjWAD)
+        _crjVAD.CopyFrom(other._crjVAD)
+        _AnalysisSetDataGroup.AddChild(other._AnalysisSetDataGroup)
+    End Sub
+
+    ''' <summary>
+    ''' Reads values from node into the existing children. An absent child element leaves that value
+    ''' as it was, so a partial node keeps defaults or earlier values.
+    ''' </summary>
+    Public Sub WriteXml(node As XmlNode) Implements IModelObject.WriteXml
+        Dim crjWNode As XmlNode = node.SelectSingleNode("crj_W")
+        If crjWNode IsNot Nothing Then
+            _crjW.LoadFromXml(crjWNode)
+        End If
+        Dim crjWCRNode As XmlNode = node.SelectSingleNode("crj_WCR")
+        If crjWCRNode IsNot Nothing Then
+            _crjWCR.LoadFromXml(crjWCRNode)
+        End If
+        Dim crjWADNode As XmlNode = node.SelectSingleNode("crj_WAD")
+        If crjWADNode IsNot Nothing Then
+            _crjWAD.LoadFromXml(crjWADNode)
+        End If
+        Dim crjVADNode As XmlNode = node.SelectSingleNode("crj_VAD")
+        If crjVADNode IsNot Nothing Then
+            _crjVAD.LoadFromXml(crjVADNode)
+        End If
+        Dim groupNode As XmlNode = node.SelectSingleNode("AnalysisSetDataGroup")
+        If groupNode IsNot Nothing Then
+            _AnalysisSetDataGroup.ReadXml(groupNode)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes nothing at all when the schema is not permitted for this object. An empty value is
+    ''' written as a self-closing tag, so each child element is always present.
+    ''' </summary>
+    Public Sub WriteText(writer As StreamWriter) Implements IModelObject.WriteText
+        If PermittedTrafficChecker.IsSchemaPermitted(Me, schemaValue) Then
+            writer.WriteLine("<MajorRoadA>")
+            Dim text As String = _crjW.ToXmlValue()
+            If text = "" Then
+                writer.Write("<crj_W/>")
+            Else
+                writer.Write("<crj_W>" & text & "</crj_W>")
+            End If
+            text = _crjWCR.ToXmlValue()
+            If text = "" Then
+                writer.Write("<crj_WCR/>")
+            Else
+                writer.Write("<crj_WCR>" & text & "</crj_WCR>")
+            End If
+            text = _crjWAD.ToXmlValue()
+            If text = "" Then
+                writer.Write("<crj_WAD/>")
+            Else
+                writer.Write("<crj_WAD>" & text & "</crj_WAD>")
+            End If
+            text = _crjVAD.ToXmlValue()
+            If text = "" Then
+                writer.Write("<crj_VAD/>")
+            Else
+                writer.Write("<crj_VAD>" & text & "</crj_VAD>")
+            End If
+            text = _AnalysisSetDataGroup.GetXmlText()
+            If text = "" Then
+                writer.Write("<AnalysisSetDataGroup/>")
+            Else
+                writer.Write("<AnalysisSetDataGroup>" & text & "</AnalysisSetDataGroup>")
+            End If
+            writer.WriteLine("</MajorRoadA>")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The child is passed on as sender, so listeners see which node changed rather than this arm.
+    ''' </summary>
+    Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _crjW.DataChanged, _crjWCR.DataChanged, _crjWAD.DataChanged, _crjVAD.DataChanged, _AnalysisSetDataGroup.DataChanged
+        RaiseEvent DataChanged(sender, e)
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,318 @@
+#Region "Imports"
+
+Imports App.Base
+Imports App.Common
+Imports App.SignalDefaults
+Imports App.Views
+Imports AuditTrail
+Imports Core
+Imports DiagramNodes
+Imports DiagramRendering
+Imports Localisation
+Imports TransytDiagram
+Imports TRANSYTDataModel.TRANSYTData
+Imports TRANSYTNetcon.Netcon.ViewDataNS
+Imports Utilities
+
+#End Region ' Imports
+
+Namespace TRANSYTNetcon.Netcon
+Partial Public Class frmNetcon
+    Inherits App.Interaction.FrmNetcon
+
+#Region "Properties"
+
+
+#Region "Selection Items"
+
+#End Region
+
+
+#Region "Context Menu Code"
+
+    Private Sub ResetArmConnections(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddCopyArm.Click
+        Dim viewArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
+        Dim armItem As IModelObject = viewArm.Arm.XDataNodeItem
+        Dim armnew As IModelObject = AddItemCopy(armItem, True)
+        If armnew IsNot Nothing Then
+            ' This implicit conversion throws if AddItemCopy returns something other than an Arm.
+            Dim armOutput As Arm = armnew
+            ' Matching on the source Id finds the view arm for the new copy, and only connections
+            ' leaving its streams have their bends reset. The query runs when the loop enumerates
+            ' it, after the copy exists.
+            Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
+                             Where item.Arm.xDataNodeItemSourceNetcon.Id = armOutput.xDataNodeItemSourceNetcon.Id _
+                             From item2 In item.TrafficStreams _
+                             From item3 In item2.ToConnectedStreams _
+                             Select item3.Connection
+            For Each connection In ConStreams
+
+                SourceConnector.ResetBendsDense(connection.Connection.xDataNodeItemSourceNetcon, DataFileTransyt)
+            Next
+
+            ' One refresh is raised after all bends are reset rather than one per connection.
+            NetconDataTransyt.DiagramDataTransyt.DataFile.RaiseRefresh(True, Me)
+        End If
+    End Sub
+    Private Sub DeleteArm(ByVal sender As Object, e As EventArgs) Handles mnuDeleteArm.Click
+        Dim viewArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
+        Dim armItem As Arm = viewArm.Arm.xDataNodeItemArm
+        DataModelUtilities.UtilDataModelGenericModification.RemoveItem(dataFile, armItem, False)
+    End Sub
+
+    Private Sub RemoveArmItem(sender As Object, e As EventArgs) Handles mnuAddNewArm.Click
+        Dim viewarm As ViewObjectArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
+        Dim armItem As IModelObject = viewarm.Arm.XDataNodeItem
+        ' This calls the same copy helper as the copy handler but passes False, and no connection
+        ' bends are reset afterwards.
+        Dim armOutput As IModelObject = AddItemCopy(armItem, False)
+
+    End Sub
+
+    Private Sub AddArmSection(sender As Object, e As EventArgs) Handles mnuAddArmSection.Click
+        Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
+        ' The event is logged under the parent line's unique ID before the split changes the line.
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        NetconDataTransyt.DiagramDataTransyt.SplitSegment(modelSegment)
+        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
+        ' Bend handles are switched on so the bend added by the split can be seen and dragged;
+        ' RefreshCheckedStates keeps checked menu states in step with that option.
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
+        Me.RefreshCheckedStates()
+    End Sub
+
+    Private Sub DeleteSegment2(sender As Object, e As EventArgs) Handles mnuDeleteArmSection.Click
+        Dim selectedViewItem = CType(ctxArmSegment.Tag, NetconLineSegment)
+        Dim modelSegment As Segment = selectedViewItem.LineSegment
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+
+        ' A following segment after the end bend means this is not the last section, so its end
+        ' bend is removed; on the last section the start bend goes instead, keeping the line's end
+        ' point.
+        If selectedViewItem.EndBend.EndSegment IsNot Nothing Then
+            NetconDataTransyt.DiagramDataTransyt.DeleteBend(selectedViewItem.EndBend.Bend)
+        Else
+            NetconDataTransyt.DiagramDataTransyt.DeleteBend(selectedViewItem.StartBend.Bend)
+        End If
+        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
+    End Sub
+
+    Private Sub StraightenSegment2(sender As Object, e As EventArgs) Handles mnuStraightenArm.Click
+        Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        ' This straightens the whole parent line, not just the clicked section.
+        modelSegment.ParentLine.Straighten()
+        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
+    End Sub
+
+    Private Sub EditArm(sender As Object, e As EventArgs) Handles mnuArmProperties.Click
+        Dim segObject = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
+        Dim seg As IModelObject = segObject.Arm.XDataNodeItem
+        ' The arm is selected first so the edit form opens on the current selection.
+        dataFile.SelectedItems.SelectItem(Me, seg)
+        UtilityRegistry.UtilFormDisplayer.DisplayEditForm(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, seg, Nothing)
+
+    End Sub
+
+    Private Sub AddLane(sender As Object, e As EventArgs) Handles mnuAddCopyLane.Click
+        Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        Dim itemtocopy As IModelObject = laneObject.lane.XDataNodeItem
+        AddItemCopy(itemtocopy, True)
+    End Sub
+    Private Sub RemoveTrafficStreamItem(sender As Object, e As EventArgs) Handles mnuAddNewTrafficStream.Click
+        Dim streamobject = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
+        Dim stream As IModelObject = streamobject.Trafficstream.XDataNodeItem
+        AddItemCopy(stream, False)
+
+    End Sub
+
+    Private Sub ResetTrafficStreamConnections(sender As Object, e As EventArgs) Handles mnuAddCopyTrafficStream.Click
+        Dim objecttrafficstream = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
+        Dim streamtocopy As IModelObject = objecttrafficstream.Trafficstream.XDataNodeItem
+        Dim newtrafficstream As IModelObject = AddItemCopy(streamtocopy, True)
+        If newtrafficstream IsNot Nothing Then
+            ' This implicit conversion throws if the copy is not a TrafficStream.
+            Dim streamOutput As TrafficStream = newtrafficstream
+            ' Matches the new stream by source Id and resets only the bends of connections leaving
+            ' it.
+            Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
+                             From item2 In item.TrafficStreams _
+                             Where item2.TrafficStream.xDataNodeItemSourceNetcon.Id = streamOutput.xDataNodeItemSourceNetcon.Id _
+                             From item3 In item2.ToConnectedStreams _
+                             Select item3.Connection
+            For Each connection In ConStreams
+
+                SourceConnector.ResetBendsDense(connection.Connection.xDataNodeItemSourceNetcon, DataFileTransyt)
+            Next
+
+            NetconDataTransyt.DiagramDataTransyt.DataFile.RaiseRefresh(True, Me)
+        End If
+    End Sub
+
+    Private Sub DeleteTrafficStream(sender As Object, e As EventArgs) Handles mnuDeleteTrafficStream.Click
+        Dim selectedtrafficstreamobject = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
+        Dim objectTrafficstreamChosen As TrafficStream = selectedtrafficstreamobject.Trafficstream.xDataNodeItemTrafficstream
+        ' If this is the arm's only stream, the arm two parents up is deleted instead, so no arm
+        ' is left with zero streams.
+        If selectedtrafficstreamobject.ParentArm.TrafficStreams.Count = 1 Then
+            DataModelUtilities.UtilDataModelModification.DeleteItem(Of Arm)(dataFile, objectTrafficstreamChosen.Parent.Parent, False)
+        Else
+            DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStream)(dataFile, objectTrafficstreamChosen, False)
+        End If
+
+    End Sub
+
+    Private Sub RefreshTrafficStream(sender As Object, e As EventArgs) Handles cmdSeparateTrafficStream.Click
+        Dim selectedtrafficstreamobject = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
+        Dim trafficstreamChosen = selectedtrafficstreamobject.Trafficstream
+        Dim trafficstreamchosenXDataItem As IModelObject = trafficstreamChosen.XDataNodeItem
+        TrafficStreamRenamer.RenameStreamReferences(NetconDataTransyt.DiagramDataTransyt, selectedtrafficstreamobject.Trafficstream)
+
+    End Sub
+
+    Private Sub RemoveLaneItem(sender As Object, e As EventArgs) Handles mnuAddNewLane.Click
+        Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        Dim itemtocopy As IModelObject = laneObject.lane.XDataNodeItem
+        AddItemCopy(itemtocopy, False)
+
+    End Sub
+    Private Sub DeleteLane(sender As Object, e As EventArgs) Handles mnuDeleteLane.Click
+        Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        Dim laneDelete As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
+        DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, laneDelete, False)
+
+    End Sub
+    Private Sub ToggleAutoSetMovements(sender As Object, e As EventArgs) Handles mnuStreamAutoSetUserMovements.Click
+        Dim selectedItem As LaneDiagramObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        ' Each toggle flips the stored lane flag and raises a refresh without touching the undo
+        ' list.
+        selectedItem.lane.xDataNodeItemLane.Netcon.AutoSetUserMovements.Value = Not selectedItem.lane.xDataNodeItemLane.Netcon.AutoSetUserMovements.Value
+        dataFile.RaiseRefresh(False, Me)
+    End Sub
+
+    Private Sub ToggleLeftMovement(sender As Object, e As EventArgs) Handles mnuStreamLeftMovement.Click
+        Dim selectedItem As LaneDiagramObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        selectedItem.lane.xDataNodeItemLane.Netcon.LeftUserMovement.Value = Not selectedItem.lane.xDataNodeItemLane.Netcon.LeftUserMovement.Value
+        dataFile.RaiseRefresh(False, Me)
+    End Sub
+
+    Private Sub ToggleAheadMovement(sender As Object, e As EventArgs) Handles mnuStreamAheadMovement.Click
+        Dim selectedItem As LaneDiagramObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        selectedItem.lane.xDataNodeItemLane.Netcon.AheadUserMovement.Value = Not selectedItem.lane.xDataNodeItemLane.Netcon.AheadUserMovement.Value
+        dataFile.RaiseRefresh(False, Me)
+    End Sub
+
+    Private Sub ToggleRightMovement(sender As Object, e As EventArgs) Handles mnuStreamRightMovement.Click
+        Dim selectedItem As LaneDiagramObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        selectedItem.lane.xDataNodeItemLane.Netcon.RightUserMovement.Value = Not selectedItem.lane.xDataNodeItemLane.Netcon.RightUserMovement.Value
+        dataFile.RaiseRefresh(False, Me)
+    End Sub
+
+    Public Sub SetPhase(ByVal sender As Object, ByVal e As EventArgs)
+        Dim phaseName As String = CType(sender, ToolStripMenuItem).Tag.ToString
+        Dim viewStream As ViewObjectTrafficStream = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
+        If viewStream IsNot Nothing Then
+            Dim stream As TrafficstreamDiagramItem = viewStream.Trafficstream
+            If CType(sender, ToolStripMenuItem).Checked = True Then
+                ' A checked item means this phase is already assigned, so the click clears it; the
+                ' name check stops a different phase from being cleared.
+                If stream.xDataNodeItemTrafficstream.Signals.Phase.Value = phaseName Then
+                    stream.xDataNodeItemTrafficstream.Signals.Phase.Value = ""
+                End If
+            Else
+                stream.xDataNodeItemTrafficstream.Signals.Phase.Value = phaseName
+            End If
+            NetconData.DataFile.RaiseRefresh(True, Nothing)
+        End If
+    End Sub
+
+    Public Sub SetPhase2(ByVal sender As Object, ByVal e As EventArgs)
+        Dim phaseName As String = CType(sender, ToolStripMenuItem).Tag.ToString
+        Dim viewStream As ViewObjectTrafficStream = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
+        If viewStream IsNot Nothing Then
+            Dim stream As TrafficstreamDiagramItem = viewStream.Trafficstream
+            ' The "[None]" entry turns the second phase on or off rather than naming a phase;
+            ' turning it off also clears any Phase2 name so no stale name is left.
+            If phaseName = "[None]" Then
+                If CType(sender, ToolStripMenuItem).Checked = True Then
+                    stream.xDataNodeItemTrafficstream.Signals.Phase2Enabled.Value = True
+                Else
+                    stream.xDataNodeItemTrafficstream.Signals.Phase2.Value = ""
+                    stream.xDataNodeItemTrafficstream.Signals.Phase2Enabled.Value = False
+                End If
+            Else
+                ' Picking a named phase always enables Phase2, and clearing the current one
+                ' disables it, so Phase2Enabled stays true only while Phase2 holds a name or
+                ' "[None]" was chosen to enable it.
+                If CType(sender, ToolStripMenuItem).Checked = True Then
+                    If stream.xDataNodeItemTrafficstream.Signals.Phase2.Value = phaseName Then
+                        stream.xDataNodeItemTrafficstream.Signals.Phase2.Value = ""
+                        stream.xDataNodeItemTrafficstream.Signals.Phase2Enabled.Value = False
+                    End If
+                Else
+                    stream.xDataNodeItemTrafficstream.Signals.Phase2.Value = phaseName
+                    stream.xDataNodeItemTrafficstream.Signals.Phase2Enabled.Value = True
+                End If
+            End If
+
+            NetconData.DataFile.RaiseRefresh(True, Nothing)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Separates a lane from a streanm
+    ''' </summary>
+    Friend Sub OnLaneMenuOpening(ByVal sender As Object, ByVal e As EventArgs) Handles mnuSeparateLane.Click
+        Dim viewItemSelected As LaneDiagramObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
+        mnuSeparateLaneHandler(viewItemSelected)
+    End Sub
+
+    Private Sub HideTimingWheel(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHideTimingWheel.Click
+        ' The hidden flag only takes effect on the diagram once the world is rebuilt.
+        CType(ctxTimingWheel.Tag, TimingWheelView).timingwheel.xControllerstream.TimingWheel.ShowTimingWheel.Value = False
+        Me.NetconDataTransyt.ViewWorldTransyt.World.Rebuild()
+    End Sub
+
+    Private Sub RedistributeTiming(ByVal sender As Object, ByVal e As EventArgs) Handles mnuRepairTimingTimingWheel.Click
+        Dim timingwheel = CType(ctxTimingWheel.Tag, TimingWheelView)
+        Dim title As String = Translator.Translate("Timing Diagram: Redistribute Timing")
+        Dim listElementDescription As String = String.Format(Translator.Translate("Controller Stream {0}"), CObj(timingwheel.timingwheel.xControllerstream.UniqueID.Value))
+        EventLogHelper.LogEvent(NetconData.DataFile, title, listElementDescription, Framework.DataFileNS.EventLogging.EnumEventType.None)
+        ' Stage timings are applied before UpdateTimings so the recalculated timings use the
+        ' redistributed values. The data refresh comes before the rebuild so the view is built
+        ' from the updated timings.
+        StageTimingTools.ApplyStageTimings(timingwheel.timingwheel.ControllerStream.SignalData, True, 0)
+        timingwheel.timingwheel.ControllerStream.SignalData.UpdateTimings()
+        Me.dataFile.RaiseRefresh(True, Nothing)
+        Me.NetconDataTransyt.ViewWorldTransyt.World.Rebuild()
+    End Sub
+
+#End Region
+
+
+    ''' <summary>
+    ''' Handles the show both layers command
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public Overrides Sub RefreshOpenGLView()
+        ' Re-layout runs only when a signal-linking or direction-editing display option is on;
+        ' otherwise the view is left as is.
+        If NetconData IsNot Nothing AndAlso (NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.DrawAndEditDirection = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
+            NetconDataTransyt.ViewWorldTransyt.UpdateNetworkLayout()
+            NetconData.OpenGLView.InvalidateRendering(True)
+        End If
+    End Sub
+
+    Public Overrides Sub RefreshOpenGLOnActivate()
+        ' The base refresh runs first; the extra invalidate only happens when the data file
+        ' recalculates automatically.
+        MyBase.RefreshOpenGLOnActivate()
+        If NetconData IsNot Nothing AndAlso Me.dataFile.AutoRecalculate Then
+            NetconData.OpenGLView.InvalidateRendering(True)
+        End If
+    End Sub
+
+#End Region ' Context Menu Code
+
+End Class
+End Namespace

@@ -1,0 +1,74 @@
+Namespace TRANSYTNetcon.Netcon
+Partial Class frmNetconOptions
+    Inherits FrameworkGui.Forms.frmTemplateMDIChild
+
+    Friend WithEvents chkArmTextConnectorUnits As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdTextManage As System.Windows.Forms.LinkLabel
+    Friend WithEvents tabConnectorTexts As System.Windows.Forms.TabPage
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents cmdSet3DModelsFolder As System.Windows.Forms.Button
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txt3DModelsFolder As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents FieldSelectContextMenu1 As Diagram.Menus.FieldSelectionMenu
+    Friend WithEvents tabControlAppearance As System.Windows.Forms.TabControl
+    Friend WithEvents tabLinkGeneral As System.Windows.Forms.TabPage
+    Friend WithEvents clrForeground As ns134.AdvancedColour
+    Friend WithEvents GroupBox17 As System.Windows.Forms.GroupBox
+    Friend WithEvents sldLocationIDSize As ns134.AdvancedSlider
+    Friend WithEvents sldLocationSize As ns134.AdvancedSlider
+    Friend WithEvents GroupBox12 As System.Windows.Forms.GroupBox
+    Friend WithEvents sldNodeSize As ns134.AdvancedSlider
+    Friend WithEvents sldNodeIDSize As ns134.AdvancedSlider
+    Friend WithEvents clrNodeSignalsCone As ns134.AdvancedColour
+    Friend WithEvents clrNodeTrafficCone As ns134.AdvancedColour
+    Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
+    Friend WithEvents sldLinkTextSizeName As ns134.AdvancedSlider
+    Friend WithEvents chkLinkNameShow As System.Windows.Forms.CheckBox
+    Friend WithEvents sldLinkIDSize As ns134.AdvancedSlider
+    Friend WithEvents chkLinkIdShow As System.Windows.Forms.CheckBox
+    Friend WithEvents clrLinkID As ns134.AdvancedColour
+    Friend WithEvents clrBackground As ns134.AdvancedColour
+    Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
+    Friend WithEvents sldLinkWidth As ns134.AdvancedSlider
+    Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
+    Friend WithEvents sldArmWidth As ns134.AdvancedSlider
+    Friend WithEvents chkShowLanesOpaque As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowLanesWhite As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents sldStoplineSize As ns134.AdvancedSlider
+    Friend WithEvents chkStoplineColourOverride As System.Windows.Forms.CheckBox
+    Friend WithEvents clrStoplineOverride As ns134.AdvancedColour
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents clrLinkPedArrow As ns134.AdvancedColour
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkShowUserArrows As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdDefaultsAPPEARANCEGENERAL As System.Windows.Forms.Button
+    Friend WithEvents tabLinkStreamConnectors As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
+    Friend WithEvents clrLocationConnector As ns134.AdvancedColour
+    Friend WithEvents sldLocationConArrowSize As ns134.AdvancedSlider
+    Friend WithEvents sldLocationConWidth As ns134.AdvancedSlider
+    Friend WithEvents cmdDefaultsAPPEARANCELINKSCONNECTORS As System.Windows.Forms.Button
+    Friend WithEvents GroupBox15 As System.Windows.Forms.GroupBox
+    Friend WithEvents clrLinkConnector As ns134.AdvancedColour
+    Friend WithEvents clrLinkConnectorStub As ns134.AdvancedColour
+    Friend WithEvents sldLinkConArrowSize As ns134.AdvancedSlider
+    Friend WithEvents sldLinkConTailSize As ns134.AdvancedSlider
+    Friend WithEvents sldLinkConWidth As ns134.AdvancedSlider
+    Friend WithEvents tabDataOverlays As System.Windows.Forms.TabPage
+    Friend WithEvents clrOtherOverlays As ns134.AdvancedColour
+    Friend WithEvents cmdDefaultsAPPEARANCEDATAOVERLAYS As System.Windows.Forms.Button
+    Friend WithEvents clr3dBars As ns134.AdvancedColour
+    Friend WithEvents sldLinkCtmFlowScaler As ns134.AdvancedSlider
+    Friend WithEvents sldOverlayBoxPowscaler As ns134.AdvancedSlider
+    Friend WithEvents sldOverlayBoxAlpha As ns134.AdvancedSlider
+    Friend WithEvents sld3dQuantityScalingHeight As ns134.AdvancedSlider
+    Friend WithEvents sldOverlayBoxWidth As ns134.AdvancedSlider
+    Friend WithEvents sldBladeWidth As ns134.AdvancedSlider
+    Friend WithEvents sldLinkCtmOccupancyScaler As ns134.AdvancedSlider
+    Friend WithEvents sld3dQuantityScalingBasesize As ns134.AdvancedSlider
+    Friend WithEvents chkInterpolateValues As System.Windows.Forms.CheckBox
+End Class
+End Namespace

@@ -1,0 +1,314 @@
+Imports App.Common
+Imports App.FileLoading
+Imports App.Serialization
+Imports App.Utilities
+Imports App.Views
+Imports BendContracts
+Imports DataTypes
+Imports DiagramRendering
+Imports FlowOverlay
+Imports SimulationSettings
+Imports Utilities
+
+Namespace TRANSYTNetcon.Netcon
+Partial Public Class frmNetconOptions
+    Inherits FrameworkGui.Forms.frmTemplateMDIChild
+
+    ''' <summary>
+    ''' Each field is reset to its default from its XML schema entry. PopulateControls runs last so
+    ''' the controls show the restored values rather than the old ones.
+    ''' </summary>
+    Private Sub ApplyGeneralOptions(sender As Object, e As EventArgs) Handles cmdDefaultsTEXTSIZES.Click
+        Dim graphics As DrawingStyleSettings = NetconDataTransyt.GraphicsOptionsFileTransyt
+        ReloadNumericOption(graphics.LinkTextASize)
+        ReloadNumericOption(graphics.LinkTextBSize)
+        ReloadNumericOption(graphics.LinkTextCSize)
+        ReloadNumericOption(graphics.LinkTextDSize)
+        ReloadNumericOption(graphics.LinkTextESize)
+        ReloadNumericOption(graphics.ArmTextASize)
+        ReloadNumericOption(graphics.ArmTextBSize)
+        ReloadNumericOption(graphics.ArmTextCSize)
+        ReloadNumericOption(graphics.ArmTextESize)
+        ' ArmTextDSize is not in this list, so it keeps its current value.
+        ReloadNumericOption(graphics.ConnectorTextSize)
+        ' Applies the restored values to the templates and the world before the controls are
+        ' refreshed.
+        _diagramData.Templates.method_0()
+        _diagramData.DiagramDataInternal.World.method_1()
+        PopulateControls()
+    End Sub
+
+    Private Sub ApplyOverlayOptions(sender As Object, e As EventArgs) Handles cmdDefaultsAPPEARANCEDATAOVERLAYS.Click
+        Dim graphics As DrawingStyleSettings = NetconDataTransyt.GraphicsOptionsFileTransyt
+        ReadSettingValue(graphics.InterpolateValues)
+        ReloadNumericOption(graphics.LinkCtmOccupancyScaler)
+        ReloadNumericOption(graphics.LinkCtmFlowScaler)
+        ReloadNumericOption(graphics.LinkQueueWidth)
+        ReloadNumericOption(graphics.OverlayBoxWidth)
+        ReloadNumericOption(graphics.OverlayBoxAlpha)
+        ReloadNumericOption(graphics.OverlayBoxPowScaler)
+        ReloadDefaultValue(graphics.OverlayBoxRootColour)
+        ReloadNumericOption(graphics.CtmBladeWidth)
+        ReloadNumericOption(graphics.QuantityScalingHeight3D)
+        ReloadNumericOption(graphics.QuantityScalingBaseSize3D)
+        ReloadDefaultValue(graphics.QuantityBarColour3D)
+        _diagramData.Templates.method_0()
+        _diagramData.DiagramDataInternal.World.method_1()
+        PopulateControls()
+    End Sub
+
+    Private Sub ApplyLayerOptions(sender As Object, e As EventArgs) Handles cmdDefaultsAPPEARANCELINKSCONNECTORS.Click
+        Dim graphics As DrawingStyleSettings = NetconDataTransyt.GraphicsOptionsFileTransyt
+        ReloadDefaultValue(graphics.LinkConnectorColour)
+        ReloadNumericOption(graphics.LinkConnectorWidth)
+        ReloadNumericOption(graphics.LinkConnectorArrowSize)
+        ReloadNumericOption(graphics.LinkConnectorTailSize)
+        ReloadDefaultValue(graphics.LinkConnectorStubColour)
+        ReloadDefaultValue(graphics.LocationConnectorColour)
+        ReloadNumericOption(graphics.LocationConnectorWidth)
+        ReloadNumericOption(graphics.LocationConnectorArrowSize)
+        _diagramData.Templates.method_0()
+        _diagramData.DiagramDataInternal.World.method_1()
+        PopulateControls()
+    End Sub
+
+    Private Sub ReadSettingValue(value As BoolDataItem)
+        value.Value = XmlHelpers.UtilXmlIO.method_5(XmlHelpers.UtilXml.method_4(value))
+    End Sub
+
+    Private Sub ReloadNumericOption(value As DoubleField)
+
+        value.Value = XmlHelpers.UtilXmlIO.method_1(XmlHelpers.UtilXml.method_4(value))
+    End Sub
+
+    ''' <summary>
+    ''' Colours read their default straight from the schema rather than through the shared text
+    ''' conversion that the numeric and boolean fields use.
+    ''' </summary>
+    Private Sub ReloadDefaultValue(value As ColourDataItem)
+
+        value.Value = XmlHelpers.UtilXml.vmethod_1(value.Schema)
+    End Sub
+
+    Private Sub ReloadOptionValue(value As IntNode)
+        value.Value = XmlHelpers.UtilXmlIO.method_3(XmlHelpers.UtilXml.method_4(value))
+    End Sub
+
+
+    Private Sub OnAddTextSet(sender As Object, e As EventArgs) Handles cmdTextSetAdd.Click
+        Dim newName As String = DataModelUtilities.UtilDataModelId.method_7(InputBox(
+                                                             Localisation.Translator.Translate(
+                                                                 "Enter a name for new Text Set.  It will then be saved in your personal user preferences and can be applied to any file."),
+                                                             Localisation.Translator.Translate("Add Text Set"),
+                                                             Localisation.Translator.Translate("New Text Set")), False)
+        ' The name goes through UtilDataModelId.method_7 before this check, and the new set is
+        ' built from the current file's texts.
+        If newName IsNot String.Empty Then
+            NetconTextsRegistry.NetconTextsManager.method_1(newName, DataFileTransyt.TransytData.Netcon.Settings.Texts)
+            dataFile.RaiseRefresh(True, Me)
+        End If
+    End Sub
+
+    Private Sub PopulateTextSets()
+        ' Disable the change handler while the list is rebuilt, because Clear, Add and setting the
+        ' index all raise SelectedValueChanged and would otherwise load a text set.
+        _isDirty = False
+        cmbTextSet.Items.Clear()
+        cmbTextSet.Items.Add(Localisation.Translator.Translate("Load text set..."))
+        For Each elem As String In NetconTextsRegistry.NetconTextsManager.AllLayouts
+            cmbTextSet.Items.Add(elem)
+        Next
+        cmbTextSet.SelectedIndex = 0
+        ' Re-enable only after the placeholder is selected, so the rebuild itself never applies a
+        ' set.
+        _isDirty = True
+    End Sub
+
+    ''' <summary>
+    ''' Item 0 is the "Load text set..." prompt and never names a stored set.
+    ''' </summary>
+    Private Sub OnTextSetChanged(sender As Object, e As EventArgs) Handles cmbTextSet.SelectedValueChanged
+        If _isDirty AndAlso
+           Not cmbTextSet.SelectedIndex = 0 Then
+            NetconTextsRegistry.NetconTextsManager.method_3(cmbTextSet.SelectedItem.ToString(),
+                            DataFileTransyt.TransytData.Netcon.Settings.Texts)
+            dataFile.RaiseRefresh(True, Me)
+            ' Return to the prompt so the same set can be picked again. The event this raises is
+            ' skipped because index 0 is excluded.
+            cmbTextSet.SelectedIndex = 0
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Only reachable when a texts manager exists. Otherwise this fails loudly instead of opening
+    ''' an empty dialog.
+    ''' </summary>
+    Private Sub OnManageTexts(sender As Object, e As EventArgs) Handles cmdTextManage.Click
+        If NetconTextsRegistry.NetconTextsManager Is Nothing Then
+            Throw New NotSupportedException(
+                "Netcon texts are not supported - if support is required then create a NetCon View Manager.")
+        End If
+
+        Dim managerTexts As New ns267.frmManageTexts(NetconTextsRegistry.NetconTextsManager, DataFileTransyt) _
+            With {.StartPosition = FormStartPosition.CenterParent}
+        managerTexts.ShowDialog()
+        ' Sets may have been added, renamed or deleted in the dialog, so the list is rebuilt from
+        ' the manager.
+        PopulateTextSets()
+    End Sub
+
+    Private Sub OnSelect3DModelFolder(sender As Object, e As EventArgs) Handles cmdSet3DModelsFolder.Click
+        Dim folderDialog As FolderBrowserDialog = New System.Windows.Forms.FolderBrowserDialog
+        folderDialog.ShowNewFolderButton = True
+        folderDialog.SelectedPath = AppState.LastMessage
+        folderDialog.Description = Localisation.Translator.Translate("Select the folder where 3D models are stored.")
+        Dim result As DialogResult = folderDialog.ShowDialog
+        ' Any result other than Cancel stores the chosen path, including an unchanged one.
+        If Not result = System.Windows.Forms.DialogResult.Cancel Then
+            AppHost2.SettingsFramework.FolderFor3DModels = (folderDialog.SelectedPath)
+            dataFile.RaiseRefresh(False, Me)
+
+        End If
+        ' ShowDialog does not dispose the dialog, so it is released here on both paths.
+        folderDialog.Dispose()
+        method_10()
+
+        Me.DataFileTransyt.DiagramDataTransyt.method_1(True, Me)
+    End Sub
+
+    ''' <summary>
+    ''' Wraps one 3D model for a list. ToString supplies the model file name as the display text.
+    ''' </summary>
+    Private Class AppearanceState
+
+        Public ReadOnly Property XModel As IModel
+
+        Public Sub New(xModelIn As IModel)
+            XModel = xModelIn
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return XModel.Filename.Value
+        End Function
+
+        ''' <summary>
+        ''' Only the first view whose data node equals XModel is selected and framed. If none
+        ''' matches, nothing changes.
+        ''' </summary>
+        Public Sub SelectInView(netcon As TransytNetconView)
+            Dim model3DDisplay As ModelView
+            For Each model3DDisplay In netcon.ViewWorldTransyt.Models
+                If model3DDisplay.Model.XDataNodeItem.Equals(XModel) Then
+                    netcon.SelectionManager.method_5(model3DDisplay, True)
+                    netcon.Camera.vmethod_6(model3DDisplay.CornerNodeA.Model3DNode.Position.Value,
+                        model3DDisplay.CornerNodeB.Model3DNode.Position.Value, 3.0)
+                    Exit For
+                End If
+            Next
+        End Sub
+        Public Sub ActivateModel(netcon As TransytNetconView)
+            Dim model3DDisplay As ModelView
+            For Each model3DDisplay In netcon.ViewWorldTransyt.Models
+                If model3DDisplay.Model.XDataNodeItem.Equals(XModel) Then
+                    model3DDisplay.Model.method_1()
+                    Exit For
+                End If
+            Next
+        End Sub
+
+    End Class
+
+
+    ''' <summary>
+    ''' Wraps one background for a list. ToString shows its description.
+    ''' </summary>
+    Private Class BackgroundListItem
+        Public ReadOnly Property XBackground As IBackground
+
+
+        Public ReadOnly Property description As String
+            Get
+                Return XBackground.Description.Value
+            End Get
+        End Property
+        Public ReadOnly Property picture As Bitmap
+            Get
+                Return FileIo.smethod_0(XBackground.Image.Value)
+            End Get
+        End Property
+        Public Property colour As Colour
+            Get
+                Return XBackground.BackgroundColour.Value
+            End Get
+            Set(value As Colour)
+                XBackground.BackgroundColour.Value = New Colour(value.RedGdi,
+                        value.GreenGdi, value.BlueGdi, XBackground.BackgroundColour.Value.AlphaGdi,
+                        Colour.ColourSpace.Gdi)
+            End Set
+        End Property
+        Public Property alpha As Integer
+            Get
+                Return CInt(XBackground.BackgroundColour.Value.AlphaGdi)
+            End Get
+            Set(value As Integer)
+                XBackground.BackgroundColour.Value = New Colour(XBackground.BackgroundColour.Value.RedGdi,
+                           XBackground.BackgroundColour.Value.GreenGdi, XBackground.BackgroundColour.Value.BlueGdi,
+                           value, Colour.ColourSpace.Gdi)
+            End Set
+        End Property
+
+        Public Sub New(xbackgroundIn As IBackground)
+            XBackground = xbackgroundIn
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return description
+        End Function
+
+        ''' <summary>
+        ''' The view switches to backdrop selection mode before selecting, so the selection is made
+        ''' in that mode.
+        ''' </summary>
+        Public Sub SelectInView(netcon As TransytNetconView)
+            netcon.NetconModes.CurrentMode = netcon.NetconModes.method_6("BACKDROP_SELECTION")
+
+            For Each b As BackgroundOverlay In netcon.ViewWorldTransyt.Backgrounds
+                If b.Background.XDataNodeItem.
+                        Equals(XBackground) Then
+                    netcon.SelectionManager.method_5(b, True)
+                    netcon.Camera.method_1(b.Points, 2.0)
+                    Exit For
+                End If
+            Next
+        End Sub
+        Public Sub ActivateBackground(netcon As TransytNetconView)
+
+            For Each backgoundView As BackgroundOverlay In netcon.ViewWorldTransyt.Backgrounds
+                If backgoundView.Background.XDataNodeItem.Equals(XBackground) Then
+                    backgoundView.Background.method_1()
+                    Exit For
+                End If
+            Next
+        End Sub
+    End Class
+
+    Public Delegate Sub ApplyHandler()
+
+    Public Enum DisplayMode
+        Off = 0
+        Low = 1
+        Medium = 2
+        High = 3
+    End Enum
+
+    Public Enum LayerMode
+        Level0 = 0
+        Level1 = 1
+        Level2 = 2
+        Level3 = 3
+        Level4 = 4
+        Level5 = 5
+    End Enum
+
+End Class
+End Namespace

@@ -1,0 +1,70 @@
+Namespace TRANSYTNetcon.Netcon
+    Partial Class frmNetconOptions
+        Inherits FrameworkGui.Forms.frmTemplateMDIChild
+
+        Friend WithEvents TabControlMain As System.Windows.Forms.TabControl
+        Friend WithEvents tabBackgrounds As System.Windows.Forms.TabPage
+        Friend WithEvents clrBackgroundTint As ns134.AdvancedColour
+        Friend WithEvents sldBackgroundAlpha As ns134.AdvancedSlider
+        Friend WithEvents Label3 As System.Windows.Forms.Label
+        Friend WithEvents pictPrevBkGnd As System.Windows.Forms.PictureBox
+        Friend WithEvents cmdRemBkGnd As System.Windows.Forms.Button
+        Friend WithEvents cmdAddBkGnd As System.Windows.Forms.Button
+        Friend WithEvents listBkGnd As System.Windows.Forms.ListBox
+        Friend WithEvents tabAppearance As System.Windows.Forms.TabPage
+        Friend WithEvents cmdLinkTextDXpath As System.Windows.Forms.Button
+        Friend WithEvents clrLinkConFlowCone As ns134.AdvancedColour
+        Friend WithEvents clrLinkNormalArrow As ns134.AdvancedColour
+        Friend WithEvents sldLinkArrowSize As ns134.AdvancedSlider
+        Friend WithEvents PictureBoxLinkTexts As System.Windows.Forms.PictureBox
+        Friend WithEvents strLinkTextBName As System.Windows.Forms.TextBox
+        Friend WithEvents cmdLinkTextBXpath As System.Windows.Forms.Button
+        Friend WithEvents strLinkTextAName As System.Windows.Forms.TextBox
+        Friend WithEvents cmdLinkTextAXpath As System.Windows.Forms.Button
+        Friend WithEvents strLinkTextCName As System.Windows.Forms.TextBox
+        Friend WithEvents cmdLinkTextCXpath As System.Windows.Forms.Button
+        Friend WithEvents strLinkTextDName As System.Windows.Forms.TextBox
+        Friend WithEvents chkLinkTextBEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextCEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextAEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextDEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkArrowsShow As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextDUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextBUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextCUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextAUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents tabJunk As System.Windows.Forms.TabPage
+        Friend WithEvents tabTexts As System.Windows.Forms.TabPage
+        Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+        Friend WithEvents chkLinkTextEUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents chkLinkTextEEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents strLinkTextEName As System.Windows.Forms.TextBox
+        Friend WithEvents cmdLinkTextEXpath As System.Windows.Forms.Button
+        Friend WithEvents grpTextE As System.Windows.Forms.GroupBox
+        Friend WithEvents FlowLayoutPanel1 As System.Windows.Forms.FlowLayoutPanel
+        Friend WithEvents grpTextD As System.Windows.Forms.GroupBox
+        Friend WithEvents grpTextC As System.Windows.Forms.GroupBox
+        Friend WithEvents grpTextA As System.Windows.Forms.GroupBox
+        Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+        Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+        Friend WithEvents cmdArmTextEXpath As System.Windows.Forms.Button
+        Friend WithEvents strArmTextEName As System.Windows.Forms.TextBox
+        Friend WithEvents chkArmTextEEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkArmTextEUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+        Friend WithEvents cmdArmTextCXpath As System.Windows.Forms.Button
+        Friend WithEvents strArmTextCName As System.Windows.Forms.TextBox
+        Friend WithEvents chkArmTextCEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkArmTextCUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+        Friend WithEvents cmdArmTextBXpath As System.Windows.Forms.Button
+        Friend WithEvents strArmTextBName As System.Windows.Forms.TextBox
+        Friend WithEvents chkArmTextBEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkArmTextBUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+        Friend WithEvents cmdArmTextAXpath As System.Windows.Forms.Button
+        Friend WithEvents chkArmTextAEnabled As System.Windows.Forms.CheckBox
+        Friend WithEvents chkArmTextAUnits As System.Windows.Forms.CheckBox
+        Friend WithEvents strArmTextAName As System.Windows.Forms.TextBox
+    End Class
+End Namespace

@@ -1,0 +1,73 @@
+Namespace TRANSYT_GUI.Forms
+Partial Class frmFileMerge
+    Inherits FrameworkGui.Forms.frmTemplateMDIChild
+
+    Friend WithEvents lblLocationRelativeToExistingNetwork As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents chkCopyRoutes As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyLinks As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyNodes As System.Windows.Forms.CheckBox
+    Friend WithEvents txtLinkSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents txtControllerSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents txtLinkPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents txtControllerPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents cmdOK As System.Windows.Forms.Button
+    Friend WithEvents cmdCancel As System.Windows.Forms.Button
+    Friend WithEvents lnkCheckUniqueness As System.Windows.Forms.LinkLabel
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents txtRouteSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents txtRoutePrefix As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents txtArmSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents txtArmPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents chkCopyArms As System.Windows.Forms.CheckBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txtOdmatrixSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents txtOdmatrixPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents chkCopyOdmatrices As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyTrafficnodes As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyTjunctions As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyRoundabouts As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyWamatrices As System.Windows.Forms.CheckBox
+    Friend WithEvents tlpPrefixSuffix As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents tlpCopy As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents MergePositionButtonGrid1 As LaneSimulationUi.MergePositionButtonGrid
+    Friend WithEvents grpNetworkPosition As System.Windows.Forms.GroupBox
+    Friend WithEvents tlpMain As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents tplCopyAndNetwork As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents grpControls As System.Windows.Forms.GroupBox
+    Friend WithEvents chkCopyAllTypes As System.Windows.Forms.CheckBox
+    Friend WithEvents txtSuffixAll As System.Windows.Forms.TextBox
+    Friend WithEvents txtPrefixAll As System.Windows.Forms.TextBox
+    Friend WithEvents grpPrefix As System.Windows.Forms.GroupBox
+    Friend WithEvents grpPrefixSuffixHeader As System.Windows.Forms.GroupBox
+    Friend WithEvents tlpPrefixSuffixHeader As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents chkSameForAllTypes As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCopyCrossings As System.Windows.Forms.CheckBox
+    Friend WithEvents txtCrossingPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txtWamatrixSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents lblWideAreaMatrices As System.Windows.Forms.Label
+    Friend WithEvents txtRoundaboutSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents txtWamatrixPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents txtTjunctionSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents txtTrafficnodeSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents txtRoundaboutPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents txtTjunctionPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txtTrafficnodePrefix As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents txtCrossingSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtCrossroadPrefix As System.Windows.Forms.TextBox
+    Friend WithEvents txtCrossroadSuffix As System.Windows.Forms.TextBox
+    Friend WithEvents chkCopyCrossroads As System.Windows.Forms.CheckBox
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+End Class
+End Namespace

@@ -1,0 +1,6 @@
+Namespace TRANSYT_GUI.Forms
+Partial Class frmTRANSYT
+    Inherits FrameworkGui.Forms.frmMain
+
+End Class
+End Namespace

@@ -1,0 +1,392 @@
+Imports System.Xml.Serialization
+Imports System.ComponentModel
+Imports Core
+Imports DiagramNodes
+Imports TransytResults
+Imports App.TransytHelpers
+
+Namespace TransytDiagram
+''' <summary>
+''' Holds every drawn item of one network, keyed by id where a dictionary is used. Lookups return
+''' Nothing for an unknown id rather than throwing.
+''' </summary>
+Public Class TransytNetwork
+    Inherits DiagramSheet
+
+#Region "Fields"
+
+    Private _diagramData As TransytDiagramData
+
+    Private _transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA
+
+    Private _trafficNodes As Dictionary(Of String, TrafficNodeDiagram)
+
+    Private _controllerStreams As Dictionary(Of String, SignalControllerNode)
+
+    Private _links As Dictionary(Of String, DiagramLink)
+
+    Private _localMatrices As List(Of OdMatrixNode)
+
+    Private _wideAreaMatrices As List(Of AssignmentMatrixNode)
+
+    Private _arms As Dictionary(Of String, ArmDiagramItem)
+
+    Private _priorityJunctions As Dictionary(Of String, JunctionNodeBase)
+
+    Private _priorityRoundabouts As Dictionary(Of String, JunctionNodeBase)
+
+    Private _priorityCrossroads As Dictionary(Of String, JunctionNodeBase)
+
+    Private _pedestrians As PedestrianCrossingWorld
+
+    Private _models As List(Of LineNode)
+
+#End Region 'Fields
+
+#Region "Properties"
+
+    Public Overrides ReadOnly Property DiagramData As DiagramContext
+        Get
+            Return _diagramData
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property Parent As DiagramNode
+        Get
+            ' The network is the root of the diagram tree, so any code walking up through Parent
+            ' must stop before reaching this property or it will throw.
+            Throw New NotSupportedException()
+        End Get
+    End Property
+
+    Public ReadOnly Property XDataNodeItemTransytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA
+        Get
+            Return Me._transytData
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property XDataNodeItem As IModelObject
+        Get
+            Return Me._transytData
+        End Get
+    End Property
+
+    Public ReadOnly Property ControllerStreams As ICollection(Of SignalControllerNode)
+        Get
+            Return Me._controllerStreams.Values
+        End Get
+    End Property
+
+    Public ReadOnly Property TrafficNodes As ICollection(Of TrafficNodeDiagram)
+        Get
+            Return Me._trafficNodes.Values
+        End Get
+    End Property
+
+    Public ReadOnly Property Links As ICollection(Of DiagramLink)
+        Get
+            Return Me._links.Values
+        End Get
+    End Property
+
+    Public ReadOnly Property LocalMatrices As ICollection(Of OdMatrixNode)
+        Get
+            Return Me._localMatrices
+        End Get
+    End Property
+
+    Public ReadOnly Property WideAreaMatrices As ICollection(Of AssignmentMatrixNode)
+        Get
+            Return Me._wideAreaMatrices
+        End Get
+    End Property
+
+    Public ReadOnly Property Arms As ICollection(Of ArmDiagramItem)
+        Get
+            Return Me._arms.Values
+        End Get
+    End Property
+
+    Public ReadOnly Property PriorityRoundabouts As ICollection(Of JunctionNodeBase)
+        Get
+            Return Me._priorityRoundabouts.Values
+        End Get
+    End Property
+
+    Public ReadOnly Property PriorityJunctions As ICollection(Of JunctionNodeBase)
+        Get
+            Return Me._priorityJunctions.Values
+        End Get
+    End Property
+
+    Public ReadOnly Property PriorityCrossroads As ICollection(Of JunctionNodeBase)
+        Get
+            Return Me._priorityCrossroads.Values
+        End Get
+    End Property
+
+    Public ReadOnly Property pedestrians As PedestrianCrossingWorld
+        Get
+            Return Me._pedestrians
+        End Get
+    End Property
+
+    Public ReadOnly Property DrivingSide As DrivingSideSetting.DrivingSide
+        Get
+            ' Reads through the loaded data model. After disposal _transytData is Nothing, so this
+            ' throws NullReferenceException.
+            Return Me.XDataNodeItemTransytData.FileDescription.DrivingSide.Value
+        End Get
+    End Property
+
+    Public ReadOnly Property models As List(Of LineNode)
+        Get
+            Return Me._models
+        End Get
+    End Property
+
+#End Region 'Properties
+
+#Region "Methods"
+
+    ''' <summary>
+    ''' Disposes the owned children and clears the fields. The null checks let disposal run when a
+    ''' collection was never filled. Afterwards the Find methods and the dictionary-backed
+    ''' collection properties throw NullReferenceException, and the list-backed ones return Nothing.
+    ''' </summary>
+    Protected Overrides Sub OnDisposing()
+        Me._diagramData = Nothing
+        Me._transytData = Nothing
+        If Me._localMatrices IsNot Nothing Then
+            For Each current As OdMatrixNode In Me._localMatrices
+                current.Dispose()
+            Next
+        End If
+        Me._localMatrices = Nothing
+        If Me._wideAreaMatrices IsNot Nothing Then
+            For Each current2 As AssignmentMatrixNode In Me._wideAreaMatrices
+                current2.Dispose()
+            Next
+        End If
+        Me._wideAreaMatrices = Nothing
+        If Me._links IsNot Nothing Then
+            For Each current3 As DiagramLink In Me._links.Values
+                current3.Dispose()
+            Next
+        End If
+        Me._links = Nothing
+        If Me._trafficNodes IsNot Nothing Then
+            For Each current4 As TrafficNodeDiagram In Me._trafficNodes.Values
+                current4.Dispose()
+            Next
+        End If
+        Me._trafficNodes = Nothing
+        If Me._controllerStreams IsNot Nothing Then
+            For Each current5 As SignalControllerNode In Me._controllerStreams.Values
+                current5.Dispose()
+            Next
+        End If
+        Me._controllerStreams = Nothing
+        If Me._arms IsNot Nothing Then
+            For Each current6 As ArmDiagramItem In Me._arms.Values
+                current6.Dispose()
+            Next
+        End If
+        Me._arms = Nothing
+        If Me._models IsNot Nothing Then
+            For Each current7 As LineNode In Me._models
+                current7.Dispose()
+            Next
+        End If
+        Me._models = Nothing
+    End Sub
+
+    Public Function FindControllerStream(id As String) As SignalControllerNode
+        ' Dictionary.ContainsKey throws ArgumentNullException for a Nothing id, so callers must
+        ' pass a non-null id. This also applies to FindTrafficNode, FindLink and FindArm.
+        If Not Me._controllerStreams.ContainsKey(id) Then
+            Return Nothing
+        End If
+        Return Me._controllerStreams.Item(id)
+    End Function
+
+    Public Function FindTrafficNode(id As String) As TrafficNodeDiagram
+        If Not Me._trafficNodes.ContainsKey(id) Then
+            Return Nothing
+        End If
+        Return Me._trafficNodes.Item(id)
+    End Function
+
+    Public Function FindLink(id As String) As DiagramLink
+        If Not Me._links.ContainsKey(id) Then
+            Return Nothing
+        End If
+        Return Me._links.Item(id)
+    End Function
+
+    Public Function FindArm(id As String) As ArmDiagramItem
+        If Not Me._arms.ContainsKey(id) Then
+            Return Nothing
+        End If
+        Return Me._arms.Item(id)
+    End Function
+
+    Public Function FindTrafficStream(armId As String, streamId As String) As TrafficstreamDiagramItem
+        ' Guards both ids so that FindArm never passes Nothing to the dictionary. Or evaluates
+        ' both sides, which is harmless here because both are plain null tests.
+        If armId Is Nothing Or streamId Is Nothing Then
+            Return Nothing
+        End If
+        Dim arm_number As ArmDiagramItem = Me.FindArm(armId)
+        If arm_number Is Nothing Then
+            Return Nothing
+        End If
+        ' The stream is looked up only within the given arm, so the same stream id under a
+        ' different arm is not found.
+        Return arm_number.FindTrafficstream(streamId)
+    End Function
+
+    Public Function FindLocalMatrix(id As String) As OdMatrixNode
+        Dim result As OdMatrixNode
+        ' Linear scan that returns the first match. If two matrices share an ID, the later one can
+        ' never be found through this method.
+        For Each current As OdMatrixNode In Me._localMatrices
+            If current.ID = id Then
+                result = current
+                Return result
+            End If
+        Next
+        result = Nothing
+        Return result
+    End Function
+
+    Public Function FindWideAreaMatrix(id As String) As AssignmentMatrixNode
+        Dim result As AssignmentMatrixNode
+        For Each current As AssignmentMatrixNode In Me._wideAreaMatrices
+            If current.ID = id Then
+                result = current
+                Return result
+            End If
+        Next
+        result = Nothing
+        Return result
+    End Function
+
+    Public Function FindPedestrianCrossing(pedestrianSide As PedestrianSideId) As PedestrianCrossingView
+        ' A Nothing side returns Nothing instead of dereferencing PedestrianId.
+        If pedestrianSide Is Nothing Then
+            Return Nothing
+        End If
+        Return Me._pedestrians.FindPedestrianCrossing(pedestrianSide.PedestrianId)
+    End Function
+
+    ''' <summary>
+    ''' Geometry and positions of every item are refreshed first. Recalculate runs last so that it
+    ''' works on the refreshed shapes.
+    ''' </summary>
+    Public Overrides Sub OnLoaded()
+        MyBase.OnLoaded()
+        For Each current As DiagramLink In Me.Links
+            current.UpdateLineGeometry()
+        Next
+        For Each current2 As ArmDiagramItem In Me.Arms
+            current2.RefreshGeometry()
+        Next
+        For Each current3 As PedestrianCrossingView In Me.pedestrians.PedestrianCrossings
+            current3.RefreshLine()
+        Next
+        For Each current4 As TrafficNodeDiagram In Me.TrafficNodes
+            current4.RefreshPosition()
+        Next
+        For Each current5 As SignalControllerNode In Me.ControllerStreams
+            current5.RefreshPosition()
+        Next
+        Me.Recalculate()
+    End Sub
+
+    ''' <summary>
+    ''' Overridden without calling MyBase, so the base pre-raise behaviour never runs for this
+    ''' sheet.
+    ''' </summary>
+    Protected Overrides Sub OnPreRaise()
+    End Sub
+
+    Protected Overrides Sub OnRebuilt()
+        MyBase.OnRebuilt()
+    End Sub
+
+    ''' <summary>
+    ''' Base recalculation runs first, then every child kind. Pedestrian crossings are recalculated
+    ''' through their world as a whole rather than one by one.
+    ''' </summary>
+    Protected Overrides Sub OnRecalculated()
+        MyBase.OnRecalculated()
+        For Each current As SignalControllerNode In Me.ControllerStreams
+            current.Recalculate()
+        Next
+        For Each current2 As TrafficNodeDiagram In Me.TrafficNodes
+            current2.Recalculate()
+        Next
+        For Each current3 As DiagramLink In Me.Links
+            current3.Recalculate()
+        Next
+        For Each current4 As ArmDiagramItem In Me.Arms
+            current4.Recalculate()
+        Next
+        Me.pedestrians.Recalculate()
+        For Each current5 As OdMatrixNode In Me.LocalMatrices
+            current5.Recalculate()
+        Next
+        For Each current6 As AssignmentMatrixNode In Me.WideAreaMatrices
+            current6.Recalculate()
+        Next
+        For Each current7 As JunctionNodeBase In Me.PriorityJunctions
+            current7.Recalculate()
+        Next
+        For Each current8 As JunctionNodeBase In Me.PriorityCrossroads
+            current8.Recalculate()
+        Next
+        For Each current9 As JunctionNodeBase In Me.PriorityRoundabouts
+            current9.Recalculate()
+        Next
+
+        For Each model In Me.models
+            model.Recalculate()
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' Each link or stream refreshes its own text labels before the text of its upstream
+    ''' connectors.
+    ''' </summary>
+    Public Sub ResolveUpstreamConnections()
+        For Each current As DiagramLink In Me.Links
+            current.UpdateTextLabels()
+            For Each current2 As LinkSourceConnector In current.UpstreamConnections
+                current2.UpdateConnectorText()
+            Next
+        Next
+        For Each current3 As ArmDiagramItem In Me.Arms
+            For Each current4 As TrafficstreamDiagramItem In current3.TrafficStreams
+                current4.UpdateTextLabels()
+                For Each current5 As TrafficStreamSourceConnector In current4.UpstreamConnections
+                    current5.UpdateConnectorText()
+                Next
+            Next
+        Next
+    End Sub
+#End Region 'Methods
+
+#Region "Nested Types"
+    ''' <summary>
+    ''' Unset is 0, so it is the value of an uninitialised ToggleState.
+    ''' </summary>
+    Public Enum ToggleState
+        Unset = 0
+        [Set] = 1
+    End Enum
+
+#End Region 'Nested Types
+End Class
+End Namespace

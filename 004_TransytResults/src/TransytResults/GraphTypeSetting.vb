@@ -1,0 +1,93 @@
+Imports Core
+Imports DataTypes
+Imports SchemaModel
+
+Namespace TransytResults
+''' <summary>
+''' Graph type held as GraphType2 but stored as "CFP" or "Traffic"; the saved "CFP" is upper case
+''' while the member is Cfp.
+''' </summary>
+Public Class GraphTypeSetting
+    Inherits StringNodeBase
+
+    Public Enum GraphType2
+        Cfp = 663
+        Traffic = 664
+    End Enum
+
+    Public Delegate Sub GraphTypeChangedHandler(ByVal item As IHierarchyNode, ByVal eventArgs As IDataChangeArgs)
+
+    Public Sub New(ByVal parentIn As IModelObject, ByVal schemaNameIn As String)
+        MyBase.New(parentIn, schemaNameIn)
+    End Sub
+
+    Public Sub New(ByVal parentIn As IModelObject, ByVal schemaIn As SchemaElement)
+        MyBase.New(parentIn, schemaIn)
+    End Sub
+
+    ''' <summary>
+    ''' No range check and no change event here. The child node must exist and hold one of the two
+    ''' codes, or this throws.
+    ''' </summary>
+    Public Sub LoadFromXml53(ByVal node As System.Xml.XmlNode)
+        _value = ParseGraphType(node.SelectSingleNode(_schemaNode.Name).InnerText)
+    End Sub
+
+    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+        node.SelectSingleNode(_schemaNode.Name).InnerText = GraphTypeToText(_value)
+    End Sub
+
+    ''' <summary>
+    ''' Keep in step with ParseGraphType, since saved files use these codes.
+    ''' </summary>
+    Public Shared Function GraphTypeToText(ByVal graphType As GraphType2) As String
+        Select Case graphType
+            Case GraphType2.Traffic
+                Return "Traffic"
+            Case GraphType2.Cfp
+                Return "CFP"
+            Case Else
+                Throw New Exception("GraphType")
+        End Select
+    End Function
+    Public Shared Function ParseGraphType(ByVal text As String) As GraphType2
+        Select Case text
+            Case "CFP"
+                Return GraphType2.Cfp
+            Case "Traffic"
+                Return GraphType2.Traffic
+            Case Else
+                Throw New Exception("GraphType")
+        End Select
+    End Function
+
+#Region " Value Property "
+    Public Event DataChangedEvent As GraphTypeChangedHandler
+
+    Private _value As GraphType2
+
+    Public Property Value() As GraphType2
+        Get
+            Return _value
+        End Get
+        Set(ByVal newValue As GraphType2)
+            ' Blocks out-of-range casts, including 0, which is also the field's value before any
+            ' load.
+            If [Enum].IsDefined(GetType(GraphType2), newValue) = False Then Throw New Exception("This in the wrong type!")
+            If _value.Equals(newValue) = False Then
+                RaiseEvent DataChangedEvent(Me, New ValueChange(Of GraphType2)(_value, newValue))
+            End If
+            _value = newValue
+        End Set
+    End Property
+#End Region
+
+    Protected Overrides Function ReadValue() As String
+        Return GraphTypeToText(Value)
+    End Function
+
+    Protected Overrides Sub WriteValue(ByVal text As String)
+        Value = ParseGraphType(text)
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,157 @@
+Imports System.ComponentModel
+Imports System.Xml.Serialization
+Imports TRANSYTDataModel.TRANSYTData
+Imports TRANSYTDataModel
+Imports System.IO
+Imports System.Xml
+Imports Debug = System.Diagnostics.Debug
+
+Namespace TransytResults
+Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
+
+    Private network_0 As Network
+    Public ReadOnly Property Parent As Network
+        Get
+            Return network_0
+        End Get
+    End Property
+    Private ReadOnly Property Core_IHierarchyNode_Parent As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Get
+            Return network_0
+        End Get
+    End Property
+
+    Private ReadOnly class706_0 As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IModelObject.Schema
+        Get
+            Return class706_0
+        End Get
+    End Property
+
+    Private WithEvents _ODMatrixs As Core.UniqueIdCollection(Of ODMatrix)
+    <Core.CollectionItem(True, True)> Public ReadOnly Property ODMatrixs As Core.IUniqueIndexed(Of ODMatrix)
+        Get
+            Return _ODMatrixs
+        End Get
+    End Property
+
+    Public Sub New(ByVal parentIn As Network)
+        Me.New(parentIn, True)
+    End Sub
+    Public Sub New(ByVal parentIn As Network, ByVal SetDefaults As Boolean)
+        network_0 = parentIn
+
+        'Set schema
+        class706_0 = network_0.Schema.Children("ODMatrices")
+
+        'Instantiate ODMatrix lists
+        Me._ODMatrixs = New Core.UniqueIdCollection(Of ODMatrix)(Me, "ODMatrix")
+    End Sub
+
+    Public Sub New(ByVal parentIn As Network, ByVal itemToClone As NetworkOdMatrices)
+        network_0 = parentIn
+
+        'Set schema
+        class706_0 = itemToClone.Schema
+
+        'Instantiate ODMatrix lists
+        Me._ODMatrixs = New Core.UniqueIdCollection(Of ODMatrix)(Me, itemToClone._ODMatrixs.Schema)
+    End Sub
+
+#Region "IDisposable Support"
+    Private bool_0 As Boolean ' To detect redundant calls
+
+    ' IDisposable
+    Protected Overridable Sub Dispose(disposing As Boolean)
+        If Not Me.bool_0 Then
+            If disposing Then
+                'Dispose dependents
+                For Each item As ODMatrix In Me._ODMatrixs
+                    item.Dispose()
+                Next
+
+                'Remove event handler
+                Me._ODMatrixs.Clear()
+                ' Setting the WithEvents field to Nothing detaches method_0. After disposal,
+                ' members that touch the collection throw NullReferenceException.
+                Me._ODMatrixs = Nothing
+
+                'Set parent to nothing
+                network_0 = Nothing
+
+            End If
+        End If
+        ' This is set even when disposing is False, so any later call does nothing.
+        Me.bool_0 = True
+    End Sub
+
+    Public ReadOnly Property IsDisposed As Boolean
+        Get
+            Return Me.bool_0
+        End Get
+    End Property
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Do not change this code.  Put cleanup code in Dispose(disposing As Boolean) above.
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+#End Region
+
+    Public Function Merge(interface3_0 As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim o = DirectCast(interface3_0, Network)
+        ' The copy takes the schema from this object and is attached to the given network, which
+        ' must be a Network or the cast throws.
+        Dim out As New NetworkOdMatrices(o, Me)
+        out.AddChild(Me)
+        Return out
+    End Function
+
+    Public Sub AddChild(ObjectToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Dim source = DirectCast(ObjectToCopy, NetworkOdMatrices)
+        'Copy ODMatrixs
+        Me._ODMatrixs.Clear()
+        For Each item As ODMatrix In source._ODMatrixs
+            ' Each matrix is merged with the new owner passed in, so the copies belong to this
+            ' object and not to the source.
+            Me._ODMatrixs.Add(DirectCast(item.Merge(Me), ODMatrix))
+        Next
+    End Sub
+
+#Region "Load"
+    ''' <summary>
+    ''' Despite its name, this loads from XML. Existing matrices are cleared first, so a load
+    ''' replaces them rather than appending. Only direct "ODMatrix" child nodes are read.
+    ''' </summary>
+    Public Sub WriteXml(ByVal xmlNode_0 As XmlNode) Implements Core.IModelObject.WriteXml
+        Me._ODMatrixs.Clear()
+        'Create ODMatrix items
+        For Each child As XmlNode In xmlNode_0.SelectNodes("ODMatrix")
+            ' The matrix is created with SetDefaults False, so its values come from the node
+            ' rather than from defaults.
+            Dim newChild As New ODMatrix(Me, False)
+            newChild.WriteXml(child)
+            Me._ODMatrixs.Add(newChild)
+        Next
+    End Sub
+#End Region
+
+#Region "Save"
+    Public Sub WriteText(ByVal streamWriter_0 As StreamWriter) Implements Core.IModelObject.WriteText
+        'Write ODMatrixs
+        If Not PermittedTrafficChecker.IsSchemaPermitted(Me, class706_0) Then Return
+        streamWriter_0.WriteLine("<ODMatrices>")
+        For Each item As ODMatrix In Me._ODMatrixs
+            item.WriteText(streamWriter_0)
+        Next
+        streamWriter_0.WriteLine("</ODMatrices>")
+    End Sub
+#End Region
+
+    Private Sub method_0(ByVal interface4_0 As Core.IHierarchyNode, ByVal interface25_0 As Core.IDataChangeArgs) Handles _ODMatrixs.DataChangedEvent
+        RaiseEvent DataChangedEvent(interface4_0, interface25_0)
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,294 @@
+Namespace TransytResults
+    ''' <summary>
+    ''' Fuel-model coefficients A to E and the E coefficient mode for the PSV category, held under a
+    ''' FuelParameters parent.
+    ''' </summary>
+    Public Class PsvGroup
+        Implements IDisposable
+        Implements Core.IModelObject
+        Implements IEquationCoefficients
+
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler _
+            Implements Core.IHierarchyNode.DataChangedEvent
+
+        Public ReadOnly Property Parent As FuelParameters
+            Get
+                Return _Parent
+            End Get
+        End Property
+
+        Private _Parent As FuelParameters
+
+        ''' <summary>
+        ''' Exposes the same parent through the hierarchy interface, typed as IModelObject.
+        ''' </summary>
+        Private ReadOnly Property Parent1 As Core.IModelObject Implements Core.IHierarchyNode.Parent
+            Get
+                Return _Parent
+            End Get
+        End Property
+
+        Public ReadOnly Property Schema As SchemaModel.SchemaElement _
+            Implements Core.IModelObject.Schema
+            Get
+                Return _Schema
+            End Get
+        End Property
+
+        Private ReadOnly _Schema As SchemaModel.SchemaElement
+
+        Private WithEvents _A As DataTypes.DoubleField
+        Private WithEvents _B As DataTypes.DoubleField
+        Private WithEvents _C As DataTypes.DoubleField
+        Private WithEvents _D As DataTypes.DoubleField
+        Private WithEvents _E As DataTypes.DoubleField
+        Private WithEvents _ECoefficientMode As ModeSetting
+
+        <Core.CollectionItem(True, False)> _
+        Public ReadOnly Property CoefficientA As DataTypes.DoubleField Implements IEquationCoefficients.CoefficientA
+            Get
+                Return _A
+            End Get
+        End Property
+
+        <Core.CollectionItem(True, False)> _
+        Public ReadOnly Property CoefficientB As DataTypes.DoubleField Implements IEquationCoefficients.CoefficientB
+            Get
+                Return _B
+            End Get
+        End Property
+
+        <Core.CollectionItem(True, False)> _
+        Public ReadOnly Property CoefficientC As DataTypes.DoubleField Implements IEquationCoefficients.CoefficientC
+            Get
+                Return _C
+            End Get
+        End Property
+
+        <Core.CollectionItem(True, False)> _
+        Public ReadOnly Property CoefficientD As DataTypes.DoubleField Implements IEquationCoefficients.CoefficientD
+            Get
+                Return _D
+            End Get
+        End Property
+
+        <Core.CollectionItem(True, False)> _
+        Public ReadOnly Property CoefficientE As DataTypes.DoubleField Implements IEquationCoefficients.CoefficientE
+            Get
+                Return _E
+            End Get
+        End Property
+
+        <Core.CollectionItem(True, False)> _
+        Public ReadOnly Property ECoefficientMode As ModeSetting Implements IEquationCoefficients.ECoefficientMode
+            Get
+                Return _ECoefficientMode
+            End Get
+        End Property
+
+
+        Public Sub New(ByVal parentIn As FuelParameters)
+            Me.New(parentIn, True)
+        End Sub
+
+        Public Sub New(ByVal parentIn As FuelParameters, ByVal SetDefaults As Boolean)
+            _Parent = parentIn
+            ' _Parent must be assigned first because the schema is found under the parent's schema
+            ' by the name PSV. A Nothing parent throws NullReferenceException here.
+            _Schema = _Parent.Schema.Children("PSV")
+            ' Assigning the WithEvents fields attaches Item_DataChanged to each one, so change
+            ' notices are forwarded from construction on.
+            _A = New DataTypes.DoubleField(Me, "A")
+            _B = New DataTypes.DoubleField(Me, "B")
+            _C = New DataTypes.DoubleField(Me, "C")
+            _D = New DataTypes.DoubleField(Me, "D")
+            _E = New DataTypes.DoubleField(Me, "E")
+            _ECoefficientMode = New ModeSetting(Me, "ECoefficientMode")
+
+            ' With SetDefaults False, the fields stay as their own constructors left them.
+            If SetDefaults Then
+                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_A)
+                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_B)
+                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_C)
+                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_D)
+                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_E)
+                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ECoefficientMode)
+            End If
+        End Sub
+
+        Public Sub New(ByVal parentIn As FuelParameters, ByVal itemToClone As PsvGroup)
+            _Parent = parentIn
+            ' Reuses the source's schema elements rather than looking them up under parentIn. No
+            ' values are copied; AddChild does that.
+            _Schema = itemToClone.Schema
+            _A = New DataTypes.DoubleField(Me, itemToClone._A.Schema)
+            _B = New DataTypes.DoubleField(Me, itemToClone._B.Schema)
+            _C = New DataTypes.DoubleField(Me, itemToClone._C.Schema)
+            _D = New DataTypes.DoubleField(Me, itemToClone._D.Schema)
+            _E = New DataTypes.DoubleField(Me, itemToClone._E.Schema)
+            _ECoefficientMode = New ModeSetting(Me, itemToClone._ECoefficientMode.Schema)
+        End Sub
+
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+            Get
+                Return _IsDisposed
+            End Get
+        End Property
+
+        Private _IsDisposed As Boolean
+
+        Protected Overridable Sub Dispose(ByVal Disposing As Boolean)
+            ' The flag is set outside both checks, so a second call does nothing. After disposal
+            ' the fields and parent are Nothing, so members that use them must not be called.
+            If Not _IsDisposed Then
+                If Disposing Then
+                    Me._A.Dispose()
+                    ' Setting a WithEvents field to Nothing also detaches Item_DataChanged from
+                    ' that field.
+                    Me._A = Nothing
+                    Me._B.Dispose()
+                    Me._B = Nothing
+                    Me._C.Dispose()
+                    Me._C = Nothing
+                    Me._D.Dispose()
+                    Me._D = Nothing
+                    Me._E.Dispose()
+                    Me._E = Nothing
+                    Me._ECoefficientMode.Dispose()
+                    Me._ECoefficientMode = Nothing
+                    _Parent = Nothing
+                End If
+            End If
+            _IsDisposed = True
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Dispose(True)
+            ' Dispose(Boolean) is Overridable, so this stops a finalizer in a derived class from
+            ' running again after explicit disposal.
+            GC.SuppressFinalize(Me)
+        End Sub
+
+        Public Function Merge(parent2 As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+            ' DirectCast throws InvalidCastException if the new parent is not a FuelParameters.
+            Dim parentGroup = DirectCast(parent2, FuelParameters)
+            ' The clone constructor builds new fields from the same schema elements but copies no
+            ' values. This AddChild call is what carries A to E and the mode across to the clone.
+            Dim Clone2 = New PsvGroup(parentGroup, Me)
+
+            Clone2.AddChild(Me)
+
+            Return Clone2
+        End Function
+
+        Public Sub AddChild(ByVal interface4_0 As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+            ' The source must be another PsvGroup, or DirectCast throws InvalidCastException. Only
+            ' values are copied; this instance keeps its own field objects, so their event hookups
+            ' stay in place.
+            Dim item1 = DirectCast(interface4_0, PsvGroup)
+            Me._A.CopyFrom(item1._A)
+            Me._B.CopyFrom(item1._B)
+            Me._C.CopyFrom(item1._C)
+            Me._D.CopyFrom(item1._D)
+            Me._E.CopyFrom(item1._E)
+            Me._ECoefficientMode.CopyFrom(item1._ECoefficientMode)
+        End Sub
+
+        Public Sub WriteXml(ByVal xmlNode1 As Xml.XmlNode) Implements Core.IModelObject.WriteXml
+            ' Reads values in from the child elements A to E and ECoefficientMode of the given
+            ' node. A missing child leaves that field at its current value, so a partial node
+            ' overwrites only what it contains.
+            Dim xmlNode2 As Xml.XmlNode
+            xmlNode2 = xmlNode1.SelectSingleNode("A")
+            If xmlNode2 IsNot Nothing Then
+                Me._A.LoadFromXml(xmlNode2)
+            End If
+            xmlNode2 = xmlNode1.SelectSingleNode("B")
+            If xmlNode2 IsNot Nothing Then
+                Me._B.LoadFromXml(xmlNode2)
+            End If
+            xmlNode2 = xmlNode1.SelectSingleNode("C")
+            If xmlNode2 IsNot Nothing Then
+                Me._C.LoadFromXml(xmlNode2)
+            End If
+            xmlNode2 = xmlNode1.SelectSingleNode("D")
+            If xmlNode2 IsNot Nothing Then
+                Me._D.LoadFromXml(xmlNode2)
+            End If
+            xmlNode2 = xmlNode1.SelectSingleNode("E")
+            If xmlNode2 IsNot Nothing Then
+                Me._E.LoadFromXml(xmlNode2)
+            End If
+            xmlNode2 = xmlNode1.SelectSingleNode("ECoefficientMode")
+            If xmlNode2 IsNot Nothing Then
+                Me._ECoefficientMode.LoadFromXml(xmlNode2)
+            End If
+        End Sub
+
+        Public Sub WriteText(streamWriter As IO.StreamWriter) Implements Core.IModelObject.WriteText
+            ' When the checker rejects this group's schema, nothing is written, not even an empty
+            ' PSV element.
+            If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
+                streamWriter.WriteLine("<PSV>")
+                Dim string1 As String
+                ' An empty value becomes a self-closing element, so all six child tags are always
+                ' present inside PSV. They are written on one line between the opening and closing
+                ' lines.
+                string1 = _A.ToXmlValue()
+                If string1 = "" Then
+                    streamWriter.Write("<A/>")
+                Else
+                    streamWriter.Write("<A>" & string1 & "</A>")
+                End If
+
+                string1 = _B.ToXmlValue()
+                If string1 = "" Then
+                    streamWriter.Write("<B/>")
+                Else
+                    streamWriter.Write("<B>" & string1 & "</B>")
+                End If
+
+                string1 = _C.ToXmlValue()
+                If string1 = "" Then
+                    streamWriter.Write("<C/>")
+                Else
+                    streamWriter.Write("<C>" & string1 & "</C>")
+                End If
+
+                string1 = _D.ToXmlValue()
+                If string1 = "" Then
+                    streamWriter.Write("<D/>")
+                Else
+                    streamWriter.Write("<D>" & string1 & "</D>")
+                End If
+
+                string1 = _E.ToXmlValue()
+                If string1 = "" Then
+                    streamWriter.Write("<E/>")
+                Else
+                    streamWriter.Write("<E>" & string1 & "</E>")
+                End If
+
+                string1 = _ECoefficientMode.SaveToXml()
+                If string1 = "" Then
+                    streamWriter.Write("<ECoefficientMode/>")
+                Else
+                    streamWriter.Write("<ECoefficientMode>" & string1 & "</ECoefficientMode>")
+                End If
+                streamWriter.WriteLine("</PSV>")
+            End If
+        End Sub
+
+        Private Sub Item_DataChanged(
+            ByVal sender As Core.IHierarchyNode,
+            ByVal e As Core.IDataChangeArgs) _
+            Handles _A.DataChangedEvent, _B.DataChangedEvent, _C.DataChangedEvent,
+                    _D.DataChangedEvent, _E.DataChangedEvent, _ECoefficientMode.DataChangedEvent
+            ' The changed field, not this group, is passed on as the sender, so listeners can tell
+            ' which coefficient changed.
+            RaiseEvent DataChangedEvent(sender, e)
+
+        End Sub
+
+    End Class
+End Namespace

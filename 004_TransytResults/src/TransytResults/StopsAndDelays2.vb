@@ -1,0 +1,317 @@
+Imports Core
+Imports DataTypes
+Imports SchemaModel
+Imports Utilities
+Imports Framework.DataModel.Types
+
+Imports System.IO
+Imports System.Xml
+
+Namespace TransytResults
+''' <summary>
+''' Holds one set of stop and delay results under a ResultsSection2 and passes any field's change on
+''' through its own DataChangedEvent.
+''' </summary>
+Public Class StopsAndDelays2
+    Implements IModelObject, IDisposable, TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays
+
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
+
+    Private mParent As ResultsSection2
+    Public ReadOnly Property Parent() As ResultsSection2
+        Get
+            Return Me.mParent
+        End Get
+    End Property
+    ''' <summary>
+    ''' This exposes the same parent as Parent, typed as IModelObject for hierarchy traversal.
+    ''' </summary>
+    Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
+        Get
+            Return Me.mParent
+        End Get
+    End Property
+
+    'The schema that this object needs to support
+    Private ReadOnly myschema As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement
+        Get
+            Return Me.myschema
+        End Get
+    End Property
+
+    Private WithEvents _MeanCruiseTimePerPCU As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property MeanCruiseTimePerPCU() As DoubleField
+        Get
+            Return Me._MeanCruiseTimePerPCU
+        End Get
+    End Property
+
+    Private WithEvents _SignalledLoS As MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property SignalledLoS() As MetaString
+        Get
+            Return Me._SignalledLoS
+        End Get
+    End Property
+
+    Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
+    <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem
+        Get
+            Return Me._MeanDelayPerPCU
+        End Get
+    End Property
+
+    Private WithEvents _UniformDelay As NestedMeasureNode
+    <CollectionItem(True, False)> Public ReadOnly Property UniformDelay() As NestedMeasureNode
+        Get
+            Return Me._UniformDelay
+        End Get
+    End Property
+
+    Private WithEvents _RandomPlusOversatDelay As NestedMeasureNode
+    <CollectionItem(True, False)> Public ReadOnly Property RandomPlusOversatDelay() As NestedMeasureNode
+        Get
+            Return Me._RandomPlusOversatDelay
+        End Get
+    End Property
+
+    Private WithEvents _TotalDelay As NestedMeasureNode
+    <CollectionItem(True, False)> Public ReadOnly Property TotalDelay() As NestedMeasureNode
+        Get
+            Return Me._TotalDelay
+        End Get
+    End Property
+
+    Private WithEvents _UnweightedCostOfDelay As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UnweightedCostOfDelay() As DoubleField
+        Get
+            Return Me._UnweightedCostOfDelay
+        End Get
+    End Property
+
+    Private WithEvents _WeightedCostOfDelay As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DoubleField
+        Get
+            Return Me._WeightedCostOfDelay
+        End Get
+    End Property
+
+    Private WithEvents _MeanStopsPerPCU As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property MeanStopsPerPCU() As DoubleField
+        Get
+            Return Me._MeanStopsPerPCU
+        End Get
+    End Property
+
+    Private WithEvents _UniformStops As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UniformStops() As DoubleField
+        Get
+            Return Me._UniformStops
+        End Get
+    End Property
+
+    Private WithEvents _RandomStops As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property RandomStops() As DoubleField
+        Get
+            Return Me._RandomStops
+        End Get
+    End Property
+
+    Private WithEvents _TotalStops As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property TotalStops() As DoubleField
+        Get
+            Return Me._TotalStops
+        End Get
+    End Property
+
+    Private WithEvents _UnweightedCostOfStops As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UnweightedCostOfStops() As DoubleField
+        Get
+            Return Me._UnweightedCostOfStops
+        End Get
+    End Property
+
+    Private WithEvents _WeightedCostOfStops As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops() As DoubleField
+        Get
+            Return Me._WeightedCostOfStops
+        End Get
+    End Property
+
+
+    Public Sub New(ByVal parentIn As ResultsSection2)
+        Me.New(parentIn, True)
+    End Sub
+    ''' <summary>
+    ''' parentIn must not be Nothing, because its schema is read on the next line to find this
+    ''' object's "StopsAndDelays" schema.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As ResultsSection2, ByVal SetDefaults As Boolean)
+        Me.mParent = parentIn
+        Me.myschema = Me.mParent.Schema.Children("StopsAndDelays")
+
+        Me._MeanCruiseTimePerPCU = New DoubleField(Me, "MeanCruiseTimePerPCU") : Me._SignalledLoS = New MetaString(Me, "SignalledLoS")
+        Me._MeanDelayPerPCU = New VehicleFlowItem(Me, "MeanDelayPerPCU") : Me._UniformDelay = New NestedMeasureNode(Me, "UniformDelay") : Me._RandomPlusOversatDelay = New NestedMeasureNode(Me, "RandomPlusOversatDelay") : Me._TotalDelay = New NestedMeasureNode(Me, "TotalDelay") : Me._UnweightedCostOfDelay = New DoubleField(Me, "UnweightedCostOfDelay") : Me._WeightedCostOfDelay = New DoubleField(Me, "WeightedCostOfDelay")
+        Me._MeanStopsPerPCU = New DoubleField(Me, "MeanStopsPerPCU") : Me._UniformStops = New DoubleField(Me, "UniformStops") : Me._RandomStops = New DoubleField(Me, "RandomStops") : Me._TotalStops = New DoubleField(Me, "TotalStops") : Me._UnweightedCostOfStops = New DoubleField(Me, "UnweightedCostOfStops") : Me._WeightedCostOfStops = New DoubleField(Me, "WeightedCostOfStops")
+        ' ApplyDefaults is called for every field except the three NestedMeasureNode delay fields.
+        ' Passing False leaves all fields as their constructors made them, for callers that load
+        ' or copy values straight afterwards.
+        If SetDefaults Then
+            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanCruiseTimePerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
+            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfDelay) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanStopsPerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
+        End If
+    End Sub
+    ''' <summary>
+    ''' Each field is rebuilt from the schema of the matching field in itemToClone. Values are not
+    ''' copied here and defaults are not applied.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As StopsAndDelays2)
+        Me.mParent = parentIn
+
+        Me.myschema = itemToClone.Schema
+
+        Me._MeanCruiseTimePerPCU = New DoubleField(Me, itemToClone._MeanCruiseTimePerPCU.Schema) : Me._SignalledLoS = New MetaString(Me, itemToClone._SignalledLoS.Schema)
+        Me._MeanDelayPerPCU = New VehicleFlowItem(Me, itemToClone._MeanDelayPerPCU.Schema) : Me._UniformDelay = New NestedMeasureNode(Me, itemToClone._UniformDelay.Schema) : Me._RandomPlusOversatDelay = New NestedMeasureNode(Me, itemToClone._RandomPlusOversatDelay.Schema) : Me._TotalDelay = New NestedMeasureNode(Me, itemToClone._TotalDelay.Schema) : Me._UnweightedCostOfDelay = New DoubleField(Me, itemToClone._UnweightedCostOfDelay.Schema) : Me._WeightedCostOfDelay = New DoubleField(Me, itemToClone._WeightedCostOfDelay.Schema)
+        Me._MeanStopsPerPCU = New DoubleField(Me, itemToClone._MeanStopsPerPCU.Schema) : Me._UniformStops = New DoubleField(Me, itemToClone._UniformStops.Schema) : Me._RandomStops = New DoubleField(Me, itemToClone._RandomStops.Schema) : Me._TotalStops = New DoubleField(Me, itemToClone._TotalStops.Schema) : Me._UnweightedCostOfStops = New DoubleField(Me, itemToClone._UnweightedCostOfStops.Schema) : Me._WeightedCostOfStops = New DoubleField(Me, itemToClone._WeightedCostOfStops.Schema)
+    End Sub
+
+    Private bIsDisposed As Boolean = False
+    Public ReadOnly Property IsDisposed() As Boolean
+        Get
+            Return Me.bIsDisposed
+        End Get
+    End Property
+    ''' <summary>
+    ''' bIsDisposed is set even when diposing is False, so a later call with True will no longer
+    ''' release the fields.
+    ''' </summary>
+    Protected Overridable Sub Dispose(ByVal diposing As Boolean)
+        If Not Me.bIsDisposed Then
+            If diposing Then
+
+                ' Setting each WithEvents field to Nothing also detaches OnChildDataChanged from
+                ' it. After this, the field properties return Nothing.
+                Me._MeanCruiseTimePerPCU.Dispose() : Me._MeanCruiseTimePerPCU = Nothing : Me._SignalledLoS.Dispose() : Me._SignalledLoS = Nothing
+                Me._MeanDelayPerPCU.Dispose() : Me._MeanDelayPerPCU = Nothing : Me._UniformDelay.Dispose() : Me._UniformDelay = Nothing : Me._RandomPlusOversatDelay.Dispose() : Me._RandomPlusOversatDelay = Nothing : Me._TotalDelay.Dispose() : Me._TotalDelay = Nothing : Me._UnweightedCostOfDelay.Dispose() : Me._UnweightedCostOfDelay = Nothing : Me._WeightedCostOfDelay.Dispose() : Me._WeightedCostOfDelay = Nothing
+                Me._MeanStopsPerPCU.Dispose() : Me._MeanStopsPerPCU = Nothing : Me._UniformStops.Dispose() : Me._UniformStops = Nothing : Me._RandomStops.Dispose() : Me._RandomStops = Nothing : Me._TotalStops.Dispose() : Me._TotalStops = Nothing : Me._UnweightedCostOfStops.Dispose() : Me._UnweightedCostOfStops = Nothing : Me._WeightedCostOfStops.Dispose() : Me._WeightedCostOfStops = Nothing
+
+                ' Dropping the parent reference means Parent returns Nothing once disposed.
+                Me.mParent = Nothing
+            End If
+        End If
+        Me.bIsDisposed = True
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Me.Dispose(True)
+        ' This keeps a finalizer in a derived class from running the cleanup a second time.
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    ''' <summary>
+    ''' The copy constructor copies only schemas, so values come across in a second step through
+    ''' AddChild. parentIn must be a ResultsSection2, or CType throws.
+    ''' </summary>
+    Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
+        ' The clone hangs under parentIn, not under this object's parent, and no defaults are
+        ' applied to it.
+        Dim newClone As New StopsAndDelays2(CType(parentIn, ResultsSection2), Me)
+        newClone.AddChild(Me)
+        Return newClone
+    End Function
+    ''' <summary>
+    ''' This copies field values from itemToCopy, field by field. It adds no child. Anything other
+    ''' than a StopsAndDelays2 makes CType throw.
+    ''' </summary>
+    Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
+        Dim d As StopsAndDelays2 = CType(itemToCopy, StopsAndDelays2)
+        Me._MeanCruiseTimePerPCU.CopyFrom(d._MeanCruiseTimePerPCU) : Me._SignalledLoS.CopyFrom(d._SignalledLoS)
+        Me._MeanDelayPerPCU.CopyFrom(d._MeanDelayPerPCU) : Me._UniformDelay.CopyFrom(d._UniformDelay) : Me._RandomPlusOversatDelay.CopyFrom(d._RandomPlusOversatDelay) : Me._TotalDelay.CopyFrom(d._TotalDelay) : Me._UnweightedCostOfDelay.CopyFrom(d._UnweightedCostOfDelay) : Me._WeightedCostOfDelay.CopyFrom(d._WeightedCostOfDelay)
+        Me._MeanStopsPerPCU.CopyFrom(d._MeanStopsPerPCU) : Me._UniformStops.CopyFrom(d._UniformStops) : Me._RandomStops.CopyFrom(d._RandomStops) : Me._TotalStops.CopyFrom(d._TotalStops) : Me._UnweightedCostOfStops.CopyFrom(d._UnweightedCostOfStops) : Me._WeightedCostOfStops.CopyFrom(d._WeightedCostOfStops)
+    End Sub
+
+    ''' <summary>
+    ''' Despite its name, this reads values in: each field loads from the child node of the same
+    ''' name under sourceNode. A missing child node leaves that field's current value unchanged, so
+    ''' a partial node overwrites only the fields it contains.
+    ''' </summary>
+    Public Sub WriteXml(ByVal sourceNode As XmlNode) Implements IModelObject.WriteXml
+        Dim xmlNode As XmlNode
+        xmlNode = sourceNode.SelectSingleNode("MeanCruiseTimePerPCU")
+        If Not (xmlNode Is Nothing) Then Me._MeanCruiseTimePerPCU.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("SignalledLoS")
+        If Not (xmlNode Is Nothing) Then Me._SignalledLoS.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("MeanDelayPerPCU")
+        If Not (xmlNode Is Nothing) Then Me._MeanDelayPerPCU.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("UniformDelay")
+        If Not (xmlNode Is Nothing) Then Me._UniformDelay.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("RandomPlusOversatDelay")
+        If Not (xmlNode Is Nothing) Then Me._RandomPlusOversatDelay.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("TotalDelay")
+        If Not (xmlNode Is Nothing) Then Me._TotalDelay.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("UnweightedCostOfDelay")
+        If Not (xmlNode Is Nothing) Then Me._UnweightedCostOfDelay.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("WeightedCostOfDelay")
+        If Not (xmlNode Is Nothing) Then Me._WeightedCostOfDelay.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("MeanStopsPerPCU")
+        If Not (xmlNode Is Nothing) Then Me._MeanStopsPerPCU.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("UniformStops")
+        If Not (xmlNode Is Nothing) Then Me._UniformStops.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("RandomStops")
+        If Not (xmlNode Is Nothing) Then Me._RandomStops.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("TotalStops")
+        If Not (xmlNode Is Nothing) Then Me._TotalStops.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("UnweightedCostOfStops")
+        If Not (xmlNode Is Nothing) Then Me._UnweightedCostOfStops.LoadFromXml(xmlNode)
+        xmlNode = sourceNode.SelectSingleNode("WeightedCostOfStops")
+        If Not (xmlNode Is Nothing) Then Me._WeightedCostOfStops.LoadFromXml(xmlNode)
+    End Sub
+    ''' <summary>
+    ''' This is where the XML is actually written. Elements go out in a fixed order, with no line
+    ''' breaks between them, inside one StopsAndDelays element.
+    ''' </summary>
+    Public Sub WriteText(ByVal writer As StreamWriter) Implements IModelObject.WriteText
+        ' If the schema is not permitted, nothing is written at all, not even an empty
+        ' StopsAndDelays element.
+        If PermittedTrafficChecker.IsSchemaPermitted(Me, myschema) Then
+            writer.WriteLine("<StopsAndDelays>") : Dim str As String
+
+            ' An empty value is written as a self-closing tag, so every field always appears once
+            ' in the output.
+            str = Me._MeanCruiseTimePerPCU.ToXmlValue() : If str = "" Then writer.Write("<MeanCruiseTimePerPCU/>") Else writer.Write("<MeanCruiseTimePerPCU>" + str + "</MeanCruiseTimePerPCU>")
+            str = Me._SignalledLoS.ToXmlValue() : If str = "" Then writer.Write("<SignalledLoS/>") Else writer.Write("<SignalledLoS>" + str + "</SignalledLoS>")
+            str = Me._MeanDelayPerPCU.ToXmlValue() : If str = "" Then writer.Write("<MeanDelayPerPCU/>") Else writer.Write("<MeanDelayPerPCU>" + str + "</MeanDelayPerPCU>")
+            str = Me._UniformDelay.ToXmlValue() : If str = "" Then writer.Write("<UniformDelay/>") Else writer.Write("<UniformDelay>" + str + "</UniformDelay>")
+            str = Me._RandomPlusOversatDelay.ToXmlValue() : If str = "" Then writer.Write("<RandomPlusOversatDelay/>") Else writer.Write("<RandomPlusOversatDelay>" + str + "</RandomPlusOversatDelay>")
+            str = Me._TotalDelay.ToXmlValue() : If str = "" Then writer.Write("<TotalDelay/>") Else writer.Write("<TotalDelay>" + str + "</TotalDelay>")
+            str = Me._UnweightedCostOfDelay.ToXmlValue() : If str = "" Then writer.Write("<UnweightedCostOfDelay/>") Else writer.Write("<UnweightedCostOfDelay>" + str + "</UnweightedCostOfDelay>")
+            str = Me._WeightedCostOfDelay.ToXmlValue() : If str = "" Then writer.Write("<WeightedCostOfDelay/>") Else writer.Write("<WeightedCostOfDelay>" + str + "</WeightedCostOfDelay>")
+            str = Me._MeanStopsPerPCU.ToXmlValue() : If str = "" Then writer.Write("<MeanStopsPerPCU/>") Else writer.Write("<MeanStopsPerPCU>" + str + "</MeanStopsPerPCU>")
+            str = Me._UniformStops.ToXmlValue() : If str = "" Then writer.Write("<UniformStops/>") Else writer.Write("<UniformStops>" + str + "</UniformStops>")
+            str = Me._RandomStops.ToXmlValue() : If str = "" Then writer.Write("<RandomStops/>") Else writer.Write("<RandomStops>" + str + "</RandomStops>")
+            str = Me._TotalStops.ToXmlValue() : If str = "" Then writer.Write("<TotalStops/>") Else writer.Write("<TotalStops>" + str + "</TotalStops>")
+            str = Me._UnweightedCostOfStops.ToXmlValue() : If str = "" Then writer.Write("<UnweightedCostOfStops/>") Else writer.Write("<UnweightedCostOfStops>" + str + "</UnweightedCostOfStops>")
+            str = Me._WeightedCostOfStops.ToXmlValue() : If str = "" Then writer.Write("<WeightedCostOfStops/>") Else writer.Write("<WeightedCostOfStops>" + str + "</WeightedCostOfStops>")
+
+            writer.WriteLine("</StopsAndDelays>")
+        End If
+    End Sub
+    ''' <summary>
+    ''' Because the fields are declared WithEvents, this handler attaches whenever a field is
+    ''' assigned. It therefore covers fields made by any of the three constructors.
+    ''' </summary>
+    Private Sub OnChildDataChanged(ByVal Sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _
+        _MeanCruiseTimePerPCU.DataChangedEvent, _SignalledLoS.DataChangedEvent, _
+        _MeanDelayPerPCU.DataChangedEvent, _UniformDelay.DataChangedEvent, _
+        _RandomPlusOversatDelay.DataChangedEvent, _TotalDelay.DataChangedEvent, _
+        _UnweightedCostOfDelay.DataChangedEvent, _WeightedCostOfDelay.DataChangedEvent, _
+        _MeanStopsPerPCU.DataChangedEvent, _UniformStops.DataChangedEvent, _
+        _RandomStops.DataChangedEvent, _TotalStops.DataChangedEvent, _
+        _UnweightedCostOfStops.DataChangedEvent, _WeightedCostOfStops.DataChangedEvent
+        ' The original Sender is passed on unchanged, so listeners see the child field as the
+        ' source, not this object.
+        RaiseEvent DataChangedEvent(Sender, e)
+    End Sub
+
+End Class
+End Namespace

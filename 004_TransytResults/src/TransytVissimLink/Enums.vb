@@ -1,0 +1,17 @@
+Namespace TransytVissimLink
+
+    Public Enum Visibility
+        ''' <summary>
+        ''' Hidden is 0, so a default Visibility is Hidden.
+        ''' </summary>
+        Hidden
+        Visible
+    End Enum
+
+    Public Enum Alignment2
+        Left
+        Centre
+        Right
+    End Enum
+
+End Namespace

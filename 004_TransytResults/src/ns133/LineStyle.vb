@@ -1,0 +1,10 @@
+Namespace ns133
+    Public Enum LineStyle
+        AtoB
+        BtoA
+        ''' <summary>
+        ''' None is last, with value 2, so a zero LineStyle means AtoB, not None.
+        ''' </summary>
+        None
+    End Enum
+End Namespace

@@ -1,0 +1,309 @@
+Imports TRANSYTDataModel.TRANSYTData
+Imports TRANSYT.DataFileNS
+Imports Framework.DataFileNS
+Imports FrameworkGui.Forms
+Imports ns134
+Imports ns135
+Imports Core
+Imports Utilities
+Imports SchemaModel
+Imports DataGridLayouts
+Imports DataGridFiltering
+Imports DataEditorFields
+Imports DataFileRules
+Imports App.Base
+Imports App.Common
+Imports App.Startup
+Imports TransytResults
+
+Namespace ns31
+Partial Friend Class frmMainData
+    Inherits ns28.frmCommonTemplate
+
+    Public WithEvents tabControlMain As TableLayoutPanelTabControl
+
+    Public Shadows ReadOnly Property dataFileTransyt() As DataFileTransyt
+        Get
+            Return DirectCast(dataFile, DataFileTransyt)
+        End Get
+    End Property
+
+    Public Sub New(ByVal dataFileIn As DataFile)
+        MyBase.New(dataFileIn)
+
+        InitializeComponent()
+
+        Text = "Main Data"
+
+        Localisation.Translator.TranslateFormAndComponents(Me, Me._components)
+
+        ' Each grid is bound with a manual-selection filter, and its columns are the schema's
+        ' default fields for the set element.
+        dgvAnalysisSets.Bind(dataFile, New FilteredGridItems(dataFile))
+        dgvAnalysisSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
+        Dim pathExp As SchemaElement = AppHost2.ElvitroApplication.Schema.GetPath("*/AnalysisSets/AnalysisSet")
+        Dim filterDataNode As New FieldLayout(dataFile, pathExp)
+        filterDataNode.LoadDefaultFields()
+        dgvAnalysisSets.SetDatagridFields(filterDataNode)
+
+        dgvDemandSets.Bind(dataFile, New FilteredGridItems(dataFile))
+        dgvDemandSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
+        Dim pathExp2 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetPath("*/DemandSets/DemandSet")
+        Dim filterDataNode2 As New FieldLayout(dataFile, pathExp2)
+        filterDataNode2.LoadDefaultFields()
+        dgvDemandSets.SetDatagridFields(filterDataNode2)
+
+        ' Selects the main tab before the first refresh, so UpdateSectionVisibility receives
+        ' tabMain and does not load results.
+        tabControlMain.SelectedTab = tabMain
+
+        OnRefresh(True, Me)
+    End Sub
+
+    Protected Overrides Sub OnInitialize()
+        MyBase.OnInitialize()
+    End Sub
+
+
+    ''' <summary>
+    ''' -1 means the DPI has not been read yet. It is read once from the window handle and never
+    ''' refreshed, so a later DPI change is not picked up.
+    ''' </summary>
+    Private _cachedDpiY As Double = -1
+    Protected ReadOnly Property DpiY() As Double
+        Get
+            If _cachedDpiY < 0 Then
+                Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromHwnd(Me.Handle)
+                _cachedDpiY = g.DpiY
+                g.Dispose()
+            End If
+            Return _cachedDpiY
+        End Get
+    End Property
+    Private Sub UpdateSectionVisibility(ByVal tabPage As TabPage)
+        Const dimHeight As Integer = 490
+        Const stdHeight As Integer = 380
+
+        Dim ScaleY As Single = 1
+        ' Every DPI above 96 uses the same 1.33 factor, so 120 and 144 DPI both give 380 -> 505
+        ' and 490 -> 652. The result is not proportional to the real DPI.
+        If DpiY > 96 Then
+            ScaleY = 1.33
+        End If
+
+        ' Advanced mode needs the taller layout. Heights are set before the Chilean PDM check,
+        ' which relies on the standard height to decide whether to grow.
+        If dataFileTransyt.Data.Mode.AdvancedMode.Value Then
+            Me.Height = dimHeight * ScaleY
+        Else
+            Me.Height = stdHeight * ScaleY
+        End If
+
+        lnkAdvancedOptimisation.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced).VisibleFlag
+
+        lnkSignalsAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced).VisibleFlag
+
+        lnkTrafficAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced).VisibleFlag
+
+        lnkDispersion.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters).VisibleFlag
+
+        ' Tab visibility follows the presentation rules for each collection, re-evaluated on every
+        ' refresh.
+        tabControlMain(tabAnalysisSets) = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets).VisibleFlag
+        tabControlMain(tabDemandSets) = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.DemandSets).VisibleFlag
+
+        ' Table mode and column width are reapplied on every refresh.
+        dgvAnalysisSets.TableMode = True
+        dgvAnalysisSets._otherColumnWidth = 100
+
+        dgvDemandSets.TableMode = True
+        dgvDemandSets._otherColumnWidth = 100
+
+        ' Each grid's item list is reassigned on every refresh, so the grids track the file's
+        ' current collections. The manual-selection filter is set once in the constructor.
+        dgvAnalysisSets.CurrentItemSet.FilterItemsNodeList = dataFileTransyt.TransytData.AnalysisSets.AnalysisSets
+        dgvDemandSets.CurrentItemSet.FilterItemsNodeList = dataFileTransyt.TransytData.DemandSets.DemandSets
+
+        ' Create and delete buttons are enabled from the add/remove rules for the child schema
+        ' element, not from how many rows the grid holds.
+        btnCreateAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.CreateNewVisible(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
+        btnDeleteAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.DeleteVisible(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
+        btnCreateDemandSet.Enabled = RuleRegistry.AddRemoveRules.CreateNewVisible(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
+        btnDeleteDemandSet.Enabled = RuleRegistry.AddRemoveRules.DeleteVisible(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
+
+        ' All five result group boxes show the flows label for the current time segment, so they
+        ' follow whichever segment is active at refresh time.
+        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.GetFlows(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Label
+        grpVehicleSummaryResults1.Text = grpResults1.Text
+        grpVehicleSummaryResults2.Text = grpResults1.Text
+        grpPedestrianSummaryResults1.Text = grpResults1.Text
+        grpPedestrianSummaryResults2.Text = grpResults1.Text
+
+
+        ' The pedestrian results tab appears only when the file has pedestrian crossings or links.
+        tabcontrolResults(tabResultsPed) = dataFileTransyt.HasPedestrianCrossingsOrLinks()
+
+        ' Hides the checkbox only when the setting is off and the file does not already use the
+        ' option. A file that has it switched on still shows it.
+        If Not AppState.settings.EnableChileanPdmOption And Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value Then
+            chkUseChileanPDM.Visible = False
+        Else
+            chkUseChileanPDM.Visible = True
+            ' Grows the form only while it is at the standard height, which is never true in
+            ' advanced mode. At 120 DPI that is CInt(380 * 1.33) = 505, and the extra CInt(35 *
+            ' 1.33) = 47 gives 552. Any other height, such as a later refresh that has already
+            ' grown it, is left as it is.
+            If Me.Height = CInt(stdHeight * ScaleY) Then
+                Me.Height += CInt(35 * ScaleY)
+            End If
+        End If
+
+        ' Results data is reloaded only when the results tab is the selected page. SelectedTab may
+        ' be Nothing, and then nothing is reloaded.
+        If Not tabPage Is Nothing Then
+            If tabPage.Name = tabResults.Name Then
+                RefreshData()
+            End If
+        End If
+
+        ' Rebinds the scalar fields after the visibility and size changes above.
+        RefreshXmlScalarBinds2(Me)
+
+    End Sub
+
+    ''' <summary> handles the main refresh sub </summary>
+    Protected Overrides Sub RefreshView()
+        UpdateSectionVisibility(tabControlMain.SelectedTab)
+    End Sub
+
+    ''' <summary> Click of an option on the tab controls also causes a refresh </summary>
+    Private Sub OnMainTabSelected(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TabControlEventArgs) Handles tabControlMain.Selected
+        ' Switching tabs runs a full refresh, which is how the results tab gets its data when it
+        ' is opened.
+        OnRefresh(False, Me)
+    End Sub
+
+    Private Sub OnOptimisationAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkAdvancedOptimisation.LinkClicked
+        ' The active node must be set first, because the editor opens on the first selected
+        ' element's node.
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+    Private Sub OnSignalsAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkSignalsAdvanced.LinkClicked
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+
+    Private Sub OnTrafficAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkTrafficAdvanced.LinkClicked
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+
+    Private Sub OnDispersionClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkDispersion.LinkClicked
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+
+        ' Also opens the data outline, but only if none is already open for this file, so repeated
+        ' clicks do not stack outlines.
+        If frmTemplateMDIChild.FindOpenForm(dataFile, GetType(ns35.frmDataOutline)) Is Nothing Then
+            frmTemplateMDIChild.LoadForm(dataFile, GetType(ns35.frmDataOutline), False, True, True)
+        End If
+
+    End Sub
+
+    Private Sub OnAddAnalysisSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateAnalysisSet.Click
+        DataModelUtilities.UtilDataModelModification.CreateItem(dataFile, Localisation.Translator.Translate("Analysis Set"), dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.AnalysisSets.Schema)
+    End Sub
+    Private Sub OnEditAnalysisSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteAnalysisSet.Click
+        ' Deletes the first selected analysis set in the file's selection. Nothing happens if no
+        ' analysis set is selected.
+        Dim aSet As AnalysisSet = DataModelUtilities.UtilDataModelModification.GetFirstItem(Of AnalysisSet)(dataFile)
+        If Not (aSet Is Nothing) Then
+            DataModelUtilities.UtilDataModelModification.DeleteItem(dataFile, Localisation.Translator.Translate("Analysis Set"), aSet, False, True)
+        End If
+    End Sub
+    Private Sub OnAddDemandSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateDemandSet.Click
+        DataModelUtilities.UtilDataModelModification.CreateItem(dataFile, Localisation.Translator.Translate("Demand Set"), dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.DemandSets.Schema)
+    End Sub
+    Private Sub OnEditDemandSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteDemandSet.Click
+        ' Deletes the first selected demand set in the file's selection. Nothing happens if no
+        ' demand set is selected.
+        Dim dSet As DemandSet = DataModelUtilities.UtilDataModelModification.GetFirstItem(Of DemandSet)(dataFile)
+        If Not (dSet Is Nothing) Then
+            DataModelUtilities.UtilDataModelModification.DeleteItem(dataFile, Localisation.Translator.Translate("Demand Set"), dSet, False, True)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' These result links use the flows of the current time segment as read at click time, not at
+    ''' refresh time.
+    ''' </summary>
+    Private Sub OnFlowsAndSignalsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+    Private Sub OnStopsAndDelaysClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+    Private Sub OnQueuesAndBlockingClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+    Private Sub OnJourneyTimesClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+    Private Sub OnFlareClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+    Private Sub OnAdvancedResultsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+
+    ''' <summary> handle the user request. </summary>
+    Public Sub SyncSelection(ByVal sectionIn As IModelObject, ByVal uiHint As IXmlTextSerializable)
+
+        ' Analysis and demand set checks come first. Only then does an item under network results
+        ' pick a results sub-tab, and anything else falls back to the main tab.
+        If TypeOf sectionIn Is AnalysisSetNode Or TypeOf sectionIn Is AnalysisSet Then
+            tabControlMain.SelectedTab = tabAnalysisSets
+
+        ElseIf TypeOf sectionIn Is DemandSetNode Or TypeOf sectionIn Is DemandSet Then
+            tabControlMain.SelectedTab = tabDemandSets
+
+        ElseIf Not (DataModelUtilities.UtilDataModel.GetParentDataNodeMustExist(Of TRANSYTDataModel.TRANSYTData.NetworkResults)(sectionIn) Is Nothing) Then
+            If TypeOf sectionIn Is TRANSYTDataModel.TRANSYTData.NetworkResultsVehicleSummary Then
+                tabControlMain.SelectedTab = tabResults
+                tabcontrolResults.SelectedTab = tabResultsVeh
+            ElseIf TypeOf sectionIn Is TRANSYTDataModel.TRANSYTData.NetworkResultsPedestrianSummary Then
+                tabControlMain.SelectedTab = tabResults
+                tabcontrolResults.SelectedTab = tabResultsPed
+            Else
+                tabControlMain.SelectedTab = tabResults
+                tabcontrolResults.SelectedTab = tabResultsSummary
+            End If
+
+        Else
+            tabControlMain.SelectedTab = tabMain
+        End If
+
+    End Sub
+
+    Public Overrides ReadOnly Property CanSyncDataOutline() As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
+    Private Sub OnFileDescriptionClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkFileDescription.LinkClicked
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.FileDescription)
+        ' The file description always opens in the data editor, regardless of the default editor
+        ' setting used by the other links.
+        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+    End Sub
+
+End Class
+End Namespace

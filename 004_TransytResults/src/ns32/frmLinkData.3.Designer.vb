@@ -1,0 +1,6 @@
+Namespace ns32
+Partial Class frmLinkData
+    Inherits ns28.frmCommonTemplate
+
+End Class
+End Namespace
