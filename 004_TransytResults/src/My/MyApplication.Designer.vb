@@ -1,6 +1,37 @@
 Namespace My
 
+    ''' <summary>
+    ''' The program's start: the Startup event runs the start sequence, the main form is frmTRANSYT,
+    ''' Shutdown stops the services, and an unhandled exception shows the error log.
+    ''' </summary>
     Partial Friend Class MyApplication
+
+        Public Sub New()
+            MyBase.New(Global.Microsoft.VisualBasic.ApplicationServices.AuthenticationMode.Windows)
+            Me.IsSingleInstance = False
+            Me.EnableVisualStyles = True
+            Me.SaveMySettingsOnExit = True
+            Me.ShutdownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
+        End Sub
+
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = New Global.TRANSYT_GUI.Forms.frmTRANSYT
+        End Sub
+
+        Private Sub MyApplication_Startup(sender As Object, e As Global.Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
+            Global.App.Startup.StartupRunner.RunStartup(True, False)
+        End Sub
+
+        Private Sub MyApplication_Shutdown(sender As Object, e As EventArgs) Handles Me.Shutdown
+            Global.App.Startup.StartupRunner.ShutdownServices()
+        End Sub
+
+        Private Sub MyApplication_UnhandledException(sender As Object, e As Global.Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
+            e.ExitApplication = False
+            Using frm As New Global.ns35.frmErrorLog(e.Exception)
+                frm.ShowDialog()
+            End Using
+        End Sub
 
     End Class
 
