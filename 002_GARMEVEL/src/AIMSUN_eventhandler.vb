@@ -387,19 +387,19 @@ Public MustInherit Class AIMSUN_eventhandler
     End Sub
 
     Private Function get_link_status() As CytaFen.ELVITROProductLink.connection_status
-        If CytaFen Is Nothing Then Return CytaFen.ELVITROProductLink.connection_status.Stopped Else Return CytaFen.status
+        If CytaFen Is Nothing Then Return Global.CytaFen.ELVITROProductLink.connection_status.not_connected Else Return CytaFen.status
     End Function
 
     Private Function get_link_status_msg(ByVal status As CytaFen.ELVITROProductLink.connection_status) As String
         Select Case status
-            Case CytaFen.ELVITROProductLink.connection_status.Stopped
-                ' Stopped and Ready both drop authentication, so every new connection must
-                ' authenticate again.
+            Case Global.CytaFen.ELVITROProductLink.connection_status.not_connected
+                ' not_connected and connection_pending both drop authentication, so every new
+                ' connection must authenticate again.
                 _authenticated = False
                 Return "Link: Stopped at " & Date.Now().ToShortTimeString
-            Case CytaFen.ELVITROProductLink.connection_status.Connected
+            Case Global.CytaFen.ELVITROProductLink.connection_status.connected
                 Return "Link: Connected to TRANSYT at " & Date.Now().ToShortTimeString
-            Case CytaFen.ELVITROProductLink.connection_status.Ready
+            Case Global.CytaFen.ELVITROProductLink.connection_status.connection_pending
                 _authenticated = False
                 Return "Link: Ready for TRANSYT on port " & port & " at " & Date.Now().ToShortTimeString
         End Select
