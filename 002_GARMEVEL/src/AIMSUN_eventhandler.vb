@@ -245,11 +245,15 @@ Public MustInherit Class AIMSUN_eventhandler
     End Sub
 
     Public Sub processMessages_FromQT()
-        ' Handles every queued message in order, then empties the queue.
-        For Each item In _messages
-            processMessage_FromQT(item)
-        Next
-        _messages.Clear()
+        ' Handles every queued message in order, then empties the queue, also when one of them
+        ' throws, so no message is handled twice.
+        Try
+            For Each item In _messages
+                processMessage_FromQT(item)
+            Next
+        Finally
+            _messages.Clear()
+        End Try
     End Sub
 
     Public Sub processMessage_FromQT(ByVal message As Xml.XmlDocument)
