@@ -377,8 +377,9 @@ Public MustInherit Class AIMSUN_eventhandler
     End Sub
 
     Private Sub send_error_message(ByVal message As String)
-        ' The text sits inside a single-quoted attribute.
-        CytaFen.send(String.Format("<AIMSUN><Error message='{0}'/></AIMSUN>", message))
+        ' The text sits inside a single-quoted attribute, so quotes and markup in it (as in
+        ' "to type 'Boolean'") are escaped; otherwise the message is not XML and never arrives.
+        CytaFen.send(String.Format("<AIMSUN><Error message='{0}'/></AIMSUN>", System.Security.SecurityElement.Escape(message)))
     End Sub
 
     ''' <summary>
