@@ -221,7 +221,9 @@ Public Class SmallNetwork
         Dim network_flow, network_delay, network_stops, network_travel_time As Double
         For Each junction In _junctions
             Dim cycletime As Integer = plan.cycletimes(junction.id)
-            Dim junction_flow, junction_delay, junction_queue As Double
+            Dim junction_flow As Double = 0
+            Dim junction_delay As Double = 0
+            Dim junction_queue As Double = 0
             For Each group In junction.groups
                 Dim green As Integer = plan.greens(Key(junction.id, group.id)).Sum(Function(gp) gp.duration(cycletime))
                 Dim green_ratio As Double = Math.Max(green, 1) / cycletime
