@@ -245,11 +245,15 @@ Public MustInherit Class AIMSUN_eventhandler
     End Sub
 
     Public Sub processMessages_FromQT()
-        ' Handles every queued message in order, then empties the queue.
-        For Each item In _messages
-            processMessage_FromQT(item)
-        Next
-        _messages.Clear()
+        ' Handles every queued message in order, then empties the queue, also when one of them
+        ' throws, so no message is handled twice.
+        Try
+            For Each item In _messages
+                processMessage_FromQT(item)
+            Next
+        Finally
+            _messages.Clear()
+        End Try
     End Sub
 
     Public Sub processMessage_FromQT(ByVal message As Xml.XmlDocument)
@@ -373,8 +377,9 @@ Public MustInherit Class AIMSUN_eventhandler
     End Sub
 
     Private Sub send_error_message(ByVal message As String)
-        ' The text sits inside a single-quoted attribute.
-        CytaFen.send(String.Format("<AIMSUN><Error message='{0}'/></AIMSUN>", message))
+        ' The text sits inside a single-quoted attribute, so quotes and markup in it (as in
+        ' "to type 'Boolean'") are escaped; otherwise the message is not XML and never arrives.
+        CytaFen.send(String.Format("<AIMSUN><Error message='{0}'/></AIMSUN>", System.Security.SecurityElement.Escape(message)))
     End Sub
 
     ''' <summary>
@@ -387,19 +392,19 @@ Public MustInherit Class AIMSUN_eventhandler
     End Sub
 
     Private Function get_link_status() As CytaFen.ELVITROProductLink.connection_status
-        If CytaFen Is Nothing Then Return CytaFen.ELVITROProductLink.connection_status.Stopped Else Return CytaFen.status
+        If CytaFen Is Nothing Then Return Global.CytaFen.ELVITROProductLink.connection_status.not_connected Else Return CytaFen.status
     End Function
 
     Private Function get_link_status_msg(ByVal status As CytaFen.ELVITROProductLink.connection_status) As String
         Select Case status
-            Case CytaFen.ELVITROProductLink.connection_status.Stopped
-                ' Stopped and Ready both drop authentication, so every new connection must
-                ' authenticate again.
+            Case Global.CytaFen.ELVITROProductLink.connection_status.not_connected
+                ' not_connected and connection_pending both drop authentication, so every new
+                ' connection must authenticate again.
                 _authenticated = False
                 Return "Link: Stopped at " & Date.Now().ToShortTimeString
-            Case CytaFen.ELVITROProductLink.connection_status.Connected
+            Case Global.CytaFen.ELVITROProductLink.connection_status.connected
                 Return "Link: Connected to TRANSYT at " & Date.Now().ToShortTimeString
-            Case CytaFen.ELVITROProductLink.connection_status.Ready
+            Case Global.CytaFen.ELVITROProductLink.connection_status.connection_pending
                 _authenticated = False
                 Return "Link: Ready for TRANSYT on port " & port & " at " & Date.Now().ToShortTimeString
         End Select
