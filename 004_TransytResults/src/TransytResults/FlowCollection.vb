@@ -327,7 +327,7 @@ Namespace TransytResults
 
         'total flow of flow set for assigned network in which all movements have equal weights in the flows
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalFlow As PcuFlowItem
+        Public ReadOnly Property TotalFlow As PcuFlowItem Implements IFlowInput.TotalFlow
             Get
                 Return _TotalFlow
             End Get
@@ -335,7 +335,7 @@ Namespace TransytResults
 
         'total flow of flow set for assigned network in which movements have dereferent weights in the flows
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalFlowPCU As FlowPcuNode
+        Public ReadOnly Property TotalFlowPCU As FlowPcuNode Implements IFlowInput.TotalFlowPCU
             Get
                 Return Me._TotalFlowPCU
             End Get
@@ -343,7 +343,7 @@ Namespace TransytResults
 
         'total vehicle flow of flow set for assigned network
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalFlowVeh As FlowNode
+        Public ReadOnly Property TotalFlowVeh As FlowNode Implements IFlowInput.TotalFlowVeh
             Get
                 Return _TotalFlowVeh
             End Get
@@ -351,7 +351,7 @@ Namespace TransytResults
 
         'PCU factors for the each link in root definition of the network for the time segment (Type PCUFactorData)
         <CollectionItem(True, False)>
-        Public ReadOnly Property PCUFactor As DoubleField
+        Public ReadOnly Property PCUFactor As DoubleField Implements IFlowInput.PCUFactor
             Get
                 Return _PCUFactor
             End Get

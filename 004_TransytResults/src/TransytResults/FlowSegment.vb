@@ -56,7 +56,7 @@ Public Class FlowSegment
 
     Private WithEvents _TotalFlow As DataTypes.PcuFlowItem
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TotalFlow As DataTypes.PcuFlowItem
+    Public ReadOnly Property TotalFlow As DataTypes.PcuFlowItem Implements IFlowInput.TotalFlow
         Get
             Return _TotalFlow
         End Get
@@ -64,7 +64,7 @@ Public Class FlowSegment
 
     Private WithEvents _TotalFlowPCU As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TotalFlowPCU As DataTypes.FlowPcuNode
+    Public ReadOnly Property TotalFlowPCU As DataTypes.FlowPcuNode Implements IFlowInput.TotalFlowPCU
         Get
             Return _TotalFlowPCU
         End Get
@@ -72,7 +72,7 @@ Public Class FlowSegment
 
     Private WithEvents _TotalFlowVeh As DataTypes.FlowNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TotalFlowVeh As DataTypes.FlowNode
+    Public ReadOnly Property TotalFlowVeh As DataTypes.FlowNode Implements IFlowInput.TotalFlowVeh
         Get
             Return _TotalFlowVeh
         End Get
@@ -80,7 +80,7 @@ Public Class FlowSegment
 
     Private WithEvents _PCUFactor As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PCUFactor As DataTypes.DoubleField
+    Public ReadOnly Property PCUFactor As DataTypes.DoubleField Implements IFlowInput.PCUFactor
         Get
             Return _PCUFactor
         End Get

@@ -112,7 +112,7 @@ Namespace TransytResults
 #Region "member variable PcuFlowItem TotalFlow"
         Private WithEvents _TotalFlow As PcuFlowItem
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TotalFlow() As PcuFlowItem
+        Public ReadOnly Property TotalFlow() As PcuFlowItem Implements IFlowInput.TotalFlow
             Get
                 Return Me._TotalFlow
             End Get
@@ -121,7 +121,7 @@ Namespace TransytResults
 #Region "member variable FlowPcuNode TotalFlowPCU"
         Private WithEvents _TotalFlowPCU As FlowPcuNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TotalFlowPCU() As FlowPcuNode
+        Public ReadOnly Property TotalFlowPCU() As FlowPcuNode Implements IFlowInput.TotalFlowPCU
             Get
                 Return Me._TotalFlowPCU
             End Get
@@ -130,7 +130,7 @@ Namespace TransytResults
 #Region "member variable FlowNode TotalFlowVeh"
         Private WithEvents _TotalFlowVeh As FlowNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TotalFlowVeh() As FlowNode
+        Public ReadOnly Property TotalFlowVeh() As FlowNode Implements IFlowInput.TotalFlowVeh
             Get
                 Return Me._TotalFlowVeh
             End Get
@@ -139,7 +139,7 @@ Namespace TransytResults
 #Region "member variable DoubleField PCUFactor"
         Private WithEvents _PCUFactor As DoubleField
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PCUFactor() As DoubleField
+        Public ReadOnly Property PCUFactor() As DoubleField Implements IFlowInput.PCUFactor
             Get
                 Return Me._PCUFactor
             End Get

@@ -306,28 +306,28 @@ Namespace TransytResults
 		End Property
 		Private WithEvents _TotalFlow As PcuFlowItem
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property TotalFlow() As PcuFlowItem
+		Public ReadOnly Property TotalFlow() As PcuFlowItem Implements IFlowInput.TotalFlow
 			Get
 				Return (Me._TotalFlow)
 			End Get
 		End Property
 		Private WithEvents _TotalFlowPCU As FlowPcuNode
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property TotalFlowPCU() As FlowPcuNode
+		Public ReadOnly Property TotalFlowPCU() As FlowPcuNode Implements IFlowInput.TotalFlowPCU
 			Get
 				Return (Me._TotalFlowPCU)
 			End Get
 		End Property
 		Private WithEvents _TotalFlowVeh As FlowNode
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property TotalFlowVeh() As FlowNode
+		Public ReadOnly Property TotalFlowVeh() As FlowNode Implements IFlowInput.TotalFlowVeh
 			Get
 				Return (Me._TotalFlowVeh)
 			End Get
 		End Property
 		Private WithEvents _PCUFactor As DoubleField
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property PCUFactor() As DoubleField
+		Public ReadOnly Property PCUFactor() As DoubleField Implements IFlowInput.PCUFactor
 			Get
 				Return (Me._PCUFactor)
 			End Get

@@ -60,7 +60,7 @@ Public Class Lane2
   Private WithEvents _Name As Framework.DataModel.Types.MetaString
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements Core.INamedItem.Name
+  Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements Core.INamedItem.Name, ILane.Name
     Get
       Return _Name
     End Get
@@ -69,7 +69,7 @@ Public Class Lane2
   Private WithEvents _Description As Framework.DataModel.Types.MetaString
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString
+  Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements ILane.Description
     Get
       Return _Description
     End Get
@@ -78,7 +78,7 @@ Public Class Lane2
   Private WithEvents _Gradient As IntNode
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Gradient() As IntNode
+  Public ReadOnly Property Gradient() As IntNode Implements ILane.Gradient
     Get
       Return Me._Gradient
     End Get
@@ -87,7 +87,7 @@ Public Class Lane2
   Private WithEvents _Width As DistanceNode
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Width() As DistanceNode
+  Public ReadOnly Property Width() As DistanceNode Implements ILane.Width
     Get
       Return Me._Width
     End Get
@@ -96,7 +96,7 @@ Public Class Lane2
   Private WithEvents _ProportionThatTurn As IntNode
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property ProportionThatTurn() As IntNode
+  Public ReadOnly Property ProportionThatTurn() As IntNode Implements ILane.ProportionThatTurn
     Get
       Return Me._ProportionThatTurn
     End Get
@@ -105,7 +105,7 @@ Public Class Lane2
   Private WithEvents _TurningRadius As DistanceNode
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property TurningRadius() As DistanceNode
+  Public ReadOnly Property TurningRadius() As DistanceNode Implements ILane.TurningRadius
     Get
       Return Me._TurningRadius
     End Get
@@ -114,7 +114,7 @@ Public Class Lane2
   Private WithEvents _NearsideLane As BoolDataItem
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property NearsideLane() As BoolDataItem
+  Public ReadOnly Property NearsideLane() As BoolDataItem Implements ILane.NearsideLane
     Get
       Return Me._NearsideLane
     End Get
@@ -123,7 +123,7 @@ Public Class Lane2
   Private WithEvents _SaturationFlow As FlowPcuNode
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property SaturationFlow() As FlowPcuNode
+  Public ReadOnly Property SaturationFlow() As FlowPcuNode Implements ILane.SaturationFlow
     Get
       Return Me._SaturationFlow
     End Get
@@ -150,7 +150,7 @@ Public Class Lane2
   Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
 
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem
+  Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem Implements ILane.AnalysisSetDataGroup
     Get
       Return Me._AnalysisSetDataGroup
     End Get

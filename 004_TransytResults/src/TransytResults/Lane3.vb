@@ -66,14 +66,14 @@ Public Class Lane3
     End Property
     Private WithEvents _Name As Framework.DataModel.Types.MetaString
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements INamedItem.Name
+    Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements INamedItem.Name, ILane.Name
         Get
             Return _Name
         End Get
     End Property
     Private WithEvents _Description As Framework.DataModel.Types.MetaString
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements ILane.Description
         Get
             Return _Description
         End Get
@@ -86,42 +86,42 @@ Public Class Lane3
 
     Private WithEvents _Gradient As IntNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Gradient() As IntNode
+    Public ReadOnly Property Gradient() As IntNode Implements ILane.Gradient
         Get
             Return _Gradient
         End Get
     End Property
     Private WithEvents _Width As DistanceNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Width() As DistanceNode
+    Public ReadOnly Property Width() As DistanceNode Implements ILane.Width
         Get
             Return _Width
         End Get
     End Property
     Private WithEvents _ProportionThatTurn As IntNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property ProportionThatTurn() As IntNode
+    Public ReadOnly Property ProportionThatTurn() As IntNode Implements ILane.ProportionThatTurn
         Get
             Return _ProportionThatTurn
         End Get
     End Property
     Private WithEvents _TurningRadius As DistanceNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property TurningRadius() As DistanceNode
+    Public ReadOnly Property TurningRadius() As DistanceNode Implements ILane.TurningRadius
         Get
             Return _TurningRadius
         End Get
     End Property
     Private WithEvents _NearsideLane As BoolDataItem
     <CollectionItem(True, False)> _
-    Public ReadOnly Property NearsideLane() As BoolDataItem
+    Public ReadOnly Property NearsideLane() As BoolDataItem Implements ILane.NearsideLane
         Get
             Return _NearsideLane
         End Get
     End Property
     Private WithEvents _SaturationFlow As FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property SaturationFlow() As FlowPcuNode
+    Public ReadOnly Property SaturationFlow() As FlowPcuNode Implements ILane.SaturationFlow
         Get
             Return _SaturationFlow
         End Get
@@ -152,7 +152,7 @@ Public Class Lane3
 
     Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
     <CollectionItem(True, False)> _
-    Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem
+    Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem Implements ILane.AnalysisSetDataGroup
         Get
             Return _AnalysisSetDataGroup
         End Get

@@ -378,49 +378,49 @@ Namespace TransytResults
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements Core.INamedItem.Name
+		<Core.CollectionItem(True, False)> Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements Core.INamedItem.Name, ILane.Name
 			Get
 				Return _Name
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString
+		<Core.CollectionItem(True, False)> Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements ILane.Description
 			Get
 				Return _Description
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property Gradient() As DataTypes.IntNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property Gradient() As DataTypes.IntNode Implements ILane.Gradient
 			Get
 				Return _Gradient
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property Width() As DataTypes.DistanceNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property Width() As DataTypes.DistanceNode Implements ILane.Width
 			Get
 				Return _Width
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property ProportionThatTurn() As DataTypes.IntNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property ProportionThatTurn() As DataTypes.IntNode Implements ILane.ProportionThatTurn
 			Get
 				Return _ProportionThatTurn
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property TurningRadius() As DataTypes.DistanceNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property TurningRadius() As DataTypes.DistanceNode Implements ILane.TurningRadius
 			Get
 				Return _TurningRadius
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property NearsideLane() As DataTypes.BoolDataItem
+		<Core.CollectionItem(True, False)> Public ReadOnly Property NearsideLane() As DataTypes.BoolDataItem Implements ILane.NearsideLane
 			Get
 				Return _NearsideLane
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property SaturationFlow() As DataTypes.FlowPcuNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property SaturationFlow() As DataTypes.FlowPcuNode Implements ILane.SaturationFlow
 			Get
 				Return _SaturationFlow
 			End Get
@@ -442,7 +442,7 @@ Namespace TransytResults
 			End Get
 		End Property
 
-		<Core.CollectionItem(True, False)> Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem
+		<Core.CollectionItem(True, False)> Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem Implements ILane.AnalysisSetDataGroup
 			Get
 				Return _AnalysisSetDataGroup
 			End Get

@@ -92,7 +92,7 @@ Public Class Lane5
 
 #Region " Name "
     Private WithEvents _Name As Framework.DataModel.Types.MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements INamedItem.Name
+    <CollectionItem(True, False)> Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements INamedItem.Name, ILane.Name
         Get
             Return Me._Name
         End Get
@@ -103,7 +103,7 @@ Public Class Lane5
 
 #Region " Description "
     Private WithEvents _Description As Framework.DataModel.Types.MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements ILane.Description
         Get
             Return Me._Description
         End Get
@@ -114,7 +114,7 @@ Public Class Lane5
 
 #Region " Gradient "
     Private WithEvents _Gradient As IntNode
-    <CollectionItem(True, False)> Public ReadOnly Property Gradient() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property Gradient() As IntNode Implements ILane.Gradient
         Get
             Return Me._Gradient
         End Get
@@ -125,7 +125,7 @@ Public Class Lane5
 
 #Region " Width "
     Private WithEvents _Width As DistanceNode
-    <CollectionItem(True, False)> Public ReadOnly Property Width() As DistanceNode
+    <CollectionItem(True, False)> Public ReadOnly Property Width() As DistanceNode Implements ILane.Width
         Get
             Return Me._Width
         End Get
@@ -136,7 +136,7 @@ Public Class Lane5
 
 #Region " ProportionThatTurn "
     Private WithEvents _ProportionThatTurn As IntNode
-    <CollectionItem(True, False)> Public ReadOnly Property ProportionThatTurn() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property ProportionThatTurn() As IntNode Implements ILane.ProportionThatTurn
         Get
             Return Me._ProportionThatTurn
         End Get
@@ -147,7 +147,7 @@ Public Class Lane5
 
 #Region " TurningRadius "
     Private WithEvents _TurningRadius As DistanceNode
-    <CollectionItem(True, False)> Public ReadOnly Property TurningRadius() As DistanceNode
+    <CollectionItem(True, False)> Public ReadOnly Property TurningRadius() As DistanceNode Implements ILane.TurningRadius
         Get
             Return Me._TurningRadius
         End Get
@@ -158,7 +158,7 @@ Public Class Lane5
 
 #Region " NearsideLane "
     Private WithEvents _NearsideLane As BoolDataItem
-    <CollectionItem(True, False)> Public ReadOnly Property NearsideLane() As BoolDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property NearsideLane() As BoolDataItem Implements ILane.NearsideLane
         Get
             Return Me._NearsideLane
         End Get
@@ -169,7 +169,7 @@ Public Class Lane5
 
 #Region " SaturationFlow "
     Private WithEvents _SaturationFlow As FlowPcuNode
-    <CollectionItem(True, False)> Public ReadOnly Property SaturationFlow() As FlowPcuNode
+    <CollectionItem(True, False)> Public ReadOnly Property SaturationFlow() As FlowPcuNode Implements ILane.SaturationFlow
         Get
             Return Me._SaturationFlow
         End Get
@@ -200,7 +200,7 @@ Public Class Lane5
 
 #Region " AnalysisSetDataGroup "
     Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
-    <CollectionItem(True, False)> Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem Implements ILane.AnalysisSetDataGroup
         Get
             Return Me._AnalysisSetDataGroup
         End Get

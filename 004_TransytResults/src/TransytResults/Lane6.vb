@@ -72,7 +72,7 @@ Public Class Lane6
 
     Private WithEvents _Name As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements ILane.Name
+    Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements ILane.Name, Core.INamedItem.Name
         Get
             Return _Name
         End Get

@@ -300,25 +300,25 @@ Public Class LinkFlow
     End Get
   End Property
 
-  <Core.CollectionItem(True, False)> Public ReadOnly Property TotalFlow() As DataTypes.PcuFlowItem
+  <Core.CollectionItem(True, False)> Public ReadOnly Property TotalFlow() As DataTypes.PcuFlowItem Implements IFlowInput.TotalFlow
     Get
       Return _TotalFlow
     End Get
   End Property
 
-  <Core.CollectionItem(True, False)> Public ReadOnly Property TotalFlowPCU() As DataTypes.FlowPcuNode
+  <Core.CollectionItem(True, False)> Public ReadOnly Property TotalFlowPCU() As DataTypes.FlowPcuNode Implements IFlowInput.TotalFlowPCU
     Get
       Return _TotalFlowPCU
     End Get
   End Property
 
-  <Core.CollectionItem(True, False)> Public ReadOnly Property TotalFlowVeh() As DataTypes.FlowNode
+  <Core.CollectionItem(True, False)> Public ReadOnly Property TotalFlowVeh() As DataTypes.FlowNode Implements IFlowInput.TotalFlowVeh
     Get
       Return _TotalFlowVeh
     End Get
   End Property
 
-  <Core.CollectionItem(True, False)> Public ReadOnly Property PCUFactor() As DataTypes.DoubleField
+  <Core.CollectionItem(True, False)> Public ReadOnly Property PCUFactor() As DataTypes.DoubleField Implements IFlowInput.PCUFactor
     Get
       Return _PCUFactor
     End Get

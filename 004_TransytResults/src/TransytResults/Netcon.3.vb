@@ -45,7 +45,7 @@ Namespace TransytResults
         Dim _IsDisposed As Boolean = False
         Private _Parent As LocationListHolder
 
-        Public ReadOnly Property Parent() As LocationListHolder Implements INetconItem.Parent
+        Public ReadOnly Property Parent() As LocationListHolder
             Get
                 Return _Parent
             End Get
@@ -174,7 +174,7 @@ Namespace TransytResults
         Dim _IsDisposed As Boolean = False
         Private _Parent As AssignmentMatrix
 
-        Public ReadOnly Property Parent() As AssignmentMatrix Implements IAssignmentMatrixPaths.Parent
+        Public ReadOnly Property Parent() As AssignmentMatrix
             Get
                 Return _Parent
             End Get
@@ -204,7 +204,7 @@ Namespace TransytResults
             End Get
         End Property
         <CollectionItem(True, True)>
-        Public ReadOnly Property Paths As IUniqueIndexed(Of AssignmentMatrixPathsPath) Implements IAssignmentMatrixPaths.Paths
+        Public ReadOnly Property Paths As IUniqueIndexed(Of AssignmentMatrixPathsPath)
             Get
                 Return _Paths
             End Get

@@ -43,7 +43,7 @@ Public Class NetconPositionItem
 	Private WithEvents _Position As Framework.DataModel.Types.MetaVector
 
 	<Core.CollectionItemAttribute(True, False)> _
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements INetconItem.Position
 		Get
 			Return _Position
 		End Get

@@ -58,28 +58,28 @@ Public Class PathSegmentFlows
   End Property
   Private WithEvents _TotalFlow As PcuFlowItem
   <CollectionItem(True, False)>
-  Public ReadOnly Property TotalFlow As PcuFlowItem
+  Public ReadOnly Property TotalFlow As PcuFlowItem Implements IFlowInput.TotalFlow
     Get
       Return _TotalFlow
     End Get
   End Property
   Private WithEvents _TotalFlowPCU As FlowPcuNode
   <CollectionItem(True, False)>
-  Public ReadOnly Property TotalFlowPCU As FlowPcuNode
+  Public ReadOnly Property TotalFlowPCU As FlowPcuNode Implements IFlowInput.TotalFlowPCU
     Get
       Return _TotalFlowPCU
     End Get
   End Property
   Private WithEvents _TotalFlowVeh As FlowNode
   <CollectionItem(True, False)>
-  Public ReadOnly Property TotalFlowVeh As FlowNode
+  Public ReadOnly Property TotalFlowVeh As FlowNode Implements IFlowInput.TotalFlowVeh
     Get
       Return _TotalFlowVeh
     End Get
   End Property
   Private WithEvents _PCUFactor As DoubleField
   <CollectionItem(True, False)>
-  Public ReadOnly Property PCUFactor As DoubleField
+  Public ReadOnly Property PCUFactor As DoubleField Implements IFlowInput.PCUFactor
     Get
       Return _PCUFactor
     End Get

@@ -46,42 +46,42 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property SourceTrafficType As MetaEnumerationSourceTrafficType
+        Public ReadOnly Property SourceTrafficType As MetaEnumerationSourceTrafficType Implements IEntry.SourceTrafficType
             Get
                 Return _SourceTrafficType
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CruiseTime As DoubleField
+        Public ReadOnly Property CruiseTime As DoubleField Implements IEntry.CruiseTime
             Get
                 Return _CruiseTime
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CruiseSpeed As SpeedNode
+        Public ReadOnly Property CruiseSpeed As SpeedNode Implements IEntry.CruiseSpeed
             Get
                 Return _CruiseSpeed
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property FreeRunningSpeed As SpeedNode
+        Public ReadOnly Property FreeRunningSpeed As SpeedNode Implements IEntry.FreeRunningSpeed
             Get
                 Return _FreeRunningSpeed
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property StationaryTime As DoubleField
+        Public ReadOnly Property StationaryTime As DoubleField Implements IEntry.StationaryTime
             Get
                 Return _StationaryTime
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem
+        Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem Implements IEntry.AnalysisSetDataGroup
             Get
                 Return _AnalysisSetDataGroup
             End Get

@@ -62,42 +62,42 @@ Public Class TrafficEntry
     End Property
     Private WithEvents _SourceTrafficType As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property SourceTrafficType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType
+    Public ReadOnly Property SourceTrafficType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType Implements IEntry.SourceTrafficType
         Get
             Return _SourceTrafficType
         End Get
     End Property
     Private WithEvents _CruiseTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property CruiseTime() As DataTypes.DoubleField
+    Public ReadOnly Property CruiseTime() As DataTypes.DoubleField Implements IEntry.CruiseTime
         Get
             Return _CruiseTime
         End Get
     End Property
     Private WithEvents _CruiseSpeed As DataTypes.SpeedNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property CruiseSpeed() As DataTypes.SpeedNode
+    Public ReadOnly Property CruiseSpeed() As DataTypes.SpeedNode Implements IEntry.CruiseSpeed
         Get
             Return _CruiseSpeed
         End Get
     End Property
     Private WithEvents _FreeRunningSpeed As DataTypes.SpeedNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property FreeRunningSpeed() As DataTypes.SpeedNode
+    Public ReadOnly Property FreeRunningSpeed() As DataTypes.SpeedNode Implements IEntry.FreeRunningSpeed
         Get
             Return _FreeRunningSpeed
         End Get
     End Property
     Private WithEvents _StationaryTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property StationaryTime() As DataTypes.DoubleField
+    Public ReadOnly Property StationaryTime() As DataTypes.DoubleField Implements IEntry.StationaryTime
         Get
             Return _StationaryTime
         End Get
     End Property
     Private WithEvents _AnalysisSetDataGroup As DataTypes.SimpleDataItem
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem
+    Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem Implements IEntry.AnalysisSetDataGroup
         Get
             Return _AnalysisSetDataGroup
         End Get

@@ -269,7 +269,7 @@ Namespace TransytResults
 
         Private WithEvents _SourceTrafficType As MetaEnumerationSourceTrafficType
         <CollectionItem(True, False)>
-        Public ReadOnly Property SourceTrafficType() As MetaEnumerationSourceTrafficType
+        Public ReadOnly Property SourceTrafficType() As MetaEnumerationSourceTrafficType Implements IEntry.SourceTrafficType
             Get
                 Return _SourceTrafficType
             End Get
@@ -278,7 +278,7 @@ Namespace TransytResults
 
         Private WithEvents _CruiseTime As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property CruiseTime() As DoubleField
+        Public ReadOnly Property CruiseTime() As DoubleField Implements IEntry.CruiseTime
             Get
                 Return _CruiseTime
             End Get
@@ -287,7 +287,7 @@ Namespace TransytResults
 
         Private WithEvents _CruiseSpeed As SpeedNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property CruiseSpeed() As SpeedNode
+        Public ReadOnly Property CruiseSpeed() As SpeedNode Implements IEntry.CruiseSpeed
             Get
                 Return _CruiseSpeed
             End Get
@@ -296,7 +296,7 @@ Namespace TransytResults
 
         Private WithEvents _FreeRunningSpeed As SpeedNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property FreeRunningSpeed() As SpeedNode
+        Public ReadOnly Property FreeRunningSpeed() As SpeedNode Implements IEntry.FreeRunningSpeed
             Get
                 Return _FreeRunningSpeed
             End Get
@@ -305,7 +305,7 @@ Namespace TransytResults
 
         Private WithEvents _StationaryTime As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property StationaryTime() As DoubleField
+        Public ReadOnly Property StationaryTime() As DoubleField Implements IEntry.StationaryTime
             Get
                 Return _StationaryTime
             End Get
@@ -314,7 +314,7 @@ Namespace TransytResults
 
         Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem
+        Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem Implements IEntry.AnalysisSetDataGroup
             Get
                 Return _AnalysisSetDataGroup
             End Get

@@ -199,7 +199,7 @@ Public Class ControllerStream
     End Property
 
     Private WithEvents _Advanced As AdvancedSettings2
-    Private ReadOnly Property AdvancedInterface() As IAdvancedSettings Implements IIntersection.Advanced
+    Private ReadOnly Property AdvancedInterface() As BendContracts.IAdvancedSettings Implements IIntersection.Advanced
         Get
             Return _Advanced
         End Get

@@ -1,0 +1,18 @@
+Imports Core
+Imports DataTypes
+Imports TRANSYTDataModel.TRANSYTData
+Imports Framework.DataModel.Types
+
+Namespace TransytResults
+
+    ''' <summary>
+    ''' One element of a flow matrix, with its flows and results per time segment.
+    ''' </summary>
+    Public Interface IFlowElement
+        Inherits IModelObject
+
+        ReadOnly Property FlowsAndResults As ISchemaEnumerable(Of IFlowAndResult2)
+
+    End Interface
+
+End Namespace
