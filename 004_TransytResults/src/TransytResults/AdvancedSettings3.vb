@@ -89,175 +89,175 @@ Namespace TransytResults
         ''' instance rather than getting a copy, and every one returns Nothing after Dispose.
         ''' </summary>
         <CollectionItem(True, False)> _
-        Public ReadOnly Property NormalDispersalType() As DispersionTypeNode
+        Public ReadOnly Property NormalDispersalType() As DispersionTypeNode Implements IAdvancedOptions.NormalDispersalType
             Get
                 Return _NormalDispersalType
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property NormalDispersalCoefficient() As IntNode
+        Public ReadOnly Property NormalDispersalCoefficient() As IntNode Implements IAdvancedOptions.NormalDispersalCoefficient
             Get
                 Return _NormalDispersalCoefficient
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property NormalTravelTimeCoefficient() As IntNode
+        Public ReadOnly Property NormalTravelTimeCoefficient() As IntNode Implements IAdvancedOptions.NormalTravelTimeCoefficient
             Get
                 Return _NormalTravelTimeCoefficient
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property BusDispersalType() As DispersionTypeNode
+        Public ReadOnly Property BusDispersalType() As DispersionTypeNode Implements IAdvancedOptions.BusDispersalType
             Get
                 Return _BusDispersalType
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property BusDispersionCoefficient1() As IntNode
+        Public ReadOnly Property BusDispersionCoefficient1() As IntNode Implements IAdvancedOptions.BusDispersionCoefficient1
             Get
                 Return _BusDispersionCoefficient1
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property BusDispersionCoefficient2() As IntNode
+        Public ReadOnly Property BusDispersionCoefficient2() As IntNode Implements IAdvancedOptions.BusDispersionCoefficient2
             Get
                 Return _BusDispersionCoefficient2
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property BusTravelTimeCoefficient1() As IntNode
+        Public ReadOnly Property BusTravelTimeCoefficient1() As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient1
             Get
                 Return _BusTravelTimeCoefficient1
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property BusTravelTimeCoefficient2() As IntNode
+        Public ReadOnly Property BusTravelTimeCoefficient2() As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient2
             Get
                 Return _BusTravelTimeCoefficient2
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TramDispersalType() As DispersionTypeNode
+        Public ReadOnly Property TramDispersalType() As DispersionTypeNode Implements IAdvancedOptions.TramDispersalType
             Get
                 Return _TramDispersalType
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TramDispersionCoefficient1() As IntNode
+        Public ReadOnly Property TramDispersionCoefficient1() As IntNode Implements IAdvancedOptions.TramDispersionCoefficient1
             Get
                 Return _TramDispersionCoefficient1
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TramDispersionCoefficient2() As IntNode
+        Public ReadOnly Property TramDispersionCoefficient2() As IntNode Implements IAdvancedOptions.TramDispersionCoefficient2
             Get
                 Return _TramDispersionCoefficient2
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TramTravelTimeCoefficient1() As IntNode
+        Public ReadOnly Property TramTravelTimeCoefficient1() As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient1
             Get
                 Return _TramTravelTimeCoefficient1
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TramTravelTimeCoefficient2() As IntNode
+        Public ReadOnly Property TramTravelTimeCoefficient2() As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient2
             Get
                 Return _TramTravelTimeCoefficient2
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property UseBusNetworkDefaultAcceleration() As BoolDataItem
+        Public ReadOnly Property UseBusNetworkDefaultAcceleration() As BoolDataItem Implements IAdvancedOptions.UseBusNetworkDefaultAcceleration
             Get
                 Return _UseBusNetworkDefaultAcceleration
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property BusAcceleration() As DoubleField
+        Public ReadOnly Property BusAcceleration() As DoubleField Implements IAdvancedOptions.BusAcceleration
             Get
                 Return _BusAcceleration
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property UseTramNetworkDefaultAcceleration() As BoolDataItem
+        Public ReadOnly Property UseTramNetworkDefaultAcceleration() As BoolDataItem Implements IAdvancedOptions.UseTramNetworkDefaultAcceleration
             Get
                 Return _UseTramNetworkDefaultAcceleration
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TramAcceleration() As DoubleField
+        Public ReadOnly Property TramAcceleration() As DoubleField Implements IAdvancedOptions.TramAcceleration
             Get
                 Return _TramAcceleration
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property InitialQueue() As ScalarNode
+        Public ReadOnly Property InitialQueue() As ScalarNode Implements IAdvancedOptions.InitialQueue
             Get
                 Return _InitialQueue
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2
+        Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
             Get
                 Return _TypeOfVehicleInService
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting
+        Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting Implements IAdvancedOptions.VehicleInService
             Get
                 Return _VehicleInService
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting
+        Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting Implements IAdvancedOptions.TypeOfRandomParameter
             Get
                 Return _TypeOfRandomParameter
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property RandomParameter() As DoubleField
+        Public ReadOnly Property RandomParameter() As DoubleField Implements IAdvancedOptions.RandomParameter
             Get
                 Return _RandomParameter
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property AutoCycleTime() As BoolDataItem
+        Public ReadOnly Property AutoCycleTime() As BoolDataItem Implements IAdvancedOptions.AutoCycleTime
             Get
                 Return _AutoCycleTime
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property CycleTimeControllerStream() As MetaString
+        Public ReadOnly Property CycleTimeControllerStream() As MetaString Implements IAdvancedOptions.CycleTimeControllerStream
             Get
                 Return _CycleTimeControllerStream
             End Get
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property CycleTime() As IntNode
+        Public ReadOnly Property CycleTime() As IntNode Implements IAdvancedOptions.CycleTime
             Get
                 Return _CycleTime
             End Get

@@ -193,7 +193,7 @@ Public Class AdvancedSettings5
     ''' Get _NormalDispersalType
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property NormalDispersalType() As DispersionTypeNode
+    Public ReadOnly Property NormalDispersalType() As DispersionTypeNode Implements IAdvancedOptions.NormalDispersalType
         Get
             Return Me._NormalDispersalType
         End Get
@@ -208,7 +208,7 @@ Public Class AdvancedSettings5
     ''' Get _NormalDispersalCoefficient
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property NormalDispersalCoefficient() As DataTypes.IntNode
+    Public ReadOnly Property NormalDispersalCoefficient() As DataTypes.IntNode Implements IAdvancedOptions.NormalDispersalCoefficient
         Get
             Return Me._NormalDispersalCoefficient
         End Get
@@ -223,7 +223,7 @@ Public Class AdvancedSettings5
     ''' Get _NormalTravelTimeCoefficient
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property NormalTravelTimeCoefficient() As DataTypes.IntNode
+    Public ReadOnly Property NormalTravelTimeCoefficient() As DataTypes.IntNode Implements IAdvancedOptions.NormalTravelTimeCoefficient
         Get
             Return Me._NormalTravelTimeCoefficient
         End Get
@@ -238,7 +238,7 @@ Public Class AdvancedSettings5
     ''' Get _BusDispersalType
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property BusDispersalType() As DispersionTypeNode
+    Public ReadOnly Property BusDispersalType() As DispersionTypeNode Implements IAdvancedOptions.BusDispersalType
         Get
             Return Me._BusDispersalType
         End Get
@@ -253,7 +253,7 @@ Public Class AdvancedSettings5
     ''' Get _BusDispersionCoefficient1
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property BusDispersionCoefficient1() As DataTypes.IntNode
+    Public ReadOnly Property BusDispersionCoefficient1() As DataTypes.IntNode Implements IAdvancedOptions.BusDispersionCoefficient1
         Get
             Return Me._BusDispersionCoefficient1
         End Get
@@ -268,7 +268,7 @@ Public Class AdvancedSettings5
     ''' Get _BusDispersionCoefficient2
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property BusDispersionCoefficient2() As DataTypes.IntNode
+    Public ReadOnly Property BusDispersionCoefficient2() As DataTypes.IntNode Implements IAdvancedOptions.BusDispersionCoefficient2
         Get
             Return Me._BusDispersionCoefficient2
         End Get
@@ -283,7 +283,7 @@ Public Class AdvancedSettings5
     ''' Get _BusTravelTimeCoefficient1
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property BusTravelTimeCoefficient1() As DataTypes.IntNode
+    Public ReadOnly Property BusTravelTimeCoefficient1() As DataTypes.IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient1
         Get
             Return Me._BusTravelTimeCoefficient1
         End Get
@@ -298,7 +298,7 @@ Public Class AdvancedSettings5
     ''' Get _BusTravelTimeCoefficient2
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property BusTravelTimeCoefficient2() As DataTypes.IntNode
+    Public ReadOnly Property BusTravelTimeCoefficient2() As DataTypes.IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient2
         Get
             Return Me._BusTravelTimeCoefficient2
         End Get
@@ -313,7 +313,7 @@ Public Class AdvancedSettings5
     ''' Get _TramDispersalType
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TramDispersalType() As DispersionTypeNode
+    Public ReadOnly Property TramDispersalType() As DispersionTypeNode Implements IAdvancedOptions.TramDispersalType
         Get
             Return Me._TramDispersalType
         End Get
@@ -328,7 +328,7 @@ Public Class AdvancedSettings5
     ''' Get _TramDispersionCoefficient1
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TramDispersionCoefficient1() As DataTypes.IntNode
+    Public ReadOnly Property TramDispersionCoefficient1() As DataTypes.IntNode Implements IAdvancedOptions.TramDispersionCoefficient1
         Get
             Return Me._TramDispersionCoefficient1
         End Get
@@ -343,7 +343,7 @@ Public Class AdvancedSettings5
     ''' Get _TramDispersionCoefficient2
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TramDispersionCoefficient2() As DataTypes.IntNode
+    Public ReadOnly Property TramDispersionCoefficient2() As DataTypes.IntNode Implements IAdvancedOptions.TramDispersionCoefficient2
         Get
             Return Me._TramDispersionCoefficient2
         End Get
@@ -358,7 +358,7 @@ Public Class AdvancedSettings5
     ''' Get _TramTravelTimeCoefficient1
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TramTravelTimeCoefficient1() As DataTypes.IntNode
+    Public ReadOnly Property TramTravelTimeCoefficient1() As DataTypes.IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient1
         Get
             Return Me._TramTravelTimeCoefficient1
         End Get
@@ -373,7 +373,7 @@ Public Class AdvancedSettings5
     ''' Get _TramTravelTimeCoefficient2
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TramTravelTimeCoefficient2() As DataTypes.IntNode
+    Public ReadOnly Property TramTravelTimeCoefficient2() As DataTypes.IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient2
         Get
             Return Me._TramTravelTimeCoefficient2
         End Get
@@ -388,7 +388,7 @@ Public Class AdvancedSettings5
     ''' Get _UseBusNetworkDefaultAcceleration
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property UseBusNetworkDefaultAcceleration() As DataTypes.BoolDataItem
+    Public ReadOnly Property UseBusNetworkDefaultAcceleration() As DataTypes.BoolDataItem Implements IAdvancedOptions.UseBusNetworkDefaultAcceleration
         Get
             Return Me._UseBusNetworkDefaultAcceleration
         End Get
@@ -403,7 +403,7 @@ Public Class AdvancedSettings5
     ''' Get _BusAcceleration
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property BusAcceleration() As DataTypes.DoubleField
+    Public ReadOnly Property BusAcceleration() As DataTypes.DoubleField Implements IAdvancedOptions.BusAcceleration
         Get
             Return Me._BusAcceleration
         End Get
@@ -418,7 +418,7 @@ Public Class AdvancedSettings5
     ''' Get _UseTramNetworkDefaultAcceleration
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property UseTramNetworkDefaultAcceleration() As DataTypes.BoolDataItem
+    Public ReadOnly Property UseTramNetworkDefaultAcceleration() As DataTypes.BoolDataItem Implements IAdvancedOptions.UseTramNetworkDefaultAcceleration
         Get
             Return Me._UseTramNetworkDefaultAcceleration
         End Get
@@ -433,7 +433,7 @@ Public Class AdvancedSettings5
     ''' Get _TramAcceleration
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TramAcceleration() As DataTypes.DoubleField
+    Public ReadOnly Property TramAcceleration() As DataTypes.DoubleField Implements IAdvancedOptions.TramAcceleration
         Get
             Return Me._TramAcceleration
         End Get
@@ -448,7 +448,7 @@ Public Class AdvancedSettings5
     ''' Get _InitialQueue
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property InitialQueue() As DataTypes.ScalarNode
+    Public ReadOnly Property InitialQueue() As DataTypes.ScalarNode Implements IAdvancedOptions.InitialQueue
         Get
             Return Me._InitialQueue
         End Get
@@ -463,7 +463,7 @@ Public Class AdvancedSettings5
     ''' Get _TypeOfVehicleInService
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2
+    Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
         Get
             Return Me._TypeOfVehicleInService
         End Get
@@ -478,7 +478,7 @@ Public Class AdvancedSettings5
     ''' Get _VehicleInService
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting
+    Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting Implements IAdvancedOptions.VehicleInService
         Get
             Return Me._VehicleInService
         End Get
@@ -493,7 +493,7 @@ Public Class AdvancedSettings5
     ''' Get _TypeOfRandomParameter
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting
+    Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting Implements IAdvancedOptions.TypeOfRandomParameter
         Get
             Return Me._TypeOfRandomParameter
         End Get
@@ -508,7 +508,7 @@ Public Class AdvancedSettings5
     ''' Get _RandomParameter
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property RandomParameter() As DataTypes.DoubleField
+    Public ReadOnly Property RandomParameter() As DataTypes.DoubleField Implements IAdvancedOptions.RandomParameter
         Get
             Return Me._RandomParameter
         End Get
@@ -523,7 +523,7 @@ Public Class AdvancedSettings5
     ''' Get _AutoCycleTime
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property AutoCycleTime() As DataTypes.BoolDataItem
+    Public ReadOnly Property AutoCycleTime() As DataTypes.BoolDataItem Implements IAdvancedOptions.AutoCycleTime
         Get
             Return Me._AutoCycleTime
         End Get
@@ -538,7 +538,7 @@ Public Class AdvancedSettings5
     ''' Get _CycleTimeControllerStream
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property CycleTimeControllerStream() As MetaString
+    Public ReadOnly Property CycleTimeControllerStream() As MetaString Implements IAdvancedOptions.CycleTimeControllerStream
         Get
             Return Me._CycleTimeControllerStream
         End Get
@@ -553,7 +553,7 @@ Public Class AdvancedSettings5
     ''' Get _CycleTime
     ''' </summary>
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property CycleTime() As DataTypes.IntNode
+    Public ReadOnly Property CycleTime() As DataTypes.IntNode Implements IAdvancedOptions.CycleTime
         Get
             Return Me._CycleTime
         End Get

@@ -61,7 +61,7 @@ Namespace TransytResults
         ''' Gets the normal random parameter type.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property NormalDispersalType() As DispersionTypeNode
+        Public ReadOnly Property NormalDispersalType() As DispersionTypeNode Implements IAdvancedOptions.NormalDispersalType
             Get
                 Return [_NormalDispersalType]
             End Get
@@ -77,7 +77,7 @@ Namespace TransytResults
         ''' Gets the normal random parameter dispersal coefficient.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property NormalDispersalCoefficient() As IntNode
+        Public ReadOnly Property NormalDispersalCoefficient() As IntNode Implements IAdvancedOptions.NormalDispersalCoefficient
             Get
                 Return [_NormalDispersalCoefficient]
             End Get
@@ -88,7 +88,7 @@ Namespace TransytResults
         ''' Gets the normal random travel time coefficient.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property NormalTravelTimeCoefficient() As IntNode
+        Public ReadOnly Property NormalTravelTimeCoefficient() As IntNode Implements IAdvancedOptions.NormalTravelTimeCoefficient
             Get
                 Return [_NormalTravelTimeCoefficient]
             End Get
@@ -99,7 +99,7 @@ Namespace TransytResults
         ''' Gets the bus random parameter type.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property BusDispersalType() As DispersionTypeNode
+        Public ReadOnly Property BusDispersalType() As DispersionTypeNode Implements IAdvancedOptions.BusDispersalType
             Get
                 Return [_BusDispersalType]
             End Get
@@ -110,7 +110,7 @@ Namespace TransytResults
         ''' Gets the bus random parameter dispersion coefficient 1.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property BusDispersionCoefficient1() As IntNode
+        Public ReadOnly Property BusDispersionCoefficient1() As IntNode Implements IAdvancedOptions.BusDispersionCoefficient1
             Get
                 Return [_BusDispersionCoefficient1]
             End Get
@@ -121,7 +121,7 @@ Namespace TransytResults
         ''' Gets the bus random parameter dispersion coefficient 2.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property BusDispersionCoefficient2() As IntNode
+        Public ReadOnly Property BusDispersionCoefficient2() As IntNode Implements IAdvancedOptions.BusDispersionCoefficient2
             Get
                 Return [_BusDispersionCoefficient2]
             End Get
@@ -132,7 +132,7 @@ Namespace TransytResults
         ''' Gets the bus random travel time coefficient 1.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property BusTravelTimeCoefficient1() As IntNode
+        Public ReadOnly Property BusTravelTimeCoefficient1() As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient1
             Get
                 Return [_BusTravelTimeCoefficient1]
             End Get
@@ -143,7 +143,7 @@ Namespace TransytResults
         ''' Gets the bus random travel time coefficient 2.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property BusTravelTimeCoefficient2() As IntNode
+        Public ReadOnly Property BusTravelTimeCoefficient2() As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient2
             Get
                 Return [_BusTravelTimeCoefficient2]
             End Get
@@ -154,7 +154,7 @@ Namespace TransytResults
         ''' Gets the tram random parameter type.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TramDispersalType() As DispersionTypeNode
+        Public ReadOnly Property TramDispersalType() As DispersionTypeNode Implements IAdvancedOptions.TramDispersalType
             Get
                 Return [_TramDispersalType]
             End Get
@@ -165,7 +165,7 @@ Namespace TransytResults
         ''' Gets the tram random parameter dispersion coefficient 1.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TramDispersionCoefficient1() As IntNode
+        Public ReadOnly Property TramDispersionCoefficient1() As IntNode Implements IAdvancedOptions.TramDispersionCoefficient1
             Get
                 Return [_TramDispersionCoefficient1]
             End Get
@@ -176,7 +176,7 @@ Namespace TransytResults
         ''' Gets the tram random parameter dispersion coefficient 2.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TramDispersionCoefficient2() As IntNode
+        Public ReadOnly Property TramDispersionCoefficient2() As IntNode Implements IAdvancedOptions.TramDispersionCoefficient2
             Get
                 Return [_TramDispersionCoefficient2]
             End Get
@@ -187,7 +187,7 @@ Namespace TransytResults
         ''' Gets the tram random travel time coefficient 1.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TramTravelTimeCoefficient1() As IntNode
+        Public ReadOnly Property TramTravelTimeCoefficient1() As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient1
             Get
                 Return [_TramTravelTimeCoefficient1]
             End Get
@@ -198,7 +198,7 @@ Namespace TransytResults
         ''' Gets the tram random travel time coefficient 2.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TramTravelTimeCoefficient2() As IntNode
+        Public ReadOnly Property TramTravelTimeCoefficient2() As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient2
             Get
                 Return [_TramTravelTimeCoefficient2]
             End Get
@@ -209,7 +209,7 @@ Namespace TransytResults
         ''' Gets the use bus network default acceleration profile flag.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property UseBusNetworkDefaultAcceleration() As BoolDataItem
+        Public ReadOnly Property UseBusNetworkDefaultAcceleration() As BoolDataItem Implements IAdvancedOptions.UseBusNetworkDefaultAcceleration
             Get
                 Return [_UseBusNetworkDefaultAcceleration]
             End Get
@@ -220,7 +220,7 @@ Namespace TransytResults
         ''' Gets the bus acceleration.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property BusAcceleration() As DoubleField
+        Public ReadOnly Property BusAcceleration() As DoubleField Implements IAdvancedOptions.BusAcceleration
             Get
                 Return [_BusAcceleration]
             End Get
@@ -231,7 +231,7 @@ Namespace TransytResults
         ''' Gets the use tram network default acceleration profile flag.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property UseTramNetworkDefaultAcceleration() As BoolDataItem
+        Public ReadOnly Property UseTramNetworkDefaultAcceleration() As BoolDataItem Implements IAdvancedOptions.UseTramNetworkDefaultAcceleration
             Get
                 Return [_UseTramNetworkDefaultAcceleration]
             End Get
@@ -242,7 +242,7 @@ Namespace TransytResults
         ''' Gets the tram acceleration.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TramAcceleration() As DoubleField
+        Public ReadOnly Property TramAcceleration() As DoubleField Implements IAdvancedOptions.TramAcceleration
             Get
                 Return [_TramAcceleration]
             End Get
@@ -253,7 +253,7 @@ Namespace TransytResults
         ''' Gets the initial queue.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property InitialQueue() As ScalarNode
+        Public ReadOnly Property InitialQueue() As ScalarNode Implements IAdvancedOptions.InitialQueue
             Get
                 Return [_InitialQueue]
             End Get
@@ -264,7 +264,7 @@ Namespace TransytResults
         ''' Gets the type of vehicle in service.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2
+        Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
             Get
                 Return [_TypeOfVehicleInService]
             End Get
@@ -275,7 +275,7 @@ Namespace TransytResults
         ''' Gets the vehicle in service.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting
+        Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting Implements IAdvancedOptions.VehicleInService
             Get
                 Return [_VehicleInService]
             End Get
@@ -286,7 +286,7 @@ Namespace TransytResults
         ''' Gets the type of random parameter.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting
+        Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting Implements IAdvancedOptions.TypeOfRandomParameter
             Get
                 Return [_TypeOfRandomParameter]
             End Get
@@ -297,7 +297,7 @@ Namespace TransytResults
         ''' Gets the random parameter.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property RandomParameter() As DoubleField
+        Public ReadOnly Property RandomParameter() As DoubleField Implements IAdvancedOptions.RandomParameter
             Get
                 Return [_RandomParameter]
             End Get
@@ -308,7 +308,7 @@ Namespace TransytResults
         ''' Gets the auto cycle time value.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property AutoCycleTime() As BoolDataItem
+        Public ReadOnly Property AutoCycleTime() As BoolDataItem Implements IAdvancedOptions.AutoCycleTime
             Get
                 Return [_AutoCycleTime]
             End Get
@@ -319,7 +319,7 @@ Namespace TransytResults
         ''' Gets the identifier of the stream which holds the current cycle time.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property CycleTimeControllerStream() As MetaString
+        Public ReadOnly Property CycleTimeControllerStream() As MetaString Implements IAdvancedOptions.CycleTimeControllerStream
             Get
                 Return [_CycleTimeControllerStream]
             End Get
@@ -330,7 +330,7 @@ Namespace TransytResults
         ''' Gets the cycle time value.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property CycleTime() As IntNode
+        Public ReadOnly Property CycleTime() As IntNode Implements IAdvancedOptions.CycleTime
             Get
                 Return [_CycleTime]
             End Get

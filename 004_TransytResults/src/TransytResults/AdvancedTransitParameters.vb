@@ -48,127 +48,127 @@ Public Class AdvancedTransitParameters
     End Property
 
     'properties non-Nullable
-    <CollectionItem(True, False)> Public ReadOnly Property NormalDispersalType() As DispersionTypeNode
+    <CollectionItem(True, False)> Public ReadOnly Property NormalDispersalType() As DispersionTypeNode Implements IAdvancedOptions.NormalDispersalType
         Get
             Return _NormalDispersalType
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property NormalDispersalCoefficient() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property NormalDispersalCoefficient() As IntNode Implements IAdvancedOptions.NormalDispersalCoefficient
         Get
             Return _NormalDispersalCoefficient
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property NormalTravelTimeCoefficient() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property NormalTravelTimeCoefficient() As IntNode Implements IAdvancedOptions.NormalTravelTimeCoefficient
         Get
             Return _NormalTravelTimeCoefficient
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property BusDispersalType() As DispersionTypeNode
+    <CollectionItem(True, False)> Public ReadOnly Property BusDispersalType() As DispersionTypeNode Implements IAdvancedOptions.BusDispersalType
         Get
             Return _BusDispersalType
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property BusDispersionCoefficient1() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property BusDispersionCoefficient1() As IntNode Implements IAdvancedOptions.BusDispersionCoefficient1
         Get
             Return _BusDispersionCoefficient1
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property BusDispersionCoefficient2() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property BusDispersionCoefficient2() As IntNode Implements IAdvancedOptions.BusDispersionCoefficient2
         Get
             Return _BusDispersionCoefficient2
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property BusTravelTimeCoefficient1() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property BusTravelTimeCoefficient1() As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient1
         Get
             Return _BusTravelTimeCoefficient1
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property BusTravelTimeCoefficient2() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property BusTravelTimeCoefficient2() As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient2
         Get
             Return _BusTravelTimeCoefficient2
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TramDispersalType() As DispersionTypeNode
+    <CollectionItem(True, False)> Public ReadOnly Property TramDispersalType() As DispersionTypeNode Implements IAdvancedOptions.TramDispersalType
         Get
             Return _TramDispersalType
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TramDispersionCoefficient1() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property TramDispersionCoefficient1() As IntNode Implements IAdvancedOptions.TramDispersionCoefficient1
         Get
             Return _TramDispersionCoefficient1
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TramDispersionCoefficient2() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property TramDispersionCoefficient2() As IntNode Implements IAdvancedOptions.TramDispersionCoefficient2
         Get
             Return _TramDispersionCoefficient2
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TramTravelTimeCoefficient1() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property TramTravelTimeCoefficient1() As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient1
         Get
             Return _TramTravelTimeCoefficient1
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TramTravelTimeCoefficient2() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property TramTravelTimeCoefficient2() As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient2
         Get
             Return _TramTravelTimeCoefficient2
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property UseBusNetworkDefaultAcceleration() As BoolDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property UseBusNetworkDefaultAcceleration() As BoolDataItem Implements IAdvancedOptions.UseBusNetworkDefaultAcceleration
         Get
             Return _UseBusNetworkDefaultAcceleration
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property BusAcceleration() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property BusAcceleration() As DoubleField Implements IAdvancedOptions.BusAcceleration
         Get
             Return _BusAcceleration
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property UseTramNetworkDefaultAcceleration() As BoolDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property UseTramNetworkDefaultAcceleration() As BoolDataItem Implements IAdvancedOptions.UseTramNetworkDefaultAcceleration
         Get
             Return _UseTramNetworkDefaultAcceleration
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TramAcceleration() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property TramAcceleration() As DoubleField Implements IAdvancedOptions.TramAcceleration
         Get
             Return _TramAcceleration
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property InitialQueue() As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property InitialQueue() As ScalarNode Implements IAdvancedOptions.InitialQueue
         Get
             Return _InitialQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2
+    <CollectionItem(True, False)> Public ReadOnly Property TypeOfVehicleInService() As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
         Get
             Return _TypeOfVehicleInService
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting
+    <CollectionItem(True, False)> Public ReadOnly Property VehicleInService() As VehicleInServiceInclusionSetting Implements IAdvancedOptions.VehicleInService
         Get
             Return _VehicleInService
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting
+    <CollectionItem(True, False)> Public ReadOnly Property TypeOfRandomParameter() As RandomParameterSetting Implements IAdvancedOptions.TypeOfRandomParameter
         Get
             Return _TypeOfRandomParameter
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property RandomParameter() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property RandomParameter() As DoubleField Implements IAdvancedOptions.RandomParameter
         Get
             Return _RandomParameter
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property AutoCycleTime() As BoolDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property AutoCycleTime() As BoolDataItem Implements IAdvancedOptions.AutoCycleTime
         Get
             Return _AutoCycleTime
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property CycleTimeControllerStream() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property CycleTimeControllerStream() As Framework.DataModel.Types.MetaString Implements IAdvancedOptions.CycleTimeControllerStream
         Get
             Return _CycleTimeControllerStream
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property CycleTime() As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property CycleTime() As IntNode Implements IAdvancedOptions.CycleTime
         Get
             Return _CycleTime
         End Get

@@ -76,7 +76,7 @@ Namespace TransytResults
         Private WithEvents _Description As Types.MetaString
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Description() As Types.MetaString
+        Public ReadOnly Property Description() As Types.MetaString Implements IConflict2.Description
             Get
                 Return _Description
             End Get
@@ -85,7 +85,7 @@ Namespace TransytResults
         Private WithEvents _ControllingType As ControllingTypeSetting
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingType() As ControllingTypeSetting
+        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
             Get
                 Return _ControllingType
             End Get
@@ -94,7 +94,7 @@ Namespace TransytResults
         Private WithEvents _ControllingLink As Types.MetaString
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingLink() As Types.MetaString
+        Public ReadOnly Property ControllingLink() As Types.MetaString Implements IConflict2.ControllingLink
             Get
                 Return _ControllingLink
             End Get
@@ -103,7 +103,7 @@ Namespace TransytResults
         Private WithEvents _ControllingTrafficStream As Types.MetaString
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingTrafficStream() As Types.MetaString
+        Public ReadOnly Property ControllingTrafficStream() As Types.MetaString Implements IConflict2.ControllingTrafficStream
             Get
                 Return _ControllingTrafficStream
             End Get
@@ -112,7 +112,7 @@ Namespace TransytResults
         Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting
+        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
@@ -121,7 +121,7 @@ Namespace TransytResults
         Private WithEvents _VehicleSaturationFlow As DataTypes.FlowPcuNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode
+        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IConflict2.VehicleSaturationFlow
             Get
                 Return _VehicleSaturationFlow
             End Get
@@ -130,7 +130,7 @@ Namespace TransytResults
         Private WithEvents _VehicleClearanceTime As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField
+        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IConflict2.VehicleClearanceTime
             Get
                 Return _VehicleClearanceTime
             End Get

@@ -188,7 +188,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _Description As Framework.DataModel.Types.MetaString
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IConflict2.Description
             Get
                 Return _Description
             End Get
@@ -199,7 +199,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _ControllingType As ControllingTypeSetting
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ControllingType() As ControllingTypeSetting
+        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
             Get
                 Return _ControllingType
             End Get
@@ -210,7 +210,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _ControllingLink As Framework.DataModel.Types.MetaString
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingLink
             Get
                 Return _ControllingLink
             End Get
@@ -221,7 +221,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _ControllingTrafficStream As Framework.DataModel.Types.MetaString
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingTrafficStream
             Get
                 Return _ControllingTrafficStream
             End Get
@@ -232,7 +232,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting
+        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
@@ -243,7 +243,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _VehicleSaturationFlow As FlowPcuNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode
+        Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode Implements IConflict2.VehicleSaturationFlow
             Get
                 Return _VehicleSaturationFlow
             End Get
@@ -254,7 +254,7 @@ Namespace TransytResults
         ''' </summary>
         Private WithEvents _VehicleClearanceTime As DoubleField
         <CollectionItem(True, False)> _
-        Public ReadOnly Property VehicleClearanceTime() As DoubleField
+        Public ReadOnly Property VehicleClearanceTime() As DoubleField Implements IConflict2.VehicleClearanceTime
             Get
                 Return _VehicleClearanceTime
             End Get

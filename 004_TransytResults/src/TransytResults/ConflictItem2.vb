@@ -59,7 +59,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _Description As Framework.DataModel.Types.MetaString
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString
+	Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IConflict2.Description
 		Get
 			Return _Description
 		End Get
@@ -67,7 +67,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _ControllingType As ControllingTypeSetting
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property ControllingType() As ControllingTypeSetting
+	Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
 		Get
 			Return _ControllingType
 		End Get
@@ -75,7 +75,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _ControllingLink As Framework.DataModel.Types.MetaString
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString
+	Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingLink
 		Get
 			Return _ControllingLink
 		End Get
@@ -83,7 +83,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _ControllingTrafficStream As Framework.DataModel.Types.MetaString
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString
+	Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingTrafficStream
 		Get
 			Return _ControllingTrafficStream
 		End Get
@@ -91,7 +91,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting
+	Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
 		Get
 			Return _PedestrianTrafficDirection
 		End Get
@@ -99,7 +99,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _VehicleSaturationFlow As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode
+	Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IConflict2.VehicleSaturationFlow
 		Get
 			Return _VehicleSaturationFlow
 		End Get
@@ -107,7 +107,7 @@ Public Class ConflictItem2
 
 	Private WithEvents _VehicleClearanceTime As DataTypes.DoubleField
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField
+	Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IConflict2.VehicleClearanceTime
 		Get
 			Return _VehicleClearanceTime
 		End Get

@@ -62,49 +62,49 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property Description() As Framework.DataModel.Types.MetaString Implements IConflict2.Description
             Get
                 Return _Description
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingType() As ControllingTypeSetting
+        Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
             Get
                 Return _ControllingType
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property ControllingLink() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingLink
             Get
                 Return _ControllingLink
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property ControllingTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflict2.ControllingTrafficStream
             Get
                 Return _ControllingTrafficStream
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting
+        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode
+        Public ReadOnly Property VehicleSaturationFlow() As DataTypes.FlowPcuNode Implements IConflict2.VehicleSaturationFlow
             Get
                 Return _VehicleSaturationFlow
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField
+        Public ReadOnly Property VehicleClearanceTime() As DataTypes.DoubleField Implements IConflict2.VehicleClearanceTime
             Get
                 Return _VehicleClearanceTime
             End Get

@@ -72,7 +72,7 @@ Namespace TransytResults
 
 		Private WithEvents _Description As Types.MetaString
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property Description() As Types.MetaString
+		Public ReadOnly Property Description() As Types.MetaString Implements IConflict2.Description
 			Get
 				Return _Description
 			End Get
@@ -80,7 +80,7 @@ Namespace TransytResults
 
 		Private WithEvents _ControllingType As ControllingTypeSetting
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property ControllingType() As ControllingTypeSetting
+		Public ReadOnly Property ControllingType() As ControllingTypeSetting Implements IConflict2.ControllingType
 			Get
 				Return _ControllingType
 			End Get
@@ -88,7 +88,7 @@ Namespace TransytResults
 
 		Private WithEvents _ControllingLink As Types.MetaString
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property ControllingLink() As Types.MetaString
+		Public ReadOnly Property ControllingLink() As Types.MetaString Implements IConflict2.ControllingLink
 			Get
 				Return _ControllingLink
 			End Get
@@ -96,7 +96,7 @@ Namespace TransytResults
 
 		Private WithEvents _ControllingTrafficStream As Types.MetaString
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property ControllingTrafficStream() As Types.MetaString
+		Public ReadOnly Property ControllingTrafficStream() As Types.MetaString Implements IConflict2.ControllingTrafficStream
 			Get
 				Return _ControllingTrafficStream
 			End Get
@@ -104,7 +104,7 @@ Namespace TransytResults
 
 		Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting
+		Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflict2.PedestrianTrafficDirection
 			Get
 				Return _PedestrianTrafficDirection
 			End Get
@@ -112,7 +112,7 @@ Namespace TransytResults
 
 		Private WithEvents _VehicleSaturationFlow As FlowPcuNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode
+		Public ReadOnly Property VehicleSaturationFlow() As FlowPcuNode Implements IConflict2.VehicleSaturationFlow
 			Get
 				Return _VehicleSaturationFlow
 			End Get
@@ -120,7 +120,7 @@ Namespace TransytResults
 
 		Private WithEvents _VehicleClearanceTime As DoubleField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property VehicleClearanceTime() As DoubleField
+		Public ReadOnly Property VehicleClearanceTime() As DoubleField Implements IConflict2.VehicleClearanceTime
 			Get
 				Return _VehicleClearanceTime
 			End Get

@@ -218,7 +218,7 @@ Namespace TransytResults
 
         Private WithEvents _ProfileType As ProfileTypeSetting
         <CollectionItem(True, False)>
-        Public ReadOnly Property ProfileType() As ProfileTypeSetting
+        Public ReadOnly Property ProfileType() As ProfileTypeSetting Implements IFlowOwner.ProfileType
             Get
                 Return _ProfileType
             End Get

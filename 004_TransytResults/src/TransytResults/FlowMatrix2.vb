@@ -245,14 +245,14 @@ Public Class FlowElement
 
     Private WithEvents _FromLocation As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FromLocation As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property FromLocation As Framework.DataModel.Types.MetaString Implements IFlowElement.FromLocation
         Get
             Return _FromLocation
         End Get
     End Property
     Private WithEvents _ToLocation As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ToLocation As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property ToLocation As Framework.DataModel.Types.MetaString Implements IFlowElement.ToLocation
         Get
             Return _ToLocation
         End Get

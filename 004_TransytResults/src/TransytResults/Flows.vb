@@ -41,7 +41,7 @@ Namespace TransytResults
 
 		Private WithEvents _ProfileType As ProfileTypeSetting
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property ProfileType() As ProfileTypeSetting
+		Public ReadOnly Property ProfileType() As ProfileTypeSetting Implements IFlowOwner.ProfileType
 			Get
 				Return (Me._ProfileType)
 			End Get

@@ -82,7 +82,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NewNormalStorage As DataTypes.BoolDataItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NewNormalStorage() As DataTypes.BoolDataItem
+	Public ReadOnly Property NewNormalStorage() As DataTypes.BoolDataItem Implements IFlowAndResult2.NewNormalStorage
 		Get
 			Return _NewNormalStorage
 		End Get
@@ -90,7 +90,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlow() As DataTypes.PcuFlowItem
+	Public ReadOnly Property NormalFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.NormalFlow
 		Get
 			Return _NormalFlow
 		End Get
@@ -98,7 +98,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlowPCU() As DataTypes.FlowPcuNode
+	Public ReadOnly Property NormalFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.NormalFlowPCU
 		Get
 			Return _NormalFlowPCU
 		End Get
@@ -106,7 +106,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlowVeh() As DataTypes.FlowNode
+	Public ReadOnly Property NormalFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.NormalFlowVeh
 		Get
 			Return _NormalFlowVeh
 		End Get
@@ -122,7 +122,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlow() As DataTypes.PcuFlowItem
+	Public ReadOnly Property BusFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.BusFlow
 		Get
 			Return _BusFlow
 		End Get
@@ -130,7 +130,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlowPCU() As DataTypes.FlowPcuNode
+	Public ReadOnly Property BusFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.BusFlowPCU
 		Get
 			Return _BusFlowPCU
 		End Get
@@ -138,7 +138,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlowVeh() As DataTypes.FlowNode
+	Public ReadOnly Property BusFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.BusFlowVeh
 		Get
 			Return _BusFlowVeh
 		End Get
@@ -146,7 +146,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlow() As DataTypes.PcuFlowItem
+	Public ReadOnly Property TramFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.TramFlow
 		Get
 			Return _TramFlow
 		End Get
@@ -154,7 +154,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlowPCU() As DataTypes.FlowPcuNode
+	Public ReadOnly Property TramFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.TramFlowPCU
 		Get
 			Return _TramFlowPCU
 		End Get
@@ -162,7 +162,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlowVeh() As DataTypes.FlowNode
+	Public ReadOnly Property TramFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.TramFlowVeh
 		Get
 			Return _TramFlowVeh
 		End Get
@@ -170,7 +170,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianFlow As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianFlow() As DataTypes.FlowPcuNode
+	Public ReadOnly Property PedestrianFlow() As DataTypes.FlowPcuNode Implements IFlowAndResult2.PedestrianFlow
 		Get
 			Return _PedestrianFlow
 		End Get
@@ -178,7 +178,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _AvgJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AvgJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property AvgJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.AvgJourneyTime
 		Get
 			Return _AvgJourneyTime
 		End Get
@@ -186,7 +186,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property NormalJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.NormalJourneyTime
 		Get
 			Return _NormalJourneyTime
 		End Get
@@ -194,7 +194,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property BusJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.BusJourneyTime
 		Get
 			Return _BusJourneyTime
 		End Get
@@ -202,7 +202,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property TramJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.TramJourneyTime
 		Get
 			Return _TramJourneyTime
 		End Get
@@ -210,7 +210,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property PedestrianJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.PedestrianJourneyTime
 		Get
 			Return _PedestrianJourneyTime
 		End Get

@@ -60,7 +60,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property SameAsMajorLink As BoolDataItem
+        Public ReadOnly Property SameAsMajorLink As BoolDataItem Implements IConflictHolder.SameAsMajorLink
             Get
                 Return _SameAsMajorLink
             End Get
@@ -68,7 +68,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PercentageOpposed As IntNode
+        Public ReadOnly Property PercentageOpposed As IntNode Implements IConflictHolder.PercentageOpposed
             Get
                 Return _PercentageOpposed
             End Get
@@ -76,7 +76,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property OpposedByConflict1Only As IntNode
+        Public ReadOnly Property OpposedByConflict1Only As IntNode Implements IConflictHolder.OpposedByConflict1Only
             Get
                 Return _OpposedByConflict1Only
             End Get
@@ -84,7 +84,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxFlowAtGiveWay As FlowPcuNode
+        Public ReadOnly Property MaxFlowAtGiveWay As FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWay
             Get
                 Return _MaxFlowAtGiveWay
             End Get
@@ -92,7 +92,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxFlowAtGiveWayUnopposed As FlowPcuNode
+        Public ReadOnly Property MaxFlowAtGiveWayUnopposed As FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWayUnopposed
             Get
                 Return _MaxFlowAtGiveWayUnopposed
             End Get
@@ -100,7 +100,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxCongestedCapacity As FlowPcuNode
+        Public ReadOnly Property MaxCongestedCapacity As FlowPcuNode Implements IConflictHolder.MaxCongestedCapacity
             Get
                 Return _MaxCongestedCapacity
             End Get
@@ -108,7 +108,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UseRR67 As BoolDataItem
+        Public ReadOnly Property UseRR67 As BoolDataItem Implements IConflictHolder.UseRR67
             Get
                 Return _UseRR67
             End Get
@@ -116,7 +116,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property NumberOfStorageSpaces As IntNode
+        Public ReadOnly Property NumberOfStorageSpaces As IntNode Implements IConflictHolder.NumberOfStorageSpaces
             Get
                 Return _NumberOfStorageSpaces
             End Get
@@ -124,7 +124,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property RadiusOfTurn As DistanceNode
+        Public ReadOnly Property RadiusOfTurn As DistanceNode Implements IConflictHolder.RadiusOfTurn
             Get
                 Return _RadiusOfTurn
             End Get
@@ -132,7 +132,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property VisibilityRestricted As BoolDataItem
+        Public ReadOnly Property VisibilityRestricted As BoolDataItem Implements IConflictHolder.VisibilityRestricted
             Get
                 Return _VisibilityRestricted
             End Get
@@ -140,7 +140,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property VisibilityRestrictedBy As VisibilityRestrictedByType
+        Public ReadOnly Property VisibilityRestrictedBy As VisibilityRestrictedByType Implements IConflictHolder.VisibilityRestrictedBy
             Get
                 Return _VisibilityRestrictedBy
             End Get
@@ -148,7 +148,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property VisibilityRestrictedByLink As MetaString
+        Public ReadOnly Property VisibilityRestrictedByLink As MetaString Implements IConflictHolder.VisibilityRestrictedByLink
             Get
                 Return _VisibilityRestrictedByLink
             End Get
@@ -156,7 +156,7 @@ Namespace TransytResults
 
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property VisibilityRestrictedByTrafficStream As MetaString
+        Public ReadOnly Property VisibilityRestrictedByTrafficStream As MetaString Implements IConflictHolder.VisibilityRestrictedByTrafficStream
             Get
                 Return _VisibilityRestrictedByTrafficStream
             End Get

@@ -54,7 +54,7 @@ Public Class GiveWayEntry
     Private WithEvents _SameAsMajorLink As BoolDataItem
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property SameAsMajorLink() As BoolDataItem
+    Public ReadOnly Property SameAsMajorLink() As BoolDataItem Implements IConflictHolder.SameAsMajorLink
         Get
             Return _SameAsMajorLink
         End Get
@@ -63,7 +63,7 @@ Public Class GiveWayEntry
     Private WithEvents _PercentageOpposed As IntNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property PercentageOpposed() As IntNode
+    Public ReadOnly Property PercentageOpposed() As IntNode Implements IConflictHolder.PercentageOpposed
         Get
             Return _PercentageOpposed
         End Get
@@ -72,7 +72,7 @@ Public Class GiveWayEntry
     Private WithEvents _OpposedByConflict1Only As IntNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property OpposedByConflict1Only() As IntNode
+    Public ReadOnly Property OpposedByConflict1Only() As IntNode Implements IConflictHolder.OpposedByConflict1Only
         Get
             Return _OpposedByConflict1Only
         End Get
@@ -81,7 +81,7 @@ Public Class GiveWayEntry
     Private WithEvents _MaxFlowAtGiveWay As FlowPcuNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MaxFlowAtGiveWay() As FlowPcuNode
+    Public ReadOnly Property MaxFlowAtGiveWay() As FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWay
         Get
             Return _MaxFlowAtGiveWay
         End Get
@@ -90,7 +90,7 @@ Public Class GiveWayEntry
     Private WithEvents _MaxFlowAtGiveWayUnopposed As FlowPcuNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MaxFlowAtGiveWayUnopposed() As FlowPcuNode
+    Public ReadOnly Property MaxFlowAtGiveWayUnopposed() As FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWayUnopposed
         Get
             Return _MaxFlowAtGiveWayUnopposed
         End Get
@@ -99,7 +99,7 @@ Public Class GiveWayEntry
     Private WithEvents _MaxCongestedCapacity As FlowPcuNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MaxCongestedCapacity() As FlowPcuNode
+    Public ReadOnly Property MaxCongestedCapacity() As FlowPcuNode Implements IConflictHolder.MaxCongestedCapacity
         Get
             Return _MaxCongestedCapacity
         End Get
@@ -108,7 +108,7 @@ Public Class GiveWayEntry
     Private WithEvents _UseRR67 As BoolDataItem
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property UseRR67() As BoolDataItem
+    Public ReadOnly Property UseRR67() As BoolDataItem Implements IConflictHolder.UseRR67
         Get
             Return _UseRR67
         End Get
@@ -117,7 +117,7 @@ Public Class GiveWayEntry
     Private WithEvents _NumberOfStorageSpaces As IntNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property NumberOfStorageSpaces() As IntNode
+    Public ReadOnly Property NumberOfStorageSpaces() As IntNode Implements IConflictHolder.NumberOfStorageSpaces
         Get
             Return _NumberOfStorageSpaces
         End Get
@@ -126,7 +126,7 @@ Public Class GiveWayEntry
     Private WithEvents _RadiusOfTurn As DistanceNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property RadiusOfTurn() As DistanceNode
+    Public ReadOnly Property RadiusOfTurn() As DistanceNode Implements IConflictHolder.RadiusOfTurn
         Get
             Return _RadiusOfTurn
         End Get
@@ -135,7 +135,7 @@ Public Class GiveWayEntry
     Private WithEvents _VisibilityRestricted As BoolDataItem
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestricted() As BoolDataItem
+    Public ReadOnly Property VisibilityRestricted() As BoolDataItem Implements IConflictHolder.VisibilityRestricted
         Get
             Return _VisibilityRestricted
         End Get
@@ -144,7 +144,7 @@ Public Class GiveWayEntry
     Private WithEvents _VisibilityRestrictedBy As VisibilityRestrictedByType
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestrictedBy() As VisibilityRestrictedByType
+    Public ReadOnly Property VisibilityRestrictedBy() As VisibilityRestrictedByType Implements IConflictHolder.VisibilityRestrictedBy
         Get
             Return _VisibilityRestrictedBy
         End Get
@@ -153,7 +153,7 @@ Public Class GiveWayEntry
     Private WithEvents _VisibilityRestrictedByLink As MetaString
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestrictedByLink() As MetaString
+    Public ReadOnly Property VisibilityRestrictedByLink() As MetaString Implements IConflictHolder.VisibilityRestrictedByLink
         Get
             Return _VisibilityRestrictedByLink
         End Get
@@ -162,7 +162,7 @@ Public Class GiveWayEntry
     Private WithEvents _VisibilityRestrictedByTrafficStream As MetaString
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestrictedByTrafficStream() As MetaString
+    Public ReadOnly Property VisibilityRestrictedByTrafficStream() As MetaString Implements IConflictHolder.VisibilityRestrictedByTrafficStream
         Get
             Return _VisibilityRestrictedByTrafficStream
         End Get

@@ -406,7 +406,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _SameAsMajorLink As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property SameAsMajorLink() As DataTypes.BoolDataItem
+    Public ReadOnly Property SameAsMajorLink() As DataTypes.BoolDataItem Implements IConflictHolder.SameAsMajorLink
         Get
             Return _SameAsMajorLink
         End Get
@@ -414,7 +414,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _PercentageOpposed As DataTypes.IntNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property PercentageOpposed() As DataTypes.IntNode
+    Public ReadOnly Property PercentageOpposed() As DataTypes.IntNode Implements IConflictHolder.PercentageOpposed
         Get
             Return _PercentageOpposed
         End Get
@@ -422,7 +422,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _OpposedByConflict1Only As DataTypes.IntNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property OpposedByConflict1Only() As DataTypes.IntNode
+    Public ReadOnly Property OpposedByConflict1Only() As DataTypes.IntNode Implements IConflictHolder.OpposedByConflict1Only
         Get
             Return _OpposedByConflict1Only
         End Get
@@ -430,7 +430,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _MaxFlowAtGiveWay As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property MaxFlowAtGiveWay() As DataTypes.FlowPcuNode
+    Public ReadOnly Property MaxFlowAtGiveWay() As DataTypes.FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWay
         Get
             Return _MaxFlowAtGiveWay
         End Get
@@ -438,7 +438,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _MaxFlowAtGiveWayUnopposed As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property MaxFlowAtGiveWayUnopposed() As DataTypes.FlowPcuNode
+    Public ReadOnly Property MaxFlowAtGiveWayUnopposed() As DataTypes.FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWayUnopposed
         Get
             Return _MaxFlowAtGiveWayUnopposed
         End Get
@@ -446,7 +446,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _MaxCongestedCapacity As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property MaxCongestedCapacity() As DataTypes.FlowPcuNode
+    Public ReadOnly Property MaxCongestedCapacity() As DataTypes.FlowPcuNode Implements IConflictHolder.MaxCongestedCapacity
         Get
             Return _MaxCongestedCapacity
         End Get
@@ -454,7 +454,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _UseRR67 As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property UseRR67() As DataTypes.BoolDataItem
+    Public ReadOnly Property UseRR67() As DataTypes.BoolDataItem Implements IConflictHolder.UseRR67
         Get
             Return _UseRR67
         End Get
@@ -462,7 +462,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _NumberOfStorageSpaces As DataTypes.IntNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property NumberOfStorageSpaces() As DataTypes.IntNode
+    Public ReadOnly Property NumberOfStorageSpaces() As DataTypes.IntNode Implements IConflictHolder.NumberOfStorageSpaces
         Get
             Return _NumberOfStorageSpaces
         End Get
@@ -470,7 +470,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _RadiusOfTurn As DataTypes.DistanceNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property RadiusOfTurn() As DataTypes.DistanceNode
+    Public ReadOnly Property RadiusOfTurn() As DataTypes.DistanceNode Implements IConflictHolder.RadiusOfTurn
         Get
             Return _RadiusOfTurn
         End Get
@@ -478,7 +478,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _VisibilityRestricted As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestricted() As DataTypes.BoolDataItem
+    Public ReadOnly Property VisibilityRestricted() As DataTypes.BoolDataItem Implements IConflictHolder.VisibilityRestricted
         Get
             Return _VisibilityRestricted
         End Get
@@ -486,7 +486,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _VisibilityRestrictedBy As VisibilityRestrictedByType
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestrictedBy() As VisibilityRestrictedByType
+    Public ReadOnly Property VisibilityRestrictedBy() As VisibilityRestrictedByType Implements IConflictHolder.VisibilityRestrictedBy
         Get
             Return _VisibilityRestrictedBy
         End Get
@@ -494,7 +494,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _VisibilityRestrictedByLink As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestrictedByLink() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property VisibilityRestrictedByLink() As Framework.DataModel.Types.MetaString Implements IConflictHolder.VisibilityRestrictedByLink
         Get
             Return _VisibilityRestrictedByLink
         End Get
@@ -502,7 +502,7 @@ Public Class GiveWayRecord
 
     Private WithEvents _VisibilityRestrictedByTrafficStream As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property VisibilityRestrictedByTrafficStream() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property VisibilityRestrictedByTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflictHolder.VisibilityRestrictedByTrafficStream
         Get
             Return _VisibilityRestrictedByTrafficStream
         End Get

@@ -6,11 +6,14 @@ Imports Framework.DataModel.Types
 Namespace TransytResults
 
     ''' <summary>
-    ''' One assignment path: its flows by vehicle kind and its flows and results per time segment.
+    ''' One assignment path between two locations: its items, its flows by vehicle kind and its flows and results per time segment.
     ''' </summary>
     Public Interface IAssignmentPath
-        Inherits IUniquelyIdentified
+        Inherits IModelObject
 
+        ReadOnly Property FromLocation As MetaString
+        ReadOnly Property ToLocation As MetaString
+        ReadOnly Property PathItems As MetaCSV
         ReadOnly Property NormalFlows As IOdpathFlows
         ReadOnly Property BusFlows As IOdpathFlows
         ReadOnly Property TramFlows As IOdpathFlows

@@ -6,11 +6,19 @@ Imports Framework.DataModel.Types
 Namespace TransytResults
 
     ''' <summary>
-    ''' Indexed walk-on-red conflict.
+    ''' Indexed walk-on-red conflict between a controlling side and crossing pedestrians.
     ''' </summary>
     Public Interface IConflict2
         Inherits IModelObject
         Inherits Framework.DataModel.IHasIndex
+
+        ReadOnly Property Description As MetaString
+        ReadOnly Property ControllingType As ControllingTypeSetting
+        ReadOnly Property ControllingLink As MetaString
+        ReadOnly Property ControllingTrafficStream As MetaString
+        ReadOnly Property PedestrianTrafficDirection As FirstVehicleDirectionSetting
+        ReadOnly Property VehicleSaturationFlow As FlowPcuNode
+        ReadOnly Property VehicleClearanceTime As DoubleField
 
     End Interface
 

@@ -6,12 +6,28 @@ Imports Framework.DataModel.Types
 Namespace TransytResults
 
     ''' <summary>
-    ''' Flows and results of a flow matrix element in one time segment.
+    ''' Flows and journey times of a flow matrix element in one time segment.
     ''' </summary>
     Public Interface IFlowAndResult2
         Inherits ITimeSegmentItem
 
+        ReadOnly Property NewNormalStorage As BoolDataItem
         ReadOnly Property NormalFlows As ISchemaEnumerable(Of INormalFlowType)
+        ReadOnly Property NormalFlow As PcuFlowItem
+        ReadOnly Property NormalFlowPCU As FlowPcuNode
+        ReadOnly Property NormalFlowVeh As FlowNode
+        ReadOnly Property BusFlow As PcuFlowItem
+        ReadOnly Property BusFlowPCU As FlowPcuNode
+        ReadOnly Property BusFlowVeh As FlowNode
+        ReadOnly Property TramFlow As PcuFlowItem
+        ReadOnly Property TramFlowPCU As FlowPcuNode
+        ReadOnly Property TramFlowVeh As FlowNode
+        ReadOnly Property PedestrianFlow As FlowPcuNode
+        ReadOnly Property AvgJourneyTime As SecondMetricItemB
+        ReadOnly Property NormalJourneyTime As SecondMetricItemB
+        ReadOnly Property BusJourneyTime As SecondMetricItemB
+        ReadOnly Property TramJourneyTime As SecondMetricItemB
+        ReadOnly Property PedestrianJourneyTime As SecondMetricItemB
 
     End Interface
 

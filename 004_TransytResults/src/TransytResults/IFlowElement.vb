@@ -6,11 +6,13 @@ Imports Framework.DataModel.Types
 Namespace TransytResults
 
     ''' <summary>
-    ''' One element of a flow matrix, with its flows and results per time segment.
+    ''' One from/to element of a flow matrix, with its flows and results per time segment.
     ''' </summary>
     Public Interface IFlowElement
         Inherits IModelObject
 
+        ReadOnly Property FromLocation As MetaString
+        ReadOnly Property ToLocation As MetaString
         ReadOnly Property FlowsAndResults As ISchemaEnumerable(Of IFlowAndResult2)
 
     End Interface

@@ -22,7 +22,7 @@ Public Class LinkFlowSet
 
   Private m_bIsDisposed As Boolean
 
-  <Core.CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting
+  <Core.CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting Implements IFlowOwner.ProfileType
     Get
       Return _ProfileType
     End Get

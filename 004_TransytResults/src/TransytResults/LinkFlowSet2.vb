@@ -39,7 +39,7 @@ Public Class LinkFlowSet2
     End Property
 
     Private WithEvents _ProfileType As ProfileTypeSetting
-    <CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting
+    <CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting Implements IFlowOwner.ProfileType
       Get 
         Return _ProfileType
       End Get 

@@ -41,7 +41,7 @@ Public Class PathSegmentFlow
 
     Private WithEvents _ProfileType As TransytResults.ProfileTypeSetting
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting
+    Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting Implements IFlowOwner.ProfileType
         Get
             Return _ProfileType
         End Get

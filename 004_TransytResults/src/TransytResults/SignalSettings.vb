@@ -107,28 +107,28 @@ Public Class SignalSettings
     Public ReadOnly Property Schema as SchemaModel.SchemaElement implements Core.IHierarchyNode.Schema
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ControllerStream as Framework.DataModel.Types.MetaString
+    Public ReadOnly Property ControllerStream as Framework.DataModel.Types.MetaString Implements ISignalSettings.ControllerStream
     Get
         Return _ControllerStream
     End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Phase as Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Phase as Framework.DataModel.Types.MetaString Implements ISignalSettings.Phase
     Get
         Return _Phase
     End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Phase2Enabled as DataTypes.BoolDataItem
+    Public ReadOnly Property Phase2Enabled as DataTypes.BoolDataItem Implements ISignalSettings.Phase2Enabled
     Get
         Return _Phase2Enabled
     End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Phase2 as Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Phase2 as Framework.DataModel.Types.MetaString Implements ISignalSettings.Phase2
     Get
         Return _Phase2
     End Get

@@ -52,27 +52,27 @@ Public Class SignalSettings2
 
 #Region "Properties"
     <CollectionItem(True, False)>
-    Public ReadOnly Property ControllerStream() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property ControllerStream() As Framework.DataModel.Types.MetaString Implements ISignalSettings.ControllerStream
         Get
             Return _ControllerStream
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property Phase() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Phase() As Framework.DataModel.Types.MetaString Implements ISignalSettings.Phase
         Get
             Return _Phase
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Phase2Enabled() As BoolDataItem
+    Public ReadOnly Property Phase2Enabled() As BoolDataItem Implements ISignalSettings.Phase2Enabled
         Get
             Return _Phase2Enabled
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Phase2() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Phase2() As Framework.DataModel.Types.MetaString Implements ISignalSettings.Phase2
         Get
             Return _Phase2
         End Get

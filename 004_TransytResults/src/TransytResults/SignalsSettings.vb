@@ -232,26 +232,26 @@ Public Class SignalsSettings
     Private WithEvents _Phase2 As MetaString
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property ControllerStream As MetaString
+    Public ReadOnly Property ControllerStream As MetaString Implements ISignalSettings.ControllerStream
         Get
             Return _ControllerStream
         End Get
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Phase As MetaString
+    Public ReadOnly Property Phase As MetaString Implements ISignalSettings.Phase
         Get
             Return _Phase
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Phase2Enabled As BoolDataItem
+    Public ReadOnly Property Phase2Enabled As BoolDataItem Implements ISignalSettings.Phase2Enabled
         Get
             Return _Phase2Enabled
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Phase2 As MetaString
+    Public ReadOnly Property Phase2 As MetaString Implements ISignalSettings.Phase2
         Get
             Return _Phase2
         End Get

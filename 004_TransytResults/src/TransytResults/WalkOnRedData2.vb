@@ -41,7 +41,7 @@ Public Class WalkOnRedData2
 	''' <summary>Pedestrian Traffic Direction</summary>
 	Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
 	<CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianTrafficDirection As FirstVehicleDirectionSetting
+	Public ReadOnly Property PedestrianTrafficDirection As FirstVehicleDirectionSetting Implements IConflictOwner.PedestrianTrafficDirection
 		Get
 			Return _PedestrianTrafficDirection
 		End Get
@@ -50,7 +50,7 @@ Public Class WalkOnRedData2
 	''' <summary>Look Direction</summary>
 	Private WithEvents _PedestrianLookDirection As PedestrianLookSetting
 	<CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianLookDirection As PedestrianLookSetting
+	Public ReadOnly Property PedestrianLookDirection As PedestrianLookSetting Implements IConflictOwner.PedestrianLookDirection
 		Get
 			Return _PedestrianLookDirection
 		End Get
@@ -59,7 +59,7 @@ Public Class WalkOnRedData2
 	''' <summary>Pedestrian Crossing Style</summary>
 	Private WithEvents _PedestrianCrossingStyle As PedestrianCrossingSetting
 	<CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianCrossingStyle As PedestrianCrossingSetting
+	Public ReadOnly Property PedestrianCrossingStyle As PedestrianCrossingSetting Implements IConflictOwner.PedestrianCrossingStyle
 		Get
 			Return _PedestrianCrossingStyle
 		End Get
@@ -68,7 +68,7 @@ Public Class WalkOnRedData2
 	''' <summary>Number Of Lanes</summary>
 	Private WithEvents _NumberOfLanes As IntNode
 	<CollectionItem(True, False)>
-	Public ReadOnly Property NumberOfLanes As IntNode
+	Public ReadOnly Property NumberOfLanes As IntNode Implements IConflictOwner.NumberOfLanes
 		Get
 			Return _NumberOfLanes
 		End Get
@@ -77,7 +77,7 @@ Public Class WalkOnRedData2
 	''' <summary>Crossing Width</summary>
 	Private WithEvents _CrossingWidth As DistanceNode
 	<CollectionItem(True, False)>
-	Public ReadOnly Property CrossingWidth As DistanceNode
+	Public ReadOnly Property CrossingWidth As DistanceNode Implements IConflictOwner.CrossingWidth
 		Get
 			Return _CrossingWidth
 		End Get
@@ -86,7 +86,7 @@ Public Class WalkOnRedData2
 	''' <summary>Vehicle Bunching Scaling Factor</summary>
 	Private WithEvents _VehicleBunchingScalingFactor As IntNode
 	<CollectionItem(True, False)>
-	Public ReadOnly Property VehicleBunchingScalingFactor As IntNode
+	Public ReadOnly Property VehicleBunchingScalingFactor As IntNode Implements IConflictOwner.VehicleBunchingScalingFactor
 		Get
 			Return _VehicleBunchingScalingFactor
 		End Get
@@ -95,7 +95,7 @@ Public Class WalkOnRedData2
 	''' <summary>Pedestrian Under 18s</summary>
 	Private WithEvents _PedestrianUnder18s As DoubleField
 	<CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianUnder18s As DoubleField
+	Public ReadOnly Property PedestrianUnder18s As DoubleField Implements IConflictOwner.PedestrianUnder18s
 		Get
 			Return _PedestrianUnder18s
 		End Get
@@ -104,7 +104,7 @@ Public Class WalkOnRedData2
 	''' <summary>Pedestrian Over 60s</summary>
 	Private WithEvents _PedestrianOver60 As DoubleField
 	<CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianOver60 As DoubleField
+	Public ReadOnly Property PedestrianOver60 As DoubleField Implements IConflictOwner.PedestrianOver60
 		Get
 			Return _PedestrianOver60
 		End Get
@@ -113,7 +113,7 @@ Public Class WalkOnRedData2
 	''' <summary>Pedestrian Impaired</summary>
 	Private WithEvents _PedestrianImpaired As DoubleField
 	<CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianImpaired As DoubleField
+	Public ReadOnly Property PedestrianImpaired As DoubleField Implements IConflictOwner.PedestrianImpaired
 		Get
 			Return _PedestrianImpaired
 		End Get

@@ -46,63 +46,63 @@ Namespace TransytResults
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting
+		Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflictOwner.PedestrianTrafficDirection
 			Get
 				Return _PedestrianTrafficDirection
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property PedestrianLookDirection() As PedestrianLookSetting
+		Public ReadOnly Property PedestrianLookDirection() As PedestrianLookSetting Implements IConflictOwner.PedestrianLookDirection
 			Get
 				Return _PedestrianLookDirection
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property PedestrianCrossingStyle() As PedestrianCrossingSetting
+		Public ReadOnly Property PedestrianCrossingStyle() As PedestrianCrossingSetting Implements IConflictOwner.PedestrianCrossingStyle
 			Get
 				Return _PedestrianCrossingStyle
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property NumberOfLanes() As DataTypes.IntNode
+		Public ReadOnly Property NumberOfLanes() As DataTypes.IntNode Implements IConflictOwner.NumberOfLanes
 			Get
 				Return _NumberOfLanes
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property CrossingWidth() As DataTypes.DistanceNode
+		Public ReadOnly Property CrossingWidth() As DataTypes.DistanceNode Implements IConflictOwner.CrossingWidth
 			Get
 				Return _CrossingWidth
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property VehicleBunchingScalingFactor() As DataTypes.IntNode
+		Public ReadOnly Property VehicleBunchingScalingFactor() As DataTypes.IntNode Implements IConflictOwner.VehicleBunchingScalingFactor
 			Get
 				Return _VehicleBunchingScalingFactor
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property PedestrianUnder18s() As DataTypes.DoubleField
+		Public ReadOnly Property PedestrianUnder18s() As DataTypes.DoubleField Implements IConflictOwner.PedestrianUnder18s
 			Get
 				Return _PedestrianUnder18s
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property PedestrianOver60() As DataTypes.DoubleField
+		Public ReadOnly Property PedestrianOver60() As DataTypes.DoubleField Implements IConflictOwner.PedestrianOver60
 			Get
 				Return _PedestrianOver60
 			End Get
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property PedestrianImpaired() As DataTypes.DoubleField
+		Public ReadOnly Property PedestrianImpaired() As DataTypes.DoubleField Implements IConflictOwner.PedestrianImpaired
 			Get
 				Return _PedestrianImpaired
 			End Get

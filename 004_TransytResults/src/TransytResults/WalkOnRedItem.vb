@@ -38,63 +38,63 @@ Namespace TransytResults
 
         Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting
+        Public ReadOnly Property PedestrianTrafficDirection() As FirstVehicleDirectionSetting Implements IConflictOwner.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
         End Property
         Private WithEvents _PedestrianLookDirection As PedestrianLookSetting
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianLookDirection() As PedestrianLookSetting
+        Public ReadOnly Property PedestrianLookDirection() As PedestrianLookSetting Implements IConflictOwner.PedestrianLookDirection
             Get
                 Return _PedestrianLookDirection
             End Get
         End Property
         Private WithEvents _PedestrianCrossingStyle As PedestrianCrossingSetting
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianCrossingStyle() As PedestrianCrossingSetting
+        Public ReadOnly Property PedestrianCrossingStyle() As PedestrianCrossingSetting Implements IConflictOwner.PedestrianCrossingStyle
             Get
                 Return _PedestrianCrossingStyle
             End Get
         End Property
         Private WithEvents _NumberOfLanes As IntNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property NumberOfLanes() As IntNode
+        Public ReadOnly Property NumberOfLanes() As IntNode Implements IConflictOwner.NumberOfLanes
             Get
                 Return _NumberOfLanes
             End Get
         End Property
         Private WithEvents _CrossingWidth As DistanceNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property CrossingWidth() As DistanceNode
+        Public ReadOnly Property CrossingWidth() As DistanceNode Implements IConflictOwner.CrossingWidth
             Get
                 Return _CrossingWidth
             End Get
         End Property
         Private WithEvents _VehicleBunchingScalingFactor As IntNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property VehicleBunchingScalingFactor() As IntNode
+        Public ReadOnly Property VehicleBunchingScalingFactor() As IntNode Implements IConflictOwner.VehicleBunchingScalingFactor
             Get
                 Return _VehicleBunchingScalingFactor
             End Get
         End Property
         Private WithEvents _PedestrianUnder18s As DoubleField
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianUnder18s() As DoubleField
+        Public ReadOnly Property PedestrianUnder18s() As DoubleField Implements IConflictOwner.PedestrianUnder18s
             Get
                 Return _PedestrianUnder18s
             End Get
         End Property
         Private WithEvents _PedestrianOver60 As DoubleField
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianOver60() As DoubleField
+        Public ReadOnly Property PedestrianOver60() As DoubleField Implements IConflictOwner.PedestrianOver60
             Get
                 Return _PedestrianOver60
             End Get
         End Property
         Private WithEvents _PedestrianImpaired As DoubleField
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianImpaired() As DoubleField
+        Public ReadOnly Property PedestrianImpaired() As DoubleField Implements IConflictOwner.PedestrianImpaired
             Get
                 Return _PedestrianImpaired
             End Get

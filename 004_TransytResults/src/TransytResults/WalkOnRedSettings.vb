@@ -58,55 +58,55 @@ Namespace TransytResults
         End Property
 
         ' Properties ===============================================================
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianTrafficDirection As FirstVehicleDirectionSetting
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianTrafficDirection As FirstVehicleDirectionSetting Implements IConflictOwner.PedestrianTrafficDirection
             Get
                 Return _PedestrianTrafficDirection
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianLookDirection As PedestrianLookSetting
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianLookDirection As PedestrianLookSetting Implements IConflictOwner.PedestrianLookDirection
             Get
                 Return _PedestrianLookDirection
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianCrossingStyle As PedestrianCrossingSetting
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianCrossingStyle As PedestrianCrossingSetting Implements IConflictOwner.PedestrianCrossingStyle
             Get
                 Return _PedestrianCrossingStyle
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property NumberOfLanes As IntNode
+        <CollectionItem(True, False)> Public ReadOnly Property NumberOfLanes As IntNode Implements IConflictOwner.NumberOfLanes
             Get
                 Return _NumberOfLanes
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property CrossingWidth As DistanceNode
+        <CollectionItem(True, False)> Public ReadOnly Property CrossingWidth As DistanceNode Implements IConflictOwner.CrossingWidth
             Get
                 Return _CrossingWidth
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property VehicleBunchingScalingFactor As IntNode
+        <CollectionItem(True, False)> Public ReadOnly Property VehicleBunchingScalingFactor As IntNode Implements IConflictOwner.VehicleBunchingScalingFactor
             Get
                 Return _VehicleBunchingScalingFactor
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianUnder18s As DoubleField
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianUnder18s As DoubleField Implements IConflictOwner.PedestrianUnder18s
             Get
                 Return _PedestrianUnder18s
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianOver60 As DoubleField
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianOver60 As DoubleField Implements IConflictOwner.PedestrianOver60
             Get
                 Return _PedestrianOver60
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianImpaired As DoubleField
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianImpaired As DoubleField Implements IConflictOwner.PedestrianImpaired
             Get
                 Return _PedestrianImpaired
             End Get

@@ -265,7 +265,7 @@ Public Class AssignmentMatrixPathsPath
 
     Private WithEvents _FromLocation As MetaString
     <CollectionItem(True, False)>
-    Public ReadOnly Property FromLocation() As MetaString
+    Public ReadOnly Property FromLocation() As MetaString Implements IAssignmentPath.FromLocation
         Get
             Return _FromLocation
         End Get
@@ -273,7 +273,7 @@ Public Class AssignmentMatrixPathsPath
 
     Private WithEvents _ToLocation As MetaString
     <CollectionItem(True, False)>
-    Public ReadOnly Property ToLocation() As MetaString
+    Public ReadOnly Property ToLocation() As MetaString Implements IAssignmentPath.ToLocation
         Get
             Return _ToLocation
         End Get
@@ -281,7 +281,7 @@ Public Class AssignmentMatrixPathsPath
 
     Private WithEvents _PathItems As MetaCSV
     <CollectionItem(True, False)>
-    Public ReadOnly Property PathItems() As MetaCSV
+    Public ReadOnly Property PathItems() As MetaCSV Implements IAssignmentPath.PathItems
         Get
             Return _PathItems
         End Get

@@ -63,7 +63,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>Normal</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property NormalCalculatedFlowPCU() As FlowPcuNode
+    Public ReadOnly Property NormalCalculatedFlowPCU() As FlowPcuNode Implements IFlowAndResult.NormalCalculatedFlowPCU
         Get
             Return Me._NormalCalculatedFlowPCU
         End Get
@@ -73,7 +73,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>Normal</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property NormalCalculatedFlowVeh() As FlowNode
+    Public ReadOnly Property NormalCalculatedFlowVeh() As FlowNode Implements IFlowAndResult.NormalCalculatedFlowVeh
         Get
             Return Me._NormalCalculatedFlowVeh
         End Get
@@ -83,7 +83,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>Bus</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property BusCalculatedFlowPCU() As FlowPcuNode
+    Public ReadOnly Property BusCalculatedFlowPCU() As FlowPcuNode Implements IFlowAndResult.BusCalculatedFlowPCU
         Get
             Return Me._BusCalculatedFlowPCU
         End Get
@@ -93,7 +93,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>Bus</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property BusCalculatedFlowVeh() As FlowNode
+    Public ReadOnly Property BusCalculatedFlowVeh() As FlowNode Implements IFlowAndResult.BusCalculatedFlowVeh
         Get
             Return Me._BusCalculatedFlowVeh
         End Get
@@ -103,7 +103,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>Tram</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property TramCalculatedFlowPCU() As FlowPcuNode
+    Public ReadOnly Property TramCalculatedFlowPCU() As FlowPcuNode Implements IFlowAndResult.TramCalculatedFlowPCU
         Get
             Return Me._TramCalculatedFlowPCU
         End Get
@@ -113,7 +113,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>Tram</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property TramCalculatedFlowVeh() As FlowNode
+    Public ReadOnly Property TramCalculatedFlowVeh() As FlowNode Implements IFlowAndResult.TramCalculatedFlowVeh
         Get
             Return Me._TramCalculatedFlowVeh
         End Get
@@ -210,7 +210,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>CalcCost</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property NormalCalculatedCost() As DoubleField
+    Public ReadOnly Property NormalCalculatedCost() As DoubleField Implements IFlowAndResult.NormalCalculatedCost
         Get
             Return Me._NormalCalculatedCost
         End Get
@@ -220,7 +220,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>CalcCost</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property BusCalculatedCost() As DoubleField
+    Public ReadOnly Property BusCalculatedCost() As DoubleField Implements IFlowAndResult.BusCalculatedCost
         Get
             Return Me._BusCalculatedCost
         End Get
@@ -230,7 +230,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
     '''<summary>CalcCost</summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property TramCalculatedCost() As DoubleField
+    Public ReadOnly Property TramCalculatedCost() As DoubleField Implements IFlowAndResult.TramCalculatedCost
         Get
             Return Me._TramCalculatedCost
         End Get
@@ -242,7 +242,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
     ''' the others, not computed in this class.
     ''' </summary>
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedTotalFlowPCU() As FlowPcuNode
+    Public ReadOnly Property CalculatedTotalFlowPCU() As FlowPcuNode Implements IFlowAndResult.CalculatedTotalFlowPCU
         Get
             Return Me._CalculatedTotalFlowPCU
         End Get
@@ -250,7 +250,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
     Private WithEvents _CalculatedTotalFlowPCU As FlowPcuNode
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedTotalFlowVeh() As FlowNode
+    Public ReadOnly Property CalculatedTotalFlowVeh() As FlowNode Implements IFlowAndResult.CalculatedTotalFlowVeh
         Get
             Return Me._CalculatedTotalFlowVeh
         End Get
@@ -276,7 +276,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedTotalCost() As DoubleField
+    Public ReadOnly Property CalculatedTotalCost() As DoubleField Implements IFlowAndResult.CalculatedTotalCost
         Get
             Return Me._CalculatedTotalCost
         End Get

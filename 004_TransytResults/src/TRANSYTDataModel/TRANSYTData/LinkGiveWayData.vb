@@ -53,7 +53,7 @@ Public Class LinkGiveWayData
     Private WithEvents _SameAsMajorLink As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property SameAsMajorLink() As BoolDataItem
+    Public ReadOnly Property SameAsMajorLink() As BoolDataItem Implements IConflictHolder.SameAsMajorLink
         Get
             Return Me._SameAsMajorLink
         End Get
@@ -62,7 +62,7 @@ Public Class LinkGiveWayData
     Private WithEvents _PercentageOpposed As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property PercentageOpposed() As IntNode
+    Public ReadOnly Property PercentageOpposed() As IntNode Implements IConflictHolder.PercentageOpposed
         Get
             Return Me._PercentageOpposed
         End Get
@@ -71,7 +71,7 @@ Public Class LinkGiveWayData
     Private WithEvents _OpposedByConflict1Only As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property OpposedByConflict1Only() As IntNode
+    Public ReadOnly Property OpposedByConflict1Only() As IntNode Implements IConflictHolder.OpposedByConflict1Only
         Get
             Return Me._OpposedByConflict1Only
         End Get
@@ -80,7 +80,7 @@ Public Class LinkGiveWayData
     Private WithEvents _MaxFlowAtGiveWay As FlowPcuNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MaxFlowAtGiveWay() As FlowPcuNode
+    Public ReadOnly Property MaxFlowAtGiveWay() As FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWay
         Get
             Return Me._MaxFlowAtGiveWay
         End Get
@@ -90,7 +90,7 @@ Public Class LinkGiveWayData
     Private WithEvents _MaxFlowAtGiveWayUnopposed As FlowPcuNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MaxFlowAtGiveWayUnopposed() As FlowPcuNode
+    Public ReadOnly Property MaxFlowAtGiveWayUnopposed() As FlowPcuNode Implements IConflictHolder.MaxFlowAtGiveWayUnopposed
         Get
             Return Me._MaxFlowAtGiveWayUnopposed
         End Get
@@ -100,7 +100,7 @@ Public Class LinkGiveWayData
     Private WithEvents _MaxCongestedCapacity As FlowPcuNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MaxCongestedCapacity() As FlowPcuNode
+    Public ReadOnly Property MaxCongestedCapacity() As FlowPcuNode Implements IConflictHolder.MaxCongestedCapacity
         Get
             Return Me._MaxCongestedCapacity
         End Get
@@ -110,7 +110,7 @@ Public Class LinkGiveWayData
     Private WithEvents _UseRR67 As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UseRR67() As BoolDataItem
+    Public ReadOnly Property UseRR67() As BoolDataItem Implements IConflictHolder.UseRR67
         Get
             Return Me._UseRR67
         End Get
@@ -120,7 +120,7 @@ Public Class LinkGiveWayData
     Private WithEvents _NumberOfStorageSpaces As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property NumberOfStorageSpaces() As IntNode
+    Public ReadOnly Property NumberOfStorageSpaces() As IntNode Implements IConflictHolder.NumberOfStorageSpaces
         Get
             Return Me._NumberOfStorageSpaces
         End Get
@@ -130,7 +130,7 @@ Public Class LinkGiveWayData
     Private WithEvents _RadiusOfTurn As DistanceNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property RadiusOfTurn() As DistanceNode
+    Public ReadOnly Property RadiusOfTurn() As DistanceNode Implements IConflictHolder.RadiusOfTurn
         Get
             Return Me._RadiusOfTurn
         End Get
@@ -140,7 +140,7 @@ Public Class LinkGiveWayData
     Private WithEvents _VisibilityRestricted As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property VisibilityRestricted() As BoolDataItem
+    Public ReadOnly Property VisibilityRestricted() As BoolDataItem Implements IConflictHolder.VisibilityRestricted
         Get
             Return Me._VisibilityRestricted
         End Get
@@ -150,7 +150,7 @@ Public Class LinkGiveWayData
     Private WithEvents _VisibilityRestrictedBy As VisibilityRestrictedByType
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property VisibilityRestrictedBy() As VisibilityRestrictedByType
+    Public ReadOnly Property VisibilityRestrictedBy() As VisibilityRestrictedByType Implements IConflictHolder.VisibilityRestrictedBy
         Get
             Return Me._VisibilityRestrictedBy
         End Get
@@ -160,7 +160,7 @@ Public Class LinkGiveWayData
     Private WithEvents _VisibilityRestrictedByLink As Framework.DataModel.Types.MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property VisibilityRestrictedByLink() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property VisibilityRestrictedByLink() As Framework.DataModel.Types.MetaString Implements IConflictHolder.VisibilityRestrictedByLink
         Get
             Return Me._VisibilityRestrictedByLink
         End Get
@@ -169,7 +169,7 @@ Public Class LinkGiveWayData
 
     Private WithEvents _VisibilityRestrictedByTrafficStream As Framework.DataModel.Types.MetaString
     <CollectionItem(True, False)>
-    Public ReadOnly Property VisibilityRestrictedByTrafficStream() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property VisibilityRestrictedByTrafficStream() As Framework.DataModel.Types.MetaString Implements IConflictHolder.VisibilityRestrictedByTrafficStream
         Get
             Return Me._VisibilityRestrictedByTrafficStream
         End Get

@@ -67,7 +67,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _NormalDispersalType As DispersionTypeNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property NormalDispersalType As DispersionTypeNode
+    Public ReadOnly Property NormalDispersalType As DispersionTypeNode Implements IAdvancedOptions.NormalDispersalType
         Get
             Return _NormalDispersalType
         End Get
@@ -76,7 +76,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _NormalDispersalCoefficient As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property NormalDispersalCoefficient As IntNode
+    Public ReadOnly Property NormalDispersalCoefficient As IntNode Implements IAdvancedOptions.NormalDispersalCoefficient
         Get
             Return _NormalDispersalCoefficient
         End Get
@@ -85,7 +85,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _NormalTravelTimeCoefficient As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property NormalTravelTimeCoefficient As IntNode
+    Public ReadOnly Property NormalTravelTimeCoefficient As IntNode Implements IAdvancedOptions.NormalTravelTimeCoefficient
         Get
             Return _NormalTravelTimeCoefficient
         End Get
@@ -94,7 +94,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _BusDispersalType As DispersionTypeNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property BusDispersalType As DispersionTypeNode
+    Public ReadOnly Property BusDispersalType As DispersionTypeNode Implements IAdvancedOptions.BusDispersalType
         Get
             Return _BusDispersalType
         End Get
@@ -103,7 +103,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _BusDispersionCoefficient1 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property BusDispersionCoefficient1 As IntNode
+    Public ReadOnly Property BusDispersionCoefficient1 As IntNode Implements IAdvancedOptions.BusDispersionCoefficient1
         Get
             Return _BusDispersionCoefficient1
         End Get
@@ -112,7 +112,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _BusDispersionCoefficient2 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property BusDispersionCoefficient2 As IntNode
+    Public ReadOnly Property BusDispersionCoefficient2 As IntNode Implements IAdvancedOptions.BusDispersionCoefficient2
         Get
             Return _BusDispersionCoefficient2
         End Get
@@ -121,7 +121,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _BusTravelTimeCoefficient1 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property BusTravelTimeCoefficient1 As IntNode
+    Public ReadOnly Property BusTravelTimeCoefficient1 As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient1
         Get
             Return _BusTravelTimeCoefficient1
         End Get
@@ -130,7 +130,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _BusTravelTimeCoefficient2 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property BusTravelTimeCoefficient2 As IntNode
+    Public ReadOnly Property BusTravelTimeCoefficient2 As IntNode Implements IAdvancedOptions.BusTravelTimeCoefficient2
         Get
             Return _BusTravelTimeCoefficient2
         End Get
@@ -139,7 +139,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TramDispersalType As DispersionTypeNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TramDispersalType As DispersionTypeNode
+    Public ReadOnly Property TramDispersalType As DispersionTypeNode Implements IAdvancedOptions.TramDispersalType
         Get
             Return _TramDispersalType
         End Get
@@ -148,7 +148,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TramDispersionCoefficient1 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TramDispersionCoefficient1 As IntNode
+    Public ReadOnly Property TramDispersionCoefficient1 As IntNode Implements IAdvancedOptions.TramDispersionCoefficient1
         Get
             Return _TramDispersionCoefficient1
         End Get
@@ -157,7 +157,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TramDispersionCoefficient2 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TramDispersionCoefficient2 As IntNode
+    Public ReadOnly Property TramDispersionCoefficient2 As IntNode Implements IAdvancedOptions.TramDispersionCoefficient2
         Get
             Return _TramDispersionCoefficient2
         End Get
@@ -166,7 +166,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TramTravelTimeCoefficient1 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TramTravelTimeCoefficient1 As IntNode
+    Public ReadOnly Property TramTravelTimeCoefficient1 As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient1
         Get
             Return _TramTravelTimeCoefficient1
         End Get
@@ -175,7 +175,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TramTravelTimeCoefficient2 As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TramTravelTimeCoefficient2 As IntNode
+    Public ReadOnly Property TramTravelTimeCoefficient2 As IntNode Implements IAdvancedOptions.TramTravelTimeCoefficient2
         Get
             Return _TramTravelTimeCoefficient2
         End Get
@@ -184,7 +184,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _UseBusNetworkDefaultAcceleration As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UseBusNetworkDefaultAcceleration As BoolDataItem
+    Public ReadOnly Property UseBusNetworkDefaultAcceleration As BoolDataItem Implements IAdvancedOptions.UseBusNetworkDefaultAcceleration
         Get
             Return _UseBusNetworkDefaultAcceleration
         End Get
@@ -193,7 +193,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _BusAcceleration As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property BusAcceleration As DoubleField
+    Public ReadOnly Property BusAcceleration As DoubleField Implements IAdvancedOptions.BusAcceleration
         Get
             Return _BusAcceleration
         End Get
@@ -202,7 +202,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _UseTramNetworkDefaultAcceleration As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UseTramNetworkDefaultAcceleration As BoolDataItem
+    Public ReadOnly Property UseTramNetworkDefaultAcceleration As BoolDataItem Implements IAdvancedOptions.UseTramNetworkDefaultAcceleration
         Get
             Return _UseTramNetworkDefaultAcceleration
         End Get
@@ -211,7 +211,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TramAcceleration As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TramAcceleration As DoubleField
+    Public ReadOnly Property TramAcceleration As DoubleField Implements IAdvancedOptions.TramAcceleration
         Get
             Return _TramAcceleration
         End Get
@@ -220,7 +220,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _InitialQueue As ScalarNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property InitialQueue As ScalarNode
+    Public ReadOnly Property InitialQueue As ScalarNode Implements IAdvancedOptions.InitialQueue
         Get
             Return _InitialQueue
         End Get
@@ -229,7 +229,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TypeOfVehicleInService As VehicleInServiceSetting2
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TypeOfVehicleInService As VehicleInServiceSetting2
+    Public ReadOnly Property TypeOfVehicleInService As VehicleInServiceSetting2 Implements IAdvancedOptions.TypeOfVehicleInService
         Get
             Return _TypeOfVehicleInService
         End Get
@@ -238,7 +238,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _VehicleInService As VehicleInServiceInclusionSetting
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property VehicleInService As VehicleInServiceInclusionSetting
+    Public ReadOnly Property VehicleInService As VehicleInServiceInclusionSetting Implements IAdvancedOptions.VehicleInService
         Get
             Return _VehicleInService
         End Get
@@ -247,7 +247,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _TypeOfRandomParameter As RandomParameterSetting
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TypeOfRandomParameter As RandomParameterSetting
+    Public ReadOnly Property TypeOfRandomParameter As RandomParameterSetting Implements IAdvancedOptions.TypeOfRandomParameter
         Get
             Return _TypeOfRandomParameter
         End Get
@@ -256,7 +256,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _RandomParameter As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property RandomParameter As DoubleField
+    Public ReadOnly Property RandomParameter As DoubleField Implements IAdvancedOptions.RandomParameter
         Get
             Return _RandomParameter
         End Get
@@ -265,7 +265,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _AutoCycleTime As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property AutoCycleTime As BoolDataItem
+    Public ReadOnly Property AutoCycleTime As BoolDataItem Implements IAdvancedOptions.AutoCycleTime
         Get
             Return _AutoCycleTime
         End Get
@@ -274,7 +274,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _CycleTimeControllerStream As MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property CycleTimeControllerStream As MetaString
+    Public ReadOnly Property CycleTimeControllerStream As MetaString Implements IAdvancedOptions.CycleTimeControllerStream
         Get
             Return _CycleTimeControllerStream
         End Get
@@ -283,7 +283,7 @@ Public Class LinkModellingAdvanced
     Private WithEvents _CycleTime As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property CycleTime As IntNode
+    Public ReadOnly Property CycleTime As IntNode Implements IAdvancedOptions.CycleTime
         Get
             Return _CycleTime
         End Get

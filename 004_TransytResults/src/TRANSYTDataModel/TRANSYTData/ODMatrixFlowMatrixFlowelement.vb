@@ -229,7 +229,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     Private WithEvents _FromLocation As MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FromLocation() As MetaString
+    Public ReadOnly Property FromLocation() As MetaString Implements IFlowElement.FromLocation
       Get
         Return _FromLocation
       End Get
@@ -238,7 +238,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     Private WithEvents _ToLocation As MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property ToLocation() As MetaString
+    Public ReadOnly Property ToLocation() As MetaString Implements IFlowElement.ToLocation
       Get
         Return _ToLocation
       End Get

@@ -83,7 +83,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         '.....Attribute FromLocation
         Private WithEvents _FromLocation As Framework.DataModel.Types.MetaString
 
-        <Core.CollectionItem(True, False)> Public ReadOnly Property FromLocation() As Framework.DataModel.Types.MetaString
+        <Core.CollectionItem(True, False)> Public ReadOnly Property FromLocation() As Framework.DataModel.Types.MetaString Implements TransytResults.IAssignmentPath.FromLocation
             Get
                 Return _FromLocation
             End Get
@@ -93,7 +93,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         '.....Attribute ToLocation
         Private WithEvents _ToLocation As Framework.DataModel.Types.MetaString
 
-        <Core.CollectionItem(True, False)> Public ReadOnly Property ToLocation() As Framework.DataModel.Types.MetaString
+        <Core.CollectionItem(True, False)> Public ReadOnly Property ToLocation() As Framework.DataModel.Types.MetaString Implements TransytResults.IAssignmentPath.ToLocation
             Get
                 Return _ToLocation
             End Get
@@ -103,7 +103,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         '.....Attribute PathItems
         Private WithEvents _PathItems As Framework.DataModel.Types.MetaCSV
 
-        <Core.CollectionItem(True, False)> Public ReadOnly Property PathItems() As Framework.DataModel.Types.MetaCSV
+        <Core.CollectionItem(True, False)> Public ReadOnly Property PathItems() As Framework.DataModel.Types.MetaCSV Implements TransytResults.IAssignmentPath.PathItems
             Get
                 Return _PathItems
             End Get

@@ -82,42 +82,42 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 		Private WithEvents _NormalCalculatedFlowPCU As FlowPcuNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property NormalCalculatedFlowPCU() As FlowPcuNode
+		Public ReadOnly Property NormalCalculatedFlowPCU() As FlowPcuNode Implements IFlowAndResult.NormalCalculatedFlowPCU
 			Get
 				Return _NormalCalculatedFlowPCU
 			End Get
 		End Property
 		Private WithEvents _NormalCalculatedFlowVeh As FlowNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property NormalCalculatedFlowVeh() As FlowNode
+		Public ReadOnly Property NormalCalculatedFlowVeh() As FlowNode Implements IFlowAndResult.NormalCalculatedFlowVeh
 			Get
 				Return _NormalCalculatedFlowVeh
 			End Get
 		End Property
 		Private WithEvents _BusCalculatedFlowPCU As FlowPcuNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property BusCalculatedFlowPCU() As FlowPcuNode
+		Public ReadOnly Property BusCalculatedFlowPCU() As FlowPcuNode Implements IFlowAndResult.BusCalculatedFlowPCU
 			Get
 				Return _BusCalculatedFlowPCU
 			End Get
 		End Property
 		Private WithEvents _BusCalculatedFlowVeh As FlowNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property BusCalculatedFlowVeh() As FlowNode
+		Public ReadOnly Property BusCalculatedFlowVeh() As FlowNode Implements IFlowAndResult.BusCalculatedFlowVeh
 			Get
 				Return _BusCalculatedFlowVeh
 			End Get
 		End Property
 		Private WithEvents _TramCalculatedFlowPCU As FlowPcuNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property TramCalculatedFlowPCU() As FlowPcuNode
+		Public ReadOnly Property TramCalculatedFlowPCU() As FlowPcuNode Implements IFlowAndResult.TramCalculatedFlowPCU
 			Get
 				Return _TramCalculatedFlowPCU
 			End Get
 		End Property
 		Private WithEvents _TramCalculatedFlowVeh As FlowNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property TramCalculatedFlowVeh() As FlowNode
+		Public ReadOnly Property TramCalculatedFlowVeh() As FlowNode Implements IFlowAndResult.TramCalculatedFlowVeh
 			Get
 				Return _TramCalculatedFlowVeh
 			End Get
@@ -187,35 +187,35 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 		Private WithEvents _NormalCalculatedCost As DoubleField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property NormalCalculatedCost() As DoubleField
+		Public ReadOnly Property NormalCalculatedCost() As DoubleField Implements IFlowAndResult.NormalCalculatedCost
 			Get
 				Return _NormalCalculatedCost
 			End Get
 		End Property
 		Private WithEvents _BusCalculatedCost As DoubleField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property BusCalculatedCost() As DoubleField
+		Public ReadOnly Property BusCalculatedCost() As DoubleField Implements IFlowAndResult.BusCalculatedCost
 			Get
 				Return _BusCalculatedCost
 			End Get
 		End Property
 		Private WithEvents _TramCalculatedCost As DoubleField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property TramCalculatedCost() As DoubleField
+		Public ReadOnly Property TramCalculatedCost() As DoubleField Implements IFlowAndResult.TramCalculatedCost
 			Get
 				Return _TramCalculatedCost
 			End Get
 		End Property
 		Private WithEvents _CalculatedTotalFlowPCU As FlowPcuNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property CalculatedTotalFlowPCU() As FlowPcuNode
+		Public ReadOnly Property CalculatedTotalFlowPCU() As FlowPcuNode Implements IFlowAndResult.CalculatedTotalFlowPCU
 			Get
 				Return _CalculatedTotalFlowPCU
 			End Get
 		End Property
 		Private WithEvents _CalculatedTotalFlowVeh As FlowNode
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property CalculatedTotalFlowVeh() As FlowNode
+		Public ReadOnly Property CalculatedTotalFlowVeh() As FlowNode Implements IFlowAndResult.CalculatedTotalFlowVeh
 			Get
 				Return _CalculatedTotalFlowVeh
 			End Get
@@ -236,7 +236,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 		Private WithEvents _CalculatedTotalCost As DoubleField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property CalculatedTotalCost() As DoubleField
+		Public ReadOnly Property CalculatedTotalCost() As DoubleField Implements IFlowAndResult.CalculatedTotalCost
 			Get
 				Return _CalculatedTotalCost
 			End Get
