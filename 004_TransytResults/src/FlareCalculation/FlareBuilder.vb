@@ -249,7 +249,7 @@ Friend Class FlareBuilder
         Dim calculatedCapacity As UnitFlowPCU = UnitFlowPCU.Add(lead.results.AverageCapacity, aggergatedFlow)
 
         'total entry flow only (not out - then stopping flows not considered)
-        Dim stoplineEntryFlow As UnitFlowPCU = network(downstreamStopLine.stopline).results.TotalEntryFlow
+        Dim stoplineEntryFlow As UnitFlowPCU = network.Stoplines(downstreamStopLine.stopline).results.TotalEntryFlow
         ' The zero checks must follow the division and stay in this order, so zero flow gives 0
         ' even when capacity is also 0. Otherwise, for example, 450 / 500 × 100 = 90.
         Dim fosEntry As Double = stoplineEntryFlow.hour / calculatedCapacity.hour * 100.0

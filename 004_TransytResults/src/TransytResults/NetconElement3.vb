@@ -12,7 +12,7 @@ Namespace TransytResults
     ''' re-raised to listeners of this object.
     ''' </summary>
     Public Class NetconElement3
-        Implements IDisposable, IModelObject, INetconType
+        Implements IDisposable, IModelObject, INetconItem
 
 #Region "Data Members"
         Private mParent As ODMatrix
@@ -43,7 +43,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Position() As MetaVector Implements INetconType.Position
+        Public ReadOnly Property Position() As MetaVector Implements INetconItem.Position
             Get
                 Return _Position
             End Get

@@ -138,7 +138,7 @@ Namespace App.Network2
         ''' approach.
         ''' </summary>
         Default Public ReadOnly Property Links(ByVal linkID As Approach) As IStoplineSet _
-            Implements ISimulationRunner.Links
+            Implements INetwork.Links
             Get
                 For Each network As INetwork In Me._networks
                     Dim item As IStoplineSet = network(linkID)
@@ -151,7 +151,7 @@ Namespace App.Network2
         End Property
 
         Public ReadOnly Property Stoplines(ByVal linkID As CtmLink) As IStopline _
-            Implements ISimulationRunner.Stoplines
+            Implements INetwork.Stoplines
             Get
                 For Each network As INetwork In Me._networks
                     Dim item As IStopline = network.Stoplines(linkID)

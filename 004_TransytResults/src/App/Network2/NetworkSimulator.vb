@@ -336,7 +336,7 @@ Public Class NetworkSimulator
     ''' Returns Nothing for a stopline that is not part of this network, instead of throwing
     ''' KeyNotFoundException.
     ''' </summary>
-    Default Public ReadOnly Property Stoplines(ByVal stopline As CtmLink) As IStopline Implements ISimulationRunner.Stoplines
+    Default Public ReadOnly Property Stoplines(ByVal stopline As CtmLink) As IStopline Implements INetwork.Stoplines
         Get
             If Not Me._stoplines.ContainsKey(stopline) Then
                 Return Nothing
@@ -346,7 +346,7 @@ Public Class NetworkSimulator
     End Property
 
 
-    Public ReadOnly Property Links(ByVal link As NetworkModel.Approach) As IStoplineSet Implements ISimulationRunner.Links
+    Public ReadOnly Property Links(ByVal link As NetworkModel.Approach) As IStoplineSet Implements INetwork.Links
         Get
 
             If Not Me._links.ContainsKey(link) Then
