@@ -1,12 +1,10 @@
 Imports Core
-Imports DataTypes
-Imports TRANSYTDataModel.TRANSYTData
-Imports Framework.DataModel.Types
 
 Namespace TransytResults
 
     ''' <summary>
-    ''' Advanced flow settings of a link (detectors).
+    ''' Advanced flow settings of a link (its detectors). Not BendContracts.IAdvancedSettings, which
+    ''' holds a signal controller's manipulation mode.
     ''' </summary>
     Public Interface IAdvancedSettings
         Inherits IModelObject
