@@ -20,5 +20,23 @@ namespace OpenGL
             // Rescales non-power-of-two images and loads every mipmap level.
             OpenGL.Module1.gluBuild2DMipmaps((uint)target, (int)components, (int)width, (int)height, (uint)format, (uint)type, pixels.ToPointer());
         }
+
+        public unsafe static void GLUProject(double objX, double objY, double objZ, double[] model, double[] proj, int[] view, double[] winX, double[] winY, double[] winZ)
+        {
+            fixed (double* m = model, p = proj, x = winX, y = winY, z = winZ)
+            fixed (int* v = view)
+            {
+                OpenGL.Module1.gluProject(objX, objY, objZ, m, p, v, x, y, z);
+            }
+        }
+
+        public unsafe static void GLUUnProject(double winX, double winY, double winZ, double[] model, double[] proj, int[] view, double[] objX, double[] objY, double[] objZ)
+        {
+            fixed (double* m = model, p = proj, x = objX, y = objY, z = objZ)
+            fixed (int* v = view)
+            {
+                OpenGL.Module1.gluUnProject(winX, winY, winZ, m, p, v, x, y, z);
+            }
+        }
     }
 }

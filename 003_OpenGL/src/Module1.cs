@@ -1,4 +1,5 @@
 using System;
+using System.Runtime.InteropServices;
 
 namespace OpenGL
 {
@@ -68,6 +69,8 @@ namespace OpenGL
         public static int gl_CULL_FACE = 2884;
         public static int gl_normalize = 2977;
         public static int gl_LIST_BIT = 131072;
+        public static int gl_LINE_BIT = 4;
+        public static int gl_ENABLE_BIT = 8192;
         public static int gl_CW = 2304;
         public static int gl_CCW = 2305;
         public static int gl_FRONT = 1028;
@@ -437,7 +440,66 @@ namespace OpenGL
         {
             // On leaving gl_FEEDBACK, returns the number of values written to the feedback buffer,
             // or a negative number if it overflowed.
-            return OpenGL.Module1.glRenderMode((uint)mode);
+            int result = OpenGL.Module1.glRenderMode((uint)mode);
+            if (mode != gl_FEEDBACK && _feedbackBuffer.IsAllocated)
+            {
+                _feedbackBuffer.Free();
+            }
+            return result;
+        }
+
+        private static GCHandle _feedbackBuffer;
+
+        public unsafe static void GLFeedbackBuffer(int size, int type, float[] buffer)
+        {
+            // GL writes into the buffer while in feedback mode, so it stays pinned until
+            // GLRenderMode leaves gl_FEEDBACK.
+            if (_feedbackBuffer.IsAllocated)
+            {
+                _feedbackBuffer.Free();
+            }
+            _feedbackBuffer = GCHandle.Alloc(buffer, GCHandleType.Pinned);
+            OpenGL.Module1.glFeedbackBuffer(size, (uint)type, (float*)_feedbackBuffer.AddrOfPinnedObject());
+        }
+
+        public unsafe static void GLGenTextures(int n, uint[] textures)
+        {
+            fixed (uint* p = textures)
+            {
+                OpenGL.Module1.glGenTextures(n, p);
+            }
+        }
+
+        public unsafe static void GLDeleteTextures(int n, uint[] textures)
+        {
+            fixed (uint* p = textures)
+            {
+                OpenGL.Module1.glDeleteTextures(n, p);
+            }
+        }
+
+        public unsafe static void GLGetIntegerv(int pname, int[] data)
+        {
+            fixed (int* p = data)
+            {
+                OpenGL.Module1.glGetIntegerv((uint)pname, p);
+            }
+        }
+
+        public unsafe static void GLGetDoublev(int pname, double[] data)
+        {
+            fixed (double* p = data)
+            {
+                OpenGL.Module1.glGetDoublev((uint)pname, p);
+            }
+        }
+
+        public unsafe static void GLLightfv(int light, int pname, float[] param)
+        {
+            fixed (float* p = param)
+            {
+                OpenGL.Module1.glLightfv((uint)light, (uint)pname, p);
+            }
         }
 
         public static void GLFrontFace(int mode)
