@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The signal phases of one controller stream, indexed by unique ID.
 ''' </summary>
 Public Class ControllerPhases
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.IPhases
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.ControllerStream
@@ -23,6 +23,11 @@ Public Class ControllerPhases
     Private WithEvents _Phases As Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.SignalPhase)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Phases As Core.IUniqueIndexed(Of TRANSYTDataModel.TRANSYTData.SignalPhase)
+        Get
+            Return _Phases
+        End Get
+    End Property
+    Private ReadOnly Property PhaseInterface As Core.ISchemaEnumerable(Of BendContracts.IPhase) Implements BendContracts.IPhases.Phase
         Get
             Return _Phases
         End Get

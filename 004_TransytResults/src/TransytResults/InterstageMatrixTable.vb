@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The interstage matrix of one controller stream: one element per pair of stages.
 ''' </summary>
 Public Class InterstageMatrixTable
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.IInterstageMatrix
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.ControllerStream
@@ -23,6 +23,11 @@ Public Class InterstageMatrixTable
     Private WithEvents _ISelements As Core.DataCollection(Of InterstageElement)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property ISelements As Core.ISortableList(Of InterstageElement)
+        Get
+            Return _ISelements
+        End Get
+    End Property
+    Private ReadOnly Property ISelementInterface As Core.ISchemaEnumerable(Of BendContracts.IInterstage) Implements BendContracts.IInterstageMatrix.ISelement
         Get
             Return _ISelements
         End Get

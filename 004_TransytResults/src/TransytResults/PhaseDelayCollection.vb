@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The phase delays of one controller stream, in file order.
 ''' </summary>
 Public Class PhaseDelayCollection
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.IDelays
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.ControllerStream
@@ -23,6 +23,11 @@ Public Class PhaseDelayCollection
     Private WithEvents _Delays As Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Delays As Core.ISortableList(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)
+        Get
+            Return _Delays
+        End Get
+    End Property
+    Private ReadOnly Property DelayInterface As Core.ISchemaEnumerable(Of BendContracts.IDelay) Implements BendContracts.IDelays.Delay
         Get
             Return _Delays
         End Get

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The library stages of one controller stream, indexed by unique ID.
 ''' </summary>
 Public Class StageLibraryCollection
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.ILibraryStages
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.ControllerStream
@@ -23,6 +23,11 @@ Public Class StageLibraryCollection
     Private WithEvents _LibraryStages As Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.LibraryStage)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property LibraryStages As Core.IUniqueIndexed(Of TRANSYTDataModel.TRANSYTData.LibraryStage)
+        Get
+            Return _LibraryStages
+        End Get
+    End Property
+    Private ReadOnly Property LibraryStageInterface As Core.ISchemaEnumerable(Of BendContracts.ILibraryStage) Implements BendContracts.ILibraryStages.LibraryStage
         Get
             Return _LibraryStages
         End Get

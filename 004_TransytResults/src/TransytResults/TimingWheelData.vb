@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The timing wheel drawn for one controller stream: whether it shows, its size and its place.
 ''' </summary>
 Public Class TimingWheelData
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.ITimingWheel
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.ControllerStream
@@ -21,11 +21,16 @@ Public Class TimingWheelData
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ShowTimingWheel As DataTypes.BoolDataItem
+    Public ReadOnly Property ShowTimingWheel As DataTypes.BoolDataItem Implements BendContracts.ITimingWheel.ShowTimingWheel
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TimingWheelRadiusScale As DataTypes.DoubleField
+    Public ReadOnly Property TimingWheelRadiusScale As DataTypes.IntNode Implements BendContracts.ITimingWheel.TimingWheelRadiusScale
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TimingWheelNetcon
+    Private ReadOnly Property NetconInterface As BendContracts.INetcon Implements BendContracts.ITimingWheel.Netcon
+        Get
+            Return _Netcon
+        End Get
+    End Property
 
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ControllerStream)
         Me.New(parentIn, True)
@@ -38,7 +43,7 @@ Public Class TimingWheelData
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("TimingWheel")
         _ShowTimingWheel = New DataTypes.BoolDataItem(Me, "ShowTimingWheel")
-        _TimingWheelRadiusScale = New DataTypes.DoubleField(Me, "TimingWheelRadiusScale")
+        _TimingWheelRadiusScale = New DataTypes.IntNode(Me, "TimingWheelRadiusScale")
         _Netcon = New TimingWheelNetcon(Me, SetDefaults)
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowTimingWheel)
@@ -54,7 +59,7 @@ Public Class TimingWheelData
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _ShowTimingWheel = New DataTypes.BoolDataItem(Me, itemToClone._ShowTimingWheel.Schema)
-        _TimingWheelRadiusScale = New DataTypes.DoubleField(Me, itemToClone._TimingWheelRadiusScale.Schema)
+        _TimingWheelRadiusScale = New DataTypes.IntNode(Me, itemToClone._TimingWheelRadiusScale.Schema)
         _Netcon = New TimingWheelNetcon(Me, itemToClone._Netcon)
         HookChildren()
     End Sub

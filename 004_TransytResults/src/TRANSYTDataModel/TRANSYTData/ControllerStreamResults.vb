@@ -3,7 +3,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' The results of one controller stream for one time segment: the penalty costs of the run.
 ''' </summary>
 Public Class ControllerStreamResults
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, BendContracts.IResult
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As ControllerStream
@@ -22,15 +22,15 @@ Public Class ControllerStreamResults
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
+    Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment,BendContracts.IResult.AttTimesegment
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CostOfPenalties As DataTypes.DoubleField
+    Public ReadOnly Property CostOfPenalties As DataTypes.DoubleField Implements BendContracts.IResult.CostOfPenalties
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property IntergreenBrokenPenalty As DataTypes.DoubleField
+    Public ReadOnly Property IntergreenBrokenPenalty As DataTypes.DoubleField Implements BendContracts.IResult.IntergreenBrokenPenalty
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PhaseMinMaxPenalty As DataTypes.DoubleField
+    Public ReadOnly Property PhaseMinMaxPenalty As DataTypes.DoubleField Implements BendContracts.IResult.PhaseMinMaxPenalty
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property StageConstraintBrokenPenalty As DataTypes.DoubleField
+    Public ReadOnly Property StageConstraintBrokenPenalty As DataTypes.DoubleField Implements BendContracts.IResult.StageConstraintBrokenPenalty
 
     Public Sub New(ByVal parentIn As ControllerStream)
         Me.New(parentIn, True)

@@ -1,0 +1,155 @@
+Namespace TRANSYTDataModel.TRANSYTData
+''' <summary>
+''' One stage of a controller stream's stage library: the phases that run in it and how often it
+''' runs.
+''' </summary>
+Public Class LibraryStage
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.IUniquelyIdentified, BendContracts.ILibraryStage
+
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
+    Private _Parent As TransytResults.StageLibraryCollection
+    Public ReadOnly Property Parent As TransytResults.StageLibraryCollection
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Private ReadOnly Property HierarchyParent As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property UniqueID As Framework.DataModel.Types.MetaUniqueID Implements Core.IUniquelyIdentified.UniqueID
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property PhasesInStage As Framework.DataModel.Types.MetaCSV Implements BendContracts.ILibraryStage.PhasesInStage
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property UserStageMinimum As DataTypes.IntNode Implements BendContracts.ILibraryStage.UserStageMinimum
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property RunEveryNCycles As DataTypes.IntNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ProbabilityOfRunning As DataTypes.DoubleField
+
+    Public Sub New(ByVal parentIn As TransytResults.StageLibraryCollection)
+        Me.New(parentIn, True)
+    End Sub
+    ''' <summary>
+    ''' The schema is looked up under the parent's "LibraryStage" child, so parentIn must not be Nothing.
+    ''' With SetDefaults False the values are left for a load that follows at once.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TransytResults.StageLibraryCollection, ByVal SetDefaults As Boolean)
+        _Parent = parentIn
+        _Schema = parentIn.Schema.Children("LibraryStage")
+        _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, "ID")
+        _PhasesInStage = New Framework.DataModel.Types.MetaCSV(Me, "PhasesInStage")
+        _UserStageMinimum = New DataTypes.IntNode(Me, "UserStageMinimum")
+        _RunEveryNCycles = New DataTypes.IntNode(Me, "RunEveryNCycles")
+        _ProbabilityOfRunning = New DataTypes.DoubleField(Me, "ProbabilityOfRunning")
+        If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PhasesInStage)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UserStageMinimum)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RunEveryNCycles)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProbabilityOfRunning)
+        End If
+        HookChildren()
+    End Sub
+    ''' <summary>
+    ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
+    ''' the values in afterwards through AddChild.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TransytResults.StageLibraryCollection, ByVal itemToClone As LibraryStage)
+        _Parent = parentIn
+        _Schema = itemToClone.Schema
+        _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._UniqueID.Schema)
+        _PhasesInStage = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._PhasesInStage.Schema)
+        _UserStageMinimum = New DataTypes.IntNode(Me, itemToClone._UserStageMinimum.Schema)
+        _RunEveryNCycles = New DataTypes.IntNode(Me, itemToClone._RunEveryNCycles.Schema)
+        _ProbabilityOfRunning = New DataTypes.DoubleField(Me, itemToClone._ProbabilityOfRunning.Schema)
+        HookChildren()
+    End Sub
+
+    ''' <summary>The value items, in the order of LeafNames.</summary>
+    Private Function Leaves() As Core.IXmlTextSerializable()
+        Return New Core.IXmlTextSerializable() {_UniqueID, _PhasesInStage, _UserStageMinimum, _RunEveryNCycles, _ProbabilityOfRunning}
+    End Function
+    Private Shared ReadOnly LeafNames As String() = {"ID", "PhasesInStage", "UserStageMinimum", "RunEveryNCycles", "ProbabilityOfRunning"}
+    Private Sub HookChildren()
+        For Each child In Leaves()
+            AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+        Next
+    End Sub
+
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If Not _IsDisposed AndAlso disposing Then
+            For Each child In Leaves()
+                RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+                DirectCast(child, IDisposable).Dispose()
+            Next
+            _Parent = Nothing
+        End If
+        ' Set on every call, so a second call does nothing.
+        _IsDisposed = True
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim cloneObject As New LibraryStage(DirectCast(parentNode, TransytResults.StageLibraryCollection), Me)
+        cloneObject.AddChild(Me)
+        Return cloneObject
+    End Function
+    ''' <summary>
+    ''' Copies every value of dataNode, which must be a LibraryStage, into this one; lists are replaced.
+    ''' </summary>
+    Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Dim dataToClone As LibraryStage = DirectCast(dataNode, LibraryStage)
+        Dim theirLeaves = dataToClone.Leaves()
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            myLeaves(index).AddChild(theirLeaves(index))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads from the child elements of sourceNode. An absent element leaves its value as it is;
+    ''' lists are rebuilt from the elements found.
+    ''' </summary>
+    Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Dim xmlNode As System.Xml.XmlNode
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            xmlNode = sourceNode.SelectSingleNode(LeafNames(index))
+            If xmlNode IsNot Nothing Then myLeaves(index).ReadXml(xmlNode)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Writes the LibraryStage element, or nothing when its schema is not permitted. An empty value is
+    ''' written as a self-closing element.
+    ''' </summary>
+    Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+        If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
+        writer.WriteLine("<LibraryStage>")
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            Dim dataString As String = myLeaves(index).GetXmlText()
+            If dataString = "" Then
+                writer.Write("<" & LeafNames(index) & "/>")
+            Else
+                writer.Write("<" & LeafNames(index) & ">" & dataString & "</" & LeafNames(index) & ">")
+            End If
+        Next
+        writer.WriteLine("</LibraryStage>")
+    End Sub
+
+    ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs)
+        RaiseEvent DataChangedEvent(sender, e)
+    End Sub
+End Class
+End Namespace
