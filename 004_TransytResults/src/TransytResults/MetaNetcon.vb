@@ -1,0 +1,182 @@
+Namespace TransytResults
+''' <summary>
+''' How a lane is drawn: its user movements and bends.
+''' </summary>
+Public Class MetaNetcon
+    Implements IDisposable, Core.IModelObject, TransytResults.IMovementSettings
+
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
+    Private _Parent As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane
+    Public ReadOnly Property Parent As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Private ReadOnly Property HierarchyParent As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property LeftUserMovement As DataTypes.BoolDataItem Implements TransytResults.IMovementSettings.LeftUserMovement
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property AheadUserMovement As DataTypes.BoolDataItem Implements TransytResults.IMovementSettings.AheadUserMovement
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property RightUserMovement As DataTypes.BoolDataItem Implements TransytResults.IMovementSettings.RightUserMovement
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property AutoSetUserMovements As DataTypes.BoolDataItem Implements TransytResults.IMovementSettings.AutoSetUserMovements
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ShowPedDoubleHead As DataTypes.BoolDataItem Implements TransytResults.IMovementSettings.ShowPedDoubleHead
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Bends As LaneNetconBends Implements TransytResults.IMovementSettings.Bends
+
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)
+        Me.New(parentIn, True)
+    End Sub
+    ''' <summary>
+    ''' The schema is looked up under the parent's "Netcon" child, so parentIn must not be Nothing.
+    ''' With SetDefaults False the values are left for a load that follows at once.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane, ByVal SetDefaults As Boolean)
+        _Parent = parentIn
+        _Schema = parentIn.Schema.Children("Netcon")
+        _LeftUserMovement = New DataTypes.BoolDataItem(Me, "LeftUserMovement")
+        _AheadUserMovement = New DataTypes.BoolDataItem(Me, "AheadUserMovement")
+        _RightUserMovement = New DataTypes.BoolDataItem(Me, "RightUserMovement")
+        _AutoSetUserMovements = New DataTypes.BoolDataItem(Me, "AutoSetUserMovements")
+        _ShowPedDoubleHead = New DataTypes.BoolDataItem(Me, "ShowPedDoubleHead")
+        _Bends = New LaneNetconBends(Me, SetDefaults)
+        If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
+        End If
+        HookChildren()
+    End Sub
+    ''' <summary>
+    ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
+    ''' the values in afterwards through AddChild.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane, ByVal itemToClone As MetaNetcon)
+        _Parent = parentIn
+        _Schema = itemToClone.Schema
+        _LeftUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._LeftUserMovement.Schema)
+        _AheadUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._AheadUserMovement.Schema)
+        _RightUserMovement = New DataTypes.BoolDataItem(Me, itemToClone._RightUserMovement.Schema)
+        _AutoSetUserMovements = New DataTypes.BoolDataItem(Me, itemToClone._AutoSetUserMovements.Schema)
+        _ShowPedDoubleHead = New DataTypes.BoolDataItem(Me, itemToClone._ShowPedDoubleHead.Schema)
+        _Bends = New LaneNetconBends(Me, itemToClone._Bends)
+        HookChildren()
+    End Sub
+
+    ''' <summary>The value items, in the order of LeafNames.</summary>
+    Private Function Leaves() As Core.IXmlTextSerializable()
+        Return New Core.IXmlTextSerializable() {_LeftUserMovement, _AheadUserMovement, _RightUserMovement, _AutoSetUserMovements, _ShowPedDoubleHead}
+    End Function
+    Private Shared ReadOnly LeafNames As String() = {"LeftUserMovement", "AheadUserMovement", "RightUserMovement", "AutoSetUserMovements", "ShowPedDoubleHead"}
+    ''' <summary>The child sections, in the order of NodeNames.</summary>
+    Private Function Nodes() As Core.IModelObject()
+        Return New Core.IModelObject() {_Bends}
+    End Function
+    Private Shared ReadOnly NodeNames As String() = {"Bends"}
+    Private Sub HookChildren()
+        For Each child In Leaves()
+            AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+        Next
+        For Each child In Nodes()
+            AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+        Next
+    End Sub
+
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If Not _IsDisposed AndAlso disposing Then
+            For Each child In Leaves()
+                RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+                DirectCast(child, IDisposable).Dispose()
+            Next
+            For Each child In Nodes()
+                RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+                child.Dispose()
+            Next
+            _Parent = Nothing
+        End If
+        ' Set on every call, so a second call does nothing.
+        _IsDisposed = True
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim cloneObject As New MetaNetcon(DirectCast(parentNode, TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane), Me)
+        cloneObject.AddChild(Me)
+        Return cloneObject
+    End Function
+    ''' <summary>
+    ''' Copies every value of dataNode, which must be a MetaNetcon, into this one; lists are replaced.
+    ''' </summary>
+    Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Dim dataToClone As MetaNetcon = DirectCast(dataNode, MetaNetcon)
+        Dim theirLeaves = dataToClone.Leaves()
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            myLeaves(index).AddChild(theirLeaves(index))
+        Next
+        Dim theirNodes = dataToClone.Nodes()
+        Dim myNodes = Nodes()
+        For index As Integer = 0 To myNodes.Length - 1
+            myNodes(index).AddChild(theirNodes(index))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads from the child elements of sourceNode. An absent element leaves its value as it is;
+    ''' lists are rebuilt from the elements found.
+    ''' </summary>
+    Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Dim xmlNode As System.Xml.XmlNode
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            xmlNode = sourceNode.SelectSingleNode(LeafNames(index))
+            If xmlNode IsNot Nothing Then myLeaves(index).ReadXml(xmlNode)
+        Next
+        Dim myNodes = Nodes()
+        For index As Integer = 0 To myNodes.Length - 1
+            xmlNode = sourceNode.SelectSingleNode(NodeNames(index))
+            If xmlNode IsNot Nothing Then myNodes(index).WriteXml(xmlNode)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Writes the Netcon element, or nothing when its schema is not permitted. An empty value is
+    ''' written as a self-closing element.
+    ''' </summary>
+    Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+        If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
+        writer.WriteLine("<Netcon>")
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            Dim dataString As String = myLeaves(index).GetXmlText()
+            If dataString = "" Then
+                writer.Write("<" & LeafNames(index) & "/>")
+            Else
+                writer.Write("<" & LeafNames(index) & ">" & dataString & "</" & LeafNames(index) & ">")
+            End If
+        Next
+        For Each child In Nodes()
+            child.WriteText(writer)
+        Next
+        writer.WriteLine("</Netcon>")
+    End Sub
+
+    ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs)
+        RaiseEvent DataChangedEvent(sender, e)
+    End Sub
+End Class
+End Namespace
