@@ -1,0 +1,190 @@
+Namespace TRANSYTDataModel.TRANSYTData
+''' <summary>
+''' The give-way settings of one movement of a traffic stream towards a destination, with its
+''' conflicts.
+''' </summary>
+Public Class Movement
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex
+
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
+    Private _Parent As TrafficStreamGiveWayData
+    Public ReadOnly Property Parent As TrafficStreamGiveWayData
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Private ReadOnly Property HierarchyParent As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property DestinationTrafficStream As Framework.DataModel.Types.MetaString
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property PercentageOpposed As DataTypes.IntNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property MaxFlowAtGiveWay As DataTypes.FlowPcuNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property MaxFlowAtGiveWayUnopposed As DataTypes.FlowPcuNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property MaxCongestedCapacity As DataTypes.FlowPcuNode
+    Private WithEvents _Conflicts As Core.DataCollection(Of MovementConflict)
+    <Core.CollectionItem(True, True)>
+    Public ReadOnly Property Conflicts As Core.ISortableList(Of MovementConflict)
+        Get
+            Return _Conflicts
+        End Get
+    End Property
+
+    Public Sub New(ByVal parentIn As TrafficStreamGiveWayData)
+        Me.New(parentIn, True)
+    End Sub
+    ''' <summary>
+    ''' The schema is looked up under the parent's "Movement" child, so parentIn must not be Nothing.
+    ''' With SetDefaults False the values are left for a load that follows at once.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TrafficStreamGiveWayData, ByVal SetDefaults As Boolean)
+        _Parent = parentIn
+        _Schema = parentIn.Schema.Children("Movement")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
+        _DestinationTrafficStream = New Framework.DataModel.Types.MetaString(Me, "DestinationTrafficStream")
+        _PercentageOpposed = New DataTypes.IntNode(Me, "PercentageOpposed")
+        _MaxFlowAtGiveWay = New DataTypes.FlowPcuNode(Me, "MaxFlowAtGiveWay")
+        _MaxFlowAtGiveWayUnopposed = New DataTypes.FlowPcuNode(Me, "MaxFlowAtGiveWayUnopposed")
+        _MaxCongestedCapacity = New DataTypes.FlowPcuNode(Me, "MaxCongestedCapacity")
+        _Conflicts = New Core.DataCollection(Of MovementConflict)(Me, "Conflict")
+        If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationTrafficStream)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWay)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWayUnopposed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxCongestedCapacity)
+        End If
+        HookChildren()
+    End Sub
+    ''' <summary>
+    ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
+    ''' the values in afterwards through AddChild.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TrafficStreamGiveWayData, ByVal itemToClone As Movement)
+        _Parent = parentIn
+        _Schema = itemToClone.Schema
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
+        _DestinationTrafficStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._DestinationTrafficStream.Schema)
+        _PercentageOpposed = New DataTypes.IntNode(Me, itemToClone._PercentageOpposed.Schema)
+        _MaxFlowAtGiveWay = New DataTypes.FlowPcuNode(Me, itemToClone._MaxFlowAtGiveWay.Schema)
+        _MaxFlowAtGiveWayUnopposed = New DataTypes.FlowPcuNode(Me, itemToClone._MaxFlowAtGiveWayUnopposed.Schema)
+        _MaxCongestedCapacity = New DataTypes.FlowPcuNode(Me, itemToClone._MaxCongestedCapacity.Schema)
+        _Conflicts = New Core.DataCollection(Of MovementConflict)(Me, itemToClone._Conflicts.Schema)
+        HookChildren()
+    End Sub
+
+    ''' <summary>The value items, in the order of LeafNames.</summary>
+    Private Function Leaves() As Core.IXmlTextSerializable()
+        Return New Core.IXmlTextSerializable() {_Index, _DestinationTrafficStream, _PercentageOpposed, _MaxFlowAtGiveWay, _MaxFlowAtGiveWayUnopposed, _MaxCongestedCapacity}
+    End Function
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "DestinationTrafficStream", "PercentageOpposed", "MaxFlowAtGiveWay", "MaxFlowAtGiveWayUnopposed", "MaxCongestedCapacity"}
+    Private Sub HookChildren()
+        For Each child In Leaves()
+            AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+        Next
+    End Sub
+
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If Not _IsDisposed AndAlso disposing Then
+            For Each child In Leaves()
+                RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+                DirectCast(child, IDisposable).Dispose()
+            Next
+            For Each childItem As MovementConflict In _Conflicts
+                childItem.Dispose()
+            Next
+            Conflicts.Clear()
+            _Conflicts = Nothing
+            _Parent = Nothing
+        End If
+        ' Set on every call, so a second call does nothing.
+        _IsDisposed = True
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim cloneObject As New Movement(DirectCast(parentNode, TrafficStreamGiveWayData), Me)
+        cloneObject.AddChild(Me)
+        Return cloneObject
+    End Function
+    ''' <summary>
+    ''' Copies every value of dataNode, which must be a Movement, into this one; lists are replaced.
+    ''' </summary>
+    Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Dim dataToClone As Movement = DirectCast(dataNode, Movement)
+        Dim theirLeaves = dataToClone.Leaves()
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            myLeaves(index).AddChild(theirLeaves(index))
+        Next
+        Conflicts.Clear()
+        For Each childItem As MovementConflict In dataToClone._Conflicts
+            _Conflicts.Add(DirectCast(childItem.Merge(Me), MovementConflict))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads from the child elements of sourceNode. An absent element leaves its value as it is;
+    ''' lists are rebuilt from the elements found.
+    ''' </summary>
+    Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Dim xmlNode As System.Xml.XmlNode
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            xmlNode = sourceNode.SelectSingleNode(LeafNames(index))
+            If xmlNode IsNot Nothing Then myLeaves(index).ReadXml(xmlNode)
+        Next
+        Conflicts.Clear()
+        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("Conflict")
+            Dim childItem As New MovementConflict(Me, False)
+            childItem.WriteXml(childNode)
+            _Conflicts.Add(childItem)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Writes the Movement element, or nothing when its schema is not permitted. An empty value is
+    ''' written as a self-closing element.
+    ''' </summary>
+    Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+        If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
+        writer.Write("<Movement")
+        writer.Write(" Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """")
+        writer.WriteLine(">")
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
+            Dim dataString As String = myLeaves(index).GetXmlText()
+            If dataString = "" Then
+                writer.Write("<" & LeafNames(index) & "/>")
+            Else
+                writer.Write("<" & LeafNames(index) & ">" & dataString & "</" & LeafNames(index) & ">")
+            End If
+        Next
+        For Each childItem As MovementConflict In _Conflicts
+            childItem.WriteText(writer)
+        Next
+        writer.WriteLine("</Movement>")
+    End Sub
+
+    ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Conflicts.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
+    End Sub
+End Class
+End Namespace
