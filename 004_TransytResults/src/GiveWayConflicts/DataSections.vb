@@ -53,22 +53,22 @@ Friend Class CrossroadStreams
 
         ' ReadOnly fields can still be assigned inside the constructor, and the restriction steps
         ' below rely on this to overwrite these results.
-        Me.AbStream = dataFile.TransytData.Network.method_15(idAB)
-        Me.AcStream = dataFile.TransytData.Network.method_15(idAC)
-        Me.AdStream = dataFile.TransytData.Network.method_15(idAD)
-        Me.ExitAStream = dataFile.TransytData.Network.method_15(idExitA)
-        Me.BaStream = dataFile.TransytData.Network.method_15(idBA)
-        Me.BcStream = dataFile.TransytData.Network.method_15(idBC)
-        Me.BdStream = dataFile.TransytData.Network.method_15(idBD)
-        Me.ExitBStream = dataFile.TransytData.Network.method_15(idExitB)
-        Me.CaStream = dataFile.TransytData.Network.method_15(idCA)
-        Me.CbStream = dataFile.TransytData.Network.method_15(idCB)
-        Me.CdStream = dataFile.TransytData.Network.method_15(idCD)
-        Me.ExitCStream = dataFile.TransytData.Network.method_15(idExitC)
-        Me.DaStream = dataFile.TransytData.Network.method_15(idDA)
-        Me.DbStream = dataFile.TransytData.Network.method_15(idDB)
-        Me.DcStream = dataFile.TransytData.Network.method_15(idDC)
-        Me.ExitDStream = dataFile.TransytData.Network.method_15(idExitD)
+        Me.AbStream = dataFile.TransytData.Network.FindTrafficStream(idAB)
+        Me.AcStream = dataFile.TransytData.Network.FindTrafficStream(idAC)
+        Me.AdStream = dataFile.TransytData.Network.FindTrafficStream(idAD)
+        Me.ExitAStream = dataFile.TransytData.Network.FindTrafficStream(idExitA)
+        Me.BaStream = dataFile.TransytData.Network.FindTrafficStream(idBA)
+        Me.BcStream = dataFile.TransytData.Network.FindTrafficStream(idBC)
+        Me.BdStream = dataFile.TransytData.Network.FindTrafficStream(idBD)
+        Me.ExitBStream = dataFile.TransytData.Network.FindTrafficStream(idExitB)
+        Me.CaStream = dataFile.TransytData.Network.FindTrafficStream(idCA)
+        Me.CbStream = dataFile.TransytData.Network.FindTrafficStream(idCB)
+        Me.CdStream = dataFile.TransytData.Network.FindTrafficStream(idCD)
+        Me.ExitCStream = dataFile.TransytData.Network.FindTrafficStream(idExitC)
+        Me.DaStream = dataFile.TransytData.Network.FindTrafficStream(idDA)
+        Me.DbStream = dataFile.TransytData.Network.FindTrafficStream(idDB)
+        Me.DcStream = dataFile.TransytData.Network.FindTrafficStream(idDC)
+        Me.ExitDStream = dataFile.TransytData.Network.FindTrafficStream(idExitD)
 
         ' OneWayEntry on an arm clears its exit stream and every stream from the other arms
         ' heading into it. OneWayExit clears the streams leaving the arm but keeps its exit
@@ -197,15 +197,15 @@ Friend Class CrossroadLinks
 
         ' Links are looked up by the raw entry value rather than through ArmTrafficStreamId, as
         ' the streams are.
-        Me.LinkAB = dataFile.TransytData.Network.method_5(xCrossroad.EntryAB.Value)
-        Me.LinkAC = dataFile.TransytData.Network.method_5(xCrossroad.EntryAC.Value)
-        Me.LinkAD = dataFile.TransytData.Network.method_5(xCrossroad.EntryAD.Value)
-        Me.LinkBA = dataFile.TransytData.Network.method_5(xCrossroad.EntryBA.Value)
-        Me.LinkBC = dataFile.TransytData.Network.method_5(xCrossroad.EntryBC.Value)
-        Me.LinkBD = dataFile.TransytData.Network.method_5(xCrossroad.EntryBD.Value)
-        Me.LinkCA = dataFile.TransytData.Network.method_5(xCrossroad.EntryCA.Value)
-        Me.LinkCB = dataFile.TransytData.Network.method_5(xCrossroad.EntryCB.Value)
-        Me.LinkCD = dataFile.TransytData.Network.method_5(xCrossroad.EntryCD.Value)
+        Me.LinkAB = dataFile.TransytData.Network.FindLink(xCrossroad.EntryAB.Value)
+        Me.LinkAC = dataFile.TransytData.Network.FindLink(xCrossroad.EntryAC.Value)
+        Me.LinkAD = dataFile.TransytData.Network.FindLink(xCrossroad.EntryAD.Value)
+        Me.LinkBA = dataFile.TransytData.Network.FindLink(xCrossroad.EntryBA.Value)
+        Me.LinkBC = dataFile.TransytData.Network.FindLink(xCrossroad.EntryBC.Value)
+        Me.LinkBD = dataFile.TransytData.Network.FindLink(xCrossroad.EntryBD.Value)
+        Me.LinkCA = dataFile.TransytData.Network.FindLink(xCrossroad.EntryCA.Value)
+        Me.LinkCB = dataFile.TransytData.Network.FindLink(xCrossroad.EntryCB.Value)
+        Me.LinkCD = dataFile.TransytData.Network.FindLink(xCrossroad.EntryCD.Value)
 
         ' As with the streams, restrictions run after all lookups and clear links across arms
         ' cumulatively.

@@ -17,12 +17,12 @@ Namespace GiveWayConflicts
             Dim entryBC As String = xTJunction.EntryBC.Value
             Dim entryCA As String = xTJunction.EntryCA.Value
             Dim entryCB As String = xTJunction.EntryCB.Value
-            Me._entryBCLink = dataFile.TransytData.Network.method_5(entryBC)
-            Me._entryBALink = dataFile.TransytData.Network.method_5(entryBA)
-            Me._entryCBLink = dataFile.TransytData.Network.method_5(entryCB)
-            Me._entryABLink = dataFile.TransytData.Network.method_5(entryAB)
-            Me._entryACLink = dataFile.TransytData.Network.method_5(entryAC)
-            Me._entryCALink = dataFile.TransytData.Network.method_5(entryCA)
+            Me._entryBCLink = dataFile.TransytData.Network.FindLink(entryBC)
+            Me._entryBALink = dataFile.TransytData.Network.FindLink(entryBA)
+            Me._entryCBLink = dataFile.TransytData.Network.FindLink(entryCB)
+            Me._entryABLink = dataFile.TransytData.Network.FindLink(entryAB)
+            Me._entryACLink = dataFile.TransytData.Network.FindLink(entryAC)
+            Me._entryCALink = dataFile.TransytData.Network.FindLink(entryCA)
             ' A one-way entry arm cannot be the destination of an entry link. A one-way exit arm
             ' cannot be its origin.
             Select Case xTJunction.TrafficRestrictionsArmA.Value

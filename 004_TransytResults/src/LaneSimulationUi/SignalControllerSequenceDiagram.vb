@@ -154,7 +154,7 @@ Namespace LaneSimulationUi
             Dim Stages As New List(Of String)
 
             Me.links = New List(Of TRANSYTDataModel.TRANSYTData.Link)
-            For Each Link As TRANSYTDataModel.TRANSYTData.Link In Me.dataFileTransyt.TransytData.Network.GetLinks(Me.ControllerPlan.SignalControllerId)
+            For Each Link As TRANSYTDataModel.TRANSYTData.Link In Me.dataFileTransyt.TransytData.Network.GetLinksFromControllerStreamID(Me.ControllerPlan.SignalControllerId)
                 Me.links.Add(Link)
                 Dim LinkPhase As String = Link.Signals.Phase.Value
                 If Not Stages.Contains(LinkPhase) Then Stages.Add(LinkPhase)
@@ -260,19 +260,19 @@ Namespace LaneSimulationUi
                 For Each GiveWayDataConflict As TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict In link.GiveWayData.Conflicts
                     Select Case GiveWayDataConflict.ControllingType.Value
                         Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
-                            Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link = link.Parent.Parent.GetLink(GiveWayDataConflict.ControllingLink.Value)
+                            Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link = link.Parent.Parent.FindLink(GiveWayDataConflict.ControllingLink.Value)
                             If Not controllingLink Is Nothing AndAlso controllingLink.IsSignalControlled.Value = True Then
                                 If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnLink(controllingLink)) = True Then Return True
                             End If
                         Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                            Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = link.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(GiveWayDataConflict.ControllingTrafficStream.Value))
+                            Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = link.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(GiveWayDataConflict.ControllingTrafficStream.Value))
                             If Not controllingTrafficStream Is Nothing AndAlso controllingTrafficStream.IsSignalControlled.Value = True Then
                                 If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnTrafficStream(controllingTrafficStream)) = True Then Return True
                             End If
                         Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
                             ' For the TrafficStreamMovement kind, the lookup uses the "from"
                             ' stream, not ControllingTrafficStream.
-                            Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = link.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(GiveWayDataConflict.ControllingFromTrafficStream.Value))
+                            Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = link.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(GiveWayDataConflict.ControllingFromTrafficStream.Value))
                             If Not controllingTrafficStream Is Nothing AndAlso controllingTrafficStream.IsSignalControlled.Value = True Then
                                 If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnTrafficStream(controllingTrafficStream)) = True Then Return True
                             End If
@@ -315,17 +315,17 @@ Namespace LaneSimulationUi
                                         ' Streams look up their controllers four parents up, where
                                         ' links use two parents up. Both routes must reach the
                                         ' same object that provides GetLink and GetTrafficStream.
-                                        Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link = stream.Parent.Parent.Parent.Parent.GetLink(MovementConflict.ControllingLink.Value)
+                                        Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link = stream.Parent.Parent.Parent.Parent.FindLink(MovementConflict.ControllingLink.Value)
                                         If Not controllingLink Is Nothing AndAlso controllingLink.IsSignalControlled.Value = True Then
                                             If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnLink(controllingLink)) = True Then Return True
                                         End If
                                     Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                                        Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(MovementConflict.ControllingTrafficStream.Value))
+                                        Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(MovementConflict.ControllingTrafficStream.Value))
                                         If Not controllingTrafficStream Is Nothing AndAlso controllingTrafficStream.IsSignalControlled.Value = True Then
                                             If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnTrafficStream(controllingTrafficStream)) = True Then Return True
                                         End If
                                     Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
-                                        Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(MovementConflict.ControllingFromTrafficStream.Value))
+                                        Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(MovementConflict.ControllingFromTrafficStream.Value))
                                         If Not controllingTrafficStream Is Nothing AndAlso controllingTrafficStream.IsSignalControlled.Value = True Then
                                             If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnTrafficStream(controllingTrafficStream)) = True Then Return True
                                         End If
@@ -338,17 +338,17 @@ Namespace LaneSimulationUi
                         For Each AllMovementsConflict As TRANSYTDataModel.TRANSYTData.AllMovementsConflict In stream.GiveWayData.AllMovements.Conflicts
                             Select Case AllMovementsConflict.ControllingType.Value
                                 Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
-                                    Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link = stream.Parent.Parent.Parent.Parent.GetLink(AllMovementsConflict.ControllingLink.Value)
+                                    Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link = stream.Parent.Parent.Parent.Parent.FindLink(AllMovementsConflict.ControllingLink.Value)
                                     If Not controllingLink Is Nothing AndAlso controllingLink.IsSignalControlled.Value = True Then
                                         If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnLink(controllingLink)) = True Then Return True
                                     End If
                                 Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                                    Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(AllMovementsConflict.ControllingTrafficStream.Value))
+                                    Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(AllMovementsConflict.ControllingTrafficStream.Value))
                                     If Not controllingTrafficStream Is Nothing AndAlso controllingTrafficStream.IsSignalControlled.Value = True Then
                                         If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnTrafficStream(controllingTrafficStream)) = True Then Return True
                                     End If
                                 Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
-                                    Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(AllMovementsConflict.ControllingFromTrafficStream.Value))
+                                    Dim controllingTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = stream.Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(AllMovementsConflict.ControllingFromTrafficStream.Value))
                                     If Not controllingTrafficStream Is Nothing AndAlso controllingTrafficStream.IsSignalControlled.Value = True Then
                                         If Me.DoControllingSignalsHaveConflict(stage, Me.PhasesOnTrafficStream(controllingTrafficStream)) = True Then Return True
                                     End If

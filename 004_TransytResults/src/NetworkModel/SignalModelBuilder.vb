@@ -383,7 +383,7 @@ Partial Friend Class SignalModelBuilder
                     ' Is a link by link, just confirm link exists by getting links
                     Dim controlstreamid = conflict.ControllingLink.Value
 
-                    Dim controlstream = transytdata.Network.FindLinkById(controlstreamid)
+                    Dim controlstream = transytdata.Network.FindLink(controlstreamid)
 
 
                     ' A controlling link that has no approach in link_conv_reverse makes this
@@ -408,7 +408,7 @@ Partial Friend Class SignalModelBuilder
                     ' Is a link to alllink conflict, get link if exists
                     Dim controlstreamid = conflict.ControllingLink.Value
 
-                    Dim controlstream As TRANSYTDataModel.TRANSYTData.ILink = transytdata.Network.FindLinkById(controlstreamid)
+                    Dim controlstream As TRANSYTDataModel.TRANSYTData.ILink = transytdata.Network.FindLink(controlstreamid)
 
 
                     Dim tlink = link_conv_reverse(controlstream)

@@ -37,7 +37,7 @@ Namespace PerformanceCalculation
                 ' Controllers already processed keep their new timings.
                 For Each controllerId In listOfControllers
 
-                    Dim signalController As TRANSYTDataModel.TRANSYTData.ControllerStream = dataFile.TransytData.Network.method_4(controllerId)
+                    Dim signalController As TRANSYTDataModel.TRANSYTData.ControllerStream = dataFile.TransytData.Network.GetControllerStream(controllerId)
                     If signalController Is Nothing Then
                         Throw New Exception(Localisation.Translator.Translate("Can't find signal controller with this ID"))
                     End If
@@ -502,9 +502,9 @@ Namespace PerformanceCalculation
                 Throw New Exception("No sequences!")
             End If
 
-            links = dataFile.TransytData.Network.method_6(signalController.UniqueID.Value)
-            streams = dataFile.TransytData.Network.method_8(signalController.UniqueID.Value)
-            crossings = dataFile.TransytData.Network.method_10(signalController.UniqueID.Value)
+            links = dataFile.TransytData.Network.GetLinksFromControllerStreamID(signalController.UniqueID.Value)
+            streams = dataFile.TransytData.Network.GetTrafficStreams(signalController.UniqueID.Value)
+            crossings = dataFile.TransytData.Network.GetPedestrianCrossings(signalController.UniqueID.Value)
             controllingItems = New List(Of IModelObject)
 
             For Each link As Link In links

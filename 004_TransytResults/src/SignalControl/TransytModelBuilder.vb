@@ -80,7 +80,7 @@ Friend Class TransytModelBuilder
                 Dim stageIdx2 As Integer
                 ' The second stage is looked up on the stream named in this stream's options,
                 ' which may be this same stream.
-                controllerStreamAobj = data.Network.GetControllerStreamByID(csData.Optimisation.ControllerStream2.Value)
+                controllerStreamAobj = data.Network.GetControllerStream(csData.Optimisation.ControllerStream2.Value)
                 stageIdx2 = -1
                 For Each stg As TRANSYTDataModel.TRANSYTData.ResultantStage In controllerStreamAobj.Stages.Stages
                     If stg.LibraryStageID.Value = csData.Optimisation.LibraryStage2.Value Then
@@ -297,7 +297,7 @@ Friend Class TransytModelBuilder
 
         For Each c2 As ControllerStream2 In plan.ControllerStreams.Values
 
-            Dim transytControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = data.Network.GetControllerStreamByID(c2.Id)
+            Dim transytControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = data.Network.GetControllerStream(c2.Id)
 
             For Each phase As SignalPhase2 In c2.Phases.Values
                 ' Green periods are matched by 1-based position. This relies on GreenPeriods

@@ -274,7 +274,7 @@ Friend Class GreenPeriodProvider
 
                 ' A stream that is not found in the network gives an empty list, the same as a
                 ' missing stream in ControllerStream mode.
-                Dim xControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = Me.mDataFile.TransytData.Network.method_4(controllerStream)
+                Dim xControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = Me.mDataFile.TransytData.Network.GetControllerStream(controllerStream)
                 If xControllerStream Is Nothing Then
                     Return New System.Collections.Generic.List(Of TddPlotting.TimeWindow)
                 End If

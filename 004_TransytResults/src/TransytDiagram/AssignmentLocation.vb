@@ -48,7 +48,7 @@ Namespace TransytDiagram
             If hasMatrixId Then
                 Dim hasLocationId As Boolean = odLocationId <> ""
                 If hasLocationId Then
-                    Dim odmatrix As TRANSYTDataModel.TRANSYTData.ODMatrix = diagramDataIn.DataFileTransyt.TransytData.Network.method_1(odMatrixId)
+                    Dim odmatrix As TRANSYTDataModel.TRANSYTData.ODMatrix = diagramDataIn.DataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs(odMatrixId)
                     Dim locationExists As Boolean = odmatrix IsNot Nothing AndAlso odmatrix(odLocationId) IsNot Nothing
 
                     If locationExists Then

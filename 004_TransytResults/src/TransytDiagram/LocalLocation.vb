@@ -144,7 +144,7 @@ Namespace TransytDiagram
             'Assign the connection object to the approriate connections object in the local matrix
             If ArmTrafficStreamId.HasSeparator(id) Then
                 Dim connectionFacility As ArmTrafficStreamId = New ArmTrafficStreamId(id)
-                If Not DiagramDataTransyt.DataFileTransyt.TransytData.Network.method_15(connectionFacility) Is Nothing Then
+                If Not DiagramDataTransyt.DataFileTransyt.TransytData.Network.FindTrafficStream(connectionFacility) Is Nothing Then
                     ' If the model holds the item but the diagram has no view of it, the
                     ' connection constructor throws.
                     Dim item As TrafficstreamDiagramItem = ParentLocalMatrix.ParentWorld.FindTrafficStream(connectionFacility.Arm, connectionFacility.TrafficStream)
@@ -153,14 +153,14 @@ Namespace TransytDiagram
                 End If
             ElseIf PedestrianSideId.HasSeparator(id) Then
                 Dim connectionPedestrianCrossing As PedestrianSideId = New PedestrianSideId(id)
-                If Not DiagramDataTransyt.DataFileTransyt.TransytData.Network.method_25(connectionPedestrianCrossing) Is Nothing Then
+                If Not DiagramDataTransyt.DataFileTransyt.TransytData.Network.FindPedestrianCrossing(connectionPedestrianCrossing) Is Nothing Then
                     Dim item As PedestrianCrossingView = ParentLocalMatrix.ParentWorld.FindPedestrianCrossing(connectionPedestrianCrossing)
                     ' Only the side part of the ID is kept on the connection.
                     Dim connection As New DiagramObjectLocalConnnection(DiagramDataTransyt, Me, Nothing, Nothing, item, direction, connectionPedestrianCrossing.OnlySideID)
                     Return connection
                 End If
             Else
-                If Not DiagramDataTransyt.DataFileTransyt.TransytData.Network.method_5(id) Is Nothing Then
+                If Not DiagramDataTransyt.DataFileTransyt.TransytData.Network.FindLink(id) Is Nothing Then
                     Dim item As DiagramLink = ParentLocalMatrix.ParentWorld.FindLink(id)
                     Dim connection As New DiagramObjectLocalConnnection(DiagramDataTransyt, Me, item, Nothing, Nothing, direction, "")
                     Return connection

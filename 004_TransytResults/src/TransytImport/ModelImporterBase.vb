@@ -171,7 +171,7 @@ Namespace TransytImport
         End Function
 
         Friend Function GetOrAddControllerStream(streamId As String) As TRANSYTDataModel.TRANSYTData.ControllerStream
-            Dim controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = _dataFile.TransytData.Network.FindControllerStream(streamId)
+            Dim controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = _dataFile.TransytData.Network.GetControllerStream(streamId)
             If controllerStream IsNot Nothing Then
                 Return controllerStream
             Else

@@ -896,7 +896,7 @@ Namespace TransytImport
                     If Not inFromStage And inToStage Then phaseDelay.Type.Value = LaneGainLoss.LaneGainLossValue.Gaining
                     If inFromStage And Not inToStage Then phaseDelay.Type.Value = LaneGainLoss.LaneGainLossValue.Losing
                 Next
-                Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = Me._dataFile.TransytData.Network.method_3(item)
+                Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = Me._dataFile.TransytData.Network.GetTrafficNode(item)
                 If trafficNode IsNot Nothing Then
                     trafficSignalStream.Netcon.Position.Value = trafficNode.Netcon.Position.Value
                     ' The controller takes the node's position and the node then moves by (20,

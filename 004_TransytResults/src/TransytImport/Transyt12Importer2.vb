@@ -414,7 +414,7 @@ Namespace TransytImport
                 ' Existing phases are discarded. Each link that is not a minor shared link gets
                 ' one phase whose ID is the link ID, with a minimum green of 1.
                 stream.Phases.Phases.Clear()
-                For Each streamLink As Link In _dataFile.TransytData.Network.method_6(controllerId)
+                For Each streamLink As Link In _dataFile.TransytData.Network.GetLinksFromControllerStreamID(controllerId)
                     If streamLink.IsMinorShared.Value = False Then
                         Dim phaseId As String = streamLink.UniqueID.Value
                         streamLink.Signals.Phase.Value = phaseId

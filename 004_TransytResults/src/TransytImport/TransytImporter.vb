@@ -90,7 +90,7 @@ Namespace TransytImport
         Private Sub RenameNodesAndLinks()
             ' Names whose ID matches no traffic node are ignored.
             For Each nodeId As String In _intersectionNames.Keys
-                Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = _dataFile.TransytData.Network.method_3(nodeId)
+                Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = _dataFile.TransytData.Network.GetTrafficNode(nodeId)
                 If trafficNode IsNot Nothing Then
                     trafficNode.Name.Value = _intersectionNames(nodeId)
                 End If
@@ -703,13 +703,13 @@ Namespace TransytImport
             'Set nodes in TRANSYT
             Dim scale As Double = 2500
             For Each nodeId As Integer In positions.Keys
-                Dim controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = _dataFile.TransytData.Network.method_4(nodeId)
+                Dim controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = _dataFile.TransytData.Network.GetControllerStream(nodeId)
                 If controllerStream IsNot Nothing Then
                     Dim netconPosition As Vector3D = New Vector3D(CInt(positions(nodeId).x * scale), CInt(positions(nodeId).y * scale))
                     controllerStream.Netcon.Position.Value = netconPosition
                 End If
 
-                Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = _dataFile.TransytData.Network.method_3(nodeId)
+                Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = _dataFile.TransytData.Network.GetTrafficNode(nodeId)
                 If trafficNode IsNot Nothing Then
                     ' Coordinates are scaled by 2500, and the traffic node is offset by 50 on each
                     ' axis from its controller. (3,4) gives the controller (7500,10000) and the

@@ -45,7 +45,7 @@ Friend Class FileSummaryReports
             If context._timeSegments.list_0.Count > 1 Then
                 SectionWriter.WriteTitle(context, String.Format(Translator.Translate("Time segment: {0}"), transytFile.TimeSegmentManager.method_1(timeSegment, False)))
             End If
-            GridWriter.WriteNode(context, runSetItem, Translator.Translate("Run Summary"), transytFile.TransytData.Network.method_17(timeSegment), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False)
+            GridWriter.WriteNode(context, runSetItem, Translator.Translate("Run Summary"), transytFile.TransytData.Network.NetworkResultss(timeSegment), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False)
         Next
 
         ' Only the analysis set currently selected in the file is reported, looked up by its

@@ -200,7 +200,7 @@ Friend Class TransytAnalysisRunner
         ' Falls back to 0 when the named controller or its stage 1 is missing; the value is always
         ' written, so one from an earlier run never survives.
         Dim masterControllerName As String = transytDataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.MasterController.Value
-        Dim masterControllerController As ControllerStream = transytDataFile.TransytData.Network.GetController(masterControllerName)
+        Dim masterControllerController As ControllerStream = transytDataFile.TransytData.Network.GetControllerStream(masterControllerName)
         If Not masterControllerController Is Nothing Then
             Dim masterControllerStage1 As ResultantStage = masterControllerController.getResultantStageObjByIndex(1)
             If (Not masterControllerStage1 Is Nothing) Then
@@ -278,7 +278,7 @@ Friend Class TransytAnalysisRunner
     Private Sub OffsetResultsFromOffsets(ByVal transytDataFile As DataFileTransyt, ByVal restoreMode As OffsetRestoreMode)
         ' With no matching master controller nothing is shifted.
         Dim masterControllerName As String = transytDataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.MasterController.Value
-        Dim masterControllerStream As ControllerStream = transytDataFile.TransytData.Network.GetController(masterControllerName)
+        Dim masterControllerStream As ControllerStream = transytDataFile.TransytData.Network.GetControllerStream(masterControllerName)
         If Not masterControllerStream Is Nothing Then
 
             Dim offset As Integer

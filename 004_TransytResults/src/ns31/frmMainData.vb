@@ -133,7 +133,7 @@ Partial Friend Class frmMainData
 
         ' All five result group boxes show the flows label for the current time segment, so they
         ' follow whichever segment is active at refresh time.
-        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.GetFlows(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Label
+        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkResultss(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Label
         grpVehicleSummaryResults1.Text = grpResults1.Text
         grpVehicleSummaryResults2.Text = grpResults1.Text
         grpPedestrianSummaryResults1.Text = grpResults1.Text
@@ -239,27 +239,27 @@ Partial Friend Class frmMainData
     ''' refresh time.
     ''' </summary>
     Private Sub OnFlowsAndSignalsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
         UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnStopsAndDelaysClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
         UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnQueuesAndBlockingClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
         UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnJourneyTimesClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
         UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnFlareClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
         UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnAdvancedResultsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
         UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 

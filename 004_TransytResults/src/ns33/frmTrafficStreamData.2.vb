@@ -191,7 +191,7 @@ Namespace ns33
                 currentTrafficStream = DirectCast(Me._primaryStreamData.DataNode, TrafficStream)
             End If
 
-            Me.XNodeList1.LoadItems(dataFileTransyt.TransytData.Network.GetTrafficStreams, currentTrafficStream, AddressOf XNodeList1_Text)
+            Me.XNodeList1.LoadItems(dataFileTransyt.TransytData.Network.GetAllTrafficStreams, currentTrafficStream, AddressOf XNodeList1_Text)
             Me.XNodeList1.Enabled = Not Me.padlockTrafficStream.Locked
 
             Me.UpdateParentDisplay("TRAFFICSTREAM", currentTrafficStream)

@@ -129,11 +129,11 @@ Friend Class CycleTimeReferenceValidator
             ' A shared-link controller resolves to its link. A movement controller resolves to the
             ' traffic stream the movement comes from.
             Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
-                Return dataFile.TransytData.Network.GetLink(conflict.ControllingLink.Value)
+                Return dataFile.TransytData.Network.FindLink(conflict.ControllingLink.Value)
             Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                Return dataFile.TransytData.Network.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
+                Return dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
             Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
-                Return dataFile.TransytData.Network.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
+                Return dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
             Case Else
                 Throw New NotImplementedException("Unknown controlling type.")
         End Select

@@ -162,7 +162,7 @@ Friend Class VisibilityRestrictionValidator
 
 						' Nothing from the lookup counts as missing. The message echoes the stored
 						' text unchanged.
-						If dataFileTransyt.TransytData.Network.GetTrafficStreamByUID(tStr) Is Nothing Then
+						If dataFileTransyt.TransytData.Network.FindTrafficStream(tStr) Is Nothing Then
 
 							dataIssues.AddIssue(dataFileTransyt, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Give-Way Data")), String.Format(Localisation.Translator.Translate("Link {0}: Visibility Restricting Traffic Stream {1} is missing."), link.UniqueID.Value, visRestTrafficStream), "", link)
 
@@ -171,7 +171,7 @@ Friend Class VisibilityRestrictionValidator
 					Case TransytResults.VisibilityRestrictedByType.VisibilityRestriction.Link
 						Dim visRestLink As String = link.GiveWayData.VisibilityRestrictedByLink.Value
 
-						If dataFileTransyt.TransytData.Network.GetLinkByUID(visRestLink) Is Nothing Then
+						If dataFileTransyt.TransytData.Network.FindLink(visRestLink) Is Nothing Then
 
 							dataIssues.AddIssue(dataFileTransyt, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Give-Way Data")), String.Format(Localisation.Translator.Translate("Link {0}: Visibility Restricting Link {1} is missing."), link.UniqueID.Value, visRestLink), "", link)
 
@@ -201,7 +201,7 @@ Friend Class VisibilityRestrictionValidator
 
 						Dim fStr As New App.TransytHelpers.ArmTrafficStreamId(visRestTrafficStream)
 
-						If dataFileTransyt.TransytData.Network.GetTrafficStreamByUID(fStr) Is Nothing Then
+						If dataFileTransyt.TransytData.Network.FindTrafficStream(fStr) Is Nothing Then
 
 							dataIssues.AddIssue(dataFileTransyt, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Give-Way Data")), String.Format(Localisation.Translator.Translate("Traffic Stream {0}: Visibility Restricting Traffic Stream {1} is missing."), trafficStream.DisplayID.ToString(), visRestTrafficStream), "", trafficStream)
 
@@ -210,7 +210,7 @@ Friend Class VisibilityRestrictionValidator
 					Case TransytResults.VisibilityRestrictedByType.VisibilityRestriction.Link
 						Dim visRestLink As String = trafficStream.GiveWayData.VisibilityRestrictedByLink.Value
 
-						If dataFileTransyt.TransytData.Network.GetLinkByUID(visRestLink) Is Nothing Then
+						If dataFileTransyt.TransytData.Network.FindLink(visRestLink) Is Nothing Then
 
 							dataIssues.AddIssue(dataFileTransyt, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Give-Way Data")), String.Format(Localisation.Translator.Translate("Traffic Stream {0}: Visibility Restricting Link {1} is missing."), trafficStream.DisplayID.ToString(), visRestLink), "", trafficStream)
 

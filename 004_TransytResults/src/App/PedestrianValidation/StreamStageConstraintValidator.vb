@@ -54,7 +54,7 @@ Friend Class StreamStageConstraintValidator
                 ' The second stage is looked up in the second stream's library, not the first
                 ' one's. If no stream matches the ID, that is reported and the stage is not
                 ' checked.
-                Dim controllerStream2 = dataFile.TransytData.Network.getControllerStreamByID(controllerStream.Optimisation.ControllerStream2.Value)
+                Dim controllerStream2 = dataFile.TransytData.Network.GetControllerStream(controllerStream.Optimisation.ControllerStream2.Value)
                 If controllerStream2 IsNot Nothing Then
                     If controllerStream.Optimisation.LibraryStage2.Value = String.Empty Then
                         errors.AddIssue(dataFile, ViewMode.Error2, Translator.Translate("Stage Constraints"), String.Format(

@@ -79,12 +79,12 @@ Friend Class NetworkFilterProvider
                 For Each s As String In collectionToSelect.CollectionItems.ValueCsv
                     'Get TrafficStream from collection
                     Dim trafficStreamId As ArmTrafficStreamId = New ArmTrafficStreamId(s)
-                    Dim stream As TrafficStream = df.TransytData.Network.GetTrafficStream(trafficStreamId)
+                    Dim stream As TrafficStream = df.TransytData.Network.FindTrafficStream(trafficStreamId)
                     If stream IsNot Nothing Then
                         resultList.Add(stream)
                     Else
                         'Get Link from collection
-                        Dim foundLink As Link = df.TransytData.Network.GetLink(s)
+                        Dim foundLink As Link = df.TransytData.Network.FindLink(s)
                         If foundLink IsNot Nothing Then
                             resultList.Add(foundLink)
                         End If

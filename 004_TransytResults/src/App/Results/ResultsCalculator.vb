@@ -45,7 +45,7 @@ Namespace App.Results
 
         Private Shared Sub TotalNetworkSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal int_0 As Integer)
             'Network Result
-            Dim NetResults As NetworkResults = dataFileTransyt_0.TransytData.Network.method_17(int_0)
+            Dim NetResults As NetworkResults = dataFileTransyt_0.TransytData.Network.NetworkResultss(int_0)
 
             'Total Penalities
             Dim allElements As New List(Of IModelObject)
@@ -116,14 +116,14 @@ Namespace App.Results
                 'Is Traffic Stream
                 If ArmTrafficStreamId.HasSeparator(link_loopVariable) = True Then
                     Dim tsKey As New ArmTrafficStreamId(link_loopVariable)
-                    Dim tsObj As TrafficStream = dataFileTransyt_0.TransytData.Network.method_15(tsKey)
+                    Dim tsObj As TrafficStream = dataFileTransyt_0.TransytData.Network.FindTrafficStream(tsKey)
                     allElementsForPenalities.Add(tsObj)
                     If tsObj.Modelling.ExcludeFromResultsCalculation.Value Then
                     Else
                         allElementsForLevels.Add(tsObj.GetResultAt(int_0))
                     End If
                 Else
-                    Dim LinkObj As Link = dataFileTransyt_0.TransytData.Network.method_5(link_loopVariable)
+                    Dim LinkObj As Link = dataFileTransyt_0.TransytData.Network.FindLink(link_loopVariable)
                     allElementsForPenalities.Add(LinkObj)
                     If LinkObj.Modelling.ExcludeFromResultsCalculation.Value Then
                     Else
@@ -136,7 +136,7 @@ Namespace App.Results
                 ' Each entry identifies a crossing, and all sides of that crossing are added, not
                 ' just one side.
                 Dim pedCodeKey As New PedestrianSideId(side_loopVariable)
-                Dim pedX As PedestrianCrossing = dataFileTransyt_0.TransytData.Network.method_25(pedCodeKey)
+                Dim pedX As PedestrianCrossing = dataFileTransyt_0.TransytData.Network.FindPedestrianCrossing(pedCodeKey)
                 For Each siden_loopvariable As Side In pedX.Sides
                     allElementsForPenalities.Add(siden_loopvariable)
                     If siden_loopvariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then

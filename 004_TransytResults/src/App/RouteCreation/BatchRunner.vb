@@ -273,7 +273,7 @@ Class BatchRunner
 
         ' Reads the performance index from the PeriodProfileData entry at index 1 after a
         ' successful run.
-        Dim indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.PeriodProfileData(1).Advanced.PerformanceIndex.Value
+        Dim indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.NetworkResultss(1).Advanced.PerformanceIndex.Value
 
         Return New Tuple(Of Double, String, String, String)(indexValue, String.Empty, strNow2, RunTime)
 
@@ -388,7 +388,7 @@ Class BatchRunner
         ' does not produce "Run Failed".
         loadedFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, monitor, True)
         ' Setup Data
-        Dim indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.PeriodProfileData(1).Advanced.PerformanceIndex.Value
+        Dim indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.NetworkResultss(1).Advanced.PerformanceIndex.Value
 
         Sw.Start()
         ' Only this interactive run is timed, and only its result decides whether "Run Failed" is
@@ -400,11 +400,11 @@ Class BatchRunner
         Dim ts As TimeSpan = Sw.Elapsed()
         Dim RunTime As String = String.Format("{0:00}:{1:00}:{2:00}.{3:00}", ts.Hours, ts.Minutes, ts.Seconds, ts.Milliseconds / 10)
 
-        indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.PeriodProfileData(1).Advanced.PerformanceIndex.Value
+        indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.NetworkResultss(1).Advanced.PerformanceIndex.Value
 
         loadedFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, monitor, True)
 
-        indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.PeriodProfileData(1).Advanced.PerformanceIndex.Value
+        indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.NetworkResultss(1).Advanced.PerformanceIndex.Value
 
         ' Queue limits are switched off on every stream and link before the last run. The returned
         ' index therefore comes from a run without queue blocking, even when CpiQueueBlock was
@@ -437,7 +437,7 @@ Class BatchRunner
 
         loadedFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, monitor, True)
 
-        indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.PeriodProfileData(1).Advanced.PerformanceIndex.Value
+        indexValue = CType(loadedFile, DataFileTransyt).TransytData.Network.NetworkResultss(1).Advanced.PerformanceIndex.Value
 
         DebugMode = True
         If Not result Then
@@ -446,7 +446,7 @@ Class BatchRunner
 
         ' The index is read after the final background run. The values read earlier in the
         ' sequence are overwritten and never returned.
-        Dim indexValueFinal = CType(loadedFile, DataFileTransyt).TransytData.Network.PeriodProfileData(1).Advanced.PerformanceIndex.Value
+        Dim indexValueFinal = CType(loadedFile, DataFileTransyt).TransytData.Network.NetworkResultss(1).Advanced.PerformanceIndex.Value
 
         Return New Tuple(Of Double, String, String, String)(indexValueFinal, String.Empty, strNow2, RunTime)
 

@@ -64,7 +64,7 @@ Class CycleTimeCalculator
                     cs.CycleTime.Value = networkCycleTime
 
                 Case CycleTimeSetting.CycleTimeSource.ControllerStream
-                    Dim linkControllerStream As ControllerStream = dataFile.TransytData.Network.method_4(cs.CycleTimeControllerStream.Value)
+                    Dim linkControllerStream As ControllerStream = dataFile.TransytData.Network.GetControllerStream(cs.CycleTimeControllerStream.Value)
                     ' This is a single pass in list order, so the copied value is whatever the
                     ' referenced stream holds at this point. A stream naming itself keeps its
                     ' current value.
@@ -78,7 +78,7 @@ Class CycleTimeCalculator
         'all crossings on sides to network cycle time
         For Each pc As PedestrianCrossing In dataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings
 
-            Dim signalHead As ControllerStream = dataFile.TransytData.Network.method_4(pc.Signals.ControllerStream.Value)
+            Dim signalHead As ControllerStream = dataFile.TransytData.Network.GetControllerStream(pc.Signals.ControllerStream.Value)
 
             For Each side As Side In pc.Sides
 
@@ -141,7 +141,7 @@ Class CycleTimeCalculator
 
             If conflictLink.ModellingAdvancedAutoCycletime.Value = False Then
 
-                Dim controllerStream As ControllerStream = dataFile.TransytData.Network.method_4(conflictLink.ModellingAdvancedCycleTimeControllerStream.Value)
+                Dim controllerStream As ControllerStream = dataFile.TransytData.Network.GetControllerStream(conflictLink.ModellingAdvancedCycleTimeControllerStream.Value)
                 If controllerStream Is Nothing Then dictCycleTimes(conflictLink) = networkCycleTime Else dictCycleTimes(conflictLink) = controllerStream.CycleTime.Value
 
             End If
@@ -617,7 +617,7 @@ Class CycleTimeCalculator
 
                                 Case ControllingTypeNode.ControllingKind.Link, ControllingTypeNode.ControllingKind.LinkShare
 
-                                    Dim linkInConflict As Link = dataFile.TransytData.Network.method_5(giveWayConflict.ControllingLink.Value)
+                                    Dim linkInConflict As Link = dataFile.TransytData.Network.FindLink(giveWayConflict.ControllingLink.Value)
 
                                     If linkInConflict IsNot Nothing Then
 
@@ -630,7 +630,7 @@ Class CycleTimeCalculator
 
                                 Case ControllingTypeNode.ControllingKind.TrafficStream
 
-                                    Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.method_15(New ArmTrafficStreamId(giveWayConflict.ControllingTrafficStream.Value))
+                                    Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(giveWayConflict.ControllingTrafficStream.Value))
 
                                     If trafficstreamInConflict IsNot Nothing Then
 
@@ -642,7 +642,7 @@ Class CycleTimeCalculator
                                 ' comes from is used.
                                 Case ControllingTypeNode.ControllingKind.TrafficStreamMovement
 
-                                    Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.method_15(New ArmTrafficStreamId(giveWayConflict.ControllingFromTrafficStream.Value))
+                                    Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(giveWayConflict.ControllingFromTrafficStream.Value))
 
                                     If trafficstreamInConflict IsNot Nothing Then
 
@@ -677,7 +677,7 @@ Class CycleTimeCalculator
 
                                         Case ControllingTypeNode.ControllingKind.Link, ControllingTypeNode.ControllingKind.LinkShare
 
-                                            Dim linkInConflict As Link = dataFile.TransytData.Network.method_5(movementConflict.ControllingLink.Value)
+                                            Dim linkInConflict As Link = dataFile.TransytData.Network.FindLink(movementConflict.ControllingLink.Value)
 
                                             If linkInConflict IsNot Nothing AndAlso linkInConflict.IsMinorShared.Value = True Then linkInConflict = linkInConflict.MajorLinkObj
 
@@ -689,7 +689,7 @@ Class CycleTimeCalculator
 
                                         Case ControllingTypeNode.ControllingKind.TrafficStream
 
-                                            Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.method_15(New ArmTrafficStreamId(movementConflict.ControllingTrafficStream.Value))
+                                            Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(movementConflict.ControllingTrafficStream.Value))
 
                                             If trafficstreamInConflict IsNot Nothing Then
 
@@ -699,7 +699,7 @@ Class CycleTimeCalculator
 
                                         Case ControllingTypeNode.ControllingKind.TrafficStreamMovement
 
-                                            Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.method_15(New ArmTrafficStreamId(movementConflict.ControllingFromTrafficStream.Value))
+                                            Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(movementConflict.ControllingFromTrafficStream.Value))
 
                                             If trafficstreamInConflict IsNot Nothing Then
 
@@ -721,7 +721,7 @@ Class CycleTimeCalculator
 
                                     Case ControllingTypeNode.ControllingKind.Link, ControllingTypeNode.ControllingKind.LinkShare
 
-                                        Dim linkInConflict As Link = dataFile.TransytData.Network.method_5(allMovementsConflict.ControllingLink.Value)
+                                        Dim linkInConflict As Link = dataFile.TransytData.Network.FindLink(allMovementsConflict.ControllingLink.Value)
 
                                         If linkInConflict IsNot Nothing Then
 
@@ -737,7 +737,7 @@ Class CycleTimeCalculator
 
                                     Case ControllingTypeNode.ControllingKind.TrafficStream
 
-                                        Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.method_15(New ArmTrafficStreamId(allMovementsConflict.ControllingTrafficStream.Value))
+                                        Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(allMovementsConflict.ControllingTrafficStream.Value))
 
                                         If trafficstreamInConflict IsNot Nothing Then
 
@@ -747,7 +747,7 @@ Class CycleTimeCalculator
 
                                     Case ControllingTypeNode.ControllingKind.TrafficStreamMovement
 
-                                        Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.method_15(New ArmTrafficStreamId(allMovementsConflict.ControllingFromTrafficStream.Value))
+                                        Dim trafficstreamInConflict As TrafficStream = dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(allMovementsConflict.ControllingFromTrafficStream.Value))
 
                                         If trafficstreamInConflict IsNot Nothing Then
 

@@ -31,12 +31,12 @@ Friend Class OdMatrixReferenceCleaner
             If PedestrianSideId.HasSeparator(item) Then
                 If (item.EndsWith("E") Or item.EndsWith("X")) Then
                     Dim str As String = item.Substring(0, item.Length - 1)
-                    If dataFile.TransytData.Network.method_25(New PedestrianSideId(str)) IsNot Nothing Then found = True
+                    If dataFile.TransytData.Network.FindPedestrianCrossing(New PedestrianSideId(str)) IsNot Nothing Then found = True
 
                 End If
             ElseIf ArmTrafficStreamId.HasSeparator(item) Then
-                If dataFile.TransytData.Network.method_15(New ArmTrafficStreamId(item)) IsNot Nothing Then found = True
-            ElseIf (dataFile.TransytData.Network.method_5(item) IsNot Nothing) Then
+                If dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(item)) IsNot Nothing Then found = True
+            ElseIf (dataFile.TransytData.Network.FindLink(item) IsNot Nothing) Then
                 found = True
             End If
 

@@ -17,26 +17,26 @@ Namespace Transyt.CycleTiming
         ''' </summary>
         Private Shared Sub SetupLinkEntry(ByVal entries_entry As TRANSYTDataModel.TRANSYTData.EntriesEntry, ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt)
             Dim str_giveway_id As String = entries_entry.Entry.Value
-            Dim link_giveway As TRANSYTDataModel.TRANSYTData.Link = data_file.TransytData.Network.Link_From_Key(str_giveway_id)
+            Dim link_giveway As TRANSYTDataModel.TRANSYTData.Link = data_file.TransytData.Network.FindLink(str_giveway_id)
             Dim list_links As New List(Of TRANSYTDataModel.TRANSYTData.Link)
             ' The count setting decides how many circulating keys are read, in order Circulating
             ' to Circulating4; any other value throws.
             Select Case entries_entry.NumberOfCirculatingItems.Value
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item1
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating.Value))
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item2
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating.Value))
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating2.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating2.Value))
 
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item3
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating.Value))
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating2.Value))
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating3.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating2.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating3.Value))
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item4
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating.Value))
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating2.Value))
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating3.Value))
-                    list_links.Add(data_file.TransytData.Network.Link_From_Key(entries_entry.Circulating4.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating2.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating3.Value))
+                    list_links.Add(data_file.TransytData.Network.FindLink(entries_entry.Circulating4.Value))
                 Case Else
                     Throw New NotImplementedException("Unknown Controlling Item")
 
@@ -101,24 +101,24 @@ Namespace Transyt.CycleTiming
 
             ' The entry and circulating keys are read as arm stream identities; a key that does
             ' not resolve gives Nothing and is dropped below.
-            Dim Stream As TRANSYTDataModel.TRANSYTData.TrafficStream = data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Entry.Value))
+            Dim Stream As TRANSYTDataModel.TRANSYTData.TrafficStream = data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Entry.Value))
             Dim list_circ_streams As New List(Of TRANSYTDataModel.TRANSYTData.TrafficStream)
             Select Case entries_entry.NumberOfCirculatingItems.Value
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item1
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item2
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating2.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating2.Value)))
 
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item3
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating2.Value)))
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating3.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating2.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating3.Value)))
                 Case CirculatingItemsSetting.CirculatingItemsCount.Item4
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating2.Value)))
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating3.Value)))
-                    list_circ_streams.Add(data_file.TransytData.Network.TrafficStream_From_Node_UniqueID_And_StreamIdentity(New ArmTrafficStreamId(entries_entry.Circulating4.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating2.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating3.Value)))
+                    list_circ_streams.Add(data_file.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(entries_entry.Circulating4.Value)))
                 Case Else
                     Throw New NotImplementedException("Unknown Controlling Item")
 

@@ -547,13 +547,13 @@ Public Class AllMovementsConflict
             Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
                 ' Seven Parent steps reach the object that can look up links and traffic streams.
                 ' After Dispose, _Parent is Nothing, so this call can no longer resolve.
-                controllingObjectToReturn = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent.GetMajorLink(ControllingLink.Value).MajorLinkObj
+                controllingObjectToReturn = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent.FindLink(ControllingLink.Value).MajorLinkObj
             Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                controllingObjectToReturn = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent.GetTrafficStreamObject(New App.TransytHelpers.ArmTrafficStreamId(ControllingTrafficStream.Value))
+                controllingObjectToReturn = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(ControllingTrafficStream.Value))
             Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
                 ' Only the From stream identifies the controlling object for a stream movement.
                 ' ControllingToTrafficStream is not consulted here.
-                controllingObjectToReturn = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent.GetTrafficStreamObject(New App.TransytHelpers.ArmTrafficStreamId(ControllingFromTrafficStream.Value))
+                controllingObjectToReturn = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(ControllingFromTrafficStream.Value))
             Case Else
                 ' Any controlling kind without its own case ends here, so adding a new
                 ' ControllingKind value needs a new case or this call throws.

@@ -1052,7 +1052,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
                 Else
                     ' Link is a staged minor link
-                    Return Parent.Parent.LinkObj(_MajorLink.Value)
+                    Return Parent.Parent.FindLink(_MajorLink.Value)
 
                 End If
             End Get
@@ -1117,7 +1117,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
                 ' The stream is looked up by the value in Signals.ControllerStream, through the
                 ' model two levels up.
-                Return Parent.Parent.ControllerStreamObj(Signals.ControllerStream.Value)
+                Return Parent.Parent.GetControllerStream(Signals.ControllerStream.Value)
             End Get
         End Property
 
@@ -1249,7 +1249,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public ReadOnly Property DownstreamTrafficNodeObj() As TRANSYTDataModel.TRANSYTData.TrafficNode
             Get
                 ' Resolves the TrafficNode text through the model two levels up.
-                Return Parent.Parent.TrafficNodeObj(TrafficNode.Value)
+                Return Parent.Parent.GetTrafficNode(TrafficNode.Value)
             End Get
         End Property
 

@@ -474,13 +474,13 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' LinkShare resolves exactly like Link: it returns the MajorLinkObj of the link
                 ' named by ControllingLink.
                 Case ControllingTypeNode.ControllingKind.Link, ControllingTypeNode.ControllingKind.LinkShare
-                    Return Parent.Parent.Parent.Parent.GetLink(Me.ControllingLink.Value).MajorLinkObj
+                    Return Parent.Parent.Parent.Parent.FindLink(Me.ControllingLink.Value).MajorLinkObj
                 Case ControllingTypeNode.ControllingKind.TrafficStream
-                    Return Parent.Parent.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(Me.ControllingTrafficStream.Value))
+                    Return Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(Me.ControllingTrafficStream.Value))
                 Case ControllingTypeNode.ControllingKind.TrafficStreamMovement
                     ' A movement is resolved from ControllingFromTrafficStream only.
                     ' ControllingToTrafficStream plays no part in the lookup.
-                    Return Parent.Parent.Parent.Parent.GetTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(Me.ControllingFromTrafficStream.Value))
+                    Return Parent.Parent.Parent.Parent.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(Me.ControllingFromTrafficStream.Value))
                 Case Else
                     Throw New NotImplementedException("Unknown Control Item")
             End Select

@@ -1148,7 +1148,7 @@ Public Class TrafficStream
             Else
                 ' FindControllerStream is reached four Parent steps up, one fewer than the Cache
                 ' used by the connection properties.
-                Return Parent.Parent.Parent.Parent.FindControllerStream(Signals.ControllerStream.Value)
+                Return Parent.Parent.Parent.Parent.GetControllerStream(Signals.ControllerStream.Value)
             End If
         End Get
     End Property

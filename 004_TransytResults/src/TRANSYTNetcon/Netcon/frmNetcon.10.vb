@@ -297,7 +297,7 @@ Namespace TRANSYTNetcon.Netcon
             ' found.
             If answers <> "" Then
 
-                If DataFileTransyt.TransytData.Network.method_4(answers) Is Nothing Then
+                If DataFileTransyt.TransytData.Network.GetControllerStream(answers) Is Nothing Then
                     MsgBox(Translator.Translate("Controller stream does not exist."), MsgBoxStyle.Exclamation)
                     Exit Sub
 

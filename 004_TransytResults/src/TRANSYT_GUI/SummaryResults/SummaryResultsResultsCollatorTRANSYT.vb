@@ -45,7 +45,7 @@ Namespace TRANSYT_GUI.SummaryResults
                 Next
 
             End If
-            freewayList.Add(transytdataFile.TransytData.Network.method_17(iDOS))
+            freewayList.Add(transytdataFile.TransytData.Network.NetworkResultss(iDOS))
 
             For Each summaryResultsFreeway As IRunSummary In freewayList
 

@@ -55,7 +55,7 @@ Public Class ValidatorODLocalMatrix
 
         ' A non-Nothing lookup means the link exists and nothing is reported. A missing link gives
         ' a warning saying the path is ignored.
-        If dataFileTransyt.TransytData.Network.LinkExists(linkId) IsNot Nothing Then
+        If dataFileTransyt.TransytData.Network.FindLink(linkId) IsNot Nothing Then
             Return
         End If
 
@@ -69,7 +69,7 @@ Public Class ValidatorODLocalMatrix
         ' The text id is parsed into an ArmTrafficStreamId before the lookup, so the text must be
         ' in the form that type accepts.
         Dim id As New ArmTrafficStreamId(streamId)
-        If dataFileTransyt.TransytData.Network.TrafficStreamExists(id) IsNot Nothing Then
+        If dataFileTransyt.TransytData.Network.FindTrafficStream(id) IsNot Nothing Then
             Return
         End If
 

@@ -13,7 +13,7 @@ Namespace TRANSYT.FileValidation.Validators
 			If link.IsSignalControlled.Value Then
                 ' Both phase lookups below index into this stream, so a missing stream is reported
                 ' once and the phase checks are skipped, including Phase 2.
-                Dim controllerStream As ControllerStream = fileTransYT.TransytData.Network.GetControllerStreamByID(link.Signals.ControllerStream.Value)
+                Dim controllerStream As ControllerStream = fileTransYT.TransytData.Network.GetControllerStream(link.Signals.ControllerStream.Value)
                 If controllerStream Is Nothing Then
                     ValidatorSignalsControllingItemsExistLink.GuardForOptionsExistenceControllerStream(validator, fileTransYT, link)
                     Exit Sub

@@ -25,7 +25,7 @@ Namespace TRANSYT.FileValidation.Validators
 
             ' An empty or unknown controller ID gives Nothing here. Neither phase is then checked,
             ' so only the controller error is raised.
-            Dim controller = transytFile.TransytData.Network.ControllerStreamById(stream.Signals.ControllerStream.Value)
+            Dim controller = transytFile.TransytData.Network.GetControllerStream(stream.Signals.ControllerStream.Value)
             If controller Is Nothing Then
                 MissingControllerStreamError(errorHandler, transytFile, stream)
             Else

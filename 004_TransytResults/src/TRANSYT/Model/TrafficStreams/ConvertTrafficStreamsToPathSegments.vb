@@ -182,7 +182,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         Dim closedStreamUniqueId = New ArmTrafficStreamId(streamTypeLink)
         ' streamTypeLink must name an existing traffic stream, since the result is used on the
         ' next line without a check.
-        Dim newTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = dataFileTransyt.TransytData.Network.GetTrafficStream(closedStreamUniqueId)
+        Dim newTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = dataFileTransyt.TransytData.Network.FindTrafficStream(closedStreamUniqueId)
         Dim closedNetwork As PathSegmentCollection = newTrafficStream.PathSegments
 
         Dim mainFeederPathSegment = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment)(dataFileTransyt, closedNetwork, True, False)

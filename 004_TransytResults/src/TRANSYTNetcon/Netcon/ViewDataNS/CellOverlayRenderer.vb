@@ -1527,8 +1527,8 @@ Partial Public Class CellOverlayRenderer
             ' The controller stream name must be set and found before the optimisation level is
             ' read. Otherwise the level counts as 0, which the OptimisationLevel case shows as
             ' white.
-            If ViewObjectUpstreamLink.Signals.ControllerStream IsNot Nothing AndAlso ViewObjectUpstreamLink.Parent.Parent.FindControllerStream(ViewObjectUpstreamLink.Signals.ControllerStream.Value) IsNot Nothing AndAlso ViewObjectUpstreamLink.Signals.ControllerStream.Value <> "" Then
-                Cellproperty66 = ViewObjectUpstreamLink.Parent.Parent.FindControllerStream(ViewObjectUpstreamLink.Signals.ControllerStream.Value).Optimisation.OptimisationLevel.Value
+            If ViewObjectUpstreamLink.Signals.ControllerStream IsNot Nothing AndAlso ViewObjectUpstreamLink.Parent.Parent.GetControllerStream(ViewObjectUpstreamLink.Signals.ControllerStream.Value) IsNot Nothing AndAlso ViewObjectUpstreamLink.Signals.ControllerStream.Value <> "" Then
+                Cellproperty66 = ViewObjectUpstreamLink.Parent.Parent.GetControllerStream(ViewObjectUpstreamLink.Signals.ControllerStream.Value).Optimisation.OptimisationLevel.Value
             Else
                 Cellproperty66 = 0
             End If
@@ -1545,7 +1545,7 @@ Partial Public Class CellOverlayRenderer
             Cellproperty44 = ViewObjectUpstreamTraficStream.GetResultAt(SelectedTimeSeg).JourneyTimes.MeanJourneySpeed.Value.kph
             Cellproperty55 = ViewObjectUpstreamTraficStream.GetResultAt(SelectedTimeSeg).VehicleSummary.UtilisedStorage.Value
             Cellproperty7 = Not ViewObjectUpstreamTraficStream.IsSignalControlled.Value
-            Dim Projector_ControllerStream As ControllerStream = ViewObjectUpstreamTraficStream.Parent.Parent.Parent.Parent.FindControllerStream(ViewObjectUpstreamTraficStream.Signals.ControllerStream.Value)
+            Dim Projector_ControllerStream As ControllerStream = ViewObjectUpstreamTraficStream.Parent.Parent.Parent.Parent.GetControllerStream(ViewObjectUpstreamTraficStream.Signals.ControllerStream.Value)
             If Projector_ControllerStream IsNot Nothing AndAlso ViewObjectUpstreamTraficStream.Signals.ControllerStream.Value <> "" Then
                 Cellproperty66 = Projector_ControllerStream.Optimisation.OptimisationLevel.Value
             Else

@@ -114,7 +114,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
 
                 If Not (controllerStreamName = "") Then
 
-                    Dim controllerStream As ControllerStream = network.method_4(controllerStreamName)
+                    Dim controllerStream As ControllerStream = network.GetControllerStream(controllerStreamName)
 
                     If Not (controllerStream Is Nothing) Then
 
@@ -181,7 +181,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
 
                 If Not (controllerStreamName = "") Then
 
-                    Dim controllerStream As ControllerStream = network.method_4(controllerStreamName)
+                    Dim controllerStream As ControllerStream = network.GetControllerStream(controllerStreamName)
 
                     If Not (controllerStream Is Nothing) Then
 
