@@ -120,7 +120,7 @@ Public Class CfpGraphCollection
 
     ''' <summary>The graph whose Index is graphIndex, or Nothing.</summary>
     Public Function GetGraph(ByVal graphIndex As Integer) As TRANSYTDataModel.TRANSYTData.CFPGraph
-        Return CFPGraphs.FirstOrDefault(Function(graph) graph.Index.Value = graphIndex)
+        Return CFPGraphs.FirstOrDefault(Function(graph) DirectCast(graph, Framework.DataModel.IHasIndex).Index.Value = graphIndex)
     End Function
 End Class
 End Namespace

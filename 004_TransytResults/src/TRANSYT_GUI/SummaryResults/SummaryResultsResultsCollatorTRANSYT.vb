@@ -40,7 +40,7 @@ Namespace TRANSYT_GUI.SummaryResults
                 For Each reportCollection As TRANSYTDataModel.TRANSYTData.Collection In _
                         transytdataFile.TransytData.Network.Collections.Collections.Where(Function(coll) coll.IncludeInReport.IsTrue)
 
-                    freewayList.Add(reportCollection.method_1(iDOS))
+                    freewayList.Add(reportCollection.Resultss(iDOS))
 
                 Next
 
