@@ -22,7 +22,7 @@ Public Class AssignmentFlowResult
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField
+    Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property NewNormalStorage As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)>
@@ -72,6 +72,11 @@ Public Class AssignmentFlowResult
     Private WithEvents _NormalFlowss As Core.CollectionNode(Of TRANSYTDataModel.TRANSYTData.AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property NormalFlowss As Core.ISchemaList(Of TRANSYTDataModel.TRANSYTData.AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
+        Get
+            Return _NormalFlowss
+        End Get
+    End Property
+    Private ReadOnly Property NormalFlowsInterface As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.INormalFlowType) Implements TransytResults.IFlowAndResult2.NormalFlows
         Get
             Return _NormalFlowss
         End Get

@@ -27,6 +27,11 @@ Public Class LaneCollection
             Return _Lanes
         End Get
     End Property
+    Private ReadOnly Property LaneInterface As Core.ISchemaEnumerable(Of TransytResults.ILane) Implements TransytResults.ILaneOwner.Lane
+        Get
+            Return _Lanes
+        End Get
+    End Property
 
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStream)
         Me.New(parentIn, True)

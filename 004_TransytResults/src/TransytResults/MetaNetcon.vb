@@ -31,7 +31,12 @@ Public Class MetaNetcon
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ShowPedDoubleHead As DataTypes.BoolDataItem Implements TransytResults.IMovementSettings.ShowPedDoubleHead
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Bends As LaneNetconBends Implements TransytResults.IMovementSettings.Bends
+    Public ReadOnly Property Bends As LaneNetconBends
+    Private ReadOnly Property BendsInterface As TransytResults.IBendCollection Implements TransytResults.IMovementSettings.Bends
+        Get
+            Return _Bends
+        End Get
+    End Property
 
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)
         Me.New(parentIn, True)

@@ -22,7 +22,7 @@ Public Class AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Type As DataTypes.IntNode
+    Public ReadOnly Property Type As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.INormalFlowType.Type
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property NormalFlow As DataTypes.PcuFlowItem Implements TRANSYTDataModel.TRANSYTData.INormalFlowType.NormalFlow
 

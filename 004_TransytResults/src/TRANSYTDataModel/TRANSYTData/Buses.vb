@@ -29,10 +29,20 @@ Public Class Buses
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem Implements TransytResults.IStopDelayWeights.AnalysisSetDataGroup
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Advanced As BusesAdvanced Implements TransytResults.IStopDelayWeights.Advanced
+    Public ReadOnly Property Advanced As BusesAdvanced
     Private WithEvents _PerPaths As Core.DataCollection(Of BusesPerPath)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property PerPaths As Core.ISortableList(Of BusesPerPath)
+        Get
+            Return _PerPaths
+        End Get
+    End Property
+    Private ReadOnly Property AdvancedInterface As TransytResults.IDispersionAdvanced Implements TransytResults.IStopDelayWeights.Advanced
+        Get
+            Return _Advanced
+        End Get
+    End Property
+    Private ReadOnly Property PerPathInterface As Core.ISchemaEnumerable(Of TransytResults.IPathWeight) Implements TransytResults.IStopDelayWeights.PerPath
         Get
             Return _PerPaths
         End Get

@@ -22,16 +22,28 @@ Public Class Normal
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property StationaryTime As DataTypes.DoubleField Implements TransytResults.IStopDelayWeights.StationaryTime
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property StopWeighting As DataTypes.IntNode Implements TransytResults.IStopDelayWeights.StopWeighting
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property DelayWeighting As DataTypes.IntNode Implements TransytResults.IStopDelayWeights.DelayWeighting
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem Implements TransytResults.IStopDelayWeights.AnalysisSetDataGroup
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Advanced As NormalAdvanced Implements TransytResults.IStopDelayWeights.Advanced
+    Public ReadOnly Property Advanced As NormalAdvanced
     Private WithEvents _PerPaths As Core.DataCollection(Of NormalPerPath)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property PerPaths As Core.ISortableList(Of NormalPerPath)
+        Get
+            Return _PerPaths
+        End Get
+    End Property
+    Private ReadOnly Property AdvancedInterface As TransytResults.IDispersionAdvanced Implements TransytResults.IStopDelayWeights.Advanced
+        Get
+            Return _Advanced
+        End Get
+    End Property
+    Private ReadOnly Property PerPathInterface As Core.ISchemaEnumerable(Of TransytResults.IPathWeight) Implements TransytResults.IStopDelayWeights.PerPath
         Get
             Return _PerPaths
         End Get
@@ -47,12 +59,14 @@ Public Class Normal
     Public Sub New(ByVal parentIn As TrafficStream, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Normal")
+        _StationaryTime = New DataTypes.DoubleField(Me, "StationaryTime")
         _StopWeighting = New DataTypes.IntNode(Me, "StopWeighting")
         _DelayWeighting = New DataTypes.IntNode(Me, "DelayWeighting")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         _Advanced = New NormalAdvanced(Me, SetDefaults)
         _PerPaths = New Core.DataCollection(Of NormalPerPath)(Me, "PerPath")
         If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
         End If
@@ -65,6 +79,7 @@ Public Class Normal
     Public Sub New(ByVal parentIn As TrafficStream, ByVal itemToClone As Normal)
         _Parent = parentIn
         _Schema = itemToClone.Schema
+        _StationaryTime = New DataTypes.DoubleField(Me, itemToClone._StationaryTime.Schema)
         _StopWeighting = New DataTypes.IntNode(Me, itemToClone._StopWeighting.Schema)
         _DelayWeighting = New DataTypes.IntNode(Me, itemToClone._DelayWeighting.Schema)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
@@ -75,9 +90,9 @@ Public Class Normal
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_StopWeighting, _DelayWeighting, _AnalysisSetDataGroup}
+        Return New Core.IXmlTextSerializable() {_StationaryTime, _StopWeighting, _DelayWeighting, _AnalysisSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"StopWeighting", "DelayWeighting", "AnalysisSetDataGroup"}
+    Private Shared ReadOnly LeafNames As String() = {"StationaryTime", "StopWeighting", "DelayWeighting", "AnalysisSetDataGroup"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Advanced}

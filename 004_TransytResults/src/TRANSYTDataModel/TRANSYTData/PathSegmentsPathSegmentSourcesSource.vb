@@ -4,7 +4,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' segment and drawing.
 ''' </summary>
 Public Class PathSegmentsPathSegmentSourcesSource
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As PathSegmentsPathSegmentSources
@@ -19,6 +19,7 @@ Public Class PathSegmentsPathSegmentSourcesSource
         End Get
     End Property
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
