@@ -26,7 +26,7 @@ Namespace Core
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema
+        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema, ISchemaEnumerable(Of T).Schema, ISchemaList(Of T).Schema
             Get
                 Return _schema
             End Get

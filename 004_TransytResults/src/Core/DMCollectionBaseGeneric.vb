@@ -27,7 +27,7 @@ Namespace Core
         ''' <summary>The Schema (LayoutConstraints, Naming) of this Metadata Collection</summary>
         Private _schema As SchemaElement = Nothing
         ''' <summary>The Schema (LayoutConstraints, Naming, SortType) of this specified Collection</summary>
-        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema
+        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema, ISchemaEnumerable(Of T).Schema
             Get
                 Return _schema
             End Get
@@ -43,7 +43,7 @@ Namespace Core
 
         ''' <summary>An Indexed Function to give access to Specific Items within the Collection by their Index Number</summary>
         ''' <param name="index">The Index Value of the Desired Collection Item</param>
-        Default Public ReadOnly Property GetItemByIndex(ByVal index As Integer) As T Implements ISchemaEnumerable(Of T).GetItemByIndex
+        Default Public ReadOnly Property GetItemByIndex(ByVal index As Integer) As T Implements ISortableList(Of T).GetItemByIndex
             Get
                 ' Returns Nothing for an index that is not keyed, rather than throwing, so callers
                 ' must check the result.

@@ -24,7 +24,7 @@ Namespace Core
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IModelObject.Schema
+        Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IModelObject.Schema, ISchemaEnumerable(Of T).Schema
             Get
                 Return _schema
             End Get
@@ -34,7 +34,7 @@ Namespace Core
         ''' Returns Nothing for a time segment with no item instead of throwing, so callers must
         ''' check the result.
         ''' </summary>
-        Default Public ReadOnly Property GetItemByTimeSegment(ByVal Key As Integer) As T Implements ITimeSegmentList(Of T).getItemByKey
+        Default Public ReadOnly Property GetItemByTimeSegment(ByVal Key As Integer) As T Implements ITimeSegmentList(Of T).GetItemByTimeSegment
             Get
                 If _dictionary.ContainsKey(Key) = False Then Return Nothing
                 Return _dictionary(Key)
@@ -59,7 +59,7 @@ Namespace Core
         ''' Throws if the item already belongs to a collection. A second item with the same time
         ''' segment value makes the dictionary Add throw.
         ''' </summary>
-        Public Sub Add(ByVal item As T) Implements ICollection(Of T).Add, ISchemaEnumerable(Of T).addItem
+        Public Sub Add(ByVal item As T) Implements ICollection(Of T).Add
             If item.IsInCollection = True Then Throw New Exception("This Item is already in a collection - you must remove it from its current collection before adding it to a new one!")
             _list.Add(item)
             _dictionary.Add(CType(item, ITimeSegmentItem).AttTimesegment.Value, item)
@@ -89,7 +89,7 @@ Namespace Core
             _list.CopyTo(array, arrayIndex)
         End Sub
 
-        Private ReadOnly Property Count As Integer Implements ICollection(Of T).Count, ISchemaEnumerable(Of T).Count
+        Private ReadOnly Property Count As Integer Implements ICollection(Of T).Count
             Get
                 Return _list.Count
             End Get
@@ -114,7 +114,7 @@ Namespace Core
         ''' <summary>
         ''' Detaches without disposing, so the item can be added to another collection afterwards.
         ''' </summary>
-        Public Function Remove(ByVal item As T) As Boolean Implements ISchemaEnumerable(Of T).removeItem
+        Public Function Remove(ByVal item As T) As Boolean
             Dim ignore = item.IsDisposed
 
             Return DetachItem(item)
@@ -311,7 +311,7 @@ Namespace Core
         End Sub
 
         Private _disposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean Implements IInterface3Processor.IsDisposed
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get
@@ -332,7 +332,7 @@ Namespace Core
 
         End Sub
 
-        Public Overloads Sub Dispose() Implements IInterface3Processor.Dispose
+        Public Overloads Sub Dispose() Implements IDisposable.Dispose
             Dispose(True)
             ' Stops the finalizer from running again after disposal.
             System.GC.SuppressFinalize(Me)

@@ -162,7 +162,7 @@ Public Class SimpleDataItem
 #Region "data"
     Private dataSimple_ As New Dictionary(Of Integer, Dictionary(Of String, String))
     ''' <summary>xml new simple data type is a dictionary(Int, String)</summary>
-    Public ReadOnly Property dataSimple() As Dictionary(Of Integer, Dictionary(Of String, String))
+    Public ReadOnly Property dataSimple() As Dictionary(Of Integer, Dictionary(Of String, String)) Implements ISimpleDataSource.dataSimple
         Get
             ' Returns the live dictionary. Changes made through it raise no DataChangedEvent.
             Return dataSimple_

@@ -988,7 +988,7 @@ Partial Public Class OpenGLControl
         ''' The allocated buffer array
         ''' </summary>
         <Browsable(False)> _
-        Public ReadOnly Property Buffer() As Single()
+        Public ReadOnly Property Buffer() As Single() Implements IAudioBuffer.Buffer
             Get
                 Return _BufferData
             End Get
@@ -997,7 +997,7 @@ Partial Public Class OpenGLControl
         ''' <summary>
         ''' The current position to be at within the buffer
         ''' </summary>
-        Public Property BufferPosition() As Integer
+        Public Property BufferPosition() As Integer Implements IAudioBuffer.BufferPosition
             Get
                 Return _BufferPosition
             End Get

@@ -42,7 +42,7 @@ Partial Public Class SignalizedNetwork
 
     Private _flareTrees As Generic.List(Of StoplineNode)
 
-    Public ReadOnly Property signals As SignalPlan
+    Public ReadOnly Property signals As SignalPlan Implements INetworkModel.signals
         Get
             Return _signals
         End Get
@@ -82,7 +82,7 @@ Partial Public Class SignalizedNetwork
         End Get
     End Property
 
-    Public ReadOnly Property FlareTrees As Generic.ICollection(Of StoplineNode)
+    Public ReadOnly Property FlareTrees As Generic.ICollection(Of StoplineNode) Implements INetworkModel.FlareTrees
         Get
             Return _flareTrees
         End Get
@@ -113,7 +113,7 @@ Partial Public Class SignalizedNetwork
         End Get
     End Property
 
-    Public ReadOnly Property stoplinesByID(ByVal stoplineID As String) As CtmLink
+    Public ReadOnly Property stoplinesByID(ByVal stoplineID As String) As CtmLink Implements INetworkModel.stoplinesByID
         Get
             If _stoplinesByID.ContainsKey(stoplineID) = False Then
                 Return Nothing
@@ -294,7 +294,7 @@ Partial Public Class SignalizedNetwork
     ''' Nulls are checked, so a second call does nothing more. After this, links, stoplines and
     ''' FlareTrees return Nothing.
     ''' </summary>
-    Public Sub Dispose()
+    Public Sub Dispose() Implements INetworkModel.Dispose
 
         If _stoplinesByID Is Nothing = False Then
             For Each stopline In Me._stoplinesByID.Values

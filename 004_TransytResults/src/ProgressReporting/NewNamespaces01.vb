@@ -56,7 +56,7 @@ Namespace ProgressReporting
         ''' The number of items to job using this wrapper background runner.
         ''' </summary>
         ''' <remarks></remarks>
-        Public ReadOnly Property NumberOfItems() As Integer
+        Public ReadOnly Property NumberOfItems() As Integer Implements IWorkerBase.NumberOfItems
             Get
                 Return _numberOfItems
             End Get

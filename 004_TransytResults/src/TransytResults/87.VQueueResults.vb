@@ -32,7 +32,7 @@ Public Class QueueResults
             Return _Parent
         End Get
     End Property
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -102,7 +102,7 @@ Public Class QueueResults
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -236,14 +236,14 @@ Public Class QueueResultItem
             Return _Parent
         End Get
     End Property
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
     End Property
 
     Private _ItemInCollection As Boolean = False
-    Public Property IsInCollection As Boolean Implements IHasIndex.IsInCollection
+    Public Property IsInCollection As Boolean Implements IMembershipItem.IsInCollection
         Get
             Return _ItemInCollection
         End Get
@@ -254,7 +254,7 @@ Public Class QueueResultItem
 
     Private WithEvents _AttIndex As ResultIntField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Index As ResultIntField
+    Public ReadOnly Property Index As ResultIntField Implements IHasIndex.Index
         Get
             Return _AttIndex
         End Get
@@ -262,7 +262,7 @@ Public Class QueueResultItem
 
     Private WithEvents _Name As MetaString
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Name As MetaString Implements IResultItem.Name
+    Public ReadOnly Property Name As MetaString Implements IResultItem.Name, INamedItem.Name
         Get
             Return _Name
         End Get
@@ -330,7 +330,7 @@ Public Class QueueResultItem
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

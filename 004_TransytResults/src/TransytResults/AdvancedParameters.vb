@@ -42,7 +42,7 @@ Namespace TransytResults
       End Get
     End Property
 
-    Public ReadOnly Property Schema As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
       Get
         Return _schema
       End Get
@@ -330,7 +330,7 @@ Namespace TransytResults
 
 
 #Region "IDisposable code..."
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
       Get
         Return disposed
       End Get

@@ -34,7 +34,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
 	' Schema information 
 
 	Private ReadOnly lSchema As SchemaModel.SchemaElement
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Schema = lSchema
 		End Get
@@ -43,7 +43,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _DegreeOfSaturationPenalty As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property DegreeOfSaturationPenalty() As DataTypes.DoubleField
+	Public ReadOnly Property DegreeOfSaturationPenalty() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.DegreeOfSaturationPenalty
 		Get
 			DegreeOfSaturationPenalty = _DegreeOfSaturationPenalty
 		End Get
@@ -52,7 +52,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _PedGapAcceptingPenalty As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property PedGapAcceptingPenalty() As DataTypes.DoubleField
+	Public ReadOnly Property PedGapAcceptingPenalty() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PedGapAcceptingPenalty
 		Get
 			PedGapAcceptingPenalty = _PedGapAcceptingPenalty
 		End Get
@@ -61,7 +61,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _WarmedUp As DataTypes.BoolDataItem
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property WarmedUp() As DataTypes.BoolDataItem
+	Public ReadOnly Property WarmedUp() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.WarmedUp
 		Get
 			WarmedUp = _WarmedUp
 		End Get
@@ -70,7 +70,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _WarmedUpError As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property WarmedUpError() As DataTypes.DoubleField
+	Public ReadOnly Property WarmedUpError() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.WarmedUpError
 		Get
 			WarmedUpError = _WarmedUpError
 		End Get
@@ -79,7 +79,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _Converged As DataTypes.BoolDataItem
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property Converged() As DataTypes.BoolDataItem
+	Public ReadOnly Property Converged() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.Converged
 		Get
 			Converged = _Converged
 		End Get
@@ -88,7 +88,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _ConvergenceMeasure As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property ConvergenceMeasure() As DataTypes.DoubleField
+	Public ReadOnly Property ConvergenceMeasure() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.ConvergenceMeasure
 		Get
 			ConvergenceMeasure = _ConvergenceMeasure
 		End Get
@@ -97,7 +97,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _MeanMaxQueueEoTS As DataTypes.ScalarNode
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property MeanMaxQueueEoTS() As DataTypes.ScalarNode
+	Public ReadOnly Property MeanMaxQueueEoTS() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MeanMaxQueueEoTS
 		Get
 			MeanMaxQueueEoTS = _MeanMaxQueueEoTS
 		End Get
@@ -106,7 +106,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _MaxEndOfGreenQueueEoTS As DataTypes.ScalarNode
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property MaxEndOfGreenQueueEoTS() As DataTypes.ScalarNode
+	Public ReadOnly Property MaxEndOfGreenQueueEoTS() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MaxEndOfGreenQueueEoTS
 		Get
 			MaxEndOfGreenQueueEoTS = _MaxEndOfGreenQueueEoTS
 		End Get
@@ -115,7 +115,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _MaxEndOfRedQueueEoTS As DataTypes.ScalarNode
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property MaxEndOfRedQueueEoTS() As DataTypes.ScalarNode
+	Public ReadOnly Property MaxEndOfRedQueueEoTS() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MaxEndOfRedQueueEoTS
 		Get
 			MaxEndOfRedQueueEoTS = _MaxEndOfRedQueueEoTS
 		End Get
@@ -124,7 +124,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _TxC As DataTypes.IntNode
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property TxC() As DataTypes.IntNode
+	Public ReadOnly Property TxC() As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxC
 		Get
 			TxC = _TxC
 		End Get
@@ -133,7 +133,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _TxCValid As DataTypes.BoolDataItem
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property TxCValid() As DataTypes.BoolDataItem
+	Public ReadOnly Property TxCValid() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxCValid
 		Get
 			TxCValid = _TxCValid
 		End Get
@@ -142,7 +142,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _PCUFactor As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property PCUFactor() As DataTypes.DoubleField
+	Public ReadOnly Property PCUFactor() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PCUFactor
 		Get
 			PCUFactor = _PCUFactor
 		End Get
@@ -151,7 +151,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _CostOfPenalties As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property CostOfPenalties() As DataTypes.DoubleField
+	Public ReadOnly Property CostOfPenalties() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.CostOfPenalties
 		Get
 			CostOfPenalties = _CostOfPenalties
 		End Get
@@ -160,7 +160,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _ControllerStreamPenalties As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property ControllerStreamPenalties() As DataTypes.DoubleField
+	Public ReadOnly Property ControllerStreamPenalties() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.ControllerStreamPenalties
 		Get
 			ControllerStreamPenalties = _ControllerStreamPenalties
 		End Get
@@ -169,7 +169,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _UnweightedPerformanceIndex As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property UnweightedPerformanceIndex() As DataTypes.DoubleField
+	Public ReadOnly Property UnweightedPerformanceIndex() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.UnweightedPerformanceIndex
 		Get
 			UnweightedPerformanceIndex = _UnweightedPerformanceIndex
 		End Get
@@ -178,7 +178,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
     Private WithEvents _PerformanceIndex As DataTypes.DoubleField
 
 	<Core.CollectionItemAttribute(True, False)>
-	Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField
+	Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PerformanceIndex
 		Get
 			PerformanceIndex = _PerformanceIndex
 		End Get
@@ -263,7 +263,7 @@ Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
 
     Dim bIsDisposed As Boolean = False
 
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			IsDisposed = bIsDisposed
 		End Get

@@ -28,7 +28,7 @@ Namespace TransytResults
 
         Private _Parent As SideResults
 
-        Public ReadOnly Property Parent As SideResults Implements IResultsAdvanced.Parent
+        Public ReadOnly Property Parent As SideResults
             Get
                 Return _Parent
             End Get
@@ -53,7 +53,7 @@ Namespace TransytResults
         Private WithEvents _DegreeOfSaturationPenalty As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField
+        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField Implements IResultsAdvanced.DegreeOfSaturationPenalty
             Get
                 Return _DegreeOfSaturationPenalty
             End Get
@@ -62,7 +62,7 @@ Namespace TransytResults
         Private WithEvents _PedGapAcceptingPenalty As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField
+        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField Implements IResultsAdvanced.PedGapAcceptingPenalty
             Get
                 Return _PedGapAcceptingPenalty
             End Get
@@ -71,7 +71,7 @@ Namespace TransytResults
         Private WithEvents _WarmedUp As BoolDataItem
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property WarmedUp As BoolDataItem
+        Public ReadOnly Property WarmedUp As BoolDataItem Implements IResultsAdvanced.WarmedUp
             Get
                 Return _WarmedUp
             End Get
@@ -80,7 +80,7 @@ Namespace TransytResults
         Private WithEvents _WarmedUpError As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property WarmedUpError As DoubleField
+        Public ReadOnly Property WarmedUpError As DoubleField Implements IResultsAdvanced.WarmedUpError
             Get
                 Return _WarmedUpError
             End Get
@@ -89,7 +89,7 @@ Namespace TransytResults
         Private WithEvents _Converged As BoolDataItem
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Converged As BoolDataItem
+        Public ReadOnly Property Converged As BoolDataItem Implements IResultsAdvanced.Converged
             Get
                 Return _Converged
             End Get
@@ -98,7 +98,7 @@ Namespace TransytResults
         Private WithEvents _ConvergenceMeasure As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ConvergenceMeasure As DoubleField
+        Public ReadOnly Property ConvergenceMeasure As DoubleField Implements IResultsAdvanced.ConvergenceMeasure
             Get
                 Return _ConvergenceMeasure
             End Get
@@ -107,7 +107,7 @@ Namespace TransytResults
         Private WithEvents _MeanMaxQueueEoTS As ScalarNode
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode
+        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode Implements IResultsAdvanced.MeanMaxQueueEoTS
             Get
                 Return _MeanMaxQueueEoTS
             End Get
@@ -116,7 +116,7 @@ Namespace TransytResults
         Private WithEvents _MaxEndOfGreenQueueEoTS As ScalarNode
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode Implements IResultsAdvanced.MaxEndOfGreenQueueEoTS
             Get
                 Return _MaxEndOfGreenQueueEoTS
             End Get
@@ -125,7 +125,7 @@ Namespace TransytResults
         Private WithEvents _MaxEndOfRedQueueEoTS As ScalarNode
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode Implements IResultsAdvanced.MaxEndOfRedQueueEoTS
             Get
                 Return _MaxEndOfRedQueueEoTS
             End Get
@@ -134,7 +134,7 @@ Namespace TransytResults
         Private WithEvents _TxC As IntNode
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TxC As IntNode
+        Public ReadOnly Property TxC As IntNode Implements IResultsAdvanced.TxC
             Get
                 Return _TxC
             End Get
@@ -143,7 +143,7 @@ Namespace TransytResults
         Private WithEvents _TxCValid As BoolDataItem
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property TxCValid As BoolDataItem
+        Public ReadOnly Property TxCValid As BoolDataItem Implements IResultsAdvanced.TxCValid
             Get
                 Return _TxCValid
             End Get
@@ -152,7 +152,7 @@ Namespace TransytResults
         Private WithEvents _PCUFactor As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PCUFactor As DoubleField
+        Public ReadOnly Property PCUFactor As DoubleField Implements IResultsAdvanced.PCUFactor
             Get
                 Return _PCUFactor
             End Get
@@ -161,7 +161,7 @@ Namespace TransytResults
         Private WithEvents _CostOfPenalties As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property CostOfPenalties As DoubleField
+        Public ReadOnly Property CostOfPenalties As DoubleField Implements IResultsAdvanced.CostOfPenalties
             Get
                 Return _CostOfPenalties
             End Get
@@ -170,7 +170,7 @@ Namespace TransytResults
         Private WithEvents _ControllerStreamPenalties As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property ControllerStreamPenalties As DoubleField
+        Public ReadOnly Property ControllerStreamPenalties As DoubleField Implements IResultsAdvanced.ControllerStreamPenalties
             Get
                 Return _ControllerStreamPenalties
             End Get
@@ -179,7 +179,7 @@ Namespace TransytResults
         Private WithEvents _UnweightedPerformanceIndex As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField
+        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField Implements IResultsAdvanced.UnweightedPerformanceIndex
             Get
                 Return _UnweightedPerformanceIndex
             End Get
@@ -188,7 +188,7 @@ Namespace TransytResults
         Private WithEvents _PerformanceIndex As DoubleField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PerformanceIndex As DoubleField
+        Public ReadOnly Property PerformanceIndex As DoubleField Implements IResultsAdvanced.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -283,7 +283,7 @@ Namespace TransytResults
 
 
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -135,7 +135,7 @@ Public Class AdvancedResults2
 	''' <summary>
 	''' True once Dispose has run, whether or not disposing was True.
 	''' </summary>
-	Public ReadOnly Property IsDisposed As Boolean
+	Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return m_Disposed
 		End Get

@@ -35,7 +35,7 @@ Public Class AdvancedResults3
     End Property
 
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -47,13 +47,13 @@ Public Class AdvancedResults3
     ''' Properties without an Implements clause, such as this one, are reachable only through this
     ''' class and not through IResultsAdvanced.
     ''' </summary>
-    <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturationPenalty() As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturationPenalty() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.DegreeOfSaturationPenalty
         Get
             Return _DegreeOfSaturationPenalty
         End Get
     End Property
     Private WithEvents _PedGapAcceptingPenalty As DataTypes.DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property PedGapAcceptingPenalty() As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property PedGapAcceptingPenalty() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PedGapAcceptingPenalty
         Get
             Return _PedGapAcceptingPenalty
         End Get
@@ -102,14 +102,14 @@ Public Class AdvancedResults3
     End Property
 
     Private WithEvents _TxC As DataTypes.IntNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property TxC() As DataTypes.IntNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property TxC() As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxC
         Get
             Return _TxC
         End Get
     End Property
 
     Private WithEvents _TxCValid As DataTypes.BoolDataItem
-    <Core.CollectionItem(True, False)> Public ReadOnly Property TxCValid() As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)> Public ReadOnly Property TxCValid() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxCValid
         Get
             Return _TxCValid
         End Get
@@ -117,7 +117,7 @@ Public Class AdvancedResults3
 
 
     Private WithEvents _PCUFactor As DataTypes.DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property PCUFactor() As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property PCUFactor() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PCUFactor
         Get
             Return _PCUFactor
         End Get
@@ -135,7 +135,7 @@ Public Class AdvancedResults3
         End Get
     End Property
     Private WithEvents _UnweightedPerformanceIndex As DataTypes.DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property UnweightedPerformanceIndex() As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property UnweightedPerformanceIndex() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.UnweightedPerformanceIndex
         Get
             Return _UnweightedPerformanceIndex
         End Get
@@ -228,7 +228,7 @@ Public Class AdvancedResults3
 
 
     Private m_Disposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return m_Disposed
         End Get

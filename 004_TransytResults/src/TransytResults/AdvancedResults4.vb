@@ -28,13 +28,13 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 
 
         Private WithEvents _DegreeOfSaturationPenalty As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturationPenalty As DataTypes.DoubleField
+        Public ReadOnly Property DegreeOfSaturationPenalty As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.DegreeOfSaturationPenalty
             Get
                 Return Me._DegreeOfSaturationPenalty
             End Get
@@ -44,7 +44,7 @@ Namespace TransytResults
         Private WithEvents _PedGapAcceptingPenalty As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PedGapAcceptingPenalty As DataTypes.DoubleField
+        Public ReadOnly Property PedGapAcceptingPenalty As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PedGapAcceptingPenalty
             Get
                 Return Me._PedGapAcceptingPenalty
             End Get
@@ -54,7 +54,7 @@ Namespace TransytResults
         Private WithEvents _WarmedUp As DataTypes.BoolDataItem
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUp As DataTypes.BoolDataItem
+        Public ReadOnly Property WarmedUp As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.WarmedUp
             Get
                 Return Me._WarmedUp
             End Get
@@ -64,7 +64,7 @@ Namespace TransytResults
         Private WithEvents _WarmedUpError As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUpError As DataTypes.DoubleField
+        Public ReadOnly Property WarmedUpError As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.WarmedUpError
             Get
                 Return Me._WarmedUpError
             End Get
@@ -74,7 +74,7 @@ Namespace TransytResults
         Private WithEvents _Converged As DataTypes.BoolDataItem
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Converged As DataTypes.BoolDataItem
+        Public ReadOnly Property Converged As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.Converged
             Get
                 Return Me._Converged
             End Get
@@ -84,7 +84,7 @@ Namespace TransytResults
         Private WithEvents _ConvergenceMeasure As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ConvergenceMeasure As DataTypes.DoubleField
+        Public ReadOnly Property ConvergenceMeasure As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.ConvergenceMeasure
             Get
                 Return Me._ConvergenceMeasure
             End Get
@@ -94,7 +94,7 @@ Namespace TransytResults
         Private WithEvents _MeanMaxQueueEoTS As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueueEoTS As DataTypes.ScalarNode
+        Public ReadOnly Property MeanMaxQueueEoTS As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MeanMaxQueueEoTS
             Get
                 Return Me._MeanMaxQueueEoTS
             End Get
@@ -104,7 +104,7 @@ Namespace TransytResults
         Private WithEvents _MaxEndOfGreenQueueEoTS As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfGreenQueueEoTS As DataTypes.ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueueEoTS As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MaxEndOfGreenQueueEoTS
             Get
                 Return Me._MaxEndOfGreenQueueEoTS
             End Get
@@ -114,7 +114,7 @@ Namespace TransytResults
         Private WithEvents _MaxEndOfRedQueueEoTS As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfRedQueueEoTS As DataTypes.ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueueEoTS As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MaxEndOfRedQueueEoTS
             Get
                 Return Me._MaxEndOfRedQueueEoTS
             End Get
@@ -124,7 +124,7 @@ Namespace TransytResults
         Private WithEvents _TxC As DataTypes.IntNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TxC As DataTypes.IntNode
+        Public ReadOnly Property TxC As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxC
             Get
                 Return Me._TxC
             End Get
@@ -134,7 +134,7 @@ Namespace TransytResults
         Private WithEvents _TxCValid As DataTypes.BoolDataItem
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TxCValid As DataTypes.BoolDataItem
+        Public ReadOnly Property TxCValid As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxCValid
             Get
                 Return Me._TxCValid
             End Get
@@ -144,7 +144,7 @@ Namespace TransytResults
         Private WithEvents _PCUFactor As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PCUFactor As DataTypes.DoubleField
+        Public ReadOnly Property PCUFactor As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PCUFactor
             Get
                 Return Me._PCUFactor
             End Get
@@ -154,7 +154,7 @@ Namespace TransytResults
         Private WithEvents _CostOfPenalties As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property CostOfPenalties As DataTypes.DoubleField
+        Public ReadOnly Property CostOfPenalties As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.CostOfPenalties
             Get
                 Return Me._CostOfPenalties
             End Get
@@ -164,7 +164,7 @@ Namespace TransytResults
         Private WithEvents _ControllerStreamPenalties As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ControllerStreamPenalties As DataTypes.DoubleField
+        Public ReadOnly Property ControllerStreamPenalties As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.ControllerStreamPenalties
             Get
                 Return Me._ControllerStreamPenalties
             End Get
@@ -174,7 +174,7 @@ Namespace TransytResults
         Private WithEvents _UnweightedPerformanceIndex As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedPerformanceIndex As DataTypes.DoubleField
+        Public ReadOnly Property UnweightedPerformanceIndex As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.UnweightedPerformanceIndex
             Get
                 Return Me._UnweightedPerformanceIndex
             End Get
@@ -184,7 +184,7 @@ Namespace TransytResults
         Private WithEvents _PerformanceIndex As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PerformanceIndex As DataTypes.DoubleField
+        Public ReadOnly Property PerformanceIndex As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PerformanceIndex
             Get
                 Return Me._PerformanceIndex
             End Get
@@ -283,7 +283,7 @@ Namespace TransytResults
             Me._PerformanceIndex = New DataTypes.DoubleField(Me, itemToClone._PerformanceIndex.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return Me.m_IsDisposed
             End Get
@@ -347,7 +347,7 @@ Namespace TransytResults
         ''' Disposes the fields and releases the parent, then stops the runtime from finalizing this
         ''' object.
         ''' </summary>
-        Public Sub Dispose() Implements Core.IHierarchyNode.Dispose, System.IDisposable.Dispose
+        Public Sub Dispose() Implements IDisposable.Dispose
             Me.Dispose(True)
             System.GC.SuppressFinalize(Me)
         End Sub

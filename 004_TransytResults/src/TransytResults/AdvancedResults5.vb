@@ -29,7 +29,7 @@ Public Class AdvancedResults5
     End Property
 
     Private ReadOnly _Schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -221,7 +221,7 @@ Public Class AdvancedResults5
 
     Private _IsDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -280,7 +280,7 @@ Public Class AdvancedResults5
         _IsDisposed = True
     End Sub
 
-    Public Sub Dispose() Implements Core.IHierarchyNode.Dispose, IDisposable.Dispose
+    Public Sub Dispose() Implements IDisposable.Dispose
         Dispose(True)
         ' Called after the fields are released so the object is not queued for finalization.
         GC.SuppressFinalize(Me)

@@ -238,7 +238,7 @@ Public Class AdvancedResults6
         _PerformanceIndex = New DoubleField(Me, itemToClone._PerformanceIndex.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

@@ -442,7 +442,7 @@ Namespace TransytResults
 
 #Region "   Properties  "
 
-        Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.TrafficStreamResults Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.Parent
+        Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.TrafficStreamResults
             Get
                 Return parentResults
             End Get

@@ -48,112 +48,112 @@ Namespace TransytResults
 
         Private WithEvents _DegreeOfSaturationPenalty As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField
+        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField Implements TRANSYTData.IResultsAdvanced.DegreeOfSaturationPenalty
             Get
                 Return _DegreeOfSaturationPenalty
             End Get
         End Property
         Private WithEvents _PedGapAcceptingPenalty As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField
+        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField Implements TRANSYTData.IResultsAdvanced.PedGapAcceptingPenalty
             Get
                 Return _PedGapAcceptingPenalty
             End Get
         End Property
         Private WithEvents _WarmedUp As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUp As BoolDataItem
+        Public ReadOnly Property WarmedUp As BoolDataItem Implements TRANSYTData.IResultsAdvanced.WarmedUp
             Get
                 Return _WarmedUp
             End Get
         End Property
         Private WithEvents _WarmedUpError As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUpError As DoubleField
+        Public ReadOnly Property WarmedUpError As DoubleField Implements TRANSYTData.IResultsAdvanced.WarmedUpError
             Get
                 Return _WarmedUpError
             End Get
         End Property
         Private WithEvents _Converged As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property Converged As BoolDataItem
+        Public ReadOnly Property Converged As BoolDataItem Implements TRANSYTData.IResultsAdvanced.Converged
             Get
                 Return _Converged
             End Get
         End Property
         Private WithEvents _ConvergenceMeasure As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property ConvergenceMeasure As DoubleField
+        Public ReadOnly Property ConvergenceMeasure As DoubleField Implements TRANSYTData.IResultsAdvanced.ConvergenceMeasure
             Get
                 Return _ConvergenceMeasure
             End Get
         End Property
         Private WithEvents _MeanMaxQueueEoTS As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode
+        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode Implements TRANSYTData.IResultsAdvanced.MeanMaxQueueEoTS
             Get
                 Return _MeanMaxQueueEoTS
             End Get
         End Property
         Private WithEvents _MaxEndOfGreenQueueEoTS As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode Implements TRANSYTData.IResultsAdvanced.MaxEndOfGreenQueueEoTS
             Get
                 Return _MaxEndOfGreenQueueEoTS
             End Get
         End Property
         Private WithEvents _MaxEndOfRedQueueEoTS As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode Implements TRANSYTData.IResultsAdvanced.MaxEndOfRedQueueEoTS
             Get
                 Return _MaxEndOfRedQueueEoTS
             End Get
         End Property
         Private WithEvents _TxC As IntNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property TxC As IntNode
+        Public ReadOnly Property TxC As IntNode Implements TRANSYTData.IResultsAdvanced.TxC
             Get
                 Return _TxC
             End Get
         End Property
         Private WithEvents _TxCValid As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property TxCValid As BoolDataItem
+        Public ReadOnly Property TxCValid As BoolDataItem Implements TRANSYTData.IResultsAdvanced.TxCValid
             Get
                 Return _TxCValid
             End Get
         End Property
         Private WithEvents _PCUFactor As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property PCUFactor As DoubleField
+        Public ReadOnly Property PCUFactor As DoubleField Implements TRANSYTData.IResultsAdvanced.PCUFactor
             Get
                 Return _PCUFactor
             End Get
         End Property
         Private WithEvents _CostOfPenalties As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property CostOfPenalties As DoubleField
+        Public ReadOnly Property CostOfPenalties As DoubleField Implements TRANSYTData.IResultsAdvanced.CostOfPenalties
             Get
                 Return _CostOfPenalties
             End Get
         End Property
         Private WithEvents _ControllerStreamPenalties As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property ControllerStreamPenalties As DoubleField
+        Public ReadOnly Property ControllerStreamPenalties As DoubleField Implements TRANSYTData.IResultsAdvanced.ControllerStreamPenalties
             Get
                 Return _ControllerStreamPenalties
             End Get
         End Property
         Private WithEvents _UnweightedPerformanceIndex As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField
+        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField Implements TRANSYTData.IResultsAdvanced.UnweightedPerformanceIndex
             Get
                 Return _UnweightedPerformanceIndex
             End Get
         End Property
         Private WithEvents _PerformanceIndex As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property PerformanceIndex As DoubleField
+        Public ReadOnly Property PerformanceIndex As DoubleField Implements TRANSYTData.IResultsAdvanced.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -241,7 +241,7 @@ Namespace TransytResults
         End Sub
 
         Private _IsDisposed As Boolean = False
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -49,119 +49,119 @@ Public Class AdvancedResults9
         End Get
     End Property
 
-    Public ReadOnly Property Schema As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DegreeOfSaturationPenalty As DataTypes.DoubleField
+    Public ReadOnly Property DegreeOfSaturationPenalty As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.DegreeOfSaturationPenalty
         Get
             Return _DegreeOfSaturationPenalty
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedGapAcceptingPenalty As DataTypes.DoubleField
+    Public ReadOnly Property PedGapAcceptingPenalty As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PedGapAcceptingPenalty
         Get
             Return _PedGapAcceptingPenalty
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WarmedUp As DataTypes.BoolDataItem
+    Public ReadOnly Property WarmedUp As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.WarmedUp
         Get
             Return _WarmedUp
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WarmedUpError As DataTypes.DoubleField
+    Public ReadOnly Property WarmedUpError As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.WarmedUpError
         Get
             Return _WarmedUpError
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Converged As DataTypes.BoolDataItem
+    Public ReadOnly Property Converged As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.Converged
         Get
             Return _Converged
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ConvergenceMeasure As DataTypes.DoubleField
+    Public ReadOnly Property ConvergenceMeasure As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.ConvergenceMeasure
         Get
             Return _ConvergenceMeasure
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanMaxQueueEoTS As DataTypes.ScalarNode
+    Public ReadOnly Property MeanMaxQueueEoTS As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MeanMaxQueueEoTS
         Get
             Return _MeanMaxQueueEoTS
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MaxEndOfGreenQueueEoTS As DataTypes.ScalarNode
+    Public ReadOnly Property MaxEndOfGreenQueueEoTS As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MaxEndOfGreenQueueEoTS
         Get
             Return _MaxEndOfGreenQueueEoTS
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MaxEndOfRedQueueEoTS As DataTypes.ScalarNode
+    Public ReadOnly Property MaxEndOfRedQueueEoTS As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.MaxEndOfRedQueueEoTS
         Get
             Return _MaxEndOfRedQueueEoTS
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TxC As DataTypes.IntNode
+    Public ReadOnly Property TxC As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxC
         Get
             Return _TxC
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TxCValid As DataTypes.BoolDataItem
+    Public ReadOnly Property TxCValid As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.TxCValid
         Get
             Return _TxCValid
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PCUFactor As DataTypes.DoubleField
+    Public ReadOnly Property PCUFactor As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PCUFactor
         Get
             Return _PCUFactor
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CostOfPenalties As DataTypes.DoubleField
+    Public ReadOnly Property CostOfPenalties As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.CostOfPenalties
         Get
             Return _CostOfPenalties
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ControllerStreamPenalties As DataTypes.DoubleField
+    Public ReadOnly Property ControllerStreamPenalties As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.ControllerStreamPenalties
         Get
             Return _ControllerStreamPenalties
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UnweightedPerformanceIndex As DataTypes.DoubleField
+    Public ReadOnly Property UnweightedPerformanceIndex As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.UnweightedPerformanceIndex
         Get
             Return _UnweightedPerformanceIndex
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PerformanceIndex As DataTypes.DoubleField
+    Public ReadOnly Property PerformanceIndex As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced.PerformanceIndex
         Get
             Return _PerformanceIndex
         End Get
@@ -469,7 +469,7 @@ Public Class AdvancedResults9
 
 #Region "IDisposable Support"
     Private _isDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

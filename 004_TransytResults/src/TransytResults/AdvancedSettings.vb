@@ -33,7 +33,7 @@ Public Class AdvancedSettings
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_oSchema
         End Get
@@ -186,7 +186,7 @@ Public Class AdvancedSettings
 
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_bIsDisposed
         End Get

@@ -78,7 +78,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -409,7 +409,7 @@ Namespace TransytResults
         ''' Becomes True after the first Dispose call of either kind and is never reset.
         ''' </summary>
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

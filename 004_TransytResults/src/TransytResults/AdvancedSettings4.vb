@@ -39,7 +39,7 @@ Public Class AdvancedSettings4
 
     End Sub
 
-    Public ReadOnly Property IsDisposed as Boolean
+    Public ReadOnly Property IsDisposed as Boolean Implements Core.IModelObject.IsDisposed
     Get
         Return _bDisposed
     End Get

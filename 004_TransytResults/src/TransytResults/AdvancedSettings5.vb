@@ -173,7 +173,7 @@ Public Class AdvancedSettings5
     ''' <summary>
     ''' Get Schema
     ''' </summary>
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             ' Assigning to the property name sets its return value, just as Return would.
             Schema = mSchema

@@ -503,7 +503,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Gets a value that is <c>true</c> if the object has been disposed; otherwise <c>false</c>.
         ''' </summary>
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

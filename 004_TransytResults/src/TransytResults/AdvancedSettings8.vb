@@ -83,7 +83,7 @@ Public Class AdvancedSettings8
     ''' <summary>
     ''' True if the object has been disposed.
     ''' </summary>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return mbIsDisposed
         End Get

@@ -413,7 +413,7 @@ Implements IAdvancedOptions
 
     '*************************************************************************************************************
     '*************************************************************************************************************
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

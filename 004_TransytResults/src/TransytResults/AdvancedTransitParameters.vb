@@ -39,7 +39,7 @@ Public Class AdvancedTransitParameters
     End Property
 
     Private ReadOnly m_Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             ' After the cloning constructor, this is the very SchemaElement instance of the source
             ' object, not one looked up again from the new parent.
@@ -341,7 +341,7 @@ Public Class AdvancedTransitParameters
     End Sub
 
     Private m_IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
     Get
         Return m_IsDisposed
     End Get

@@ -268,7 +268,7 @@ Namespace TransytResults
         End Sub
 
         Private disposedValue As Boolean
-        Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

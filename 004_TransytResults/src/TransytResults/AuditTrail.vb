@@ -86,7 +86,7 @@ Public Class NetworkAuditTrail
     ' To detect redundant calls
     Private IsDisposed_ As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return IsDisposed_
         End Get
@@ -354,7 +354,7 @@ Public Class CustomStatusSection
     ' To detect redundant calls
     Private IsDisposed_ As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return IsDisposed_
         End Get
@@ -542,7 +542,7 @@ Public Class CustomStatus
     ' To detect redundant calls
     Private IsDisposed_ As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return IsDisposed_
         End Get
@@ -707,7 +707,7 @@ Public Class EventLogSection
     ' To detect redundant calls
     Private IsDisposed_ As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return IsDisposed_
         End Get

@@ -36,7 +36,7 @@ Public Class Bend10
 
 #Region "Schema linkages"
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -61,7 +61,7 @@ Public Class Bend10
 #Region "Attributes"
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Index As ResultIntField
+    Public ReadOnly Property Index As ResultIntField Implements Framework.DataModel.IHasIndex.Index
         Get
             Return _AttIndex
         End Get
@@ -70,7 +70,7 @@ Public Class Bend10
     Private WithEvents _AttIndex As ResultIntField
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements IBend2.Position
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get
@@ -127,7 +127,7 @@ Public Class Bend10
 #Region "Dispose"
     Private _Disposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _Disposed
         End Get

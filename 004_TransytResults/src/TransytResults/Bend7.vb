@@ -42,17 +42,17 @@ Public Class Bend7
     ''' <summary>
     ''' This class never sets this property itself. It stays False unless other code sets it.
     ''' </summary>
-    Public Property IsInCollection As Boolean = False Implements Framework.DataModel.IHasIndex.IsInCollection
+    Public Property IsInCollection As Boolean = False Implements Core.IMembershipItem.IsInCollection
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index() As DataTypes.ResultIntField
+    Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
         Get
             Return _AttIndex
         End Get
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get

@@ -50,7 +50,7 @@ Public Class Bend8
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get
@@ -87,7 +87,7 @@ Public Class Bend8
 
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

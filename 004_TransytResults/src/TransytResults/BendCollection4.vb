@@ -32,7 +32,7 @@ Public Class BendCollection4
 
 #Region "Schema linkages"
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -113,7 +113,7 @@ Public Class BendCollection4
 #Region "Dispose"
     Private _Disposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _Disposed
         End Get

@@ -80,7 +80,7 @@ Public Class BendContainer
         _Bends = New DataCollection(Of Bend8)(Me, itemToClone._Bends.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

@@ -33,7 +33,7 @@ Public Class BendItem
 	End Property
 	
 	Private ReadOnly m_Schema As SchemaModel.SchemaElement
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return m_Schema
 		End Get
@@ -52,14 +52,14 @@ Public Class BendItem
     End Property
 	
 	Private WithEvents _AttIndex As DataTypes.ResultIntField
-	<Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Index() As DataTypes.ResultIntField
+	<Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
 		Get
 			Return _AttIndex
 		End Get
     End Property
 	
 	Private WithEvents _Position As Framework.DataModel.Types.MetaVector
-	<Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+	<Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
 		Get
 			Return _Position
 		End Get
@@ -101,7 +101,7 @@ Public Class BendItem
     End Sub
 	
 	Dim _IsDisposed As Boolean
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return _IsDisposed
 		End Get

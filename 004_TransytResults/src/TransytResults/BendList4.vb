@@ -28,7 +28,7 @@ Public Class BendList4
 	End Property
 	
 	Private ReadOnly m_Schema As SchemaModel.SchemaElement
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return m_Schema
 		End Get
@@ -86,7 +86,7 @@ Public Class BendList4
     End Sub
 
     Dim _IsDisposed As Boolean
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return _IsDisposed
 		End Get

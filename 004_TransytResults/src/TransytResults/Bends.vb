@@ -71,7 +71,7 @@ Namespace TransytResults
 #End Region 'Descendants
 #Region "Properties"
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
       Get
         Return _Schema
       End Get
@@ -106,7 +106,7 @@ Namespace TransytResults
 #Region "IDisposable Support"
     Private disposedValue As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return disposedValue
       End Get
@@ -259,7 +259,7 @@ Namespace TransytResults
 #End Region 'Descendants
 #Region "Properties"
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
       Get
         Return _Schema
       End Get
@@ -277,7 +277,7 @@ Namespace TransytResults
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
       Get
         Return _Position
       End Get
@@ -286,7 +286,7 @@ Namespace TransytResults
 #Region "IDisposable Support"
     Private disposedValue As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return disposedValue
       End Get

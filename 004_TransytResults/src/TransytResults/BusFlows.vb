@@ -44,7 +44,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _PermittedFlowType As DataTypes.BoolDataItem
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property PermittedFlowType() As DataTypes.BoolDataItem
+        Public ReadOnly Property PermittedFlowType() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.PermittedFlowType
             Get
                 Return _PermittedFlowType
             End Get
@@ -52,7 +52,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _AllocationType As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property AllocationType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType
+        Public ReadOnly Property AllocationType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.AllocationType
             Get
                 Return _AllocationType
             End Get
@@ -60,7 +60,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _DisabledType As DisabledTypeSetting
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property DisabledType() As DisabledTypeSetting
+        Public ReadOnly Property DisabledType() As DisabledTypeSetting Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.DisabledType
             Get
                 Return _DisabledType
             End Get
@@ -68,7 +68,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _Percentage As DataTypes.IntNode
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property Percentage() As DataTypes.IntNode
+        Public ReadOnly Property Percentage() As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.Percentage
             Get
                 Return _Percentage
             End Get
@@ -76,7 +76,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _FixedFlow As DataTypes.PcuFlowItem
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property FixedFlow() As DataTypes.PcuFlowItem
+        Public ReadOnly Property FixedFlow() As DataTypes.PcuFlowItem Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlow
             Get
                 Return _FixedFlow
             End Get
@@ -84,7 +84,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _FixedFlowPCU As DataTypes.FlowPcuNode
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property FixedFlowPCU() As DataTypes.FlowPcuNode
+        Public ReadOnly Property FixedFlowPCU() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlowPCU
             Get
                 Return _FixedFlowPCU
             End Get
@@ -92,7 +92,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _FixedFlowVeh As DataTypes.FlowNode
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property FixedFlowVeh() As DataTypes.FlowNode
+        Public ReadOnly Property FixedFlowVeh() As DataTypes.FlowNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlowVeh
             Get
                 Return _FixedFlowVeh
             End Get
@@ -100,7 +100,7 @@ Namespace TransytResults
         'private field and property
         Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
         <Core.CollectionItemAttribute(True, False)> _
-        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.DemandSetDataGroup
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -164,7 +164,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Flag: Has Dispose already been called?
         ''' </summary>
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return m_isDisposed
             End Get

@@ -32,7 +32,7 @@ Public Class BusParameters
             Return _parent
         End Get
     End Property
-    Public ReadOnly Property Schema As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -144,7 +144,7 @@ Public Class BusParameters
 #End Region
 #Region "Class Finalisation (Dispose) Methods"
     Private _disposed As Boolean
-    ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+    ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return Me._disposed
         End Get

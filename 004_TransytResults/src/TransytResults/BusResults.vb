@@ -23,7 +23,7 @@ Namespace TransytResults
         ''' </summary>
         Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
-        Public ReadOnly Property Parent As TRANSYTDataModel.TRANSYTData.TrafficStream Implements TRANSYTDataModel.TRANSYTData.ILTSResults.Parent
+        Public ReadOnly Property Parent As TRANSYTDataModel.TRANSYTData.TrafficStream
             Get
                 Return Me.trafficStream_0
             End Get
@@ -45,7 +45,7 @@ Namespace TransytResults
         ''' Starts as False for every new or cloned instance. The membership state is not copied by
         ''' the clone constructor or by Merge.
         ''' </summary>
-        Public Property IsInCollection As Boolean = False Implements TRANSYTDataModel.TRANSYTData.ILTSResults.IsInCollection, IMembershipItem.IsInCollection
+        Public Property IsInCollection As Boolean = False Implements Core.IMembershipItem.IsInCollection, IMembershipItem.IsInCollection
 
         ''' <summary>
         ''' Same as passing True: every group and the time segment start from their defaults.
@@ -283,7 +283,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Serves as the ITimeSegmentItem time segment as well as the public accessor.
         ''' </summary>
-        <CollectionItem(True, False)> Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
+        <CollectionItem(True, False)> Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment, TRANSYTDataModel.TRANSYTData.ILTSResults.AttTimesegment
             Get
                 Return Me._AttTimeSegment
             End Get

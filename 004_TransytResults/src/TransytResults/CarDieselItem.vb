@@ -68,7 +68,7 @@ Public Class CarDieselItem
     End Property
 
     ''' <summary>Returns the class that defines the schema that this data item should conform to.</summary>
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -190,7 +190,7 @@ Public Class CarDieselItem
     Private m_IsDisposed As Boolean
 
     ''' <summary>True if this instance has been disposed.</summary>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

@@ -594,13 +594,13 @@ Namespace TransytResults
             End Set
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property Index() As ResultIntField
+        <CollectionItem(True, False)> Public ReadOnly Property Index() As ResultIntField Implements Framework.DataModel.IHasIndex.Index
             Get
                 Return _AttIndex
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property Position() As MetaVector Implements IBend2.Position
+        <CollectionItem(True, False)> Public ReadOnly Property Position() As MetaVector Implements IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
             Get
                 Return _Position
             End Get

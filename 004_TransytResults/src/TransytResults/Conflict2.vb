@@ -50,7 +50,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Set from outside this class. Nothing here reads it.
         ''' </summary>
-        Public Property IsInCollection() As Boolean Implements Core.IHierarchyNode.IsInCollection
+        Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
 
             Get
                 Return _IsInCollection
@@ -67,7 +67,7 @@ Namespace TransytResults
         Private WithEvents _AttIndex As DataTypes.ResultIntField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Index() As DataTypes.ResultIntField
+        Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
             Get
                 Return _AttIndex
             End Get
@@ -212,7 +212,7 @@ Namespace TransytResults
         End Sub
 
 
-        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -214,7 +214,7 @@ Public Class ConflictItem
 	''' <summary>
 	''' This becomes True after the first Dispose call, whatever IsDisposing was.
 	''' </summary>
-	Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+	Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 	    Get
 	        Return Me.disposedValue
 	    End Get

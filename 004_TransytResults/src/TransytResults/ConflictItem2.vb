@@ -192,7 +192,7 @@ Public Class ConflictItem2
 
 #Region "Dispose."
 
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return m_Disposed
 		End Get

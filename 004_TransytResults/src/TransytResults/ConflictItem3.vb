@@ -238,7 +238,7 @@ Namespace TransytResults
 
         Private _disposed As Boolean
 
-        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

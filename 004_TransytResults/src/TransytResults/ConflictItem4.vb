@@ -176,7 +176,7 @@ Namespace TransytResults
             Me._AnalysisSetDataGroup = New DataTypes.SimpleDataItem(CType(Me, Core.IModelObject), itemToClone._AnalysisSetDataGroup.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return m__IsDisposed
             End Get

@@ -64,7 +64,7 @@ Namespace TransytResults
 
 		Private WithEvents _AttIndex As ResultIntField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property Index() As ResultIntField
+		Public ReadOnly Property Index() As ResultIntField Implements IHasIndex.Index
 			Get
 				Return _AttIndex
 			End Get
@@ -202,7 +202,7 @@ Namespace TransytResults
 
 #Region "IDisposable Implementation"
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return Me.m_IsDisposed
 			End Get

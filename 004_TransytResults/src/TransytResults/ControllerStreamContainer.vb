@@ -56,7 +56,7 @@ Namespace TransytResults
             _ControllerStreams = New UniqueIdCollection(Of ControllerStream)(Me, itemToClone._ControllerStreams.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

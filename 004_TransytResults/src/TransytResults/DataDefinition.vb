@@ -78,7 +78,7 @@ Namespace TransytResults
             _Detectors = New MetaCSV(Me, itemToClone._Detectors.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get
@@ -264,7 +264,7 @@ Namespace TransytResults
             _Phase2 = New MetaString(Me, itemToClone._Phase2.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

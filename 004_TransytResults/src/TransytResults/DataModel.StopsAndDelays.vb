@@ -39,7 +39,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
 
                 Return _Schema
@@ -53,7 +53,7 @@ Namespace TransytResults
 
         Private WithEvents _MeanCruiseTimePerPCU As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanCruiseTimePerPCU() As DoubleField
+        Public ReadOnly Property MeanCruiseTimePerPCU() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanCruiseTimePerPCU
             Get
                 Return _MeanCruiseTimePerPCU
             End Get
@@ -61,7 +61,7 @@ Namespace TransytResults
 
         Private WithEvents _SignalledLoS As Framework.DataModel.Types.MetaString
         <CollectionItem(True, False)>
-        Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.SignalledLoS
             Get
                 Return _SignalledLoS
             End Get
@@ -69,7 +69,7 @@ Namespace TransytResults
 
         Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem
+        Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
@@ -77,7 +77,7 @@ Namespace TransytResults
 
         Private WithEvents _UniformDelay As NestedMeasureNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property UniformDelay() As NestedMeasureNode
+        Public ReadOnly Property UniformDelay() As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformDelay
             Get
                 Return _UniformDelay
             End Get
@@ -85,7 +85,7 @@ Namespace TransytResults
 
         Private WithEvents _RandomPlusOversatDelay As NestedMeasureNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property RandomPlusOversatDelay() As NestedMeasureNode
+        Public ReadOnly Property RandomPlusOversatDelay() As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomPlusOversatDelay
             Get
                 Return _RandomPlusOversatDelay
             End Get
@@ -93,7 +93,7 @@ Namespace TransytResults
 
         Private WithEvents _TotalDelay As NestedMeasureNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalDelay() As NestedMeasureNode
+        Public ReadOnly Property TotalDelay() As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalDelay
             Get
                 Return _TotalDelay
             End Get
@@ -101,7 +101,7 @@ Namespace TransytResults
 
         Private WithEvents _UnweightedCostOfDelay As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedCostOfDelay() As DoubleField
+        Public ReadOnly Property UnweightedCostOfDelay() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfDelay
             Get
                 Return _UnweightedCostOfDelay
             End Get
@@ -109,7 +109,7 @@ Namespace TransytResults
 
         Private WithEvents _WeightedCostOfDelay As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfDelay() As DoubleField
+        Public ReadOnly Property WeightedCostOfDelay() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
@@ -117,7 +117,7 @@ Namespace TransytResults
 
         Private WithEvents _MeanStopsPerPCU As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanStopsPerPCU() As DoubleField
+        Public ReadOnly Property MeanStopsPerPCU() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanStopsPerPCU
             Get
                 Return _MeanStopsPerPCU
             End Get
@@ -125,7 +125,7 @@ Namespace TransytResults
 
         Private WithEvents _UniformStops As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property UniformStops() As DoubleField
+        Public ReadOnly Property UniformStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformStops
             Get
                 Return _UniformStops
             End Get
@@ -133,7 +133,7 @@ Namespace TransytResults
 
         Private WithEvents _RandomStops As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property RandomStops() As DoubleField
+        Public ReadOnly Property RandomStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomStops
             Get
                 Return _RandomStops
             End Get
@@ -141,7 +141,7 @@ Namespace TransytResults
 
         Private WithEvents _TotalStops As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalStops() As DoubleField
+        Public ReadOnly Property TotalStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalStops
             Get
                 Return _TotalStops
             End Get
@@ -149,7 +149,7 @@ Namespace TransytResults
 
         Private WithEvents _UnweightedCostOfStops As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedCostOfStops() As DoubleField
+        Public ReadOnly Property UnweightedCostOfStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfStops
             Get
                 Return _UnweightedCostOfStops
             End Get
@@ -157,7 +157,7 @@ Namespace TransytResults
 
         Private WithEvents _WeightedCostOfStops As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfStops() As DoubleField
+        Public ReadOnly Property WeightedCostOfStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfStops
             Get
                 Return _WeightedCostOfStops
             End Get
@@ -243,7 +243,7 @@ Namespace TransytResults
 
 
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 IsDisposed = _IsDisposed
             End Get

@@ -91,7 +91,7 @@ Namespace TransytResults
 		''' <summary>
 		''' Returns whether or not this instance has been disposed.
 		''' </summary>
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 			Get
 				Return m_disposedValue
 			End Get

@@ -356,7 +356,7 @@ Public Class DiagramSettings
         Me._ScaleBackgroundWithDrawing = New BoolDataItem(Me, itemToClone._ScaleBackgroundWithDrawing.Schema)
     End Sub
     Private _disposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

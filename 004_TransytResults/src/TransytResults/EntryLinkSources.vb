@@ -50,7 +50,7 @@ Namespace TransytResults
         ''' Tell clients to release object references.
         ''' </summary>
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

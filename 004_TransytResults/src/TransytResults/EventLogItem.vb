@@ -174,7 +174,7 @@ Public Class EventLogItem
 #Region "Destructors and Clean Up"
     Private mDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return mDisposed
         End Get
@@ -217,7 +217,7 @@ Public Class EventLogItem
 
     ' Do not change or add Overridable to these methods.
     ' Put cleanup code in Dispose(ByVal disposing As Boolean).
-    Public Sub Dispose() Implements System.IDisposable.Dispose, IHierarchyNode.Dispose
+    Public Sub Dispose() Implements System.IDisposable.Dispose
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub

@@ -84,7 +84,7 @@ Namespace TransytResults
         End Sub
 
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

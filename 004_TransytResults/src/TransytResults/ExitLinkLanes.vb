@@ -93,7 +93,7 @@ Public Class ExitLinkLanes
     End Sub
 
     Private _isDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return (_isDisposed)
         End Get

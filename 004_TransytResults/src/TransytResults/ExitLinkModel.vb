@@ -378,7 +378,7 @@ Namespace TransytResults
         ' Interface IDispose
         ' -------------------------------------------------------------------------------------------------------------------------
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

@@ -93,7 +93,7 @@ Namespace TransytResults
             Me._Sources = New Core.DataCollection(Of SourceItem3)(CType(Me, Core.IModelObject), itemToClone._Sources.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return m__IsDisposed
             End Get

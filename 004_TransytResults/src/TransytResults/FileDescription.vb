@@ -48,7 +48,7 @@ Namespace TransytResults
     ''' The schema class that defines the schema for this DataModel.
     ''' </summary>
     ''' <value>A SchemaElement.</value>
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
       Get
         Return PropertySchema
       End Get
@@ -293,7 +293,7 @@ Namespace TransytResults
     End Sub
 
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
       Get
         Return _isDisposed
       End Get

@@ -178,7 +178,7 @@ Namespace TransytResults
 
 #Region " IDispose "
 
-        Public ReadOnly Property IsDisposed() As Boolean Implements ISimpleDataSource.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -161,7 +161,7 @@ Public Class Flare5
     End Sub
 
     Private _isDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return (_isDisposed)
         End Get

@@ -29,7 +29,7 @@ Public Class FlareCollection2
 
 #Region "Schema linkages"
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -90,7 +90,7 @@ Public Class FlareCollection2
 #Region "Dispose"
     Private _Disposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _Disposed
         End Get

@@ -70,7 +70,7 @@ Public Class FlareContainer
         _Flares = New DataCollection(Of Flare4)(Me, itemToClone._Flares.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

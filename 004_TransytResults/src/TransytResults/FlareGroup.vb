@@ -57,7 +57,7 @@ Namespace TransytResults
 #End Region 'Descendants
 #Region "Properties"
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
       Get
         Return _Schema
       End Get
@@ -86,7 +86,7 @@ Namespace TransytResults
 #Region "IDisposable Support"
     Private disposedValue As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return disposedValue
       End Get

@@ -32,7 +32,7 @@ Public Class FlareResult
     'Defines the schema of this item. 
     Private ReadOnly _Schema As SchemaElement
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get

@@ -36,49 +36,49 @@ Public Class FlareResults
 
     Private ReadOnly StaticSchema As SchemaModel.SchemaElement
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return Me.StaticSchema
         End Get
     End Property
 
     Private WithEvents _FlarePresent As DataTypes.BoolDataItem
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlarePresent
         Get
             Return Me._FlarePresent
         End Get
     End Property
 
     Private WithEvents _FlareComponents As Framework.DataModel.Types.MetaString
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlareComponents
         Get
             Return Me._FlareComponents
         End Get
     End Property
 
     Private WithEvents _DegreeOfSaturation As DataTypes.DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.DegreeOfSaturation
         Get
             Return Me._DegreeOfSaturation
         End Get
     End Property
 
     Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.MeanMaxQueue
         Get
             Return Me._MeanMaxQueue
         End Get
     End Property
 
     Private WithEvents _CalculatedCapacity As DataTypes.FlowPcuNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.CalculatedCapacity
         Get
             Return Me._CalculatedCapacity
         End Get
     End Property
 
     Private WithEvents _PracticalReserveCapacity As DataTypes.DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.PracticalReserveCapacity
         Get
             Return Me._PracticalReserveCapacity
         End Get
@@ -138,7 +138,7 @@ Public Class FlareResults
 #Region " IDisposable Support "
     Private _IsDisposed As Boolean
     Public ReadOnly Property IsDisposed() As Boolean _
-    Implements Core.IHierarchyNode.IsDisposed
+    Implements Core.IModelObject.IsDisposed
         Get
             Return Me._IsDisposed
         End Get

@@ -26,7 +26,7 @@ Public Class FlareResults2
 
 #Region "Accessors (properties)"
 
-    Public ReadOnly Property Parent() As ResultsNode Implements TRANSYTData.IResultsFlare.Parent
+    Public ReadOnly Property Parent() As ResultsNode
         Get
             Parent = myParentResultsLink
         End Get
@@ -348,7 +348,7 @@ Public Class FlareResults2
 
     Private _IsDisposed As Boolean 'for IDisposable
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             IsDisposed = _IsDisposed
         End Get

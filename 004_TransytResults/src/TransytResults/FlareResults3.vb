@@ -28,7 +28,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema, TRANSYTDataModel.TRANSYTData.IResultsFlare.Schema
+        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema
             Get
                 Return _Schema
             End Get
@@ -159,7 +159,7 @@ Namespace TransytResults
 
         End Sub
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get
@@ -195,7 +195,7 @@ Namespace TransytResults
             _IsDisposed = True
         End Sub
 
-        Public Overloads Sub Dispose() Implements System.IDisposable.Dispose, TRANSYTDataModel.TRANSYTData.IResultsFlare.Dispose
+        Public Overloads Sub Dispose() Implements System.IDisposable.Dispose
             Dispose(True)
             System.GC.SuppressFinalize(Me)
         End Sub

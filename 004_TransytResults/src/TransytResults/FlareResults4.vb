@@ -39,7 +39,7 @@ Public Class FlareResults4
     End Property
 
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -50,42 +50,42 @@ Public Class FlareResults4
     ''' the handler to it, and assigning Nothing detaches it.
     ''' </summary>
     Private WithEvents _FlarePresent As BoolDataItem
-    <CollectionItem(True, False)> Public ReadOnly Property FlarePresent() As BoolDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property FlarePresent() As BoolDataItem Implements IResultsFlare.FlarePresent
         Get
             Return _FlarePresent
         End Get
     End Property
 
     Private WithEvents _FlareComponents As Framework.DataModel.Types.MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString Implements IResultsFlare.FlareComponents
         Get
             Return _FlareComponents
         End Get
     End Property
 
     Private WithEvents _DegreeOfSaturation As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DoubleField Implements IResultsFlare.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
     End Property
 
     Private WithEvents _MeanMaxQueue As ScalarNode
-    <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements IResultsFlare.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
     End Property
 
     Private WithEvents _CalculatedCapacity As FlowPcuNode
-    <CollectionItem(True, False)> Public ReadOnly Property CalculatedCapacity() As FlowPcuNode
+    <CollectionItem(True, False)> Public ReadOnly Property CalculatedCapacity() As FlowPcuNode Implements IResultsFlare.CalculatedCapacity
         Get
             Return _CalculatedCapacity
         End Get
     End Property
 
     Private WithEvents _PracticalReserveCapacity As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DoubleField Implements IResultsFlare.PracticalReserveCapacity
         Get
             Return _PracticalReserveCapacity
         End Get
@@ -148,7 +148,7 @@ Public Class FlareResults4
 #End Region
 #Region "Dispose"
     Private _isDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me._isDisposed
         End Get

@@ -38,41 +38,41 @@ Public Class FlareResults9
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FlarePresent() As BoolDataItem
+    Public ReadOnly Property FlarePresent() As BoolDataItem Implements IResultsFlare.FlarePresent
         Get
             Return Me._FlarePresent
         End Get
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString Implements IResultsFlare.FlareComponents
         Get
             Return Me._FlareComponents
         End Get
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property DegreeOfSaturation() As DoubleField
+    Public ReadOnly Property DegreeOfSaturation() As DoubleField Implements IResultsFlare.DegreeOfSaturation
         Get
             Return Me._DegreeOfSaturation
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MeanMaxQueue() As ScalarNode
+    Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements IResultsFlare.MeanMaxQueue
         Get
             Return Me._MeanMaxQueue
         End Get
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedCapacity() As FlowPcuNode
+    Public ReadOnly Property CalculatedCapacity() As FlowPcuNode Implements IResultsFlare.CalculatedCapacity
         Get
             Return Me._CalculatedCapacity
         End Get
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property PracticalReserveCapacity() As DoubleField
+    Public ReadOnly Property PracticalReserveCapacity() As DoubleField Implements IResultsFlare.PracticalReserveCapacity
         Get
             Return Me._PracticalReserveCapacity
         End Get
@@ -234,7 +234,7 @@ Public Class FlareResults9
 #Region " Add Item + Reset + Schema "
 
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return Me._Schema
         End Get
@@ -244,7 +244,7 @@ Public Class FlareResults9
 #Region " Dispose  "
     Private _isdisposed As Boolean = False
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me._isdisposed
         End Get

@@ -277,7 +277,7 @@ Namespace TransytResults
 
         '-------------------------------vars for disposing-------------------------------------
         Private Disposed As Boolean
-        ReadOnly Property IsDisposed As Boolean
+        ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 IsDisposed = Disposed
             End Get
@@ -319,7 +319,7 @@ Namespace TransytResults
         ''''''''''''''''''''''Collections''''''''''''''''''''''''''''''''''''''''
         'time segment of the item
         <CollectionItem(True, False)>
-        Public ReadOnly Property AttTimesegment As ReportedIntField
+        Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
             Get
                 Return _AttTimeSegment
             End Get

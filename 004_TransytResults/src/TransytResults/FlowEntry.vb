@@ -92,7 +92,7 @@ Namespace TransytResults
         End Sub
 
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get
@@ -250,7 +250,7 @@ Namespace TransytResults
 
         Private WithEvents _AttTimeSegment As ReportedIntField
         <CollectionItem(True, False)>
-        Public ReadOnly Property AttTimesegment() As ReportedIntField
+        Public ReadOnly Property AttTimesegment() As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
             Get
                 Return _AttTimeSegment
             End Get

@@ -35,7 +35,7 @@ Public Class FlowMatrix2
     End Property
 
     Private ReadOnly schemaElement As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaElement
         End Get
@@ -90,7 +90,7 @@ Public Class FlowMatrix2
 #Region " Disposing "
 
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get
@@ -227,7 +227,7 @@ Public Class FlowElement
     End Property
 
     Private ReadOnly schemaElement As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaElement
         End Get
@@ -327,7 +327,7 @@ Public Class FlowElement
 #Region " Disposing "
 
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

@@ -32,7 +32,7 @@ Public Class FlowResults
 	End Property
 
 	Private ReadOnly _schema As SchemaModel.SchemaElement
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return _schema
 		End Get
@@ -54,7 +54,7 @@ Public Class FlowResults
 	Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
 	' AttTimesegment	SimpleAttribute -1
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField
+	Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
 		Get
 			Return _AttTimeSegment
 		End Get
@@ -387,7 +387,7 @@ Public Class FlowResults
 
 #Region "Child collections and disposals"
 
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return _isDisposed
 		End Get

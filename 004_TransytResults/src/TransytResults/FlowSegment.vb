@@ -27,7 +27,7 @@ Public Class FlowSegment
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaElement
         End Get
@@ -48,7 +48,7 @@ Public Class FlowSegment
 
     Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField
+    Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
         Get
             Return _AttTimeSegment
         End Get

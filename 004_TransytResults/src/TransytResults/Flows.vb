@@ -119,7 +119,7 @@ Namespace TransytResults
 			Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 		End Sub
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return myIsDisposed
 			End Get
@@ -299,7 +299,7 @@ Namespace TransytResults
 
 		Private WithEvents _AttTimeSegment As ReportedIntField
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property AttTimesegment() As ReportedIntField
+		Public ReadOnly Property AttTimesegment() As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
 			Get
 				Return (Me._AttTimeSegment)
 			End Get
@@ -382,7 +382,7 @@ Namespace TransytResults
 			Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 		End Sub
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return myIsDisposed
 			End Get

@@ -33,7 +33,7 @@ Public Class FlowsAndResults2
 		End Get
 	End Property
 
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return _Schema
 		End Get
@@ -57,7 +57,7 @@ Public Class FlowsAndResults2
 	''' </summary>
 	Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField
+	Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
 		Get
 			Return _AttTimeSegment
 		End Get
@@ -371,7 +371,7 @@ Public Class FlowsAndResults2
 
 	'Code for dispose pattern
 	Private _isDisposed As Boolean
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return Me._isDisposed
 		End Get

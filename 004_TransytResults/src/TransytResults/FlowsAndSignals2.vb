@@ -26,7 +26,7 @@ Public Class FlowsAndSignals2
     ''' Exposes the same parent for both IResultsFlowsAndSignals and IHierarchyNode, typed as
     ''' IModelObject. It reads the backing field, so it returns Nothing after Dispose.
     ''' </summary>
-    Private ReadOnly Property IResultsFlowsAndSignals_Parent() As IModelObject Implements TRANSYTDataModel.TRANSYTData.IResultsFlowsAndSignals.Parent, IHierarchyNode.Parent
+    Private ReadOnly Property IResultsFlowsAndSignals_Parent() As IModelObject Implements TRANSYTDataModel.TRANSYTData.IResultsFlowsAndSignals.Parent
         Get
             Return _Parent
         End Get
@@ -258,7 +258,7 @@ Public Class FlowsAndSignals2
 
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
 
     ''' <summary>
     ''' The IsDisposed guard makes a second call skip the child disposal. IsDisposed is set even

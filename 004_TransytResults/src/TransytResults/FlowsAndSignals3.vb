@@ -530,7 +530,7 @@ Namespace TransytResults
 
 #Region "Variables"
     Private _Parent As BusResults
-    Public ReadOnly Property Parent As BusResults Implements IResultsFlowsAndSignals.Parent
+    Public ReadOnly Property Parent As BusResults
       Get
         Return _Parent
       End Get

@@ -52,7 +52,7 @@ Public Class FlowsAndSignals4
     ''' Set once in a constructor and never changed; a clone shares the same schema element as its
     ''' source.
     ''' </summary>
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -69,7 +69,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property CalculatedFlowEnteringLTS() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.CalculatedFlowEnteringLTS
         Get
             Return _CalculatedFlowEnteringLTS
         End Get
@@ -86,7 +86,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _CalculatedFlowOutOfLTS As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property CalculatedFlowOutOfLTS() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.CalculatedFlowOutOfLTS
         Get
             Return _CalculatedFlowOutOfLTS
         End Get
@@ -103,7 +103,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _FlowDiscrepancy As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property FlowDiscrepancy() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.FlowDiscrepancy
         Get
             Return _FlowDiscrepancy
         End Get
@@ -120,7 +120,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _AdjustedFlowWarning As BoolDataItem
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property AdjustedFlowWarning() _
-           As BoolDataItem
+           As BoolDataItem Implements IResultsFlowsAndSignals.AdjustedFlowWarning
         Get
             Return _AdjustedFlowWarning
         End Get
@@ -137,7 +137,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _CalculatedSatFlow As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property CalculatedSatFlow() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.CalculatedSatFlow
         Get
             Return _CalculatedSatFlow
         End Get
@@ -154,7 +154,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _CalculatedCapacity As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property CalculatedCapacity() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.CalculatedCapacity
         Get
             Return _CalculatedCapacity
         End Get
@@ -171,7 +171,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _DegreeOfSaturation As DoubleField
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property DegreeOfSaturation() _
-           As DoubleField
+           As DoubleField Implements IResultsFlowsAndSignals.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
@@ -188,7 +188,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _DOSThresholdExceeded As BoolDataItem
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property DOSThresholdExceeded() _
-           As BoolDataItem
+           As BoolDataItem Implements IResultsFlowsAndSignals.DOSThresholdExceeded
         Get
             Return _DOSThresholdExceeded
         End Get
@@ -205,7 +205,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _PracticalReserveCapacity As DoubleField
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property PracticalReserveCapacity() _
-           As DoubleField
+           As DoubleField Implements IResultsFlowsAndSignals.PracticalReserveCapacity
         Get
             Return _PracticalReserveCapacity
         End Get
@@ -222,7 +222,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _MeanModulusOfError As DoubleField
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property MeanModulusOfError() _
-           As DoubleField
+           As DoubleField Implements IResultsFlowsAndSignals.MeanModulusOfError
         Get
             Return _MeanModulusOfError
         End Get
@@ -243,7 +243,7 @@ Public Class FlowsAndSignals4
     ''' </summary>
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property FlowOnRed() _
-           As ScalarNode
+           As ScalarNode Implements IResultsFlowsAndSignals.FlowOnRed
         Get
             Return _FlowOnRed
         End Get
@@ -260,7 +260,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _FlowDuringGreen As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property FlowDuringGreen() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.FlowDuringGreen
         Get
             Return _FlowDuringGreen
         End Get
@@ -277,7 +277,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _FlowDuringAfterGreen As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property FlowDuringAfterGreen() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.FlowDuringAfterGreen
         Get
             Return _FlowDuringAfterGreen
         End Get
@@ -294,7 +294,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _FlowDuringGapAccepting As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property FlowDuringGapAccepting() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.FlowDuringGapAccepting
         Get
             Return _FlowDuringGapAccepting
         End Get
@@ -311,7 +311,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _FlowDuringBeforeGreen As FlowPcuNode
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property FlowDuringBeforeGreen() _
-           As FlowPcuNode
+           As FlowPcuNode Implements IResultsFlowsAndSignals.FlowDuringBeforeGreen
         Get
             Return _FlowDuringBeforeGreen
         End Get
@@ -328,7 +328,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _ActualGreen As DoubleField
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property ActualGreen() _
-           As DoubleField
+           As DoubleField Implements IResultsFlowsAndSignals.ActualGreen
         Get
             Return _ActualGreen
         End Get
@@ -345,7 +345,7 @@ Public Class FlowsAndSignals4
     Private WithEvents _EffectiveGreen As DoubleField
     <Core.CollectionItem(True, False)> _
     Public ReadOnly Property EffectiveGreen() _
-           As DoubleField
+           As DoubleField Implements IResultsFlowsAndSignals.EffectiveGreen
         Get
             Return _EffectiveGreen
         End Get
@@ -492,7 +492,7 @@ Public Class FlowsAndSignals4
 
     ' Gets a value indicating whether this instance has been disposed.
     '  <returns><c>true</c> if this instance is disposed; otherwise, <c>false</c>.</returns>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return m_Disposed
         End Get

@@ -251,7 +251,7 @@ Public Class FlowsAndSignalsData
 	End Sub
 
 	Private _isDisposed As Boolean
-	Public ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+	Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return _isDisposed
 		End Get

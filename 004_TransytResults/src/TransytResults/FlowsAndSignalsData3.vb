@@ -42,7 +42,7 @@ Public Class FlowsAndSignalsData3
     ''' WriteText checks it before writing anything.
     ''' </summary>
     Private ReadOnly _SchemaPrivate As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _SchemaPrivate
         End Get
@@ -275,7 +275,7 @@ Public Class FlowsAndSignalsData3
 
     Private _IsDisposedPrivate As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposedPrivate
         End Get

@@ -118,7 +118,7 @@ Namespace TransytResults
         ''' This is True after either Dispose path, even when disposing was False and no children
         ''' were released.
         ''' </summary>
-        Public ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -113,7 +113,7 @@ Public Class FlowsAndSignalsModel
 
 #Region " Disposal Methods "
     Public ReadOnly Property IsDisposed() As Boolean _
-    Implements IHierarchyNode.IsDisposed
+    Implements IModelObject.IsDisposed
         Get
             Return me_IsDisposed
         End Get

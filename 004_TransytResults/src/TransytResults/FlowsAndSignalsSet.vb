@@ -106,7 +106,7 @@ Public Class FlowsAndSignalsSet
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As TrafficStreamResults
-    Public ReadOnly Property Parent As TrafficStreamResults Implements IResultsFlowsAndSignals.Parent
+    Public ReadOnly Property Parent As TrafficStreamResults
         Get
             Return _Parent
         End Get
@@ -131,119 +131,119 @@ Public Class FlowsAndSignalsSet
 
     Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements IFlowsAndSignals.CalculatedFlowEnteringLTS
+    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements IFlowsAndSignals.CalculatedFlowEnteringLTS, IResultsFlowsAndSignals.CalculatedFlowEnteringLTS
         Get
             Return _CalculatedFlowEnteringLTS
         End Get
     End Property
     Private WithEvents _CalculatedFlowOutOfLTS As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedFlowOutOfLTS As FlowPcuNode Implements IFlowsAndSignals.CalculatedFlowOutOfLTS
+    Public ReadOnly Property CalculatedFlowOutOfLTS As FlowPcuNode Implements IFlowsAndSignals.CalculatedFlowOutOfLTS, IResultsFlowsAndSignals.CalculatedFlowOutOfLTS
         Get
             Return _CalculatedFlowOutOfLTS
         End Get
     End Property
     Private WithEvents _FlowDiscrepancy As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowDiscrepancy As FlowPcuNode Implements IFlowsAndSignals.FlowDiscrepancy
+    Public ReadOnly Property FlowDiscrepancy As FlowPcuNode Implements IFlowsAndSignals.FlowDiscrepancy, IResultsFlowsAndSignals.FlowDiscrepancy
         Get
             Return _FlowDiscrepancy
         End Get
     End Property
     Private WithEvents _AdjustedFlowWarning As BoolDataItem
     <CollectionItem(True, False)>
-    Public ReadOnly Property AdjustedFlowWarning As BoolDataItem Implements IFlowsAndSignals.AdjustedFlowWarning
+    Public ReadOnly Property AdjustedFlowWarning As BoolDataItem Implements IFlowsAndSignals.AdjustedFlowWarning, IResultsFlowsAndSignals.AdjustedFlowWarning
         Get
             Return _AdjustedFlowWarning
         End Get
     End Property
     Private WithEvents _CalculatedSatFlow As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements IFlowsAndSignals.CalculatedSatFlow
+    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements IFlowsAndSignals.CalculatedSatFlow, IResultsFlowsAndSignals.CalculatedSatFlow
         Get
             Return _CalculatedSatFlow
         End Get
     End Property
     Private WithEvents _CalculatedCapacity As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedCapacity As FlowPcuNode Implements IFlowsAndSignals.CalculatedCapacity
+    Public ReadOnly Property CalculatedCapacity As FlowPcuNode Implements IFlowsAndSignals.CalculatedCapacity, IResultsFlowsAndSignals.CalculatedCapacity
         Get
             Return _CalculatedCapacity
         End Get
     End Property
     Private WithEvents _DegreeOfSaturation As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property DegreeOfSaturation As DoubleField Implements IFlowsAndSignals.DegreeOfSaturation
+    Public ReadOnly Property DegreeOfSaturation As DoubleField Implements IFlowsAndSignals.DegreeOfSaturation, IResultsFlowsAndSignals.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
     End Property
     Private WithEvents _DOSThresholdExceeded As BoolDataItem
     <CollectionItem(True, False)>
-    Public ReadOnly Property DOSThresholdExceeded As BoolDataItem Implements IFlowsAndSignals.DOSThresholdExceeded
+    Public ReadOnly Property DOSThresholdExceeded As BoolDataItem Implements IFlowsAndSignals.DOSThresholdExceeded, IResultsFlowsAndSignals.DOSThresholdExceeded
         Get
             Return _DOSThresholdExceeded
         End Get
     End Property
     Private WithEvents _PracticalReserveCapacity As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property PracticalReserveCapacity As DoubleField Implements IFlowsAndSignals.PracticalReserveCapacity
+    Public ReadOnly Property PracticalReserveCapacity As DoubleField Implements IFlowsAndSignals.PracticalReserveCapacity, IResultsFlowsAndSignals.PracticalReserveCapacity
         Get
             Return _PracticalReserveCapacity
         End Get
     End Property
     Private WithEvents _MeanModulusOfError As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanModulusOfError As DoubleField Implements IFlowsAndSignals.MeanModulusOfError
+    Public ReadOnly Property MeanModulusOfError As DoubleField Implements IFlowsAndSignals.MeanModulusOfError, IResultsFlowsAndSignals.MeanModulusOfError
         Get
             Return _MeanModulusOfError
         End Get
     End Property
     Private WithEvents _FlowOnRed As ScalarNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowOnRed As ScalarNode Implements IFlowsAndSignals.FlowOnRed
+    Public ReadOnly Property FlowOnRed As ScalarNode Implements IFlowsAndSignals.FlowOnRed, IResultsFlowsAndSignals.FlowOnRed
         Get
             Return _FlowOnRed
         End Get
     End Property
     Private WithEvents _FlowDuringGreen As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowDuringGreen As FlowPcuNode Implements IFlowsAndSignals.FlowDuringGreen
+    Public ReadOnly Property FlowDuringGreen As FlowPcuNode Implements IFlowsAndSignals.FlowDuringGreen, IResultsFlowsAndSignals.FlowDuringGreen
         Get
             Return _FlowDuringGreen
         End Get
     End Property
     Private WithEvents _FlowDuringAfterGreen As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowDuringAfterGreen As FlowPcuNode Implements IFlowsAndSignals.FlowDuringAfterGreen
+    Public ReadOnly Property FlowDuringAfterGreen As FlowPcuNode Implements IFlowsAndSignals.FlowDuringAfterGreen, IResultsFlowsAndSignals.FlowDuringAfterGreen
         Get
             Return _FlowDuringAfterGreen
         End Get
     End Property
     Private WithEvents _FlowDuringGapAccepting As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode Implements IFlowsAndSignals.FlowDuringGapAccepting
+    Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode Implements IFlowsAndSignals.FlowDuringGapAccepting, IResultsFlowsAndSignals.FlowDuringGapAccepting
         Get
             Return _FlowDuringGapAccepting
         End Get
     End Property
     Private WithEvents _FlowDuringBeforeGreen As FlowPcuNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowDuringBeforeGreen As FlowPcuNode Implements IFlowsAndSignals.FlowDuringBeforeGreen
+    Public ReadOnly Property FlowDuringBeforeGreen As FlowPcuNode Implements IFlowsAndSignals.FlowDuringBeforeGreen, IResultsFlowsAndSignals.FlowDuringBeforeGreen
         Get
             Return _FlowDuringBeforeGreen
         End Get
     End Property
     Private WithEvents _ActualGreen As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property ActualGreen As DoubleField Implements IFlowsAndSignals.ActualGreen
+    Public ReadOnly Property ActualGreen As DoubleField Implements IFlowsAndSignals.ActualGreen, IResultsFlowsAndSignals.ActualGreen
         Get
             Return _ActualGreen
         End Get
     End Property
     Private WithEvents _EffectiveGreen As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property EffectiveGreen As DoubleField Implements IFlowsAndSignals.EffectiveGreen
+    Public ReadOnly Property EffectiveGreen As DoubleField Implements IFlowsAndSignals.EffectiveGreen, IResultsFlowsAndSignals.EffectiveGreen
         Get
             Return _EffectiveGreen
         End Get

@@ -110,7 +110,7 @@ End Property
 Private WithEvents _AttTimeSegment As ReportedIntField
 
 <CollectionItem(True, False)> _
-Public ReadOnly Property AttTimesegment() As ReportedIntField
+Public ReadOnly Property AttTimesegment() As ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
     Get
         Return Me._AttTimeSegment
     End Get
@@ -172,7 +172,7 @@ End Property
 ''' Implementation of Dispose Pattern
 ''' </summary>
 Private m_IsDisposed As Boolean = False
-Public ReadOnly Property IsDisposed() As Boolean
+Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
     Get
         Return Me.m_IsDisposed
     End Get

@@ -36,7 +36,7 @@ Public Class FlowsGroup
 
     'Private schema object used to control the contents of this node
     Private ReadOnly mySchema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return mySchema
         End Get
@@ -104,7 +104,7 @@ Public Class FlowsGroup
     ' (Implements IDisposable.Dispose).
     ' Do not make this method Overridable (virtual) because a derived 
     '  class should not be able to override this method.
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return bDisposed
         End Get

@@ -55,7 +55,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get
@@ -141,7 +141,7 @@ Namespace TransytResults
 
 #Region "Disposable Implementation"
         Private m_Disposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return m_Disposed
             End Get

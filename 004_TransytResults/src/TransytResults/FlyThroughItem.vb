@@ -120,7 +120,7 @@ Namespace TransytResults
 
 #Region " Dispose "
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return Me.disposedValue
 			End Get

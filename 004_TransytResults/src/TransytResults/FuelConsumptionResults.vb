@@ -38,7 +38,7 @@ Namespace TransytResults
         End Property
 
         Private ReadOnly schemaElement As SchemaModel.SchemaElement
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
             Get
                 Schema = schemaElement
             End Get
@@ -166,7 +166,7 @@ Namespace TransytResults
         '--------------------------------------------
 
         Private disposedValue As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

@@ -22,56 +22,56 @@ Public Class FuelEconomyResults
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return mSchema
         End Get
     End Property
 
     Private WithEvents _FuelConsumptionCruise As DataTypes.ExtraNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionCruise() As DataTypes.ExtraNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionCruise() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionCruise
         Get
             Return _FuelConsumptionCruise
         End Get
     End Property
     Private WithEvents _FuelConsumptionDelay As DataTypes.ExtraNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionDelay() As DataTypes.ExtraNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionDelay() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionDelay
         Get
             Return _FuelConsumptionDelay
         End Get
     End Property
     Private WithEvents _FuelConsumptionStops As DataTypes.ExtraNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionStops() As DataTypes.ExtraNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionStops() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionStops
         Get
             Return _FuelConsumptionStops
         End Get
     End Property
     Private WithEvents _FuelConsumptionTotal As DataTypes.ExtraNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionTotal() As DataTypes.ExtraNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionTotal() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionTotal
         Get
             Return _FuelConsumptionTotal
         End Get
     End Property
     Private WithEvents _FuelEconomyCruise As DataTypes.PlainNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyCruise() As DataTypes.PlainNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyCruise() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyCruise
         Get
             Return _FuelEconomyCruise
         End Get
     End Property
     Private WithEvents _FuelEconomyDelay As DataTypes.PlainNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyDelay() As DataTypes.PlainNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyDelay() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyDelay
         Get
             Return _FuelEconomyDelay
         End Get
     End Property
     Private WithEvents _FuelEconomyStops As DataTypes.PlainNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyStops() As DataTypes.PlainNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyStops() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyStops
         Get
             Return _FuelEconomyStops
         End Get
     End Property
     Private WithEvents _FuelEconomyTotal As DataTypes.PlainNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyTotal() As DataTypes.PlainNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyTotal() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyTotal
         Get
             Return _FuelEconomyTotal
         End Get
@@ -141,7 +141,7 @@ Public Class FuelEconomyResults
 #Region "IDisposable Support"
     Private mDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return Me.mDisposed
         End Get

@@ -27,7 +27,7 @@ Namespace TransytResults
         End Property
 
         Private ReadOnly _schema As SchemaModel.SchemaElement
-        Public ReadOnly Property Schema As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -155,7 +155,7 @@ Namespace TransytResults
         End Sub
 
         Private disposedValue As Boolean
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

@@ -28,7 +28,7 @@ Namespace TransytResults
 
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
 
-        ReadOnly Property Schema() As SchemaModel.SchemaElement
+        ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get
@@ -39,56 +39,56 @@ Namespace TransytResults
 #Region " Code to make Data Type Properties available at runtime "
         Private WithEvents _FuelConsumptionCruise As DataTypes.ExtraNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelConsumptionCruise() As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionCruise() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionCruise
             Get
                 Return _FuelConsumptionCruise
             End Get
         End Property
         Private WithEvents _FuelConsumptionDelay As DataTypes.ExtraNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelConsumptionDelay() As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionDelay() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionDelay
             Get
                 Return _FuelConsumptionDelay
             End Get
         End Property
         Private WithEvents _FuelConsumptionStops As DataTypes.ExtraNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelConsumptionStops() As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionStops() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionStops
             Get
                 Return _FuelConsumptionStops
             End Get
         End Property
         Private WithEvents _FuelConsumptionTotal As DataTypes.ExtraNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelConsumptionTotal() As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionTotal() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionTotal
             Get
                 Return _FuelConsumptionTotal
             End Get
         End Property
         Private WithEvents _FuelEconomyCruise As DataTypes.PlainNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelEconomyCruise() As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyCruise() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyCruise
             Get
                 Return _FuelEconomyCruise
             End Get
         End Property
         Private WithEvents _FuelEconomyDelay As DataTypes.PlainNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelEconomyDelay() As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyDelay() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyDelay
             Get
                 Return _FuelEconomyDelay
             End Get
         End Property
         Private WithEvents _FuelEconomyStops As DataTypes.PlainNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelEconomyStops() As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyStops() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyStops
             Get
                 Return _FuelEconomyStops
             End Get
         End Property
         Private WithEvents _FuelEconomyTotal As DataTypes.PlainNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FuelEconomyTotal() As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyTotal() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyTotal
             Get
                 Return _FuelEconomyTotal
             End Get
@@ -173,7 +173,7 @@ Namespace TransytResults
         ''' <summary>
         ''' True after the first Dispose call, whether or not managed objects were released.
         ''' </summary>
-        ReadOnly Property IsDisposed() As Boolean
+        ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return mbIsDisposed
             End Get

@@ -161,7 +161,7 @@ Public Class FuelParameters
 
 #Region " IDisposable implementation"
     Private bool_DisposeAlreadyCalled As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return bool_DisposeAlreadyCalled
         End Get

@@ -165,7 +165,7 @@ Namespace TransytResults
         'Schema
         Private ReadOnly _schema As SchemaModel.SchemaElement
 
-        Public ReadOnly Property Schema As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 
             Get
 
@@ -176,56 +176,56 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelConsumptionCruise As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionCruise As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionCruise
             Get
                 Return _FuelConsumptionCruise
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelConsumptionDelay As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionDelay As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionDelay
             Get
                 Return _FuelConsumptionDelay
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelConsumptionStops As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionStops As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionStops
             Get
                 Return _FuelConsumptionStops
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelConsumptionTotal As DataTypes.ExtraNode
+        Public ReadOnly Property FuelConsumptionTotal As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionTotal
             Get
                 Return _FuelConsumptionTotal
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelEconomyCruise As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyCruise As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyCruise
             Get
                 Return _FuelEconomyCruise
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelEconomyDelay As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyDelay As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyDelay
             Get
                 Return _FuelEconomyDelay
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelEconomyStops As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyStops As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyStops
             Get
                 Return _FuelEconomyStops
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FuelEconomyTotal As DataTypes.PlainNode
+        Public ReadOnly Property FuelEconomyTotal As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyTotal
             Get
                 Return _FuelEconomyTotal
             End Get

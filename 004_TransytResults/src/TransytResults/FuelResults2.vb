@@ -29,7 +29,7 @@ Public Class FuelResults2 ' Fuel Consumption
     ''' </summary>
     Private parentItem As TRANSYTDataModel.TRANSYTData.TrafficStreamResults
 
-    Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.TrafficStreamResults Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.Parent
+    Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.TrafficStreamResults
         Get
             Return parentItem
         End Get
@@ -43,7 +43,7 @@ Public Class FuelResults2 ' Fuel Consumption
 
     Private ReadOnly schemaElement As SchemaElement
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaElement
         End Get
@@ -67,56 +67,56 @@ Public Class FuelResults2 ' Fuel Consumption
 
     Private WithEvents _FuelConsumptionCruise As ExtraNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelConsumptionCruise As ExtraNode
+    Public ReadOnly Property FuelConsumptionCruise As ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionCruise
         Get
             Return _FuelConsumptionCruise
         End Get
     End Property
     Private WithEvents _FuelConsumptionDelay As ExtraNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelConsumptionDelay As ExtraNode
+    Public ReadOnly Property FuelConsumptionDelay As ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionDelay
         Get
             Return _FuelConsumptionDelay
         End Get
     End Property
     Private WithEvents _FuelConsumptionStops As ExtraNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelConsumptionStops As ExtraNode
+    Public ReadOnly Property FuelConsumptionStops As ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionStops
         Get
             Return _FuelConsumptionStops
         End Get
     End Property
     Private WithEvents _FuelConsumptionTotal As ExtraNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelConsumptionTotal As ExtraNode
+    Public ReadOnly Property FuelConsumptionTotal As ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionTotal
         Get
             Return _FuelConsumptionTotal
         End Get
     End Property
     Private WithEvents _FuelEconomyCruise As PlainNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelEconomyCruise As PlainNode
+    Public ReadOnly Property FuelEconomyCruise As PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyCruise
         Get
             Return _FuelEconomyCruise
         End Get
     End Property
     Private WithEvents _FuelEconomyDelay As PlainNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelEconomyDelay As PlainNode
+    Public ReadOnly Property FuelEconomyDelay As PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyDelay
         Get
             Return _FuelEconomyDelay
         End Get
     End Property
     Private WithEvents _FuelEconomyStops As PlainNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelEconomyStops As PlainNode
+    Public ReadOnly Property FuelEconomyStops As PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyStops
         Get
             Return _FuelEconomyStops
         End Get
     End Property
     Private WithEvents _FuelEconomyTotal As PlainNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FuelEconomyTotal As PlainNode
+    Public ReadOnly Property FuelEconomyTotal As PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyTotal
         Get
             Return _FuelEconomyTotal
         End Get
@@ -182,7 +182,7 @@ Public Class FuelResults2 ' Fuel Consumption
     End Sub
 
     'Dispose of this Object.
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

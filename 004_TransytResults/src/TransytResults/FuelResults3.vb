@@ -31,7 +31,7 @@ Private ReadOnly Property IHierarchyNode_Parent As IModelObject Implements IHier
 
 ' Schema Item definition
     Private ReadOnly _schema As SchemaElement = Nothing
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -151,7 +151,7 @@ End Sub
 
 ' Dispose
     Private _isDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

@@ -171,7 +171,7 @@ Public Class FuelResults4
 
 #Region " IDisposable Support "
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return Me.disposedValue
         End Get

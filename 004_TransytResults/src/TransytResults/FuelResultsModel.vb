@@ -135,7 +135,7 @@ Namespace TransytResults
 
 #Region "IDisposable Support"
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
       Get
         Return _disposedValue
       End Get

@@ -53,7 +53,7 @@ Namespace TransytResults
         ''' Returns the <see cref="Schema"/> element for this Class.
         ''' </summary>
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -264,7 +264,7 @@ Namespace TransytResults
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

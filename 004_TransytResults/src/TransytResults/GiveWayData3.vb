@@ -28,7 +28,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -252,7 +252,7 @@ Namespace TransytResults
 #Region "DISPOSABLE"
 
         Private _IsDisposed As Boolean = False
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -39,7 +39,7 @@ Public Class GiveWayEntry
     End Property
 
     Private ReadOnly _schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -306,7 +306,7 @@ Public Class GiveWayEntry
 #Region " Properties "
 
     Private _disposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

@@ -30,7 +30,7 @@ Public Class GiveWayRecord
     End Property
 
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
-    ReadOnly Property Schema() As SchemaModel.SchemaElement
+    ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -118,7 +118,7 @@ Public Class GiveWayRecord
     'Disposal code to avoid memory leaks embedded within data model objects
 #Region "IDisposable Support"
     Private m_IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

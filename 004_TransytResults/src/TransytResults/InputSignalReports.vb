@@ -72,7 +72,7 @@ Namespace TransytResults
 
 
         Private disposedValue As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get
@@ -291,7 +291,7 @@ Namespace TransytResults
             End Get
         End Property
         Private ReadOnly _Schema As SchemaModel.SchemaElement
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return Me._Schema
             End Get

@@ -107,7 +107,7 @@ Public Class JourneyTimeResults
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return Me._IsDisposed
         End Get

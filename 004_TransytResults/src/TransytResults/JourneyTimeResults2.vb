@@ -19,7 +19,7 @@ Public Class JourneyTimeResults2
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As LinkResults
-    Public ReadOnly Property Parent() As LinkResults Implements IResultsJourneyTimes.Parent
+    Public ReadOnly Property Parent() As LinkResults
         Get
             Return _Parent
         End Get
@@ -35,7 +35,7 @@ Public Class JourneyTimeResults2
     End Property
 
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement Implements IResultsJourneyTimes.Schema, IModelObject.Schema
+    Public ReadOnly Property Schema() As SchemaElement Implements IResultsJourneyTimes.Schema
         Get
             Return _Schema
         End Get

@@ -35,42 +35,42 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return Me.m_Schema
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField
+        Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.DistanceTravelled
             Get
                 Return Me._DistanceTravelled
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TimeSpent() As DataTypes.DoubleField
+        Public ReadOnly Property TimeSpent() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.TimeSpent
             Get
                 Return Me._TimeSpent
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode
+        Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.MeanJourneySpeed
             Get
                 Return Me._MeanJourneySpeed
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField
+        Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.JourneyTimePerPCU
             Get
                 Return Me._JourneyTimePerPCU
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField
+        Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.RouteJourneyTime
             Get
                 Return Me._RouteJourneyTime
             End Get
@@ -131,7 +131,7 @@ Namespace TransytResults
 #Region "IDisposable support"
 
         Private m_IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return Me.m_IsDisposed
             End Get
@@ -339,49 +339,49 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return Me.m_Schema
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem
+        Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlarePresent
             Get
                 Return Me._FlarePresent
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlareComponents
             Get
                 Return Me._FlareComponents
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+        Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.DegreeOfSaturation
             Get
                 Return Me._DegreeOfSaturation
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.MeanMaxQueue
             Get
                 Return Me._MeanMaxQueue
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode
+        Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.CalculatedCapacity
             Get
                 Return Me._CalculatedCapacity
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField
+        Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.PracticalReserveCapacity
             Get
                 Return Me._PracticalReserveCapacity
             End Get
@@ -444,7 +444,7 @@ Namespace TransytResults
 #Region "IDisposable support"
 
         Private m_IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return Me.m_IsDisposed
             End Get

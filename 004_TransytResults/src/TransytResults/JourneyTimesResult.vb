@@ -34,7 +34,7 @@ Public Class JourneyTimesResult
     'Defines the schema of this item. 
     Private ReadOnly _Schema As SchemaElement
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get

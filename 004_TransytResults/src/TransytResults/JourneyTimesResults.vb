@@ -26,7 +26,7 @@ Public Class JourneyTimesResults
 
 #Region "Accessors (properties)"
 
-    Public ReadOnly Property Parent() As ResultsNode Implements TRANSYTData.IResultsJourneyTimes.Parent
+    Public ReadOnly Property Parent() As ResultsNode
         Get
             Parent = myParentResultsLink
         End Get
@@ -319,7 +319,7 @@ Public Class JourneyTimesResults
 
     Private _IsDisposed As Boolean 'for IDisposable
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             IsDisposed = _IsDisposed
         End Get

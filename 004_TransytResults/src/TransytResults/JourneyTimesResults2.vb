@@ -28,7 +28,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema, TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.Schema
+        Public ReadOnly Property Schema As SchemaElement Implements IModelObject.Schema
             Get
                 Return _Schema
             End Get
@@ -146,7 +146,7 @@ Namespace TransytResults
 
         End Sub
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get
@@ -180,7 +180,7 @@ Namespace TransytResults
             _IsDisposed = True
         End Sub
 
-        Public Overloads Sub Dispose() Implements System.IDisposable.Dispose, TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.Dispose
+        Public Overloads Sub Dispose() Implements System.IDisposable.Dispose
             Dispose(True)
             System.GC.SuppressFinalize(Me)
         End Sub

@@ -39,7 +39,7 @@ Public Class JourneyTimesResults3
     End Property
 
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -50,35 +50,35 @@ Public Class JourneyTimesResults3
     ''' moves the handler to it, and assigning Nothing detaches it.
     ''' </summary>
     Private WithEvents _DistanceTravelled As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property DistanceTravelled() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property DistanceTravelled() As DoubleField Implements IResultsJourneyTimes.DistanceTravelled
         Get
             Return _DistanceTravelled
         End Get
     End Property
 
     Private WithEvents _TimeSpent As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property TimeSpent() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property TimeSpent() As DoubleField Implements IResultsJourneyTimes.TimeSpent
         Get
             Return _TimeSpent
         End Get
     End Property
 
     Private WithEvents _MeanJourneySpeed As SpeedNode
-    <CollectionItem(True, False)> Public ReadOnly Property MeanJourneySpeed() As SpeedNode
+    <CollectionItem(True, False)> Public ReadOnly Property MeanJourneySpeed() As SpeedNode Implements IResultsJourneyTimes.MeanJourneySpeed
         Get
             Return _MeanJourneySpeed
         End Get
     End Property
 
     Private WithEvents _JourneyTimePerPCU As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property JourneyTimePerPCU() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property JourneyTimePerPCU() As DoubleField Implements IResultsJourneyTimes.JourneyTimePerPCU
         Get
             Return _JourneyTimePerPCU
         End Get
     End Property
 
     Private WithEvents _RouteJourneyTime As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property RouteJourneyTime() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property RouteJourneyTime() As DoubleField Implements IResultsJourneyTimes.RouteJourneyTime
         Get
             Return _RouteJourneyTime
         End Get
@@ -138,7 +138,7 @@ Public Class JourneyTimesResults3
 #End Region
 #Region "Dispose"
     Private _isDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me._isDisposed
         End Get

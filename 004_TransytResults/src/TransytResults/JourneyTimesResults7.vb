@@ -37,31 +37,31 @@ Public Class JourneyTimesResults7
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property DistanceTravelled() As DoubleField
+    Public ReadOnly Property DistanceTravelled() As DoubleField Implements IResultsJourneyTimes.DistanceTravelled
         Get
             Return _DistanceTravelled
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property TimeSpent() As DoubleField
+    Public ReadOnly Property TimeSpent() As DoubleField Implements IResultsJourneyTimes.TimeSpent
         Get
             Return _TimeSpent
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MeanJourneySpeed() As SpeedNode
+    Public ReadOnly Property MeanJourneySpeed() As SpeedNode Implements IResultsJourneyTimes.MeanJourneySpeed
         Get
             Return _MeanJourneySpeed
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property JourneyTimePerPCU() As DoubleField
+    Public ReadOnly Property JourneyTimePerPCU() As DoubleField Implements IResultsJourneyTimes.JourneyTimePerPCU
         Get
             Return _JourneyTimePerPCU
         End Get
     End Property
     <CollectionItem(True, False)> _
-    Public ReadOnly Property RouteJourneyTime() As DoubleField
+    Public ReadOnly Property RouteJourneyTime() As DoubleField Implements IResultsJourneyTimes.RouteJourneyTime
         Get
             Return _RouteJourneyTime
         End Get
@@ -210,7 +210,7 @@ Public Class JourneyTimesResults7
 #Region " Add Item + Reset + Schema "
 
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return Me._Schema
         End Get
@@ -220,7 +220,7 @@ Public Class JourneyTimesResults7
 #Region " Dispose  "
     Private _isdisposed As Boolean = False
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me._isdisposed
         End Get

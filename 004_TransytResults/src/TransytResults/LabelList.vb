@@ -89,7 +89,7 @@ Namespace TransytResults
 
         End Sub
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

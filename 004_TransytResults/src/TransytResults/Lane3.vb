@@ -229,7 +229,7 @@ Public Class Lane3
 
 #Region "IDisposable"
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

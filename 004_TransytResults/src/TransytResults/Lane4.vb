@@ -73,7 +73,7 @@ Namespace TransytResults
 
 		Private _isDisposed As Boolean
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 			Get
 				Return _isDisposed
 			End Get

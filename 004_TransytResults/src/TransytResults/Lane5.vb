@@ -56,7 +56,7 @@ Public Class Lane5
 #End Region
 
 #Region " Schema "
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaObject
         End Get
@@ -65,7 +65,7 @@ Public Class Lane5
 
 #Region " InCollection (true/false) "
     Private m_IsInCollection As Boolean = False
-    Public Property IsInCollection() As Boolean
+    Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
         Get
             Return m_IsInCollection
         End Get
@@ -284,7 +284,7 @@ Public Class Lane5
 #Region " IDisposable "
 
     Private bIsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me.bIsDisposed
         End Get

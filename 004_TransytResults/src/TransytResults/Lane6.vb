@@ -48,7 +48,7 @@ Public Class Lane6
     End Property
 
     Private _IsInCollection As Boolean = False
-    Public Property IsInCollection() As Boolean Implements Core.IHierarchyNode.IsInCollection
+    Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
         Get
             Return _IsInCollection
         End Get
@@ -243,7 +243,7 @@ Public Class Lane6
 
 #Region "Disposing"
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

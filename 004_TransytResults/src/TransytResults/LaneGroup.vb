@@ -86,7 +86,7 @@ Namespace TransytResults
 
 #Region " IDispose "
 
-        Public ReadOnly Property IsDisposed() As Boolean Implements ISimpleDataSource.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -297,7 +297,7 @@ Public Class LaneSimulationOptions
     ''' Set at the end of Dispose whatever the disposing argument was.
     ''' </summary>
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return Me.disposedValue
         End Get

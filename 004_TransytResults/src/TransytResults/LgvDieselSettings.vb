@@ -32,7 +32,7 @@ Public Class LgvDieselSettings
     End Property
 
     Private ReadOnly _BaseSchemaItem As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _BaseSchemaItem
         End Get
@@ -144,7 +144,7 @@ Public Class LgvDieselSettings
     End Sub
 
     Private _Disposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _Disposed
         End Get

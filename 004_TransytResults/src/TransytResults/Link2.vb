@@ -94,126 +94,126 @@ Public Class Link2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements INamedItem.Name
+    Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements INamedItem.Name, TRANSYTDataModel.TRANSYTData.ILink.Name
         Get
             Return Me._Name
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Description As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.ILink.Description
         Get
             Return Me._Description
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TrafficNode As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property TrafficNode As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.ILink.TrafficNode
         Get
             Return Me._TrafficNode
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Length As DistanceNode
+    Public ReadOnly Property Length As DistanceNode Implements TRANSYTDataModel.TRANSYTData.ILink.Length
         Get
             Return Me._Length
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property HasRestrictedFlow As BoolDataItem
+    Public ReadOnly Property HasRestrictedFlow As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.HasRestrictedFlow
         Get
             Return Me._HasRestrictedFlow
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UseRR67 As BoolDataItem
+    Public ReadOnly Property UseRR67 As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.UseRR67
         Get
             Return Me._UseRR67
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property SaturationFlow As FlowPcuNode
+    Public ReadOnly Property SaturationFlow As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.ILink.SaturationFlow
         Get
             Return Me._SaturationFlow
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property CellSaturationFlow As FlowPcuNode
+    Public ReadOnly Property CellSaturationFlow As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.ILink.CellSaturationFlow
         Get
             Return Me._CellSaturationFlow
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property IsSignalControlled As BoolDataItem
+    Public ReadOnly Property IsSignalControlled As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.IsSignalControlled
         Get
             Return Me._IsSignalControlled
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property IsGiveWay As BoolDataItem
+    Public ReadOnly Property IsGiveWay As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.IsGiveWay
         Get
             Return Me._IsGiveWay
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TrafficType As TrafficTypeSetting2
+    Public ReadOnly Property TrafficType As TrafficTypeSetting2 Implements TRANSYTDataModel.TRANSYTData.ILink.TrafficType
         Get
             Return Me._TrafficType
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property AllowWalkOnRed As BoolDataItem
+    Public ReadOnly Property AllowWalkOnRed As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.AllowWalkOnRed
         Get
             Return Me._AllowWalkOnRed
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property IsMinorShared As BoolDataItem
+    Public ReadOnly Property IsMinorShared As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.IsMinorShared
         Get
             Return Me._IsMinorShared
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MajorLink As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property MajorLink As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.ILink.MajorLink
         Get
             Return Me._MajorLink
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property EnableTrafficTurningOnRed As BoolDataItem
+    Public ReadOnly Property EnableTrafficTurningOnRed As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.EnableTrafficTurningOnRed
         Get
             Return Me._EnableTrafficTurningOnRed
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TrafficTurningFlowOnRed As FlowPcuNode
+    Public ReadOnly Property TrafficTurningFlowOnRed As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.ILink.TrafficTurningFlowOnRed
         Get
             Return Me._TrafficTurningFlowOnRed
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property IncludeInTxC As BoolDataItem
+    Public ReadOnly Property IncludeInTxC As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.IncludeInTxC
         Get
             Return Me._IncludeInTxC
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FirstDetectorLocation As DistanceNode
+    Public ReadOnly Property FirstDetectorLocation As DistanceNode Implements TRANSYTDataModel.TRANSYTData.ILink.FirstDetectorLocation
         Get
             Return Me._FirstDetectorLocation
         End Get
@@ -354,14 +354,14 @@ Public Class Link2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem
+    Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem Implements TRANSYTDataModel.TRANSYTData.ILink.AnalysisSetDataGroup
         Get
             Return Me._AnalysisSetDataGroup
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property ResultSetDataGroup As ResultSetField
+    Public ReadOnly Property ResultSetDataGroup As ResultSetField Implements TRANSYTDataModel.TRANSYTData.ILink.ResultSetDataGroup
         Get
             Return Me._ResultSetDataGroup
         End Get

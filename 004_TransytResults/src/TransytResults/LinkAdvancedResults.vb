@@ -65,112 +65,112 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField
+        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField Implements IResultsAdvanced.DegreeOfSaturationPenalty
             Get
                 Return _DegreeOfSaturationPenalty
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField
+        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField Implements IResultsAdvanced.PedGapAcceptingPenalty
             Get
                 Return _PedGapAcceptingPenalty
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUp As BoolDataItem
+        Public ReadOnly Property WarmedUp As BoolDataItem Implements IResultsAdvanced.WarmedUp
             Get
                 Return _WarmedUp
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUpError As DoubleField
+        Public ReadOnly Property WarmedUpError As DoubleField Implements IResultsAdvanced.WarmedUpError
             Get
                 Return _WarmedUpError
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Converged As BoolDataItem
+        Public ReadOnly Property Converged As BoolDataItem Implements IResultsAdvanced.Converged
             Get
                 Return _Converged
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property ConvergenceMeasure As DoubleField
+        Public ReadOnly Property ConvergenceMeasure As DoubleField Implements IResultsAdvanced.ConvergenceMeasure
             Get
                 Return _ConvergenceMeasure
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode
+        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode Implements IResultsAdvanced.MeanMaxQueueEoTS
             Get
                 Return _MeanMaxQueueEoTS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode Implements IResultsAdvanced.MaxEndOfGreenQueueEoTS
             Get
                 Return _MaxEndOfGreenQueueEoTS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode Implements IResultsAdvanced.MaxEndOfRedQueueEoTS
             Get
                 Return _MaxEndOfRedQueueEoTS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TxC As IntNode
+        Public ReadOnly Property TxC As IntNode Implements IResultsAdvanced.TxC
             Get
                 Return _TxC
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TxCValid As BoolDataItem
+        Public ReadOnly Property TxCValid As BoolDataItem Implements IResultsAdvanced.TxCValid
             Get
                 Return _TxCValid
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PCUFactor As DoubleField
+        Public ReadOnly Property PCUFactor As DoubleField Implements IResultsAdvanced.PCUFactor
             Get
                 Return _PCUFactor
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CostOfPenalties As DoubleField
+        Public ReadOnly Property CostOfPenalties As DoubleField Implements IResultsAdvanced.CostOfPenalties
             Get
                 Return _CostOfPenalties
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property ControllerStreamPenalties As DoubleField
+        Public ReadOnly Property ControllerStreamPenalties As DoubleField Implements IResultsAdvanced.ControllerStreamPenalties
             Get
                 Return _ControllerStreamPenalties
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField
+        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField Implements IResultsAdvanced.UnweightedPerformanceIndex
             Get
                 Return _UnweightedPerformanceIndex
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PerformanceIndex As DoubleField
+        Public ReadOnly Property PerformanceIndex As DoubleField Implements IResultsAdvanced.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -252,7 +252,7 @@ Namespace TransytResults
             _PerformanceIndex = New DoubleField(Me, itemToClone._PerformanceIndex.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_IsDisposed
             End Get

@@ -19,7 +19,7 @@ Public Class LinkCollection
 		End Get
 	End Property
 	Private ReadOnly schemaElement_0 As SchemaElement
-	Public ReadOnly Property Schema As SchemaElement 
+	Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return schemaElement_0
 		End Get
@@ -48,7 +48,7 @@ Public Class LinkCollection
 	End Sub
 	#Region " IDisposable Support "
 	Private isDisposedValue As Boolean  ' To detect redundant calls
-	Public ReadOnly Property IsDisposed As Boolean
+	Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
 		Get
 			Return isDisposedValue
 		End Get

@@ -24,7 +24,7 @@ Public Class LinkFlow
     End Get
   End Property
 
-  Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return m_Schema
     End Get
@@ -160,7 +160,7 @@ Public Class LinkFlow
 
   End Sub
 
-  Public Sub Dispose() Implements Core.IModelObject.Dispose, System.IDisposable.Dispose
+  Public Sub Dispose() Implements Core.IModelObject.Dispose
     Dispose(True)
     GC.SuppressFinalize(Me)
   End Sub
@@ -275,7 +275,7 @@ Public Class LinkFlow
   ''' <value>Boolean</value>
   ''' <returns>Boolean</returns>
   ''' <remarks>Specific to being inside a collection</remarks>
-  Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection, Core.ITimeSegmentItem.IsInCollection
+  Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
     Get
       Return m_IsInCollection
     End Get
@@ -294,7 +294,7 @@ Public Class LinkFlow
   Private WithEvents _PCUFactor As DataTypes.DoubleField
   Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
-  <Core.CollectionItem(True, False)> Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField
+  <Core.CollectionItem(True, False)> Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
     Get
       Return _AttTimeSegment
     End Get

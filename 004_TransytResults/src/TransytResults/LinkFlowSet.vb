@@ -116,7 +116,7 @@ Public Class LinkFlowSet
     End Get
   End Property
 
-  Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return m_Schema
     End Get
@@ -158,7 +158,7 @@ Public Class LinkFlowSet
 
   End Sub
 
-  Public Sub Dispose() Implements Core.IModelObject.Dispose, System.IDisposable.Dispose
+  Public Sub Dispose() Implements Core.IModelObject.Dispose
     Dispose(True)
     GC.SuppressFinalize(Me)
   End Sub

@@ -32,7 +32,7 @@ Public Class LinkFlowSet2
     End Property
 
     Private ReadOnly _schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
        Get 
           Return _schema
        End Get 
@@ -119,7 +119,7 @@ Public Class LinkFlowSet2
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
       Get 
         Return _IsDisposed
       End Get 

@@ -26,7 +26,7 @@ Public Class LinkFlowsAndSignals
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>Link results to which this link results instance belongs.</summary>
     ''' -------------------------------------------------------------------------------------------------
-    Public ReadOnly Property Parent() As LinkResults Implements IResultsFlowsAndSignals.Parent
+    Public ReadOnly Property Parent() As LinkResults
         Get
             Return ParentLinkResults
         End Get
@@ -435,7 +435,7 @@ Public Class LinkFlowsAndSignals
     ''' <summary>
     ''' This becomes True after any call to Dispose, including Dispose(False).
     ''' </summary>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

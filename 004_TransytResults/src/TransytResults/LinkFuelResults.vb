@@ -17,7 +17,7 @@ Public Class LinkFuelResults
   Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
   ' Owning results object
   Private m_Parent As TRANSYTDataModel.TRANSYTData.LinkResults
-  Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.LinkResults Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.Parent
+  Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.LinkResults
     Get
       Return m_Parent
     End Get
@@ -42,7 +42,7 @@ Public Class LinkFuelResults
 '  l/h, this value is the cruise fuel consumption in l/h.  If fuel consumption 
 '  is disabled in the parent, the value is 0.
   Private WithEvents _FuelConsumptionCruise As DataTypes.ExtraNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionCruise() As DataTypes.ExtraNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionCruise() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionCruise
         Get
             Return _FuelConsumptionCruise
         End Get
@@ -52,7 +52,7 @@ Public Class LinkFuelResults
 '  l/h, this value is the delay fuel consumption in l/h.  If fuel consumption 
 '  is disabled in the parent, the value is 0.
   Private WithEvents _FuelConsumptionDelay As DataTypes.ExtraNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionDelay() As DataTypes.ExtraNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionDelay() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionDelay
         Get
             Return _FuelConsumptionDelay
         End Get
@@ -62,7 +62,7 @@ Public Class LinkFuelResults
 '  l/h, this value is the stops fuel consumption in l/h.  If fuel consumption 
 '  is disabled in the parent, the value is 0.
   Private WithEvents _FuelConsumptionStops As DataTypes.ExtraNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionStops() As DataTypes.ExtraNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionStops() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionStops
         Get
             Return _FuelConsumptionStops
         End Get
@@ -72,7 +72,7 @@ Public Class LinkFuelResults
 '  l/h, this value is the total fuel consumption in l/h.  If fuel consumption 
 '  is disabled in the parent, the value is 0.
   Private WithEvents _FuelConsumptionTotal As DataTypes.ExtraNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionTotal() As DataTypes.ExtraNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelConsumptionTotal() As DataTypes.ExtraNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelConsumptionTotal
         Get
             Return _FuelConsumptionTotal
         End Get
@@ -81,7 +81,7 @@ Public Class LinkFuelResults
 '  is the fuel economy in the cruise mode for the vehicle class.
 '  Otherwise, the value is 0.
   Private WithEvents _FuelEconomyCruise As DataTypes.PlainNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyCruise() As DataTypes.PlainNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyCruise() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyCruise
         Get
             Return _FuelEconomyCruise
         End Get
@@ -90,7 +90,7 @@ Public Class LinkFuelResults
 '  is the fuel economy in the delay mode for the vehicle class.
 '  Otherwise, the value is 0.
   Private WithEvents _FuelEconomyDelay As DataTypes.PlainNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyDelay() As DataTypes.PlainNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyDelay() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyDelay
         Get
             Return _FuelEconomyDelay
         End Get
@@ -99,7 +99,7 @@ Public Class LinkFuelResults
 '  is the fuel economy in the stops mode for the vehicle class.
 '  Otherwise, the value is 0.
   Private WithEvents _FuelEconomyStops As DataTypes.PlainNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyStops() As DataTypes.PlainNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyStops() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyStops
         Get
             Return _FuelEconomyStops
         End Get
@@ -108,7 +108,7 @@ Public Class LinkFuelResults
 '  is the overall fuel economy for the vehicle class.
 '  Otherwise, the value is 0.
   Private WithEvents _FuelEconomyTotal As DataTypes.PlainNode
-   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyTotal() As DataTypes.PlainNode
+   <Core.CollectionItem(True, False)> Public ReadOnly Property FuelEconomyTotal() As DataTypes.PlainNode Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption.FuelEconomyTotal
         Get
             Return _FuelEconomyTotal
         End Get

@@ -27,7 +27,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 
 
         Private WithEvents _Lanes As UniqueIdCollection(Of Lane4)
@@ -84,7 +84,7 @@ Namespace TransytResults
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -30,7 +30,7 @@ Public Class LinkModelSettings
     ''' Set only in the constructors; the default constructor looks it up from the parent and the
     ''' clone constructor shares the source's schema object.
     ''' </summary>
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     ''' <summary>
     ''' Every child is declared WithEvents so the Handles clause on _DataChangedEvent hooks it
     ''' whenever the field is assigned, and unhooks it when the field is set to Nothing.
@@ -272,7 +272,7 @@ Public Class LinkModelSettings
 #End Region
 #Region " IDisposable Support "
     Private _isDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

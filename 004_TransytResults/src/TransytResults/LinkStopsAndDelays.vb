@@ -25,7 +25,7 @@ Public Class LinkStopsAndDelays
 
     Private _Parent As LinkResults
 
-    Public ReadOnly Property Parent As LinkResults Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.Parent
+    Public ReadOnly Property Parent As LinkResults
         Get
             Return _Parent
         End Get
@@ -42,7 +42,7 @@ Public Class LinkStopsAndDelays
     End Property
     Private ReadOnly _Schema As SchemaElement
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -50,7 +50,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _MeanCruiseTimePerPCU As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanCruiseTimePerPCU As DoubleField
+    Public ReadOnly Property MeanCruiseTimePerPCU As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanCruiseTimePerPCU
         Get
             Return _MeanCruiseTimePerPCU
         End Get
@@ -58,7 +58,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _SignalledLoS As MetaString
     <CollectionItem(True, False)>
-    Public ReadOnly Property SignalledLoS As MetaString
+    Public ReadOnly Property SignalledLoS As MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.SignalledLoS
         Get
             Return _SignalledLoS
         End Get
@@ -66,7 +66,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
@@ -74,7 +74,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _UniformDelay As NestedMeasureNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property UniformDelay As NestedMeasureNode
+    Public ReadOnly Property UniformDelay As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformDelay
         Get
             Return _UniformDelay
         End Get
@@ -82,7 +82,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _RandomPlusOversatDelay As NestedMeasureNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property RandomPlusOversatDelay As NestedMeasureNode
+    Public ReadOnly Property RandomPlusOversatDelay As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomPlusOversatDelay
         Get
             Return _RandomPlusOversatDelay
         End Get
@@ -90,7 +90,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _TotalDelay As NestedMeasureNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property TotalDelay As NestedMeasureNode
+    Public ReadOnly Property TotalDelay As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalDelay
         Get
             Return _TotalDelay
         End Get
@@ -98,7 +98,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _UnweightedCostOfDelay As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property UnweightedCostOfDelay As DoubleField
+    Public ReadOnly Property UnweightedCostOfDelay As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfDelay
         Get
             Return _UnweightedCostOfDelay
         End Get
@@ -106,7 +106,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _WeightedCostOfDelay As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfDelay As DoubleField
+    Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
@@ -114,7 +114,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _MeanStopsPerPCU As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanStopsPerPCU As DoubleField
+    Public ReadOnly Property MeanStopsPerPCU As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanStopsPerPCU
         Get
             Return _MeanStopsPerPCU
         End Get
@@ -122,7 +122,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _UniformStops As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property UniformStops As DoubleField
+    Public ReadOnly Property UniformStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformStops
         Get
             Return _UniformStops
         End Get
@@ -130,7 +130,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _RandomStops As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property RandomStops As DoubleField
+    Public ReadOnly Property RandomStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomStops
         Get
             Return _RandomStops
         End Get
@@ -138,7 +138,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _TotalStops As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property TotalStops As DoubleField
+    Public ReadOnly Property TotalStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalStops
         Get
             Return _TotalStops
         End Get
@@ -146,7 +146,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _UnweightedCostOfStops As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property UnweightedCostOfStops As DoubleField
+    Public ReadOnly Property UnweightedCostOfStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfStops
         Get
             Return _UnweightedCostOfStops
         End Get
@@ -154,7 +154,7 @@ Public Class LinkStopsAndDelays
 
     Private WithEvents _WeightedCostOfStops As DoubleField
     <CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfStops As DoubleField
+    Public ReadOnly Property WeightedCostOfStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfStops
         Get
             Return _WeightedCostOfStops
         End Get
@@ -238,7 +238,7 @@ Public Class LinkStopsAndDelays
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

@@ -147,7 +147,7 @@ Public Class LinkTextSettings
     ' Put cleanup code in Dispose(ByVal disposing As Boolean).
     Private _disposed As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
       Get
         Return Me._disposed
       End Get
@@ -246,7 +246,7 @@ Public Class LinkTextSettings
 #End Region
 
 #Region "INTERFACE: IHierarchyNode"
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
       Get
         Return _Schema
       End Get

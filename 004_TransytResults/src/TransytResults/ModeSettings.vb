@@ -110,7 +110,7 @@ Public Class ModeSettings
     End Sub
 
     ' IDisposable
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

@@ -119,7 +119,7 @@ Public Class ModelResultsSettings
 
 #Region " IDisposable "
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

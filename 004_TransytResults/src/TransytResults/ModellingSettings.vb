@@ -334,7 +334,7 @@ Public Class ModellingSettings
 
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
 
     ''' <summary>
     ''' After the first call with disposing True, every child and _Parent are Nothing. Any later use

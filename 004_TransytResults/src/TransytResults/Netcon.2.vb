@@ -151,7 +151,7 @@ Public Class Netcon6
 
 #Region "System.IDisposable Methods-----------------------------"
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get
@@ -384,7 +384,7 @@ Public Class BendList2
 
 #Region "System.IDisposable Methods-----------------------------"
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get
@@ -544,7 +544,7 @@ Public Class Bend6
 #Region "Position"
     Private WithEvents _Position As MetaVector
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Position() As MetaVector Implements IBend2.Position
+    Public ReadOnly Property Position() As MetaVector Implements IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get
@@ -581,7 +581,7 @@ Public Class Bend6
 
 #Region "System.IDisposable Methods-----------------------------"
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

@@ -59,7 +59,7 @@ Public Class Bend5
 
     Private ReadOnly _schema As SchemaModel.SchemaElement
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -74,7 +74,7 @@ Public Class Bend5
     ''' </summary>
     Private _isInCollection As Boolean = False
 
-    Public Property IsInCollection() As Boolean Implements Framework.DataModel.IHasIndex.IsInCollection
+    Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
         Get
             Return _isInCollection
         End Get
@@ -105,7 +105,7 @@ Public Class Bend5
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
 
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get
@@ -185,7 +185,7 @@ Public Class Bend5
     ' disposal) the IsDisposed Property can be overridden
     ' and the disposal status of some variable which Dispose(True) sets
     ' to Nothing should  be checked
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

@@ -55,7 +55,7 @@ Public Class Netcon5
 
     Private ReadOnly _schema As SchemaModel.SchemaElement
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -239,7 +239,7 @@ Public Class Netcon5
     ' disposal) the IsDisposed Property can be overridden
     ' and the disposal status of some variable which Dispose(True) sets
     ' to Nothing should  be checked
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

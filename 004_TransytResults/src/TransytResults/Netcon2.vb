@@ -108,7 +108,7 @@ Public Class Netcon2
     _BezierEndProjection = New Framework.DataModel.Types.MetaVector(Me, itemToClone._BezierEndProjection.Schema)
   End Sub
 
-  Public ReadOnly Property Schema As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return schemaField
     End Get
@@ -116,7 +116,7 @@ Public Class Netcon2
 
   Private ReadOnly schemaField As SchemaModel.SchemaElement
 
-  Public ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+  Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return isDisposedField
     End Get

@@ -26,7 +26,7 @@ Public Class Netcon3
   End Property
 
   Private ReadOnly mSchema As SchemaModel.SchemaElement
-  Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return mSchema
     End Get
@@ -139,7 +139,7 @@ Public Class Netcon3
   ' Do not change or add Overridable to these methods.
   ' Put cleanup code in Dispose(ByVal disposing As Boolean).
   Private mbDisposed As Boolean
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return mbDisposed
     End Get

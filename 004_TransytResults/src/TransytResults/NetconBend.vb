@@ -30,7 +30,7 @@ Public Class NetconBend
   End Property
 
   Private ReadOnly mSchema As SchemaModel.SchemaElement
-  Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return mSchema
     End Get
@@ -57,7 +57,7 @@ Public Class NetconBend
 
   Private WithEvents _Position As Framework.DataModel.Types.MetaVector
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, IBend.Position
     Get
       Return _Position
     End Get
@@ -104,7 +104,7 @@ Public Class NetconBend
   ' Do not change or add Overridable to these methods.
   ' Put cleanup code in Dispose(ByVal disposing As Boolean).
   Private mbDisposed As Boolean
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return mbDisposed
     End Get

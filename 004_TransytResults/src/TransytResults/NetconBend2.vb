@@ -37,7 +37,7 @@ Public Class NetconBend2
     End Property
 
     Private ReadOnly m_Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -58,7 +58,7 @@ Public Class NetconBend2
 
     Private WithEvents _AttIndex As ResultIntField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Index() As ResultIntField Implements Framework.DataModel.IHasIndex.Index, IBend.Index
+    Public ReadOnly Property Index() As ResultIntField Implements Framework.DataModel.IHasIndex.Index
         Get
             Return _AttIndex
         End Get
@@ -107,7 +107,7 @@ Public Class NetconBend2
         _Position = New Framework.DataModel.Types.MetaVector(Me, itemToClone._Position.Schema)
     End Sub
     Private m_IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

@@ -29,7 +29,7 @@ Public Class NetconBends
   End Property
 
   Private ReadOnly mSchema As SchemaModel.SchemaElement
-  Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return mSchema
     End Get
@@ -93,7 +93,7 @@ Public Class NetconBends
   ' Do not change or add Overridable to these methods.
   ' Put cleanup code in Dispose(ByVal disposing As Boolean).
   Private mbDisposed As Boolean
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return mbDisposed
     End Get

@@ -81,7 +81,7 @@ Public Class NetconBends2
         _Bends = New DataCollection(Of LinkNetconBendsBend)(Me, itemToClone._Bends.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

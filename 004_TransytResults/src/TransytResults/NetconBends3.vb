@@ -35,7 +35,7 @@ Public Class NetconBends3
     End Property
 
     Private ReadOnly m_Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -86,7 +86,7 @@ Public Class NetconBends3
         _Bends = New DataCollection(Of NetconBend2)(Me, itemToClone._Bends.Schema)
     End Sub
     Private m_IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

@@ -245,7 +245,7 @@ Namespace TransytResults
 
         '-------------------------------vars for disposing-------------------------------------
         Private Disposed As Boolean
-        ReadOnly Property IsDisposed As Boolean
+        ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 IsDisposed = Disposed
             End Get

@@ -167,7 +167,7 @@ End Property
 ''' Implementation of Dispose Pattern
 ''' </summary>
 Private m_IsDisposed As Boolean = False
-Public ReadOnly Property IsDisposed() As Boolean
+Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
     Get
         Return Me.m_IsDisposed
     End Get

@@ -26,7 +26,7 @@ Public Class NetconNode
 	End Property
 	
 	Private ReadOnly m_Schema As SchemaModel.SchemaElement
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return m_Schema
 		End Get
@@ -133,7 +133,7 @@ Public Class NetconNode
 	End Sub
 	
 	Dim _IsDisposed As Boolean
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return _IsDisposed
 		End Get

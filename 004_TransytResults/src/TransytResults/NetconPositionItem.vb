@@ -32,7 +32,7 @@ Public Class NetconPositionItem
 
 	'Schema
 	Private ReadOnly _schema As SchemaModel.SchemaElement
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return _schema
 		End Get
@@ -93,7 +93,7 @@ Public Class NetconPositionItem
 
     Private _disposed As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

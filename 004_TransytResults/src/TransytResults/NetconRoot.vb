@@ -293,7 +293,7 @@ Namespace TransytResults
         '- - - - - - - - - - - - - -
         'destructors
         '- - - - - - - - - - - - - -
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

@@ -63,7 +63,7 @@ Namespace TransytResults
         End Sub
 #End Region
 #Region " Properties not used in serialisation"
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return Me.m_IsDisposed
             End Get

@@ -55,7 +55,7 @@ Namespace TransytResults
             ' through AddChild.
             _AssignmentMatrixs = New UniqueIdCollection(Of AssignmentMatrix)(Me, itemToClone._AssignmentMatrixs.Schema)
         End Sub
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         ' IDisposable
         ''' <summary detaillevel="0">
         ''' Dispose the assignment matrices.

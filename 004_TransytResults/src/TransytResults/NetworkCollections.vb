@@ -34,7 +34,7 @@ Public Class NetworkCollections : Implements IDisposable, IModelObject
     ''' <summary>
     '''  stream the Schema
     ''' </summary>
-    Public Readonly Property  Schema As SchemaModel.SchemaElement
+    Public Readonly Property  Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -88,7 +88,7 @@ Public Class NetworkCollections : Implements IDisposable, IModelObject
     ''' <summary>
     '''  To detect redundant calls
     ''' </summary>
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

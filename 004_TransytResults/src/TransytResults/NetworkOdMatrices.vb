@@ -86,7 +86,7 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
         Me.bool_0 = True
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return Me.bool_0
         End Get

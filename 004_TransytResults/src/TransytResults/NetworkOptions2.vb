@@ -32,7 +32,7 @@ Public Class NetworkOptions2
 
     Private ReadOnly schemaElement As SchemaModel.SchemaElement
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaElement
         End Get
@@ -132,7 +132,7 @@ Public Class NetworkOptions2
 
 
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

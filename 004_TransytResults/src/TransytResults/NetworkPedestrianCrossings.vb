@@ -24,7 +24,7 @@ Namespace TransytResults
         End Property
 
         Private ReadOnly _Schema As SchemaModel.SchemaElement
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -58,7 +58,7 @@ Namespace TransytResults
 
 #Region "IDisposable Support"
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

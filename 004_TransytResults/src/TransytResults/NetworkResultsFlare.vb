@@ -29,7 +29,7 @@ Public Class NetworkResultsFlare
     #End Region
 
     Private ReadOnly _schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -38,7 +38,7 @@ Public Class NetworkResultsFlare
     #Region "Sub Class Instances"
     Private WithEvents _FlarePresent As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem
+    Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlarePresent
         Get
             Return _FlarePresent
         End Get
@@ -46,7 +46,7 @@ Public Class NetworkResultsFlare
 
     Private WithEvents _FlareComponents As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlareComponents
         Get
             Return _FlareComponents
         End Get
@@ -54,7 +54,7 @@ Public Class NetworkResultsFlare
 
     Private WithEvents _DegreeOfSaturation As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+    Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
@@ -62,7 +62,7 @@ Public Class NetworkResultsFlare
 
     Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+    Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
@@ -70,7 +70,7 @@ Public Class NetworkResultsFlare
 
     Private WithEvents _CalculatedCapacity As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode
+    Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.CalculatedCapacity
         Get
             Return _CalculatedCapacity
         End Get
@@ -78,7 +78,7 @@ Public Class NetworkResultsFlare
 
     Private WithEvents _PracticalReserveCapacity As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField
+    Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.PracticalReserveCapacity
         Get
             Return _PracticalReserveCapacity
         End Get
@@ -144,7 +144,7 @@ Public Class NetworkResultsFlare
     #End Region
 
     #Region "Dispose"
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

@@ -31,7 +31,7 @@ Namespace TransytResults
 
     Private mParent As DiagramSettings
 
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
       Get
         Return mSchema
       End Get
@@ -176,7 +176,7 @@ Namespace TransytResults
       _NodeCurrentStage = New BoolDataItem(Me, itemToClone._NodeCurrentStage.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
       Get
         Return mIsDisposed
       End Get

@@ -297,7 +297,7 @@ Namespace TransytResults
 #Region "Children"
         Private WithEvents _AttTimeSegment As ReportedIntField
         <CollectionItem(True, False)>
-        Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
+        Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment, ILTSResults.AttTimesegment
             Get
                 Return _AttTimeSegment
             End Get

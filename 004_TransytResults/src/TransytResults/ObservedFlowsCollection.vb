@@ -75,7 +75,7 @@ Namespace TransytResults
 #End Region
 
 #Region "Disposal"
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return mDisposed
             End Get

@@ -42,7 +42,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return FISchema
             End Get
@@ -66,7 +66,7 @@ Namespace TransytResults
 
         Private disposedValue As Boolean ' To detect redundant calls
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

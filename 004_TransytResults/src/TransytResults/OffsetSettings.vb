@@ -133,7 +133,7 @@ Namespace TransytResults
 
 #Region " IDisposable Support "
         Private m_IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_IsDisposed
             End Get

@@ -31,7 +31,7 @@ Public Class Ogv1Settings
     End Property
 
     Private ReadOnly _BaseSchemaItem As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _BaseSchemaItem
         End Get
@@ -144,7 +144,7 @@ Public Class Ogv1Settings
     End Sub
 
     Private _Disposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _Disposed
         End Get

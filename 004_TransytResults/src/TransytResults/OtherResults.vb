@@ -34,7 +34,7 @@ Public Class OtherResults
     '''The schema element that describes this object.
     '''</summary>
     Private ReadOnly _schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -84,7 +84,7 @@ Public Class OtherResults
     ''' Has this object been disposed
     ''' </summary>
     Private _isDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

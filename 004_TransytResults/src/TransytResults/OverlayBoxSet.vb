@@ -38,7 +38,7 @@ Public Class OverlayBoxSet
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -150,7 +150,7 @@ Public Class OverlayBoxSet
 #Region "IDisposable"
 
     Private _IsDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

@@ -28,7 +28,7 @@ Namespace TransytResults
     Private m_Parent As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
 #End Region
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
       Get
         Return m_Schema
       End Get
@@ -142,7 +142,7 @@ Namespace TransytResults
     End Sub
 
     Private m_bDisposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return m_bDisposedValue
       End Get
@@ -317,7 +317,7 @@ Namespace TransytResults
       End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 
     Private WithEvents _Bends As Core.DataCollection(Of NetconBend3)
     Private ReadOnly Property IBendList_Bend() As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
@@ -367,7 +367,7 @@ Namespace TransytResults
     End Sub
 
     Private _bDisposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return _bDisposedValue
       End Get
@@ -477,7 +477,7 @@ Namespace TransytResults
       End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Private _bIsInCollection As Boolean = False
     ''' <summary>
     ''' Only stores the flag; nothing in this class reads it.
@@ -493,7 +493,7 @@ Namespace TransytResults
 
     Private WithEvents _AttIndex As DataTypes.ResultIntField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index() As DataTypes.ResultIntField
+    Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
       Get
         Return _AttIndex
       End Get
@@ -501,7 +501,7 @@ Namespace TransytResults
 
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
       Get
         Return _Position
       End Get
@@ -533,7 +533,7 @@ Namespace TransytResults
     End Sub
 
     Private _bDisposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return _bDisposedValue
       End Get

@@ -33,7 +33,7 @@ Public Class PathSegmentFlow
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaElement
         End Get

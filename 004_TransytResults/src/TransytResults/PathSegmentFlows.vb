@@ -33,7 +33,7 @@ Public Class PathSegmentFlows
     End Get
   End Property
   Private ReadOnly schemaElement As SchemaElement
-  Public ReadOnly Property Schema As SchemaElement
+  Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
     Get
       Schema = schemaElement
     End Get
@@ -51,7 +51,7 @@ Public Class PathSegmentFlows
   ' Properties
   Private WithEvents _AttTimeSegment As ReportedIntField
   <CollectionItem(True, False)>
-  Public ReadOnly Property AttTimesegment As ReportedIntField
+  Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
     Get
       Return _AttTimeSegment
     End Get
@@ -128,7 +128,7 @@ Public Class PathSegmentFlows
     _DemandSetDataGroup = new DemandSetNode(Me,itemToClone._DemandSetDataGroup.Schema)
   End Sub
   Private disposedValue As Boolean
-  Public ReadOnly Property IsDisposed As Boolean
+  Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
     Get
       Return disposedValue
     End Get

@@ -28,7 +28,7 @@ Public Class PathSegmentLanes
   End Property
 
   Private ReadOnly m_schema As SchemaModel.SchemaElement
-  Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
     Get
       Return m_schema
     End Get
@@ -83,12 +83,12 @@ Public Class PathSegmentLanes
 
   Private m_isDisposed As Boolean
 
-  Public Sub Dispose() Implements Core.IModelObject.Dispose, IDisposable.Dispose
+  Public Sub Dispose() Implements Core.IModelObject.Dispose
     Dispose(True)
     System.GC.SuppressFinalize(Me)
   End Sub
 
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return m_isDisposed
     End Get

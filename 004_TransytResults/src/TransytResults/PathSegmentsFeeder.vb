@@ -57,7 +57,7 @@ Public Class PathSegmentsFeeder
     End Property
 
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

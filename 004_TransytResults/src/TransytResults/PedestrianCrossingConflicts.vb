@@ -64,7 +64,7 @@ Public Class PedestrianCrossingConflicts
 		_Conflicts = New DataCollection(Of ConflictsConflict)(DirectCast(Me, IModelObject), itemToClone._Conflicts.Schema)
 	End Sub
 
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 		Get
 			Return disposed
 		End Get

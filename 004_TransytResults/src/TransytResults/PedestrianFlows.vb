@@ -20,7 +20,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
         End Get
     End Property
     Private ReadOnly _schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -78,7 +78,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
     End Sub
 
     Dim _isDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get
@@ -86,7 +86,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _PermittedFlowType As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property PermittedFlowType() As DataTypes.BoolDataItem
+    Public ReadOnly Property PermittedFlowType() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.PermittedFlowType
         Get
             Return _PermittedFlowType
         End Get
@@ -94,7 +94,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _AllocationType As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property AllocationType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType
+    Public ReadOnly Property AllocationType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.AllocationType
         Get
             Return _AllocationType
         End Get
@@ -102,7 +102,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _DisabledType As DisabledTypeSetting
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property DisabledType() As DisabledTypeSetting
+    Public ReadOnly Property DisabledType() As DisabledTypeSetting Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.DisabledType
         Get
             Return _DisabledType
         End Get
@@ -110,7 +110,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _Percentage As DataTypes.IntNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property Percentage() As DataTypes.IntNode
+    Public ReadOnly Property Percentage() As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.Percentage
         Get
             Return _Percentage
         End Get
@@ -118,7 +118,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _FixedFlow As DataTypes.PcuFlowItem
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property FixedFlow() As DataTypes.PcuFlowItem
+    Public ReadOnly Property FixedFlow() As DataTypes.PcuFlowItem Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlow
         Get
             Return _FixedFlow
         End Get
@@ -126,7 +126,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _FixedFlowPCU As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property FixedFlowPCU() As DataTypes.FlowPcuNode
+    Public ReadOnly Property FixedFlowPCU() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlowPCU
         Get
             Return _FixedFlowPCU
         End Get
@@ -134,7 +134,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _FixedFlowVeh As DataTypes.FlowNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property FixedFlowVeh() As DataTypes.FlowNode
+    Public ReadOnly Property FixedFlowVeh() As DataTypes.FlowNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlowVeh
         Get
             Return _FixedFlowVeh
         End Get
@@ -142,7 +142,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
 
     Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get

@@ -10,7 +10,7 @@ Public Class PedestrianSummary10
 
 
     Private ReadOnly Schema_ As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return Schema_
         End Get
@@ -36,63 +36,63 @@ Public Class PedestrianSummary10
 
     Private WithEvents _DegreeOfSaturation As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+    Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
     End Property
     Private WithEvents _CalculatedFlowEnteringLTS As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode
+    Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedFlowEnteringLTS
         Get
             Return _CalculatedFlowEnteringLTS
         End Get
     End Property
     Private WithEvents _CalculatedSatFlow As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode
+    Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedSatFlow
         Get
             Return _CalculatedSatFlow
         End Get
     End Property
     Private WithEvents _ActualGreen As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ActualGreen() As DataTypes.DoubleField
+    Public ReadOnly Property ActualGreen() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.ActualGreen
         Get
             Return _ActualGreen
         End Get
     End Property
     Private WithEvents _MeanDelayPerPCU As DataTypes.VehicleFlowItem
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
     End Property
     Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+    Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
     End Property
     Private WithEvents _FlowDuringGapAccepting As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FlowDuringGapAccepting() As DataTypes.FlowPcuNode
+    Public ReadOnly Property FlowDuringGapAccepting() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.FlowDuringGapAccepting
         Get
             Return _FlowDuringGapAccepting
         End Get
     End Property
     Private WithEvents _WeightedCostOfDelay As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField
+    Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
     End Property
     Private WithEvents _PerformanceIndex As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField
+    Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.PerformanceIndex
         Get
             Return _PerformanceIndex
         End Get
@@ -164,7 +164,7 @@ Public Class PedestrianSummary10
 
     End Sub
     Private bIsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return bIsDisposed
         End Get

@@ -34,7 +34,7 @@ Namespace TransytResults
         Return _parent
       End Get
     End Property
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
       Get
         Return _schema
       End Get
@@ -103,63 +103,63 @@ Namespace TransytResults
 
     Private WithEvents _DegreeOfSaturation As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property DegreeOfSaturation As DoubleField
+    Public ReadOnly Property DegreeOfSaturation As DoubleField Implements IResultsPedestrianSummary.DegreeOfSaturation
       Get
         Return _DegreeOfSaturation
       End Get
     End Property
     Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode
+    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedFlowEnteringLTS
       Get
         Return _CalculatedFlowEnteringLTS
       End Get
     End Property
     Private WithEvents _CalculatedSatFlow As FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode
+    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedSatFlow
       Get
         Return _CalculatedSatFlow
       End Get
     End Property
     Private WithEvents _ActualGreen As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property ActualGreen As DoubleField
+    Public ReadOnly Property ActualGreen As DoubleField Implements IResultsPedestrianSummary.ActualGreen
       Get
         Return _ActualGreen
       End Get
     End Property
     Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements IResultsPedestrianSummary.MeanDelayPerPCU
       Get
         Return _MeanDelayPerPCU
       End Get
     End Property
     Private WithEvents _MeanMaxQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MeanMaxQueue As ScalarNode
+    Public ReadOnly Property MeanMaxQueue As ScalarNode Implements IResultsPedestrianSummary.MeanMaxQueue
       Get
         Return _MeanMaxQueue
       End Get
     End Property
     Private WithEvents _FlowDuringGapAccepting As FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode
+    Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode Implements IResultsPedestrianSummary.FlowDuringGapAccepting
       Get
         Return _FlowDuringGapAccepting
       End Get
     End Property
     Private WithEvents _WeightedCostOfDelay As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property WeightedCostOfDelay As DoubleField
+    Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements IResultsPedestrianSummary.WeightedCostOfDelay
       Get
         Return _WeightedCostOfDelay
       End Get
     End Property
     Private WithEvents _PerformanceIndex As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property PerformanceIndex As DoubleField
+    Public ReadOnly Property PerformanceIndex As DoubleField Implements IResultsPedestrianSummary.PerformanceIndex
       Get
         Return _PerformanceIndex
       End Get
@@ -167,7 +167,7 @@ Namespace TransytResults
 
 #Region "IDisposable"
 
-    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed, IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
       Get
         Return disposedValue
       End Get

@@ -42,7 +42,7 @@ Public Class PedestrianSummary3
 
     Private ReadOnly _schema As SchemaElement
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get

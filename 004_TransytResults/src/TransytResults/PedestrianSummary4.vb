@@ -30,7 +30,7 @@ Namespace TransytResults
 
         Private ReadOnly m_schema As SchemaModel.SchemaElement
         ' Return the schema object for the entity
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_schema
             End Get
@@ -40,7 +40,7 @@ Namespace TransytResults
         'Degree of Saturation
         Private WithEvents _DegreeOfSaturation As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+        Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.DegreeOfSaturation
             Get
                 Return _DegreeOfSaturation
             End Get
@@ -50,7 +50,7 @@ Namespace TransytResults
         'Calculated Flow Entering Lts
         Private WithEvents _CalculatedFlowEnteringLTS As DataTypes.FlowPcuNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode
+        Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedFlowEnteringLTS
             Get
                 Return _CalculatedFlowEnteringLTS
             End Get
@@ -60,7 +60,7 @@ Namespace TransytResults
         'Calculated Sat Flow
         Private WithEvents _CalculatedSatFlow As DataTypes.FlowPcuNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode
+        Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedSatFlow
             Get
                 Return _CalculatedSatFlow
             End Get
@@ -70,7 +70,7 @@ Namespace TransytResults
         'Actual Green
         Private WithEvents _ActualGreen As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property ActualGreen() As DataTypes.DoubleField
+        Public ReadOnly Property ActualGreen() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.ActualGreen
             Get
                 Return _ActualGreen
             End Get
@@ -80,7 +80,7 @@ Namespace TransytResults
         'Mean Delay Per Pcu
         Private WithEvents _MeanDelayPerPCU As DataTypes.VehicleFlowItem
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem
+        Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
@@ -90,7 +90,7 @@ Namespace TransytResults
         'Mean Max Queue
         Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
@@ -100,7 +100,7 @@ Namespace TransytResults
         'Flow During Gap Accepting
         Private WithEvents _FlowDuringGapAccepting As DataTypes.FlowPcuNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property FlowDuringGapAccepting() As DataTypes.FlowPcuNode
+        Public ReadOnly Property FlowDuringGapAccepting() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.FlowDuringGapAccepting
             Get
                 Return _FlowDuringGapAccepting
             End Get
@@ -110,7 +110,7 @@ Namespace TransytResults
         'Weighted Cost Of Delay
         Private WithEvents _WeightedCostOfDelay As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField
+        Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
@@ -120,7 +120,7 @@ Namespace TransytResults
         'Performance Index
         Private WithEvents _PerformanceIndex As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField
+        Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -211,7 +211,7 @@ Namespace TransytResults
         End Sub
 
         Private _isDisposed As Boolean = False
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

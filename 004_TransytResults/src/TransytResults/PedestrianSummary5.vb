@@ -21,7 +21,7 @@ Public Class PedestrianSummary5
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     Private _Parent As BusResults
-    Public ReadOnly Property Parent As BusResults Implements TransytData.IResultsPedestrianSummary.Parent
+    Public ReadOnly Property Parent As BusResults
         Get
             Return _Parent
         End Get
@@ -36,7 +36,7 @@ Public Class PedestrianSummary5
         End Get
     End Property
     Private ReadOnly _Schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -99,7 +99,7 @@ Public Class PedestrianSummary5
 
 #Region "IDisposable Support"
     Private _disposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

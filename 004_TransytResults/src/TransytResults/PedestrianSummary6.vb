@@ -28,7 +28,7 @@ Public Class PedestrianSummary6
             Return m_oParent
         End Get
     End Property
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_oSchema
         End Get
@@ -39,63 +39,63 @@ Public Class PedestrianSummary6
     ''' Assigning Nothing unhooks it.
     ''' </summary>
     Private WithEvents _DegreeOfSaturation As DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
     End Property
 
     Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS() As FlowPcuNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS() As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedFlowEnteringLTS
         Get
             Return _CalculatedFlowEnteringLTS
         End Get
     End Property
 
     Private WithEvents _CalculatedSatFlow As FlowPcuNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow() As FlowPcuNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow() As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedSatFlow
         Get
             Return _CalculatedSatFlow
         End Get
     End Property
 
     Private WithEvents _ActualGreen As DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property ActualGreen() As DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property ActualGreen() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.ActualGreen
         Get
             Return _ActualGreen
         End Get
     End Property
 
     Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
-    <Core.CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem
+    <Core.CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
     End Property
 
     Private WithEvents _MeanMaxQueue As ScalarNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As ScalarNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
     End Property
 
     Private WithEvents _FlowDuringGapAccepting As FlowPcuNode
-    <Core.CollectionItem(True, False)> Public ReadOnly Property FlowDuringGapAccepting() As FlowPcuNode
+    <Core.CollectionItem(True, False)> Public ReadOnly Property FlowDuringGapAccepting() As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.FlowDuringGapAccepting
         Get
             Return _FlowDuringGapAccepting
         End Get
     End Property
 
     Private WithEvents _WeightedCostOfDelay As DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
     End Property
 
     Private WithEvents _PerformanceIndex As DoubleField
-    <Core.CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex() As DoubleField
+    <Core.CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.PerformanceIndex
         Get
             Return _PerformanceIndex
         End Get
@@ -224,7 +224,7 @@ Public Class PedestrianSummary6
         m_bIsDisposed = True
 
     End Sub
-    Public Overloads Sub Dispose() Implements IDisposable.Dispose, IResultsPedestrianSummary.Dispose
+    Public Overloads Sub Dispose() Implements IDisposable.Dispose
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub

@@ -173,7 +173,7 @@ Public Class PedestrianSummary7
 
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get
@@ -408,7 +408,7 @@ Public Class PedestrianSummary7
         RaiseEvent DataChangedEvent([Interface], newValue)
     End Sub
 
-    Public ReadOnly Property Parent() As TRANSYTData.TrafficStreamResults Implements TRANSYTData.IResultsPedestrianSummary.Parent
+    Public ReadOnly Property Parent() As TRANSYTData.TrafficStreamResults
         Get
             Return m_Parent
         End Get

@@ -44,70 +44,70 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturation As DoubleField
+        Public ReadOnly Property DegreeOfSaturation As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.DegreeOfSaturation
             Get
                 Return _DegreeOfSaturation
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode
+        Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedFlowEnteringLTS
             Get
                 Return _CalculatedFlowEnteringLTS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CalculatedSatFlow As FlowPcuNode
+        Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.CalculatedSatFlow
             Get
                 Return _CalculatedSatFlow
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property ActualGreen As DoubleField
+        Public ReadOnly Property ActualGreen As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.ActualGreen
             Get
                 Return _ActualGreen
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+        Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueue As ScalarNode
+        Public ReadOnly Property MeanMaxQueue As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode
+        Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.FlowDuringGapAccepting
             Get
                 Return _FlowDuringGapAccepting
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfDelay As DoubleField
+        Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PerformanceIndex As DoubleField
+        Public ReadOnly Property PerformanceIndex As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -167,7 +167,7 @@ Namespace TransytResults
             _PerformanceIndex = New DoubleField(Me, itemToClone._PerformanceIndex.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

@@ -37,7 +37,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -47,7 +47,7 @@ Namespace TransytResults
 
         Private WithEvents _DegreeOfSaturation As DoubleField
 
-        <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation As DoubleField
+        <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation As DoubleField Implements IResultsPedestrianSummary.DegreeOfSaturation
             Get
                 Return _DegreeOfSaturation
             End Get
@@ -55,7 +55,7 @@ Namespace TransytResults
 
         Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
 
-        <CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode
+        <CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedFlowEnteringLTS
             Get
                 Return _CalculatedFlowEnteringLTS
             End Get
@@ -63,7 +63,7 @@ Namespace TransytResults
 
         Private WithEvents _CalculatedSatFlow As FlowPcuNode
 
-        <CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow As FlowPcuNode
+        <CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedSatFlow
             Get
                 Return _CalculatedSatFlow
             End Get
@@ -71,7 +71,7 @@ Namespace TransytResults
 
         Private WithEvents _ActualGreen As DoubleField
 
-        <CollectionItem(True, False)> Public ReadOnly Property ActualGreen As DoubleField
+        <CollectionItem(True, False)> Public ReadOnly Property ActualGreen As DoubleField Implements IResultsPedestrianSummary.ActualGreen
             Get
                 Return _ActualGreen
             End Get
@@ -79,7 +79,7 @@ Namespace TransytResults
 
         Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
 
-        <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+        <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements IResultsPedestrianSummary.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
@@ -87,7 +87,7 @@ Namespace TransytResults
 
         Private WithEvents _MeanMaxQueue As ScalarNode
 
-        <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue As ScalarNode
+        <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue As ScalarNode Implements IResultsPedestrianSummary.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
@@ -95,7 +95,7 @@ Namespace TransytResults
 
         Private WithEvents _FlowDuringGapAccepting As FlowPcuNode
 
-        <CollectionItem(True, False)> Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode
+        <CollectionItem(True, False)> Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode Implements IResultsPedestrianSummary.FlowDuringGapAccepting
             Get
                 Return _FlowDuringGapAccepting
             End Get
@@ -103,7 +103,7 @@ Namespace TransytResults
 
         Private WithEvents _WeightedCostOfDelay As DoubleField
 
-        <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay As DoubleField
+        <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements IResultsPedestrianSummary.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
@@ -111,7 +111,7 @@ Namespace TransytResults
 
         Private WithEvents _PerformanceIndex As DoubleField
 
-        <CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex As DoubleField
+        <CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex As DoubleField Implements IResultsPedestrianSummary.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -173,7 +173,7 @@ Namespace TransytResults
 
         Private _isDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

@@ -331,7 +331,7 @@ Public Class QueuesAndBlocking3
     ''' One schema object serves both interfaces. It comes from the parent's schema, or from the
     ''' source when cloned.
     ''' </summary>
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IResultsQueuesAndBlocking.Schema, Core.IHierarchyNode.Schema
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IResultsQueuesAndBlocking.Schema
         Get
             Return f_Schema
         End Get
@@ -504,7 +504,7 @@ Public Class QueuesAndBlocking3
     ''' <summary>
     ''' Once this is True, every field property returns Nothing.
     ''' </summary>
-    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return f_IsDisposed
         End Get

@@ -450,7 +450,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property InitialQueue() As ScalarNode 
+  Public ReadOnly Property InitialQueue() As ScalarNode Implements IResultsQueuesAndBlocking.InitialQueue
     Get
       Return Me._InitialQueue
     End Get
@@ -470,7 +470,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property MeanMaxQueue() As ScalarNode 
+  Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements IResultsQueuesAndBlocking.MeanMaxQueue
     Get
       Return Me._MeanMaxQueue
     End Get
@@ -490,7 +490,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property MaxQueueStorage() As ScalarNode 
+  Public ReadOnly Property MaxQueueStorage() As ScalarNode Implements IResultsQueuesAndBlocking.MaxQueueStorage
     Get
       Return Me._MaxQueueStorage
     End Get
@@ -509,7 +509,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property UtilisedStorage() As DoubleField 
+  Public ReadOnly Property UtilisedStorage() As DoubleField Implements IResultsQueuesAndBlocking.UtilisedStorage
     Get
       Return Me._UtilisedStorage
     End Get
@@ -525,7 +525,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property AverageLinkExcessQueue() As ScalarNode 
+  Public ReadOnly Property AverageLinkExcessQueue() As ScalarNode Implements IResultsQueuesAndBlocking.AverageLinkExcessQueue
     Get
       Return Me._AverageLinkExcessQueue
     End Get
@@ -546,7 +546,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property AverageLimitExcessQueue() As ScalarNode 
+  Public ReadOnly Property AverageLimitExcessQueue() As ScalarNode Implements IResultsQueuesAndBlocking.AverageLimitExcessQueue
     Get
       Return Me._AverageLimitExcessQueue
     End Get
@@ -565,7 +565,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property ExcessQueuePenalty() As DoubleField 
+  Public ReadOnly Property ExcessQueuePenalty() As DoubleField Implements IResultsQueuesAndBlocking.ExcessQueuePenalty
     Get
       Return Me._ExcessQueuePenalty
     End Get
@@ -584,7 +584,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property MaxEndOfGreenQueue() As ScalarNode 
+  Public ReadOnly Property MaxEndOfGreenQueue() As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfGreenQueue
     Get
       Return Me._MaxEndOfGreenQueue
     End Get
@@ -606,7 +606,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property MaxEndOfRedQueue() As ScalarNode 
+  Public ReadOnly Property MaxEndOfRedQueue() As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfRedQueue
     Get
       Return Me._MaxEndOfRedQueue
     End Get
@@ -628,7 +628,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property WastedTimeStarvation() As DoubleField 
+  Public ReadOnly Property WastedTimeStarvation() As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeStarvation
     Get
       Return Me._WastedTimeStarvation
     End Get
@@ -650,7 +650,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property WastedTimeBlockingBack() As DoubleField 
+  Public ReadOnly Property WastedTimeBlockingBack() As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeBlockingBack
     Get
       Return Me._WastedTimeBlockingBack
     End Get
@@ -673,7 +673,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' loaded or copied.
   ''' </summary>
   <CollectionItem(True, False)>
-  Public ReadOnly Property WastedTimeTotal() As DoubleField 
+  Public ReadOnly Property WastedTimeTotal() As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeTotal
     Get
       Return Me._WastedTimeTotal
     End Get
@@ -696,7 +696,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   <CollectionItem(True, False)>
-  Public ReadOnly Property EstimatedBlocking() As BoolDataItem 
+  Public ReadOnly Property EstimatedBlocking() As BoolDataItem Implements IResultsQueuesAndBlocking.EstimatedBlocking
     Get
       Return Me._EstimatedBlocking
     End Get
@@ -707,7 +707,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' Gets whether this <see cref="QueuesAndBlocking4"/> has been disposed.
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
-  Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+  Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
     Get
       Return Me.m_Disposed
     End Get

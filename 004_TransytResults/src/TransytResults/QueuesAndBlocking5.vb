@@ -33,7 +33,7 @@ Public Class QueuesAndBlocking5
         End Get
     End Property
     Private ReadOnly Schema_ As SchemaElement
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return Schema_
         End Get
@@ -57,67 +57,67 @@ Public Class QueuesAndBlocking5
     Private WithEvents _WastedTimeTotal As DoubleField
     Private WithEvents _EstimatedBlocking As BoolDataItem
 
-    <CollectionItem(True, False)> Public ReadOnly Property InitialQueue As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property InitialQueue As ScalarNode Implements IResultsQueuesAndBlocking.InitialQueue
         Get
             Return _InitialQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue As ScalarNode Implements IResultsQueuesAndBlocking.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property MaxQueueStorage As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property MaxQueueStorage As ScalarNode Implements IResultsQueuesAndBlocking.MaxQueueStorage
         Get
             Return _MaxQueueStorage
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage As DoubleField Implements IResultsQueuesAndBlocking.UtilisedStorage
         Get
             Return _UtilisedStorage
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property AverageLinkExcessQueue As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property AverageLinkExcessQueue As ScalarNode Implements IResultsQueuesAndBlocking.AverageLinkExcessQueue
         Get
             Return _AverageLinkExcessQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property AverageLimitExcessQueue As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property AverageLimitExcessQueue As ScalarNode Implements IResultsQueuesAndBlocking.AverageLimitExcessQueue
         Get
             Return _AverageLimitExcessQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property ExcessQueuePenalty As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property ExcessQueuePenalty As DoubleField Implements IResultsQueuesAndBlocking.ExcessQueuePenalty
         Get
             Return _ExcessQueuePenalty
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property MaxEndOfGreenQueue As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property MaxEndOfGreenQueue As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfGreenQueue
         Get
             Return _MaxEndOfGreenQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property MaxEndOfRedQueue As ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property MaxEndOfRedQueue As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfRedQueue
         Get
             Return _MaxEndOfRedQueue
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property WastedTimeStarvation As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WastedTimeStarvation As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeStarvation
         Get
             Return _WastedTimeStarvation
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property WastedTimeBlockingBack As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WastedTimeBlockingBack As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeBlockingBack
         Get
             Return _WastedTimeBlockingBack
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property WastedTimeTotal As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WastedTimeTotal As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeTotal
         Get
             Return _WastedTimeTotal
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property EstimatedBlocking As BoolDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property EstimatedBlocking As BoolDataItem Implements IResultsQueuesAndBlocking.EstimatedBlocking
         Get
             Return _EstimatedBlocking
         End Get
@@ -378,7 +378,7 @@ Public Class QueuesAndBlocking5
         RaiseEvent DataChangedEvent(DataItem, ChangeType)
     End Sub
     Private DisposedValue As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return DisposedValue
         End Get

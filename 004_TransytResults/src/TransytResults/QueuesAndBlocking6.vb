@@ -44,7 +44,7 @@ Namespace TransytResults
 
         Private m_bIsDisposed As Boolean
 
-        Public ReadOnly Property Parent() As SideResults Implements IResultsQueuesAndBlocking.Parent
+        Public ReadOnly Property Parent() As SideResults
             Get
                 Return Me.m_Parent
             End Get
@@ -230,7 +230,7 @@ Namespace TransytResults
             Me._EstimatedBlocking = New BoolDataItem(Me, itemToClone._EstimatedBlocking.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_bIsDisposed
             End Get

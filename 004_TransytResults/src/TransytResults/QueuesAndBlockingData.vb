@@ -32,7 +32,7 @@ Namespace TransytResults
 
         Private ReadOnly _Schema As SchemaModel.SchemaElement
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -41,7 +41,7 @@ Namespace TransytResults
         Private WithEvents _InitialQueue As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property InitialQueue As DataTypes.ScalarNode
+        Public ReadOnly Property InitialQueue As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.InitialQueue
             Get
                 Return _InitialQueue
             End Get
@@ -50,7 +50,7 @@ Namespace TransytResults
         Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueue As DataTypes.ScalarNode
+        Public ReadOnly Property MeanMaxQueue As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
@@ -59,7 +59,7 @@ Namespace TransytResults
         Private WithEvents _MaxQueueStorage As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MaxQueueStorage As DataTypes.ScalarNode
+        Public ReadOnly Property MaxQueueStorage As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxQueueStorage
             Get
                 Return _MaxQueueStorage
             End Get
@@ -68,7 +68,7 @@ Namespace TransytResults
         Private WithEvents _UtilisedStorage As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property UtilisedStorage As DataTypes.DoubleField
+        Public ReadOnly Property UtilisedStorage As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.UtilisedStorage
             Get
                 Return _UtilisedStorage
             End Get
@@ -77,7 +77,7 @@ Namespace TransytResults
         Private WithEvents _AverageLinkExcessQueue As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property AverageLinkExcessQueue As DataTypes.ScalarNode
+        Public ReadOnly Property AverageLinkExcessQueue As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLinkExcessQueue
             Get
                 Return _AverageLinkExcessQueue
             End Get
@@ -86,7 +86,7 @@ Namespace TransytResults
         Private WithEvents _AverageLimitExcessQueue As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property AverageLimitExcessQueue As DataTypes.ScalarNode
+        Public ReadOnly Property AverageLimitExcessQueue As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLimitExcessQueue
             Get
                 Return _AverageLimitExcessQueue
             End Get
@@ -95,7 +95,7 @@ Namespace TransytResults
         Private WithEvents _ExcessQueuePenalty As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ExcessQueuePenalty As DataTypes.DoubleField
+        Public ReadOnly Property ExcessQueuePenalty As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.ExcessQueuePenalty
             Get
                 Return _ExcessQueuePenalty
             End Get
@@ -104,7 +104,7 @@ Namespace TransytResults
         Private WithEvents _MaxEndOfGreenQueue As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfGreenQueue As DataTypes.ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueue As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfGreenQueue
             Get
                 Return _MaxEndOfGreenQueue
             End Get
@@ -113,7 +113,7 @@ Namespace TransytResults
         Private WithEvents _MaxEndOfRedQueue As DataTypes.ScalarNode
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfRedQueue As DataTypes.ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueue As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfRedQueue
             Get
                 Return _MaxEndOfRedQueue
             End Get
@@ -122,7 +122,7 @@ Namespace TransytResults
         Private WithEvents _WastedTimeStarvation As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property WastedTimeStarvation As DataTypes.DoubleField
+        Public ReadOnly Property WastedTimeStarvation As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeStarvation
             Get
                 Return _WastedTimeStarvation
             End Get
@@ -131,7 +131,7 @@ Namespace TransytResults
         Private WithEvents _WastedTimeBlockingBack As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property WastedTimeBlockingBack As DataTypes.DoubleField
+        Public ReadOnly Property WastedTimeBlockingBack As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeBlockingBack
             Get
                 Return _WastedTimeBlockingBack
             End Get
@@ -140,7 +140,7 @@ Namespace TransytResults
         Private WithEvents _WastedTimeTotal As DataTypes.DoubleField
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property WastedTimeTotal As DataTypes.DoubleField
+        Public ReadOnly Property WastedTimeTotal As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeTotal
             Get
                 Return _WastedTimeTotal
             End Get
@@ -149,7 +149,7 @@ Namespace TransytResults
         Private WithEvents _EstimatedBlocking As DataTypes.BoolDataItem
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property EstimatedBlocking As DataTypes.BoolDataItem
+        Public ReadOnly Property EstimatedBlocking As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.EstimatedBlocking
             Get
                 Return _EstimatedBlocking
             End Get
@@ -229,7 +229,7 @@ Namespace TransytResults
         End Sub
 
 #Region "IDisposable Support"
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         ''' <summary>
         ''' Every child is disposed, and then its field is cleared. Because the fields are
         ''' WithEvents, setting them to Nothing also detaches OnDataChanged from the old child.

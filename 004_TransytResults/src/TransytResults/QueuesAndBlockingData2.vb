@@ -36,7 +36,7 @@ Namespace TransytResults
 			End Get
 		End Property
 		
-		Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+		Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
 				Return Schema_Renamed
 			End Get
@@ -45,7 +45,7 @@ Namespace TransytResults
 		Private WithEvents _InitialQueue As DataTypes.ScalarNode
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property InitialQueue() As DataTypes.ScalarNode
+		Public ReadOnly Property InitialQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.InitialQueue
             Get
 				Return _InitialQueue
 			End Get
@@ -54,7 +54,7 @@ Namespace TransytResults
 		Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+		Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MeanMaxQueue
             Get
 				Return _MeanMaxQueue
 			End Get
@@ -63,7 +63,7 @@ Namespace TransytResults
 		Private WithEvents _MaxQueueStorage As DataTypes.ScalarNode
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property MaxQueueStorage() As DataTypes.ScalarNode
+		Public ReadOnly Property MaxQueueStorage() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxQueueStorage
             Get
 				Return _MaxQueueStorage
 			End Get
@@ -72,7 +72,7 @@ Namespace TransytResults
 		Private WithEvents _UtilisedStorage As DataTypes.DoubleField
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField
+		Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.UtilisedStorage
             Get
 				Return _UtilisedStorage
 			End Get
@@ -81,7 +81,7 @@ Namespace TransytResults
 		Private WithEvents _AverageLinkExcessQueue As DataTypes.ScalarNode
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property AverageLinkExcessQueue() As DataTypes.ScalarNode
+		Public ReadOnly Property AverageLinkExcessQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLinkExcessQueue
             Get
 				Return _AverageLinkExcessQueue
 			End Get
@@ -90,7 +90,7 @@ Namespace TransytResults
 		Private WithEvents _AverageLimitExcessQueue As DataTypes.ScalarNode
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property AverageLimitExcessQueue() As DataTypes.ScalarNode
+		Public ReadOnly Property AverageLimitExcessQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLimitExcessQueue
             Get
 				Return _AverageLimitExcessQueue
 			End Get
@@ -99,7 +99,7 @@ Namespace TransytResults
 		Private WithEvents _ExcessQueuePenalty As DataTypes.DoubleField
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property ExcessQueuePenalty() As DataTypes.DoubleField
+		Public ReadOnly Property ExcessQueuePenalty() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.ExcessQueuePenalty
             Get
 				Return _ExcessQueuePenalty
 			End Get
@@ -108,7 +108,7 @@ Namespace TransytResults
 		Private WithEvents _MaxEndOfGreenQueue As DataTypes.ScalarNode
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property MaxEndOfGreenQueue() As DataTypes.ScalarNode
+		Public ReadOnly Property MaxEndOfGreenQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfGreenQueue
             Get
 				Return _MaxEndOfGreenQueue
 			End Get
@@ -117,7 +117,7 @@ Namespace TransytResults
 		Private WithEvents _MaxEndOfRedQueue As DataTypes.ScalarNode
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property MaxEndOfRedQueue() As DataTypes.ScalarNode
+		Public ReadOnly Property MaxEndOfRedQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfRedQueue
             Get
 				Return _MaxEndOfRedQueue
 			End Get
@@ -126,7 +126,7 @@ Namespace TransytResults
 		Private WithEvents _WastedTimeStarvation As DataTypes.DoubleField
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property WastedTimeStarvation() As DataTypes.DoubleField
+		Public ReadOnly Property WastedTimeStarvation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeStarvation
             Get
 				Return _WastedTimeStarvation
 			End Get
@@ -135,7 +135,7 @@ Namespace TransytResults
 		Private WithEvents _WastedTimeBlockingBack As DataTypes.DoubleField
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property WastedTimeBlockingBack() As DataTypes.DoubleField
+		Public ReadOnly Property WastedTimeBlockingBack() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeBlockingBack
             Get
 				Return _WastedTimeBlockingBack
 			End Get
@@ -144,7 +144,7 @@ Namespace TransytResults
 		Private WithEvents _WastedTimeTotal As DataTypes.DoubleField
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property WastedTimeTotal() As DataTypes.DoubleField
+		Public ReadOnly Property WastedTimeTotal() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeTotal
             Get
 				Return _WastedTimeTotal
 			End Get
@@ -153,7 +153,7 @@ Namespace TransytResults
 		Private WithEvents _EstimatedBlocking As DataTypes.BoolDataItem
 		
 		<Core.CollectionItem(True, False)> _
-		Public ReadOnly Property EstimatedBlocking() As DataTypes.BoolDataItem
+		Public ReadOnly Property EstimatedBlocking() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.EstimatedBlocking
             Get
 				Return _EstimatedBlocking
 			End Get
@@ -247,7 +247,7 @@ Namespace TransytResults
 		''' <summary>
 		''' True after any call to Dispose(Boolean), whether or not fields were released.
 		''' </summary>
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
 				Return bIsDisposed
 			End Get

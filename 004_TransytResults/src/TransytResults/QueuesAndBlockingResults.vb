@@ -17,7 +17,7 @@ Public Class QueuesAndBlockingResults
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As BusResults
-    Public ReadOnly Property Parent() As BusResults Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.Parent
+    Public ReadOnly Property Parent() As BusResults
         Get
             Return _Parent
         End Get
@@ -201,7 +201,7 @@ Public Class QueuesAndBlockingResults
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

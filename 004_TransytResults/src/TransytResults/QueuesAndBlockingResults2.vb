@@ -145,7 +145,7 @@ Namespace TransytResults
         ''' After Dispose(True), every field property and Parent return Nothing, so callers that may
         ''' hold a disposed object should check this flag first.
         ''' </summary>
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return bIsDisposed
             End Get
@@ -207,7 +207,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _InitialQueue As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property InitialQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property InitialQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.InitialQueue
             Get
                 Return _InitialQueue
             End Get
@@ -218,7 +218,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
@@ -229,7 +229,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _MaxQueueStorage As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property MaxQueueStorage() As DataTypes.ScalarNode
+        Public ReadOnly Property MaxQueueStorage() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxQueueStorage
             Get
                 Return _MaxQueueStorage
             End Get
@@ -240,7 +240,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _UtilisedStorage As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField
+        Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.UtilisedStorage
             Get
                 Return _UtilisedStorage
             End Get
@@ -251,7 +251,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _AverageLinkExcessQueue As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property AverageLinkExcessQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property AverageLinkExcessQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLinkExcessQueue
             Get
                 Return _AverageLinkExcessQueue
             End Get
@@ -262,7 +262,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _AverageLimitExcessQueue As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property AverageLimitExcessQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property AverageLimitExcessQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLimitExcessQueue
             Get
                 Return _AverageLimitExcessQueue
             End Get
@@ -273,7 +273,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _ExcessQueuePenalty As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property ExcessQueuePenalty() As DataTypes.DoubleField
+        Public ReadOnly Property ExcessQueuePenalty() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.ExcessQueuePenalty
             Get
                 Return _ExcessQueuePenalty
             End Get
@@ -284,7 +284,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _MaxEndOfGreenQueue As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property MaxEndOfGreenQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfGreenQueue
             Get
                 Return _MaxEndOfGreenQueue
             End Get
@@ -295,7 +295,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _MaxEndOfRedQueue As DataTypes.ScalarNode
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property MaxEndOfRedQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfRedQueue
             Get
                 Return _MaxEndOfRedQueue
             End Get
@@ -306,7 +306,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _WastedTimeStarvation As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property WastedTimeStarvation() As DataTypes.DoubleField
+        Public ReadOnly Property WastedTimeStarvation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeStarvation
             Get
                 Return _WastedTimeStarvation
             End Get
@@ -317,7 +317,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _WastedTimeBlockingBack As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property WastedTimeBlockingBack() As DataTypes.DoubleField
+        Public ReadOnly Property WastedTimeBlockingBack() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeBlockingBack
             Get
                 Return _WastedTimeBlockingBack
             End Get
@@ -328,7 +328,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _WastedTimeTotal As DataTypes.DoubleField
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property WastedTimeTotal() As DataTypes.DoubleField
+        Public ReadOnly Property WastedTimeTotal() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeTotal
             Get
                 Return _WastedTimeTotal
             End Get
@@ -339,7 +339,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Private WithEvents _EstimatedBlocking As DataTypes.BoolDataItem
         <Core.CollectionItem(True, False)> _
-        Public ReadOnly Property EstimatedBlocking() As DataTypes.BoolDataItem
+        Public ReadOnly Property EstimatedBlocking() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.EstimatedBlocking
             Get
                 Return _EstimatedBlocking
             End Get

@@ -110,7 +110,7 @@ Namespace TransytResults
         ''' Lets callers check before touching the field properties, which are Nothing after
         ''' disposal.
         ''' </summary>
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get
@@ -351,94 +351,94 @@ Namespace TransytResults
         ''' Assigned only in the constructors. The clone constructor takes the source object's
         ''' element rather than looking it up from the parent again.
         ''' </summary>
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Private WithEvents _InitialQueue As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property InitialQueue() As ScalarNode
+        Public ReadOnly Property InitialQueue() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.InitialQueue
             Get
                 Return _InitialQueue
             End Get
         End Property
         Private WithEvents _MeanMaxQueue As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueue() As ScalarNode
+        Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
         End Property
         Private WithEvents _MaxQueueStorage As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxQueueStorage() As ScalarNode
+        Public ReadOnly Property MaxQueueStorage() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxQueueStorage
             Get
                 Return _MaxQueueStorage
             End Get
         End Property
         Private WithEvents _UtilisedStorage As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property UtilisedStorage() As DoubleField
+        Public ReadOnly Property UtilisedStorage() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.UtilisedStorage
             Get
                 Return _UtilisedStorage
             End Get
         End Property
         Private WithEvents _AverageLinkExcessQueue As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property AverageLinkExcessQueue() As ScalarNode
+        Public ReadOnly Property AverageLinkExcessQueue() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLinkExcessQueue
             Get
                 Return _AverageLinkExcessQueue
             End Get
         End Property
         Private WithEvents _AverageLimitExcessQueue As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property AverageLimitExcessQueue() As ScalarNode
+        Public ReadOnly Property AverageLimitExcessQueue() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.AverageLimitExcessQueue
             Get
                 Return _AverageLimitExcessQueue
             End Get
         End Property
         Private WithEvents _ExcessQueuePenalty As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property ExcessQueuePenalty() As DoubleField
+        Public ReadOnly Property ExcessQueuePenalty() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.ExcessQueuePenalty
             Get
                 Return _ExcessQueuePenalty
             End Get
         End Property
         Private WithEvents _MaxEndOfGreenQueue As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfGreenQueue() As ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueue() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfGreenQueue
             Get
                 Return _MaxEndOfGreenQueue
             End Get
         End Property
         Private WithEvents _MaxEndOfRedQueue As ScalarNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfRedQueue() As ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueue() As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.MaxEndOfRedQueue
             Get
                 Return _MaxEndOfRedQueue
             End Get
         End Property
         Private WithEvents _WastedTimeStarvation As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property WastedTimeStarvation() As DoubleField
+        Public ReadOnly Property WastedTimeStarvation() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeStarvation
             Get
                 Return _WastedTimeStarvation
             End Get
         End Property
         Private WithEvents _WastedTimeBlockingBack As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property WastedTimeBlockingBack() As DoubleField
+        Public ReadOnly Property WastedTimeBlockingBack() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeBlockingBack
             Get
                 Return _WastedTimeBlockingBack
             End Get
         End Property
         Private WithEvents _WastedTimeTotal As DoubleField
         <CollectionItem(True, False)>
-        Public ReadOnly Property WastedTimeTotal() As DoubleField
+        Public ReadOnly Property WastedTimeTotal() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.WastedTimeTotal
             Get
                 Return _WastedTimeTotal
             End Get
         End Property
         Private WithEvents _EstimatedBlocking As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property EstimatedBlocking() As BoolDataItem
+        Public ReadOnly Property EstimatedBlocking() As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking.EstimatedBlocking
             Get
                 Return _EstimatedBlocking
             End Get

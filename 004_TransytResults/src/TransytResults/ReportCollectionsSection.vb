@@ -64,7 +64,7 @@ Public Class ReportCollectionsSection
     End Sub
 
     Private bIsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return bIsDisposed
         End Get

@@ -23,7 +23,7 @@ Public Class ReportNetConItem
     End Property
 
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -74,7 +74,7 @@ Public Class ReportNetConItem
     End Sub
 
     Private _IsDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

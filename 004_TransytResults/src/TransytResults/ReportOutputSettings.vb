@@ -324,7 +324,7 @@ Public Class ReportOutputSettings
     ''' <summary>
     ''' True after any Dispose call. After Dispose(True) all switch properties return Nothing.
     ''' </summary>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

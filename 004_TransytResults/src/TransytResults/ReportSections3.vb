@@ -132,7 +132,7 @@ Public Class ReportSections3
     End Sub
 
     Private bIsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return bIsDisposed
         End Get

@@ -25,7 +25,7 @@ Public Class ReportStyleSettings
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
         Get
             Schema = m_schema
         End Get
@@ -124,7 +124,7 @@ Public Class ReportStyleSettings
 
     Private m_disposed As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return m_disposed
         End Get

@@ -89,7 +89,7 @@ Public Class ResultItem2
 
     Private m_Disposed As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return m_Disposed
         End Get

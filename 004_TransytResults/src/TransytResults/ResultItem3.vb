@@ -131,7 +131,7 @@ Public Class ResultItem3
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return Me._IsDisposed
         End Get

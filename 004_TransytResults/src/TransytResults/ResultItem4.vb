@@ -25,13 +25,13 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
         End Property
 
-        Public Property IsInCollection() As Boolean Implements Framework.DataModel.IHasIndex.IsInCollection
+        Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
             Get
                 Return _IsInCollection
             End Get
@@ -46,7 +46,7 @@ Namespace TransytResults
         Private WithEvents _AttIndex As ResultIntField
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Index() As ResultIntField
+        Public ReadOnly Property Index() As ResultIntField Implements Framework.DataModel.IHasIndex.Index
             Get
                 Return _AttIndex
             End Get
@@ -57,7 +57,7 @@ Namespace TransytResults
         Private WithEvents _Name As Framework.DataModel.Types.MetaString
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements IResultItemBasic.Name
+        Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString Implements IResultItemBasic.Name, INamedItem.Name
             Get
                 Return _Name
             End Get
@@ -144,7 +144,7 @@ Namespace TransytResults
 
 #Region " Dispose "
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

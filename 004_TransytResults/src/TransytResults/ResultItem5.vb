@@ -37,7 +37,7 @@ Public Class ResultItem5
     '''The schema element that describes this object.
     '''</summary>
     Private ReadOnly _schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -46,7 +46,7 @@ Public Class ResultItem5
     '''Whether this object is held in a collection.
     '''</summary>
     Public Property IsInCollection() As Boolean _
-    Implements Framework.DataModel.IHasIndex.IsInCollection
+    Implements Core.IMembershipItem.IsInCollection
         Get
             Return _isInCollection
         End Get
@@ -71,7 +71,7 @@ Public Class ResultItem5
     Private WithEvents _Name As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Name() As Framework.DataModel.Types.MetaString _
-    Implements IResultItemBasic.Name
+    Implements IResultItemBasic.Name, Core.INamedItem.Name
         Get
             Return _Name
         End Get
@@ -141,7 +141,7 @@ Public Class ResultItem5
     ''' Has this object been disposed
     ''' </summary>
     Private _isDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

@@ -39,7 +39,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -47,42 +47,42 @@ Namespace TransytResults
 
 #Region "Properties"
         <CollectionItem(True, False)>
-        Public ReadOnly Property FlarePresent As BoolDataItem
+        Public ReadOnly Property FlarePresent As BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlarePresent
             Get
                 Return _FlarePresent
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property FlareComponents As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property FlareComponents As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlareComponents
             Get
                 Return _FlareComponents
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturation As DoubleField
+        Public ReadOnly Property DegreeOfSaturation As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.DegreeOfSaturation
             Get
                 Return _DegreeOfSaturation
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueue As ScalarNode
+        Public ReadOnly Property MeanMaxQueue As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CalculatedCapacity As FlowPcuNode
+        Public ReadOnly Property CalculatedCapacity As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.CalculatedCapacity
             Get
                 Return _CalculatedCapacity
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PracticalReserveCapacity As DoubleField
+        Public ReadOnly Property PracticalReserveCapacity As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.PracticalReserveCapacity
             Get
                 Return _PracticalReserveCapacity
             End Get
@@ -131,7 +131,7 @@ Namespace TransytResults
             _PracticalReserveCapacity = New DoubleField(Me, itemToClone._PracticalReserveCapacity.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

@@ -38,7 +38,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -46,35 +46,35 @@ Namespace TransytResults
 
 #Region "Properties"
         <CollectionItem(True, False)>
-        Public ReadOnly Property DistanceTravelled As DoubleField
+        Public ReadOnly Property DistanceTravelled As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.DistanceTravelled
             Get
                 Return _DistanceTravelled
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TimeSpent As DoubleField
+        Public ReadOnly Property TimeSpent As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.TimeSpent
             Get
                 Return _TimeSpent
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanJourneySpeed As SpeedNode
+        Public ReadOnly Property MeanJourneySpeed As SpeedNode Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.MeanJourneySpeed
             Get
                 Return _MeanJourneySpeed
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property JourneyTimePerPCU As DoubleField
+        Public ReadOnly Property JourneyTimePerPCU As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.JourneyTimePerPCU
             Get
                 Return _JourneyTimePerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property RouteJourneyTime As DoubleField
+        Public ReadOnly Property RouteJourneyTime As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.RouteJourneyTime
             Get
                 Return _RouteJourneyTime
             End Get
@@ -125,7 +125,7 @@ Namespace TransytResults
             _RouteJourneyTime = New DoubleField(Me, itemToClone._RouteJourneyTime.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

@@ -21,7 +21,7 @@ Public Class ResultsSection
     End Property
 
     Private ReadOnly _Schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -108,7 +108,7 @@ Public Class ResultsSection
     End Sub
 
     Private _isDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

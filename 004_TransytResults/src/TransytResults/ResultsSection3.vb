@@ -63,7 +63,7 @@ Public Class ResultsSection3
     End Sub
 
     Private m_parentEntryLink As EntryLink
-    Public ReadOnly Property Parent As EntryLink Implements ILTSResults.Parent
+    Public ReadOnly Property Parent As EntryLink
         Get
             Return m_parentEntryLink
         End Get
@@ -80,7 +80,7 @@ Public Class ResultsSection3
     End Property
 
     Private ReadOnly m_Schema As SchemaElement
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -89,7 +89,7 @@ Public Class ResultsSection3
     ''' <summary>
     ''' This is False until a containing collection sets it.
     ''' </summary>
-    Public Property IsInCollection As Boolean = False Implements IHierarchyNode.IsInCollection
+    Public Property IsInCollection As Boolean = False Implements IMembershipItem.IsInCollection
 
 #End Region 'Constructor, Parent and Schema
 
@@ -114,7 +114,7 @@ Public Class ResultsSection3
     Private m_Disposed As Boolean
 
     ' Deep disposal is done based on actual type flag
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_Disposed
         End Get
@@ -315,7 +315,7 @@ Public Class ResultsSection3
 #Region "Attribute Object"
 
     Private WithEvents _AttTimeSegment As ReportedIntField
-    <CollectionItem(True, False)> Public ReadOnly Property AttTimesegment As ReportedIntField
+    <CollectionItem(True, False)> Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment, ILTSResults.AttTimesegment
         Get
             Return _AttTimeSegment
         End Get

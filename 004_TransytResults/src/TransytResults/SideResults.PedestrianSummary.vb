@@ -80,7 +80,7 @@ Public Class PedestrianSummary11
 
     Private _isDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get
@@ -354,7 +354,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _DegreeOfSaturation As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property DegreeOfSaturation As DoubleField
+    Public ReadOnly Property DegreeOfSaturation As DoubleField Implements IResultsPedestrianSummary.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
@@ -363,7 +363,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode
+    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedFlowEnteringLTS
         Get
             Return _CalculatedFlowEnteringLTS
         End Get
@@ -372,7 +372,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _CalculatedSatFlow As FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode
+    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedSatFlow
         Get
             Return _CalculatedSatFlow
         End Get
@@ -381,7 +381,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _ActualGreen As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property ActualGreen As DoubleField
+    Public ReadOnly Property ActualGreen As DoubleField Implements IResultsPedestrianSummary.ActualGreen
         Get
             Return _ActualGreen
         End Get
@@ -390,7 +390,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements IResultsPedestrianSummary.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
@@ -399,7 +399,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _MeanMaxQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MeanMaxQueue As ScalarNode
+    Public ReadOnly Property MeanMaxQueue As ScalarNode Implements IResultsPedestrianSummary.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
@@ -408,7 +408,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _FlowDuringGapAccepting As FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode
+    Public ReadOnly Property FlowDuringGapAccepting As FlowPcuNode Implements IResultsPedestrianSummary.FlowDuringGapAccepting
         Get
             Return _FlowDuringGapAccepting
         End Get
@@ -417,7 +417,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _WeightedCostOfDelay As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property WeightedCostOfDelay As DoubleField
+    Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements IResultsPedestrianSummary.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
@@ -426,7 +426,7 @@ Public Class PedestrianSummary11
 
     Private WithEvents _PerformanceIndex As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property PerformanceIndex As DoubleField
+    Public ReadOnly Property PerformanceIndex As DoubleField Implements IResultsPedestrianSummary.PerformanceIndex
         Get
             Return _PerformanceIndex
         End Get

@@ -53,7 +53,7 @@ Public Class SignalSettings
 
     End Sub
 
-    Public ReadOnly Property IsDisposed as Boolean
+    Public ReadOnly Property IsDisposed as Boolean Implements Core.IModelObject.IsDisposed
     Get
         Return _bDisposed
     End Get

@@ -35,7 +35,7 @@ Public Class SignalSettings2
         End Get
     End Property
     Private ReadOnly m_Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -124,7 +124,7 @@ Public Class SignalSettings2
 
     Private m_IsDisposed As Boolean = False
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

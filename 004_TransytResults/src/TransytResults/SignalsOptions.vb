@@ -32,7 +32,7 @@ Public Class SignalsOptions
 
     Private ReadOnly mvarSchema As SchemaElement
 
-    ReadOnly Property Schema() As SchemaElement
+    ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return Me.mvarSchema
         End Get
@@ -106,7 +106,7 @@ Public Class SignalsOptions
 
     ' IsDisposed - True if already disposed
     Private mvarIsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return mvarIsDisposed
         End Get

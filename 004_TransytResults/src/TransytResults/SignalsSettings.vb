@@ -63,7 +63,7 @@ Public Class SignalsSettings
     ''' <summary>
     ''' True if the object has been disposed.
     ''' </summary>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return mbIsDisposed
         End Get

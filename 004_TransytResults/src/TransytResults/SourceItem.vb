@@ -65,7 +65,7 @@ Public Class SourceItem
 
     Private WithEvents _AttIndex As ResultIntField
     <CollectionItem(True, False)>
-    Public ReadOnly Property Index As ResultIntField Implements IMembershipItem.Index
+    Public ReadOnly Property Index As ResultIntField Implements Framework.DataModel.IHasIndex.Index
         Get
             Return _AttIndex
         End Get
@@ -73,7 +73,7 @@ Public Class SourceItem
 
     Private WithEvents _SourceType As SourceTypeProperty
     <CollectionItem(True, False)>
-    Public ReadOnly Property SourceType As SourceTypeProperty
+    Public ReadOnly Property SourceType As SourceTypeProperty Implements TRANSYTDataModel.TRANSYTData.ILinkSource.SourceType
         Get
             Return _SourceType
         End Get
@@ -168,14 +168,14 @@ Public Class SourceItem
     End Property
     Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
     <CollectionItem(True, False)>
-    Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem
+    Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem Implements TRANSYTDataModel.TRANSYTData.ILinkSource.AnalysisSetDataGroup
         Get
             Return _AnalysisSetDataGroup
         End Get
     End Property
     Private WithEvents _DemandSetDataGroup As DemandSetNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup As DemandSetNode Implements TRANSYTDataModel.TRANSYTData.ILinkSource.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -295,7 +295,7 @@ Public Class SourceItem
 
 #Region " IDisposable Support "
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

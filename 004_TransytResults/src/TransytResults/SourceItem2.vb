@@ -32,9 +32,9 @@ Public Class SourceItem2
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 
-    Public Property IsInCollection As Boolean = False
+    Public Property IsInCollection As Boolean = False Implements Core.IMembershipItem.IsInCollection
 
 
     Public Sub New(parentIn As EntryLinkSources)
@@ -132,7 +132,7 @@ Public Class SourceItem2
     End Sub
 
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -449,7 +449,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _AttIndex As DataTypes.ResultIntField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index() As DataTypes.ResultIntField
+    Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
         Get
             Return _AttIndex
         End Get
@@ -459,7 +459,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _SourceType As SourceTypeProperty
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceType() As SourceTypeProperty
+    Public ReadOnly Property SourceType() As SourceTypeProperty Implements ILinkSource.SourceType
         Get
             Return _SourceType
         End Get
@@ -469,7 +469,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _SourceLink As MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceLink() As MetaString
+    Public ReadOnly Property SourceLink() As MetaString Implements ILinkSource.SourceLink
         Get
             Return _SourceLink
         End Get
@@ -479,7 +479,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _SourceTrafficStream As MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceTrafficStream() As MetaString
+    Public ReadOnly Property SourceTrafficStream() As MetaString Implements ILinkSource.SourceTrafficStream
         Get
             Return _SourceTrafficStream
         End Get
@@ -489,7 +489,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _SourceUniformFlowName As MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceUniformFlowName() As MetaString
+    Public ReadOnly Property SourceUniformFlowName() As MetaString Implements ILinkSource.SourceUniformFlowName
         Get
             Return _SourceUniformFlowName
         End Get
@@ -499,14 +499,14 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _SourceTrafficType As MetaEnumerationSourceTrafficType
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceTrafficType() As MetaEnumerationSourceTrafficType
+    Public ReadOnly Property SourceTrafficType() As MetaEnumerationSourceTrafficType Implements ILinkSource.SourceTrafficType
         Get
             Return _SourceTrafficType
         End Get
     End Property
     Private WithEvents _DestinationLink As MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DestinationLink() As MetaString
+    Public ReadOnly Property DestinationLink() As MetaString Implements ILinkSource.DestinationLink
         Get
             Return _DestinationLink
         End Get
@@ -518,7 +518,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _CruiseTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseTime() As DataTypes.DoubleField
+    Public ReadOnly Property CruiseTime() As DataTypes.DoubleField Implements ILinkSource.CruiseTime
         Get
             Return _CruiseTime
         End Get
@@ -530,14 +530,14 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _CruiseSpeed As DataTypes.SpeedNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseSpeed() As DataTypes.SpeedNode
+    Public ReadOnly Property CruiseSpeed() As DataTypes.SpeedNode Implements ILinkSource.CruiseSpeed
         Get
             Return _CruiseSpeed
         End Get
     End Property
     Private WithEvents _FreeRunningSpeed As DataTypes.SpeedNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FreeRunningSpeed() As DataTypes.SpeedNode
+    Public ReadOnly Property FreeRunningSpeed() As DataTypes.SpeedNode Implements ILinkSource.FreeRunningSpeed
         Get
             Return _FreeRunningSpeed
         End Get
@@ -548,7 +548,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _StationaryTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property StationaryTime() As DataTypes.DoubleField
+    Public ReadOnly Property StationaryTime() As DataTypes.DoubleField Implements ILinkSource.StationaryTime
         Get
             Return _StationaryTime
         End Get
@@ -558,7 +558,7 @@ Public Class SourceItem2
     ''' </summary>
     Private WithEvents _ProfileType As ProfileTypeSetting
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ProfileType() As ProfileTypeSetting
+    Public ReadOnly Property ProfileType() As ProfileTypeSetting Implements ILinkSource.ProfileType
         Get
             Return _ProfileType
         End Get
@@ -588,14 +588,14 @@ Public Class SourceItem2
     End Property
     Private WithEvents _AnalysisSetDataGroup As DataTypes.SimpleDataItem
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem
+    Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem Implements ILinkSource.AnalysisSetDataGroup
         Get
             Return _AnalysisSetDataGroup
         End Get
     End Property
     Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements ILinkSource.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get

@@ -104,7 +104,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
     ''' <returns>
     ''' True if this object has been disposed
     ''' </returns>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _Disposed
         End Get
@@ -452,7 +452,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 
 #Region "_AttIndex"
     Private WithEvents _AttIndex As DataTypes.ResultIntField
-    <CollectionItem(True, False)> Public ReadOnly Property Index() As DataTypes.ResultIntField
+    <CollectionItem(True, False)> Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
         Get
             Return _AttIndex
         End Get
@@ -460,7 +460,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_SourceType"
     Private WithEvents _SourceType As SourceTypeProperty
-    <CollectionItem(True, False)> Public ReadOnly Property SourceType() As SourceTypeProperty
+    <CollectionItem(True, False)> Public ReadOnly Property SourceType() As SourceTypeProperty Implements ILinkSource.SourceType
         Get
             Return _SourceType
         End Get
@@ -468,7 +468,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_SourceLink"
     Private WithEvents _SourceLink As Framework.DataModel.Types.MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property SourceLink() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property SourceLink() As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceLink
         Get
             Return _SourceLink
         End Get
@@ -476,7 +476,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_SourceTrafficStream"
     Private WithEvents _SourceTrafficStream As Framework.DataModel.Types.MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property SourceTrafficStream() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property SourceTrafficStream() As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceTrafficStream
         Get
             Return _SourceTrafficStream
         End Get
@@ -484,7 +484,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_SourceUniformFlowName"
     Private WithEvents _SourceUniformFlowName As Framework.DataModel.Types.MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property SourceUniformFlowName() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property SourceUniformFlowName() As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceUniformFlowName
         Get
             Return _SourceUniformFlowName
         End Get
@@ -492,7 +492,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_SourceTrafficType"
     Private WithEvents _SourceTrafficType As MetaEnumerationSourceTrafficType
-    <CollectionItem(True, False)> Public ReadOnly Property SourceTrafficType() As MetaEnumerationSourceTrafficType
+    <CollectionItem(True, False)> Public ReadOnly Property SourceTrafficType() As MetaEnumerationSourceTrafficType Implements ILinkSource.SourceTrafficType
         Get
             Return _SourceTrafficType
         End Get
@@ -500,7 +500,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_DestinationLink"
     Private WithEvents _DestinationLink As Framework.DataModel.Types.MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property DestinationLink() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property DestinationLink() As Framework.DataModel.Types.MetaString Implements ILinkSource.DestinationLink
         Get
             Return _DestinationLink
         End Get
@@ -508,7 +508,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_CruiseTime"
     Private WithEvents _CruiseTime As DataTypes.DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property CruiseTime() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property CruiseTime() As DataTypes.DoubleField Implements ILinkSource.CruiseTime
         Get
             Return _CruiseTime
         End Get
@@ -516,7 +516,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_CruiseSpeed"
     Private WithEvents _CruiseSpeed As DataTypes.SpeedNode
-    <CollectionItem(True, False)> Public ReadOnly Property CruiseSpeed() As DataTypes.SpeedNode
+    <CollectionItem(True, False)> Public ReadOnly Property CruiseSpeed() As DataTypes.SpeedNode Implements ILinkSource.CruiseSpeed
         Get
             Return _CruiseSpeed
         End Get
@@ -524,7 +524,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_FreeRunningSpeed"
     Private WithEvents _FreeRunningSpeed As DataTypes.SpeedNode
-    <CollectionItem(True, False)> Public ReadOnly Property FreeRunningSpeed() As DataTypes.SpeedNode
+    <CollectionItem(True, False)> Public ReadOnly Property FreeRunningSpeed() As DataTypes.SpeedNode Implements ILinkSource.FreeRunningSpeed
         Get
             Return _FreeRunningSpeed
         End Get
@@ -532,7 +532,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_StationaryTime"
     Private WithEvents _StationaryTime As DataTypes.DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property StationaryTime() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property StationaryTime() As DataTypes.DoubleField Implements ILinkSource.StationaryTime
         Get
             Return _StationaryTime
         End Get
@@ -540,7 +540,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_ProfileType"
     Private WithEvents _ProfileType As ProfileTypeSetting
-    <CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting
+    <CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting Implements ILinkSource.ProfileType
         Get
             Return _ProfileType
         End Get
@@ -565,7 +565,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_AnalysisSetDataGroup"
     Private WithEvents _AnalysisSetDataGroup As DataTypes.SimpleDataItem
-    <CollectionItem(True, False)> Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property AnalysisSetDataGroup() As DataTypes.SimpleDataItem Implements ILinkSource.AnalysisSetDataGroup
         Get
             Return _AnalysisSetDataGroup
         End Get
@@ -573,7 +573,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
 #End Region
 #Region "_DemandSetDataGroup"
     Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
-    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
+    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements ILinkSource.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get

@@ -112,7 +112,7 @@ Namespace TransytResults
 
 #Region "IDisposable Implementation"
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return Me.m_IsDisposed
 			End Get

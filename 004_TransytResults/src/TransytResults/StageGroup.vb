@@ -71,7 +71,7 @@ Public Class StageGroup
 
 #Region "Dispose"
     Private _IsDisposed As Boolean
-    ReadOnly Property IsDisposed As Boolean
+    ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me._IsDisposed
         End Get

@@ -28,7 +28,7 @@ Public Class StageSequenceSet
     End Get
   End Property
   
-  Public ReadOnly Property Schema As SchemaElement
+  Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
     Get
       Return mySchema
     End Get
@@ -77,7 +77,7 @@ Public Class StageSequenceSet
     Me._StageSequences = New UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.StageSequence)(Me, itemToClone._StageSequences.Schema)
   End Sub
   
-  Public ReadOnly Property IsDisposed As Boolean
+  Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
     Get
       Return disposedValue
     End Get

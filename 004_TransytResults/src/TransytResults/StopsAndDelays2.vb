@@ -34,105 +34,105 @@ Public Class StopsAndDelays2
 
     'The schema that this object needs to support
     Private ReadOnly myschema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return Me.myschema
         End Get
     End Property
 
     Private WithEvents _MeanCruiseTimePerPCU As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property MeanCruiseTimePerPCU() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property MeanCruiseTimePerPCU() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanCruiseTimePerPCU
         Get
             Return Me._MeanCruiseTimePerPCU
         End Get
     End Property
 
     Private WithEvents _SignalledLoS As MetaString
-    <CollectionItem(True, False)> Public ReadOnly Property SignalledLoS() As MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property SignalledLoS() As MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.SignalledLoS
         Get
             Return Me._SignalledLoS
         End Get
     End Property
 
     Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
-    <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem
+    <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanDelayPerPCU
         Get
             Return Me._MeanDelayPerPCU
         End Get
     End Property
 
     Private WithEvents _UniformDelay As NestedMeasureNode
-    <CollectionItem(True, False)> Public ReadOnly Property UniformDelay() As NestedMeasureNode
+    <CollectionItem(True, False)> Public ReadOnly Property UniformDelay() As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformDelay
         Get
             Return Me._UniformDelay
         End Get
     End Property
 
     Private WithEvents _RandomPlusOversatDelay As NestedMeasureNode
-    <CollectionItem(True, False)> Public ReadOnly Property RandomPlusOversatDelay() As NestedMeasureNode
+    <CollectionItem(True, False)> Public ReadOnly Property RandomPlusOversatDelay() As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomPlusOversatDelay
         Get
             Return Me._RandomPlusOversatDelay
         End Get
     End Property
 
     Private WithEvents _TotalDelay As NestedMeasureNode
-    <CollectionItem(True, False)> Public ReadOnly Property TotalDelay() As NestedMeasureNode
+    <CollectionItem(True, False)> Public ReadOnly Property TotalDelay() As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalDelay
         Get
             Return Me._TotalDelay
         End Get
     End Property
 
     Private WithEvents _UnweightedCostOfDelay As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property UnweightedCostOfDelay() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UnweightedCostOfDelay() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfDelay
         Get
             Return Me._UnweightedCostOfDelay
         End Get
     End Property
 
     Private WithEvents _WeightedCostOfDelay As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfDelay
         Get
             Return Me._WeightedCostOfDelay
         End Get
     End Property
 
     Private WithEvents _MeanStopsPerPCU As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property MeanStopsPerPCU() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property MeanStopsPerPCU() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanStopsPerPCU
         Get
             Return Me._MeanStopsPerPCU
         End Get
     End Property
 
     Private WithEvents _UniformStops As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property UniformStops() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UniformStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformStops
         Get
             Return Me._UniformStops
         End Get
     End Property
 
     Private WithEvents _RandomStops As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property RandomStops() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property RandomStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomStops
         Get
             Return Me._RandomStops
         End Get
     End Property
 
     Private WithEvents _TotalStops As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property TotalStops() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property TotalStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalStops
         Get
             Return Me._TotalStops
         End Get
     End Property
 
     Private WithEvents _UnweightedCostOfStops As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property UnweightedCostOfStops() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UnweightedCostOfStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfStops
         Get
             Return Me._UnweightedCostOfStops
         End Get
     End Property
 
     Private WithEvents _WeightedCostOfStops As DoubleField
-    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops() As DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops() As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfStops
         Get
             Return Me._WeightedCostOfStops
         End Get
@@ -177,7 +177,7 @@ Public Class StopsAndDelays2
     End Sub
 
     Private bIsDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me.bIsDisposed
         End Get

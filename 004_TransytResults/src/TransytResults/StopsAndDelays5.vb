@@ -39,12 +39,12 @@ Public Class StopsAndDelays5
         End Get
     End Property
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 
     Private WithEvents _MeanCruiseTimePerPCU As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanCruiseTimePerPCU As DoubleField
+    Public ReadOnly Property MeanCruiseTimePerPCU As DoubleField Implements IResultsStopsAndDelays.MeanCruiseTimePerPCU
         Get
             Return _MeanCruiseTimePerPCU
         End Get
@@ -53,7 +53,7 @@ Public Class StopsAndDelays5
     Private WithEvents _SignalledLoS As MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property SignalledLoS As MetaString
+    Public ReadOnly Property SignalledLoS As MetaString Implements IResultsStopsAndDelays.SignalledLoS
         Get
             Return _SignalledLoS
         End Get
@@ -62,7 +62,7 @@ Public Class StopsAndDelays5
     Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements IResultsStopsAndDelays.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
@@ -71,7 +71,7 @@ Public Class StopsAndDelays5
     Private WithEvents _UniformDelay As NestedMeasureNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UniformDelay As NestedMeasureNode
+    Public ReadOnly Property UniformDelay As NestedMeasureNode Implements IResultsStopsAndDelays.UniformDelay
         Get
             Return _UniformDelay
         End Get
@@ -80,7 +80,7 @@ Public Class StopsAndDelays5
     Private WithEvents _RandomPlusOversatDelay As NestedMeasureNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property RandomPlusOversatDelay As NestedMeasureNode
+    Public ReadOnly Property RandomPlusOversatDelay As NestedMeasureNode Implements IResultsStopsAndDelays.RandomPlusOversatDelay
         Get
             Return _RandomPlusOversatDelay
         End Get
@@ -89,7 +89,7 @@ Public Class StopsAndDelays5
     Private WithEvents _TotalDelay As NestedMeasureNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TotalDelay As NestedMeasureNode
+    Public ReadOnly Property TotalDelay As NestedMeasureNode Implements IResultsStopsAndDelays.TotalDelay
         Get
             Return _TotalDelay
         End Get
@@ -98,7 +98,7 @@ Public Class StopsAndDelays5
     Private WithEvents _UnweightedCostOfDelay As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UnweightedCostOfDelay As DoubleField
+    Public ReadOnly Property UnweightedCostOfDelay As DoubleField Implements IResultsStopsAndDelays.UnweightedCostOfDelay
         Get
             Return _UnweightedCostOfDelay
         End Get
@@ -107,7 +107,7 @@ Public Class StopsAndDelays5
     Private WithEvents _WeightedCostOfDelay As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfDelay As DoubleField
+    Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements IResultsStopsAndDelays.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
@@ -116,7 +116,7 @@ Public Class StopsAndDelays5
     Private WithEvents _MeanStopsPerPCU As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanStopsPerPCU As DoubleField
+    Public ReadOnly Property MeanStopsPerPCU As DoubleField Implements IResultsStopsAndDelays.MeanStopsPerPCU
         Get
             Return _MeanStopsPerPCU
         End Get
@@ -125,7 +125,7 @@ Public Class StopsAndDelays5
     Private WithEvents _UniformStops As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UniformStops As DoubleField
+    Public ReadOnly Property UniformStops As DoubleField Implements IResultsStopsAndDelays.UniformStops
         Get
             Return _UniformStops
         End Get
@@ -134,7 +134,7 @@ Public Class StopsAndDelays5
     Private WithEvents _RandomStops As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property RandomStops As DoubleField
+    Public ReadOnly Property RandomStops As DoubleField Implements IResultsStopsAndDelays.RandomStops
         Get
             Return _RandomStops
         End Get
@@ -143,7 +143,7 @@ Public Class StopsAndDelays5
     Private WithEvents _TotalStops As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TotalStops As DoubleField
+    Public ReadOnly Property TotalStops As DoubleField Implements IResultsStopsAndDelays.TotalStops
         Get
             Return _TotalStops
         End Get
@@ -152,7 +152,7 @@ Public Class StopsAndDelays5
     Private WithEvents _UnweightedCostOfStops As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UnweightedCostOfStops As DoubleField
+    Public ReadOnly Property UnweightedCostOfStops As DoubleField Implements IResultsStopsAndDelays.UnweightedCostOfStops
         Get
             Return _UnweightedCostOfStops
         End Get
@@ -161,7 +161,7 @@ Public Class StopsAndDelays5
     Private WithEvents _WeightedCostOfStops As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfStops As DoubleField
+    Public ReadOnly Property WeightedCostOfStops As DoubleField Implements IResultsStopsAndDelays.WeightedCostOfStops
         Get
             Return _WeightedCostOfStops
         End Get
@@ -272,7 +272,7 @@ Public Class StopsAndDelays5
 
     Private _IsDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

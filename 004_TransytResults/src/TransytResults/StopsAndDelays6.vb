@@ -108,7 +108,7 @@ Namespace TransytResults
         End Sub
 
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get
@@ -182,105 +182,105 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanCruiseTimePerPCU As DoubleField
+        Public ReadOnly Property MeanCruiseTimePerPCU As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanCruiseTimePerPCU
             Get
                 Return _MeanCruiseTimePerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property SignalledLoS As MetaString
+        Public ReadOnly Property SignalledLoS As MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.SignalledLoS
             Get
                 Return _SignalledLoS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+        Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UniformDelay As NestedMeasureNode
+        Public ReadOnly Property UniformDelay As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformDelay
             Get
                 Return _UniformDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property RandomPlusOversatDelay As NestedMeasureNode
+        Public ReadOnly Property RandomPlusOversatDelay As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomPlusOversatDelay
             Get
                 Return _RandomPlusOversatDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalDelay As NestedMeasureNode
+        Public ReadOnly Property TotalDelay As NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalDelay
             Get
                 Return _TotalDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedCostOfDelay As DoubleField
+        Public ReadOnly Property UnweightedCostOfDelay As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfDelay
             Get
                 Return _UnweightedCostOfDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfDelay As DoubleField
+        Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanStopsPerPCU As DoubleField
+        Public ReadOnly Property MeanStopsPerPCU As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanStopsPerPCU
             Get
                 Return _MeanStopsPerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UniformStops As DoubleField
+        Public ReadOnly Property UniformStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformStops
             Get
                 Return _UniformStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property RandomStops As DoubleField
+        Public ReadOnly Property RandomStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomStops
             Get
                 Return _RandomStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalStops As DoubleField
+        Public ReadOnly Property TotalStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalStops
             Get
                 Return _TotalStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedCostOfStops As DoubleField
+        Public ReadOnly Property UnweightedCostOfStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfStops
             Get
                 Return _UnweightedCostOfStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfStops As DoubleField
+        Public ReadOnly Property WeightedCostOfStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfStops
             Get
                 Return _WeightedCostOfStops
             End Get

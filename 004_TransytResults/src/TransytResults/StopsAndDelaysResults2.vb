@@ -36,7 +36,7 @@ Namespace TransytResults
 
 #Region " Properties "
 
-        Public ReadOnly Property Parent() As TramResults Implements IResultsStopsAndDelays.Parent
+        Public ReadOnly Property Parent() As TramResults
             Get
                 Return _parent
             End Get

@@ -34,7 +34,7 @@ Public Class StopsAndDelaysResults4
     End Property
 
     Private ReadOnly mSchema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return mSchema
         End Get
@@ -46,7 +46,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _MeanCruiseTimePerPCU As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanCruiseTimePerPCU As DataTypes.DoubleField
+    Public ReadOnly Property MeanCruiseTimePerPCU As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanCruiseTimePerPCU
         Get
             Return _MeanCruiseTimePerPCU
         End Get
@@ -57,7 +57,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _SignalledLoS As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SignalledLoS As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property SignalledLoS As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.SignalledLoS
         Get
             Return _SignalledLoS
         End Get
@@ -67,7 +67,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _MeanDelayPerPCU As DataTypes.VehicleFlowItem
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanDelayPerPCU As DataTypes.VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU As DataTypes.VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
@@ -78,7 +78,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _UniformDelay As DataTypes.NestedMeasureNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UniformDelay As DataTypes.NestedMeasureNode
+    Public ReadOnly Property UniformDelay As DataTypes.NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformDelay
         Get
             Return _UniformDelay
         End Get
@@ -89,7 +89,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _RandomPlusOversatDelay As DataTypes.NestedMeasureNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property RandomPlusOversatDelay As DataTypes.NestedMeasureNode
+    Public ReadOnly Property RandomPlusOversatDelay As DataTypes.NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomPlusOversatDelay
         Get
             Return _RandomPlusOversatDelay
         End Get
@@ -100,7 +100,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _TotalDelay As DataTypes.NestedMeasureNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TotalDelay As DataTypes.NestedMeasureNode
+    Public ReadOnly Property TotalDelay As DataTypes.NestedMeasureNode Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalDelay
         Get
             Return _TotalDelay
         End Get
@@ -111,7 +111,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _UnweightedCostOfDelay As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UnweightedCostOfDelay As DataTypes.DoubleField
+    Public ReadOnly Property UnweightedCostOfDelay As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfDelay
         Get
             Return _UnweightedCostOfDelay
         End Get
@@ -122,7 +122,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _WeightedCostOfDelay As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfDelay As DataTypes.DoubleField
+    Public ReadOnly Property WeightedCostOfDelay As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
@@ -133,7 +133,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _MeanStopsPerPCU As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanStopsPerPCU As DataTypes.DoubleField
+    Public ReadOnly Property MeanStopsPerPCU As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.MeanStopsPerPCU
         Get
             Return _MeanStopsPerPCU
         End Get
@@ -144,7 +144,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _UniformStops As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UniformStops As DataTypes.DoubleField
+    Public ReadOnly Property UniformStops As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UniformStops
         Get
             Return _UniformStops
         End Get
@@ -155,7 +155,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _RandomStops As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property RandomStops As DataTypes.DoubleField
+    Public ReadOnly Property RandomStops As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.RandomStops
         Get
             Return _RandomStops
         End Get
@@ -166,7 +166,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _TotalStops As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TotalStops As DataTypes.DoubleField
+    Public ReadOnly Property TotalStops As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.TotalStops
         Get
             Return _TotalStops
         End Get
@@ -177,7 +177,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _UnweightedCostOfStops As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UnweightedCostOfStops As DataTypes.DoubleField
+    Public ReadOnly Property UnweightedCostOfStops As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.UnweightedCostOfStops
         Get
             Return _UnweightedCostOfStops
         End Get
@@ -188,7 +188,7 @@ Public Class StopsAndDelaysResults4
 
     Private WithEvents _WeightedCostOfStops As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfStops As DataTypes.DoubleField
+    Public ReadOnly Property WeightedCostOfStops As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.WeightedCostOfStops
         Get
             Return _WeightedCostOfStops
         End Get
@@ -274,7 +274,7 @@ Public Class StopsAndDelaysResults4
         Me._WeightedCostOfStops = New DoubleField(Me, itemToClone._WeightedCostOfStops.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return mIsDisposed
         End Get

@@ -166,7 +166,7 @@ Public Class SummaryResultsSettings
 	End Sub
 
 	Private mbIsDisposed As Boolean
-	Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+	Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
 		Get
 			Return mbIsDisposed
 		End Get

@@ -65,7 +65,7 @@ Namespace TransytResults
             _Position = New MetaVector(Me, itemToClone._Position.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get
@@ -207,7 +207,7 @@ Namespace TransytResults
             _Position = New MetaVector(Me, itemToClone._Position.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get
@@ -345,7 +345,7 @@ Namespace TransytResults
             _Paths = New UniqueIdCollection(Of TRANSYTData.ODMatrixPathsPath)(Me, itemToClone._Paths.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

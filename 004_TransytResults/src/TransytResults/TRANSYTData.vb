@@ -67,7 +67,7 @@ Public Class BendCollection
     _Bends = New Core.DataCollection(Of Bend2)(Me, itemToClone._Bends.Schema)
   End Sub
 
-  Public ReadOnly Property Schema As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return schemaField
     End Get
@@ -75,7 +75,7 @@ Public Class BendCollection
 
   Private ReadOnly schemaField As SchemaModel.SchemaElement
 
-  Public ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+  Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return isDisposedField
     End Get
@@ -173,7 +173,7 @@ Public Class Bend2
     End Get
   End Property
   Private parentField As BendCollection
-  Public ReadOnly Property Schema As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return schemaField
     End Get
@@ -193,7 +193,7 @@ Public Class Bend2
   End Property
   Private inCollectionField As Boolean = False
   Private WithEvents _AttIndex As DataTypes.ResultIntField
-  <Core.CollectionItem(True, False)> Public ReadOnly Property Index As DataTypes.ResultIntField
+  <Core.CollectionItem(True, False)> Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     Get
       Return _AttIndex
     End Get
@@ -229,7 +229,7 @@ Public Class Bend2
     _Position = New Framework.DataModel.Types.MetaVector(Me, itemToClone._Position.Schema)
   End Sub
 
-  Public ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+  Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return isDisposedField
     End Get

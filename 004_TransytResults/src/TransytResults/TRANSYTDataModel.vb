@@ -441,7 +441,7 @@ End Get
 End Property
 
 Private WithEvents _Position As Framework.DataModel.Types.MetaVector
-<Core.CollectionItem(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+<Core.CollectionItem(True, False)> Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
 Get
 Return _Position
 End Get

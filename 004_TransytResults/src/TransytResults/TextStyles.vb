@@ -155,7 +155,7 @@ Namespace TransytResults
       _ArmTextESize = New DoubleField(Me, itemToClone.ArmTextESize.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
       Get
         Return mbEnvironmentShutDown
       End Get

@@ -30,7 +30,7 @@ Public Class TimeSegmentFlow2
     End Property
 
     Private ReadOnly _schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
        Get 
           Return _schema
        End Get 
@@ -52,7 +52,7 @@ Public Class TimeSegmentFlow2
 
     Private WithEvents _AttTimeSegment As ReportedIntField
     <CollectionItem(True, False)>  _
-    Public ReadOnly Property AttTimesegment() As ReportedIntField
+    Public ReadOnly Property AttTimesegment() As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
     Get
          Return _AttTimeSegment
     End Get
@@ -138,7 +138,7 @@ Public Class TimeSegmentFlow2
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
       Get 
         Return _IsDisposed
       End Get 

@@ -105,7 +105,7 @@ Public Class TrafficEntry
 #End Region
 #Region "IDisposable Support"
     Private m_Disposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return m_Disposed
         End Get

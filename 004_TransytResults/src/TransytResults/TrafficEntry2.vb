@@ -119,7 +119,7 @@ Namespace TransytResults
             ' release the fields.
             Me.m_IsDisposed = True
         End Sub
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_IsDisposed
             End Get

@@ -40,7 +40,7 @@ Public Class TrafficEntry3
     End Get
   End Property
 
-  Public ReadOnly Property Schema As SchemaElement
+  Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
     Get
       Return _schema
     End Get
@@ -129,7 +129,7 @@ Public Class TrafficEntry3
     _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
   End Sub
 
-  Public ReadOnly Property IsDisposed As Boolean
+  Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
     Get
       Return _isDisposed
     End Get

@@ -33,7 +33,7 @@ Public Class TrafficOptions2
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
 
@@ -107,7 +107,7 @@ Public Class TrafficOptions2
     ' IDisposable
     Private disposedValue As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

@@ -38,7 +38,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return mSchema
             End Get
@@ -120,7 +120,7 @@ Namespace TransytResults
         ''' </summary>
         ''' <value></value>
         ''' <remarks></remarks>
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return Me.mbDisposed
             End Get
@@ -408,7 +408,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return mSchema
             End Get
@@ -487,7 +487,7 @@ Namespace TransytResults
         ''' </summary>
         ''' <value></value>
         ''' <remarks></remarks>
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return Me.mbDisposed
             End Get

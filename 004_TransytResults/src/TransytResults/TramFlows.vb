@@ -35,56 +35,56 @@ Public Class TramFlows
     End Property
 
     Private WithEvents _PermittedFlowType As BoolDataItem
-    <CollectionItem(True, False)> Public ReadOnly Property PermittedFlowType As BoolDataItem
+    <CollectionItem(True, False)> Public ReadOnly Property PermittedFlowType As BoolDataItem Implements IOdpathFlows.PermittedFlowType
         Get
             Return _PermittedFlowType
         End Get
     End Property
 
     Private WithEvents _AllocationType As MetaEnumerationAllocationType
-    <CollectionItem(True, False)> Public ReadOnly Property AllocationType As MetaEnumerationAllocationType
+    <CollectionItem(True, False)> Public ReadOnly Property AllocationType As MetaEnumerationAllocationType Implements IOdpathFlows.AllocationType
         Get
             Return _AllocationType
         End Get
     End Property
 
     Private WithEvents _DisabledType As DisabledTypeSetting
-    <CollectionItem(True, False)> Public ReadOnly Property DisabledType As DisabledTypeSetting
+    <CollectionItem(True, False)> Public ReadOnly Property DisabledType As DisabledTypeSetting Implements IOdpathFlows.DisabledType
         Get
             Return _DisabledType
         End Get
     End Property
 
     Private WithEvents _Percentage As IntNode
-    <CollectionItem(True, False)> Public ReadOnly Property Percentage As IntNode
+    <CollectionItem(True, False)> Public ReadOnly Property Percentage As IntNode Implements IOdpathFlows.Percentage
         Get
             Return _Percentage
         End Get
     End Property
 
     Private WithEvents _FixedFlow As PcuFlowItem
-    <CollectionItem(True, False)> Public ReadOnly Property FixedFlow As PcuFlowItem
+    <CollectionItem(True, False)> Public ReadOnly Property FixedFlow As PcuFlowItem Implements IOdpathFlows.FixedFlow
         Get
             Return _FixedFlow
         End Get
     End Property
 
     Private WithEvents _FixedFlowPCU As FlowPcuNode
-    <CollectionItem(True, False)> Public ReadOnly Property FixedFlowPCU As FlowPcuNode
+    <CollectionItem(True, False)> Public ReadOnly Property FixedFlowPCU As FlowPcuNode Implements IOdpathFlows.FixedFlowPCU
         Get
             Return _FixedFlowPCU
         End Get
     End Property
 
     Private WithEvents _FixedFlowVeh As FlowNode
-    <CollectionItem(True, False)> Public ReadOnly Property FixedFlowVeh As FlowNode
+    <CollectionItem(True, False)> Public ReadOnly Property FixedFlowVeh As FlowNode Implements IOdpathFlows.FixedFlowVeh
         Get
             Return _FixedFlowVeh
         End Get
     End Property
 
     Private WithEvents _DemandSetDataGroup As DemandSetNode
-    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -250,7 +250,7 @@ Public Class TramFlows
 
 #Region "IDisposable Support"
     Private disposedValue As Boolean ' To detect redundant calls
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

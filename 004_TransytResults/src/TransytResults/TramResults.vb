@@ -35,7 +35,7 @@ Public Class TramResults
         End Get
     End Property
 
-    Public Property IsInCollection() As Boolean Implements IHierarchyNode.IsInCollection
+    Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
         Get
             Return isInCollectionValue
         End Get
@@ -153,7 +153,7 @@ Public Class TramResults
         GC.SuppressFinalize(Me)
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean Implements ILTSResults.IsDisposed, IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed As Boolean Implements ILTSResults.IsDisposed
         Get
             Return disposedValue
         End Get
@@ -272,7 +272,7 @@ Public Class TramResults
     Private WithEvents _AttTimeSegment As ReportedIntField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property AttTimesegment() As ReportedIntField
+    Public ReadOnly Property AttTimesegment() As ReportedIntField Implements ITimeSegmentItem.AttTimesegment, TRANSYTDataModel.TRANSYTData.ILTSResults.AttTimesegment
         Get
             Return _AttTimeSegment
         End Get

@@ -20,7 +20,7 @@ Public Class TransytResults2
 
     Private _Parent As ExitLink
 
-    Public ReadOnly Property Parent() As ExitLink Implements TRANSYTDataModel.TRANSYTData.ILTSResults.Parent
+    Public ReadOnly Property Parent() As ExitLink
         Get
             Return _Parent
         End Get
@@ -61,7 +61,7 @@ Public Class TransytResults2
     Private WithEvents _AttTimeSegment As ReportedIntField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property AttTimesegment() As ReportedIntField
+    Public ReadOnly Property AttTimesegment() As ReportedIntField Implements ITimeSegmentItem.AttTimesegment, TRANSYTDataModel.TRANSYTData.ILTSResults.AttTimesegment
         Get
             Return _AttTimeSegment
         End Get
@@ -281,7 +281,7 @@ Public Class TransytResults2
     ''' </summary>
     Private _IsDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me._IsDisposed
         End Get

@@ -193,7 +193,7 @@ Namespace TransytResults
     End Sub
 
     'Disposal---------------------------------------------------------------------------------------
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return mDisposed
       End Get

@@ -124,7 +124,7 @@ Namespace TransytResults
 #Region " Disposal "
 
         Private m_Disposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return Me.m_Disposed
             End Get
@@ -315,7 +315,7 @@ Namespace TransytResults
         ''' This flag is stored for the owning collection to read and set. This class never changes
         ''' it.
         ''' </summary>
-        Public Property IsInCollection As Boolean Implements Framework.DataModel.IHasIndex.IsInCollection
+        Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
             Get
                 Return Me.m_isInCollection
             End Get
@@ -324,14 +324,14 @@ Namespace TransytResults
             End Set
         End Property
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Index As DataTypes.ResultIntField
+        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
             Get
                 Return Me._AttIndex
             End Get
         End Property
         Private WithEvents _AttIndex As DataTypes.ResultIntField
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements IResultItem.Name
+        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements IResultItem.Name, Core.INamedItem.Name
             Get
                 Return Me._Name
             End Get
@@ -404,7 +404,7 @@ Namespace TransytResults
 #Region " Disposal "
 
         Private m_Disposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return Me.m_Disposed
             End Get

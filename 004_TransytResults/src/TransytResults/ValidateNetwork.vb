@@ -547,7 +547,7 @@ Public Class Bend3
   ''' Defaults to False for a new bend.
   ''' </summary>
   Private myIsInCollection As Boolean = False
-  Public Property IsInCollection() As Boolean Implements Framework.DataModel.IHasIndex.IsInCollection, Core.IMembershipItem.IsInCollection
+  Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection, Core.IMembershipItem.IsInCollection
     Get
       IsInCollection = Me.myIsInCollection
     End Get
@@ -561,7 +561,7 @@ Public Class Bend3
   '''  index of the bend
   ''' </summary>
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Index() As DataTypes.ResultIntField
+  Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     Get
       Return Me._AttIndex
     End Get
@@ -572,7 +572,7 @@ Public Class Bend3
   ''' position of the bend
   ''' </summary>
   <Core.CollectionItem(True, False)> _
-  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+  Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
     Get
       Return Me._Position
     End Get

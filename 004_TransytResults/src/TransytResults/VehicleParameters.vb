@@ -152,7 +152,7 @@ Public Class TramParameters
         _TravelTimeCoefficient2 = New DataTypes.IntNode(Me, itemToClone._TravelTimeCoefficient2.Schema)
 
     End Sub
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -411,7 +411,7 @@ Public Class PedestrianParameters
         _TravelTimeCoefficient = New DataTypes.IntNode(Me, itemToClone._TravelTimeCoefficient.Schema)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
     End Sub
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

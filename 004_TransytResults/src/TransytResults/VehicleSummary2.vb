@@ -44,7 +44,7 @@ Public Class VehicleSummary2
 #Region "Schema"
     Private ReadOnly schema_ As SchemaModel.SchemaElement
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
         Get
             Return schema_
         End Get
@@ -283,7 +283,7 @@ Public Class VehicleSummary2
     ''' <summary>
     ''' Set only through its backing field _IsDisposed inside Dispose.
     ''' </summary>
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     ''' <summary>
     ''' The IsDisposed guard makes repeated calls harmless, since a second call skips releasing the
@@ -328,7 +328,7 @@ Public Class VehicleSummary2
         Me._IsDisposed = True
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose, Core.IModelObject.Dispose
+    Public Sub Dispose() Implements IDisposable.Dispose
         ' Do not change this code.  Put cleanup code in Dispose(ByVal disposing As Boolean) above.
         Dispose(True)
         GC.SuppressFinalize(Me)

@@ -47,91 +47,91 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property SignalledLoS As MetaString
+        Public ReadOnly Property SignalledLoS As MetaString Implements IResultsVehicleSummary.SignalledLoS
             Get
                 Return _SignalledLoS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturation As DoubleField
+        Public ReadOnly Property DegreeOfSaturation As DoubleField Implements IResultsVehicleSummary.DegreeOfSaturation
             Get
                 Return _DegreeOfSaturation
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PracticalReserveCapacity As DoubleField
+        Public ReadOnly Property PracticalReserveCapacity As DoubleField Implements IResultsVehicleSummary.PracticalReserveCapacity
             Get
                 Return _PracticalReserveCapacity
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode
+        Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements IResultsVehicleSummary.CalculatedFlowEnteringLTS
             Get
                 Return _CalculatedFlowEnteringLTS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CalculatedSatFlow As FlowPcuNode
+        Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements IResultsVehicleSummary.CalculatedSatFlow
             Get
                 Return _CalculatedSatFlow
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property ActualGreen As DoubleField
+        Public ReadOnly Property ActualGreen As DoubleField Implements IResultsVehicleSummary.ActualGreen
             Get
                 Return _ActualGreen
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+        Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements IResultsVehicleSummary.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueue As ScalarNode
+        Public ReadOnly Property MeanMaxQueue As ScalarNode Implements IResultsVehicleSummary.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UtilisedStorage As DoubleField
+        Public ReadOnly Property UtilisedStorage As DoubleField Implements IResultsVehicleSummary.UtilisedStorage
             Get
                 Return _UtilisedStorage
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfDelay As DoubleField
+        Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements IResultsVehicleSummary.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfStops As DoubleField
+        Public ReadOnly Property WeightedCostOfStops As DoubleField Implements IResultsVehicleSummary.WeightedCostOfStops
             Get
                 Return _WeightedCostOfStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PerformanceIndex As DoubleField
+        Public ReadOnly Property PerformanceIndex As DoubleField Implements IResultsVehicleSummary.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -205,7 +205,7 @@ Namespace TransytResults
             _PerformanceIndex = New DoubleField(Me, itemToClone._PerformanceIndex.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_IsDisposed
             End Get

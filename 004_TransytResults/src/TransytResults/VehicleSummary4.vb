@@ -30,7 +30,7 @@ Public Class VehicleSummary4
             _Parent = m_parent
         End Get
     End Property
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Schema = m_schema
         End Get
@@ -41,84 +41,84 @@ Public Class VehicleSummary4
     ''' </summary>
     Private WithEvents _SignalledLoS As Framework.DataModel.Types.MetaString
 
-    <CollectionItem(True, False)> Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString
+    <CollectionItem(True, False)> Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.SignalledLoS
         Get
             SignalledLoS = _SignalledLoS
         End Get
     End Property
     Private WithEvents _DegreeOfSaturation As DataTypes.DoubleField
 
-    <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.DegreeOfSaturation
         Get
             DegreeOfSaturation = _DegreeOfSaturation
         End Get
     End Property
     Private WithEvents _PracticalReserveCapacity As DataTypes.DoubleField
 
-    <CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PracticalReserveCapacity
         Get
             PracticalReserveCapacity = _PracticalReserveCapacity
         End Get
     End Property
     Private WithEvents _CalculatedFlowEnteringLTS As DataTypes.FlowPcuNode
 
-    <CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode
+    <CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedFlowEnteringLTS
         Get
             CalculatedFlowEnteringLTS = _CalculatedFlowEnteringLTS
         End Get
     End Property
     Private WithEvents _CalculatedSatFlow As DataTypes.FlowPcuNode
 
-    <CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode
+    <CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedSatFlow
         Get
             CalculatedSatFlow = _CalculatedSatFlow
         End Get
     End Property
     Private WithEvents _ActualGreen As DataTypes.DoubleField
 
-    <CollectionItem(True, False)> Public ReadOnly Property ActualGreen() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property ActualGreen() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.ActualGreen
         Get
             ActualGreen = _ActualGreen
         End Get
     End Property
     Private WithEvents _MeanDelayPerPCU As DataTypes.VehicleFlowItem
 
-    <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem
+    <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanDelayPerPCU
         Get
             MeanDelayPerPCU = _MeanDelayPerPCU
         End Get
     End Property
     Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
 
-    <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+    <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanMaxQueue
         Get
             MeanMaxQueue = _MeanMaxQueue
         End Get
     End Property
     Private WithEvents _UtilisedStorage As DataTypes.DoubleField
 
-    <CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.UtilisedStorage
         Get
             UtilisedStorage = _UtilisedStorage
         End Get
     End Property
     Private WithEvents _WeightedCostOfDelay As DataTypes.DoubleField
 
-    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfDelay
         Get
             WeightedCostOfDelay = _WeightedCostOfDelay
         End Get
     End Property
     Private WithEvents _WeightedCostOfStops As DataTypes.DoubleField
 
-    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfStops
         Get
             WeightedCostOfStops = _WeightedCostOfStops
         End Get
     End Property
     Private WithEvents _PerformanceIndex As DataTypes.DoubleField
 
-    <CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField
+    <CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PerformanceIndex
         Get
             PerformanceIndex = _PerformanceIndex
         End Get
@@ -186,7 +186,7 @@ Public Class VehicleSummary4
         _PerformanceIndex = New DataTypes.DoubleField(CType(Me, Core.IModelObject), itemToClone._PerformanceIndex.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             IsDisposed = m_isDisposed
         End Get

@@ -34,84 +34,84 @@ Public Class VehicleSummary5
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property SignalledLoS As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property SignalledLoS As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.SignalledLoS
         Get
             Return _SignalledLoS
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property DegreeOfSaturation As DoubleField
+    Public ReadOnly Property DegreeOfSaturation As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property PracticalReserveCapacity As DoubleField
+    Public ReadOnly Property PracticalReserveCapacity As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PracticalReserveCapacity
         Get
             Return _PracticalReserveCapacity
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode
+    Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedFlowEnteringLTS
         Get
             Return _CalculatedFlowEnteringLTS
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode
+    Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedSatFlow
         Get
             Return _CalculatedSatFlow
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property ActualGreen As DoubleField
+    Public ReadOnly Property ActualGreen As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.ActualGreen
         Get
             Return _ActualGreen
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanMaxQueue As ScalarNode
+    Public ReadOnly Property MeanMaxQueue As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property UtilisedStorage As DoubleField
+    Public ReadOnly Property UtilisedStorage As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.UtilisedStorage
         Get
             Return _UtilisedStorage
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfDelay As DoubleField
+    Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfStops As DoubleField
+    Public ReadOnly Property WeightedCostOfStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfStops
         Get
             Return _WeightedCostOfStops
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property PerformanceIndex As DoubleField
+    Public ReadOnly Property PerformanceIndex As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PerformanceIndex
         Get
             Return _PerformanceIndex
         End Get
@@ -282,7 +282,7 @@ Public Class VehicleSummary5
     ''' </summary>
     Private ReadOnly m_Schema As SchemaElement
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get

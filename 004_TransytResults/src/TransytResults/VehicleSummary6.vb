@@ -106,7 +106,7 @@ Namespace TransytResults
         ''' This becomes True after the first Dispose call, whichever argument that call was made
         ''' with.
         ''' </summary>
-        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return m_bDisposed
             End Get
@@ -557,7 +557,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get

@@ -18,7 +18,7 @@ Namespace TransytResults
 
 		Private _parent As TrafficStreamResults
 
-		Public ReadOnly Property Parent() As TrafficStreamResults Implements IResultsVehicleSummary.Parent
+		Public ReadOnly Property Parent() As TrafficStreamResults
 			Get
 				Return Me._parent
 			End Get
@@ -35,7 +35,7 @@ Namespace TransytResults
 
 		Private ReadOnly _schema As SchemaElement
 
-		Public ReadOnly Property Schema() As SchemaElement
+		Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
 			Get
 				Return Me._schema
 			End Get
@@ -210,7 +210,7 @@ Namespace TransytResults
 		End Sub
 
 #Region "Dispose Logic"
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return Me.m_IsDisposed
 			End Get

@@ -116,7 +116,7 @@ Namespace TransytResults
 #Region " IDisposable Support "
     Private _IsDisposed As Boolean ' To detect redundant calls
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return _IsDisposed
       End Get
@@ -342,84 +342,84 @@ Namespace TransytResults
     ''' </summary>
     Private WithEvents _SignalledLoS As Framework.DataModel.Types.MetaString = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SignalledLoS As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property SignalledLoS As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.SignalledLoS
       Get
         Return _SignalledLoS
       End Get
     End Property
     Private WithEvents _DegreeOfSaturation As DataTypes.DoubleField = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DegreeOfSaturation As DataTypes.DoubleField
+    Public ReadOnly Property DegreeOfSaturation As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.DegreeOfSaturation
       Get
         Return _DegreeOfSaturation
       End Get
     End Property
     Private WithEvents _PracticalReserveCapacity As DataTypes.DoubleField = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PracticalReserveCapacity As DataTypes.DoubleField
+    Public ReadOnly Property PracticalReserveCapacity As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PracticalReserveCapacity
       Get
         Return _PracticalReserveCapacity
       End Get
     End Property
     Private WithEvents _CalculatedFlowEnteringLTS As DataTypes.FlowPcuNode = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedFlowEnteringLTS As DataTypes.FlowPcuNode
+    Public ReadOnly Property CalculatedFlowEnteringLTS As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedFlowEnteringLTS
       Get
         Return _CalculatedFlowEnteringLTS
       End Get
     End Property
     Private WithEvents _CalculatedSatFlow As DataTypes.FlowPcuNode = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedSatFlow As DataTypes.FlowPcuNode
+    Public ReadOnly Property CalculatedSatFlow As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedSatFlow
       Get
         Return _CalculatedSatFlow
       End Get
     End Property
     Private WithEvents _ActualGreen As DataTypes.DoubleField = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ActualGreen As DataTypes.DoubleField
+    Public ReadOnly Property ActualGreen As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.ActualGreen
       Get
         Return _ActualGreen
       End Get
     End Property
     Private WithEvents _MeanDelayPerPCU As DataTypes.VehicleFlowItem = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanDelayPerPCU As DataTypes.VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU As DataTypes.VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanDelayPerPCU
       Get
         Return _MeanDelayPerPCU
       End Get
     End Property
     Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanMaxQueue As DataTypes.ScalarNode
+    Public ReadOnly Property MeanMaxQueue As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanMaxQueue
       Get
         Return _MeanMaxQueue
       End Get
     End Property
     Private WithEvents _UtilisedStorage As DataTypes.DoubleField = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UtilisedStorage As DataTypes.DoubleField
+    Public ReadOnly Property UtilisedStorage As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.UtilisedStorage
       Get
         Return _UtilisedStorage
       End Get
     End Property
     Private WithEvents _WeightedCostOfDelay As DataTypes.DoubleField = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfDelay As DataTypes.DoubleField
+    Public ReadOnly Property WeightedCostOfDelay As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfDelay
       Get
         Return _WeightedCostOfDelay
       End Get
     End Property
     Private WithEvents _WeightedCostOfStops As DataTypes.DoubleField = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfStops As DataTypes.DoubleField
+    Public ReadOnly Property WeightedCostOfStops As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfStops
       Get
         Return _WeightedCostOfStops
       End Get
     End Property
     Private WithEvents _PerformanceIndex As DataTypes.DoubleField = Nothing
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PerformanceIndex As DataTypes.DoubleField
+    Public ReadOnly Property PerformanceIndex As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PerformanceIndex
       Get
         Return _PerformanceIndex
       End Get

@@ -28,91 +28,91 @@ Public Class VehicleSummary9
     End Get
   End Property
 
-  Public ReadOnly Property Schema() As SchemaElement
+  Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
     Get
       Return _Schema
     End Get
   End Property
 
   Private WithEvents _SignalledLoS As MetaString
-  <CollectionItem(True, False)> Public ReadOnly Property SignalledLoS As MetaString
+  <CollectionItem(True, False)> Public ReadOnly Property SignalledLoS As MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.SignalledLoS
     Get
       Return _SignalledLoS
     End Get
   End Property
 
   Private WithEvents _DegreeOfSaturation As DoubleField
-  <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation As DoubleField
+  <CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.DegreeOfSaturation
     Get
       Return _DegreeOfSaturation
     End Get
   End Property
 
   Private WithEvents _PracticalReserveCapacity As DoubleField
-  <CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity As DoubleField
+  <CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PracticalReserveCapacity
     Get
       Return _PracticalReserveCapacity
     End Get
   End Property
 
   Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
-  <CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode
+  <CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedFlowEnteringLTS
     Get
       Return _CalculatedFlowEnteringLTS
     End Get
   End Property
 
   Private WithEvents _CalculatedSatFlow As FlowPcuNode
-  <CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow As FlowPcuNode
+  <CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow As FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedSatFlow
     Get
       Return _CalculatedSatFlow
     End Get
   End Property
 
   Private WithEvents _ActualGreen As DoubleField
-  <CollectionItem(True, False)> Public ReadOnly Property ActualGreen As DoubleField
+  <CollectionItem(True, False)> Public ReadOnly Property ActualGreen As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.ActualGreen
     Get
       Return _ActualGreen
     End Get
   End Property
 
   Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
-  <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem
+  <CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU As VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanDelayPerPCU
     Get
       Return _MeanDelayPerPCU
     End Get
   End Property
 
   Private WithEvents _MeanMaxQueue As ScalarNode
-  <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue As ScalarNode
+  <CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue As ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanMaxQueue
     Get
       Return _MeanMaxQueue
     End Get
   End Property
 
   Private WithEvents _UtilisedStorage As DoubleField
-  <CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage As DoubleField
+  <CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.UtilisedStorage
     Get
       Return _UtilisedStorage
     End Get
   End Property
 
   Private WithEvents _WeightedCostOfDelay As DoubleField
-  <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay As DoubleField
+  <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfDelay
     Get
       Return _WeightedCostOfDelay
     End Get
   End Property
 
   Private WithEvents _WeightedCostOfStops As DoubleField
-  <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops As DoubleField
+  <CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfStops
     Get
       Return _WeightedCostOfStops
     End Get
   End Property
 
   Private WithEvents _PerformanceIndex As DoubleField
-  <CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex As DoubleField
+  <CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex As DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PerformanceIndex
     Get
       Return _PerformanceIndex
     End Get
@@ -191,7 +191,7 @@ Public Class VehicleSummary9
     Me._PerformanceIndex = New DoubleField(Me, itemToClone._PerformanceIndex.Schema)
   End Sub
 
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
     Get
       Return _IsDisposed
     End Get

@@ -41,7 +41,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return Me._Schema
             End Get
@@ -239,7 +239,7 @@ Namespace TransytResults
         ''' This becomes True after any Dispose call, including one made with disposing False.
         ''' </summary>
         Private _IsDisposed As Boolean 'to detect redundant calls
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -13,7 +13,7 @@ Namespace TransytResults
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
         Private m_Parent As TRANSYTDataModel.TRANSYTData.SideResults
-        Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.SideResults Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.Parent
+        Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.SideResults
             Get
                 Return m_Parent
             End Get
@@ -32,7 +32,7 @@ Namespace TransytResults
 
 #Region " Schema Def "
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get
@@ -53,62 +53,62 @@ Namespace TransytResults
         Private WithEvents _WeightedCostOfStops As DataTypes.DoubleField
         Private WithEvents _PerformanceIndex As DataTypes.DoubleField
 
-        <Core.CollectionItem(True, False)> Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString
+        <Core.CollectionItem(True, False)> Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.SignalledLoS
             Get
                 Return _SignalledLoS
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.DegreeOfSaturation
             Get
                 Return _DegreeOfSaturation
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PracticalReserveCapacity
             Get
                 Return _PracticalReserveCapacity
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode
+        <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedFlowEnteringLTS
             Get
                 Return _CalculatedFlowEnteringLTS
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode
+        <Core.CollectionItem(True, False)> Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.CalculatedSatFlow
             Get
                 Return _CalculatedSatFlow
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property ActualGreen() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property ActualGreen() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.ActualGreen
             Get
                 Return _ActualGreen
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem
+        <Core.CollectionItem(True, False)> Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+        <Core.CollectionItem(True, False)> Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.MeanMaxQueue
             Get
                 Return _MeanMaxQueue
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.UtilisedStorage
             Get
                 Return _UtilisedStorage
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property WeightedCostOfStops() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.WeightedCostOfStops
             Get
                 Return _WeightedCostOfStops
             End Get
         End Property
-        <Core.CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get
@@ -186,7 +186,7 @@ Namespace TransytResults
 #Region " IDisposable Support "
         Private m_IsDisposed As Boolean = False ' To detect redundant calls
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return m_IsDisposed
             End Get

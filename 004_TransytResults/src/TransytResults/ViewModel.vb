@@ -268,7 +268,7 @@ Public Class JourneyTimesResults6
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
-    Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me.disposedValue
         End Get
@@ -280,7 +280,7 @@ Public Class JourneyTimesResults6
 
     'Allow access to properties
     <CollectionItem(True, False)>
-    Public ReadOnly Property DistanceTravelled() As DoubleField
+    Public ReadOnly Property DistanceTravelled() As DoubleField Implements IResultsJourneyTimes.DistanceTravelled
         Get
             Return _DistanceTravelled
         End Get
@@ -288,7 +288,7 @@ Public Class JourneyTimesResults6
     Private WithEvents _DistanceTravelled As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property TimeSpent() As DoubleField
+    Public ReadOnly Property TimeSpent() As DoubleField Implements IResultsJourneyTimes.TimeSpent
         Get
             Return _TimeSpent
         End Get
@@ -296,7 +296,7 @@ Public Class JourneyTimesResults6
     Private WithEvents _TimeSpent As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanJourneySpeed() As SpeedNode
+    Public ReadOnly Property MeanJourneySpeed() As SpeedNode Implements IResultsJourneyTimes.MeanJourneySpeed
         Get
             Return _MeanJourneySpeed
         End Get
@@ -304,7 +304,7 @@ Public Class JourneyTimesResults6
     Private WithEvents _MeanJourneySpeed As SpeedNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property JourneyTimePerPCU() As DoubleField
+    Public ReadOnly Property JourneyTimePerPCU() As DoubleField Implements IResultsJourneyTimes.JourneyTimePerPCU
         Get
             Return _JourneyTimePerPCU
         End Get
@@ -312,7 +312,7 @@ Public Class JourneyTimesResults6
     Private WithEvents _JourneyTimePerPCU As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property RouteJourneyTime() As DoubleField
+    Public ReadOnly Property RouteJourneyTime() As DoubleField Implements IResultsJourneyTimes.RouteJourneyTime
         Get
             Return _RouteJourneyTime
         End Get
@@ -592,7 +592,7 @@ Public Class FlareResults8
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
-    Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me.disposedValue
         End Get
@@ -604,7 +604,7 @@ Public Class FlareResults8
 
     'Allow access to properties
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlarePresent() As BoolDataItem
+    Public ReadOnly Property FlarePresent() As BoolDataItem Implements IResultsFlare.FlarePresent
         Get
             Return _FlarePresent
         End Get
@@ -612,7 +612,7 @@ Public Class FlareResults8
     Private WithEvents _FlarePresent As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlareComponents() As MetaString
+    Public ReadOnly Property FlareComponents() As MetaString Implements IResultsFlare.FlareComponents
         Get
             Return _FlareComponents
         End Get
@@ -620,7 +620,7 @@ Public Class FlareResults8
     Private WithEvents _FlareComponents As MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property DegreeOfSaturation() As DoubleField
+    Public ReadOnly Property DegreeOfSaturation() As DoubleField Implements IResultsFlare.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
@@ -628,7 +628,7 @@ Public Class FlareResults8
     Private WithEvents _DegreeOfSaturation As DoubleField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property MeanMaxQueue() As ScalarNode
+    Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements IResultsFlare.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
@@ -636,7 +636,7 @@ Public Class FlareResults8
     Private WithEvents _MeanMaxQueue As ScalarNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedCapacity() As FlowPcuNode
+    Public ReadOnly Property CalculatedCapacity() As FlowPcuNode Implements IResultsFlare.CalculatedCapacity
         Get
             Return _CalculatedCapacity
         End Get
@@ -644,7 +644,7 @@ Public Class FlareResults8
     Private WithEvents _CalculatedCapacity As FlowPcuNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property PracticalReserveCapacity() As DoubleField
+    Public ReadOnly Property PracticalReserveCapacity() As DoubleField Implements IResultsFlare.PracticalReserveCapacity
         Get
             Return _PracticalReserveCapacity
         End Get

@@ -36,7 +36,7 @@ Public Class WalkOnRedData2
 	End Property
 
 	''' <summary>Record the schema for this class</summary>
-	Public ReadOnly Property Schema As SchemaElement
+	Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 
 	''' <summary>Pedestrian Traffic Direction</summary>
 	Private WithEvents _PedestrianTrafficDirection As FirstVehicleDirectionSetting
@@ -213,7 +213,7 @@ Public Class WalkOnRedData2
 
 		Private disposedValue As Boolean
 
-		Public ReadOnly Property IsDisposed As Boolean
+		Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return disposedValue
 			End Get

@@ -39,7 +39,7 @@ Namespace TransytResults
 			End Get
 		End Property
 
-		Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+		Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 			Get
 				Return m_Schema
 			End Get
@@ -200,7 +200,7 @@ Namespace TransytResults
 
 		End Sub
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 			Get
 				Return m_IsDisposed
 			End Get

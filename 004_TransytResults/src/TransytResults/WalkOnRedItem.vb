@@ -30,7 +30,7 @@ Namespace TransytResults
             End Get
         End Property
         Private ReadOnly _schema As SchemaElement
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -190,7 +190,7 @@ Namespace TransytResults
 
         End Sub
         Private _isDisposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

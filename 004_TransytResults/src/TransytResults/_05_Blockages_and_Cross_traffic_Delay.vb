@@ -90,7 +90,7 @@ Public Class PathSegmentFlares
 
 #Region "IDisposable Support"
 
-	Public ReadOnly Property IsDisposed As Boolean Implements Core.IHierarchyNode.IsDisposed
+	Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return _isdisposed
 		End Get
@@ -381,7 +381,7 @@ Public Class Flare2
 
 #Region "IDisposable Support"
 
-	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return _isdisposed
 		End Get

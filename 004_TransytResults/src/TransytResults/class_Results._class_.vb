@@ -33,7 +33,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return schemaValue
             End Get
@@ -45,7 +45,7 @@ Namespace TransytResults
         ''' </summary>
         ''' <value>  <c>True</c> if the object is a member of a collection.</value>
         ''' <remarks>  Internal use only.</remarks>
-        Public Property IsInCollection() As Boolean Implements IHierarchyNode.IsInCollection
+        Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
             Get
                 Return isInCollectionValue
             End Get
@@ -67,7 +67,7 @@ Namespace TransytResults
         ''' </summary>
         ''' <value>Time segment</value>
         <CollectionItem(True, False)>
-        Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField
+        Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField Implements ITimeSegmentItem.AttTimesegment, ILTSResults.AttTimesegment
             Get
                 Return _AttTimeSegment
             End Get
@@ -285,7 +285,7 @@ Namespace TransytResults
 
         Private disposedValue As Boolean = False
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

@@ -29,7 +29,7 @@ Public Class NormalFlowSet
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -37,7 +37,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _PermittedFlowType As DataTypes.BoolDataItem
     <CollectionItem(True, False)> _
-    Public ReadOnly Property PermittedFlowType() As DataTypes.BoolDataItem
+    Public ReadOnly Property PermittedFlowType() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.PermittedFlowType
         Get
             Return _PermittedFlowType
         End Get
@@ -45,7 +45,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _AllocationType As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType
     <CollectionItem(True, False)> _
-    Public ReadOnly Property AllocationType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType
+    Public ReadOnly Property AllocationType() As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.AllocationType
         Get
             Return _AllocationType
         End Get
@@ -53,7 +53,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _DisabledType As DisabledTypeSetting
     <CollectionItem(True, False)> _
-    Public ReadOnly Property DisabledType() As DisabledTypeSetting
+    Public ReadOnly Property DisabledType() As DisabledTypeSetting Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.DisabledType
         Get
             Return _DisabledType
         End Get
@@ -61,7 +61,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _Percentage As DataTypes.IntNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Percentage() As DataTypes.IntNode
+    Public ReadOnly Property Percentage() As DataTypes.IntNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.Percentage
         Get
             Return _Percentage
         End Get
@@ -69,7 +69,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _FixedFlow As DataTypes.PcuFlowItem
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FixedFlow() As DataTypes.PcuFlowItem
+    Public ReadOnly Property FixedFlow() As DataTypes.PcuFlowItem Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlow
         Get
             Return _FixedFlow
         End Get
@@ -77,7 +77,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _FixedFlowPCU As DataTypes.FlowPcuNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FixedFlowPCU() As DataTypes.FlowPcuNode
+    Public ReadOnly Property FixedFlowPCU() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlowPCU
         Get
             Return _FixedFlowPCU
         End Get
@@ -85,7 +85,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _FixedFlowVeh As DataTypes.FlowNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property FixedFlowVeh() As DataTypes.FlowNode
+    Public ReadOnly Property FixedFlowVeh() As DataTypes.FlowNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.FixedFlowVeh
         Get
             Return _FixedFlowVeh
         End Get
@@ -93,7 +93,7 @@ Public Class NormalFlowSet
 
     Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements TRANSYTDataModel.TRANSYTData.IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -207,7 +207,7 @@ Public Class NormalFlowSet
 #Region "IDisposable Support"
     Private _isDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

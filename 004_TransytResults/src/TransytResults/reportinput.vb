@@ -32,7 +32,7 @@ Public Class ReportInput
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema, Core.IModelObject.Schema
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -208,7 +208,7 @@ Public Class ReportInput
 
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

@@ -33,7 +33,7 @@ Namespace App.Stoplines
                 Return Me._givewayData
             End Get
         End Property
-        Public ReadOnly Property InputData As NetworkModel.Approach
+        Public ReadOnly Property InputData As NetworkModel.Approach Implements IStoplineSet.InputData
             Get
                 Return Me._inputData
             End Get

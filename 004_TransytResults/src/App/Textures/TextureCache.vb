@@ -138,7 +138,7 @@ Public Class TextureCache
             End Get
         End Property
 
-        Public ReadOnly Property bitmap As Bitmap
+        Public ReadOnly Property bitmap As Bitmap Implements IImageItem.bitmap
             Get
                 Return _bitmap
             End Get

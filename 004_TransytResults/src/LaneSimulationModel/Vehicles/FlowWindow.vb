@@ -33,7 +33,7 @@ Namespace LaneSimulationModel.Vehicles
         ''' <summary>
         ''' Sums every movement, giving FlowRate.Zero when the window was built with no movements.
         ''' </summary>
-        Public ReadOnly Property TotalFlow() As FlowRate
+        Public ReadOnly Property TotalFlow() As FlowRate Implements IFlowSource.TotalFlow
             Get
                 Dim scalar As FlowRate = FlowRate.Zero
                 For Each movement As TrafficStreamPair In _flows.Keys

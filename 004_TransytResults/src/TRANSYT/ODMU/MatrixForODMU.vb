@@ -164,7 +164,7 @@ Public Class MatrixForODMU
     ''' The returned list is the live instance. Rebuild clears and refills it, so anyone holding it
     ''' sees the new values.
     ''' </summary>
-    Public ReadOnly Property FlowValues As List(Of List(Of Single))
+    Public ReadOnly Property FlowValues As List(Of List(Of Single)) Implements FlowAllocation.ILinkFlowSource.FlowValues
         Get
             Return list_3
         End Get
@@ -173,7 +173,7 @@ Public Class MatrixForODMU
     ''' <summary>
     ''' Unlike the ratio calculation, blank stream names are kept here.
     ''' </summary>
-    Public ReadOnly Property PathItemsWithObservedFlows As List(Of String)
+    Public ReadOnly Property PathItemsWithObservedFlows As List(Of String) Implements FlowAllocation.ILinkFlowSource.PathItemsWithObservedFlows
         Get
             PathItemsWithObservedFlows = New List(Of String)
 
@@ -189,13 +189,13 @@ Public Class MatrixForODMU
     ''' <summary>
     ''' This is the live dictionary, refilled on each Rebuild.
     ''' </summary>
-    Public ReadOnly Property LinkFlowRatios As Dictionary(Of String, Single)
+    Public ReadOnly Property LinkFlowRatios As Dictionary(Of String, Single) Implements FlowAllocation.ILinkFlowSource.LinkFlowRatios
         Get
             Return dictionary_1
         End Get
     End Property
 
-    Public ReadOnly Property LinkFlows As Dictionary(Of String, FrameworkModelUnits.Flow.UnitFlowPCU)
+    Public ReadOnly Property LinkFlows As Dictionary(Of String, FrameworkModelUnits.Flow.UnitFlowPCU) Implements FlowAllocation.ILinkFlowSource.LinkFlows
         Get
             Return dictionary_0
         End Get

@@ -54,7 +54,7 @@ Partial Public Class ODMUMatrixForLocalFlowAllocation
             Return _pathItemsWithObservedFlows
         End Get
     End Property
-    Public ReadOnly Property FlowValues() As List(Of System.Collections.Generic.List(Of Single))
+    Public ReadOnly Property FlowValues() As List(Of System.Collections.Generic.List(Of Single)) Implements FlowAllocation.ILinkFlowSource.FlowValues
         Get
             Return _flowValues
         End Get

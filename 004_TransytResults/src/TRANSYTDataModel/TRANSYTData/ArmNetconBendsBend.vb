@@ -239,7 +239,7 @@ Public Class ArmNetconBendsBend
     End Property
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Position() As MetaVector Implements IBend2.Position
+    Public ReadOnly Property Position() As MetaVector Implements IBend2.Position, IBend.Position
         Get
             Return _Position
         End Get

@@ -425,7 +425,7 @@ Public Class AssignmentMatrixPathsPath
 
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

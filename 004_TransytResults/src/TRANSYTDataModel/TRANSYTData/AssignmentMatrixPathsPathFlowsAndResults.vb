@@ -876,7 +876,7 @@ Public Class AssignmentMatrixPathsPathFlowsAndResults
 
 #Region "IDisposable Implementation"
     ''' <summary>True once the instance has been disposed.</summary>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_DisposeHasBeenRun
         End Get

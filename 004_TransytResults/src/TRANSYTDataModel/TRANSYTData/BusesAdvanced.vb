@@ -84,7 +84,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		Private disposedValue As Boolean ' To detect redundant calls
 
 		' IDisposable
-		Public ReadOnly Property IsDisposed As Boolean
+		Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return disposedValue
 			End Get

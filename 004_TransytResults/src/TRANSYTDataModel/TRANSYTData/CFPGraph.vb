@@ -23,7 +23,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -84,7 +84,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #Region " IDisposable "
         '''<summary>Has Dispose Already Been Called</summary>
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -772,7 +772,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' </summary>
         Private disposedValue As Boolean ' To detect redundant calls
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return Me.disposedValue
             End Get

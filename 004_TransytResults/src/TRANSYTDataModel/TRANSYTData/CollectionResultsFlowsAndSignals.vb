@@ -292,7 +292,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region "Dispose"
         Private _disposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

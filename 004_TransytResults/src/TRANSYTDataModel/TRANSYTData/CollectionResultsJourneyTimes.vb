@@ -36,42 +36,42 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private ReadOnly StaticSchema As SchemaModel.SchemaElement
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return Me.StaticSchema
             End Get
         End Property
 
         Private WithEvents _DistanceTravelled As DataTypes.DoubleField
-        <Core.CollectionItem(True, False)> Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.DistanceTravelled
             Get
                 Return Me._DistanceTravelled
             End Get
         End Property
 
         Private WithEvents _TimeSpent As DataTypes.DoubleField
-        <Core.CollectionItem(True, False)> Public ReadOnly Property TimeSpent() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property TimeSpent() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.TimeSpent
             Get
                 Return Me._TimeSpent
             End Get
         End Property
 
         Private WithEvents _MeanJourneySpeed As DataTypes.SpeedNode
-        <Core.CollectionItem(True, False)> Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode
+        <Core.CollectionItem(True, False)> Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.MeanJourneySpeed
             Get
                 Return Me._MeanJourneySpeed
             End Get
         End Property
 
         Private WithEvents _JourneyTimePerPCU As DataTypes.DoubleField
-        <Core.CollectionItem(True, False)> Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.JourneyTimePerPCU
             Get
                 Return Me._JourneyTimePerPCU
             End Get
         End Property
 
         Private WithEvents _RouteJourneyTime As DataTypes.DoubleField
-        <Core.CollectionItem(True, False)> Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField
+        <Core.CollectionItem(True, False)> Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.RouteJourneyTime
             Get
                 Return Me._RouteJourneyTime
             End Get
@@ -128,7 +128,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #Region " IDisposable Support "
         Private _IsDisposed As Boolean
         Public ReadOnly Property IsDisposed() As Boolean _
-        Implements Core.IHierarchyNode.IsDisposed
+        Implements Core.IModelObject.IsDisposed
             Get
                 Return Me._IsDisposed
             End Get

@@ -42,91 +42,91 @@ Public Class CollectionResultsQueuesAndBlocking
   End Property
   Private WithEvents _InitialQueue As ScalarNode
   <CollectionItem(True, False)> _
-  Public ReadOnly Property InitialQueue() As ScalarNode
+  Public ReadOnly Property InitialQueue() As ScalarNode Implements IResultsQueuesAndBlocking.InitialQueue
     Get
       Return Me._InitialQueue
     End Get
   End Property
   Private WithEvents _MeanMaxQueue As ScalarNode
   <CollectionItem(True, False)> _
-  Public ReadOnly Property MeanMaxQueue() As ScalarNode
+  Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements IResultsQueuesAndBlocking.MeanMaxQueue
     Get
       Return Me._MeanMaxQueue
     End Get
   End Property
   Private WithEvents _MaxQueueStorage As ScalarNode
   <CollectionItem(True, False)> _
-  Public ReadOnly Property MaxQueueStorage() As ScalarNode
+  Public ReadOnly Property MaxQueueStorage() As ScalarNode Implements IResultsQueuesAndBlocking.MaxQueueStorage
     Get
       Return Me._MaxQueueStorage
     End Get
   End Property
   Private WithEvents _UtilisedStorage As DoubleField
   <CollectionItem(True, False)> _
-  Public ReadOnly Property UtilisedStorage() As DoubleField
+  Public ReadOnly Property UtilisedStorage() As DoubleField Implements IResultsQueuesAndBlocking.UtilisedStorage
     Get
       Return Me._UtilisedStorage
     End Get
   End Property
   Private WithEvents _AverageLinkExcessQueue As ScalarNode
   <CollectionItem(True, False)> _
-  Public ReadOnly Property AverageLinkExcessQueue() As ScalarNode
+  Public ReadOnly Property AverageLinkExcessQueue() As ScalarNode Implements IResultsQueuesAndBlocking.AverageLinkExcessQueue
     Get
       Return Me._AverageLinkExcessQueue
     End Get
   End Property
   Private WithEvents _AverageLimitExcessQueue As ScalarNode
   <CollectionItem(True, False)> _
-  Public ReadOnly Property AverageLimitExcessQueue() As ScalarNode
+  Public ReadOnly Property AverageLimitExcessQueue() As ScalarNode Implements IResultsQueuesAndBlocking.AverageLimitExcessQueue
     Get
       Return Me._AverageLimitExcessQueue
     End Get
   End Property
   Private WithEvents _ExcessQueuePenalty As DoubleField
   <CollectionItem(True, False)> _
-  Public ReadOnly Property ExcessQueuePenalty() As DoubleField
+  Public ReadOnly Property ExcessQueuePenalty() As DoubleField Implements IResultsQueuesAndBlocking.ExcessQueuePenalty
     Get
       Return Me._ExcessQueuePenalty
     End Get
   End Property
   Private WithEvents _MaxEndOfGreenQueue As ScalarNode
   <CollectionItem(True, False)> _
-  Public ReadOnly Property MaxEndOfGreenQueue() As ScalarNode
+  Public ReadOnly Property MaxEndOfGreenQueue() As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfGreenQueue
     Get
       Return Me._MaxEndOfGreenQueue
     End Get
   End Property
   Private WithEvents _MaxEndOfRedQueue As ScalarNode
   <CollectionItem(True, False)> _
-  Public ReadOnly Property MaxEndOfRedQueue() As ScalarNode
+  Public ReadOnly Property MaxEndOfRedQueue() As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfRedQueue
     Get
       Return Me._MaxEndOfRedQueue
     End Get
   End Property
   Private WithEvents _WastedTimeStarvation As DoubleField
   <CollectionItem(True, False)> _
-  Public ReadOnly Property WastedTimeStarvation() As DoubleField
+  Public ReadOnly Property WastedTimeStarvation() As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeStarvation
     Get
       Return Me._WastedTimeStarvation
     End Get
   End Property
   Private WithEvents _WastedTimeBlockingBack As DoubleField
   <CollectionItem(True, False)> _
-  Public ReadOnly Property WastedTimeBlockingBack() As DoubleField
+  Public ReadOnly Property WastedTimeBlockingBack() As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeBlockingBack
     Get
       Return Me._WastedTimeBlockingBack
     End Get
   End Property
   Private WithEvents _WastedTimeTotal As DoubleField
   <CollectionItem(True, False)> _
-  Public ReadOnly Property WastedTimeTotal() As DoubleField
+  Public ReadOnly Property WastedTimeTotal() As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeTotal
     Get
       Return Me._WastedTimeTotal
     End Get
   End Property
   Private WithEvents _EstimatedBlocking As BoolDataItem
   <CollectionItem(True, False)> _
-  Public ReadOnly Property EstimatedBlocking() As BoolDataItem
+  Public ReadOnly Property EstimatedBlocking() As BoolDataItem Implements IResultsQueuesAndBlocking.EstimatedBlocking
     Get
       Return Me._EstimatedBlocking
     End Get
@@ -198,7 +198,7 @@ Public Class CollectionResultsQueuesAndBlocking
   End Sub
 
   Private _IsDisposed As Boolean
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
     Get
       Return Me._IsDisposed
     End Get

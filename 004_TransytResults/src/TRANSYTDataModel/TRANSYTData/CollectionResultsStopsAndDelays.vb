@@ -58,98 +58,98 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanCruiseTimePerPCU() As DoubleField
+        Public ReadOnly Property MeanCruiseTimePerPCU() As DoubleField Implements IResultsStopsAndDelays.MeanCruiseTimePerPCU
             Get
                 Return _MeanCruiseTimePerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property SignalledLoS() As MetaString
+        Public ReadOnly Property SignalledLoS() As MetaString Implements IResultsStopsAndDelays.SignalledLoS
             Get
                 Return _SignalledLoS
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem
+        Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem Implements IResultsStopsAndDelays.MeanDelayPerPCU
             Get
                 Return _MeanDelayPerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UniformDelay() As NestedMeasureNode
+        Public ReadOnly Property UniformDelay() As NestedMeasureNode Implements IResultsStopsAndDelays.UniformDelay
             Get
                 Return _UniformDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property RandomPlusOversatDelay() As NestedMeasureNode
+        Public ReadOnly Property RandomPlusOversatDelay() As NestedMeasureNode Implements IResultsStopsAndDelays.RandomPlusOversatDelay
             Get
                 Return _RandomPlusOversatDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalDelay() As NestedMeasureNode
+        Public ReadOnly Property TotalDelay() As NestedMeasureNode Implements IResultsStopsAndDelays.TotalDelay
             Get
                 Return _TotalDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedCostOfDelay() As DoubleField
+        Public ReadOnly Property UnweightedCostOfDelay() As DoubleField Implements IResultsStopsAndDelays.UnweightedCostOfDelay
             Get
                 Return _UnweightedCostOfDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfDelay() As DoubleField
+        Public ReadOnly Property WeightedCostOfDelay() As DoubleField Implements IResultsStopsAndDelays.WeightedCostOfDelay
             Get
                 Return _WeightedCostOfDelay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanStopsPerPCU() As DoubleField
+        Public ReadOnly Property MeanStopsPerPCU() As DoubleField Implements IResultsStopsAndDelays.MeanStopsPerPCU
             Get
                 Return _MeanStopsPerPCU
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UniformStops() As DoubleField
+        Public ReadOnly Property UniformStops() As DoubleField Implements IResultsStopsAndDelays.UniformStops
             Get
                 Return _UniformStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property RandomStops() As DoubleField
+        Public ReadOnly Property RandomStops() As DoubleField Implements IResultsStopsAndDelays.RandomStops
             Get
                 Return _RandomStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TotalStops() As DoubleField
+        Public ReadOnly Property TotalStops() As DoubleField Implements IResultsStopsAndDelays.TotalStops
             Get
                 Return _TotalStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedCostOfStops() As DoubleField
+        Public ReadOnly Property UnweightedCostOfStops() As DoubleField Implements IResultsStopsAndDelays.UnweightedCostOfStops
             Get
                 Return _UnweightedCostOfStops
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WeightedCostOfStops() As DoubleField
+        Public ReadOnly Property WeightedCostOfStops() As DoubleField Implements IResultsStopsAndDelays.WeightedCostOfStops
             Get
                 Return _WeightedCostOfStops
             End Get

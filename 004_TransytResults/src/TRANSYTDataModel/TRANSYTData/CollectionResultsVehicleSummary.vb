@@ -24,7 +24,7 @@ Public Class CollectionResultsVehicleSummary
     End Property
 
     Private ReadOnly mschSchema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return mschSchema
         End Get
@@ -32,7 +32,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _SignalledLoS As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property SignalledLoS() As Framework.DataModel.Types.MetaString Implements IResultsVehicleSummary.SignalledLoS
         Get
             Return _SignalledLoS
         End Get
@@ -41,7 +41,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _DegreeOfSaturation As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+    Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements IResultsVehicleSummary.DegreeOfSaturation
         Get
             Return _DegreeOfSaturation
         End Get
@@ -50,7 +50,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _PracticalReserveCapacity As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField
+    Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField Implements IResultsVehicleSummary.PracticalReserveCapacity
         Get
             Return _PracticalReserveCapacity
         End Get
@@ -59,7 +59,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _CalculatedFlowEnteringLTS As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode
+    Public ReadOnly Property CalculatedFlowEnteringLTS() As DataTypes.FlowPcuNode Implements IResultsVehicleSummary.CalculatedFlowEnteringLTS
         Get
             Return _CalculatedFlowEnteringLTS
         End Get
@@ -68,7 +68,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _CalculatedSatFlow As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode
+    Public ReadOnly Property CalculatedSatFlow() As DataTypes.FlowPcuNode Implements IResultsVehicleSummary.CalculatedSatFlow
         Get
             Return _CalculatedSatFlow
         End Get
@@ -77,7 +77,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _ActualGreen As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ActualGreen() As DataTypes.DoubleField
+    Public ReadOnly Property ActualGreen() As DataTypes.DoubleField Implements IResultsVehicleSummary.ActualGreen
         Get
             Return _ActualGreen
         End Get
@@ -86,7 +86,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _MeanDelayPerPCU As DataTypes.VehicleFlowItem
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem
+    Public ReadOnly Property MeanDelayPerPCU() As DataTypes.VehicleFlowItem Implements IResultsVehicleSummary.MeanDelayPerPCU
         Get
             Return _MeanDelayPerPCU
         End Get
@@ -95,7 +95,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _MeanMaxQueue As DataTypes.ScalarNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+    Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements IResultsVehicleSummary.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
@@ -104,7 +104,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _UtilisedStorage As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField
+    Public ReadOnly Property UtilisedStorage() As DataTypes.DoubleField Implements IResultsVehicleSummary.UtilisedStorage
         Get
             Return _UtilisedStorage
         End Get
@@ -113,7 +113,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _WeightedCostOfDelay As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField
+    Public ReadOnly Property WeightedCostOfDelay() As DataTypes.DoubleField Implements IResultsVehicleSummary.WeightedCostOfDelay
         Get
             Return _WeightedCostOfDelay
         End Get
@@ -122,7 +122,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _WeightedCostOfStops As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property WeightedCostOfStops() As DataTypes.DoubleField
+    Public ReadOnly Property WeightedCostOfStops() As DataTypes.DoubleField Implements IResultsVehicleSummary.WeightedCostOfStops
         Get
             Return _WeightedCostOfStops
         End Get
@@ -131,7 +131,7 @@ Public Class CollectionResultsVehicleSummary
 
     Private WithEvents _PerformanceIndex As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField
+    Public ReadOnly Property PerformanceIndex() As DataTypes.DoubleField Implements IResultsVehicleSummary.PerformanceIndex
         Get
             Return _PerformanceIndex
         End Get
@@ -215,7 +215,7 @@ Public Class CollectionResultsVehicleSummary
 
 
     Private mblnDisposed As Boolean
-    ReadOnly Property IsDisposed() As Boolean
+    ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return mblnDisposed
         End Get

@@ -72,7 +72,7 @@ Public Class ControllerStream
     Private WithEvents _Description As MetaString
 
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Description() As MetaString Implements INamedItem.Description, IIntersection.Description
+    Public ReadOnly Property Description() As MetaString Implements IIntersection.Description
         Get
             Return _Description
         End Get
@@ -473,7 +473,7 @@ Public Class ControllerStream
 
 #Region "IDisposable Support"
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -554,7 +554,7 @@ Public Class ControllerStream
 
 #Region " IDisposable Support "
     ' This code added by Visual Basic to correctly implement the disposable pattern.
-    Public Sub Dispose() Implements IDisposable.Dispose, IHierarchyNode.Dispose ' - disposes all objects in the data model
+    Public Sub Dispose() Implements IDisposable.Dispose ' - disposes all objects in the data model
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub

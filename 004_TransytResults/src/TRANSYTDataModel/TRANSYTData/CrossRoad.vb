@@ -457,7 +457,7 @@ Public Class CrossRoad
     End Sub
 
     Private _isDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

@@ -40,7 +40,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #End Region
 
 #Region " Schema "
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -684,7 +684,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         ' The class is already cleaned up, so don't clean it up again.
         Private _IsDisposed As Boolean
-        ReadOnly Property IsDisposed() As Boolean
+        ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -96,126 +96,126 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Name As MetaString Implements INamedItem.Name
+        Public ReadOnly Property Name As MetaString Implements INamedItem.Name, ILink.Name
             Get
                 Return _Name
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Description As MetaString
+        Public ReadOnly Property Description As MetaString Implements ILink.Description
             Get
                 Return _Description
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TrafficNode As MetaString
+        Public ReadOnly Property TrafficNode As MetaString Implements ILink.TrafficNode
             Get
                 Return _TrafficNode
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Length As DistanceNode
+        Public ReadOnly Property Length As DistanceNode Implements ILink.Length
             Get
                 Return _Length
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property HasRestrictedFlow As BoolDataItem
+        Public ReadOnly Property HasRestrictedFlow As BoolDataItem Implements ILink.HasRestrictedFlow
             Get
                 Return _HasRestrictedFlow
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UseRR67 As BoolDataItem
+        Public ReadOnly Property UseRR67 As BoolDataItem Implements ILink.UseRR67
             Get
                 Return _UseRR67
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property SaturationFlow As FlowPcuNode
+        Public ReadOnly Property SaturationFlow As FlowPcuNode Implements ILink.SaturationFlow
             Get
                 Return _SaturationFlow
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property CellSaturationFlow As FlowPcuNode
+        Public ReadOnly Property CellSaturationFlow As FlowPcuNode Implements ILink.CellSaturationFlow
             Get
                 Return _CellSaturationFlow
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property IsSignalControlled As BoolDataItem
+        Public ReadOnly Property IsSignalControlled As BoolDataItem Implements ILink.IsSignalControlled
             Get
                 Return _IsSignalControlled
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property IsGiveWay As BoolDataItem
+        Public ReadOnly Property IsGiveWay As BoolDataItem Implements ILink.IsGiveWay
             Get
                 Return _IsGiveWay
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TrafficType As TrafficTypeSetting2
+        Public ReadOnly Property TrafficType As TrafficTypeSetting2 Implements ILink.TrafficType
             Get
                 Return _TrafficType
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property AllowWalkOnRed As BoolDataItem
+        Public ReadOnly Property AllowWalkOnRed As BoolDataItem Implements ILink.AllowWalkOnRed
             Get
                 Return _AllowWalkOnRed
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property IsMinorShared As BoolDataItem
+        Public ReadOnly Property IsMinorShared As BoolDataItem Implements ILink.IsMinorShared
             Get
                 Return _IsMinorShared
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MajorLink As MetaString
+        Public ReadOnly Property MajorLink As MetaString Implements ILink.MajorLink
             Get
                 Return _MajorLink
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property EnableTrafficTurningOnRed As BoolDataItem
+        Public ReadOnly Property EnableTrafficTurningOnRed As BoolDataItem Implements ILink.EnableTrafficTurningOnRed
             Get
                 Return _EnableTrafficTurningOnRed
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TrafficTurningFlowOnRed As FlowPcuNode
+        Public ReadOnly Property TrafficTurningFlowOnRed As FlowPcuNode Implements ILink.TrafficTurningFlowOnRed
             Get
                 Return _TrafficTurningFlowOnRed
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property IncludeInTxC As BoolDataItem
+        Public ReadOnly Property IncludeInTxC As BoolDataItem Implements ILink.IncludeInTxC
             Get
                 Return _IncludeInTxC
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property FirstDetectorLocation As DistanceNode
+        Public ReadOnly Property FirstDetectorLocation As DistanceNode Implements ILink.FirstDetectorLocation
             Get
                 Return _FirstDetectorLocation
             End Get
@@ -359,14 +359,14 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem
+        Public ReadOnly Property AnalysisSetDataGroup As SimpleDataItem Implements ILink.AnalysisSetDataGroup
             Get
                 Return _AnalysisSetDataGroup
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property ResultSetDataGroup As ResultSetField
+        Public ReadOnly Property ResultSetDataGroup As ResultSetField Implements ILink.ResultSetDataGroup
             Get
                 Return _ResultSetDataGroup
             End Get
@@ -490,7 +490,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _ResultSetDataGroup = New ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

@@ -84,126 +84,126 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements Core.INamedItem.Name
+        Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements Core.INamedItem.Name, ILink.Name
             Get
                 Return _Name
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property Description As Framework.DataModel.Types.MetaString Implements ILink.Description
             Get
                 Return _Description
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TrafficNode As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property TrafficNode As Framework.DataModel.Types.MetaString Implements ILink.TrafficNode
             Get
                 Return _TrafficNode
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Length As DataTypes.DistanceNode
+        Public ReadOnly Property Length As DataTypes.DistanceNode Implements ILink.Length
             Get
                 Return _Length
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property HasRestrictedFlow As DataTypes.BoolDataItem
+        Public ReadOnly Property HasRestrictedFlow As DataTypes.BoolDataItem Implements ILink.HasRestrictedFlow
             Get
                 Return _HasRestrictedFlow
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property UseRR67 As DataTypes.BoolDataItem
+        Public ReadOnly Property UseRR67 As DataTypes.BoolDataItem Implements ILink.UseRR67
             Get
                 Return _UseRR67
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property SaturationFlow As DataTypes.FlowPcuNode
+        Public ReadOnly Property SaturationFlow As DataTypes.FlowPcuNode Implements ILink.SaturationFlow
             Get
                 Return _SaturationFlow
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property CellSaturationFlow As DataTypes.FlowPcuNode
+        Public ReadOnly Property CellSaturationFlow As DataTypes.FlowPcuNode Implements ILink.CellSaturationFlow
             Get
                 Return _CellSaturationFlow
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property IsSignalControlled As DataTypes.BoolDataItem
+        Public ReadOnly Property IsSignalControlled As DataTypes.BoolDataItem Implements ILink.IsSignalControlled
             Get
                 Return _IsSignalControlled
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property IsGiveWay As DataTypes.BoolDataItem
+        Public ReadOnly Property IsGiveWay As DataTypes.BoolDataItem Implements ILink.IsGiveWay
             Get
                 Return _IsGiveWay
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TrafficType As TransytResults.TrafficTypeSetting2
+        Public ReadOnly Property TrafficType As TransytResults.TrafficTypeSetting2 Implements ILink.TrafficType
             Get
                 Return _TrafficType
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property AllowWalkOnRed As DataTypes.BoolDataItem
+        Public ReadOnly Property AllowWalkOnRed As DataTypes.BoolDataItem Implements ILink.AllowWalkOnRed
             Get
                 Return _AllowWalkOnRed
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property IsMinorShared As DataTypes.BoolDataItem
+        Public ReadOnly Property IsMinorShared As DataTypes.BoolDataItem Implements ILink.IsMinorShared
             Get
                 Return _IsMinorShared
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MajorLink As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property MajorLink As Framework.DataModel.Types.MetaString Implements ILink.MajorLink
             Get
                 Return _MajorLink
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property EnableTrafficTurningOnRed As DataTypes.BoolDataItem
+        Public ReadOnly Property EnableTrafficTurningOnRed As DataTypes.BoolDataItem Implements ILink.EnableTrafficTurningOnRed
             Get
                 Return _EnableTrafficTurningOnRed
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TrafficTurningFlowOnRed As DataTypes.FlowPcuNode
+        Public ReadOnly Property TrafficTurningFlowOnRed As DataTypes.FlowPcuNode Implements ILink.TrafficTurningFlowOnRed
             Get
                 Return _TrafficTurningFlowOnRed
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property IncludeInTxC As DataTypes.BoolDataItem
+        Public ReadOnly Property IncludeInTxC As DataTypes.BoolDataItem Implements ILink.IncludeInTxC
             Get
                 Return _IncludeInTxC
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FirstDetectorLocation As DataTypes.DistanceNode
+        Public ReadOnly Property FirstDetectorLocation As DataTypes.DistanceNode Implements ILink.FirstDetectorLocation
             Get
                 Return _FirstDetectorLocation
             End Get
@@ -340,14 +340,14 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem
+        Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem Implements ILink.AnalysisSetDataGroup
             Get
                 Return _AnalysisSetDataGroup
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
+        Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField Implements ILink.ResultSetDataGroup
             Get
                 Return _ResultSetDataGroup
             End Get
@@ -466,7 +466,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _ResultSetDataGroup = New DataTypes.ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

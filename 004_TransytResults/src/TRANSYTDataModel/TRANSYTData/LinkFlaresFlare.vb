@@ -39,13 +39,13 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
 
-        Public ReadOnly Property Schema As SchemaElement
-        Public Property IsInCollection As Boolean = False
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
+        Public Property IsInCollection As Boolean = False Implements IMembershipItem.IsInCollection
 
 
         Private WithEvents _AttIndex As ResultIntField
         <CollectionItem(True, False)>
-        Public ReadOnly Property Index As ResultIntField
+        Public ReadOnly Property Index As ResultIntField Implements IHasIndex.Index
             Get
                 Return _AttIndex
             End Get
@@ -174,7 +174,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

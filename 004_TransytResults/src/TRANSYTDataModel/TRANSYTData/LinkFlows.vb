@@ -78,7 +78,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Detectors = New MetaCSV(Me, itemToClone._Detectors.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get
@@ -272,7 +272,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Phase2 = New MetaString(Me, itemToClone._Phase2.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

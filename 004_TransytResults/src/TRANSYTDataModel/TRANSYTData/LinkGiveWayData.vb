@@ -420,7 +420,7 @@ Public Class LinkGiveWayData
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return Me._IsDisposed
         End Get

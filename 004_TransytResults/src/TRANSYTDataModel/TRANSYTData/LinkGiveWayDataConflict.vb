@@ -194,7 +194,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         End Sub
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -370,7 +370,7 @@ Public Class LinkModelling
     ''' <summary>
     ''' True after any call to Dispose(Boolean), including one with disposing set to False.
     ''' </summary>
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return bIsDisposed
         End Get

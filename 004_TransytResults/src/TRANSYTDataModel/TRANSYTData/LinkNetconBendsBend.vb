@@ -53,14 +53,14 @@ Public Class LinkNetconBendsBend
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Index As ResultIntField
+    Public ReadOnly Property Index As ResultIntField Implements IHasIndex.Index
         Get
             Return _AttIndex
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Position As MetaVector Implements IBend2.Position
+    Public ReadOnly Property Position As MetaVector Implements IBend2.Position, IBend.Position
         Get
             Return _Position
         End Get
@@ -95,7 +95,7 @@ Public Class LinkNetconBendsBend
         _Position = New MetaVector(Me, itemToClone._Position.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

@@ -55,10 +55,10 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Return _Schema
             End Get
         End Property
-        Public Property IsInCollection() As Boolean = False Implements IHierarchyNode.IsInCollection
+        Public Property IsInCollection() As Boolean = False Implements IMembershipItem.IsInCollection
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property AttTimesegment As ReportedIntField
+        Public ReadOnly Property AttTimesegment As ReportedIntField Implements ITimeSegmentItem.AttTimesegment, ILTSResults.AttTimesegment
             Get
                 Return _AttTimeSegment
             End Get
@@ -236,7 +236,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ' IsDisposed tracks whether the object has been disposed.
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return Me._IsDisposed
             End Get

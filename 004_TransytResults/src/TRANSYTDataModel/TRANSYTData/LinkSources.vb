@@ -94,7 +94,7 @@ Public Class LinkSources
 #Region " IDisposable "
 
   Private m_IsDisposed As Boolean
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
     Get
       Return m_IsDisposed
     End Get

@@ -134,7 +134,7 @@ Public Class LinkSourcesEntry
 #Region " IDisposable "
 
   Private m_IsDisposed As Boolean
-  Public ReadOnly Property IsDisposed() As Boolean
+  Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
     Get
       Return m_IsDisposed
     End Get

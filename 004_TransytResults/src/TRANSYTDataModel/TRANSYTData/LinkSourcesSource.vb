@@ -69,77 +69,77 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property SourceType As TransytResults.SourceTypeProperty
+        Public ReadOnly Property SourceType As TransytResults.SourceTypeProperty Implements ILinkSource.SourceType
             Get
                 Return _SourceType
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property SourceLink As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property SourceLink As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceLink
             Get
                 Return _SourceLink
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property SourceTrafficStream As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property SourceTrafficStream As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceTrafficStream
             Get
                 Return _SourceTrafficStream
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property SourceUniformFlowName As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property SourceUniformFlowName As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceUniformFlowName
             Get
                 Return _SourceUniformFlowName
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property SourceTrafficType As MetaEnumerationSourceTrafficType
+        Public ReadOnly Property SourceTrafficType As MetaEnumerationSourceTrafficType Implements ILinkSource.SourceTrafficType
             Get
                 Return _SourceTrafficType
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property DestinationLink As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property DestinationLink As Framework.DataModel.Types.MetaString Implements ILinkSource.DestinationLink
             Get
                 Return _DestinationLink
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property CruiseTime As DataTypes.DoubleField
+        Public ReadOnly Property CruiseTime As DataTypes.DoubleField Implements ILinkSource.CruiseTime
             Get
                 Return _CruiseTime
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property CruiseSpeed As DataTypes.SpeedNode
+        Public ReadOnly Property CruiseSpeed As DataTypes.SpeedNode Implements ILinkSource.CruiseSpeed
             Get
                 Return _CruiseSpeed
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FreeRunningSpeed As DataTypes.SpeedNode
+        Public ReadOnly Property FreeRunningSpeed As DataTypes.SpeedNode Implements ILinkSource.FreeRunningSpeed
             Get
                 Return _FreeRunningSpeed
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property StationaryTime As DataTypes.DoubleField
+        Public ReadOnly Property StationaryTime As DataTypes.DoubleField Implements ILinkSource.StationaryTime
             Get
                 Return _StationaryTime
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting
+        Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting Implements ILinkSource.ProfileType
             Get
                 Return _ProfileType
             End Get
@@ -163,14 +163,14 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem
+        Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem Implements ILinkSource.AnalysisSetDataGroup
             Get
                 Return _AnalysisSetDataGroup
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode Implements ILinkSource.DemandSetDataGroup
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -268,7 +268,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Netcon = New TransytResults.NetconElement(Me, itemToClone._Netcon)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get

@@ -42,7 +42,7 @@ Public Class MajorRoadC
 
 #Region "Schema() As SchemaElement"
     Private ReadOnly schemaValue As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaValue
         End Get
@@ -161,7 +161,7 @@ Public Class MajorRoadC
 
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

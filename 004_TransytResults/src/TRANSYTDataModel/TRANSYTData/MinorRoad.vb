@@ -30,7 +30,7 @@ Public Class MinorRoad
             Return _parent
         End Get
     End Property
-    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema, IMembershipItem.Schema
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _mySchema
         End Get
@@ -129,7 +129,7 @@ Public Class MinorRoad
 
     Private _Disposed As Boolean
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _Disposed
         End Get

@@ -145,7 +145,7 @@ Public Class MinorRoadD
 	End Sub
 
 
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 		Get
 			Return m_Disposed
 		End Get

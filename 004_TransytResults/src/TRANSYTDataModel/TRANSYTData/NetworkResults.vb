@@ -46,14 +46,14 @@ Namespace TRANSYTDataModel.TRANSYTData
     ''' <summary>
     ''' This starts as False, and no code in this class changes it.
     ''' </summary>
-    Public Property IsInCollection As Boolean = False Implements IModelObject.IsInCollection
+    Public Property IsInCollection As Boolean = False Implements IMembershipItem.IsInCollection
 
 #Region "  Fields  "
 
     Private WithEvents _AttTimeSegment As ReportedIntField
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property AttTimesegment As ReportedIntField Implements IRunSummary.AttTimesegment
+    Public ReadOnly Property AttTimesegment As ReportedIntField Implements IRunSummary.AttTimesegment, ITimeSegmentItem.AttTimesegment
       Get
         Return Me._AttTimeSegment
       End Get
@@ -471,7 +471,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     ''' <summary>
     ''' This is set once Dispose has run, whether or not managed items were released.
     ''' </summary>
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
 
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
       ' A second call does nothing, because the flag is checked first. After disposal every field

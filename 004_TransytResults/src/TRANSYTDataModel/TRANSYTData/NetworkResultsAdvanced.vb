@@ -60,7 +60,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Set if the degree of saturation constraint has been violated
         ''' </remarks>
         <CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField
+        Public ReadOnly Property DegreeOfSaturationPenalty As DoubleField Implements IResultsAdvanced.DegreeOfSaturationPenalty
             Get
                 Return _DegreeOfSaturationPenalty
             End Get
@@ -72,7 +72,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Set if the pedestrian gap accepting constraint has been violated
         ''' </remarks>
         <CollectionItem(True, False)>
-        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField
+        Public ReadOnly Property PedGapAcceptingPenalty As DoubleField Implements IResultsAdvanced.PedGapAcceptingPenalty
             Get
                 Return _PedGapAcceptingPenalty
             End Get
@@ -81,7 +81,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _WarmedUp As BoolDataItem
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUp As BoolDataItem
+        Public ReadOnly Property WarmedUp As BoolDataItem Implements IResultsAdvanced.WarmedUp
             Get
                 Return _WarmedUp
             End Get
@@ -90,7 +90,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _WarmedUpError As DoubleField
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property WarmedUpError As DoubleField
+        Public ReadOnly Property WarmedUpError As DoubleField Implements IResultsAdvanced.WarmedUpError
             Get
                 Return _WarmedUpError
             End Get
@@ -99,7 +99,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _Converged As BoolDataItem
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Converged As BoolDataItem
+        Public ReadOnly Property Converged As BoolDataItem Implements IResultsAdvanced.Converged
             Get
                 Return _Converged
             End Get
@@ -108,7 +108,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _ConvergenceMeasure As DoubleField
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property ConvergenceMeasure As DoubleField
+        Public ReadOnly Property ConvergenceMeasure As DoubleField Implements IResultsAdvanced.ConvergenceMeasure
             Get
                 Return _ConvergenceMeasure
             End Get
@@ -117,7 +117,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _MeanMaxQueueEoTS As ScalarNode
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode
+        Public ReadOnly Property MeanMaxQueueEoTS As ScalarNode Implements IResultsAdvanced.MeanMaxQueueEoTS
             Get
                 Return _MeanMaxQueueEoTS
             End Get
@@ -126,7 +126,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _MaxEndOfGreenQueueEoTS As ScalarNode
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfGreenQueueEoTS As ScalarNode Implements IResultsAdvanced.MaxEndOfGreenQueueEoTS
             Get
                 Return _MaxEndOfGreenQueueEoTS
             End Get
@@ -135,7 +135,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _MaxEndOfRedQueueEoTS As ScalarNode
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode
+        Public ReadOnly Property MaxEndOfRedQueueEoTS As ScalarNode Implements IResultsAdvanced.MaxEndOfRedQueueEoTS
             Get
                 Return _MaxEndOfRedQueueEoTS
             End Get
@@ -144,7 +144,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _TxC As IntNode
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TxC As IntNode
+        Public ReadOnly Property TxC As IntNode Implements IResultsAdvanced.TxC
             Get
                 Return _TxC
             End Get
@@ -153,7 +153,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _TxCValid As BoolDataItem
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property TxCValid As BoolDataItem
+        Public ReadOnly Property TxCValid As BoolDataItem Implements IResultsAdvanced.TxCValid
             Get
                 Return _TxCValid
             End Get
@@ -162,7 +162,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _PCUFactor As DoubleField
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PCUFactor As DoubleField
+        Public ReadOnly Property PCUFactor As DoubleField Implements IResultsAdvanced.PCUFactor
             Get
                 Return _PCUFactor
             End Get
@@ -174,7 +174,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' The actual weighted cost of all penalties
         ''' </remarks>
         <CollectionItem(True, False)>
-        Public ReadOnly Property CostOfPenalties As DoubleField
+        Public ReadOnly Property CostOfPenalties As DoubleField Implements IResultsAdvanced.CostOfPenalties
             Get
                 Return _CostOfPenalties
             End Get
@@ -186,7 +186,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Just the sum of penalties, before their weighting factors are included
         ''' </remarks>
         <CollectionItem(True, False)>
-        Public ReadOnly Property ControllerStreamPenalties As DoubleField
+        Public ReadOnly Property ControllerStreamPenalties As DoubleField Implements IResultsAdvanced.ControllerStreamPenalties
             Get
                 Return _ControllerStreamPenalties
             End Get
@@ -195,7 +195,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _UnweightedPerformanceIndex As DoubleField
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField
+        Public ReadOnly Property UnweightedPerformanceIndex As DoubleField Implements IResultsAdvanced.UnweightedPerformanceIndex
             Get
                 Return _UnweightedPerformanceIndex
             End Get
@@ -204,7 +204,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _PerformanceIndex As DoubleField
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PerformanceIndex As DoubleField
+        Public ReadOnly Property PerformanceIndex As DoubleField Implements IResultsAdvanced.PerformanceIndex
             Get
                 Return _PerformanceIndex
             End Get

@@ -32,13 +32,13 @@ Public Class NetworkResultsFlowsAndSignals
         End Get
     End Property
 
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
     End Property
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

@@ -40,56 +40,56 @@ Public Class NetworkResultsFuelConsumption
 
     Private WithEvents _FuelConsumptionCruise As ExtraNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelConsumptionCruise As ExtraNode
+    Public ReadOnly Property FuelConsumptionCruise As ExtraNode Implements IResultsFuelConsumption.FuelConsumptionCruise
         Get
             Return _FuelConsumptionCruise
         End Get
     End Property
     Private WithEvents _FuelConsumptionDelay As ExtraNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelConsumptionDelay As ExtraNode
+    Public ReadOnly Property FuelConsumptionDelay As ExtraNode Implements IResultsFuelConsumption.FuelConsumptionDelay
         Get
             Return _FuelConsumptionDelay
         End Get
     End Property
     Private WithEvents _FuelConsumptionStops As ExtraNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelConsumptionStops As ExtraNode
+    Public ReadOnly Property FuelConsumptionStops As ExtraNode Implements IResultsFuelConsumption.FuelConsumptionStops
         Get
             Return _FuelConsumptionStops
         End Get
     End Property
     Private WithEvents _FuelConsumptionTotal As ExtraNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelConsumptionTotal As ExtraNode
+    Public ReadOnly Property FuelConsumptionTotal As ExtraNode Implements IResultsFuelConsumption.FuelConsumptionTotal
         Get
             Return _FuelConsumptionTotal
         End Get
     End Property
     Private WithEvents _FuelEconomyCruise As PlainNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelEconomyCruise As PlainNode
+    Public ReadOnly Property FuelEconomyCruise As PlainNode Implements IResultsFuelConsumption.FuelEconomyCruise
         Get
             Return _FuelEconomyCruise
         End Get
     End Property
     Private WithEvents _FuelEconomyDelay As PlainNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelEconomyDelay As PlainNode
+    Public ReadOnly Property FuelEconomyDelay As PlainNode Implements IResultsFuelConsumption.FuelEconomyDelay
         Get
             Return _FuelEconomyDelay
         End Get
     End Property
     Private WithEvents _FuelEconomyStops As PlainNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelEconomyStops As PlainNode
+    Public ReadOnly Property FuelEconomyStops As PlainNode Implements IResultsFuelConsumption.FuelEconomyStops
         Get
             Return _FuelEconomyStops
         End Get
     End Property
     Private WithEvents _FuelEconomyTotal As PlainNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property FuelEconomyTotal As PlainNode
+    Public ReadOnly Property FuelEconomyTotal As PlainNode Implements IResultsFuelConsumption.FuelEconomyTotal
         Get
             Return _FuelEconomyTotal
         End Get

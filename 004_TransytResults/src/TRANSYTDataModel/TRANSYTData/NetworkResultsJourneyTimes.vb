@@ -29,7 +29,7 @@ Public Class NetworkResultsJourneyTimes
     #End Region
 
     Private ReadOnly _schema As SchemaModel.SchemaElement
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -38,7 +38,7 @@ Public Class NetworkResultsJourneyTimes
     #Region "Sub Class Instances"
     Private WithEvents _DistanceTravelled As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField
+    Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField Implements IResultsJourneyTimes.DistanceTravelled
         Get
             Return _DistanceTravelled
         End Get
@@ -46,7 +46,7 @@ Public Class NetworkResultsJourneyTimes
 
     Private WithEvents _TimeSpent As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TimeSpent() As DataTypes.DoubleField
+    Public ReadOnly Property TimeSpent() As DataTypes.DoubleField Implements IResultsJourneyTimes.TimeSpent
         Get
             Return _TimeSpent
         End Get
@@ -54,7 +54,7 @@ Public Class NetworkResultsJourneyTimes
 
     Private WithEvents _MeanJourneySpeed As DataTypes.SpeedNode
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode
+    Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode Implements IResultsJourneyTimes.MeanJourneySpeed
         Get
             Return _MeanJourneySpeed
         End Get
@@ -62,7 +62,7 @@ Public Class NetworkResultsJourneyTimes
 
     Private WithEvents _JourneyTimePerPCU As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField
+    Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField Implements IResultsJourneyTimes.JourneyTimePerPCU
         Get
             Return _JourneyTimePerPCU
         End Get
@@ -70,7 +70,7 @@ Public Class NetworkResultsJourneyTimes
 
     Private WithEvents _RouteJourneyTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField
+    Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField Implements IResultsJourneyTimes.RouteJourneyTime
         Get
             Return _RouteJourneyTime
         End Get
@@ -133,7 +133,7 @@ Public Class NetworkResultsJourneyTimes
     #End Region
 
     #Region "Dispose"
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _disposed
         End Get

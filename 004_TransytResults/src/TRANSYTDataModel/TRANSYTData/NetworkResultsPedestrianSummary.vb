@@ -33,7 +33,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		Private ReadOnly _Schema As SchemaElement
-		Public ReadOnly Property Schema() As SchemaElement
+		Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
 			Get
 				Return _Schema
 			End Get
@@ -44,7 +44,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		
 		Private WithEvents _DegreeOfSaturation As DoubleField
 		<CollectionItem(True, False)>
-		Public ReadOnly Property DegreeOfSaturation() As DoubleField
+		Public ReadOnly Property DegreeOfSaturation() As DoubleField Implements IResultsPedestrianSummary.DegreeOfSaturation
 			Get
 				Return _DegreeOfSaturation
 			End Get
@@ -52,7 +52,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _CalculatedFlowEnteringLTS As FlowPcuNode
 		<CollectionItem(True, False)>
-		Public ReadOnly Property CalculatedFlowEnteringLTS() As FlowPcuNode
+		Public ReadOnly Property CalculatedFlowEnteringLTS() As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedFlowEnteringLTS
 			Get
 				Return _CalculatedFlowEnteringLTS
 			End Get
@@ -60,7 +60,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _CalculatedSatFlow As FlowPcuNode
 		<CollectionItem(True, False)>
-		Public ReadOnly Property CalculatedSatFlow() As FlowPcuNode
+		Public ReadOnly Property CalculatedSatFlow() As FlowPcuNode Implements IResultsPedestrianSummary.CalculatedSatFlow
 			Get
 				Return _CalculatedSatFlow
 			End Get
@@ -68,7 +68,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _ActualGreen As DoubleField
 		<CollectionItem(True, False)>
-		Public ReadOnly Property ActualGreen() As DoubleField
+		Public ReadOnly Property ActualGreen() As DoubleField Implements IResultsPedestrianSummary.ActualGreen
 			Get
 				Return _ActualGreen
 			End Get
@@ -76,7 +76,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _MeanDelayPerPCU As VehicleFlowItem
 		<CollectionItem(True, False)>
-		Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem
+		Public ReadOnly Property MeanDelayPerPCU() As VehicleFlowItem Implements IResultsPedestrianSummary.MeanDelayPerPCU
 			Get
 				Return _MeanDelayPerPCU
 			End Get
@@ -84,7 +84,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _MeanMaxQueue As ScalarNode
 		<CollectionItem(True, False)>
-		Public ReadOnly Property MeanMaxQueue() As ScalarNode
+		Public ReadOnly Property MeanMaxQueue() As ScalarNode Implements IResultsPedestrianSummary.MeanMaxQueue
 			Get
 				Return _MeanMaxQueue
 			End Get
@@ -92,7 +92,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _FlowDuringGapAccepting As FlowPcuNode
 		<CollectionItem(True, False)>
-		Public ReadOnly Property FlowDuringGapAccepting() As FlowPcuNode
+		Public ReadOnly Property FlowDuringGapAccepting() As FlowPcuNode Implements IResultsPedestrianSummary.FlowDuringGapAccepting
 			Get
 				Return _FlowDuringGapAccepting
 			End Get
@@ -100,7 +100,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _WeightedCostOfDelay As DoubleField
 		<CollectionItem(True, False)>
-		Public ReadOnly Property WeightedCostOfDelay() As DoubleField
+		Public ReadOnly Property WeightedCostOfDelay() As DoubleField Implements IResultsPedestrianSummary.WeightedCostOfDelay
 			Get
 				Return _WeightedCostOfDelay
 			End Get
@@ -108,7 +108,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private WithEvents _PerformanceIndex As DoubleField
 		<CollectionItem(True, False)>
-		Public ReadOnly Property PerformanceIndex() As DoubleField
+		Public ReadOnly Property PerformanceIndex() As DoubleField Implements IResultsPedestrianSummary.PerformanceIndex
 			Get
 				Return _PerformanceIndex
 			End Get
@@ -175,7 +175,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		#Region "IDisposable Support"
 		Private disposedValue As Boolean ' To detect redundant calls
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return Me.disposedValue
             End Get

@@ -58,7 +58,7 @@ Public Class NetworkResultsQueuesAndBlocking
     ''' </summary>
     Private WithEvents _InitialQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property InitialQueue As ScalarNode
+    Public ReadOnly Property InitialQueue As ScalarNode Implements IResultsQueuesAndBlocking.InitialQueue
         Get
             Return _InitialQueue
         End Get
@@ -68,7 +68,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _MeanMaxQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MeanMaxQueue As ScalarNode
+    Public ReadOnly Property MeanMaxQueue As ScalarNode Implements IResultsQueuesAndBlocking.MeanMaxQueue
         Get
             Return _MeanMaxQueue
         End Get
@@ -78,7 +78,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _MaxQueueStorage As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MaxQueueStorage As ScalarNode
+    Public ReadOnly Property MaxQueueStorage As ScalarNode Implements IResultsQueuesAndBlocking.MaxQueueStorage
         Get
             Return _MaxQueueStorage
         End Get
@@ -88,7 +88,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _UtilisedStorage As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property UtilisedStorage As DoubleField
+    Public ReadOnly Property UtilisedStorage As DoubleField Implements IResultsQueuesAndBlocking.UtilisedStorage
         Get
             Return _UtilisedStorage
         End Get
@@ -98,7 +98,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _AverageLinkExcessQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property AverageLinkExcessQueue As ScalarNode
+    Public ReadOnly Property AverageLinkExcessQueue As ScalarNode Implements IResultsQueuesAndBlocking.AverageLinkExcessQueue
         Get
             Return _AverageLinkExcessQueue
         End Get
@@ -108,7 +108,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _AverageLimitExcessQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property AverageLimitExcessQueue As ScalarNode
+    Public ReadOnly Property AverageLimitExcessQueue As ScalarNode Implements IResultsQueuesAndBlocking.AverageLimitExcessQueue
         Get
             Return _AverageLimitExcessQueue
         End Get
@@ -118,7 +118,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _ExcessQueuePenalty As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property ExcessQueuePenalty As DoubleField
+    Public ReadOnly Property ExcessQueuePenalty As DoubleField Implements IResultsQueuesAndBlocking.ExcessQueuePenalty
         Get
             Return _ExcessQueuePenalty
         End Get
@@ -128,7 +128,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _MaxEndOfGreenQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MaxEndOfGreenQueue As ScalarNode
+    Public ReadOnly Property MaxEndOfGreenQueue As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfGreenQueue
         Get
             Return _MaxEndOfGreenQueue
         End Get
@@ -138,7 +138,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _MaxEndOfRedQueue As ScalarNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property MaxEndOfRedQueue As ScalarNode
+    Public ReadOnly Property MaxEndOfRedQueue As ScalarNode Implements IResultsQueuesAndBlocking.MaxEndOfRedQueue
         Get
             Return _MaxEndOfRedQueue
         End Get
@@ -148,7 +148,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _WastedTimeStarvation As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property WastedTimeStarvation As DoubleField
+    Public ReadOnly Property WastedTimeStarvation As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeStarvation
         Get
             Return _WastedTimeStarvation
         End Get
@@ -158,7 +158,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _WastedTimeBlockingBack As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property WastedTimeBlockingBack As DoubleField
+    Public ReadOnly Property WastedTimeBlockingBack As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeBlockingBack
         Get
             Return _WastedTimeBlockingBack
         End Get
@@ -168,7 +168,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _WastedTimeTotal As DoubleField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property WastedTimeTotal As DoubleField
+    Public ReadOnly Property WastedTimeTotal As DoubleField Implements IResultsQueuesAndBlocking.WastedTimeTotal
         Get
             Return _WastedTimeTotal
         End Get
@@ -178,7 +178,7 @@ Public Class NetworkResultsQueuesAndBlocking
 #Region "Property"
     Private WithEvents _EstimatedBlocking As BoolDataItem
     <CollectionItem(True, False)> _
-    Public ReadOnly Property EstimatedBlocking As BoolDataItem
+    Public ReadOnly Property EstimatedBlocking As BoolDataItem Implements IResultsQueuesAndBlocking.EstimatedBlocking
         Get
             Return _EstimatedBlocking
         End Get

@@ -26,85 +26,85 @@ Namespace TRANSYTDataModel.TRANSYTData
 #End Region 'Properties
 #Region "Properties: Children"
 		Private WithEvents _MeanCruiseTimePerPCU As DataTypes.DoubleField	'Mean Cruise Time per PCU (sec/PCU)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [MeanCruiseTimePerPCU]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [MeanCruiseTimePerPCU]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.MeanCruiseTimePerPCU
 			Get
 				Return Me._MeanCruiseTimePerPCU
 			End Get
 		End Property
 		Private WithEvents _SignalledLoS As Framework.DataModel.Types.MetaString	'Signalled Level of Service
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [SignalledLoS]() As Framework.DataModel.Types.MetaString
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [SignalledLoS]() As Framework.DataModel.Types.MetaString Implements IResultsStopsAndDelays.SignalledLoS
 			Get
 				Return Me._SignalledLoS
 			End Get
 		End Property
 		Private WithEvents _MeanDelayPerPCU As DataTypes.VehicleFlowItem	'Mean Delay per PCU (sec/PCU)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [MeanDelayPerPCU]() As DataTypes.VehicleFlowItem
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [MeanDelayPerPCU]() As DataTypes.VehicleFlowItem Implements IResultsStopsAndDelays.MeanDelayPerPCU
 			Get
 				Return Me._MeanDelayPerPCU
 			End Get
 		End Property
 		Private WithEvents _UniformDelay As DataTypes.NestedMeasureNode	'Uniform Delay (Pcu-Hours)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [UniformDelay]() As DataTypes.NestedMeasureNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [UniformDelay]() As DataTypes.NestedMeasureNode Implements IResultsStopsAndDelays.UniformDelay
 			Get
 				Return Me._UniformDelay
 			End Get
 		End Property
 		Private WithEvents _RandomPlusOversatDelay As DataTypes.NestedMeasureNode	'Random+Oversat Delay (Pcu-Hrs)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [RandomPlusOversatDelay]() As DataTypes.NestedMeasureNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [RandomPlusOversatDelay]() As DataTypes.NestedMeasureNode Implements IResultsStopsAndDelays.RandomPlusOversatDelay
 			Get
 				Return Me._RandomPlusOversatDelay
 			End Get
 		End Property
 		Private WithEvents _TotalDelay As DataTypes.NestedMeasureNode	'Total Delay (Pcu-Hrs)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [TotalDelay]() As DataTypes.NestedMeasureNode
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [TotalDelay]() As DataTypes.NestedMeasureNode Implements IResultsStopsAndDelays.TotalDelay
 			Get
 				Return Me._TotalDelay
 			End Get
 		End Property
 		Private WithEvents _UnweightedCostOfDelay As DataTypes.DoubleField	'Unweighted Cost of Delay (pounds)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [UnweightedCostOfDelay]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [UnweightedCostOfDelay]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.UnweightedCostOfDelay
 			Get
 				Return Me._UnweightedCostOfDelay
 			End Get
 		End Property
 		Private WithEvents _WeightedCostOfDelay As DataTypes.DoubleField	'Weighted Cost of Delay (pounds)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [WeightedCostOfDelay]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [WeightedCostOfDelay]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.WeightedCostOfDelay
 			Get
 				Return Me._WeightedCostOfDelay
 			End Get
 		End Property
 		Private WithEvents _MeanStopsPerPCU As DataTypes.DoubleField	'Mean Stops (per PCU)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [MeanStopsPerPCU]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [MeanStopsPerPCU]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.MeanStopsPerPCU
 			Get
 				Return Me._MeanStopsPerPCU
 			End Get
 		End Property
 		Private WithEvents _UniformStops As DataTypes.DoubleField	'Uniform Stops (per signal cycle)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [UniformStops]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [UniformStops]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.UniformStops
 			Get
 				Return Me._UniformStops
 			End Get
 		End Property
 		Private WithEvents _RandomStops As DataTypes.DoubleField	'Random Stops (per signal cycle)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [RandomStops]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [RandomStops]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.RandomStops
 			Get
 				Return Me._RandomStops
 			End Get
 		End Property
 		Private WithEvents _TotalStops As DataTypes.DoubleField	'Total Stops (per signal cycle)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [TotalStops]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [TotalStops]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.TotalStops
 			Get
 				Return Me._TotalStops
 			End Get
 		End Property
 		Private WithEvents _UnweightedCostOfStops As DataTypes.DoubleField	'Unweighted Cost of Stops (pounds)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [UnweightedCostOfStops]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [UnweightedCostOfStops]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.UnweightedCostOfStops
 			Get
 				Return Me._UnweightedCostOfStops
 			End Get
 		End Property
 		Private WithEvents _WeightedCostOfStops As DataTypes.DoubleField	'Weighted Costs of Stops (pounds)
-		<Core.CollectionItem(True, False)> Public ReadOnly Property [WeightedCostOfStops]() As DataTypes.DoubleField
+		<Core.CollectionItem(True, False)> Public ReadOnly Property [WeightedCostOfStops]() As DataTypes.DoubleField Implements IResultsStopsAndDelays.WeightedCostOfStops
 			Get
 				Return Me._WeightedCostOfStops
 			End Get
@@ -188,7 +188,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Sub
 #End Region 'Constructors and Destructors
 #Region "Dispose"
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 			Get
 				Return _IsDisposed
 			End Get
@@ -288,7 +288,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		''' This is the typed parent for IResultsStopsAndDelays. Interface_Parent returns the same
 		''' object as Core.IModelObject.
 		''' </summary>
-		Public ReadOnly Property Parent() As NetworkResults Implements IResultsStopsAndDelays.Parent
+		Public ReadOnly Property Parent() As NetworkResults
 			Get
 				Return Me._ParentNetworkResults
 			End Get

@@ -31,7 +31,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private ReadOnly _TableSchema As SchemaElement
 
-        ReadOnly Property Schema As SchemaElement
+        ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Schema = _TableSchema
             End Get
@@ -112,7 +112,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Sub
 
         Private _disposed As Boolean
-        ReadOnly Property IsDisposed As Boolean
+        ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

@@ -201,7 +201,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region "Dispose"
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

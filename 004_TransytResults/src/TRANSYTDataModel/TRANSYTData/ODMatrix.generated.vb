@@ -409,7 +409,7 @@ Public Class ODMatrix
 
 	End Sub
 
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 		Get
 			Return _IsDisposed
 		End Get

@@ -106,7 +106,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #End Region
 
 #Region "Disposal"
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return mDisposed
             End Get

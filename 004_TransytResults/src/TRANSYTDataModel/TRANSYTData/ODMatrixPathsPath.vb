@@ -29,7 +29,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Dim _ParentODMatrixPaths As TransytResults.OdMatrixPaths
         Private ReadOnly _SchemaODMatrixPathsPath As SchemaModel.SchemaElement
 
-        Public ReadOnly Property Schema As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 
             Get
                 Return _SchemaODMatrixPathsPath
@@ -42,7 +42,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' <summary>
         ''' A plain flag: setting it raises no DataChangedEvent.
         ''' </summary>
-        Public Property IsInCollection() As Boolean Implements Core.IModelObject.IsInCollection
+        Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
 
             Get
                 Return _IsInCollectionODMatrixPathsPath
@@ -63,7 +63,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' MetaUniqueID instance owned by this path. AddChild overwrites its value with CopyFrom,
         ''' and it is released on Dispose.
         ''' </summary>
-        <Core.CollectionItem(True, False)> Public ReadOnly Property UniqueID() As Framework.DataModel.Types.MetaUniqueID
+        <Core.CollectionItem(True, False)> Public ReadOnly Property UniqueID() As Framework.DataModel.Types.MetaUniqueID Implements Core.IUniquelyIdentified.UniqueID
             Get
                 Return _ID
             End Get
@@ -268,7 +268,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' After disposal the fields and Parent are Nothing, so most members of this path can no
         ''' longer be used.
         ''' </summary>
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -28,7 +28,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         Private ReadOnly _Schema As SchemaElement
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -36,56 +36,56 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _PermittedFlowType As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property PermittedFlowType As BoolDataItem
+        Public ReadOnly Property PermittedFlowType As BoolDataItem Implements IOdpathFlows.PermittedFlowType
             Get
                 Return _PermittedFlowType
             End Get
         End Property
         Private WithEvents _AllocationType As MetaEnumerationAllocationType
         <CollectionItem(True, False)>
-        Public ReadOnly Property AllocationType As MetaEnumerationAllocationType
+        Public ReadOnly Property AllocationType As MetaEnumerationAllocationType Implements IOdpathFlows.AllocationType
             Get
                 Return _AllocationType
             End Get
         End Property
         Private WithEvents _DisabledType As DisabledTypeSetting
         <CollectionItem(True, False)>
-        Public ReadOnly Property DisabledType As DisabledTypeSetting
+        Public ReadOnly Property DisabledType As DisabledTypeSetting Implements IOdpathFlows.DisabledType
             Get
                 Return _DisabledType
             End Get
         End Property
         Private WithEvents _Percentage As IntNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property Percentage As IntNode
+        Public ReadOnly Property Percentage As IntNode Implements IOdpathFlows.Percentage
             Get
                 Return _Percentage
             End Get
         End Property
         Private WithEvents _FixedFlow As PcuFlowItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property FixedFlow As PcuFlowItem
+        Public ReadOnly Property FixedFlow As PcuFlowItem Implements IOdpathFlows.FixedFlow
             Get
                 Return _FixedFlow
             End Get
         End Property
         Private WithEvents _FixedFlowPCU As FlowPcuNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property FixedFlowPCU As FlowPcuNode
+        Public ReadOnly Property FixedFlowPCU As FlowPcuNode Implements IOdpathFlows.FixedFlowPCU
             Get
                 Return _FixedFlowPCU
             End Get
         End Property
         Private WithEvents _FixedFlowVeh As FlowNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property FixedFlowVeh As FlowNode
+        Public ReadOnly Property FixedFlowVeh As FlowNode Implements IOdpathFlows.FixedFlowVeh
             Get
                 Return _FixedFlowVeh
             End Get
         End Property
         Private WithEvents _DemandSetDataGroup As DemandSetNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -150,7 +150,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region " IDisposable Support "
         Private _IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

@@ -51,7 +51,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		Private ReadOnly _schema As SchemaElement
-		Public ReadOnly Property Schema As SchemaElement
+		Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 			Get
 				Return Me._schema
 			End Get
@@ -61,7 +61,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		''' Only stored here. Nothing in this class reads it.
 		''' </summary>
 		Private _isInCollection As Boolean = False
-		Public Property IsInCollection() As Boolean Implements IModelObject.IsInCollection
+		Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
 			Get
 				Return _isInCollection
 			End Get
@@ -75,7 +75,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		''' </summary>
 		Private WithEvents _AttTimeSegment As ReportedIntField
 		<CollectionItem(True, False)> _
-		Public ReadOnly Property AttTimesegment() As ReportedIntField
+		Public ReadOnly Property AttTimesegment() As ReportedIntField Implements ITimeSegmentItem.AttTimesegment
 			Get
 				Return _AttTimeSegment
 			End Get
@@ -358,7 +358,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Sub
 
 		Private _disposed As Boolean
-		ReadOnly Property IsDisposed() As Boolean
+		ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return _disposed
 			End Get

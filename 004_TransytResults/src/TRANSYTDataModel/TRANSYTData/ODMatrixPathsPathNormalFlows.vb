@@ -55,7 +55,7 @@ Public Class ODMatrixPathsPathNormalFlows
 
 	Private ReadOnly _Schema As SchemaElement
 
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return _Schema
 		End Get
@@ -76,7 +76,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>Boolean</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property PermittedFlowType() As BoolDataItem
+    Public ReadOnly Property PermittedFlowType() As BoolDataItem Implements IOdpathFlows.PermittedFlowType
         Get
 			Return _PermittedFlowType
 		End Get
@@ -94,7 +94,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>Integer</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property AllocationType() As MetaEnumerationAllocationType
+    Public ReadOnly Property AllocationType() As MetaEnumerationAllocationType Implements IOdpathFlows.AllocationType
         Get
             Return _AllocationType
         End Get
@@ -110,7 +110,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>integer</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property DisabledType() As DisabledTypeSetting
+    Public ReadOnly Property DisabledType() As DisabledTypeSetting Implements IOdpathFlows.DisabledType
         Get
             Return _DisabledType
         End Get
@@ -127,7 +127,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>Integer</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property Percentage() As IntNode
+    Public ReadOnly Property Percentage() As IntNode Implements IOdpathFlows.Percentage
         Get
             Return _Percentage
         End Get
@@ -142,7 +142,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>Double</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-        Public ReadOnly Property FixedFlow() As PcuFlowItem
+        Public ReadOnly Property FixedFlow() As PcuFlowItem Implements IOdpathFlows.FixedFlow
             Get
                 Return _FixedFlow
             End Get
@@ -158,7 +158,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>Double</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlowPCU() As FlowPcuNode
+    Public ReadOnly Property FixedFlowPCU() As FlowPcuNode Implements IOdpathFlows.FixedFlowPCU
         Get
             Return _FixedFlowPCU
         End Get
@@ -173,7 +173,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>Double</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlowVeh() As FlowNode
+    Public ReadOnly Property FixedFlowVeh() As FlowNode Implements IOdpathFlows.FixedFlowVeh
         Get
             Return _FixedFlowVeh
         End Get
@@ -188,7 +188,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>id</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -251,7 +251,7 @@ Public Class ODMatrixPathsPathNormalFlows
 
     Private _IsDisposed As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get

@@ -33,7 +33,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
 
     Private ReadOnly readonly_schemaObject As SchemaElement
 
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return readonly_schemaObject
         End Get
@@ -42,7 +42,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _PermittedFlowType As BoolDataItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property PermittedFlowType() As BoolDataItem
+    Public ReadOnly Property PermittedFlowType() As BoolDataItem Implements IOdpathFlows.PermittedFlowType
         Get
             Return _PermittedFlowType
         End Get
@@ -51,7 +51,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _AllocationType As MetaEnumerationAllocationType
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property AllocationType() As MetaEnumerationAllocationType
+    Public ReadOnly Property AllocationType() As MetaEnumerationAllocationType Implements IOdpathFlows.AllocationType
         Get
             Return _AllocationType
         End Get
@@ -60,7 +60,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _DisabledType As DisabledTypeSetting
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property DisabledType() As DisabledTypeSetting
+    Public ReadOnly Property DisabledType() As DisabledTypeSetting Implements IOdpathFlows.DisabledType
         Get
             Return _DisabledType
         End Get
@@ -69,7 +69,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _Percentage As IntNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Percentage() As IntNode
+    Public ReadOnly Property Percentage() As IntNode Implements IOdpathFlows.Percentage
         Get
             Return _Percentage
         End Get
@@ -78,7 +78,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _FixedFlow As PcuFlowItem
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlow() As PcuFlowItem
+    Public ReadOnly Property FixedFlow() As PcuFlowItem Implements IOdpathFlows.FixedFlow
         Get
             Return _FixedFlow
         End Get
@@ -87,7 +87,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _FixedFlowPCU As FlowPcuNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlowPCU() As FlowPcuNode
+    Public ReadOnly Property FixedFlowPCU() As FlowPcuNode Implements IOdpathFlows.FixedFlowPCU
         Get
             Return _FixedFlowPCU
         End Get
@@ -96,7 +96,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _FixedFlowVeh As FlowNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlowVeh() As FlowNode
+    Public ReadOnly Property FixedFlowVeh() As FlowNode Implements IOdpathFlows.FixedFlowVeh
         Get
             Return _FixedFlowVeh
         End Get
@@ -105,7 +105,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     Private WithEvents _DemandSetDataGroup As DemandSetNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -171,7 +171,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
     End Sub
 
     Private disposedValue As Boolean
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

@@ -37,7 +37,7 @@ Public Class ODMatrixPathsPathTramFlows
     Private ReadOnly m_Schema As SchemaElement
 
     'Schema data for this object.
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Schema = m_Schema
         End Get
@@ -110,7 +110,7 @@ Public Class ODMatrixPathsPathTramFlows
     End Sub
 
     Private bIsDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             IsDisposed = bIsDisposed
         End Get
@@ -263,7 +263,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Permitted flow type
     <CollectionItem(True, False)>
-    Public ReadOnly Property PermittedFlowType() As BoolDataItem
+    Public ReadOnly Property PermittedFlowType() As BoolDataItem Implements IOdpathFlows.PermittedFlowType
         'variable return value
         Get
             PermittedFlowType = _PermittedFlowType
@@ -278,7 +278,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Allocation type
     <CollectionItem(True, False)>
-    Public ReadOnly Property AllocationType() As MetaEnumerationAllocationType
+    Public ReadOnly Property AllocationType() As MetaEnumerationAllocationType Implements IOdpathFlows.AllocationType
         'variable return value
         Get
             AllocationType = _AllocationType
@@ -289,7 +289,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Disabled Type
     <CollectionItem(True, False)>
-    Public ReadOnly Property DisabledType() As DisabledTypeSetting
+    Public ReadOnly Property DisabledType() As DisabledTypeSetting Implements IOdpathFlows.DisabledType
         'variable return value
         Get
             DisabledType = _DisabledType
@@ -300,7 +300,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Percentage (to be overwritten)
     <CollectionItem(True, False)>
-    Public ReadOnly Property Percentage() As IntNode
+    Public ReadOnly Property Percentage() As IntNode Implements IOdpathFlows.Percentage
         'variable return value
         Get
             Percentage = _Percentage
@@ -311,7 +311,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Fixed Flow
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlow() As PcuFlowItem
+    Public ReadOnly Property FixedFlow() As PcuFlowItem Implements IOdpathFlows.FixedFlow
         'variable return value
         Get
             FixedFlow = _FixedFlow
@@ -322,7 +322,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Fixed Flow Percent (PCU)
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlowPCU() As FlowPcuNode
+    Public ReadOnly Property FixedFlowPCU() As FlowPcuNode Implements IOdpathFlows.FixedFlowPCU
         'variable return value
         Get
             FixedFlowPCU = _FixedFlowPCU
@@ -333,7 +333,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Fixed Flow Percent (Veh)
     <CollectionItem(True, False)>
-    Public ReadOnly Property FixedFlowVeh() As FlowNode
+    Public ReadOnly Property FixedFlowVeh() As FlowNode Implements IOdpathFlows.FixedFlowVeh
         'variable return value
         Get
             FixedFlowVeh = _FixedFlowVeh
@@ -344,7 +344,7 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Demand Set Tag
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         'variable return value
         Get
             DemandSetDataGroup = _DemandSetDataGroup

@@ -232,7 +232,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

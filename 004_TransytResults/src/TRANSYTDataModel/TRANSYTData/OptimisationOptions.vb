@@ -124,7 +124,7 @@ Implements IModelObject, IDisposable
         _Advanced = New OptimisationOptionsAdvanced(Me, itemToClone._Advanced)
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

@@ -44,7 +44,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private ReadOnly schemaObject As SchemaElement
 
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return schemaObject
             End Get
@@ -312,7 +312,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

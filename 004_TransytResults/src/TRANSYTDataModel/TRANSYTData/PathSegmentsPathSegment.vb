@@ -52,7 +52,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         Private mbIsInCollection As Boolean = False
-        Public Property IsInCollection() As Boolean Implements IModelObject.IsInCollection
+        Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
             Get
                 Return (mbIsInCollection)
             End Get
@@ -62,7 +62,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
         Private WithEvents _ID As MetaUniqueID
         <CollectionItem(True, False)>
-        Public ReadOnly Property UniqueID() As MetaUniqueID
+        Public ReadOnly Property UniqueID() As MetaUniqueID Implements IUniquelyIdentified.UniqueID
             Get
                 Return (_ID)
             End Get
@@ -70,7 +70,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _Name As MetaString
         <CollectionItem(True, False)>
-        Public ReadOnly Property Name() As MetaString
+        Public ReadOnly Property Name() As MetaString Implements INamedItem.Name, ILink.Name
             Get
                 Return (_Name)
             End Get
@@ -78,7 +78,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _Description As MetaString
         <CollectionItem(True, False)>
-        Public ReadOnly Property Description() As MetaString
+        Public ReadOnly Property Description() As MetaString Implements ILink.Description
             Get
                 Return (_Description)
             End Get
@@ -86,7 +86,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _TrafficNode As MetaString
         <CollectionItem(True, False)>
-        Public ReadOnly Property TrafficNode() As MetaString
+        Public ReadOnly Property TrafficNode() As MetaString Implements ILink.TrafficNode
             Get
                 Return (_TrafficNode)
             End Get
@@ -94,7 +94,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _Length As DistanceNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property Length() As DistanceNode
+        Public ReadOnly Property Length() As DistanceNode Implements ILink.Length
             Get
                 Return (_Length)
             End Get
@@ -102,7 +102,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _HasRestrictedFlow As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property HasRestrictedFlow() As BoolDataItem
+        Public ReadOnly Property HasRestrictedFlow() As BoolDataItem Implements ILink.HasRestrictedFlow
             Get
                 Return (_HasRestrictedFlow)
             End Get
@@ -110,7 +110,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _UseRR67 As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property UseRR67() As BoolDataItem
+        Public ReadOnly Property UseRR67() As BoolDataItem Implements ILink.UseRR67
             Get
                 Return (_UseRR67)
             End Get
@@ -118,7 +118,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _SaturationFlow As FlowPcuNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property SaturationFlow() As FlowPcuNode
+        Public ReadOnly Property SaturationFlow() As FlowPcuNode Implements ILink.SaturationFlow
             Get
                 Return (_SaturationFlow)
             End Get
@@ -126,7 +126,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _CellSaturationFlow As FlowPcuNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property CellSaturationFlow() As FlowPcuNode
+        Public ReadOnly Property CellSaturationFlow() As FlowPcuNode Implements ILink.CellSaturationFlow
             Get
                 Return (_CellSaturationFlow)
             End Get
@@ -134,7 +134,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _IsSignalControlled As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property IsSignalControlled() As BoolDataItem
+        Public ReadOnly Property IsSignalControlled() As BoolDataItem Implements ILink.IsSignalControlled
             Get
                 Return (_IsSignalControlled)
             End Get
@@ -142,7 +142,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _IsGiveWay As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property IsGiveWay() As BoolDataItem
+        Public ReadOnly Property IsGiveWay() As BoolDataItem Implements ILink.IsGiveWay
             Get
                 Return (_IsGiveWay)
             End Get
@@ -150,7 +150,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _TrafficType As TrafficTypeSetting2
         <CollectionItem(True, False)>
-        Public ReadOnly Property TrafficType() As TrafficTypeSetting2
+        Public ReadOnly Property TrafficType() As TrafficTypeSetting2 Implements ILink.TrafficType
             Get
                 Return (_TrafficType)
             End Get
@@ -158,7 +158,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _AllowWalkOnRed As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property AllowWalkOnRed() As BoolDataItem
+        Public ReadOnly Property AllowWalkOnRed() As BoolDataItem Implements ILink.AllowWalkOnRed
             Get
                 Return (_AllowWalkOnRed)
             End Get
@@ -166,7 +166,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _IsMinorShared As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property IsMinorShared() As BoolDataItem
+        Public ReadOnly Property IsMinorShared() As BoolDataItem Implements ILink.IsMinorShared
             Get
                 Return (_IsMinorShared)
             End Get
@@ -174,7 +174,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _MajorLink As MetaString
         <CollectionItem(True, False)>
-        Public ReadOnly Property MajorLink() As MetaString
+        Public ReadOnly Property MajorLink() As MetaString Implements ILink.MajorLink
             Get
                 Return (_MajorLink)
             End Get
@@ -182,7 +182,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _EnableTrafficTurningOnRed As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property EnableTrafficTurningOnRed() As BoolDataItem
+        Public ReadOnly Property EnableTrafficTurningOnRed() As BoolDataItem Implements ILink.EnableTrafficTurningOnRed
             Get
                 Return (_EnableTrafficTurningOnRed)
             End Get
@@ -190,7 +190,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _TrafficTurningFlowOnRed As FlowPcuNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property TrafficTurningFlowOnRed() As FlowPcuNode
+        Public ReadOnly Property TrafficTurningFlowOnRed() As FlowPcuNode Implements ILink.TrafficTurningFlowOnRed
             Get
                 Return (_TrafficTurningFlowOnRed)
             End Get
@@ -198,7 +198,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _IncludeInTxC As BoolDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property IncludeInTxC() As BoolDataItem
+        Public ReadOnly Property IncludeInTxC() As BoolDataItem Implements ILink.IncludeInTxC
             Get
                 Return (_IncludeInTxC)
             End Get
@@ -206,7 +206,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _FirstDetectorLocation As DistanceNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property FirstDetectorLocation() As DistanceNode
+        Public ReadOnly Property FirstDetectorLocation() As DistanceNode Implements ILink.FirstDetectorLocation
             Get
                 Return (_FirstDetectorLocation)
             End Get
@@ -352,7 +352,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
         <CollectionItem(True, False)>
-        Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem
+        Public ReadOnly Property AnalysisSetDataGroup() As SimpleDataItem Implements ILink.AnalysisSetDataGroup
             Get
                 Return (_AnalysisSetDataGroup)
             End Get
@@ -360,7 +360,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _ResultSetDataGroup As ResultSetField
         <CollectionItem(True, False)>
-        Public ReadOnly Property ResultSetDataGroup() As ResultSetField
+        Public ReadOnly Property ResultSetDataGroup() As ResultSetField Implements ILink.ResultSetDataGroup
             Get
                 Return (_ResultSetDataGroup)
             End Get
@@ -500,7 +500,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #Region " IDisposable Support "
         Private mbDisposed As Boolean = False
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return (Me.mbDisposed)
             End Get

@@ -35,7 +35,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -89,7 +89,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Sources = New DataCollection(Of PathSegmentsPathSegmentSourcesSource)(Me, itemToClone._Sources.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

@@ -164,7 +164,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Netcon = New TransytResults.PedestrianNetcon(Me, itemToClone._Netcon)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get

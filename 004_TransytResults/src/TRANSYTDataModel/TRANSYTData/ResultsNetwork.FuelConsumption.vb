@@ -17,7 +17,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region " Parents"
 
-        Public ReadOnly Property Parent As CollectionResults Implements IResultsFuelConsumption.Parent
+        Public ReadOnly Property Parent As CollectionResults
             Get
                 Return _ParentCollectionResults
             End Get
@@ -37,7 +37,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region " Schema "
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _Schema
             End Get
@@ -224,7 +224,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get

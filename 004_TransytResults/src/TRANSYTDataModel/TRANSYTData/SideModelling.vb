@@ -323,7 +323,7 @@ Public Class SideModelling
     ''' Set once by Dispose and never cleared.
     ''' </summary>
     Private m_IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

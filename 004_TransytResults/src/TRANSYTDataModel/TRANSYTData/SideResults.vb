@@ -66,7 +66,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Public Property IsInCollection() As Boolean Implements IHierarchyNode.IsInCollection
+        Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
             Get
                 Return m_IsInCollection
             End Get
@@ -81,7 +81,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents m_AttTimeSegment As ReportedIntField
         <CollectionItem(True, False)> _
-        Public ReadOnly Property AttTimesegment() As ReportedIntField
+        Public ReadOnly Property AttTimesegment() As ReportedIntField Implements ILTSResults.AttTimesegment, ITimeSegmentItem.AttTimesegment
             Get
                 Return m_AttTimeSegment
             End Get
@@ -293,7 +293,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region " IDisposable "
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_disposed
             End Get

@@ -242,7 +242,7 @@ Public Class TRANSYTDATA
 
     ' IDisposable support
     Private disposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposed
         End Get

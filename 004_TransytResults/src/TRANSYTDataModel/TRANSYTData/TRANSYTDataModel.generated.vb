@@ -183,7 +183,7 @@ Public Class Properties
     ''' True once Dispose has run. Kept for the IsDisposed check on the hierarchy interface.
     ''' </summary>
     Private disposedValue As Boolean   ' To detect redundant calls
-    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return disposedValue
         End Get

@@ -447,7 +447,7 @@ Public Class TrafficStream
         _ResultSetDataGroup = New DataTypes.ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

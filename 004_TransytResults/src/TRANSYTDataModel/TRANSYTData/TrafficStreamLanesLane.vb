@@ -276,7 +276,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #Region "IDisposable Support"
         Private _Disposed As Boolean
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _Disposed
             End Get

@@ -28,12 +28,12 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Return m_Parent
             End Get
         End Property
-        ReadOnly Property Schema() As SchemaElement
+        ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get
         End Property
-        ReadOnly Property IsDisposed() As Boolean
+        ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_IsDisposed
             End Get

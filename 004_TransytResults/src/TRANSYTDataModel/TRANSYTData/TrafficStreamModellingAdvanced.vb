@@ -36,7 +36,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region "TRANSYT schema"
         Private ReadOnly m_Schema As SchemaElement
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get
@@ -231,7 +231,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 #Region "Dispose"
         Private m_isDisposed As Boolean = False
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return m_isDisposed
             End Get

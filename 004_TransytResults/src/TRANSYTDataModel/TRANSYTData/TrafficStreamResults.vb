@@ -46,7 +46,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 			End Get
 		End Property
 
-		Public Property IsInCollection() As Boolean Implements Core.IHierarchyNode.IsInCollection
+		Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
 			Get
 				Return inCollection
 			End Get
@@ -56,7 +56,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField
+		Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment, ILTSResults.AttTimesegment
 			Get
 				Return _AttTimeSegment
 			End Get
@@ -239,7 +239,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 		Private disposedValue As Boolean ' To detect redundant calls
 
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 			Get
 				Return disposedValue
 			End Get

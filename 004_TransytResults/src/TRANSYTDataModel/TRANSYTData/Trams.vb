@@ -31,7 +31,7 @@ Public Class Trams
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get

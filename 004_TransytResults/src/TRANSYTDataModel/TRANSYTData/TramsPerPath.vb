@@ -29,13 +29,13 @@ Public Class TramsPerPath
         End Get
     End Property
     Private ReadOnly _Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
     End Property
     Private _IsInCollection As Boolean = False
-    Public Property IsInCollection() As Boolean Implements IHierarchyNode.IsInCollection
+    Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
         Get
             Return _IsInCollection
         End Get
