@@ -12,7 +12,7 @@ Namespace BendContracts
 
         Public Delegate Sub CycleTimeChangedHandler(ByVal item As IHierarchyNode, ByVal eventArgs As IDataChangeArgs)
 
-        Public Event DataChanged As CycleTimeChangedHandler
+        Public Event DataChangedEvent As CycleTimeChangedHandler
 
 		''' <summary>
 		''' No member is 0, so a new instance holds an undefined value. ReadValue and SaveToXml
@@ -42,7 +42,7 @@ Namespace BendContracts
 				' Raised only on a real change, and before the field is updated, so a handler
 				' still sees the old Value.
 				If Not enumCycleTimeSourceValue.Equals(value) Then
-					RaiseEvent DataChanged(Me, New ValueChange(Of CycleTimeSource)(enumCycleTimeSourceValue, value))
+					RaiseEvent DataChangedEvent(Me, New ValueChange(Of CycleTimeSource)(enumCycleTimeSourceValue, value))
 				End If
 
 				enumCycleTimeSourceValue = value

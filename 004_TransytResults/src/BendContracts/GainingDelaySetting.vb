@@ -12,7 +12,7 @@ Namespace BendContracts
 
         Public Delegate Sub GainingDelayChangedHandler(ByVal item As IHierarchyNode, ByVal eventArgs As IDataChangeArgs)
 
-        Public Event DataChanged As GainingDelayChangedHandler
+        Public Event DataChangedEvent As GainingDelayChangedHandler
 
         ''' <summary>
         ''' Neither member is 0, so a new instance holds an undefined value. ReadValue and SaveToXml
@@ -40,7 +40,7 @@ Namespace BendContracts
                 ' Raised only on a real change, and before the field is updated, so a handler
                 ' reading Value still sees the old value.
                 If Not payoffModeValue.Equals(value) Then
-                    RaiseEvent DataChanged(Me, New ValueChange(Of GainingDelayType)(payoffModeValue, value))
+                    RaiseEvent DataChangedEvent(Me, New ValueChange(Of GainingDelayType)(payoffModeValue, value))
                 End If
                 payoffModeValue = value
             End Set

@@ -12,7 +12,7 @@ Namespace BendContracts
 
         Public Delegate Sub ManufacturerNameChangedHandler(ByVal item As IHierarchyNode, ByVal eventArgs As IDataChangeArgs)
 
-        Public Event DataChanged As ManufacturerNameChangedHandler
+        Public Event DataChangedEvent As ManufacturerNameChangedHandler
 
 		''' <summary>
 		''' No member is 0, so a new instance holds an undefined value and ReadValue or SaveToXml
@@ -56,7 +56,7 @@ Namespace BendContracts
                 ' Raised only on a real change, and before the field is updated, so a handler
                 ' reading Value still sees the old value.
                 If Not intTRANSYTManufacturerIdentifierValue.Equals(value) Then
-                    RaiseEvent DataChanged(Me, New ValueChange(Of ManufacturerName)(intTRANSYTManufacturerIdentifierValue, value))
+                    RaiseEvent DataChangedEvent(Me, New ValueChange(Of ManufacturerName)(intTRANSYTManufacturerIdentifierValue, value))
                 End If
                 intTRANSYTManufacturerIdentifierValue = value
             End Set

@@ -12,7 +12,7 @@ Namespace BendContracts
 
         Public Delegate Sub StageTransitionChangedHandler(ByVal item As IHierarchyNode, ByVal eventArgs As IDataChangeArgs)
 
-        Public Event DataChanged As StageTransitionChangedHandler
+        Public Event DataChangedEvent As StageTransitionChangedHandler
 
 		''' <summary>
 		''' Only the names below are written to the file. A new instance holds 0, which reads as
@@ -40,7 +40,7 @@ Namespace BendContracts
 				' Raised only on a real change, and before the field is updated, so a handler
 				' reading Value still sees the old value.
 				If Not enumStageTransitionOptionValue.Equals(value) Then
-					RaiseEvent DataChanged(Me, New ValueChange(Of StageTransitionOptions)(enumStageTransitionOptionValue, value))
+					RaiseEvent DataChangedEvent(Me, New ValueChange(Of StageTransitionOptions)(enumStageTransitionOptionValue, value))
 				End If
 				enumStageTransitionOptionValue = value
 			End Set

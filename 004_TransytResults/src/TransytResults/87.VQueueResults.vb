@@ -17,7 +17,7 @@ Namespace TransytResults
 Public Class QueueResults
     Implements IDisposable, IModelObject, IResultsFile
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As ErrorResultsContainer
     Private ReadOnly _Schema As SchemaElement
@@ -209,8 +209,8 @@ Public Class QueueResults
     ''' The original sender is passed through unchanged, so listeners see which field changed, not
     ''' this container.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _ResultsFilename.DataChanged, _FilePresent.DataChanged, _ResultItems.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _ResultsFilename.DataChangedEvent, _FilePresent.DataChangedEvent, _ResultItems.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 End Class
 
@@ -221,7 +221,7 @@ End Class
 Public Class QueueResultItem
     Implements IDisposable, IModelObject, IHasIndex, IMembershipItem, INamedItem, IResultItem 'result item
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As QueueResults
     Private ReadOnly _Schema As SchemaElement
@@ -441,8 +441,8 @@ Public Class QueueResultItem
         End If
     End Sub
 
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChanged, _Name.DataChanged, _Multiplier.DataChanged, _Present.DataChanged, _Result.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Name.DataChangedEvent, _Multiplier.DataChangedEvent, _Present.DataChangedEvent, _Result.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 End Class
 End Namespace

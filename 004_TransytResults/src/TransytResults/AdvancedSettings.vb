@@ -13,7 +13,7 @@ Namespace TransytResults
 Public Class AdvancedSettings
     Implements IDisposable, IModelObject, IMissingStageOptions
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
@@ -366,10 +366,10 @@ Public Class AdvancedSettings
 
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-    Private Sub Child_DataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _PhaseMinimumBrokenPenalty.DataChanged, _PhaseMaximumBrokenPenalty.DataChanged, _IntergreenBrokenPenalty.DataChanged, _StartingRedWithAmberGlobalValue.DataChanged, _TxCPlatoonThreshold.DataChanged, _MissingStageTransitionOptions.DataChanged
+    Private Sub Child_DataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _PhaseMinimumBrokenPenalty.DataChangedEvent, _PhaseMaximumBrokenPenalty.DataChangedEvent, _IntergreenBrokenPenalty.DataChangedEvent, _StartingRedWithAmberGlobalValue.DataChangedEvent, _TxCPlatoonThreshold.DataChangedEvent, _MissingStageTransitionOptions.DataChangedEvent
         ' The child's own sender is passed on unchanged, so listeners see which child changed and
         ' not this object. A new child only forwards changes if it is added to the Handles list.
-        RaiseEvent DataChanged(sender, e)
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
 End Class

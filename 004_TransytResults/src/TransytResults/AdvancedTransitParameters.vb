@@ -19,7 +19,7 @@ Public Class AdvancedTransitParameters
     Implements IModelObject
     Implements IAdvancedOptions
 
-    Public Event DataChangedEvent As DataChangedHandler Implements IHierarchyNode.DataChangedEvent
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private m_Parent As LinkModelSettings
     Public ReadOnly Property Parent() As LinkModelSettings

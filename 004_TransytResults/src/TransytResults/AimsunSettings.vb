@@ -13,7 +13,7 @@ Namespace TransytResults
 
 #Region "Model"
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IModelObject.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IModelObject.DataChangedEvent
 
         Private m_Parent As TrafficOptions2
 
@@ -81,8 +81,8 @@ Namespace TransytResults
         ''' <summary>
         ''' Passes on child changes with the original sender unchanged.
         ''' </summary>
-        Private Sub RunSettings_DataChanged(ByVal sender As IHierarchyNode, ByVal eventData As IDataChangeArgs) Handles _RunSettings.DataChanged
-            RaiseEvent DataChanged(sender, eventData)
+        Private Sub RunSettings_DataChanged(ByVal sender As IHierarchyNode, ByVal eventData As IDataChangeArgs) Handles _RunSettings.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, eventData)
         End Sub
 
 #End Region

@@ -19,7 +19,7 @@ Public Class ArmADirectionSetting
 
     Public Delegate Sub ArmADirectionChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
 
-    Public Event DataChanged As ArmADirectionChangedHandler
+    Public Event DataChangedEvent As ArmADirectionChangedHandler
     Private private_Value As ArmADirection
     Public Property Value As ArmADirection
         Get
@@ -30,7 +30,7 @@ Public Class ArmADirectionSetting
             If Not [Enum].IsDefined(GetType(ArmADirection), value) Then Throw New Exception("This in the wrong type!")
             If Not private_Value.Equals(value) Then
                 ' Only a real change fires, and it fires before the new value is stored.
-                RaiseEvent DataChanged(Me, New ValueChange(Of ArmADirection)(private_Value, value))
+                RaiseEvent DataChangedEvent(Me, New ValueChange(Of ArmADirection)(private_Value, value))
             End If
             private_Value = value
         End Set

@@ -15,7 +15,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Raised for a change in any of the nineteen items, with the changed item as sender.
         ''' </summary>
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
         Private parentItem As TextSet
         Private ReadOnly schemaElement As SchemaElement
 
@@ -609,8 +609,8 @@ Namespace TransytResults
         ''' tell which setting changed. Every item field must appear in Handles; a field left out
         ''' changes without notice.
         ''' </summary>
-        Private Sub ChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _ArmTextAShow.DataChanged, _ArmTextA3D.DataChanged, _ArmTextAUnits.DataChanged, _ArmTextAXPath.DataChanged, _ArmTextBShow.DataChanged, _ArmTextB3D.DataChanged, _ArmTextBUnits.DataChanged, _ArmTextBXPath.DataChanged, _ArmTextCShow.DataChanged, _ArmTextC3D.DataChanged, _ArmTextCUnits.DataChanged, _ArmTextCXPath.DataChanged, _ArmTextEShow.DataChanged, _ArmTextE3D.DataChanged, _ArmTextEUnits.DataChanged, _ArmTextEXPath.DataChanged, _ArmTextConnectorShow.DataChanged, _ArmTextConnectorUnits.DataChanged, _ArmTextConnectorXPath.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub ChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _ArmTextAShow.DataChangedEvent, _ArmTextA3D.DataChangedEvent, _ArmTextAUnits.DataChangedEvent, _ArmTextAXPath.DataChangedEvent, _ArmTextBShow.DataChangedEvent, _ArmTextB3D.DataChangedEvent, _ArmTextBUnits.DataChangedEvent, _ArmTextBXPath.DataChangedEvent, _ArmTextCShow.DataChangedEvent, _ArmTextC3D.DataChangedEvent, _ArmTextCUnits.DataChangedEvent, _ArmTextCXPath.DataChangedEvent, _ArmTextEShow.DataChangedEvent, _ArmTextE3D.DataChangedEvent, _ArmTextEUnits.DataChangedEvent, _ArmTextEXPath.DataChangedEvent, _ArmTextConnectorShow.DataChangedEvent, _ArmTextConnectorUnits.DataChangedEvent, _ArmTextConnectorXPath.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 
     End Class

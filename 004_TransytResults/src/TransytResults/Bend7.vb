@@ -19,7 +19,7 @@ Public Class Bend7
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
     Private m_IsDisposed As Boolean
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property Parent() As BendList3
         Get
@@ -206,8 +206,8 @@ Public Class Bend7
     ''' Forwards field changes upward with the original sender. BendList3 and then Netcon7 pass them
     ''' on unchanged.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _AttIndex.DataChanged, _Position.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
 End Class 'Bend7

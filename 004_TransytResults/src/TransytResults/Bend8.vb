@@ -18,7 +18,7 @@ Public Class Bend8
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
     Private _IsDisposed As Boolean
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property [Parent]() As BendContainer
         Get
@@ -174,8 +174,8 @@ Public Class Bend8
     ''' <summary>
     ''' One handler serves both fields. The sender is the field itself.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChanged, _Position.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
 End Class

@@ -18,7 +18,7 @@ Public Class BendContainer
     Private WithEvents _Bends As DataCollection(Of Bend8)
     Private _IsDisposed As Boolean
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property [Parent]() As NetconData2
         Get
@@ -158,8 +158,8 @@ Public Class BendContainer
     ''' The sender is passed on unchanged, so handlers see the field that changed, not this
     ''' container.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Bends.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Bends.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
 #End Region

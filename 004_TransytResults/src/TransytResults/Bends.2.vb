@@ -18,7 +18,7 @@ Public Class BendList3
     Private WithEvents _Bends As Core.DataCollection(Of Bend7)
     Private m_IsDisposed As Boolean
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property Parent() As Netcon7
         Get
@@ -187,8 +187,8 @@ Public Class BendList3
         End If
     End Sub
 
-    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _Bends.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _Bends.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
 End Class 'BendList3

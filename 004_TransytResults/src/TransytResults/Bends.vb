@@ -57,7 +57,7 @@ Namespace TransytResults
 #End Region 'Ancestors
 #Region "Delegates"
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region 'Delegates
 #Region "Descendants"
 
@@ -65,8 +65,8 @@ Namespace TransytResults
     ''' The source passed on is the bend or field that changed, not this group, so listeners can
     ''' tell which item changed.
     ''' </summary>
-    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Bends.DataChanged
-      RaiseEvent DataChanged(source, e)
+    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Bends.DataChangedEvent
+      RaiseEvent DataChangedEvent(source, e)
     End Sub
 #End Region 'Descendants
 #Region "Properties"
@@ -249,12 +249,12 @@ Namespace TransytResults
     End Property
 #End Region 'Ancestors
 #Region "Delegates"
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region 'Delegates
 #Region "Descendants"
 
-    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChanged, _Position.DataChanged
-      RaiseEvent DataChanged(source, e)
+    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
+      RaiseEvent DataChangedEvent(source, e)
     End Sub
 #End Region 'Descendants
 #Region "Properties"

@@ -20,7 +20,7 @@ Namespace TransytResults
 
 #Region " Public "
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.AssignmentMatrixPathsPath
             Get
                 Return m_parent
@@ -361,8 +361,8 @@ Namespace TransytResults
         ''' The sender passed upward is the child that changed, not this BusFlows. Listeners that
         ''' need the owning BusFlows must reach it through the child.
         ''' </summary>
-        Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal Args As Core.IDataChangeArgs) Handles _PermittedFlowType.DataChanged, _AllocationType.DataChanged, _DisabledType.DataChanged, _Percentage.DataChanged, _FixedFlow.DataChanged, _FixedFlowPCU.DataChanged, _FixedFlowVeh.DataChanged, _DemandSetDataGroup.DataChanged
-            RaiseEvent DataChanged(sender, Args)
+        Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal Args As Core.IDataChangeArgs) Handles _PermittedFlowType.DataChangedEvent, _AllocationType.DataChangedEvent, _DisabledType.DataChangedEvent, _Percentage.DataChangedEvent, _FixedFlow.DataChangedEvent, _FixedFlowPCU.DataChangedEvent, _FixedFlowVeh.DataChangedEvent, _DemandSetDataGroup.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, Args)
         End Sub
 #End Region 'Private
 

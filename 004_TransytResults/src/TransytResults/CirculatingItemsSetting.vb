@@ -20,7 +20,7 @@ Public Class CirculatingItemsSetting
 
     Public Delegate Sub CirculatingItemsChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
 
-    Public Event DataChanged As CirculatingItemsChangedHandler
+    Public Event DataChangedEvent As CirculatingItemsChangedHandler
     Private private_Value As CirculatingItemsCount
     Public Property Value As CirculatingItemsCount
         Get
@@ -32,7 +32,7 @@ Public Class CirculatingItemsSetting
             If Not private_Value.Equals(value) Then
                 ' The first set on a new instance reports an old value of 0, because the field
                 ' starts at 0, which is no member.
-                RaiseEvent DataChanged(Me, New ValueChange(Of CirculatingItemsCount)(private_Value, value))
+                RaiseEvent DataChangedEvent(Me, New ValueChange(Of CirculatingItemsCount)(private_Value, value))
             End If
             private_Value = value
         End Set

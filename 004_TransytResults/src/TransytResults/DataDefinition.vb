@@ -18,7 +18,7 @@ Namespace TransytResults
     Public Class DetectorSettings
         Implements IDisposable, IModelObject, IAdvancedSettings
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _parent As LinkFlowSet2
         Private ReadOnly _schema As SchemaElement
@@ -155,8 +155,8 @@ Namespace TransytResults
         ''' Forwards the original sender, so listeners see the detector item, not this section, as
         ''' the source.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _Detectors.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _Detectors.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
     End Class
@@ -172,7 +172,7 @@ Namespace TransytResults
     Public Class SignalSettings3
         Implements IDisposable, IModelObject, ISignalSettings
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _parent As EntryLink
         Private ReadOnly _schema As SchemaElement
@@ -379,8 +379,8 @@ Namespace TransytResults
         ''' <summary>
         ''' One handler serves all four items and passes on the sender of the item that changed.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _ControllerStream.DataChanged, _Phase.DataChanged, _Phase2Enabled.DataChanged, _Phase2.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _ControllerStream.DataChangedEvent, _Phase.DataChangedEvent, _Phase2Enabled.DataChangedEvent, _Phase2.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
     End Class

@@ -18,7 +18,7 @@ Namespace TransytResults
         ''' Raised for a change in any of the fourteen fields, with the changed field, not this
         ''' object, passed as the item.
         ''' </summary>
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         ''' <summary>
         ''' Cleared on Dispose, after which both Parent properties return Nothing.
@@ -508,21 +508,21 @@ Namespace TransytResults
         ''' field declared WithEvents but left off this list would change silently, without the
         ''' owner hearing of it.
         ''' </summary>
-        Private Sub IHasChangeEvents_DataChangedEventHandler(ByVal Item As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _MeanCruiseTimePerPCU.DataChanged, _
-                                                                                                                       _SignalledLoS.DataChanged, _
-                                                                                                                       _MeanDelayPerPCU.DataChanged, _
-                                                                                                                       _UniformDelay.DataChanged, _
-                                                                                                                       _RandomPlusOversatDelay.DataChanged, _
-                                                                                                                       _TotalDelay.DataChanged, _
-                                                                                                                       _UnweightedCostOfDelay.DataChanged, _
-                                                                                                                       _WeightedCostOfDelay.DataChanged, _
-                                                                                                                       _MeanStopsPerPCU.DataChanged, _
-                                                                                                                       _UniformStops.DataChanged, _
-                                                                                                                       _RandomStops.DataChanged, _
-                                                                                                                       _TotalStops.DataChanged, _
-                                                                                                                       _UnweightedCostOfStops.DataChanged, _
-                                                                                                                       _WeightedCostOfStops.DataChanged
-            RaiseEvent DataChanged(Item, e)
+        Private Sub IHasChangeEvents_DataChangedEventHandler(ByVal Item As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _MeanCruiseTimePerPCU.DataChangedEvent, _
+                                                                                                                       _SignalledLoS.DataChangedEvent, _
+                                                                                                                       _MeanDelayPerPCU.DataChangedEvent, _
+                                                                                                                       _UniformDelay.DataChangedEvent, _
+                                                                                                                       _RandomPlusOversatDelay.DataChangedEvent, _
+                                                                                                                       _TotalDelay.DataChangedEvent, _
+                                                                                                                       _UnweightedCostOfDelay.DataChangedEvent, _
+                                                                                                                       _WeightedCostOfDelay.DataChangedEvent, _
+                                                                                                                       _MeanStopsPerPCU.DataChangedEvent, _
+                                                                                                                       _UniformStops.DataChangedEvent, _
+                                                                                                                       _RandomStops.DataChangedEvent, _
+                                                                                                                       _TotalStops.DataChangedEvent, _
+                                                                                                                       _UnweightedCostOfStops.DataChangedEvent, _
+                                                                                                                       _WeightedCostOfStops.DataChangedEvent
+            RaiseEvent DataChangedEvent(Item, e)
         End Sub
 
     End Class

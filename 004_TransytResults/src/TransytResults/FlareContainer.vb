@@ -18,7 +18,7 @@ Public Class FlareContainer
     Private WithEvents _Flares As DataCollection(Of Flare4)
     Private _IsDisposed As Boolean
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property [Parent]() As TRANSYTDataModel.TRANSYTData.EntryLink
         Get
@@ -140,8 +140,8 @@ Public Class FlareContainer
         End If 'Schema.ShouldSerialise
     End Sub
 
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Flares.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Flares.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
 #End Region

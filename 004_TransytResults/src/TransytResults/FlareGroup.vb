@@ -47,12 +47,12 @@ Namespace TransytResults
 #End Region 'Ancestors
 #Region "Delegates"
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region 'Delegates
 #Region "Descendants"
 
-    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flares.DataChanged
-      RaiseEvent DataChanged(source, e)
+    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flares.DataChangedEvent
+      RaiseEvent DataChangedEvent(source, e)
     End Sub
 #End Region 'Descendants
 #Region "Properties"

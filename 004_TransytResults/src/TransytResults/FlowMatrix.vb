@@ -155,13 +155,13 @@ Namespace TransytResults
       End If
     End Sub
 
-    Public Event DataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Implements IHierarchyNode.DataChangedEvent
     ''' <summary>
     ''' Passes on the original sender, so a change deep in an element reaches listeners with that
     ''' element's node as sender.
     ''' </summary>
-    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Flowelements.DataChanged
-      RaiseEvent DataChanged(sender, e)
+    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Flowelements.DataChangedEvent
+      RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
 #End Region

@@ -14,7 +14,7 @@ Namespace TransytResults
 		Implements IDisposable, IModelObject, IFlowOwner
 
 		' Notifies listener that a value or other data for this object has changed.
-		Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 		' Runtime link back to the parent object.
 		Private myparent As Link2
@@ -237,10 +237,10 @@ Namespace TransytResults
 		End Sub
 
 		' Notifies listener that a value or other data for this object has changed.
-		Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _ProfileType.DataChanged, _Flowss.DataChanged, _Advanced.DataChanged, _DemandSetDataGroup.DataChanged
+		Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _ProfileType.DataChangedEvent, _Flowss.DataChangedEvent, _Advanced.DataChangedEvent, _DemandSetDataGroup.DataChangedEvent
 			' The original sender is passed on unchanged, so listeners can tell which child
 			' changed.
-			RaiseEvent DataChanged(sender, e)
+			RaiseEvent DataChangedEvent(sender, e)
 		End Sub
 
 		''' <summary>
@@ -262,7 +262,7 @@ Namespace TransytResults
 		Implements IDisposable, IModelObject, IMembershipItem, ITimeSegmentItem, IFlowInput
 
 		' Notifies listener that a value or other data for this object has changed.
-		Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 		' Runtime link back to the parent object.
 		Private myparent As FlowProfile
@@ -504,8 +504,8 @@ Namespace TransytResults
 		End Sub
 
 		' Notifies listener that a value or other data for this object has changed.
-		Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _AttTimeSegment.DataChanged, _TotalFlow.DataChanged, _TotalFlowPCU.DataChanged, _TotalFlowVeh.DataChanged, _PCUFactor.DataChanged, _DemandSetDataGroup.DataChanged
-			RaiseEvent DataChanged(sender, e)
+		Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _AttTimeSegment.DataChangedEvent, _TotalFlow.DataChangedEvent, _TotalFlowPCU.DataChangedEvent, _TotalFlowVeh.DataChangedEvent, _PCUFactor.DataChangedEvent, _DemandSetDataGroup.DataChangedEvent
+			RaiseEvent DataChangedEvent(sender, e)
 		End Sub
 
 	End Class

@@ -12,7 +12,7 @@ Namespace TransytResults
 Public Class FlowsAndResults2
 	Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, IFlowAndResult2
 
-	Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+	Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
 	Private _Parent As ODMatrixFlowMatrixFlowelement
 	Private ReadOnly _Schema As SchemaModel.SchemaElement
@@ -807,8 +807,8 @@ Public Class FlowsAndResults2
 	''' Forwards each child's change with the child as sender, so listeners see which field changed
 	''' rather than this object.
 	''' </summary>
-	Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttTimeSegment.DataChanged, _NormalFlowss.DataChanged, _NewNormalStorage.DataChanged, _NormalFlow.DataChanged, _NormalFlowPCU.DataChanged, _NormalFlowVeh.DataChanged, _ExcelRef.DataChanged, _BusFlow.DataChanged, _BusFlowPCU.DataChanged, _BusFlowVeh.DataChanged, _TramFlow.DataChanged, _TramFlowPCU.DataChanged, _TramFlowVeh.DataChanged, _PedestrianFlow.DataChanged, _AvgJourneyTime.DataChanged, _NormalJourneyTime.DataChanged, _BusJourneyTime.DataChanged, _TramJourneyTime.DataChanged, _PedestrianJourneyTime.DataChanged, _AvgJourneyDist.DataChanged, _NormalJourneyDist.DataChanged, _BusJourneyDist.DataChanged, _TramJourneyDist.DataChanged, _PedestrianJourneyDist.DataChanged, _ResultSetDataGroup.DataChanged
-		RaiseEvent DataChanged(sender, e)
+	Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttTimeSegment.DataChangedEvent, _NormalFlowss.DataChangedEvent, _NewNormalStorage.DataChangedEvent, _NormalFlow.DataChangedEvent, _NormalFlowPCU.DataChangedEvent, _NormalFlowVeh.DataChangedEvent, _ExcelRef.DataChangedEvent, _BusFlow.DataChangedEvent, _BusFlowPCU.DataChangedEvent, _BusFlowVeh.DataChangedEvent, _TramFlow.DataChangedEvent, _TramFlowPCU.DataChangedEvent, _TramFlowVeh.DataChangedEvent, _PedestrianFlow.DataChangedEvent, _AvgJourneyTime.DataChangedEvent, _NormalJourneyTime.DataChangedEvent, _BusJourneyTime.DataChangedEvent, _TramJourneyTime.DataChangedEvent, _PedestrianJourneyTime.DataChangedEvent, _AvgJourneyDist.DataChangedEvent, _NormalJourneyDist.DataChangedEvent, _BusJourneyDist.DataChangedEvent, _TramJourneyDist.DataChangedEvent, _PedestrianJourneyDist.DataChangedEvent, _ResultSetDataGroup.DataChangedEvent
+		RaiseEvent DataChangedEvent(sender, e)
 	End Sub
 #End Region
 

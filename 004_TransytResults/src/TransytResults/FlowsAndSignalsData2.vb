@@ -21,7 +21,7 @@ Namespace TransytResults
 
 #Region " Public event to notify when a child object has changed some data."
 
-		Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 #End Region
 
@@ -738,16 +738,16 @@ Namespace TransytResults
 		''' reports its changes upward.
 		''' </summary>
 		Private Sub DataObject_DataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) _
-				Handles _CalculatedFlowEnteringLTS.DataChanged, _CalculatedFlowOutOfLTS.DataChanged, _
-					_FlowDiscrepancy.DataChanged, _AdjustedFlowWarning.DataChanged, _
-					_CalculatedSatFlow.DataChanged, _CalculatedCapacity.DataChanged, _
-					_DegreeOfSaturation.DataChanged, _DOSThresholdExceeded.DataChanged, _
-					_PracticalReserveCapacity.DataChanged, _MeanModulusOfError.DataChanged, _
-					_FlowOnRed.DataChanged, _FlowDuringGreen.DataChanged, _
-					_FlowDuringAfterGreen.DataChanged, _FlowDuringGapAccepting.DataChanged, _
-					_FlowDuringBeforeGreen.DataChanged, _ActualGreen.DataChanged, _
-					_EffectiveGreen.DataChanged
-			RaiseEvent DataChanged(sender, e)
+				Handles _CalculatedFlowEnteringLTS.DataChangedEvent, _CalculatedFlowOutOfLTS.DataChangedEvent, _
+					_FlowDiscrepancy.DataChangedEvent, _AdjustedFlowWarning.DataChangedEvent, _
+					_CalculatedSatFlow.DataChangedEvent, _CalculatedCapacity.DataChangedEvent, _
+					_DegreeOfSaturation.DataChangedEvent, _DOSThresholdExceeded.DataChangedEvent, _
+					_PracticalReserveCapacity.DataChangedEvent, _MeanModulusOfError.DataChangedEvent, _
+					_FlowOnRed.DataChangedEvent, _FlowDuringGreen.DataChangedEvent, _
+					_FlowDuringAfterGreen.DataChangedEvent, _FlowDuringGapAccepting.DataChangedEvent, _
+					_FlowDuringBeforeGreen.DataChangedEvent, _ActualGreen.DataChangedEvent, _
+					_EffectiveGreen.DataChangedEvent
+			RaiseEvent DataChangedEvent(sender, e)
 		End Sub
 
 #End Region

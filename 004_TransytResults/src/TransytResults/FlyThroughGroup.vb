@@ -8,7 +8,7 @@ Namespace TransytResults
         Implements BendContracts.IFlythroughList
 
 #Region " Events"
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region
 
 #Region " Private m_ variables"
@@ -84,8 +84,8 @@ Namespace TransytResults
         ''' <summary>
         ''' Passes item changes upward so listeners on the parent see them.
         ''' </summary>
-        Private Sub _FlyThroughs_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _FlyThroughs.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub _FlyThroughs_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _FlyThroughs.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 #End Region
 

@@ -12,7 +12,7 @@ Namespace TransytResults
 Public Class FuelResults3
     Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption, IModelObject, IDisposable
 
-    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _parent As ResultsSection3
     Public ReadOnly Property Parent As ResultsSection3

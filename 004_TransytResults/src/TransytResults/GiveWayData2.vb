@@ -13,7 +13,7 @@ Namespace TransytResults
     Public Class GiveWayData2
         Implements IDisposable, IModelObject, IConflictHolder
 
-        Public Event DataChangedEvent As DataChangedHandler Implements IHierarchyNode.DataChangedEvent
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _parent As PathSegmentsPathSegment
         Private ReadOnly _schema As SchemaElement

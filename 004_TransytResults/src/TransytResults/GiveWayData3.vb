@@ -12,7 +12,7 @@ Namespace TransytResults
     ''' </summary>
     Public Class GiveWayData3 : Implements IDisposable, IModelObject, IConflictHolder
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _Parent As Link2
         Private ReadOnly _Schema As SchemaElement
@@ -554,9 +554,9 @@ Namespace TransytResults
         ''' Forwards each child's change with the child itself as DataObject, so listeners see which
         ''' value changed rather than this record.
         ''' </summary>
-        Private Sub _SubDataChanged(DataObject As IHierarchyNode, AttributeChanged As IDataChangeArgs) Handles _SameAsMajorLink.DataChanged, _PercentageOpposed.DataChanged, _OpposedByConflict1Only.DataChanged, _MaxFlowAtGiveWay.DataChanged, _MaxFlowAtGiveWayUnopposed.DataChanged, _MaxCongestedCapacity.DataChanged, _UseRR67.DataChanged, _NumberOfStorageSpaces.DataChanged, _RadiusOfTurn.DataChanged, _VisibilityRestricted.DataChanged, _VisibilityRestrictedBy.DataChanged, _VisibilityRestrictedByLink.DataChanged, _VisibilityRestrictedByTrafficStream.DataChanged, _Conflicts.DataChanged, _AnalysisSetDataGroup.DataChanged
+        Private Sub _SubDataChanged(DataObject As IHierarchyNode, AttributeChanged As IDataChangeArgs) Handles _SameAsMajorLink.DataChangedEvent, _PercentageOpposed.DataChangedEvent, _OpposedByConflict1Only.DataChangedEvent, _MaxFlowAtGiveWay.DataChangedEvent, _MaxFlowAtGiveWayUnopposed.DataChangedEvent, _MaxCongestedCapacity.DataChangedEvent, _UseRR67.DataChangedEvent, _NumberOfStorageSpaces.DataChangedEvent, _RadiusOfTurn.DataChangedEvent, _VisibilityRestricted.DataChangedEvent, _VisibilityRestrictedBy.DataChangedEvent, _VisibilityRestrictedByLink.DataChangedEvent, _VisibilityRestrictedByTrafficStream.DataChangedEvent, _Conflicts.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
 
-            RaiseEvent DataChanged(DataObject, AttributeChanged)
+            RaiseEvent DataChangedEvent(DataObject, AttributeChanged)
 
         End Sub
 

@@ -289,14 +289,14 @@ Namespace TransytResults
 
 #Region "DataChanged event"
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         ''' <summary>
         ''' The field that changed is passed on as the sender, not this object, so listeners can
         ''' tell which value changed. Any notice raised during construction reaches no outside
         ''' listener, since none can have subscribed yet.
         ''' </summary>
-        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _DistanceTravelled.DataChanged, _TimeSpent.DataChanged, _MeanJourneySpeed.DataChanged, _JourneyTimePerPCU.DataChanged, _RouteJourneyTime.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _DistanceTravelled.DataChangedEvent, _TimeSpent.DataChangedEvent, _MeanJourneySpeed.DataChangedEvent, _JourneyTimePerPCU.DataChangedEvent, _RouteJourneyTime.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 #End Region
 
@@ -609,13 +609,13 @@ Namespace TransytResults
 
 #Region "DataChanged event"
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         ''' <summary>
         ''' The changed field is passed on as the sender so listeners can tell which of the six
         ''' values changed.
         ''' </summary>
-        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _FlarePresent.DataChanged, _FlareComponents.DataChanged, _DegreeOfSaturation.DataChanged, _MeanMaxQueue.DataChanged, _CalculatedCapacity.DataChanged, _PracticalReserveCapacity.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _FlarePresent.DataChangedEvent, _FlareComponents.DataChangedEvent, _DegreeOfSaturation.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _CalculatedCapacity.DataChangedEvent, _PracticalReserveCapacity.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 #End Region
 

@@ -14,7 +14,7 @@ Namespace TransytResults
         Implements Core.IModelObject
         Implements IFlareList
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         Private _Parent As Link
         Public ReadOnly Property Parent() As Link
             Get
@@ -195,9 +195,9 @@ Namespace TransytResults
         ''' <summary>
         ''' Flare changes are passed up with the original sender unchanged.
         ''' </summary>
-        Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flares.DataChanged
+        Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flares.DataChangedEvent
 
-            RaiseEvent DataChanged(sender, e)
+            RaiseEvent DataChangedEvent(sender, e)
 
         End Sub
     End Class

@@ -20,7 +20,7 @@ Public Class LinkFlowsAndSignals
     Implements IDisposable, IModelObject, IResultsFlowsAndSignals
 
     ''' <summary>Raised when one of the results changes.</summary>
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 
     ''' -------------------------------------------------------------------------------------------------
@@ -968,12 +968,12 @@ Public Class LinkFlowsAndSignals
     End Sub
 
     ''' <summary>Passes on a change of any of the results.</summary>
-    Private Sub ChildDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _CalculatedFlowEnteringLTS.DataChanged, _CalculatedFlowOutOfLTS.DataChanged, _FlowDiscrepancy.DataChanged, _AdjustedFlowWarning.DataChanged, _CalculatedSatFlow.DataChanged, _CalculatedCapacity.DataChanged, _DegreeOfSaturation.DataChanged, _DOSThresholdExceeded.DataChanged, _PracticalReserveCapacity.DataChanged, _MeanModulusOfError.DataChanged, _FlowOnRed.DataChanged, _FlowDuringGreen.DataChanged, _FlowDuringAfterGreen.DataChanged, _FlowDuringGapAccepting.DataChanged, _FlowDuringBeforeGreen.DataChanged, _ActualGreen.DataChanged, _EffectiveGreen.DataChanged
+    Private Sub ChildDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _CalculatedFlowEnteringLTS.DataChangedEvent, _CalculatedFlowOutOfLTS.DataChangedEvent, _FlowDiscrepancy.DataChangedEvent, _AdjustedFlowWarning.DataChangedEvent, _CalculatedSatFlow.DataChangedEvent, _CalculatedCapacity.DataChangedEvent, _DegreeOfSaturation.DataChangedEvent, _DOSThresholdExceeded.DataChangedEvent, _PracticalReserveCapacity.DataChangedEvent, _MeanModulusOfError.DataChangedEvent, _FlowOnRed.DataChangedEvent, _FlowDuringGreen.DataChangedEvent, _FlowDuringAfterGreen.DataChangedEvent, _FlowDuringGapAccepting.DataChangedEvent, _FlowDuringBeforeGreen.DataChangedEvent, _ActualGreen.DataChangedEvent, _EffectiveGreen.DataChangedEvent
 
         ' The sender is passed on unchanged, so listeners see the individual result node that
         ' changed, not this instance. Events from every result field arrive here through the
         ' Handles clause.
-        RaiseEvent DataChanged(sender, e)
+        RaiseEvent DataChangedEvent(sender, e)
 
     End Sub
 

@@ -12,7 +12,7 @@ Namespace TransytResults
 
         Implements IDisposable, IModelObject, ILaneOwner
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 
         Private _Parent As Link
@@ -146,8 +146,8 @@ Namespace TransytResults
 #Region " XML out "
 
 
-        Private Sub Lanes_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Lanes.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub Lanes_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Lanes.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 
         ''' <summary>

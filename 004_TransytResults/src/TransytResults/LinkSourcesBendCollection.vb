@@ -16,7 +16,7 @@ Namespace TransytResults
         Implements BendContracts.IBendList
         Implements IBendCollection
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         Private _Parent As NetconElement
         Public ReadOnly Property Parent() As NetconElement
             Get
@@ -214,9 +214,9 @@ Namespace TransytResults
         ''' <summary>
         ''' Bend changes are passed up with the original sender unchanged.
         ''' </summary>
-        Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Bends.DataChanged
+        Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Bends.DataChangedEvent
 
-            RaiseEvent DataChanged(sender, e)
+            RaiseEvent DataChangedEvent(sender, e)
 
         End Sub
     End Class

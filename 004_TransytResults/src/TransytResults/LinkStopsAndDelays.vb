@@ -21,7 +21,7 @@ Public Class LinkStopsAndDelays
     ''' Raised again for a change in any of the fields listed in the Handles clause of
     ''' OnDataChangedEventHandlerTriggered.
     ''' </summary>
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays.DataChangedEvent
 
     Private _Parent As LinkResults
 
@@ -561,8 +561,8 @@ Public Class LinkStopsAndDelays
     ''' The original sender is passed on unchanged, so a listener sees which field changed rather
     ''' than this object.
     ''' </summary>
-    Private Sub OnDataChangedEventHandlerTriggered(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _MeanCruiseTimePerPCU.DataChanged, _SignalledLoS.DataChanged, _MeanDelayPerPCU.DataChanged, _UniformDelay.DataChanged, _RandomPlusOversatDelay.DataChanged, _TotalDelay.DataChanged, _UnweightedCostOfDelay.DataChanged, _WeightedCostOfDelay.DataChanged, _MeanStopsPerPCU.DataChanged, _UniformStops.DataChanged, _RandomStops.DataChanged, _TotalStops.DataChanged, _UnweightedCostOfStops.DataChanged, _WeightedCostOfStops.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnDataChangedEventHandlerTriggered(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _MeanCruiseTimePerPCU.DataChangedEvent, _SignalledLoS.DataChangedEvent, _MeanDelayPerPCU.DataChangedEvent, _UniformDelay.DataChangedEvent, _RandomPlusOversatDelay.DataChangedEvent, _TotalDelay.DataChangedEvent, _UnweightedCostOfDelay.DataChangedEvent, _WeightedCostOfDelay.DataChangedEvent, _MeanStopsPerPCU.DataChangedEvent, _UniformStops.DataChangedEvent, _RandomStops.DataChangedEvent, _TotalStops.DataChangedEvent, _UnweightedCostOfStops.DataChangedEvent, _WeightedCostOfStops.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 End Class
 End Namespace

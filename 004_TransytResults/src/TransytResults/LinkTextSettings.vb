@@ -452,40 +452,40 @@ Public Class LinkTextSettings
     ''' whenever a field is assigned in a constructor.
     ''' </summary>
     Private Sub CascadeData(ByVal sender As IHierarchyNode, ByVal change As IDataChangeArgs) Handles _
-    _LinkTextAShow.DataChanged, _
-    _LinkTextA3D.DataChanged, _
-    _LinkTextAUnits.DataChanged, _
-    _LinkTextAXPath.DataChanged, _
-    _LinkTextBShow.DataChanged, _
-    _LinkTextB3D.DataChanged, _
-    _LinkTextBUnits.DataChanged, _
-    _LinkTextBXPath.DataChanged, _
-    _LinkTextCShow.DataChanged, _
-    _LinkTextC3D.DataChanged, _
-    _LinkTextCUnits.DataChanged, _
-    _LinkTextCXPath.DataChanged, _
-    _LinkTextDShow.DataChanged, _
-    _LinkTextD3D.DataChanged, _
-    _LinkTextDUnits.DataChanged, _
-    _LinkTextDXPath.DataChanged, _
-    _LinkTextEShow.DataChanged, _
-    _LinkTextE3D.DataChanged, _
-    _LinkTextEUnits.DataChanged, _
-    _LinkTextEXPath.DataChanged, _
-    _LinkTextConnectorShow.DataChanged, _
-    _LinkTextConnectorUnits.DataChanged, _
-    _LinkTextConnectorXPath.DataChanged
+    _LinkTextAShow.DataChangedEvent, _
+    _LinkTextA3D.DataChangedEvent, _
+    _LinkTextAUnits.DataChangedEvent, _
+    _LinkTextAXPath.DataChangedEvent, _
+    _LinkTextBShow.DataChangedEvent, _
+    _LinkTextB3D.DataChangedEvent, _
+    _LinkTextBUnits.DataChangedEvent, _
+    _LinkTextBXPath.DataChangedEvent, _
+    _LinkTextCShow.DataChangedEvent, _
+    _LinkTextC3D.DataChangedEvent, _
+    _LinkTextCUnits.DataChangedEvent, _
+    _LinkTextCXPath.DataChangedEvent, _
+    _LinkTextDShow.DataChangedEvent, _
+    _LinkTextD3D.DataChangedEvent, _
+    _LinkTextDUnits.DataChangedEvent, _
+    _LinkTextDXPath.DataChangedEvent, _
+    _LinkTextEShow.DataChangedEvent, _
+    _LinkTextE3D.DataChangedEvent, _
+    _LinkTextEUnits.DataChangedEvent, _
+    _LinkTextEXPath.DataChangedEvent, _
+    _LinkTextConnectorShow.DataChangedEvent, _
+    _LinkTextConnectorUnits.DataChangedEvent, _
+    _LinkTextConnectorXPath.DataChangedEvent
 
       ' Data has been changed in the Schema, so cascade this change to
       ' the object at the next level
-      RaiseEvent DataChanged(sender, change)
+      RaiseEvent DataChangedEvent(sender, change)
 
     End Sub
 
     ''' <summary>
     ''' Raised only through CascadeData. This object raises no change of its own.
     ''' </summary>
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     ''' <summary>
     ''' parentIn must be a TextSet, or the CType throws InvalidCastException. The result belongs to

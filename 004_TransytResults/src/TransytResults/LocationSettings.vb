@@ -8,7 +8,7 @@ Namespace TransytResults
     Public Class LocationSettings
         Implements IDisposable, Core.IModelObject
 
-        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
         Private _Parent As DiagramSettings
         Public ReadOnly Property Parent As DiagramSettings

@@ -14,7 +14,7 @@ Manual = 568
 NA = 569
 End Enum
 Public Delegate Sub DisabledTypeChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
-Public Event DataChanged As DisabledTypeChangedHandler
+Public Event DataChangedEvent As DisabledTypeChangedHandler
 Private private_Value As DisabledType
 Public Property Value As DisabledType
     Get
@@ -27,7 +27,7 @@ Public Property Value As DisabledType
 
         If Not private_Value.Equals(value) Then
             ' Fires before the assignment below, so handlers still read the old reason from Value.
-            RaiseEvent DataChanged(Me, New ValueChange(Of DisabledType)(private_Value, value))
+            RaiseEvent DataChangedEvent(Me, New ValueChange(Of DisabledType)(private_Value, value))
         End If
         private_Value = value
     End Set

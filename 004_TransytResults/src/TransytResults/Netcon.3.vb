@@ -40,7 +40,7 @@ Namespace TransytResults
         End Sub
 
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Dim _IsDisposed As Boolean = False
         Private _Parent As LocationListHolder
@@ -141,8 +141,8 @@ Namespace TransytResults
         ''' <summary>
         ''' Passes position changes up to this item's listeners, keeping the original sender.
         ''' </summary>
-        Private Sub MessageRelay(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Position.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub MessageRelay(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Position.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
     End Class
@@ -169,7 +169,7 @@ Namespace TransytResults
         End Sub
 
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Dim _IsDisposed As Boolean = False
         Private _Parent As AssignmentMatrix
@@ -285,8 +285,8 @@ Namespace TransytResults
         ''' <summary>
         ''' Passes changes from any path in the collection up to this item's listeners.
         ''' </summary>
-        Private Sub MessageRelay(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Paths.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub MessageRelay(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Paths.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
     End Class

@@ -23,7 +23,7 @@ Public Class Netcon7
     Private WithEvents _ShowPedDoubleHead As DataTypes.BoolDataItem
     Private m_IsDisposed As Boolean
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property Parent() As Lane4
         Get
@@ -318,8 +318,8 @@ Public Class Netcon7
     ''' Forwards each child change with the original sender, so listeners can see which leaf
     ''' changed. Bend changes arrive here already forwarded through BendList3.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _Bends.DataChanged, _LeftUserMovement.DataChanged, _AheadUserMovement.DataChanged, _RightUserMovement.DataChanged, _AutoSetUserMovements.DataChanged, _ShowPedDoubleHead.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _Bends.DataChangedEvent, _LeftUserMovement.DataChangedEvent, _AheadUserMovement.DataChangedEvent, _RightUserMovement.DataChangedEvent, _AutoSetUserMovements.DataChangedEvent, _ShowPedDoubleHead.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 End Class 'Netcon7
 End Namespace

@@ -5,7 +5,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Namespace TransytResults
     Public Class NetworkAssignmentMatrices
         Implements IModelObject, IDisposable
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Public ReadOnly Property Parent As Network
             Get
@@ -124,10 +124,10 @@ Namespace TransytResults
         End Sub
 
 
-        Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _AssignmentMatrixs.DataChanged
+        Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _AssignmentMatrixs.DataChangedEvent
             ' The original sender is passed through unchanged, so listeners see the node that
             ' changed.
-            RaiseEvent DataChanged(sender, e)
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
     End Class
 End Namespace

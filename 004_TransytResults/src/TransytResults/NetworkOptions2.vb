@@ -11,7 +11,7 @@ Namespace TransytResults
 Public Class NetworkOptions2
     Implements IDisposable, Core.IModelObject
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     Private parentNetwork As Network = Nothing
     Public ReadOnly Property Parent() As Network
@@ -236,8 +236,8 @@ Public Class NetworkOptions2
     ''' <summary>
     ''' The child is passed on as sender, so listeners see which node changed rather than this one.
     ''' </summary>
-    Private Sub OnChildDataChanged(sender As Core.IHierarchyNode, info As Core.IDataChangeArgs) Handles _NetworkTimings.DataChanged, _SignalsOptions.DataChanged, _TrafficOptions.DataChanged, _OptimisationOptions.DataChanged, _Economics.DataChanged, _FuelConsumption.DataChanged
-        RaiseEvent DataChanged(sender, info)
+    Private Sub OnChildDataChanged(sender As Core.IHierarchyNode, info As Core.IDataChangeArgs) Handles _NetworkTimings.DataChangedEvent, _SignalsOptions.DataChangedEvent, _TrafficOptions.DataChangedEvent, _OptimisationOptions.DataChangedEvent, _Economics.DataChangedEvent, _FuelConsumption.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, info)
     End Sub
 
 End Class

@@ -8,7 +8,7 @@ Namespace TransytResults
     Public Class NetworkPedestrianCrossings
         Implements IDisposable, Core.IModelObject
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
         Private _Parent As TRANSYTDataModel.TRANSYTData.Network
         Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.Network
@@ -147,10 +147,10 @@ Namespace TransytResults
             End If
         End Sub
 
-        Private Sub PedestrianCrossings_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _PedestrianCrossings.DataChanged
+        Private Sub PedestrianCrossings_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _PedestrianCrossings.DataChangedEvent
             ' The crossing's own sender is passed on, so listeners can tell which crossing
             ' changed.
-            RaiseEvent DataChanged(sender, e)
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
     End Class
 

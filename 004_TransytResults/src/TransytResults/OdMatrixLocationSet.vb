@@ -156,10 +156,10 @@ Namespace TransytResults
         ''' The original caller is passed on unchanged, so listeners see which child changed, not
         ''' this set.
         ''' </summary>
-        Private Sub OnChildDataChanged(Caller As IHierarchyNode, e As IDataChangeArgs) Handles _Locations.DataChanged, _Netcon.DataChanged
-            RaiseEvent DataChanged(Caller, e)
+        Private Sub OnChildDataChanged(Caller As IHierarchyNode, e As IDataChangeArgs) Handles _Locations.DataChangedEvent, _Netcon.DataChangedEvent
+            RaiseEvent DataChangedEvent(Caller, e)
         End Sub
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
     End Class
 End Namespace

@@ -21,7 +21,7 @@ Public Class OverlayBoxSet
 
 #Region "Events"
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 #End Region
 
@@ -317,8 +317,8 @@ Public Class OverlayBoxSet
     ''' The inner field is forwarded as the sender, not this set, so listeners can tell which
     ''' setting changed.
     ''' </summary>
-    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal changetype As IDataChangeArgs) Handles _OverlayBox.DataChanged, _OverlayBoxAlpha.DataChanged, _OverlayBoxWidth.DataChanged, _OverlayBoxPowScaler.DataChanged, _OverlayBoxRootColour.DataChanged
-        RaiseEvent DataChanged(sender, changetype)
+    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal changetype As IDataChangeArgs) Handles _OverlayBox.DataChangedEvent, _OverlayBoxAlpha.DataChangedEvent, _OverlayBoxWidth.DataChangedEvent, _OverlayBoxPowScaler.DataChangedEvent, _OverlayBoxRootColour.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, changetype)
     End Sub
 
 #End Region

@@ -16,7 +16,7 @@ Namespace TransytResults
   Public Class PedestrianSummary2
     Implements IModelObject, IResultsPedestrianSummary
 
-    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private ReadOnly _schema As SchemaElement
     Private _parent As ResultsSection2

@@ -27,7 +27,7 @@ Namespace TransytResults
         Private WithEvents _PerformanceIndex As DoubleField
         Private _isDisposed As Boolean
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Public ReadOnly Property Parent As ResultsSection3
             Get
@@ -358,8 +358,8 @@ Namespace TransytResults
         ''' The changed field, not this object, is passed on as sender, so listeners can tell which
         ''' of the nine values changed.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As IHierarchyNode, args As IDataChangeArgs) Handles _DegreeOfSaturation.DataChanged, _CalculatedFlowEnteringLTS.DataChanged, _CalculatedSatFlow.DataChanged, _ActualGreen.DataChanged, _MeanDelayPerPCU.DataChanged, _MeanMaxQueue.DataChanged, _FlowDuringGapAccepting.DataChanged, _WeightedCostOfDelay.DataChanged, _PerformanceIndex.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub OnChildDataChanged(sender As IHierarchyNode, args As IDataChangeArgs) Handles _DegreeOfSaturation.DataChangedEvent, _CalculatedFlowEnteringLTS.DataChangedEvent, _CalculatedSatFlow.DataChangedEvent, _ActualGreen.DataChangedEvent, _MeanDelayPerPCU.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _FlowDuringGapAccepting.DataChangedEvent, _WeightedCostOfDelay.DataChangedEvent, _PerformanceIndex.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
     End Class
 End Namespace

@@ -15,7 +15,7 @@ Namespace TransytResults
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
 #Region "Model"
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IModelObject.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IModelObject.DataChangedEvent
 
         Private m_Parent As LinkSourceNode
         Public ReadOnly Property Parent() As LinkSourceNode
@@ -145,8 +145,8 @@ Namespace TransytResults
         ''' Passes on the leaf's own sender and arguments unchanged, so listeners see which leaf
         ''' changed rather than this object.
         ''' </summary>
-        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal eventData As IDataChangeArgs) Handles _TimePeriod.DataChanged, _Resolution.DataChanged, _Speed.DataChanged, _Seed.DataChanged, _Visualisation.DataChanged
-            RaiseEvent DataChanged(sender, eventData)
+        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal eventData As IDataChangeArgs) Handles _TimePeriod.DataChangedEvent, _Resolution.DataChangedEvent, _Speed.DataChangedEvent, _Seed.DataChangedEvent, _Visualisation.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, eventData)
         End Sub
 
 #End Region

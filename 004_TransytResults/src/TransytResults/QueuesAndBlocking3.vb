@@ -303,13 +303,13 @@ Public Class QueuesAndBlocking3
     ''' <summary>
     ''' Raised once for each change in any of the thirteen fields.
     ''' </summary>
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     '   this function does not do any real work - it simply acts to pass on events automatically
-    Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _InitialQueue.DataChanged, _MeanMaxQueue.DataChanged, _MaxQueueStorage.DataChanged, _UtilisedStorage.DataChanged, _AverageLinkExcessQueue.DataChanged, _AverageLimitExcessQueue.DataChanged, _ExcessQueuePenalty.DataChanged, _MaxEndOfGreenQueue.DataChanged, _MaxEndOfRedQueue.DataChanged, _WastedTimeStarvation.DataChanged, _WastedTimeBlockingBack.DataChanged, _WastedTimeTotal.DataChanged, _EstimatedBlocking.DataChanged
+    Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _InitialQueue.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _MaxQueueStorage.DataChangedEvent, _UtilisedStorage.DataChangedEvent, _AverageLinkExcessQueue.DataChangedEvent, _AverageLimitExcessQueue.DataChangedEvent, _ExcessQueuePenalty.DataChangedEvent, _MaxEndOfGreenQueue.DataChangedEvent, _MaxEndOfRedQueue.DataChangedEvent, _WastedTimeStarvation.DataChangedEvent, _WastedTimeBlockingBack.DataChangedEvent, _WastedTimeTotal.DataChangedEvent, _EstimatedBlocking.DataChangedEvent
         ' The sender is passed through unchanged, so listeners receive the field that changed, not
         ' this object.
-        RaiseEvent DataChanged(sender, e)
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
     ''' <summary>

@@ -386,8 +386,8 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' <summary>
   ''' Passes on the original sender rather than Me, so listeners can tell which value changed.
   ''' </summary>
-  Private Sub CalcedPropertyChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _InitialQueue.DataChanged, _MeanMaxQueue.DataChanged, _MaxQueueStorage.DataChanged, _UtilisedStorage.DataChanged, _AverageLinkExcessQueue.DataChanged, _AverageLimitExcessQueue.DataChanged, _ExcessQueuePenalty.DataChanged, _MaxEndOfGreenQueue.DataChanged, _MaxEndOfRedQueue.DataChanged, _WastedTimeStarvation.DataChanged, _WastedTimeBlockingBack.DataChanged, _WastedTimeTotal.DataChanged, _EstimatedBlocking.DataChanged
-    RaiseEvent DataChanged(sender, e) 
+  Private Sub CalcedPropertyChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _InitialQueue.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _MaxQueueStorage.DataChangedEvent, _UtilisedStorage.DataChangedEvent, _AverageLinkExcessQueue.DataChangedEvent, _AverageLimitExcessQueue.DataChangedEvent, _ExcessQueuePenalty.DataChangedEvent, _MaxEndOfGreenQueue.DataChangedEvent, _MaxEndOfRedQueue.DataChangedEvent, _WastedTimeStarvation.DataChangedEvent, _WastedTimeBlockingBack.DataChangedEvent, _WastedTimeTotal.DataChangedEvent, _EstimatedBlocking.DataChangedEvent
+    RaiseEvent DataChangedEvent(sender, e) 
   End Sub
 
 
@@ -399,7 +399,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   Private ReadOnly m_Schema As SchemaElement
   Private m_Parent As LinkResults
 
-  Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged 
+  Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent 
 
 #Disable Warning BC42301 ' XML comment is not allowed here.
   ''' <summary>

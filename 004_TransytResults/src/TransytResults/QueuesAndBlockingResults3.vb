@@ -20,7 +20,7 @@ Namespace TransytResults
         ''' Raised whenever any of the thirteen fields reports a change. The sender is the field
         ''' itself, not this object.
         ''' </summary>
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 #Region "Members, Constructors, Properties, Methods"
         Private mParent As ResultsSection3
@@ -344,8 +344,8 @@ Namespace TransytResults
         ''' A single handler serves all thirteen fields. It passes on the original sender and
         ''' arguments unchanged, so listeners can tell which field changed.
         ''' </summary>
-        Private Sub OnDataChanged(ByVal Sender As IHierarchyNode, ByVal [Event] As IDataChangeArgs) Handles _InitialQueue.DataChanged, _MeanMaxQueue.DataChanged, _MaxQueueStorage.DataChanged, _UtilisedStorage.DataChanged, _AverageLinkExcessQueue.DataChanged, _AverageLimitExcessQueue.DataChanged, _ExcessQueuePenalty.DataChanged, _MaxEndOfGreenQueue.DataChanged, _MaxEndOfRedQueue.DataChanged, _WastedTimeStarvation.DataChanged, _WastedTimeBlockingBack.DataChanged, _WastedTimeTotal.DataChanged, _EstimatedBlocking.DataChanged
-            RaiseEvent DataChanged(Sender, [Event])
+        Private Sub OnDataChanged(ByVal Sender As IHierarchyNode, ByVal [Event] As IDataChangeArgs) Handles _InitialQueue.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _MaxQueueStorage.DataChangedEvent, _UtilisedStorage.DataChangedEvent, _AverageLinkExcessQueue.DataChangedEvent, _AverageLimitExcessQueue.DataChangedEvent, _ExcessQueuePenalty.DataChangedEvent, _MaxEndOfGreenQueue.DataChangedEvent, _MaxEndOfRedQueue.DataChangedEvent, _WastedTimeStarvation.DataChangedEvent, _WastedTimeBlockingBack.DataChangedEvent, _WastedTimeTotal.DataChangedEvent, _EstimatedBlocking.DataChangedEvent
+            RaiseEvent DataChangedEvent(Sender, [Event])
         End Sub
         ''' <summary>
         ''' Assigned only in the constructors. The clone constructor takes the source object's

@@ -15,7 +15,7 @@ Public Class ReportCollectionsSection
     Implements IModelObject
     Implements IDisposable
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private ReadOnly schema_ As SchemaElement
 
@@ -171,8 +171,8 @@ Public Class ReportCollectionsSection
     ''' Passes on the item that changed as source, not this section, so listeners further up see the
     ''' leaf item.
     ''' </summary>
-    Private Sub InputValueChanged(source As IHierarchyNode, e As IDataChangeArgs) Handles _Collections.DataChanged, _IncludeNonCollectionItems.DataChanged
-        RaiseEvent DataChanged(source, e)
+    Private Sub InputValueChanged(source As IHierarchyNode, e As IDataChangeArgs) Handles _Collections.DataChangedEvent, _IncludeNonCollectionItems.DataChangedEvent
+        RaiseEvent DataChangedEvent(source, e)
     End Sub
 
 End Class

@@ -16,7 +16,7 @@ Public Class ReportSections3
     Implements IModelObject
     Implements IDisposable
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private ReadOnly schema_ As SchemaElement
 
@@ -301,8 +301,8 @@ Public Class ReportSections3
     ''' ReportCollections.Collections reaches listeners here with that item as source, not this
     ''' object.
     ''' </summary>
-    Private Sub InputValueChanged(source As IHierarchyNode, e As IDataChangeArgs) Handles _ReportSummaryResultsTable.DataChanged, _ReportSummary.DataChanged, _ReportCollections.DataChanged, _ReportNetCon.DataChanged, _ReportInput.DataChanged, _ReportSignals.DataChanged, _ReportTRANSYT12StyleSignals.DataChanged, _ReportOutput.DataChanged, _ReportCustomGrids.DataChanged
-        RaiseEvent DataChanged(source, e)
+    Private Sub InputValueChanged(source As IHierarchyNode, e As IDataChangeArgs) Handles _ReportSummaryResultsTable.DataChangedEvent, _ReportSummary.DataChangedEvent, _ReportCollections.DataChangedEvent, _ReportNetCon.DataChangedEvent, _ReportInput.DataChangedEvent, _ReportSignals.DataChangedEvent, _ReportTRANSYT12StyleSignals.DataChangedEvent, _ReportOutput.DataChangedEvent, _ReportCustomGrids.DataChangedEvent
+        RaiseEvent DataChangedEvent(source, e)
     End Sub
 
 End Class

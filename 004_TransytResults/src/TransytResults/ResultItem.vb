@@ -266,16 +266,16 @@ Public Class ResultItem2
     ''' <summary>
     '''   Notifies when data in this instance or children have been modified.
     ''' </summary>
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     ''' <summary>
     '''   Handler for notifying when some of this instance's
     '''   data or its children' data have been modified.
     ''' </summary>
-    Private Sub MyOnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal ea As Core.IDataChangeArgs) Handles _AttIndex.DataChanged, _Name.DataChanged, _Multiplier.DataChanged, _Present.DataChanged, _Result.DataChanged
+    Private Sub MyOnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal ea As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Name.DataChangedEvent, _Multiplier.DataChangedEvent, _Present.DataChangedEvent, _Result.DataChangedEvent
         ' The original sender is passed on, so listeners receive the field that changed rather
         ' than this item.
-        RaiseEvent DataChanged(sender, ea)
+        RaiseEvent DataChangedEvent(sender, ea)
     End Sub
 
     ''' <summary>

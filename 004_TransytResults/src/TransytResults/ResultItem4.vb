@@ -290,13 +290,13 @@ Namespace TransytResults
 
 #Region " Events "
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
         ''' <summary>
         ''' The original sender is passed on, so listeners see the changed field as the sender
         ''' rather than this item.
         ''' </summary>
-        Private Sub DataChangedProxy(ByVal sender As IHierarchyNode, ByVal EventData As IDataChangeArgs) Handles _AttIndex.DataChanged, _Name.DataChanged, _Multiplier.DataChanged, _Result.DataChanged
-            RaiseEvent DataChanged(sender, EventData)
+        Private Sub DataChangedProxy(ByVal sender As IHierarchyNode, ByVal EventData As IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Name.DataChangedEvent, _Multiplier.DataChangedEvent, _Result.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, EventData)
         End Sub
 
 #End Region

@@ -25,7 +25,7 @@ Namespace TransytResults
         Private WithEvents _PracticalReserveCapacity As DoubleField
         Private _isDisposed As Boolean
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Public ReadOnly Property Parent As ResultsSection2
             Get
@@ -283,8 +283,8 @@ Namespace TransytResults
         ''' <summary>
         ''' Passes on the field as sender, so handlers above can see which flare result changed.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As IHierarchyNode, args As IDataChangeArgs) Handles _FlarePresent.DataChanged, _FlareComponents.DataChanged, _DegreeOfSaturation.DataChanged, _MeanMaxQueue.DataChanged, _CalculatedCapacity.DataChanged, _PracticalReserveCapacity.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub OnChildDataChanged(sender As IHierarchyNode, args As IDataChangeArgs) Handles _FlarePresent.DataChangedEvent, _FlareComponents.DataChangedEvent, _DegreeOfSaturation.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _CalculatedCapacity.DataChangedEvent, _PracticalReserveCapacity.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
     End Class
 

@@ -24,7 +24,7 @@ Namespace TransytResults
         Private WithEvents _RouteJourneyTime As DoubleField
         Private _isDisposed As Boolean
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Public ReadOnly Property Parent As ResultsSection2
             Get
@@ -263,8 +263,8 @@ Namespace TransytResults
         ''' Passes on the child field as sender, not this record, so listeners can tell which value
         ''' changed.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As IHierarchyNode, args As IDataChangeArgs) Handles _DistanceTravelled.DataChanged, _TimeSpent.DataChanged, _MeanJourneySpeed.DataChanged, _JourneyTimePerPCU.DataChanged, _RouteJourneyTime.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub OnChildDataChanged(sender As IHierarchyNode, args As IDataChangeArgs) Handles _DistanceTravelled.DataChangedEvent, _TimeSpent.DataChangedEvent, _MeanJourneySpeed.DataChangedEvent, _JourneyTimePerPCU.DataChangedEvent, _RouteJourneyTime.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
     End Class
 

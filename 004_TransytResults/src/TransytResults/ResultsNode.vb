@@ -24,7 +24,7 @@ Namespace TransytResults
         Private WithEvents _Advanced As AdvancedResults3
         Private m_IsDisposed As Boolean
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
         Public ReadOnly Property Parent As Link2
             Get
@@ -392,8 +392,8 @@ Namespace TransytResults
         ''' The original sender is passed through unchanged, so listeners see which section or field
         ''' changed, not this node.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As Core.IHierarchyNode, e As Core.IDataChangeArgs) Handles _AttTimeSegment.DataChanged, _VehicleSummary.DataChanged, _PedestrianSummary.DataChanged, _FlowsAndSignals.DataChanged, _StopsAndDelays.DataChanged, _QueuesAndBlocking.DataChanged, _FuelConsumption.DataChanged, _JourneyTimes.DataChanged, _Flare.DataChanged, _Advanced.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub OnChildDataChanged(sender As Core.IHierarchyNode, e As Core.IDataChangeArgs) Handles _AttTimeSegment.DataChangedEvent, _VehicleSummary.DataChangedEvent, _PedestrianSummary.DataChangedEvent, _FlowsAndSignals.DataChangedEvent, _StopsAndDelays.DataChangedEvent, _QueuesAndBlocking.DataChangedEvent, _FuelConsumption.DataChangedEvent, _JourneyTimes.DataChangedEvent, _Flare.DataChangedEvent, _Advanced.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
     End Class
 End Namespace

@@ -96,7 +96,7 @@ Public Class ResultsSection3
 #Region "Item Dispose"
 
     'Create a public event that is raised for changes in lower level classes.
-    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     ' This Sub responds to DataChangedEvent events of the child items and then
     ' raises a DataChangedEvent in its own right. 

@@ -14,7 +14,7 @@ Namespace TransytResults
 #Region "Model"
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IModelObject.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IModelObject.DataChangedEvent
 
         Private m_Parent As AimsunSettings
         Public ReadOnly Property Parent() As AimsunSettings
@@ -155,8 +155,8 @@ Namespace TransytResults
         ''' Passes on the sender unchanged, including changes raised from inside the results
         ''' section.
         ''' </summary>
-        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal eventData As IDataChangeArgs) Handles _TimePeriod.DataChanged, _Resolution.DataChanged, _Seeds.DataChanged, _Visualisation.DataChanged, _StandardPI.DataChanged, _AResults.DataChanged
-            RaiseEvent DataChanged(sender, eventData)
+        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal eventData As IDataChangeArgs) Handles _TimePeriod.DataChangedEvent, _Resolution.DataChangedEvent, _Seeds.DataChangedEvent, _Visualisation.DataChangedEvent, _StandardPI.DataChangedEvent, _AResults.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, eventData)
         End Sub
 
 #End Region

@@ -19,7 +19,7 @@ Public Class SpeedUnitsSetting
 
     Public Delegate Sub SpeedUnitsChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
 
-    Public Event DataChanged As SpeedUnitsChangedHandler
+    Public Event DataChangedEvent As SpeedUnitsChangedHandler
     Private private_Value As SpeedUnit
     Public Property Value As SpeedUnit
         Get
@@ -31,7 +31,7 @@ Public Class SpeedUnitsSetting
             If Not private_Value.Equals(value) Then
                 ' Raised before the field is assigned, so a handler reading Value still sees the
                 ' old unit.
-                RaiseEvent DataChanged(Me, New ValueChange(Of SpeedUnit)(private_Value, value))
+                RaiseEvent DataChangedEvent(Me, New ValueChange(Of SpeedUnit)(private_Value, value))
             End If
             private_Value = value
         End Set

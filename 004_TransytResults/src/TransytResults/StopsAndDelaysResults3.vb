@@ -484,14 +484,14 @@ Public Class StopsAndDelaysResults3
     End Property
 #End Region
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     ''' <summary>
     ''' thisItem is passed on rather than Me, so listeners learn which field changed. One handler
     ''' serves all fourteen fields.
     ''' </summary>
-    Private Sub Item_DataChanged(thisItem As Core.IHierarchyNode, e As Core.IDataChangeArgs) Handles _MeanCruiseTimePerPCU.DataChanged, _SignalledLoS.DataChanged, _MeanDelayPerPCU.DataChanged, _UniformDelay.DataChanged, _RandomPlusOversatDelay.DataChanged, _TotalDelay.DataChanged, _UnweightedCostOfDelay.DataChanged, _WeightedCostOfDelay.DataChanged, _MeanStopsPerPCU.DataChanged, _UniformStops.DataChanged, _RandomStops.DataChanged, _TotalStops.DataChanged, _UnweightedCostOfStops.DataChanged, _WeightedCostOfStops.DataChanged
-        RaiseEvent DataChanged(thisItem, e)
+    Private Sub Item_DataChanged(thisItem As Core.IHierarchyNode, e As Core.IDataChangeArgs) Handles _MeanCruiseTimePerPCU.DataChangedEvent, _SignalledLoS.DataChangedEvent, _MeanDelayPerPCU.DataChangedEvent, _UniformDelay.DataChangedEvent, _RandomPlusOversatDelay.DataChangedEvent, _TotalDelay.DataChangedEvent, _UnweightedCostOfDelay.DataChangedEvent, _WeightedCostOfDelay.DataChangedEvent, _MeanStopsPerPCU.DataChangedEvent, _UniformStops.DataChangedEvent, _RandomStops.DataChangedEvent, _TotalStops.DataChangedEvent, _UnweightedCostOfStops.DataChangedEvent, _WeightedCostOfStops.DataChangedEvent
+        RaiseEvent DataChangedEvent(thisItem, e)
     End Sub
 
 End Class

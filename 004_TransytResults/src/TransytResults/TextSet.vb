@@ -12,7 +12,7 @@ Public Class TextSet
     Private ReadOnly m_Schema As SchemaModel.SchemaElement
     Private m_Parent As DiagramSettings
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property Parent() As DiagramSettings
         Get
@@ -157,8 +157,8 @@ Public Class TextSet
 
 #Region "Private functions"
 
-    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal changetype As IDataChangeArgs) Handles _ArmText.DataChanged, _LinkText.DataChanged
-        RaiseEvent DataChanged(sender, changetype)
+    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal changetype As IDataChangeArgs) Handles _ArmText.DataChangedEvent, _LinkText.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, changetype)
     End Sub
 
 #End Region

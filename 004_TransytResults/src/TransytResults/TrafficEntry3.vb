@@ -16,7 +16,7 @@ Public Class TrafficEntry3
   Implements IModelObject
   Implements IEntry
 
-  Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+  Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
   Private _parent As ExitLinkSources
   Private ReadOnly _schema As SchemaElement
@@ -250,15 +250,15 @@ Public Class TrafficEntry3
     End If
   End Sub
 
-  Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _SourceTrafficType.DataChanged,
-                                                                                                      _CruiseTime.DataChanged,
-                                                                                                      _CruiseSpeed.DataChanged,
-                                                                                                      _FreeRunningSpeed.DataChanged,
-                                                                                                      _StationaryTime.DataChanged,
-                                                                                                      _AnalysisSetDataGroup.DataChanged
+  Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _SourceTrafficType.DataChangedEvent,
+                                                                                                      _CruiseTime.DataChangedEvent,
+                                                                                                      _CruiseSpeed.DataChangedEvent,
+                                                                                                      _FreeRunningSpeed.DataChangedEvent,
+                                                                                                      _StationaryTime.DataChangedEvent,
+                                                                                                      _AnalysisSetDataGroup.DataChangedEvent
     ' The child's own sender is passed on, not this entry. Listeners therefore see which field
     ' changed.
-    RaiseEvent DataChanged(sender, args)
+    RaiseEvent DataChangedEvent(sender, args)
   End Sub
 End Class
 End Namespace

@@ -18,7 +18,7 @@ Public Class TrafficStreamTypeSetting
 
     Public Delegate Sub TrafficStreamChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
 
-    Public Event DataChanged As TrafficStreamChangedHandler
+    Public Event DataChangedEvent As TrafficStreamChangedHandler
     Private private_Value As TrafficStreamType
     Public Property Value As TrafficStreamType
         Get
@@ -29,7 +29,7 @@ Public Class TrafficStreamTypeSetting
             If Not [Enum].IsDefined(GetType(TrafficStreamType), value) Then Throw New Exception("This in the wrong type!")
             If Not private_Value.Equals(value) Then
                 ' Fires before assignment, so handlers see the old type through Value.
-                RaiseEvent DataChanged(Me, New ValueChange(Of TrafficStreamType)(private_Value, value))
+                RaiseEvent DataChangedEvent(Me, New ValueChange(Of TrafficStreamType)(private_Value, value))
             End If
             private_Value = value
         End Set

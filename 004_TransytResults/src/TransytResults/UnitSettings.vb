@@ -13,7 +13,7 @@ Namespace TransytResults
     Implements IDisposable, Core.IModelObject
 
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
     Private mParent As OptionsSection
     Public ReadOnly Property Parent() As OptionsSection
@@ -420,13 +420,13 @@ Namespace TransytResults
 
     'Events-----------------------------------------------------------------------------------------
     Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal changedEventArgs As Core.IDataChangeArgs) _
-        Handles _CostUnits.DataChanged, _SpeedUnits.DataChanged, _DistanceUnits.DataChanged, _
-        _FuelEconomyUnits.DataChanged, _FuelRateUnits.DataChanged, _MassUnits.DataChanged, _
-        _TrafficUnitsInput.DataChanged, _TrafficUnitsResults.DataChanged, _FlowUnits.DataChanged, _
-        _AverageDelayUnits.DataChanged, _TotalDelayUnits.DataChanged, _RateOfDelayUnits.DataChanged
+        Handles _CostUnits.DataChangedEvent, _SpeedUnits.DataChangedEvent, _DistanceUnits.DataChangedEvent, _
+        _FuelEconomyUnits.DataChangedEvent, _FuelRateUnits.DataChangedEvent, _MassUnits.DataChangedEvent, _
+        _TrafficUnitsInput.DataChangedEvent, _TrafficUnitsResults.DataChangedEvent, _FlowUnits.DataChangedEvent, _
+        _AverageDelayUnits.DataChangedEvent, _TotalDelayUnits.DataChangedEvent, _RateOfDelayUnits.DataChangedEvent
       ' The original sender is passed on unchanged, so listeners see the child that changed, not
       ' this object.
-      RaiseEvent DataChanged(sender, changedEventArgs)
+      RaiseEvent DataChangedEvent(sender, changedEventArgs)
     End Sub
   End Class
 

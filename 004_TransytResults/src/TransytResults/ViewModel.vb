@@ -225,14 +225,14 @@ Public Class JourneyTimesResults6
         End Get
     End Property
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     ''' <summary>
     ''' The child is passed on as sender, so listeners see which field changed rather than this
     ''' record.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _DistanceTravelled.DataChanged, _TimeSpent.DataChanged, _MeanJourneySpeed.DataChanged, _JourneyTimePerPCU.DataChanged, _RouteJourneyTime.DataChanged
-        RaiseEvent DataChanged(sender, e)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _DistanceTravelled.DataChangedEvent, _TimeSpent.DataChangedEvent, _MeanJourneySpeed.DataChangedEvent, _JourneyTimePerPCU.DataChangedEvent, _RouteJourneyTime.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 #End Region
 
@@ -549,13 +549,13 @@ Public Class FlareResults8
         End Get
     End Property
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     ''' <summary>
     ''' Forwards each child's change with the child as sender.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FlarePresent.DataChanged, _FlareComponents.DataChanged, _DegreeOfSaturation.DataChanged, _MeanMaxQueue.DataChanged, _CalculatedCapacity.DataChanged, _PracticalReserveCapacity.DataChanged
-        RaiseEvent DataChanged(sender, e)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FlarePresent.DataChangedEvent, _FlareComponents.DataChangedEvent, _DegreeOfSaturation.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _CalculatedCapacity.DataChangedEvent, _PracticalReserveCapacity.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 #End Region
 

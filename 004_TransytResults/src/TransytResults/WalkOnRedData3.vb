@@ -7,7 +7,7 @@ Namespace TransytResults
 	Public Class WalkOnRedData3
 		Implements System.IDisposable, Core.IModelObject, IConflictOwner
 
-		Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+		Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
 		Private m_Link As TRANSYTDataModel.TRANSYTData.Link
 		Private ReadOnly m_Schema As SchemaModel.SchemaElement
@@ -407,8 +407,8 @@ Namespace TransytResults
 		''' The child's sender and args are passed on unchanged, so listeners see the child that
 		''' changed, not this object.
 		''' </summary>
-		Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _PedestrianTrafficDirection.DataChanged, _PedestrianLookDirection.DataChanged, _PedestrianCrossingStyle.DataChanged, _NumberOfLanes.DataChanged, _CrossingWidth.DataChanged, _VehicleBunchingScalingFactor.DataChanged, _PedestrianUnder18s.DataChanged, _PedestrianOver60.DataChanged, _PedestrianImpaired.DataChanged, _Conflicts.DataChanged, _DemandSetDataGroup.DataChanged
-			RaiseEvent DataChanged(sender, args)
+		Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _PedestrianTrafficDirection.DataChangedEvent, _PedestrianLookDirection.DataChangedEvent, _PedestrianCrossingStyle.DataChangedEvent, _NumberOfLanes.DataChangedEvent, _CrossingWidth.DataChangedEvent, _VehicleBunchingScalingFactor.DataChangedEvent, _PedestrianUnder18s.DataChangedEvent, _PedestrianOver60.DataChangedEvent, _PedestrianImpaired.DataChangedEvent, _Conflicts.DataChangedEvent, _DemandSetDataGroup.DataChangedEvent
+			RaiseEvent DataChangedEvent(sender, args)
 		End Sub
 
 	End Class

@@ -12,7 +12,7 @@ Namespace TransytResults
         Implements IModelObject
         Implements IHierarchyNode
         Implements IConflictOwner
-        Public Event DataChangedEvent As DataChangedHandler Implements IHierarchyNode.DataChangedEvent
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _parent As TRANSYTDataModel.TRANSYTData.ExitLink
         Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.ExitLink

@@ -16,7 +16,7 @@ Namespace TransytResults
         Private parentValue As PathSegmentsPathSegment
         Private ReadOnly schemaValue As SchemaElement
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Public ReadOnly Property Parent() As PathSegmentsPathSegment
             Get
@@ -478,10 +478,10 @@ Namespace TransytResults
         ''' added both to this list and to the constructors, Dispose, AddChild, WriteXml and
         ''' WriteText.
         ''' </summary>
-        Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttTimeSegment.DataChanged, _VehicleSummary.DataChanged, _PedestrianSummary.DataChanged, _FlowsAndSignals.DataChanged, _StopsAndDelays.DataChanged, _QueuesAndBlocking.DataChanged, _FuelConsumption.DataChanged, _JourneyTimes.DataChanged, _Flare.DataChanged, _Advanced.DataChanged
+        Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttTimeSegment.DataChangedEvent, _VehicleSummary.DataChangedEvent, _PedestrianSummary.DataChangedEvent, _FlowsAndSignals.DataChangedEvent, _StopsAndDelays.DataChangedEvent, _QueuesAndBlocking.DataChangedEvent, _FuelConsumption.DataChangedEvent, _JourneyTimes.DataChangedEvent, _Flare.DataChangedEvent, _Advanced.DataChangedEvent
 
             'Run the standard code
-            RaiseEvent DataChanged(sender, args)
+            RaiseEvent DataChangedEvent(sender, args)
 
         End Sub
 

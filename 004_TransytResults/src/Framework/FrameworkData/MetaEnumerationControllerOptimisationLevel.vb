@@ -12,7 +12,7 @@ Namespace Framework.FrameworkData
 
         Public Delegate Sub OptimisationLevelChangedHandler(ByVal item As IHierarchyNode, ByVal eventArgs As IDataChangeArgs)
 
-        Public Event DataChanged As OptimisationLevelChangedHandler
+        Public Event DataChangedEvent As OptimisationLevelChangedHandler
 
         ''' <summary>
         ''' No member is 0, so a new instance holds an undefined value. ReadValue and SaveToXml
@@ -41,7 +41,7 @@ Namespace Framework.FrameworkData
                 ' Raised only on a real change, and before the field is updated, so a handler
                 ' reading Value still sees the old value.
                 If Not enumOptimisationStrategyValue.Equals(value) Then
-                    RaiseEvent DataChanged(Me, New ValueChange(Of MetaEnumControllerOptimisationLevel)(enumOptimisationStrategyValue, value))
+                    RaiseEvent DataChangedEvent(Me, New ValueChange(Of MetaEnumControllerOptimisationLevel)(enumOptimisationStrategyValue, value))
                 End If
 
                 enumOptimisationStrategyValue = value

@@ -5,7 +5,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Implements Framework.DataModel.IHasIndex
         Implements Core.IMembershipItem
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
         Private _Parent As TransytResults.CfpGraphCollection
         Private ReadOnly _Schema As SchemaModel.SchemaElement
@@ -209,8 +209,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Forwards changes from every field. The sender passed on is the changed field, not this
         ''' graph.
         ''' </summary>
-        Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChanged, _GraphType.DataChanged, _LinksAndTrafficStreams.DataChanged, _LayoutType.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _GraphType.DataChangedEvent, _LinksAndTrafficStreams.DataChangedEvent, _LayoutType.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
 

@@ -34,7 +34,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' </summary>
         Private _IsInCollection As Boolean = False
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         ''' <summary>
         ''' Builds a new instance with defaults applied.
@@ -191,10 +191,10 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' WithEvents variables, not to particular objects. Assigning a new object to a variable
         ''' moves the subscription, and assigning Nothing drops it.
         ''' </summary>
-        Private Sub ChildChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _AttTimeSegment.DataChanged, _AnalysisSetUsed.DataChanged, _RunStartTime.DataChanged, _RunFinishTime.DataChanged, _RunDuration.DataChanged, _ModellingStartTime.DataChanged, _CycleTimeUsed.DataChanged, _PerformanceIndex.DataChanged, _TotalNetworkDelay.DataChanged, _HighestDOS.DataChanged, _LTSWithHighestDOS.DataChanged, _NumberOfOversaturatedLTS.DataChanged, _PercentageOfOversaturatedLTS.DataChanged, _LTSWithWorstSignalisedPRC.DataChanged, _LTSWithWorstUnsignalisedPRC.DataChanged, _LTSWithWorstOverallPRC.DataChanged, _NetworkWithinCapacity.DataChanged, _VehicleSummary.DataChanged, _PedestrianSummary.DataChanged, _FlowsAndSignals.DataChanged, _StopsAndDelays.DataChanged, _QueuesAndBlocking.DataChanged, _FuelConsumption.DataChanged, _JourneyTimes.DataChanged, _Flare.DataChanged, _Advanced.DataChanged
+        Private Sub ChildChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _AttTimeSegment.DataChangedEvent, _AnalysisSetUsed.DataChangedEvent, _RunStartTime.DataChangedEvent, _RunFinishTime.DataChangedEvent, _RunDuration.DataChangedEvent, _ModellingStartTime.DataChangedEvent, _CycleTimeUsed.DataChangedEvent, _PerformanceIndex.DataChangedEvent, _TotalNetworkDelay.DataChangedEvent, _HighestDOS.DataChangedEvent, _LTSWithHighestDOS.DataChangedEvent, _NumberOfOversaturatedLTS.DataChangedEvent, _PercentageOfOversaturatedLTS.DataChangedEvent, _LTSWithWorstSignalisedPRC.DataChangedEvent, _LTSWithWorstUnsignalisedPRC.DataChangedEvent, _LTSWithWorstOverallPRC.DataChangedEvent, _NetworkWithinCapacity.DataChangedEvent, _VehicleSummary.DataChangedEvent, _PedestrianSummary.DataChangedEvent, _FlowsAndSignals.DataChangedEvent, _StopsAndDelays.DataChangedEvent, _QueuesAndBlocking.DataChangedEvent, _FuelConsumption.DataChangedEvent, _JourneyTimes.DataChangedEvent, _Flare.DataChangedEvent, _Advanced.DataChangedEvent
             ' Passes the original sender on unchanged, so listeners see the field that changed,
             ' not this object.
-            RaiseEvent DataChanged(sender, e)
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 #End Region
 #Region " Collection Children "

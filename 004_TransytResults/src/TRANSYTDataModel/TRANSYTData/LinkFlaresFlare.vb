@@ -23,7 +23,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Raised when any of the eight fields changes, with that field as the sender rather than
         ''' this flare.
         ''' </summary>
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 
         Private _Parent As LinkFlaresCollection
@@ -267,8 +267,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Passes the changed field on as the sender, so listeners can tell which of the eight
         ''' fields changed.
         ''' </summary>
-        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChanged, _Description.DataChanged, _SaturationFlow.DataChanged, _UseQueProb.DataChanged, _MaximumVehicles.DataChanged, _PercentageOfTraffic.DataChanged, _EffectiveStorage.DataChanged, _AnalysisSetDataGroup.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Description.DataChangedEvent, _SaturationFlow.DataChangedEvent, _UseQueProb.DataChangedEvent, _MaximumVehicles.DataChangedEvent, _PercentageOfTraffic.DataChangedEvent, _EffectiveStorage.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 
         ''' <summary>

@@ -15,7 +15,7 @@ Public Class LinkModelling
     Implements Core.IModelObject
     Implements TransytResults.ILinkTraffic
 
-    Public Event DataChanged(ByVal Sender As Core.IHierarchyNode, ByVal InfoToSend As Core.IDataChangeArgs) Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent(ByVal Sender As Core.IHierarchyNode, ByVal InfoToSend As Core.IDataChangeArgs) Implements Core.IHierarchyNode.DataChangedEvent
     Private Parent_Renamed As Link
     Private ReadOnly Schema_Renamed As SchemaModel.SchemaElement
     Private WithEvents _TrafficModel As TransytResults.TrafficModelSetting
@@ -287,8 +287,8 @@ Public Class LinkModelling
     ''' setting changed. Any new WithEvents child has to be added to this Handles list, or its
     ''' changes never reach the parent.
     ''' </summary>
-    Private Sub Child_DataChanged(ByVal Sender As Core.IHierarchyNode, ByVal InfoToSend As Core.IDataChangeArgs) Handles _TrafficModel.DataChanged, _TrafficModelActive.DataChanged, _StopWeighting.DataChanged, _DelayWeighting.DataChanged, _AssignmentDelayWeighting.DataChanged, _ExcludeFromResultsCalculation.DataChanged, _MaxQueueStorage.DataChanged, _HasQueueLimit.DataChanged, _QueueLimit.DataChanged, _ExcessQueuePenalty.DataChanged, _HasDegreeOfSaturationLimit.DataChanged, _DegreeOfSaturationLimit.DataChanged, _ExcessDegreeOfSaturationPenalty.DataChanged, _LowDegreeOfSaturationPenalty.DataChanged, _HasPedGapAcceptingPenalty.DataChanged, _GapAcceptingLimit.DataChanged, _ExcessGapAcceptingPenalty.DataChanged, _RelativeStartDisplacement.DataChanged, _RelativeEndDisplacement.DataChanged, _Advanced.DataChanged, _AnalysisSetDataGroup.DataChanged
-        RaiseEvent DataChanged(Sender, InfoToSend)
+    Private Sub Child_DataChanged(ByVal Sender As Core.IHierarchyNode, ByVal InfoToSend As Core.IDataChangeArgs) Handles _TrafficModel.DataChangedEvent, _TrafficModelActive.DataChangedEvent, _StopWeighting.DataChangedEvent, _DelayWeighting.DataChangedEvent, _AssignmentDelayWeighting.DataChangedEvent, _ExcludeFromResultsCalculation.DataChangedEvent, _MaxQueueStorage.DataChangedEvent, _HasQueueLimit.DataChangedEvent, _QueueLimit.DataChangedEvent, _ExcessQueuePenalty.DataChangedEvent, _HasDegreeOfSaturationLimit.DataChangedEvent, _DegreeOfSaturationLimit.DataChangedEvent, _ExcessDegreeOfSaturationPenalty.DataChangedEvent, _LowDegreeOfSaturationPenalty.DataChangedEvent, _HasPedGapAcceptingPenalty.DataChangedEvent, _GapAcceptingLimit.DataChangedEvent, _ExcessGapAcceptingPenalty.DataChangedEvent, _RelativeStartDisplacement.DataChangedEvent, _RelativeEndDisplacement.DataChangedEvent, _Advanced.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
+        RaiseEvent DataChangedEvent(Sender, InfoToSend)
     End Sub
 
     ''' <summary>

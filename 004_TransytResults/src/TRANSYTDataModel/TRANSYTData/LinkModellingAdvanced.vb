@@ -31,7 +31,7 @@ Public Class LinkModellingAdvanced
 
 #Region "Events"
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 #End Region
 
@@ -914,37 +914,37 @@ Public Class LinkModellingAdvanced
     ''' added to this list, or its changes will not reach listeners.
     ''' </summary>
     Private Sub Changed(sender As IHierarchyNode, e As IDataChangeArgs) Handles _
-        _NormalDispersalType.DataChanged,
-        _NormalDispersalCoefficient.DataChanged,
-        _NormalTravelTimeCoefficient.DataChanged,
-        _BusDispersalType.DataChanged,
-        _BusDispersionCoefficient1.DataChanged,
-        _BusDispersionCoefficient2.DataChanged,
-        _BusTravelTimeCoefficient1.DataChanged,
-        _BusTravelTimeCoefficient2.DataChanged,
-        _TramDispersalType.DataChanged,
-        _TramDispersionCoefficient1.DataChanged,
-        _TramDispersionCoefficient2.DataChanged,
-        _TramTravelTimeCoefficient1.DataChanged,
-        _TramTravelTimeCoefficient2.DataChanged,
-        _UseBusNetworkDefaultAcceleration.DataChanged,
-        _BusAcceleration.DataChanged,
-        _UseTramNetworkDefaultAcceleration.DataChanged,
-        _TramAcceleration.DataChanged,
-        _InitialQueue.DataChanged,
-        _TypeOfVehicleInService.DataChanged,
-        _VehicleInService.DataChanged,
-        _TypeOfRandomParameter.DataChanged,
-        _RandomParameter.DataChanged,
-        _AutoCycleTime.DataChanged,
-        _CycleTimeControllerStream.DataChanged,
-        _CycleTime.DataChanged,
-        _AnalysisSetDataGroup.DataChanged,
-        _DemandSetDataGroup.DataChanged
+        _NormalDispersalType.DataChangedEvent,
+        _NormalDispersalCoefficient.DataChangedEvent,
+        _NormalTravelTimeCoefficient.DataChangedEvent,
+        _BusDispersalType.DataChangedEvent,
+        _BusDispersionCoefficient1.DataChangedEvent,
+        _BusDispersionCoefficient2.DataChangedEvent,
+        _BusTravelTimeCoefficient1.DataChangedEvent,
+        _BusTravelTimeCoefficient2.DataChangedEvent,
+        _TramDispersalType.DataChangedEvent,
+        _TramDispersionCoefficient1.DataChangedEvent,
+        _TramDispersionCoefficient2.DataChangedEvent,
+        _TramTravelTimeCoefficient1.DataChangedEvent,
+        _TramTravelTimeCoefficient2.DataChangedEvent,
+        _UseBusNetworkDefaultAcceleration.DataChangedEvent,
+        _BusAcceleration.DataChangedEvent,
+        _UseTramNetworkDefaultAcceleration.DataChangedEvent,
+        _TramAcceleration.DataChangedEvent,
+        _InitialQueue.DataChangedEvent,
+        _TypeOfVehicleInService.DataChangedEvent,
+        _VehicleInService.DataChangedEvent,
+        _TypeOfRandomParameter.DataChangedEvent,
+        _RandomParameter.DataChangedEvent,
+        _AutoCycleTime.DataChangedEvent,
+        _CycleTimeControllerStream.DataChangedEvent,
+        _CycleTime.DataChangedEvent,
+        _AnalysisSetDataGroup.DataChangedEvent,
+        _DemandSetDataGroup.DataChangedEvent
 
         ' The original sender is passed on, not Me. Listeners see which child node changed rather
         ' than this container.
-        RaiseEvent DataChanged(sender, e)
+        RaiseEvent DataChangedEvent(sender, e)
 
     End Sub
 

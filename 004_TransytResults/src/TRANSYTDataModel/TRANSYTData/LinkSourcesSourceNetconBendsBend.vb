@@ -15,7 +15,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Implements BendContracts.IBend2
         Implements TRANSYTDataModel.TRANSYTData.IBend
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
         Private _Parent As TransytResults.LinkSourcesBendCollection
         Public ReadOnly Property Parent() As TransytResults.LinkSourcesBendCollection
@@ -221,9 +221,9 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' <summary>
         ''' Changes to either field are passed up with the original sender unchanged.
         ''' </summary>
-        Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChanged, _Position.DataChanged
+        Private Sub ChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
 
-            RaiseEvent DataChanged(sender, e)
+            RaiseEvent DataChangedEvent(sender, e)
 
         End Sub
     End Class

@@ -11,7 +11,7 @@ Public Class MetaEnumerationAllocationType: Inherits StringNodeBase: Public Enum
     Percentage     =566
 End Enum
 Public Delegate Sub AllocationTypeChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
-Public Event DataChanged As AllocationTypeChangedHandler
+Public Event DataChangedEvent As AllocationTypeChangedHandler
 Private private_Value As MetaEnumAllocationType
 Public Property Value As MetaEnumAllocationType
     Get
@@ -23,7 +23,7 @@ Public Property Value As MetaEnumAllocationType
         End If
 
         If Not private_Value.Equals(value) Then
-            RaiseEvent DataChanged(Me, New ValueChange(Of MetaEnumAllocationType)(private_Value, value))
+            RaiseEvent DataChangedEvent(Me, New ValueChange(Of MetaEnumAllocationType)(private_Value, value))
         End If
         private_Value = value
     End Set

@@ -22,7 +22,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 Public Class MajorRoadC
     Implements IDisposable, IModelObject, IMembershipItem
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 #Region "Parent() As CrossRoad"
     Private parentRoad As CrossRoad
@@ -293,8 +293,8 @@ Public Class MajorRoadC
     ''' <summary>
     ''' The child is passed on as sender, so listeners see which node changed rather than this arm.
     ''' </summary>
-    Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _crjW.DataChanged, _crjWCR.DataChanged, _crjWCB.DataChanged, _crjVCB.DataChanged, _AnalysisSetDataGroup.DataChanged
-        RaiseEvent DataChanged(sender, e)
+    Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _crjW.DataChangedEvent, _crjWCR.DataChangedEvent, _crjWCB.DataChangedEvent, _crjVCB.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
 End Class

@@ -14,7 +14,7 @@ LaneBalancing = 561
 UserEquilibrium = 562
 End Enum
 Public Delegate Sub ODAllocationModeChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
-Public Event DataChanged As ODAllocationModeChangedHandler
+Public Event DataChangedEvent As ODAllocationModeChangedHandler
 Private private_Value As MetaEnumODMatrixallocationmode
 Public Property Value As MetaEnumODMatrixallocationmode
     Get
@@ -29,7 +29,7 @@ Public Property Value As MetaEnumODMatrixallocationmode
         ' Assigning the current mode again raises nothing. A change carries both the old and the
         ' new mode.
         If Not private_Value.Equals(value) Then
-            RaiseEvent DataChanged(Me, New ValueChange(Of MetaEnumODMatrixallocationmode)(private_Value, value))
+            RaiseEvent DataChangedEvent(Me, New ValueChange(Of MetaEnumODMatrixallocationmode)(private_Value, value))
         End If
         ' Until the first set or read, the field holds 0, which is no member, so ToText and
         ' WriteValue throw.

@@ -17,7 +17,7 @@ Public Class MinorRoad
     Implements IMembershipItem
 
 #Region "Reference to Parents"
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
     Private _parent As TJunction
     Private ReadOnly _mySchema As SchemaElement
     Public ReadOnly Property Parent As TJunction
@@ -282,8 +282,8 @@ Public Class MinorRoad
     ''' Passes on the child that changed as the sender, not this road, so listeners can tell which
     ''' value changed.
     ''' </summary>
-    Private Sub ChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _tjWBC.DataChanged, _tjWBA.DataChanged, _tjVBC.DataChanged, _tjVBA.DataChanged, _AnalysisSetDataGroup.DataChanged
-        RaiseEvent DataChanged(sender, e)
+    Private Sub ChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _tjWBC.DataChangedEvent, _tjWBA.DataChangedEvent, _tjVBC.DataChangedEvent, _tjVBA.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 End Class
 End Namespace

@@ -12,7 +12,7 @@ Public Class NetworkResultsFuelConsumption
     Implements IResultsFuelConsumption
 
 #Region "Private Data"
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
     Private _Parent As NetworkResults
     Private ReadOnly _Schema As SchemaElement     '--- Schema for the class
 #End Region
@@ -365,8 +365,8 @@ Public Class NetworkResultsFuelConsumption
     ''' <summary>
     ''' Passes the original sender upward, so listeners can tell which of the eight nodes changed.
     ''' </summary>
-    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FuelConsumptionCruise.DataChanged, _FuelConsumptionDelay.DataChanged, _FuelConsumptionStops.DataChanged, _FuelConsumptionTotal.DataChanged, _FuelEconomyCruise.DataChanged, _FuelEconomyDelay.DataChanged, _FuelEconomyStops.DataChanged, _FuelEconomyTotal.DataChanged
-        RaiseEvent DataChanged(sender, e)
+    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FuelConsumptionCruise.DataChangedEvent, _FuelConsumptionDelay.DataChangedEvent, _FuelConsumptionStops.DataChangedEvent, _FuelConsumptionTotal.DataChangedEvent, _FuelEconomyCruise.DataChangedEvent, _FuelEconomyDelay.DataChangedEvent, _FuelEconomyStops.DataChangedEvent, _FuelEconomyTotal.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 #End Region
 

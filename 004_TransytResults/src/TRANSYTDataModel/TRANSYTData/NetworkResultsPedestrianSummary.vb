@@ -15,7 +15,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 	Public Class NetworkResultsPedestrianSummary
 		Implements IDisposable, IModelObject, IResultsPedestrianSummary
 		
-		Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 		Private parentCollection As NetworkResults
         Public ReadOnly Property Parent As NetworkResults
@@ -371,10 +371,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
         End Sub
 
-		Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _DegreeOfSaturation.DataChanged, _CalculatedFlowEnteringLTS.DataChanged, _CalculatedSatFlow.DataChanged, _ActualGreen.DataChanged, _MeanDelayPerPCU.DataChanged, _MeanMaxQueue.DataChanged, _FlowDuringGapAccepting.DataChanged, _WeightedCostOfDelay.DataChanged, _PerformanceIndex.DataChanged
+		Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _DegreeOfSaturation.DataChangedEvent, _CalculatedFlowEnteringLTS.DataChangedEvent, _CalculatedSatFlow.DataChangedEvent, _ActualGreen.DataChangedEvent, _MeanDelayPerPCU.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _FlowDuringGapAccepting.DataChangedEvent, _WeightedCostOfDelay.DataChangedEvent, _PerformanceIndex.DataChangedEvent
 			' Passes on the field's own sender, so handlers see which field changed rather than
 			' this summary.
-			RaiseEvent DataChanged(sender, args)
+			RaiseEvent DataChangedEvent(sender, args)
 		End Sub
 
 	End Class

@@ -21,7 +21,7 @@ Public Class NetworkResultsQueuesAndBlocking
     ''' Raised whenever any owned field reports a change. The changed field is passed through as the
     ''' item.
     ''' </summary>
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 #End Region
 
 #Region "Parent child methods"
@@ -573,8 +573,8 @@ Public Class NetworkResultsQueuesAndBlocking
     ''' this object, so they can tell which result was altered. Each field must be listed in the
     ''' Handles clause for its changes to reach the parent.
     ''' </summary>
-    Private Sub OnDataChanged(ByVal item As IHierarchyNode, ByVal value As IDataChangeArgs) Handles _InitialQueue.DataChanged, _MeanMaxQueue.DataChanged, _MaxQueueStorage.DataChanged, _UtilisedStorage.DataChanged, _AverageLinkExcessQueue.DataChanged, _AverageLimitExcessQueue.DataChanged, _ExcessQueuePenalty.DataChanged, _MaxEndOfGreenQueue.DataChanged, _MaxEndOfRedQueue.DataChanged, _WastedTimeStarvation.DataChanged, _WastedTimeBlockingBack.DataChanged, _WastedTimeTotal.DataChanged, _EstimatedBlocking.DataChanged
-        RaiseEvent DataChanged(item, value)
+    Private Sub OnDataChanged(ByVal item As IHierarchyNode, ByVal value As IDataChangeArgs) Handles _InitialQueue.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _MaxQueueStorage.DataChangedEvent, _UtilisedStorage.DataChangedEvent, _AverageLinkExcessQueue.DataChangedEvent, _AverageLimitExcessQueue.DataChangedEvent, _ExcessQueuePenalty.DataChangedEvent, _MaxEndOfGreenQueue.DataChangedEvent, _MaxEndOfRedQueue.DataChangedEvent, _WastedTimeStarvation.DataChangedEvent, _WastedTimeBlockingBack.DataChangedEvent, _WastedTimeTotal.DataChangedEvent, _EstimatedBlocking.DataChangedEvent
+        RaiseEvent DataChangedEvent(item, value)
     End Sub
 #End Region
 

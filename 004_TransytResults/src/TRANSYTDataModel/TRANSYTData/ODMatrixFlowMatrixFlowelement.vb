@@ -195,12 +195,12 @@ Namespace TRANSYTDataModel.TRANSYTData
       End If
     End Sub
 
-    Public Event DataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Implements IHierarchyNode.DataChangedEvent
     ''' <summary>
     ''' Passes on the original sender rather than Me, so listeners see the child that changed.
     ''' </summary>
-    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FromLocation.DataChanged, _ToLocation.DataChanged, _FlowsAndResultss.DataChanged
-      RaiseEvent DataChanged(sender, e)
+    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FromLocation.DataChangedEvent, _ToLocation.DataChangedEvent, _FlowsAndResultss.DataChangedEvent
+      RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
 #End Region

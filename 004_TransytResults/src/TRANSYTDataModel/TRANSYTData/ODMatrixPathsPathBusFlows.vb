@@ -11,7 +11,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     Public Class ODMatrixPathsPathBusFlows
         Implements IDisposable, IModelObject, IOdpathFlows
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
         Private _parent As ODMatrixPathsPath
 
         Public ReadOnly Property Parent As ODMatrixPathsPath
@@ -354,8 +354,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' <summary>
         ''' The child is passed on as sender, not Me, so listeners can tell which setting changed.
         ''' </summary>
-        Private Sub ItemChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _PermittedFlowType.DataChanged, _AllocationType.DataChanged, _DisabledType.DataChanged, _Percentage.DataChanged, _FixedFlow.DataChanged, _FixedFlowPCU.DataChanged, _FixedFlowVeh.DataChanged, _DemandSetDataGroup.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub ItemChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _PermittedFlowType.DataChangedEvent, _AllocationType.DataChangedEvent, _DisabledType.DataChangedEvent, _Percentage.DataChangedEvent, _FixedFlow.DataChangedEvent, _FixedFlowPCU.DataChangedEvent, _FixedFlowVeh.DataChangedEvent, _DemandSetDataGroup.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
     End Class

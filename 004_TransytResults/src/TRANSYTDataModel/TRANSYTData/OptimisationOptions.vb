@@ -10,8 +10,8 @@ Public Class OptimisationOptions
 Implements IModelObject, IDisposable
 
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler _
-         Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler _
+         Implements IHierarchyNode.DataChangedEvent
 
     'Parent object
     Private _Parent As NetworkOptions2
@@ -263,10 +263,10 @@ Implements IModelObject, IDisposable
     ''' unchanged, so listeners can see which child changed.
     ''' </summary>
     Private Sub DataChanged_Handler(ByVal parentIn As IHierarchyNode, ByVal e As IDataChangeArgs) _
-        Handles _EnableOptimisation.DataChanged, _AutoRedistribute.DataChanged, _
-            _OptimisationLevel.DataChanged, _EnableOutProfileAccuracy.DataChanged, _
-            _Advanced.DataChanged
-        RaiseEvent DataChanged(parentIn, e)
+        Handles _EnableOptimisation.DataChangedEvent, _AutoRedistribute.DataChangedEvent, _
+            _OptimisationLevel.DataChangedEvent, _EnableOutProfileAccuracy.DataChangedEvent, _
+            _Advanced.DataChangedEvent
+        RaiseEvent DataChangedEvent(parentIn, e)
     End Sub
 End Class
 End Namespace

@@ -20,7 +20,7 @@ Public Class SideModelling
     ''' Raised again for every change in any child item, with the child as sender rather than this
     ''' object.
     ''' </summary>
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As Side
     Private ReadOnly _Schema As SchemaElement
@@ -709,8 +709,8 @@ Public Class SideModelling
     ''' Forwards changes from every child. A new WithEvents child must be added to this Handles
     ''' list, or its changes will not reach listeners of this object.
     ''' </summary>
-    Private Sub RaiseDataChangedEvent(sender As IHierarchyNode, e As IDataChangeArgs) Handles _TrafficModel.DataChanged, _TrafficModelActive.DataChanged, _StopWeighting.DataChanged, _DelayWeighting.DataChanged, _AssignmentDelayWeighting.DataChanged, _ExcludeFromResultsCalculation.DataChanged, _MaxQueueStorage.DataChanged, _HasQueueLimit.DataChanged, _QueueLimit.DataChanged, _ExcessQueuePenalty.DataChanged, _HasDegreeOfSaturationLimit.DataChanged, _DegreeOfSaturationLimit.DataChanged, _ExcessDegreeOfSaturationPenalty.DataChanged, _LowDegreeOfSaturationPenalty.DataChanged, _HasPedGapAcceptingPenalty.DataChanged, _GapAcceptingLimit.DataChanged, _ExcessGapAcceptingPenalty.DataChanged, _RelativeStartDisplacement.DataChanged, _RelativeEndDisplacement.DataChanged, _Advanced.DataChanged, _AnalysisSetDataGroup.DataChanged
-        RaiseEvent DataChanged(sender, e)
+    Private Sub RaiseDataChangedEvent(sender As IHierarchyNode, e As IDataChangeArgs) Handles _TrafficModel.DataChangedEvent, _TrafficModelActive.DataChangedEvent, _StopWeighting.DataChangedEvent, _DelayWeighting.DataChangedEvent, _AssignmentDelayWeighting.DataChangedEvent, _ExcludeFromResultsCalculation.DataChangedEvent, _MaxQueueStorage.DataChangedEvent, _HasQueueLimit.DataChangedEvent, _QueueLimit.DataChangedEvent, _ExcessQueuePenalty.DataChangedEvent, _HasDegreeOfSaturationLimit.DataChangedEvent, _DegreeOfSaturationLimit.DataChangedEvent, _ExcessDegreeOfSaturationPenalty.DataChangedEvent, _LowDegreeOfSaturationPenalty.DataChangedEvent, _HasPedGapAcceptingPenalty.DataChangedEvent, _GapAcceptingLimit.DataChangedEvent, _ExcessGapAcceptingPenalty.DataChangedEvent, _RelativeStartDisplacement.DataChangedEvent, _RelativeEndDisplacement.DataChangedEvent, _Advanced.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 End Class
 

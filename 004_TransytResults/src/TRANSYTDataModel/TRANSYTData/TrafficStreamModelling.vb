@@ -42,7 +42,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #End Region
 
 #Region "  Events Definition ----------- "
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 #End Region
 
 #Region "  Data  ----------------------- "
@@ -588,25 +588,25 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' must be added to this Handles list, or its changes stop here.
         ''' </summary>
         Private Sub DataChangedForwardingHandler(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _
-                _TrafficModel.DataChanged, _
-                _TrafficModelActive.DataChanged, _
-                _StopWeighting.DataChanged, _
-                _DelayWeighting.DataChanged, _
-                _AssignmentDelayWeighting.DataChanged, _
-                _ExcludeFromResultsCalculation.DataChanged, _
-                _MaxQueueStorage.DataChanged, _
-                _HasQueueLimit.DataChanged, _
-                _QueueLimit.DataChanged, _
-                _ExcessQueuePenalty.DataChanged, _
-                _HasDegreeOfSaturationLimit.DataChanged, _
-                _DegreeOfSaturationLimit.DataChanged, _
-                _ExcessDegreeOfSaturationPenalty.DataChanged, _
-                _LowDegreeOfSaturationPenalty.DataChanged, _
-                _RelativeStartDisplacement.DataChanged, _
-                _RelativeEndDisplacement.DataChanged, _
-                _Advanced.DataChanged, _
-                _AnalysisSetDataGroup.DataChanged
-            RaiseEvent DataChanged(sender, e)
+                _TrafficModel.DataChangedEvent, _
+                _TrafficModelActive.DataChangedEvent, _
+                _StopWeighting.DataChangedEvent, _
+                _DelayWeighting.DataChangedEvent, _
+                _AssignmentDelayWeighting.DataChangedEvent, _
+                _ExcludeFromResultsCalculation.DataChangedEvent, _
+                _MaxQueueStorage.DataChangedEvent, _
+                _HasQueueLimit.DataChangedEvent, _
+                _QueueLimit.DataChangedEvent, _
+                _ExcessQueuePenalty.DataChangedEvent, _
+                _HasDegreeOfSaturationLimit.DataChangedEvent, _
+                _DegreeOfSaturationLimit.DataChangedEvent, _
+                _ExcessDegreeOfSaturationPenalty.DataChangedEvent, _
+                _LowDegreeOfSaturationPenalty.DataChangedEvent, _
+                _RelativeStartDisplacement.DataChangedEvent, _
+                _RelativeEndDisplacement.DataChangedEvent, _
+                _Advanced.DataChangedEvent, _
+                _AnalysisSetDataGroup.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 #End Region
 

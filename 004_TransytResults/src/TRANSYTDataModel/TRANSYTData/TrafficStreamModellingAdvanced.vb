@@ -14,7 +14,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Implements IDisposable
         Implements IModelObject
 #Region "TRANSYT Events"
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 #End Region
 
 #Region "TRANSYT Parent"
@@ -473,8 +473,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' sender, not this object. A field added later needs its DataChanged event added to this
         ''' Handles list, or its changes are not reported to the parent.
         ''' </summary>
-        Private Sub ReportDataChange(sender As IHierarchyNode, data As IDataChangeArgs) Handles _InitialQueue.DataChanged, _TypeOfVehicleInService.DataChanged, _VehicleInService.DataChanged, _TypeOfRandomParameter.DataChanged, _RandomParameter.DataChanged, _AutoCycleTime.DataChanged, _CycleTimeControllerStream.DataChanged, _CycleTime.DataChanged, _AnalysisSetDataGroup.DataChanged, _DemandSetDataGroup.DataChanged
-            RaiseEvent DataChanged(sender, data)
+        Private Sub ReportDataChange(sender As IHierarchyNode, data As IDataChangeArgs) Handles _InitialQueue.DataChangedEvent, _TypeOfVehicleInService.DataChangedEvent, _VehicleInService.DataChangedEvent, _TypeOfRandomParameter.DataChangedEvent, _RandomParameter.DataChangedEvent, _AutoCycleTime.DataChangedEvent, _CycleTimeControllerStream.DataChangedEvent, _CycleTime.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent, _DemandSetDataGroup.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, data)
         End Sub
 
 #End Region

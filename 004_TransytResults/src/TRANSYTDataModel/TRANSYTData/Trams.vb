@@ -305,14 +305,14 @@ Public Class Trams
 #End Region
 
 #Region "Data Changed notification"
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     ''' <summary>
     ''' The original sender is passed on unchanged, so listeners see the field that changed, not
     ''' this object.
     ''' </summary>
-    Private Sub RelayDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _StationaryTime.DataChanged, _StopWeighting.DataChanged, _DelayWeighting.DataChanged, _PerPaths.DataChanged, _Advanced.DataChanged, _AnalysisSetDataGroup.DataChanged
-        RaiseEvent DataChanged(sender, e)
+    Private Sub RelayDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _StationaryTime.DataChangedEvent, _StopWeighting.DataChangedEvent, _DelayWeighting.DataChangedEvent, _PerPaths.DataChangedEvent, _Advanced.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
 #End Region
