@@ -27,7 +27,7 @@ Friend Class TrafficStreamRenamer
                 RenameMetaCsvValues(_location.Exits, displayid, newname)
             Next
         Next
-        For Each cur_collection As TRANSYTData.Collection In diagramData.WorldTransyt.XDataNodeItemTransytData.Network.Collections.Collections
+        For Each cur_collection As TRANSYTDataModel.TRANSYTData.Collection In diagramData.WorldTransyt.XDataNodeItemTransytData.Network.Collections.Collections
             RenameMetaCsvValues(cur_collection.Links, displayid, newname)
         Next
         ' Link sources and every give-way controlling field are checked, because any of them can

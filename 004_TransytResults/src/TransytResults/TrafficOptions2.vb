@@ -56,7 +56,7 @@ Public Class TrafficOptions2
         m_Schema = m_Parent.Schema.Children("TrafficOptions")
 
 
-        _TrafficModel = New TRANSYTData.MetaEnumerationTrafficModel(Me, "TrafficModel")
+        _TrafficModel = New TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel(Me, "TrafficModel")
         _UseChileanPDM = New BoolDataItem(Me, "UseChileanPDM")
         _VehicleFlowScalingFactor = New IntNode(Me, "VehicleFlowScalingFactor")
         _PedestrianFlowScalingFactor = New IntNode(Me, "PedestrianFlowScalingFactor")
@@ -87,7 +87,7 @@ Public Class TrafficOptions2
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
-        _TrafficModel = New TRANSYTData.MetaEnumerationTrafficModel(Me, itemToClone._TrafficModel.Schema)
+        _TrafficModel = New TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel(Me, itemToClone._TrafficModel.Schema)
         _UseChileanPDM = New BoolDataItem(Me, itemToClone._UseChileanPDM.Schema)
         _VehicleFlowScalingFactor = New IntNode(Me, itemToClone._VehicleFlowScalingFactor.Schema)
         _PedestrianFlowScalingFactor = New IntNode(Me, itemToClone._PedestrianFlowScalingFactor.Schema)
@@ -330,9 +330,9 @@ Public Class TrafficOptions2
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Private WithEvents _TrafficModel As TRANSYTData.MetaEnumerationTrafficModel
+    Private WithEvents _TrafficModel As TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property TrafficModel() As TRANSYTData.MetaEnumerationTrafficModel
+    Public ReadOnly Property TrafficModel() As TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel
         Get
             Return _TrafficModel
         End Get

@@ -211,18 +211,18 @@ Namespace Cpdm.Timing
     ''' </summary>
     Friend Class OdFlowAccumulator
 
-        Public CurrentMatrix As TRANSYTData.ODMatrix
-        Public UpstreamMatrix As TRANSYTData.ODMatrix
-        Public OutflowLocations As List(Of TRANSYTData.ODMatrixLocationsLocation)
-        Public InflowLocations As List(Of TRANSYTData.ODMatrixLocationsLocation)
+        Public CurrentMatrix As TRANSYTDataModel.TRANSYTData.ODMatrix
+        Public UpstreamMatrix As TRANSYTDataModel.TRANSYTData.ODMatrix
+        Public OutflowLocations As List(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)
+        Public InflowLocations As List(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)
 
-        Public Sub New(ByVal matrix_in As TRANSYTData.ODMatrix, ByVal matrixUpstream_in As TRANSYTData.ODMatrix)
+        Public Sub New(ByVal matrix_in As TRANSYTDataModel.TRANSYTData.ODMatrix, ByVal matrixUpstream_in As TRANSYTDataModel.TRANSYTData.ODMatrix)
             Me.CurrentMatrix = matrix_in
             Me.UpstreamMatrix = matrixUpstream_in
-            Me.OutflowLocations = New List(Of TRANSYTData.ODMatrixLocationsLocation)()
-            Me.InflowLocations = New List(Of TRANSYTData.ODMatrixLocationsLocation)()
+            Me.OutflowLocations = New List(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)()
+            Me.InflowLocations = New List(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)()
         End Sub
-        Public Sub AddOutflowLocation(ByVal location As TRANSYTData.ODMatrixLocationsLocation)
+        Public Sub AddOutflowLocation(ByVal location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)
             ' A location already listed is skipped so its flow is counted once; List.Contains
             ' compares with Equals.
             If Not Me.OutflowLocations.Contains(location) Then
@@ -230,7 +230,7 @@ Namespace Cpdm.Timing
             End If
         End Sub
 
-        Public Sub AddInflowLocation(ByVal location As TRANSYTData.ODMatrixLocationsLocation)
+        Public Sub AddInflowLocation(ByVal location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)
             If Not Me.InflowLocations.Contains(location) Then
                 Me.InflowLocations.Add(location)
             End If
@@ -239,7 +239,7 @@ Namespace Cpdm.Timing
         ''' <summary>
         ''' Both matrices are compared with Equals; a match on only one of them returns False.
         ''' </summary>
-        Public Function MatchesMatrices(ByVal matrix As TRANSYTData.ODMatrix, ByVal matrixUpstream As TRANSYTData.ODMatrix) As Boolean
+        Public Function MatchesMatrices(ByVal matrix As TRANSYTDataModel.TRANSYTData.ODMatrix, ByVal matrixUpstream As TRANSYTDataModel.TRANSYTData.ODMatrix) As Boolean
             If Not Me.CurrentMatrix.Equals(matrix) Then
                 Return False
             ElseIf Not Me.UpstreamMatrix.Equals(matrixUpstream) Then
@@ -255,7 +255,7 @@ Namespace Cpdm.Timing
         ''' </summary>
         Public Function GetTotalOutflow(ByVal timestep As Integer) As FlowRate
             Dim total As FlowRate = FlowRate.struct19_0
-            For Each location As TRANSYTData.ODMatrixLocationsLocation In Me.OutflowLocations
+            For Each location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation In Me.OutflowLocations
                 Dim locationFlow As New FlowRate(location.method_1(timestep).TotalFlowOutPCU.Value, location.method_1(timestep).TotalFlowOutVeh.Value)
                 total += locationFlow
             Next
@@ -269,7 +269,7 @@ Namespace Cpdm.Timing
         ''' </summary>
         Public Function GetTotalInflow(ByVal timestep As Integer) As FlowRate
             Dim total As FlowRate = FlowRate.struct19_0
-            For Each location As TRANSYTData.ODMatrixLocationsLocation In Me.InflowLocations
+            For Each location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation In Me.InflowLocations
                 Dim locationFlow As New FlowRate(location.method_1(timestep).TotalFlowInPCU.Value, location.method_1(timestep).TotalFlowInVeh.Value)
                 total += locationFlow
             Next
