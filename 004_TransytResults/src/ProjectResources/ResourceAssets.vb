@@ -568,6 +568,16 @@ Partial Friend NotInheritable Class MySettings
             Return mySettings_0
         End Get
     End Property
+
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl), _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://www.vendor-news.example/services/Service.asmx")> _
+    Public ReadOnly Property NewsFeeder_uk_co_bribebex_www_Service() As String
+        Get
+            Return CType(Me("NewsFeeder_uk_co_bribebex_www_Service"), String)
+        End Get
+    End Property
 End Class
 End Namespace
 
