@@ -1,5 +1,6 @@
 Namespace DiagramRendering
     Friend Interface IDragDropHandler
+        Inherits IDisposable
         ''' <summary>
         ''' Every pointer callback gets the current and previous PickInput, so a handler can work
         ''' out the movement between them.

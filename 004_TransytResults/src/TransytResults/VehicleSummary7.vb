@@ -305,7 +305,7 @@ Namespace TransytResults
 		''' element that is missing leaves that field's current value untouched, whether that is a
 		''' default or an earlier value, so a partial node is merged rather than cleared.
 		''' </summary>
-		Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements IModelObject.WriteXml, IResultsVehicleSummary.ImportData
+		Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements IModelObject.WriteXml
 			Dim NodeSignalledLoS As System.Xml.XmlNode = sourceNode.SelectSingleNode("SignalledLoS")
 			If Not NodeSignalledLoS Is Nothing Then
 				Me._SignalledLoS.LoadFromXml(NodeSignalledLoS)
@@ -360,7 +360,7 @@ Namespace TransytResults
 		''' Nothing is written at all unless the permitted-traffic check passes for this schema, so
 		''' the caller may get no VehicleSummary element.
 		''' </summary>
-		Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements IModelObject.WriteText, IResultsVehicleSummary.ExportData
+		Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements IModelObject.WriteText
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, Me._schema) = True Then
 				Dim TagCopy As String
 				writer.WriteLine("<VehicleSummary>")

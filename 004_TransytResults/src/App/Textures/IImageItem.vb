@@ -1,5 +1,6 @@
 Namespace App.Textures
     Public Interface IImageItem
+        Inherits IDisposable
         ''' <summary>
         ''' Two identifiers of different types, unsigned Id and signed UniqueID, which are not
         ''' interchangeable.
