@@ -412,7 +412,7 @@ Partial Public Class DataFileTransyt
     Private Sub AttributesObjectTransyt_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal [delegate] As Core.IDataChangeArgs) Handles _transytData.DataChangedEvent
         ' Changes made while updates are disabled are not passed on.
         If Not UpdatesEnabled Then Exit Sub
-        Call Utilities.DataModelUtilities.UtilDataModelDataModification.method_0(Me, sender, [delegate])
+        Call Utilities.DataModelUtilities.UtilDataModelDataModification.MarkChangedResults(Me, sender, [delegate])
     End Sub
 
     Public Overrides Sub OnNodeAdded(item As Core.IHierarchyNode)
