@@ -45,7 +45,7 @@ Namespace TransytResults
         ''' Starts as False for every new or cloned instance. The membership state is not copied by
         ''' the clone constructor or by Merge.
         ''' </summary>
-        Public Property IsInCollection As Boolean = False Implements Core.IMembershipItem.IsInCollection, IMembershipItem.IsInCollection
+        Public Property IsInCollection As Boolean = False Implements Core.IMembershipItem.IsInCollection
 
         ''' <summary>
         ''' Same as passing True: every group and the time segment start from their defaults.

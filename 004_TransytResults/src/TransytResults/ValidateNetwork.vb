@@ -547,7 +547,7 @@ Public Class Bend3
   ''' Defaults to False for a new bend.
   ''' </summary>
   Private myIsInCollection As Boolean = False
-  Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection, Core.IMembershipItem.IsInCollection
+  Public Property IsInCollection() As Boolean Implements Core.IMembershipItem.IsInCollection
     Get
       IsInCollection = Me.myIsInCollection
     End Get
