@@ -18,7 +18,7 @@ Public Class Bend8
     Private WithEvents _Position As Framework.DataModel.Types.MetaVector
     Private _IsDisposed As Boolean
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Public ReadOnly Property [Parent]() As BendContainer
         Get
@@ -50,7 +50,7 @@ Public Class Bend8
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
         Get
             Return _Position
         End Get
@@ -87,7 +87,7 @@ Public Class Bend8
 
     End Sub
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -174,8 +174,8 @@ Public Class Bend8
     ''' <summary>
     ''' One handler serves both fields. The sender is the field itself.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChanged, _Position.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 
 End Class

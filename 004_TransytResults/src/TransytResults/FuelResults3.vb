@@ -12,7 +12,7 @@ Namespace TransytResults
 Public Class FuelResults3
     Implements TRANSYTDataModel.TRANSYTData.IResultsFuelConsumption, IModelObject, IDisposable
 
-    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _parent As ResultsSection3
     Public ReadOnly Property Parent As ResultsSection3
@@ -31,7 +31,7 @@ Private ReadOnly Property IHierarchyNode_Parent As IModelObject Implements IHier
 
 ' Schema Item definition
     Private ReadOnly _schema As SchemaElement = Nothing
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _schema
         End Get
@@ -151,7 +151,7 @@ End Sub
 
 ' Dispose
     Private _isDisposed As Boolean = False
-    Public ReadOnly Property IsDisposed As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get

@@ -42,7 +42,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return FISchema
             End Get
@@ -66,7 +66,7 @@ Namespace TransytResults
 
         Private disposedValue As Boolean ' To detect redundant calls
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get
@@ -156,10 +156,10 @@ Namespace TransytResults
         ''' The original caller is passed on unchanged, so listeners see which child changed, not
         ''' this set.
         ''' </summary>
-        Private Sub OnChildDataChanged(Caller As IHierarchyNode, e As IDataChangeArgs) Handles _Locations.DataChanged, _Netcon.DataChanged
-            RaiseEvent DataChanged(Caller, e)
+        Private Sub OnChildDataChanged(Caller As IHierarchyNode, e As IDataChangeArgs) Handles _Locations.DataChangedEvent, _Netcon.DataChangedEvent
+            RaiseEvent DataChangedEvent(Caller, e)
         End Sub
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
     End Class
 End Namespace
