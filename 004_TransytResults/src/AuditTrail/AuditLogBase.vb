@@ -2,7 +2,6 @@ Imports Framework.DataFileNS
 Imports Framework.DataFileNS.EventLogging
 Imports Localisation
 Imports Utilities
-Imports App.Hosting
 Imports BendContracts
 
 Namespace AuditTrail
@@ -82,7 +81,7 @@ Namespace AuditTrail
             ' is filled, so nothing is saved. Logging then stays stopped and the file's LogEvents
             ' flag is cleared until the user deletes entries.
             If AuditItemContainer.Count >= newAuditItem.Schema.MaxOccurs Then
-                MsgBox(Translator.Translate("Audit Trail log limit reached!  To continue logging new events, please delete earlier items from the log."), MsgBoxStyle.Exclamation, MyHostModule.Application.Info.Title)
+                MsgBox(Translator.Translate("Audit Trail log limit reached!  To continue logging new events, please delete earlier items from the log."), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 LoggingStopped = True
                 AuditTrailInstance.LogEvents.Value = False
                 CurrentDataFile.RaiseRefresh(True, Me)

@@ -11,7 +11,7 @@ Friend Class DebugLog
 
 
 	Public Sub New(ByVal tempFolder As App.Utilities.TempDirectory, ByVal version As App.Utilities.AppVersion, ByVal description As String)
-		Me.string_0 = tempFolder.TempFolder & String.Format("\{0}_log.txt", App.Hosting.MyHostModule.Application.Info.Title)
+		Me.string_0 = tempFolder.TempFolder & String.Format("\{0}_log.txt", My.Application.Info.Title)
 
 		'Delete the log file if it exists
 		Try
@@ -21,10 +21,10 @@ Friend Class DebugLog
 		Catch
 		End Try
 
-		Dim smodDescription As String = App.FileLoading.SystemInfo.smethod_1()
+		Dim smodDescription As String = App.FileLoading.SystemInfo.PlatformDescription()
 
 		Me.streamWriter_0 = New System.IO.StreamWriter(Me.string_0)
-		Me.streamWriter_0.WriteLine(String.Format("{0} {1} Debug Log File", App.Hosting.MyHostModule.Application.Info.Title, smodDescription))
+		Me.streamWriter_0.WriteLine(String.Format("{0} {1} Debug Log File", My.Application.Info.Title, smodDescription))
 		Me.streamWriter_0.WriteLine(String.Format("Log Created On: {0}", System.DateTime.Now.ToString()))
 		Me.streamWriter_0.WriteLine(String.Format("Application Version: {0}", version))
 		Me.streamWriter_0.WriteLine(String.Format("Application Description: {0}", description))
@@ -95,7 +95,7 @@ Friend Class DebugLog
 
 		If nonInteractiveBool = False Then
 			' Do this first as this can throw an Exception.
-			App.Hosting.MyHostModule.Application.Log.WriteEntry(logString)
+			My.Application.Log.WriteEntry(logString)
 		End If
 
 		If nonInteractiveBool = False Or App.Common.AppState.DebugMode Then
@@ -175,7 +175,7 @@ Friend Class DebugLog
 		Catch
 		End Try
 
-		Dim smodDescription As String = App.FileLoading.SystemInfo.smethod_1()
+		Dim smodDescription As String = App.FileLoading.SystemInfo.PlatformDescription()
 
 		App.FileLoading.OutlookMailer.CreateAndDisplayEmail("error-reports@vendor.example", App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName & " " & smodDescription & " Automated Error Report", "", fileList)
 	End Sub

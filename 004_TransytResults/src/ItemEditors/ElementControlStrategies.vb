@@ -543,12 +543,12 @@ Namespace ItemEditors
 
                 ' perform validation on min and max values (with error checking
                 If Me._hasMinimum = True And newNumber < Me._minNumber - double_FloatingError Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0} {1}."), Me.DisplayMinValue, State.string_2), MsgBoxStyle.Exclamation, App.Hosting.MyHostModule.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0} {1}."), Me.DisplayMinValue, State.string_2), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Return False
                 End If
 
                 If Me._hasMaximum = True And newNumber > Me._maxNumber + double_FloatingError Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0} {1}."), Me.DisplayMaxValue, State.string_2), MsgBoxStyle.Exclamation, App.Hosting.MyHostModule.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0} {1}."), Me.DisplayMaxValue, State.string_2), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Return False
                 End If
             End If
@@ -859,12 +859,12 @@ Namespace ItemEditors
             Else
                 ' perform validation on min and max values (with error checking
                 If Me._hasMinimum = True And newInt < Me._minInt Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0}."), Me._minInt), MsgBoxStyle.Exclamation, App.Hosting.MyHostModule.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0}."), Me._minInt), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Return False
                 End If
 
                 If Me._hasMaximum = True And newInt > Me._maxInt Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0}."), Me._maxInt), MsgBoxStyle.Exclamation, App.Hosting.MyHostModule.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0}."), Me._maxInt), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Return False
                 End If
             End If

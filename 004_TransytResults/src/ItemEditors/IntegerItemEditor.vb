@@ -151,11 +151,11 @@ Friend Class IntegerItemEditor
             ' ------------------------------
 
             If Me._hasMinimum = True And newValue < Me._minimumValue Then
-                MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0}."), Me._minimumValue), 48, App.Hosting.MyHostModule.Application.Info.Title)
+                MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0}."), Me._minimumValue), 48, My.Application.Info.Title)
                 Return False
             End If
             If Me._hasMaximum = True And newValue > Me._maximumValue Then
-                MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0}."), Me._maximumValue), 48, App.Hosting.MyHostModule.Application.Info.Title)
+                MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0}."), Me._maximumValue), 48, My.Application.Info.Title)
                 Return False
             End If
 

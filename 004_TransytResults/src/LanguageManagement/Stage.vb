@@ -1,12 +1,12 @@
 Namespace LanguageManagement
+    ''' <summary>
+    ''' The languages the program can be shown in. Random marks text for testing translations.
+    ''' </summary>
     Friend Enum Stage
-        ''' <summary>
-        ''' None is 0 and Complete is 4, the last stage.
-        ''' </summary>
-        None
-        Loading
-        Translating
-        Saving
-        Complete
+        English
+        Russian
+        Portuguese
+        French
+        Random
     End Enum
 End Namespace

@@ -284,14 +284,14 @@ Public Class Translator
                 text = AppSpecificTranslations.Trim(text)
             End If
 
-            If LanguageManagement.TranslationManager.LanguageManager IsNot Nothing AndAlso LanguageManagement.TranslationManager.LanguageManager.CurrentLanguage <> LanguageManagement.Language.English Then
+            If LanguageManagement.TranslationManager.LanguageManager IsNot Nothing AndAlso LanguageManagement.TranslationManager.LanguageManager.CurrentLanguage <> LanguageManagement.Stage.English Then
                 result = LanguageManagement.TranslationManager.LanguageManager.Translate(text)
             Else
                 If AppSpecificTranslations IsNot Nothing Then
                     text = AppSpecificTranslations.Normalize(text)
                     ' This distinguishes English from having no language manager; with no manager
                     ' the text is normalized but not encoded.
-                    If LanguageManagement.TranslationManager.LanguageManager IsNot Nothing AndAlso LanguageManagement.TranslationManager.LanguageManager.CurrentLanguage = LanguageManagement.Language.English Then
+                    If LanguageManagement.TranslationManager.LanguageManager IsNot Nothing AndAlso LanguageManagement.TranslationManager.LanguageManager.CurrentLanguage = LanguageManagement.Stage.English Then
                         text = AppSpecificTranslations.Encode(text)
                     End If
                 End If

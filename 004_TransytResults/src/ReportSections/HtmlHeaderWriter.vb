@@ -147,7 +147,7 @@ Friend Class ReportPageWriter
 
     bodyInfoIn.WriteLine("<center>")
     bodyInfoIn.WriteLine("<br /><table class='tableborder' cellspacing='0'>")
-    bodyInfoIn.WriteLine(String.Format("<tr><td  class='bannertitles' colspan='3' style='font-size:18pt'>{0}</td></tr>", App.Bootstrap.MyServiceLocator.Application.Info.Title))
+    bodyInfoIn.WriteLine(String.Format("<tr><td  class='bannertitles' colspan='3' style='font-size:18pt'>{0}</td></tr>", My.Application.Info.Title))
 
     moDelegate.Invoke(bodyInfoIn, runSet)
 

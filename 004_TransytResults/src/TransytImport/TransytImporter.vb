@@ -30,7 +30,7 @@ Namespace TransytImport
                 ' "junction.t7f" gives "Import of junction" plus the application extension, in the
                 ' same folder.
                 Dim fileName As String = String.Format(Translator.Translate("Import of {0}{1}"), _dataFile.FileName.FileNameNoExtensionOrPath, AppHost2.ElvitroApplication.FileExtension)
-                fileName = AppState.FileManager.method_4(System.IO.Path.Combine(_dataFile.FileName.Path, fileName))
+                fileName = AppState.FileManager.GetAFileName(System.IO.Path.Combine(_dataFile.FileName.Path, fileName))
                 _dataFile.FileName.FileName = fileName
                 _dataFile.SetDirty()
                 _dataFile.Data.AttFileOrigin.Value = "Import from T7F"

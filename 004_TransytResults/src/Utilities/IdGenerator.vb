@@ -21,13 +21,13 @@ Namespace Utilities
             ' Get ID Sub-element
             Dim idSchema As SchemaElement = schema.Children("ID")
             ' Prompt user for new Node ID.
-            Dim newID As String = SanitiseId(InputBox(String.Format(Localisation.Translator.Translate("Enter new {0} ID"), schema.DisplayName), App.Hosting.MyHostModule.Application.Info.Title))
+            Dim newID As String = SanitiseId(InputBox(String.Format(Localisation.Translator.Translate("Enter new {0} ID"), schema.DisplayName), My.Application.Info.Title))
 
             ' Check that the string id given by the user is less than the maximum string length (if this is specified in the schema.)
             If idSchema.StringMaxLengthPresent Then
                 Dim maxLen As Integer = idSchema.StringMaxLength
                 If Len(newID) > maxLen Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("{0} ID too long; please try again. Max Length: {1}"), schema.DisplayName, maxLen), MsgBoxStyle.Critical, App.Hosting.MyHostModule.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("{0} ID too long; please try again. Max Length: {1}"), schema.DisplayName, maxLen), MsgBoxStyle.Critical, My.Application.Info.Title)
                     Return PromptForNewId(parent, schema)
                 End If
             End If
@@ -42,7 +42,7 @@ Namespace Utilities
 
             ' This is an exact, case-sensitive match, while MakeUniqueId compares ignoring case.
             If dict.Values.Contains(newID) Then
-                MsgBox(String.Format(Localisation.Translator.Translate("{0} already exists."), schema.DisplayName), MsgBoxStyle.Exclamation, App.Hosting.MyHostModule.Application.Info.Title)
+                MsgBox(String.Format(Localisation.Translator.Translate("{0} already exists."), schema.DisplayName), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Return PromptForNewId(parent, schema)
             Else
                 Return newID

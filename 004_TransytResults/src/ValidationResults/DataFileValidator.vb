@@ -34,7 +34,7 @@ Namespace ValidationResults
 		Public Overridable Function FindRelatedNode(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal dataItem As Core.IModelObject) As Core.IModelObject
 			Dim handledNodes As New System.Collections.Generic.List(Of App.FileLoading.DataItemKind) 'do not handle any nodes
 
-			Return App.FileLoading.DataFileUtilities.UtilItemFinding.method_1(dataFile, dataItem, handledNodes, False, False)
+			Return App.FileLoading.DataFileUtilities.UtilItemFinding.FindRequiredItem(dataFile, dataItem, handledNodes, False, False)
 		End Function
 
 		Protected Overridable Sub ValidateDemandSets(ByVal collector As ValidationIssueCollector, ByVal dataFile As Framework.DataFileNS.DataFile)

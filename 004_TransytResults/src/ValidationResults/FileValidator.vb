@@ -141,7 +141,7 @@ Namespace ValidationResults
 
         Public Function Run(ByVal silent As Boolean) As Boolean
             ' The message includes the application title, giving "Cannot run <title> because...".
-            Return CanProceed(silent, String.Format(Localisation.Translator.Translate("run {0}"), App.Hosting.MyHostModule.Application.Info.Title))
+            Return CanProceed(silent, String.Format(Localisation.Translator.Translate("run {0}"), My.Application.Info.Title))
         End Function
 
         ''' <summary>
@@ -151,7 +151,7 @@ Namespace ValidationResults
         Public Function CanProceed(ByVal silent As Boolean, ByVal actionDescription As String) As Boolean
             If Not Valid Then
                 If Not silent Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("Cannot {0} because there are errors in the data - see the Errors and Warnings screen."), actionDescription), MsgBoxStyle.Exclamation, App.Hosting.MyHostModule.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("Cannot {0} because there are errors in the data - see the Errors and Warnings screen."), actionDescription), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 End If
                 Return False
             Else

@@ -101,7 +101,7 @@ Friend Class DataFileValidationRunner
         additionalKinds.Add(DataItemKind.ControllerStream)
         additionalKinds.Add(DataItemKind.Network)
 
-        Return DataFileUtilities.UtilItemFinding.FindRelatedItem(dataFile, item, additionalKinds, False, False)
+        Return DataFileUtilities.UtilItemFinding.FindRequiredItem(dataFile, item, additionalKinds, False, False)
     End Function
 
 End Class

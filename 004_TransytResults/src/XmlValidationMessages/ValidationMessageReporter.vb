@@ -1,5 +1,4 @@
 Imports App.Serialization
-Imports AppSettingsAccess
 Imports ns35
 
 Namespace XmlValidationMessages
@@ -15,7 +14,7 @@ Namespace XmlValidationMessages
             ' validation shows nothing here and loading carries on.
             If Debugger.IsAttached Then
                 Dim formMessageList As New frmMessageList(dataTable)
-                formMessageList.SetTitleAndMessage("File Validation", String.Format("The file may have been saved using a different version of {0}, or the file may be corrupt.  An attempt will be made to load the file anyway but this may not succeed.", AppInfo.Application.Info.Title))
+                formMessageList.SetTitleAndMessage("File Validation", String.Format("The file may have been saved using a different version of {0}, or the file may be corrupt.  An attempt will be made to load the file anyway but this may not succeed.", My.Application.Info.Title))
                 formMessageList.ShowReport()
             End If
         End Sub

@@ -230,9 +230,9 @@ Public Class File_List_Control
 
         Dim lastFile As DocumentFile = CType(CType(sender, ToolStripItem).Tag, DocumentFile)
 
-        If DataFileUtilities.UtilDataFile.controlfileForOpen(False) Then
+        If DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
             Try
-                DataFileUtilities.UtilDataFile.fileOpenFromBatch(lastFile.FileName, False, False)
+                DataFileUtilities.UtilDataFile.OpenFileByName(lastFile.FileName, False, False)
             Catch ex As Exception
 
             End Try

@@ -33,17 +33,17 @@ Friend Class ProductRegistrationControl
         Me.comboLicenceType.SelectedItem = LicenceTypeDictionary(_data.CurrentRegistrationMode)
         labelStatus.Visible = True
         Select Case _data.CurrentRegistrationMode
-            Case Tier.Network
+            Case Scope.Network
                 linkManageLicence.Text = Translator.Translate("Setup Licence")
                 linkManageLicence.Visible = True
-            Case Tier.Standalone
+            Case Scope.Local
                 If Registered(_data.ProductName) Then
                     linkManageLicence.Text = Translator.Translate("Transfer/Update Licence")
                 Else
                     linkManageLicence.Text = Translator.Translate("Register Licence")
                 End If
                 linkManageLicence.Visible = True
-            Case Tier.Disabled
+            Case Scope.Disabled
                 linkManageLicence.Text = Translator.Translate("N/A")
                 linkManageLicence.Visible = False
                 labelStatus.Visible = False
@@ -90,7 +90,7 @@ Friend Class ProductRegistrationControl
         RefreshDisplay()
     End Sub
 
-    Private ReadOnly LicenceTypeDictionary As Dictionary(Of Tier, LicenceOption)
+    Private ReadOnly LicenceTypeDictionary As Dictionary(Of Scope, LicenceOption)
     Private _licenceManager As LicenceManager
 
     Public Sub New(licencesIn As LicenceManager)
@@ -100,10 +100,10 @@ Friend Class ProductRegistrationControl
         ' Must not be Nothing: Status, Registered and ManageLicence call it without a check.
         _licenceManager = licencesIn
 
-        LicenceTypeDictionary = New Dictionary(Of Tier, LicenceOption)()
-        LicenceTypeDictionary.Add(Tier.Standalone, New LicenceOption(Tier.Standalone, Translator.Translate("Standalone")))
-        LicenceTypeDictionary.Add(Tier.Network, New LicenceOption(Tier.Network, Translator.Translate("Network")))
-        LicenceTypeDictionary.Add(Tier.Disabled, New LicenceOption(Tier.Disabled, Translator.Translate("Disabled")))
+        LicenceTypeDictionary = New Dictionary(Of Scope, LicenceOption)()
+        LicenceTypeDictionary.Add(Scope.Local, New LicenceOption(Scope.Local, Translator.Translate("Standalone")))
+        LicenceTypeDictionary.Add(Scope.Network, New LicenceOption(Scope.Network, Translator.Translate("Network")))
+        LicenceTypeDictionary.Add(Scope.Disabled, New LicenceOption(Scope.Disabled, Translator.Translate("Disabled")))
 
         ' The combo is bound to these three options, so its items come from the dictionary.
         comboLicenceType.DataSource = New List(Of LicenceOption)(LicenceTypeDictionary.Values)
@@ -111,12 +111,12 @@ Friend Class ProductRegistrationControl
     End Sub
     Private ReadOnly Property Status(productName As String) As String
         Get
-            Return _licenceManager.GetRegistrationStatusText(productName)
+            Return _licenceManager.GetLicenceText(productName)
         End Get
     End Property
     Private ReadOnly Property Registered(productName As String) As Boolean
         Get
-            Return _licenceManager.Registered(productName)
+            Return _licenceManager.IsLicensed(productName)
         End Get
     End Property
     Private Sub ManageLicence(productName As String)
@@ -133,7 +133,7 @@ Friend Class ProductRegistrationControl
                 Return _DisplayName
             End Get
         End Property
-        Public ReadOnly Property Type As Tier
+        Public ReadOnly Property Type As Scope
             Get
                 Return _LicenceType
             End Get
@@ -143,11 +143,11 @@ Friend Class ProductRegistrationControl
             Return Name
         End Function
 
-        Public Sub New(licenceTypeIn As Tier, displayNameIn As String)
+        Public Sub New(licenceTypeIn As Scope, displayNameIn As String)
             _LicenceType = licenceTypeIn
             _DisplayName = displayNameIn
         End Sub
-        Private _LicenceType As Tier
+        Private _LicenceType As Scope
         Private _DisplayName As String
     End Class
 

@@ -1,4 +1,3 @@
-Imports AppSettingsAccess
 Imports App.Common
 Imports Licensing
 
@@ -18,7 +17,7 @@ Partial Class frmAboutBoxTRANSYT
 
     Protected Overrides Sub OnLicenceUpdated(licenceManager As LicenceManager)
         ' With /quickload the labels keep their designer placeholder text.
-        If AppInfo.Application.CommandLineArgs.Contains("/quickload") Then Exit Sub
+        If My.Application.CommandLineArgs.Contains("/quickload") Then Exit Sub
 
         ' The demo edition sets only the three licence labels and skips every licence lookup.
         If AppHost2.ElvitroApplication.Demo Then
@@ -30,27 +29,27 @@ Partial Class frmAboutBoxTRANSYT
 
         Dim textTransyt = AppHost2.ElvitroApplication.Licences.GetLicenceText("TRANSYT 16")
         ' Gives "<title>: <licence text>".
-        lblLicence.Text = String.Format("{0}:{1}{2}", AppInfo.Application.Info.Title, " ", textTransyt)
+        lblLicence.Text = String.Format("{0}:{1}{2}", My.Application.Info.Title, " ", textTransyt)
 
         Dim textArc = AppHost2.ElvitroApplication.Licences.GetLicenceText("ARCADY 7")
-        If AppHost2.ElvitroApplication.Licences.HasLicence("ARCADY 8 - Roundabout Module") Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("ARCADY 8 - Roundabout Module") Then
             textArc = AppHost2.ElvitroApplication.Licences.GetLicenceText("ARCADY 8 - Roundabout Module")
         End If
         ' Checks run from oldest to newest module version, so the newest licensed version
         ' overwrites the text. Moving this above the version 8 check would let version 8 win.
-        If AppHost2.ElvitroApplication.Licences.HasLicence("ARCADY 9 - Roundabout Module") Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("ARCADY 9 - Roundabout Module") Then
             textArc = AppHost2.ElvitroApplication.Licences.GetLicenceText("ARCADY 9 - Roundabout Module")
         End If
-        lblLicenceARCADY.Text = String.Format("ARCADY:{1}{2}", AppInfo.Application.Info.Title, " ", textArc)
+        lblLicenceARCADY.Text = String.Format("ARCADY:{1}{2}", My.Application.Info.Title, " ", textArc)
 
         Dim textPic = AppHost2.ElvitroApplication.Licences.GetLicenceText("PICADY 5")
-        If AppHost2.ElvitroApplication.Licences.HasLicence("PICADY 8 - Priority Intersection Module") Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("PICADY 8 - Priority Intersection Module") Then
             textPic = AppHost2.ElvitroApplication.Licences.GetLicenceText("PICADY 8 - Priority Intersection Module")
         End If
-        If AppHost2.ElvitroApplication.Licences.HasLicence("PICADY 9 - Priority Intersection Module") Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("PICADY 9 - Priority Intersection Module") Then
             textPic = AppHost2.ElvitroApplication.Licences.GetLicenceText("PICADY 9 - Priority Intersection Module")
         End If
-        lblLicencePICADY.Text = String.Format("PICADY:{1}{2}", AppInfo.Application.Info.Title, " ", textPic)
+        lblLicencePICADY.Text = String.Format("PICADY:{1}{2}", My.Application.Info.Title, " ", textPic)
 
     End Sub
 

@@ -135,7 +135,7 @@ Partial Friend Class frmBatchRunner
         lblProgress.Text = String.Format("Opening file: {0}", Path.GetFileName(FullFileName))
         lblProgress.Refresh()
         Try
-            file = DataFileUtilities.UtilDataFile.OpenDataFile(FullFileName, True)
+            file = DataFileUtilities.UtilDataFile.LoadFile(FullFileName, True)
         Catch ex As Exception
             ReportError(Path.GetFileName(FullFileName), ex.Message)
             ' True means "carry on with the batch". The open failure is already recorded as a row.

@@ -24,18 +24,18 @@ Friend Class frmWelcomeWizard
         Localisation.Translator.TranslateFormAndComponents(Me, components)
         ' The designer caption is only a placeholder; the window always shows the application
         ' title.
-        Me.Text = AppSettingsAccess.AppInfo.Application.Info.Title
+        Me.Text = My.Application.Info.Title
 
         ' Texts holding {0} receive the application title. This runs after translation, so
         ' translated strings must keep the {0} placeholder, and a stray brace in one makes
         ' String.Format throw.
-        Me.Label7.Text = String.Format(Label7.Text, AppSettingsAccess.AppInfo.Application.Info.Title)
-        Me.lblAdvanceBasicTitle.Text = String.Format(lblAdvanceBasicTitle.Text, AppSettingsAccess.AppInfo.Application.Info.Title)
+        Me.Label7.Text = String.Format(Label7.Text, My.Application.Info.Title)
+        Me.lblAdvanceBasicTitle.Text = String.Format(lblAdvanceBasicTitle.Text, My.Application.Info.Title)
 
-        Label10.Text = String.Format(Label10.Text, AppSettingsAccess.AppInfo.Application.Info.Title)
-        Label13.Text = String.Format(Label13.Text, AppSettingsAccess.AppInfo.Application.Info.Title)
-        Label15.Text = String.Format(Label15.Text, AppSettingsAccess.AppInfo.Application.Info.Title)
-        ToolTip1.ToolTipTitle = String.Format(ToolTip1.ToolTipTitle, AppSettingsAccess.AppInfo.Application.Info.Title)
+        Label10.Text = String.Format(Label10.Text, My.Application.Info.Title)
+        Label13.Text = String.Format(Label13.Text, My.Application.Info.Title)
+        Label15.Text = String.Format(Label15.Text, My.Application.Info.Title)
+        ToolTip1.ToolTipTitle = String.Format(ToolTip1.ToolTipTitle, My.Application.Info.Title)
 
         ' Unrecognised stored values make this throw NotImplementedException, so the form then
         ' fails to construct.

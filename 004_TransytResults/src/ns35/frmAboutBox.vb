@@ -156,7 +156,7 @@ Partial Friend Class frmAboutBox
         Me.OnLicenceUpdated(Me._licences)
 
         'Should the timer to hide this form be started?
-        If (Not Me._licences.method_4() Or _
+        If (Not Me._licences.IsCheckInProgress Or _
             AppHost2.ElvitroApplication.Demo _
             ) Then Me.StartHideTimer()
 

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports Localisation.Translator
-Imports App.Bootstrap
 Imports App.Common.AppHost2
 
 Namespace ns35
@@ -40,7 +39,7 @@ Friend Class frmErrorLog
 
         ' A failure while sending is swallowed, so the error dialog stays open.
         Try
-            ElvitroApplication.Log.SendErrorLog()
+            ElvitroApplication.Log.SendErrorReport()
         Catch ex As Exception
 
         End Try
@@ -54,8 +53,8 @@ Friend Class frmErrorLog
     Private Sub frmErrorLog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Both texts carry a {0} placeholder that receives the application title.
-        lblInfo1.Text = String.Format(lblInfo1.Text, MyServiceLocator.Application.Info.Title)
-        btnAbort.Text = String.Format(btnAbort.Text, MyServiceLocator.Application.Info.Title)
+        lblInfo1.Text = String.Format(lblInfo1.Text, My.Application.Info.Title)
+        btnAbort.Text = String.Format(btnAbort.Text, My.Application.Info.Title)
 
         Dim s As String = "Details: "
         ' With no exception only "Details: " is shown, and only the first inner exception is

@@ -1,6 +1,5 @@
 Imports App.Common
 Imports App.Utilities
-Imports App.Bootstrap
 Imports App.FileLoading
 Imports Localisation
 Imports Framework.DataFileNS
@@ -94,7 +93,7 @@ Class frmFileTemplate
     Private Shared Function GetLibraryFiles() As List(Of TemplateFileEntry)
 
         ' Load from the library and the the common app data template location.
-        Dim appDataLibraryFolder As String = MyServiceLocator.Application.Info.DirectoryPath + "/LibraryFiles"
+        Dim appDataLibraryFolder As String = My.Application.Info.DirectoryPath + "/LibraryFiles"
         Dim userLibraryFolder As String = AppHost2.SettingsFramework.LibraryFileFolderPath
 
         Dim Folders As New List(Of String)
@@ -250,7 +249,7 @@ Class frmFileTemplate
     Private Sub btnBrowseFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseFiles.Click
 
         ' When this returns False the browse is abandoned and this dialog stays open.
-        If Not DataFileUtilities.UtilDataFile.PromptToSaveFile(False) Then
+        If Not DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
             Exit Sub
         End If
 

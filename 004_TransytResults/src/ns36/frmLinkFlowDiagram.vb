@@ -72,7 +72,7 @@ Friend Class frmLinkFlowDiagram
     Private Function FindDiagramItem(ByVal selectedItem As IModelObject) As IModelObject
         Dim kind As DataItemKind
         For Each kind In _diagramItemKinds
-            Dim foundItem As IModelObject = DataFileUtilities.UtilItemFinding.method_2(dataFile.SelectedItems.FirstElementOrDefaultElement, kind, False, False)
+            Dim foundItem As IModelObject = DataFileUtilities.UtilItemFinding.FindItemByKey(dataFile.SelectedItems.FirstElementOrDefaultElement, kind, False, False)
             If Not foundItem Is Nothing Then
                 Return foundItem
             End If

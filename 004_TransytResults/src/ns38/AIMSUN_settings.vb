@@ -238,7 +238,7 @@ Partial Friend Class AIMSUN_settings
         If Not CheckInitialSolutionOptimisable() Then
             Exit Sub
         End If
-        AppSettingsAccess.AppInfo.Forms.frmTRANSYT.RunNetwork()
+        CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).RunNetwork()
     End Sub
 
     Private Function CheckInitialSolutionOptimisable() As Boolean

@@ -10,7 +10,7 @@ Friend Class FileCommands
     Shared Sub OpenFile()
 
         ' If the usage check returns False, opening stops before any dialog is shown.
-        If DataFileUtilities.UtilDataFile.UsageCheck(False) = False Then
+        If DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) = False Then
             Exit Sub
         End If
 
@@ -30,7 +30,7 @@ Friend Class FileCommands
         Try
             ' Load failures are shown in a message box and the status bar instead of being
             ' rethrown.
-            DataFileUtilities.UtilDataFile.Instance(filename, False, False)
+            DataFileUtilities.UtilDataFile.OpenFileByName(filename, False, False)
         Catch ex As Exception
             MsgBox(String.Format(Translator.Translate("Unable to open file - {0}"), ex.Message), MsgBoxStyle.Critical, String.Format("{0} File Load", My.Application.Info.Title))
             AppState.StatusManager.Instance(Translator.Translate("Unable to open file."), False)
@@ -138,7 +138,7 @@ Friend Class FileCommands
             End If
         End If
 
-        DataFileUtilities.UtilDataFile.Close(dataFile, bQuiet, bCheckSave)
+        DataFileUtilities.UtilDataFile.CloseFile(dataFile, bQuiet, bCheckSave)
 
         Return False
 

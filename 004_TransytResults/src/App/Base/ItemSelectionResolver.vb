@@ -55,7 +55,7 @@ Friend Class ItemSelectionResolver
 				modelObject = dataFile.SelectedItems.FirstElement.DataNode
 				If (Not padlockMultiStateControl Is Nothing) AndAlso padlockMultiStateControl.State = PadlockMultiStateControl.LockState.OnType Then
 					If Not activeElement Is Nothing Then
-						modelObject = DataFileUtilities.UtilItemFinding.method_3(activeElement.DataNode, modelObject)
+						modelObject = DataFileUtilities.UtilItemFinding.FindEquivalentItem(activeElement.DataNode, modelObject)
 					End If
 					' If method_3 gives no element, the lock drops to Unlocked and the item is
 					' chosen as in the unlocked case.
@@ -66,7 +66,7 @@ Friend Class ItemSelectionResolver
 						If padlockMultiStateControl IsNot Nothing Then
 							padlockMultiStateControl.State = PadlockMultiStateControl.LockState.Unlocked
 						End If
-						modelObject = DataFileUtilities.UtilItemFinding.method_0(dataFile, activeElement, itemKinds, False)
+						modelObject = DataFileUtilities.UtilItemFinding.FindItem(dataFile, activeElement, itemKinds, False)
 					End If
 				Else
 					If (Not padlockControl Is Nothing) Then
@@ -79,7 +79,7 @@ Friend Class ItemSelectionResolver
 			Else
 				' In the unlocked case the item comes from method_0, and both controls are reset
 				' to unlocked.
-				modelObject = DataFileUtilities.UtilItemFinding.method_0(dataFile, activeElement, itemKinds, False)
+				modelObject = DataFileUtilities.UtilItemFinding.FindItem(dataFile, activeElement, itemKinds, False)
 				If (Not padlockControl Is Nothing) Then
 					padlockControl.Locked = False
 				End If
@@ -122,7 +122,7 @@ Friend Class ItemSelectionResolver
 				padlockControl.Locked = False
 			End If
 			If Not padlockControl.Locked AndAlso dataFile.SelectedItems.FirstElement IsNot Nothing Then
-				Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.method_0(dataFile, activeElement, itemKinds, False)
+				Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.FindItem(dataFile, activeElement, itemKinds, False)
 				' CreateActiveElement returns Nothing when no item is found, which empties the
 				' panel.
 				activeElement = CreateActiveElement(dataFile, modelObject)
@@ -138,16 +138,16 @@ Friend Class ItemSelectionResolver
 					Dim state As PadlockMultiStateControl.LockState = padlockMultiStateControl.State
 					Select Case state
 						Case PadlockMultiStateControl.LockState.Unlocked
-							Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.method_0(dataFile, activeElement, itemKinds, False)
+							Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.FindItem(dataFile, activeElement, itemKinds, False)
 							activeElement = CreateActiveElement(dataFile, modelObject)
 							Exit Select
 						Case PadlockMultiStateControl.LockState.OnType
 							' activeElement cannot be Nothing here, because a Nothing element set
 							' the state to Unlocked above.
-							Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.method_3(activeElement.DataNode, dataFile.SelectedItems.FirstElement.DataNode)
+							Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.FindEquivalentItem(activeElement.DataNode, dataFile.SelectedItems.FirstElement.DataNode)
 							If modelObject Is Nothing Then
 								padlockMultiStateControl.State = PadlockMultiStateControl.LockState.Unlocked
-								modelObject = DataFileUtilities.UtilItemFinding.method_0(dataFile, activeElement, itemKinds, False)
+								modelObject = DataFileUtilities.UtilItemFinding.FindItem(dataFile, activeElement, itemKinds, False)
 							End If
 							activeElement = CreateActiveElement(dataFile, modelObject)
 							Exit Select
@@ -159,7 +159,7 @@ Friend Class ItemSelectionResolver
 			Else
 				' With no recognised padlock control, the panel always follows the selection.
 				If dataFile.SelectedItems.FirstElement IsNot Nothing Then
-					Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.method_0(dataFile, activeElement, itemKinds, False)
+					Dim modelObject As IModelObject = DataFileUtilities.UtilItemFinding.FindItem(dataFile, activeElement, itemKinds, False)
 					If modelObject IsNot Nothing Then
 						activeElement = New ActiveElement(dataFile, modelObject, True)
 					Else

@@ -16,7 +16,7 @@ Namespace App.FileLoading
                     ' The name match ignores case. A file that is already open is selected instead
                     ' of being loaded a second time.
                     If df.FileName.FileName.ToLower = fileName.ToLower Then
-                        App.Common.AppState.FileManager.method_3(df, True, False)
+                        App.Common.AppState.FileManager.SetCurrentFile(df, True, False)
                         Return
                     End If
                 End If
@@ -43,7 +43,7 @@ Namespace App.FileLoading
         ''' box.
         ''' </summary>
         Public Function CanOpenMoreFiles(ByVal throwExceptionIfTooManyFiles As Boolean) As Boolean
-            If App.Common.AppState.FileManager.MaxNumberOfFilesReached Then
+            If Not App.Common.AppState.FileManager.MaxNumberOfFilesReached Then
                 Return True
             End If
 
@@ -87,10 +87,10 @@ Namespace App.FileLoading
         End Function
 
         Private Sub OpenFile(ByVal dataFile As Framework.DataFileNS.DataFile, automatedTest As Boolean)
-            ' The file is passed to method_1 and then method_3. OnFileOpened runs only after both
+            ' The file is passed to ProcessNewFile and then SetCurrentFile. OnFileOpened runs only after both
             ' calls.
-            App.Common.AppState.FileManager.method_1(dataFile, False)
-            App.Common.AppState.FileManager.method_3(dataFile, False, automatedTest)
+            App.Common.AppState.FileManager.ProcessNewFile(dataFile, False)
+            App.Common.AppState.FileManager.SetCurrentFile(dataFile, False, automatedTest)
             InitialiseFile(dataFile)
         End Sub
 
@@ -106,18 +106,18 @@ Namespace App.FileLoading
             ' doRemove closes the file even when CanEdit is False.
             If doRemove OrElse dataFile.CanEdit() Then
 
-                ' This is checked before method_2 and Dispose so that it reflects the state before
+                ' This is checked before RemoveFile and Dispose so that it reflects the state before
                 ' removal.
                 Dim fileRemoveChanged As Boolean = dataFile.Equals(App.Common.AppState.FileManager.CurrentFile)
 
-                App.Common.AppState.FileManager.method_2(dataFile)
+                App.Common.AppState.FileManager.RemoveFile(dataFile)
                 dataFile.Dispose()
 
                 ' Another file is selected only when refreshData is set, the closed file was
                 ' current, and at least one file remains. The last one in the list is chosen.
                 If refreshData And fileRemoveChanged And App.Common.AppState.FileManager.CurrentOpenFiles.Count > 0 Then
                     Dim lastFile As Framework.DataFileNS.DataFile = App.Common.AppState.FileManager.CurrentOpenFiles.Last
-                    App.Common.AppState.FileManager.method_3(lastFile, True, False)
+                    App.Common.AppState.FileManager.SetCurrentFile(lastFile, True, False)
                 End If
 
             End If

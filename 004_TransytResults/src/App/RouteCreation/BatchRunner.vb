@@ -160,8 +160,8 @@ Class BatchRunner
         ' When the loader failed, loadedFile is Nothing and the function falls through to return
         ' Nothing. The caller then logs no row, and the load exception stays in lastException.
         If Not loadedFile Is Nothing Then
-            FileManager.StartChanges(loadedFile, False)
-            FileManager.FinishChanges(loadedFile, True, True)
+            FileManager.ProcessNewFile(loadedFile, False)
+            FileManager.SetCurrentFile(loadedFile, True, True)
 
             ' Evaluate mode always enables optimisation and forces PDM on every traffic stream and
             ' link. The network-level model set here is then replaced below according to
@@ -205,7 +205,7 @@ Class BatchRunner
             Dim tupleResult = RunModel(loadedFile)
 
             If Not loadedFile Is Nothing Then
-                FileManager.EndChanges(loadedFile)
+                FileManager.RemoveFile(loadedFile)
                 loadedFile.Dispose()
             End If
 

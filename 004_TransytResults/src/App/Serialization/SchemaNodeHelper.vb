@@ -4,7 +4,6 @@ Imports SchemaModel
 Imports Core
 Imports Utilities
 Imports App.Common
-Imports App.Hosting
 Imports App.Utilities
 Imports XmlUtilities
 
@@ -99,10 +98,10 @@ Namespace App.Serialization
                         End If
                     Case "xs:string", "b:Enumeration", "dt:hyperlink"
                         value = navigator.GetAttribute("default", schema.XmlNamespace)
-                        ' An attribute named "Enumerator" takes MyHostModule.User.Name instead of
+                        ' An attribute named "Enumerator" takes My.User.Name instead of
                         ' the schema default.
                         If navigator.GetAttribute("name", "") = "Enumerator" Then
-                            value = MyHostModule.User.Name
+                            value = My.User.Name
                         End If
                     Case "xs:boolean"
                         value = navigator.GetAttribute("default", schema.XmlNamespace)

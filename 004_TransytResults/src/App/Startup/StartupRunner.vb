@@ -17,7 +17,7 @@ Friend Class StartupRunner
         Dim dicLanguages As New Generic.Dictionary(Of LanguageManagement.Stage, String)
         ' Dictionary.Add throws if the same stage is added twice.
         dicLanguages.Add(LanguageManagement.Stage.Russian, GuiResources.UiResources.Russian_Translation)
-        dicLanguages.Add(LanguageManagement.Stage.Portugues, GuiResources.UiResources.Portugues_Translation)
+        dicLanguages.Add(LanguageManagement.Stage.Portuguese, GuiResources.UiResources.Portugues_Translation)
         dicLanguages.Add(LanguageManagement.Stage.French, GuiResources.UiResources.French_Translation)
         LanguageManagement.DebugFlags.DefaultLanguage()
         LanguageManagement.TranslationManager.LanguageManager = New LanguageManagement.TranslationManager
@@ -99,7 +99,7 @@ Friend Class StartupRunner
         AppGlobals.GlobalSettings.Initialize()
         AppState.InitializeLayoutAndNetcon()
 
-        App.Common.AppHost2.ElvitroApplication.Log.method_1(New App.Diagnostics.SupportReportProvider)
+        App.Common.AppHost2.ElvitroApplication.Log.AddSink(New App.Diagnostics.SupportReportProvider)
 
         'TRANSYT specific
         CheckFiles()
@@ -141,7 +141,7 @@ Friend Class StartupRunner
     Public Shared Sub ShutdownServices()
         If App.Common.AppHost2.ElvitroApplication IsNot Nothing Then
             App.Common.AppHost2.SettingsFramework.Save()
-            App.Common.AppHost2.ElvitroApplication.Licences.method_11()
+            App.Common.AppHost2.ElvitroApplication.Licences.ReleaseLicences()
             App.Common.AppHost2.ElvitroApplication.Log.Dispose()
             ' The tracker is registered late in RunStartup, so it can still be Nothing if startup
             ' stopped before that point.

@@ -535,9 +535,9 @@ Friend Class VissimImporter
     Public Shared Function IsVissimLicensed() As Boolean
         Dim result As Boolean = True
 
-        ' Any exception, including one thrown by CheckLicensed itself, makes the result False.
+        ' Any exception, including one thrown by IsLicensed itself, makes the result False.
         Try
-            If Not AppHost2.ElvitroApplication.Licences.CheckLicensed("TRANSYT-VISSIM", False, True) Then
+            If Not AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM", False, True) Then
                 Throw New Exception("TRANSYT-VISSIM Not Licenced")
             End If
         Catch

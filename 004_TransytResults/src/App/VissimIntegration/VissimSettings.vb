@@ -260,11 +260,11 @@ Friend Class VissimSettings
 
 
     Private Sub showOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Call AppSettingsAccess.AppInfo.Forms.frmTRANSYT.ShowOptions()
+        Call CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowOptions()
     End Sub
 
     Private Sub transytVoyagepanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Call AppSettingsAccess.AppInfo.Forms.frmTRANSYT.ShowTransytVoyage()
+        Call CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowTransytVoyage()
     End Sub
 
     Private Sub discoverVissimResults_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDiscover.Click
@@ -301,7 +301,7 @@ Friend Class VissimSettings
 
     Private Sub cmdRunTRANSYT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRunTRANSYT.Click
         If Me.configureOptimisation Then
-            Call AppSettingsAccess.AppInfo.Forms.frmTRANSYT.runTRANSYT()
+            Call CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).runTRANSYT()
             ' Runs after runTRANSYT returns, reading the journey-time results that the run left in
             ' the model.
             Call messageCheck()

@@ -236,7 +236,7 @@ Namespace Framework.DataFileNS
         Protected Sub New(ByVal generateHelloWorld As Boolean)
             MyBase.New()
 
-            AppHost2.ElvitroApplication.Log.Write(String.Format("User Create Data File from Blank"), True)
+            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from Blank"), True)
             Me.Initialise(hard:=True, silent:=False, xmlDocument:=Nothing, data:=Nothing)
 
             ' Defaults and OnCreated apply only to new files that request them. Plain blank files
@@ -258,7 +258,7 @@ Namespace Framework.DataFileNS
 
             MyBase.New()
 
-            AppHost2.ElvitroApplication.Log.Write(String.Format("User Create Data File from Real File: {0}", fileName), True)
+            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from Real File: {0}", fileName), True)
             ' The path is stored before the existence check, so it is kept even when loading
             ' fails.
             Me.FileName.FileName = fileName
@@ -291,7 +291,7 @@ Namespace Framework.DataFileNS
         Private Sub New(ByVal fileData As XmlDocument, ByVal silent As Boolean)
             MyBase.New()
 
-            AppHost2.ElvitroApplication.Log.Write(String.Format("User Create Data File from existing XML Document"), True)
+            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from existing XML Document"), True)
 
             ' Initialise the data based on the xml data given
             Me.Initialise(hard:=True, silent:=silent, xmlDocument:=fileData, data:=Nothing)
@@ -305,7 +305,7 @@ Namespace Framework.DataFileNS
         ''' <remarks></remarks>
         Public Sub New(ByVal dataFileIn As DataFile, ByVal silent As Boolean)
 
-            AppHost2.ElvitroApplication.Log.Write(String.Format("User Create Data File from existing Data File"), True)
+            AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Create Data File from existing Data File"), True)
 
             ' No XML is passed, so hard:=False changes nothing here. The dirty flag is not reset
             ' on this path, unlike the other constructors.
@@ -358,7 +358,7 @@ Namespace Framework.DataFileNS
                 Me.CreateNewData()
 
                 ' Setup some User Variable Defaults
-                Me.Data.AttVersion.Value = AppHost2.ElvitroApplication.Version.GetVersionString()
+                Me.Data.AttVersion.Value = AppHost2.ElvitroApplication.Version.VersionText()
                 ' Marks the file as created from scratch rather than loaded.
                 Me.Data.AttFileOrigin.Value = "New"
                 Me.Data.Mode.AdvancedMode.Value = AppHost2.SettingsFramework.AdvancedModeByDefault
@@ -680,7 +680,7 @@ Namespace Framework.DataFileNS
             ' build's CheckEdition then rejects files saved by a student build.
             Me.Data.Mode.StudentVersion.Value = AppHost2.ElvitroApplication.Student
 
-            Me.Data.AttVersionLastSavedFrom.Value = AppHost2.ElvitroApplication.Version.GetVersionString()
+            Me.Data.AttVersionLastSavedFrom.Value = AppHost2.ElvitroApplication.Version.VersionText()
 
             ' Reinstate save events
             Me.UpdatesEnabled = True

@@ -89,7 +89,7 @@ Namespace Framework.Utilities
                 ' compares equal to "" in Visual Basic, so both cases take the fallback. The
                 ' fallback is worked out on each read and never written back, so it follows the
                 ' application folder: an application folder X gives X\UserLibraryFiles.
-                If rv = "" Then rv = App.Hosting.MyHostModule.Application.Info.DirectoryPath & "\UserLibraryFiles"
+                If rv = "" Then rv = My.Application.Info.DirectoryPath & "\UserLibraryFiles"
                 Return rv
             End Get
             Set(value As String)

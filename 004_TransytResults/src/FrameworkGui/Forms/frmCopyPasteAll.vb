@@ -1,5 +1,4 @@
 Imports App.Base
-Imports App.Bootstrap
 Imports App.Common
 Imports AuditTrail
 Imports DataEditorFields
@@ -376,7 +375,7 @@ Public Class frmCopyPasteAll
 
                 MsgBox(Localisation.Translator.Translate("Data has been pasted."), MsgBoxStyle.Information, Nothing)
             Catch ex As ArgumentException
-                MsgBox(Localisation.Translator.Translate(ex.Message), MsgBoxStyle.OkOnly, MyServiceLocator.Application.Info.Title)
+                MsgBox(Localisation.Translator.Translate(ex.Message), MsgBoxStyle.OkOnly, My.Application.Info.Title)
             End Try
 
             ' Always return to time segment 1, whatever the outcome.
@@ -396,7 +395,7 @@ Public Class frmCopyPasteAll
         ' Disabled while an action runs so the buttons cannot be clicked again.
         Me.Enabled = False
         If (Not Me.chkCopy.Checked) Then
-            If MsgBox(Localisation.Translator.Translate("If pasting, you may not be able to undo afterwards.  If in doubt, cancel this screen and save the file first.  Do you want to continue anyway?"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, MyServiceLocator.Application.Info.Title) = MsgBoxResult.Ok Then
+            If MsgBox(Localisation.Translator.Translate("If pasting, you may not be able to undo afterwards.  If in doubt, cancel this screen and save the file first.  Do you want to continue anyway?"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, My.Application.Info.Title) = MsgBoxResult.Ok Then
                 ' The paste is logged once here, before the screen's permission is checked.
                 EventLogHelper.LogEvent(dataFile_0, Localisation.Translator.Translate("Paste all"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
@@ -447,11 +446,11 @@ Public Class frmCopyPasteAll
         Me.frmTemplateMDIChild_0.ResetFormState()
         ' flag is still True when no action ran.
         If (flag) Then
-            MsgBox(Localisation.Translator.Translate("The action you requested is not valid for the current screen or tab, or is not possible with the currently selected options."), MsgBoxStyle.Exclamation, MyServiceLocator.Application.Info.Title)
+            MsgBox(Localisation.Translator.Translate("The action you requested is not valid for the current screen or tab, or is not possible with the currently selected options."), MsgBoxStyle.Exclamation, My.Application.Info.Title)
         Else
             If Me.chkCopy.Checked Then
                 UtilityRegistry.UtilUsageTracking.vmethod_1("Copy all demand sets/time segments", Nothing, Nothing)
-                MsgBox(Localisation.Translator.Translate("Data has been copied to the clipboard."), MsgBoxStyle.Information, MyServiceLocator.Application.Info.Title)
+                MsgBox(Localisation.Translator.Translate("Data has been copied to the clipboard."), MsgBoxStyle.Information, My.Application.Info.Title)
             ElseIf (Me.chkPaste.Checked) Then
                 UtilityRegistry.UtilUsageTracking.vmethod_1("Paste all demand sets/time segments", Nothing, Nothing)
             End If

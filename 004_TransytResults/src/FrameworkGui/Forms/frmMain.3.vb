@@ -80,7 +80,7 @@ Partial Public Class frmMain
 
         ' These three are WithEvents fields, so clearing them detaches handlers from the old
         ' file's objects. When newFile is Nothing they stay Nothing.
-        _activeFile = Nothing
+        _currentFile = Nothing
         _undoManager = Nothing
         _selectedItems = Nothing
 
@@ -92,29 +92,28 @@ Partial Public Class frmMain
 
         If Not newFile Is Nothing Then
             newFile.RaiseActivateChanged(True)
-            _activeFile = newFile
-            _undoManager = _activeFile.UndoManager
-            _selectedItems = _activeFile.SelectedItems
+            _currentFile = newFile
+            _undoManager = _currentFile.UndoManager
+            _selectedItems = _currentFile.SelectedItems
         End If
 
         ' Menus and undo state are refreshed only after the fields point at the new file.
         RefreshAllState()
         UpdateUndoRedoMenus()
-        If Not _activeFile Is Nothing Then
-            _activeFile.RaiseRefresh(False, Me)
+        If Not _currentFile Is Nothing Then
+            _currentFile.RaiseRefresh(False, Me)
         End If
 
     End Sub
 
 
-    Private WithEvents _activeFile As Framework.DataFileNS.DataFile
     Public ReadOnly Property CurrentFile() As Framework.DataFileNS.DataFile
         Get
-            Return Me._activeFile
+            Return Me._currentFile
         End Get
     End Property
 
-    Private Sub OnDirtyStatusChanged() Handles _activeFile.DirtyStatusChanged
+    Private Sub OnDirtyStatusChanged() Handles _currentFile.DirtyStatusChanged
         UpdateWindowTitle()
     End Sub
 
@@ -183,7 +182,7 @@ Partial Public Class frmMain
         Dim refreshNews As Boolean = Not IsUpdateSuppressed
         If Not _updateInfo Is Nothing Then
             _updateInfo.CheckForUpdates(AppHost2.ElvitroApplication.ApplicationNewsFeederName,
-                                AppHost2.ElvitroApplication.Version.method_0(),
+                                AppHost2.ElvitroApplication.Version.Clone(),
                                 AppHost2.ElvitroApplication.Demo, refreshNews)
         End If
     End Sub
@@ -478,7 +477,7 @@ Partial Public Class frmMain
     End Sub
 
     Protected Overridable Sub ShowHelpFile()
-        HelpLauncher.smethod_0(AppHost2.ElvitroApplication.HelpFilePdf, "help file", "", 0)
+        HelpLauncher.OpenHelpFile(AppHost2.ElvitroApplication.HelpFilePdf, "help file", "", 0)
     End Sub
 
     Private Sub OpenOnlineHelp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOnlineHelp.Click
@@ -507,7 +506,7 @@ Partial Public Class frmMain
                 ' If the user declines to save, the last saved version on disk is attached.
                 If CurrentFile.Dirty = True Then
                     If MsgBox(Localisation.Translator.Translate("The file has changed since you last saved it.  Would you like to save it now, so that it can be used as an attachment to the email?"), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Localisation.Translator.Translate("Email Data File")) = MsgBoxResult.Yes Then
-                        Call _activeFile.Save(False)
+                        Call _currentFile.Save(False)
                     End If
                 End If
                 Dim msg As String = String.Format(Localisation.Translator.Translate("Click OK to launch an e-mail with the current data file as an attachment which you can send to ELVITRO to obtain support information.  Please fill in the body of the message with your query/comment.{0}"), vbCrLf & vbCrLf)

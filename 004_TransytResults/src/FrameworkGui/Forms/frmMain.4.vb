@@ -120,7 +120,7 @@ Namespace FrameworkGui.Forms
 
     End Sub
 
-    Private Sub RebuildWindowLayoutMenu() Handles _windowLayoutManager.LayoutsChanged
+    Private Sub RebuildWindowLayoutMenu() Handles _layoutManager.LayoutsChanged
 
       Dim layoutsMenu As ToolStripMenuItem = Me.mnuLayouts
       Dim oldItems As New List(Of ToolStripItem)
@@ -361,6 +361,14 @@ Namespace FrameworkGui.Forms
 
     Private Sub GridLayoutMenuOpeningClick(sender As Object, e As EventArgs) Handles mnuLicenceManager.Click
       ShowLicenceManager()
+    End Sub
+    ''' <summary>
+    ''' Shows each product's licence state and registration mode.
+    ''' </summary>
+    Protected Sub ShowLicenceManager()
+      Using registrationManager As New ns35.frmRegistrationManager(_licenceManager)
+        registrationManager.ShowDialog(Me)
+      End Using
     End Sub
     Protected Overridable Overloads Sub OnShown() Handles _licenceManager.RegistrationTimeout
     End Sub

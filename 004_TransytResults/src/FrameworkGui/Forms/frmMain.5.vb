@@ -51,7 +51,7 @@ Partial Public Class frmMain
 
                 Dim df As Framework.DataFileNS.DataFile = Nothing
                 Try
-                    df = DataFileUtilities.UtilDataFile.LoadDataFile(s, True)
+                    df = DataFileUtilities.UtilDataFile.LoadFile(s, True)
                 Catch
                     erroneousFiles &= s & vbNewLine
                     Console.WriteLine("CAN'T IMPORT")
@@ -396,13 +396,13 @@ Partial Public Class frmMain
 
         ' A clone is registered as an open file, not the instance passed in. The status bar is
         ' cleared afterwards.
-        DataFileUtilities.UtilDataFile.AddOpenFile(dataFile.Clone(), openClone)
+        DataFileUtilities.UtilDataFile.AddExistingFile(dataFile.Clone(), openClone)
         AppState.StatusManager.ClearStatus()
 
     End Sub
 
     Protected Overridable Sub ResetWorkspace()
-        DataFileUtilities.UtilDataFile.CreateNew(False, True, False)
+        DataFileUtilities.UtilDataFile.OpenNewFile(False, True, False)
     End Sub
 
     Private Sub ShowCurrentFileOptions(sender As Object, e As System.EventArgs) Handles mnuOpenFolder.Click

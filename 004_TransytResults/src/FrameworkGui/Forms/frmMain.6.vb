@@ -463,7 +463,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub ResetStatus(ByVal sender As Object, ByVal e As EventArgs) Handles _dockingPanel.MdiChildActivate
+    Private Sub ResetStatus(ByVal sender As Object, ByVal e As EventArgs) Handles _dockingHost.MdiChildActivate
         Me.RefreshAllState()
         AppState.StatusManager.method_1()
     End Sub

@@ -42,8 +42,6 @@ Partial Public Class frmMain
 	''' raise events into this form.
 	''' </summary>
 	Private WithEvents _currentFileManager As OpenFileManager
-	Private WithEvents _windowLayoutManager As WindowLayoutStore
-	Private WithEvents _dockingPanel As DockPanel
 	''' <summary>
 	''' Unlike its neighbours, this field is not WithEvents, so no method can declare Handles
 	''' against it. Any events it raises have to be wired with AddHandler and removed with

@@ -90,7 +90,7 @@ Partial Public Class frmTemplateMDIChild
              Optional ByVal forceNewTab As Boolean = False, _
                 Optional ByVal focusWindow As Boolean = True, _
             Optional ByVal firstUnlockedView As Boolean = True) As frmTemplateMDIChild
-        AppHost2.ElvitroApplication.Log.addItem(String.Format("User Load Form: {0}", (type.ToString)), True)
+        AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Load Form: {0}", (type.ToString)), True)
         Dim window As frmTemplateMDIChild = Nothing
         Dim onlyWindow As frmTemplateMDIChild = Nothing
         Dim mngr As DataFileNS.WindowManager = AppManagers.WindowManagerManager.GetWindowManager(dataFile)
@@ -482,7 +482,7 @@ Partial Public Class frmTemplateMDIChild
     Public Shared Function ShowForm(ByVal dataFile As DataFile, ByVal type As Type, _
                 Optional ByVal forceNewTab As Boolean = False, _
                 Optional ByVal focusWindow As Boolean = True) As frmTemplateMDIChild
-        AppHost2.ElvitroApplication.Log.addItem(String.Format("User Load Form: {0}", (type.ToString)), True)
+        AppHost2.ElvitroApplication.Log.WriteEntry(String.Format("User Load Form: {0}", (type.ToString)), True)
 
         Dim window As frmTemplateMDIChild = Nothing
         Dim mngr As DataFileNS.WindowManager = AppManagers.WindowManagerManager.GetWindowManager(dataFile)

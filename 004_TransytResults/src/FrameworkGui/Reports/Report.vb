@@ -6,7 +6,6 @@ Imports App.Base
 Imports App.Common
 Imports ProgressReporting
 Imports Animation2
-Imports App.Bootstrap
 Imports ReportOutput
 Imports ReportSections
 Imports App.RunResults
@@ -261,7 +260,7 @@ Namespace FrameworkGui.Reports
                 AppState.StatusManager.method_2(String.Format(Translator.Translate("Writing Report: Saving.."), New Object(-1) {}), True)
 
                 Try
-                    Dim streamWriter As IO.StreamWriter = MyServiceLocator.Computer.FileSystem.OpenTextFileWriter(text, False)
+                    Dim streamWriter As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(text, False)
                     streamWriter.Write(populated.Html)
                     streamWriter.Close()
                 Catch ex2 As IO.IOException
@@ -281,7 +280,7 @@ Namespace FrameworkGui.Reports
                 Dim text As String = Me.GetReportFullPath(keyValuePair.Key)
                 tracker.RegisterFile(text)
                 Try
-                    Dim streamWriter As IO.StreamWriter = MyServiceLocator.Computer.FileSystem.OpenTextFileWriter(text, False)
+                    Dim streamWriter As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(text, False)
                     streamWriter.Write("<html>Report was cancelled.</html>")
                     streamWriter.Close()
                 Catch ex2 As IO.IOException
@@ -297,13 +296,13 @@ Namespace FrameworkGui.Reports
 
             If AppHost2.SettingsFramework.ReportsLocationsMode = App_Options.EnumReportsLocationModes.UseSpecifiedFolder Then
                 rootDirectory = AppHost2.SettingsFramework.ReportsFolder
-                If Not MyServiceLocator.Computer.FileSystem.DirectoryExists(rootDirectory) Then
-                    rootDirectory = MyServiceLocator.Computer.FileSystem.SpecialDirectories.Temp
+                If Not My.Computer.FileSystem.DirectoryExists(rootDirectory) Then
+                    rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp
                 End If
             ElseIf dataFile.FileName.FileName Is Nothing Then
-                rootDirectory = MyServiceLocator.Computer.FileSystem.SpecialDirectories.Temp
+                rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp
             Else
-                rootDirectory = MyServiceLocator.Computer.FileSystem.GetParentPath(dataFile.FileName.FileName)
+                rootDirectory = My.Computer.FileSystem.GetParentPath(dataFile.FileName.FileName)
             End If
 
             If Not rootDirectory.EndsWith("\") Then
@@ -313,18 +312,18 @@ Namespace FrameworkGui.Reports
             'test if we can create a file there.
             Dim tempFilename As String = rootDirectory & "temp.txt"
             Try
-                MyServiceLocator.Computer.FileSystem.OpenTextFileWriter(tempFilename, True).Close()
-                MyServiceLocator.Computer.FileSystem.DeleteFile(tempFilename)
+                My.Computer.FileSystem.OpenTextFileWriter(tempFilename, True).Close()
+                My.Computer.FileSystem.DeleteFile(tempFilename)
             Catch
                 'if not, put it in the temp directory
                 MsgBox(String.Format(Translator.Translate("Unable to create report in folder {0} - using temporary folder instead."), rootDirectory), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
-                rootDirectory = MyServiceLocator.Computer.FileSystem.SpecialDirectories.Temp & "\"
+                rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp & "\"
             End Try
 
             Dim fileNameNoExtension As String = "Untitled"
             If dataFile.FileName.FileName IsNot Nothing Then fileNameNoExtension = dataFile.FileName.FileNameNoExtensionOrPath
 
-            Dim reportName As String = String.Format("{0}_{1} Report", fileNameNoExtension, MyServiceLocator.Application.Info.Title)
+            Dim reportName As String = String.Format("{0}_{1} Report", fileNameNoExtension, My.Application.Info.Title)
 
             rootDirectory = rootDirectory & reportName & "\"
             Dim strFileName As String = IO.Path.Combine(rootDirectory, reportName & "_")
@@ -334,7 +333,7 @@ Namespace FrameworkGui.Reports
                 Dim originalDirectory As String = strFileName
 
                 'try again with a temporary folder
-                rootDirectory = MyServiceLocator.Computer.FileSystem.SpecialDirectories.Temp & "\" & reportName & "\"
+                rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & reportName & "\"
                 strFileName = IO.Path.Combine(rootDirectory, reportName & "_")
 
                 If IsPathShortEnough(strFileName) Then
@@ -351,7 +350,7 @@ Namespace FrameworkGui.Reports
             End If
 
             'make sure the folder exists
-            MyServiceLocator.Computer.FileSystem.CreateDirectory(rootDirectory)
+            My.Computer.FileSystem.CreateDirectory(rootDirectory)
 
             fileTracker = New ReportFileTracker(rootDirectory, strFileName)
 

@@ -104,11 +104,11 @@ Partial Public Class DataFileTransyt
     End Function
 
     ''' <summary>
-    ''' An error counts only when RegressionTestHarness.imethod_9 does not pass it over.
+    ''' An error counts only when RegressionTestHarness.CheckIssue does not pass it over.
     ''' </summary>
     Public Overrides Function AllowsHardRefresh(suppressMessages As Boolean) As Boolean
         If Validator.AllIssues.Where(Function(ByVal x As Framework.FileValidation.FileValidatorIssue)
-                                         Return x.SeverityValue = ValidationResults.ViewMode.Error AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.imethod_9(x)
+                                         Return x.SeverityValue = ValidationResults.ViewMode.Error AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
                                      End Function).Count > 0 Then
             Return False
         End If

@@ -35,7 +35,7 @@ Namespace TRANSYT.ImportExport
 
             AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing {0} file..."), tableLoader.GetName()), True)
             newFile.FileName.FileName = fileName
-            AppState.FileManager.LastFiles.Add(newFile)
+            AppState.FileManager.LastFiles.RecordRecentFile(newFile)
 
 
             ' When the loader reports changes, the result gets a new unique name in the same

@@ -11,7 +11,7 @@ Namespace TRANSYT.Utilities
             Try
                 ' Any load failure is swallowed and Nothing is returned, so callers must handle
                 ' Nothing.
-                transyt = App.FileLoading.DataFileUtilities.UtilDataFile.LoadDataFile(fileInfo.FullName, True)
+                transyt = App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(fileInfo.FullName, True)
 
             Catch
 

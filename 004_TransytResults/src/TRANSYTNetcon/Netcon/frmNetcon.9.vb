@@ -486,7 +486,7 @@ Partial Public Class frmNetcon
             kinds.Add(DataItemKind.Kind15)
             kinds.Add(DataItemKind.Kind19)
             ' Searches from the field's parent for the nearest object of one of these three kinds.
-            Dim owner As IModelObject = DataFileUtilities.UtilItemFinding.FindNearestOfKind(Me.dataFile, dataFile.SelectedItems.ActiveDataField.Parent, kinds, False, False)
+            Dim owner As IModelObject = DataFileUtilities.UtilItemFinding.FindRequiredItem(Me.dataFile, dataFile.SelectedItems.ActiveDataField.Parent, kinds, False, False)
             If owner IsNot Nothing Then
                 Dim str1 = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(owner)
                 Dim str2 = DataModelUtilities.UtilDataModelXPathHelper.GetFieldXPath(dataFile.SelectedItems.ActiveDataField)

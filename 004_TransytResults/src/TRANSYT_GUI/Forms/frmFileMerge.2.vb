@@ -99,7 +99,7 @@ Partial Public Class frmFileMerge
                     Me._transytDataFile.RaiseRefresh(True, Me)
                 End If
             Catch ex As Exception
-                MsgBox(String.Format(Localisation.Translator.Translate("File is not a {0} file"), AppSettingsAccess.AppInfo.Application.Info.Title), MsgBoxStyle.Critical)
+                MsgBox(String.Format(Localisation.Translator.Translate("File is not a {0} file"), My.Application.Info.Title), MsgBoxStyle.Critical)
                 Me.Close()
                 Return
             End Try
@@ -108,7 +108,7 @@ Partial Public Class frmFileMerge
             ' files.
             If Not App.Common.AppHost2.ElvitroApplication.Student Then
                 If Me._transytDataFile.TransytData.Mode.StudentVersion.Value Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("Unable to load Student Edition files in this version of {0}"), AppSettingsAccess.AppInfo.Application.Info.Title), MsgBoxStyle.Critical, String.Format(Localisation.Translator.Translate("{0} File Load"), AppSettingsAccess.AppInfo.Application.Info.Title))
+                    MsgBox(String.Format(Localisation.Translator.Translate("Unable to load Student Edition files in this version of {0}"), My.Application.Info.Title), MsgBoxStyle.Critical, String.Format(Localisation.Translator.Translate("{0} File Load"), My.Application.Info.Title))
                     Me.Close()
                     Return
                 End If

@@ -186,7 +186,7 @@ Partial Public Class frmTRANSYT
                 ' If the file cannot be opened, the exception is swallowed and False is returned,
                 ' so other start-up handling can treat the argument as an operation.
                 Try
-                    DataFileUtilities.UtilDataFile.OpenFile(file, False, False)
+                    DataFileUtilities.UtilDataFile.OpenFileByName(file, False, False)
                     Return True
                 Catch ex As Exception
                     ' then Framework cannot open the file - so it is probably an operation instead

@@ -1,5 +1,4 @@
 Imports AppGlobals
-Imports AppSettingsAccess
 Imports Animation2
 Imports App.Base
 Imports App.Common
@@ -46,11 +45,11 @@ Partial Public Class frmTRANSYT
     ''' creation succeeded. The status bar is reset to ready whether the import worked or failed.
     ''' </summary>
     Public Sub ImportVissimFile()
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
-            If DataFileUtilities.UtilDataFile.CanUseDataFile(False) Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+            If DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
                 Try
                     Dim newTransytFile As DataFile = VissimImporter.CreateDataFileFromVissim()
-                    DataFileUtilities.UtilDataFile.OpenDataFile(newTransytFile, True)
+                    DataFileUtilities.UtilDataFile.AddExistingFile(newTransytFile, True)
                     MsgBox(Localisation.Translator.Translate("VISSIM Import Successful."), vbInformation, "TRANSYT-VISSIM")
                 Catch ex As Exception
                     MsgBox(String.Format(Localisation.Translator.Translate("VISSIM Import failed:{0}{1}"), Environment.NewLine, ex.Message), vbExclamation, "TRANSYT-VISSIM")
@@ -69,7 +68,7 @@ Partial Public Class frmTRANSYT
     ''' throws. Failures are reported and the status bar is reset either way.
     ''' </summary>
     Public Sub ReconnectVissim()
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-VISSIM 2") Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") Then
             If CurrentFileManager.CurrentFile Is Nothing Then
                 Return
             End If
@@ -84,19 +83,19 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OnVissimSettingsClick(sender As Object, e As EventArgs) Handles mnuVissimDialog.Click
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
             frmTemplateMDIChild.OpenOrActivate(CurrentFileManager.CurrentFile, GetType(VissimSettings))
         End If
     End Sub
 
     Private Sub OnVissimUserGuideClick(sender As Object, e As EventArgs) Handles mnuVissimHelp.Click
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
-            HelpLauncher.LaunchHelpFile("TRANSYT-VISSIM User Guide.pdf", Localisation.Translator.Translate("help file"), "", 0)
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+            HelpLauncher.OpenHelpFile("TRANSYT-VISSIM User Guide.pdf", Localisation.Translator.Translate("help file"), "", 0)
         End If
     End Sub
 
     Private Sub OnVissimOnlineHelpClick(sender As Object, e As EventArgs) Handles mnuVissimOnlineHelp.Click
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-VISSIM 2") = True Then
             Try
                 System.Diagnostics.Process.Start("http://www.software-vendor.example/TRANSYT/TRANSYT-VISSIM/More")
             Catch ex As Exception
@@ -106,7 +105,7 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OnVissimRefreshClick(sender As Object, e As EventArgs) Handles mnuVissimLicence.Click
-        ShowLicenceDialog()
+        ShowLicenceManager()
     End Sub
 
 #End Region
@@ -120,7 +119,7 @@ Partial Public Class frmTRANSYT
     Public Function ImportAimsunFile() As Boolean
         Try
             Dim newDataFile As DataFile = AimsunImporter.Connect()
-            Call DataFileUtilities.UtilDataFile.OpenDataFile(newDataFile, True)
+            Call DataFileUtilities.UtilDataFile.AddExistingFile(newDataFile, True)
 
             MsgBox(Localisation.Translator.Translate("Aimsun Import Successful."), vbInformation, "TRANSYT-Aimsun")
             Return True
@@ -132,7 +131,7 @@ Partial Public Class frmTRANSYT
 
     Private Sub OnAimsunImportClick(sender As Object, e As EventArgs) Handles mnuAimsunImport.Click
         ' The status bar is reset whether the import succeeded or not.
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-AIMSUN 2") AndAlso DataFileUtilities.UtilDataFile.CanUseDataFile(False) Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") AndAlso DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
             ImportAimsunFile()
             AppState.StatusManager.StatusToReady()
         End If
@@ -142,7 +141,7 @@ Partial Public Class frmTRANSYT
     ''' Reconnection does nothing without an open file, and failures are reported, not thrown.
     ''' </summary>
     Private Sub OnAimsunReconnectClick(sender As Object, e As EventArgs) Handles mnuAimsunReconnect.Click
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
             If CurrentFileManager.CurrentFile Is Nothing Then
                 Return
             End If
@@ -157,19 +156,19 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OnAimsunSettingsClick(sender As Object, e As EventArgs) Handles mnuAimsunDialog.Click
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
             frmTemplateMDIChild.OpenOrActivate(CurrentFileManager.CurrentFile, GetType(AIMSUN_settings))
         End If
     End Sub
 
     Private Sub OnAimsunUserGuideClick(sender As Object, e As EventArgs) Handles mnuAimsunHelp.Click
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
-            HelpLauncher.LaunchHelpFile("TRANSYT-Aimsun User Guide.pdf", Localisation.Translator.Translate("help file"), "", 0)
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
+            HelpLauncher.OpenHelpFile("TRANSYT-Aimsun User Guide.pdf", Localisation.Translator.Translate("help file"), "", 0)
         End If
     End Sub
 
     Private Sub OnAimsunOnlineHelpClick(sender As Object, e As EventArgs) Handles mnuAimsunOnlineHelp.Click
-        If AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
+        If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") = True Then
             Try
                 System.Diagnostics.Process.Start("http://www.software-vendor.example/TRANSYT/TRANSYT-Aimsun/More")
             Catch ex As Exception
@@ -179,7 +178,7 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OnAimsunRefreshClick(sender As Object, e As EventArgs) Handles mnuAimsunLicence.Click
-        ShowLicenceDialog()
+        ShowLicenceManager()
     End Sub
 #End Region
 
@@ -190,7 +189,7 @@ Partial Public Class frmTRANSYT
     ''' paths and shows a single message for the whole drop.
     ''' </summary>
     Private Sub frmTRANSYT_DragDrop(sender As Object, e As DragEventArgs) Handles Me.DragDrop
-        If DataFileUtilities.UtilDataFile.CanUseDataFile(False) Then
+        If DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
             Try
                 'e.Data contains the dropped Object
                 If e.Data.GetDataPresent("FileDrop") Then
@@ -198,7 +197,7 @@ Partial Public Class frmTRANSYT
                     'dropped file or folder
                     Dim pathArray = CType(e.Data.GetData("FileDrop"), String())
                     For Each p As String In pathArray
-                        DataFileUtilities.UtilDataFile.DragAndDropFileOpen(p, True, False)
+                        DataFileUtilities.UtilDataFile.OpenFileByName(p, True, False)
                     Next
                 End If
             Catch
@@ -236,14 +235,14 @@ Partial Public Class frmTRANSYT
     ''' Merging is not available in demo mode.
     ''' </summary>
     Private Sub OnMergeFileClick(sender As Object, e As EventArgs) Handles mnuMergeNetwork.Click
-        If AppHost2.MiriVel.Demo Then
+        If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
 
         ' The dialog is keyed "merge_file", so a remembered answer can be returned without asking
         ' again. Only Yes starts the merge.
-        Dim msg As String = String.Format(Localisation.Translator.Translate("This option allows you to select a {0} file and copy all of its nodes, links, routes and node optimisation order into the current file.  This includes link flows and all modelling data but does NOT include analysis sets or demand sets.  Global items such as the network cycle time will remain unchanged.{1}{1}Would you like to continue?{1}{1}"), AppInfo.Application.Info.Title, vbCrLf)
+        Dim msg As String = String.Format(Localisation.Translator.Translate("This option allows you to select a {0} file and copy all of its nodes, links, routes and node optimisation order into the current file.  This includes link flows and all modelling data but does NOT include analysis sets or demand sets.  Global items such as the network cycle time will remain unchanged.{1}{1}Would you like to continue?{1}{1}"), My.Application.Info.Title, vbCrLf)
         Dim S As New frmSuppressableDialogueBox("merge_file", msg, "", False, System.Windows.Forms.DialogResult.None, False, False)
         Dim diagResult As DialogResult = S.ShowOrRecallResult()
         If diagResult = System.Windows.Forms.DialogResult.Yes Then
@@ -304,7 +303,7 @@ Partial Public Class frmTRANSYT
             End If
         Next
         If num >= 3 Then
-            MsgBox(Localisation.Translator.Translate("Only three instances of Netcon are allowed."), MsgBoxStyle.Information, AppInfo.Application.Info.Title)
+            MsgBox(Localisation.Translator.Translate("Only three instances of Netcon are allowed."), MsgBoxStyle.Information, My.Application.Info.Title)
             Return
         End If
         Dim netconWindow As TRANSYTNetcon.Netcon.frmNetcon = CType(frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(TRANSYTNetcon.Netcon.frmNetcon), True, True, True), TRANSYTNetcon.Netcon.frmNetcon)
@@ -354,7 +353,7 @@ Partial Public Class frmTRANSYT
         Dim importedFile As DataFile = OpenDataFile(fileFilter, importProvider, Localisation.Translator.Translate("T12 Import failed:{0}{1}"))
         ' The imported file is opened only when the import returned one.
         If importedFile IsNot Nothing Then
-            DataFileUtilities.UtilDataFile.OpenDataFile(importedFile, True)
+            DataFileUtilities.UtilDataFile.AddExistingFile(importedFile, True)
         End If
     End Sub
 
@@ -363,7 +362,7 @@ Partial Public Class frmTRANSYT
         Dim importProvider As ModelImporterBase = New TableDataImporter()
         Dim importedFile As DataFile = OpenDataFile(fileFilter, importProvider, Localisation.Translator.Translate("T13 Import failed:{0}{1}"))
         If importedFile IsNot Nothing Then
-            DataFileUtilities.UtilDataFile.OpenDataFile(importedFile, True)
+            DataFileUtilities.UtilDataFile.AddExistingFile(importedFile, True)
         End If
     End Sub
 
@@ -372,7 +371,7 @@ Partial Public Class frmTRANSYT
         Dim importProvider As ModelImporterBase = New TransytTableImporter()
         Dim importedFile As DataFile = OpenDataFile(fileFilter, importProvider, Localisation.Translator.Translate("T14 Import failed:{0}{1}"))
         If importedFile IsNot Nothing Then
-            DataFileUtilities.UtilDataFile.OpenDataFile(importedFile, True)
+            DataFileUtilities.UtilDataFile.AddExistingFile(importedFile, True)
         End If
     End Sub
 
@@ -381,7 +380,7 @@ Partial Public Class frmTRANSYT
         Dim importProvider As ModelImporterBase = New TranedImporter()
         Dim importedFile As DataFile = OpenDataFile(fileFilter, importProvider, Localisation.Translator.Translate("TRANED Import failed:{0}{1}"))
         If importedFile IsNot Nothing Then
-            DataFileUtilities.UtilDataFile.OpenDataFile(importedFile, True)
+            DataFileUtilities.UtilDataFile.AddExistingFile(importedFile, True)
         End If
     End Sub
 
@@ -390,7 +389,7 @@ Partial Public Class frmTRANSYT
         Dim importProvider As ModelImporterBase = New TransytImporter()
         Dim importedFile As DataFile = OpenDataFile(fileFilter, importProvider, Localisation.Translator.Translate("TRANSYT 7F Import failed:{0}{1}"))
         If importedFile IsNot Nothing Then
-            DataFileUtilities.UtilDataFile.OpenDataFile(importedFile, True)
+            DataFileUtilities.UtilDataFile.AddExistingFile(importedFile, True)
         End If
     End Sub
 
@@ -400,7 +399,7 @@ Partial Public Class frmTRANSYT
         Dim importProvider As IDataFileLoader = New TRANSYT.ImportExport.SyncroImport()
         Dim importedFile As DataFile = OpenDataFile(fileFilter, importProvider, Localisation.Translator.Translate("Synchro Import failed:{0}{1}"))
         If importedFile IsNot Nothing Then
-            DataFileUtilities.UtilDataFile.OpenDataFile(importedFile, True)
+            DataFileUtilities.UtilDataFile.AddExistingFile(importedFile, True)
         End If
     End Sub
 
@@ -498,10 +497,10 @@ Partial Public Class frmTRANSYT
     Private Sub UpdateFilesInFolder(folderPath As String)
         Dim filePaths = System.IO.Directory.GetFiles(folderPath)
         For Each fileName In filePaths
-            If fileName.ToLower.EndsWith(AppHost2.MiriVel.FileExtension.ToLower) Then
+            If fileName.ToLower.EndsWith(AppHost2.ElvitroApplication.FileExtension.ToLower) Then
                 Console.WriteLine("Updating: " & fileName)
                 AppState.StatusManager.StatusToBusy(String.Format(Localisation.Translator.Translate("Updating File {0}..."), fileName), True)
-                Dim loadedFile As DataFile = DataFileUtilities.UtilDataFile.OpenDataFile(fileName, True)
+                Dim loadedFile As DataFile = DataFileUtilities.UtilDataFile.LoadFile(fileName, True)
                 ' The fuel parameter list is emptied before defaults are applied, so no rows from
                 ' the loaded file survive into the saved result.
                 CType(loadedFile, DataFileTransyt).TransytData.Network.NetworkOptions.FuelConsumption.FuelParameterss.Clear()
@@ -513,7 +512,7 @@ Partial Public Class frmTRANSYT
                 ' There is no error handling in this loop. An exception on one file stops the run,
                 ' leaving earlier files already saved and later ones untouched.
                 loadedFile.Save(False)
-                DataFileUtilities.UtilDataFile.CloseDataFile(loadedFile, False, False)
+                DataFileUtilities.UtilDataFile.CloseFile(loadedFile, False, False)
             End If
         Next
     End Sub
@@ -598,7 +597,7 @@ Partial Public Class frmTRANSYT
     Private Sub OnRunAllSetsClick(sender As Object, e As EventArgs) Handles cmdRunAllSetsFullTRANSYT.Click
         Dim file As DataFile = CurrentFileManager.CurrentFile()
         If file IsNot Nothing Then
-            If AppHost2.MiriVel.Demo Then
+            If AppHost2.ElvitroApplication.Demo Then
                 DemoMode.ShowDemoMessage()
                 Return
             End If
@@ -615,7 +614,7 @@ Partial Public Class frmTRANSYT
     ''' Optimisation runs are not available in demo mode.
     ''' </summary>
     Private Sub OnRunOptimisationClick(sender As Object, e As EventArgs) Handles cmdRunModelFullTRANSYT.ButtonClick
-        If AppHost2.MiriVel.Demo Then
+        If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
@@ -647,7 +646,7 @@ Partial Public Class frmTRANSYT
     ''' first refresh.
     ''' </summary>
     Protected Overrides Sub OnShown()
-        If Not AppHost2.MiriVel.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
+        If Not AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") Then
             For Each openFile As DataFile In CurrentFileManager.CurrentOpenFiles
                 If TypeOf openFile Is DataFileTransyt Then
                     Dim transytFile = CType(openFile, DataFileTransyt)

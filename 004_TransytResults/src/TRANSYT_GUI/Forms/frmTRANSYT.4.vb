@@ -107,7 +107,7 @@ Partial Public Class frmTRANSYT
     Public Shared Function OpenDataFile(filter As String, iImporter As TransytImport.IDataFileLoader, errText As String) As Framework.DataFileNS.DataFile
 
 
-        If Global.App.FileLoading.DataFileUtilities.UtilDataFile.CheckFileCanBeClosed(False) Then
+        If Global.App.FileLoading.DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
 
             Dim dr As DialogResult
             Dim sFileName As String
@@ -618,7 +618,7 @@ Partial Public Class frmTRANSYT
                     ' diagram pass below, which works on the new file.
                     Global.App.Common.AppState.FileManager.ProcessNewFile(dataFile, False)
 
-                    Global.App.Common.AppState.FileManager.ShowNewFile(dataFile, False, False)
+                    Global.App.Common.AppState.FileManager.SetCurrentFile(dataFile, False, False)
 
                     'Create a new Netcon screen and autolink everything, so as to avoid complaining later about missing elements
                     Dim netconForm = New TRANSYTNetcon.Netcon.frmNetcon(dataFile)

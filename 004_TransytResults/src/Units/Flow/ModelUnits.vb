@@ -1087,9 +1087,9 @@ Friend Class VehicleTrafficResultsUnits
     End Function
 
     Private Function GetPcuFactor(ByVal uc As IXmlTextSerializable) As Double
-        ' vmethod_1 is called on every conversion and nothing is cached. Its result is the divisor
+        ' PcuFactor is called on every conversion and nothing is cached. Its result is the divisor
         ' when storing and the multiplier when displaying.
-        Return App.Common.AppHost2.ElvitroApplication.vmethod_1(uc)
+        Return App.Common.AppHost2.ElvitroApplication.PcuFactor(uc)
     End Function
     Protected Overrides Function UnitLabel() As String
         Return Localisation.Translator.Translate("Veh")

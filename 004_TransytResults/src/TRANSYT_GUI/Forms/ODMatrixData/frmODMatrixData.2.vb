@@ -182,21 +182,21 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
                         ' On display-only tabs this message appears once for each matrix in the
                         ' loop.
                         MsgBox(Localisation.Translator.Translate("Cannot Paste Resultant Matrix. The Resultant Matrix is for display purposes only."),
-                               MsgBoxStyle.OkOnly, AppSettingsAccess.AppInfo.Application.Info.Title)
+                               MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Case tabJourneyTime.Name
 
                         MsgBox(
                             Localisation.Translator.Translate(
                                 "Cannot Paste Journey Time Matrix. The Journey Time Matrix is for display purposes only."),
-                            MsgBoxStyle.OkOnly, AppSettingsAccess.AppInfo.Application.Info.Title)
+                            MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Case tabJourneyDist.Name
 
                         MsgBox(
                             Localisation.Translator.Translate(
                                 "Cannot Paste Journey Distance Matrix. The Journey Distance Matrix is for display purposes only."),
-                            MsgBoxStyle.OkOnly, AppSettingsAccess.AppInfo.Application.Info.Title)
+                            MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Case tabLocations.Name
 
@@ -253,7 +253,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
                         _copyAllChoice =
                             MsgBox(
                                 Localisation.Translator.Translate("Would you like to copy/paste all matrices in this file?"),
-                                MsgBoxStyle.YesNo, AppSettingsAccess.AppInfo.Application.Info.Title)
+                                MsgBoxStyle.YesNo, My.Application.Info.Title)
 
                     Else
 
