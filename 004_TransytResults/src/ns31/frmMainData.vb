@@ -41,14 +41,14 @@ Partial Friend Class frmMainData
         ' default fields for the set element.
         dgvAnalysisSets.Bind(dataFile, New FilteredGridItems(dataFile))
         dgvAnalysisSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
-        Dim pathExp As SchemaElement = AppHost2.ElvitroApplication.Schema.GetPath("*/AnalysisSets/AnalysisSet")
+        Dim pathExp As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/AnalysisSets/AnalysisSet")
         Dim filterDataNode As New FieldLayout(dataFile, pathExp)
         filterDataNode.LoadDefaultFields()
         dgvAnalysisSets.SetDatagridFields(filterDataNode)
 
         dgvDemandSets.Bind(dataFile, New FilteredGridItems(dataFile))
         dgvDemandSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
-        Dim pathExp2 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetPath("*/DemandSets/DemandSet")
+        Dim pathExp2 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/DemandSets/DemandSet")
         Dim filterDataNode2 As New FieldLayout(dataFile, pathExp2)
         filterDataNode2.LoadDefaultFields()
         dgvDemandSets.SetDatagridFields(filterDataNode2)

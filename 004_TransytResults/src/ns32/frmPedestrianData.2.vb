@@ -48,7 +48,7 @@ Partial Friend Class frmPedestrianData
 
         ' Connector columns come from the schema of a connector item under TRANSYTNetwork; the
         ' conflicts grid gets no layout in this constructor.
-        Dim crossingItemSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.GetTreeItemSchema("*/TRANSYTNetwork/PedestrianCrossingConnectors/PedestrianCrossingConnector")
+        Dim crossingItemSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/PedestrianCrossingConnectors/PedestrianCrossingConnector")
         Dim vd2 As FieldLayout = New FieldLayout(dataFile, crossingItemSchema)
         ' Defaults are loaded before the layout is handed to the grid, so the grid starts with the
         ' default columns.

@@ -37,7 +37,7 @@ Namespace ns33
             Me.dgvFlowsMain.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvFlowsMain.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flows")
+            Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flows")
 
             Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
             nlist.LoadDefaultFields()
@@ -51,7 +51,7 @@ Namespace ns33
             Me.dgvFlowsUpstream.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvFlowsUpstream.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema2 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
+            Dim fullSchema2 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
 
             Dim nlist2 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema2)
             nlist2.LoadDefaultFields()
@@ -69,7 +69,7 @@ Namespace ns33
             Me.dgvFlowsEntry.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
 
-            Dim fullSchema3 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Entry")
+            Dim fullSchema3 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Entry")
 
             Dim nlist3 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema3)
             nlist3.LoadDefaultFields()
@@ -82,7 +82,7 @@ Namespace ns33
             Me.dgvLanes.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvLanes.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema4 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Lanes/Lane")
+            Dim fullSchema4 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Lanes/Lane")
 
             Dim nlist4 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema4)
             nlist4.LoadDefaultFields()
@@ -95,7 +95,7 @@ Namespace ns33
             Me.dgvQuickFlares.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvQuickFlares.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema5 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flares/Flare")
+            Dim fullSchema5 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flares/Flare")
 
             Dim nlist5 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema5)
             nlist5.LoadDefaultFields()
@@ -108,7 +108,7 @@ Namespace ns33
             Me.dgvNormalPerPath.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvNormalPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema6 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Normal/PerPath")
+            Dim fullSchema6 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Normal/PerPath")
 
             Dim nlist6 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema6)
             nlist6.LoadDefaultFields()
@@ -121,7 +121,7 @@ Namespace ns33
             Me.dgvBusPerPath.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvBusPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema7 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Buses/PerPath")
+            Dim fullSchema7 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Buses/PerPath")
 
             Dim nlist7 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema7)
             nlist7.LoadDefaultFields()
@@ -135,7 +135,7 @@ Namespace ns33
             Me.dgvTramPerPath.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvTramPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
-            Dim fullSchema8 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Trams/PerPath")
+            Dim fullSchema8 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Trams/PerPath")
 
             Dim nlist8 As FieldLayout = New FieldLayout(Me.dataFile, fullSchema8)
             nlist8.LoadDefaultFields()
@@ -428,7 +428,7 @@ Namespace ns33
                 Me.dgvConflicts.FilterString = Translator.Translate("No downstream movements / connectors exist")
 
             ElseIf TypeOf giveWayItem Is TransytResults.AllMovements Then
-                Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/AllMovements/Conflict")
+                Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/AllMovements/Conflict")
 
                 Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
                 nlist.LoadDefaultFields()
@@ -452,7 +452,7 @@ Namespace ns33
                 Next
 
             ElseIf TypeOf giveWayItem Is TRANSYTDataModel.TRANSYTData.Movement Then
-                Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/Movement/Conflict")
+                Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/Movement/Conflict")
 
                 Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
                 nlist.LoadDefaultFields()

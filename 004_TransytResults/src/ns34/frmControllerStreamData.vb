@@ -45,7 +45,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim stageSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
+            Dim stageSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
             Dim _DataFilterSchema As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, stageSchema)
             _DataFilterSchema.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSchema)
@@ -58,7 +58,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -73,7 +73,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -86,7 +86,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageSequences/StageSequence")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageSequences/StageSequence")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -99,7 +99,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -112,7 +112,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)

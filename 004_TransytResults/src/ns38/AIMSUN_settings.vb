@@ -172,7 +172,7 @@ Partial Friend Class AIMSUN_settings
 
             ' The tab Name is the section's schema name, set in InitialiseAimsunResults.
             Dim resultItems As Core.IModelObject = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetNamedSchemaAndValue(resultsList, selectedTabName)
-            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildElement(resultItems, "ResultItem")
+            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(resultItems, "ResultItem")
 
             Dim layout As New DataGridLayouts.FieldLayout(dataFile, resultItemSchema)
             layout.LoadDefaultFields()
@@ -238,7 +238,7 @@ Partial Friend Class AIMSUN_settings
         If Not CheckInitialSolutionOptimisable() Then
             Exit Sub
         End If
-        CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).RunNetwork()
+        CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).RunNetwork()
     End Sub
 
     Private Function CheckInitialSolutionOptimisable() As Boolean

@@ -261,14 +261,14 @@ Friend Class GridLayoutStore
         'look for invalid grid layouts
         Dim layoutNamesToDelete As New List(Of String)
         ' A layout is dropped if its XPath or any of its fields cannot be resolved in the schema.
-        ' A GetFragment exception counts as unresolved too. Names are collected first so the
+        ' A FindSchemaNode exception counts as unresolved too. Names are collected first so the
         ' document is not changed while it is walked.
         For Each layoutName In New List(Of String)(AllLayouts)
             Dim xpath = GetXPath(layoutName)
             Try
-                AppHost2.ElvitroApplication.Schema.GetFragment(xpath)
+                AppHost2.ElvitroApplication.Schema.FindSchemaNode(xpath)
                 For Each fieldLookup In GetLayoutFields(layoutName)
-                    If AppHost2.ElvitroApplication.Schema.GetFragment(xpath & "/" & fieldLookup) Is Nothing Then
+                    If AppHost2.ElvitroApplication.Schema.FindSchemaNode(xpath & "/" & fieldLookup) Is Nothing Then
                         Throw New Exception("bad layout")
                     End If
                 Next

@@ -212,7 +212,7 @@ Friend Class VissimSettings
 
             ' The columns come from the schema of the group's ResultItem child, so each tab can
             ' show a different layout.
-            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildSchemaElement(groupNode, "ResultItem")
+            Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(groupNode, "ResultItem")
             Dim gridControl As New DataGridLayouts.FieldLayout(Me.dataFile, resultItemSchema)
             gridControl.LoadDefaultFields()
             Me.dgResults.SetDatagridFields(gridControl)
@@ -260,11 +260,11 @@ Friend Class VissimSettings
 
 
     Private Sub showOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Call CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowOptions()
+        Call CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowOptions()
     End Sub
 
     Private Sub transytVoyagepanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Call CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowTransytVoyage()
+        Call CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowTransytVoyage()
     End Sub
 
     Private Sub discoverVissimResults_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDiscover.Click
@@ -301,7 +301,7 @@ Friend Class VissimSettings
 
     Private Sub cmdRunTRANSYT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRunTRANSYT.Click
         If Me.configureOptimisation Then
-            Call CType(My.Application.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).runTRANSYT()
+            Call CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).runTRANSYT()
             ' Runs after runTRANSYT returns, reading the journey-time results that the run left in
             ' the model.
             Call messageCheck()

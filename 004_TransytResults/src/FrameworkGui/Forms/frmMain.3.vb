@@ -120,6 +120,7 @@ Partial Public Class frmMain
 
     Protected Sub InitializeMainWindow()
         If Not DesignMode Then
+            AppManagers.SetMainForm(Me)
             Me._licenceManager = AppHost2.ElvitroApplication.Licences
             Me._layoutManager = AppManagers.WindowLayoutsManager
             MainMenu.Visible = False

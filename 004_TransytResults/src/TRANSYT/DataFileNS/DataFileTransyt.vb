@@ -140,12 +140,12 @@ Partial Public Class DataFileTransyt
     Protected Overrides Sub LoadFromXml(ByVal xmlDocument As System.Xml.XmlDocument)
         ' The whole schema tree ("*") is the root for the new data object, both here and in
         ' CreateNewData.
-        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.method_8("*"))
+        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
         Call Utilities.DataModelUtilities.UtilDataModelSerialisation.method_3(xmlDocument.DocumentElement, _transytData)
     End Sub
 
     Protected Overrides Sub CreateNewData()
-        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.method_8("*"))
+        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
     End Sub
 
     Protected Overrides Sub LoadFromDataModel(ByVal data As BendContracts.INetworkFile)
@@ -611,15 +611,15 @@ Partial Public Class DataFileTransyt
     Public Overrides Function GetNamedSetting(ByVal itemType As String) As SchemaModel.SchemaElement
         Select Case itemType
             Case "Phase"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
             Case "GreenPeriod"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
             Case "Stage"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
             Case "Delay"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
             Case "LibraryStage"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
             Case Else
                 Return Nothing
         End Select

@@ -421,7 +421,7 @@ Partial Public Class DataGridFileBound
             Next
             For Each field As DataGridXmlField In Me._datagridFields.Fields
                 Dim text As String = Me._datagridFields.xschema.Lookup & "/" & field.XPath
-                Dim schema As SchemaElement = AppHost2.ElvitroApplication.Schema.method_8(text)
+                Dim schema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(text)
                 list.Add(New SchemaColumn(
                                   _dataFile,
                                   schema,
