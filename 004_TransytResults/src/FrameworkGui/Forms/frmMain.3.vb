@@ -136,7 +136,7 @@ Partial Public Class frmMain
             Me._dockingHost = New ns25.DockPanel
             Me.Controls.Add(Me._dockingHost)
             Me._dockingHost.Dock = System.Windows.Forms.DockStyle.Fill
-            Me._dockingHost.method_1(Me)
+            Me._dockingHost.Attach(Me)
             ' The snapper is disposed in frmMain_Disposed.
             _mdiClientBinder = New MdiFormSnapper(Me._dockingHost.MDIClient)
 
