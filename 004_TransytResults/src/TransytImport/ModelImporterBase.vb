@@ -55,6 +55,38 @@ Namespace TransytImport
             End If
         End Function
 
+        Friend Function GetOrAddCollection(collectionId As String) As TRANSYTDataModel.TRANSYTData.Collection
+            Dim collection As TRANSYTDataModel.TRANSYTData.Collection = _dataFile.TransytData.Network.Collections.Collections(collectionId)
+            If collection IsNot Nothing Then
+                Return collection
+            Else
+                Dim workingCollections As TransytResults.NetworkCollections = _dataFile.TransytData.Network.Collections
+                Dim newCollection As New TRANSYTDataModel.TRANSYTData.Collection(workingCollections)
+                newCollection.UniqueID.Value = collectionId
+                workingCollections.Collections.Add(newCollection)
+
+                _dataFile.TransytData.RefreshLookups()
+
+                Return newCollection
+            End If
+        End Function
+
+        Friend Function GetOrAddTrafficNode(trafficNodeId As String) As TRANSYTDataModel.TRANSYTData.TrafficNode
+            Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = _dataFile.TransytData.Network.GetTrafficNode(trafficNodeId)
+            If trafficNode IsNot Nothing Then
+                Return trafficNode
+            Else
+                Dim workingNodes As TransytResults.TrafficNodeCopier = _dataFile.TransytData.Network.TrafficNodes
+                Dim newNode As New TRANSYTDataModel.TRANSYTData.TrafficNode(workingNodes)
+                newNode.UniqueID.Value = trafficNodeId
+                workingNodes.TrafficNodes.Add(newNode)
+
+                _dataFile.TransytData.RefreshLookups()
+
+                Return newNode
+            End If
+        End Function
+
         Friend Function GetOrAddLinkSource(link As TRANSYTDataModel.TRANSYTData.Link, sourceLinkId As String) As TRANSYTDataModel.TRANSYTData.LinkSourcesSource
             Dim source As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = link.Sources(sourceLinkId)
             If source IsNot Nothing Then
@@ -461,7 +493,7 @@ Namespace TransytImport
             Else
                 If silent = False Then
                     Dim message As String = String.Format(messageFormat, (itemName), value, baseValue)
-                    Dim results As Boolean = ImportUtilityHolder.UtilImport.AskQuestion(settingKey, Localisation.Translator.Translate("TRANSYT 12 Import"), message)
+                    Dim results As Boolean = ImportUtilityHolder.UtilImport.ConfirmSuppressable(settingKey, Localisation.Translator.Translate("TRANSYT 12 Import"), message)
 
                     If results Then
                         value = Math.Round(value / baseValue * 100)

@@ -112,7 +112,7 @@ Namespace TransytImport
         End Sub
 
         Public Overrides Function LoadDataFile(ByVal fileName As String, ByVal interactive As Boolean) As Framework.DataFileNS.DataFile
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANED 2 File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANED 2 File..."), True)
 
             Try
                 _dataFile = New DataFileTransyt(False)
@@ -127,14 +127,14 @@ Namespace TransytImport
             Catch ex As Exception
                 Throw New Exception("Template file could not be created")
             End Try
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANED 2 File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANED 2 File..."), True)
             ClearImportedNetwork()
             ImportFile(fileName)
 
             _dataFile.RaiseRefresh(True, Nothing)
             ' Range-check errors are only reported, and the file is still returned.
             Try
-                DataModelUtilities.UtilDataModelValidation.method_0(_dataFile, True)
+                DataModelUtilities.UtilDataModelValidation.CheckMinMax(_dataFile, True)
             Catch ex As Exception
                 MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.Exclamation)
             End Try
@@ -161,7 +161,7 @@ Namespace TransytImport
             ' filtering.
             Dim names As List(Of String) = ReadFlowgroupNames()
             Dim flowgroupIndex As Integer = 0
-            If names.Count > 0 Then flowgroupIndex = ImportUtilityHolder.UtilImport.vmethod_4(names)
+            If names.Count > 0 Then flowgroupIndex = ImportUtilityHolder.UtilImport.SelectFlowGroup(names)
 
             _importSettings = New CardFileReader(fileName)
             ' The choice is 0-based and flowgroups are counted from 1. With no FLOWG cards the
@@ -264,7 +264,7 @@ Namespace TransytImport
 
             ' This runs after the refresh and walks the diagram's links, not the data-model links.
             ClearSelfLoopTrafficNodes()
-            If Not _importSettings.CardErrors.Count = 0 Then ImportUtilityHolder.UtilImport.vmethod_1(Translator.Translate("TRANED 2 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANED 2 File."), _importSettings.CardErrors)
+            If Not _importSettings.CardErrors.Count = 0 Then ImportUtilityHolder.UtilImport.ShowMessageList(Translator.Translate("TRANED 2 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANED 2 File."), _importSettings.CardErrors)
         End Sub
 
         Private Sub ReadNetworkCard()
@@ -402,7 +402,7 @@ Namespace TransytImport
         Private Sub ReadNodeCards()
             'Skips the LOOP card. Finds in POINT if it is a node or just a point on a link
             Dim nodeId As Integer = _importSettings.GetIntField(6, 5)
-            Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = method_9(nodeId.ToString)
+            Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = GetOrAddTrafficNode(nodeId.ToString)
 
             Do
                 Dim nextCode As String = _importSettings.GetNextRecordCode()

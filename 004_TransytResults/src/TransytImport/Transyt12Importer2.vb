@@ -143,7 +143,7 @@ Namespace TransytImport
         Public Overrides Function LoadDataFile(ByVal filePath As String, ByVal silent As Boolean) As DataFile
             _silent = silent
 
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 12 File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 12 File..."), True)
 
             Try
                 CheckImportFile(filePath)
@@ -197,7 +197,7 @@ Namespace TransytImport
             ApplyOptimisationOrder()
 
 
-            ImportUtilityHolder.UtilImport.method_0(_dataFile)
+            ImportUtilityHolder.UtilImport.ConvertLinkTrafficTypes(_dataFile)
 
             ConvertSignalsData()
 
@@ -206,14 +206,14 @@ Namespace TransytImport
             'Check that imported values are within range.
             Try
                 ' Range errors are reported but do not stop the import.
-                DataModelUtilities.UtilDataModelValidation.method_0(_dataFile, Not silent)
+                DataModelUtilities.UtilDataModelValidation.CheckMinMax(_dataFile, Not silent)
             Catch ex As Exception
                 MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.Exclamation)
             End Try
 
 
             'Calculate and set priority node locations
-            AppState.StatusManager.method_2(Translator.Translate("Calculating Priority Node Locations"), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Calculating Priority Node Locations"), True)
 
             LinkTraversalHelper.smethod_0(_dataFile)
 
@@ -226,7 +226,7 @@ Namespace TransytImport
             _dataFile.TransytData.Network.NetworkOptions.Economics.PedestrianMonetaryValueOfDelay.Value = _dataFile.TransytData.Network.NetworkOptions.Economics.VehicleMonetaryValueOfDelay.Value
 
             'Read the .nce file
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 12 Network File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 12 Network File..."), True)
 
             Dim netconImported As Boolean = False
             ' Network files are read only in interactive imports, and CheckImportFile turns this
@@ -298,7 +298,7 @@ Namespace TransytImport
 
             _importSettings.AdvanceLine()
             Do
-                AppState.StatusManager.method_2(String.Format(Translator.Translate("Importing TRANSYT 12 file: CT{0}"), CStr(_importSettings.GetFirstIntField())), True)
+                AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing TRANSYT 12 file: CT{0}"), CStr(_importSettings.GetFirstIntField())), True)
 
                 Try
                     If _isOlderFormat = True Then
@@ -387,13 +387,13 @@ Namespace TransytImport
 
             If _silent = False Then
                 If hasExtraSets Then
-                    ImportUtilityHolder.UtilImport.vmethod_0(Translator.Translate("TRANSYT 12 Import"), Translator.Translate("This file contains extra sets of signals data (ORIGINAL or STORAGE1 data on CT13/16/14/17/15/18).  This data will be ignored and only the WORKING set of data will be imported."))
+                    ImportUtilityHolder.UtilImport.ShowMessage(Translator.Translate("TRANSYT 12 Import"), Translator.Translate("This file contains extra sets of signals data (ORIGINAL or STORAGE1 data on CT13/16/14/17/15/18).  This data will be ignored and only the WORKING set of data will be imported."))
                 End If
             End If
 
             If _silent = False Then
                 If _importSettings.CardErrors.Count <> 0 Then
-                    ImportUtilityHolder.UtilImport.vmethod_1(Translator.Translate("TRANSYT 12 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 12 File."), _importSettings.CardErrors)
+                    ImportUtilityHolder.UtilImport.ShowMessageList(Translator.Translate("TRANSYT 12 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 12 File."), _importSettings.CardErrors)
                 End If
             End If
 
@@ -401,11 +401,11 @@ Namespace TransytImport
 
         Private Sub ConvertSignalsData()
 
-            AppState.StatusManager.method_2(Translator.Translate("Converting Signals Data to TRANSYT 14 Format..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Converting Signals Data to TRANSYT 14 Format..."), True)
 
             For Each stream As ControllerStream In _dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                 Dim uniqueID As String = stream.UniqueID.Value
-                method_9(uniqueID)
+                GetOrAddTrafficNode(uniqueID)
             Next
 
             'Create a phase for each link.
@@ -1284,12 +1284,12 @@ Namespace TransytImport
             Dim collectionId As Integer = _importSettings.GetIntField(6, 5)
             ' The description takes the 70 columns that follow the collection ID.
             Dim description As String = _importSettings.GetStringField(11, 70)
-            method_8(XmlHelpers.UtilXmlIO.method_8(collectionId)).Description.Value = description
+            GetOrAddCollection(XmlHelpers.UtilXmlIO.method_8(collectionId)).Description.Value = description
         End Sub
 
         Private Sub ReadCollectionItems()
             Dim collectionId As Integer = _importSettings.GetIntField(6, 5)
-            Dim itemCollection As TRANSYTDataModel.TRANSYTData.Collection = method_8(XmlHelpers.UtilXmlIO.method_8(collectionId))
+            Dim itemCollection As TRANSYTDataModel.TRANSYTData.Collection = GetOrAddCollection(XmlHelpers.UtilXmlIO.method_8(collectionId))
             Dim values As List(Of String) = itemCollection.CollectionItems.ValueCsv
             ' Item IDs are appended to any items the collection already has.
             For j As Integer = 11 To _importSettings.GetLineLength() - 1 Step 5

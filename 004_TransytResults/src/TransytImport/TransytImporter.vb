@@ -20,7 +20,7 @@ Namespace TransytImport
         ''' </summary>
         Public Overrides Function LoadDataFile(ByVal importPath As String, ByVal flag As Boolean) As Framework.DataFileNS.DataFile
             ' Import TRANSYT File
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 7F File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 7F File..."), True)
 
             ' Create a new DataFileTransyt
             Try
@@ -39,7 +39,7 @@ Namespace TransytImport
                 Throw New Exception("Template file could not be created")
             End Try
 
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 7F File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 7F File..."), True)
 
             ClearImportedNetwork()
             _dataFile.TransytData.Mode.AdvancedMode.Value = True
@@ -54,7 +54,7 @@ Namespace TransytImport
             'Fix data that is out of bounds
             Try
                 ' A range-check failure is shown but does not stop the import.
-                Utilities.DataModelUtilities.UtilDataModelValidation.method_0(_dataFile, True)
+                Utilities.DataModelUtilities.UtilDataModelValidation.CheckMinMax(_dataFile, True)
             Catch ex As Exception
                 MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)
             End Try
@@ -274,7 +274,7 @@ Namespace TransytImport
 
             ' Display any errors in a message box.
             If _importSettings.CardErrors.Count <> 0 Then
-                ImportUtilityHolder.UtilImport.vmethod_1(Translator.Translate("TRANSYT 7F - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 7F File."), _importSettings.CardErrors)
+                ImportUtilityHolder.UtilImport.ShowMessageList(Translator.Translate("TRANSYT 7F - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 7F File."), _importSettings.CardErrors)
             End If
         End Sub
         Private Sub ReportSneakers()

@@ -85,11 +85,11 @@ Friend MustInherit Class XsltTransformBase
 
 
     Protected Sub BeginStatus(statusText As String)
-        App.Common.AppState.StatusManager.method_2(statusText, True)
+        App.Common.AppState.StatusManager.ShowStatus(statusText, True)
     End Sub
 
     Protected Sub EndStatus()
-        App.Common.AppState.StatusManager.method_1()
+        App.Common.AppState.StatusManager.ResetStatus()
     End Sub
 
     Protected Overridable Sub OnBeforeValidate()

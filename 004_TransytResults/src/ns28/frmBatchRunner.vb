@@ -31,7 +31,7 @@ Partial Friend Class frmBatchRunner
 
         ' The status bar is disabled for the batch and re-enabled at the end, even when no files
         ' are selected.
-        AppState.StatusManager.SetSingleOp(Translator.Translate("Running selected files..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Running selected files..."), True)
         AppState.StatusManager.DisableStatusBar = True
 
         If SelectedFiles IsNot Nothing Then
@@ -74,7 +74,7 @@ Partial Friend Class frmBatchRunner
 
         'Deactivate usage of Status code:
         AppState.StatusManager.DisableStatusBar = False
-        AppState.StatusManager.ClearAllOps()
+        AppState.StatusManager.ResetStatus()
 
     End Sub
 
@@ -82,7 +82,7 @@ Partial Friend Class frmBatchRunner
 
         If SelectedFiles IsNot Nothing Then
 
-            UtilityRegistry.UtilUsageTracking.WriteLogString("Batch run started", Nothing, Nothing)
+            UtilityRegistry.UtilUsageTracking.TrackEvent("Batch run started", Nothing, Nothing)
             Dim savingfileslocation As String
 
             ' Establish a "savedRunResults" path before running the file.

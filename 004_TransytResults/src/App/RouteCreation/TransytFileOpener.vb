@@ -49,7 +49,7 @@ Namespace App.RouteCreation
 
         Private Function CreateFile(ByVal filePath As String, ByVal automatedTest As Boolean) As Framework.DataFileNS.DataFile
             ' Usage is not tracked for automated tests.
-            If Not automatedTest Then App.Base.UtilityRegistry.UtilUsageTracking.vmethod_1("Existing file loaded", Nothing, Nothing)
+            If Not automatedTest Then App.Base.UtilityRegistry.UtilUsageTracking.TrackEvent("Existing file loaded", Nothing, Nothing)
             ' Extensions are matched case-insensitively.
             If filePath.ToLower.EndsWith(".dat") Then
                 Return New TransytImport.Transyt12Importer2().LoadDataFile(filePath, automatedTest)

@@ -154,7 +154,7 @@ Namespace TRANSYT.ImportExport
         ''' Starts from an empty network so the model holds only what the report defines.
         ''' </summary>
         Public Sub New()
-            UtilityRegistry.UtilUsageTracking.LogEvent("LinSig import", Nothing, Nothing)
+            UtilityRegistry.UtilUsageTracking.TrackEvent("LinSig import", Nothing, Nothing)
             transytFile = New DataFileTransyt(False)
             clearTRANSYTFile(transytFile.TransytData)
         End Sub
@@ -387,7 +387,7 @@ Namespace TRANSYT.ImportExport
 
                     ' Validation and refresh run after each read while its analysis set is still
                     ' current.
-                    DataModelUtilities.UtilDataModelValidation.Validate(transytFile, False)
+                    DataModelUtilities.UtilDataModelValidation.CheckMinMax(transytFile, False)
 
                     transytFile.RaiseRefresh(True, Nothing)
 
@@ -1210,7 +1210,7 @@ Namespace TRANSYT.ImportExport
                 End Select
             Next
 
-            DataModelUtilities.UtilDataModelValidation.Validate(transytFile, False)
+            DataModelUtilities.UtilDataModelValidation.CheckMinMax(transytFile, False)
 
             transytFile.RaiseRefresh(True, Nothing)
 

@@ -33,7 +33,7 @@ Namespace TRANSYT.ImportExport
             newFile.TransytData.Options.Units.TrafficUnitsResults.Value = TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
 
 
-            AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing {0} file..."), tableLoader.GetName()), True)
+            AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing {0} file..."), tableLoader.GetName()), True)
             newFile.FileName.FileName = fileName
             AppState.FileManager.LastFiles.RecordRecentFile(newFile)
 
@@ -90,7 +90,7 @@ Namespace TRANSYT.ImportExport
                 PopulateDataStructure(newFile.TransytData)
 
 
-                AppState.StatusManager.SetWaitingStatus(Translator.Translate("Analysing file..."), True)
+                AppState.StatusManager.ShowStatus(Translator.Translate("Analysing file..."), True)
                 Dim updateList As New Dictionary(Of String, String)
                 ' "*" is the root marker that ItemLocator resolves paths from.
                 SpreadTableDataIntoUpdateDictionary(oldFileVersionNode, "*", tableLoader, updateList)
@@ -138,7 +138,7 @@ Namespace TRANSYT.ImportExport
                 newFile.DemandSetManager.EnableEnablingAndDisabling = False
                 newFile.AnalysisSetManager.EnableEnablingAndDisabling = False
                 For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetAnalysisSets()
-                    AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Adding Analysis Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Adding Analysis Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
                     ' Re-applied on every pass so each set is selected with the widened segment
                     ' count.
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
@@ -149,14 +149,14 @@ Namespace TRANSYT.ImportExport
                 Next
 
                 For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDemandSets()
-                    AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Adding Demand Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Adding Demand Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.DemandSetManager.SelectDemandSet(currentDemandSet, True, False)
                     UpdateDocumentFromDictionary(newFile, updateList, True, True)
                 Next
 
                 For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetAnalysisSets()
-                    AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing Analysis Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing Analysis Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.AnalysisSetManager.SelectAnalysisSet(currentAnalysisSet, False, False)
                     tableLoader.SaveFile(newFile)
@@ -172,7 +172,7 @@ Namespace TRANSYT.ImportExport
                 Next
 
                 For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDemandSets()
-                    AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing Demand Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing Demand Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.DemandSetManager.SelectDemandSet(currentDemandSet, True, False)
                     tableLoader.ValidateFile(newFile)
@@ -194,7 +194,7 @@ Namespace TRANSYT.ImportExport
                     tableLoader.ReloadFile(newFile)
                 Next
                 ' set up results import
-                AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing Result Sets Data"), New Object(-1) {}), True)
+                AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing Result Sets Data"), New Object(-1) {}), True)
                 For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDemandSets()
                     For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetAnalysisSets()
                         ' Only analysis and demand pairs that already have a result set get
@@ -235,7 +235,7 @@ Namespace TRANSYT.ImportExport
 
                 ' A range-check failure is only reported; the imported file is still returned.
                 Try
-                    DataModelUtilities.UtilDataModelValidation.ValidateAllRanges(newFile, Not prompt)
+                    DataModelUtilities.UtilDataModelValidation.CheckMinMax(newFile, Not prompt)
                 Catch ex As Exception
                     MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.Exclamation, Nothing)
                 End Try

@@ -527,7 +527,7 @@ Partial Public Class frmTRANSYT
     Private Sub OpenExcelRefs(sender As System.Object, e As System.EventArgs) Handles mnuReadFromExcel.Click
         FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(ns28.frmExcelRefs), False, True, True)
         ' Usage is recorded after the form has been loaded.
-        Global.App.Base.UtilityRegistry.UtilUsageTracking.AddUsageDataPoint("Excel form opened", Nothing, Nothing)
+        Global.App.Base.UtilityRegistry.UtilUsageTracking.TrackEvent("Excel form opened", Nothing, Nothing)
     End Sub
 
     Private Sub ImportLinSig3Report(sender As System.Object, e As System.EventArgs) Handles mnuImportLinSig3.Click
