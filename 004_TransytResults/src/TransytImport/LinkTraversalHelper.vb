@@ -77,6 +77,88 @@ Friend Module LinkTraversalHelper
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Gives every link still holding the "&lt;&lt;ReplaceMe&gt;&gt;" placeholder and feeding another link a
+    ''' traffic node: the links entering the same junction (its stop-line chain) share one node,
+    ''' the node already held by a link of the chain when there is one, otherwise a new node.
+    ''' </summary>
+    Public Sub AssignPlaceholderTrafficNodes(ByVal transytFile As DataFileTransyt)
+        For Each placeholderLink As Link In New List(Of Link)(transytFile.TransytData.Network.Links.Links)
+            If placeholderLink.TrafficNode.Value = "<<ReplaceMe>>" AndAlso placeholderLink.DownstreamLinkObjs.Count > 0 Then
+                Dim chainLinks As New List(Of Link)
+                CollectStoplineLinks(placeholderLink, chainLinks)
+
+                Dim trafficNodeId As String = ""
+                For Each chainLink In chainLinks
+                    If chainLink.TrafficNode.Value <> "" AndAlso chainLink.TrafficNode.Value <> "<<ReplaceMe>>" Then
+                        trafficNodeId = chainLink.TrafficNode.Value
+                        Exit For
+                    End If
+                Next
+                If trafficNodeId = "" Then
+                    trafficNodeId = AddTrafficNode(transytFile.TransytData).UniqueID.Value
+                End If
+
+                For Each chainLink In chainLinks
+                    If chainLink.TrafficNode.Value = "<<ReplaceMe>>" Then
+                        chainLink.TrafficNode.Value = trafficNodeId
+                    End If
+                Next
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A link fed by a link with the same traffic node would start and end at that node. Each such
+    ''' link found moves, with the links entering the same junction that share its node, to a new
+    ''' traffic node; links already moved are not searched again.
+    ''' </summary>
+    Public Sub SeparateSelfFedTrafficNodes(ByVal transytFile As DataFileTransyt)
+        Dim movedLinks As New List(Of Link)
+        Dim candidateLink As Link = GetFirstLinkWithIntoNode(transytFile.TransytData, movedLinks)
+        While candidateLink IsNot Nothing
+            Dim sharedNodeId As String = candidateLink.TrafficNode.Value
+            Dim chainLinks As New List(Of Link)
+            CollectStoplineLinks(candidateLink, chainLinks)
+
+            Dim trafficNodeId As String = AddTrafficNode(transytFile.TransytData).UniqueID.Value
+            For Each chainLink In chainLinks
+                If chainLink.TrafficNode.Value = sharedNodeId Then
+                    chainLink.TrafficNode.Value = trafficNodeId
+                End If
+            Next
+
+            movedLinks.Add(candidateLink)
+            movedLinks.AddRange(chainLinks)
+            candidateLink = GetFirstLinkWithIntoNode(transytFile.TransytData, movedLinks)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Adds a traffic node under the lowest whole-number ID that no traffic node or link uses.
+    ''' </summary>
+    Private Function AddTrafficNode(ByVal networkData As TRANSYTDATA) As TrafficNode
+        Dim usedIds As New HashSet(Of String)
+        For Each existingNode In networkData.Network.TrafficNodes.TrafficNodes
+            usedIds.Add(existingNode.UniqueID.Value)
+        Next
+        For Each existingLink In networkData.Network.Links.Links
+            usedIds.Add(existingLink.TrafficNode.Value)
+        Next
+
+        Dim nodeNumber As Integer = 1
+        While usedIds.Contains(CStr(nodeNumber))
+            nodeNumber += 1
+        End While
+
+        Dim newNode As New TrafficNode(networkData.Network.TrafficNodes)
+        newNode.UniqueID.Value = CStr(nodeNumber)
+        networkData.Network.TrafficNodes.TrafficNodes.Add(newNode)
+        networkData.RefreshLookups()
+
+        Return newNode
+    End Function
+
     Public Sub ClearPlaceholderTrafficNodes(ByVal transytFile As DataFileTransyt)
         'place holder links may exist in V15 xml after converting from v11 cards. Blank the trafficNode again if no downstream node
         For Each placeholderLink As Link In transytFile.TransytData.Network.Links.Links

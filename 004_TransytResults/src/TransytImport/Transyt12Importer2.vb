@@ -215,9 +215,9 @@ Namespace TransytImport
             'Calculate and set priority node locations
             AppState.StatusManager.ShowStatus(Translator.Translate("Calculating Priority Node Locations"), True)
 
-            LinkTraversalHelper.smethod_0(_dataFile)
+            LinkTraversalHelper.AssignPlaceholderTrafficNodes(_dataFile)
 
-            LinkTraversalHelper.smethod_2(_dataFile)
+            LinkTraversalHelper.SeparateSelfFedTrafficNodes(_dataFile)
 
             LinkTraversalHelper.ClearPlaceholderTrafficNodes(_dataFile)
 
@@ -235,7 +235,7 @@ Namespace TransytImport
                 Try
                     ' The last three characters of the path are replaced, so "net.dat" becomes
                     ' "net.nce".
-                    If method_56(Left(filePath, Len(filePath) - 3) & "nce") = True Then netconImported = True
+                    If ImportNetconFile(Left(filePath, Len(filePath) - 3) & "nce") = True Then netconImported = True
                 Catch ex As Exception
                     MsgBox(String.Format(Translator.Translate("T12 .nce Netcon file import failed: {0}"), ex.Message), MsgBoxStyle.Exclamation)
                 End Try
@@ -1382,6 +1382,121 @@ Namespace TransytImport
             End If
 
         End Sub
+
+        ''' <summary>
+        ''' Reads the Netcon layout file (.nce) that may stand beside the card file; when it is
+        ''' missing the user may pick one, and an empty choice means none. The file is binary: a
+        ''' header, then one record per link until the end, each record's points (FloatsA as x,
+        ''' FloatsB as y, drawn downwards) running from the start of the link to its stop line. The
+        ''' stop line's point places the link's traffic node. True when a node was placed.
+        ''' </summary>
+        Private Function ImportNetconFile(ByVal filePath As String) As Boolean
+            If Not File.Exists(filePath) Then
+                filePath = ImportUtilityHolder.UtilImport.BrowseNetconFile(filePath)
+                If filePath = "" Then Return False
+            End If
+
+            Dim nodePlaced As Boolean = False
+            Using reader As New BinaryArrayReader(File.OpenRead(filePath))
+                Dim fileState As ImportFileState = ReadNetconFileState(reader)
+                While reader.BaseStream.Position < reader.BaseStream.Length
+                    Dim record As TransytFileRecord = ReadNetconRecord(reader)
+                    Dim recordLink As Link = _dataFile.TransytData.Network.FindLink(CStr(record.RecordId))
+                    If recordLink Is Nothing OrElse record.RecordFloatsA Is Nothing OrElse record.RecordFloatsB Is Nothing _
+                        OrElse record.RecordFloatsA.Length = 0 OrElse record.RecordFloatsB.Length <> record.RecordFloatsA.Length Then
+                        Continue While
+                    End If
+                    Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = recordLink.DownstreamTrafficNodeObj
+                    If trafficNode IsNot Nothing Then
+                        Dim lastPoint As Integer = record.RecordFloatsA.Length - 1
+                        trafficNode.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(record.RecordFloatsA(lastPoint), -record.RecordFloatsB(lastPoint), 0.0)
+                        nodePlaced = True
+                    End If
+                End While
+            End Using
+
+            Return nodePlaced
+        End Function
+
+        Private Function ReadNetconFileState(ByVal reader As BinaryArrayReader) As ImportFileState
+            Dim fileState As New ImportFileState
+            With fileState
+                .Title = reader.ReadPrefixedString()
+                .FlagOne = reader.ReadFlag()
+                .FlagTwo = reader.ReadFlag()
+                .FlagThree = reader.ReadFlag()
+                .FlagFour = reader.ReadFlag()
+                .FlagFive = reader.ReadFlag()
+                .ShortValues = reader.ReadPrefixedInt16Array()
+                .FirstTimestamp = reader.ReadInt64()
+                .SecondTimestamp = reader.ReadInt64()
+            End With
+            Return fileState
+        End Function
+
+        ''' <summary>
+        ''' Fields come in declaration order: numbers as Int32, flags as Int16, strings and arrays
+        ''' with their prefixes, except IndexesA and IndexesB, whose lengths are CountA and CountB.
+        ''' </summary>
+        Private Function ReadNetconRecord(ByVal reader As BinaryArrayReader) As TransytFileRecord
+            Dim record As New TransytFileRecord
+            With record
+                .RecordId = reader.ReadInt32()
+                .RecordName = reader.ReadPrefixedString()
+                .RecordDescription = reader.ReadPrefixedString()
+                .RecordFlagOne = reader.ReadFlag()
+                .RecordFlagTwo = reader.ReadFlag()
+                .RecordFlagThree = reader.ReadFlag()
+                .RecordCountA = reader.ReadInt32()
+                .RecordCountB = reader.ReadInt32()
+                .RecordIndexesA = reader.ReadInt32Array(.RecordCountA)
+                .RecordIndexesB = reader.ReadInt32Array(.RecordCountB)
+                .RecordModeA = reader.ReadInt32()
+                .RecordValuesA = reader.ReadPrefixedInt32Array()
+                .RecordLimitA = reader.ReadInt32()
+                .RecordLimitB = reader.ReadInt32()
+                .RecordLimitC = reader.ReadInt32()
+                .RecordCodeA = reader.ReadPrefixedString()
+                .RecordOffsetA = reader.ReadInt32()
+                .RecordCodeB = reader.ReadPrefixedString()
+                .RecordOffsetB = reader.ReadInt32()
+                .RecordOffsetC = reader.ReadInt32()
+                .RecordFlagFour = reader.ReadFlag()
+                .RecordFlagFive = reader.ReadFlag()
+                .RecordTimingA = reader.ReadInt32()
+                .RecordTimingB = reader.ReadInt32()
+                .RecordTimingC = reader.ReadInt32()
+                .RecordTimingD = reader.ReadInt32()
+                .RecordTimingE = reader.ReadInt32()
+                .RecordTimingF = reader.ReadInt32()
+                .RecordTimingG = reader.ReadInt32()
+                .RecordTimingH = reader.ReadInt32()
+                .RecordTimingI = reader.ReadInt32()
+                .RecordTimingJ = reader.ReadInt32()
+                .RecordTimingK = reader.ReadInt32()
+                .RecordTimingL = reader.ReadInt32()
+                .RecordFlagSix = reader.ReadFlag()
+                .RecordFloatsA = reader.ReadPrefixedSingleArray()
+                .RecordFloatsB = reader.ReadPrefixedSingleArray()
+                .RecordCountC = reader.ReadInt32()
+                .RecordCountD = reader.ReadInt32()
+                .RecordCountE = reader.ReadInt32()
+                .RecordShortsA = reader.ReadPrefixedInt16Array()
+                .RecordShortsB = reader.ReadPrefixedInt16Array()
+                .RecordShortsC = reader.ReadPrefixedInt16Array()
+                .RecordShortsD = reader.ReadPrefixedInt16Array()
+                .RecordFlagSeven = reader.ReadFlag()
+                .RecordFlagEight = reader.ReadFlag()
+                .RecordFlagNine = reader.ReadFlag()
+                .RecordFlagTen = reader.ReadFlag()
+                .RecordFlagEleven = reader.ReadFlag()
+                .RecordFlagTwelve = reader.ReadFlag()
+                .RecordFlagThirteen = reader.ReadFlag()
+                .RecordFlagFourteen = reader.ReadFlag()
+                .RecordFlagFifteen = reader.ReadFlag()
+            End With
+            Return record
+        End Function
 
         Friend Class ImportSettings
 

@@ -59,8 +59,8 @@ Namespace TransytImport
                 MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)
             End Try
 
-            LinkTraversalHelper.smethod_0(_dataFile)
-            LinkTraversalHelper.smethod_2(_dataFile)
+            LinkTraversalHelper.AssignPlaceholderTrafficNodes(_dataFile)
+            LinkTraversalHelper.SeparateSelfFedTrafficNodes(_dataFile)
             LinkTraversalHelper.ClearPlaceholderTrafficNodes(_dataFile)
 
             ReportSneakers()
