@@ -1,6 +1,6 @@
 Option Strict On
 Imports SAR = Net.Sgoliver.NRtfTree
-Imports CORE = Net.Sgoliver.NRtfTree.Core
+Imports SarCore = Net.Sgoliver.NRtfTree.Core
 
 Namespace TransytImport
 
@@ -9,6 +9,17 @@ Namespace TransytImport
         Private _elementos As List(Of RtfElement)
 
         Public Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' Reads the RTF file and keeps its paragraphs and tables, in document order, as Elements.
+        ''' </summary>
+        Public Sub DoStart(ByVal filePath As String)
+            Dim treeBuilder As New RtfTreeBuilder()
+            Dim reader As New SarCore.RtfReader(treeBuilder)
+            reader.LoadRtfFile(filePath)
+            reader.Parse()
+            Elements = treeBuilder.Elements
         End Sub
 
         Property Elements() As List(Of RtfElement)
@@ -104,7 +115,7 @@ Namespace TransytImport
 
     'Parser of the Sar events
     Class RtfTreeBuilder
-        Inherits CORE.SarParser
+        Inherits SarCore.SarParser
 
         Private _elementos As List(Of RtfElement) = New List(Of RtfElement)
 
