@@ -204,6 +204,7 @@ Namespace TransytImport
                     _inRowTag = False
                     _newRow = False
                     Me.Elements.Add(_celdaActual)
+                    _celdaActual = Nothing
                 End If
 
                 _inRowTag = False
