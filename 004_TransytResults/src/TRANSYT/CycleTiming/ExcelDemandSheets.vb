@@ -2,6 +2,25 @@ Namespace Transyt.CycleTiming
 Class ExcelDemandSheets
 
   ''' <summary>
+  ''' Runs on every recalculation: when the current demand set takes its demand from Excel, each OD
+  ''' flow reference of each time segment is rewritten to the sheet and cell that the set's
+  ''' time-segment source gives (see SetFlowElementExcelReference).
+  ''' </summary>
+  Public Shared Sub Update(dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Dim demandSet = TryCast(dataFile.DemandSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.DemandSet)
+    If demandSet Is Nothing OrElse Not demandSet.ExcelConnections.UseExcel.Value Then Return
+
+    For Each odMatrix In dataFile.TransytData.Network.ODMatrices.ODMatrixs
+      For Each flowElement In odMatrix.FlowMatrix.Flowelements
+        For timeSegmentIndex As Integer = 1 To dataFile.TimeSegmentManager.NumberOfTimeSegments
+          ' The sheet list starts with the first time segment's sheet.
+          SetFlowElementExcelReference(demandSet, flowElement, timeSegmentIndex, GetDemandSheet(demandSet, timeSegmentIndex - 1))
+        Next
+      Next
+    Next
+  End Sub
+
+  ''' <summary>
   ''' Returns an empty name when the mode is unknown or the sheet list is too short.
   ''' </summary>
   Private Shared Function GetDemandSheet(demandSet As TRANSYTDataModel.TRANSYTData.DemandSet, timeSegmentIndex As Integer) As String
