@@ -578,7 +578,7 @@ Namespace TransytImport
                             flares = link.Flares
 
                             'Object containing data defining flare.
-                            Dim flare As LinkFlaresFlare = DataModelUtilities.UtilDataModelModification.method_2(Of LinkFlaresFlare)(_dataFile, flares, True, False)
+                            Dim flare As LinkFlaresFlare = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of LinkFlaresFlare)(_dataFile, flares, True, False)
                             'saturation flow is negative change from current saturation flow
                             flare.SaturationFlow.Value = New UnitFlowPCU(CDbl(_importSettings.GetIntField(6 + ((flareIndex - 1) * 5), 5)), Cpdm.Units.Kind.Hours)
                             'effective storage is positive change from it's centre.

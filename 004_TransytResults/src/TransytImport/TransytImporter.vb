@@ -424,7 +424,7 @@ Namespace TransytImport
                         If Not resultantStageA.LibraryStage.PhaseIds.Contains(phaseA.Id) And resultantStageB.LibraryStage.PhaseIds.Contains(phaseA.Id) Then
                             Dim delay As Integer = _stageRedTimes(controllerKey)(resultantStageA.LibraryStage.Id)
                             Dim delays As TransytResults.PhaseDelayCollection = controllerStream.Delays
-                            Dim phaseDelayInWork As TRANSYTDataModel.TRANSYTData.PhaseDelay = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(_dataFile, delays, True, False)
+                            Dim phaseDelayInWork As TRANSYTDataModel.TRANSYTData.PhaseDelay = Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(_dataFile, delays, True, False)
                             phaseDelayInWork.Type.Value = BendContracts.LaneGainLoss.LaneGainLossValue.Gaining
 
                             phaseDelayInWork.FromStage.Value = resultantStageA.LibraryStage.Id

@@ -1007,7 +1007,7 @@ Namespace TRANSYT.ImportExport
                         Continue For
                     End If
 
-                    Dim currentController As ControllerStream = DataModelUtilities.UtilDataModelModification.Add(Of ControllerStream)(transytFile, transytFile.TransytData.Network.ControllerStreams, True, True)
+                    Dim currentController As ControllerStream = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of ControllerStream)(transytFile, transytFile.TransytData.Network.ControllerStreams, True, True)
                     currentController.UniqueID.Value = controllerID
                     ' Cleared so the stream holds only what the report supplies.
                     currentController.Phases.Phases.Clear()
@@ -1093,11 +1093,11 @@ Namespace TRANSYT.ImportExport
                     Next
 
                     If Not sourceExists Then
-                        Dim newSource As TrafficStreamSourcesSource = DataModelUtilities.UtilDataModelModification.CreateItem(Of TrafficStreamSourcesSource)(destination.Sources)
+                        Dim newSource As TrafficStreamSourcesSource = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TrafficStreamSourcesSource)(destination.Sources)
                         newSource.SourceType.Value = SourceTypeNode.SourceKind.TrafficStream
                         newSource.SourceLink.Value = ""
                         newSource.SourceTrafficStream.Value = sourceStreamID
-                        DataModelUtilities.UtilDataModelModification.SaveItem(Of TrafficStreamSourcesSource)(transytFile, newSource, True, True, False, True)
+                        DataModelUtilities.UtilDataModelModification.AttachNode(Of TrafficStreamSourcesSource)(transytFile, newSource, True, True, False, True)
                     End If
                 End If
 
@@ -1354,7 +1354,7 @@ Namespace TRANSYT.ImportExport
                 For Each eachMovement In giveWayStream.GiveWayData.Movements
                     If rowGiveWayContent(1).Contains(eachMovement.DestinationTrafficStream.Value) Then
                         If rowGiveWayContent(6).Contains("All") Then
-                            DataModelUtilities.UtilDataModelModification.AddChild(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
+                            DataModelUtilities.UtilDataModelModification.CreateSingleNode(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
                             ' The conflict just added is taken as the last entry.
                             Dim conflict As MovementConflict = eachMovement.Conflicts.Last
                             conflict.ControllingType.Value = ControllingTypeNode.ControllingKind.TrafficStream
@@ -1363,7 +1363,7 @@ Namespace TRANSYT.ImportExport
                         Else
                             Dim controllingMovements As List(Of String) = Regex.Matches(rowGiveWayContent(6).Replace(":", ""), strToIgnoreMovement).Cast(Of Match)().Select(Function(m) m.Value).ToList()
                             For Each controllingMovement As String In controllingMovements
-                                DataModelUtilities.UtilDataModelModification.AddChild(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
+                                DataModelUtilities.UtilDataModelModification.CreateSingleNode(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
                                 Dim conflict As MovementConflict = eachMovement.Conflicts.Last
                                 conflict.ControllingType.Value = ControllingTypeNode.ControllingKind.TrafficStreamMovement
                                 conflict.ControllingToTrafficStream.Value = controllingMovement
@@ -1517,7 +1517,7 @@ Namespace TRANSYT.ImportExport
                 Dim delays As PhaseDelayCollection = controller.Delays
 
                 Dim transytPhaseDelay As PhaseDelay =
-                    DataModelUtilities.UtilDataModelModification.Add(Of PhaseDelay)(transytFile, delays, True, False)
+                    DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of PhaseDelay)(transytFile, delays, True, False)
 
                 transytPhaseDelay.FromStage.Value = rowData(0)
                 transytPhaseDelay.ToStage.Value = rowData(1)
@@ -1545,7 +1545,7 @@ Namespace TRANSYT.ImportExport
         Private Sub processPhaseInputData(ByVal controller As ControllerStream, ByVal rowData As List(Of String))
 
             Dim phases As ControllerPhases = controller.Phases
-            Dim transytSignalPhase As SignalPhase = DataModelUtilities.UtilDataModelModification.Add(Of SignalPhase)(transytFile, phases, True, False)
+            Dim transytSignalPhase As SignalPhase = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SignalPhase)(transytFile, phases, True, False)
 
             transytSignalPhase.UniqueID.Value = rowData(0)
             transytSignalPhase.MinimumGreen.Value = CInt(rowData(3))
@@ -1600,7 +1600,7 @@ Namespace TRANSYT.ImportExport
             Dim stageLibrary As StageLibraryCollection = controller.StageLibrary
 
             Dim stage As LibraryStage =
-                DataModelUtilities.UtilDataModelModification.Add(Of LibraryStage)(transytFile, stageLibrary, True, False)
+                DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of LibraryStage)(transytFile, stageLibrary, True, False)
 
             stage.UniqueID.Value = rowData(0)
             ' Space-separated phases become a comma list; "A B C" gives "A,B,C".
@@ -1630,7 +1630,7 @@ Namespace TRANSYT.ImportExport
             If sequences.StageSequences.Count = 1 Then
                 sequence = sequences.StageSequences.Last
             Else
-                sequence = DataModelUtilities.UtilDataModelModification.Add(Of StageSequence)(transytFile, sequences, True, False)
+                sequence = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of StageSequence)(transytFile, sequences, True, False)
             End If
 
             sequence.StageIDs.Value = rowData(1)
@@ -1720,7 +1720,7 @@ Namespace TRANSYT.ImportExport
             If sequences.StageSequences.Count = 1 Then
                 sequence = sequences.StageSequences.Last
             Else
-                sequence = DataModelUtilities.UtilDataModelModification.Add(Of StageSequence)(transytFile, sequences, True, False)
+                sequence = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of StageSequence)(transytFile, sequences, True, False)
             End If
 
             sequence.StageIDs.Value = rowData(1).Replace("-", ",")
