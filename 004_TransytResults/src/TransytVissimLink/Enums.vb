@@ -9,9 +9,9 @@ Namespace TransytVissimLink
     End Enum
 
     Public Enum Alignment2
-        Left
-        Centre
-        Right
+        Red
+        Amber
+        Green
     End Enum
 
 End Namespace

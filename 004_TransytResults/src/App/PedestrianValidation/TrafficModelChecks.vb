@@ -20,7 +20,7 @@ Friend Class TrafficModelChecks
         End If
 
         If dataFileTransyt.VissimConnector IsNot Nothing Then
-            For Each message In dataFileTransyt.VissimConnector.CheckCTMTrafficModel(dataFileTransyt.TransytData)
+            For Each message In dataFileTransyt.VissimConnector.ValidateNetwork(dataFileTransyt.TransytData)
                 listOfFailures.AddIssue(dataFileTransyt, ViewMode.Error2, String.Format(Localisation.Translator.Translate("Traffic Model")), message, "", trafficmodel.Parent)
             Next
         End If

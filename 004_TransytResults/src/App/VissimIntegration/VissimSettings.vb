@@ -274,7 +274,7 @@ Friend Class VissimSettings
             Call App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Discovering VISSIM Result Files"), True)
 
             Try
-                Call Me.dataFileTransyt.VissimConnector.DiscoverTransytResultData(Me.dataFileTransyt.TransytData)
+                Call Me.dataFileTransyt.VissimConnector.ShowDiscoveredMessages(Me.dataFileTransyt.TransytData)
             Catch ex As Exception
                 MessageBox.Show(String.Format(Localisation.Translator.Translate("Error Discovering VISSIM result items, {0}{1}"), vbNewLine, ex.Message), "TRANSYT-VISSIM", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try

@@ -444,7 +444,7 @@ Public Class VissimConnector
                     ' held.
                     loGroup.GreenPeriods.Clear()
                     For Each loGreen As PhaseGreenPeriod In loPhase.GreenPeriods
-                        loGroup.GreenPeriods.Add(New GreenPeriod2(loGreen.ActualStartTime, loGreen.ActualEndTime, Visibility.Visible))
+                        loGroup.GreenPeriods.Add(New GreenPeriod2(loGreen.ActualStartTime * 1000, loGreen.ActualEndTime * 1000, Visibility.Visible))
                     Next
                 End If
             End If

@@ -25,6 +25,16 @@ Namespace Vissim.Results
         Public Sub Execute() Implements ISimulationRunner.Execute
         End Sub
 
+        ''' <summary>
+        ''' Writes the plan's current green periods to the simulator's signal files, then runs it
+        ''' once per seed and returns the mean performance index. The arguments are not used.
+        ''' </summary>
+        Public Function ComputeValue(ByVal threshold As Double, ByVal updateResults As Boolean) As Double Implements ISimulationRunner.ComputeValue
+            _inputData.signals.ApplyGreenPeriods()
+            _vissimConnector.PushSignalTimings(_inputData.signals)
+            Return _vissimConnector.RunAveragedPerformance(_data, True)
+        End Function
+
         Private Sub Dispose() Implements ISimulationRunner.Dispose
             _inputData = Nothing
             _vissimConnector = Nothing
