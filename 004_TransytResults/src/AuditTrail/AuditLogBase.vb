@@ -105,7 +105,7 @@ Namespace AuditTrail
         End Function
 
         Public Sub ClearEventLog()
-            CurrentDataFile.UndoManager.method_3(Translator.Translate("Clear Event Log"), False)
+            CurrentDataFile.UndoManager.StoreUndoPoint(Translator.Translate("Clear Event Log"), False)
             DataModelUtilities.UtilDataModelModification.method_10(CurrentDataFile, "EventLogs", AuditTrailInstance.EventLogss, _
                                        AuditTrailInstance.EventLogss.EventLogs.Schema, True, False)
             ' The Clear entry is written after the removal so that it survives it. It goes
@@ -122,7 +122,7 @@ Namespace AuditTrail
         ''' taken. Two identical stored events therefore need two entries to remove both.
         ''' </summary>
         Public Sub RemoveEvents(ByVal IEnumerable As IEnumerable(Of CustomEventLogFriendly))
-            CurrentDataFile.UndoManager.method_3(Translator.Translate("Clear Event Log"), False)
+            CurrentDataFile.UndoManager.StoreUndoPoint(Translator.Translate("Clear Event Log"), False)
             For Each eventItem In IEnumerable
                 Dim desiredEvent = (From evt In AuditTrailInstance.EventLogss.EventLogs
                                    Where evt.Date.Value = eventItem.EventDate And _

@@ -19,14 +19,14 @@ Namespace AuditTrail
                 Dim activeSets As String = GetActiveSetsText(dataFile)
                 ' The undo text is the event name followed by the sets text, for example "Turning
                 ' on ... [A1,D2]".
-                dataFile.UndoManager.AddToUndoHistory(String.Format("{0} {1}", eventName, activeSets), False)
+                dataFile.UndoManager.StoreUndoPoint(String.Format("{0} {1}", eventName, activeSets), False)
                 dataFile.EventLogManager.AddEventToCurrentLog(eventName, eventDescription, activeSets, eventType)
             End If
         End Sub
 
         Public Shared Sub LogEventWithDetails(dataFile As DataFile, eventName As String, eventDescription As String, eventType As EnumEventType, details As String)
             Dim activeSets As String = GetActiveSetsText(dataFile)
-            dataFile.UndoManager.AddToUndoHistory(String.Format("{0} {1}", eventName, activeSets), False)
+            dataFile.UndoManager.StoreUndoPoint(String.Format("{0} {1}", eventName, activeSets), False)
             dataFile.EventLogManager.AddEventWithDetailsToCurrentLog(eventName, eventDescription, activeSets, eventType, details)
         End Sub
 
@@ -34,13 +34,13 @@ Namespace AuditTrail
             Dim activeSets As String = GetActiveSetsText(dataFile)
             ' Only CR-LF pairs are removed, and only from the undo text. The log keeps eventName
             ' unchanged.
-            dataFile.UndoManager.AddToUndoHistory(String.Format("{0} {1}", undoText.Replace(vbCrLf, ""), activeSets), False)
+            dataFile.UndoManager.StoreUndoPoint(String.Format("{0} {1}", undoText.Replace(vbCrLf, ""), activeSets), False)
             dataFile.EventLogManager.AddEventToCurrentLog(eventName, eventDescription, activeSets, EnumEventType.None)
         End Sub
 
         Public Shared Sub LogEventWithUndo(dataFile As DataFile, eventName As String, eventDescription As String, networkFile As INetworkFile)
             Dim activeSets As String = GetActiveSetsText(dataFile)
-            dataFile.UndoManager.AddToUndoHistoryWithData(String.Format("{0} {1}", eventName, activeSets), networkFile)
+            dataFile.UndoManager.StoreUndoPointData(String.Format("{0} {1}", eventName, activeSets), networkFile)
             dataFile.EventLogManager.AddEventToCurrentLog(eventName, eventDescription, activeSets, EnumEventType.None)
         End Sub
 

@@ -12,7 +12,7 @@ Friend Class PhaseTimingsDiagramInteractive
     ''' <summary>
     ''' errorList is always Nothing when raised from this control; listeners must accept that.
     ''' </summary>
-    Public Delegate Sub TimingsChangeHandler(ByVal sender As Object, ByVal errorList As List(Of ns276.ValidationIssue))
+    Public Delegate Sub TimingsChangeHandler(ByVal sender As Object, ByVal errorList As List(Of Validation.ValidationIssue))
     ''' <summary>
     ''' This control always raises it with both flags True, after a drag or any menu edit that
     ''' changes the controller.

@@ -52,7 +52,7 @@ Partial Friend Class frmExcelRefs
         InitializeComponent()
         Localisation.Translator.TranslateFormAndComponents(Me, components)
 
-        dgvExcelOD.method_2(dataFile)
+        dgvExcelOD.SetDataFile(dataFile)
         dgvExcelOD._highlightSelectedHeaders = False
         ' The form always opens disconnected, before the first refresh fills the grid.
         ConnectToExcel(False)

@@ -25,7 +25,7 @@ Namespace ns29
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmSimulation))
         Me.lblTimeElapsed = New System.Windows.Forms.Label()
         Me.lblTotalTrials = New System.Windows.Forms.Label()
-        Me.TabControl1 = New ns134.Control1()
+        Me.TabControl1 = New ns134.HideableTabControl()
         Me.tabVisualisation = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.animationControl = New LaneSimulationUi.cntLaneSimulationAnimationControlTRANSYT()
@@ -658,7 +658,7 @@ Namespace ns29
     End Sub
     Friend WithEvents btnRunLaneAnalysis As System.Windows.Forms.Button
     Friend WithEvents btnStop As System.Windows.Forms.Button
-    Friend WithEvents TabControl1 As ns134.Control1
+    Friend WithEvents TabControl1 As ns134.HideableTabControl
     Friend WithEvents tabVisualisation As System.Windows.Forms.TabPage
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents rbNone As System.Windows.Forms.RadioButton

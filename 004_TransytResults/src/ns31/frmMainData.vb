@@ -20,7 +20,7 @@ Namespace ns31
 Partial Friend Class frmMainData
     Inherits ns28.frmCommonTemplate
 
-    Public WithEvents tabControlMain As TableLayoutPanelTabControl
+    Public WithEvents tabControlMain As ns134.HideableTabControl
 
     Public Shadows ReadOnly Property dataFileTransyt() As DataFileTransyt
         Get
@@ -187,21 +187,21 @@ Partial Friend Class frmMainData
         ' The active node must be set first, because the editor opens on the first selected
         ' element's node.
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnSignalsAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkSignalsAdvanced.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub OnTrafficAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkTrafficAdvanced.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub OnDispersionClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkDispersion.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
         ' Also opens the data outline, but only if none is already open for this file, so repeated
         ' clicks do not stack outlines.
@@ -240,27 +240,27 @@ Partial Friend Class frmMainData
     ''' </summary>
     Private Sub OnFlowsAndSignalsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnStopsAndDelaysClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnQueuesAndBlockingClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnJourneyTimesClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnFlareClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnAdvancedResultsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     ''' <summary> handle the user request. </summary>
@@ -302,7 +302,7 @@ Partial Friend Class frmMainData
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.FileDescription)
         ' The file description always opens in the data editor, regardless of the default editor
         ' setting used by the other links.
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
 End Class

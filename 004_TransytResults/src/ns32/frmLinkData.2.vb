@@ -22,54 +22,54 @@ Partial Class frmLinkData
         lblSharedInfo.Text = String.Format(Localisation.Translator.Translate("To set up shared stoplines, use the 'Is Minor Link' " & _
                                            "field to specify minor links.  You can also do this via Netcon.  The items below cannot be edited but are shown for reference."))
 
-        dgvLanes.SetDataFile(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
+        dgvLanes.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         ' Manual selection means these grids show only the nodes assigned to FilterItemsNodeList
         ' in ShowLinkDetails. Until a link is shown, they hold no rows for any link.
         dgvLanes.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
         Dim lanesSchema = App.Common.AppHost2.ElvitroApplication.Schema.Select("*/TRANSYTNetwork/Links/Link/Lanes/Lane")
         Dim laneLayout As New DataGridLayouts.FieldLayout(dataFile, lanesSchema)
         laneLayout.LoadDefaultFields()
-        dgvLanes.SetFieldLayout(laneLayout)
+        dgvLanes.SetDatagridFields(laneLayout)
         dgvLanes.DisplayBreadcrumbDepth = 1
 
-        dgvFlares.SetDataFile(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
+        dgvFlares.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlares.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
         Dim flaresSchema = App.Common.AppHost2.ElvitroApplication.Schema.Select("*/TRANSYTNetwork/Links/Link/Flares/Flare")
         Dim flaresLayout As New DataGridLayouts.FieldLayout(dataFile, flaresSchema)
         flaresLayout.LoadDefaultFields()
-        dgvFlares.SetFieldLayout(flaresLayout)
+        dgvFlares.SetDatagridFields(flaresLayout)
         dgvFlares.DisplayBreadcrumbDepth = 1
 
-        dgvFlow.SetDataFile(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
+        dgvFlow.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlow.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
         Dim flowSchema = App.Common.AppHost2.ElvitroApplication.Schema.Select("*/TRANSYTNetwork/Links/Link/Flows")
         Dim flowsLayout As New DataGridLayouts.FieldLayout(dataFile, flowSchema)
         flowsLayout.LoadDefaultFields()
-        dgvFlow.SetFieldLayout(flowsLayout)
+        dgvFlow.SetDatagridFields(flowsLayout)
         dgvFlow.DisplayBreadcrumb = False
 
-        dgvFlowUpstreams.SetDataFile(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
+        dgvFlowUpstreams.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlowUpstreams.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
         Dim sourcesSchema = App.Common.AppHost2.ElvitroApplication.Schema.Select("*/TRANSYTNetwork/Links/Link/Sources/Source")
         Dim sourcesLayout As New DataGridLayouts.FieldLayout(dataFile, sourcesSchema)
         sourcesLayout.LoadDefaultFields()
-        dgvFlowUpstreams.SetFieldLayout(sourcesLayout)
+        dgvFlowUpstreams.SetDatagridFields(sourcesLayout)
         dgvFlowUpstreams.DisplayBreadcrumbDepth = 1
 
-        dgvFlowDefaultUpstream.SetDataFile(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
+        dgvFlowDefaultUpstream.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvFlowDefaultUpstream.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
         Dim defaultSourceSchema = App.Common.AppHost2.ElvitroApplication.Schema.Select("*/TRANSYTNetwork/Links/Link/Sources/Entry")
         Dim defaultSourceLayout As New DataGridLayouts.FieldLayout(dataFile, defaultSourceSchema)
         defaultSourceLayout.LoadDefaultFields()
-        dgvFlowDefaultUpstream.SetFieldLayout(defaultSourceLayout)
+        dgvFlowDefaultUpstream.SetDatagridFields(defaultSourceLayout)
         dgvFlowDefaultUpstream.DisplayBreadcrumb = False
 
-        dgvConflicts.SetDataFile(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
+        dgvConflicts.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
         dgvConflicts.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
         Dim conflictsSchema = App.Common.AppHost2.ElvitroApplication.Schema.Select("*/TRANSYTNetwork/Links/Link/GiveWayData/Conflict")
         Dim conflictsLayout As New DataGridLayouts.FieldLayout(dataFile, conflictsSchema)
         conflictsLayout.LoadDefaultFields()
-        dgvConflicts.SetFieldLayout(conflictsLayout)
+        dgvConflicts.SetDatagridFields(conflictsLayout)
         dgvConflicts.Enabled = True
         dgvConflicts.TableMode = True
         dgvConflicts.Rows = 100
@@ -153,7 +153,7 @@ Partial Class frmLinkData
         ' Re-resolves the current link on every refresh. Only Link items can be selected, and the
         ' padlock state decides whether the previous selection is kept, so everything below uses
         ' this holder.
-        _selectionHolder = App.Base.UtilityRegistry.UtilSelection.SelectDataNode(dataFile, _selectionHolder, PadlockControl1, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.Link}))
+        _selectionHolder = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _selectionHolder, PadlockControl1, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.Link}))
 
         Dim newSelectedLink As TRANSYTDataModel.TRANSYTData.Link = Nothing
         Dim newSelectedConflict As TransytResults.IConflict = Nothing
@@ -343,7 +343,7 @@ Partial Class frmLinkData
             Dim conflictsSchema As SchemaModel.SchemaElement = newSelectedLink.GiveWayData.Conflicts.Schema
             Dim smallerConflictsLayout As New DataGridLayouts.FieldLayout(dataFile, conflictsSchema)
             smallerConflictsLayout.LoadDefaultFields()
-            dgvConflicts.SetFieldLayout(smallerConflictsLayout)
+            dgvConflicts.SetDatagridFields(smallerConflictsLayout)
             dgvConflicts.Enabled = True
             dgvConflicts.TableMode = True
             ' Keep these grid settings matched to the constructor's dgvConflicts setup, since this

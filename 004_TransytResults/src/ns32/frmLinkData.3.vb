@@ -112,7 +112,7 @@ Partial Class frmLinkData
             ' shows. The result is added to the file selection, and the first selected element is
             ' then opened in the default editor.
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-            UtilityRegistry.UtilFormDisplayer.OpenDefault(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -121,7 +121,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-            UtilityRegistry.UtilFormDisplayer.OpenDefault(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -130,7 +130,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
-            UtilityRegistry.UtilFormDisplayer.OpenDefault(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -139,7 +139,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-            UtilityRegistry.UtilFormDisplayer.OpenDefault(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -148,7 +148,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
-            UtilityRegistry.UtilFormDisplayer.OpenDefault(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub
@@ -157,7 +157,7 @@ Partial Class frmLinkData
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then
             Dim objLink As Link = _selectionHolder.DataNode
             Me.dataFile.SelectedItems.Add(Me, objLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-            UtilityRegistry.UtilFormDisplayer.OpenDefault(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
         End If
 
     End Sub

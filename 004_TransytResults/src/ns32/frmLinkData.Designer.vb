@@ -5,7 +5,7 @@ Partial Friend Class frmLinkData
 
     Private _components As System.ComponentModel.IContainer
 
-    Friend WithEvents tabControlMain As ns134.Control1
+    Friend WithEvents tabControlMain As ns134.HideableTabControl
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents tabFlares As System.Windows.Forms.TabPage
     Friend WithEvents tabSharedStoplines As System.Windows.Forms.TabPage
@@ -88,7 +88,7 @@ Partial Friend Class frmLinkData
     Friend WithEvents XmlDropdown2 As ns135.XMLDropdown
     Friend WithEvents XmlCheckbox4 As ns135.XmlCheckboxField
     Friend WithEvents btnViewControllerStream As System.Windows.Forms.Button
-    Friend WithEvents tabControlFlows As ns134.Control1
+    Friend WithEvents tabControlFlows As ns134.HideableTabControl
     Friend WithEvents tabFlowsFlows As System.Windows.Forms.TabPage
     Friend WithEvents dgvFlow As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents tabFlowsUpstream As System.Windows.Forms.TabPage

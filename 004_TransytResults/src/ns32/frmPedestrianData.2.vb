@@ -110,7 +110,7 @@ Partial Friend Class frmPedestrianData
 
         ' Re-resolves the active element on every refresh; only the PedestrianCrossing kind is
         ' requested, and the padlock is passed in so its state is part of the lookup.
-        Me._currentSelection = UtilityRegistry.UtilSelection.GetActiveElement(Me.dataFile, Me._currentSelection, Me.padlockCrossing, New List(Of DataItemKind) From {DataItemKind.PedestrianCrossing})
+        Me._currentSelection = UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, Me._currentSelection, Me.padlockCrossing, New List(Of DataItemKind) From {DataItemKind.PedestrianCrossing})
 
         Dim selectedCrossing As PedestrianCrossing = Nothing
         Dim selectedConflict As ConflictsConflict = Nothing
@@ -266,7 +266,7 @@ Partial Friend Class frmPedestrianData
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' FocusItem reads the node back from SelectedItems.FirstElement, so
                 ' SetActiveDataNode must run first or the editor opens on the old selection.
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -286,7 +286,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -303,7 +303,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -320,7 +320,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -338,7 +338,7 @@ Partial Friend Class frmPedestrianData
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
 
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -355,7 +355,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -372,7 +372,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -389,7 +389,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -406,7 +406,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 
@@ -423,7 +423,7 @@ Partial Friend Class frmPedestrianData
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
                 dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-                UtilityRegistry.UtilFormDisplayer.FocusItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
 

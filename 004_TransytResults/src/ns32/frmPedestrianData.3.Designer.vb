@@ -1,6 +1,6 @@
 Namespace ns32
 Partial Class frmPedestrianData
-    Inherits FormTemplates.frmCommonTemplate
+    Inherits ns28.frmCommonTemplate
 
 End Class
 End Namespace

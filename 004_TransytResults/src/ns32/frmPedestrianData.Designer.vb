@@ -18,7 +18,7 @@ Friend Partial Class frmPedestrianData
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer
 
-    Friend WithEvents tabControlMain As ns134.Control1
+    Friend WithEvents tabControlMain As ns134.HideableTabControl
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents tabGeneral As System.Windows.Forms.TabPage
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer

@@ -18,7 +18,7 @@ Namespace ns32
             ' the class or its namespace changes which embedded resources it finds. Only
             ' padlockCrossing's background image is read through it.
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmPedestrianData))
-            Me.tabControlMain = New ns134.Control1()
+            Me.tabControlMain = New ns134.HideableTabControl()
             Me.tabConnectors = New System.Windows.Forms.TabPage()
             Me.tblConnectors = New System.Windows.Forms.TableLayoutPanel()
             Me.btnAddConnector = New System.Windows.Forms.Button()

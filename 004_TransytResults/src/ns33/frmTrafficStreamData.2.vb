@@ -34,7 +34,7 @@ Namespace ns33
             ' Every grid uses ManualSelection, so it shows only the nodes later assigned to
             ' FilterItemsNodeList in UpdateDisplay. Until a stream is chosen, these grids have
             ' nothing to show.
-            Me.dgvFlowsMain.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvFlowsMain.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvFlowsMain.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flows")
@@ -43,12 +43,12 @@ Namespace ns33
             nlist.LoadDefaultFields()
 
 
-            Me.dgvFlowsMain.AddList(nlist)
+            Me.dgvFlowsMain.SetDatagridFields(nlist)
 
             Me.dgvFlowsMain.DisplayBreadcrumbDepth = 1
 
 
-            Me.dgvFlowsUpstream.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvFlowsUpstream.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvFlowsUpstream.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Dim fullSchema2 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Sources/Source")
@@ -60,12 +60,12 @@ Namespace ns33
             ' Every row in this grid comes from the selected stream's own Sources.
             nlist2.RemoveField("DestinationTrafficStream")
 
-            Me.dgvFlowsUpstream.AddList(nlist2)
+            Me.dgvFlowsUpstream.SetDatagridFields(nlist2)
 
             Me.dgvFlowsUpstream.DisplayBreadcrumbDepth = 1
 
 
-            Me.dgvFlowsEntry.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvFlowsEntry.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvFlowsEntry.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
 
@@ -75,11 +75,11 @@ Namespace ns33
             nlist3.LoadDefaultFields()
 
 
-            Me.dgvFlowsEntry.AddList(nlist3)
+            Me.dgvFlowsEntry.SetDatagridFields(nlist3)
 
             Me.dgvFlowsEntry.DisplayBreadcrumb = False
 
-            Me.dgvLanes.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvLanes.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvLanes.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Dim fullSchema4 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Lanes/Lane")
@@ -88,11 +88,11 @@ Namespace ns33
             nlist4.LoadDefaultFields()
 
 
-            Me.dgvLanes.AddList(nlist4)
+            Me.dgvLanes.SetDatagridFields(nlist4)
 
             Me.dgvLanes.DisplayBreadcrumbDepth = 1
 
-            Me.dgvQuickFlares.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvQuickFlares.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvQuickFlares.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Dim fullSchema5 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Flares/Flare")
@@ -101,11 +101,11 @@ Namespace ns33
             nlist5.LoadDefaultFields()
 
 
-            Me.dgvQuickFlares.AddList(nlist5)
+            Me.dgvQuickFlares.SetDatagridFields(nlist5)
 
             Me.dgvQuickFlares.DisplayBreadcrumbDepth = 1
 
-            Me.dgvNormalPerPath.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvNormalPerPath.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvNormalPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Dim fullSchema6 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Normal/PerPath")
@@ -114,11 +114,11 @@ Namespace ns33
             nlist6.LoadDefaultFields()
 
 
-            Me.dgvNormalPerPath.AddList(nlist6)
+            Me.dgvNormalPerPath.SetDatagridFields(nlist6)
 
             Me.dgvNormalPerPath.DisplayBreadcrumbDepth = 1
 
-            Me.dgvBusPerPath.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvBusPerPath.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvBusPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Dim fullSchema7 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Buses/PerPath")
@@ -127,12 +127,12 @@ Namespace ns33
             nlist7.LoadDefaultFields()
 
 
-            Me.dgvBusPerPath.AddList(nlist7)
+            Me.dgvBusPerPath.SetDatagridFields(nlist7)
 
             Me.dgvBusPerPath.DisplayBreadcrumbDepth = 1
 
 
-            Me.dgvTramPerPath.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvTramPerPath.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvTramPerPath.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Dim fullSchema8 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Trams/PerPath")
@@ -141,12 +141,12 @@ Namespace ns33
             nlist8.LoadDefaultFields()
 
 
-            Me.dgvTramPerPath.AddList(nlist8)
+            Me.dgvTramPerPath.SetDatagridFields(nlist8)
 
             Me.dgvTramPerPath.DisplayBreadcrumbDepth = 1
 
 
-            Me.dgvConflicts.ReInitDataFile(Me.dataFile, New FilteredGridItems(Me.dataFile))
+            Me.dgvConflicts.Bind(Me.dataFile, New FilteredGridItems(Me.dataFile))
             Me.dgvConflicts.CurrentItemSet.Filter = FilterDefinition.ManualSelection
 
             Me.lstMovements.SetDataFile(Me.dataFile)
@@ -157,14 +157,14 @@ Namespace ns33
             ' ItemBaseType is set on every grid except dgvConflicts, whose rows are conflicts
             ' under a movement.
             Dim trafficStreamType As Type = GetType(TrafficStream)
-            Me.dgvFlowsMain.ItemBaseType = trafficStreamType
-            Me.dgvFlowsUpstream.ItemBaseType = trafficStreamType
-            Me.dgvFlowsEntry.ItemBaseType = trafficStreamType
-            Me.dgvLanes.ItemBaseType = trafficStreamType
-            Me.dgvQuickFlares.ItemBaseType = trafficStreamType
-            Me.dgvNormalPerPath.ItemBaseType = trafficStreamType
-            Me.dgvBusPerPath.ItemBaseType = trafficStreamType
-            Me.dgvTramPerPath.ItemBaseType = trafficStreamType
+            Me.dgvFlowsMain._ignoredItemType = trafficStreamType
+            Me.dgvFlowsUpstream._ignoredItemType = trafficStreamType
+            Me.dgvFlowsEntry._ignoredItemType = trafficStreamType
+            Me.dgvLanes._ignoredItemType = trafficStreamType
+            Me.dgvQuickFlares._ignoredItemType = trafficStreamType
+            Me.dgvNormalPerPath._ignoredItemType = trafficStreamType
+            Me.dgvBusPerPath._ignoredItemType = trafficStreamType
+            Me.dgvTramPerPath._ignoredItemType = trafficStreamType
 
             ' The first refresh runs only after every grid has its data file, filter and layout,
             ' because the refresh fills those grids.
@@ -184,7 +184,7 @@ Namespace ns33
 
             ' The result may be Nothing when no traffic stream is selected; every step below
             ' checks for that before using currentTrafficStream.
-            Me._primaryStreamData = UtilityRegistry.UtilSelection.GetSelectedItemByType(Me.dataFile, Me._primaryStreamData, Me.padlockTrafficStream, New List(Of DataItemKind)(New DataItemKind() {DataItemKind.TrafficStream}))
+            Me._primaryStreamData = UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, Me._primaryStreamData, Me.padlockTrafficStream, New List(Of DataItemKind)(New DataItemKind() {DataItemKind.TrafficStream}))
 
             Dim currentTrafficStream As TrafficStream = Nothing
             If Me._primaryStreamData IsNot Nothing Then
@@ -208,13 +208,13 @@ Namespace ns33
                         giveWayItems = currentTrafficStream.GiveWayData.Movements
 
                         ' *** Select Movement
-                        Me._secondaryStreamData = UtilityRegistry.UtilSelection.GetSelectedItemByType(Me.dataFile, Me._secondaryStreamData, Nothing, New List(Of DataItemKind)(New DataItemKind() {DataItemKind.Movement}))
+                        Me._secondaryStreamData = UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, Me._secondaryStreamData, Nothing, New List(Of DataItemKind)(New DataItemKind() {DataItemKind.Movement}))
 
                     Case MetaEnumerationGiveWayDataMovementType.MetaEnumGiveWayDataMovementType.AllTraffic
                         giveWayItems = New List(Of IModelObject)(New IModelObject() {currentTrafficStream.GiveWayData.AllMovements})
 
                         ' *** Select Movement
-                        Me._secondaryStreamData = UtilityRegistry.UtilSelection.GetSelectedItemByType(Me.dataFile, Me._secondaryStreamData, Nothing, New List(Of DataItemKind)(New DataItemKind() {DataItemKind.AllMovements}))
+                        Me._secondaryStreamData = UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, Me._secondaryStreamData, Nothing, New List(Of DataItemKind)(New DataItemKind() {DataItemKind.AllMovements}))
 
 
                     Case Else
@@ -433,14 +433,14 @@ Namespace ns33
                 Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
                 nlist.LoadDefaultFields()
 
-                Me.dgvConflicts.AddList(nlist)
+                Me.dgvConflicts.SetDatagridFields(nlist)
 
                 Me.dgvConflicts.Enabled = True
 
                 Me.dgvConflicts.CurrentItemSet.FilterItemsNodeList = DirectCast(giveWayItem, TransytResults.AllMovements).Conflicts
 
                 Me.dgvConflicts.TableMode = True
-                Me.dgvConflicts.fixedColumnWidth = 100
+                Me.dgvConflicts._otherColumnWidth = 100
                 Me.dgvConflicts.DisplayBreadcrumbDepth = 1
 
                 ' ActiveDataItems is cleared and then refilled from the filtered conflicts.
@@ -457,12 +457,12 @@ Namespace ns33
                 Dim nlist As FieldLayout = New FieldLayout(Me.dataFile, fullSchema)
                 nlist.LoadDefaultFields()
 
-                Me.dgvConflicts.AddList(nlist)
+                Me.dgvConflicts.SetDatagridFields(nlist)
 
                 Me.dgvConflicts.Enabled = True
 
                 Me.dgvConflicts.TableMode = True
-                Me.dgvConflicts.fixedColumnWidth = 100
+                Me.dgvConflicts._otherColumnWidth = 100
                 Me.dgvConflicts.DisplayBreadcrumbDepth = 1
 
                 Me.dgvConflicts.CurrentItemSet.FilterItemsNodeList = DirectCast(giveWayItem, TRANSYTDataModel.TRANSYTData.Movement).Conflicts
@@ -483,11 +483,11 @@ Namespace ns33
             Me.dgvFlowsEntry.CurrentItemSet.FilterItemsNodeList = New List(Of IModelObject)(New IModelObject() {selectedStream.Sources.Entry})
 
             Me.dgvLanes.TableMode = True
-            Me.dgvLanes.fixedColumnWidth = 75
+            Me.dgvLanes._otherColumnWidth = 75
             Me.dgvLanes.CurrentItemSet.FilterItemsNodeList = selectedStream.Lanes.Lanes
 
             Me.dgvQuickFlares.TableMode = True
-            Me.dgvQuickFlares.fixedColumnWidth = 75
+            Me.dgvQuickFlares._otherColumnWidth = 75
             Me.dgvQuickFlares.CurrentItemSet.FilterItemsNodeList = selectedStream.Flares.Flares
 
             Me.dgvNormalPerPath.CurrentItemSet.FilterItemsNodeList = selectedStream.Normal.PerPaths
@@ -814,7 +814,7 @@ Namespace ns33
                 Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' ShowEditor opens on the first selected element, so ShowItem must run first to
                 ' make this result section that element.
-                UtilityRegistry.UtilFormDisplayer.ShowEditor(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End Sub
 
@@ -823,7 +823,7 @@ Namespace ns33
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
                 Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
                 ' Same order as above: select the section first, then open the editor on it.
-                UtilityRegistry.UtilFormDisplayer.ShowEditor(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End Sub
 
@@ -832,7 +832,7 @@ Namespace ns33
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
                 Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
                 ' Same order as above: select the section first, then open the editor on it.
-                UtilityRegistry.UtilFormDisplayer.ShowEditor(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End Sub
 

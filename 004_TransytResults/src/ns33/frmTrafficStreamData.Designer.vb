@@ -21,7 +21,7 @@ Partial Class frmTrafficStreamData
     Friend WithEvents txtTrafficstreamName As ns135.XMLTextbox
     Friend WithEvents chkTrafficstreamIsGiveway As ns135.XmlCheckboxField
     Friend WithEvents txtTrafficstreamId As ns135.XMLTextbox
-    Friend WithEvents tabControlMain As ns134.Control1
+    Friend WithEvents tabControlMain As ns134.HideableTabControl
     Friend WithEvents cboTrafficstreamSaturationFlowSource As ns135.XMLDropdown
     Friend WithEvents tabGiveway As System.Windows.Forms.TabPage
     Friend WithEvents tabLanes As System.Windows.Forms.TabPage
@@ -186,7 +186,7 @@ Partial Class frmTrafficStreamData
     Friend WithEvents btnDelQuickFlare As Button
     Friend WithEvents dgvQuickFlares As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents btnAddQuickFlare As Button
-    Friend WithEvents tabControlFlows As ns134.Control1
+    Friend WithEvents tabControlFlows As ns134.HideableTabControl
     Friend WithEvents tabFlowsFlows As TabPage
     Friend WithEvents cmdFlowAllocationTool As Button
     Friend WithEvents dgvFlowsMain As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound

@@ -81,7 +81,7 @@ Partial Class frmControllerStreamData
         Me.btnAutoGenerateSequences = New System.Windows.Forms.Button()
         Me.btnRunAllSequences = New System.Windows.Forms.Button()
         Me.tabResultant = New System.Windows.Forms.TabPage()
-        Me.tabControlResultant = New ns134.Control1()
+        Me.tabControlResultant = New ns134.HideableTabControl()
         Me.tabResultantStages = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel6 = New System.Windows.Forms.TableLayoutPanel()
         Me.dgvResultantStages = New FrameworkGui.Controls.DataGridFileBound.DataGridFileBound()
@@ -102,7 +102,7 @@ Partial Class frmControllerStreamData
         Me.XmLCheckbox4234 = New ns135.XmlCheckboxField()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.lstControllerStreams = New ns134.XNodeList()
-        Me.padlockControllerStream = New ns141.PadlockControl()
+        Me.padlockControllerStream = New PadlockControls.PadlockControl()
         Me.lblNoControllerStreams = New System.Windows.Forms.Label()
         Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
         Me.cmsChooseRunType = New System.Windows.Forms.ContextMenuStrip(Me.components)
@@ -1383,7 +1383,7 @@ Partial Class frmControllerStreamData
         Me.padlockControllerStream.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me.padlockControllerStream.Cursor = System.Windows.Forms.Cursors.Hand
         Me.padlockControllerStream.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.padlockControllerStream.IconSize = ns141.PadlockControl.PadlockIconSize.Large
+        Me.padlockControllerStream.IconSize = PadlockControls.PadlockControl.PadlockIconSize.Large
         Me.padlockControllerStream.Location = New System.Drawing.Point(0, 274)
         Me.padlockControllerStream.LockedTooltip = "The screen is locked to the current item.  Click the padlock again to unlock it."
         Me.padlockControllerStream.Name = "padlockControllerStream"
@@ -1522,14 +1522,14 @@ Partial Class frmControllerStreamData
     Friend WithEvents btnShowInterstageMatrix As System.Windows.Forms.Button
     Friend WithEvents btnRemoveAllDelays As System.Windows.Forms.Button
     Friend WithEvents tabResultant As System.Windows.Forms.TabPage
-    Friend WithEvents tabControlResultant As ns134.Control1
+    Friend WithEvents tabControlResultant As ns134.HideableTabControl
     Friend WithEvents tabResultantStages As System.Windows.Forms.TabPage
     Friend WithEvents tabResultantGreenperiods As System.Windows.Forms.TabPage
     Friend WithEvents dgvResultantStages As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents dgvResultantGreenPeriods As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
-    Friend WithEvents padlockControllerStream As ns141.PadlockControl
+    Friend WithEvents padlockControllerStream As PadlockControls.PadlockControl
     Friend WithEvents lblNoControllerStreams As System.Windows.Forms.Label
     Friend WithEvents lstControllerStreams As ns134.XNodeList
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel

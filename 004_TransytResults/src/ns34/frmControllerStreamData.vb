@@ -153,7 +153,7 @@ Partial Friend Class frmControllerStreamData
     Protected Overrides Sub OnRefreshData()
 
         'Update selected controller
-        _activeController = App.Base.UtilityRegistry.UtilSelection.method_0(dataFile, _activeController, padlockControllerStream, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.class309_23}))
+        _activeController = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _activeController, padlockControllerStream, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.class309_23}))
 
         Dim controllerStream As ControllerStream = Nothing
         ' controllerStream stays Nothing when there is no active element.
@@ -570,7 +570,7 @@ Partial Friend Class frmControllerStreamData
                 ' The Properties node becomes the selection, and the default editor opens on the
                 ' first selected element.
                 Me.dataFile.SelectedItems.method_5(Me, controllerStream.Properties)
-                App.Base.UtilityRegistry.UtilFormDisplayer.vmethod_1(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub
@@ -588,7 +588,7 @@ Partial Friend Class frmControllerStreamData
             If Not controllerStream Is Nothing Then
                 ' Same as the properties link, but selects the Optimisation node.
                 Me.dataFile.SelectedItems.method_5(Me, controllerStream.Optimisation)
-                App.Base.UtilityRegistry.UtilFormDisplayer.vmethod_1(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub

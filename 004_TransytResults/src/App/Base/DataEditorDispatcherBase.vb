@@ -16,8 +16,8 @@ Friend Class DataEditorDispatcherBase
         Dim bSelectDataEditorNode As Boolean = (editorOrGridMode = Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditorAndDataGrid)
 
         currentFile.SelectedItems.SetSelection(Me, dataItem)
-        If Not bSelectDataGridNode Then App.Managers.AppManagers.WindowManagerManager.GetWindowManager(currentFile).ShowDataEditor(False)
-        If bSelectDataGridNode Or bSelectDataEditorNode Then App.Managers.AppManagers.WindowManagerManager.GetWindowManager(currentFile).ShowDataGrid()
+        If Not bSelectDataGridNode Then App.Managers.AppManagers.WindowManagerManager.GetWindowManager(currentFile).GetDataEditor(False)
+        If bSelectDataGridNode Or bSelectDataEditorNode Then App.Managers.AppManagers.WindowManagerManager.GetWindowManager(currentFile).FocusOrCreateDataGrid()
     End Sub
 
     Public Overridable Function CreateAboutBox() As ns35.frmAboutBox

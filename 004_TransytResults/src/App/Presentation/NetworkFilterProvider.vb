@@ -58,7 +58,7 @@ Friend Class NetworkFilterProvider
         ' Only index 1 selects anything. Every other index returns an empty list.
         If lookupIndex = 1 Then
             Dim kindList As New List(Of DataItemKind)({DataItemKind.Collection}) ' get by label type
-            Dim filterResult As ActiveElement = UtilityRegistry.UtilSelection.GetActiveElement(df, Nothing, Nothing, kindList)
+            Dim filterResult As ActiveElement = UtilityRegistry.UtilSelection.ResolveSelection(df, Nothing, Nothing, kindList)
             Dim collectionToSelect As Collection = Nothing
 
             If filterResult IsNot Nothing Then

@@ -385,12 +385,12 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub OnUndoClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuRedo.Click, cmdRedo.ButtonClick
-        CurrentFile.UndoManager.method_6()
+        CurrentFile.UndoManager.Redo()
         CurrentFile.RaiseRefresh(True, Me)
     End Sub
 
     Private Sub OnRedoClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuUndo.Click, cmdUndo.ButtonClick
-        CurrentFile.UndoManager.method_5()
+        CurrentFile.UndoManager.Undo()
         CurrentFile.RaiseRefresh(True, Me)
     End Sub
 
@@ -399,7 +399,7 @@ Partial Public Class frmMain
     End Sub
 
     Protected Sub StoreUndoPoint()
-        CurrentFile.UndoManager.method_3(Localisation.Translator.Translate("[Manual undo point]"), True)
+        CurrentFile.UndoManager.StoreUndoPoint(Localisation.Translator.Translate("[Manual undo point]"), True)
     End Sub
 
     Private Sub OnCopySignalsClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuCopy.Click, cmdCopy.Click

@@ -193,13 +193,13 @@ Namespace FrameworkGui.Forms
 
     Private Sub EditAnalysisSetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAnalysisSet.Click
       If Not Me.IsRunning Then
-        UtilityRegistry.UtilFormDisplayer.DisplayElement(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, Nothing)
       End If
     End Sub
 
     Private Sub EditDemandSetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDemandSet.Click
       If Not Me.IsUpdateInProgress Then
-        UtilityRegistry.UtilFormDisplayer.DisplayElement(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.DemandSetManager.CurrentDataSet, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.DemandSetManager.CurrentDataSet, Nothing)
       End If
     End Sub
 
@@ -269,7 +269,7 @@ Namespace FrameworkGui.Forms
           End If
         End If
       End If
-      UtilityRegistry.UtilFormDisplayer.DisplayElement(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, ddmi, Nothing)
+      UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, ddmi, Nothing)
     End Sub
 
 #End Region

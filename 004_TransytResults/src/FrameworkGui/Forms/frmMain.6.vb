@@ -347,7 +347,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ShowAboutBox(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuAbout.Click
-        Dim frmAbout As frmAboutBox = UtilityRegistry.UtilFormDisplayer.vmethod_2()
+        Dim frmAbout As frmAboutBox = UtilityRegistry.UtilFormDisplayer.CreateAboutBox()
         frmAbout.ShowDialog()
         ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
         frmAbout.Dispose()

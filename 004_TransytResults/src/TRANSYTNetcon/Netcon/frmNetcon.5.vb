@@ -87,29 +87,29 @@ Partial Public Class frmNetcon
         ' sub-object is selected before its editor opens.
         Dim xLinkModelling As LinkModelling = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Modelling
         DataFile.SelectedItems.SelectItem(Me, xLinkModelling)
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkModelling, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkModelling, Nothing)
     End Sub
     Private Sub mnuLinkFlows_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLinkFlows.Click
         Dim xLinkFlows As LinkFlowSet = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Flows
         DataFile.SelectedItems.SelectItem(Me, xLinkFlows)
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkFlows, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkFlows, Nothing)
     End Sub
 
     Private Sub mnuEntrySource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEntrySource.Click
         Dim xLinkSources As LinkSources = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Sources
         DataFile.SelectedItems.SelectItem(Me, xLinkSources)
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkSources, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkSources, Nothing)
     End Sub
     Private Sub mnuGiveWayData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuGiveWayData.Click
         Dim xGiveWayData As LinkGiveWayData = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.GiveWayData
         DataFile.SelectedItems.SelectItem(Me, xGiveWayData)
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xGiveWayData, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xGiveWayData, Nothing)
     End Sub
 
     Private Sub mnuLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLink.Click
         Dim xLink As Link = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink
         DataFile.SelectedItems.SelectItem(Me, xLink)
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLink, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLink, Nothing)
     End Sub
 
     Private Sub mnuCopyPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyPedCrossing.Click
@@ -161,7 +161,7 @@ Partial Public Class frmNetcon
     Private Sub mnuPedCrossingProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingProperties.Click
         ' This acts on the current selection, not on the context menu Tag, so it shows whatever
         ' was selected when the menu opened.
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub mnuDeletePedCrossingBendHandle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingBendHandle.Click
@@ -220,7 +220,7 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub mnuPedCrossingSideProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingSideProperties.Click
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub mnuDeletePedCrossingConnector_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingConnector.Click
@@ -440,7 +440,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuLinkProperties_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuLinkProperties.Click
         ' This acts on the current selection, not on the context menu Tag.
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub mnuDeleteBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteBend.Click
         Dim xBend As IModelObject = CType(ctxLinkNode.Tag, NetconBend).Bend.XDataNodeItem
@@ -470,7 +470,7 @@ Partial Public Class frmNetcon
 
     Private Sub mnuNodeProperties_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuNodeProperties.Click
         ' This acts on the current selection, not on the context menu Tag.
-        UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub mnuStageSequenceDiagram_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuStageSequenceDiagram.Click

@@ -96,7 +96,7 @@ Partial Public Class frmNetcon
 
         ' Uses the first selected item rather than the menu's tag, so at least one item must be
         ' selected.
-        UtilityRegistry.UtilFormDisplayer.ShowEditor(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -197,7 +197,7 @@ Partial Public Class frmNetcon
 
         Dim lDataNodeItem = DirectCast(ctxODMatrix.Tag, DiagramElement).DiagramObject.XDataNodeItem
 
-        UtilityRegistry.UtilFormDisplayer.ShowEditor(dataFile,
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFile,
                                                      App_Options.EnumShowDataEditorOrGrid.Special,
                                                      lDataNodeItem,
                                                      Nothing)
@@ -279,7 +279,7 @@ Partial Public Class frmNetcon
         ' object.
         dataFile.SelectedItems.SetSelected(Me, lDatanodeItem)
 
-        UtilityRegistry.UtilFormDisplayer.ShowEditor(DataFileTransyt,
+        UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt,
                                                      AppHost2.SettingsFramework.DefaultEditor,
                                                      lDatanodeItem,
                                                      Nothing)

@@ -45,7 +45,7 @@ Partial Public Class frmTRANSYT
     Protected Overrides Sub OnViewReset()
 
         'Show editor
-        UtilityRegistry.UtilFormDisplayer.ShowEditorOrGrid(CurrentFile,
+        UtilityRegistry.UtilFormDisplayer.OpenItem(CurrentFile,
                                              AppHost2.SettingsFramework.DefaultEditor,
                                              DirectCast(CurrentFile, DataFileTransyt).TransytData.Network.NetworkOptions.NetworkTimings,
                                              Nothing)
@@ -250,7 +250,7 @@ Partial Public Class frmTRANSYT
         ' If no graph exists yet, one is added to the file, so opening the grid can change the
         ' data.
         If graph Is Nothing Then graph = DataModelUtilities.UtilDataModelModification.AddNewItem(Of CFPGraph)(file, file.TransytData.Options.Reporting.CFPGraphs, True, False)
-        UtilityRegistry.UtilFormDisplayer.ShowEditorOrGrid(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataGrid, graph, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataGrid, graph, Nothing)
     End Sub
 
     Protected Overrides Sub OnNewsRefreshed()

@@ -364,7 +364,7 @@ Partial Public Class frmTRANSYT
         ' element.
         file.SelectedItems.Select(Me, file.TransytData.Options.Units)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -374,7 +374,7 @@ Partial Public Class frmTRANSYT
 
         file.SelectedItems.Select(Me, file.TransytData.Options.Sorting)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -384,7 +384,7 @@ Partial Public Class frmTRANSYT
 
         file.SelectedItems.Select(Me, file.TransytData.Options.ModelAndResults)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -394,7 +394,7 @@ Partial Public Class frmTRANSYT
 
         file.SelectedItems.Select(Me, file.TransytData.Network.NetworkOptions.Economics)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 

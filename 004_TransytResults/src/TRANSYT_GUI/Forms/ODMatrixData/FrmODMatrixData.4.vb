@@ -137,7 +137,7 @@ Partial Public Class frmODMatrixData
          dmJourneyTime.UseDerivedDimensions = False
          dmJourneyTime.DecimalPlaces = TrackBar1.Value
          dmJourneyTime.ScaleFactor = 1.0
-         dmJourneyTime.SetMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
+         dmJourneyTime.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
       Else
          ' The grid is only rebuilt while its tab is selected. Otherwise it is just disabled.
          dmJourneyTime.Enabled = False
@@ -202,7 +202,7 @@ Partial Public Class frmODMatrixData
          dmJourneyDist.DecimalPlaces = TrackBar1.Value
          dmJourneyDist.ScaleFactor = 1.0
          ' The grid takes its decimal places from TrackBar1, the same as the journey time grid.
-         dmJourneyDist.SetMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
+         dmJourneyDist.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
       Else
          dmJourneyDist.Enabled = False
       End If

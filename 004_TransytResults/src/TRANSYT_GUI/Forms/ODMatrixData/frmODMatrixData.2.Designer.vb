@@ -9,7 +9,7 @@ Partial Class frmODMatrixData
     Friend WithEvents chkAutoCalculate As ns135.XmlCheckboxField
     Friend WithEvents lblNotAutoGenerate As Label
     Friend WithEvents SplitContainer1 As SplitContainer
-    Friend WithEvents TabFlows As ns134.Control1
+    Friend WithEvents TabFlows As ns134.HideableTabControl
     Friend WithEvents tabInput As TabPage
     Friend WithEvents tabControlFlows As TabControl
     Friend WithEvents tabFlowsCars As TabPage

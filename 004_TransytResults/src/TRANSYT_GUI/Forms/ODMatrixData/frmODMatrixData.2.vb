@@ -35,11 +35,11 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             ' Translate the forms user interface.
             Localisation.Translator.TranslateFormAndComponents(Me, _components)
             'Initialise Objects
-            dmFlowEntry.Initialize(dataFileIn)
-            dmFlowResultant.Initialize(dataFileIn)
+            dmFlowEntry.SetDataFile(dataFileIn)
+            dmFlowResultant.SetDataFile(dataFileIn)
 
-            dmJourneyTime.Initialize(dataFileIn)
-            dmJourneyDist.Initialize(dataFileIn)
+            dmJourneyTime.SetDataFile(dataFileIn)
+            dmJourneyDist.SetDataFile(dataFileIn)
 
             dgvPaths.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             ' With manual selection the grid shows only the items it is given, such as the
@@ -370,7 +370,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             'Update the items that will be affected by a change to the selected matrix location
 
 
-            _originSet = App.Base.UtilityRegistry.UtilSelection.SelectDataNode(dataFile, _originSet, padlockODMatrix,
+            _originSet = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _originSet, padlockODMatrix,
                                                                      New List(Of App.FileLoading.DataItemKind) From
                                                                          {
                                                                              App.FileLoading.DataItemKind.ODMatrixLocation

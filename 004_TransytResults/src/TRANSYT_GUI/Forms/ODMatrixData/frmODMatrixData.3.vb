@@ -153,7 +153,7 @@ Partial Public Class frmODMatrixData
                     Throw New NotImplementedException("Unknown Tab Page!")
             End Select
 
-            dgvPaths.SetDataSourceManager(documentPaths)
+            dgvPaths.SetDatagridFields(documentPaths)
             dgvPaths.DisplayBreadcrumbDepth = 1
 
             ' Limits the rows to the paths chosen above. On the "All" tab that is every path in
@@ -544,7 +544,7 @@ Partial Public Class frmODMatrixData
             dmFlowEntry.AutoResize = False
             dmFlowEntry.ZoomPercent = TrackBar1.Value
             dmFlowEntry.ColumnWidthFactor = 1
-            dmFlowEntry.LoadMatrix(streams, flowContainersData, 8, "22222", MarkerStyle.Input, MarkerStyle.Input, True)
+            dmFlowEntry.ApplyMatrixData(streams, flowContainersData, 8, "22222", MarkerStyle.Input, MarkerStyle.Input, True)
         Else
             dmFlowEntry.Enabled = False
         End If
@@ -571,7 +571,7 @@ Partial Public Class frmODMatrixData
             dmFlowResultant.AutoResize = False
             dmFlowResultant.ZoomPercent = TrackBar1.Value
             dmFlowResultant.ColumnWidthFactor = 2
-            dmFlowResultant.LoadResultMatrix(
+            dmFlowResultant.ApplyStyledMatrix(
                 nodes,
                 flowResults,
                 8,

@@ -246,7 +246,7 @@ Public Class frmTimeDistance
             ' method_0.
             Dim typeTypeList As List(Of App.FileLoading.DataItemKind) = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.class309_12, App.FileLoading.DataItemKind.class309_16}
 
-            If App.Base.UtilityRegistry.UtilSelection.method_0(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
+            If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
                 list.Add(item)
 
@@ -254,14 +254,14 @@ Public Class frmTimeDistance
 
             typeTypeList = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.class309_27}
 
-            If App.Base.UtilityRegistry.UtilSelection.method_0(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
+            If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
                 list2.Add(item)
 
             End If
 
             typeTypeList = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.class309_30, App.FileLoading.DataItemKind.class309_32}
-            If App.Base.UtilityRegistry.UtilSelection.method_0(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
+            If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
                 list3.Add(item)
 
