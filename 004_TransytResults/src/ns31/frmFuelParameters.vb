@@ -29,7 +29,7 @@ Friend Class frmFuelParameters
 
         dgvFuelYear.SetDataTable(dataFile)
 
-        RefreshData(True, Me)
+        OnRefresh(True, Me)
     End Sub
 
     Protected Overrides Sub SetupControls()

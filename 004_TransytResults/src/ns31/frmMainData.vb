@@ -60,8 +60,8 @@ Partial Friend Class frmMainData
         OnRefresh(True, Me)
     End Sub
 
-    Protected Overrides Sub OnInitialize()
-        MyBase.OnInitialize()
+    Protected Overrides Sub SetupControls()
+        MyBase.SetupControls()
     End Sub
 
 
@@ -162,17 +162,17 @@ Partial Friend Class frmMainData
         ' be Nothing, and then nothing is reloaded.
         If Not tabPage Is Nothing Then
             If tabPage.Name = tabResults.Name Then
-                RefreshData()
+                RefreshXmlScalarBinds(tabResults)
             End If
         End If
 
         ' Rebinds the scalar fields after the visibility and size changes above.
-        RefreshXmlScalarBinds2(Me)
+        RefreshXmlScalarBinds(Me)
 
     End Sub
 
     ''' <summary> handles the main refresh sub </summary>
-    Protected Overrides Sub RefreshView()
+    Protected Overrides Sub OnRefreshData()
         UpdateSectionVisibility(tabControlMain.SelectedTab)
     End Sub
 

@@ -84,13 +84,13 @@ Partial Class frmLinkData
 
         LinkFlowDiagram1.SetDataFile(dataFileIn)
 
-        ' The constructor passes True here, while tab changes call UpdateCommonData with False.
-        UpdateCommonData(True, Me)
+        ' The constructor passes True here, while tab changes call OnRefresh with False.
+        OnRefresh(True, Me)
 
     End Sub
 
-    Protected Overrides Sub OnPrepare()
-        MyBase.OnPrepare()
+    Protected Overrides Sub SetupControls()
+        MyBase.SetupControls()
 
     End Sub
 
@@ -140,7 +140,7 @@ Partial Class frmLinkData
 
     Private Sub CopyCurrentLink(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         If _selectionHolder IsNot Nothing Then
-            ' The cast holds because selection is limited to Link items in RefreshContent.
+            ' The cast holds because selection is limited to Link items in OnRefreshData.
             CreateLink(CType(_selectionHolder.DataNode, TRANSYTDataModel.TRANSYTData.Link))
         End If
     End Sub
@@ -149,7 +149,7 @@ Partial Class frmLinkData
         Return section.Subheading
     End Function
 
-    Protected Overrides Sub RefreshContent()
+    Protected Overrides Sub OnRefreshData()
         ' Re-resolves the current link on every refresh. Only Link items can be selected, and the
         ' padlock state decides whether the previous selection is kept, so everything below uses
         ' this holder.
@@ -253,7 +253,7 @@ Partial Class frmLinkData
         lblNoLinks.Visible = False
         tabControlMain.Visible = True
 
-        ' Precondition: newSelectedLink is not Nothing. RefreshContent calls this only for a
+        ' Precondition: newSelectedLink is not Nothing. OnRefreshData calls this only for a
         ' non-null link, and the UniqueID and section lookups below dereference it without checks.
         If PadlockControl1.Locked Then
             Me.Text = String.Format(Localisation.Translator.Translate("Links - Locked to Link {0}"), newSelectedLink.UniqueID.Value)
@@ -358,7 +358,7 @@ Partial Class frmLinkData
             Next
         End If
 
-        SetCommonDataGroupEnabling(Me)
+        RefreshXmlScalarBinds(Me)
 
     End Sub
 
@@ -366,11 +366,11 @@ Partial Class frmLinkData
     ''' Locking or unlocking changes which link may be selected, so the whole form is refreshed.
     ''' </summary>
     Private Sub RefreshLinks() Handles PadlockControl1.StateChanged
-        RefreshContent()
+        OnRefreshData()
     End Sub
 
     Private Sub OnMainTabSelected(sender As Object, e As TabControlEventArgs) Handles tabControlMain.Selected
-        UpdateCommonData(False, Me)
+        OnRefresh(False, Me)
     End Sub
 
     Private Sub ShowHelpMessage(sender As Object, e As EventArgs)

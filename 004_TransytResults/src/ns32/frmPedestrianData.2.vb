@@ -69,9 +69,9 @@ Partial Friend Class frmPedestrianData
 
     End Sub
 
-    Protected Overrides Sub ApplyBaseSetup()
+    Protected Overrides Sub SetupControls()
 
-        MyBase.ApplyBaseSetup()
+        MyBase.SetupControls()
 
     End Sub
 
@@ -106,7 +106,7 @@ Partial Friend Class frmPedestrianData
 
     End Function
 
-    Protected Overrides Sub RefreshContent()
+    Protected Overrides Sub OnRefreshData()
 
         ' Re-resolves the active element on every refresh; only the PedestrianCrossing kind is
         ' requested, and the padlock is passed in so its state is part of the lookup.
@@ -126,7 +126,7 @@ Partial Friend Class frmPedestrianData
         ' changed from the list.
         Me.lstCrossings.Enabled = Not padlockCrossing.Locked
 
-        Me.SetEditedItem("LINK", selectedCrossing)
+        Me.SetSelectedItem("LINK", selectedCrossing)
 
         ' Falls back to the no-crossing view when nothing is selected, including when the active
         ' element resolves to Nothing.
@@ -154,7 +154,7 @@ Partial Friend Class frmPedestrianData
     ''' </summary>
     Private Sub RefreshCrossings() Handles padlockCrossing.StateChanged
 
-        Me.RefreshContent()
+        Me.OnRefreshData()
 
     End Sub
 

@@ -194,7 +194,7 @@ Namespace ns33
             Me.XNodeList1.LoadItems(dataFileTransyt.TransytData.Network.GetTrafficStreams, currentTrafficStream, AddressOf XNodeList1_Text)
             Me.XNodeList1.Enabled = Not Me.padlockTrafficStream.Locked
 
-            Me.UpdateParentDisplay("TRAFFICSTREAM", currentTrafficStream)
+            Me.SetSelectedItem("TRAFFICSTREAM", currentTrafficStream)
 
             Dim giveWayItems As IEnumerable(Of IModelObject) = Nothing
             If currentTrafficStream IsNot Nothing Then
@@ -269,12 +269,12 @@ Namespace ns33
                 If TypeOf selectedGiveWayMovementItem Is TransytResults.AllMovements Then
                     Me.tblAllMovement.Visible = True
                     Me.tblMovement.Visible = False
-                    Me.UpdateParentDisplay("ALLMOVEMENTS", selectedGiveWayMovementItem)
+                    Me.SetSelectedItem("ALLMOVEMENTS", selectedGiveWayMovementItem)
 
                 ElseIf TypeOf selectedGiveWayMovementItem Is TRANSYTDataModel.TRANSYTData.Movement Then
                     Me.tblAllMovement.Visible = False
                     Me.tblMovement.Visible = True
-                    Me.UpdateParentDisplay("MOVEMENT", selectedGiveWayMovementItem)
+                    Me.SetSelectedItem("MOVEMENT", selectedGiveWayMovementItem)
 
                 Else
                     ' *** Not Reachable
@@ -498,16 +498,16 @@ Namespace ns33
 
             ' RefreshDataGrid runs first, then each stream grid is redrawn with the node lists
             ' just assigned above.
-            Me.RefreshDataGrid(Me)
+            Me.RefreshXmlScalarBinds(Me)
 
-            Me.dgvFlowsMain.RefreshGrid(False)
-            Me.dgvFlowsUpstream.RefreshGrid(False)
-            Me.dgvFlowsEntry.RefreshGrid(False)
-            Me.dgvLanes.RefreshGrid(False)
-            Me.dgvQuickFlares.RefreshGrid(False)
-            Me.dgvNormalPerPath.RefreshGrid(False)
-            Me.dgvBusPerPath.RefreshGrid(False)
-            Me.dgvTramPerPath.RefreshGrid(False)
+            Me.dgvFlowsMain.RefreshGrid()
+            Me.dgvFlowsUpstream.RefreshGrid()
+            Me.dgvFlowsEntry.RefreshGrid()
+            Me.dgvLanes.RefreshGrid()
+            Me.dgvQuickFlares.RefreshGrid()
+            Me.dgvNormalPerPath.RefreshGrid()
+            Me.dgvBusPerPath.RefreshGrid()
+            Me.dgvTramPerPath.RefreshGrid()
 
         End Sub
 

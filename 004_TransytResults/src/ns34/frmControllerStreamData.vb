@@ -145,8 +145,8 @@ Partial Friend Class frmControllerStreamData
     ''' Set up the form details
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Overrides Sub OnBeforeRefresh()
-        MyBase.OnBeforeRefresh()
+    Protected Overrides Sub SetupControls()
+        MyBase.SetupControls()
 
     End Sub
 
@@ -167,7 +167,7 @@ Partial Friend Class frmControllerStreamData
         Me.lstControllerStreams.Enabled = Not (Me.padlockControllerStream.Locked)
         ' The key matches the LIST:CONTROLLERSTREAM prefix in this form's field tags. Nothing is
         ' passed when no stream is active.
-        Me.method_12("CONTROLLERSTREAM", controllerStream)
+        Me.SetSelectedItem("CONTROLLERSTREAM", controllerStream)
 
         If Not controllerStream Is Nothing Then
             Me.ShowControllerStream(controllerStream)

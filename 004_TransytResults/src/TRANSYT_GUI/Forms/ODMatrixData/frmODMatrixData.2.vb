@@ -65,13 +65,13 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
 
             lstOdmatrix.SetDataFile(Me.dataFile)
 
-            Me.changeControlsAttachedToSelection(True, Me)
+            Me.OnRefresh(True, Me)
         End Sub
 
         ''' <summary>
         ''' Clears the flag so the next copy or paste asks again whether to use all matrices.
         ''' </summary>
-        Public Overrides Sub ResetPasteFlag()
+        Public Overrides Sub ResetFormState()
 
             Me._pasteAllMatrices = False
 
@@ -109,7 +109,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             End Get
         End Property
 
-        Public Overrides Sub PasteClipboardData(Optional ByVal bUserAllSelectedItems As Boolean = False)
+        Public Overrides Sub PasteData(Optional ByVal bUserAllSelectedItems As Boolean = False)
 
             Dim selectedMatrices As List(Of ODMatrix) = BuildMatrixList(bUserAllSelectedItems)
 
@@ -240,7 +240,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
 
                 Dim selectedMatrix As ODMatrix = CType(_originSet.DataNode, ODMatrix)
 
-                ' _pasteAllMatrices marks that the user was already asked. Until ResetPasteFlag
+                ' _pasteAllMatrices marks that the user was already asked. Until ResetFormState
                 ' clears it, later calls reuse the stored _copyAllChoice without asking again.
                 If Not _pasteAllMatrices Then
 
@@ -365,7 +365,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             End Get
         End Property
 
-        Protected Overrides Sub RefreshMatrixView()
+        Protected Overrides Sub OnRefreshData()
 
             'Update the items that will be affected by a change to the selected matrix location
 
@@ -388,7 +388,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             lstOdmatrix.Enabled = Not padlockODMatrix.Locked
 
             'Update the title of the current tab
-            SetSelectedGroupTitle("ODMATRIX", SelectedODMatrixLocation)
+            SetSelectedItem("ODMATRIX", SelectedODMatrixLocation)
 
             If SelectedODMatrixLocation IsNot Nothing Then
                 SetInputs(SelectedODMatrixLocation)
@@ -451,7 +451,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
         ''' padlock.
         ''' </summary>
         Private Sub RefreshCurrentMatrix() Handles padlockODMatrix.StateChanged
-            RefreshMatrixView()
+            OnRefreshData()
         End Sub
 
         Private Sub OnTabControlSelectedIndexChanged(sender As Object, e As EventArgs) _
@@ -461,13 +461,13 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
 
             ' Tab changes do not update the controls while there are unsaved edits.
             If Not _isDirty Then
-                changeControlsAttachedToSelection(False, sender)
+                OnRefresh(False, sender)
             End If
         End Sub
 
 
         Private Sub OnTabControlSelectionRefresh(sender As Object, e As EventArgs) Handles TrackBar1.Scroll
-            changeControlsAttachedToSelection(False, sender)
+            OnRefresh(False, sender)
         End Sub
 
         Private Sub UpdateLocationsGrid(ByVal matrix As ODMatrix)
