@@ -33,8 +33,8 @@ Namespace TransytSorting
             'Get links
             Dim link1 As TRANSYTDataModel.TRANSYTData.Link
             Dim link2 As TRANSYTDataModel.TRANSYTData.Link
-            link1 = App.FileLoading.DataFileUtilities.UtilItemFinding.FindItemByKey(x, App.FileLoading.DataItemKind.class309_12, False, False)
-            link2 = App.FileLoading.DataFileUtilities.UtilItemFinding.FindItemByKey(y, App.FileLoading.DataItemKind.class309_12, False, False)
+            link1 = App.FileLoading.DataFileUtilities.UtilItemFinding.FindItemByKey(x, App.FileLoading.DataItemKind.Link, False, False)
+            link2 = App.FileLoading.DataFileUtilities.UtilItemFinding.FindItemByKey(y, App.FileLoading.DataItemKind.Link, False, False)
             ' Both items must resolve to a link; one non-link item aborts the whole sort.
             If link1 Is Nothing Or link2 Is Nothing Then
                 Throw New ArgumentException("Not a Link!")

@@ -153,7 +153,7 @@ Partial Friend Class frmControllerStreamData
     Protected Overrides Sub OnRefreshData()
 
         'Update selected controller
-        _activeController = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _activeController, padlockControllerStream, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.class309_23}))
+        _activeController = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _activeController, padlockControllerStream, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.ControllerStream}))
 
         Dim controllerStream As ControllerStream = Nothing
         ' controllerStream stays Nothing when there is no active element.

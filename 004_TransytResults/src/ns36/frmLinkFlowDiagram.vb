@@ -30,7 +30,7 @@ Friend Class frmLinkFlowDiagram
     ''' <summary>
     ''' Searched in this order. The first kind found for the selection is the one the diagram shows.
     ''' </summary>
-    Dim _diagramItemKinds As DataItemKind() = {DataItemKind.class309_12, DataItemKind.class309_15}
+    Dim _diagramItemKinds As DataItemKind() = {DataItemKind.Link, DataItemKind.TrafficStream}
 
     Public Overrides ReadOnly Property CanCopy() As Boolean
         Get

@@ -630,7 +630,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Private Function GetSelectedControllerStream() As TRANSYTDataModel.TRANSYTData.ControllerStream
 
-        Dim selected = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me, Nothing, Nothing, New List(Of App.FileLoading.DataItemKind)({App.FileLoading.DataItemKind.class309_23}))
+        Dim selected = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me, Nothing, Nothing, New List(Of App.FileLoading.DataItemKind)({App.FileLoading.DataItemKind.ControllerStream}))
         Dim ret As TRANSYTDataModel.TRANSYTData.ControllerStream = Nothing
         If selected IsNot Nothing Then ret = Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(selected.DataNode)
         Return ret

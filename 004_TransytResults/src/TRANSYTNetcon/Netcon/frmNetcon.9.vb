@@ -482,9 +482,9 @@ Partial Public Class frmNetcon
 
         If NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ValueComparison AndAlso dataFile.SelectedItems.ActiveDataField IsNot Nothing Then
             Dim kinds As New List(Of DataItemKind)
-            kinds.Add(DataItemKind.Kind12)
-            kinds.Add(DataItemKind.Kind15)
-            kinds.Add(DataItemKind.Kind19)
+            kinds.Add(DataItemKind.Link)
+            kinds.Add(DataItemKind.TrafficStream)
+            kinds.Add(DataItemKind.PedestrianCrossing)
             ' Searches from the field's parent for the nearest object of one of these three kinds.
             Dim owner As IModelObject = DataFileUtilities.UtilItemFinding.FindRequiredItem(Me.dataFile, dataFile.SelectedItems.ActiveDataField.Parent, kinds, False, False)
             If owner IsNot Nothing Then

@@ -373,7 +373,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             _originSet = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _originSet, padlockODMatrix,
                                                                      New List(Of App.FileLoading.DataItemKind) From
                                                                          {
-                                                                             App.FileLoading.DataItemKind.ODMatrixLocation
+                                                                             App.FileLoading.DataItemKind.ODMatrix
                                                                          })
             Dim SelectedODMatrixLocation As ODMatrix = Nothing
             If Not _originSet Is Nothing Then

@@ -317,7 +317,7 @@ Partial Class frmTimeDistance
         Me.pdlMain.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
         Me.pdlMain.Cursor = System.Windows.Forms.Cursors.Hand
         Me.pdlMain.Dock = System.Windows.Forms.DockStyle.Right
-        Me.pdlMain.IconSize = PadlockControls.PadlockControl.PadlockIconSize.const_2
+        Me.pdlMain.IconSize = PadlockControls.PadlockControl.PadlockIconSize.Small
         Me.pdlMain.Location = New System.Drawing.Point(601, 3)
         Me.pdlMain.LockedTooltip = "The screen is locked to the current item.  Click the padlock again to unlock it."
         Me.pdlMain.Name = "pdlMain"

@@ -244,7 +244,7 @@ Public Class frmTimeDistance
 
             ' Each item is tested against all three kind groups, with pdlMain passed along to
             ' method_0.
-            Dim typeTypeList As List(Of App.FileLoading.DataItemKind) = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.class309_12, App.FileLoading.DataItemKind.class309_16}
+            Dim typeTypeList As List(Of App.FileLoading.DataItemKind) = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.Link, App.FileLoading.DataItemKind.PathSegment}
 
             If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
@@ -252,7 +252,7 @@ Public Class frmTimeDistance
 
             End If
 
-            typeTypeList = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.class309_27}
+            typeTypeList = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.Collection}
 
             If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
@@ -260,7 +260,7 @@ Public Class frmTimeDistance
 
             End If
 
-            typeTypeList = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.class309_30, App.FileLoading.DataItemKind.class309_32}
+            typeTypeList = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.ODMatrixPath, App.FileLoading.DataItemKind.AssignmentMatrixPath}
             If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
 
                 list3.Add(item)
@@ -278,8 +278,8 @@ Public Class frmTimeDistance
 
         End If
 
-        ' Only the first non-empty group is passed: class309_30/32, then class309_27, then
-        ' class309_12/16. One item can land in more than one list.
+        ' Only the first non-empty group is passed: OD and assignment paths, then collections, then
+        ' links and path segments. One item can land in more than one list.
         If list3.Count > 0 Then
 
             ctlGraph.ItemController.method_1(list3, timeSegment)
