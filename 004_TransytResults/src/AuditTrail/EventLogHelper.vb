@@ -20,14 +20,14 @@ Namespace AuditTrail
                 ' The undo text is the event name followed by the sets text, for example "Turning
                 ' on ... [A1,D2]".
                 dataFile.UndoManager.StoreUndoPoint(String.Format("{0} {1}", eventName, activeSets), False)
-                dataFile.EventLogManager.AddEventToCurrentLog(eventName, eventDescription, activeSets, eventType)
+                dataFile.EventLogManager.LogEventAsCurrentUser(eventName, eventDescription, activeSets, eventType)
             End If
         End Sub
 
         Public Shared Sub LogEventWithDetails(dataFile As DataFile, eventName As String, eventDescription As String, eventType As EnumEventType, details As String)
             Dim activeSets As String = GetActiveSetsText(dataFile)
             dataFile.UndoManager.StoreUndoPoint(String.Format("{0} {1}", eventName, activeSets), False)
-            dataFile.EventLogManager.AddEventWithDetailsToCurrentLog(eventName, eventDescription, activeSets, eventType, details)
+            dataFile.EventLogManager.LogEventAsUser(eventName, eventDescription, activeSets, eventType, details)
         End Sub
 
         Public Shared Sub LogEventWithoutLineBreaks(dataFile As DataFile, undoText As String, eventName As String, eventDescription As String)
@@ -35,13 +35,13 @@ Namespace AuditTrail
             ' Only CR-LF pairs are removed, and only from the undo text. The log keeps eventName
             ' unchanged.
             dataFile.UndoManager.StoreUndoPoint(String.Format("{0} {1}", undoText.Replace(vbCrLf, ""), activeSets), False)
-            dataFile.EventLogManager.AddEventToCurrentLog(eventName, eventDescription, activeSets, EnumEventType.None)
+            dataFile.EventLogManager.LogEventAsCurrentUser(eventName, eventDescription, activeSets, EnumEventType.None)
         End Sub
 
         Public Shared Sub LogEventWithUndo(dataFile As DataFile, eventName As String, eventDescription As String, networkFile As INetworkFile)
             Dim activeSets As String = GetActiveSetsText(dataFile)
             dataFile.UndoManager.StoreUndoPointData(String.Format("{0} {1}", eventName, activeSets), networkFile)
-            dataFile.EventLogManager.AddEventToCurrentLog(eventName, eventDescription, activeSets, EnumEventType.None)
+            dataFile.EventLogManager.LogEventAsCurrentUser(eventName, eventDescription, activeSets, EnumEventType.None)
         End Sub
 
         ''' <summary>
@@ -49,7 +49,7 @@ Namespace AuditTrail
         ''' </summary>
         Public Shared Sub LogEventOnly(dataFile As DataFile, eventName As String, eventDescription As String, Optional eventType As EnumEventType = EnumEventType.None)
             Dim activeSets As String = GetActiveSetsText(dataFile)
-            dataFile.EventLogManager.AddEventToCurrentLog(eventName, eventDescription, activeSets, eventType)
+            dataFile.EventLogManager.LogEventAsCurrentUser(eventName, eventDescription, activeSets, eventType)
         End Sub
 
         ''' <summary>
