@@ -152,7 +152,7 @@ Namespace ns33
             Me.lstMovements.SetDataFile(Me.dataFile)
 
             Me.XNodeList1.SetDataFile(dataFile)
-            Me.LinkFlowDiagram1.LinkFlowDiagram1_Constructor(dataFileIn)
+            Me.LinkFlowDiagram1.SetDataFile(dataFileIn)
 
             ' ItemBaseType is set on every grid except dgvConflicts, whose rows are conflicts
             ' under a movement.
@@ -323,9 +323,9 @@ Namespace ns33
                 Me.dgvFlowsEntry.Visible = True
             End If
 
-            ' InitDiagram is called even when currentTrafficStream is Nothing, so the diagram is
+            ' SetSelectedLink is called even when currentTrafficStream is Nothing, so the diagram is
             ' reset along with the rest of the window.
-            Me.LinkFlowDiagram1.InitDiagram(currentTrafficStream)
+            Me.LinkFlowDiagram1.SetSelectedLink(currentTrafficStream)
 
             If currentTrafficStream IsNot Nothing Then
                 Me.UpdateDisplay(currentTrafficStream, selectedGiveWayMovementItem)

@@ -21,7 +21,7 @@ Friend Class frmLinkFlowDiagram
         InitializeComponent_2()
 
         ' Add any initialization after the InitializeComponent() call.
-        Me.FlowDiagram1.method_0(dataFileIn)
+        Me.FlowDiagram1.SetDataFile(dataFileIn)
         ' FlowDiagram1 is given the data file before the first update, so the window opens showing
         ' the current selection.
         Me.UpdateDiagram()
@@ -39,7 +39,7 @@ Friend Class frmLinkFlowDiagram
     End Property
 
     Public Overrides Function CopyData(Optional ByVal allDemandSets As Boolean = False) As String
-        Me.FlowDiagram1.method_14()
+        Me.FlowDiagram1.CopyToClipboard()
         ' Always returns an empty string, whatever allDemandSets is.
         Return ""
     End Function
@@ -66,7 +66,7 @@ Friend Class frmLinkFlowDiagram
         End If
 
         ' Called even when currentItem is Nothing.
-        Me.FlowDiagram1.method_2(currentItem)
+        Me.FlowDiagram1.SetSelectedLink(currentItem)
     End Sub
 
     Private Function FindDiagramItem(ByVal selectedItem As IModelObject) As IModelObject
