@@ -327,7 +327,7 @@ Partial Class frmLinkData
             dgvFlowUpstreams.Visible = True
         End If
 
-        dgvLanes.CurrentItemSet.FilterItemsNodeList = newSelectedLink.Lanes.Lane
+        dgvLanes.CurrentItemSet.FilterItemsNodeList = newSelectedLink.Lanes.Lanes
         ' Flows is a single object, so it is wrapped in a one-item list to give the grid exactly
         ' one row.
         dgvFlow.CurrentItemSet.FilterItemsNodeList = New List(Of Core.IModelObject)(New Core.IModelObject() {newSelectedLink.Flows})
