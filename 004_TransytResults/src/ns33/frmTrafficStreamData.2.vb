@@ -425,7 +425,7 @@ Namespace ns33
 
                 ' With no give-way item, the grid is disabled and the message is shown in place of
                 ' rows.
-                Me.dgvConflicts.FilterString = Translator.Translate("No downstream movements / connectors exist")
+                Me.dgvConflicts.DefaultGridString = Translator.Translate("No downstream movements / connectors exist")
 
             ElseIf TypeOf giveWayItem Is TransytResults.AllMovements Then
                 Dim fullSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.GetSchema("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/AllMovements/Conflict")

@@ -37,7 +37,7 @@ Partial Public Class DataGridFileBound
     End Sub
 
     Public Sub Bind(ByVal file As DataFile, ByVal itemSet As FilteredGridItems)
-        Me.method_2(file)
+        Me.SetDataFile(file)
         _currentItemSet = itemSet
         ' Assigning the WithEvents field hooks ActiveDataItemsChanged on the new item set and
         ' unhooks any previous one. Bind does not refresh the grid.

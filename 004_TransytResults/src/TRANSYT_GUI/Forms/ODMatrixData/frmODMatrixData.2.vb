@@ -49,14 +49,14 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             dgvLocations.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
 
-            Me.dmFlowEntry.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
-            Me.dmFlowResultant.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dmFlowEntry.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dmFlowResultant.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
 
-            Me.dmJourneyTime.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
-            Me.dmJourneyDist.NoDataMessage = Localisation.Translator.Translate("Display ODMatrix Distances Disabled.")
+            Me.dmJourneyTime.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dmJourneyDist.DefaultGridString = Localisation.Translator.Translate("Display ODMatrix Distances Disabled.")
 
-            Me.dgvPaths.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
-            Me.dgvLocations.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dgvPaths.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dgvLocations.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
 
             'Set the Tab to show the input data.
             Me.TabFlows.SelectedTab = Me.tabInput
