@@ -122,8 +122,8 @@ Friend Class XMLTextbox
         'Ensure multi-line scollbars are disabled by default - to prevent initialisation problems
         InputBox.ScrollBars = System.Windows.Forms.ScrollBars.None
 
-        ' Any value other than const_0 gives the single-line layout.
-        If Me.enum76_0 <> XMLControl.Enum76.const_0 Then
+        ' Any size other than Compact gives the single-line layout.
+        If Me._fontSizeMode <> XMLControl.FontSizeMode.Compact Then
 
             'Resize the text area for the different text editing mode - Single Line
             InputBox.Font = _singleLineFont
