@@ -443,9 +443,9 @@ Friend Class XMLControl
         End If
 
         Select Case _validator.GetCurrentInfoIcon
-            Case InfoIconState.AnalysisInherited, InfoIconState.AnalysisUniform, InfoIconState.AnalysisLocked
+            Case InfoIconState.AnalysisInherited, InfoIconState.AnalysisUniform, InfoIconState.AnalysisIndependent
                 _validator.AddToAnalysisSet()
-            Case InfoIconState.DemandInherited, InfoIconState.DemandUniform, InfoIconState.DemandLocked
+            Case InfoIconState.DemandInherited, InfoIconState.DemandUniform, InfoIconState.DemandIndependent
                 _validator.AddToDemandSet()
         End Select
     End Sub

@@ -52,7 +52,7 @@ Friend Class XMLDropdown
         ' The combo fills the width the label, the icons and a 5 px gap leave. For example, width
         ' 300, label 50 and icons 20 give 225.
         _combo.Bounds() = New Rectangle(_label.Width, 0, Me.Width - (_label.Width + IconsWidth + 5), _label.Height)
-        If _displaySize = ControlDisplaySize.Small Then
+        If _fontSizeMode = FontSizeMode.Compact Then
             _combo.Font = _smallFont
         Else
             _combo.Font = _regularFont

@@ -238,7 +238,7 @@ Friend Class XMLTextbox
             '  this page.
 
             ' Get the current tab page
-            Dim tmpControl As Control = Me.Parent
+            Dim tmpControl As System.Windows.Forms.Control = Me.Parent
             Dim tmpFound As Boolean = False
             Dim tmpTabPage As TabPage = Nothing
 
