@@ -17,7 +17,7 @@ Namespace TransytResults
 Public Class QueueResults
     Implements IDisposable, IModelObject, IResultsFile
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As ErrorResultsContainer
     Private ReadOnly _Schema As SchemaElement
@@ -32,7 +32,7 @@ Public Class QueueResults
             Return _Parent
         End Get
     End Property
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
@@ -102,7 +102,7 @@ Public Class QueueResults
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -209,8 +209,8 @@ Public Class QueueResults
     ''' The original sender is passed through unchanged, so listeners see which field changed, not
     ''' this container.
     ''' </summary>
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _ResultsFilename.DataChanged, _FilePresent.DataChanged, _ResultItems.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _ResultsFilename.DataChangedEvent, _FilePresent.DataChangedEvent, _ResultItems.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 End Class
 
@@ -221,7 +221,7 @@ End Class
 Public Class QueueResultItem
     Implements IDisposable, IModelObject, IHasIndex, IMembershipItem, INamedItem, IResultItem 'result item
 
-    Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As QueueResults
     Private ReadOnly _Schema As SchemaElement
@@ -236,14 +236,14 @@ Public Class QueueResultItem
             Return _Parent
         End Get
     End Property
-    Public ReadOnly Property Schema As SchemaElement
+    Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return _Schema
         End Get
     End Property
 
     Private _ItemInCollection As Boolean = False
-    Public Property IsInCollection As Boolean Implements IHasIndex.IsInCollection
+    Public Property IsInCollection As Boolean Implements IMembershipItem.IsInCollection
         Get
             Return _ItemInCollection
         End Get
@@ -254,7 +254,7 @@ Public Class QueueResultItem
 
     Private WithEvents _AttIndex As ResultIntField
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Index As ResultIntField
+    Public ReadOnly Property Index As ResultIntField Implements IHasIndex.Index
         Get
             Return _AttIndex
         End Get
@@ -262,7 +262,7 @@ Public Class QueueResultItem
 
     Private WithEvents _Name As MetaString
     <CollectionItem(True, False)> _
-    Public ReadOnly Property Name As MetaString Implements IResultItem.Name
+    Public ReadOnly Property Name As MetaString Implements IResultItem.Name, INamedItem.Name
         Get
             Return _Name
         End Get
@@ -330,7 +330,7 @@ Public Class QueueResultItem
     End Sub
 
     Private _IsDisposed As Boolean
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -441,8 +441,8 @@ Public Class QueueResultItem
         End If
     End Sub
 
-    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChanged, _Name.DataChanged, _Multiplier.DataChanged, _Present.DataChanged, _Result.DataChanged
-        RaiseEvent DataChanged(sender, args)
+    Private Sub OnChildDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Name.DataChangedEvent, _Multiplier.DataChangedEvent, _Present.DataChangedEvent, _Result.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, args)
     End Sub
 End Class
 End Namespace

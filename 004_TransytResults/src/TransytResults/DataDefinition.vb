@@ -18,7 +18,7 @@ Namespace TransytResults
     Public Class DetectorSettings
         Implements IDisposable, IModelObject, IAdvancedSettings
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _parent As LinkFlowSet2
         Private ReadOnly _schema As SchemaElement
@@ -78,7 +78,7 @@ Namespace TransytResults
             _Detectors = New MetaCSV(Me, itemToClone._Detectors.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get
@@ -155,8 +155,8 @@ Namespace TransytResults
         ''' Forwards the original sender, so listeners see the detector item, not this section, as
         ''' the source.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _Detectors.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _Detectors.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
     End Class
@@ -172,7 +172,7 @@ Namespace TransytResults
     Public Class SignalSettings3
         Implements IDisposable, IModelObject, ISignalSettings
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _parent As EntryLink
         Private ReadOnly _schema As SchemaElement
@@ -201,28 +201,28 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property ControllerStream As MetaString
+        Public ReadOnly Property ControllerStream As MetaString Implements ISignalSettings.ControllerStream
             Get
                 Return _ControllerStream
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Phase As MetaString
+        Public ReadOnly Property Phase As MetaString Implements ISignalSettings.Phase
             Get
                 Return _Phase
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Phase2Enabled As BoolDataItem
+        Public ReadOnly Property Phase2Enabled As BoolDataItem Implements ISignalSettings.Phase2Enabled
             Get
                 Return _Phase2Enabled
             End Get
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Phase2 As MetaString
+        Public ReadOnly Property Phase2 As MetaString Implements ISignalSettings.Phase2
             Get
                 Return _Phase2
             End Get
@@ -264,7 +264,7 @@ Namespace TransytResults
             _Phase2 = New MetaString(Me, itemToClone._Phase2.Schema)
         End Sub
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _disposed
             End Get
@@ -379,8 +379,8 @@ Namespace TransytResults
         ''' <summary>
         ''' One handler serves all four items and passes on the sender of the item that changed.
         ''' </summary>
-        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _ControllerStream.DataChanged, _Phase.DataChanged, _Phase2Enabled.DataChanged, _Phase2.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub OnChildDataChanged(sender As IHierarchyNode, e As IDataChangeArgs) Handles _ControllerStream.DataChangedEvent, _Phase.DataChangedEvent, _Phase2Enabled.DataChangedEvent, _Phase2.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 
     End Class

@@ -47,17 +47,17 @@ Namespace TransytResults
 #End Region 'Ancestors
 #Region "Delegates"
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region 'Delegates
 #Region "Descendants"
 
-    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flares.DataChanged
-      RaiseEvent DataChanged(source, e)
+    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flares.DataChangedEvent
+      RaiseEvent DataChangedEvent(source, e)
     End Sub
 #End Region 'Descendants
 #Region "Properties"
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
       Get
         Return _Schema
       End Get
@@ -86,7 +86,7 @@ Namespace TransytResults
 #Region "IDisposable Support"
     Private disposedValue As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return disposedValue
       End Get

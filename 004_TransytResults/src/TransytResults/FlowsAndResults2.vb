@@ -12,7 +12,7 @@ Namespace TransytResults
 Public Class FlowsAndResults2
 	Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.ITimeSegmentItem, IFlowAndResult2
 
-	Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+	Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
 	Private _Parent As ODMatrixFlowMatrixFlowelement
 	Private ReadOnly _Schema As SchemaModel.SchemaElement
@@ -33,7 +33,7 @@ Public Class FlowsAndResults2
 		End Get
 	End Property
 
-	Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+	Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
 		Get
 			Return _Schema
 		End Get
@@ -57,7 +57,7 @@ Public Class FlowsAndResults2
 	''' </summary>
 	Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField
+	Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
 		Get
 			Return _AttTimeSegment
 		End Get
@@ -82,7 +82,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NewNormalStorage As DataTypes.BoolDataItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NewNormalStorage() As DataTypes.BoolDataItem
+	Public ReadOnly Property NewNormalStorage() As DataTypes.BoolDataItem Implements IFlowAndResult2.NewNormalStorage
 		Get
 			Return _NewNormalStorage
 		End Get
@@ -90,7 +90,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlow() As DataTypes.PcuFlowItem
+	Public ReadOnly Property NormalFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.NormalFlow
 		Get
 			Return _NormalFlow
 		End Get
@@ -98,7 +98,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlowPCU() As DataTypes.FlowPcuNode
+	Public ReadOnly Property NormalFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.NormalFlowPCU
 		Get
 			Return _NormalFlowPCU
 		End Get
@@ -106,7 +106,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalFlowVeh() As DataTypes.FlowNode
+	Public ReadOnly Property NormalFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.NormalFlowVeh
 		Get
 			Return _NormalFlowVeh
 		End Get
@@ -122,7 +122,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlow() As DataTypes.PcuFlowItem
+	Public ReadOnly Property BusFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.BusFlow
 		Get
 			Return _BusFlow
 		End Get
@@ -130,7 +130,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlowPCU() As DataTypes.FlowPcuNode
+	Public ReadOnly Property BusFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.BusFlowPCU
 		Get
 			Return _BusFlowPCU
 		End Get
@@ -138,7 +138,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusFlowVeh() As DataTypes.FlowNode
+	Public ReadOnly Property BusFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.BusFlowVeh
 		Get
 			Return _BusFlowVeh
 		End Get
@@ -146,7 +146,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlow As DataTypes.PcuFlowItem
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlow() As DataTypes.PcuFlowItem
+	Public ReadOnly Property TramFlow() As DataTypes.PcuFlowItem Implements IFlowAndResult2.TramFlow
 		Get
 			Return _TramFlow
 		End Get
@@ -154,7 +154,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlowPCU As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlowPCU() As DataTypes.FlowPcuNode
+	Public ReadOnly Property TramFlowPCU() As DataTypes.FlowPcuNode Implements IFlowAndResult2.TramFlowPCU
 		Get
 			Return _TramFlowPCU
 		End Get
@@ -162,7 +162,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramFlowVeh As DataTypes.FlowNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramFlowVeh() As DataTypes.FlowNode
+	Public ReadOnly Property TramFlowVeh() As DataTypes.FlowNode Implements IFlowAndResult2.TramFlowVeh
 		Get
 			Return _TramFlowVeh
 		End Get
@@ -170,7 +170,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianFlow As DataTypes.FlowPcuNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianFlow() As DataTypes.FlowPcuNode
+	Public ReadOnly Property PedestrianFlow() As DataTypes.FlowPcuNode Implements IFlowAndResult2.PedestrianFlow
 		Get
 			Return _PedestrianFlow
 		End Get
@@ -178,7 +178,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _AvgJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AvgJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property AvgJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.AvgJourneyTime
 		Get
 			Return _AvgJourneyTime
 		End Get
@@ -186,7 +186,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property NormalJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.NormalJourneyTime
 		Get
 			Return _NormalJourneyTime
 		End Get
@@ -194,7 +194,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property BusJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.BusJourneyTime
 		Get
 			Return _BusJourneyTime
 		End Get
@@ -202,7 +202,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property TramJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.TramJourneyTime
 		Get
 			Return _TramJourneyTime
 		End Get
@@ -210,7 +210,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianJourneyTime As DataTypes.SecondMetricItemB
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianJourneyTime() As DataTypes.SecondMetricItemB
+	Public ReadOnly Property PedestrianJourneyTime() As DataTypes.SecondMetricItemB Implements IFlowAndResult2.PedestrianJourneyTime
 		Get
 			Return _PedestrianJourneyTime
 		End Get
@@ -371,7 +371,7 @@ Public Class FlowsAndResults2
 
 	'Code for dispose pattern
 	Private _isDisposed As Boolean
-	Public ReadOnly Property IsDisposed() As Boolean
+	Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
 		Get
 			Return Me._isDisposed
 		End Get
@@ -807,8 +807,8 @@ Public Class FlowsAndResults2
 	''' Forwards each child's change with the child as sender, so listeners see which field changed
 	''' rather than this object.
 	''' </summary>
-	Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttTimeSegment.DataChanged, _NormalFlowss.DataChanged, _NewNormalStorage.DataChanged, _NormalFlow.DataChanged, _NormalFlowPCU.DataChanged, _NormalFlowVeh.DataChanged, _ExcelRef.DataChanged, _BusFlow.DataChanged, _BusFlowPCU.DataChanged, _BusFlowVeh.DataChanged, _TramFlow.DataChanged, _TramFlowPCU.DataChanged, _TramFlowVeh.DataChanged, _PedestrianFlow.DataChanged, _AvgJourneyTime.DataChanged, _NormalJourneyTime.DataChanged, _BusJourneyTime.DataChanged, _TramJourneyTime.DataChanged, _PedestrianJourneyTime.DataChanged, _AvgJourneyDist.DataChanged, _NormalJourneyDist.DataChanged, _BusJourneyDist.DataChanged, _TramJourneyDist.DataChanged, _PedestrianJourneyDist.DataChanged, _ResultSetDataGroup.DataChanged
-		RaiseEvent DataChanged(sender, e)
+	Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttTimeSegment.DataChangedEvent, _NormalFlowss.DataChangedEvent, _NewNormalStorage.DataChangedEvent, _NormalFlow.DataChangedEvent, _NormalFlowPCU.DataChangedEvent, _NormalFlowVeh.DataChangedEvent, _ExcelRef.DataChangedEvent, _BusFlow.DataChangedEvent, _BusFlowPCU.DataChangedEvent, _BusFlowVeh.DataChangedEvent, _TramFlow.DataChangedEvent, _TramFlowPCU.DataChangedEvent, _TramFlowVeh.DataChangedEvent, _PedestrianFlow.DataChangedEvent, _AvgJourneyTime.DataChangedEvent, _NormalJourneyTime.DataChangedEvent, _BusJourneyTime.DataChangedEvent, _TramJourneyTime.DataChangedEvent, _PedestrianJourneyTime.DataChangedEvent, _AvgJourneyDist.DataChangedEvent, _NormalJourneyDist.DataChangedEvent, _BusJourneyDist.DataChangedEvent, _TramJourneyDist.DataChangedEvent, _PedestrianJourneyDist.DataChangedEvent, _ResultSetDataGroup.DataChangedEvent
+		RaiseEvent DataChangedEvent(sender, e)
 	End Sub
 #End Region
 

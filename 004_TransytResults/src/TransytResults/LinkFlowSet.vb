@@ -22,7 +22,7 @@ Public Class LinkFlowSet
 
   Private m_bIsDisposed As Boolean
 
-  <Core.CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting
+  <Core.CollectionItem(True, False)> Public ReadOnly Property ProfileType() As ProfileTypeSetting Implements IFlowOwner.ProfileType
     Get
       Return _ProfileType
     End Get
@@ -116,7 +116,7 @@ Public Class LinkFlowSet
     End Get
   End Property
 
-  Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+  Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
     Get
       Return m_Schema
     End Get
@@ -158,7 +158,7 @@ Public Class LinkFlowSet
 
   End Sub
 
-  Public Sub Dispose() Implements Core.IModelObject.Dispose, System.IDisposable.Dispose
+  Public Sub Dispose() Implements Core.IModelObject.Dispose
     Dispose(True)
     GC.SuppressFinalize(Me)
   End Sub

@@ -12,7 +12,7 @@ Namespace TransytResults
 
         Implements IDisposable, IModelObject, ILaneOwner
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 
         Private _Parent As Link
@@ -27,7 +27,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema As SchemaElement
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
 
 
         Private WithEvents _Lanes As UniqueIdCollection(Of Lane4)
@@ -84,7 +84,7 @@ Namespace TransytResults
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get
@@ -146,8 +146,8 @@ Namespace TransytResults
 #Region " XML out "
 
 
-        Private Sub Lanes_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Lanes.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub Lanes_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _Lanes.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 
         ''' <summary>

@@ -33,7 +33,7 @@ Public Class PathSegmentFlow
         End Get
     End Property
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
         Get
             Return schemaElement
         End Get
@@ -41,7 +41,7 @@ Public Class PathSegmentFlow
 
     Private WithEvents _ProfileType As TransytResults.ProfileTypeSetting
     <Core.CollectionItem(True, False)> _
-    Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting
+    Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting Implements IFlowOwner.ProfileType
         Get
             Return _ProfileType
         End Get

@@ -35,7 +35,7 @@ Public Class SignalSettings2
         End Get
     End Property
     Private ReadOnly m_Schema As SchemaElement
-    Public ReadOnly Property Schema() As SchemaElement
+    Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
         Get
             Return m_Schema
         End Get
@@ -52,27 +52,27 @@ Public Class SignalSettings2
 
 #Region "Properties"
     <CollectionItem(True, False)>
-    Public ReadOnly Property ControllerStream() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property ControllerStream() As Framework.DataModel.Types.MetaString Implements ISignalSettings.ControllerStream
         Get
             Return _ControllerStream
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property Phase() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Phase() As Framework.DataModel.Types.MetaString Implements ISignalSettings.Phase
         Get
             Return _Phase
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Phase2Enabled() As BoolDataItem
+    Public ReadOnly Property Phase2Enabled() As BoolDataItem Implements ISignalSettings.Phase2Enabled
         Get
             Return _Phase2Enabled
         End Get
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Phase2() As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Phase2() As Framework.DataModel.Types.MetaString Implements ISignalSettings.Phase2
         Get
             Return _Phase2
         End Get
@@ -124,7 +124,7 @@ Public Class SignalSettings2
 
     Private m_IsDisposed As Boolean = False
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements IHierarchyNode.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
         Get
             Return m_IsDisposed
         End Get

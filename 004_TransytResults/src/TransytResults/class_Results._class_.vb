@@ -16,7 +16,7 @@ Namespace TransytResults
         Private parentValue As PathSegmentsPathSegment
         Private ReadOnly schemaValue As SchemaElement
 
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Public ReadOnly Property Parent() As PathSegmentsPathSegment
             Get
@@ -33,7 +33,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return schemaValue
             End Get
@@ -45,7 +45,7 @@ Namespace TransytResults
         ''' </summary>
         ''' <value>  <c>True</c> if the object is a member of a collection.</value>
         ''' <remarks>  Internal use only.</remarks>
-        Public Property IsInCollection() As Boolean Implements IHierarchyNode.IsInCollection
+        Public Property IsInCollection() As Boolean Implements IMembershipItem.IsInCollection
             Get
                 Return isInCollectionValue
             End Get
@@ -67,7 +67,7 @@ Namespace TransytResults
         ''' </summary>
         ''' <value>Time segment</value>
         <CollectionItem(True, False)>
-        Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField
+        Public ReadOnly Property AttTimesegment() As DataTypes.ReportedIntField Implements ITimeSegmentItem.AttTimesegment, ILTSResults.AttTimesegment
             Get
                 Return _AttTimeSegment
             End Get
@@ -285,7 +285,7 @@ Namespace TransytResults
 
         Private disposedValue As Boolean = False
 
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
                 Return disposedValue
             End Get
@@ -478,10 +478,10 @@ Namespace TransytResults
         ''' added both to this list and to the constructors, Dispose, AddChild, WriteXml and
         ''' WriteText.
         ''' </summary>
-        Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttTimeSegment.DataChanged, _VehicleSummary.DataChanged, _PedestrianSummary.DataChanged, _FlowsAndSignals.DataChanged, _StopsAndDelays.DataChanged, _QueuesAndBlocking.DataChanged, _FuelConsumption.DataChanged, _JourneyTimes.DataChanged, _Flare.DataChanged, _Advanced.DataChanged
+        Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttTimeSegment.DataChangedEvent, _VehicleSummary.DataChangedEvent, _PedestrianSummary.DataChangedEvent, _FlowsAndSignals.DataChangedEvent, _StopsAndDelays.DataChangedEvent, _QueuesAndBlocking.DataChangedEvent, _FuelConsumption.DataChangedEvent, _JourneyTimes.DataChangedEvent, _Flare.DataChangedEvent, _Advanced.DataChangedEvent
 
             'Run the standard code
-            RaiseEvent DataChanged(sender, args)
+            RaiseEvent DataChangedEvent(sender, args)
 
         End Sub
 

@@ -195,12 +195,12 @@ Namespace TRANSYTDataModel.TRANSYTData
       End If
     End Sub
 
-    Public Event DataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Implements IHierarchyNode.DataChanged
+    Public Event DataChangedEvent(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Implements IHierarchyNode.DataChangedEvent
     ''' <summary>
     ''' Passes on the original sender rather than Me, so listeners see the child that changed.
     ''' </summary>
-    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FromLocation.DataChanged, _ToLocation.DataChanged, _FlowsAndResultss.DataChanged
-      RaiseEvent DataChanged(sender, e)
+    Private Sub OnDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _FromLocation.DataChangedEvent, _ToLocation.DataChangedEvent, _FlowsAndResultss.DataChangedEvent
+      RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
 #End Region
@@ -229,7 +229,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     Private WithEvents _FromLocation As MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FromLocation() As MetaString
+    Public ReadOnly Property FromLocation() As MetaString Implements IFlowElement.FromLocation
       Get
         Return _FromLocation
       End Get
@@ -238,7 +238,7 @@ Namespace TRANSYTDataModel.TRANSYTData
     Private WithEvents _ToLocation As MetaString
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property ToLocation() As MetaString
+    Public ReadOnly Property ToLocation() As MetaString Implements IFlowElement.ToLocation
       Get
         Return _ToLocation
       End Get

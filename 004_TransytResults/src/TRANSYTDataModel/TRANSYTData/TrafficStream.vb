@@ -447,7 +447,7 @@ Public Class TrafficStream
         _ResultSetDataGroup = New DataTypes.ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
     End Sub
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
             Return _isDisposed
         End Get
@@ -1148,7 +1148,7 @@ Public Class TrafficStream
             Else
                 ' FindControllerStream is reached four Parent steps up, one fewer than the Cache
                 ' used by the connection properties.
-                Return Parent.Parent.Parent.Parent.FindControllerStream(Signals.ControllerStream.Value)
+                Return Parent.Parent.Parent.Parent.GetControllerStream(Signals.ControllerStream.Value)
             End If
         End Get
     End Property
