@@ -2,7 +2,6 @@ Imports Framework.DataFileNS
 Imports Framework.DataFileNS.EventLogging
 Imports Localisation
 Imports Utilities
-Imports App.Hosting
 Imports BendContracts
 
 Namespace AuditTrail
@@ -82,7 +81,7 @@ Namespace AuditTrail
             ' is filled, so nothing is saved. Logging then stays stopped and the file's LogEvents
             ' flag is cleared until the user deletes entries.
             If AuditItemContainer.Count >= newAuditItem.Schema.MaxOccurs Then
-                MsgBox(Translator.Translate("Audit Trail log limit reached!  To continue logging new events, please delete earlier items from the log."), MsgBoxStyle.Exclamation, MyHostModule.Application.Info.Title)
+                MsgBox(Translator.Translate("Audit Trail log limit reached!  To continue logging new events, please delete earlier items from the log."), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 LoggingStopped = True
                 AuditTrailInstance.LogEvents.Value = False
                 CurrentDataFile.RaiseRefresh(True, Me)
@@ -106,7 +105,7 @@ Namespace AuditTrail
         End Function
 
         Public Sub ClearEventLog()
-            CurrentDataFile.UndoManager.method_3(Translator.Translate("Clear Event Log"), False)
+            CurrentDataFile.UndoManager.StoreUndoPoint(Translator.Translate("Clear Event Log"), False)
             DataModelUtilities.UtilDataModelModification.method_10(CurrentDataFile, "EventLogs", AuditTrailInstance.EventLogss, _
                                        AuditTrailInstance.EventLogss.EventLogs.Schema, True, False)
             ' The Clear entry is written after the removal so that it survives it. It goes
@@ -123,7 +122,7 @@ Namespace AuditTrail
         ''' taken. Two identical stored events therefore need two entries to remove both.
         ''' </summary>
         Public Sub RemoveEvents(ByVal IEnumerable As IEnumerable(Of CustomEventLogFriendly))
-            CurrentDataFile.UndoManager.method_3(Translator.Translate("Clear Event Log"), False)
+            CurrentDataFile.UndoManager.StoreUndoPoint(Translator.Translate("Clear Event Log"), False)
             For Each eventItem In IEnumerable
                 Dim desiredEvent = (From evt In AuditTrailInstance.EventLogss.EventLogs
                                    Where evt.Date.Value = eventItem.EventDate And _

@@ -164,7 +164,7 @@ Namespace TransytImport
                 ' The imported model gets a new name in the folder of the source file.
                 Dim newFileName As String = String.Format(Translator.Translate("Import of {0}{1}"), _dataFile.FileName.FileNameNoExtensionOrPath,
                     AppHost2.ElvitroApplication.FileExtension)
-                newFileName = AppState.FileManager.method_4(IO.Path.Combine(_dataFile.FileName.Path, newFileName))
+                newFileName = AppState.FileManager.GetAFileName(IO.Path.Combine(_dataFile.FileName.Path, newFileName))
                 _dataFile.FileName.FileName = newFileName
 
 
@@ -414,7 +414,7 @@ Namespace TransytImport
                 ' Existing phases are discarded. Each link that is not a minor shared link gets
                 ' one phase whose ID is the link ID, with a minimum green of 1.
                 stream.Phases.Phases.Clear()
-                For Each streamLink As Link In _dataFile.TransytData.Network.method_6(controllerId)
+                For Each streamLink As Link In _dataFile.TransytData.Network.GetLinksFromControllerStreamID(controllerId)
                     If streamLink.IsMinorShared.Value = False Then
                         Dim phaseId As String = streamLink.UniqueID.Value
                         streamLink.Signals.Phase.Value = phaseId

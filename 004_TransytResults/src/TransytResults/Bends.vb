@@ -57,7 +57,7 @@ Namespace TransytResults
 #End Region 'Ancestors
 #Region "Delegates"
 
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region 'Delegates
 #Region "Descendants"
 
@@ -65,13 +65,13 @@ Namespace TransytResults
     ''' The source passed on is the bend or field that changed, not this group, so listeners can
     ''' tell which item changed.
     ''' </summary>
-    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Bends.DataChanged
-      RaiseEvent DataChanged(source, e)
+    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Bends.DataChangedEvent
+      RaiseEvent DataChangedEvent(source, e)
     End Sub
 #End Region 'Descendants
 #Region "Properties"
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
       Get
         Return _Schema
       End Get
@@ -106,7 +106,7 @@ Namespace TransytResults
 #Region "IDisposable Support"
     Private disposedValue As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return disposedValue
       End Get
@@ -249,17 +249,17 @@ Namespace TransytResults
     End Property
 #End Region 'Ancestors
 #Region "Delegates"
-    Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region 'Delegates
 #Region "Descendants"
 
-    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChanged, _Position.DataChanged
-      RaiseEvent DataChanged(source, e)
+    Private Sub _broadcastEvent(ByVal source As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Position.DataChangedEvent
+      RaiseEvent DataChangedEvent(source, e)
     End Sub
 #End Region 'Descendants
 #Region "Properties"
 
-    Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+    Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
       Get
         Return _Schema
       End Get
@@ -277,7 +277,7 @@ Namespace TransytResults
     End Property
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position
+    Public ReadOnly Property Position() As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, TRANSYTDataModel.TRANSYTData.IBend.Position
       Get
         Return _Position
       End Get
@@ -286,7 +286,7 @@ Namespace TransytResults
 #Region "IDisposable Support"
     Private disposedValue As Boolean
 
-    Public ReadOnly Property IsDisposed() As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
       Get
         Return disposedValue
       End Get

@@ -8,7 +8,7 @@ Namespace TransytResults
         Implements BendContracts.IFlythroughList
 
 #Region " Events"
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 #End Region
 
 #Region " Private m_ variables"
@@ -55,7 +55,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return m_Schema
             End Get
@@ -84,8 +84,8 @@ Namespace TransytResults
         ''' <summary>
         ''' Passes item changes upward so listeners on the parent see them.
         ''' </summary>
-        Private Sub _FlyThroughs_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _FlyThroughs.DataChanged
-            RaiseEvent DataChanged(sender, e)
+        Private Sub _FlyThroughs_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _FlyThroughs.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, e)
         End Sub
 #End Region
 
@@ -141,7 +141,7 @@ Namespace TransytResults
 
 #Region "Disposable Implementation"
         Private m_Disposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return m_Disposed
             End Get

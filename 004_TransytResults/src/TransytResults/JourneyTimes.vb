@@ -35,42 +35,42 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return Me.m_Schema
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField
+        Public ReadOnly Property DistanceTravelled() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.DistanceTravelled
             Get
                 Return Me._DistanceTravelled
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property TimeSpent() As DataTypes.DoubleField
+        Public ReadOnly Property TimeSpent() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.TimeSpent
             Get
                 Return Me._TimeSpent
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode
+        Public ReadOnly Property MeanJourneySpeed() As DataTypes.SpeedNode Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.MeanJourneySpeed
             Get
                 Return Me._MeanJourneySpeed
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField
+        Public ReadOnly Property JourneyTimePerPCU() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.JourneyTimePerPCU
             Get
                 Return Me._JourneyTimePerPCU
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField
+        Public ReadOnly Property RouteJourneyTime() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsJourneyTimes.RouteJourneyTime
             Get
                 Return Me._RouteJourneyTime
             End Get
@@ -131,7 +131,7 @@ Namespace TransytResults
 #Region "IDisposable support"
 
         Private m_IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return Me.m_IsDisposed
             End Get
@@ -289,14 +289,14 @@ Namespace TransytResults
 
 #Region "DataChanged event"
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         ''' <summary>
         ''' The field that changed is passed on as the sender, not this object, so listeners can
         ''' tell which value changed. Any notice raised during construction reaches no outside
         ''' listener, since none can have subscribed yet.
         ''' </summary>
-        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _DistanceTravelled.DataChanged, _TimeSpent.DataChanged, _MeanJourneySpeed.DataChanged, _JourneyTimePerPCU.DataChanged, _RouteJourneyTime.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _DistanceTravelled.DataChangedEvent, _TimeSpent.DataChangedEvent, _MeanJourneySpeed.DataChangedEvent, _JourneyTimePerPCU.DataChangedEvent, _RouteJourneyTime.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 #End Region
 
@@ -339,49 +339,49 @@ Namespace TransytResults
             End Get
         End Property
 
-        Public ReadOnly Property Schema() As SchemaModel.SchemaElement
+        Public ReadOnly Property Schema() As SchemaModel.SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return Me.m_Schema
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem
+        Public ReadOnly Property FlarePresent() As DataTypes.BoolDataItem Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlarePresent
             Get
                 Return Me._FlarePresent
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString
+        Public ReadOnly Property FlareComponents() As Framework.DataModel.Types.MetaString Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.FlareComponents
             Get
                 Return Me._FlareComponents
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField
+        Public ReadOnly Property DegreeOfSaturation() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.DegreeOfSaturation
             Get
                 Return Me._DegreeOfSaturation
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode
+        Public ReadOnly Property MeanMaxQueue() As DataTypes.ScalarNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.MeanMaxQueue
             Get
                 Return Me._MeanMaxQueue
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode
+        Public ReadOnly Property CalculatedCapacity() As DataTypes.FlowPcuNode Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.CalculatedCapacity
             Get
                 Return Me._CalculatedCapacity
             End Get
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField
+        Public ReadOnly Property PracticalReserveCapacity() As DataTypes.DoubleField Implements TRANSYTDataModel.TRANSYTData.IResultsFlare.PracticalReserveCapacity
             Get
                 Return Me._PracticalReserveCapacity
             End Get
@@ -444,7 +444,7 @@ Namespace TransytResults
 #Region "IDisposable support"
 
         Private m_IsDisposed As Boolean
-        Public ReadOnly Property IsDisposed() As Boolean
+        Public ReadOnly Property IsDisposed() As Boolean Implements Core.IModelObject.IsDisposed
             Get
                 Return Me.m_IsDisposed
             End Get
@@ -609,13 +609,13 @@ Namespace TransytResults
 
 #Region "DataChanged event"
 
-        Public Event DataChanged As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         ''' <summary>
         ''' The changed field is passed on as the sender so listeners can tell which of the six
         ''' values changed.
         ''' </summary>
-        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _FlarePresent.DataChanged, _FlareComponents.DataChanged, _DegreeOfSaturation.DataChanged, _MeanMaxQueue.DataChanged, _CalculatedCapacity.DataChanged, _PracticalReserveCapacity.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub OnDataChanged(ByVal sender As Core.IHierarchyNode, ByVal args As Core.IDataChangeArgs) Handles _FlarePresent.DataChangedEvent, _FlareComponents.DataChangedEvent, _DegreeOfSaturation.DataChangedEvent, _MeanMaxQueue.DataChangedEvent, _CalculatedCapacity.DataChangedEvent, _PracticalReserveCapacity.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 #End Region
 

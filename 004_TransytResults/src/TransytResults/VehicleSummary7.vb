@@ -18,7 +18,7 @@ Namespace TransytResults
 
 		Private _parent As TrafficStreamResults
 
-		Public ReadOnly Property Parent() As TrafficStreamResults Implements IResultsVehicleSummary.Parent
+		Public ReadOnly Property Parent() As TrafficStreamResults
 			Get
 				Return Me._parent
 			End Get
@@ -35,7 +35,7 @@ Namespace TransytResults
 
 		Private ReadOnly _schema As SchemaElement
 
-		Public ReadOnly Property Schema() As SchemaElement
+		Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
 			Get
 				Return Me._schema
 			End Get
@@ -210,7 +210,7 @@ Namespace TransytResults
 		End Sub
 
 #Region "Dispose Logic"
-		Public ReadOnly Property IsDisposed() As Boolean
+		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
 			Get
 				Return Me.m_IsDisposed
 			End Get
@@ -305,7 +305,7 @@ Namespace TransytResults
 		''' element that is missing leaves that field's current value untouched, whether that is a
 		''' default or an earlier value, so a partial node is merged rather than cleared.
 		''' </summary>
-		Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements IModelObject.WriteXml, IResultsVehicleSummary.ImportData
+		Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements IModelObject.WriteXml
 			Dim NodeSignalledLoS As System.Xml.XmlNode = sourceNode.SelectSingleNode("SignalledLoS")
 			If Not NodeSignalledLoS Is Nothing Then
 				Me._SignalledLoS.LoadFromXml(NodeSignalledLoS)
@@ -360,7 +360,7 @@ Namespace TransytResults
 		''' Nothing is written at all unless the permitted-traffic check passes for this schema, so
 		''' the caller may get no VehicleSummary element.
 		''' </summary>
-		Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements IModelObject.WriteText, IResultsVehicleSummary.ExportData
+		Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements IModelObject.WriteText
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, Me._schema) = True Then
 				Dim TagCopy As String
 				writer.WriteLine("<VehicleSummary>")

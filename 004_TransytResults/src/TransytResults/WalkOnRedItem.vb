@@ -12,7 +12,7 @@ Namespace TransytResults
         Implements IModelObject
         Implements IHierarchyNode
         Implements IConflictOwner
-        Public Event DataChangedEvent As DataChangedHandler Implements IHierarchyNode.DataChangedEvent
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
         Private _parent As TRANSYTDataModel.TRANSYTData.ExitLink
         Public ReadOnly Property Parent() As TRANSYTDataModel.TRANSYTData.ExitLink
@@ -30,7 +30,7 @@ Namespace TransytResults
             End Get
         End Property
         Private ReadOnly _schema As SchemaElement
-        Public ReadOnly Property Schema() As SchemaElement
+        Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
             Get
                 Return _schema
             End Get
@@ -190,7 +190,7 @@ Namespace TransytResults
 
         End Sub
         Private _isDisposed As Boolean
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _isDisposed
             End Get

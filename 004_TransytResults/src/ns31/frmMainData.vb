@@ -20,7 +20,7 @@ Namespace ns31
 Partial Friend Class frmMainData
     Inherits ns28.frmCommonTemplate
 
-    Public WithEvents tabControlMain As TableLayoutPanelTabControl
+    Public WithEvents tabControlMain As ns134.HideableTabControl
 
     Public Shadows ReadOnly Property dataFileTransyt() As DataFileTransyt
         Get
@@ -41,14 +41,14 @@ Partial Friend Class frmMainData
         ' default fields for the set element.
         dgvAnalysisSets.Bind(dataFile, New FilteredGridItems(dataFile))
         dgvAnalysisSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
-        Dim pathExp As SchemaElement = AppHost2.ElvitroApplication.Schema.GetPath("*/AnalysisSets/AnalysisSet")
+        Dim pathExp As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/AnalysisSets/AnalysisSet")
         Dim filterDataNode As New FieldLayout(dataFile, pathExp)
         filterDataNode.LoadDefaultFields()
         dgvAnalysisSets.SetDatagridFields(filterDataNode)
 
         dgvDemandSets.Bind(dataFile, New FilteredGridItems(dataFile))
         dgvDemandSets.CurrentItemSet.Filter = FilterDefinition.ManualSelection
-        Dim pathExp2 As SchemaElement = AppHost2.ElvitroApplication.Schema.GetPath("*/DemandSets/DemandSet")
+        Dim pathExp2 As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/DemandSets/DemandSet")
         Dim filterDataNode2 As New FieldLayout(dataFile, pathExp2)
         filterDataNode2.LoadDefaultFields()
         dgvDemandSets.SetDatagridFields(filterDataNode2)
@@ -60,8 +60,8 @@ Partial Friend Class frmMainData
         OnRefresh(True, Me)
     End Sub
 
-    Protected Overrides Sub OnInitialize()
-        MyBase.OnInitialize()
+    Protected Overrides Sub SetupControls()
+        MyBase.SetupControls()
     End Sub
 
 
@@ -133,7 +133,7 @@ Partial Friend Class frmMainData
 
         ' All five result group boxes show the flows label for the current time segment, so they
         ' follow whichever segment is active at refresh time.
-        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.GetFlows(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Label
+        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkResultss(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Label
         grpVehicleSummaryResults1.Text = grpResults1.Text
         grpVehicleSummaryResults2.Text = grpResults1.Text
         grpPedestrianSummaryResults1.Text = grpResults1.Text
@@ -162,17 +162,17 @@ Partial Friend Class frmMainData
         ' be Nothing, and then nothing is reloaded.
         If Not tabPage Is Nothing Then
             If tabPage.Name = tabResults.Name Then
-                RefreshData()
+                RefreshXmlScalarBinds(tabResults)
             End If
         End If
 
         ' Rebinds the scalar fields after the visibility and size changes above.
-        RefreshXmlScalarBinds2(Me)
+        RefreshXmlScalarBinds(Me)
 
     End Sub
 
     ''' <summary> handles the main refresh sub </summary>
-    Protected Overrides Sub RefreshView()
+    Protected Overrides Sub OnRefreshData()
         UpdateSectionVisibility(tabControlMain.SelectedTab)
     End Sub
 
@@ -187,21 +187,21 @@ Partial Friend Class frmMainData
         ' The active node must be set first, because the editor opens on the first selected
         ' element's node.
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnSignalsAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkSignalsAdvanced.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub OnTrafficAdvancedClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkTrafficAdvanced.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     Private Sub OnDispersionClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkDispersion.LinkClicked
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
         ' Also opens the data outline, but only if none is already open for this file, so repeated
         ' clicks do not stack outlines.
@@ -239,28 +239,28 @@ Partial Friend Class frmMainData
     ''' refresh time.
     ''' </summary>
     Private Sub OnFlowsAndSignalsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnStopsAndDelaysClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnQueuesAndBlockingClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnJourneyTimesClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnFlareClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub OnAdvancedResultsClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
-        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.GetFlows(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.Network.NetworkResultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
     ''' <summary> handle the user request. </summary>
@@ -302,7 +302,7 @@ Partial Friend Class frmMainData
         dataFile.SelectedItems.SetActiveDataNode(Me, dataFileTransyt.TransytData.FileDescription)
         ' The file description always opens in the data editor, regardless of the default editor
         ' setting used by the other links.
-        UtilityRegistry.UtilFormDisplayer.ShowDataEditor(dataFileTransyt, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
 
 End Class

@@ -45,7 +45,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim stageSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
+            Dim stageSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
             Dim _DataFilterSchema As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, stageSchema)
             _DataFilterSchema.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSchema)
@@ -58,7 +58,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -73,7 +73,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -86,7 +86,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageSequences/StageSequence")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageSequences/StageSequence")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -99,7 +99,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -112,7 +112,7 @@ Partial Friend Class frmControllerStreamData
             .Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             .CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
-            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
+            Dim _DataFilterSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
             Dim _DataFilterSet As DataGridLayouts.FieldLayout = New DataGridLayouts.FieldLayout(dataFile, _DataFilterSchema)
             _DataFilterSet.LoadDefaultFields()
             .SetDatagridFields(_DataFilterSet)
@@ -145,15 +145,15 @@ Partial Friend Class frmControllerStreamData
     ''' Set up the form details
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Overrides Sub OnBeforeRefresh()
-        MyBase.OnBeforeRefresh()
+    Protected Overrides Sub SetupControls()
+        MyBase.SetupControls()
 
     End Sub
 
     Protected Overrides Sub OnRefreshData()
 
         'Update selected controller
-        _activeController = App.Base.UtilityRegistry.UtilSelection.method_0(dataFile, _activeController, padlockControllerStream, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.class309_23}))
+        _activeController = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _activeController, padlockControllerStream, New List(Of App.FileLoading.DataItemKind)(New App.FileLoading.DataItemKind() {App.FileLoading.DataItemKind.ControllerStream}))
 
         Dim controllerStream As ControllerStream = Nothing
         ' controllerStream stays Nothing when there is no active element.
@@ -167,7 +167,7 @@ Partial Friend Class frmControllerStreamData
         Me.lstControllerStreams.Enabled = Not (Me.padlockControllerStream.Locked)
         ' The key matches the LIST:CONTROLLERSTREAM prefix in this form's field tags. Nothing is
         ' passed when no stream is active.
-        Me.method_12("CONTROLLERSTREAM", controllerStream)
+        Me.SetSelectedItem("CONTROLLERSTREAM", controllerStream)
 
         If Not controllerStream Is Nothing Then
             Me.ShowControllerStream(controllerStream)
@@ -570,7 +570,7 @@ Partial Friend Class frmControllerStreamData
                 ' The Properties node becomes the selection, and the default editor opens on the
                 ' first selected element.
                 Me.dataFile.SelectedItems.method_5(Me, controllerStream.Properties)
-                App.Base.UtilityRegistry.UtilFormDisplayer.vmethod_1(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub
@@ -588,7 +588,7 @@ Partial Friend Class frmControllerStreamData
             If Not controllerStream Is Nothing Then
                 ' Same as the properties link, but selects the Optimisation node.
                 Me.dataFile.SelectedItems.method_5(Me, controllerStream.Optimisation)
-                App.Base.UtilityRegistry.UtilFormDisplayer.vmethod_1(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+                App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
     End Sub

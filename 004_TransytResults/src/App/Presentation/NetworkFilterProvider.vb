@@ -58,7 +58,7 @@ Friend Class NetworkFilterProvider
         ' Only index 1 selects anything. Every other index returns an empty list.
         If lookupIndex = 1 Then
             Dim kindList As New List(Of DataItemKind)({DataItemKind.Collection}) ' get by label type
-            Dim filterResult As ActiveElement = UtilityRegistry.UtilSelection.GetActiveElement(df, Nothing, Nothing, kindList)
+            Dim filterResult As ActiveElement = UtilityRegistry.UtilSelection.ResolveSelection(df, Nothing, Nothing, kindList)
             Dim collectionToSelect As Collection = Nothing
 
             If filterResult IsNot Nothing Then
@@ -79,12 +79,12 @@ Friend Class NetworkFilterProvider
                 For Each s As String In collectionToSelect.CollectionItems.ValueCsv
                     'Get TrafficStream from collection
                     Dim trafficStreamId As ArmTrafficStreamId = New ArmTrafficStreamId(s)
-                    Dim stream As TrafficStream = df.TransytData.Network.GetTrafficStream(trafficStreamId)
+                    Dim stream As TrafficStream = df.TransytData.Network.FindTrafficStream(trafficStreamId)
                     If stream IsNot Nothing Then
                         resultList.Add(stream)
                     Else
                         'Get Link from collection
-                        Dim foundLink As Link = df.TransytData.Network.GetLink(s)
+                        Dim foundLink As Link = df.TransytData.Network.FindLink(s)
                         If foundLink IsNot Nothing Then
                             resultList.Add(foundLink)
                         End If
@@ -108,8 +108,8 @@ Friend Class NetworkFilterProvider
         Dim dataGridFieldPropertyList As List(Of DataGridXmlField) = MyBase.GetDataGridFields(dataFile, schema)
 
         If schema.Lookup = "*/TRANSYTNetwork/Links/Link/Sources/Source" Then
-            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.GetElement(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
-            Dim pcuFactorBase As SchemaElement = AppHost2.ElvitroApplication.Schema.GetElement(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
+            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
+            Dim pcuFactorBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
 
             Dim timeSegments As Integer = dataFile.TimeSegmentManager.NumberOfTimeSegments
             ' The loop includes NumberOfTimeSegments itself, and index 0 is skipped only when
@@ -134,8 +134,8 @@ Friend Class NetworkFilterProvider
         ' Builds the same columns as the Source block above, so keep the two blocks in step when
         ' changing either.
         If schema.Lookup = "*/TRANSYTNetwork/Links/Link/Flows" Then
-            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.GetElement(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
-            Dim pcuFactorBase As SchemaElement = AppHost2.ElvitroApplication.Schema.GetElement(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
+            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
+            Dim pcuFactorBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/PCUFactor", schema.Lookup))
 
             Dim timeSegments As Integer = dataFile.TimeSegmentManager.NumberOfTimeSegments
             For i As Integer = 0 To timeSegments
@@ -152,7 +152,7 @@ Friend Class NetworkFilterProvider
         End If
 
         If schema.Lookup = "*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/Side/EntryLink/Flows" Then
-            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.GetElement(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
+            Dim totalFlowBase As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(String.Format("{0}/Flows/TotalFlow", schema.Lookup))
         End If
 
         Return dataGridFieldPropertyList

@@ -120,7 +120,7 @@ Namespace FrameworkGui.Forms
 
     End Sub
 
-    Private Sub RebuildWindowLayoutMenu() Handles _windowLayoutManager.LayoutsChanged
+    Private Sub RebuildWindowLayoutMenu() Handles _layoutManager.LayoutsChanged
 
       Dim layoutsMenu As ToolStripMenuItem = Me.mnuLayouts
       Dim oldItems As New List(Of ToolStripItem)
@@ -193,13 +193,13 @@ Namespace FrameworkGui.Forms
 
     Private Sub EditAnalysisSetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAnalysisSet.Click
       If Not Me.IsRunning Then
-        UtilityRegistry.UtilFormDisplayer.DisplayElement(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, Nothing)
       End If
     End Sub
 
     Private Sub EditDemandSetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDemandSet.Click
       If Not Me.IsUpdateInProgress Then
-        UtilityRegistry.UtilFormDisplayer.DisplayElement(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.DemandSetManager.CurrentDataSet, Nothing)
+        UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, Me.CurrentFile.DemandSetManager.CurrentDataSet, Nothing)
       End If
     End Sub
 
@@ -269,7 +269,7 @@ Namespace FrameworkGui.Forms
           End If
         End If
       End If
-      UtilityRegistry.UtilFormDisplayer.DisplayElement(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, ddmi, Nothing)
+      UtilityRegistry.UtilFormDisplayer.OpenItem(Me.CurrentFile, AppHost2.SettingsFramework.DefaultEditor, ddmi, Nothing)
     End Sub
 
 #End Region
@@ -361,6 +361,14 @@ Namespace FrameworkGui.Forms
 
     Private Sub GridLayoutMenuOpeningClick(sender As Object, e As EventArgs) Handles mnuLicenceManager.Click
       ShowLicenceManager()
+    End Sub
+    ''' <summary>
+    ''' Shows each product's licence state and registration mode.
+    ''' </summary>
+    Protected Sub ShowLicenceManager()
+      Using registrationManager As New ns35.frmRegistrationManager(_licenceManager)
+        registrationManager.ShowDialog(Me)
+      End Using
     End Sub
     Protected Overridable Overloads Sub OnShown() Handles _licenceManager.RegistrationTimeout
     End Sub

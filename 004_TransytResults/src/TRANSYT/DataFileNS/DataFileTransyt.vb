@@ -104,11 +104,11 @@ Partial Public Class DataFileTransyt
     End Function
 
     ''' <summary>
-    ''' An error counts only when RegressionTestHarness.imethod_9 does not pass it over.
+    ''' An error counts only when RegressionTestHarness.CheckIssue does not pass it over.
     ''' </summary>
     Public Overrides Function AllowsHardRefresh(suppressMessages As Boolean) As Boolean
         If Validator.AllIssues.Where(Function(ByVal x As Framework.FileValidation.FileValidatorIssue)
-                                         Return x.SeverityValue = ValidationResults.ViewMode.Error AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.imethod_9(x)
+                                         Return x.SeverityValue = ValidationResults.ViewMode.Error AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
                                      End Function).Count > 0 Then
             Return False
         End If
@@ -140,12 +140,12 @@ Partial Public Class DataFileTransyt
     Protected Overrides Sub LoadFromXml(ByVal xmlDocument As System.Xml.XmlDocument)
         ' The whole schema tree ("*") is the root for the new data object, both here and in
         ' CreateNewData.
-        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.method_8("*"))
+        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
         Call Utilities.DataModelUtilities.UtilDataModelSerialisation.method_3(xmlDocument.DocumentElement, _transytData)
     End Sub
 
     Protected Overrides Sub CreateNewData()
-        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.method_8("*"))
+        _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
     End Sub
 
     Protected Overrides Sub LoadFromDataModel(ByVal data As BendContracts.INetworkFile)
@@ -412,7 +412,7 @@ Partial Public Class DataFileTransyt
     Private Sub AttributesObjectTransyt_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal [delegate] As Core.IDataChangeArgs) Handles _transytData.DataChangedEvent
         ' Changes made while updates are disabled are not passed on.
         If Not UpdatesEnabled Then Exit Sub
-        Call Utilities.DataModelUtilities.UtilDataModelDataModification.method_0(Me, sender, [delegate])
+        Call Utilities.DataModelUtilities.UtilDataModelDataModification.MarkChangedResults(Me, sender, [delegate])
     End Sub
 
     Public Overrides Sub OnNodeAdded(item As Core.IHierarchyNode)
@@ -611,15 +611,15 @@ Partial Public Class DataFileTransyt
     Public Overrides Function GetNamedSetting(ByVal itemType As String) As SchemaModel.SchemaElement
         Select Case itemType
             Case "Phase"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase")
             Case "GreenPeriod"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Phases/Phase/GreenPeriods/GreenPeriod")
             Case "Stage"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Stages/Stage")
             Case "Delay"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/Delays/Delay")
             Case "LibraryStage"
-                Return App.Common.AppHost2.ElvitroApplication.Schema.method_8("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
+                Return App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/ControllerStreams/ControllerStream/StageLibrary/LibraryStage")
             Case Else
                 Return Nothing
         End Select
@@ -630,7 +630,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Private Function GetSelectedControllerStream() As TRANSYTDataModel.TRANSYTData.ControllerStream
 
-        Dim selected = App.Base.UtilityRegistry.UtilSelection.method_0(Me, Nothing, Nothing, New List(Of App.FileLoading.DataItemKind)({App.FileLoading.DataItemKind.class309_23}))
+        Dim selected = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me, Nothing, Nothing, New List(Of App.FileLoading.DataItemKind)({App.FileLoading.DataItemKind.ControllerStream}))
         Dim ret As TRANSYTDataModel.TRANSYTData.ControllerStream = Nothing
         If selected IsNot Nothing Then ret = Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(selected.DataNode)
         Return ret

@@ -23,7 +23,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Raised when any of the eight fields changes, with that field as the sender rather than
         ''' this flare.
         ''' </summary>
-        Public Event DataChanged As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChanged
+        Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
 
         Private _Parent As LinkFlaresCollection
@@ -39,13 +39,13 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
 
-        Public ReadOnly Property Schema As SchemaElement
-        Public Property IsInCollection As Boolean = False
+        Public ReadOnly Property Schema As SchemaElement Implements IHierarchyNode.Schema
+        Public Property IsInCollection As Boolean = False Implements IMembershipItem.IsInCollection
 
 
         Private WithEvents _AttIndex As ResultIntField
         <CollectionItem(True, False)>
-        Public ReadOnly Property Index As ResultIntField
+        Public ReadOnly Property Index As ResultIntField Implements IHasIndex.Index
             Get
                 Return _AttIndex
             End Get
@@ -174,7 +174,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private _IsDisposed As Boolean
 
-        Public ReadOnly Property IsDisposed As Boolean
+        Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed
             Get
                 Return _IsDisposed
             End Get
@@ -267,8 +267,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' Passes the changed field on as the sender, so listeners can tell which of the eight
         ''' fields changed.
         ''' </summary>
-        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChanged, _Description.DataChanged, _SaturationFlow.DataChanged, _UseQueProb.DataChanged, _MaximumVehicles.DataChanged, _PercentageOfTraffic.DataChanged, _EffectiveStorage.DataChanged, _AnalysisSetDataGroup.DataChanged
-            RaiseEvent DataChanged(sender, args)
+        Private Sub Item_DataChanged(ByVal sender As IHierarchyNode, ByVal args As IDataChangeArgs) Handles _AttIndex.DataChangedEvent, _Description.DataChangedEvent, _SaturationFlow.DataChangedEvent, _UseQueProb.DataChangedEvent, _MaximumVehicles.DataChangedEvent, _PercentageOfTraffic.DataChangedEvent, _EffectiveStorage.DataChangedEvent, _AnalysisSetDataGroup.DataChangedEvent
+            RaiseEvent DataChangedEvent(sender, args)
         End Sub
 
         ''' <summary>

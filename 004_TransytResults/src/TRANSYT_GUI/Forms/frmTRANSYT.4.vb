@@ -107,7 +107,7 @@ Partial Public Class frmTRANSYT
     Public Shared Function OpenDataFile(filter As String, iImporter As TransytImport.IDataFileLoader, errText As String) As Framework.DataFileNS.DataFile
 
 
-        If Global.App.FileLoading.DataFileUtilities.UtilDataFile.CheckFileCanBeClosed(False) Then
+        If Global.App.FileLoading.DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
 
             Dim dr As DialogResult
             Dim sFileName As String
@@ -364,7 +364,7 @@ Partial Public Class frmTRANSYT
         ' element.
         file.SelectedItems.Select(Me, file.TransytData.Options.Units)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -374,7 +374,7 @@ Partial Public Class frmTRANSYT
 
         file.SelectedItems.Select(Me, file.TransytData.Options.Sorting)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -384,7 +384,7 @@ Partial Public Class frmTRANSYT
 
         file.SelectedItems.Select(Me, file.TransytData.Options.ModelAndResults)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -394,7 +394,7 @@ Partial Public Class frmTRANSYT
 
         file.SelectedItems.Select(Me, file.TransytData.Network.NetworkOptions.Economics)
 
-        Global.App.Base.UtilityRegistry.UtilFormDisplayer.ShowDataFieldInEditor(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
     End Sub
 
@@ -618,7 +618,7 @@ Partial Public Class frmTRANSYT
                     ' diagram pass below, which works on the new file.
                     Global.App.Common.AppState.FileManager.ProcessNewFile(dataFile, False)
 
-                    Global.App.Common.AppState.FileManager.ShowNewFile(dataFile, False, False)
+                    Global.App.Common.AppState.FileManager.SetCurrentFile(dataFile, False, False)
 
                     'Create a new Netcon screen and autolink everything, so as to avoid complaining later about missing elements
                     Dim netconForm = New TRANSYTNetcon.Netcon.frmNetcon(dataFile)

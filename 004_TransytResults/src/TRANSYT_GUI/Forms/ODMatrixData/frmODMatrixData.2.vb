@@ -35,11 +35,11 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             ' Translate the forms user interface.
             Localisation.Translator.TranslateFormAndComponents(Me, _components)
             'Initialise Objects
-            dmFlowEntry.Initialize(dataFileIn)
-            dmFlowResultant.Initialize(dataFileIn)
+            dmFlowEntry.SetDataFile(dataFileIn)
+            dmFlowResultant.SetDataFile(dataFileIn)
 
-            dmJourneyTime.Initialize(dataFileIn)
-            dmJourneyDist.Initialize(dataFileIn)
+            dmJourneyTime.SetDataFile(dataFileIn)
+            dmJourneyDist.SetDataFile(dataFileIn)
 
             dgvPaths.Bind(dataFile, New DataGridFiltering.FilteredGridItems(dataFile))
             ' With manual selection the grid shows only the items it is given, such as the
@@ -49,14 +49,14 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             dgvLocations.CurrentItemSet.Filter = DataGridFiltering.FilterDefinition.ManualSelection
 
 
-            Me.dmFlowEntry.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
-            Me.dmFlowResultant.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dmFlowEntry.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dmFlowResultant.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
 
-            Me.dmJourneyTime.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
-            Me.dmJourneyDist.NoDataMessage = Localisation.Translator.Translate("Display ODMatrix Distances Disabled.")
+            Me.dmJourneyTime.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dmJourneyDist.DefaultGridString = Localisation.Translator.Translate("Display ODMatrix Distances Disabled.")
 
-            Me.dgvPaths.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
-            Me.dgvLocations.NoDataMessage = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dgvPaths.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
+            Me.dgvLocations.DefaultGridString = Localisation.Translator.Translate("No Matrix Selected.")
 
             'Set the Tab to show the input data.
             Me.TabFlows.SelectedTab = Me.tabInput
@@ -65,13 +65,13 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
 
             lstOdmatrix.SetDataFile(Me.dataFile)
 
-            Me.changeControlsAttachedToSelection(True, Me)
+            Me.OnRefresh(True, Me)
         End Sub
 
         ''' <summary>
         ''' Clears the flag so the next copy or paste asks again whether to use all matrices.
         ''' </summary>
-        Public Overrides Sub ResetPasteFlag()
+        Public Overrides Sub ResetFormState()
 
             Me._pasteAllMatrices = False
 
@@ -109,7 +109,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             End Get
         End Property
 
-        Public Overrides Sub PasteClipboardData(Optional ByVal bUserAllSelectedItems As Boolean = False)
+        Public Overrides Sub PasteData(Optional ByVal bUserAllSelectedItems As Boolean = False)
 
             Dim selectedMatrices As List(Of ODMatrix) = BuildMatrixList(bUserAllSelectedItems)
 
@@ -182,21 +182,21 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
                         ' On display-only tabs this message appears once for each matrix in the
                         ' loop.
                         MsgBox(Localisation.Translator.Translate("Cannot Paste Resultant Matrix. The Resultant Matrix is for display purposes only."),
-                               MsgBoxStyle.OkOnly, AppSettingsAccess.AppInfo.Application.Info.Title)
+                               MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Case tabJourneyTime.Name
 
                         MsgBox(
                             Localisation.Translator.Translate(
                                 "Cannot Paste Journey Time Matrix. The Journey Time Matrix is for display purposes only."),
-                            MsgBoxStyle.OkOnly, AppSettingsAccess.AppInfo.Application.Info.Title)
+                            MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Case tabJourneyDist.Name
 
                         MsgBox(
                             Localisation.Translator.Translate(
                                 "Cannot Paste Journey Distance Matrix. The Journey Distance Matrix is for display purposes only."),
-                            MsgBoxStyle.OkOnly, AppSettingsAccess.AppInfo.Application.Info.Title)
+                            MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Case tabLocations.Name
 
@@ -240,7 +240,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
 
                 Dim selectedMatrix As ODMatrix = CType(_originSet.DataNode, ODMatrix)
 
-                ' _pasteAllMatrices marks that the user was already asked. Until ResetPasteFlag
+                ' _pasteAllMatrices marks that the user was already asked. Until ResetFormState
                 ' clears it, later calls reuse the stored _copyAllChoice without asking again.
                 If Not _pasteAllMatrices Then
 
@@ -253,7 +253,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
                         _copyAllChoice =
                             MsgBox(
                                 Localisation.Translator.Translate("Would you like to copy/paste all matrices in this file?"),
-                                MsgBoxStyle.YesNo, AppSettingsAccess.AppInfo.Application.Info.Title)
+                                MsgBoxStyle.YesNo, My.Application.Info.Title)
 
                     Else
 
@@ -365,15 +365,15 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             End Get
         End Property
 
-        Protected Overrides Sub RefreshMatrixView()
+        Protected Overrides Sub OnRefreshData()
 
             'Update the items that will be affected by a change to the selected matrix location
 
 
-            _originSet = App.Base.UtilityRegistry.UtilSelection.SelectDataNode(dataFile, _originSet, padlockODMatrix,
+            _originSet = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(dataFile, _originSet, padlockODMatrix,
                                                                      New List(Of App.FileLoading.DataItemKind) From
                                                                          {
-                                                                             App.FileLoading.DataItemKind.ODMatrixLocation
+                                                                             App.FileLoading.DataItemKind.ODMatrix
                                                                          })
             Dim SelectedODMatrixLocation As ODMatrix = Nothing
             If Not _originSet Is Nothing Then
@@ -388,7 +388,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             lstOdmatrix.Enabled = Not padlockODMatrix.Locked
 
             'Update the title of the current tab
-            SetSelectedGroupTitle("ODMATRIX", SelectedODMatrixLocation)
+            SetSelectedItem("ODMATRIX", SelectedODMatrixLocation)
 
             If SelectedODMatrixLocation IsNot Nothing Then
                 SetInputs(SelectedODMatrixLocation)
@@ -451,7 +451,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
         ''' padlock.
         ''' </summary>
         Private Sub RefreshCurrentMatrix() Handles padlockODMatrix.StateChanged
-            RefreshMatrixView()
+            OnRefreshData()
         End Sub
 
         Private Sub OnTabControlSelectedIndexChanged(sender As Object, e As EventArgs) _
@@ -461,13 +461,13 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
 
             ' Tab changes do not update the controls while there are unsaved edits.
             If Not _isDirty Then
-                changeControlsAttachedToSelection(False, sender)
+                OnRefresh(False, sender)
             End If
         End Sub
 
 
         Private Sub OnTabControlSelectionRefresh(sender As Object, e As EventArgs) Handles TrackBar1.Scroll
-            changeControlsAttachedToSelection(False, sender)
+            OnRefresh(False, sender)
         End Sub
 
         Private Sub UpdateLocationsGrid(ByVal matrix As ODMatrix)
