@@ -154,7 +154,7 @@ Friend Module LinkTraversalHelper
         Dim newNode As New TrafficNode(networkData.Network.TrafficNodes)
         newNode.UniqueID.Value = CStr(nodeNumber)
         networkData.Network.TrafficNodes.TrafficNodes.Add(newNode)
-        networkData.RefreshLookups()
+        networkData.RefreshCache()
 
         Return newNode
     End Function

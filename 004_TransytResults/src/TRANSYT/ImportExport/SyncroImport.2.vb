@@ -238,9 +238,9 @@ Namespace TRANSYT.ImportExport
                 End If
             Next
 
-            data.RefreshLookups()
+            data.RefreshCache()
             AddStreamSources(streamLinks)
-            data.RefreshLookups()
+            data.RefreshCache()
         End Sub
 
         ''' <summary>
