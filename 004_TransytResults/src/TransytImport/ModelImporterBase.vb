@@ -65,7 +65,7 @@ Namespace TransytImport
                 newCollection.UniqueID.Value = collectionId
                 workingCollections.Collections.Add(newCollection)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newCollection
             End If
@@ -81,7 +81,7 @@ Namespace TransytImport
                 newNode.UniqueID.Value = trafficNodeId
                 workingNodes.TrafficNodes.Add(newNode)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newNode
             End If
