@@ -47,7 +47,7 @@ Public Class Lane
     ''' <summary>
     ''' Negative flow balance carried between rate calculations.
     ''' </summary>
-    Private _flowShortfall As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
+    Private _flowShortfall As UnitFlowPCU = UnitFlowPCU.Zero
 
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Indicates how vehicles are allowed to depart from this lane </summary>
@@ -64,7 +64,7 @@ Public Class Lane
     ''' <summary>
     ''' Used by ScheduleNextDeparture to decide whether a lone vehicle may leave at once.
     ''' </summary>
-    Private _lastDepartureTime As Duration = Duration.struct24_0
+    Private _lastDepartureTime As Duration = Duration.Zero
 
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Holds the scheduled departure event (If any) </summary>
@@ -300,11 +300,11 @@ Public Class Lane
         Dim trafficStreamVehNumber As Boolean = False
 
         If ParentStream.enum114_0 = PathKind.const_0 Then
-            arrivalsPCU_ = UnitFlowPCU.smethod_5(ParentStream.Flow, ParentStream.Lanes.Count)
+            arrivalsPCU_ = UnitFlowPCU.Divide(ParentStream.Flow, ParentStream.Lanes.Count)
         Else
             Dim MaxFlowPermitted As Tuple(Of UnitFlowPCU?, Boolean) = ConflictCalculator.GetConflictFlow(ParentStream.OwningNetwork, vehicle, ParentStream.Profiles, ParentStream.enum114_0, timeStep)
             trafficStreamVehNumber = True
-            arrivalsPCU_ = UnitFlowPCU.smethod_5(MaxFlowPermitted.Item1.Value, ParentStream.Lanes.Count)
+            arrivalsPCU_ = UnitFlowPCU.Divide(MaxFlowPermitted.Item1.Value, ParentStream.Lanes.Count)
             ' A signalised stream whose conflict result sets the flag is not treated as
             ' conflicting when the give-way state is derived.
             If MaxFlowPermitted.Item2 AndAlso ParentStream.IsSignalised Then
@@ -315,12 +315,12 @@ Public Class Lane
         ' Any negative flow left over from the last call is carried into this one. If the result
         ' is still negative, it is kept as the new shortfall and the departure rate is held at
         ' zero. Otherwise the shortfall is cleared.
-        arrivalsPCU_ = UnitFlowPCU.smethod_1(arrivalsPCU_, _flowShortfall)
+        arrivalsPCU_ = UnitFlowPCU.Add(arrivalsPCU_, _flowShortfall)
         If arrivalsPCU_.hour < 0 Then
             _flowShortfall = arrivalsPCU_
-            arrivalsPCU_ = UnitFlowPCU.unitFlowPCU_0
+            arrivalsPCU_ = UnitFlowPCU.Zero
         Else
-            _flowShortfall = UnitFlowPCU.unitFlowPCU_0
+            _flowShortfall = UnitFlowPCU.Zero
         End If
 
         _departureRate = New FlowRate(arrivalsPCU_, 1.0)
@@ -337,7 +337,7 @@ Public Class Lane
             If maxFlowByMovement_ Is Nothing Then
                 maxFlowByMovement_ = New Dictionary(Of TrafficStreamPair, UnitFlowPCU)
                 For Each movement As TrafficStreamPair In ParentStream.Movements
-                    maxFlowByMovement_.Add(movement, UnitFlowPCU.unitFlowPCU_0)
+                    maxFlowByMovement_.Add(movement, UnitFlowPCU.Zero)
                 Next
             End If
 
@@ -379,10 +379,10 @@ Public Class Lane
                         ' When nothing has arrived, the ratio is skipped and the movement is
                         ' limited to zero.
                         If flowThatHasArrived.hour = 0.0 Then
-                            maxFlowByMovement_(movement) = UnitFlowPCU.unitFlowPCU_0
+                            maxFlowByMovement_(movement) = UnitFlowPCU.Zero
                         Else
-                            Dim flowRatio As Double = UnitFlowPCU.smethod_7(maxFlow_, flowThatHasArrived)
-                            maxFlowByMovement_(movement) = UnitFlowPCU.smethod_3(maxFlowByMovement_(movement), flowRatio)
+                            Dim flowRatio As Double = UnitFlowPCU.Divide(maxFlow_, flowThatHasArrived)
+                            maxFlowByMovement_(movement) = UnitFlowPCU.Multiply(maxFlowByMovement_(movement), flowRatio)
                         End If
                     Next
                 End If
@@ -466,8 +466,8 @@ Public Class Lane
 
                 ' A lone vehicle in const_0 mode may be released at once, depending on how the
                 ' time since the last departure compares with the headway.
-                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.smethod_12(Duration.smethod_7(timeStep.struct24_0, _lastDepartureTime), departureTime) Then
-                    departureTime = Duration.struct24_0
+                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.struct24_0, _lastDepartureTime), departureTime) Then
+                    departureTime = Duration.Zero
                 End If
 
                 ' The scheduling time, rate and headway are kept so that RescheduleDeparture can
@@ -476,7 +476,7 @@ Public Class Lane
                 _departureScheduledRate = _departureRate
                 _departureHeadway = departureTime
 
-                allowResumeBackOfQueue_ = New VehicleEvent(Duration.smethod_6(timeStep.struct24_0, departureTime), StateE.const_2, Me, vehBeingReleased_)
+                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.struct24_0, departureTime), StateE.const_2, Me, vehBeingReleased_)
                 context.Results.method_3(allowResumeBackOfQueue_)
             End If
         End If
@@ -496,24 +496,24 @@ Public Class Lane
             Dim previousRate As New FlowRate(_departureRate.pcu, 1.0)
             ' The carried shortfall is cleared before the rate is recomputed, so the new rate is
             ' compared without an old negative balance pulling it down.
-            _flowShortfall = UnitFlowPCU.unitFlowPCU_0
+            _flowShortfall = UnitFlowPCU.Zero
 
             UpdateVehicleFlowForEachDesiredFlow(allowResumeBackOfQueue_._vehicle, timeStep)
 
-            If Not UnitFlowPCU.smethod_10(_departureRate.pcu, previousRate.pcu) Then
+            If Not UnitFlowPCU.AreEqual(_departureRate.pcu, previousRate.pcu) Then
                 Select Case arrivalMode_
                     Case PathType.const_0, PathType.const_1
                         ' In modes const_0 and const_1 the original headway is rescaled by the
                         ' ratio of the scheduled rate to the new rate. It stays anchored at the
                         ' original schedule time, so the wait already served is not restarted.
-                        Dim rateRatio As Double = UnitFlowPCU.smethod_7(_departureScheduledRate.pcu, _departureRate.pcu)
-                        headway = Duration.smethod_0(_departureHeadway, rateRatio)
-                        departureTime = Duration.smethod_6(_departureScheduledAt, headway)
+                        Dim rateRatio As Double = UnitFlowPCU.Divide(_departureScheduledRate.pcu, _departureRate.pcu)
+                        headway = Duration.Multiply(_departureHeadway, rateRatio)
+                        departureTime = Duration.Add(_departureScheduledAt, headway)
                     ' In modes const_2 and const_3 a fresh headway is calculated from the current
                     ' time instead.
                     Case PathType.const_2, PathType.const_3
                         headway = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
-                        departureTime = Duration.smethod_6(timeStep.struct24_0, headway)
+                        departureTime = Duration.Add(timeStep.struct24_0, headway)
                 End Select
 
                 ' A rescaled time can fall before now, so it is clamped to the current time.
@@ -597,7 +597,7 @@ Public Class Lane
         Dim lastEvent As Integer
         ' When this check holds, the departure is not animated and the vehicle's stop count is
         ' dropped here. As a result, no weighted delay is added for it below.
-        If Duration.smethod_8(departingVeh.LastTimeStep.struct24_0, timeStep.struct24_0) Then
+        If Duration.AreEqual(departingVeh.LastTimeStep.struct24_0, timeStep.struct24_0) Then
             recordDeparture = False
             Queue.ResetMaxWhenEmpty(departingVeh.struct26_0)
             _vehicleDelays.Remove(departingVeh)
@@ -677,9 +677,9 @@ Public Class Lane
 
             ' The arrival time is this stream's travel time to the next stream, looked up by this
             ' stream's name.
-            Dim arrivalTime_ As New Duration(nextLaneGroup(ParentStream.Name), Kind.const_2)
+            Dim arrivalTime_ As New Duration(nextLaneGroup(ParentStream.Name), Kind.Seconds)
 
-            context.Results.method_3(New VehicleEvent(Duration.smethod_6(timeStep.struct24_0, arrivalTime_), StateE.const_0, targetLane, vehicle))
+            context.Results.method_3(New VehicleEvent(Duration.Add(timeStep.struct24_0, arrivalTime_), StateE.const_0, targetLane, vehicle))
         End If
 
         ' Departing frees space, so every non-empty lane in the group gets a front-of-queue event.
@@ -729,7 +729,7 @@ Public Class Lane
 
         _queue = New VehicleQueue(ParentStream.Movements, Signals IsNot Nothing, ParentStream.Name)
 
-        _flowShortfall = UnitFlowPCU.unitFlowPCU_0
+        _flowShortfall = UnitFlowPCU.Zero
 
         ' The flow windows are rebuilt on every call, discarding counts from the previous
         ' interval.
@@ -763,7 +763,7 @@ Public Class Lane
         _accumulatedDelay = VehiclePcuDelay.Unit()
         _departureCount = 0
         _pendingDelay = 0.0
-        _departureRate = FlowRate.struct19_0
+        _departureRate = FlowRate.Zero
         arrivalMode_ = PathType.const_2
         Signals_corresponding_to_expectedArrivingVeh = False
         expectedArrivingVeh_ = Nothing
@@ -869,7 +869,7 @@ Public Class Lane
         For Each downstreamLane As Lane In _downstreamLanes
             For Each pausedPath As Path2 In pausedPaths
                 If downstreamLane.ParentStream.Paths.Contains(pausedPath) AndAlso downstreamLane.ParentStream(ParentStream.Name) > 0.0# Then
-                    context.Results.method_3(New WindowPauseEvent(Duration.smethod_6(timeStep.struct24_0, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.const_2)), StateB.const_0, pausedPath, downstreamLane))
+                    context.Results.method_3(New WindowPauseEvent(Duration.Add(timeStep.struct24_0, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.const_0, pausedPath, downstreamLane))
                 End If
             Next
         Next

@@ -1,5 +1,5 @@
 Imports Cpdm.Units
-Imports TrafficFlow
+Imports ns179
 
 Namespace Animation
     Friend Class FlowEvent

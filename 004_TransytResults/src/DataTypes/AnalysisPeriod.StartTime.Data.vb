@@ -14,12 +14,12 @@ Friend Class FlowValueItem
 
 #Region "Properties"
 #Region "HHMMSS"
-	Public Overloads Property Value() As ns179.FlowValueData
+	Public Overloads Property Value() As ns179.FlowValue
 		Get
 			' A stored 450 reads back as 450 per hour.
-			Return New ns179.FlowValueData(MyBase.Value, Kind.Hours)
+			Return New ns179.FlowValue(MyBase.Value, Kind.Hours)
 		End Get
-		Set(ByVal value As ns179.FlowValueData)
+		Set(ByVal value As ns179.FlowValue)
 			MyBase.Value = value.hour
 		End Set
 	End Property

@@ -8,11 +8,11 @@ Friend Class RatioNode
     ''' <summary>
     ''' Fraction wraps the raw double with no unit conversion in either direction.
     ''' </summary>
-    Public Shadows Property Value() As ns180.Fraction
+    Public Shadows Property Value() As MeasureModel.Fraction
         Get
-            Return New ns180.Fraction(MyBase.Value)
+            Return New MeasureModel.Fraction(MyBase.Value)
         End Get
-        Set(value As ns180.Fraction)
+        Set(value As MeasureModel.Fraction)
             MyBase.Value = value.value
         End Set
     End Property

@@ -8,11 +8,11 @@ Public Class ScalarNode
     ''' <summary>
     ''' Occupancy wraps the raw double with no unit conversion in either direction.
     ''' </summary>
-    Public Shadows Property Value() As ns180.Occupancy
+    Public Shadows Property Value() As MeasureModel.Occupancy
         Get
-            Return New ns180.Occupancy(MyBase.Value)
+            Return New MeasureModel.Occupancy(MyBase.Value)
         End Get
-        Set(value As ns180.Occupancy)
+        Set(value As MeasureModel.Occupancy)
             MyBase.Value = value.value
         End Set
     End Property

@@ -12,7 +12,7 @@ Public Class SpeedNode
     ''' </summary>
     Public Shadows Property Value() As Speed
         Get
-            Return New Speed(MyBase.Value, Mode2.Kph) 'Velocity
+            Return New Speed(MyBase.Value, SpeedUnit.KilometresPerHour) 'Velocity
         End Get
         Set(value As Speed)
             MyBase.Value = value.kph 'Velocity

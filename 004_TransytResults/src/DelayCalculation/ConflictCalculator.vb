@@ -1,6 +1,6 @@
 Imports Control
 Imports Cpdm.Units
-Imports FlowUnits
+Imports ns179
 Imports FrameworkModelUnits.Flow
 Imports LaneSimulation.Context
 Imports LaneSimulation.Support

@@ -39,7 +39,7 @@ Class SimulationRunner
         Dim VehicleGeneratingWindowInterval As Duration = Duration.Zero
         For Each sc In roadNetwork.ControllerStreams
             If sc.CycleTime > VehicleGeneratingWindowInterval.second * -1 Then
-                VehicleGeneratingWindowInterval = New Duration(sc.CycleTime * -1, Kind.second)
+                VehicleGeneratingWindowInterval = New Duration(sc.CycleTime * -1, Kind.Seconds)
             End If
         Next
         'multiply by 2 to ensure there's no gaps in the time for vehicles to be generated, given that this
@@ -213,7 +213,7 @@ Class SimulationRunner
                                 ' but timeIndex 59 schedules nothing. The extra 1 µs puts the next
                                 ' event strictly past the boundary, so Floor yields timeIndex + 1.
                                 If (timeIndex + 1) * simulationRun.Options.AnimationResultsInterval < simulationRun.Options.TimeSegmentLength * simulationRun.Options.NumberOfTimeSegments Then
-                                    simulationRun.Results.Add(New TimeSegmentEvent((timeIndex + 1) * simulationRun.Options.AnimationResultsInterval + New Duration(0.000001, Kind.second), StateF.animationResults))
+                                    simulationRun.Results.Add(New TimeSegmentEvent((timeIndex + 1) * simulationRun.Options.AnimationResultsInterval + New Duration(0.000001, Kind.Seconds), StateF.animationResults))
                                 End If
                             Case StateF.timeSegmentStart
                                 For Each ts In roadNetwork.TrafficStreams
@@ -222,8 +222,8 @@ Class SimulationRunner
                                 ' Example: for segment 0 of 900 s, the midpoint falls at
                                 ' 450.000001 s and the end at 900.000001 s. Each start schedules
                                 ' its own midpoint and end, and each end schedules the next start.
-                                simulationRun.Results.Add(New TimeSegmentEvent(ve.TimeSegment * simulationRun.Options.TimeSegmentLength + simulationRun.Options.TimeSegmentLength / 2.0 + New Duration(0.000001, Kind.second), StateF.timeSegmentMidpoint))
-                                simulationRun.Results.Add(New TimeSegmentEvent((ve.TimeSegment + 1) * simulationRun.Options.TimeSegmentLength + New Duration(0.000001, Kind.second), StateF.timeSegmentEnd))
+                                simulationRun.Results.Add(New TimeSegmentEvent(ve.TimeSegment * simulationRun.Options.TimeSegmentLength + simulationRun.Options.TimeSegmentLength / 2.0 + New Duration(0.000001, Kind.Seconds), StateF.timeSegmentMidpoint))
+                                simulationRun.Results.Add(New TimeSegmentEvent((ve.TimeSegment + 1) * simulationRun.Options.TimeSegmentLength + New Duration(0.000001, Kind.Seconds), StateF.timeSegmentEnd))
                             Case StateF.timeSegmentEnd
                                 For Each ts In roadNetwork.TrafficStreams
                                     ' The end event lies 1 µs past the boundary. Delays are
@@ -266,7 +266,7 @@ Class SimulationRunner
                         ' Logging reschedules itself every _interval whole seconds for as long as
                         ' the run lasts. After the last segment these events are dropped by the
                         ' segment check above.
-                        simulationRun.Results.Add(New LoggingEvent(New Duration(ve.Time.second + ._interval, Kind.second), ._interval, ._trafficStreamId))
+                        simulationRun.Results.Add(New LoggingEvent(New Duration(ve.Time.second + ._interval, Kind.Seconds), ._interval, ._trafficStreamId))
                     End With
                 End If
 

@@ -152,7 +152,7 @@ Friend Class FlareBuilder
             For ts As Integer = 0 To network.InputData.NumberOfTimesteps - 1
                 downstream_qq_entry_flow = UnitFlowPCU.Add(downstream_qq_entry_flow, stopline.results.Timesteps(ts).OutFlow)
             Next
-            If UnitFlowPCU.GreaterThan(downstream_qq_entry_flow, downstreamOtherQqEntryFlow) Then
+            If UnitFlowPCU.IsGreaterThan(downstream_qq_entry_flow, downstreamOtherQqEntryFlow) Then
                 downstreamOtherQqEntryFlow = downstream_qq_entry_flow
                 lead = stopline
             End If

@@ -122,7 +122,7 @@ Namespace FlowAccessors
                 ' streams that are not give-way. A calculated capacity above it is replaced by
                 ' smethod_2 applied to 2.0 and StreamCapacity.
                 If (trafficStreamResults.FlowsAndSignals.CalculatedCapacity.Value.hour > 9999999999.0R) Then
-                    Return UnitFlowPCU.smethod_2(2.0R, ModelledParameters.StreamCapacity(item))
+                    Return UnitFlowPCU.Multiply(2.0R, ModelledParameters.StreamCapacity(item))
                 Else
                     Return trafficStreamResults.FlowsAndSignals.CalculatedCapacity.Value
                 End If
@@ -130,7 +130,7 @@ Namespace FlowAccessors
             Else
                 ' With no results for the segment, entry flow is zero. CalculateOutFlow throws in
                 ' the same case.
-                Return UnitFlowPCU.unitFlowPCU_0
+                Return UnitFlowPCU.Zero
             End If
 
         End Function

@@ -86,7 +86,7 @@ Public Class OdFlow
     ''' </summary>
     Public Sub ZeroFlow(vehicleTypes As List(Of TRANSYTDataModel.Utilities.VehicleType))
         For Each vechicleType As TRANSYTDataModel.Utilities.VehicleType In vehicleTypes
-            _flow(vechicleType) = ns179.FlowRate.struct19_0
+            _flow(vechicleType) = ns179.FlowRate.Zero
         Next
     End Sub
 

@@ -171,39 +171,39 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
                 ' On links only the total PCU and vehicle flows are zeroed, and only at the
                 ' earliest profile. Traffic streams and their sources below also zero the normal,
                 ' bus and tram fields.
-                pathLink.Flows.getFlowsObj(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                pathLink.Flows.getFlowsObj(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
+                pathLink.Flows.getFlowsObj(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                pathLink.Flows.getFlowsObj(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
 
             ElseIf TypeOf (pathSource) Is TRANSYTDataModel.TRANSYTData.TrafficStream Then
                 Dim pathTs As TRANSYTDataModel.TRANSYTData.TrafficStream = DirectCast(pathSource, TRANSYTDataModel.TRANSYTData.TrafficStream)
 
-                pathTs.GetFlowAt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                pathTs.GetFlowAt(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
-                pathTs.GetFlowAt(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                pathTs.GetFlowAt(earliestLinkProfileIndex).NormalFlowVeh.Value = ns179.FlowRate2.struct21_0
-                pathTs.GetFlowAt(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                pathTs.GetFlowAt(earliestLinkProfileIndex).BusFlowVeh.Value = ns179.FlowRate2.struct21_0
-                pathTs.GetFlowAt(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                pathTs.GetFlowAt(earliestLinkProfileIndex).TramFlowVeh.Value = ns179.FlowRate2.struct21_0
+                pathTs.GetFlowAt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).NormalFlowVeh.Value = ns179.FlowRate2.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                pathTs.GetFlowAt(earliestLinkProfileIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
 
             ElseIf TypeOf (pathSource) Is TRANSYTDataModel.TRANSYTData.LinkSourcesSource Then
                 Dim pathConEnt As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = DirectCast(pathSource, TRANSYTDataModel.TRANSYTData.LinkSourcesSource)
 
-                pathConEnt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                pathConEnt(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
+                pathConEnt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                pathConEnt(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
 
             ElseIf TypeOf (pathSource) Is TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource Then
                 Dim tsSource As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource = _
                     DirectCast(pathSource, TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)
 
-                tsSource.method_1(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                tsSource.method_1(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
-                tsSource.method_1(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                tsSource.method_1(earliestLinkProfileIndex).NormalFlowVeh.Value = ns179.FlowRate2.struct21_0
-                tsSource.method_1(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                tsSource.method_1(earliestLinkProfileIndex).BusFlowVeh.Value = ns179.FlowRate2.struct21_0
-                tsSource.method_1(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                tsSource.method_1(earliestLinkProfileIndex).TramFlowVeh.Value = ns179.FlowRate2.struct21_0
+                tsSource.method_1(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.method_1(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
+                tsSource.method_1(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.method_1(earliestLinkProfileIndex).NormalFlowVeh.Value = ns179.FlowRate2.Zero
+                tsSource.method_1(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.method_1(earliestLinkProfileIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
+                tsSource.method_1(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.method_1(earliestLinkProfileIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
 
             Else
                 ' An entity type without a branch above throws here rather than keeping stale
@@ -232,21 +232,21 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
                 Dim entryLink As TRANSYTDataModel.TRANSYTData.EntryLink = side.EntryLink
                 Dim exitLink As TRANSYTDataModel.TRANSYTData.ExitLink = side.ExitLink
 
-                entryLink.GetFlow(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.class1020_0
-                entryLink.GetFlow(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                entryLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
+                entryLink.GetFlow(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.Zero
+                entryLink.GetFlow(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                entryLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
                 For Each source In entryLink.Sources.Sources
-                    source(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.class1020_0
-                    source(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                    source(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
+                    source(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.Zero
+                    source(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                    source(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
                 Next
-                exitLink.GetFlow(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.class1020_0
-                exitLink.GetFlow(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                exitLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
+                exitLink.GetFlow(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.Zero
+                exitLink.GetFlow(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                exitLink.GetFlow(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
                 For Each source In exitLink.Sources.Sources
-                    source(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.class1020_0
-                    source(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                    source(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.struct21_0
+                    source(earliestProfileIndex).TotalFlow.Value = ns179.FlowValue.Zero
+                    source(earliestProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                    source(earliestProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
                 Next
             Next
         Next

@@ -83,7 +83,7 @@ Friend Class EntryLinkParameters
     Public Function CalculateEntryFlow(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateEntryFlow
         ' Capacity comes from the link's stored saturation flow and the constant 0.5 through
         ' smethod_2, not from a modelled capacity calculation.
-        Return FrameworkModelUnits.Flow.UnitFlowPCU.smethod_2(0.5, entryLink.SaturationFlow.Value)
+        Return FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(0.5, entryLink.SaturationFlow.Value)
     End Function
 
     Public Function CalculateDouble(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As Double Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateDouble
@@ -114,7 +114,7 @@ Friend Class ExitLinkParameters
     Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink)
 
     Public Function CalculateEntryFlow(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateEntryFlow
-        Return FrameworkModelUnits.Flow.UnitFlowPCU.smethod_2(0.5, exitLink.SaturationFlow.Value)
+        Return FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(0.5, exitLink.SaturationFlow.Value)
     End Function
 
     Public Function CalculateDouble(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As Double Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateDouble

@@ -45,7 +45,7 @@ Namespace GapAnalysis
             Dim startPoint As Integer = index
 
             Dim RunningQueue As Occupancy =
-                FrameworkModelUnits.Flow.UnitFlowPCU.smethod_4(resultsIn.TimestepsPdm(startPoint).ResultInFlow,
+                FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(startPoint).ResultInFlow,
                                                                link.struct24_2)
 
 
@@ -54,10 +54,10 @@ Namespace GapAnalysis
             For i = 0 To lanecount - 1
 
                 Dim laneint As Integer = (i + index) Mod lanecount
-                Dim Queuelenght As Occupancy = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_4(resultsIn.TimestepsPdm(laneint).unitFlowPCU_0, link.struct24_2)
+                Dim Queuelenght As Occupancy = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(laneint).unitFlowPCU_0, link.struct24_2)
                 Do
-                    Dim transfer As Occupancy = Occupancy.struct26_0
-                    If Occupancy.smethod_12(RunningQueue, Queuelenght) Then
+                    Dim transfer As Occupancy = Occupancy.Zero
+                    If Occupancy.IsAtLeast(RunningQueue, Queuelenght) Then
                         transfer = Queuelenght
                     Else
                         transfer = RunningQueue
@@ -65,11 +65,11 @@ Namespace GapAnalysis
 
                     If (transfer.value > 0) Then
                         Dim distance As Double = (laneint - startPoint + lanecount) Mod lanecount
-                        Dim speed = MovingVehiclesSpeed(Duration.smethod_0(link.struct24_2, distance), resultsIn.InputData.CruiseSpeed)
+                        Dim speed = MovingVehiclesSpeed(Duration.Multiply(link.struct24_2, distance), resultsIn.InputData.CruiseSpeed)
                         weightedQueue += speed * transfer.value
 
-                        Queuelenght = Occupancy.smethod_1(Queuelenght, transfer)
-                        RunningQueue = Occupancy.smethod_1(RunningQueue, transfer)
+                        Queuelenght = Occupancy.Subtract(Queuelenght, transfer)
+                        RunningQueue = Occupancy.Subtract(RunningQueue, transfer)
                     End If
 
                     ' Stops once the arrival pointer reaches this step or the current arrivals are
@@ -79,10 +79,10 @@ Namespace GapAnalysis
                     End If
 
                     startPoint = (startPoint + 1) Mod lanecount
-                    RunningQueue = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_4(resultsIn.TimestepsPdm(startPoint).ResultInFlow, link.struct24_2)
+                    RunningQueue = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(startPoint).ResultInFlow, link.struct24_2)
                 Loop
             Next
-            Return New DelayResult(weightedQueue / link.struct24_0.second, Kind.const_2)
+            Return New DelayResult(weightedQueue / link.struct24_0.second, Kind.Seconds)
         End Function
 
         ''' <summary>
@@ -92,11 +92,11 @@ Namespace GapAnalysis
         ''' </summary>
         Private Shared Function MovingVehiclesSpeed(ByVal time As Duration, ByVal cruiseSpeed As Speed) As Double
             If (time.second > 20) Then
-                time = New Duration(20, Kind.const_2)
+                time = New Duration(20, Kind.Seconds)
             End If
 
             If (time.second < 0) Then
-                time = New Duration(0, Kind.const_2)
+                time = New Duration(0, Kind.Seconds)
             End If
 
             If (time.second = 0) Then

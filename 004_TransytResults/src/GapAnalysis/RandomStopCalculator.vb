@@ -11,7 +11,7 @@ Namespace GapAnalysis
             ' With zeroWhenNoCycles set, no cycles means zero stops; otherwise the whole period is
             ' taken as one cycle.
             If cycles = 0 And zeroWhenNoCycles Then
-                result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.const_2)
+                result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.Seconds)
             Else
                 If cycles = 0 Then
                     cycles = 1
@@ -19,7 +19,7 @@ Namespace GapAnalysis
                 End If
                 ' Zero flow returns zero stops before the formula divides by flow.
                 If timeMinutes = 0.0 Then
-                    result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.const_2)
+                    result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.Seconds)
                 Else
                     Dim stops As Double = (1.0 - Math.Exp(fraction.value / (-2.0 * timeMinutes2 * timeMinutes))) * timeMinutes / 1800.0
                     ' Throws rather than return a non-finite value, e.g. NaN from 0/0 when
@@ -27,7 +27,7 @@ Namespace GapAnalysis
                     If Double.IsNaN(stops) Or Double.IsInfinity(stops) Then
                         Throw New Exception("ERROR: Unable to Calculate Random Stops")
                     Else
-                        result = New Cpdm.Units.DelayResult(stops, Cpdm.Units.Kind.const_2)
+                        result = New Cpdm.Units.DelayResult(stops, Cpdm.Units.Kind.Seconds)
                     End If
                 End If
             End If

@@ -1057,11 +1057,11 @@ Public Class GivewayCtmLink
             ' A zero capacity with non-zero weight forces zero; otherwise dividing by it would
             ' give Infinity, or NaN for 0/0.
             If flow_opposedByConflict1.hour = 0 And (oppedRatio <> 0) Then
-                flow_remainingFlow = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+                flow_remainingFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
             End If
 
             If flow_opposedByAll.hour = 0 And (unoppRatio <> 0) Then
-                flow_remainingFlow = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+                flow_remainingFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
             End If
 
 
@@ -1087,11 +1087,11 @@ Public Class GivewayCtmLink
         ' unitFlowPCU_1, weighted by double_0.
         Dim finalCapa_unoppposed = New FrameworkModelUnits.Flow.UnitFlowPCU(1 / (opposedRatio / flow_remainingFlow.hour + unopposedRatio / unopposedCapacity.hour), Kind.Hours)
         If flow_remainingFlow.hour = 0 And (opposedRatio <> 0) Then
-            finalCapa_unoppposed = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+            finalCapa_unoppposed = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
         End If
 
         If unopposedCapacity.hour = 0 And (unopposedRatio <> 0) Then
-            finalCapa_unoppposed = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+            finalCapa_unoppposed = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
         End If
 
         If (opposedRatio = 1) Then
@@ -1118,7 +1118,7 @@ Public Class GivewayCtmLink
 
         Dim opposed As FrameworkModelUnits.Flow.UnitFlowPCU = giveWay.GivewayData.InputData.unitFlowPCU_0
         Dim oppposed1 As FrameworkModelUnits.Flow.UnitFlowPCU = opposed
-        Dim unOpposedByFastest As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+        Dim unOpposedByFastest As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
         Dim blocked As Boolean
 
         For Each oppCon As Conflict2 In giveWay.GivewayData.Conflicts
@@ -1155,15 +1155,15 @@ Public Class GivewayCtmLink
 
 
                     Dim flowRemainingInOppingLanes = ComputeBlockedCapacity(giveWay, oppCon)
-                    opposed = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_8(opposed, flowRemainingInOppingLanes)
+                    opposed = FrameworkModelUnits.Flow.UnitFlowPCU.Min(opposed, flowRemainingInOppingLanes)
 
                     If giveWay.GivewayData.Conflicts.IndexOf(oppCon) = 0 Then
                         unOpposedByFastest = opposed
                     End If
 
                 Else
-                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.smethod_3(OppingLaneCapa, oppCon.Offsets.double_1))
-                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_9(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, oppposed1)
+                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.double_1))
+                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Max(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, oppposed1)
 
                     If giveWay.GivewayData.Conflicts.IndexOf(oppCon) = 0 Then
                         unOpposedByFastest = oppposed1
@@ -1173,8 +1173,8 @@ Public Class GivewayCtmLink
 
             Else
 
-                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.smethod_3(OppingLaneCapa, oppCon.Offsets.double_1))
-                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_9(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, oppposed1)
+                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.double_1))
+                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Max(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, oppposed1)
 
                 If giveWay.GivewayData.Conflicts.IndexOf(oppCon) = 0 Then
                     unOpposedByFastest = oppposed1
@@ -1189,7 +1189,7 @@ Public Class GivewayCtmLink
         Else
             ' opposed is combined in only when opposing flow remains; otherwise it still holds the
             ' intercept.
-            Return New GivewayCapacities(FrameworkModelUnits.Flow.UnitFlowPCU.smethod_8(oppposed1, opposed), unOpposedByFastest)
+            Return New GivewayCapacities(FrameworkModelUnits.Flow.UnitFlowPCU.Min(oppposed1, opposed), unOpposedByFastest)
         End If
 
     End Function
@@ -1206,8 +1206,8 @@ Public Class GivewayCtmLink
         Dim opposingStopline As Approach = oppCon.GivewayLink.StoplineVbmixed
 
 
-        Dim totalFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-        Dim conflictFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+        Dim totalFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+        Dim conflictFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
         Dim weightedSlope As Double = 0
 
 
@@ -1224,7 +1224,7 @@ Public Class GivewayCtmLink
 
                 weightedSlope += conflictFlow.hour * comNoConflict.Offsets.double_1
 
-                totalFlow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_1(totalFlow, conflictFlow)
+                totalFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(totalFlow, conflictFlow)
             End If
         Next
         ' Below 0.001 per hour the weights count as absent and the slope is zero.
@@ -1247,7 +1247,7 @@ Public Class GivewayCtmLink
         Dim opposingGoFlow As FrameworkModelUnits.Flow.UnitFlowPCU = New FrameworkModelUnits.Flow.UnitFlowPCU(oppCon.GivewayLink.StoplineVbmixed.PreviousFlow.ResultGoFlow, Kind.Seconds)
         Dim crossingRatio As Double = oppCon.Offsets.double_0
 
-        Dim opposingOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_3(New FrameworkModelUnits.Flow.UnitFlowPCU(oppCon.GivewayLink.StoplineVbmixed.PreviousFlow.ResultOutFlow, Kind.Seconds), crossingRatio)
+        Dim opposingOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(oppCon.GivewayLink.StoplineVbmixed.PreviousFlow.ResultOutFlow, Kind.Seconds), crossingRatio)
 
 
         Dim result As FrameworkModelUnits.Flow.UnitFlowPCU
@@ -1256,22 +1256,22 @@ Public Class GivewayCtmLink
         If slope > 0 Then
 
 
-            Dim saturatingFlow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_5(FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(interceptCapacity, maxCapacity), slope)
-            If FrameworkModelUnits.Flow.UnitFlowPCU.smethod_12(saturatingFlow, opposingGoFlow) Then
+            Dim saturatingFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Divide(FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(interceptCapacity, maxCapacity), slope)
+            If FrameworkModelUnits.Flow.UnitFlowPCU.IsGreaterThan(saturatingFlow, opposingGoFlow) Then
                 saturatingFlow = opposingGoFlow
-                maxCapacity = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(interceptCapacity, FrameworkModelUnits.Flow.UnitFlowPCU.smethod_2(slope, saturatingFlow))
+                maxCapacity = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(interceptCapacity, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(slope, saturatingFlow))
             End If
 
-            Dim ratio As Double = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_7(maxCapacity, saturatingFlow)
+            Dim ratio As Double = FrameworkModelUnits.Flow.UnitFlowPCU.Divide(maxCapacity, saturatingFlow)
 
-            If FrameworkModelUnits.Flow.UnitFlowPCU.smethod_12(opposingOutFlow, saturatingFlow) Then
+            If FrameworkModelUnits.Flow.UnitFlowPCU.IsGreaterThan(opposingOutFlow, saturatingFlow) Then
 
-                result = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_9(New FrameworkModelUnits.Flow.UnitFlowPCU(0.0000000001, Kind.Seconds), FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(interceptCapacity, FrameworkModelUnits.Flow.UnitFlowPCU.smethod_2(slope, opposingOutFlow)))
+                result = FrameworkModelUnits.Flow.UnitFlowPCU.Max(New FrameworkModelUnits.Flow.UnitFlowPCU(0.0000000001, Kind.Seconds), FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(interceptCapacity, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(slope, opposingOutFlow)))
 
             Else
 
 
-                result = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_2(ratio, opposingOutFlow)
+                result = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(ratio, opposingOutFlow)
             End If
 
         Else
@@ -1280,7 +1280,7 @@ Public Class GivewayCtmLink
         End If
 
 
-        result = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_9(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, result)
+        result = FrameworkModelUnits.Flow.UnitFlowPCU.Max(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, result)
 
         If Diagnostics.Debugger.IsAttached Then
             If Double.IsNaN(result.hour) Then
@@ -1333,28 +1333,28 @@ Public Class GivewayCtmLink
             End If
         End If
 
-        maxStartQueue = Occupancy.struct26_0
-        maxEndQueue = Occupancy.struct26_0
+        maxStartQueue = Occupancy.Zero
+        maxEndQueue = Occupancy.Zero
         timestepResults = New ArrayList()
         minimumQueue = New Occupancy(0.00000001)
 
         For timestep As Integer = 0 To _network.InputData.int_0 - 1
             Dim goFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(Timesteps(timestep).ResultGoFlow, Kind.Seconds)
             Dim flowSum As New FrameworkModelUnits.Flow.UnitFlowPCU(Timesteps(timestep).FlowSum, Kind.Seconds)
-            Dim inFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-            Dim outFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-            Dim totalOccupancy As Occupancy = Occupancy.struct26_0
+            Dim inFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+            Dim outFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+            Dim totalOccupancy As Occupancy = Occupancy.Zero
 
             For Each lane As CtmStoplineState In LinksCtm
-                inFlow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_1(inFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_1.ResultInFlow, Kind.Seconds))
-                outFlow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_1(outFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_2.ResultOutFlow, Kind.Seconds))
+                inFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(inFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_1.ResultInFlow, Kind.Seconds))
+                outFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(outFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_2.ResultOutFlow, Kind.Seconds))
                 For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
-                    totalOccupancy = Occupancy.smethod_0(totalOccupancy, New Occupancy(lane._cellStates(timestep).class1980_0(cell).ResultOccupancy))
+                    totalOccupancy = Occupancy.Add(totalOccupancy, New Occupancy(lane._cellStates(timestep).class1980_0(cell).ResultOccupancy))
                 Next
             Next
 
-            Dim queue As Occupancy = Occupancy.struct26_0
-            Dim cumulative As Occupancy = Occupancy.struct26_0
+            Dim queue As Occupancy = Occupancy.Zero
+            Dim cumulative As Occupancy = Occupancy.Zero
             Dim thresholdHours As Double = 0.1
             Dim stepLength As Duration = _network.InputData.struct24_2
             ' The threshold scales with step length: 0.1 times the step in hours.
@@ -1364,72 +1364,72 @@ Public Class GivewayCtmLink
             ' MaxOccupancy of the cells already passed, so a queue found in a cell is measured as
             ' that sum plus the cell's own queue.
             For cell As Integer = InputData.CtmParameters.int_0 - 1 To 0 Step -1
-                Dim cellQueue As Occupancy = Occupancy.struct26_0
+                Dim cellQueue As Occupancy = Occupancy.Zero
                 For Each lane As CtmStoplineState In LinksCtm
-                    cellQueue = Occupancy.smethod_0(cellQueue, lane.GetCellQueue(timestep, cell))
+                    cellQueue = Occupancy.Add(cellQueue, lane.GetCellQueue(timestep, cell))
                 Next
-                If Occupancy.smethod_12(cellQueue, threshold) Then
+                If Occupancy.IsAtLeast(cellQueue, threshold) Then
                     Dim nextCellClear As Boolean = False
                     If cell < InputData.CtmParameters.int_0 - 1 Then
-                        Dim nextQueue As Occupancy = Occupancy.struct26_0
+                        Dim nextQueue As Occupancy = Occupancy.Zero
                         For Each lane As CtmStoplineState In LinksCtm
-                            nextQueue = Occupancy.smethod_0(nextQueue, lane.GetCellQueue(timestep, cell + 1))
+                            nextQueue = Occupancy.Add(nextQueue, lane.GetCellQueue(timestep, cell + 1))
                         Next
-                        If Occupancy.smethod_12(nextQueue, threshold) Then
+                        If Occupancy.IsAtLeast(nextQueue, threshold) Then
                             nextCellClear = False
                         Else
                             nextCellClear = True
                         End If
                     End If
                     If cell = InputData.CtmParameters.int_0 - 1 Then
-                        queue = Occupancy.smethod_0(cumulative, cellQueue)
+                        queue = Occupancy.Add(cumulative, cellQueue)
                     ElseIf cumulative.value > queue.value Then
-                        queue = Occupancy.smethod_0(cumulative, cellQueue)
+                        queue = Occupancy.Add(cumulative, cellQueue)
                         If nextCellClear Then
-                            queue = Occupancy.smethod_0(cumulative, New Occupancy(CurrentState.Nodes(cell).MaxOccupancy))
+                            queue = Occupancy.Add(cumulative, New Occupancy(CurrentState.Nodes(cell).MaxOccupancy))
                         End If
                     End If
                 End If
                 cumulative = New Occupancy(cumulative.value + CurrentState.Nodes(cell).MaxOccupancy)
             Next
 
-            If Occupancy.smethod_11(queue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)) And Occupancy.smethod_10(queue, threshold) AndAlso Timesteps(timestep).ResultOutFlow > 0 Then
+            If Occupancy.IsLessThan(queue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)) And Occupancy.IsGreaterThan(queue, threshold) AndAlso Timesteps(timestep).ResultOutFlow > 0 Then
                 queue = New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)
             End If
 
-            Dim partialQueue As Occupancy = Occupancy.struct26_0
+            Dim partialQueue As Occupancy = Occupancy.Zero
             cumulative = New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)
             For cell As Integer = InputData.CtmParameters.int_0 - 1 To 0 Step -1
-                Dim cellQueue As Occupancy = Occupancy.struct26_0
+                Dim cellQueue As Occupancy = Occupancy.Zero
                 For Each lane As CtmStoplineState In LinksCtm
-                    cellQueue = Occupancy.smethod_0(cellQueue, lane.GetCellQueue(timestep, cell))
+                    cellQueue = Occupancy.Add(cellQueue, lane.GetCellQueue(timestep, cell))
                 Next
-                If Occupancy.smethod_10(queue, cumulative) Then
-                    If Occupancy.smethod_11(cellQueue, threshold) Then
-                        partialQueue = Occupancy.smethod_0(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy))
+                If Occupancy.IsGreaterThan(queue, cumulative) Then
+                    If Occupancy.IsLessThan(cellQueue, threshold) Then
+                        partialQueue = Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy))
                     Else
-                        Dim remainder As Occupancy = Occupancy.smethod_1(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
+                        Dim remainder As Occupancy = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
                         If remainder.value > minimumQueue.value Then
-                            partialQueue = Occupancy.smethod_1(Occupancy.smethod_0(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)), cellQueue)
+                            partialQueue = Occupancy.Subtract(Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)), cellQueue)
                         End If
                         Exit For
                     End If
-                ElseIf Occupancy.smethod_12(cellQueue, threshold) Then
+                ElseIf Occupancy.IsAtLeast(cellQueue, threshold) Then
                     If Timesteps(timestep).ResultOutFlow > 0 Then
-                        partialQueue = Occupancy.smethod_1(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
+                        partialQueue = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
                     End If
                     Exit For
                 End If
             Next
 
-            Dim queuedDemand As Occupancy = Occupancy.struct26_0
+            Dim queuedDemand As Occupancy = Occupancy.Zero
             For Each lane As CtmStoplineState In LinksCtm
-                queuedDemand = Occupancy.smethod_0(queuedDemand, New Occupancy(lane._cellStates(timestep).double_5))
+                queuedDemand = Occupancy.Add(queuedDemand, New Occupancy(lane._cellStates(timestep).double_5))
             Next
             ' For an oversaturated entry link, the queue from the cell scan is replaced by the
             ' summed double_5 plus partialQueue.
             If isEntryLink And isOversaturated Then
-                queue = Occupancy.smethod_0(queuedDemand, partialQueue)
+                queue = Occupancy.Add(queuedDemand, partialQueue)
             End If
 
             Dim greenNow As Boolean = Timesteps(timestep).Input.bool_0
@@ -1458,13 +1458,13 @@ Public Class GivewayCtmLink
             ' Wraps timestep 0 back to the last timestep, so a queue that starts across the cycle
             ' boundary is still counted.
             Dim previous As Integer = (timestep - 1 + _network.InputData.int_0) Mod _network.InputData.int_0
-            Dim previousQueue As Occupancy = Occupancy.struct26_0
-            Dim currentQueue As Occupancy = Occupancy.struct26_0
+            Dim previousQueue As Occupancy = Occupancy.Zero
+            Dim currentQueue As Occupancy = Occupancy.Zero
             For Each lane As CtmStoplineState In LinksCtm
-                previousQueue = Occupancy.smethod_0(previousQueue, New Occupancy(lane._cellStates(previous).double_5))
-                currentQueue = Occupancy.smethod_0(currentQueue, New Occupancy(lane._cellStates(timestep).double_5))
+                previousQueue = Occupancy.Add(previousQueue, New Occupancy(lane._cellStates(previous).double_5))
+                currentQueue = Occupancy.Add(currentQueue, New Occupancy(lane._cellStates(timestep).double_5))
             Next
-            If Occupancy.smethod_10(previousQueue, minimumQueue) And Occupancy.smethod_11(currentQueue, minimumQueue) Then
+            If Occupancy.IsGreaterThan(previousQueue, minimumQueue) And Occupancy.IsLessThan(currentQueue, minimumQueue) Then
                 queueStarts += 1
             End If
         Next
@@ -1473,12 +1473,12 @@ Public Class GivewayCtmLink
         For timestep As Integer = 0 To _network.InputData.int_0 - 1
             Dim previous As Integer = (timestep - 1 + _network.InputData.int_0) Mod _network.InputData.int_0
             For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
-                Dim cellInFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-                Dim cellOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+                Dim cellInFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                Dim cellOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Dim imbalance As Double
                 For Each lane As CtmStoplineState In LinksCtm
-                    cellInFlow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_1(cellInFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(previous).class1980_0(cell).ResultInFlow, Kind.Seconds))
-                    cellOutFlow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_1(cellOutFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_0(cell).ResultOutFlow, Kind.Seconds))
+                    cellInFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellInFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(previous).class1980_0(cell).ResultInFlow, Kind.Seconds))
+                    cellOutFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellOutFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_0(cell).ResultOutFlow, Kind.Seconds))
                 Next
                 ' Half the gap between a cell's outflow and its inflow one step earlier, summed
                 ' over all cells; dividing by the timestep count below gives a mean per step.
@@ -1489,7 +1489,7 @@ Public Class GivewayCtmLink
         averageImbalance /= _network.InputData.int_0
 
         ' CInt rounds halves to even, so 2.5 becomes 2.
-        queueStarts = CInt(queueStarts / (_network.InputData.int_0 / Duration.smethod_4(_network.InputData.struct24_0, _network.InputData.struct24_2)))
+        queueStarts = CInt(queueStarts / (_network.InputData.int_0 / Duration.Divide(_network.InputData.struct24_0, _network.InputData.struct24_2)))
         interface152_0 = New CtmResult(Me, averageInflow, maxStartQueue, maxEndQueue, queueStarts, averageImbalance, storage, WarmedUp, 0, timestepResults, False)
     End Sub
 

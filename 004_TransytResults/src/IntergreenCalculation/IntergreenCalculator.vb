@@ -45,7 +45,7 @@ Namespace IntergreenCalculation
                     ' -3 becomes 0.
                     thisIntergreen = Math.Min(thisIntergreen, 99)
                     thisIntergreen = Math.Max(thisIntergreen, 0)
-                ElseIf UnitDistance.IsSame(conflict.IntergreenDistance,
+                ElseIf UnitDistance.IsLessThan(conflict.IntergreenDistance,
                                            IntergreenTable.MaximumSupportedDistance) Then
                     thisIntergreen = IntergreenTable.GetIntergreenForDistance(conflict.IntergreenDistance)
                 Else

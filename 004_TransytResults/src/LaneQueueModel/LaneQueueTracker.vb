@@ -18,7 +18,7 @@ Namespace LaneQueueModel
         Dim scheduleIndex_0 As Integer = 0
         Dim queue_0 As New System.Collections.Generic.Queue(Of QueueEntry)
         Dim pendingArrivals_0 As New List(Of QueueEntry)
-        Dim currentTime_0 As Cpdm.Units.Duration = Cpdm.Units.Duration.struct24_0
+        Dim currentTime_0 As Cpdm.Units.Duration = Cpdm.Units.Duration.Zero
         Dim signalsActualGreen_0 As Boolean = False
         Dim signalsEffectiveGreen_0 As Boolean = False
         Dim signalStageID_0 As String

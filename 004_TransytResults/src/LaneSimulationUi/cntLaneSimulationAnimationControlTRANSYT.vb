@@ -137,7 +137,7 @@ Partial Friend Class cntLaneSimulationAnimationControlTRANSYT
             Dim currentSeconds As Double = Me.TRANSYTAnimator.CurrentTimeInModelledPeriod.second
             Dim currentOffsetSeconds As Double = Me.TRANSYTAnimator.CurrentTimeInModelledPeriodOffset.second
             'ignore original starting point of net - allows animation to proceed past model predefined end point in time into arbitrary time frames
-            Dim newTime As New Cpdm.Units.Duration(newTimeSeconds, Cpdm.Units.Kind.is28HourTime)
+            Dim newTime As New Cpdm.Units.Duration(newTimeSeconds, Cpdm.Units.Kind.Seconds)
             Me.TRANSYTAnimator.CurrentTime = newTime
 
             m_changingTime = False

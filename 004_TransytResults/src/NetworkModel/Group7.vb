@@ -419,7 +419,7 @@ Namespace NetworkModel
             _cruiseTime = ComputeCruiseTime()
             ' Cruise speed is link length over cruise time: 0.5 km in 0.01 h gives 50 km/h. A zero
             ' cruise time gives an infinite or NaN speed.
-            _cruiseSpeed = New Speed(_downstreamLink.Length.kilometre / _cruiseTime.hour, Mode2.KPH)
+            _cruiseSpeed = New Speed(_downstreamLink.Length.kilometre / _cruiseTime.hour, SpeedUnit.KilometresPerHour)
             ' Must follow the cruise speed line above, because PDM types return _cruiseSpeed.
             _effectiveSpeed = ComputeEffectiveSpeed()
             _dispersionStart = ComputeDispersionStart(1.0)
@@ -647,7 +647,7 @@ Namespace NetworkModel
             Dim result = freeSpeed
             If stationaryTime.second > 0 AndAlso distance.metre < accelerationDistance.metre Then
                 Dim second = ComputeBrakingTime(distance, acceleration).second
-                result = New Speed(acceleration * second, Mode2.KPH)
+                result = New Speed(acceleration * second, SpeedUnit.KilometresPerHour)
             End If
 
             Return result

@@ -83,13 +83,13 @@ Namespace NetworkModel
             Dim allLinksIDs As New List(Of String)(minimiseStoplinesIDs_)
 
             ' create total queueing network (most common for fixed, variable, feeders)
-            Dim totalQueuingNetwork As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(100, Kind.Second), allLinks_, forceMinimise, allLinksIDs, timesegment)
+            Dim totalQueuingNetwork As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(100, Kind.Seconds), allLinks_, forceMinimise, allLinksIDs, timesegment)
             allLinksIDs.Clear()
             allLinksIDs.AddRange(totalQueuingNetwork.links.Keys)
 
             Me._networks = New List(Of SignalizedNetwork)
             For Each cycleTime_ As Integer In dictionary_.Keys
-                Dim network_ As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(cycleTime_, Kind.Second), dictionary_(cycleTime_), forceMinimise, allLinksIDs, timesegment)
+                Dim network_ As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(cycleTime_, Kind.Seconds), dictionary_(cycleTime_), forceMinimise, allLinksIDs, timesegment)
                 Me._networks.Add(network_)
             Next
 
@@ -142,12 +142,12 @@ Namespace NetworkModel
 
 
             ' create total queueing network (most common for fixed, variable, feeders)
-            Dim totalQueuingNetwork As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(100, Kind.Second), linksIn, False, New List(Of String), timesegment)
+            Dim totalQueuingNetwork As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(100, Kind.Seconds), linksIn, False, New List(Of String), timesegment)
             Dim allLinksIDs As New List(Of String)(totalQueuingNetwork.links.Keys)
 
             Me._networks = New List(Of SignalizedNetwork)
             For Each cycleTime_ As Integer In linksByCycleTime.Keys
-                Dim network_ As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(cycleTime_, Kind.Second), linksByCycleTime(cycleTime_), forceMinimise, allLinksIDs, timesegment)
+                Dim network_ As SignalizedNetwork = SignalModelBuilder.BuildModelParameters(dataIn, signalsIn, New Duration(cycleTime_, Kind.Seconds), linksByCycleTime(cycleTime_), forceMinimise, allLinksIDs, timesegment)
                 Me._networks.Add(network_)
             Next
 

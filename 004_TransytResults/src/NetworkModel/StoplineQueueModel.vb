@@ -11,7 +11,7 @@ Namespace NetworkModel
         Public Sub New(ByVal stopline As CtmLink)
             Dim length_ As UnitDistance = stopline._length
             Dim timespan_ As Duration = stopline.AverageCruiseTime
-            Dim kph As New Speed(stopline._length.kilometre / timespan_.hour, Mode2.Kph)
+            Dim kph As New Speed(stopline._length.kilometre / timespan_.hour, SpeedUnit.KilometresPerHour)
             Me._travelSegments = Math.Max(1, CInt(Math.Floor(timespan_.second) / stopline._network.TimeStep.second))
             Dim distancePerLoop As Double = timespan_.second / stopline._network.TimeStep.second
             Dim distanceOfEachLanePerLoop As New UnitDistance(length_.metre / distancePerLoop, Phase.Metre)

@@ -25,11 +25,11 @@ Namespace OpposingFlowCapacity
             Dim firstStep As Integer = startStep
             Dim lastStep As Integer = startStep + stepCount
             Dim minimumFree As Double = 1.0
-            Dim totalFlow As New FlowRate(UnitFlowPCU.unitFlowPCU_0, 1.0)
-            Dim weightedSpeed As New Speed(0, Mode2.Kph)
-            Dim speedSum As New Speed(0, Mode2.Kph)
-            Dim weightedSatFlow As New FlowRate(UnitFlowPCU.unitFlowPCU_0, 1.0)
-            Dim satFlowSum As New FlowRate(UnitFlowPCU.unitFlowPCU_0, 1.0)
+            Dim totalFlow As New FlowRate(UnitFlowPCU.Zero, 1.0)
+            Dim weightedSpeed As New Speed(0, SpeedUnit.KilometresPerHour)
+            Dim speedSum As New Speed(0, SpeedUnit.KilometresPerHour)
+            Dim weightedSatFlow As New FlowRate(UnitFlowPCU.Zero, 1.0)
+            Dim satFlowSum As New FlowRate(UnitFlowPCU.Zero, 1.0)
             Dim stepsCounted As Integer = 0
             ' Speed and saturation flow are weighted by the running flow total, which already
             ' includes the current step.
@@ -160,7 +160,7 @@ Namespace OpposingFlowCapacity
             End If
             Dim averageVeh As Double = vehSum / stepCount
             Dim averagePcu As Double = pcuSum / stepCount
-            Dim averageSpeed As New Speed(averageKph, Mode2.Kph)
+            Dim averageSpeed As New Speed(averageKph, SpeedUnit.KilometresPerHour)
             ' The returned TimestepsOver is one more than the previous one, which is what the
             ' check in NextOpposingFlowState expects.
             Return New OpposingFlowState(prevAccumulatedAcrossTheStopLine.TimestepsOver + 1, averagePcu, averageVeh, freeFraction, averageSpeed, averageSatFlow)

@@ -67,7 +67,7 @@ Partial Friend Class OdMatrixBalancer
                 If Not allocations.ContainsKey(pathAllocation) Then
                     If pathAllocation(vehicleType) = TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType.MetaEnumAllocationType.Disabled Then
                         allocations.Add(pathAllocation, New FlowSet)
-                        allocations(pathAllocation)(vehicleType) = FlowRate.struct19_0
+                        allocations(pathAllocation)(vehicleType) = FlowRate.Zero
                     End If
                 End If
             Next

@@ -2,7 +2,7 @@ Imports FrameworkModelUnits
 Imports ConfigFlags
 Imports Cpdm.Units
 Imports ns179
-Imports ns180
+Imports MeasureModel
 
 Namespace PedestrianCrossings
 ''' <summary>
@@ -19,13 +19,13 @@ Friend MustInherit Class CrossingBase
     ''' </summary>
     Protected EntryFactorValue As Double = 1.0
     Protected BlockingFactorValue As Double = 1.0
-    Protected PedFlowList As New List(Of FlowValueData)
+    Protected PedFlowList As New List(Of FlowValue)
     Protected vEntryCapacitySystem As FlowRate
     Protected EntryCrossingDominatesValue As Boolean = False
     Protected StraightPropValue As Double = 0.0
     Protected vGapValue As Occupancy = Nothing
     Protected CrossingLeftPropValue As Double = 0.0
-    Protected vCrossingCapacityReal As New FlowRate(FlowRate2.struct21_0, 1.0)
+    Protected vCrossingCapacityReal As New FlowRate(FlowRate2.Zero, 1.0)
 
 #End Region 'Members
 
@@ -49,7 +49,7 @@ Friend MustInherit Class CrossingBase
         End Get
     End Property 'vgap
 
-    Public ReadOnly Property PedFlows() As IList(Of FlowValueData)
+    Public ReadOnly Property PedFlows() As IList(Of FlowValue)
         Get
 
             Return Me.PedFlowList
@@ -107,7 +107,7 @@ Friend MustInherit Class CrossingBase
     ''' Keeps the caller's list itself, so later changes to it show through PedFlows and the next
     ''' CalculateEntry.
     ''' </summary>
-    Public Sub New(ByVal pedFlowsIn As List(Of FlowValueData))
+    Public Sub New(ByVal pedFlowsIn As List(Of FlowValue))
         Me.PedFlowList = pedFlowsIn
     End Sub
 
@@ -137,7 +137,7 @@ Friend MustInherit Class CrossingBase
 
         ' From 5 m the rate is linear, 525 * width / 3600: 5 m gives 0.729 and 6 m gives 0.875.
         If widthIn.metre >= 5.0 Then
-            Dim dbFlow As New Flow.UnitFlowPCU(1 / (3600 / (525 * widthIn.metre)), Kind.const_2)
+            Dim dbFlow As New Flow.UnitFlowPCU(1 / (3600 / (525 * widthIn.metre)), Kind.Seconds)
             SatFlowForWidth = dbFlow
         Else
             Dim CrossingWidthDouble As Double = 2 * (widthIn.metre - 2.5)
@@ -156,7 +156,7 @@ Friend MustInherit Class CrossingBase
             ' 0.535.
             Dim dbFinalFlowTot As Double = lowerVal + (dbFractionPart * (higherVal - lowerVal))
 
-            Dim dbFlow As New Flow.UnitFlowPCU(dbFinalFlowTot, Kind.const_2)
+            Dim dbFlow As New Flow.UnitFlowPCU(dbFinalFlowTot, Kind.Seconds)
             SatFlowForWidth = dbFlow
         End If
 
@@ -179,7 +179,7 @@ Friend MustInherit Class PedestrianCrossingBase
     Protected vF As Duration = Nothing
     Private _entrySatflow As FrameworkModelUnits.Flow.UnitFlowPCU = Nothing
 
-    Public MustOverride Function ComputeBlocking(ByVal ped As FlowValueData, ByVal events As FlowRate2) As Duration
+    Public MustOverride Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As FlowRate2) As Duration
 
     Public ReadOnly Property EntrySatFlow As FrameworkModelUnits.Flow.UnitFlowPCU
         Get
@@ -187,7 +187,7 @@ Friend MustInherit Class PedestrianCrossingBase
         End Get
     End Property
 
-    Protected Sub New(ByVal flowsIn As List(Of FlowValueData), ByVal aIn As Duration, ByVal a1In As Duration, ByVal BIn As Duration, ByVal cIn As Duration, ByVal DeIn As Duration, ByVal Fin As Duration, ByVal vgapIn As Occupancy, WidthForSatFlow As FrameworkModelUnits.UnitDistance)
+    Protected Sub New(ByVal flowsIn As List(Of FlowValue), ByVal aIn As Duration, ByVal a1In As Duration, ByVal BIn As Duration, ByVal cIn As Duration, ByVal DeIn As Duration, ByVal Fin As Duration, ByVal vgapIn As Occupancy, WidthForSatFlow As FrameworkModelUnits.UnitDistance)
         ' Chains to the width constructor first, so EntrySatFlow and vGap are set before the stage
         ' durations.
         Me.New(flowsIn, vgapIn, WidthForSatFlow)
@@ -199,7 +199,7 @@ Friend MustInherit Class PedestrianCrossingBase
         vF = Fin
     End Sub
 
-    Public Sub New(ByVal flowsIn As List(Of FlowValueData), ByVal vgapIn As Occupancy, ByVal widthForSatFlow As FrameworkModelUnits.UnitDistance)
+    Public Sub New(ByVal flowsIn As List(Of FlowValue), ByVal vgapIn As Occupancy, ByVal widthForSatFlow As FrameworkModelUnits.UnitDistance)
 
         MyBase.New(flowsIn)
         vGapValue = vgapIn
@@ -216,11 +216,11 @@ Friend MustInherit Class PedestrianCrossingBase
         Dim CrossingSaturationveh As FlowRate2 = b.veh
         ' PedPhase indexes PedFlows directly. An out-of-range phase throws
         ' ArgumentOutOfRangeException.
-        Dim arr As FlowValueData = PedFlowList(PedPhase)
+        Dim arr As FlowValue = PedFlowList(PedPhase)
         ' Capacities are reset to zero before computing. With zero demand, ComputeEntryFactor
         ' leaves them at zero.
-        vEntryCapacitySystem = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, demand.PcuFactor)
-        vCrossingCapacityReal = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, demand.PcuFactor)
+        vEntryCapacitySystem = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, demand.PcuFactor)
+        vCrossingCapacityReal = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, demand.PcuFactor)
         EntryCrossingDominatesValue = False
         Dim c As Duration = ComputeFlowTerm(arr)
         ' Saturation is only read by LogarithmicCrossing.
@@ -239,10 +239,10 @@ Friend MustInherit Class PedestrianCrossingBase
     ''' With q pedestrians per second the term is A - A1 + B + 2C - (1 - e^(-qC)) / q. Example:
     ''' A=10, A1=2, B=3, C=5, q=0.1 gives 21 - 3.93 = 17.07 s.
     ''' </summary>
-    Public Function ComputeFlowTerm(ByVal pedFlow As FlowValueData) As Duration
+    Public Function ComputeFlowTerm(ByVal pedFlow As FlowValue) As Duration
 
         ' A zero flow returns 0 before the division by q.
-        If pedFlow.second = 0 Then Return New Duration(0, Kind.const_2)
+        If pedFlow.second = 0 Then Return New Duration(0, Kind.Seconds)
 
         Dim stage1 As Double = vC.second
         Dim stage2 As Double = vA.second
@@ -253,7 +253,7 @@ Friend MustInherit Class PedestrianCrossingBase
         Dim demandrate As Double = pedFlow.second
         Dim value As Double = (stage2 - stage3 + stage6 + 2 * stage1 - (1 - Math.Exp(-(demandrate * stage1))) / demandrate)
 
-        Return New Duration(value, Kind.const_2)
+        Return New Duration(value, Kind.Seconds)
     End Function
 
     ''' <summary>
@@ -274,12 +274,12 @@ Friend MustInherit Class PedestrianCrossingBase
             ' Queue space is the smaller of maxTurnVeh and the mean of the local and global turn
             ' limits.
             Dim meanTurnLimit As Double = 0.5 * (turnlimits.value + Globalturnlimits.value)
-            Dim crossingCapacity As New FlowRate2(detailTime.second / totalTime * CrossSaturationVeh.second * attemptProp, Kind.const_2)
+            Dim crossingCapacity As New FlowRate2(detailTime.second / totalTime * CrossSaturationVeh.second * attemptProp, Kind.Seconds)
             ' Queue space divided by demand gives the seconds the queue absorbs. Example: detail
             ' 20 s, flow 10 s, saturation 0.5/s, attemptProp 1, space 3, demand 0.5/s: 3/0.5 = 6
             ' s, (10-6)/30 = 0.133, entry 0.433 capped to 0.333, factor 0.667.
             Dim freeProp As Double = 1.0 - Math.Max(0.0, flowTime.second - Math.Min(maxTurnVeh.value, meanTurnLimit) / Demand.veh.second) / totalTime
-            Dim entryFlow As New FlowRate2(freeProp * Demand.veh.second, Kind.const_2)
+            Dim entryFlow As New FlowRate2(freeProp * Demand.veh.second, Kind.Seconds)
 
             If entryFlow.second > crossingCapacity.second Then
                 entryFlow = crossingCapacity
@@ -300,7 +300,7 @@ End Class
 Friend Class ExponentialCrossing
     Inherits PedestrianCrossingBase
 
-    Public Sub New(ByVal flowsIn As List(Of FlowValueData), ByVal aIn As Duration, ByVal a1In As Duration, ByVal BIn As Duration, ByVal cIn As Duration, ByVal DeIn As Duration, ByVal Fin As Duration, ByVal vgapIn As Occupancy, WidthForSatFlow As FrameworkModelUnits.UnitDistance)
+    Public Sub New(ByVal flowsIn As List(Of FlowValue), ByVal aIn As Duration, ByVal a1In As Duration, ByVal BIn As Duration, ByVal cIn As Duration, ByVal DeIn As Duration, ByVal Fin As Duration, ByVal vgapIn As Occupancy, WidthForSatFlow As FrameworkModelUnits.UnitDistance)
         MyBase.New(flowsIn, aIn, a1In, BIn, cIn, DeIn, Fin, vgapIn, WidthForSatFlow)
     End Sub
 
@@ -308,11 +308,11 @@ Friend Class ExponentialCrossing
     ''' Detail time spent blocked by pedestrians: A1 + (De+F) - C + (1 - e^(-qC) + e^(-q(De+F))) /
     ''' q.
     ''' </summary>
-    Public Overrides Function ComputeBlocking(ByVal ped As FlowValueData, ByVal events As FlowRate2) As Duration
+    Public Overrides Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As FlowRate2) As Duration
 
         ' A zero flow returns 1 s with a flow term of 0, so totalTime is 1 s and the crossing
         ' capacity equals saturation times attemptProp.
-        If ped.second = 0 Then Return New Duration(1, Kind.const_2)
+        If ped.second = 0 Then Return New Duration(1, Kind.Seconds)
 
         Dim stage1 As Double = vC.second
         Dim stage2 As Double = vA.second
@@ -326,7 +326,7 @@ Friend Class ExponentialCrossing
         ' Example: A1=2, De=4, F=3, C=5, q=0.1 gives 4 + 0.890/0.1 = 12.90 s.
         Dim value As Double = (stage3 + stage8 - stage1 + (1 - Math.Exp(-(demandrate * stage1)) + Math.Exp(-(demandrate * stage8))) / demandrate)
         If value < 0 Then value = 0
-        Return New Duration(value, Kind.const_2)
+        Return New Duration(value, Kind.Seconds)
     End Function
 
 End Class
@@ -334,13 +334,13 @@ End Class
 Friend Class LogarithmicCrossing
     Inherits PedestrianCrossingBase
 
-    Public Sub New(ByVal flowsIn As List(Of FlowValueData), ByVal aIn As Duration, ByVal a1In As Duration, ByVal BIn As Duration, ByVal cIn As Duration, ByVal DeIn As Duration, ByVal Fin As Duration, ByVal vgapIn As Occupancy, WidthForSatFlow As FrameworkModelUnits.UnitDistance)
+    Public Sub New(ByVal flowsIn As List(Of FlowValue), ByVal aIn As Duration, ByVal a1In As Duration, ByVal BIn As Duration, ByVal cIn As Duration, ByVal DeIn As Duration, ByVal Fin As Duration, ByVal vgapIn As Occupancy, WidthForSatFlow As FrameworkModelUnits.UnitDistance)
         MyBase.New(flowsIn, aIn, a1In, BIn, cIn, DeIn, Fin, vgapIn, WidthForSatFlow)
     End Sub
 
-    Public Overrides Function ComputeBlocking(ByVal ped As FlowValueData, ByVal events As FlowRate2) As Duration
+    Public Overrides Function ComputeBlocking(ByVal ped As FlowValue, ByVal events As FlowRate2) As Duration
 
-        If ped.second = 0 Then Return New Duration(1, Kind.const_2)
+        If ped.second = 0 Then Return New Duration(1, Kind.Seconds)
 
         Dim stage1 As Double = vC.second
         Dim stage2 As Double = vA.second
@@ -375,7 +375,7 @@ Friend Class LogarithmicCrossing
         Dim value As Double = stage3 + stage8 - stage1 + ((2 - p - Math.Exp(-(demandrate * stage1))) / demandrate)
 
 
-        Return New Duration(value, Kind.const_2)
+        Return New Duration(value, Kind.Seconds)
     End Function
 
 
@@ -422,13 +422,13 @@ Friend Class ZebraCrossing
             Return vCrossingCapacityVirtual
         End Get
     End Property
-    Private vCrossingCapacityVirtual As New FlowRate(FlowRate2.struct21_0, 1.0)
+    Private vCrossingCapacityVirtual As New FlowRate(FlowRate2.Zero, 1.0)
 
     Protected Sub New()
 
     End Sub
 
-    Public Sub New(ByVal flowsIn As List(Of FlowValueData), ByVal vgapIn As Occupancy, ByVal vblockIn As Occupancy, ByVal TimeCrossingEntry As Duration, ByVal TimeCrossingExit As Duration, ByVal centralRefuge As Boolean, WidthForSatflow As FrameworkModelUnits.UnitDistance)
+    Public Sub New(ByVal flowsIn As List(Of FlowValue), ByVal vgapIn As Occupancy, ByVal vblockIn As Occupancy, ByVal TimeCrossingEntry As Duration, ByVal TimeCrossingExit As Duration, ByVal centralRefuge As Boolean, WidthForSatflow As FrameworkModelUnits.UnitDistance)
         MyBase.New(flowsIn)
 
         'zebra entry satflow
@@ -443,9 +443,9 @@ Friend Class ZebraCrossing
         ' Without a central refuge, vA and vDe are both given the same value built from the two
         ' input times.
         If centralRefuge = False Then
-            Dim crossingParamsTotal As Duration = Duration.smethod_6(vA, vDe)
-            vA = Duration.smethod_5(crossingParamsTotal, 2.0)
-            vDe = Duration.smethod_5(crossingParamsTotal, 2.0)
+            Dim crossingParamsTotal As Duration = Duration.Add(vA, vDe)
+            vA = Duration.Divide(crossingParamsTotal, 2.0)
+            vDe = Duration.Divide(crossingParamsTotal, 2.0)
         End If
 
     End Sub
@@ -455,7 +455,7 @@ Friend Class ZebraCrossing
     ''' term). A near-zero q returns the unblocked rate 1/h to avoid 0/0.
     ''' </summary>
     Private Function CrossingFlowBasic(ByVal bGapEntryCrossingProp As Double, ByVal arrivaltime As Duration, ByVal SecondsPerEntrant As Double) As FlowRate2
-        If bGapEntryCrossingProp < 0.000001 Then Return New FlowRate2(1 / SecondsPerEntrant, Kind.const_2)
+        If bGapEntryCrossingProp < 0.000001 Then Return New FlowRate2(1 / SecondsPerEntrant, Kind.Seconds)
 
         Dim crossingBlockQueueProportion As Double = CrossingBlockQueueLengthFuncBasic(bGapEntryCrossingProp, arrivaltime.second, SecondsPerEntrant)
 
@@ -463,7 +463,7 @@ Friend Class ZebraCrossing
         ' against 0.5 unblocked.
         Dim perHour As Double = bGapEntryCrossingProp / (bGapEntryCrossingProp * SecondsPerEntrant + crossingBlockQueueProportion)
 
-        Return New FlowRate2(perHour, Kind.const_2)
+        Return New FlowRate2(perHour, Kind.Seconds)
     End Function
 
 
@@ -504,9 +504,9 @@ Friend Class ZebraCrossing
         Dim conflictveh As FlowRate2 = Subtype1conflictflow.veh
 
         'reset
-        vCrossingCapacityReal = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, demand.PcuFactor)
-        vCrossingCapacityVirtual = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, demand.PcuFactor)
-        vEntryCapacitySystem = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, demand.PcuFactor)
+        vCrossingCapacityReal = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, demand.PcuFactor)
+        vCrossingCapacityVirtual = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, demand.PcuFactor)
+        vEntryCapacitySystem = New FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, demand.PcuFactor)
         Me.EntryCrossingDominatesValue = False
 
         ' The raw occupancies replace the QueueState vehicle conversions.
@@ -515,7 +515,7 @@ Friend Class ZebraCrossing
             maxTurnveh2 = New Fraction(vGapValue.value)
         End If
 
-        Dim arr As FlowValueData = PedFlowList(PedPhase)
+        Dim arr As FlowValue = PedFlowList(PedPhase)
         EntryFactorValue = ComputeZebraEntry(maxTurnveh2, CrossVeh, arr, core, demand, RefugeCrossing)
         ' Arguments arrive as block space, exit kerb saturation, pedestrian flow and conflicting
         ' vehicle flow.
@@ -528,7 +528,7 @@ Friend Class ZebraCrossing
 
     End Sub
 
-    Protected Function ComputeZebraEntry(ByVal vGapVeh As Fraction, ByVal CrossingFlowRateVeh As FlowRate2, ByVal arrival As FlowValueData, ByVal core As FlowRate2, ByVal EntrDemand As FlowRate, ByVal bGapEntryCrossingProp As Double) As Double
+    Protected Function ComputeZebraEntry(ByVal vGapVeh As Fraction, ByVal CrossingFlowRateVeh As FlowRate2, ByVal arrival As FlowValue, ByVal core As FlowRate2, ByVal EntrDemand As FlowRate, ByVal bGapEntryCrossingProp As Double) As Double
 
         Dim m As Double
 
@@ -540,8 +540,8 @@ Friend Class ZebraCrossing
             Dim demandveh As FlowRate2 = EntrDemand.veh
             ' Both capacities are combined with RefugeCrossing, which reaches here as
             ' bGapEntryCrossingProp.
-            Dim vCrossingCapacityFree As FlowRate2 = FlowRate2.smethod_4(CrossingFlowBasic(pedRate, vA, SecondsPerEntrant), bGapEntryCrossingProp)
-            Dim vCrossingCapacityBlock As FlowRate2 = FlowRate2.smethod_4(CrossingFlowRate2(vGapVeh, vA, SecondsPerEntrant, pedRate, EntrDemand.veh), bGapEntryCrossingProp)
+            Dim vCrossingCapacityFree As FlowRate2 = FlowRate2.Multiply(CrossingFlowBasic(pedRate, vA, SecondsPerEntrant), bGapEntryCrossingProp)
+            Dim vCrossingCapacityBlock As FlowRate2 = FlowRate2.Multiply(CrossingFlowRate2(vGapVeh, vA, SecondsPerEntrant, pedRate, EntrDemand.veh), bGapEntryCrossingProp)
             Dim ratio As Double = vCrossingCapacityBlock.second / demandveh.second
             Dim entryProp As Double
 
@@ -562,7 +562,7 @@ Friend Class ZebraCrossing
                 End If
             End If
 
-            Dim entryFlow As New FlowRate2(entryProp * demandveh.second, Kind.const_2)
+            Dim entryFlow As New FlowRate2(entryProp * demandveh.second, Kind.Seconds)
             vCrossingCapacityReal = New FlowRate(vCrossingCapacityFree, EntrDemand.PcuFactor)
             vCrossingCapacityVirtual = New FlowRate(vCrossingCapacityBlock, EntrDemand.PcuFactor)
             ' This is stored before the cap below, so it can exceed CrossingCapacityReal. The
@@ -586,19 +586,19 @@ Friend Class ZebraCrossing
     ''' </summary>
     Private Function CrossingFlowRate2(ByVal vGapVeh As Fraction, ByVal arrivaltime As Duration, ByVal SecondsPerEntrant As Double, ByVal BgapEntryCrossingProp As Double, ByVal core As FlowRate2) As FlowRate2
 
-        If BgapEntryCrossingProp < 0.000001 Then Return New FlowRate2(1 / SecondsPerEntrant, Kind.const_2)
+        If BgapEntryCrossingProp < 0.000001 Then Return New FlowRate2(1 / SecondsPerEntrant, Kind.Seconds)
 
         Dim j As Double = CrossingBlockQueueLengthFuncBasic(BgapEntryCrossingProp, arrivaltime.second, SecondsPerEntrant)
         Dim k As Double = 1 - Math.Exp(-1 * BgapEntryCrossingProp * (arrivaltime.second + SecondsPerEntrant))
         Dim l As Double = BgapEntryCrossingProp / (BgapEntryCrossingProp * SecondsPerEntrant * k + j)
 
-        Dim Crossingrate As New FlowRate2(l, Kind.const_2)
+        Dim Crossingrate As New FlowRate2(l, Kind.Seconds)
 
         Return Crossingrate
 
     End Function
 
-    Protected Function ComputeBlockingFactor(ByVal maxturnveh4h As Fraction, ByVal maxturnvehblock As FlowRate2, ByVal arrivalrate As FlowValueData, ByVal core As FlowRate2) As Double
+    Protected Function ComputeBlockingFactor(ByVal maxturnveh4h As Fraction, ByVal maxturnvehblock As FlowRate2, ByVal arrivalrate As FlowValue, ByVal core As FlowRate2) As Double
 
         Dim y As Double
         ' With no pedestrians the exit is never blocked and ExitzebraRemote keeps its previous

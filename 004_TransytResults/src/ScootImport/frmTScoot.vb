@@ -115,7 +115,7 @@ Friend Class frmTScoot
 #Region "Functions"
 
     Private Shared Function GetDuration(ByVal dateTime As DateTime) As Duration
-        Return New Duration((dateTime.Hour * 3600 + dateTime.Minute * 60 + dateTime.Second), Kind.Minute)
+        Return New Duration((dateTime.Hour * 3600 + dateTime.Minute * 60 + dateTime.Second), Kind.Seconds)
 
     End Function
 

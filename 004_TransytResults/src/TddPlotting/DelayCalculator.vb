@@ -124,7 +124,7 @@ Class DelayCalculator
     Public Shared Function GetStationaryTime(ByVal sourceobject As Core.IModelObject) As Cpdm.Units.Duration
         'this is an ugly but expedient approach.
         Return New Cpdm.Units.Duration(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(sourceobject, "StationaryTime"), DataTypes.DoubleField).Value, _
-                                       Cpdm.Units.Kind.second)
+                                       Cpdm.Units.Kind.Seconds)
     End Function
 
     ''' <summary>
@@ -133,7 +133,7 @@ Class DelayCalculator
     Public Shared Function GetFreeRunningSpeed(ByVal sourceobject As Core.IModelObject) As Cpdm.Units.Speed
         'this is an ugly but expedient approach.
         Return New Cpdm.Units.Speed(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(sourceobject, "FreeRunningSpeed"), DataTypes.DoubleField).Value, _
-                                    Cpdm.Units.Mode2.kph)
+                                    Cpdm.Units.SpeedUnit.KilometresPerHour)
     End Function
 
     ''' <summary>

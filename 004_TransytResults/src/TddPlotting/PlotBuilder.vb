@@ -47,7 +47,7 @@ Friend Class PlotBuilder
             For signal_group As Integer = 0 To item.network.int_0 - 1
                 For index As Integer = 0 To num_cells - 1
                     Dim single_flow = SumCellFlow(res_util_sim, item.links, num_link_utilisation_per_timeseg, signal_group, index)
-                    cycle_flow_unit = UnitFlowPCU.smethod_9(single_flow, cycle_flow_unit)
+                    cycle_flow_unit = UnitFlowPCU.Max(single_flow, cycle_flow_unit)
                 Next
             Next
 
@@ -269,22 +269,22 @@ Friend Class PlotBuilder
     ''' For a group of links, add up the cell flow
     ''' </summary>
     Private Function SumCellFlow(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As UnitFlowPCU
-        Dim result As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
+        Dim result As UnitFlowPCU = UnitFlowPCU.Zero
         For Each link As Approach In links
             Dim curinflow As UnitFlowPCU = network(link).Results.timesteps(timestep).Cells(cell).unitFlowPCU_0
-            result = UnitFlowPCU.smethod_1(result, curinflow)
+            result = UnitFlowPCU.Add(result, curinflow)
         Next
 
         Return result
     End Function
     ''' <summary>
-    ''' Same sum for the cell's struct26_1 value, starting from Occupancy.struct26_0.
+    ''' Same sum for the cell's struct26_1 value, starting from Occupancy.Zero.
     ''' </summary>
     Private Function SumCellOccupancy(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As Occupancy
-        Dim result As Occupancy = Occupancy.struct26_0
+        Dim result As Occupancy = Occupancy.Zero
         For Each link In links
             Dim curinflowSt = network(link).Results.timesteps(timestep).Cells(cell).struct26_1
-            result = Occupancy.smethod_0(result, curinflowSt)
+            result = Occupancy.Add(result, curinflowSt)
         Next
 
         Return result
@@ -293,11 +293,11 @@ Friend Class PlotBuilder
     ''' Same sum for the cell's struct26_2 value, used as the divisor for occupancy.
     ''' </summary>
     Private Function SumCellCapacity(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As Occupancy
-        Dim result As Occupancy = Occupancy.struct26_0
+        Dim result As Occupancy = Occupancy.Zero
 
         For Each link As Approach In links
             Dim curinflow As Occupancy = network(link).Results.timesteps(timestep).Cells(cell).struct26_2
-            result = Occupancy.smethod_0(result, curinflow)
+            result = Occupancy.Add(result, curinflow)
         Next
 
         Return result

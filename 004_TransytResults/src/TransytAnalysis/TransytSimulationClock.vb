@@ -15,7 +15,7 @@ Public Class TransytSimulationClock
     ''' <summary>
     ''' This is the CurrentTime at the last notification.
     ''' </summary>
-    Private _lastUpdateTime As Duration = Duration.struct24_0
+    Private _lastUpdateTime As Duration = Duration.Zero
     Private _active As Boolean
 
     Public ReadOnly Property DataFileTransyt As DataFileTransyt
@@ -123,15 +123,15 @@ Public Class TransytSimulationClock
 
     Public ReadOnly Property CurrentTimeInModelledPeriod As Duration
         Get
-            Dim td As Duration = Duration.smethod_14(Duration.smethod_6(CurrentTime, _CurrentTimeInModelledPeriodOffset), Me.ModelledPeriod)
-            Do While Duration.smethod_10(td, Duration.struct24_0)
-                td = Duration.smethod_6(td, ModelledPeriod)
+            Dim td As Duration = Duration.Add(CurrentTime, _CurrentTimeInModelledPeriodOffset).Recycle(Me.ModelledPeriod)
+            Do While Duration.IsBefore(td, Duration.Zero)
+                td = Duration.Add(td, ModelledPeriod)
             Loop
             Return td
         End Get
     End Property
 
-    Private _CurrentTimeInModelledPeriodOffset As Duration = New Duration(0, Kind.const_2)
+    Private _CurrentTimeInModelledPeriodOffset As Duration = New Duration(0, Kind.Seconds)
 
     Public Property CurrentTimeInModelledPeriodOffset() As Duration
         Get
@@ -178,7 +178,7 @@ Public Class TransytSimulationClock
 
     Public ReadOnly Property ModelledPeriod As Duration
         Get
-            Return Duration.smethod_1(DataFileTransyt.TimeSegmentManager.TimeSegmentLength, DataFileTransyt.TimeSegmentManager.NumberOfTimeSegments)
+            Return Duration.Multiply(DataFileTransyt.TimeSegmentManager.TimeSegmentLength, DataFileTransyt.TimeSegmentManager.NumberOfTimeSegments)
         End Get
     End Property
 

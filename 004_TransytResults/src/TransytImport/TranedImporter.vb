@@ -539,13 +539,13 @@ Namespace TransytImport
                         link.Flows.getFlowsObj(1).TotalFlow.Value = New ns179.FlowValue(CDbl(_importSettings.GetIntField(6, 5)), Cpdm.Units.Kind.Hours)
                         If _importSettings.GetIntField(16, 5) = 1 Then
                             link.Sources.Entry.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            link.Sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(26, 5)), Cpdm.Units.Mode2.const_0)
+                            link.Sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(26, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             link.Sources.Entry.StationaryTime.Value = _importSettings.GetIntField(31, 5)
                         Else
                             ' _useCruiseSpeeds comes from the TNET2 card, so that card must come
                             ' before the LINK cards for this choice to take effect.
                             If _useCruiseSpeeds Then
-                                link.Sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(21, 5)), Cpdm.Units.Mode2.const_0)
+                                link.Sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(21, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             Else
                                 link.Sources.Entry.CruiseTime.Value = _importSettings.GetIntField(21, 5)
                             End If
@@ -613,11 +613,11 @@ Namespace TransytImport
                     Case "LCFG" 'Link flowgroup. Must be last card.
                         If _importSettings.GetIntField(6, 5) = 1 Then
                             source.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(16, 5)), Cpdm.Units.Mode2.const_0)
+                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(16, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             source.StationaryTime.Value = _importSettings.GetIntField(21, 5)
                         Else
                             If _useCruiseSpeeds Then
-                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(11, 5)), Cpdm.Units.Mode2.const_0)
+                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(11, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             Else
                                 source.CruiseTime.Value = _importSettings.GetIntField(11, 5)
                             End If

@@ -1150,11 +1150,11 @@ Namespace TransytImport
                     If _dataFile.TransytData.Network.NetworkOptions.TrafficOptions.CruiseTimesOrSpeeds.Value = CruiseModeSetting.CruiseMode.Times Then
                         sources.Entry.CruiseTime.Value = cruiseValues(0)
                     Else
-                        sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(0), Cpdm.Units.Mode2.MilesPerHour)
+                        sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(0), Cpdm.Units.SpeedUnit.MilesPerHour)
                     End If
                 Else
                     sources.Entry.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                    sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(0), Cpdm.Units.Mode2.MilesPerHour)
+                    sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(0), Cpdm.Units.SpeedUnit.MilesPerHour)
                     sources.Entry.StationaryTime.Value = stationaryTimes(0)
                 End If
             Else
@@ -1169,11 +1169,11 @@ Namespace TransytImport
                             If _dataFile.TransytData.Network.NetworkOptions.TrafficOptions.CruiseTimesOrSpeeds.Value = CruiseModeSetting.CruiseMode.Times Then
                                 source.CruiseTime.Value = cruiseValues(j - 1)
                             Else
-                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(j - 1), Cpdm.Units.Mode2.MilesPerHour)
+                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(j - 1), Cpdm.Units.SpeedUnit.MilesPerHour)
                             End If
                         Else
                             source.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(j - 1), Cpdm.Units.Mode2.MilesPerHour)
+                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(j - 1), Cpdm.Units.SpeedUnit.MilesPerHour)
                             source.StationaryTime.Value = stationaryTimes(j - 1)
                         End If
 

@@ -1081,7 +1081,7 @@ Namespace TransytImport
                     If _cruiseMode = CruiseMode.Time Then
                         link.Sources.Entry.CruiseTime.Value = source.SourceCruise
                     Else
-                        link.Sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(source.SourceCruise, Cpdm.Units.Mode2.const_0)
+                        link.Sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(source.SourceCruise, Cpdm.Units.SpeedUnit.KilometresPerHour)
                     End If
                 End If
             Else
@@ -1090,7 +1090,7 @@ Namespace TransytImport
                 If _cruiseMode = CruiseMode.Time Then
                     toUpdate.CruiseTime.Value = source.SourceCruise
                 Else
-                    toUpdate.CruiseSpeed.Value = New Cpdm.Units.Speed(source.SourceCruise, Cpdm.Units.Mode2.const_0)
+                    toUpdate.CruiseSpeed.Value = New Cpdm.Units.Speed(source.SourceCruise, Cpdm.Units.SpeedUnit.KilometresPerHour)
                 End If
             End If
         End Sub

@@ -283,7 +283,7 @@ Public Class LinkFlowSet
   ''' </summary>
   Default ReadOnly Property getUniformFlow(ByVal index As Integer) As ns179.FlowRate
     Get
-      Dim Result As ns179.FlowRate = ns179.FlowRate.struct19_0
+      Dim Result As ns179.FlowRate = ns179.FlowRate.Zero
       For Each source As LinkSourcesSource In Me.Parent.Sources.Sources
         If source.SourceType.Value = SourceTypeProperty.SourceTypeKind.Uniform Then
           Result = Result + New ns179.FlowRate(source(index).TotalFlowPCU.Value, source(index).TotalFlowVeh.Value)

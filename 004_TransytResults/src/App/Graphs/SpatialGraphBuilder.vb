@@ -39,7 +39,7 @@ Namespace App.Graphs
             ' every child link of a CtmLink, must hold at least this many cells.
             Dim MaxQueues As Integer = getMaxQueuesInNetwork(Link, sltin, linkID)
 
-            Dim unitDistanceIn As UnitDistance = UnitDistance.smethod_4(getUnitDistanceInNetwork(sltin), MaxQueues)
+            Dim unitDistanceIn As UnitDistance = UnitDistance.Divide(getUnitDistanceInNetwork(sltin), MaxQueues)
 
             'Find highest value for 3rd dimension
             For t = 0 To TransytNetworkIn.TimeSteps - 1
@@ -134,8 +134,8 @@ Namespace App.Graphs
                     End Select
                     ' x is the time in seconds. The segment spans positions cellIndex to cellIndex
                     ' + 1 on the distance axis.
-                    Spatial_Line.Add(New Vector3D(tt * getT_Gap(TransytNetworkIn), getD_Gap(dataFile, UnitDistance.smethod_3(cellIndex, unitDistanceIn), sltin, SpatialGraphUnits)),
-                            New Vector3D(tt * getT_Gap(TransytNetworkIn), getD_Gap(dataFile, UnitDistance.smethod_3(cellIndex + 1, unitDistanceIn), sltin, SpatialGraphUnits)),
+                    Spatial_Line.Add(New Vector3D(tt * getT_Gap(TransytNetworkIn), getD_Gap(dataFile, UnitDistance.Multiply(cellIndex, unitDistanceIn), sltin, SpatialGraphUnits)),
+                            New Vector3D(tt * getT_Gap(TransytNetworkIn), getD_Gap(dataFile, UnitDistance.Multiply(cellIndex + 1, unitDistanceIn), sltin, SpatialGraphUnits)),
                                          "",
                                          "",
                                          True,
@@ -237,7 +237,7 @@ Namespace App.Graphs
                     Throw New NotImplementedException("Error, Unknown Type!")
                 End If
 
-                retd = Occupancy.smethod_7(UnitDistance.smethod_5(distanceIn, distance1), unitAllLength1).value
+                retd = Occupancy.Multiply(UnitDistance.Divide(distanceIn, distance1), unitAllLength1).value
             End If
             Return retd
 

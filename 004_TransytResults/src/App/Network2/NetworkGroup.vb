@@ -89,12 +89,12 @@ Namespace App.Network2
             For Each entryNework In _inputData.NetworkConnections
                 Dim networkInstance = Me(entryNework.Item1)
                 Dim averageinflow = networkInstance.InputData.GetCurrentEntryFlow().AverageFlow
-                Dim uniformflow = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+                Dim uniformflow = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 For Each entryNeighbour In entryNework.Item2
-                    Dim db = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_3(Me(entryNeighbour.Item1).Results.AverageOutFlow, entryNeighbour.Item2)
-                    uniformflow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_1(uniformflow, db)
+                    Dim db = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(Me(entryNeighbour.Item1).Results.AverageOutFlow, entryNeighbour.Item2)
+                    uniformflow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(uniformflow, db)
                 Next entryNeighbour
-                uniformflow = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_1(uniformflow, networkInstance.InputData.UniformFlow)
+                uniformflow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(uniformflow, networkInstance.InputData.UniformFlow)
                 ' averageinflow was read before this write, so the test compares old against new.
                 networkInstance.InputData.SetEntryFlow(uniformflow)
 

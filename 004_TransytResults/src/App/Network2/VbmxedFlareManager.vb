@@ -176,11 +176,11 @@ Namespace App.Stoplines
                     ' group. The first conflict is checked against itself.
                     For Each conflict As Conflict2 In pair.Value
                         'Giveway Conflict Offsets Must all be the same for the same stopline
-                        If Duration.smethod_9(conflict.Offsets.struct24_0, byStopline(pair.Key)(0).Offsets.struct24_0) Then
+                        If Duration.AreNotEqual(conflict.Offsets.struct24_0, byStopline(pair.Key)(0).Offsets.struct24_0) Then
                             Throw New System.Exception("Giveway Conflict Offsets Must all be the same for the same stopline")
                         End If
 
-                        If Duration.smethod_9(conflict.Offsets.struct24_1, byStopline(pair.Key)(0).Offsets.struct24_1) Then
+                        If Duration.AreNotEqual(conflict.Offsets.struct24_1, byStopline(pair.Key)(0).Offsets.struct24_1) Then
                             Throw New System.Exception("Giveway Conflict Offsets Must all be the same for the same stopline")
                         End If
                     Next
@@ -373,7 +373,7 @@ Namespace Cpdm.Approaches
         Private Function ComputeSmoothedFlow(ByVal source As SignalizedLinkSource, ByVal previousFlow As Double) As Double
             Dim timestepCount As Integer = Me._network.InputData.int_0
             Dim currentTime As Integer = StoplineVbmixed.Clock.CurrentTime
-            Dim offset As Integer = CInt(Duration.smethod_4(source.InputData.struct24_2, Me._network.InputData.struct24_2))
+            Dim offset As Integer = CInt(Duration.Divide(source.InputData.struct24_2, Me._network.InputData.struct24_2))
             ' VB Mod keeps the sign of the dividend, so timestepCount is added before wrapping.
             ' Example: 60 timesteps, time 5, offset 10 gives (5 + 60 - 10) Mod 60 = 55. The offset
             ' must not be more than currentTime + timestepCount, or the index goes negative.
@@ -392,7 +392,7 @@ Namespace Cpdm.Approaches
 
             Dim currentTime As Integer = StoplineVbmixed.Clock.CurrentTime
 
-            Dim timeOffsetSeconds As Double = Duration.smethod_4(source.InputData.struct24_2, Me._network.InputData.struct24_2)
+            Dim timeOffsetSeconds As Double = Duration.Divide(source.InputData.struct24_2, Me._network.InputData.struct24_2)
 
             Dim offset As Integer = CInt(timeOffsetSeconds)
             Dim shifted As Integer = ModuloWrapper.WrapIntoRange(currentTime + timestepCount - offset, timestepCount)
@@ -401,7 +401,7 @@ Namespace Cpdm.Approaches
             ' Spread is the number of whole timesteps between the two struct24 values, less the
             ' offset. A spread of 0 leaves only the centre term with weight 1, which is the
             ' upstream outflow delayed by the offset.
-            Dim spread As Integer = CInt(Duration.smethod_4(source.InputData.struct24_1, Me._network.InputData.struct24_2)) - offset
+            Dim spread As Integer = CInt(Duration.Divide(source.InputData.struct24_1, Me._network.InputData.struct24_2)) - offset
             ' Triangular dispersion window centred on shifted - spread. Weights run spread+1 at
             ' the centre down to 0 at distance spread+1. They sum to (spread+1)^2, so this factor
             ' makes them add up to 1 and the total flow is kept. Example: spread 2 gives 1/9 * (1,
@@ -433,10 +433,10 @@ Namespace Cpdm.Approaches
         Public Overrides Sub BuildResults(ByVal keepResults As Boolean)
             Dim results As New ArrayList()
             For timestep As Integer = 0 To Me._network.InputData.int_0 - 1
-                Dim outFlowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._outFlow, Kind.const_2)
-                Dim inflowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me.States(timestep).Inflow, Kind.const_2)
-                Dim unifiedFlowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me.States(timestep)._inFlow, Kind.const_2)
-                Dim occupancyValue As Occupancy = Occupancy.struct26_0
+                Dim outFlowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._outFlow, Kind.Seconds)
+                Dim inflowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me.States(timestep).Inflow, Kind.Seconds)
+                Dim unifiedFlowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me.States(timestep)._inFlow, Kind.Seconds)
+                Dim occupancyValue As Occupancy = Occupancy.Zero
                 Dim item As New LinkTimestep(outFlowPcu, inflowPcu, unifiedFlowPcu, occupancyValue, keepResults)
                 results.Add(item)
             Next

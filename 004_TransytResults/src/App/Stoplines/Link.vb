@@ -272,12 +272,12 @@ Namespace App.Stoplines
         ''' stoplines with upstreams report.
         ''' </summary>
         Public Sub UpdateUpstreamFlows(ByVal timestep As Integer)
-            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow - Me._stoplineStates(timestep)._previousOutFlow), Kind.const_2)
+            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow - Me._stoplineStates(timestep)._previousOutFlow), Kind.Seconds)
             If (pcu.second < 0.0#) Then
-                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, pcu)
+                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, pcu)
             End If
             If Me._stopline.InputData.HasUpstreams Then
-                Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow + Me._stoplineStates(timestep)._previousOutFlow), Kind.const_2)).hour
+                Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow + Me._stoplineStates(timestep)._previousOutFlow), Kind.Seconds)).hour
                 ' Change squared over the mean of the two flows. Example: 900 and 700 per hour
                 ' give a change of 200 and a mean of 800, so 40000 / 800 = 50.
                 Dim errorSq As Double = ((pcu.hour * pcu.hour) / (denominator / 2.0#))
@@ -286,7 +286,7 @@ Namespace App.Stoplines
                 If (denominator = 0.0#) Then
                     errorSq = 0.0#
                 End If
-                Me._stopline.AddSupply(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._outFlow, Kind.const_2)).hour, pcu.hour)
+                Me._stopline.AddSupply(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._outFlow, Kind.Seconds)).hour, pcu.hour)
             End If
         End Sub
 
@@ -296,16 +296,16 @@ Namespace App.Stoplines
         ''' one.
         ''' </summary>
         Public Sub UpdateDownstreamFlows(ByVal timestep As Integer)
-            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow - Me._stoplineStates(timestep)._inFlow), Kind.const_2)
+            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow - Me._stoplineStates(timestep)._inFlow), Kind.Seconds)
             If (pcu.second < 0.0#) Then
-                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, pcu)
+                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, pcu)
             End If
-            Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow + Me._stoplineStates(timestep)._inFlow), Kind.const_2)).hour
+            Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow + Me._stoplineStates(timestep)._inFlow), Kind.Seconds)).hour
             Dim errorSq As Double = ((pcu.hour * pcu.hour) / (denominator / 2.0#))
             If (denominator = 0.0#) Then
                 errorSq = 0.0#
             End If
-            Me._stopline.AddDemand(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._previousInFlow, Kind.const_2)).hour, pcu.hour)
+            Me._stopline.AddDemand(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._previousInFlow, Kind.Seconds)).hour, pcu.hour)
         End Sub
 
         Public MustOverride Sub BuildResults(ByVal finalRun As Boolean)
@@ -543,13 +543,13 @@ Namespace App.CellTransmission
         End Sub
 
         ''' <summary>
-        ''' Timestep 0 yields Occupancy.struct26_0 only while NumberOfCyclesSimulated is 0. Later
+        ''' Timestep 0 yields Occupancy.Zero only while NumberOfCyclesSimulated is 0. Later
         ''' cycles read the stored cell queue.
         ''' </summary>
         Public Function GetCellQueue(ByVal timestep As Integer, ByVal cell As Integer) As Occupancy
             ModuloWrapper.WrapIntoRange((timestep - 1), Me._network.InputData.int_0)
             If ((timestep = CInt(0)) And (Me._network.NumberOfCyclesSimulated = 0)) Then
-                Return Occupancy.struct26_0
+                Return Occupancy.Zero
             End If
             Return New Occupancy(Me._cellStates(timestep)._cells(cell).ResultQueue)
         End Function
@@ -571,13 +571,13 @@ Namespace App.CellTransmission
                     ' same value in every timestep.
                     Dim maxOccupancy As New Occupancy(Me.StoplineCtm.CurrentState.class1981_0(cell).MaxOccupancy)
                     Dim cellOccupancy As New Occupancy(Me._cellStates(timestep)._cells(cell).ResultOccupancy)
-                    Dim flowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._cells(cell).ResultOutFlow, Kind.const_2)
+                    Dim flowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._cells(cell).ResultOutFlow, Kind.Seconds)
                     Dim queueFor100PcUnits As Occupancy = Me.GetCellQueue(timestep, cell)
-                    laneResults.Add(New LaneOccupancyMonitor(flowwoo, Occupancy.smethod_4(Occupancy.smethod_6(cellOccupancy, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), Occupancy.smethod_4(Occupancy.smethod_6(queueFor100PcUnits, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), maxOccupancy, finalRun))
+                    laneResults.Add(New LaneOccupancyMonitor(flowwoo, Occupancy.Divide(Occupancy.Multiply(cellOccupancy, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), Occupancy.Divide(Occupancy.Multiply(queueFor100PcUnits, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), maxOccupancy, finalRun))
                     cell += 1
                 Loop
-                Dim inFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._firstCell.ResultInFlow, Kind.const_2)
-                Dim outFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._lastCell.ResultOutFlow, Kind.const_2)
+                Dim inFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._firstCell.ResultInFlow, Kind.Seconds)
+                Dim outFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._lastCell.ResultOutFlow, Kind.Seconds)
                 ' The back of queue is reported from the cumulative passing flow.
                 Dim backOfQueue As New Occupancy(Me._cellStates(timestep)._cumulativeFlow)
                 Dim item As New SourceLink(backOfQueue, laneResults, inFlowwoo, outFlowwoo, finalRun)
@@ -590,7 +590,7 @@ Namespace App.CellTransmission
             Dim lastDelayTimestep As Integer = (Me._network.InputData.int_0 - 1)
             Dim delayTimestep As Integer = 0
             Do While (delayTimestep <= lastDelayTimestep)
-                totalQueueDelay = PcuTotalDelay.Add(totalQueueDelay, New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.struct24_2.second), Kind.const_2))
+                totalQueueDelay = PcuTotalDelay.Add(totalQueueDelay, New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.struct24_2.second), Kind.Seconds))
                 delayTimestep += 1
             Loop
             Me._results = New CtmResults(Me, totalQueueDelay, sourceResults, finalRun)

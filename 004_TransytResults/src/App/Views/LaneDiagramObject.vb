@@ -514,9 +514,9 @@ Partial Public Class LaneDiagramObject
     ''' </summary>
     Private Sub RenderContinuousAnimation(FrameworkModelMapping As NetconLineSegment, CurrentSnapshot As AnimationSnapshot, NextSnapshot As AnimationSnapshot, ClampedFractionalPart As Double)
         ' Get difference in pcus
-        Dim speedDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.smethod_1(NextSnapshot.struct25_0.pcu, CurrentSnapshot.struct25_0.pcu)
+        Dim speedDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.Subtract(NextSnapshot.struct25_0.pcu, CurrentSnapshot.struct25_0.pcu)
         ' Add that multiplied by clamped fractional part
-        Dim interpolatedPCUs As MeasureModel.Occupancy = MeasureModel.Occupancy.smethod_0(CurrentSnapshot.struct25_0.pcu, MeasureModel.Occupancy.smethod_6(speedDiff, ClampedFractionalPart))
+        Dim interpolatedPCUs As MeasureModel.Occupancy = MeasureModel.Occupancy.Add(CurrentSnapshot.struct25_0.pcu, MeasureModel.Occupancy.Multiply(speedDiff, ClampedFractionalPart))
         'interpolated value has been selected, it can be sent away for rendering
 
         Dim col As New Colour(Drawing.Color.Blue)
@@ -535,9 +535,9 @@ Partial Public Class LaneDiagramObject
 
 
         ' Get difference in pcus
-        Dim densityDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.smethod_1(nextDensity, currentDensity)
+        Dim densityDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.Subtract(nextDensity, currentDensity)
         ' Add that multiplied by clamped fractional part
-        Dim interpolatedDensity As MeasureModel.Occupancy = MeasureModel.Occupancy.smethod_0(currentDensity, MeasureModel.Occupancy.smethod_6(densityDiff, ClampedFractionalPart))
+        Dim interpolatedDensity As MeasureModel.Occupancy = MeasureModel.Occupancy.Add(currentDensity, MeasureModel.Occupancy.Multiply(densityDiff, ClampedFractionalPart))
         'interpolated density has been selected, it can be sent away for rendering
 
         Dim col As New Colour(0, 0, 1, 1, Colour.ColourSpace.OpenGl)
@@ -552,7 +552,7 @@ Partial Public Class LaneDiagramObject
     Private Sub RenderContinuousAndDensityAnimation(FrameworkModelMapping As NetconLineSegment, CurrentSnapshot As AnimationSnapshot, NextSnapshot As AnimationSnapshot, ClampedFractionalPart As Double)
         Dim stepHasOccured As Boolean = False
 
-        Dim oldPrevDensity As MeasureModel.Occupancy = MeasureModel.Occupancy.struct26_0
+        Dim oldPrevDensity As MeasureModel.Occupancy = MeasureModel.Occupancy.Zero
         For PercentageDistance As Integer = 1 To 100 Step 2
             ' Find current density 
             Dim currentDensity As MeasureModel.Occupancy = QueueStatistics.ComputePcuPercentile(CurrentSnapshot, PercentageDistance)
@@ -560,13 +560,13 @@ Partial Public Class LaneDiagramObject
 
 
             ' Get difference in pcus
-            Dim densityDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.smethod_1(nextDensity, currentDensity)
+            Dim densityDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.Subtract(nextDensity, currentDensity)
             ' Add that multiplied by clamped fractional part
-            Dim interpolatedDensity As MeasureModel.Occupancy = MeasureModel.Occupancy.smethod_0(currentDensity, MeasureModel.Occupancy.smethod_6(densityDiff, ClampedFractionalPart))
+            Dim interpolatedDensity As MeasureModel.Occupancy = MeasureModel.Occupancy.Add(currentDensity, MeasureModel.Occupancy.Multiply(densityDiff, ClampedFractionalPart))
 
             ' When smethod_11 holds for the new value against the previous one, the previous value
             ' is reused, and that band is drawn with zero extent.
-            If MeasureModel.Occupancy.smethod_11(interpolatedDensity, oldPrevDensity) Then
+            If MeasureModel.Occupancy.IsLessThan(interpolatedDensity, oldPrevDensity) Then
                 interpolatedDensity = oldPrevDensity
             End If
 
@@ -640,7 +640,7 @@ Partial Public Class LaneDiagramObject
                 ' In Fade style the colour moves from yellow towards red by 10 green steps per
                 ' second of the duration from smethod_7, reaching full red at 25.5 s. For example,
                 ' 12 s gives (255,135,0).
-                Dim diff As Cpdm.Units.Duration = Cpdm.Units.Duration.smethod_7(CurrentTime, cellInfo.struct24_1)
+                Dim diff As Cpdm.Units.Duration = Cpdm.Units.Duration.Subtract(CurrentTime, cellInfo.struct24_1)
                 Dim green As Integer = Min(255, CInt(diff.second * 10))
                 col = Drawing.Color.FromArgb(255, 255, 255 - green, 0)
             End If
@@ -662,14 +662,14 @@ Partial Public Class LaneDiagramObject
                 ' speed is used.
                 If TsSources.Sources.Sources.Count > 0 Then
                     For Each sourceItem As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource In TsSources.Sources.Sources
-                        SpeedofSource = Cpdm.Units.Speed.smethod_1(SpeedofSource, sourceItem.NormalCruiseSpeed.Value)
+                        SpeedofSource = Cpdm.Units.Speed.Add(SpeedofSource, sourceItem.NormalCruiseSpeed.Value)
                     Next
-                    SpeedofSource = Cpdm.Units.Speed.smethod_3(SpeedofSource, TsSources.Sources.Sources.Count)
+                    SpeedofSource = Cpdm.Units.Speed.Divide(SpeedofSource, TsSources.Sources.Sources.Count)
                 Else
                     SpeedofSource = TsSources.Sources.Entry.NormalCruiseSpeed.Value
                 End If
                 Dim DTarr As Cpdm.Units.Duration = cellInfo.struct24_0
-                Dim renderedTime As Cpdm.Units.Duration = Cpdm.Units.Duration.smethod_7(xCurrentTime, DTarr)
+                Dim renderedTime As Cpdm.Units.Duration = Cpdm.Units.Duration.Subtract(xCurrentTime, DTarr)
                 Dim distanceAway As Double = renderedTime.second * SpeedofSource.mps
 
                 ' see how far along the time has gone and if the time is relevant

@@ -24,8 +24,8 @@ Friend MustInherit Class LinearModel
     End Property
 
     Public Function AdjustFlow(flow As UnitFlowPCU) As UnitFlowPCU
-        Dim toAdd As UnitFlowPCU = UnitFlowPCU.smethod_0(Intercept, UnitFlowPCU.smethod_3(flow, Slope))
-        toAdd = UnitFlowPCU.smethod_9(UnitFlowPCU.unitFlowPCU_0, toAdd)
+        Dim toAdd As UnitFlowPCU = UnitFlowPCU.Subtract(Intercept, UnitFlowPCU.Multiply(flow, Slope))
+        toAdd = UnitFlowPCU.Max(UnitFlowPCU.Zero, toAdd)
         Return toAdd
     End Function
 
@@ -348,7 +348,7 @@ Friend Class UnsignalizedCapacityModel
         ' A Length of zero or less leaves the sharpness at 0, so effectiveWidth equals ExitLength
         ' and no division by zero occurs.
         If Length.metre > 0 Then
-            flareSharpness = UnitDistance.smethod_5(UnitDistance.smethod_3(1.6, UnitDistance.smethod_0(ExitLength, ApproachLength)), Length)
+            flareSharpness = UnitDistance.Divide(UnitDistance.Multiply(1.6, UnitDistance.Subtract(ExitLength, ApproachLength)), Length)
         End If
         ' A logistic term running from 1.5 at short distances down to 1.0 at long ones, passing
         ' 1.25 at exactly 60 m.

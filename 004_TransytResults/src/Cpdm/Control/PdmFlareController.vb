@@ -329,21 +329,21 @@ Public Class PdmFlareController
         ElseIf (ClassifyStoplineCombination(link) = 2) Then
             result = Math.Min(probability2, 0.99)
         Else
-            Dim flow0 As Flow.UnitFlowPCU = Flow.UnitFlowPCU.unitFlowPCU_0
-            Dim flow1 As Flow.UnitFlowPCU = Flow.UnitFlowPCU.unitFlowPCU_0
+            Dim flow0 As Flow.UnitFlowPCU = Flow.UnitFlowPCU.Zero
+            Dim flow1 As Flow.UnitFlowPCU = Flow.UnitFlowPCU.Zero
             ' Every downstream source must be a SignalizedLinkSource, otherwise the typed loop
             ' variable's cast throws.
             For Each source As SignalizedLinkSource In link.DownstreamSources
-                Dim sourceFlow As Flow.UnitFlowPCU = New Flow.UnitFlowPCU(source.DownstreamSignal.CurrentState.LinkFlows(source), Kind.const_2)
+                Dim sourceFlow As Flow.UnitFlowPCU = New Flow.UnitFlowPCU(source.DownstreamSignal.CurrentState.LinkFlows(source), Kind.Seconds)
                 If (source.DownstreamLink.Stopline.Equals(CPDMFlare.Downstreams(0).RootStoplinePdm)) Then
-                    flow0 = Flow.UnitFlowPCU.smethod_1(flow0, sourceFlow)
+                    flow0 = Flow.UnitFlowPCU.Add(flow0, sourceFlow)
                 ElseIf (source.DownstreamLink.Stopline.Equals(CPDMFlare.Downstreams(1).RootStoplinePdm)) Then
-                    flow1 = Flow.UnitFlowPCU.smethod_1(flow1, sourceFlow)
+                    flow1 = Flow.UnitFlowPCU.Add(flow1, sourceFlow)
                 End If
             Next
             Dim share0 As Double = -1.0
-            If (Flow.UnitFlowPCU.smethod_1(flow0, flow1).second > 0.00001) Then
-                share0 = Flow.UnitFlowPCU.smethod_7(flow0, Flow.UnitFlowPCU.smethod_1(flow0, flow1))
+            If (Flow.UnitFlowPCU.Add(flow0, flow1).second > 0.00001) Then
+                share0 = Flow.UnitFlowPCU.Divide(flow0, Flow.UnitFlowPCU.Add(flow0, flow1))
             Else
                 ' Without measurable flow to either stopline, the weight is split evenly.
                 share0 = 0.5
@@ -612,40 +612,40 @@ Public Class PdmFlareController
                 End If
             Next
         End If
-        Dim flowShort As Flow.UnitFlowPCU = Flow.UnitFlowPCU.unitFlowPCU_0
-        Dim flowMiddle As Flow.UnitFlowPCU = Flow.UnitFlowPCU.unitFlowPCU_0
-        Dim flowLarge As Flow.UnitFlowPCU = Flow.UnitFlowPCU.unitFlowPCU_0
+        Dim flowShort As Flow.UnitFlowPCU = Flow.UnitFlowPCU.Zero
+        Dim flowMiddle As Flow.UnitFlowPCU = Flow.UnitFlowPCU.Zero
+        Dim flowLarge As Flow.UnitFlowPCU = Flow.UnitFlowPCU.Zero
         ' The loop variable is typed, so every downstream source must be a SignalizedLinkSource,
         ' otherwise the cast throws.
         For Each source As SignalizedLinkSource In link.DownstreamSources
             Dim downstream As StoplineBase = source.DownstreamLink
             Dim downstreamStopline As IStopline = downstream.Stopline
-            Dim sourceFlow As Flow.UnitFlowPCU = New Flow.UnitFlowPCU(source.DownstreamSignal.CurrentState.LinkFlows(source), Kind.const_2)
+            Dim sourceFlow As Flow.UnitFlowPCU = New Flow.UnitFlowPCU(source.DownstreamSignal.CurrentState.LinkFlows(source), Kind.Seconds)
             If (downstreamStopline.Equals(CPDMFlare.ShortestStopline)) Then
-                flowShort = Flow.UnitFlowPCU.smethod_1(flowShort, sourceFlow)
+                flowShort = Flow.UnitFlowPCU.Add(flowShort, sourceFlow)
             ElseIf (downstreamStopline.Equals(CPDMFlare.MiddleStopline)) Then
-                flowMiddle = Flow.UnitFlowPCU.smethod_1(flowMiddle, sourceFlow)
+                flowMiddle = Flow.UnitFlowPCU.Add(flowMiddle, sourceFlow)
             ElseIf (downstreamStopline.Equals(CPDMFlare.LargestStopline)) Then
-                flowLarge = Flow.UnitFlowPCU.smethod_1(flowLarge, sourceFlow)
+                flowLarge = Flow.UnitFlowPCU.Add(flowLarge, sourceFlow)
             End If
             ' A source's flow is counted against its own downstream stopline and again against any
             ' of the three stoplines reached one link further on.
             For Each nextSource As LinkSourceBase In downstream.DownstreamSources
                 If (nextSource.DownstreamLink.Stopline.Equals(CPDMFlare.ShortestStopline)) Then
-                    flowShort = Flow.UnitFlowPCU.smethod_1(flowShort, sourceFlow)
+                    flowShort = Flow.UnitFlowPCU.Add(flowShort, sourceFlow)
                 ElseIf (nextSource.DownstreamLink.Stopline.Equals(CPDMFlare.MiddleStopline)) Then
-                    flowMiddle = Flow.UnitFlowPCU.smethod_1(flowMiddle, sourceFlow)
+                    flowMiddle = Flow.UnitFlowPCU.Add(flowMiddle, sourceFlow)
                 ElseIf (nextSource.DownstreamLink.Stopline.Equals(CPDMFlare.LargestStopline)) Then
-                    flowLarge = Flow.UnitFlowPCU.smethod_1(flowLarge, sourceFlow)
+                    flowLarge = Flow.UnitFlowPCU.Add(flowLarge, sourceFlow)
                 End If
             Next
         Next
         ' When this guard fails, result stays at its initial 0.
-        If (Flow.UnitFlowPCU.smethod_12(Flow.UnitFlowPCU.smethod_1(Flow.UnitFlowPCU.smethod_1(flowShort, flowMiddle), flowLarge), Flow.UnitFlowPCU.unitFlowPCU_0)) Then
-            Dim total As Flow.UnitFlowPCU = Flow.UnitFlowPCU.smethod_1(Flow.UnitFlowPCU.smethod_1(flowShort, flowMiddle), flowLarge)
-            Dim shareShort As Double = Flow.UnitFlowPCU.smethod_7(flowShort, total)
-            Dim shareMiddle As Double = Flow.UnitFlowPCU.smethod_7(flowMiddle, total)
-            Dim shareLarge As Double = Flow.UnitFlowPCU.smethod_7(flowLarge, total)
+        If (Flow.UnitFlowPCU.IsGreaterThan(Flow.UnitFlowPCU.Add(Flow.UnitFlowPCU.Add(flowShort, flowMiddle), flowLarge), Flow.UnitFlowPCU.Zero)) Then
+            Dim total As Flow.UnitFlowPCU = Flow.UnitFlowPCU.Add(Flow.UnitFlowPCU.Add(flowShort, flowMiddle), flowLarge)
+            Dim shareShort As Double = Flow.UnitFlowPCU.Divide(flowShort, total)
+            Dim shareMiddle As Double = Flow.UnitFlowPCU.Divide(flowMiddle, total)
+            Dim shareLarge As Double = Flow.UnitFlowPCU.Divide(flowLarge, total)
             ' A zero probability with a zero share is set to 1 so its term is 0 rather than 0/0.
             ' It carries no weight either way.
             If ((probability1 = 0.0) And (shareShort = 0.0)) Then

@@ -365,7 +365,7 @@ Public MustInherit Class Approach
             ' The inflow is averaged over the previous and current values and weighted per
             ' conflict, in pcu per second.
             Dim timestepFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(0.5 * (linkState._previousInFlow + linkState._inFlow) * conflict.Offsets.Weight, Cpdm.Units.Kind.Seconds)
-            totalFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Combine(totalFlow, timestepFlow)
+            totalFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(totalFlow, timestepFlow)
         Next
 
         Return totalFlow

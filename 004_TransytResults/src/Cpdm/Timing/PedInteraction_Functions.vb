@@ -83,7 +83,7 @@ Namespace Cpdm.Timing
                 Return 0
             End If
             Dim junction As Framework.DataModel.IisConnectableObject = ToCon.Downstream
-            Dim total_flow_to_Junction_no_turn As FlowRate = FlowRate.struct19_0
+            Dim total_flow_to_Junction_no_turn As FlowRate = FlowRate.Zero
             For Each item As IConnectable In junction.Upstreams
                 total_flow_to_Junction_no_turn += GetConnectorFlow(item, hour)
             Next
@@ -124,13 +124,13 @@ Namespace Cpdm.Timing
         ''' </summary>
         Public Shared Function GetOwnFlow(ByVal conablobjCurrent As Framework.DataModel.IisConnectableObject, ByVal DataHour_in As Integer) As FlowRate
             If conablobjCurrent Is Nothing Then
-                Return FlowRate.struct19_0
+                Return FlowRate.Zero
             End If
             If TypeOf conablobjCurrent Is Link Then
                 Return DirectCast(conablobjCurrent, Link).Flows(DataHour_in)
             End If
             If TypeOf conablobjCurrent Is TrafficStream Then
-                Return FlowRate.struct19_0
+                Return FlowRate.Zero
             End If
             Throw New NotImplementedException("link is not a supported implementer of IDiagramObjectSpan")
         End Function
@@ -140,9 +140,9 @@ Namespace Cpdm.Timing
         ''' </summary>
         Public Shared Function SumUpstreamFlows(ByVal conablobjCurrent As Framework.DataModel.IisConnectableObject, ByVal DataHour_in As Integer) As FlowRate
             If conablobjCurrent Is Nothing Then
-                Return FlowRate.struct19_0
+                Return FlowRate.Zero
             End If
-            Dim upstreamFlows As FlowRate = FlowRate.struct19_0
+            Dim upstreamFlows As FlowRate = FlowRate.Zero
             For Each con As IConnectable In conablobjCurrent.Upstreams
                 upstreamFlows += GetConnectorFlow(con, DataHour_in)
             Next
@@ -251,10 +251,10 @@ Namespace Cpdm.Timing
 
         ''' <summary>
         ''' Sums only the outbound fields of each listed location; with no locations, the starting
-        ''' FlowRate.struct19_0 is returned.
+        ''' FlowRate.Zero is returned.
         ''' </summary>
         Public Function GetTotalOutflow(ByVal timestep As Integer) As FlowRate
-            Dim total As FlowRate = FlowRate.struct19_0
+            Dim total As FlowRate = FlowRate.Zero
             For Each location As TRANSYTData.ODMatrixLocationsLocation In Me.OutflowLocations
                 Dim locationFlow As New FlowRate(location.method_1(timestep).TotalFlowOutPCU.Value, location.method_1(timestep).TotalFlowOutVeh.Value)
                 total += locationFlow
@@ -268,7 +268,7 @@ Namespace Cpdm.Timing
         ''' locations.
         ''' </summary>
         Public Function GetTotalInflow(ByVal timestep As Integer) As FlowRate
-            Dim total As FlowRate = FlowRate.struct19_0
+            Dim total As FlowRate = FlowRate.Zero
             For Each location As TRANSYTData.ODMatrixLocationsLocation In Me.InflowLocations
                 Dim locationFlow As New FlowRate(location.method_1(timestep).TotalFlowInPCU.Value, location.method_1(timestep).TotalFlowInVeh.Value)
                 total += locationFlow

@@ -20,4 +20,9 @@ Namespace Cpdm.Units
         Seconds
     End Enum
 
+    Public Enum SpeedUnit
+        KilometresPerHour
+        MilesPerHour
+    End Enum
+
 End Namespace

@@ -2,7 +2,7 @@ Imports App.Traffic.Analysis
 Imports Cpdm.Units
 Imports DelayMetrics
 Imports MeasureModel
-Imports TrafficFlow
+Imports ns179
 
 Namespace LaneSimulation.Statistics
     ''' <summary>

@@ -246,7 +246,7 @@ Namespace LaneSimulation.Statistics
 				Me._rollingQueueMeanMaxEoTS = QueueState.Add(Me._rollingQueueMeanMaxEoTS, QueueState.Divide(QueueState.Subtract(alignment.MeanMax, Me._rollingQueueMeanMaxEoTS), asStats))
 				' The maximum is the largest single value seen, not a mean. Only pcu is compared,
 				' and the new value keeps that sample's PcuFactor.
-				If Occupancy.GreaterThan(alignment.Max.pcu, Me._rollingQueueMax.pcu) Then
+				If Occupancy.IsGreaterThan(alignment.Max.pcu, Me._rollingQueueMax.pcu) Then
 					Me._rollingQueueMax = New QueueState(alignment.Max.pcu, alignment.Max.PcuFactor)
 				End If
 			End If

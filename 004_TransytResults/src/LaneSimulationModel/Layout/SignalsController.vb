@@ -44,7 +44,7 @@ Public Class SignalsController
     ''' </summary>
     Public Sub ScheduleStage(model As SimulationContext, time As SimulationStep)
         'start the controller running Stage 1 (or last stage)
-        model.Results.Schedule(New JunctionStageEvent(Duration.Add(New Duration(mnFirstStageStart, Kind.Second), time.CurrentTime),
+        model.Results.Schedule(New JunctionStageEvent(Duration.Add(New Duration(mnFirstStageStart, Kind.Seconds), time.CurrentTime),
                                                 StateC.toChosenStage, Stages.Last))
 
     End Sub
@@ -183,7 +183,7 @@ Public Class SignalStage
 
         ' Despite its name, this is the end of this stage: now plus Duration seconds. The next
         ' stage event is scheduled for that time.
-        Dim startTime As Cpdm.Units.Duration = Cpdm.Units.Duration.Add(time.CurrentTime, New Cpdm.Units.Duration(Duration, Kind.Second))
+        Dim startTime As Cpdm.Units.Duration = Cpdm.Units.Duration.Add(time.CurrentTime, New Cpdm.Units.Duration(Duration, Kind.Seconds))
         modelData.Results.Schedule(New JunctionStageEvent(startTime, StateC.toChosenStage, Me))
         'set signals green in this phase, then remove them for the next cycle it is run
         For Each itm In Items
@@ -204,7 +204,7 @@ Public Class SignalStage
                     Case 1
                         ' For example, startTime 40 s and DelayBefore 3 put the green event at 43
                         ' s.
-                        lagStartTime = Cpdm.Units.Duration.Add(lagStartTime, New Cpdm.Units.Duration(lagsRep.First().DelayBefore, Kind.Second))
+                        lagStartTime = Cpdm.Units.Duration.Add(lagStartTime, New Cpdm.Units.Duration(lagsRep.First().DelayBefore, Kind.Seconds))
                     Case Else
                         Throw New WindowException("More than one phase lag for same stage transition on phase " + itm.Signals.baseIDstg)
                 End Select
@@ -212,7 +212,7 @@ Public Class SignalStage
                 modelData.Results.Schedule(New SignalEvent(lagStartTime, StateD.green, itm))
                 ' Max only keeps the time from going negative: lag start 5 s with greenLagStart -8
                 ' gives 0.
-                modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, lagStartTime.second + itm.Signals.greenLagStart), Kind.Second), StateD.greenLagDetermined, itm))
+                modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, lagStartTime.second + itm.Signals.greenLagStart), Kind.Seconds), StateD.greenLagDetermined, itm))
             End If
         Next
     End Sub
@@ -240,8 +240,8 @@ Public Class SignalStage
                     Throw New WindowException("More than one phase lag for same stage transition on phase " + itm.Signals.baseIDstg)
             End Select
 
-            modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(endTime, Kind.Second), StateD.red, itm))
-            modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, endTime + itm.Signals.greenLagEnd), Kind.Second), StateD.redLagDetermined, itm))
+            modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(endTime, Kind.Seconds), StateD.red, itm))
+            modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, endTime + itm.Signals.greenLagEnd), Kind.Seconds), StateD.redLagDetermined, itm))
         Next
 
     End Sub

@@ -1,7 +1,7 @@
 Imports Control
 Imports Cpdm.Units
 Imports Events
-Imports FlowModel
+Imports ns179
 Imports LaneSimulation.Context
 Imports MeasureModel
 

@@ -275,7 +275,7 @@ Namespace LaneSimulationModel.Vehicles
                 ' the path reports its stored paused flow until time moves on.
                 Pauses(path).StartTime = simulationStep.Time
                 Pauses(path).Elapsed = GetElapsed(simulationStep, Pauses(path).StartTime)
-                Pauses(path).Queue = QueueState.Empty
+                Pauses(path).Queue = QueueState.Zero
             End If
         End Sub
 
@@ -288,7 +288,7 @@ Namespace LaneSimulationModel.Vehicles
             'progress of simulator through timeline minus start of window
             Dim progress = Duration.Subtract(simulationStep.Time, startTime)
             'The end is the minimum of the progress through the window and the window length
-            If Duration.IsLongerThan(progress, windowSize) Then
+            If Duration.IsGreaterThan(progress, windowSize) Then
                 Return windowSize
             End If
             Return progress
@@ -393,7 +393,7 @@ Namespace LaneSimulationModel.Vehicles
             Public StartTime As Duration = Duration.Zero
             Public Elapsed As Duration = Duration.Zero
             Public Capacity As UnitFlowPCU = New UnitFlowPCU(9999, Kind.Hours)
-            Public Queue As QueueState = QueueState.Empty
+            Public Queue As QueueState = QueueState.Zero
             Public PausedFlow As FlowRate = FlowRate.Zero
         End Class
 #End Region 'Nested types

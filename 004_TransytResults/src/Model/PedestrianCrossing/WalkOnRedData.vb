@@ -203,7 +203,7 @@ Namespace Model.PedestrianCrossing
             End If
 
             ' Returns the smaller of the two. When they are equal, the capacity value is returned.
-            If FrameworkModelUnits.Flow.UnitFlowPCU.LessThan(PedDeparturePCUUnfilered, PedPCUFilteredMinuimExitCapacityPossible) Then
+            If FrameworkModelUnits.Flow.UnitFlowPCU.IsLessThan(PedDeparturePCUUnfilered, PedPCUFilteredMinuimExitCapacityPossible) Then
                 Return PedDeparturePCUUnfilered
             Else
                 Return PedPCUFilteredMinuimExitCapacityPossible
@@ -292,15 +292,15 @@ Namespace Model.PedestrianCrossing
             If pedestrianStopline.WalkOnRedData.Conflicts.Count = 0 Then 'No demand
                 ' With no conflicts, the flow is a fixed zero arrivals, 30 km/h and a saturation
                 ' of 1800 per hour.
-                Return New ApproachFlow(New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New ns179.FlowRate2(0, Kind.Hours)), New Speed(30, Mode2.Kph), New ns179.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New ns179.FlowRate2(1800, Kind.Hours)))
+                Return New ApproachFlow(New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New ns179.FlowRate2(0, Kind.Hours)), New Speed(30, SpeedUnit.KilometresPerHour), New ns179.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New ns179.FlowRate2(1800, Kind.Hours)))
             End If
 
             Dim Arrivals_Tot As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
             Dim Saturation_Tot As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
 
             'Speed
-            Dim linkTotalSpeed As Speed = New Speed(0, Mode2.Kph)
-            Dim CruiseSpeedTotal As Speed = New Speed(0, Mode2.Kph)
+            Dim linkTotalSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
+            Dim CruiseSpeedTotal As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
             Dim linksCount As Integer = 0                                 'Cruise Speed of each Link added together as an average
             Dim offsetTimestep As Integer
 
@@ -309,7 +309,7 @@ Namespace Model.PedestrianCrossing
                 ' The conflict's offset shifts the timestep read from its links. CInt rounds a
                 ' fractional offset ratio to the nearest whole timestep, with halves going to the
                 ' even number.
-                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Ratio(obj.ApproachInput._offset, intergreenPeriodDataIn.TimestepDuration)), timeSteps)
+                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._offset, intergreenPeriodDataIn.TimestepDuration)), timeSteps)
 
                 Dim arrivals_Part As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
 
@@ -384,7 +384,7 @@ Namespace Model.PedestrianCrossing
 
             index = timestep
             Do Until pedestrianStopline.Timesteps(index).Input._isEnabled
-                If FrameworkModelUnits.Flow.UnitFlowPCU.GreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
+                If FrameworkModelUnits.Flow.UnitFlowPCU.IsGreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
                     Return False
                 End If
 
@@ -408,7 +408,7 @@ Namespace Model.PedestrianCrossing
 
             index = timestep
             Do Until pedestrianStopline.Timesteps(index).Input._isEnabled
-                If FrameworkModelUnits.Flow.UnitFlowPCU.GreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
+                If FrameworkModelUnits.Flow.UnitFlowPCU.IsGreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
                     Return False
                 End If
 

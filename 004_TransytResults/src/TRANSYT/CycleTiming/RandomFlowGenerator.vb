@@ -29,11 +29,11 @@ Friend Class RandomFlowGenerator
           pth.FlowsAndResultss(timeSegmentIndex).CalculatedTotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
           pth.FlowsAndResultss(timeSegmentIndex).NormalCalculatedFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
           pth.FlowsAndResultss(timeSegmentIndex).NormalCalculatedFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
-          pth.FlowsAndResultss(timeSegmentIndex).BusCalculatedFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-          pth.FlowsAndResultss(timeSegmentIndex).BusCalculatedFlowVeh.Value = ns179.FlowRate2.struct21_0
-          pth.FlowsAndResultss(timeSegmentIndex).TramCalculatedFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-          pth.FlowsAndResultss(timeSegmentIndex).TramCalculatedFlowVeh.Value = ns179.FlowRate2.struct21_0
-          pth.FlowsAndResultss(timeSegmentIndex).PedestrianCalculatedFlow.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
+          pth.FlowsAndResultss(timeSegmentIndex).BusCalculatedFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+          pth.FlowsAndResultss(timeSegmentIndex).BusCalculatedFlowVeh.Value = ns179.FlowRate2.Zero
+          pth.FlowsAndResultss(timeSegmentIndex).TramCalculatedFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+          pth.FlowsAndResultss(timeSegmentIndex).TramCalculatedFlowVeh.Value = ns179.FlowRate2.Zero
+          pth.FlowsAndResultss(timeSegmentIndex).PedestrianCalculatedFlow.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
 
         Next
       Next
@@ -47,10 +47,10 @@ Friend Class RandomFlowGenerator
           ts.GetFlowAt(timeSegmentIndex).TotalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
           ts.GetFlowAt(timeSegmentIndex).NormalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
           ts.GetFlowAt(timeSegmentIndex).NormalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
-          ts.GetFlowAt(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-          ts.GetFlowAt(timeSegmentIndex).BusFlowVeh.Value = ns179.FlowRate2.struct21_0
-          ts.GetFlowAt(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-          ts.GetFlowAt(timeSegmentIndex).TramFlowVeh.Value = ns179.FlowRate2.struct21_0
+          ts.GetFlowAt(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+          ts.GetFlowAt(timeSegmentIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
+          ts.GetFlowAt(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+          ts.GetFlowAt(timeSegmentIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
 
           ' Saturation flow is a separate draw from 800 to 2499 PCU per hour and is rewritten for
           ' every time segment.
@@ -64,10 +64,10 @@ Friend Class RandomFlowGenerator
             sr.method_1(timeSegmentIndex).TotalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
             sr.method_1(timeSegmentIndex).NormalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
             sr.method_1(timeSegmentIndex).NormalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
-            sr.method_1(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-            sr.method_1(timeSegmentIndex).BusFlowVeh.Value = ns179.FlowRate2.struct21_0
-            sr.method_1(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0
-            sr.method_1(timeSegmentIndex).TramFlowVeh.Value = ns179.FlowRate2.struct21_0
+            sr.method_1(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+            sr.method_1(timeSegmentIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
+            sr.method_1(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+            sr.method_1(timeSegmentIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
           Next
         Next
       Next

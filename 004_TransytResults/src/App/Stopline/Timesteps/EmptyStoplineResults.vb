@@ -23,7 +23,7 @@ Namespace App.Stopline.Timesteps
         Private _zeroQueue As Occupancy = Occupancy.Zero
         Private _zeroDelayRate As PcuDelayRate = New PcuDelayRate(New PcuTotalDelay(0, Kind.Hours), Kind.Hours)
         Private _zeroStops As DelayResult = New DelayResult(0, Kind.Hours)
-        Private _zeroSpeed As Speed = New Speed(0, Mode2.KilometresPerHour)
+        Private _zeroSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
 
         ''' <summary>
         ''' Returns Nothing, so callers must check before reading link data.

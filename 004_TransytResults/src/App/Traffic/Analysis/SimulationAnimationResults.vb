@@ -1,7 +1,7 @@
 Imports Control
 Imports Cpdm.Units
 Imports DelayMetrics
-Imports FlowUnits
+Imports ns179
 Imports FrameworkModelUnits.Flow
 Imports LaneSimulation.Statistics
 Imports LaneSimulationModel.Layout

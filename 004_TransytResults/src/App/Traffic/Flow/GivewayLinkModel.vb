@@ -196,8 +196,8 @@ Namespace App.Traffic.Flow
             ' same steps using only Conflicts(0).
             For Each conflict As Conflict2 In link.GivewayData.Conflicts
                 Dim conflictFlow As UnitFlowPCU = Me.ComputeConflictFlow(conflict)
-                combinedFlow = UnitFlowPCU.smethod_0(combinedFlow, UnitFlowPCU.smethod_3(conflictFlow, conflict.Offsets.double_1))
-                combinedFlow = UnitFlowPCU.smethod_9(UnitFlowPCU.unitFlowPCU_0, combinedFlow)
+                combinedFlow = UnitFlowPCU.Subtract(combinedFlow, UnitFlowPCU.Multiply(conflictFlow, conflict.Offsets.double_1))
+                combinedFlow = UnitFlowPCU.Max(UnitFlowPCU.Zero, combinedFlow)
             Next
             Dim capacity As UnitFlowPCU = combinedFlow
             If link.GivewayData.Conflicts.Count > 0 Then
@@ -206,8 +206,8 @@ Namespace App.Traffic.Flow
 
                 Dim firstConflict As Conflict2 = link.GivewayData.Conflicts(0)
                 Dim firstConflictFlow As UnitFlowPCU = Me.ComputeConflictFlow(firstConflict)
-                firstFlow = UnitFlowPCU.smethod_0(firstFlow, UnitFlowPCU.smethod_3(firstConflictFlow, firstConflict.Offsets.double_1))
-                firstFlow = UnitFlowPCU.smethod_9(UnitFlowPCU.unitFlowPCU_0, firstFlow)
+                firstFlow = UnitFlowPCU.Subtract(firstFlow, UnitFlowPCU.Multiply(firstConflictFlow, firstConflict.Offsets.double_1))
+                firstFlow = UnitFlowPCU.Max(UnitFlowPCU.Zero, firstFlow)
                 Dim firstWeight As Double = link.GivewayData.InputData.double_1
                 Dim otherWeight As Double = 1.0 - firstWeight
                 ' Weighted harmonic combination of the first-conflict flow and the all-conflict
@@ -218,10 +218,10 @@ Namespace App.Traffic.Flow
                 ' below come afterwards, so a flow carrying the whole weight overrides this and
                 ' also avoids a 0/0 from the unused side.
                 If firstFlow.hour = 0.0 And Not (firstWeight = 0.0) Then
-                    capacity = UnitFlowPCU.unitFlowPCU_0
+                    capacity = UnitFlowPCU.Zero
                 End If
                 If combinedFlow.hour = 0.0 And Not (otherWeight = 0.0) Then
-                    capacity = UnitFlowPCU.unitFlowPCU_0
+                    capacity = UnitFlowPCU.Zero
                 End If
                 If firstWeight = 1.0 Then
                     capacity = firstFlow
@@ -238,10 +238,10 @@ Namespace App.Traffic.Flow
             ' The zero-flow and weight-1 overrides that follow work in the same order as above.
             Dim weightedCapacity As New UnitFlowPCU(1.0 / (giveWeight / capacity.hour + freeWeight / freeFlow.hour), Kind.Hours)
             If capacity.hour = 0.0 And Not (giveWeight = 0.0) Then
-                weightedCapacity = UnitFlowPCU.unitFlowPCU_0
+                weightedCapacity = UnitFlowPCU.Zero
             End If
             If freeFlow.hour = 0.0 And Not (freeWeight = 0.0) Then
-                weightedCapacity = UnitFlowPCU.unitFlowPCU_0
+                weightedCapacity = UnitFlowPCU.Zero
             End If
             If giveWeight = 1.0 Then
                 weightedCapacity = capacity
@@ -261,20 +261,20 @@ Namespace App.Traffic.Flow
         Public Overrides Sub SetRecording(ByVal recording As Boolean)
             Dim timestepResults As New ArrayList()
             For i As Integer = 0 To Me._network.InputData.int_0 - 1
-                Dim gdRecycledFlow As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
-                Dim cleanFlow As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
-                Dim gdTotalFlow As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
+                Dim gdRecycledFlow As UnitFlowPCU = UnitFlowPCU.Zero
+                Dim cleanFlow As UnitFlowPCU = UnitFlowPCU.Zero
+                Dim gdTotalFlow As UnitFlowPCU = UnitFlowPCU.Zero
                 For Each state As TimestepFlowState In LinksPdm.Select(Function(x) x.States(i))
-                    gdRecycledFlow = UnitFlowPCU.smethod_1(gdRecycledFlow, (New UnitFlowPCU(state.double_2, Kind.const_2)))
-                    cleanFlow = UnitFlowPCU.smethod_1(cleanFlow, (New UnitFlowPCU(state.Inflow, Kind.const_2)))
-                    gdTotalFlow = UnitFlowPCU.smethod_1(gdTotalFlow, (New UnitFlowPCU(state.double_0, Kind.const_2)))
+                    gdRecycledFlow = UnitFlowPCU.Add(gdRecycledFlow, (New UnitFlowPCU(state.double_2, Kind.Seconds)))
+                    cleanFlow = UnitFlowPCU.Add(cleanFlow, (New UnitFlowPCU(state.Inflow, Kind.Seconds)))
+                    gdTotalFlow = UnitFlowPCU.Add(gdTotalFlow, (New UnitFlowPCU(state.double_0, Kind.Seconds)))
                 Next
                 Dim recycled As UnitFlowPCU = gdRecycledFlow
                 Dim clean As UnitFlowPCU = cleanFlow
                 Dim total As UnitFlowPCU = gdTotalFlow
                 Dim results As SimulationResults = Me.Timesteps2(i)
-                Dim stoplineGreenFlow As UnitFlowPCU = New UnitFlowPCU(results.ResultGoFlow, Kind.const_2)
-                Dim actualGreenGoFlow As UnitFlowPCU = New UnitFlowPCU(results.FlowSum, Kind.const_2)
+                Dim stoplineGreenFlow As UnitFlowPCU = New UnitFlowPCU(results.ResultGoFlow, Kind.Seconds)
+                Dim actualGreenGoFlow As UnitFlowPCU = New UnitFlowPCU(results.FlowSum, Kind.Seconds)
                 Dim actualEffetiveGreen As New Occupancy(results.AccumulatedQueue)
                 ' i is always below int_0, so wrapped always equals i.
                 Dim wrapped As Integer = i Mod Me._network.InputData.int_0

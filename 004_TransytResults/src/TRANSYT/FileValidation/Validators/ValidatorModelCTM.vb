@@ -49,7 +49,7 @@ Public Class ValidatorModelCTM
         Else
             ' Starting at zero means that once any source exists, the entry source does not count
             ' toward the maximum.
-            maxSpeed = New Speed(0.0, Mode2.Kph)
+            maxSpeed = New Speed(0.0, SpeedUnit.KilometresPerHour)
         End If
 
         For Each Source As LinkSourcesSource In linkItem.Sources.Sources
@@ -83,7 +83,7 @@ Public Class ValidatorModelCTM
             'Check entry source
             maxSpeed = stream.Sources.Entry.NormalCruiseSpeed.Value
         Else
-            maxSpeed = New Speed(0.0, Mode2.Kph)
+            maxSpeed = New Speed(0.0, SpeedUnit.KilometresPerHour)
         End If
 
         For Each Source As TrafficStreamSourcesSource In stream.Sources.Sources
@@ -160,7 +160,7 @@ Public Class ValidatorModelCTM
 
         Dim vehicularXnodeMaxSpeed As Speed
         If linkItem.Sources.Sources.Count > 0 Then
-            vehicularXnodeMaxSpeed = New Speed((From source In linkItem.Sources.Sources Select source.CruiseSpeed.Value.kph).Max, Mode2.Kph)
+            vehicularXnodeMaxSpeed = New Speed((From source In linkItem.Sources.Sources Select source.CruiseSpeed.Value.kph).Max, SpeedUnit.KilometresPerHour)
         Else
             vehicularXnodeMaxSpeed = linkItem.Sources.Entry.CruiseSpeed.Value
         End If

@@ -7,8 +7,8 @@ Imports TransytResults
 Imports Animation2
 Imports App.TransytHelpers
 Imports Cpdm.Units
-Imports FlowUnits
-Imports QueueUnits
+Imports ns179
+Imports MeasureModel
 
 Namespace TRANSYT.Model.TrafficStreams
 ''' <summary>
@@ -125,9 +125,9 @@ Public Class ConvertTrafficStreamsToPathSegments
             ' The feeder's sources use fixed timing values, not the stream's, and carry zero flow.
             ' Flow enters through the sources added to the path segments below.
             pathSegmentSource.CruiseTime.Value = 1.0
-            pathSegmentSource.CruiseSpeed.Value = New Speed(99.0, Mode2.KilometresPerHour)
+            pathSegmentSource.CruiseSpeed.Value = New Speed(99.0, SpeedUnit.KilometresPerHour)
             pathSegmentSource.StationaryTime.Value = 5.0
-            pathSegmentSource.FreeRunningSpeed.Value = New Speed(15.0, Mode2.KilometresPerHour)
+            pathSegmentSource.FreeRunningSpeed.Value = New Speed(15.0, SpeedUnit.KilometresPerHour)
             pathSegmentSource.ProfileType.Value = ProfileTypeSetting.ProfileType.Direct
             For timeSegment = 1 To dataFileTransyt.TimeSegmentManager.NumberOfTimeSegments
                 If pathSegmentSource(timeSegment) Is Nothing Then
@@ -350,7 +350,7 @@ Public Class ConvertTrafficStreamsToPathSegments
             ' speeds from the source.
             Select Case vehicleKind
                 Case VehicleType.Kind0
-                    mainFeederPathSegment.Sources.Entry.FreeRunningSpeed.Value = New Speed(15.0, Mode2.KilometresPerHour)
+                    mainFeederPathSegment.Sources.Entry.FreeRunningSpeed.Value = New Speed(15.0, SpeedUnit.KilometresPerHour)
                 Case VehicleType.Kind1
                     mainFeederPathSegment.Sources.Entry.FreeRunningSpeed.Value = sourceFirst.BusFreeRunningSpeed.Value
                 Case VehicleType.Kind2
@@ -367,7 +367,7 @@ Public Class ConvertTrafficStreamsToPathSegments
             mainFeederPathSegment.Sources.Entry.StationaryTime.Value = stationaryTime
             Select Case vehicleKind
                 Case VehicleType.Kind0
-                    mainFeederPathSegment.Sources.Entry.FreeRunningSpeed.Value = New Speed(15.0, Mode2.KilometresPerHour)
+                    mainFeederPathSegment.Sources.Entry.FreeRunningSpeed.Value = New Speed(15.0, SpeedUnit.KilometresPerHour)
                 Case VehicleType.Kind1
                     mainFeederPathSegment.Sources.Entry.FreeRunningSpeed.Value = newTrafficStream.Sources.Entry.BusFreeRunningSpeed.Value
                 Case VehicleType.Kind2

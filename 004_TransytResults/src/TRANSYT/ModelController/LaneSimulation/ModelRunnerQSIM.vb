@@ -340,7 +340,7 @@ Partial Public Class ModelRunnerQSIM
 
         ' Here 30 stops in a 15-minute segment (0.25 h) give 120 stops per hour.
         Dim stopsPerHour As Double = timesegmentResult.RollingStops / timeSegmentLength.hour
-        Dim referenceSpeed As New Speed(43.2, Mode2.const_0)
+        Dim referenceSpeed As New Speed(43.2, SpeedUnit.KilometresPerHour)
         Dim meanCruiseSpeedKph As Double = 0.0
 
         ' The cruise speed is the plain mean over sources. With no sources, the entry speed is
@@ -378,7 +378,7 @@ Partial Public Class ModelRunnerQSIM
             iltsResults.StopsAndDelays.MeanStopsPerPCU.Value = 0.0
         End If
 
-        Dim utilisedStorage As Double = Occupancy.smethod_5(timesegmentResult.struct25_4.pcu, timesegmentResult.struct26_0)
+        Dim utilisedStorage As Double = Occupancy.Divide(timesegmentResult.struct25_4.pcu, timesegmentResult.struct26_0)
         ' Zero storage counts as fully used (100%). Storage above 999 counts as unlimited (0%).
         If timesegmentResult.struct26_0.value = 0.0 Then
             utilisedStorage = 1.0

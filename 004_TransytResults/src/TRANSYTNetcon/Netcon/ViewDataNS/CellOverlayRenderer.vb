@@ -1737,7 +1737,7 @@ Partial Public Class CellOverlayRenderer
         ElseIf netconView.GraphicsOptionsTransyt.ArrowStyle = ViewSettings.ArrowStyleKind.Option4 Then
 
             ' Only keys found in both parts are kept. The colour comes from the path part, and the
-            ' flows are merged with UnitFlowPCU.Combine.
+            ' flows are merged with UnitFlowPCU.Add.
             Dim FirstPart As SortedDictionary(Of String, FlowEntry) = GetFlowEntriesByPath(netconView, trafficstreamItem, True)
             Dim SecondPart As SortedDictionary(Of String, FlowEntry) = GetFlowEntries(netconView, trafficstreamItem)
             Dim combinedEntries As New SortedDictionary(Of String, FlowEntry)
@@ -1745,7 +1745,7 @@ Partial Public Class CellOverlayRenderer
                 Dim firstEntry As FlowEntry = FirstPart(flowKey)
                 If SecondPart.ContainsKey(flowKey) = True Then
                     Dim secondEntry As FlowEntry = SecondPart(flowKey)
-                    combinedEntries.Add(flowKey, New FlowEntry With {.Colour = firstEntry.Colour, .Flow = FrameworkModelUnits.Flow.UnitFlowPCU.Combine(firstEntry.Flow, secondEntry.Flow)})
+                    combinedEntries.Add(flowKey, New FlowEntry With {.Colour = firstEntry.Colour, .Flow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(firstEntry.Flow, secondEntry.Flow)})
                 End If
             Next
 

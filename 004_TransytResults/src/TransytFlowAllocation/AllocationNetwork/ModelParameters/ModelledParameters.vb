@@ -83,7 +83,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
             If (link Is Nothing) Then Throw New ArgumentNullException("link")
 
             ' As a result of review we need to apply a standard factor of 0.5
-            Return UnitFlowPCU.smethod_1(UnitFlowPCU.smethod_2(0.5R, LinkSaturationFlow(link)), LinkFlareFlow(link))
+            Return UnitFlowPCU.Add(UnitFlowPCU.Multiply(0.5R, LinkSaturationFlow(link)), LinkFlareFlow(link))
 
         End Function
 
@@ -92,7 +92,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
             If (trafficStream Is Nothing) Then Throw New ArgumentNullException("trafficstream")
 
             ' Uses the same 0.5 factor and flare term as LinkCapacity, so change both together.
-            Return UnitFlowPCU.smethod_1(UnitFlowPCU.smethod_2(0.5R, StreamSaturationFlow(trafficStream)), StreamFlareFlow(trafficStream))
+            Return UnitFlowPCU.Add(UnitFlowPCU.Multiply(0.5R, StreamSaturationFlow(trafficStream)), StreamFlareFlow(trafficStream))
 
         End Function
 
@@ -106,7 +106,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
             If (link Is Nothing) Then Throw New ArgumentNullException("link")
 
             Dim network As TRANSYTDataModel.TRANSYTData.Network = Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.Network)(link)
-            Dim flowHG As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
+            Dim flowHG As UnitFlowPCU = UnitFlowPCU.Zero
 
             If (link.IsSignalControlled.Value) Then
 
@@ -150,7 +150,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
                                 ' storage. For a 90 s cycle, double cycling and storage 3: 3600 /
                                 ' 90 = 40, × 2 = 80, × 3 = 240 pcu/hour. The / operator divides as
                                 ' Double, so no fraction is lost to the integer cycle time.
-                                flowHG = UnitFlowPCU.smethod_1(flowHG, New UnitFlowPCU(3600 / networkTimeOfControllerCycleSec * cyclesInMultipleCycle * flareWidth_m.value, Cpdm.Units.Kind.Hours))
+                                flowHG = UnitFlowPCU.Add(flowHG, New UnitFlowPCU(3600 / networkTimeOfControllerCycleSec * cyclesInMultipleCycle * flareWidth_m.value, Cpdm.Units.Kind.Hours))
 
                             Next
 

@@ -88,7 +88,7 @@ Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
             ' Throws instead of returning a sum when every path is fixed.
             If paths.Count = 0 Then Throw New InvalidOperationException("Balancer contains no eligible paths")
 
-            Dim result As FlowRate = FlowRate.struct19_0
+            Dim result As FlowRate = FlowRate.Zero
 
             For Each path As BalancingPath In (From candidate As BalancingPath In paths
                                                Where candidate.PathItems.Contains(pathItem))
@@ -110,8 +110,8 @@ Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
         Public Function ComputeTransferFlow(ByVal minPath As BalancingPath, ByVal maxPath As BalancingPath) As FlowRate
 
             ' Nothing on either side means no transfer, not an error.
-            If minPath Is Nothing Then Return FlowRate.struct19_0
-            If maxPath Is Nothing Then Return FlowRate.struct19_0
+            If minPath Is Nothing Then Return FlowRate.Zero
+            If maxPath Is Nothing Then Return FlowRate.Zero
 
             If maxPath.PathItems.Count = 0 Then
                 Throw New ArgumentException(String.Format(Localisation.Translator.Translate("Path contains no links")))
@@ -163,11 +163,11 @@ Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
         Public Sub RebalanceOnce()
             Dim firstPath As BalancingPath = SelectNextPath()
             Dim secondPath As BalancingPath = SelectHighestCostPath()
-            ' The same path as min and max means nothing to move; FlowRate.struct19_0 is recorded
+            ' The same path as min and max means nothing to move; FlowRate.Zero is recorded
             ' as this step's transfer so HasNegligibleFlow does not see the previous step's value.
             If firstPath IsNot Nothing AndAlso firstPath.Equals(secondPath) Then
                 ' record zero flow for this step
-                _flow = FlowRate.struct19_0
+                _flow = FlowRate.Zero
                 Return
             End If
             ' Both selectors use the same eligible set, so this arises only when there are no
@@ -175,7 +175,7 @@ Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
             If secondPath Is Nothing Or firstPath Is Nothing Then
 
                 ' record zero flow for this step
-                _flow = FlowRate.struct19_0
+                _flow = FlowRate.Zero
                 Return
             End If
             TransferFlow(firstPath, secondPath)
@@ -183,7 +183,7 @@ Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
 
 
         Public Sub TransferFlow(ByVal minPath As BalancingPath, ByVal maxPath As BalancingPath)
-            Dim total As FlowRate = FlowRate.struct19_0
+            Dim total As FlowRate = FlowRate.Zero
             Dim flow As FlowRate = ComputeTransferFlow(minPath, maxPath)
             ' Min gains exactly what max loses, so the pair's combined flow is kept. Both paths
             ' must be non-fixed: a fixed path's setter drops the write and the total would change.
@@ -262,7 +262,7 @@ Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
                 ' Every item was taken from an eligible path by the same rule as the matching
                 ' above, so this throws only if the paths or their items change in between.
                 If paths.Count = 0 Then Throw New System.Exception("PathItem is not a component of any paths. Evaluation of the summed path flow failed.")
-                Dim sum As FlowRate = FlowRate.struct19_0
+                Dim sum As FlowRate = FlowRate.Zero
                 For Each path As BalancingPath In paths
                     sum += path.Flow
                 Next

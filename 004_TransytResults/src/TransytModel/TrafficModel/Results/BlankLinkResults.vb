@@ -26,7 +26,7 @@ Namespace TransytModel.TrafficModel.Results
         Private _zeroQueue As Occupancy = Occupancy.Zero
         Private _zeroDelayRate As PcuDelayRate = New PcuDelayRate(New PcuTotalDelay(0, Kind.Hours), Kind.Hours)
         Private _zeroStops As DelayResult = New DelayResult(0, Kind.Hours)
-        Private _zeroSpeed As Speed = New Speed(0, Mode2.KilometresPerHour)
+        Private _zeroSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
         ''' <summary>
         ''' The only constructor overwrites this, so -1 is never returned.
         ''' </summary>

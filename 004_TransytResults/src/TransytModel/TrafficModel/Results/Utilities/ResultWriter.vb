@@ -199,7 +199,7 @@ Partial Public Class ResultWriter
         Dim totalTimeSpent As Double = flowResults.TimeSpent + flowResultsForFlare.TimeSpent
         ' Mean speed is total distance over total time, not the mean of the two speeds. For
         ' example, distances 2.0 and 1.0 over times 0.1 and 0.05 give 3.0 / 0.15 = 20 mph.
-        Dim meanJourneySpeed As Speed = New Speed(totalDistanceTravelled / totalTimeSpent, Mode2.Mph)
+        Dim meanJourneySpeed As Speed = New Speed(totalDistanceTravelled / totalTimeSpent, SpeedUnit.MilesPerHour)
 
         ' The quotient on the line above is taken before this check. With zero total time the
         ' Double division yields NaN or infinity rather than raising, and that speed is replaced
@@ -416,7 +416,7 @@ Partial Public Class ResultWriter
         journeyTimeResults.DistanceTravelled.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetDistanceTravelled, Shape.Sum)
         journeyTimeResults.TimeSpent.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetTimeSpent, Shape.Sum)
         ' Mean speed is computed over all lanes together, not summed or averaged from lane speeds.
-        journeyTimeResults.MeanJourneySpeed.Value = New Speed(ResultsAggregator.ComputeMeanJourneySpeed(laneUsageResults), Mode2.Mph)
+        journeyTimeResults.MeanJourneySpeed.Value = New Speed(ResultsAggregator.ComputeMeanJourneySpeed(laneUsageResults), SpeedUnit.MilesPerHour)
         journeyTimeResults.JourneyTimePerPCU.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetJourneyTimePerPcu, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow)
         ' The route journey time mirrors the flow-combined journey time per PCU.
         journeyTimeResults.RouteJourneyTime.Value = journeyTimeResults.JourneyTimePerPCU.Value
@@ -526,7 +526,7 @@ Partial Public Class ResultWriter
         vehicleResults.FuelConsumption.FuelEconomyTotal.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetFuelComponent7, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow)
         vehicleResults.JourneyTimes.DistanceTravelled.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetDistanceTravelled, Shape.Sum)
         vehicleResults.JourneyTimes.JourneyTimePerPCU.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetJourneyTimePerPcu, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow)
-        vehicleResults.JourneyTimes.MeanJourneySpeed.Value = New Speed(ResultsAggregator.ComputeMeanJourneySpeed(resultsForTrafficType), Mode2.Mph)
+        vehicleResults.JourneyTimes.MeanJourneySpeed.Value = New Speed(ResultsAggregator.ComputeMeanJourneySpeed(resultsForTrafficType), SpeedUnit.MilesPerHour)
         vehicleResults.JourneyTimes.TimeSpent.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetTimeSpent, Shape.Sum)
         vehicleResults.QueuesAndBlocking.AverageLimitExcessQueue.Value = Occupancy.Zero
         vehicleResults.QueuesAndBlocking.AverageLinkExcessQueue.Value = Occupancy.Zero
