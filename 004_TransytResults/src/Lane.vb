@@ -436,7 +436,7 @@ Public Class Lane
 
         ' If this is the first vehicle in the queue, let the front of the queue update
         If _queue.Count = 1 Then
-            context.Results.method_5(New VehicleEvent(timeStep.struct24_0, StateE.const_1, Me, Nothing))
+            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
         End If
     End Sub
 
@@ -466,17 +466,17 @@ Public Class Lane
 
                 ' A lone vehicle in const_0 mode may be released at once, depending on how the
                 ' time since the last departure compares with the headway.
-                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.struct24_0, _lastDepartureTime), departureTime) Then
+                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.Time, _lastDepartureTime), departureTime) Then
                     departureTime = Duration.Zero
                 End If
 
                 ' The scheduling time, rate and headway are kept so that RescheduleDeparture can
                 ' rescale this departure if the rate changes.
-                _departureScheduledAt = timeStep.struct24_0
+                _departureScheduledAt = timeStep.Time
                 _departureScheduledRate = _departureRate
                 _departureHeadway = departureTime
 
-                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.struct24_0, departureTime), StateE.const_2, Me, vehBeingReleased_)
+                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.Time, departureTime), StateE.const_2, Me, vehBeingReleased_)
                 context.Results.method_3(allowResumeBackOfQueue_)
             End If
         End If
@@ -513,12 +513,12 @@ Public Class Lane
                     ' time instead.
                     Case PathType.const_2, PathType.const_3
                         headway = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
-                        departureTime = Duration.Add(timeStep.struct24_0, headway)
+                        departureTime = Duration.Add(timeStep.Time, headway)
                 End Select
 
                 ' A rescaled time can fall before now, so it is clamped to the current time.
-                If departureTime.second < timeStep.struct24_0.second Then
-                    departureTime = timeStep.struct24_0
+                If departureTime.second < timeStep.Time.second Then
+                    departureTime = timeStep.Time
                 End If
 
                 ' The event is replaced only when its time changes. The old event is removed
@@ -597,9 +597,9 @@ Public Class Lane
         Dim lastEvent As Integer
         ' When this check holds, the departure is not animated and the vehicle's stop count is
         ' dropped here. As a result, no weighted delay is added for it below.
-        If Duration.AreEqual(departingVeh.LastTimeStep.struct24_0, timeStep.struct24_0) Then
+        If Duration.AreEqual(departingVeh.LastTimeStep.Time, timeStep.Time) Then
             recordDeparture = False
-            Queue.ResetMaxWhenEmpty(departingVeh.struct26_0)
+            Queue.ResetMaxWhenEmpty(departingVeh.QueueLength)
             _vehicleDelays.Remove(departingVeh)
             If context.CurrentAnimationLog IsNot Nothing Then
                 'Remove the last entry so that this movement doesn't get animated twice
@@ -622,7 +622,7 @@ Public Class Lane
 
         _departureCount += 1
 
-        _lastDepartureTime = timeStep.struct24_0
+        _lastDepartureTime = timeStep.Time
 
         If recordDeparture Then
             AddAnimationEvent(context, timeStep, QueueEvent.QueueEventType.Leave, vehicle, Nothing)
@@ -663,7 +663,7 @@ Public Class Lane
                                                                     "This error may also occur if flows and queues are very large or if vehicles are unable to enter the network for any other reason."),
                                                        vbCrLf,
                                                        vehicle.Traverser.CurrentStream.Name,
-                                                       timeStep.struct24_0.minute))
+                                                       timeStep.Time.minute))
                 End If
             End If
 
@@ -672,14 +672,14 @@ Public Class Lane
 
             If context.CurrentAnimationLog IsNot Nothing Then
                 'Remember it joins a new lane
-                context.CurrentAnimationLog.method_0(New QueueEvent(timeStep.struct24_0, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
+                context.CurrentAnimationLog.method_0(New QueueEvent(timeStep.Time, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
             End If
 
             ' The arrival time is this stream's travel time to the next stream, looked up by this
             ' stream's name.
             Dim arrivalTime_ As New Duration(nextLaneGroup(ParentStream.Name), Kind.Seconds)
 
-            context.Results.method_3(New VehicleEvent(Duration.Add(timeStep.struct24_0, arrivalTime_), StateE.const_0, targetLane, vehicle))
+            context.Results.method_3(New VehicleEvent(Duration.Add(timeStep.Time, arrivalTime_), StateE.const_0, targetLane, vehicle))
         End If
 
         ' Departing frees space, so every non-empty lane in the group gets a front-of-queue event.
@@ -687,7 +687,7 @@ Public Class Lane
         UnblockLaneGroupQueues(context, timeStep)
 
         If Queue.Length.veh.value > 0.0# Then
-            context.Results.method_5(New VehicleEvent(timeStep.struct24_0, StateE.const_1, Me, Nothing))
+            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
         End If
 
         If ParentStream.IsMonitored Then
@@ -733,8 +733,8 @@ Public Class Lane
 
         ' The flow windows are rebuilt on every call, discarding counts from the previous
         ' interval.
-        _arrivingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Arriving In: " & ToString(), Me)
-        _departingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Departing from: " & ToString(), Me)
+        _arrivingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Arriving In: " & ToString(), Me)
+        _departingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Departing from: " & ToString(), Me)
 
         ' A controlling window exists only for monitored or locked streams. The list of
         ' conflicting lanes is rebuilt only on the first interval.
@@ -752,10 +752,10 @@ Public Class Lane
                 ' With controlling flow enabled, the window is created only when there are
                 ' conflicting lanes or the stream is locked.
                 If _downstreamLanes.Count > 0 Or ParentStream.IsLocked Then
-                    _departingVehsWindowForControllingFlow = New VehicleWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Controlling Departing from: " & ToString(), Me, ParentStream.Paths, ParentStream.PathsByMovement)
+                    _departingVehsWindowForControllingFlow = New VehicleWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Controlling Departing from: " & ToString(), Me, ParentStream.Paths, ParentStream.PathsByMovement)
                 End If
             Else
-                _departingVehsWindowForControllingFlow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Controlling Departing from: " & ToString(), Me)
+                _departingVehsWindowForControllingFlow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Controlling Departing from: " & ToString(), Me)
             End If
         End If
 
@@ -823,7 +823,7 @@ Public Class Lane
 
         If eventLane Is Nothing Then eventLane = Me
 
-        Dim cpv As New QueueEvent(timeStep.struct24_0, eventLane.ParentStream.Name, eventLane.Id, eventType, vehicle, Queue, "")
+        Dim cpv As New QueueEvent(timeStep.Time, eventLane.ParentStream.Name, eventLane.Id, eventType, vehicle, Queue, "")
         context.CurrentAnimationLog.method_0(cpv)
         Return cpv
     End Function
@@ -838,7 +838,7 @@ Public Class Lane
 
         For Each i As Lane In New RandomOrderEnumerable(Of Lane)(context.RandomSource, ParentStream.LaneGroup)
             If i.Queue.Length.veh.value > 0.0# Then
-                context.Results.method_5(New VehicleEvent(timeStep.struct24_0, StateE.const_1, i, Nothing))
+                context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, i, Nothing))
             End If
         Next
 
@@ -869,7 +869,7 @@ Public Class Lane
         For Each downstreamLane As Lane In _downstreamLanes
             For Each pausedPath As Path2 In pausedPaths
                 If downstreamLane.ParentStream.Paths.Contains(pausedPath) AndAlso downstreamLane.ParentStream(ParentStream.Name) > 0.0# Then
-                    context.Results.method_3(New WindowPauseEvent(Duration.Add(timeStep.struct24_0, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.const_0, pausedPath, downstreamLane))
+                    context.Results.method_3(New WindowPauseEvent(Duration.Add(timeStep.Time, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.const_0, pausedPath, downstreamLane))
                 End If
             Next
         Next

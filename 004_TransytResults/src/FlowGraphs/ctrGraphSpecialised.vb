@@ -345,7 +345,7 @@ Partial Friend Class ctrGraphSpecialised
                 stoplineFlows(source._upstreamLink.Stopline).Flow += New ns179.FlowRate(source.AverageFlow, 1)
                 ' The cruise time is overwritten for each source, so a merged row shows the cruise
                 ' time of the last source in the list.
-                stoplineFlows(source._upstreamLink.Stopline).CruiseTime = source.struct24_1
+                stoplineFlows(source._upstreamLink.Stopline).CruiseTime = source._cruiseTime
             Next
             For Each kvp As KeyValuePair(Of NetworkModel.CtmLink, FlowEntry) In stoplineFlows
                 Dim offset As Integer = _endTime
@@ -373,7 +373,7 @@ Partial Friend Class ctrGraphSpecialised
                 Dim cruiseTime As Integer = 0
 
                 If OffsetSourceLinksByCruiseTime Then
-                    cruiseTime = source.struct24_1.second
+                    cruiseTime = source._cruiseTime.second
                     offset -= CInt(cruiseTime / double_0)
                 End If
 

@@ -178,7 +178,7 @@ Namespace GapAnalysis
             ' timestepsTime 4 and a 1 s step give CInt((4 + 4 - 1) / 1) - 4 = 3. A partialTimestep
             ' of zero makes 1 / partialTimestep infinite, and CInt then throws OverflowException.
             Dim MaximumAmountOfTimestepsforOutflows As Integer = CInt((((1 / partialTimestep) + timestepsTime - 1) /
-                simulatorIn.InputData.struct24_2.second)) -
+                simulatorIn.InputData.TimestepLength.second)) -
                                                                  timestepsTime
             ' fraction is 1 / (M + 1)^2, e.g. 1/16 for M = 3.
             Dim fraction As Double =

@@ -46,7 +46,7 @@ Namespace GapAnalysis
 
             Dim RunningQueue As Occupancy =
                 FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(startPoint).ResultInFlow,
-                                                               link.struct24_2)
+                                                               link.TimestepLength)
 
 
             ' Each queued amount draws on the earliest unmatched arrivals, weighted by how many
@@ -54,7 +54,7 @@ Namespace GapAnalysis
             For i = 0 To lanecount - 1
 
                 Dim laneint As Integer = (i + index) Mod lanecount
-                Dim Queuelenght As Occupancy = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(laneint).unitFlowPCU_0, link.struct24_2)
+                Dim Queuelenght As Occupancy = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(laneint).unitFlowPCU_0, link.TimestepLength)
                 Do
                     Dim transfer As Occupancy = Occupancy.Zero
                     If Occupancy.IsAtLeast(RunningQueue, Queuelenght) Then
@@ -65,7 +65,7 @@ Namespace GapAnalysis
 
                     If (transfer.value > 0) Then
                         Dim distance As Double = (laneint - startPoint + lanecount) Mod lanecount
-                        Dim speed = MovingVehiclesSpeed(Duration.Multiply(link.struct24_2, distance), resultsIn.InputData.CruiseSpeed)
+                        Dim speed = MovingVehiclesSpeed(Duration.Multiply(link.TimestepLength, distance), resultsIn.InputData.CruiseSpeed)
                         weightedQueue += speed * transfer.value
 
                         Queuelenght = Occupancy.Subtract(Queuelenght, transfer)
@@ -79,10 +79,10 @@ Namespace GapAnalysis
                     End If
 
                     startPoint = (startPoint + 1) Mod lanecount
-                    RunningQueue = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(startPoint).ResultInFlow, link.struct24_2)
+                    RunningQueue = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(startPoint).ResultInFlow, link.TimestepLength)
                 Loop
             Next
-            Return New DelayResult(weightedQueue / link.struct24_0.second, Kind.Seconds)
+            Return New DelayResult(weightedQueue / link.timeSegmentLength.second, Kind.Seconds)
         End Function
 
         ''' <summary>

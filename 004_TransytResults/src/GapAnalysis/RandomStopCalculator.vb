@@ -4,7 +4,7 @@ Namespace GapAnalysis
             Dim result As Cpdm.Units.DelayResult
             Dim timeMinutes As Double = flow.veh.hour
             Dim pcuFlow As Double = flow.pcu.hour
-            Dim timeMinutes2 As Double = network.struct24_0.hour
+            Dim timeMinutes2 As Double = network.timeSegmentLength.hour
             ' Dividing by zero cycles gives Infinity or NaN here, not an exception; the branch
             ' below replaces the value when cycles is zero.
             timeMinutes2 /= cycles
@@ -15,7 +15,7 @@ Namespace GapAnalysis
             Else
                 If cycles = 0 Then
                     cycles = 1
-                    timeMinutes2 = network.struct24_0.hour
+                    timeMinutes2 = network.timeSegmentLength.hour
                 End If
                 ' Zero flow returns zero stops before the formula divides by flow.
                 If timeMinutes = 0.0 Then

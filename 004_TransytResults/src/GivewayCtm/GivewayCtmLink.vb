@@ -1080,7 +1080,7 @@ Public Class GivewayCtmLink
 
         opposedRatio = giveWay.GivewayData.InputData.double_0
         unopposedRatio = 1 - opposedRatio
-        Dim unopposedCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWay.GivewayData.InputData.unitFlowPCU_1
+        Dim unopposedCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWay.GivewayData.InputData.MaxFlowUnopposed
 
 
         ' The same blend again, this time between the result above and the unopposed capacity
@@ -1116,7 +1116,7 @@ Public Class GivewayCtmLink
     ''' </summary>
     Private Function ComputeGivewayCapacities(ByVal giveWay As StoplineBase, ByRef opposingFlowRemaining As Boolean) As GivewayCapacities
 
-        Dim opposed As FrameworkModelUnits.Flow.UnitFlowPCU = giveWay.GivewayData.InputData.unitFlowPCU_0
+        Dim opposed As FrameworkModelUnits.Flow.UnitFlowPCU = giveWay.GivewayData.InputData.MaxFlowOpposed
         Dim oppposed1 As FrameworkModelUnits.Flow.UnitFlowPCU = opposed
         Dim unOpposedByFastest As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
         Dim blocked As Boolean
@@ -1239,8 +1239,8 @@ Public Class GivewayCtmLink
         Dim slope As Double = weightedSlope
 
 
-        Dim interceptCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWayLink.GivewayData.InputData.unitFlowPCU_0
-        Dim maxCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWayLink.GivewayData.InputData.unitFlowPCU_2
+        Dim interceptCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWayLink.GivewayData.InputData.MaxFlowOpposed
+        Dim maxCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWayLink.GivewayData.InputData.CtmMaxFlowCongested
 
 
         ' Both opposing flows come from the previous step.

@@ -35,17 +35,17 @@ Namespace OpposingFlowCapacity
             ' includes the current step.
             For i As Integer = firstStep To lastStep
                 Dim opposingFlow As ApproachFlow = trafficCache.GetApproach(ModuloWrapper.WrapIntoRange(i + offset, offset))
-                totalFlow += opposingFlow.struct19_0
-                weightedSpeed += opposingFlow.struct22_0 * totalFlow.veh.hour
-                speedSum += opposingFlow.struct22_0
-                weightedSatFlow += opposingFlow.struct19_1 * totalFlow.veh.hour
-                satFlowSum += opposingFlow.struct19_1
+                totalFlow += opposingFlow.Arrivals
+                weightedSpeed += opposingFlow.AverageSpeed * totalFlow.veh.hour
+                speedSum += opposingFlow.AverageSpeed
+                weightedSatFlow += opposingFlow.SaturationFlow * totalFlow.veh.hour
+                satFlowSum += opposingFlow.SaturationFlow
                 stepsCounted += 1
-                Dim inverseSatFlow As Double = 1.0 / opposingFlow.struct19_1.veh.second
+                Dim inverseSatFlow As Double = 1.0 / opposingFlow.SaturationFlow.veh.second
                 ' Keeps the smallest share of time the opposing flow leaves free, starting from 1.
                 ' Example: flow 0.2 veh/s against saturation 0.5 veh/s gives 0.6. The value is not
                 ' clamped at 0 here.
-                minimumFree = Math.Min(minimumFree, 1.0 - inverseSatFlow * opposingFlow.struct19_0.veh.second)
+                minimumFree = Math.Min(minimumFree, 1.0 - inverseSatFlow * opposingFlow.Arrivals.veh.second)
             Next
             Dim opposingFlowPcuHourIn As FlowRate = totalFlow / stepsCounted
             Dim opposingVehicleSpeedIn As Speed = weightedSpeed / totalFlow.veh.hour
@@ -82,19 +82,19 @@ Namespace OpposingFlowCapacity
         ''' </summary>
         Public Shared Function CreateOpposingFlowState(ByVal opposingFlow As ApproachFlow, ByVal WalkOnRed As Double) As OpposingFlowState
             Dim freeFraction As Double = 1.0
-            Dim inverseSatFlow As Double = 1.0 / opposingFlow.struct19_1.veh.second
-            freeFraction = Math.Max(Math.Min(freeFraction, 1.0 - inverseSatFlow * opposingFlow.struct19_0.veh.second * WalkOnRed), 0.0)
+            Dim inverseSatFlow As Double = 1.0 / opposingFlow.SaturationFlow.veh.second
+            freeFraction = Math.Max(Math.Min(freeFraction, 1.0 - inverseSatFlow * opposingFlow.Arrivals.veh.second * WalkOnRed), 0.0)
 
             Dim flowDenseCurveClearTimeDO As Double = 0.0
             ' Saturation flow is divided by WalkOnRed, for example 1800 veh/h with 0.5 gives 3600.
             ' A WalkOnRed of 0 or less gives 9999 instead of a division by zero.
             If WalkOnRed > 0.0 Then
-                flowDenseCurveClearTimeDO = opposingFlow.struct19_1.veh.hour / WalkOnRed
+                flowDenseCurveClearTimeDO = opposingFlow.SaturationFlow.veh.hour / WalkOnRed
             Else
                 flowDenseCurveClearTimeDO = 9999
             End If
 
-            Return New OpposingFlowState(0, opposingFlow.struct19_0.pcu.hour, opposingFlow.struct19_0.veh.hour, freeFraction, opposingFlow.struct22_0, flowDenseCurveClearTimeDO)
+            Return New OpposingFlowState(0, opposingFlow.Arrivals.pcu.hour, opposingFlow.Arrivals.veh.hour, freeFraction, opposingFlow.AverageSpeed, flowDenseCurveClearTimeDO)
 
         End Function
 
@@ -130,18 +130,18 @@ Namespace OpposingFlowCapacity
             Dim satFlowSum As Double = prevSatFlow * stepCount
             Dim weightedKphSum As Double = kph * vehSum
             Dim kphSum As Double = kph * stepCount
-            Dim veh As Double = opposingTrafficThisTime.struct19_0.veh.hour
-            Dim pcu As Double = opposingTrafficThisTime.struct19_0.pcu.hour
+            Dim veh As Double = opposingTrafficThisTime.Arrivals.veh.hour
+            Dim pcu As Double = opposingTrafficThisTime.Arrivals.pcu.hour
             Dim flowDenseCurveClearTimeDO As Double = 0.0
             If WalkOnRed > 0.0 Then
-                flowDenseCurveClearTimeDO = opposingTrafficThisTime.struct19_1.veh.hour / WalkOnRed
+                flowDenseCurveClearTimeDO = opposingTrafficThisTime.SaturationFlow.veh.hour / WalkOnRed
             Else
                 flowDenseCurveClearTimeDO = 9999
             End If
-            Dim kph2 As Double = opposingTrafficThisTime.struct22_0.kph
-            Dim inverseSatFlow As Double = 1.0 / opposingTrafficThisTime.struct19_1.veh.second
+            Dim kph2 As Double = opposingTrafficThisTime.AverageSpeed.kph
+            Dim inverseSatFlow As Double = 1.0 / opposingTrafficThisTime.SaturationFlow.veh.second
             ' Free fraction is the running minimum over all steps, clamped at 0.
-            Dim freeFraction As Double = Math.Max(Math.Min(prevAccumulatedAcrossTheStopLine.OpposingFlowFree, 1.0 - inverseSatFlow * opposingTrafficThisTime.struct19_0.veh.second * WalkOnRed), 0.0)
+            Dim freeFraction As Double = Math.Max(Math.Min(prevAccumulatedAcrossTheStopLine.OpposingFlowFree, 1.0 - inverseSatFlow * opposingTrafficThisTime.Arrivals.veh.second * WalkOnRed), 0.0)
             weightedSatFlowSum += flowDenseCurveClearTimeDO * veh
             satFlowSum += flowDenseCurveClearTimeDO
             weightedKphSum += kph2 * veh
@@ -186,18 +186,18 @@ Namespace OpposingFlowCapacity
         ''' </summary>
         Public Shared Function AdvanceOpposingFlowSummary(ByVal pedAccumulate As OpposingFlowData, ByVal opposingTrafficThisTime As ApproachFlow) As OpposingFlowData
             Dim stepCount As Integer = pedAccumulate.TimestepsOver + 1
-            Dim flowDenseCurveFlowCS As FlowRate = pedAccumulate.struct19_0 * stepCount
-            Dim kph As Speed = pedAccumulate.struct22_0 * flowDenseCurveFlowCS.veh.hour
-            Dim kph2 As Speed = pedAccumulate.struct22_0 * stepCount
-            Dim veh As FlowRate = pedAccumulate.struct19_1 * flowDenseCurveFlowCS.veh.hour
-            Dim veh2 As FlowRate = pedAccumulate.struct19_1 * stepCount
+            Dim flowDenseCurveFlowCS As FlowRate = pedAccumulate.OpposingFlow * stepCount
+            Dim kph As Speed = pedAccumulate.OpposingVehicleSpeed * flowDenseCurveFlowCS.veh.hour
+            Dim kph2 As Speed = pedAccumulate.OpposingVehicleSpeed * stepCount
+            Dim veh As FlowRate = pedAccumulate.OpposingVehicleSatFlow * flowDenseCurveFlowCS.veh.hour
+            Dim veh2 As FlowRate = pedAccumulate.OpposingVehicleSatFlow * stepCount
 
-            flowDenseCurveFlowCS += opposingTrafficThisTime.struct19_0
+            flowDenseCurveFlowCS += opposingTrafficThisTime.Arrivals
 
-            kph += opposingTrafficThisTime.struct22_0 * flowDenseCurveFlowCS.veh.hour
-            kph2 += opposingTrafficThisTime.struct22_0
-            veh += opposingTrafficThisTime.struct19_1 * flowDenseCurveFlowCS.veh.hour
-            veh2 += opposingTrafficThisTime.struct19_1
+            kph += opposingTrafficThisTime.AverageSpeed * flowDenseCurveFlowCS.veh.hour
+            kph2 += opposingTrafficThisTime.AverageSpeed
+            veh += opposingTrafficThisTime.SaturationFlow * flowDenseCurveFlowCS.veh.hour
+            veh2 += opposingTrafficThisTime.SaturationFlow
             stepCount += 1
             Dim flowDenseCurveFlowDO As FlowRate = flowDenseCurveFlowCS / stepCount
 
@@ -211,8 +211,8 @@ Namespace OpposingFlowCapacity
             If flowDenseCurveFlowCS.veh.hour = 0.0 Then
                 flowDenseCurveClearTimeDO = veh2 / stepCount
             End If
-            Dim inverseSatFlow As Double = 1.0 / opposingTrafficThisTime.struct19_1.veh.second
-            Dim freeFraction As Double = Math.Min(pedAccumulate.OpposingFlowBunched, 1.0 - inverseSatFlow * opposingTrafficThisTime.struct19_0.veh.second)
+            Dim inverseSatFlow As Double = 1.0 / opposingTrafficThisTime.SaturationFlow.veh.second
+            Dim freeFraction As Double = Math.Min(pedAccumulate.OpposingFlowBunched, 1.0 - inverseSatFlow * opposingTrafficThisTime.Arrivals.veh.second)
 
 
             Return New OpposingFlowData(pedAccumulate.TimestepsOver + 1, flowDenseCurveFlowDO, freeFraction, flowDenseCurveSpeedDO, flowDenseCurveClearTimeDO)

@@ -218,7 +218,7 @@ Friend Class PlotBuilder
                 Dim ltRes As LinkQueueResults = res
                 For i As Integer = 0 To ltRes.queues.Length - 1
                     Dim lta_queue As QueueWindow = ltRes.queues(i)
-                    list.Add(New QueueSpan(lta_queue.struct26_0, lta_queue.struct26_1))
+                    list.Add(New QueueSpan(lta_queue.QueueStart, lta_queue.QueueEnd))
                 Next i
             End If
         End If
@@ -229,7 +229,7 @@ Friend Class PlotBuilder
                 Dim stlRes As FlowCalculator = res
                 For i As Integer = 0 To stlRes.queues.Length - 1
                     Dim stl_queue As QueueWindow = stlRes.queues(i)
-                    list.Add(New QueueSpan(stl_queue.struct26_0, stl_queue.struct26_1))
+                    list.Add(New QueueSpan(stl_queue.QueueStart, stl_queue.QueueEnd))
                 Next i
             End If
         End If
@@ -248,11 +248,11 @@ Friend Class PlotBuilder
         If TypeOf target Is Approach Then
             Dim approachItem As Approach = target
             lengthMetres = approachItem.Length.metre
-            mstotalm = approachItem.Stopline.struct26_0.value
+            mstotalm = approachItem.Stopline._linkCapacity.value
         ElseIf TypeOf target Is CtmLink Then
             Dim stopline As CtmLink = target
             lengthMetres = stopline._length.metre
-            mstotalm = stopline.struct26_0.value
+            mstotalm = stopline._linkCapacity.value
         Else
             ' Only Approach and CtmLink targets are handled.
             Throw New NotImplementedException("Error, Unknown Type!")

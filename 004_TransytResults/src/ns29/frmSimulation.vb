@@ -106,7 +106,7 @@ Friend Class frmSimulation
         ' For example, 10 streams with 2 unconverged give "8 of 10 items converged".
         Dim num_items_converged As Integer = num_items_total - num_items_not_converged
 
-        Me.UpdateDurationLabel(laneAnalysisResults.Options.timeSpan_0, laneAnalysisResults.Options.struct24_3)
+        Me.UpdateDurationLabel(laneAnalysisResults.Options.timeSpan_0, laneAnalysisResults.Options.maxConvergeTime)
 
         Me.linklabelConvergenceTotal.Visible = False
 

@@ -229,10 +229,10 @@ Namespace App.Graphs
                 Dim unitAllLength1 As Occupancy
                 If TypeOf sltin Is Approach Then
                     distance1 = CType(sltin, Approach).Length
-                    unitAllLength1 = CType(sltin, Approach).Stopline.struct26_0
+                    unitAllLength1 = CType(sltin, Approach).Stopline._linkCapacity
                 ElseIf TypeOf sltin Is CtmLink Then
                     distance1 = CType(sltin, CtmLink)._length
-                    unitAllLength1 = CType(sltin, CtmLink).struct26_0
+                    unitAllLength1 = CType(sltin, CtmLink)._linkCapacity
                 Else
                     Throw New NotImplementedException("Error, Unknown Type!")
                 End If
@@ -255,10 +255,10 @@ Namespace App.Graphs
                 Dim unitAllLength1 As Double = -1
                 If TypeOf sltin Is Approach Then
                     distance1 = CType(sltin, Approach).Length.metre
-                    unitAllLength1 = CType(sltin, Approach).Stopline.struct26_0.value
+                    unitAllLength1 = CType(sltin, Approach).Stopline._linkCapacity.value
                 ElseIf TypeOf sltin Is CtmLink Then
                     distance1 = CType(sltin, CtmLink)._length.metre
-                    unitAllLength1 = CType(sltin, CtmLink).struct26_0.value
+                    unitAllLength1 = CType(sltin, CtmLink)._linkCapacity.value
                 Else
                     Throw New NotImplementedException("Error, Unknown Type!")
                 End If
@@ -305,7 +305,7 @@ Namespace App.Graphs
                     Case CellAttribute.Queue
                         Return stoplineSet.Results.timesteps(t).Cells(d).struct26_0.value
                     Case CellAttribute.Flow
-                        Return stoplineSet.Results.timesteps(t).Cells(d).unitFlowPCU_0.hour
+                        Return stoplineSet.Results.timesteps(t).Cells(d).Flow.hour
                     Case CellAttribute.Occupancy
                         Return stoplineSet.Results.timesteps(t).Cells(d).struct26_2.value
                 End Select
@@ -371,7 +371,7 @@ Namespace App.Graphs
                 If TypeOf res Is LinkQueueResults Then
                     For i = 0 To CType(res, LinkQueueResults).queues.Length - 1
                         Dim queueWin As QueueWindow = CType(res, LinkQueueResults).queues(i)
-                        list.Add(New QueueRange(queueWin.struct26_0, queueWin.struct26_1))
+                        list.Add(New QueueRange(queueWin.QueueStart, queueWin.QueueEnd))
                     Next
                 End If
             End If
@@ -382,7 +382,7 @@ Namespace App.Graphs
                 If TypeOf detailedRes Is FlowCalculator Then
                     For i = 0 To CType(detailedRes, FlowCalculator).queues.Length - 1
                         Dim queueWin As QueueWindow = CType(detailedRes, FlowCalculator).queues(i)
-                        list.Add(New QueueRange(queueWin.struct26_0, queueWin.struct26_1))
+                        list.Add(New QueueRange(queueWin.QueueStart, queueWin.QueueEnd))
                     Next
                 End If
             End If

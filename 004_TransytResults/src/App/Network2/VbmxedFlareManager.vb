@@ -176,11 +176,11 @@ Namespace App.Stoplines
                     ' group. The first conflict is checked against itself.
                     For Each conflict As Conflict2 In pair.Value
                         'Giveway Conflict Offsets Must all be the same for the same stopline
-                        If Duration.AreNotEqual(conflict.Offsets.struct24_0, byStopline(pair.Key)(0).Offsets.struct24_0) Then
+                        If Duration.AreNotEqual(conflict.Offsets.GivewayOffset, byStopline(pair.Key)(0).Offsets.GivewayOffset) Then
                             Throw New System.Exception("Giveway Conflict Offsets Must all be the same for the same stopline")
                         End If
 
-                        If Duration.AreNotEqual(conflict.Offsets.struct24_1, byStopline(pair.Key)(0).Offsets.struct24_1) Then
+                        If Duration.AreNotEqual(conflict.Offsets.GivewayDuration, byStopline(pair.Key)(0).Offsets.GivewayDuration) Then
                             Throw New System.Exception("Giveway Conflict Offsets Must all be the same for the same stopline")
                         End If
                     Next
@@ -373,7 +373,7 @@ Namespace Cpdm.Approaches
         Private Function ComputeSmoothedFlow(ByVal source As SignalizedLinkSource, ByVal previousFlow As Double) As Double
             Dim timestepCount As Integer = Me._network.InputData.int_0
             Dim currentTime As Integer = StoplineVbmixed.Clock.CurrentTime
-            Dim offset As Integer = CInt(Duration.Divide(source.InputData.struct24_2, Me._network.InputData.struct24_2))
+            Dim offset As Integer = CInt(Duration.Divide(source.InputData._dispersionStart, Me._network.InputData.TimestepLength))
             ' VB Mod keeps the sign of the dividend, so timestepCount is added before wrapping.
             ' Example: 60 timesteps, time 5, offset 10 gives (5 + 60 - 10) Mod 60 = 55. The offset
             ' must not be more than currentTime + timestepCount, or the index goes negative.
@@ -392,7 +392,7 @@ Namespace Cpdm.Approaches
 
             Dim currentTime As Integer = StoplineVbmixed.Clock.CurrentTime
 
-            Dim timeOffsetSeconds As Double = Duration.Divide(source.InputData.struct24_2, Me._network.InputData.struct24_2)
+            Dim timeOffsetSeconds As Double = Duration.Divide(source.InputData._dispersionStart, Me._network.InputData.TimestepLength)
 
             Dim offset As Integer = CInt(timeOffsetSeconds)
             Dim shifted As Integer = ModuloWrapper.WrapIntoRange(currentTime + timestepCount - offset, timestepCount)
@@ -401,7 +401,7 @@ Namespace Cpdm.Approaches
             ' Spread is the number of whole timesteps between the two struct24 values, less the
             ' offset. A spread of 0 leaves only the centre term with weight 1, which is the
             ' upstream outflow delayed by the offset.
-            Dim spread As Integer = CInt(Duration.Divide(source.InputData.struct24_1, Me._network.InputData.struct24_2)) - offset
+            Dim spread As Integer = CInt(Duration.Divide(source.InputData._cruiseTime, Me._network.InputData.TimestepLength)) - offset
             ' Triangular dispersion window centred on shifted - spread. Weights run spread+1 at
             ' the centre down to 0 at distance spread+1. They sum to (spread+1)^2, so this factor
             ' makes them add up to 1 and the total flow is kept. Example: spread 2 gives 1/9 * (1,
@@ -652,12 +652,12 @@ Namespace TransytModel.TrafficModel.TRANSYT
             ' With exactly three downstreams, the stopline's own struct26_0 is returned without
             ' checking that it belongs to them.
             If Me._downstreams.Count = 3 Then
-                offset = CInt(stopline.InputData.struct26_0.value)
+                offset = CInt(stopline.InputData._linkCapacity.value)
             Else
                 For Each flare As VbFlareInternal In Me._downstreams
                     Dim root As Cpdm.Stoplines.Approach = flare.RootStoplinePdm
                     If root.InputData.bool_2 AndAlso root.Equals(stopline) Then
-                        Return CInt(stopline.InputData.struct26_0.value)
+                        Return CInt(stopline.InputData._linkCapacity.value)
                     End If
                     If flare.Downstreams IsNot Nothing Then
                         For Each child As VbFlareInternal In flare.Downstreams
@@ -667,7 +667,7 @@ Namespace TransytModel.TrafficModel.TRANSYT
                                 ' parent's children, plus its own value. Example: parent 40, two
                                 ' children, child 30 gives 40 / 2 + 30 = 50. CInt rounds halves to
                                 ' even.
-                                Return CInt(root.InputData.struct26_0.value / flare.Downstreams.Count + childRoot.InputData.struct26_0.value)
+                                Return CInt(root.InputData._linkCapacity.value / flare.Downstreams.Count + childRoot.InputData._linkCapacity.value)
                             End If
                         Next
                     End If

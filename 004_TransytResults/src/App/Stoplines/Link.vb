@@ -223,12 +223,12 @@ Namespace App.Stoplines
                         ' Every link of a const_0 stopline must be a CtmStoplineState, or this
                         ' cast throws.
                         Dim cellState As CtmStoplineState = CType(link, CtmStoplineState)
-                        Dim travelDistance As Double = ((conflictStopline.InputData.AverageCruiseSpeed.mps * Me._network.InputData.struct24_2.second) * CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters.int_0)
+                        Dim travelDistance As Double = ((conflictStopline.InputData.AverageCruiseSpeed.mps * Me._network.InputData.TimestepLength.second) * CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters.int_0)
                         ' The weight scales each cell's occupancy by link length over the distance
                         ' covered in CtmParameters.int_0 steps, per second of step. Example: 10
                         ' m/s, a 2 s step and 5 cells give 100 m. A 100 m link then weights each
                         ' cell by 100 / 100 / 2 = 0.5.
-                        Dim weight As Double = ((conflictStopline.InputData.unitDistance_0.metre / travelDistance) / Me._network.InputData.struct24_2.second)
+                        Dim weight As Double = ((conflictStopline.InputData.unitDistance_0.metre / travelDistance) / Me._network.InputData.TimestepLength.second)
                         Dim lastCell As Integer = (CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters.int_0 - 1)
                         Dim cell As Integer = 0
                         Do While (cell <= lastCell)
@@ -475,7 +475,7 @@ Namespace App.CellTransmission
         Public Overrides Sub UpdateFlows(ByVal queueFlow As Double, ByVal passingFlow As Double)
             Me._currentState.SetOutFlow((queueFlow + passingFlow))
             If (queueFlow > 0.0#) Then
-                Dim packet As New TimedTraffic(Me._stopline.Clock.CurrentTime, (queueFlow * Me._network.InputData.struct24_2.second))
+                Dim packet As New TimedTraffic(Me._stopline.Clock.CurrentTime, (queueFlow * Me._network.InputData.TimestepLength.second))
                 Me._currentState2._firstCell._inflowPackets.Add(packet)
                 Me._currentState2._firstCell._demandInFlow = queueFlow
             End If
@@ -483,7 +483,7 @@ Namespace App.CellTransmission
             ' flow. Queued flow is not counted in it.
             Me._currentState2._cumulativeFlow = Me._previousState._cumulativeFlow
             Dim cumulativeFlow As Double = Me._currentState2._cumulativeFlow
-            cumulativeFlow += (passingFlow * Me._network.InputData.struct24_2.second)
+            cumulativeFlow += (passingFlow * Me._network.InputData.TimestepLength.second)
             Me._currentState2._cumulativeFlow = cumulativeFlow
         End Sub
 
@@ -493,7 +493,7 @@ Namespace App.CellTransmission
         ''' step give occupancy 3 + 1 = 4 and queue 3 - 1 = 2. Both are clamped at zero.
         ''' </summary>
         Public Sub ComputeCellFlows()
-            Dim second As Double = Me._network.InputData.struct24_2.second
+            Dim second As Double = Me._network.InputData.TimestepLength.second
             Me._currentState2._totalQueue = 0.0#
             Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
             Dim cell As Integer = 0
@@ -590,7 +590,7 @@ Namespace App.CellTransmission
             Dim lastDelayTimestep As Integer = (Me._network.InputData.int_0 - 1)
             Dim delayTimestep As Integer = 0
             Do While (delayTimestep <= lastDelayTimestep)
-                totalQueueDelay = PcuTotalDelay.Add(totalQueueDelay, New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.struct24_2.second), Kind.Seconds))
+                totalQueueDelay = PcuTotalDelay.Add(totalQueueDelay, New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.TimestepLength.second), Kind.Seconds))
                 delayTimestep += 1
             Loop
             Me._results = New CtmResults(Me, totalQueueDelay, sourceResults, finalRun)

@@ -514,9 +514,9 @@ Partial Public Class LaneDiagramObject
     ''' </summary>
     Private Sub RenderContinuousAnimation(FrameworkModelMapping As NetconLineSegment, CurrentSnapshot As AnimationSnapshot, NextSnapshot As AnimationSnapshot, ClampedFractionalPart As Double)
         ' Get difference in pcus
-        Dim speedDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.Subtract(NextSnapshot.struct25_0.pcu, CurrentSnapshot.struct25_0.pcu)
+        Dim speedDiff As MeasureModel.Occupancy = MeasureModel.Occupancy.Subtract(NextSnapshot.lqAnimation.pcu, CurrentSnapshot.lqAnimation.pcu)
         ' Add that multiplied by clamped fractional part
-        Dim interpolatedPCUs As MeasureModel.Occupancy = MeasureModel.Occupancy.Add(CurrentSnapshot.struct25_0.pcu, MeasureModel.Occupancy.Multiply(speedDiff, ClampedFractionalPart))
+        Dim interpolatedPCUs As MeasureModel.Occupancy = MeasureModel.Occupancy.Add(CurrentSnapshot.lqAnimation.pcu, MeasureModel.Occupancy.Multiply(speedDiff, ClampedFractionalPart))
         'interpolated value has been selected, it can be sent away for rendering
 
         Dim col As New Colour(Drawing.Color.Blue)

@@ -83,7 +83,7 @@ Namespace Cpdm.Stoplines
 			If Not parent.InputData.HasUpstreams Then Return 0
 
 			Dim BL As Double = _timestepCapacities(parent.Clock.CurrentTimestep)
-			Dim dts As Double = BL / network.InputData.struct24_2.second
+			Dim dts As Double = BL / network.InputData.TimestepLength.second
 
 			' get priority capacity (vehs per h per m)
 			Dim Pcap As Double = 0
@@ -156,7 +156,7 @@ Namespace Cpdm.Stoplines
 
 				' introduce blocking vehicles from downstream
 				Dim BL As Double = _timestepCapacities(parent.Clock.CurrentTimestep)
-				Dim ticksToShare As Double = BL / network.InputData.struct24_2.second
+				Dim ticksToShare As Double = BL / network.InputData.TimestepLength.second
 
 				Dim previousPCap As Double = 0
 				Dim currentPCap As Double = 0

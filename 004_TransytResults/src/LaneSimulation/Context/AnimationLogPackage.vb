@@ -111,7 +111,7 @@ Namespace LaneSimulation.Context
 
                 ' The option value is in seconds. For example, 2 means a refresh is pushed once
                 ' more than 2000 ms have passed on the stopwatch.
-                If stopwatch.ElapsedMilliseconds > processorVariables.Options.struct24_0.second * 1000 Then
+                If stopwatch.ElapsedMilliseconds > processorVariables.Options.refreshSpeed.second * 1000 Then
 
                     logString = getLogString(trial, simulationResult, (DateTime.Now.Subtract(timerStartTime).TotalSeconds))
 
@@ -140,7 +140,7 @@ Namespace LaneSimulation.Context
 
                 ' Uses wall-clock time measured from before the first trial, so time spent waiting
                 ' for the GUI still counts.
-                If (DateTime.Now.Subtract(timerStartTime).TotalSeconds > processorVariables.Options.struct24_3.second) Then
+                If (DateTime.Now.Subtract(timerStartTime).TotalSeconds > processorVariables.Options.stopCriteriaTime.second) Then
                     Return getLogString(trial, simulationResult, (DateTime.Now.Subtract(timerStartTime).TotalSeconds))
 
                 End If

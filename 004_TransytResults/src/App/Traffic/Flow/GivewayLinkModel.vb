@@ -190,7 +190,7 @@ Namespace App.Traffic.Flow
         ''' <returns></returns>
         ''' <remarks></remarks>
         Protected Overrides Function ComputeLinkFlow(ByVal link As StoplineBase) As UnitFlowPCU
-            Dim combinedFlow As UnitFlowPCU = link.GivewayData.InputData.unitFlowPCU_0
+            Dim combinedFlow As UnitFlowPCU = link.GivewayData.InputData.MaxFlowOpposed
 
             ' Every conflict adds into combinedFlow in list order. firstFlow below repeats the
             ' same steps using only Conflicts(0).
@@ -202,7 +202,7 @@ Namespace App.Traffic.Flow
             Dim capacity As UnitFlowPCU = combinedFlow
             If link.GivewayData.Conflicts.Count > 0 Then
 
-                Dim firstFlow As UnitFlowPCU = link.GivewayData.InputData.unitFlowPCU_0
+                Dim firstFlow As UnitFlowPCU = link.GivewayData.InputData.MaxFlowOpposed
 
                 Dim firstConflict As Conflict2 = link.GivewayData.Conflicts(0)
                 Dim firstConflictFlow As UnitFlowPCU = Me.ComputeConflictFlow(firstConflict)
@@ -233,7 +233,7 @@ Namespace App.Traffic.Flow
             '	Method of weighting the giveways
             Dim giveWeight As Double = link.GivewayData.InputData.double_0
             Dim freeWeight As Double = 1.0 - giveWeight
-            Dim freeFlow As UnitFlowPCU = link.GivewayData.InputData.unitFlowPCU_1
+            Dim freeFlow As UnitFlowPCU = link.GivewayData.InputData.MaxFlowUnopposed
             ' Same harmonic weighting, this time between the give-way capacity and the free flow.
             ' The zero-flow and weight-1 overrides that follow work in the same order as above.
             Dim weightedCapacity As New UnitFlowPCU(1.0 / (giveWeight / capacity.hour + freeWeight / freeFlow.hour), Kind.Hours)

@@ -321,20 +321,20 @@ Partial Public Class ModelRunnerQSIM
         Dim timeSegmentLength As Duration = _dataFileTransyt.TimeSegmentManager.TimeSegmentLength
         Dim modelledDuration As New Duration(timeSegmentLength.minute * numberOfTimeSegments, Kind.Minutes)
 
-        iltsResults.Advanced.MeanMaxQueueEoTS.Value = timesegmentResult.struct25_5.pcu
-        iltsResults.Advanced.MaxEndOfRedQueueEoTS.Value = timesegmentResult.struct25_1.pcu
-        iltsResults.Advanced.MaxEndOfGreenQueueEoTS.Value = timesegmentResult.struct25_2.pcu
+        iltsResults.Advanced.MeanMaxQueueEoTS.Value = timesegmentResult.rollingQueueMeanMaxEoTS.pcu
+        iltsResults.Advanced.MaxEndOfRedQueueEoTS.Value = timesegmentResult.rollingQueueEndOfRed.pcu
+        iltsResults.Advanced.MaxEndOfGreenQueueEoTS.Value = timesegmentResult.rollingQueueEndOfGreen.pcu
         iltsResults.Advanced.Converged.Value = timesegmentResult.Converged
         ' The stop criterion is added back onto the simulation's convergence figure.
         iltsResults.Advanced.ConvergenceMeasure.Value = timesegmentResult.MaxConvergence + _dataFileTransyt.TransytData.Options.LaneSimulationOptions.StopCriteria.Value
-        iltsResults.StopsAndDelays.MeanDelayPerPCU.Value = timesegmentResult.struct11_0
-        iltsResults.FlowsAndSignals.CalculatedFlowOutOfLTS.Value = timesegmentResult.struct19_0.pcu
-        iltsResults.FlowsAndSignals.CalculatedFlowEnteringLTS.Value = timesegmentResult.struct19_2.pcu
+        iltsResults.StopsAndDelays.MeanDelayPerPCU.Value = timesegmentResult.rollingMeanDelayPerArrival
+        iltsResults.FlowsAndSignals.CalculatedFlowOutOfLTS.Value = timesegmentResult.rollingThroughput.pcu
+        iltsResults.FlowsAndSignals.CalculatedFlowEnteringLTS.Value = timesegmentResult.rollingDemandFlow.pcu
         iltsResults.FlowsAndSignals.DegreeOfSaturation.Value = 0.0
         iltsResults.StopsAndDelays.TotalStops.Value = timesegmentResult.RollingStops
-        iltsResults.QueuesAndBlocking.MaxQueueStorage.Value = timesegmentResult.struct26_0
-        iltsResults.QueuesAndBlocking.MeanMaxQueue.Value = timesegmentResult.struct25_4.pcu
-        iltsResults.VehicleSummary.MeanMaxQueue.Value = timesegmentResult.struct25_4.pcu
+        iltsResults.QueuesAndBlocking.MaxQueueStorage.Value = timesegmentResult.maxStorage
+        iltsResults.QueuesAndBlocking.MeanMaxQueue.Value = timesegmentResult.rollingQueueMeanMax.pcu
+        iltsResults.VehicleSummary.MeanMaxQueue.Value = timesegmentResult.rollingQueueMeanMax.pcu
         iltsResults.VehicleSummary.MeanDelayPerPCU.Value = iltsResults.StopsAndDelays.MeanDelayPerPCU.Value
         iltsResults.VehicleSummary.CalculatedFlowEnteringLTS.Value = iltsResults.FlowsAndSignals.CalculatedFlowEnteringLTS.Value
 
@@ -371,19 +371,19 @@ Partial Public Class ModelRunnerQSIM
         iltsResults.StopsAndDelays.UnweightedCostOfStops.Value = unweightedCostOfStops
 
         ' Zero outgoing flow would divide by zero, so mean stops per PCU is reported as 0.
-        If timesegmentResult.struct19_0.pcu.hour > 0.0 Then
-            Dim meanStopsPerPcu As Double = timesegmentResult.RollingStops / timesegmentResult.struct19_0.pcu.hour * 100.0
+        If timesegmentResult.rollingThroughput.pcu.hour > 0.0 Then
+            Dim meanStopsPerPcu As Double = timesegmentResult.RollingStops / timesegmentResult.rollingThroughput.pcu.hour * 100.0
             iltsResults.StopsAndDelays.MeanStopsPerPCU.Value = meanStopsPerPcu
         Else
             iltsResults.StopsAndDelays.MeanStopsPerPCU.Value = 0.0
         End If
 
-        Dim utilisedStorage As Double = Occupancy.Divide(timesegmentResult.struct25_4.pcu, timesegmentResult.struct26_0)
+        Dim utilisedStorage As Double = Occupancy.Divide(timesegmentResult.rollingQueueMeanMax.pcu, timesegmentResult.maxStorage)
         ' Zero storage counts as fully used (100%). Storage above 999 counts as unlimited (0%).
-        If timesegmentResult.struct26_0.value = 0.0 Then
+        If timesegmentResult.maxStorage.value = 0.0 Then
             utilisedStorage = 1.0
         End If
-        If timesegmentResult.struct26_0.value > 999.0 Then
+        If timesegmentResult.maxStorage.value > 999.0 Then
             utilisedStorage = 0.0
         End If
         iltsResults.QueuesAndBlocking.UtilisedStorage.Value = utilisedStorage * 100.0

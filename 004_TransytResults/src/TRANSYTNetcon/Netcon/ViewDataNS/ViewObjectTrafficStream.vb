@@ -1250,12 +1250,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                                 Dim currentQueue As QueueWindow = calculator.queues(currentTimestep)
                                 Dim nextQueue As QueueWindow = calculator.queues(nextTimestep)
 
-                                proportionQueue = currentQueue.struct26_0.value / maxQueueStorage.value
-                                proportionTotal = currentQueue.struct26_1.value / maxQueueStorage.value
+                                proportionQueue = currentQueue.QueueStart.value / maxQueueStorage.value
+                                proportionTotal = currentQueue.QueueEnd.value / maxQueueStorage.value
 
                                 If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_45.Value Then
-                                    Dim nextProportionQueue As Double = nextQueue.struct26_0.value / maxQueueStorage.value
-                                    Dim nextProportionTotal As Double = nextQueue.struct26_1.value / maxQueueStorage.value
+                                    Dim nextProportionQueue As Double = nextQueue.QueueStart.value / maxQueueStorage.value
+                                    Dim nextProportionTotal As Double = nextQueue.QueueEnd.value / maxQueueStorage.value
 
                                     ' When the next timestep has a queue, both proportions move
                                     ' toward it by the interpolation factor. With a current
