@@ -54,7 +54,7 @@ Public Class BackgroundControlPoint
         _parentBackground = parentIn
         _netconData = netconDataIn
 
-        _hitVolumes.Add(_hitCircle)
+        CollisionObject.AddShape(_hitCircle)
 
     End Sub
 
@@ -65,19 +65,19 @@ Public Class BackgroundControlPoint
 
     End Sub
 
-    Public Overrides Sub OnPointMoved(ByVal pickInput As PickInput)
+    Public Overrides Sub LogMove(ByVal pickInput As PickInput)
 
         EventLogHelper.LogEvent(NetconData.DataFile, Localisation.Translator.Translate("Netcon - Background Control Point Move"), "", EnumEventType.None)
 
     End Sub
 
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
 
         ' The hit circle never goes below 3 units, which matches the minimum size of the drawn
         ' disc.
         _hitCircle.Radius = Math.Max(3, _radius)
-        _hitCircle.Centre = BackgroundNode.Position.Value
-        _hitVolumes.Refresh()
+        _hitCircle.sphereCenter = BackgroundNode.Position.Value
+        CollisionObject.RecalculateBounds()
 
     End Sub
 
@@ -94,7 +94,7 @@ Public Class BackgroundControlPoint
         Return moves
     End Function
 
-    Protected Overrides Sub UpdateRadius()
+    Protected Overrides Sub ComputeLayout()
         ' The handle scales with the distance between corners A and B, at one hundredth of it and
         ' at least 3. Example: corners 1000 apart give a radius of 10, and 200 apart give 3.
         Dim cornerDistance As Double = Vector3D.Subtract(Parentbackground.CornerNodeA.BackgroundNode.Position.Value, Parentbackground.CornerNodeB.BackgroundNode.Position.Value).Length()
@@ -116,7 +116,7 @@ Public Class BackgroundControlPoint
     End Sub
 
 
-    Protected Overrides Sub PostDraw()
+    Protected Overrides Sub Update()
     End Sub
 
 End Class

@@ -81,7 +81,7 @@ Public Class BendingLine
     ''' After this, Parent and NetconData return Nothing. The fields are cleared after Dispose, so a
     ''' second call disposes nothing.
     ''' </summary>
-    Protected Overrides Sub Release()
+    Protected Overrides Sub ClearReferences()
         Me.m_parent = Nothing
         Me.m_netconData = Nothing
         If (Me.m_startBend IsNot Nothing) Then
@@ -97,31 +97,31 @@ Public Class BendingLine
     ''' Connects every segment first, then every bend from start to end. Requires StartBend with a
     ''' non-null EndSegment: the Do loop runs its body before testing.
     ''' </summary>
-    Protected Overrides Sub ConnectAll()
+    Protected Overrides Sub Draw()
         Dim l_segment As NetconLineSegment = Me.StartBend.EndSegment
         Do
-            l_segment.Connect()
+            l_segment.Render()
             l_segment = l_segment.EndBend.EndSegment
         Loop While l_segment IsNot Nothing
         l_segment = Me.StartBend.EndSegment
         ' The start bend is done on its own because the loop below only reaches each segment's
         ' EndBend.
-        Me.StartBend.Connect()
+        Me.StartBend.Render()
         Do
-            l_segment.EndBend.Connect()
+            l_segment.EndBend.Render()
             l_segment = l_segment.EndBend.EndSegment
         Loop While l_segment IsNot Nothing
     End Sub
-    Protected Overrides Sub DisconnectAll()
+    Protected Overrides Sub Update()
         Dim l_segment As NetconLineSegment = Me.StartBend.EndSegment
         Do
-            l_segment.Disconnect()
+            l_segment.ReconstructGraphics()
             l_segment = l_segment.EndBend.EndSegment
         Loop While l_segment IsNot Nothing
         l_segment = Me.StartBend.EndSegment
-        Me.StartBend.Disconnect()
+        Me.StartBend.ReconstructGraphics()
         Do
-            l_segment.EndBend.Disconnect()
+            l_segment.EndBend.ReconstructGraphics()
             l_segment = l_segment.EndBend.EndSegment
         Loop While l_segment IsNot Nothing
     End Sub
@@ -292,11 +292,11 @@ Public Class BendingLine
             Return CType(Me._diagramObject, BendLine)
         End Get
     End Property
-    Protected Overrides Sub OnDeactivate()
+    Protected Overrides Sub UpdateCollisionBounds()
 
     End Sub
 
-    Protected Overrides Sub OnActivate()
+    Protected Overrides Sub ComputeLayout()
 
     End Sub
     Public ReadOnly Property StartBend As NetconBend

@@ -97,19 +97,19 @@ Public Class BendingLineView
     ''' segment throws. Every segment is detached first, then every bend, from the start bend
     ''' onward.
     ''' </summary>
-    Protected Overrides Sub DetachBends()
+    Protected Overrides Sub Update()
         Dim genericSegment As NetconSegment = Me.StartBend.EndSegment
         Do
-            genericSegment.Detach()
+            genericSegment.ReconstructGraphics()
             genericSegment = genericSegment.EndBend.EndSegment
         Loop While genericSegment IsNot Nothing
 
         ' Restarts from the first segment, because the first pass leaves the variable at Nothing.
         genericSegment = Me.StartBend.EndSegment
 
-        Me.StartBend.Detach()
+        Me.StartBend.ReconstructGraphics()
         Do
-            genericSegment.EndBend.Detach()
+            genericSegment.EndBend.ReconstructGraphics()
             genericSegment = genericSegment.EndBend.EndSegment
         Loop While genericSegment IsNot Nothing
     End Sub
@@ -139,28 +139,28 @@ Public Class BendingLineView
     ''' Attaches every segment first and then every bend, in the same order as DetachBends, and also
     ''' needs at least one segment.
     ''' </summary>
-    Protected Overrides Sub AttachBends()
+    Protected Overrides Sub Draw()
         Dim genericSegment As NetconSegment = Me.StartBend.EndSegment
 
         Do
-            genericSegment.Attach()
+            genericSegment.Render()
             genericSegment = genericSegment.EndBend.EndSegment
         Loop While genericSegment IsNot Nothing
 
         genericSegment = Me.StartBend.EndSegment
 
-        Me.StartBend.Attach()
+        Me.StartBend.Render()
         Do
-            genericSegment.EndBend.Attach()
+            genericSegment.EndBend.Render()
             genericSegment = genericSegment.EndBend.EndSegment
         Loop While genericSegment IsNot Nothing
     End Sub
 
-    Protected Overrides Sub OnUnselected()
+    Protected Overrides Sub UpdateCollisionBounds()
 
     End Sub
 
-    Protected Overrides Sub OnSelected()
+    Protected Overrides Sub ComputeLayout()
 
     End Sub
 

@@ -52,7 +52,7 @@ Public Class CompassControlPoint
         _netconData = netconDataIn
 
 
-        _hitVolumes.Add(_hitCircle)
+        CollisionObject.AddShape(_hitCircle)
 
     End Sub
 
@@ -63,7 +63,7 @@ Public Class CompassControlPoint
 
     End Sub
 
-    Public Overrides Sub OnCompassPointMoved(ByVal pickInput As PickInput)
+    Public Overrides Sub LogMove(ByVal pickInput As PickInput)
 
         EventLogHelper.LogEvent(NetconData.DataFile, Localisation.Translator.Translate("Netcon - Compass Control Point Move"), "", EnumEventType.None)
 
@@ -83,21 +83,21 @@ Public Class CompassControlPoint
     End Function
 
 
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
 
-        _hitCircle.Centre = DoCompassNode.Position.Value
+        _hitCircle.sphereCenter = DoCompassNode.Position.Value
         ' The hit radius comes from the graphics options, not from the drawn disc radius, so the
         ' pick area does not shrink on a short indicator.
         _hitCircle.Radius = NetconData.GraphicsOptions.ControlPointRadius
-        _hitVolumes.Refresh()
+        CollisionObject.RecalculateBounds()
 
         ' As with the indicator, a hidden compass cannot be picked.
-        _hitVolumes.Disabled = Not NetconData.GraphicsOptions.ShowCompass.Value
-        _hitVolumes.Enabled = Not _hitVolumes.Disabled
+        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ShowCompass.Value
+        CollisionObject.IsActive = Not CollisionObject.IsDisabled
 
     End Sub
 
-    Protected Overrides Sub UpdateRadius()
+    Protected Overrides Sub ComputeLayout()
         ' The disc radius is one twentieth of the distance from the centre to this node, for
         ' example 0.5 for 10 units. It is zero when the two nodes coincide.
         _radius = Vector3D.Subtract(DoCompassNode.Position.Value, DoCompassNode.ParentCompass.Position.Value).Length() / 20
@@ -109,7 +109,7 @@ Public Class CompassControlPoint
             NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value.ApplyGlColorWithAlpha(1)
 
             ' Red replaces the foreground colour only while the point is highlighted.
-            If IsHighlighted(0, Nothing) = True Then
+            If HasState(0, Nothing) = True Then
                 OpenGL.GL.GLColor3d(1, 0, 0)
             End If
             BendArrowRenderer.DrawDiscWithOutline(DoCompassNode.Position.Value, _radius, 10)
@@ -117,7 +117,7 @@ Public Class CompassControlPoint
 
     End Sub
 
-    Protected Overrides Sub Finish()
+    Protected Overrides Sub Update()
     End Sub
 
 End Class

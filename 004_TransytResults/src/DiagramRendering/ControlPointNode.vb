@@ -51,14 +51,14 @@ Public Class ControlPointNode
         classLabel = parentIn
         classNetconData = netconDataIn
 
-        class557_0.method_0(classSelectionItem)
+        CollisionObject.AddShape(classSelectionItem)
 
     End Sub
 
     ''' <summary>
     ''' The parent label is not disposed here, because the label owns this node.
     ''' </summary>
-    Protected Overrides Sub ReleaseReferences()
+    Protected Overrides Sub ClearReferences()
 
         classLabel = Nothing
         classNetconData = Nothing
@@ -81,14 +81,14 @@ Public Class ControlPointNode
 
 #Region "Update Base Calculations"
 
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
 
-        classSelectionItem.vector3D_0 = LabelNode.Position.Value
+        classSelectionItem.sphereCenter = LabelNode.Position.Value
         ' The radius matches the disc drawn in DrawDisplayList2D, so the pick area and the drawn
         ' disc are the same size.
         classSelectionItem.Radius = 3
 
-        class557_0.method_4()
+        CollisionObject.RecalculateBounds()
 
     End Sub
 
@@ -96,7 +96,7 @@ Public Class ControlPointNode
 
 #Region "Calculate Elements"
 
-    Public Overloads Overrides Function GetDragHandles(SelectAll As Boolean, ByVal mousePressed As ArrowStyling.PickInput, ByVal mouseMove As ArrowStyling.PickInput) As List(Of App.Interaction.MoveRequest)
+    Public Overloads Overrides Function GetDragItems(SelectAll As Boolean, ByVal mousePressed As ArrowStyling.PickInput, ByVal mouseMove As ArrowStyling.PickInput) As List(Of App.Interaction.MoveRequest)
         Dim SnapList As New List(Of App.Interaction.MoveRequest)
 
         If HitSelected = True Or SelectAll = True Then
@@ -122,9 +122,9 @@ Public Class ControlPointNode
 
 #Region "Draw Call Lists"
 
-    Protected Overrides Sub DrawDisplayList2D()
+    Protected Overrides Sub Draw()
 
-        If method_4(0, Nothing) = True Then
+        If HasState(0, Nothing) = True Then
             GL.GLColor3f(1, 0, 0)
         Else
             GL.GLColor3f(0, 0, 0)
@@ -134,7 +134,7 @@ Public Class ControlPointNode
 
     End Sub
 
-    Protected Overrides Sub DrawDisplayList3D()
+    Protected Overrides Sub Update()
     End Sub
 
 #End Region 'Draw Call Lists

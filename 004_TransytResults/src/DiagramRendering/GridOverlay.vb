@@ -79,19 +79,19 @@ Namespace DiagramRendering
             End Get
         End Property
 
-        Protected Overrides Sub UpdateGeometry()
+        Protected Overrides Sub UpdateCollisionBounds()
         End Sub
 
-        Protected Overrides Sub UpdateRadius()
+        Protected Overrides Sub DrawOverlay()
         End Sub
 
-        Protected Overrides Sub PostDraw()
+        Protected Overrides Sub DrawDisplayList3D()
         End Sub
 
-        Protected Overrides Sub Finish()
+        Protected Overrides Sub DrawOverlay3D()
         End Sub
 
-        Protected Overrides Sub DrawGroundAndGrid()
+        Protected Overrides Sub DrawDisplayList2D()
 
             If TypeOf (NetconData.Camera) Is PerspectiveCamera Then
 
@@ -233,7 +233,7 @@ Namespace DiagramRendering
         ''' <summary>
         ''' Each layout update re-checks the extents and spacing against the current view.
         ''' </summary>
-        Protected Overrides Sub UpdateLayout()
+        Protected Overrides Sub ComputeLayout()
             UpdateExtents()
         End Sub
 

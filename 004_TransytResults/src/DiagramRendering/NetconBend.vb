@@ -69,7 +69,7 @@ Namespace DiagramRendering
 
             ' The bend's only collision volume is the bounding circle. SetOffset resizes this same
             ' instance.
-            Me._collisionModel.AddVolume(Me._boundingCircle)
+            Me.CollisionObject.AddShape(Me._boundingCircle)
         End Sub
 
         ''' <summary>
@@ -91,7 +91,7 @@ Namespace DiagramRendering
             Me._endSegment = Nothing
         End Sub
 
-        Protected Overrides Sub OnAttach()
+        Protected Overrides Sub Draw()
             Me.ParentLine.RaiseBendRender2D(Me)
         End Sub
 
@@ -103,18 +103,18 @@ Namespace DiagramRendering
             Me.ParentLine.RaiseBendRenderOverlay3D(Me)
         End Sub
 
-        Protected Overrides Sub OnDetach()
+        Protected Overrides Sub Update()
             Me.ParentLine.RaiseBendRender3D(Me)
         End Sub
 
-        Protected Overrides Sub OnUpdateCollision()
+        Protected Overrides Sub UpdateCollisionBounds()
             ' The parent line recalculates the circle first, so the collision registered on the
             ' next line uses the updated volume.
             Me.ParentLine.RaiseBendRecalculateCollisionModel(Me, Me._boundingCircle)
-            Me.CollisionObject.AddCollisionToVisualObject()
+            Me.CollisionObject.RecalculateBounds()
         End Sub
 
-        Protected Overrides Sub OnPrepare()
+        Protected Overrides Sub ComputeLayout()
         End Sub
 
         Public Overrides Sub OnBeginChange(ByVal localArea As PickInput)
@@ -125,17 +125,17 @@ Namespace DiagramRendering
             Me.ParentLine.RaiseBendOnMouseDragEnd(Me, localArea)
         End Sub
 
-        Public Overrides Sub OnMove(ByVal bottomLeft As PickInput, ByVal topRight As PickInput)
+        Public Overrides Sub OnMouseUp(ByVal bottomLeft As PickInput, ByVal topRight As PickInput)
             Me.ParentLine.RaiseBendOnMouseUpInternal(Me, bottomLeft, topRight)
         End Sub
 
-        Public Overrides Sub OnResize(endLines As PickInput, beginLines As PickInput)
+        Public Overrides Sub OnDoubleClick(endLines As PickInput, beginLines As PickInput)
             ' The base resize handling runs first, and only then is the parent line notified.
-            MyBase.OnResize(endLines, beginLines)
+            MyBase.OnDoubleClick(endLines, beginLines)
             Me.ParentLine.RaiseBendOnMouseDoubleClickInternal(Me, endLines, beginLines)
         End Sub
 
-        Public Overrides Function GetDirtyPaths(ByVal invalidateArea As Boolean, bottomLeft As PickInput, topRight As PickInput) As List(Of MoveRequest)
+        Public Overrides Function GetDragItems(ByVal invalidateArea As Boolean, bottomLeft As PickInput, topRight As PickInput) As List(Of MoveRequest)
             Return Me.ParentLine.QueryBendItemsMoving(Me, bottomLeft, topRight)
         End Function
 
@@ -228,7 +228,7 @@ Namespace DiagramRendering
                 ' This uses the same IsHorisontalView test as TextFlip, so the half-turn added
                 ' here always comes with a flip of -1. Example: a signed angle of 0.3 becomes
                 ' 3.44.
-                If Me.NetconData.Camera.IsHorisontalView(Me.VectorDirection) Then
+                If Me.NetconData.Camera.IsFacing(Me.VectorDirection) Then
                     Return Me.VectorDirection.SignedAngleX(New Vector3D(0, 1, 0)) + Math.PI
                 End If
                 Return Me.VectorDirection.SignedAngleX(New Vector3D(0, 1, 0))
@@ -237,7 +237,7 @@ Namespace DiagramRendering
 
         Public ReadOnly Property TextFlip As Integer
             Get
-                If Me.NetconData.Camera.IsHorisontalView(Me.VectorDirection) Then
+                If Me.NetconData.Camera.IsFacing(Me.VectorDirection) Then
                     Return -1
                 End If
                 Return 1
@@ -250,7 +250,7 @@ Namespace DiagramRendering
             Me._parentLine = parentIn
             Me._netconData = netconDataIn
 
-            Me._collisionModel.AddVolume(Me._boundingQuad)
+            Me.CollisionObject.AddShape(Me._boundingQuad)
         End Sub
 
         ''' <summary>
@@ -272,11 +272,11 @@ Namespace DiagramRendering
             Me._endBend = Nothing
         End Sub
 
-        Protected Overrides Sub OnAttach()
+        Protected Overrides Sub Draw()
             Me.ParentLine.RaiseSegmentRender2D(Me)
         End Sub
 
-        Protected Overrides Sub OnDetach()
+        Protected Overrides Sub Update()
             Me.ParentLine.RaiseSegmentRender3D(Me)
         End Sub
 
@@ -288,14 +288,14 @@ Namespace DiagramRendering
             Me.ParentLine.RaiseSegmentRenderOverlay3D(Me)
         End Sub
 
-        Protected Overrides Sub OnUpdateCollision()
+        Protected Overrides Sub UpdateCollisionBounds()
             ' The parent line recalculates the quad first, so the collision registered on the next
             ' line uses the updated volume.
             Me.ParentLine.RaiseSegmentRecalculateCollisionModel(Me, Me._boundingQuad)
-            Me.CollisionObject.AddCollisionToVisualObject()
+            Me.CollisionObject.RecalculateBounds()
         End Sub
 
-        Protected Overrides Sub OnPrepare()
+        Protected Overrides Sub ComputeLayout()
         End Sub
 
         Public Overrides Sub OnBeginChange(ByVal localArea As PickInput)
@@ -306,16 +306,16 @@ Namespace DiagramRendering
             Me.ParentLine.RaiseSegmentOnMouseDragEnd(Me, localArea)
         End Sub
 
-        Public Overrides Sub OnResize(ByVal endLines As PickInput, ByVal beginLines As PickInput)
-            MyBase.OnResize(endLines, beginLines)
+        Public Overrides Sub OnDoubleClick(ByVal endLines As PickInput, ByVal beginLines As PickInput)
+            MyBase.OnDoubleClick(endLines, beginLines)
             Me.ParentLine.RaiseSegmentOnMouseDoubleClickInternal(Me, endLines, beginLines)
         End Sub
 
-        Public Overrides Sub OnMove(ByVal bottomLeft As PickInput, ByVal topRight As PickInput)
+        Public Overrides Sub OnMouseUp(ByVal bottomLeft As PickInput, ByVal topRight As PickInput)
             Me.ParentLine.RaiseSegmentOnMouseUpInternal(Me, bottomLeft, topRight)
         End Sub
 
-        Public Overrides Function GetDirtyPaths(ByVal invalidateArea As Boolean, ByVal bottomLeft As PickInput, ByVal topRight As PickInput) As List(Of MoveRequest)
+        Public Overrides Function GetDragItems(ByVal invalidateArea As Boolean, ByVal bottomLeft As PickInput, ByVal topRight As PickInput) As List(Of MoveRequest)
             Return Me.ParentLine.QuerySegmentItemsMoving(Me, bottomLeft, topRight)
         End Function
 

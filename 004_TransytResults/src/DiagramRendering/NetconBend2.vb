@@ -65,7 +65,7 @@ Public Class NetconBend2
         Me._collisionCircle = New ArrowStyling.BoundingCircle()
         ' The circle is registered once here. OnUpdateCollision passes this same instance to the
         ' parent's handler to refill.
-        Me.class557_0.method_0(Me._collisionCircle)
+        Me.CollisionObject.AddShape(Me._collisionCircle)
     End Sub
     'methods **** destructor
     Protected Overrides Sub ClearReferences()
@@ -80,7 +80,7 @@ Public Class NetconBend2
         Me._endSegment = Nothing
     End Sub
     'methods **** diagram object
-    Protected Overrides Sub OnAttach()
+    Protected Overrides Sub Draw()
         Me.ParentLine.RaiseBendRender2D(Me)
     End Sub
     Public Sub Arm()
@@ -90,11 +90,11 @@ Public Class NetconBend2
         Me.ParentLine.RaiseBendRenderOverlay3D(Me)
     End Sub
     'methods **** collision model
-    Protected Overrides Sub OnUpdateCollision()
+    Protected Overrides Sub UpdateCollisionBounds()
         Me.ParentLine.RaiseBendRecalculateCollisionModel(Me, Me._collisionCircle)
-        Me.CollisionObject.method_4()
+        Me.CollisionObject.RecalculateBounds()
     End Sub
-    Protected Overrides Sub OnPrepare()
+    Protected Overrides Sub ComputeLayout()
 
     End Sub
     'methods *** mouse
@@ -109,7 +109,7 @@ Public Class NetconBend2
     ''' <summary>
     ''' Movement reaches the line as BendOnMouseUpInternal, carrying both the start and end pick.
     ''' </summary>
-    Public Overrides Sub OnMove(ByVal pickStart As ArrowStyling.PickInput, ByVal pickEnd As ArrowStyling.PickInput)
+    Public Overrides Sub OnMouseUp(ByVal pickStart As ArrowStyling.PickInput, ByVal pickEnd As ArrowStyling.PickInput)
 
         Me.ParentLine.RaiseBendOnMouseUpInternal(Me, pickStart, pickEnd)
     End Sub

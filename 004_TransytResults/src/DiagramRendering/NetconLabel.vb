@@ -109,11 +109,11 @@ Public Class NetconLabel
         classNodeA = New ControlPointNode(netconDataIn, Me, labelIn.NodeA)
         classNodeB = New ControlPointNode(netconDataIn, Me, labelIn.NodeB)
 
-        class557_0.method_0(classSelectionItem)
+        CollisionObject.AddShape(classSelectionItem)
     End Sub
 
-    Protected Overrides Sub ReleaseReferences()
-        MyBase.ReleaseReferences()
+    Protected Overrides Sub ClearReferences()
+        MyBase.ClearReferences()
 
         classWorld = Nothing
         classNetconData = Nothing
@@ -176,19 +176,19 @@ Public Class NetconLabel
 
 #Region "Update Base Calculations"
 
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
 
-        classSelectionItem.vector3D_0 = vectorLabelBLCreation
-        classSelectionItem.vector3D_1 = vectorLabelBRCreation
-        classSelectionItem.vector3D_2 = vectorLabelTRCreation
-        classSelectionItem.vector3D_3 = vectorLabelTLCreation
+        classSelectionItem.p1 = vectorLabelBLCreation
+        classSelectionItem.p2 = vectorLabelBRCreation
+        classSelectionItem.p3 = vectorLabelTRCreation
+        classSelectionItem.p4 = vectorLabelTLCreation
 
-        class557_0.method_4()
+        CollisionObject.RecalculateBounds()
     End Sub
 
 #End Region
 
-    Public Overloads Overrides Function GetDragHandles(SelectAll As Boolean, ByVal mousePressed As ArrowStyling.PickInput, ByVal mouseMove As ArrowStyling.PickInput) As List(Of App.Interaction.MoveRequest)
+    Public Overloads Overrides Function GetDragItems(SelectAll As Boolean, ByVal mousePressed As ArrowStyling.PickInput, ByVal mouseMove As ArrowStyling.PickInput) As List(Of App.Interaction.MoveRequest)
         Dim SnapList As New List(Of App.Interaction.MoveRequest)
 
         ' Nothing to drag returns an empty list.
@@ -268,7 +268,7 @@ Public Class NetconLabel
 
         doubleAngleDeg = vectorLabelNodes.SignedAngleX(New Vector3D(0, 1, 0))
 
-        If NetconData.Camera.method_3(vectorLabelNodes) Then
+        If NetconData.Camera.IsFacing(vectorLabelNodes) Then
             ' When method_3 returns true for this direction, the text turns half a turn.
             doubleAngleDeg += Math.PI
         End If
@@ -278,11 +278,11 @@ Public Class NetconLabel
 
 #Region "Draw Call Lists"
 
-    Protected Overrides Sub DrawLabel()
+    Protected Overrides Sub DrawOverlay()
 
         Dim colourFore As Colour = NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value
 
-        Dim boolHighlight As Boolean = method_4(0, Nothing)
+        Dim boolHighlight As Boolean = HasState(0, Nothing)
 
         If boolHighlight = True Then
             GL.GLColor3f(1, 0, 0)
@@ -326,8 +326,8 @@ Public Class NetconLabel
             GL.GLVertex3d(vectorLabelTL.x, vectorLabelTL.y, vectorLabelTL.z)
             GL.GLEnd()
 
-            classNodeA.vmethod_0()
-            classNodeB.vmethod_0()
+            classNodeA.Render()
+            classNodeB.Render()
         End If
 
 
@@ -336,7 +336,7 @@ Public Class NetconLabel
     Protected Overrides Sub DrawDisplayList2D()
     End Sub
 
-    Protected Overrides Sub DrawOverlay()
+    Protected Overrides Sub DrawOverlay3D()
     End Sub
 
     Protected Overrides Sub DrawDisplayList3D()

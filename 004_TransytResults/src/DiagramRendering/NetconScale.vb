@@ -58,7 +58,7 @@ Public Class NetconScale
         ' below. Those handlers draw, hit-test and drag the bar.
         Me._scaleLine = New BendingLine(netconDataIn, Me, scaleIn.ScaleLine)
 
-        Me.OnPrepare()
+        Me.ComputeLayout()
     End Sub
     'methods **** destructor
     Protected Overrides Sub ClearReferences()
@@ -83,13 +83,13 @@ Public Class NetconScale
         End Get
     End Property
     'methods **** display
-    Protected Overrides Sub DrawOverlay()
-        Me._scaleLine.vmethod_0()
+    Protected Overrides Sub DrawDisplayList2D()
+        Me._scaleLine.Render()
     End Sub
-    Protected Overrides Sub OnAttach()
+    Protected Overrides Sub DrawOverlay()
         Me._scaleLine.Render2D()
     End Sub
-    Protected Overrides Sub OnDetach()
+    Protected Overrides Sub DrawOverlay3D()
         Me._scaleLine.Render3D()
     End Sub
     'methods **** get data
@@ -139,39 +139,39 @@ Public Class NetconScale
         End If
     End Sub
     'methods **** collision model
-    Protected Overrides Sub OnUpdateCollision()
+    Protected Overrides Sub UpdateCollisionBounds()
         ' bool_0 and bool_1 always hold opposite values taken from class1001_2. That same option
         ' gates every draw handler below, so hit-testing follows whether the bar is shown.
-        class557_0.bool_0 = Not NetconData.GraphicsOptions.class1001_2.Value
-        class557_0.bool_1 = Not class557_0.bool_0
-        class557_0.method_4()
+        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.class1001_2.Value
+        CollisionObject.IsActive = Not CollisionObject.IsDisabled
+        CollisionObject.RecalculateBounds()
 
         ' Copied after method_4 so the line's collision object agrees with this object's.
-        Me.ScaleLine.CollisionObject.bool_0 = Me.class557_0.bool_0
-        Me.ScaleLine.CollisionObject.bool_1 = Me.class557_0.bool_1
+        Me.ScaleLine.CollisionObject.IsDisabled = Me.CollisionObject.IsDisabled
+        Me.ScaleLine.CollisionObject.IsActive = Me.CollisionObject.IsActive
     End Sub
-    Protected Overrides Sub OnPrepare()
+    Protected Overrides Sub ComputeLayout()
 
     End Sub
     Private Sub RecalculateBendCollision(ByVal bend As NetconBend, ByVal circle As BoundingCircle) Handles _scaleLine.BendRecalculateCollisionModel
-        circle.vector3D_0 = bend.Bend.Position.Value
+        circle.sphereCenter = bend.Bend.Position.Value
 
         ' The pick circle's radius is twice double_2.
         circle.Radius = NetconData.GraphicsOptions.double_2 * 2
 
-        bend.CollisionObject.bool_0 = Not NetconData.GraphicsOptions.class1001_2.Value
-        bend.CollisionObject.bool_1 = Not bend.CollisionObject.bool_0
+        bend.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.class1001_2.Value
+        bend.CollisionObject.IsActive = Not bend.CollisionObject.IsDisabled
     End Sub
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal quad As BoundingQuad) Handles _scaleLine.SegmentRecalculateCollisionModel
         ' Corners run start+2p, start-2p, end-2p, end+2p, which goes round the perimeter. For
         ' example, segment (0,0)-(10,0) with p=(0,1) gives (0,2), (0,-2), (10,-2), (10,2).
-        quad.vector3D_0 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.vector3D_1 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.vector3D_2 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.vector3D_3 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.p1 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.p2 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.p3 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.p4 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
 
-        segment.CollisionObject.bool_0 = Not NetconData.GraphicsOptions.class1001_2.Value
-        segment.CollisionObject.bool_1 = Not segment.CollisionObject.bool_0
+        segment.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.class1001_2.Value
+        segment.CollisionObject.IsActive = Not segment.CollisionObject.IsDisabled
     End Sub
     'methods **** display
     Private Sub RenderBend2D(ByVal bend As NetconBend) Handles _scaleLine.BendRender2D
@@ -285,7 +285,7 @@ Public Class NetconScale
         GL.GLLineWidth(CSng(NetconData.Camera.NormalLineWidth))
     End Sub
     'methods **** render 3D
-    Protected Overrides Sub UpdateOverlay()
+    Protected Overrides Sub DrawDisplayList3D()
 
     End Sub
     'methods **** elements
@@ -329,7 +329,7 @@ Public Class NetconScale
                     ' the entered length. For example, graphical length 200 and new length 50 give
                     ' scale 4, and 200 / 4 = 50.
                     Me.NetconData.ViewWorld.Scale.Scale.SetScale(graphicalLength / newLength)
-                    Me.NetconData.vmethod_7()
+                    Me.NetconData.RebuildViewWorld()
                     Me._netconData.DataFile.method_5(False, Me)
                 End If
             Catch ex As Exception

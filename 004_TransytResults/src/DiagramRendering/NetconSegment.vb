@@ -66,7 +66,7 @@ Public Class NetconSegment
         _collisionQuad = New ArrowStyling.BoundingQuad
         ' The quad is registered once here. OnUpdateCollision passes this same instance to the
         ' parent's handler to refill.
-        Me.class557_0.method_0(_collisionQuad)
+        Me.CollisionObject.AddShape(_collisionQuad)
         Me._startBend = Nothing
         Me._endBend = Nothing
         Me.TextAngle = 0
@@ -108,7 +108,7 @@ Public Class NetconSegment
         Me._endBend = Nothing
     End Sub
     'methods **** diagram object
-    Protected Overrides Sub OnAttach()
+    Protected Overrides Sub Draw()
         Me.ParentLine.RaiseSegmentRender2D(Me)
     End Sub
     Public Sub Arm()
@@ -117,19 +117,19 @@ Public Class NetconSegment
     Public Sub Disarm()
         Me.ParentLine.RaiseSegmentRenderOverlay3D(Me)
     End Sub
-    Protected Overrides Sub OnDetach()
+    Protected Overrides Sub Update()
         Me.ParentLine.RaiseSegmentRender3D(Me)
     End Sub
     'methods **** collision model
-    Protected Overrides Sub OnUpdateCollision()
+    Protected Overrides Sub UpdateCollisionBounds()
         Me.ParentLine.RaiseSegmentRecalculateCollisionModel(Me, Me._collisionQuad)
-        Me.CollisionObject.method_4()
+        Me.CollisionObject.RecalculateBounds()
     End Sub
-    Protected Overrides Sub OnPrepare()
+    Protected Overrides Sub ComputeLayout()
         ' The angle is measured from +Y. When the camera's method_3 reports the direction, the
         ' label turns by π and TextFlip becomes -1. For example, 0.5 rad becomes about 3.64 rad.
         Me.TextAngle = Me.VectorDirection.SignedAngleX(New Vector3D(0, 1, 0))
-        If Me.NetconData.Camera.method_3(Me.VectorDirection) = True Then
+        If Me.NetconData.Camera.IsFacing(Me.VectorDirection) = True Then
             Me.TextFlip = -1
             Me.TextAngle += 3.141592653589793
         Else
@@ -150,14 +150,14 @@ Public Class NetconSegment
     ''' <summary>
     ''' Movement reaches the line as SegmentOnMouseUpInternal, with both picks.
     ''' </summary>
-    Public Overrides Sub OnMove(ByVal pickStart As ArrowStyling.PickInput, ByVal pickEnd As ArrowStyling.PickInput)
+    Public Overrides Sub OnMouseUp(ByVal pickStart As ArrowStyling.PickInput, ByVal pickEnd As ArrowStyling.PickInput)
 
         Me.ParentLine.RaiseSegmentOnMouseUpInternal(Me, pickStart, pickEnd)
     End Sub
     ''' <summary>
     ''' Moving items come from the parent line's handler. includeAll is not passed on.
     ''' </summary>
-    Public Overrides Function GetDirtyPaths(ByVal includeAll As Boolean, ByVal pickStart As ArrowStyling.PickInput, ByVal pickEnd As ArrowStyling.PickInput) As System.Collections.Generic.List(Of App.Interaction.MoveRequest)
+    Public Overrides Function GetDragItems(ByVal includeAll As Boolean, ByVal pickStart As ArrowStyling.PickInput, ByVal pickEnd As ArrowStyling.PickInput) As System.Collections.Generic.List(Of App.Interaction.MoveRequest)
 
         Return Me.ParentLine.GetSegmentItemsMoving(Me, pickStart, pickEnd)
     End Function

@@ -80,14 +80,14 @@ Public Class NorthIndicator
 
         ' The eight triangles are registered here once. UpdateGeometry only reassigns their
         ' corners, so these same instances must stay in the hit volume list.
-        _hitVolumes.Add(_hitTriangle0)
-        _hitVolumes.Add(_hitTriangle1)
-        _hitVolumes.Add(_hitTriangle2)
-        _hitVolumes.Add(_hitTriangle3)
-        _hitVolumes.Add(_hitTriangle4)
-        _hitVolumes.Add(_hitTriangle5)
-        _hitVolumes.Add(_hitTriangle6)
-        _hitVolumes.Add(_hitTriangle7)
+        CollisionObject.AddShape(_hitTriangle0)
+        CollisionObject.AddShape(_hitTriangle1)
+        CollisionObject.AddShape(_hitTriangle2)
+        CollisionObject.AddShape(_hitTriangle3)
+        CollisionObject.AddShape(_hitTriangle4)
+        CollisionObject.AddShape(_hitTriangle5)
+        CollisionObject.AddShape(_hitTriangle6)
+        CollisionObject.AddShape(_hitTriangle7)
     End Sub
 
     Protected Overrides Sub ClearReferences()
@@ -113,7 +113,7 @@ Public Class NorthIndicator
         End Get
     End Property
 
-    Public Overrides Sub OnIndicatorMoved(ByVal pickInput As PickInput)
+    Public Overrides Sub LogMove(ByVal pickInput As PickInput)
 
         EventLogHelper.LogEvent(NetconData.DataFile, Localisation.Translator.Translate("Netcon - North Indicator Move"), "", EnumEventType.None)
 
@@ -136,49 +136,49 @@ Public Class NorthIndicator
         Return moves
     End Function
 
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
 
         ' Each arm is covered by two triangles, one on either side of its axis. Triangles 0 to 3
         ' take one side and 4 to 7 the other, so together they cover the whole star for picking.
         ' These corners are the points computed in UpdateRadius.
         _hitTriangle0.Point1 = _northPoint
         _hitTriangle0.Point2 = _innerNorthWest
-        _hitTriangle0.Point3 = _centre
+        _hitTriangle0.point2 = _centre
 
         _hitTriangle1.Point1 = _eastPoint
         _hitTriangle1.Point2 = _innerNorthEast
-        _hitTriangle1.Point3 = _centre
+        _hitTriangle1.point2 = _centre
 
         _hitTriangle2.Point1 = _southPoint
         _hitTriangle2.Point2 = _innerSouthEast
-        _hitTriangle2.Point3 = _centre
+        _hitTriangle2.point2 = _centre
 
         _hitTriangle3.Point1 = _westPoint
         _hitTriangle3.Point2 = _innerSouthWest
-        _hitTriangle3.Point3 = _centre
+        _hitTriangle3.point2 = _centre
 
         _hitTriangle4.Point1 = _northPoint
         _hitTriangle4.Point2 = _innerNorthEast
-        _hitTriangle4.Point3 = _centre
+        _hitTriangle4.point2 = _centre
 
         _hitTriangle5.Point1 = _eastPoint
         _hitTriangle5.Point2 = _innerSouthEast
-        _hitTriangle5.Point3 = _centre
+        _hitTriangle5.point2 = _centre
 
         _hitTriangle6.Point1 = _southPoint
         _hitTriangle6.Point2 = _innerSouthWest
-        _hitTriangle6.Point3 = _centre
+        _hitTriangle6.point2 = _centre
 
         _hitTriangle7.Point1 = _westPoint
         _hitTriangle7.Point2 = _innerNorthWest
-        _hitTriangle7.Point3 = _centre
+        _hitTriangle7.point2 = _centre
 
-        _hitVolumes.Refresh()
+        CollisionObject.RecalculateBounds()
 
         ' Hiding the compass also disables picking, so a hidden indicator cannot be selected or
         ' dragged.
-        _hitVolumes.Disabled = Not NetconData.GraphicsOptions.ShowCompass.Value
-        _hitVolumes.Enabled = Not _hitVolumes.Disabled
+        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ShowCompass.Value
+        CollisionObject.IsActive = Not CollisionObject.IsDisabled
 
     End Sub
 
@@ -186,7 +186,7 @@ Public Class NorthIndicator
     ''' Computes every star point from the two nodes. UpdateGeometry and DrawIndicator read only
     ''' these fields.
     ''' </summary>
-    Protected Overrides Sub UpdateRadius()
+    Protected Overrides Sub ComputeLayout()
 
         Dim divisor As Double = 2
         _centre = DoCompass.Position.Value
@@ -215,7 +215,7 @@ Public Class NorthIndicator
 
     End Sub
 
-    Protected Overrides Sub DrawIndicator()
+    Protected Overrides Sub DrawDisplayList2D()
 
         ' The control point is rendered before the visibility check, because its own Draw checks
         ' ShowCompass.
@@ -256,7 +256,7 @@ Public Class NorthIndicator
             OpenGL.GL.GLVertex3d(_centre.x, _centre.y, _centre.z)
             OpenGL.GL.GLVertex3d(_innerSouthWest.x, _innerSouthWest.y, _innerSouthWest.z)
 
-            If IsHighlighted(0, Nothing) = True Then
+            If HasState(0, Nothing) = True Then
                 OpenGL.GL.GLColor3f(1, 0, 0)
             Else
                 OpenGL.GL.GLColor3f(0, 0, 0)
@@ -312,15 +312,15 @@ Public Class NorthIndicator
 
     End Sub
 
-    Protected Overrides Sub Draw()
+    Protected Overrides Sub DrawOverlay()
 
     End Sub
-    Protected Overrides Sub PostDraw()
+    Protected Overrides Sub DrawDisplayList3D()
 
 
     End Sub
 
-    Protected Overrides Sub Finish()
+    Protected Overrides Sub DrawOverlay3D()
     End Sub
 
 

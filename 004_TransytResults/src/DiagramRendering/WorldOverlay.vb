@@ -35,7 +35,7 @@ Public MustInherit Class WorldOverlay
     ''' Disposes every child and clears the fields, so Labels, Backgrounds, Grid, Compass and Scale
     ''' return Nothing afterwards.
     ''' </summary>
-    Protected Overrides Sub ReleaseResources()
+    Protected Overrides Sub ClearReferences()
         For Each mLabel In Labels
             mLabel.Dispose()
         Next
@@ -133,12 +133,12 @@ Public MustInherit Class WorldOverlay
         If NetconData.GraphicsOptions.OptShowBackground <> BendContracts.BackgroundStyle.BackgroundStyleValue.BackgroundOnly Then
             ' The grid is hidden only for a perspective camera with at least one background.
             If ((TypeOf NetconData.Camera Is Flythrough.PerspectiveCamera) = False) Or (Me.Backgrounds.Count = 0) Then
-                Grid.vmethod_0()
+                Grid.Render()
             End If
             If NetconData.DiagramDataInternal.ShapesManager IsNot Nothing Then NetconData.DiagramDataInternal.ShapesManager.method_2()
-            Compass.vmethod_0()
+            Compass.Render()
             For Each mLabel In Labels
-                mLabel.vmethod_0()
+                mLabel.Render()
             Next
             DrawOverlay()
         End If
@@ -147,7 +147,7 @@ Public MustInherit Class WorldOverlay
 
     Protected NotOverridable Overrides Sub Update()
         ' The grid updates even in BackgroundOnly mode, unlike the rest.
-        Grid.vmethod_1()
+        Grid.ReconstructGraphics()
         If NetconData.GraphicsOptions.OptShowBackground <> BendContracts.BackgroundStyle.BackgroundStyleValue.BackgroundOnly Then
             MyBase.Update()
         End If

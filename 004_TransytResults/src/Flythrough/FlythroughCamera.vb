@@ -44,8 +44,8 @@ Friend Class FlythroughCamera
         ' origin.
         Is3D = False
         ResetView()
-        netconDataIn.NetconModes.AddMode(panMode)
-        netconDataIn.NetconModes.AddMode(zoomMode)
+        netconDataIn.NetconModes.RegisterMode(panMode)
+        netconDataIn.NetconModes.RegisterMode(zoomMode)
 
     End Sub
 
@@ -145,10 +145,10 @@ Friend Class FlythroughCamera
     Public Overrides Sub OnDragStart(previousInput As PickInput, currentInput As PickInput)
         If currentInput.Button = System.Windows.Forms.MouseButtons.Right Then
             If NetconData.NetconModes.CurrentMode.EnumName = Me.panMode.EnumName Then
-                NetconData.NetconModes.ClearMode()
+                NetconData.NetconModes.ApplyDefaultMode()
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = Me.zoomMode.EnumName Then
-                NetconData.NetconModes.ClearMode()
+                NetconData.NetconModes.ApplyDefaultMode()
             End If
         End If
     End Sub

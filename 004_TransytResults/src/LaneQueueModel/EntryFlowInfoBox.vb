@@ -15,8 +15,8 @@ Namespace LaneQueueModel
 
         End Sub
 
-        Protected Overrides Sub DrawFlowInfo()
-            MyBase.DrawFlowInfo()
+        Protected Overrides Sub Draw()
+            MyBase.Draw()
 
             'Draw arrow showing downstream direction
             If _netconData.GraphicsOptionsTransyt.DemandArrows.Value = True Then
@@ -45,7 +45,7 @@ Namespace LaneQueueModel
 FlowDirectionFinished:
 
         End Sub
-        Protected Overrides Sub OnHighlightCleared()
+        Protected Overrides Sub ComputeLayout()
         End Sub
     End Class
 End Namespace

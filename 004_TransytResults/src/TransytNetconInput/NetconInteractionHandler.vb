@@ -57,9 +57,9 @@ Namespace TransytNetconInput
             For Each arm In viewModel.Arms
                 Dim trafficStream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream
                 For Each trafficStream In arm.TrafficStreams
-                    trafficStream.method_6(4)
+                    trafficStream.ClearState(4)
                     For Each upstream In trafficStream.Upstreams.Values
-                        upstream.method_6(4)
+                        upstream.ClearState(4)
                     Next
                 Next
 
@@ -94,7 +94,7 @@ Namespace TransytNetconInput
                                 ' link, at this node's depth, not depth + 1.
                                 For Each upstreamLink As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectConnectedLink In link2.UpstreamLinks
                                     If upstreamLink.ConnectedLink.UpstreamLink IsNot Nothing AndAlso upstreamLink.ConnectedLink.UpstreamLink.ID = link.ID Then
-                                        upstreamLink.method_5(4, False, depth)
+                                        upstreamLink.SetState(4, False, depth)
                                     End If
                                 Next
                                 HighlightConnected(linkConnector.ParentLink, viewModel, downstream, depth + 1)
@@ -113,7 +113,7 @@ Namespace TransytNetconInput
                                     ' Going upstream, the match is on the entry's parent link, not
                                     ' on its connected upstream link as in the downstream branch.
                                     If upstreamLink.ParentLink.link.ID = link.ID Then
-                                        upstreamLink.method_5(4, False, depth)
+                                        upstreamLink.SetState(4, False, depth)
                                     End If
                                 Next
                                 ' A connector carries an upstream link or an upstream traffic
@@ -142,8 +142,8 @@ Namespace TransytNetconInput
                 ' Traffic streams are found through their parent arm, so the arm lookup and
                 ' method_8 both need IDs from the diagram item.
                 Dim trafficStream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(arm.ParentArm.ID).method_8(arm.ID)
-                If Not (trafficStream.method_4(4, Nothing) And trafficStream.method_3(4) <= depth) Then
-                    trafficStream.method_5(4, False, depth)
+                If Not (trafficStream.HasState(4, Nothing) And trafficStream.GetStateLevel(4) <= depth) Then
+                    trafficStream.SetState(4, False, depth)
                     If downstream Then
                         For Each item In trafficStream.Trafficstream.DownstreamConnections
                             If TypeOf item Is TransytDiagram.LinkSourceConnector Then
@@ -156,7 +156,7 @@ Namespace TransytNetconInput
                                     ' Stream IDs are compared together with the parent arm ID, so
                                     ' an equal stream ID on another arm does not match.
                                     If (upstream.ConnectedTrafficstream.UpstreamTrafficstream IsNot Nothing AndAlso upstream.ConnectedTrafficstream.UpstreamTrafficstream.ParentArm.ID = arm.ParentArm.ID) AndAlso upstream.ConnectedTrafficstream.UpstreamTrafficstream.ID = arm.ID Then
-                                        upstream.method_5(4, False, depth)
+                                        upstream.SetState(4, False, depth)
                                     End If
                                 Next
                                 HighlightConnected(traffic.ParentTrafficstream, viewModel, downstream, depth + 1)
@@ -188,7 +188,7 @@ Namespace TransytNetconInput
                                 Dim trafficStream1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(streamConnector.ParentTrafficstream.ParentArm.ID).method_8(streamConnector.ParentTrafficstream.ID)
                                 For Each upstream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectConnectedStream In trafficStream1.Upstreams.Values
                                     If (upstream.ParentTrafficstream.Trafficstream IsNot Nothing AndAlso upstream.ParentTrafficstream.Trafficstream.ParentArm.ID = arm.ParentArm.ID) AndAlso upstream.ParentTrafficstream.Trafficstream.ID = arm.ID Then
-                                        upstream.method_5(4, False, depth)
+                                        upstream.SetState(4, False, depth)
                                     End If
                                 Next
                                 ' Here the upstream traffic stream is checked before the upstream
@@ -213,7 +213,7 @@ Namespace TransytNetconInput
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Or Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
                 If currentInput.Button = System.Windows.Forms.MouseButtons.Right Then
 
-                    Me.NetconData.NetconModes.method_4()
+                    Me.NetconData.NetconModes.ApplyDefaultMode()
 
                 End If
             End If

@@ -17,8 +17,8 @@ Friend Class ArrowRenderer
    Public Shared Sub DrawArrowScaled(ByVal distance As Double, ByVal movementStream As BendingLine, ByVal poc As Double, ByVal data As BendArrowRenderer)
       Dim position As NetconLineSegment = movementStream.GetSegmentAtLength(distance)
 
-      If position.method_4(4) Then 'arrow should be drawn
-         Dim negLevel As Integer = movementStream.Parent.method_3(4)
+      If position.HasState(4) Then 'arrow should be drawn
+         Dim negLevel As Integer = movementStream.Parent.GetStateLevel(4)
 
          ' Used as the alpha of both colours, floored at 0.2. For example, negLevel 2 gives 0.75,
          ' and negLevel 7 gives 0.125, which is raised to 0.2.
@@ -27,7 +27,7 @@ Friend Class ArrowRenderer
 
          Dim bodyColor As New Colour(1, 1, 0, dashLength, Colour.ColourSpace.OpenGl)
          Dim outlineColor As New Colour(0, 0, 0, dashLength, Colour.ColourSpace.OpenGl)
-         If movementStream.Parent.method_4(1) Then
+         If movementStream.Parent.HasState(1) Then
             bodyColor = bodyColor.BlendWithWhite()
             outlineColor = outlineColor.BlendWithWhite()
          End If
@@ -67,8 +67,8 @@ Friend Class ArrowRenderer
    Public Shared Sub DrawArrowVariant(ByVal distance As Double, ByVal laneStream As BendingLineView, ByVal poc As Double, ByVal data As BendArrowRenderer)
       Dim position As NetconSegment = laneStream.GetSegmentAtPosition(distance)
 
-      If position.method_4(4) Then 'arrow should be drawn
-         Dim negLevel As Integer = laneStream.Parent.method_3(4)
+      If position.HasState(4) Then 'arrow should be drawn
+         Dim negLevel As Integer = laneStream.Parent.GetStateLevel(4)
 
          Dim dashLength As Double = 1 - (negLevel / 8)
          dashLength = Math.Max(dashLength, 0.2R)

@@ -166,7 +166,7 @@ Public Class ModeButton
     Private Sub button_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles _control.MouseEnter, _tspitem.MouseEnter
         With _netconData.OwnerForm
             Dim pos As Point = .OpenGlControl.PointToClient(Cursor.Position)
-            _netconData.HoverModeTT.Show(_tooltip, pos.X, pos.Y)
+            _netconData.HoverModeTT.SetHoverTooltip(_tooltip, pos.X, pos.Y)
             .ToolStripStatusLabel1.Text = _tooltip
         End With
     End Sub
@@ -176,7 +176,7 @@ Public Class ModeButton
     Private Sub button_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _control.MouseMove, _tspitem.MouseMove
         With _netconData.OwnerForm
             Dim pos As Point = .OpenGlControl.PointToClient(Cursor.Position)
-            _netconData.HoverModeTT.Show(_tooltip, pos.X, pos.Y)
+            _netconData.HoverModeTT.SetHoverTooltip(_tooltip, pos.X, pos.Y)
             .ToolStripStatusLabel1.Text = _tooltip
         End With
     End Sub
@@ -187,7 +187,7 @@ Public Class ModeButton
     Private Sub button_mouseEnd(ByVal sender As Object, ByVal e As EventArgs) Handles _control.MouseLeave, _tspitem.MouseLeave
         If _tspitem IsNot Nothing Then
             With _netconData.OwnerForm
-                .NetconData.HoverModeTT.Hide()
+                .NetconData.HoverModeTT.ClearHover()
                 .ToolStripStatusLabel1.Text = ""
                 If _inButton Then
                     _inButton = False

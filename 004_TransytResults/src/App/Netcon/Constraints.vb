@@ -40,7 +40,7 @@ Namespace App.Netcon
                 Level.Segment,
                 Cursors.Cross
             )
-            netconDataIn.NetconModes.method_1(_mode)
+            netconDataIn.NetconModes.RegisterMode(_mode)
 
         End Sub
 
@@ -108,7 +108,7 @@ Namespace App.Netcon
 
                         ' Elements for which method_4(1) returns True are left out of the
                         ' selection.
-                        If Not CType(pickable, DiagramElement).method_4(1) Then
+                        If Not CType(pickable, DiagramElement).HasState(1) Then
                             elements.Add(element)
                         End If
 
@@ -122,7 +122,7 @@ Namespace App.Netcon
                 NetconData.SelectionManager.Select(elements, True)
                 ' After one rectangle the tool switches back to SELECTION mode, so each rectangle
                 ' selection needs the button again.
-                NetconData.NetconModes.CurrentMode = NetconData.NetconModes.method_6("SELECTION")
+                NetconData.NetconModes.CurrentMode = NetconData.NetconModes.GetMode("SELECTION")
                 _state = SelectionState.None
 
             End If
@@ -207,7 +207,7 @@ Namespace App.Netcon
                 Level.Segment,
                 New Cursor(ResourceAccess3.Resources2.pic_zoomrect.GetHicon)
             )
-            netconDataIn.NetconModes.method_1(_mode)
+            netconDataIn.NetconModes.RegisterMode(_mode)
 
         End Sub
 
@@ -257,9 +257,9 @@ Namespace App.Netcon
             If NetconData.NetconModes.CurrentMode.EnumName = _mode.EnumName AndAlso _state = ZoomState.Dragging Then
                 ' The corners are passed in drag order, not sorted. SelectionController calls the
                 ' same camera method with an element's min and max and 4.
-                NetconData.Camera.vmethod_6(_startPoint, _endPoint, 1)
+                NetconData.Camera.FitToBounds(_startPoint, _endPoint, 1)
                 _state = ZoomState.Idle
-                NetconData.NetconModes.method_4()
+                NetconData.NetconModes.ApplyDefaultMode()
             End If
 
         End Sub

@@ -42,7 +42,7 @@ Namespace App.Netcon
              False)
 
 
-            netconDataIn.NetconModes.AddMode(_mode)
+            netconDataIn.NetconModes.RegisterMode(_mode)
         End Sub
 
         ''' <summary>
@@ -67,7 +67,7 @@ Namespace App.Netcon
                 ' First throws on an empty sequence, hence the count check. Only the first
                 ' selected item gets FinishDrag.
                 If NetconData.SelectionManager.SelectedRenderableItems.Count > 0 Then
-                    NetconData.SelectionManager.SelectedRenderableItems.First.FinishDrag(previousPick, currentPick)
+                    NetconData.SelectionManager.SelectedRenderableItems.First.OnDoubleClick(previousPick, currentPick)
                 End If
             End If
         End Sub
@@ -147,9 +147,9 @@ Namespace App.Netcon
                 ' The old hover is cleared on every move, but a new one is found only when no
                 ' button is pressed. During a drag, nothing is highlighted and the cursor is left
                 ' as it was.
-                If NetconData.SelectionManager.HoveredItem IsNot Nothing Then
-                    NetconData.SelectionManager.HoveredItem.HoveringFlag = False
-                    NetconData.SelectionManager.HoveredItem = Nothing
+                If NetconData.SelectionManager.FocusItem IsNot Nothing Then
+                    NetconData.SelectionManager.FocusItem.HoveringFlag = False
+                    NetconData.SelectionManager.FocusItem = Nothing
                 End If
                 If currentPick.Button = MouseButtons.None Then
 
@@ -157,8 +157,8 @@ Namespace App.Netcon
                     If hoverHit IsNot Nothing Then
                         ' Every hit from the octree must be a DiagramElement, or DirectCast throws
                         ' InvalidCastException.
-                        Me.NetconData.SelectionManager.HoveredItem = DirectCast(hoverHit, DiagramElement)
-                        Me.NetconData.SelectionManager.HoveredItem.HoveringFlag = True
+                        Me.NetconData.SelectionManager.FocusItem = DirectCast(hoverHit, DiagramElement)
+                        Me.NetconData.SelectionManager.FocusItem.HoveringFlag = True
                         NetconData.OpenGLView.OpenGLSurface.Cursor = hoverHit.MouseCursor
                     Else
                         NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.Arrow
@@ -209,9 +209,9 @@ Namespace App.Netcon
 
         Public Overrides Sub OnDrop(previousPick As PickInput, currentPick As PickInput)
             If NetconData.NetconModes.CurrentMode.EnumName = Me._mode.EnumName Then
-                If NetconData.SelectionManager.HoveredItem IsNot Nothing Then
-                    NetconData.SelectionManager.HoveredItem.HoveringFlag = False
-                    NetconData.SelectionManager.HoveredItem = Nothing
+                If NetconData.SelectionManager.FocusItem IsNot Nothing Then
+                    NetconData.SelectionManager.FocusItem.HoveringFlag = False
+                    NetconData.SelectionManager.FocusItem = Nothing
                 End If
 
 
@@ -240,8 +240,8 @@ Namespace App.Netcon
                 If currentPick.Button = MouseButtons.None Then
                     Dim dropHit As IPickable = SpatialQueries.FindNearestHit(Me.NetconData.Octree, currentPick)
                     If dropHit IsNot Nothing Then
-                        Me.NetconData.SelectionManager.HoveredItem = DirectCast(dropHit, DiagramElement)
-                        Me.NetconData.SelectionManager.HoveredItem.HoveringFlag = True
+                        Me.NetconData.SelectionManager.FocusItem = DirectCast(dropHit, DiagramElement)
+                        Me.NetconData.SelectionManager.FocusItem.HoveringFlag = True
                         NetconData.OpenGLView.OpenGLSurface.Cursor = dropHit.MouseCursor
                     End If
                 End If
@@ -285,8 +285,8 @@ Namespace App.Netcon
                     ' and visited that many times.
                     updateList.Add(visitor)
                 Else
-                    Dim modelObject = Me.NetconData.GetModelObject(item)
-                    modelObject = Me.NetconData.GetOwningModelObject(modelObject)
+                    Dim modelObject = Me.NetconData.FindXDataNodeItem(item)
+                    modelObject = Me.NetconData.ResolveSelectionTarget(modelObject)
                     If Not Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
 
                         removeList.Add(modelObject)
@@ -405,7 +405,7 @@ Namespace App.Netcon
         Public ReadOnly Property Tooltip As String
             Get
                 If Me._hitItem IsNot Nothing AndAlso Not Me._hitItem.Disposed Then
-                    Return Me._hitItem.GetTooltip(Nothing)
+                    Return Me._hitItem.GetDescription(Nothing)
                 Else
                     Return Me._tooltip
                 End If
@@ -473,7 +473,7 @@ Namespace App.Netcon
              True)
 
 
-            netconDataIn.NetconModes.AddMode(_mode)        'Add the default object mode
+            netconDataIn.NetconModes.RegisterMode(_mode)        'Add the default object mode
             ' This must match the name given to ButtonMode above.
             netconDataIn.NetconModes.DefaultMode = "SELECTION"
         End Sub
@@ -501,7 +501,7 @@ Namespace App.Netcon
                 ' First throws on an empty sequence, hence the count check. Only the first
                 ' selected item gets FinishDrag.
                 If NetconData.SelectionManager.SelectedRenderableItems.Count > 0 Then
-                    NetconData.SelectionManager.SelectedRenderableItems.First.FinishDrag(previousPick, currentPick)
+                    NetconData.SelectionManager.SelectedRenderableItems.First.OnDoubleClick(previousPick, currentPick)
                 End If
             End If
         End Sub
@@ -573,17 +573,17 @@ Namespace App.Netcon
             If NetconData.NetconModes.CurrentMode.EnumName = Me._mode.EnumName Then
                 '//Change the mouse cursor over items
 
-                If NetconData.SelectionManager.HoveredItem IsNot Nothing Then
-                    NetconData.SelectionManager.HoveredItem.HoveringFlag = False
-                    NetconData.SelectionManager.HoveredItem = Nothing
+                If NetconData.SelectionManager.FocusItem IsNot Nothing Then
+                    NetconData.SelectionManager.FocusItem.HoveringFlag = False
+                    NetconData.SelectionManager.FocusItem = Nothing
                 End If
 
                 If currentPick.Button = MouseButtons.None Then
 
                     Dim hoverHit As IPickable = SpatialQueries.FindNearestHit(Me.NetconData.Octree, currentPick)
                     If hoverHit IsNot Nothing Then
-                        Me.NetconData.SelectionManager.HoveredItem = DirectCast(hoverHit, DiagramElement)
-                        Me.NetconData.SelectionManager.HoveredItem.HoveringFlag = True
+                        Me.NetconData.SelectionManager.FocusItem = DirectCast(hoverHit, DiagramElement)
+                        Me.NetconData.SelectionManager.FocusItem.HoveringFlag = True
                         NetconData.OpenGLView.OpenGLSurface.Cursor = hoverHit.MouseCursor
                     Else
                         NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.Arrow
@@ -633,9 +633,9 @@ Namespace App.Netcon
             If NetconData.NetconModes.CurrentMode.EnumName = Me._mode.EnumName Then
 
                 '//Change the mouse cursor over items
-                If NetconData.SelectionManager.HoveredItem IsNot Nothing Then
-                    NetconData.SelectionManager.HoveredItem.HoveringFlag = False
-                    NetconData.SelectionManager.HoveredItem = Nothing
+                If NetconData.SelectionManager.FocusItem IsNot Nothing Then
+                    NetconData.SelectionManager.FocusItem.HoveringFlag = False
+                    NetconData.SelectionManager.FocusItem = Nothing
                 End If
 
                 Dim isTimerRunning As Boolean = False
@@ -664,8 +664,8 @@ Namespace App.Netcon
                 If currentPick.Button = MouseButtons.None Then
                     Dim dropHit As IPickable = SpatialQueries.FindNearestHit(Me.NetconData.Octree, currentPick)
                     If dropHit IsNot Nothing Then
-                        Me.NetconData.SelectionManager.HoveredItem = DirectCast(dropHit, DiagramElement)
-                        Me.NetconData.SelectionManager.HoveredItem.HoveringFlag = True
+                        Me.NetconData.SelectionManager.FocusItem = DirectCast(dropHit, DiagramElement)
+                        Me.NetconData.SelectionManager.FocusItem.HoveringFlag = True
                         NetconData.OpenGLView.OpenGLSurface.Cursor = dropHit.MouseCursor
                     End If
                 End If
@@ -707,8 +707,8 @@ Namespace App.Netcon
                 If visitor IsNot Nothing Then
                     updateList.Add(visitor)
                 Else
-                    Dim modelObject = Me.NetconData.GetModelObject(item)
-                    modelObject = Me.NetconData.GetOwningModelObject(modelObject)
+                    Dim modelObject = Me.NetconData.FindXDataNodeItem(item)
+                    modelObject = Me.NetconData.ResolveSelectionTarget(modelObject)
                     If Not Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
 
                         removeList.Add(modelObject)

@@ -43,7 +43,7 @@ Namespace App.Netcon
         Private Function GetElements(activeElements As ICollection(Of ActiveElement)) As ICollection(Of DiagramElement)
             Dim result As New List(Of DiagramElement)
             For Each activeElement As ActiveElement In activeElements
-                Dim found As List(Of DiagramElement) = _netconData.vmethod_4(activeElement.DataNode)
+                Dim found As List(Of DiagramElement) = _netconData.FindViewElements(activeElement.DataNode)
                 If found.Count > 0 Then
                     result.AddRange(found)
                 End If
@@ -58,7 +58,7 @@ Namespace App.Netcon
         Private Function GetActiveElements(elements As ICollection(Of DiagramElement)) As ICollection(Of ActiveElement)
             Dim result As New List(Of ActiveElement)
             For Each element As DiagramElement In elements
-                Dim modelObject As IModelObject = _netconData.vmethod_5(element)
+                Dim modelObject As IModelObject = _netconData.FindXDataNodeItem(element)
                 If modelObject IsNot Nothing Then
                     If modelObject.Schema.VisibleInDataOutline Then
                         Dim activeElement As New ActiveElement(_netconData.DataFile, modelObject, False)
@@ -77,7 +77,7 @@ Namespace App.Netcon
             If replace Then
                 For Each element As DiagramElement In _items
                     If Not elements.Contains(element) Then
-                        element.imethod_2()
+                        element.DeselectElement()
                     End If
                 Next
                 _items.Clear()
@@ -87,7 +87,7 @@ Namespace App.Netcon
                     If element Is Nothing Then
                         Continue For
                     End If
-                    element.imethod_1(selectFlag)
+                    element.SelectElement(selectFlag)
                     _items.Add(element)
                 End If
             Next
@@ -124,9 +124,9 @@ Namespace App.Netcon
                 ' used, and bounds with min and max both at the origin are skipped.
                 If _netconData.Camera.AlwaysSyncWithSelectedDataItem AndAlso elements.Count > 0 AndAlso Not (TypeOf sender Is SelectionController Or TypeOf sender Is NetconDataBase Or sender Is Nothing) Then
                     Dim element As DiagramElement = elements.First()
-                    _netconData.OpenGLView.method_0(False)
+                    _netconData.OpenGLView.InitializeView(False)
                     If Not (element.CollisionObject.min.Length() = 0 And element.CollisionObject.max.Length() = 0) Then
-                        _netconData.Camera.vmethod_6(element.CollisionObject.min, element.CollisionObject.max, 4)
+                        _netconData.Camera.FitToBounds(element.CollisionObject.min, element.CollisionObject.max, 4)
                     End If
                 End If
                 AppState.StatusManager.method_1()
@@ -138,7 +138,7 @@ Namespace App.Netcon
         ''' </summary>
         Public Sub ClearSelection()
             For Each item As DiagramElement In _items
-                item.imethod_2()
+                item.DeselectElement()
             Next
             _items.Clear()
         End Sub

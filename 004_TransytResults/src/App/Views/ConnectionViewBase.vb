@@ -49,8 +49,8 @@ Friend MustInherit Class ConnectionViewBase
         _netconData = viewDataIn
 
         ' Link this view to its data
-        class557_0.method_0(Me._boundingQuad)
-        Me.bool_4 = False
+        CollisionObject.AddShape(Me._boundingQuad)
+        Me._valid = False
 
     End Sub
 
@@ -72,7 +72,7 @@ Friend MustInherit Class ConnectionViewBase
     ''' Implemented in <see cref="LocalConnectionView.GetEndPosition"/>
     ''' </summary>
     Public MustOverride Function GetEndPosition() As Vector3D
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
         Dim entryCentre As Vector3D = Me.GetStartPosition
         ' The ends are cached so that Draw can tell when either one has moved.
         Me.cachedStartPosition = entryCentre
@@ -86,11 +86,11 @@ Friend MustInherit Class ConnectionViewBase
         Dim down As Vector3D = entryToExit.Cross(New Vector3D(0, 0, 1)).Normalized()
         Dim offset As Double = NetconDataTransyt.GraphicsOptionsTransyt.double_8
 
-        _boundingQuad.vector3D_0 = Vector3D.Subtract(Vector3D.Add(entryCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.vector3D_1 = Vector3D.Subtract((Vector3D.Subtract(entryCentre, Vector3D.Scale(down, offset))), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.vector3D_2 = Vector3D.Add(Vector3D.Subtract(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
-        _boundingQuad.vector3D_3 = Vector3D.Add(Vector3D.Add(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
-        class557_0.method_4()
+        _boundingQuad.p1 = Vector3D.Subtract(Vector3D.Add(entryCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
+        _boundingQuad.p2 = Vector3D.Subtract((Vector3D.Subtract(entryCentre, Vector3D.Scale(down, offset))), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
+        _boundingQuad.p3 = Vector3D.Add(Vector3D.Subtract(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
+        _boundingQuad.p4 = Vector3D.Add(Vector3D.Add(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
+        CollisionObject.RecalculateBounds()
     End Sub
 
     Protected Overrides Sub Draw()
@@ -119,7 +119,7 @@ Friend MustInherit Class ConnectionViewBase
 
             Dim bendWidth1 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_8.Value
             Dim colour1 As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_3.Value
-            If (Me.method_4(1)) Then
+            If (Me.HasState(1)) Then
                 colour1 = colour1.BlendWithWhite()
             End If
             colour1.ApplyGlColorWithAlpha(1)
@@ -173,7 +173,7 @@ Friend MustInherit Class ConnectionViewBase
                 GeometryRenderer.DrawTriangle(Vector3D.Add(tipBase, Vector3D.ScaleByInt(Vector3D.Scale(along, bendWidth2), 3)), wingB, wingA)
             Next
 
-            If Me.method_4(0) Then
+            If Me.HasState(0) Then
                 BendArrowRenderer.DrawThickSegment(Me.SelectionColour, startPos, endPos, 2.0, Me.NetconData.Camera)
             End If
         End If
@@ -195,7 +195,7 @@ Friend MustInherit Class ConnectionViewBase
 
     Protected MustOverride Sub ShowContextMenu(ByVal pick As PickInput)
 
-    Public Overrides Sub HandleContextClick(ByVal previousPick As PickInput, ByVal currentPick As PickInput)
+    Public Overrides Sub OnMouseUp(ByVal previousPick As PickInput, ByVal currentPick As PickInput)
 
         ' Only a right click on a selected connection opens its menu.
         If currentPick.Button = MouseButtons.Right And Me.HitSelected Then

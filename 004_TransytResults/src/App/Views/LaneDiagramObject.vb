@@ -105,7 +105,7 @@ Partial Public Class LaneDiagramObject
         _animator = New LaneQueueTracker(Me.lane.xDataNodeItemLane, _netconDataTransyt.DataFileTransyt.LastRunLaneAnalysisResults, "", "", "")
     End Sub
     'Class-specific methods
-    Protected Overrides Sub ReleaseResources()
+    Protected Overrides Sub ClearReferences()
         _trs = Nothing
         _netconDataTransyt = Nothing
         If _line IsNot Nothing Then
@@ -115,7 +115,7 @@ Partial Public Class LaneDiagramObject
         _line = Nothing
     End Sub
 
-    Protected Overrides Sub OnDetached()
+    Protected Overrides Sub DrawOverlay()
 
     End Sub
 
@@ -124,7 +124,7 @@ Partial Public Class LaneDiagramObject
     ''' </summary>
     Private Sub Line_BendRecalculateCollisionModel(FrameworkModelMapping As NetconBend, bend As BoundingCircle) Handles _line.BendRecalculateCollisionModel
         With bend
-            .vector3D_0 = FrameworkModelMapping.Bend.Position.Value
+            .sphereCenter = FrameworkModelMapping.Bend.Position.Value
             .Radius = 0
         End With
     End Sub
@@ -135,7 +135,7 @@ Partial Public Class LaneDiagramObject
     ''' for the current bends or the dictionary indexer throws KeyNotFoundException. Clearing first
     ''' keeps Add from failing on a bend already stored.
     ''' </summary>
-    Protected Overrides Sub RebuildBendCorners()
+    Protected Overrides Sub ComputeLayout()
         _cornersByBend.Clear()
 
         For Each bendInternal As NetconBend In _line.Bends
@@ -188,19 +188,19 @@ Partial Public Class LaneDiagramObject
             End If
         Next
     End Sub
-    Protected Overrides Sub RefreshDisplay()
-        _line.vmethod_0()
+    Protected Overrides Sub DrawDisplayList2D()
+        _line.Render()
     End Sub
     Public Sub UpdateLine()
         _line.Render2D()
     End Sub
-    Protected Overrides Sub OnInitialise()
+    Protected Overrides Sub UpdateCollisionBounds()
 
     End Sub
-    Protected Overrides Sub UpdateLineState()
+    Protected Overrides Sub DrawOverlay3D()
         _line.Render3D()
     End Sub
-    Protected Overrides Sub OnUpdate()
+    Protected Overrides Sub DrawDisplayList3D()
 
     End Sub
 
@@ -274,10 +274,10 @@ Partial Public Class LaneDiagramObject
     ''' </summary>
     Private Sub Line_SegmentRecalculateCollisionModel(FrameworkModelMapping As NetconLineSegment, segment As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
         Dim pnt As Vector3D() = GetSegmentCorners(FrameworkModelMapping, ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 0), ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 1))
-        segment.vector3D_0 = pnt(0)
-        segment.vector3D_1 = pnt(1)
-        segment.vector3D_2 = pnt(2)
-        segment.vector3D_3 = pnt(3)
+        segment.p1 = pnt(0)
+        segment.p2 = pnt(1)
+        segment.p3 = pnt(2)
+        segment.p4 = pnt(3)
     End Sub
 
     Private Sub Line_SegmentRender2D(FrameworkModelMapping As NetconLineSegment) Handles _line.SegmentRender2D
@@ -400,7 +400,7 @@ Partial Public Class LaneDiagramObject
             Exit Sub
         End If
         Dim colourForeground As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        If Parent.method_4(1, Nothing) Then
+        If Parent.HasState(1, Nothing) Then
             colourForeground = colourForeground.BlendWithWhite()
         End If
 
@@ -445,7 +445,7 @@ Partial Public Class LaneDiagramObject
                 col = lane.ParentTrafficstream.Colour.BlendWithWhite(50.0)
             End If
 
-            If Parent.method_4(1, Nothing) Then
+            If Parent.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
             End If
         End If
@@ -475,7 +475,7 @@ Partial Public Class LaneDiagramObject
         End If
 
         Dim colourline As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        If Parent.method_4(1, Nothing) Then
+        If Parent.HasState(1, Nothing) Then
             colourline = colourline.BlendWithWhite()
         End If
 
@@ -739,7 +739,7 @@ Partial Public Class LaneDiagramObject
     ''' on the line's first and last segments, as the lane face outline does.
     ''' </summary>
     Private Sub RenderSelection(FrameworkModelMapping As NetconLineSegment)
-        If FrameworkModelMapping.method_4(0, Nothing) Then
+        If FrameworkModelMapping.HasState(0, Nothing) Then
             Dim lineWidth As Double = 1.5
             BendArrowRenderer.DrawThickSegment(SelectionColour, _cornersByBend(FrameworkModelMapping.EndBend).PositionStart, _cornersByBend(FrameworkModelMapping.StartBend).PositionStart, lineWidth, NetconData.Camera)
             BendArrowRenderer.DrawThickSegment(SelectionColour, _cornersByBend(FrameworkModelMapping.EndBend).PositionEnd, _cornersByBend(FrameworkModelMapping.StartBend).PositionEnd, lineWidth, NetconData.Camera)
@@ -779,7 +779,7 @@ Partial Public Class LaneDiagramObject
         perpendicular = perpendicular.Normalized()
         ' Arrows start in the middle of the lane, a little back from the stop line
         Dim arrowStart As Vector3D = Vector3D.Subtract(Vector3D.Add(cornerStart, Vector3D.DivideByInt(Vector3D.Subtract(cornerEnd, cornerStart), 2)), Vector3D.ScaleByInt(ParentTrafficstream.line.EndBend.StartSegment.VectorDirection, 5))
-        If method_4(1, Nothing) Then
+        If HasState(1, Nothing) Then
             colourArrow = colourArrow.BlendWithWhite()
         End If
         colourArrow.ApplyGlColorWithAlpha(1.0)
@@ -990,7 +990,7 @@ Partial Public Class LaneDiagramObject
         mnuArmSeg.Items.Add(frmToolbar.mnuAddToExistingCollection)
         mnuArmSeg.Tag = FrameworkModelMapping
 
-        NetconData.ContextMenu.method_0(mnuArmSeg)
+        NetconData.ContextMenu.SetPendingContextMenu(mnuArmSeg)
     End Sub
 
 End Class

@@ -91,7 +91,7 @@ Friend Class LocalConnectionView
         Me._pedestrianCrossing = Nothing
 
     End Sub
-    Protected Overrides Sub UpdateLayout()
+    Protected Overrides Sub ComputeLayout()
 
         'Nothing needed
 
@@ -106,7 +106,7 @@ Friend Class LocalConnectionView
             .ctxODConnectionRemove.Text = String.Format(Localisation.Translator.Translate("Remove {0} from Local Location {1}-{2}"), Me.GetDisplayName, Me.ParentLocalLocation.ParentLocalMatrix.Matrix.ID, Me.ParentLocalLocation.Location.ID)
 
             .ctxODConnection.Tag = Me
-            Me.NetconData.ContextMenu.method_0(.ctxODConnection)
+            Me.NetconData.ContextMenu.SetPendingContextMenu(.ctxODConnection)
 
         End With
 

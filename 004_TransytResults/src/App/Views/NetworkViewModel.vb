@@ -319,8 +319,8 @@ Namespace App.Views
         ''' Nothing, so each loop must stay ahead of the line that clears its field. A second call
         ''' would meet Nothing fields and throw NullReferenceException.
         ''' </summary>
-        Protected Overrides Sub ReleaseResources()
-            MyBase.ReleaseResources()
+        Protected Overrides Sub ClearReferences()
+            MyBase.ClearReferences()
             _Parent = Nothing
             For Each vo As TrafficNodeDisplay In TrafficNodes
                 vo.Dispose()
@@ -373,14 +373,14 @@ Namespace App.Views
             _models3D = Nothing
         End Sub
 
-        Protected Overrides Sub OnAfterLoad()
+        Protected Overrides Sub UpdateCollisionBounds()
         End Sub
 
         ''' <summary>
         ''' Signal controller colours are reset to their defaults first, so the highlighter starts
         ''' from a clean state rather than from the previous mode's colours.
         ''' </summary>
-        Protected Overrides Sub ApplyHighlighting()
+        Protected Overrides Sub ComputeLayout()
             UpdateSignalControllers()
             ' Option1, Option2 and Option3 select the bus, pedestrian and tram highlighters, and
             ' the zero value selects the normal highlighter. Any other value applies no
@@ -418,7 +418,7 @@ Namespace App.Views
         ''' </summary>
         Protected Overrides Sub DrawOverlay()
             For Each vo As TrafficNodeDisplay In TrafficNodes
-                vo.Refresh()
+                vo.Render()
             Next
             For Each vo As ViewObjectArm In Arms
                 vo.Refresh()
@@ -426,14 +426,14 @@ Namespace App.Views
                 For Each stream As ViewObjectTrafficStream In vo.TrafficStreams
                     'refresh lanes
                     For Each lane As LaneDiagramObject In stream.lanes
-                        lane.Refresh()
+                        lane.Render()
                     Next
-                    stream.Refresh()
+                    stream.Render()
                     For Each lane As LaneDiagramObject In stream.lanes
                         lane.UpdateLine()
                     Next
                     For Each flare As TrafficStreamFlareView In stream.flares
-                        flare.Refresh()
+                        flare.Render()
                     Next
                 Next
             Next
@@ -497,7 +497,7 @@ Namespace App.Views
 
             ' The scale bar is refreshed only when the scale setting is switched on.
             If CType(NetconData, TransytNetconView).GraphicsOptionsTransyt.ScaleSetting.Value = True Then
-                Me.Scale.Refresh()
+                Me.Scale.Render()
             End If
 
             For Each vo As DiagramRendering.ModelView In Models

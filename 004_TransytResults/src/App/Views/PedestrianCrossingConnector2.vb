@@ -96,7 +96,7 @@ Public Class PedestrianCrossingConnector2
 
         ' UpdateGeometry changes this same BoundingQuad instance in place, so the field must not
         ' be replaced with a new object.
-        Me.class557_0.method_0(Me._boundingQuad)
+        Me.CollisionObject.AddShape(Me._boundingQuad)
     End Sub
 
     Public Sub SetCrossings(crossingA As PedestrianCrossingView, crossingB As PedestrianCrossingView)
@@ -108,8 +108,8 @@ Public Class PedestrianCrossingConnector2
     ''' Calls the base reset first, then clears both crossings, after which GetEndPoints uses its
     ''' fallback points.
     ''' </summary>
-    Protected Overrides Sub ResetCrossings()
-        MyBase.ResetCrossings()
+    Protected Overrides Sub ClearReferences()
+        MyBase.ClearReferences()
         Me._crossingA = Nothing
         Me._crossingB = Nothing
     End Sub
@@ -118,7 +118,7 @@ Public Class PedestrianCrossingConnector2
     ''' The up vector is the unit direction turned a quarter-turn in the XY plane by crossing with
     ''' +Z.
     ''' </summary>
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
         Dim ls As Tuple(Of Vector3D, Vector3D) = GetEndPoints()
         Dim start As Vector3D = ls.Item1
         Dim [end] As Vector3D = ls.Item2
@@ -129,15 +129,15 @@ Public Class PedestrianCrossingConnector2
         ' The pick quad extends four line separations to each side, wider than the drawn strip's
         ' half separation. For example, a separation of 0.5 gives a band 4 units wide around a
         ' 0.5-wide strip.
-        _boundingQuad.vector3D_0 = Vector3D.Subtract([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.vector3D_1 = Vector3D.Add([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.vector3D_2 = Vector3D.Add(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.vector3D_3 = Vector3D.Subtract(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.p1 = Vector3D.Subtract([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.p2 = Vector3D.Add([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.p3 = Vector3D.Add(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.p4 = Vector3D.Subtract(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
 
-        class557_0.method_4()
+        CollisionObject.RecalculateBounds()
     End Sub
 
-    Protected Overrides Sub OnDisposeDrawing()
+    Protected Overrides Sub ComputeLayout()
     End Sub
 
     ''' <summary>
@@ -196,8 +196,8 @@ Public Class PedestrianCrossingConnector2
         End If
     End Function
 
-    Protected Overrides Sub DrawConnector()
-        MyBase.DrawConnector()
+    Protected Overrides Sub DrawDisplayList2D()
+        MyBase.DrawDisplayList2D()
 
         ' Samples follow the data connector's crossings, not the views passed to SetCrossings. A
         ' sample can therefore exist while GetEndPoints is still using its fallback points.
@@ -236,7 +236,7 @@ Public Class PedestrianCrossingConnector2
         If Not MyBase.NetconData.GraphicsOptions.OptShowBackground = BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
             If NetconDataTransyt.GraphicsOptionsTransyt.ShowMarkedOverlay.Value Then
                 Dim markedOverlayFillColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.MarkedOverlayFillColour.Value
-                If method_4(1, Nothing) Then
+                If HasState(1, Nothing) Then
                     markedOverlayFillColour = markedOverlayFillColour.BlendWithWhite()
                 End If
                 markedOverlayFillColour.ApplyGlColorWithAlpha(1)
@@ -252,15 +252,15 @@ Public Class PedestrianCrossingConnector2
             End If
         End If
 
-        If Me.method_4(0, Nothing) Then
+        If Me.HasState(0, Nothing) Then
             BendArrowRenderer.DrawThickSegment(MyBase.SelectionColour, start, [end], 2, MyBase.NetconData.Camera)
         End If
 
         If Me._flowSampleA IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingAFillColoursOverlayProperty.Value, ls, Me._flowSampleA, 1.0, False, True, Me.method_4(1, Nothing), False)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingAFillColoursOverlayProperty.Value, ls, Me._flowSampleA, 1.0, False, True, Me.HasState(1, Nothing), False)
         End If
         If Me._flowSampleB IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingAFillColoursOverlayProperty.Value, ls, Me._flowSampleB, 1.0, False, False, Me.method_4(1, Nothing), False)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingAFillColoursOverlayProperty.Value, ls, Me._flowSampleB, 1.0, False, False, Me.HasState(1, Nothing), False)
         End If
 
         DrawClearanceMarkings()
@@ -277,16 +277,16 @@ Public Class PedestrianCrossingConnector2
         ' Reuses the samples stored by DrawConnector, so DrawOverlay shows whatever that method
         ' last sampled.
         If Me._flowSampleA IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingBFillColoursOverlayProperty.Value, ls, Me._flowSampleA, 1.0, False, True, Me.method_4(1, Nothing), True)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingBFillColoursOverlayProperty.Value, ls, Me._flowSampleA, 1.0, False, True, Me.HasState(1, Nothing), True)
         End If
 
         If Me._flowSampleB IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingBFillColoursOverlayProperty.Value, ls, Me._flowSampleB, 1.0, False, False, Me.method_4(1, Nothing), True)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingBFillColoursOverlayProperty.Value, ls, Me._flowSampleB, 1.0, False, False, Me.HasState(1, Nothing), True)
         End If
 
     End Sub
 
-    Protected Overrides Sub OnSelectionReset()
+    Protected Overrides Sub DrawDisplayList3D()
     End Sub
 
     Private Sub RenderSegment2D(segment As NetconLineSegment)
@@ -297,7 +297,7 @@ Public Class PedestrianCrossingConnector2
 
         If NetconDataTransyt.GraphicsOptionsTransyt.ShowMarkedOverlay.Value Then
             Dim markedOverlayFillColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.MarkedOverlayFillColour.Value
-            If method_4(1, Nothing) Then
+            If HasState(1, Nothing) Then
                 markedOverlayFillColour = markedOverlayFillColour.BlendWithWhite()
             End If
             markedOverlayFillColour.ApplyGlColorWithAlpha(1)
@@ -370,7 +370,7 @@ Public Class PedestrianCrossingConnector2
         Dim vUpLeft As Vector3D = Vector3D.Add(vStart, vUp)
 
         Dim outlineStyle As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.PreviewTurnLineStyle.Value
-        If Me.method_4(1, Nothing) Then
+        If Me.HasState(1, Nothing) Then
             outlineStyle = outlineStyle.BlendWithWhite()
         End If
         outlineStyle.ApplyGlColorWithAlpha(1)
@@ -392,7 +392,7 @@ Public Class PedestrianCrossingConnector2
                     severity = issue.SeverityValue
                 End If
                 Dim boxFillColour As Colour = FileValidator.GetSeverityStyle(severity)
-                If Me.method_4(1, Nothing) Then
+                If Me.HasState(1, Nothing) Then
                     boxFillColour = boxFillColour.BlendWithWhite()
                 End If
                 boxFillColour.ApplyGlColorWithAlpha(dbHeight)
@@ -414,7 +414,7 @@ Public Class PedestrianCrossingConnector2
     End Sub
 
     Protected Overridable Sub DrawSelectedSegment(segment As NetconLineSegment)
-        If segment.method_4(0, Nothing) Then
+        If segment.HasState(0, Nothing) Then
             BendArrowRenderer.DrawThickSegment(MyBase.SelectionColour, segment.VertexStart, segment.VertexEnd, 2, MyBase.NetconData.Camera)
         End If
     End Sub
@@ -423,7 +423,7 @@ Public Class PedestrianCrossingConnector2
         Return True
     End Function
 
-    Protected Overrides Sub OnBeforeDraw()
+    Protected Overrides Sub DrawOverlay3D()
     End Sub
 
     ''' <summary>
@@ -472,7 +472,7 @@ Public Class PedestrianCrossingConnector2
             ' The menu's Tag is set before the menu is shown, so its handlers act on this
             ' connector.
             m_oPedestrianCrossingConnectorContextMenuStrip.Tag = Me
-            NetconData.ContextMenu.method_0(m_oPedestrianCrossingConnectorContextMenuStrip)
+            NetconData.ContextMenu.SetPendingContextMenu(m_oPedestrianCrossingConnectorContextMenuStrip)
         End If
 
     End Sub
@@ -566,7 +566,7 @@ Public Class PedestrianCrossingConnector2
         Dim upDirection As Vector3D = Vector3D.Subtract(ls.Item2, ls.Item1).Normalized().Cross(New Vector3D(0, 0, 1))
 
         Dim outlineColour As New Colour(0.0, 0.0, 0.0, 1.0, Colour.ColourSpace.OpenGl)
-        If Me.method_4(1, Nothing) Then
+        If Me.HasState(1, Nothing) Then
             fillColour = fillColour.BlendWithWhite()
             outlineColour = outlineColour.BlendWithWhite()
         End If
@@ -628,7 +628,7 @@ Public Class PedestrianCrossingConnector2
 
     End Function
 
-    Public Overrides Function GetLabel(Optional oRecalculateFrom As DiagramElement = Nothing) As String
+    Public Overrides Function GetDescription(Optional oRecalculateFrom As DiagramElement = Nothing) As String
         ' The template is translated with {0} still in it, and the index is inserted after
         ' translation.
         Return "" & String.Format(Translator.Translate("Pedestrian Crossing Connector {0}"), Connection.Index)

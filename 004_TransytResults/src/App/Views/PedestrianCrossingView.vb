@@ -169,10 +169,10 @@ Public Class PedestrianCrossingView
 #Region "Disposal"
 
     ''' <inheritdoc/>
-    Protected Overrides Sub ReleaseResources()
+    Protected Overrides Sub ClearReferences()
         ' The base release runs first. Afterwards _connectors is Nothing, so Connectors must not
         ' be read once resources are released.
-        MyBase.ReleaseResources()
+        MyBase.ClearReferences()
 
         If (_line IsNot Nothing) Then
             _line.Dispose()
@@ -207,7 +207,7 @@ Public Class PedestrianCrossingView
         Dim startY As Double = Math.Min(startPos.y, endPos.y)
         Dim endY As Double = Math.Max(startPos.y, endPos.y)
 
-        Me.CollisionObject.SetMinMaxRectangularBoundaries(New Vector3D(startX, startY, 0), New Vector3D(endX, endY, 0))
+        Me.CollisionObject.SetBounds(New Vector3D(startX, startY, 0), New Vector3D(endX, endY, 0))
 
     End Sub
 
@@ -215,7 +215,7 @@ Public Class PedestrianCrossingView
 
 #Region "Rendering"
 
-    Protected Overrides Sub OnAfterMove()
+    Protected Overrides Sub ComputeLayout()
     End Sub
 
     ''' <summary>
@@ -228,7 +228,7 @@ Public Class PedestrianCrossingView
 
         OpenGL.GL.GLBlendFunc(OpenGL.GL.gl_SRC_ALPHA, OpenGL.GL.gl_ONE_MINUS_SRC_ALPHA)
 
-        If Me.HasFlag(1, Nothing) Then
+        If Me.HasState(1, Nothing) Then
             color = color.BlendWithWhite()
         End If
 
@@ -254,11 +254,11 @@ Public Class PedestrianCrossingView
         OpenGL.GL.GLEnd()
     End Sub
 
-    Protected Overrides Sub PrepareLineDisplay()
+    Protected Overrides Sub DrawDisplayList2D()
         _line.RenderBothEnds()
     End Sub
 
-    Protected Overrides Sub Render2D()
+    Protected Overrides Sub DrawOverlay()
         If ControllerStream IsNot Nothing Then
             ' And binds tighter than Or here. The flash is drawn when cones are on, or when the
             ' stream is selected while signal boxes are off.
@@ -281,16 +281,16 @@ Public Class PedestrianCrossingView
         ' below are drawn.
         If (NetconDataTransyt.GraphicsOptionsTransyt.NodeSelectionMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
             If Crossing.GetEndStatus() = Status.Red Then
-                Me.SetFlag(4)
+                Me.ClearState(4)
             Else
-                Me.ClearFlag(4, False, 0)
+                Me.SetState(4, False, 0)
             End If
         End If
 
         _line.Render2D()
 
         ''add an animated arrow graphic to the logical link
-        If HasFlag(4, Nothing) Then
+        If HasState(4, Nothing) Then
             ' FlashTimeTotal is a distance along the line that grows by five times the heartbeat
             ' delta each frame and wraps at the line's graphical length.
             Dim s As Double = Crossing.Line.GraphicalLength
@@ -312,7 +312,7 @@ Public Class PedestrianCrossingView
 
     End Sub
 
-    Protected Overrides Sub RenderOverlay2D()
+    Protected Overrides Sub DrawOverlay3D()
         _line.Render3D()
     End Sub
 
@@ -321,7 +321,7 @@ Public Class PedestrianCrossingView
     ''' </summary>
     Public Sub UpdateOverlays()
         ' Overlays are skipped while flag 1 is set; elsewhere that flag blends colours with white.
-        If Not HasFlag(1, Nothing) Then
+        If Not HasState(1, Nothing) Then
 
             ''update the pedestrian model with the current details
             If ctrlPedDft IsNot Nothing Then
@@ -470,7 +470,7 @@ Public Class PedestrianCrossingView
         End If
     End Sub
 
-    Protected Overrides Sub Render3D()
+    Protected Overrides Sub DrawDisplayList3D()
         _line.RenderOverlay3D()
     End Sub
 
@@ -589,7 +589,7 @@ Public Class PedestrianCrossingView
     End Sub
 
     Private Sub _line_BendRecalculateCollisionModel(elem As NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
-        sphere.Centre = elem.Bend.Position.Value
+        sphere.sphereCenter = elem.Bend.Position.Value
         sphere.Radius = NetconData.GraphicsOptions.DefaultCollisionRadius
         ' Bend picking is turned off while bend handles are shown and on while they are hidden.
         elem.CollisionObject.IsEnabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
@@ -738,9 +738,9 @@ Public Class PedestrianCrossingView
 
         ' The pick rectangle runs the segment's length, and its half width is taken from
         ' LowQueueThreshold.
-        rect.Corner1 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Corner2 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Corner3 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.p2 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.p3 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.p4 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
         rect.Corner4 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
     End Sub
 
@@ -899,7 +899,7 @@ Public Class PedestrianCrossingView
             colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
         End If
 
-        If (seg.HasFlag(1, Nothing)) Then
+        If (seg.HasState(1, Nothing)) Then
             colour = colour.BlendWithWhite()
         End If
 
@@ -976,7 +976,7 @@ Public Class PedestrianCrossingView
     End Sub
 
     Private Sub DrawSegmentSelection(seg As NetconLineSegment)
-        If seg.HasFlag(0, Nothing) Then
+        If seg.HasState(0, Nothing) Then
             BendArrowRenderer.DrawThickSegment(SelectionColour, seg.VertexStart, seg.VertexEnd, 2.0, NetconData.Camera)
         End If
     End Sub
@@ -1001,7 +1001,7 @@ Public Class PedestrianCrossingView
             End If
 
             If signalColour IsNot Nothing Then
-                If (seg.HasFlag(1, Nothing)) Then
+                If (seg.HasState(1, Nothing)) Then
                     signalColour = signalColour.BlendWithWhite()
                 End If
 
@@ -1161,7 +1161,7 @@ Public Class PedestrianCrossingView
         Dim corner4 As Vector3D = Vector3D.Add(position, Vector3D.Scale(direction, depth))
         Dim borderColour As New Colour(0, 0, 0, 1, Colour.ColourSpace.OpenGl)
 
-        If HasFlag(1, Nothing) Then
+        If HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
             borderColour = borderColour.BlendWithWhite()
         End If
@@ -1317,7 +1317,7 @@ Public Class PedestrianCrossingView
 
     Private Sub DrawLengthBar(seg As NetconLineSegment, colour As Colour, startOffset As Double, endOffset As Double, startWidth As Double, endWidth As Double, startFraction As Double, endFraction As Double, reverse As Boolean)
         Dim borderColour As New Colour(0, 0, 0, 1, Colour.ColourSpace.OpenGl)
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
             borderColour = borderColour.BlendWithWhite()
         End If
@@ -1370,7 +1370,7 @@ Public Class PedestrianCrossingView
         OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(seg.TextAngle) - 90, 0, 0, 1)
         OpenGL.GL.GLTranslated(thickness * 1.5 * seg.TextFlip, 0, 0)
         Dim colour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
         End If
         colour.ApplyGlColorWithAlpha(1)
@@ -1417,7 +1417,7 @@ Public Class PedestrianCrossingView
             col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
             Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.IdTextSize.Value
 
-            If seg.HasFlag(1, Nothing) Then
+            If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
             End If
 
@@ -1436,7 +1436,7 @@ Public Class PedestrianCrossingView
             col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
             Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NameTextSize.Value
 
-            If seg.HasFlag(1, Nothing) Then
+            If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
             End If
 
@@ -1536,7 +1536,7 @@ Public Class PedestrianCrossingView
         alignment = 1
         ' When the camera sees the arrow pointing away from positive z, the text is turned 180
         ' degrees and its alignment flipped so it stays readable.
-        If Not NetconDataTransyt.Camera.IsRotatedToPositiveZ(direction) Then
+        If Not NetconDataTransyt.Camera.IsFacing(direction) Then
             angle -= 180
             alignment = -1
         End If
@@ -1572,7 +1572,7 @@ Public Class PedestrianCrossingView
         ' The default alignment is the reverse of the traffic arrow's, because this label sits
         ' past the head rather than before the tail.
         Dim alignment As Integer = -1
-        If Not NetconDataTransyt.Camera.IsRotatedToPositiveZ(direction) Then
+        If Not NetconDataTransyt.Camera.IsFacing(direction) Then
             angle -= 180
             alignment = 1
         End If
@@ -1592,7 +1592,7 @@ Public Class PedestrianCrossingView
         OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(seg.TextAngle) - 90, 0, 0, 1)
         OpenGL.GL.GLTranslated(-thickness * 1.5 * seg.TextFlip, 0, 0)
         Dim colour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
         End If
         colour.ApplyGlColorWithAlpha(1)
@@ -1606,7 +1606,7 @@ Public Class PedestrianCrossingView
     Private Sub DrawOverlayBox(seg As NetconLineSegment)
         Dim boxColour As Colour = CellOverlayRenderer.GetOverlayColour(NetconDataTransyt, Crossing.XDataNodeItem)
         If boxColour IsNot Nothing Then
-            If seg.HasFlag(1, Nothing) Then
+            If seg.HasState(1, Nothing) Then
                 boxColour = boxColour.BlendWithWhite()
             End If
             boxColour.ApplyGlColor()
@@ -1648,12 +1648,12 @@ Public Class PedestrianCrossingView
         ' from it.
         Dim size As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignWidth.Value * 3
         Dim markerColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianMarkingColour.Value
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             markerColour = markerColour.BlendWithWhite()
         End If
 
         Dim borderColour As New Colour(0, 0, 0)
-        If HasFlag(1, Nothing) Then
+        If HasState(1, Nothing) Then
             borderColour = borderColour.BlendWithWhite()
         End If
 
@@ -1795,7 +1795,7 @@ Public Class PedestrianCrossingView
             End If
 
             If signalColour IsNot Nothing Then
-                If HasFlag(1, Nothing) Then
+                If HasState(1, Nothing) Then
                     signalColour = signalColour.BlendWithWhite()
                 End If
                 signalColour.ApplyGlColorWithAlpha(1)

@@ -61,7 +61,7 @@ Namespace App.Views
 
 #Region " Overridden from ViewObjectBase "
 
-        Protected Overrides Sub DrawLabel()
+        Protected Overrides Sub DrawDisplayList3D()
             If _visible Then
                 NetconDataTransyt.GraphicsOptionsFileTransyt.LabelBarColour.Value.ApplyGlColor()
 
@@ -96,14 +96,14 @@ Namespace App.Views
             End If
         End Sub
 
-        Protected Overrides Sub OnUnload()
+        Protected Overrides Sub DrawOverlay3D()
             ' Dont do anything because links are common objects...
         End Sub
 
-        Protected Overrides Sub DrawStopline()
+        Protected Overrides Sub DrawDisplayList2D()
             ' Bounding volumes are disabled while the stopline is hidden, so a hidden stopline is
             ' not hit.
-            _boundingVolumes.IsDisabled = Not _visible
+            CollisionObject.IsDisabled = Not _visible
 
             If _visible Then
                 Dim foregroundSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.TextSize.Value
@@ -119,11 +119,11 @@ Namespace App.Views
                 End If
 
                 ' State 1 blends both the stopline colour and the foreground colour with white.
-                If IsInState(1) Then
+                If HasState(1) Then
                     stoplineColour = stoplineColour.BlendWithWhite()
                 End If
 
-                If IsInState(1) Then
+                If HasState(1) Then
                     foregroundColour = foregroundColour.BlendWithWhite()
                 End If
 
@@ -159,7 +159,7 @@ Namespace App.Views
                 End If
 
                 ' Labels are not drawn in state 1, even when ShowStoplineLabels is on.
-                If Not IsInState(1) AndAlso NetconDataTransyt.GraphicsOptionsFileTransyt.ShowStoplineLabels.Value Then
+                If Not HasState(1) AndAlso NetconDataTransyt.GraphicsOptionsFileTransyt.ShowStoplineLabels.Value Then
                     foregroundColour.ApplyGlColorWithAlpha(1)
 
                     GL.GLPushMatrix()
@@ -175,7 +175,7 @@ Namespace App.Views
             End If
         End Sub
 
-        Protected Overrides Sub DrawHighlights()
+        Protected Overrides Sub DrawOverlay()
             If NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplines.Value Then
                 ' The stream outline is drawn first, so the selection outline lands on top of it.
                 DrawStreamOutline()
@@ -185,7 +185,7 @@ Namespace App.Views
         End Sub
 
         Private Sub DrawSelectionOutline()
-            If IsInState(0) Then
+            If HasState(0) Then
                 Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
                 ' The outline is 2 units wider than the stopline, so it shows around it.
                 BendArrowRenderer.DrawThickPolyline(_outline, SelectionColour, 2 + stopLineSize, NetconData.Camera)
@@ -199,7 +199,7 @@ Namespace App.Views
 
                 ' When the stream colour is Nothing, no stream outline is drawn.
                 If Not streamColour Is Nothing Then
-                    If IsInState(1) Then
+                    If HasState(1) Then
                         streamColour = streamColour.BlendWithWhite()
                     End If
 
@@ -374,7 +374,7 @@ Namespace App.Views
             _netconView = netconDataIn
 
             ' The one quad is registered here, and SyncGeometry only moves its corners.
-            MyBase._boundingVolumes.Add(_boundingQuad)
+            MyBase.CollisionObject.AddShape(_boundingQuad)
 
             For Each link As DiagramLink In stoplineIn.links
                 Me._links.Add(link.ID, parentIn.ParentWorld.FindLink(link.ID))
@@ -385,8 +385,8 @@ Namespace App.Views
 
 #Region " Overridden from GenericScreenObjects "
 
-        Protected Overrides Sub ReleaseResources()
-            MyBase.ReleaseResources()
+        Protected Overrides Sub ClearReferences()
+            MyBase.ClearReferences()
 
             _parentLink = Nothing
             _netconView = Nothing
@@ -403,7 +403,7 @@ Namespace App.Views
             EventLogHelper.LogEvent(NetconData.DataFile, Translator.Translate("Netcon - Stopline Move"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         End Sub
 
-        Public Overrides Function CreateMoveOperations(ByVal ctrl As Boolean, ByVal mouseDownLocationIn As PickInput, ByVal mouseUp As PickInput) As List(Of MoveRequest)
+        Public Overrides Function GetDragItems(ByVal ctrl As Boolean, ByVal mouseDownLocationIn As PickInput, ByVal mouseUp As PickInput) As List(Of MoveRequest)
             Dim changeObjectCommands As New List(Of MoveRequest)
 
             ' Moves apply only when the hit item is selected or Ctrl is held. Otherwise the list
@@ -424,19 +424,19 @@ Namespace App.Views
 
 #Region " Implement I2DModifiableObject "
 
-        Protected Overrides Sub SyncGeometry()
+        Protected Overrides Sub UpdateCollisionBounds()
             ' Corners 0, 2, 3 and 5 are the outermost box points, so the pick quad covers the
             ' whole stopline plus the half-thickness margin. Run this after RecalculateGeometry,
             ' or it uses stale points.
-            _boundingQuad.Corner1 = _boxPoint0
-            _boundingQuad.Corner2 = _boxPoint2
-            _boundingQuad.Corner3 = _boxPoint3
-            _boundingQuad.Corner4 = _boxPoint5
-            _boundingVolumes.Refresh()
+            _boundingQuad.p1 = _boxPoint0
+            _boundingQuad.p2 = _boxPoint2
+            _boundingQuad.p3 = _boxPoint3
+            _boundingQuad.p4 = _boxPoint5
+            CollisionObject.RecalculateBounds()
         End Sub
 
 
-        Protected Overrides Sub RecalculateGeometry()
+        Protected Overrides Sub ComputeLayout()
             Me._visible = NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplines.Value
 
             ' The stopline is hidden only when every link is a pedestrian link that shows the

@@ -15,7 +15,7 @@ Friend Class TimingWheelBendHandle
 
         netconView = netconDataIn
         parentWheel = parentIn
-        Layer_0.AddVolume(hitCircle)
+        CollisionObject.AddShape(hitCircle)
     End Sub
     Protected Overrides ReadOnly Property NetconData As DiagramRendering.NetconDataBase
         Get
@@ -42,31 +42,31 @@ Friend Class TimingWheelBendHandle
             Return Me._diagramObject
         End Get
     End Property
-    Protected Overrides Sub ReleaseReferences()
+    Protected Overrides Sub ClearReferences()
         netconView = Nothing
         parentWheel = Nothing
     End Sub
-    Protected Overrides Sub SyncHandleState()
+    Protected Overrides Sub UpdateCollisionBounds()
 
-        hitCircle.Centre = Me.TimingWheelBend.position
+        hitCircle.sphereCenter = Me.TimingWheelBend.position
         ' The hit radius of 1.0 is a little larger than the 0.8 disc drawn in DrawHandle.
         hitCircle.Radius = 1.0
-        Layer_0.UpdateVolumes()
+        CollisionObject.RecalculateBounds()
     End Sub
-    Protected Overrides Sub RefreshPosition()
+    Protected Overrides Sub ComputeLayout()
 
         ' The knob is offset only along +y, by the outer radius plus 0.8. The 0.8 disc therefore
         ' touches the outer circle.
         Me.TimingWheelBend.position = Framework.GenericClasses.Geometry.Vector3D.Add(Me.ParentTimingWheel.timingwheel.position.Value, Framework.GenericClasses.Geometry.Vector3D.Scale(New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0), ParentTimingWheel.OuterCircleRadius + 0.8))
     End Sub
-    Protected Overrides Sub DrawHandle()
+    Protected Overrides Sub Draw()
         OpenGL.GL.GLPushMatrix()
-        If Me.IsInState(0, Nothing) And Me.HitSelected Then
+        If Me.HasState(0, Nothing) And Me.HitSelected Then
             DiagramRendering.BendArrowRenderer.DrawRingStrip(Me.TimingWheelBend.position, Me.SelectionColour, 0.8, 2, 0, Me.NetconData.Camera)
         End If
 
         Dim knobColour As New App.Utilities.Colour(Color.Green)
-        If Me.IsInState(1, Nothing) Then
+        If Me.HasState(1, Nothing) Then
             knobColour = knobColour.BlendWithWhite()
         End If
         knobColour.ApplyGlColorWithAlpha(1)

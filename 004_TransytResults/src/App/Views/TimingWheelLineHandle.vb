@@ -27,8 +27,8 @@ Friend Class TimingWheelLineHandle
         parentWheel = parentIn
         netconView = netconDataIn
 
-        Layer_0.AddVolume(hitCircle)
-        Layer_0.AddVolume(hitQuad)
+        CollisionObject.AddShape(hitCircle)
+        CollisionObject.AddShape(hitQuad)
 
         ' The outer end sits at TimingWheelRadius and the inner end at CycleTimeRadius, both at
         ' CurrentStageTime.
@@ -60,25 +60,25 @@ Friend Class TimingWheelLineHandle
             Return Me._diagramObject
         End Get
     End Property
-    Protected Overrides Sub ReleaseReferences()
+    Protected Overrides Sub ClearReferences()
         netconView = Nothing
         hitCircle = Nothing
         parentWheel = Nothing
     End Sub
-    Protected Overrides Sub SyncHandleState()
+    Protected Overrides Sub UpdateCollisionBounds()
         hitCircle.Radius = 0.5
-        hitCircle.Centre = Me.TimingWheelLine.Position
+        hitCircle.sphereCenter = Me.TimingWheelLine.Position
 
         ' Crossing with the unit z vector gives a perpendicular in the drawing plane. Its length
         ' equals the line's length, because it is not normalised.
         Dim normal As Framework.GenericClasses.Geometry.Vector3D = (Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.TimingWheelLine.Position, Me.innerPoint).Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1)))
         Dim halfWidth = 0.1
 
-        hitQuad.Corner0 = Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.Corner1 = Framework.GenericClasses.Geometry.Vector3D.Add(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.Corner2 = Framework.GenericClasses.Geometry.Vector3D.Add(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.Corner3 = Framework.GenericClasses.Geometry.Vector3D.Subtract(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        Layer_0.UpdateVolumes()
+        hitQuad.p1 = Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.p2 = Framework.GenericClasses.Geometry.Vector3D.Add(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.p3 = Framework.GenericClasses.Geometry.Vector3D.Add(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.p4 = Framework.GenericClasses.Geometry.Vector3D.Subtract(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        CollisionObject.RecalculateBounds()
     End Sub
     Public Overrides Sub OnDrag(ByVal startInput As ArrowStyling.PickInput, ByVal currentInput As ArrowStyling.PickInput)
         ' Lines without a StageId cannot be dragged. DrawHandle also skips their change label.
@@ -110,10 +110,10 @@ Friend Class TimingWheelLineHandle
         Me.ParentTimingWheel.Parent.DiagramObject.Recalculate()
 
     End Sub
-    Public Overrides Sub OnDragEnd(ByVal pickInput As ArrowStyling.PickInput)
+    Public Overrides Sub OnEndChange(ByVal pickInput As ArrowStyling.PickInput)
         isDragging = False
     End Sub
-    Public Overrides Sub OnDragStart(pickInput As ArrowStyling.PickInput)
+    Public Overrides Sub OnBeginChange(pickInput As ArrowStyling.PickInput)
         Me.dragStartTime = Me.TimingWheelLine.CurrentStageTime
         Dim xOffset = Me.ParentTimingWheel.timingwheel.position.RawValue.x - pickInput.IntersectPoint.x
         Dim yOffset = Me.ParentTimingWheel.timingwheel.position.RawValue.y - pickInput.IntersectPoint.y
@@ -137,25 +137,25 @@ Friend Class TimingWheelLineHandle
 
 
     End Sub
-    Public Overrides Sub OnMouseRelease(startInput As ArrowStyling.PickInput, ByVal currentInput As ArrowStyling.PickInput)
+    Public Overrides Sub OnMouseUp(startInput As ArrowStyling.PickInput, ByVal currentInput As ArrowStyling.PickInput)
         Me.dragStartTime = 0
         ' Recalculates once more when the mouse is released, after the last drag event.
         Me.ParentTimingWheel.timingwheel.Parent.Recalculate()
         Me.NetconData.OpenGLView.OpenGLSurface.Cursor = Windows.Forms.Cursors.Hand
     End Sub
-    Protected Overrides Sub RefreshAnchor()
+    Protected Overrides Sub ComputeLayout()
         Me.innerPoint = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
 
     End Sub
-    Protected Overrides Sub DrawHandle()
+    Protected Overrides Sub Draw()
 
         ' Colour is chosen by state 0, or by the animator running anything other than Halted.
         ' Otherwise the line is black, lightened in state 1.
-        If Me.IsInState(0, Nothing) Or Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeState <> Animation2.SimulationClock.TimeState.Halted Then
+        If Me.HasState(0, Nothing) Or Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeState <> Animation2.SimulationClock.TimeState.Halted Then
 
             If Me.TimingWheelLine.DialType = TransytDiagram.DialType.Reference Then
                 OpenGL.GL.GLColor3f(0, 0, 1)
-            ElseIf Me.IsInState(0, Nothing) Then
+            ElseIf Me.HasState(0, Nothing) Then
                 OpenGL.GL.GLColor3f(1, 0, 0)
 
                 DiagramRendering.BendArrowRenderer.DrawDiscWithOutline(Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.TimingWheelRadius - 0.5), ParentTimingWheel.TimingWheelBendSize, 10)
@@ -171,7 +171,7 @@ Friend Class TimingWheelLineHandle
         Else
             Dim lineColour As New App.Utilities.Colour(Color.Black)
 
-            If Me.IsInState(1, Nothing) Then
+            If Me.HasState(1, Nothing) Then
                 lineColour = lineColour.BlendWithWhite()
             End If
             lineColour.ApplyGlColorWithAlpha(1)
@@ -182,7 +182,7 @@ Friend Class TimingWheelLineHandle
         ' The inner point is recomputed on every draw, so it follows CurrentStageTime after a drag
         ' or a model change.
         Me.innerPoint = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
-        DiagramRendering.BendArrowRenderer.DrawLine(Me.innerPoint, Me.TimingWheelLine.Position, Me.IsInState(0, Nothing), Me.NetconData.Camera)
+        DiagramRendering.BendArrowRenderer.DrawLine(Me.innerPoint, Me.TimingWheelLine.Position, Me.HasState(0, Nothing), Me.NetconData.Camera)
 
 
     End Sub

@@ -18,7 +18,7 @@ Friend Class TimingWheelStageHandle
         isDragging = False
         parentWheel = parentIn
         netconView = netconDataIn
-        Layer_0.AddVolume(hitCircle)
+        CollisionObject.AddShape(hitCircle)
         ' Places the marker on the outer circle at the stage's start time, so it matches the model
         ' before the first draw.
         Me.TimingWheelStage.position = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelStage.StageStartTime, ParentTimingWheel.OuterCircleRadius)
@@ -48,30 +48,30 @@ Friend Class TimingWheelStageHandle
             Return Me._diagramObject
         End Get
     End Property
-    Protected Overrides Sub ReleaseReferences()
+    Protected Overrides Sub ClearReferences()
         netconView = Nothing
         parentWheel = Nothing
     End Sub
-    Protected Overrides Sub SyncHandleState()
+    Protected Overrides Sub UpdateCollisionBounds()
         hitCircle.Radius = Me.ParentTimingWheel.TimingWheelBendSize
-        hitCircle.Centre = Me.TimingWheelStage.position
-        Layer_0.UpdateVolumes()
+        hitCircle.sphereCenter = Me.TimingWheelStage.position
+        CollisionObject.RecalculateBounds()
     End Sub
-    Protected Overrides Sub RefreshLayout()
+    Protected Overrides Sub ComputeLayout()
     End Sub
-    Protected Overrides Sub DrawHandle()
+    Protected Overrides Sub Draw()
         OpenGL.GL.GLPushMatrix()
 
 
         ' The offset label appears only in state 0 and only while a drag is in progress.
-        If Me.IsInState(0, Nothing) Then
+        If Me.HasState(0, Nothing) Then
             OpenGL.GL.GLColor3f(1, 0, 0)
             If isDragging Then
                 Me.DrawOffsetChange()
             End If
         Else
             Dim wheelColour As New App.Utilities.Colour(Color.Black)
-            If Me.IsInState(1, Nothing) Then
+            If Me.HasState(1, Nothing) Then
                 wheelColour = wheelColour.BlendWithWhite()
             End If
             wheelColour.ApplyGlColorWithAlpha(1)
@@ -83,7 +83,7 @@ Friend Class TimingWheelStageHandle
         OpenGL.GL.GLPopMatrix()
     End Sub
 
-    Public Overrides Sub OnDragStart(pickInput As ArrowStyling.PickInput)
+    Public Overrides Sub OnBeginChange(pickInput As ArrowStyling.PickInput)
         ' The drag-start time is kept so that DrawOffsetChange can show the total change for this
         ' drag.
         dragStartTime = TimingWheelStage.StageStartTime
@@ -94,7 +94,7 @@ Friend Class TimingWheelStageHandle
         Dim detail As String = String.Format(Localisation.Translator.Translate("Controller Stream: {0}"), TimingWheelStage.ParentTimingWheel.xControllerstream.UniqueID.Value)
         AuditTrail.EventLogHelper.LogEvent(Me.NetconData.DataFile, msg, detail, Framework.DataFileNS.EventLogging.EnumEventType.None)
     End Sub
-    Public Overrides Sub OnDragEnd(pickInput As ArrowStyling.PickInput)
+    Public Overrides Sub OnEndChange(pickInput As ArrowStyling.PickInput)
         isDragging = False
     End Sub
     Public Overrides Sub OnDrag(ByVal startInput As ArrowStyling.PickInput, ByVal currentInput As ArrowStyling.PickInput)

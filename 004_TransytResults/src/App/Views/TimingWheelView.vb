@@ -136,7 +136,7 @@ Public Class TimingWheelView
         ' below.
         Me.originalTimingWheelRadius = originalTimingWheelDefaultOuterRadiusSize
         Me.originalTimingWheelOffset = 3
-        CollisionObject.method_0(Me.collisionObjectZoomBox)
+        CollisionObject.AddShape(Me.collisionObjectZoomBox)
         'End of current timed stage lines
         For Each timingWheelEndStageLine As TimingWheelStageLine In timingwheel.TimingWheelEndStageLines
             Me.timingWheelEndStageLines.Add(New TimingWheelLineHandle(netconDataIn, Me, timingWheelEndStageLine))
@@ -169,15 +169,15 @@ Public Class TimingWheelView
 #Region "Methods"
 
 #Region "Instance"
-    Protected Overrides Sub SyncCollisionVolume()   'Define the object that will detect mouse collision for the 2D display
-        Me.collisionObjectZoomBox.vector3D_0 = Me.timingwheel.position.Value
+    Protected Overrides Sub UpdateCollisionBounds()   'Define the object that will detect mouse collision for the 2D display
+        Me.collisionObjectZoomBox.sphereCenter = Me.timingwheel.position.Value
         ' Same as CycleTimeRadius, so only the inner cycle time disc picks the wheel, not the
         ' outer band.
         Me.collisionObjectZoomBox.Radius = Me.TimingWheelRadius / 2
-        class557_0.method_4()
+        CollisionObject.RecalculateBounds()
     End Sub
 
-    Protected Overrides Sub UpdateStageMarkers()
+    Protected Overrides Sub ComputeLayout()
         ' Each handle's CurrentStageIndex must match the Index of a resultant stage. Otherwise
         ' FirstOrDefault returns Nothing and reading EndTime or StartTime throws.
         Dim resultantStageData As SignalControllerModel = Me.timingwheel.ControllerStream.SignalData
@@ -206,7 +206,7 @@ Public Class TimingWheelView
 
     End Sub
 
-    Protected Overrides Sub Draw()
+    Protected Overrides Sub DrawDisplayList2D()
         ' The selection ring lies outside OuterCircleRadius and the background fills up to it, so
         ' the two do not overlap. Stage sectors and text are drawn over the background.
         Me.DisplayOuterCircle()
@@ -225,19 +225,19 @@ Public Class TimingWheelView
         End If
         ' The handles are drawn last so they appear above the wheel.
         If Not timingWheelStage Is Nothing Then
-            timingWheelStage.vmethod_0()
+            timingWheelStage.Render()
         End If
-        timingWheelResizeBend.vmethod_0()
+        timingWheelResizeBend.Render()
     End Sub
 
     Protected Overrides Sub DrawOverlay()
 
     End Sub
 
-    Protected Overrides Sub OnPreDraw()
+    Protected Overrides Sub DrawOverlay3D()
     End Sub
 
-    Public Overrides Function DragWithHandles(ByVal continuousMove As Boolean, ByVal startMousePosition As PickInput, ByVal mousePosition As PickInput) As List(Of MoveRequest)      'Must move tracking objects as well
+    Public Overrides Function GetDragItems(ByVal continuousMove As Boolean, ByVal startMousePosition As PickInput, ByVal mousePosition As PickInput) As List(Of MoveRequest)      'Must move tracking objects as well
         Dim timingWheelMoveList As New List(Of MoveRequest)
         ' Only the wheel position goes through a MoveRequest. The stage lines, stage handle and
         ' resize bend are shifted here by the same vector, so they keep their place on the wheel.
@@ -351,11 +351,11 @@ Public Class TimingWheelView
 
     End Function
 
-    Public Overrides Sub OnSelectionChanged(ByVal mouseDownPoint As PickInput, ByVal mouseUpPoint As PickInput)
+    Public Overrides Sub OnDragLeave(ByVal mouseDownPoint As PickInput, ByVal mouseUpPoint As PickInput)
         Me.timingwheel.Parent.Recalculate()
     End Sub
 
-    Public Overrides Sub OnMoved(ByVal selectedPart As PickInput)    'Write the positional information to the event log
+    Public Overrides Sub LogMove(ByVal selectedPart As PickInput)    'Write the positional information to the event log
         EventLogHelper.LogEvent(Me.NetconData.DataFile, Localisation.Translator.Translate("Netcon-Timing wheel moved."), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
     End Sub
 
@@ -374,10 +374,10 @@ Public Class TimingWheelView
         ' OwnerForm must be a frmNetcon, otherwise DirectCast throws InvalidCastException.
         Dim ctxtimingwheel As ContextMenuStrip = DirectCast(Me.NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxTimingWheel
         ctxtimingwheel.Tag = Me
-        Me.NetconData.ContextMenu.method_0(ctxtimingwheel)
+        Me.NetconData.ContextMenu.SetPendingContextMenu(ctxtimingwheel)
     End Sub
 
-    Protected Overrides Sub DisposeChildren()
+    Protected Overrides Sub ClearReferences()
         ' Each list and handle is checked before disposal and set to Nothing afterwards, so a
         ' second call does nothing.
         If Not Me.timingWheelEndStageLines Is Nothing Then                      'Dispose child objects.
@@ -422,7 +422,7 @@ Public Class TimingWheelView
 
     Private Sub DisplayAnimatorCycleTimeLine(ByVal streamPosition As Vector3D, ByVal lineWidth As Double, ByVal lineColour As Colour)        ' Draws the animator line that appears when the user clicks on the cycle time line.
         GL.GLBlendFunc(GL.gl_SRC_ALPHA, GL.gl_ONE_MINUS_SRC_ALPHA)
-        If Me.method_4(1) Then lineColour = lineColour.BlendWithWhite()
+        If Me.HasState(1) Then lineColour = lineColour.BlendWithWhite()
         Dim diagramCoordinates As Vector3D = Me.timingwheel.position.Value
         ' The tip is the wheel position minus its unit vector, with that vector's y raised by
         ' OuterCircleRadius - 1. Example: position (100, 0, 0) and outer radius 18 give an offset
@@ -449,7 +449,7 @@ Public Class TimingWheelView
     End Sub
 
     Private Sub DisplayOuterCircle()
-        If Me.method_4(0) Or Me.HitSelected() Then
+        If Me.HasState(0) Or Me.HitSelected() Then
             BendArrowRenderer.DrawRingStrip(Me.timingwheel.position.Value, Me.SelectionColour, Me.OuterCircleRadius, Me.OuterCircleRadius + 2, 0, Me.NetconData.Camera)
         End If
     End Sub
@@ -464,7 +464,7 @@ Public Class TimingWheelView
             ' CInt rounds the animator's second to a whole value before it is placed on the wheel.
             Me.timingWheelBegin.TimingWheelLine.CurrentStageTime = CInt(Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT(timingwheel.xControllerstream.CycleTime.Value).second)
             Me.timingWheelBegin.TimingWheelLine.Position = Me.timingwheel.GetPointOnCircle(Me.timingwheel.position.Value, Me.timingWheelBegin.TimingWheelLine.CurrentStageTime, TimingWheelRadius)
-            DirectCast(Me.timingWheelBegin, DiagramElement).vmethod_0()
+            DirectCast(Me.timingWheelBegin, DiagramElement).Render()
             GL.GLPopMatrix()
             GL.GLLineWidth(CType(Me._netconDataTransyt.Camera.NormalLineWidth, Single))
         End If
@@ -473,7 +473,7 @@ Public Class TimingWheelView
     Private Sub DisplayCycleTime()
         ' When method_4(1) is True, the disc and cycle time text are left out entirely, whereas
         ' other parts are only blended with white.
-        If Me.method_4(1) = False Then
+        If Me.HasState(1) = False Then
             GL.GLPushMatrix()
             Dim ctr As Double = Me.CycleTimeRadius()
             Dim cycleTimeInitialColour As Colour = New Colour(Color.LightYellow)
@@ -492,7 +492,7 @@ Public Class TimingWheelView
         ' order, while other stages are LightCyan.
         Dim stageCountBaseYellow As Integer = 0
         For Each timingdialendline As TimingWheelLineHandle In timingWheelEndStageLines    'Timing wheel end stage lines
-            timingdialendline.vmethod_0()
+            timingdialendline.Render()
             Dim currentStageIndex As Integer = timingdialendline.TimingWheelLine.CurrentStageIndex
             Dim resultantStage As GuiResultantStage = (From lrstage As GuiResultantStage In Me.timingwheel.ControllerStream.SignalData.ResultantStages
                                                        Where lrstage.Index = currentStageIndex).FirstOrDefault
@@ -530,7 +530,7 @@ Public Class TimingWheelView
             Dim resultantStage As GuiResultantStage = (From lrstage As GuiResultantStage In Me.timingwheel.ControllerStream.SignalData.ResultantStages
                                                        Where lrstage.Index = currentStageIndex).FirstOrDefault
             If resultantStage.FindNextStage(Me.timingwheel.ControllerStream.SignalData.ResultantStages).EndTime <> resultantStage.StartTime Then  'To resolve the issue of a rotated stream when selected.
-                timingstartline.vmethod_0()       'Only displays if there is a leading barrier boundary.
+                timingstartline.Render()       'Only displays if there is a leading barrier boundary.
             End If
         Next
 
@@ -545,7 +545,7 @@ Public Class TimingWheelView
         End If
         GL.GLPushMatrix()
         Dim timingWheelLine As Colour = New Colour(Color.Black)
-        If Me.method_4(1) Then timingWheelLine = timingWheelLine.BlendWithWhite()
+        If Me.HasState(1) Then timingWheelLine = timingWheelLine.BlendWithWhite()
         timingWheelLine.ApplyGlColorWithAlpha(1.0)
         Call BendArrowRenderer.DrawCircle(Me.OuterCircleRadius, resultantBoundaryStagestylePenWidth)
         Call BendArrowRenderer.DrawCircle(Me.TimingWheelRadius, resultantBoundaryStagestylePenWidth)
@@ -581,7 +581,7 @@ Public Class TimingWheelView
             angleStep = Math.Round(angleStep, 4)
             GL.GLPushMatrix()
             GL.GLBegin(GL.gl_TRIANGLE_FAN)
-            If Me.method_4(1) Then stageColour = stageColour.BlendWithWhite()
+            If Me.HasState(1) Then stageColour = stageColour.BlendWithWhite()
             ' Alpha 0 at the centre and 0.25 at the rim make each sector fade towards the centre.
             stageColour.ApplyGlColorWithAlpha(0.0)
             GL.GLVertex3d(centrePoint.x, centrePoint.y, centrePoint.z)
@@ -632,7 +632,7 @@ Public Class TimingWheelView
         GL.GLBegin(GL.gl_TRIANGLE_FAN)
 
         Dim whiteFillColour As Colour = New Colour(Color.White)
-        If Me.method_4(1) Then whiteFillColour = whiteFillColour.BlendWithWhite()
+        If Me.HasState(1) Then whiteFillColour = whiteFillColour.BlendWithWhite()
         whiteFillColour.ApplyGlColorWithAlpha(1.0)
 
         GL.GLVertex3d(Me.timingwheel.position.Value.x, Me.timingwheel.position.Value.y, Me.timingwheel.position.Value.z)            ' This line sets the centre of the fan, which is the centrepoint of the clock.

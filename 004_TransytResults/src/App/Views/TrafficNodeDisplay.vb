@@ -93,7 +93,7 @@ Namespace App.Views
             _netconDataTransyt = netconDataIn
 
             'add bounding dimension object
-            class557_0.method_0(Dim_object)
+            CollisionObject.AddShape(Dim_object)
 
             'Links
             For Each link As DiagramLink In TrafficNode.UpstreamLinks
@@ -152,7 +152,7 @@ Namespace App.Views
             If e.Button = MouseButtons.Right And HitSelected Then ShowContextMenu(e)
         End Sub
 
-        Public Overrides Sub LogMoveEvent(ByVal messageIn As PickInput)
+        Public Overrides Sub LogMove(ByVal messageIn As PickInput)
             EventLogHelper.LogEvent(NetconData.DataFile, Translator.Translate("Netcon - Traffic Node Move"), "", EnumEventType.None)
         End Sub
 
@@ -306,7 +306,7 @@ Namespace App.Views
         ''' CheckChange is true the list comes back empty. While key 160 is held down only the node
         ''' moves, and its links, arms, OD items, controllers and crossing bends stay put.
         ''' </summary>
-        Public Overrides Function GetSelectionItems(ByVal CheckChange As Boolean, ByVal mouseOldPoint3D As PickInput, ByVal mouseNewPoint3D As PickInput) As List(Of MoveRequest)
+        Public Overrides Function GetDragItems(ByVal CheckChange As Boolean, ByVal mouseOldPoint3D As PickInput, ByVal mouseNewPoint3D As PickInput) As List(Of MoveRequest)
 
             Dim quad As List(Of MoveRequest) = New List(Of MoveRequest)
 
@@ -373,20 +373,20 @@ Namespace App.Views
             menu.Items.Add(netconForm.mnuAddToExistingCollection)
             ' The tag tells the menu handlers which node opened the menu.
             menu.Tag = Me
-            NetconData.ContextMenu.method_0(menu)
+            NetconData.ContextMenu.SetPendingContextMenu(menu)
         End Sub
 
         ''' <summary>
         ''' The hit circle uses the same radius setting as the drawn node circle, so the clickable
         ''' area matches what is drawn.
         ''' </summary>
-        Protected Overrides Sub UpdateDisplayState()
-            Dim_object.vector3D_0 = TrafficNode.Position.Value
+        Protected Overrides Sub UpdateCollisionBounds()
+            Dim_object.sphereCenter = TrafficNode.Position.Value
             Dim_object.Radius = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
-            class557_0.method_4()
+            CollisionObject.RecalculateBounds()
         End Sub
 
-        Protected Overrides Sub ResetDisplay()
+        Protected Overrides Sub ComputeLayout()
 
         End Sub
 
@@ -410,7 +410,7 @@ Namespace App.Views
 
                 ' When method_4(1, Nothing) is true the colour is blended with white; the node
                 ' label is also skipped in that case.
-                If method_4(1, Nothing) Then colourIn = colourIn.BlendWithWhite()
+                If HasState(1, Nothing) Then colourIn = colourIn.BlendWithWhite()
 
                 ' Crossing the direction with the z axis gives a horizontal perpendicular, e.g.
                 ' offset (0,10,0) and node (0,0,0) give (1,0,0), so with half width 5 the base
@@ -432,7 +432,7 @@ Namespace App.Views
             End If
         End Sub
 
-        Protected Overrides Sub ClearCache()
+        Protected Overrides Sub DrawDisplayList3D()
 
         End Sub
 
@@ -441,7 +441,7 @@ Namespace App.Views
         ''' triangles. All arms and crossings in the world are scanned, matched by reference to this
         ''' node.
         ''' </summary>
-        Protected Overrides Sub DrawNode()
+        Protected Overrides Sub DrawDisplayList2D()
 
             If NetconData.GraphicsOptions.OptShowBackground <> BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
                 Dim drawWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
@@ -495,7 +495,7 @@ Namespace App.Views
 
 
                 'add text
-                If Not method_4(1, Nothing) Then
+                If Not HasState(1, Nothing) Then
 
                     If NetconDataTransyt.GraphicsOptionsTransyt.bool_6 Then
 
@@ -532,7 +532,7 @@ Namespace App.Views
 
         Private Sub DrawAutoCreateCircle()
 
-            If method_4(0, Nothing) Then
+            If HasState(0, Nothing) Then
                 ' A ring from the node radius out to 5 units beyond it, in the selection colour.
                 BendArrowRenderer.DrawRingStrip(TrafficNode.Position.Value, SelectionColour, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value + 5.0, 0.0, NetconData.Camera)
             End If
@@ -557,7 +557,7 @@ Namespace App.Views
                     If area_overlayIn IsNot Nothing Then postSeverity = area_overlayIn.SeverityValue
 
                     Dim postColour As Colour = FileValidator.GetSeverityStyle(postSeverity)
-                    If method_4(1, Nothing) Then postColour = postColour.BlendWithWhite()
+                    If HasState(1, Nothing) Then postColour = postColour.BlendWithWhite()
                     postColour.ApplyGlColorWithAlpha(actualAlpha)
 
                     Dim boxwidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
@@ -577,14 +577,14 @@ Namespace App.Views
 #Region "Database properties"
 
 
-        Protected Overrides Sub OnShowing()
+        Protected Overrides Sub DrawOverlay()
 
         End Sub
 
 #End Region
 
 #Region "Table"
-        Protected Overrides Sub OnHiding()
+        Protected Overrides Sub DrawOverlay3D()
 
         End Sub
 

@@ -68,28 +68,28 @@ Public Class TrafficStreamFlareView
         _netconDataTransyt = netconDataIn
         ' The box is a 2 by 2 square about the origin until UpdateCornerPositions places it beside
         ' the stream.
-        _boundingQuad.vector3D_0 = New Vector3D(-1, -1, 0)
-        _boundingQuad.vector3D_1 = New Vector3D(-1, 1, 0)
-        _boundingQuad.vector3D_2 = New Vector3D(1, 1, 0)
-        _boundingQuad.vector3D_3 = New Vector3D(1, -1, 0)
+        _boundingQuad.p1 = New Vector3D(-1, -1, 0)
+        _boundingQuad.p2 = New Vector3D(-1, 1, 0)
+        _boundingQuad.p3 = New Vector3D(1, 1, 0)
+        _boundingQuad.p4 = New Vector3D(1, -1, 0)
 
-        class557_0.method_0(_boundingQuad)
+        CollisionObject.AddShape(_boundingQuad)
     End Sub
 
-    Protected Overrides Sub ReleaseReferences()
-        MyBase.ReleaseReferences()
+    Protected Overrides Sub ClearReferences()
+        MyBase.ClearReferences()
         _parentTrafficStream = Nothing
         _netconDataTransyt = Nothing
     End Sub
-    Public Overrides Sub HandleMouseEvent(ByVal previousInput As PickInput, ByVal currentInput As PickInput)
+    Public Overrides Sub OnMouseUp(ByVal previousInput As PickInput, ByVal currentInput As PickInput)
         Dim isRightClickOnSelection = (currentInput.Button = MouseButtons.Right And Me.HitSelected())
     End Sub
 
-    Protected Overrides Sub OnLayoutChanged()
+    Protected Overrides Sub DrawOverlay3D()
     End Sub
 
-    Protected Overrides Sub RefreshDisplayList()
-        class557_0.method_4()
+    Protected Overrides Sub UpdateCollisionBounds()
+        CollisionObject.RecalculateBounds()
     End Sub
 
     ''' <summary>
@@ -97,7 +97,7 @@ Public Class TrafficStreamFlareView
     ''' offset from method_9, and runs one direction vector along the segment. Flares are stacked
     ''' across the stream, each one half-thickness wide.
     ''' </summary>
-    Protected Overrides Sub UpdateCornerPositions()
+    Protected Overrides Sub ComputeLayout()
 
         Dim direction As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.StartSegment.VectorDirection
         Dim perpendicular As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.StartSegment.VectorPerpendicular
@@ -110,19 +110,19 @@ Public Class TrafficStreamFlareView
         ' half-thickness of 2, so flare 1 spans 0 to 2 from the origin and flare 3 spans 4 to 6.
         Dim flareIndex As Integer = Me.QuickFlare.xDataFlare.Index.Value - 1
 
-        Me._boundingQuad.vector3D_0 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
-        Me._boundingQuad.vector3D_1 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
-        Me._boundingQuad.vector3D_2 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
-        Me._boundingQuad.vector3D_3 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
+        Me._boundingQuad.p1 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
+        Me._boundingQuad.p2 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
+        Me._boundingQuad.p3 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
+        Me._boundingQuad.p4 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
 
     End Sub
 
-    Protected Overrides Sub DrawOutline2D()
+    Protected Overrides Sub DrawDisplayList2D()
 
         ' The fill is a pale tint of the stream colour, and it is blended further toward white
         ' when method_4(1, Nothing) holds.
         Dim fillColour As Colour = ParentTrafficStream.Trafficstream.Colour.BlendWithWhite(90.0)
-        If Me.method_4(1, Nothing) Then
+        If Me.HasState(1, Nothing) Then
             fillColour = fillColour.BlendWithWhite()
         End If
 
@@ -130,12 +130,12 @@ Public Class TrafficStreamFlareView
         fillColour.ApplyGlColor()
         ' The fill, the outline and the selection outline all use corner order 0, 3, 2, 1, so the
         ' three shapes trace the same path.
-        GeometryRenderer.DrawQuad(Me._boundingQuad.vector3D_0, Me._boundingQuad.vector3D_3, _boundingQuad.vector3D_2, _boundingQuad.vector3D_1)
+        GeometryRenderer.DrawQuad(Me._boundingQuad.p1, Me._boundingQuad.p4, _boundingQuad.p3, _boundingQuad.p2)
 
         ' The outline is drawn after the fill so that it stays visible on top of it.
         Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value.ApplyGlColor()
 
-        GeometryRenderer.DrawLineLoop(Me._boundingQuad.vector3D_0, _boundingQuad.vector3D_3, _boundingQuad.vector3D_2, _boundingQuad.vector3D_1)
+        GeometryRenderer.DrawLineLoop(Me._boundingQuad.p1, _boundingQuad.p4, _boundingQuad.p3, _boundingQuad.p2)
 
 
     End Sub
@@ -146,15 +146,15 @@ Public Class TrafficStreamFlareView
 
 
     Private Sub DrawSelectionOutline()
-        If Me.method_4(0, Nothing) Then
+        If Me.HasState(0, Nothing) Then
             ' The selection outline is drawn in the overlay pass as a thick polyline, separate
             ' from the display-list outline.
-            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {Me._boundingQuad.vector3D_0, Me._boundingQuad.vector3D_3, Me._boundingQuad.vector3D_2, Me._boundingQuad.vector3D_1}, Me.SelectionColour, 5.0, Me.NetconData.Camera)
+            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {Me._boundingQuad.p1, Me._boundingQuad.p4, Me._boundingQuad.p3, Me._boundingQuad.p2}, Me.SelectionColour, 5.0, Me.NetconData.Camera)
         End If
 
 
     End Sub
-    Public Overrides Function GetDescriptionText(Optional ByVal relatedItem As DiagramElement = Nothing) As String
+    Public Overrides Function GetDescription(Optional ByVal relatedItem As DiagramElement = Nothing) As String
         Dim str As String = ""
         ' The bold tag is part of the text passed to Translator.Translate, so editing it changes
         ' the string that is looked up.

@@ -227,7 +227,7 @@ Public Class TransytNetconView
         Dim Lists As New List(Of DiagramElement)
         Dim MessageColour As New Colour(250, 50, 50, 255, Colour.ColourSpace.Gdi)
 
-        Lists.AddRange(Me.vmethod_4(InterfaceIn.Parent))
+        Lists.AddRange(Me.FindViewElements(InterfaceIn.Parent))
 
         Select Case selectedObject
             Case ControllingTypeSetting.ControllingType.TrafficStream
@@ -235,7 +235,7 @@ Public Class TransytNetconView
                 ' up toString.
                 Dim startTrafficStream As ViewObjectTrafficStream = Me.ViewWorldTransyt.FindTrafficStream(fromString)
                 If startTrafficStream Is Nothing Then Exit Select
-                startTrafficStream.method_1(MessageColour)
+                startTrafficStream.SetSelectionColour(MessageColour)
 
                 Lists.Add(startTrafficStream)
 
@@ -244,12 +244,12 @@ Public Class TransytNetconView
                 Select Case DirectionType
                     Case FirstVehicleDirectionSetting.FirstVehicleDirection.OutOfJunction
                         For Each Item As DiagramElement In startTrafficStream.Upstreams.Values
-                            Item.method_1(MessageColour)
+                            Item.SetSelectionColour(MessageColour)
                             Lists.Add(Item)
                         Next
                     Case FirstVehicleDirectionSetting.FirstVehicleDirection.IntoJunction, FirstVehicleDirectionSetting.FirstVehicleDirection.IsolatedCrossing
                         For Each Item As DiagramElement In Me.GetTrafficStreamDownstreamItems(startTrafficStream)
-                            Item.method_1(MessageColour)
+                            Item.SetSelectionColour(MessageColour)
                             Lists.Add(Item)
                         Next
                     Case Else
@@ -272,12 +272,12 @@ Public Class TransytNetconView
                     Select Case DirectionType
                         Case FirstVehicleDirectionSetting.FirstVehicleDirection.OutOfJunction
                             For Each Item As DiagramElement In stoplinelink.UpstreamLinks
-                                Item.method_1(MessageColour)
+                                Item.SetSelectionColour(MessageColour)
                                 Lists.Add(Item)
                             Next
                         Case FirstVehicleDirectionSetting.FirstVehicleDirection.IntoJunction, FirstVehicleDirectionSetting.FirstVehicleDirection.IsolatedCrossing
                             For Each Item As DiagramElement In Me.GetLinkDownstreamItems(stoplinelink)
-                                Item.method_1(MessageColour)
+                                Item.SetSelectionColour(MessageColour)
                                 Lists.Add(Item)
                             Next
                         Case Else
@@ -304,7 +304,7 @@ Public Class TransytNetconView
         Dim Lists As New List(Of DiagramElement)
         Dim MessageColour As New Colour(250, 50, 50, 255, Colour.ColourSpace.Gdi)
 
-        Lists.AddRange(Me.vmethod_4(InterfaceIn.Parent))
+        Lists.AddRange(Me.FindViewElements(InterfaceIn.Parent))
 
 
         Dim NewColor3 As New Colour(0, 160, 0, 255, Colour.ColourSpace.Gdi)
@@ -318,7 +318,7 @@ Public Class TransytNetconView
                     Lists.Add(firstLink)
 
                     For Each Item As DiagramElement In Me.GetLinkDownstreamItems(firstLink)
-                        Item.method_1(MessageColour)
+                        Item.SetSelectionColour(MessageColour)
                         Lists.Add(Item)
                     Next
                 End If
@@ -334,7 +334,7 @@ Public Class TransytNetconView
                             Lists.Add(stoplinelink)
 
                             For Each Item As DiagramElement In Me.GetLinkDownstreamItems(stoplinelink)
-                                Item.method_1(MessageColour)
+                                Item.SetSelectionColour(MessageColour)
                                 Lists.Add(Item)
                             Next
 
@@ -349,12 +349,12 @@ Public Class TransytNetconView
                 ' fromString.
                 Dim startTrafficStream As ViewObjectTrafficStream = Me.ViewWorldTransyt.FindTrafficStream(PedestrianCrossing)
                 If startTrafficStream Is Nothing = False Then
-                    startTrafficStream.method_1(MessageColour)
+                    startTrafficStream.SetSelectionColour(MessageColour)
 
                     Lists.Add(startTrafficStream)
 
                     For Each Item As DiagramElement In Me.GetTrafficStreamDownstreamItems(startTrafficStream)
-                        Item.method_1(MessageColour)
+                        Item.SetSelectionColour(MessageColour)
                         Lists.Add(Item)
                     Next
 
@@ -367,12 +367,12 @@ Public Class TransytNetconView
                 ' Both ends must resolve. Only the start stream and the end stream's upstream
                 ' connectors coming from the start are added; the end stream itself is not added.
                 If startTrafficStream Is Nothing = False And EndTrafficStream Is Nothing = False Then
-                    startTrafficStream.method_1(MessageColour)
+                    startTrafficStream.SetSelectionColour(MessageColour)
                     Lists.Add(startTrafficStream)
 
                     For Each Item As ViewObjectConnectedStream In EndTrafficStream.Upstreams.Values
                         If startTrafficStream.Equals(Item.UpstreamTrafficStream) Then
-                            Item.method_1(MessageColour)
+                            Item.SetSelectionColour(MessageColour)
                             Lists.Add(Item)
                         End If
                     Next

@@ -60,7 +60,7 @@ Public Class UniformFlowSourceView
         Me._netconData = netconDataIn
 
         ' Link this view to its data
-        class557_0.method_0(Me._boundingCircle)
+        CollisionObject.AddShape(Me._boundingCircle)
 
     End Sub
 
@@ -86,7 +86,7 @@ Public Class UniformFlowSourceView
     ''' Only a left-button drag on a selected source moves it. The pick is projected onto the
     ''' current segment and turned into a proportion of the whole line, then clamped to 0..1.
     ''' </summary>
-    Public Overrides Sub DragFlowSource(previousPick As PickInput, currentPick As PickInput)
+    Public Overrides Sub OnDrag(previousPick As PickInput, currentPick As PickInput)
         If Me.HitSelected And currentPick.Button = MouseButtons.Left Then
             If Me._segment IsNot Nothing Then
                 Dim bendStartPosition = Me._segment.StartBend.Position.Value
@@ -117,17 +117,17 @@ Public Class UniformFlowSourceView
         End If
     End Sub
 
-    Protected Overrides Sub UpdateGeometry()
+    Protected Overrides Sub UpdateCollisionBounds()
         ' The hit circle uses the same centre and radius as the drawn disc, so picking matches
         ' what is seen.
-        Me._boundingCircle.vector3D_0 = _circleCentre
+        Me._boundingCircle.sphereCenter = _circleCentre
         Me._boundingCircle.Radius = Me._circleRadius
-        Me.class557_0.method_4()
+        Me.CollisionObject.RecalculateBounds()
     End Sub
 
     Private _labelSide As Integer
     Private _labelAngle As Double
-    Protected Overrides Sub UpdateLayout()
+    Protected Overrides Sub ComputeLayout()
         ' If no segment is found, every position field keeps its last value, so the source is
         ' drawn where it was before.
         Me._segment = Me.ParentLink.link.line.method_4(Me.UniformFlowSource.Position)
@@ -149,7 +149,7 @@ Public Class UniformFlowSourceView
             Me._labelAngle = Me._direction.SignedAngleX(New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0))
             ' When Camera.method_3 is true for the direction, the label is turned half a turn and
             ' moved to the other side.
-            If Me.NetconData.Camera.method_3(Me._direction) Then
+            If Me.NetconData.Camera.IsFacing(Me._direction) Then
                 _labelSide = -1
                 _labelAngle += Math.PI
             Else
@@ -161,11 +161,11 @@ Public Class UniformFlowSourceView
 
     Protected Overrides Sub Draw()
         Dim foreColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        If Me.method_4(1) Then
+        If Me.HasState(1) Then
             foreColour = foreColour.BlendWithWhite()
         End If
         ' This check comes after the method_4(1) blend, so when both hold, red wins.
-        If Me.method_4(0) Then
+        If Me.HasState(0) Then
             foreColour = New Colour(255, 0, 0)
         End If
 
@@ -203,7 +203,7 @@ Public Class UniformFlowSourceView
         OpenGL.GL.GLPopMatrix()
     End Sub
 
-    Protected Overrides Sub DrawOverlay()
+    Protected Overrides Sub Update()
         'Nothing to do
     End Sub
 

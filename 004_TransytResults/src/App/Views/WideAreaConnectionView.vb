@@ -51,11 +51,11 @@ Class WideAreaConnectionView
     Protected Overrides Sub ClearReferences()
         Me._parentWideAreaLocation = Nothing
     End Sub
-    Protected Overrides Sub UpdateLayout()
+    Protected Overrides Sub ComputeLayout()
         'Nothing needed
     End Sub
 
-    Public Overrides Function GetMenuItems(flag As Boolean, previousPick As PickInput, currentPick As PickInput) As List(Of MoveRequest)
+    Public Overrides Function GetDragItems(flag As Boolean, previousPick As PickInput, currentPick As PickInput) As List(Of MoveRequest)
         ' This connection offers no move requests.
         Return New List(Of MoveRequest)
 
@@ -67,7 +67,7 @@ Class WideAreaConnectionView
             ' IDs.
             .ctxODConnectionRemove.Text = String.Format(Localisation.Translator.Translate("Remove {0} from Wide-Area Location {1}-{2}"), Me.GetDisplayName, Me.ParentWideAreaLocation.ParentWideAreaMatrix.matrix.ID, Me.ParentWideAreaLocation.location.ID)
             .ctxODConnection.Tag = Me
-            Me.NetconData.ContextMenu.method_0(.ctxODConnection)
+            Me.NetconData.ContextMenu.SetPendingContextMenu(.ctxODConnection)
         End With
     End Sub
     Public Function GetLinkId() As String

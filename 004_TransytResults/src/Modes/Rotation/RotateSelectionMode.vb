@@ -53,7 +53,7 @@ Public Class RotateSelectionMode
 
         netconView = netconDataIn
         rotationButtonMode = New ButtonMode("ROTATION_VIEW", New List(Of String)(New String() {netconView.OwnerForm.cmdRotateView.Name}), Level.Segment, New Cursor(ResourceAssets.ico_rotation.Handle))
-        netconDataIn.NetconModes.method_1(rotationButtonMode)
+        netconDataIn.NetconModes.RegisterMode(rotationButtonMode)
     End Sub
 
 
@@ -151,7 +151,7 @@ Public Class RotateSelectionMode
             End If
             ' Returning to Idle before method_4 lets the next OnDragStart begin a new drag.
             currentDragPhase = DragPhase.Idle
-            NetconData.NetconModes.method_4()
+            NetconData.NetconModes.ApplyDefaultMode()
 
         End If
     End Sub

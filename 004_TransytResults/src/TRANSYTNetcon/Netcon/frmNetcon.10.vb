@@ -238,7 +238,7 @@ Namespace TRANSYTNetcon.Netcon
 
             Dim linkView As ViewDataNS.ViewObjectLink = NetconDataTransyt.ViewWorldTransyt.method_9(answers)
 
-            If Not linkView Is Nothing Then NetconData.Camera.vmethod_6(linkView.CollisionObject.min, linkView.CollisionObject.max, 1.2)
+            If Not linkView Is Nothing Then NetconData.Camera.FitToBounds(linkView.CollisionObject.min, linkView.CollisionObject.max, 1.2)
 
         End Sub
 
@@ -262,7 +262,7 @@ Namespace TRANSYTNetcon.Netcon
 
                 Dim streamView As ViewDataNS.ViewObjectTrafficStream = NetconDataTransyt.ViewWorldTransyt.method_10(answers)
 
-                If Not streamView Is Nothing Then NetconData.Camera.vmethod_6(streamView.CollisionObject.min, streamView.CollisionObject.max, 1.2)
+                If Not streamView Is Nothing Then NetconData.Camera.FitToBounds(streamView.CollisionObject.min, streamView.CollisionObject.max, 1.2)
             End If
 
         End Sub
@@ -282,7 +282,7 @@ Namespace TRANSYTNetcon.Netcon
 
                 Dim crossing As PedestrianCrossingView = NetconDataTransyt.ViewWorldTransyt.method_15(answers)
 
-                If Not crossing Is Nothing Then NetconData.Camera.vmethod_6(crossing.CollisionObject.min, crossing.CollisionObject.max, 1.2)
+                If Not crossing Is Nothing Then NetconData.Camera.FitToBounds(crossing.CollisionObject.min, crossing.CollisionObject.max, 1.2)
             End If
 
         End Sub
@@ -307,7 +307,7 @@ Namespace TRANSYTNetcon.Netcon
 
             Dim ctrlStream As ControllerStream2 = NetconDataTransyt.ViewWorldTransyt.method_13(answers)
 
-            If Not ctrlStream Is Nothing Then NetconData.Camera.vmethod_6(ctrlStream.CollisionObject.min, ctrlStream.CollisionObject.max, 1.2)
+            If Not ctrlStream Is Nothing Then NetconData.Camera.FitToBounds(ctrlStream.CollisionObject.min, ctrlStream.CollisionObject.max, 1.2)
 
         End Sub
 
@@ -327,7 +327,7 @@ Namespace TRANSYTNetcon.Netcon
             vectors.Add(scaleruler.ScaleLine.StartBend.Position.Value)
             vectors.Add(scaleruler.ScaleLine.EndBend.Position.Value)
 
-            NetconData.Camera.method_1(vectors, 1.0)
+            NetconData.Camera.FitToPoints(vectors, 1.0)
 
         End Sub
 

@@ -292,7 +292,7 @@ Public Class ExplodeViewHandler
         ' The drag handlers compare this mode's EnumName, "EXPLODE_VIEW", against the current
         ' mode. The mode is tied to the cmdExplodeView button by its control name.
         Me.explodeMode = New ButtonMode("EXPLODE_VIEW", New List(Of String)(New String() {Me.netconView.OwnerForm.cmdExplodeView.Name}), App.Modes.Level.Segment, Nothing)
-        netconDataIn.NetconModes.method_1(Me.explodeMode)
+        netconDataIn.NetconModes.RegisterMode(Me.explodeMode)
     End Sub
 
     ''' <summary>
@@ -349,7 +349,7 @@ Public Class ExplodeViewHandler
             ' even if that work fails.
             Me.dragPhaseValue = DragPhase.Idle
             Dim spacing As Double = Math.Exp(CType(((preview.ScreenPosition.y - current.ScreenPosition.y) - (preview.ScreenPosition.x - current.ScreenPosition.x)) / 100.0, Double))
-            Me.NetconData.NetconModes.method_4()
+            Me.NetconData.NetconModes.ApplyDefaultMode()
         End If
     End Sub
 #End Region

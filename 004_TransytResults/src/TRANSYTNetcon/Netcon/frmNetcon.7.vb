@@ -299,7 +299,7 @@ Partial Public Class frmNetcon
         ' otherwise the view is left as is.
         If NetconData IsNot Nothing AndAlso (NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.DrawAndEditDirection = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
             NetconDataTransyt.ViewWorldTransyt.UpdateNetworkLayout()
-            NetconData.OpenGLView.InvalidateRendering(True)
+            NetconData.OpenGLView.RefreshSurface(True)
         End If
     End Sub
 
@@ -308,7 +308,7 @@ Partial Public Class frmNetcon
         ' recalculates automatically.
         MyBase.RefreshOpenGLOnActivate()
         If NetconData IsNot Nothing AndAlso Me.dataFile.AutoRecalculate Then
-            NetconData.OpenGLView.InvalidateRendering(True)
+            NetconData.OpenGLView.RefreshSurface(True)
         End If
     End Sub
 

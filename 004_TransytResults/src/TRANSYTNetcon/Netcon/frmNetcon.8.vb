@@ -70,7 +70,7 @@ Partial Public Class frmNetcon
         ' The camera height is set to 1 before the view is initialised and the camera is moved.
         NetconDataTransyt.Camera.Position.z = 1
         NetconDataTransyt.OpenGLView.InitializeView(False)
-        NetconDataTransyt.Camera.MoveTo()
+        NetconDataTransyt.Camera.FitToViewBounds()
 
         'add 3D camera as viewpoint for zoom out
         ViewManager.SetZoomoutViewpoint(NetconDataTransyt.Camera)
@@ -320,29 +320,29 @@ Partial Public Class frmNetcon
         ' control's Name, so renaming a button breaks the link.
         Dim effectiveGreenMode As New ButtonMode("EFFECTIVE_GREEN", New List(Of String)(New String() {cmdEffectiveGreens.Name}), Level.Toggle)
         effectiveGreenMode.ActivatedHandler = AddressOf SelectEffectiveGreens
-        NetconData.NetconModes.AddMode(effectiveGreenMode)
+        NetconData.NetconModes.RegisterMode(effectiveGreenMode)
 
         Dim noArrowsMode As New ButtonMode("NO_ARROWS", New List(Of String)(New String() {cmdNoArrows.Name}), Level.Segment)
         noArrowsMode.Category = Category2.Arrows
         noArrowsMode.ActivatedHandler = AddressOf SelectNoArrows
-        NetconData.NetconModes.AddMode(noArrowsMode)
+        NetconData.NetconModes.RegisterMode(noArrowsMode)
 
         Dim downstreamsMode As New ButtonMode("HIGHLIGHT_DOWNSTREAMS", New List(Of String)(New String() {cmdDownstreams.Name}), Level.Segment, Cursors.Arrow)
         downstreamsMode.Category = Category2.Arrows
         downstreamsMode.ActivatedHandler = AddressOf SelectHighlightDownstreams
-        NetconData.NetconModes.AddMode(downstreamsMode)
+        NetconData.NetconModes.RegisterMode(downstreamsMode)
 
         Dim upstreamsMode As New ButtonMode("HIGHLIGHT_UPSTREAMS", New List(Of String)(New String() {cmdUpstreams.Name}), Level.Segment, Cursors.Arrow)
         upstreamsMode.Category = Category2.Arrows
         upstreamsMode.ActivatedHandler = AddressOf SelectHighlightUpstreams
-        NetconData.NetconModes.AddMode(upstreamsMode)
+        NetconData.NetconModes.RegisterMode(upstreamsMode)
 
         ' Transparent queues stays in the traffic-model list below although it is hidden here.
         cmdQueuesTransparency.Visible = False
 
         ' No activation handler is set for the text cycle mode here.
         Dim textCycleMode As New ButtonMode("LINKARM_TEXT_CYCLE", New List(Of String)(New String() {cmdTexts.Name}), Level.Cycle)
-        NetconData.NetconModes.AddMode(textCycleMode)
+        NetconData.NetconModes.RegisterMode(textCycleMode)
 
         mnuShow3DMMQ.Visible = False
         ToolStripSeparator47.Visible = False
@@ -357,7 +357,7 @@ Partial Public Class frmNetcon
         ' also counts as completing any pending old-format conversion.
         DiagramStateHelper.SetConvertOldFileToNewFormatAsConvertedAndClearInterrupt(NetconDataTransyt.DiagramDataTransyt)
         NetconData.OpenGLView.InitializeView(False)
-        NetconData.Camera.MoveTo()
+        NetconData.Camera.FitToViewBounds()
     End Sub
 
 #End Region

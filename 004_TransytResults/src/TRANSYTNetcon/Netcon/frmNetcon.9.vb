@@ -550,14 +550,14 @@ Partial Public Class frmNetcon
         ' The viewport is set up and the camera reset to its default before the data refresh.
         ' Viewport and camera are applied again after it, so every switch between 2D and 3D starts
         ' from the default camera.
-        NetconDataTransyt.OpenGLView.SetupViewport(False)
-        NetconDataTransyt.Camera.ResetToDefault()
-        NetconDataTransyt.Camera.Apply()
+        NetconDataTransyt.OpenGLView.InitializeView(False)
+        NetconDataTransyt.Camera.ResetView()
+        NetconDataTransyt.Camera.ApplyCamera()
 
         DataFileTransyt.RaiseRefresh(False, Me)
 
-        NetconDataTransyt.OpenGLView.SetupViewport(False)
-        NetconDataTransyt.Camera.Apply()
+        NetconDataTransyt.OpenGLView.InitializeView(False)
+        NetconDataTransyt.Camera.ApplyCamera()
 
         ' An open flythroughs window is closed on every switch, in either direction.
         If (Me._netconFlythroughsForm IsNot Nothing) Then

@@ -199,8 +199,8 @@ Partial Public Class frmNetconOptions
             Dim model3DDisplay As ModelView
             For Each model3DDisplay In netcon.ViewWorldTransyt.Models
                 If model3DDisplay.Model.XDataNodeItem.Equals(XModel) Then
-                    netcon.SelectionManager.method_5(model3DDisplay, True)
-                    netcon.Camera.vmethod_6(model3DDisplay.CornerNodeA.Model3DNode.Position.Value,
+                    netcon.SelectionManager.SelectOne(model3DDisplay, True)
+                    netcon.Camera.FitToBounds(model3DDisplay.CornerNodeA.Model3DNode.Position.Value,
                         model3DDisplay.CornerNodeB.Model3DNode.Position.Value, 3.0)
                     Exit For
                 End If
@@ -270,13 +270,13 @@ Partial Public Class frmNetconOptions
         ''' in that mode.
         ''' </summary>
         Public Sub SelectInView(netcon As TransytNetconView)
-            netcon.NetconModes.CurrentMode = netcon.NetconModes.method_6("BACKDROP_SELECTION")
+            netcon.NetconModes.CurrentMode = netcon.NetconModes.GetMode("BACKDROP_SELECTION")
 
             For Each b As BackgroundOverlay In netcon.ViewWorldTransyt.Backgrounds
                 If b.Background.XDataNodeItem.
                         Equals(XBackground) Then
-                    netcon.SelectionManager.method_5(b, True)
-                    netcon.Camera.method_1(b.Points, 2.0)
+                    netcon.SelectionManager.SelectOne(b, True)
+                    netcon.Camera.FitToPoints(b.Points, 2.0)
                     Exit For
                 End If
             Next

@@ -627,7 +627,7 @@ Partial Public Class frmTRANSYT
                     ' Rendering is turned off before the camera reset, and the form is closed
                     ' without ever being shown. Its only job here is the autolink pass.
                     netconForm.NetconData.OpenGLView.SetRenderingEnabled(False)
-                    netconForm.NetconData.Camera.ResetZoom()
+                    netconForm.NetconData.Camera.FitToViewBounds()
 
                     netconForm.Close()
 

@@ -140,6 +140,23 @@ Public Class ViewGL
         End If
     End Sub
 
+    ''' <summary>
+    ''' Sets up the viewport and projection and draws one frame, so every item is laid out and its
+    ''' pick shapes are in the octree (fitting the camera reads them). swapBuffers False leaves the
+    ''' frame off screen.
+    ''' </summary>
+    Public Sub InitializeView(ByVal swapBuffers As Boolean)
+        OpenGLSurface.ResetPerspective()
+        OpenGLSurface.RenderFrame(swapBuffers)
+    End Sub
+
+    ''' <summary>
+    ''' False drops the OpenGL context, so nothing is drawn; True creates it again.
+    ''' </summary>
+    Public Sub SetRenderingEnabled(ByVal enabled As Boolean)
+        OpenGLSurface.AllowContextCreation = enabled
+    End Sub
+
 
     ''' <summary>
     ''' Tiles the whole surface with two strings. The second string sits half a block (100, 50) from
@@ -523,7 +540,7 @@ Public Class ViewGL
             End If
         End If
 
-        DrawGLSurface(_netconData.GetKeyItems)
+        DrawGLSurface(_netconData.BuildKeyItems)
 
         ' Dessine les textes de l'app
         ' non / enterprise / démo

@@ -35,10 +35,10 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             viewObjectFlowInfoBox_0 = parentIn
             flowInfoArrow_0 = diagramFlowInfoArrowIn
 
-            class557_0.method_0(vertexFillColour_0)
+            CollisionObject.AddShape(vertexFillColour_0)
         End Sub
 #Region "Manage Framework Class Instances Protected Overrides Sub"
-        Protected Overrides Sub Release()
+        Protected Overrides Sub ClearReferences()
             netconData_0 = Nothing
             viewObjectFlowInfoBox_0 = Nothing
             vertexFillColour_0 = Nothing
@@ -47,9 +47,9 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 #End Region
 #Region "Selection Protected Overrides Sub"
         Public Sub ClearHighlight()
-            class557_0.bool_0 = False
+            CollisionObject.IsDisabled = False
 
-            OnHighlightCleared()
+            ComputeLayout()
         End Sub
 #End Region
         Public Overrides Sub Render()
@@ -65,7 +65,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
         ''' translate, rotate and scale. The text transforms are popped before anything else is
         ''' drawn.
         ''' </summary>
-        Protected Overrides Sub DrawFlowInfo()
+        Protected Overrides Sub Draw()
             ClearHighlight()
             Dim vectorBox As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_0
             Dim flowBoxDirection As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_1
@@ -140,7 +140,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             Dim textBox As Vector3D = Vector3D.Add(arrowPt1, Vector3D.Scale(flowBoxDirectionInvert, 0.5))
             ' When method_3 returns True, the label turns a further 180 degrees and prints with
             ' flip -1.
-            If NetconData.Camera.method_3(flowBoxDirectionInvert) = True Then
+            If NetconData.Camera.IsFacing(flowBoxDirectionInvert) = True Then
                 arrowText_rotationFlip = -1
                 box_textDirectionAngle += Math.PI
             Else
@@ -182,12 +182,12 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 #End Region
 #Region "Pick Protected Overrides Sub"
 
-        Protected Overrides Sub OnInitialize()
+        Protected Overrides Sub UpdateCollisionBounds()
 
         End Sub
 #End Region
 #Region "Select Protected Overrides Sub"
-        Protected Overrides Sub OnHighlightCleared()
+        Protected Overrides Sub ComputeLayout()
         End Sub
 
 #End Region

@@ -36,7 +36,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             End Get
         End Property
 #Region "Manage Framework Class Instances Protected Overrides Sub"
-        Protected Overrides Sub OnInitialize()
+        Protected Overrides Sub UpdateCollisionBounds()
 
         End Sub
 
@@ -52,14 +52,14 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
                 _arrows.Add(New ViewObjectFlowInfoArrow(_netconData, Me, flowInfoArrow))
             Next
 
-            OnInitialize()
+            UpdateCollisionBounds()
 
         End Sub
         ''' <summary>
         ''' Arrows are disposed before the list is dropped. _arrows is left Nothing, so LayoutArrows
         ''' must not run after Release.
         ''' </summary>
-        Protected Overrides Sub Release()
+        Protected Overrides Sub ClearReferences()
             For Each flowInfoArrow As ViewObjectFlowInfoArrow In _arrows
                 flowInfoArrow.Dispose()
             Next
@@ -70,8 +70,8 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 
         End Sub
 
-        Protected Overrides Sub DrawFlowInfo()
-            MyBase.DrawFlowInfo()
+        Protected Overrides Sub Draw()
+            MyBase.Draw()
         End Sub
         ''' <summary>
         ''' Sizes are set here, and each arrow reads them while it renders inside the loop below.

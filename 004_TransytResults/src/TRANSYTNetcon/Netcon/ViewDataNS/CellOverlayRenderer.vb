@@ -1847,7 +1847,7 @@ Partial Public Class CellOverlayRenderer
                     Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
 
                     Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
-                    If viewWorld.Camera.IsFacingViewer(labelDirection) = False Then labelAngle += Math.PI
+                    If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI
 
                     OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(labelAngle) + 90, 0, 0, 1)
                     OpenGL.GL.GLScaled(sizeOfBox, sizeOfBox, 0)
@@ -1924,7 +1924,7 @@ Partial Public Class CellOverlayRenderer
                 Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
 
                 Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
-                If viewWorld.Camera.IsFacingViewer(labelDirection) = False Then labelAngle += Math.PI
+                If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI
 
                 OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(labelAngle) + 90, 0, 0, 1)
                 OpenGL.GL.GLScaled(sizeOfBox, sizeOfBox, 0)

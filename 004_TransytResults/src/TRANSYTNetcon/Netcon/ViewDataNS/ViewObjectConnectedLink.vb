@@ -62,7 +62,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Public Sub New(ByVal netconDataIn As TransytNetconView, ByVal parentIn As ViewObjectLink, ByVal doConnectorLink As LinkSourceConnector)
             MyBase.New(netconDataIn, doConnectorLink)
             viewObjectLink_1 = parentIn
-            bool_4 = False
+            _valid = False
         End Sub
 
         ''' <summary>
@@ -80,21 +80,21 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' stream ID, not by the stream ID alone.
                 strTrafficstreamID = ArmTrafficStreamId.BuildFeederId(ConnectedLink.UpstreamTrafficstream.ParentArm.ID, ConnectedLink.UpstreamTrafficstream.ID, False)
                 pViewObjectConnectionParent = ParentLink.ParentWorld.method_10(strTrafficstreamID)
-                method_9(pViewObjectConnectionParent)
+                SetUpstreamTrafficStream(pViewObjectConnectionParent)
             End If
         End Sub
-        Protected Overrides Sub ReleaseLines()
-            MyBase.ReleaseLines()
+        Protected Overrides Sub ClearReferences()
+            MyBase.ClearReferences()
             ' After release, Parent and ParentLink return Nothing, and GetDescription dereferences
             ' ParentLink.
             viewObjectLink_1 = Nothing
         End Sub
 
-        Protected Overrides Sub RefreshCachedState()
-            MyBase.RefreshCachedState()
+        Protected Overrides Sub ComputeLayout()
+            MyBase.ComputeLayout()
         End Sub
 
-        Protected Overrides Sub ClearRendering()
+        Protected Overrides Sub DrawDisplayList3D()
         End Sub
 
         Public Overrides Function GetDescription(Optional element As DiagramElement = Nothing) As String
@@ -133,7 +133,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ptStart = Me.line.StartBend.EndSegment
 
             colourFore = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-            If (Me.method_4(1)) Then
+            If (Me.HasState(1)) Then
                 colourFore = colourFore.BlendWithWhite()
             End If
             ' Alpha 1 draws the arrow fully opaque.

@@ -69,20 +69,20 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             End If
         End Sub
 
-        Protected Overrides Sub ReleaseLines()
-            MyBase.ReleaseLines()
+        Protected Overrides Sub ClearReferences()
+            MyBase.ClearReferences()
             ' Cleared after the base release, so Parent returns Nothing from here on.
             _parentTrafficstream = Nothing
         End Sub
 
-        Protected Overrides Sub RefreshCachedState()
-            MyBase.RefreshCachedState()
+        Protected Overrides Sub ComputeLayout()
+            MyBase.ComputeLayout()
             ' Runs after the base refresh, so the line always ends on the start of the downstream
             ' stream's line.
             line.EndBend.Bend.Position.RawValue = ConnectedTrafficstream.ParentTrafficstream.Line.StartBend.Position
         End Sub
 
-        Public Overrides Function BuildDisplayText(Optional unitPositionIn As DiagramElement = Nothing) As String
+        Public Overrides Function GetDescription(Optional unitPositionIn As DiagramElement = Nothing) As String
             BuildDisplayText = ""
             ' A link takes precedence over a stream. With neither, only the Source line is
             ' produced.

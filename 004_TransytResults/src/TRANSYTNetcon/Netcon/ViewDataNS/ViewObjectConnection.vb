@@ -184,6 +184,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             _viewObjectTrafficStream = Nothing
         End Sub
 
+        ''' <summary>
+        ''' Setting an upstream traffic stream clears the link, so at most one of the two is held.
+        ''' </summary>
+        Protected Sub SetUpstreamTrafficStream(newStream As ViewObjectTrafficStream)
+            _viewObjectTrafficStream = newStream
+            _viewObjectLink = Nothing
+        End Sub
+
 #End Region ' Construction and Destruction "
 
 #Region "Overrides"
@@ -191,9 +199,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' <summary>
         '''     Release the lines used by this ViewObjectConnection.
         ''' </summary>
-        Protected Overrides Sub ReleaseLines()
+        Protected Overrides Sub ClearReferences()
 
-            MyBase.ReleaseLines()
+            MyBase.ClearReferences()
 
             ' The line is disposed and all references dropped. Members that use the line must not
             ' run after this.
@@ -223,12 +231,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim top As Double = Math.Min(topLeft.y, bottomRight.y)
             Dim bottom As Double = Math.Max(topLeft.y, bottomRight.y)
 
-            CollisionObject.ClearAndAddExtent(New Vector3D(left, top, 0),
+            CollisionObject.SetBounds(New Vector3D(left, top, 0),
                                               New Vector3D(right, bottom, 0))
 
         End Sub
 
-        Protected Overrides Sub RefreshCachedState()
+        Protected Overrides Sub ComputeLayout()
             _colourFore = GetLinkColour()
             ' Colour and give-way state are cached together here, so drawing does not query the
             ' link on every frame.
@@ -238,9 +246,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' <summary>
         '''     Sample the flow of the parent link or traffic stream.
         ''' </summary>
-        Protected Overrides Sub UpdateParentState()
+        Protected Overrides Sub DrawOverlay()
 
-            MyBase.UpdateParentState()
+            MyBase.DrawOverlay()
 
             ' The sample is keyed by the upstream id and chosen by the parent's type. A parent of
             ' any other type keeps the previous sample.
@@ -267,7 +275,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
 
-        Protected Overrides Sub RenderBase()
+        Protected Overrides Sub DrawOverlay3D()
 
             If Not HasState(1, Nothing) Then
                 _line.Render3D()
@@ -278,7 +286,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
 
-        Protected Overrides Sub RenderContent()
+        Protected Overrides Sub DrawDisplayList2D()
             _line.Activate()
             RenderExtras()
             RenderArrowHeads()
@@ -332,7 +340,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                     ' Text on a segment facing away from the screen is turned 180° so it does not
                     ' read upside down.
-                    If NetconData.Camera.IsFacingAwayFromScreen(segment.VectorDirection) Then
+                    If NetconData.Camera.IsFacing(segment.VectorDirection) Then
                         direction = 1
                         angle += Math.PI
                     Else
@@ -739,7 +747,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Return result
         End Function
 
-        Protected Overrides Sub ClearRendering()
+        Protected Overrides Sub DrawDisplayList3D()
         End Sub
 
         Protected Function GetCurrentFlowState() As Status
@@ -1074,7 +1082,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Protected Overridable Sub RecalculateBendCollision(bend As NetconBend, bounds As BoundingCircle) _
             Handles _line.BendRecalculateCollisionModel
 
-            bounds.Centre = bend.Bend.Position.Value
+            bounds.sphereCenter = bend.Bend.Position.Value
             bounds.Radius = NetconDataTransyt.GraphicsOptionsTransyt.SpacingFactor
 
             bend.CollisionObject.IsDisabled = Not NetconDataTransyt.GraphicsOptionsTransyt.ConnectorBendHandles.Value

@@ -239,7 +239,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             ' This instance is updated in place by UpdateCollisionBounds and the field is never
             ' reassigned.
-            class557_0.method_0(cachedCollisionObject)
+            CollisionObject.AddShape(cachedCollisionObject)
         End Sub
 
 #End Region
@@ -249,7 +249,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' After this, the collections are Nothing and any later use of lanes, flares or Upstreams
         ''' throws.
         ''' </summary>
-        Protected Overrides Sub ReleaseResources()
+        Protected Overrides Sub ClearReferences()
             Me._parentArm = Nothing
 
             If Me._line IsNot Nothing Then
@@ -283,7 +283,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Me.fEndTrafficNode = Nothing
         End Sub
 
-        Public Overrides Sub OnMoveBlocked(pickInputIn As PickInput)
+        Public Overrides Sub LogMove(pickInputIn As PickInput)
             EventLogHelper.LogEvent(NetconData.DataFile, Localisation.Translator.Translate("Netcon - Traffic Stream Move"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         End Sub
 
@@ -292,11 +292,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' updated first for it to be current.
         ''' </summary>
         Protected Overrides Sub UpdateCollisionBounds()
-            cachedCollisionObject.vector3D_0 = stoplineCorner1
-            cachedCollisionObject.vector3D_1 = stoplineCorner2
-            cachedCollisionObject.vector3D_2 = stoplineCorner3
-            cachedCollisionObject.vector3D_3 = stoplineCorner4
-            class557_0.method_4()
+            cachedCollisionObject.p1 = stoplineCorner1
+            cachedCollisionObject.p2 = stoplineCorner2
+            cachedCollisionObject.p3 = stoplineCorner3
+            cachedCollisionObject.p4 = stoplineCorner4
+            CollisionObject.RecalculateBounds()
 
             ' The box spans only the first segment's start and the last segment's end. Bends in
             ' between do not widen it, and z is always 0.
@@ -309,10 +309,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim minY As Double = Math.Min(segStartPosition.y, segEndPosition.y)
             Dim maxY As Double = Math.Max(segStartPosition.y, segEndPosition.y)
 
-            CollisionObject.method_2(New Vector3D(minX, minY, 0.0), New Vector3D(maxX, maxY, 0.0))
+            CollisionObject.SetBounds(New Vector3D(minX, minY, 0.0), New Vector3D(maxX, maxY, 0.0))
         End Sub
 
-        Public Overrides Function CollectActionItems(hitSelectedIn As Boolean, startInput As PickInput, endInput As PickInput) As List(Of MoveRequest)
+        Public Overrides Function GetDragItems(hitSelectedIn As Boolean, startInput As PickInput, endInput As PickInput) As List(Of MoveRequest)
             Dim toReturn As New List(Of MoveRequest)
 
             ' Or evaluates both operands. A drag moves the parent arm's end bend by the full pick
@@ -338,7 +338,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' <summary>
         ''' Calculate the points of the stopline from the parent arm
         ''' </summary>
-        Protected Overrides Sub UpdateGeometry()
+        Protected Overrides Sub ComputeLayout()
 
             Dim parentArmLineDirection As Vector3D = Me.ParentArm.line.EndBend.StartSegment.VectorDirection
             Dim parentArmCrossDirection As Vector3D = Me.ParentArm.line.EndBend.StartSegment.VectorPerpendicular
@@ -404,7 +404,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                 GL.GLBlendFunc(GL.gl_SRC_ALPHA, GL.gl_ONE_MINUS_SRC_ALPHA)
 
-                If Me.method_4(1, Nothing) Then
+                If Me.HasState(1, Nothing) Then
                     colourStart = colourStart.BlendWithWhite()
                 End If
 
@@ -439,7 +439,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' <summary>
         ''' Plot the starting location of the stream
         ''' </summary>
-        Protected Overrides Sub RenderContent()
+        Protected Overrides Sub DrawOverlay()
 
             ' The triangle needs a signal-controlled stream and a resolved controller view. Cones
             ' must then be on, or the controller must be selected while boxes are off. The
@@ -459,23 +459,23 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Me._line.UpdateGeometry()
 
                 For Each conUp As ViewObjectConnectedStream In Me._upstreams.Values
-                    conUp.vmethod_0()
+                    conUp.Render()
                 Next
                 For Each brokenStream As ViewObjectConnectedStream In Me._brokenUpstreams
-                    brokenStream.vmethod_0()
+                    brokenStream.Render()
                 Next
 
                 If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2 Then
 
                     If CInt(Me.Trafficstream.GetEndPhaseState()) = 0 Then
-                        Me.method_7(4)
+                        Me.ClearState(4)
                     Else
-                        Me.method_5(4, False, 0)
+                        Me.SetState(4, False, 0)
                     End If
 
                 End If
 
-                If Me.method_4(4, Nothing) Then
+                If Me.HasState(4, Nothing) Then
 
                     ' The animation distance advances by ten times the heartbeat delta, so a 0.05
                     ' s heartbeat moves the arrows 0.5 units along the line. The Mod below wraps
@@ -523,7 +523,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             ' Nothing is updated while method_4(1, Nothing) is true, when no controller view has
             ' been resolved, or when the stream is not signal controlled.
-            If Not Me.method_4(1, Nothing) AndAlso Me.SignalController IsNot Nothing AndAlso Me.Trafficstream.xDataNodeItemTrafficstream.IsSignalControlled.Value Then
+            If Not Me.HasState(1, Nothing) AndAlso Me.SignalController IsNot Nothing AndAlso Me.Trafficstream.xDataNodeItemTrafficstream.IsSignalControlled.Value Then
 
                 Dim newState As Status = Me.Trafficstream.GetStartPhaseState()
 
@@ -730,37 +730,37 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
 #End Region
 
-        Protected Overrides Sub RefreshLine()
-            Me._line.vmethod_0()
+        Protected Overrides Sub DrawDisplayList2D()
+            Me._line.Render()
         End Sub
 
-        Protected Overrides Sub OnAfterRender()
+        Protected Overrides Sub DrawDisplayList3D()
         End Sub
 
-        Protected Overrides Sub RenderLabels()
+        Protected Overrides Sub DrawOverlay3D()
             ' The stopline cuboid comes before the line's own labels, and upstream labels come
             ' last.
             Me.DrawStoplineCuboid()
 
-            Me._line.vmethod_1()
+            Me._line.ReconstructGraphics()
 
             Me.DrawMiddleCuboid()
             Me.DrawStartCuboid()
             Me.DrawEndCuboid()
 
             For Each conStream As ViewObjectConnectedStream In Me._upstreams.Values
-                conStream.vmethod_1()
+                conStream.ReconstructGraphics()
             Next
 
             For Each conStream As ViewObjectConnectedStream In Me._brokenUpstreams
-                conStream.vmethod_1()
+                conStream.ReconstructGraphics()
             Next
         End Sub
 
 #Region " Line events"
 
         Private Sub Line_BendRecalculateCollisionModel(sender As NetconBend2, p1 As BoundingCircle) Handles _line.BendRecalculateCollisionModel
-            p1.vector3D_0 = sender.Bend.Position
+            p1.sphereCenter = sender.Bend.Position
             ' The bend's collision circle has zero radius at the bend position.
             p1.Radius = 0.0
         End Sub
@@ -777,10 +777,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim offset As Double = Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQueueThreshold
             Dim CP1 As Vector3D = Vector3D.Subtract(sender.VertexEnd, Vector3D.Scale(sender.VectorPerpendicular, offset))
 
-            p1.vector3D_0 = CP1
-            p1.vector3D_1 = CP1
-            p1.vector3D_2 = CP1
-            p1.vector3D_3 = CP1
+            p1.p1 = CP1
+            p1.p2 = CP1
+            p1.p3 = CP1
+            p1.p4 = CP1
         End Sub
 
         Private Sub Line_SegmentRender2D(sender As NetconSegment) Handles _line.SegmentRender2D
@@ -878,13 +878,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 stoplineColour = New Colour(0.0, 150.0, 0.0)
             End If
 
-            If Me.method_4(1, Nothing) Then
+            If Me.HasState(1, Nothing) Then
                 stoplineColour = stoplineColour.BlendWithWhite()
             End If
 
             stoplineColour.ApplyGlColorWithAlpha(1.0)
 
-            class557_0.bool_0 = Not Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value
+            CollisionObject.IsDisabled = Not Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value
 
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value Then
                 Dim lineWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_30.Value
@@ -910,11 +910,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     End If
                 End If
 
-                If Me.method_4(1, Nothing) Then
+                If Me.HasState(1, Nothing) Then
                     stoplineColour = stoplineColour.BlendWithWhite()
                 End If
 
-                If Me.method_4(1, Nothing) Then
+                If Me.HasState(1, Nothing) Then
                     foregroundColour = foregroundColour.BlendWithWhite()
                 End If
 
@@ -934,7 +934,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 End If
 
                 stoplineColour = New Colour(Color.White)
-                If Me.method_4(1, Nothing) Then
+                If Me.HasState(1, Nothing) Then
                     stoplineColour = stoplineColour.BlendWithWhite()
                 End If
 
@@ -944,7 +944,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_28.Value * 0.7
                     Dim angle As Double = segment.VectorPerpendicular.SignedAngleX(New Vector3D(0.0, 1.0, 0.0))
 
-                    If Not Me.NetconData.Camera.method_3(segment.VectorPerpendicular) Then
+                    If Not Me.NetconData.Camera.IsFacing(segment.VectorPerpendicular) Then
                         angle += Math.PI
                     End If
 
@@ -959,7 +959,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     GL.GLPopMatrix()
                 End If
 
-                If Me.method_4(0, Nothing) Then
+                If Me.HasState(0, Nothing) Then
                     BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {stoplineCorner4, stoplineCorner3, stoplineCorner2, stoplineCorner1}, SelectionColour, 2.0, Me.NetconData.Camera)
                 End If
             End If
@@ -974,7 +974,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Dim angle As Double = segment.VectorPerpendicular.SignedAngleX(New Vector3D(0.0, 1.0, 0.0))
                 Dim direction As Integer = 0
 
-                If Not Me.NetconData.Camera.method_3(segment.VectorPerpendicular) Then
+                If Not Me.NetconData.Camera.IsFacing(segment.VectorPerpendicular) Then
                     direction = -1
                     angle += Math.PI
                 Else
@@ -1009,14 +1009,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim segment As NetconSegment = Me._line.EndBend.StartSegment
             Dim textColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
 
-            If Me.method_4(1, Nothing) Then
+            If Me.HasState(1, Nothing) Then
                 textColour = textColour.BlendWithWhite()
             End If
 
             textColour.ApplyGlColorWithAlpha(1.0)
 
             textColour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-            If Me.method_4(1, Nothing) Then
+            If Me.HasState(1, Nothing) Then
                 textColour = textColour.BlendWithWhite()
             End If
 
@@ -1047,7 +1047,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim overlayColour As Colour = CellOverlayRenderer.GetOverlayColour(Me.NetconDataTransyt, Me.Trafficstream.XDataNodeItem)
 
             If overlayColour IsNot Nothing Then
-                If segment.method_4(1, Nothing) Then
+                If segment.HasState(1, Nothing) Then
                     overlayColour = overlayColour.BlendWithWhite()
                 End If
 
@@ -1119,7 +1119,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' method_4(1, Nothing) is true.
         ''' </summary>
         Private Sub DrawText(position As Vector3D, angle As Double, textScale As Double, text As String, alignX As Integer, alignY As Integer, Optional colourIn As Colour = Nothing)
-            If Not Me.method_4(1, Nothing) Then
+            If Not Me.HasState(1, Nothing) Then
                 Dim textWidth As Double = Me.NetconData.OpenGLView.FontNormal.ExtentX(text)
                 Dim textHeight As Double = Me.NetconData.OpenGLView.FontNormal.ExtentY(text)
                 Dim xMin As Double = -1.0
@@ -1168,7 +1168,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     textColour = colourIn
                 End If
 
-                If Me.method_4(1, Nothing) Then
+                If Me.HasState(1, Nothing) Then
                     textColour = textColour.BlendWithWhite()
                 End If
 
@@ -1179,7 +1179,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
         Private Sub Line_SegmentRender3D(sender As NetconSegment) Handles _line.SegmentRender3D
-            If Not Me.method_4(1, Nothing) Then
+            If Not Me.HasState(1, Nothing) Then
                 Me.DrawCellOverlays(sender, True, Me.NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D)
             End If
         End Sub
@@ -1206,7 +1206,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' stream so its handlers can reach it.
             Dim menu As ContextMenuStrip = DirectCast(Me.NetconData.OwnerForm, frmNetcon).ctxArmSegment
             menu.Tag = Me
-            Me.NetconData.ContextMenu.method_0(menu)
+            Me.NetconData.ContextMenu.SetPendingContextMenu(menu)
         End Sub
 
         Private Sub DrawQueueGauge(segment As NetconSegment)
@@ -1355,7 +1355,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
         Private Sub DrawStartCuboid()
-            If Not Me.method_4(1, Nothing) Then
+            If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.0)
 
                 If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_31.Value Then
@@ -1384,7 +1384,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
         Private Sub DrawEndCuboid()
-            If Not Me.method_4(1, Nothing) Then
+            If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(1.0)
 
                 If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_33.Value Then
@@ -1412,7 +1412,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
         Private Sub DrawMiddleCuboid()
-            If Not Me.method_4(1, Nothing) Then
+            If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.5)
 
                 If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_32.Value Then
