@@ -221,7 +221,7 @@ Public Class BendLine
         Else
             ' Passes the whole-line fraction, not a segment-local one, because
             ' Segment.GetPositionAt compares it with the segment's own start and end fractions.
-            Return Me.GetSegmentAt(position).GetPositionAt(position, PositionMode.anchorCentre)
+            Return Me.GetSegmentAt(position).GetPositionAt(position, PositionMode.ExtendBoth)
         End If
     End Function
 
@@ -245,7 +245,7 @@ Public Class BendLine
         Dim fromSegment As Segment = GetSegmentAt(fromPos)
         Dim toSegment As Segment = GetSegmentAt(toPos)
         Dim seg As Segment = fromSegment
-        Dim segfram As LineFrame = seg.GetPositionAt(fromPos, PositionMode.anchorCentre)
+        Dim segfram As LineFrame = seg.GetPositionAt(fromPos, PositionMode.ExtendBoth)
         Dim v As New List(Of Vector3D)
         v.Add(segfram.Position)
         ' Walks forward only, so fromSegment must come at or before toSegment; the swap above
@@ -254,7 +254,7 @@ Public Class BendLine
             v.Add(seg.EndBend.Position.Value)
             seg = seg.EndBend.EndSegment
         End While
-        segfram = seg.GetPositionAt(toPos, PositionMode.anchorCentre)
+        segfram = seg.GetPositionAt(toPos, PositionMode.ExtendBoth)
         v.Add(segfram.Position)
         Return v
     End Function

@@ -318,9 +318,9 @@ Public Class Segment
             ' On or beyond an end, the anchor decides which vertex is returned. The tests for
             ' exact 0 and 1 cover the line ends for any anchor. In every other case the result is
             ' Nothing.
-            If (anchor = PositionMode.anchorStart Or anchor = PositionMode.anchorCentre) AndAlso positionxml >= position Then
+            If (anchor = PositionMode.ExtendStart Or anchor = PositionMode.ExtendBoth) AndAlso positionxml >= position Then
                 Return New LineFrame(Me.VertexStart, Me.VectorDirection, Me.VectorPerpendicular)
-            ElseIf (anchor = PositionMode.anchorEnd Or anchor = PositionMode.anchorCentre) AndAlso positionend <= position Then
+            ElseIf (anchor = PositionMode.ExtendEnd Or anchor = PositionMode.ExtendBoth) AndAlso positionend <= position Then
                 Return New LineFrame(Me.VertexEnd, Me.VectorDirection, Me.VectorPerpendicular)
             ElseIf position = 1 And positionend = 1 Then
                 Return New LineFrame(Me.VertexEnd, Me.VectorDirection, Me.VectorPerpendicular)

@@ -170,7 +170,7 @@ Public Class OffsetLine
             Return New LineFrame(pos, dir, per)
         Else
             ' Passes the whole-line fraction to Segment2.GetPointAt.
-            Return Me.GetSegmentAt(position).GetPointAt(position, PositionMode.anchorCentre)
+            Return Me.GetSegmentAt(position).GetPointAt(position, PositionMode.ExtendBoth)
         End If
     End Function
     ''' <summary>
@@ -203,14 +203,14 @@ Public Class OffsetLine
         Dim fromSegment As Segment2 = GetSegmentAt(fromPos)
         Dim toSegment As Segment2 = GetSegmentAt(toPos)
         Dim seg As Segment2 = fromSegment
-        Dim segfram As LineFrame = seg.GetPointAt(fromPos, PositionMode.anchorCentre)
+        Dim segfram As LineFrame = seg.GetPointAt(fromPos, PositionMode.ExtendBoth)
         Dim v As New List(Of Vector3D)
         v.Add(segfram.Position)
         While seg.Equals(toSegment) = False
             v.Add(seg.EndBend.Position)
             seg = seg.EndBend.EndSegment
         End While
-        segfram = seg.GetPointAt(toPos, PositionMode.anchorCentre)
+        segfram = seg.GetPointAt(toPos, PositionMode.ExtendBoth)
         v.Add(segfram.Position)
         Return v
     End Function

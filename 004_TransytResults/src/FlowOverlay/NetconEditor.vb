@@ -397,7 +397,7 @@ Namespace FlowOverlay
                     create_signalcontroller(currentPick.IntersectPoint)
                 End If
                 If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_FLOAT_NODE_BOTTLENECK.EnumName Then
-                    create_bottleneck(currentPick.IntersectPoint, NodeKind.const_0)
+                    create_bottleneck(currentPick.IntersectPoint, NodeKind.Signalised)
                 End If
                 If NetconData.NetconModes.CurrentMode.EnumName = m_CONNECT_ITEMS.EnumName Then
                     ConnectItems(startPick, currentPick)
@@ -473,7 +473,7 @@ Namespace FlowOverlay
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_UNRESTRICTED.EnumName Then create_Arm(currentPick.IntersectPoint, False, False, False, False)
 
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_SIGNAL_CONTROLLER.EnumName Then create_signalcontroller(currentPick.IntersectPoint)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_NODE_BOTTLENECK.EnumName Then create_bottleneck(currentPick.IntersectPoint, NodeKind.const_0)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_NODE_BOTTLENECK.EnumName Then create_bottleneck(currentPick.IntersectPoint, NodeKind.Signalised)
 
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ODMATRIX.EnumName Then create_odmatrix(currentPick.IntersectPoint)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ODLOCATION.EnumName Then create_odlocation(currentPick.IntersectPoint)

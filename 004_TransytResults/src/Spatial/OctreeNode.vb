@@ -458,19 +458,19 @@ Friend Class OctreeNode
             currentExtentRoadRenderable = RoadRenderable
           Else
             Select Case compare
-              Case ViewBoundKind.Min_X
+              Case ViewBoundKind.MinX
                 If RoadRenderable.Min.x < currentExtentRoadRenderable.Min.x Then
                   currentExtentRoadRenderable = RoadRenderable
                 End If
-              Case ViewBoundKind.Max_X
+              Case ViewBoundKind.MaxX
                 If RoadRenderable.Max.x > currentExtentRoadRenderable.Max.x Then
                   currentExtentRoadRenderable = RoadRenderable
                 End If
-              Case ViewBoundKind.Min_Y
+              Case ViewBoundKind.MinY
                 If RoadRenderable.Min.y < currentExtentRoadRenderable.Min.y Then
                   currentExtentRoadRenderable = RoadRenderable
                 End If
-              Case ViewBoundKind.Max_Y
+              Case ViewBoundKind.MaxY
                 If RoadRenderable.Max.y > currentExtentRoadRenderable.Max.y Then
                   currentExtentRoadRenderable = RoadRenderable
                 End If
@@ -483,7 +483,7 @@ Friend Class OctreeNode
       ' Every child is visited whatever the kind, so the visiting order only decides which of
       ' several equal items wins.
       Select Case compare
-        Case ViewBoundKind.Min_X
+        Case ViewBoundKind.MinX
           currentExtentRoadRenderable = Me.Child1.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child3.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child5.FindExtreme(compare, currentExtentRoadRenderable)
@@ -492,7 +492,7 @@ Friend Class OctreeNode
           currentExtentRoadRenderable = Me.Child2.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child4.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child6.FindExtreme(compare, currentExtentRoadRenderable)
-        Case ViewBoundKind.Max_X
+        Case ViewBoundKind.MaxX
           currentExtentRoadRenderable = Me.Child1.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child3.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child5.FindExtreme(compare, currentExtentRoadRenderable)
@@ -501,7 +501,7 @@ Friend Class OctreeNode
           currentExtentRoadRenderable = Me.Child2.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child4.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child6.FindExtreme(compare, currentExtentRoadRenderable)
-        Case ViewBoundKind.Min_Y
+        Case ViewBoundKind.MinY
           currentExtentRoadRenderable = Me.Child0.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child1.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child4.FindExtreme(compare, currentExtentRoadRenderable)
@@ -510,7 +510,7 @@ Friend Class OctreeNode
           currentExtentRoadRenderable = Me.Child3.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child6.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child7.FindExtreme(compare, currentExtentRoadRenderable)
-        Case ViewBoundKind.Max_Y
+        Case ViewBoundKind.MaxY
           currentExtentRoadRenderable = Me.Child2.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child3.FindExtreme(compare, currentExtentRoadRenderable)
           currentExtentRoadRenderable = Me.Child6.FindExtreme(compare, currentExtentRoadRenderable)

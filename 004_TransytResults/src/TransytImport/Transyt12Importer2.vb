@@ -245,7 +245,7 @@ Namespace TransytImport
 
             ' This also runs when the .nce read threw or was skipped.
             If netconImported = False Then
-                DiagramStateHelper.smethod_1(_dataFile.DiagramDataTransyt)
+                DiagramStateHelper.SetWaitingForUserInteractionToConvertOLDFilesToNewFormat(_dataFile.DiagramDataTransyt)
             End If
 
             Return _dataFile

@@ -32,7 +32,7 @@ Friend Class ArrowRenderer
             outlineColor = outlineColor.BlendWithWhite()
          End If
 
-         Dim pos As Vector3D = position.GetOffsetPoint(distance, PositionMode.const_3, poc).vector3D_0
+         Dim pos As Vector3D = position.GetOffsetPoint(distance, PositionMode.Exact, poc).vector3D_0
 
          Dim dir As Vector3D = position.VectorDirection()
          Dim perp As Vector3D = position.VectorPerpendicular()
@@ -76,7 +76,7 @@ Friend Class ArrowRenderer
          Dim bodyColor As New Colour(1, 1, 0, dashLength, Colour.ColourSpace.OpenGl)
          Dim outlineColor As New Colour(0, 0, 0, dashLength, Colour.ColourSpace.OpenGl)
 
-         Dim positionAndUpVector As LineFrame = position.PointAtOffset(distance, PositionMode.const_3, poc)
+         Dim positionAndUpVector As LineFrame = position.PointAtOffset(distance, PositionMode.Exact, poc)
 
          Dim pos As Vector3D = positionAndUpVector.vector3D_0
          Dim dir As Vector3D = positionAndUpVector.vector3D_1

@@ -581,8 +581,8 @@ Public Class PedestrianCrossingConnector2
             startFraction = 1 - temp
         End If
 
-        vectorStart = GetPointAlong(startFraction, PositionMode.const_0, ls)
-        vectorEnd = GetPointAlong(endFraction, PositionMode.const_1, ls)
+        vectorStart = GetPointAlong(startFraction, PositionMode.ExtendStart, ls)
+        vectorEnd = GetPointAlong(endFraction, PositionMode.ExtendEnd, ls)
 
         If vectorStart IsNot Nothing And vectorEnd IsNot Nothing Then
 

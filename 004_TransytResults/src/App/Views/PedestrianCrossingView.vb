@@ -539,7 +539,7 @@ Public Class PedestrianCrossingView
     ''' <inheritdoc/>
     Public Overrides Sub OnMouseUp(mouseDown As PickInput, mouseUp As PickInput)
         If (mouseUp.Button = System.Windows.Forms.MouseButtons.Right And Me.HitSelected) Then
-            Dim menu As ContextMenuStrip = CType(NetconData.OwnerForm, frmNetcon).ctxPedCrossingConnector
+            Dim menu As ContextMenuStrip = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossingConnector
             ''we are setting the tag of the context to be a reference to this element.
             menu.Tag = Me
             ' The handlers behind the menu find this crossing through the Tag, so the Tag must be
@@ -597,7 +597,7 @@ Public Class PedestrianCrossingView
 
     Private Sub bendContextMenuAttach(element As NetconBend, mouseDown As PickInput)
 
-        Dim menuForm As frmNetcon = CType(Me.NetconData.OwnerForm, frmNetcon)
+        Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(Me.NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
         ' Only interior bends, with segments on both sides, can be deleted.
         If (element.StartSegment Is Nothing Or element.EndSegment Is Nothing) Then
@@ -876,7 +876,7 @@ Public Class PedestrianCrossingView
         Dim colour As Colour = Crossing.colour
 
         ''get a reference to the Netcon form
-        Dim menuForm As frmNetcon = CType(NetconData.OwnerForm, frmNetcon)
+        Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
         ' The doubled half width is used as the offset on each side, so the quad is twice this
         ' value wide. A half width of 1.5 gives 3 each side, 6 in all.
@@ -1333,8 +1333,8 @@ Public Class PedestrianCrossingView
         End If
 
         ' Nothing is drawn when either frame cannot be found for the fraction.
-        startFrame = seg.LineSegment.GetFrameAtFraction(startFraction, PositionMode.Before)
-        endFrame = seg.LineSegment.GetFrameAtFraction(endFraction, PositionMode.After)
+        startFrame = seg.LineSegment.GetFrameAtFraction(startFraction, PositionMode.ExtendStart)
+        endFrame = seg.LineSegment.GetFrameAtFraction(endFraction, PositionMode.ExtendEnd)
 
         If startFrame IsNot Nothing AndAlso endFrame IsNot Nothing Then
             ' Offsets and widths are given in tenths of a drawing unit.
@@ -1917,13 +1917,13 @@ Public Class PedestrianCrossingView
         UpdateControlValues(seg)
 
         ''we are setting the tag of the context to be a reference to this element.
-        Dim menu As System.Windows.Forms.ContextMenuStrip = CType(NetconData.OwnerForm, frmNetcon).ctxPedCrossing
+        Dim menu As System.Windows.Forms.ContextMenuStrip = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossing
         menu.Tag = seg
         Me.NetconData.ContextMenu.AttachContextMenu(menu)
     End Sub
 
     Private Sub UpdateControlValues(seg As NetconLineSegment)
-        Dim menuForm As frmNetcon = CType(NetconData.OwnerForm, frmNetcon)
+        Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
         Dim d As System.Windows.Forms.ContextMenuStrip = menuForm.ctxPedCrossing
 

@@ -168,7 +168,7 @@ Public Class TransytNetconView
     End Property
 
 
-    Public Sub New(ByVal frmNetconIn As frmNetcon, ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt, ByVal OpenGLControlIn As OpenGLControl)
+    Public Sub New(ByVal frmNetconIn As TRANSYTNetcon.Netcon.frmNetcon, ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt, ByVal OpenGLControlIn As OpenGLControl)
         ' The explicit bound 0 To 12 must equal the number of types in the initializer, which is
         ' thirteen. Adding or removing a type means changing the bound too, or the array will not
         ' compile.

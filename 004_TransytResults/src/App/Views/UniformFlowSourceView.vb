@@ -132,7 +132,7 @@ Public Class UniformFlowSourceView
         ' drawn where it was before.
         Me._segment = Me.ParentLink.link.line.method_4(Me.UniformFlowSource.Position)
         If (Me._segment IsNot Nothing) Then
-            Me._basePosition = Me._segment.GetPositionAt(Me.UniformFlowSource.Position, DiagramNodes.PositionMode.const_2).vector3D_0
+            Me._basePosition = Me._segment.GetPositionAt(Me.UniformFlowSource.Position, DiagramNodes.PositionMode.ExtendBoth).vector3D_0
             Me._direction = Me._segment.VectorDirection
             Me._perpendicular = Me._segment.VectorPerpendicular
             ' The disc sits _arrowLength (5) units out along the perpendicular from the point on

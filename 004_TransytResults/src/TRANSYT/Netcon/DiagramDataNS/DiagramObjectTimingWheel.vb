@@ -111,8 +111,8 @@ Public Class DiagramObjectTimingWheel
         ' This fixed radius is what ComputeTimeFromAngle divides by.
         Me.m_radius = 10.0
         For Each item In Me.ControllerStream.SignalData.ResultantStages
-            Me.m_endStageLines.Add(New TimingWheelStageLine(diagramDataIn, Me, item.LibraryStageID, item.EndTime, DialType.const_1, item.Index, item.IsBaseStage))
-            Me.m_startStageLines.Add(New TimingWheelStageLine(diagramDataIn, Me, item.LibraryStageID, item.StartTime, DialType.const_0, item.Index, item.IsBaseStage))
+            Me.m_endStageLines.Add(New TimingWheelStageLine(diagramDataIn, Me, item.LibraryStageID, item.EndTime, DialType.StageEnd, item.Index, item.IsBaseStage))
+            Me.m_startStageLines.Add(New TimingWheelStageLine(diagramDataIn, Me, item.LibraryStageID, item.StartTime, DialType.StageStart, item.Index, item.IsBaseStage))
         Next
 
         ' The offset bend exists only if some stage has Index 1. Otherwise TimingWheelOffsetBend
@@ -125,7 +125,7 @@ Public Class DiagramObjectTimingWheel
         ' An index and time of -1 mark a bend that is not tied to any stage.
         Me.m_resizeBend = New TimingWheelBend(diagramDataIn, Me, -1, -1)
         ' The dial has no stage: its id is Nothing, its time starts at 0 and its index is -1.
-        Me.m_animationDial = New TimingWheelStageLine(diagramDataIn, Me, Nothing, 0, DialType.const_2, -1, False)
+        Me.m_animationDial = New TimingWheelStageLine(diagramDataIn, Me, Nothing, 0, DialType.Reference, -1, False)
     End Sub
 
     Protected Overrides Sub OnRebuilt()

@@ -688,8 +688,8 @@ Partial Public Class CellOverlayRenderer
             StartLateralPosition = 1.0# - temp
         End If
 
-        Dim p1 As Vector3D = PointAlongPair(StartLateralPosition, PositionMode.StartPoint, segmentEnds)
-        Dim p2 As Vector3D = PointAlongPair(EndLateralPosition, PositionMode.EndPoint, segmentEnds)
+        Dim p1 As Vector3D = PointAlongPair(StartLateralPosition, PositionMode.ExtendStart, segmentEnds)
+        Dim p2 As Vector3D = PointAlongPair(EndLateralPosition, PositionMode.ExtendEnd, segmentEnds)
         Dim VectorZero As New Vector3D(0, 0, 1)
 
         If p1 IsNot Nothing And p2 IsNot Nothing Then
@@ -774,7 +774,7 @@ Partial Public Class CellOverlayRenderer
         ' overshooting it.
         If linknet.StartBend.StartSegment IsNot Nothing Then
             If linknet.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+                Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
                 ' The outer edge sits at BoundaryOffset minus the first offset × 0.1 along the
                 ' perpendicular, and the inner edge a further thickness × 0.1 inwards. E.g. an
                 ' offset of -10 with thickness 10 gives edges at +1 and 0.
@@ -785,14 +785,14 @@ Partial Public Class CellOverlayRenderer
                 StartInner = GeometryRenderer.InterpolateBendPosition(linknet.StartBend.StartSegment.LineSegment, linknet.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+            Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
             StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
             StartInner = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
         End If
 
         If linknet.EndBend.EndSegment IsNot Nothing Then
             If linknet.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+                Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
                 EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
                 EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
             Else
@@ -800,7 +800,7 @@ Partial Public Class CellOverlayRenderer
                 EndInner = GeometryRenderer.InterpolateBendPosition(linknet.LineSegment, linknet.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+            Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
             EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
             EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
         End If
@@ -923,7 +923,7 @@ Partial Public Class CellOverlayRenderer
 
         If smallBoxGaps.StartBend.StartSegment IsNot Nothing Then
             If smallBoxGaps.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
                 StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
                 StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
             Else
@@ -931,14 +931,14 @@ Partial Public Class CellOverlayRenderer
                 StartInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.StartBend.StartSegment.LineSegment, smallBoxGaps.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
             StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
             StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
         End If
 
         If smallBoxGaps.EndBend.EndSegment IsNot Nothing Then
             If smallBoxGaps.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
                 EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
                 EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
             Else
@@ -946,7 +946,7 @@ Partial Public Class CellOverlayRenderer
                 EndInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.LineSegment, smallBoxGaps.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
             EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
             EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
         End If
@@ -1163,10 +1163,10 @@ Partial Public Class CellOverlayRenderer
                         CellValue = TheCellAccumulators.Values(cellat)
                         ' E.g. a slot 0.25 wide starting at 0.5 puts the arrow at 0.6875, or at
                         ' 0.5625 when reversed.
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.MidPoint)
+                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.ExtendBoth)
                     Else
                         CellValue = TheCellAccumulators.Values(EndCellInputIndex - cellat)
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.MidPoint)
+                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.ExtendBoth)
                     End If
 
                     If sampleZ Is Nothing = False Then
@@ -1249,8 +1249,8 @@ Partial Public Class CellOverlayRenderer
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
                     Dim pLocation As Vector3D = Nothing
-                    If linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.MidPoint) Is Nothing = False Then
-                        pLocation = linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.MidPoint).Position
+                    If linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth) Is Nothing = False Then
+                        pLocation = linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth).Position
                     End If
 
                     If pLocation Is Nothing = False Then
@@ -1329,7 +1329,7 @@ Partial Public Class CellOverlayRenderer
 
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
-                    Dim sample As LineFrame = linknet.LineSegment.GetFrameAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.MidPoint)
+                    Dim sample As LineFrame = linknet.LineSegment.GetFrameAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.ExtendBoth)
                     If sample Is Nothing = False Then
                         Dim pLocation As Vector3D = sample.Position
                         Lanepolys.Add(BuildLaneArrow(netconView, linknet, CellValue, pLocation))

@@ -1055,8 +1055,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                 ' The band spans the stream width, centred on the line.
                 Dim halfWidth As Double = Me.ParentArm.Arm.method_10(Me.Trafficstream, 1.0) / 2.0
-                Dim startFrame As LineFrame = segment.LineSegment.method_7(0.0, PositionMode.Current)
-                Dim endFrame As LineFrame = segment.LineSegment.method_7(1.0, PositionMode.Current)
+                Dim startFrame As LineFrame = segment.LineSegment.method_7(0.0, PositionMode.ExtendBoth)
+                Dim endFrame As LineFrame = segment.LineSegment.method_7(1.0, PositionMode.ExtendBoth)
                 Dim corner1 As Vector3D = Nothing
                 Dim corner2 As Vector3D = Nothing
                 Dim corner3 As Vector3D = Nothing
@@ -1067,7 +1067,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' GetOffsetVertex with the neighbouring segment, so the band meets it at the bend.
                 If startFrame IsNot Nothing And endFrame IsNot Nothing Then
                     If segment.StartBend.StartSegment IsNot Nothing Then
-                        If segment.LineSegment.method_7(0.0, PositionMode.Adjacent) IsNot Nothing Then
+                        If segment.LineSegment.method_7(0.0, PositionMode.Exact) IsNot Nothing Then
                             corner1 = Vector3D.Subtract(startFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
                             corner2 = Vector3D.Add(corner1, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
                         Else
@@ -1080,7 +1080,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     End If
 
                     If segment.EndBend.EndSegment IsNot Nothing Then
-                        If segment.LineSegment.method_7(1.0, PositionMode.Adjacent) IsNot Nothing Then
+                        If segment.LineSegment.method_7(1.0, PositionMode.Exact) IsNot Nothing Then
                             corner4 = Vector3D.Subtract(endFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
                             corner3 = Vector3D.Add(corner4, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
                         Else
