@@ -624,7 +624,7 @@ Namespace FlowOverlay
                     Return
                 End If
                 If connectState = DragState.Dragging Then
-                    If TypeOf selectedItem Is NetconLineSegment Or TypeOf selectedItem Is NetconBend Or TypeOf selectedItem Is LaneDiagramObject Then
+                    If TypeOf selectedItem Is NetconLineSegment Or TypeOf selectedItem Is DiagramRendering.NetconBend Or TypeOf selectedItem Is LaneDiagramObject Then
                         If LaneDiagramObject.FindLaneObject(selectedItem).ParentTrafficstream.lanes.Count < 2 Then
                             NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.No
                             Return
@@ -637,7 +637,7 @@ Namespace FlowOverlay
                 End If
             Else
                 If connectState = DragState.Idle Then
-                    If TypeOf hit Is NetconLineSegment Or TypeOf hit Is NetconBend Or TypeOf hit Is LaneDiagramObject Or TypeOf hit Is ViewObjectTrafficStream Then
+                    If TypeOf hit Is NetconLineSegment Or TypeOf hit Is DiagramRendering.NetconBend Or TypeOf hit Is LaneDiagramObject Or TypeOf hit Is ViewObjectTrafficStream Then
                         If LaneDiagramObject.FindLaneObject(hit) IsNot Nothing Then
                             NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.Cross
                             Return
@@ -648,7 +648,7 @@ Namespace FlowOverlay
                     NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.No
                     Return
                 End If
-                If TypeOf hit Is NetconLineSegment Or TypeOf hit Is NetconBend Or TypeOf hit Is LaneDiagramObject Or TypeOf hit Is ViewObjectTrafficStream Then
+                If TypeOf hit Is NetconLineSegment Or TypeOf hit Is DiagramRendering.NetconBend Or TypeOf hit Is LaneDiagramObject Or TypeOf hit Is ViewObjectTrafficStream Then
                     If LaneDiagramObject.FindLaneObject(hit) IsNot Nothing Then
                         NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.Cross
                         Return
@@ -675,7 +675,7 @@ Namespace FlowOverlay
                 Return
             End If
             If connectState = DragState.Idle Then
-                If TypeOf hit Is NetconLineSegment Or TypeOf hit Is NetconBend Then
+                If TypeOf hit Is NetconLineSegment Or TypeOf hit Is DiagramRendering.NetconBend Then
                     If ViewObjectArm.smethod_0(hit) IsNot Nothing Then
                         NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.No
                         Return
@@ -690,7 +690,7 @@ Namespace FlowOverlay
                 NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.No
                 Return
             End If
-            If TypeOf hit Is NetconLineSegment Or TypeOf hit Is NetconBend Then
+            If TypeOf hit Is NetconLineSegment Or TypeOf hit Is DiagramRendering.NetconBend Then
                 If ViewObjectArm.smethod_0(hit) IsNot Nothing Then
                     NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.No
                     Return
@@ -1002,7 +1002,7 @@ Namespace FlowOverlay
             Dim target = find_object_of_root_type_trafficstream(DirectCast(hit, DiagramElement))
 
             If connectState = DragState.Idle Then
-                If TypeOf target Is ViewObjectLink Or TypeOf target Is TrafficNodeDisplay Or TypeOf target Is ControllerStream2 Or TypeOf target Is ViewObjectLocalLocation Or TypeOf target Is LocationViewObject Or TypeOf target Is ViewObjectConnectedLink Or TypeOf target Is ViewObjectConnectedStream Or TypeOf target Is LaneDiagramObject Or TypeOf target Is ViewObjectTrafficStream Or TypeOf target Is PedestrianCrossingView Then
+                If TypeOf target Is ViewObjectLink Or TypeOf target Is TrafficNodeDisplay Or TypeOf target Is ControllerStream2 Or TypeOf target Is ViewObjectLocalLocation Or TypeOf target Is LocationViewObject Or TypeOf target Is ViewObjectConnectedLink Or TypeOf target Is ViewObjectConnectedStream Or TypeOf target Is LaneDiagramObject Or TypeOf target Is ViewObjectTrafficStream Or TypeOf target Is App.Views.PedestrianCrossingView Then
                     NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.Cross
                     Return
                 End If
@@ -1221,14 +1221,14 @@ Namespace FlowOverlay
         ''' controller.
         ''' </summary>
         Private Function connect_pedcrossing(ByVal doConnect As Boolean, ByVal origin As DiagramElement, ByVal target As DiagramElement) As Boolean
-            If Not TypeOf origin Is PedestrianCrossingView Then
+            If Not TypeOf origin Is App.Views.PedestrianCrossingView Then
                 Throw New ArgumentException("Function connect_pedcrossing was passed an invalid origin viewobject; connect logic cannot proceed.")
             End If
 
-            If TypeOf target Is PedestrianCrossingView Then
+            If TypeOf target Is App.Views.PedestrianCrossingView Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(origin, PedestrianCrossingView), DirectCast(target, PedestrianCrossingView))
+                        connect(DirectCast(origin, App.Views.PedestrianCrossingView), DirectCast(target, App.Views.PedestrianCrossingView))
                     Catch
                         Return False
                     End Try
@@ -1237,7 +1237,7 @@ Namespace FlowOverlay
             ElseIf TypeOf target Is ViewObjectLocalLocation Then
                 If doConnect Then
                     Try
-                        connect_exit(DirectCast(target, ViewObjectLocalLocation), DirectCast(origin, PedestrianCrossingView))
+                        connect_exit(DirectCast(target, ViewObjectLocalLocation), DirectCast(origin, App.Views.PedestrianCrossingView))
                     Catch
                         Return False
                     End Try
@@ -1246,7 +1246,7 @@ Namespace FlowOverlay
             ElseIf TypeOf target Is TrafficNodeDisplay Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(origin, PedestrianCrossingView), DirectCast(target, TrafficNodeDisplay))
+                        connect(DirectCast(origin, App.Views.PedestrianCrossingView), DirectCast(target, TrafficNodeDisplay))
                     Catch
                         Return False
                     End Try
@@ -1255,7 +1255,7 @@ Namespace FlowOverlay
             ElseIf TypeOf target Is ControllerStream2 Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(origin, PedestrianCrossingView), DirectCast(target, ControllerStream2))
+                        connect(DirectCast(origin, App.Views.PedestrianCrossingView), DirectCast(target, ControllerStream2))
                     Catch
                         Return False
                     End Try
@@ -1273,7 +1273,7 @@ Namespace FlowOverlay
         ''' start of crossing2, end1 = "2" and end2 = "1", so ped1 is crossing1's ID followed by
         ''' ":2".
         ''' </summary>
-        Private Sub connect(ByVal crossing1 As PedestrianCrossingView, ByVal crossing2 As PedestrianCrossingView)
+        Private Sub connect(ByVal crossing1 As App.Views.PedestrianCrossingView, ByVal crossing2 As App.Views.PedestrianCrossingView)
             If crossing2.Equals(crossing1) Then
                 MsgBox(Translator.Translate("Error connecting links: cannot connect pedestrian crossings to themselves.  Please try again."), MsgBoxStyle.Exclamation)
                 connectState = DragState.Idle
@@ -1345,10 +1345,10 @@ Namespace FlowOverlay
         ''' crossings become entries of it, and a wide-area location target is tied to it.
         ''' </summary>
         Private Function connect_location(ByVal doConnect As Boolean, ByVal origin As DiagramElement, ByVal target As DiagramElement) As Boolean
-            If TypeOf target Is PedestrianCrossingView Then
+            If TypeOf target Is App.Views.PedestrianCrossingView Then
                 If doConnect Then
                     Try
-                        connect_entry(DirectCast(target, PedestrianCrossingView), DirectCast(origin, ViewObjectLocalLocation))
+                        connect_entry(DirectCast(target, App.Views.PedestrianCrossingView), DirectCast(origin, ViewObjectLocalLocation))
                     Catch
                         Return False
                     End Try
@@ -1417,10 +1417,10 @@ Namespace FlowOverlay
                     End Try
                 End If
                 Return True
-            ElseIf TypeOf target Is PedestrianCrossingView Then
+            ElseIf TypeOf target Is App.Views.PedestrianCrossingView Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(target, PedestrianCrossingView), DirectCast(origin, ControllerStream2))
+                        connect(DirectCast(target, App.Views.PedestrianCrossingView), DirectCast(origin, ControllerStream2))
                     Catch
                         Return False
                     End Try
@@ -1453,10 +1453,10 @@ Namespace FlowOverlay
                     End Try
                 End If
                 Return True
-            ElseIf TypeOf target Is PedestrianCrossingView Then
+            ElseIf TypeOf target Is App.Views.PedestrianCrossingView Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(target, PedestrianCrossingView), DirectCast(origin, TrafficNodeDisplay))
+                        connect(DirectCast(target, App.Views.PedestrianCrossingView), DirectCast(origin, TrafficNodeDisplay))
                     Catch
                         Return False
                     End Try
@@ -1477,7 +1477,7 @@ Namespace FlowOverlay
                 Return connect_link(False, origin, target)
             ElseIf TypeOf origin Is ViewObjectTrafficStream Then
                 Return connect_stream(False, origin, target)
-            ElseIf TypeOf origin Is PedestrianCrossingView Then
+            ElseIf TypeOf origin Is App.Views.PedestrianCrossingView Then
                 Return connect_pedcrossing(False, origin, target)
             ElseIf TypeOf origin Is LaneDiagramObject Then
                 Return connect_stream(False, DirectCast(origin, LaneDiagramObject).Parent, target)
@@ -1531,7 +1531,7 @@ Namespace FlowOverlay
                             connect_controller(True, origin, target)
                         ElseIf TypeOf origin Is TrafficNodeDisplay Then
                             connect_trafficnode(True, origin, target)
-                        ElseIf TypeOf origin Is PedestrianCrossingView Then
+                        ElseIf TypeOf origin Is App.Views.PedestrianCrossingView Then
                             connect_pedcrossing(True, origin, target)
                         End If
 
@@ -1580,7 +1580,7 @@ Namespace FlowOverlay
             If TypeOf element Is ViewObjectConnectedLink Then
                 Return element
             End If
-            If TypeOf element Is PedestrianCrossingView Then
+            If TypeOf element Is App.Views.PedestrianCrossingView Then
                 Return element
             End If
             Dim viewObjectConnection = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectConnection.FindConnection(element)
@@ -1607,7 +1607,7 @@ Namespace FlowOverlay
             If viewObjectConnection3 IsNot Nothing Then
                 Return viewObjectConnection3
             End If
-            Dim crossingView = PedestrianCrossingView.FromLineObject(element)
+            Dim crossingView = App.Views.PedestrianCrossingView.FromLineObject(element)
             If crossingView IsNot Nothing Then
                 Return crossingView
             End If
@@ -1860,7 +1860,7 @@ Namespace FlowOverlay
 
 #Region "Node Connection methods"
 
-        Private Sub connect_entry(ByVal crossing As PedestrianCrossingView, ByVal localLocation As ViewObjectLocalLocation)
+        Private Sub connect_entry(ByVal crossing As App.Views.PedestrianCrossingView, ByVal localLocation As ViewObjectLocalLocation)
             Dim action As String = String.Format(Translator.Translate("Netcon - Connect Pedestrian Crossing {0} to Entry Location {1}-{2}"), crossing.Crossing.ID, localLocation.ParentLocalMatrix.Matrix.ID, localLocation.Location.ID)
             Dim len_start = Vector3D.Subtract(crossing.Crossing.Line.StartBend.Position.Value, localLocation.Location.Position.Value).Length()
             Dim len_end = Vector3D.Subtract(crossing.Crossing.Line.EndBend.Position.Value, localLocation.Location.Position.Value).Length()
@@ -1937,7 +1937,7 @@ Namespace FlowOverlay
         ''' connect_entry_and_exit, so connecting it as an exit also makes it an entry of the same
         ''' location.
         ''' </summary>
-        Private Sub connect_exit(ByVal localLocation As ViewObjectLocalLocation, ByVal crossing As PedestrianCrossingView)
+        Private Sub connect_exit(ByVal localLocation As ViewObjectLocalLocation, ByVal crossing As App.Views.PedestrianCrossingView)
             Dim str_action As String = String.Format(Translator.Translate("Netcon - Connect Pedestrian Crossing {0} to Exit Location {1}-{2}"), crossing.Crossing.ID, localLocation.Location.ParentLocalMatrix.ID, localLocation.Location.ID)
 
             Dim len_start = Vector3D.Subtract(crossing.Crossing.Line.StartBend.Position.Value, localLocation.Location.Position.Value).Length()
@@ -2079,7 +2079,7 @@ Namespace FlowOverlay
             connect_node(stream.Trafficstream.XDataNodeItem, node.TrafficNode.ID, String.Format(Translator.Translate("Netcon - Connect Arm {0} to Traffic Node {1}"), stream.ParentArm.Arm.ID, node.TrafficNode.ID))
         End Sub
 
-        Private Sub connect(ByVal crossing As PedestrianCrossingView, ByVal node As TrafficNodeDisplay)
+        Private Sub connect(ByVal crossing As App.Views.PedestrianCrossingView, ByVal node As TrafficNodeDisplay)
             connect_node(crossing.Crossing.XDataNodeItem, node.TrafficNode.ID, String.Format(Translator.Translate("Netcon - Connect Ped Crossing {0} to Traffic Node {1}"), crossing.Crossing.ID, node.TrafficNode.ID))
         End Sub
 
@@ -2119,7 +2119,7 @@ Namespace FlowOverlay
             connect_signal_controller(stream.Trafficstream.XDataNodeItem, controller.SignalController.ID, String.Format(Translator.Translate("Netcon - Connect Arm {0} Traffic Stream {1} to Signal Controller {2}"), stream.ParentArm.Arm.ID, stream.Trafficstream.ID, controller.SignalController.ID))
         End Sub
 
-        Private Sub connect(ByVal crossing As PedestrianCrossingView, ByVal controller As ControllerStream2)
+        Private Sub connect(ByVal crossing As App.Views.PedestrianCrossingView, ByVal controller As ControllerStream2)
             connect_signal_controller(crossing.Crossing.XDataNodeItem, controller.SignalController.ID, String.Format(Translator.Translate("Netcon - Connect Ped Crossing {0} to Signal Controller {1}"), crossing.Crossing.ID, controller.SignalController.ID))
         End Sub
 

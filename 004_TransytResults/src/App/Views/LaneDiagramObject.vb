@@ -32,7 +32,7 @@ Partial Public Class LaneDiagramObject
     Private _trs As ViewObjectTrafficStream
     Private _netconDataTransyt As TransytNetconView = Nothing
     Private WithEvents _line As BendingLine
-    Public _cornersByBend As Dictionary(Of NetconBend, BendCorners)
+    Public _cornersByBend As Dictionary(Of DiagramRendering.NetconBend, BendCorners)
     Private _animator As LaneQueueTracker
     Private _pointList As List(Of Vector3D)
 
@@ -101,7 +101,7 @@ Partial Public Class LaneDiagramObject
         _trs = parentIn
         _netconDataTransyt = netconDataIn
         _line = New BendingLine(netconDataIn, Me, lane.ParentTrafficstream.ParentArm.Line)
-        _cornersByBend = New Dictionary(Of NetconBend, BendCorners)
+        _cornersByBend = New Dictionary(Of DiagramRendering.NetconBend, BendCorners)
         _animator = New LaneQueueTracker(Me.lane.xDataNodeItemLane, _netconDataTransyt.DataFileTransyt.LastRunLaneAnalysisResults, "", "", "")
     End Sub
     'Class-specific methods
@@ -122,7 +122,7 @@ Partial Public Class LaneDiagramObject
     ''' <summary>
     ''' Each bend's collision model is a zero-radius circle at the bend position.
     ''' </summary>
-    Private Sub Line_BendRecalculateCollisionModel(FrameworkModelMapping As NetconBend, bend As BoundingCircle) Handles _line.BendRecalculateCollisionModel
+    Private Sub Line_BendRecalculateCollisionModel(FrameworkModelMapping As DiagramRendering.NetconBend, bend As BoundingCircle) Handles _line.BendRecalculateCollisionModel
         With bend
             .sphereCenter = FrameworkModelMapping.Bend.Position.Value
             .Radius = 0
@@ -138,7 +138,7 @@ Partial Public Class LaneDiagramObject
     Protected Overrides Sub ComputeLayout()
         _cornersByBend.Clear()
 
-        For Each bendInternal As NetconBend In _line.Bends
+        For Each bendInternal As DiagramRendering.NetconBend In _line.Bends
 
             Dim viewData As New BendCorners
             ' The two edge offsets are applied along each segment's perpendicular. PositionStart

@@ -452,8 +452,8 @@ Public Class PedestrianCrossingConnector2
             oParentLine = CType(object_0, NetconLineSegment).ParentLine
         End If
 
-        If TypeOf object_0 Is NetconBend Then
-            oParentLine = CType(object_0, NetconBend).ParentLine
+        If TypeOf object_0 Is DiagramRendering.NetconBend Then
+            oParentLine = CType(object_0, DiagramRendering.NetconBend).ParentLine
         End If
 
         If oParentLine Is Nothing Then Return Nothing
@@ -477,7 +477,7 @@ Public Class PedestrianCrossingConnector2
 
     End Sub
 
-    Protected Overridable Sub OnSegmentMouseDown(bend As NetconBend, eventArgsMouseDown As PickInput)
+    Protected Overridable Sub OnSegmentMouseDown(bend As DiagramRendering.NetconBend, eventArgsMouseDown As PickInput)
     End Sub
 
     Private Sub OnLineSegmentMouseDown(segment As NetconLineSegment, eventArgsMouseDown As PickInput)

@@ -411,7 +411,7 @@ Public Class PedestrianCrossingView
                     End If
                 End If
 
-                Dim bend As NetconBend = Line.EndBend
+                Dim bend As DiagramRendering.NetconBend = Line.EndBend
                 Dim seg As NetconLineSegment = Line.EndBend.StartSegment
                 Dim iconScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignalIconScale
 
@@ -480,7 +480,7 @@ Public Class PedestrianCrossingView
         Dim warning As String = ""
 
         ''determine whether the description is for the start or end of the pedestrian crossing
-        If (TypeOf forElement Is NetconBend) Then
+        If (TypeOf forElement Is DiagramRendering.NetconBend) Then
             ' Any bend other than the end bend, including interior bends, is described as side 1.
             Dim side As Integer = 1
             If forElement Is Me.Line.EndBend Then
@@ -518,8 +518,8 @@ Public Class PedestrianCrossingView
             ' other than a crossing, returns Nothing.
             parentLine = CType(diagramObject, NetconLineSegment).ParentLine
         End If
-        If (TypeOf diagramObject Is NetconBend) Then
-            parentLine = CType(diagramObject, NetconBend).ParentLine
+        If (TypeOf diagramObject Is DiagramRendering.NetconBend) Then
+            parentLine = CType(diagramObject, DiagramRendering.NetconBend).ParentLine
         End If
 
         If (parentLine Is Nothing) Then
@@ -550,11 +550,11 @@ Public Class PedestrianCrossingView
 
 #End Region
 
-    Private Sub _line_BendOnMouseDragStart(elem As NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragStart
+    Private Sub _line_BendOnMouseDragStart(elem As DiagramRendering.NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragStart
         EventLogHelper.LogEvent(Me.NetconData.DataFile, Translator.Translate("Netcon - Link Bend Move"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
     End Sub
 
-    Private Sub _line_BendOnMouseDragEnd(elem As NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragEnd
+    Private Sub _line_BendOnMouseDragEnd(elem As DiagramRendering.NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragEnd
         ' Both end bends are pinned to z = 0, not just the dragged one.
         elem.Bend.Position.ConstrainToXYAtZero()
 
@@ -573,13 +573,13 @@ Public Class PedestrianCrossingView
         Crossing.SignalGroupUpdate()
     End Sub
 
-    Private Sub _line_BendOnMouseUpInternal(elem As NetconBend, mouseDown As PickInput, mouseUp As PickInput) Handles _line.BendOnMouseUpInternal
+    Private Sub _line_BendOnMouseUpInternal(elem As DiagramRendering.NetconBend, mouseDown As PickInput, mouseUp As PickInput) Handles _line.BendOnMouseUpInternal
         If (mouseUp.Button = System.Windows.Forms.MouseButtons.Right And elem.HitSelected) Then
             Me.bendContextMenuAttach(elem, mouseUp)
         End If
     End Sub
 
-    Public Sub AddBendDragItems(elem As NetconBend, mouseDown As PickInput, mouseUp As PickInput, moving As List(Of MoveRequest)) Handles _line.BendGetItemsMoving
+    Public Sub AddBendDragItems(elem As DiagramRendering.NetconBend, mouseDown As PickInput, mouseUp As PickInput, moving As List(Of MoveRequest)) Handles _line.BendGetItemsMoving
         If (elem.HitSelected) Then
             ' Offset from the mouse-down to the mouse-up point. It is applied only when the bend
             ' is selected.
@@ -588,14 +588,14 @@ Public Class PedestrianCrossingView
         End If
     End Sub
 
-    Private Sub _line_BendRecalculateCollisionModel(elem As NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
+    Private Sub _line_BendRecalculateCollisionModel(elem As DiagramRendering.NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
         sphere.sphereCenter = elem.Bend.Position.Value
         sphere.Radius = NetconData.GraphicsOptions.DefaultCollisionRadius
         ' Bend picking is turned off while bend handles are shown and on while they are hidden.
         elem.CollisionObject.IsEnabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
     End Sub
 
-    Private Sub bendContextMenuAttach(element As NetconBend, mouseDown As PickInput)
+    Private Sub bendContextMenuAttach(element As DiagramRendering.NetconBend, mouseDown As PickInput)
 
         Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(Me.NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
@@ -668,7 +668,7 @@ Public Class PedestrianCrossingView
 
     End Sub
 
-    Private Sub _line_BendRender2D(elem As NetconBend) Handles _line.BendRender2D
+    Private Sub _line_BendRender2D(elem As DiagramRendering.NetconBend) Handles _line.BendRender2D
         If (NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value) Then
 
             OpenGL.GL.GLPushMatrix()
@@ -712,7 +712,7 @@ Public Class PedestrianCrossingView
         End If
     End Sub
 
-    Private Sub _line_BendRenderOverlay2D(elem As NetconBend) Handles _line.BendRenderOverlay2D
+    Private Sub _line_BendRenderOverlay2D(elem As DiagramRendering.NetconBend) Handles _line.BendRenderOverlay2D
         If (NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value) Then
             Me.BendDrawOverlay(elem)
         End If
@@ -722,7 +722,7 @@ Public Class PedestrianCrossingView
     ''' Draws a selection ring only on end bends that have flag 0 set. Interior bends and unselected
     ''' bends return at once.
     ''' </summary>
-    Private Sub BendDrawOverlay(elem As NetconBend)
+    Private Sub BendDrawOverlay(elem As DiagramRendering.NetconBend)
         ''only render selected end bends in the selection colour
         If (elem.HasFlag(0, Nothing) = False) _
            OrElse (elem.StartSegment IsNot Nothing And elem.EndSegment IsNot Nothing) Then
@@ -790,7 +790,7 @@ Public Class PedestrianCrossingView
 
         ' Each segment is the EndSegment of its start bend, so checking every bend and its
         ' EndSegment covers every bend and every segment of the line.
-        For Each b As NetconBend In _line.Bends
+        For Each b As DiagramRendering.NetconBend In _line.Bends
             If b.HitSelected Then
                 Return True
             End If

@@ -293,7 +293,7 @@ Namespace App.Views
             Dim list_quad As List(Of MoveRequest) = New List(Of MoveRequest)
 
             For Each pedestrian_crossing As PedestrianCrossingView In dictPedestrianCrossings.Values
-                For Each bend_node As NetconBend In pedestrian_crossing.Line.Bends
+                For Each bend_node As DiagramRendering.NetconBend In pedestrian_crossing.Line.Bends
                     list_quad.Add(New MoveRequest(bend_node.Bend.Position, bend_node, change3D, Grade.const_0))
                 Next
             Next

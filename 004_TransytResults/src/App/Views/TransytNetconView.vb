@@ -172,7 +172,7 @@ Public Class TransytNetconView
         ' The explicit bound 0 To 12 must equal the number of types in the initializer, which is
         ' thirteen. Adding or removing a type means changing the bound too, or the array will not
         ' compile.
-        MyBase.New(dataFileIn, dataFileIn.DiagramData, frmNetconIn, OpenGLControlIn, New List(Of System.Type)(New System.Type(0 To 12) {GetType(BackgroundControlPoint), GetType(BackgroundOverlay), GetType(ControllerStream2), GetType(LocationViewObject), GetType(ViewObjectLocalLocation), GetType(ViewObjectTrafficStream), GetType(StoplineView), GetType(ViewObjectConnectedStream), GetType(ViewObjectConnectedLink), GetType(NetconBend), GetType(NetconLineSegment), GetType(TrafficNodeDisplay), GetType(TimingWheelView)}))
+        MyBase.New(dataFileIn, dataFileIn.DiagramData, frmNetconIn, OpenGLControlIn, New List(Of System.Type)(New System.Type(0 To 12) {GetType(BackgroundControlPoint), GetType(BackgroundOverlay), GetType(ControllerStream2), GetType(LocationViewObject), GetType(ViewObjectLocalLocation), GetType(ViewObjectTrafficStream), GetType(StoplineView), GetType(ViewObjectConnectedStream), GetType(ViewObjectConnectedLink), GetType(DiagramRendering.NetconBend), GetType(NetconLineSegment), GetType(TrafficNodeDisplay), GetType(TimingWheelView)}))
 
         Me._selectedPaths = New List(Of String)
 
@@ -598,18 +598,18 @@ Public Class TransytNetconView
         ' This case must come before the general NetconBend case. For a crossing drawn as a
         ' bending line, a bend with no StartSegment selects side 0 and any other bend selects side
         ' 1.
-        If TypeOf (Item) Is NetconBend AndAlso TypeOf (Item.Parent) Is BendingLine AndAlso TypeOf (Item.Parent.Parent) Is PedestrianCrossingView Then
+        If TypeOf (Item) Is DiagramRendering.NetconBend AndAlso TypeOf (Item.Parent) Is BendingLine AndAlso TypeOf (Item.Parent.Parent) Is PedestrianCrossingView Then
 
             Dim crossing As PedestrianCrossing = DirectCast(Item.Parent.Parent, PedestrianCrossingView).Crossing.XDataNodeItemPedestrianCrossing
 
-            If DirectCast(Item, NetconBend).StartSegment Is Nothing Then
+            If DirectCast(Item, DiagramRendering.NetconBend).StartSegment Is Nothing Then
                 Return crossing.Sides(0)
             Else
                 Return crossing.Sides(1)
             End If
 
-        ElseIf TypeOf (Item) Is NetconBend Then
-            Return Me.FindXDataNodeItem(DirectCast(Item, NetconBend).Parent)
+        ElseIf TypeOf (Item) Is DiagramRendering.NetconBend Then
+            Return Me.FindXDataNodeItem(DirectCast(Item, DiagramRendering.NetconBend).Parent)
         ElseIf TypeOf (Item) Is NetconLineSegment Then
             Return FindXDataNodeItem(DirectCast(Item, NetconLineSegment).Parent)
         ElseIf TypeOf (Item) Is BendingLine Then
@@ -997,9 +997,9 @@ Public Class TransytNetconView
     Public Shared Function CreateMovableItem(ByVal viewObject As DiagramElement, ByVal BasePosition As Vector3D, ByVal positions As Grade) As MoveRequest
 
 
-        If TypeOf (viewObject) Is NetconBend Then
+        If TypeOf (viewObject) Is DiagramRendering.NetconBend Then
 
-            Return New MoveRequest(DirectCast(viewObject, NetconBend).Bend.Position, viewObject, BasePosition, positions)
+            Return New MoveRequest(DirectCast(viewObject, DiagramRendering.NetconBend).Bend.Position, viewObject, BasePosition, positions)
 
         ElseIf TypeOf (viewObject) Is TrafficNodeDisplay Then
 

@@ -113,16 +113,16 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub mnuCopyPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyPedCrossing.Click
-        Dim ViewObjectCrossing As IModelObject = PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
+        Dim ViewObjectCrossing As IModelObject = App.Views.PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
         InsertElement(ViewObjectCrossing, True)
     End Sub
     Private Sub mnuAddnewPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddnewPedCrossing.Click
-        Dim ViewObjectCrossing As IModelObject = PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
+        Dim ViewObjectCrossing As IModelObject = App.Views.PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
         InsertElement(ViewObjectCrossing, False)
 
     End Sub
     Private Sub mnuDeletePedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossing.Click
-        Dim xpedcross As PedestrianCrossing = PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItemPedestrianCrossing
+        Dim xpedcross As PedestrianCrossing = App.Views.PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItemPedestrianCrossing
         DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, xpedcross, False)
     End Sub
     Private Sub mnuAddNewPedCrossingSegment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddNewPedCrossingSegment.Click
@@ -167,7 +167,7 @@ Partial Public Class frmNetcon
     Private Sub mnuDeletePedCrossingBendHandle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingBendHandle.Click
         ' Removes the bend's data node. The drawing updates from the data file rather than from
         ' this menu.
-        Dim xBend As IModelObject = CType(ctxPedCrossingNode.Tag, NetconBend).Bend.XDataNodeItem
+        Dim xBend As IModelObject = CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend).Bend.XDataNodeItem
         DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, xBend, False)
     End Sub
 
@@ -176,8 +176,8 @@ Partial Public Class frmNetcon
     ''' (Sides(0)), and one with no outgoing segment is the end (Sides(1)). Intermediate bends throw
     ''' ArgumentException, so callers must only pass end bends.
     ''' </summary>
-    Private Function GetSide(ByVal bend As NetconBend) As Side
-        Dim xPedestrianCrossing As PedestrianCrossing = PedestrianCrossingView.FromLineObject(bend).Crossing.XDataNodeItemPedestrianCrossing
+    Private Function GetSide(ByVal bend As DiagramRendering.NetconBend) As Side
+        Dim xPedestrianCrossing As PedestrianCrossing = App.Views.PedestrianCrossingView.FromLineObject(bend).Crossing.XDataNodeItemPedestrianCrossing
         If bend.StartSegment Is Nothing Then
             Return xPedestrianCrossing.Sides(0)
         ElseIf bend.EndSegment Is Nothing Then
@@ -187,24 +187,24 @@ Partial Public Class frmNetcon
         End If
     End Function
     Private Sub mnuPedCrossingIsland_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingIsland.Click
-        GetSide(CType(ctxPedCrossingNode.Tag, NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island
         DataFile.RaiseRefresh(False, Me)
     End Sub
 
     Private Sub mnuPedCrossingPavement_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingPavement.Click
-        GetSide(CType(ctxPedCrossingNode.Tag, NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Pavement
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Pavement
         DataFile.RaiseRefresh(False, Me)
     End Sub
 
     Private Sub mnuPedCrossingLookLeftAndRight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingLookLeftAndRight.Click
         ' The look direction is always written to the first side of the crossing, whichever end
         ' was clicked.
-        GetSide(CType(ctxPedCrossingNode.Tag, NetconBend)).Parent.Sides(0).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookLeftAndRight
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).Parent.Sides(0).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookLeftAndRight
         DataFile.RaiseRefresh(False, Me)
     End Sub
 
     Private Sub mnuPedCrossingViewCFP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingViewCFP.Click
-        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, NetconBend))
+        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend))
         ' The side's entry link is selected before the event fires, so anything reading the
         ' selection at that point sees that link.
         DataFile.SelectedItems.SelectItem(Me, xSide.EntryLink)
@@ -212,7 +212,7 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub mnuPedCrossingViewQueue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingViewQueue.Click
-        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, NetconBend))
+        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend))
         ' The side's entry link is selected before the event fires, so anything reading the
         ' selection at that point sees that link.
         DataFile.SelectedItems.SelectItem(Me, xSide.EntryLink)
@@ -443,7 +443,7 @@ Partial Public Class frmNetcon
         UtilityRegistry.UtilFormDisplayer.Show(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub mnuDeleteBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteBend.Click
-        Dim xBend As IModelObject = CType(ctxLinkNode.Tag, NetconBend).Bend.XDataNodeItem
+        Dim xBend As IModelObject = CType(ctxLinkNode.Tag, DiagramRendering.NetconBend).Bend.XDataNodeItem
         DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, xBend, False)
     End Sub
 

@@ -853,8 +853,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If TypeOf figure Is NetconLineSegment Then
                 result = CType(figure, NetconLineSegment).ParentLine
             End If
-            If TypeOf figure Is NetconBend Then
-                result = CType(figure, NetconBend).ParentLine
+            If TypeOf figure Is DiagramRendering.NetconBend Then
+                result = CType(figure, DiagramRendering.NetconBend).ParentLine
             End If
 
             If result Is Nothing Then
@@ -1034,7 +1034,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
 #Region "Connection bends and segments look and feel"
 
-        Protected Overridable Sub OnBendDragStart(bend As NetconBend, mouseLocationStart As PickInput) _
+        Protected Overridable Sub OnBendDragStart(bend As DiagramRendering.NetconBend, mouseLocationStart As PickInput) _
             Handles _line.BendOnMouseDragStart
 
             EventLogHelper.LogEvent(NetconData.DataFile,
@@ -1042,14 +1042,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                                     EnumEventType.None)
         End Sub
 
-        Protected Overridable Sub OnBendDragEnd(bend As NetconBend, mouseLocation As PickInput) _
+        Protected Overridable Sub OnBendDragEnd(bend As DiagramRendering.NetconBend, mouseLocation As PickInput) _
             Handles _line.BendOnMouseDragEnd
 
             ' The connection is rebuilt after a bend drag so it picks up the new bend position.
             Connection.Rebuild()
         End Sub
 
-        Protected Overridable Sub OnBendMouseUp(bend As NetconBend, lastMouse As PickInput,
+        Protected Overridable Sub OnBendMouseUp(bend As DiagramRendering.NetconBend, lastMouse As PickInput,
                                                 currentMouse As PickInput) _
             Handles _line.BendOnMouseUpInternal
 
@@ -1059,7 +1059,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
         End Sub
 
-        Public Sub GetBendMovingItems(bend As NetconBend, lastMouse As PickInput,
+        Public Sub GetBendMovingItems(bend As DiagramRendering.NetconBend, lastMouse As PickInput,
                                       currentMouse As PickInput,
                                       itemsMoving As List(Of MoveRequest)) _
             Handles _line.BendGetItemsMoving
@@ -1079,7 +1079,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' Bends at either end of the line are never hit-testable, so they cannot be picked or
         ''' dragged. Interior bends are hit-testable only while bend handles are shown.
         ''' </summary>
-        Protected Overridable Sub RecalculateBendCollision(bend As NetconBend, bounds As BoundingCircle) _
+        Protected Overridable Sub RecalculateBendCollision(bend As DiagramRendering.NetconBend, bounds As BoundingCircle) _
             Handles _line.BendRecalculateCollisionModel
 
             bounds.sphereCenter = bend.Bend.Position.Value
@@ -1098,7 +1098,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
 
-        Protected Overridable Sub RenderBend2D(bend As NetconBend) Handles _line.BendRender2D
+        Protected Overridable Sub RenderBend2D(bend As DiagramRendering.NetconBend) Handles _line.BendRender2D
 
             ' Handles are drawn only for interior bends, matching the bends that can be hit.
             If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorBendHandles.Value AndAlso
@@ -1126,11 +1126,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             End If
         End Sub
 
-        Protected Overridable Sub RenderBendOverlay2D(bend As NetconBend) Handles _line.BendRenderOverlay2D
+        Protected Overridable Sub RenderBendOverlay2D(bend As DiagramRendering.NetconBend) Handles _line.BendRenderOverlay2D
         End Sub
 
 
-        Protected Overridable Sub ShowBendContextMenu(bend As NetconBend, currentMouse As PickInput)
+        Protected Overridable Sub ShowBendContextMenu(bend As DiagramRendering.NetconBend, currentMouse As PickInput)
 
             Dim form As frmNetcon = DirectCast(NetconData.OwnerForm, frmNetcon)
 
