@@ -126,7 +126,7 @@ Public MustInherit Class WorldOverlay
             ' Backgrounds are drawn after the base diagram and before the grid, compass and
             ' labels.
             For Each mBackground In Backgrounds
-                mBackground.vmethod_0()
+                mBackground.Render()
             Next
         End If
 

@@ -676,7 +676,7 @@ Namespace FlowOverlay
             End If
             If connectState = DragState.Idle Then
                 If TypeOf hit Is NetconLineSegment Or TypeOf hit Is DiagramRendering.NetconBend Then
-                    If ViewObjectArm.smethod_0(hit) IsNot Nothing Then
+                    If ViewObjectArm.FindFromObject(hit) IsNot Nothing Then
                         NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.No
                         Return
                     End If
@@ -691,7 +691,7 @@ Namespace FlowOverlay
                 Return
             End If
             If TypeOf hit Is NetconLineSegment Or TypeOf hit Is DiagramRendering.NetconBend Then
-                If ViewObjectArm.smethod_0(hit) IsNot Nothing Then
+                If ViewObjectArm.FindFromObject(hit) IsNot Nothing Then
                     NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.No
                     Return
                 End If
@@ -1002,7 +1002,7 @@ Namespace FlowOverlay
             Dim target = find_object_of_root_type_trafficstream(DirectCast(hit, DiagramElement))
 
             If connectState = DragState.Idle Then
-                If TypeOf target Is ViewObjectLink Or TypeOf target Is TrafficNodeDisplay Or TypeOf target Is ControllerStream2 Or TypeOf target Is ViewObjectLocalLocation Or TypeOf target Is LocationViewObject Or TypeOf target Is ViewObjectConnectedLink Or TypeOf target Is ViewObjectConnectedStream Or TypeOf target Is LaneDiagramObject Or TypeOf target Is ViewObjectTrafficStream Or TypeOf target Is App.Views.PedestrianCrossingView Then
+                If TypeOf target Is ViewObjectLink Or TypeOf target Is TrafficNodeDisplay Or TypeOf target Is ControllerStreamView Or TypeOf target Is ViewObjectLocalLocation Or TypeOf target Is LocationViewObject Or TypeOf target Is ViewObjectConnectedLink Or TypeOf target Is ViewObjectConnectedStream Or TypeOf target Is LaneDiagramObject Or TypeOf target Is ViewObjectTrafficStream Or TypeOf target Is App.Views.PedestrianCrossingView Then
                     NetconData.OpenGLView.OpenGLSurface.Cursor = Cursors.Cross
                     Return
                 End If
@@ -1073,10 +1073,10 @@ Namespace FlowOverlay
                     End Try
                 End If
                 Return True
-            ElseIf TypeOf target Is ControllerStream2 Then
+            ElseIf TypeOf target Is ControllerStreamView Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(origin, ViewObjectTrafficStream), DirectCast(target, ControllerStream2))
+                        connect(DirectCast(origin, ViewObjectTrafficStream), DirectCast(target, ControllerStreamView))
                     Catch
                         Return False
                     End Try
@@ -1172,10 +1172,10 @@ Namespace FlowOverlay
                     End Try
                 End If
                 Return True
-            ElseIf TypeOf target Is ControllerStream2 Then
+            ElseIf TypeOf target Is ControllerStreamView Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(origin, ViewObjectLink), DirectCast(target, ControllerStream2))
+                        connect(DirectCast(origin, ViewObjectLink), DirectCast(target, ControllerStreamView))
                     Catch
                         Return False
                     End Try
@@ -1252,10 +1252,10 @@ Namespace FlowOverlay
                     End Try
                 End If
                 Return True
-            ElseIf TypeOf target Is ControllerStream2 Then
+            ElseIf TypeOf target Is ControllerStreamView Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(origin, App.Views.PedestrianCrossingView), DirectCast(target, ControllerStream2))
+                        connect(DirectCast(origin, App.Views.PedestrianCrossingView), DirectCast(target, ControllerStreamView))
                     Catch
                         Return False
                     End Try
@@ -1402,7 +1402,7 @@ Namespace FlowOverlay
             If TypeOf target Is ViewObjectLink Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(target, ViewObjectLink), DirectCast(origin, ControllerStream2))
+                        connect(DirectCast(target, ViewObjectLink), DirectCast(origin, ControllerStreamView))
                     Catch
                         Return False
                     End Try
@@ -1411,7 +1411,7 @@ Namespace FlowOverlay
             ElseIf TypeOf target Is ViewObjectTrafficStream Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(target, ViewObjectTrafficStream), DirectCast(origin, ControllerStream2))
+                        connect(DirectCast(target, ViewObjectTrafficStream), DirectCast(origin, ControllerStreamView))
                     Catch
                         Return False
                     End Try
@@ -1420,7 +1420,7 @@ Namespace FlowOverlay
             ElseIf TypeOf target Is App.Views.PedestrianCrossingView Then
                 If doConnect Then
                     Try
-                        connect(DirectCast(target, App.Views.PedestrianCrossingView), DirectCast(origin, ControllerStream2))
+                        connect(DirectCast(target, App.Views.PedestrianCrossingView), DirectCast(origin, ControllerStreamView))
                     Catch
                         Return False
                     End Try
@@ -1483,7 +1483,7 @@ Namespace FlowOverlay
                 Return connect_stream(False, DirectCast(origin, LaneDiagramObject).Parent, target)
             ElseIf TypeOf origin Is TrafficNodeDisplay Then
                 Return connect_trafficnode(False, origin, target)
-            ElseIf TypeOf origin Is ControllerStream2 Then
+            ElseIf TypeOf origin Is ControllerStreamView Then
                 Return connect_controller(False, origin, target)
             ElseIf TypeOf origin Is ViewObjectLocalLocation Then
                 Return connect_location(False, origin, target)
@@ -1527,7 +1527,7 @@ Namespace FlowOverlay
                             connect_location(True, origin, target)
                         ElseIf TypeOf origin Is LocationViewObject Then
                             connect_widearealocation(True, origin, target)
-                        ElseIf TypeOf origin Is ControllerStream2 Then
+                        ElseIf TypeOf origin Is ControllerStreamView Then
                             connect_controller(True, origin, target)
                         ElseIf TypeOf origin Is TrafficNodeDisplay Then
                             connect_trafficnode(True, origin, target)
@@ -1571,7 +1571,7 @@ Namespace FlowOverlay
             If TypeOf element Is LocationViewObject Then
                 Return element
             End If
-            If TypeOf element Is ControllerStream2 Then
+            If TypeOf element Is ControllerStreamView Then
                 Return element
             End If
             If TypeOf element Is ViewObjectConnectedStream Then
@@ -1591,7 +1591,7 @@ Namespace FlowOverlay
             If viewObjectConnection2 IsNot Nothing Then
                 Return viewObjectConnection2
             End If
-            Dim viewObjectLink = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.smethod_0(element)
+            Dim viewObjectLink = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(element)
             If viewObjectLink IsNot Nothing Then
                 Return viewObjectLink
             End If
@@ -1715,14 +1715,14 @@ Namespace FlowOverlay
                     source.SourceType.Value = SourceTypeProperty.SourceTypeKind.TrafficStream
                     source.SourceLink.Value = ""
                     source.SourceTrafficStream.Value = relativeTrafficstream.ToString
-                    startPoint = destLink.ParentWorld.method_10(relativeTrafficstream.ToString).Trafficstream.Line.EndBend.Position
-                    startDirection = destLink.ParentWorld.method_10(relativeTrafficstream.ToString).Trafficstream.Line.EndBend.StartSegment.VectorDirection
+                    startPoint = destLink.ParentWorld.FindTrafficStream(relativeTrafficstream.ToString).Trafficstream.Line.EndBend.Position
+                    startDirection = destLink.ParentWorld.FindTrafficStream(relativeTrafficstream.ToString).Trafficstream.Line.EndBend.StartSegment.VectorDirection
                 Case SourceKind.LinkSource
                     source.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
                     source.SourceLink.Value = linkID
                     source.SourceTrafficStream.Value = ""
-                    startPoint = destLink.ParentWorld.method_9(linkID).link.line.EndBend.Position.Value
-                    startDirection = destLink.ParentWorld.method_9(linkID).link.line.EndBend.StartSegment.VectorDirection
+                    startPoint = destLink.ParentWorld.FindLink(linkID).link.line.EndBend.Position.Value
+                    startDirection = destLink.ParentWorld.FindLink(linkID).link.line.EndBend.StartSegment.VectorDirection
             End Select
 
             'Create a new curve for the connection
@@ -2111,15 +2111,15 @@ Namespace FlowOverlay
 #End Region
 
 #Region "Add Signal Controller Connection"
-        Private Sub connect(ByVal link As ViewObjectLink, ByVal controller As ControllerStream2)
+        Private Sub connect(ByVal link As ViewObjectLink, ByVal controller As ControllerStreamView)
             connect_signal_controller(link.link.XDataNodeItem, controller.SignalController.ID, String.Format(Translator.Translate("Netcon - Connect Link {0} to Signal Controller {1}"), link.link.ID, controller.SignalController.ID))
         End Sub
 
-        Private Sub connect(ByVal stream As ViewObjectTrafficStream, ByVal controller As ControllerStream2)
+        Private Sub connect(ByVal stream As ViewObjectTrafficStream, ByVal controller As ControllerStreamView)
             connect_signal_controller(stream.Trafficstream.XDataNodeItem, controller.SignalController.ID, String.Format(Translator.Translate("Netcon - Connect Arm {0} Traffic Stream {1} to Signal Controller {2}"), stream.ParentArm.Arm.ID, stream.Trafficstream.ID, controller.SignalController.ID))
         End Sub
 
-        Private Sub connect(ByVal crossing As App.Views.PedestrianCrossingView, ByVal controller As ControllerStream2)
+        Private Sub connect(ByVal crossing As App.Views.PedestrianCrossingView, ByVal controller As ControllerStreamView)
             connect_signal_controller(crossing.Crossing.XDataNodeItem, controller.SignalController.ID, String.Format(Translator.Translate("Netcon - Connect Ped Crossing {0} to Signal Controller {1}"), crossing.Crossing.ID, controller.SignalController.ID))
         End Sub
 

@@ -47,9 +47,9 @@ Namespace TransytNetconInput
             Dim link As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink
 
             For Each link In viewModel.Links
-                link.method_6(4)
+                link.ClearState(4)
                 For Each UpstreamLink In link.UpstreamLinks
-                    UpstreamLink.method_6(4)
+                    UpstreamLink.ClearState(4)
                 Next
             Next
 
@@ -82,8 +82,8 @@ Namespace TransytNetconInput
                 Dim link1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink = viewModel.FindLink(link.ID)
                 ' And does not short-circuit, so both calls run every time. The node and its
                 ' neighbours are skipped only when both parts hold.
-                If Not (link1.method_4(4, Nothing) And link1.method_3(4) <= depth) Then
-                    link1.method_5(4, False, depth)
+                If Not (link1.HasState(4, Nothing) And link1.GetStateLevel(4) <= depth) Then
+                    link1.SetState(4, False, depth)
                     If downstream Then
                         Dim connector As TransytDiagram.SourceConnector
                         For Each connector In link1.link.DownstreamConnections
@@ -172,7 +172,7 @@ Namespace TransytNetconInput
                                     ' Marks only the link entry whose upstream traffic stream is
                                     ' this one, checked by arm ID and stream ID.
                                     If (upstreamLink.ConnectedLink.UpstreamTrafficstream IsNot Nothing AndAlso upstreamLink.ConnectedLink.UpstreamTrafficstream.ParentArm.ID = arm.ParentArm.ID) AndAlso upstreamLink.ConnectedLink.UpstreamTrafficstream.ID = arm.ID Then
-                                        upstreamLink.method_5(4, False, depth)
+                                        upstreamLink.SetState(4, False, depth)
                                     End If
                                 Next
                                 If traffic.UpstreamLink IsNot Nothing Then
@@ -248,7 +248,7 @@ Namespace TransytNetconInput
                     End If
 
                     If TypeOf element Is DiagramRendering.NetconBend Then
-                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.smethod_0(element)
+                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(element)
                         ' FindLaneObject may return Nothing. In that case the traffic stream stays
                         ' Nothing and only the link can be used.
                         arm = App.Views.LaneDiagramObject.FindLaneObject(element)
@@ -258,7 +258,7 @@ Namespace TransytNetconInput
                     End If
 
                     If TypeOf element Is DiagramRendering.NetconLineSegment Then
-                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.smethod_0(element)
+                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(element)
                         arm = App.Views.LaneDiagramObject.FindLaneObject(element)
                         If arm IsNot Nothing Then
                             trafficStream = arm.ParentTrafficstream

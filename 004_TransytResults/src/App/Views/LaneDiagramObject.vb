@@ -426,7 +426,7 @@ Partial Public Class LaneDiagramObject
                     col = GlobalSettings.DefaultColorThree
                 End If
             Else
-                col = ControllerStream2.smethod_0(New Nullable(Of App.SignalDefaults.Status)(ParentTrafficstream.Trafficstream.method_4()), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
+                col = ControllerStreamView.GetStatusColour(New Nullable(Of App.SignalDefaults.Status)(ParentTrafficstream.Trafficstream.method_4()), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
             End If
         End If
 
@@ -900,7 +900,7 @@ Partial Public Class LaneDiagramObject
         EventLogHelper.LogEvent(NetconData.DataFile, Localisation.Translator.Translate("Netcon - Link Segment Move"), "", EnumEventType.None)
     End Sub
     Private Sub Line_SegmentOnMouseDragEnd(FrameworkModelMapping As NetconLineSegment, e1 As PickInput) Handles _line.SegmentOnMouseDragEnd
-        ParentTrafficstream.ParentArm.method_30(FrameworkModelMapping)
+        ParentTrafficstream.ParentArm.ApplySegmentMove(FrameworkModelMapping)
     End Sub
     ''' <summary>
     ''' Right click opens the menu only on a segment that is already hit-selected.

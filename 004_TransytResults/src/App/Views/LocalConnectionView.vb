@@ -51,7 +51,7 @@ Friend Class LocalConnectionView
         Get
             ' This is never Nothing, so a local connection always draws a single arrow. Only
             ' const_0 counts as an entry.
-            Return Me._direction = ConnectionDirection.const_0
+            Return Me._direction = ConnectionDirection.Entry
         End Get
     End Property
 
@@ -149,15 +149,15 @@ Friend Class LocalConnectionView
         If (Me._link IsNot Nothing) Then
             ' For links and traffic streams, direction chooses the end. Any direction other than
             ' const_0 or const_1 falls through and returns Nothing.
-            If Me._direction = ConnectionDirection.const_0 Then
+            If Me._direction = ConnectionDirection.Entry Then
                 Return Me._link.line.StartBend.Position.Value
-            ElseIf Me._direction = ConnectionDirection.const_1 Then
+            ElseIf Me._direction = ConnectionDirection.[Exit] Then
                 Return Me._link.line.EndBend.Position.Value
             End If
         ElseIf (Me._trafficStream IsNot Nothing) Then
-            If Me._direction = ConnectionDirection.const_0 Then
+            If Me._direction = ConnectionDirection.Entry Then
                 Return Me._trafficStream.Line.StartBend.Position
-            ElseIf Me._direction = ConnectionDirection.const_1 Then
+            ElseIf Me._direction = ConnectionDirection.[Exit] Then
                 Return Me._trafficStream.Line.EndBend.Position
             End If
         ElseIf (Me._pedestrianCrossing IsNot Nothing) Then
@@ -182,7 +182,7 @@ Friend Class LocalConnectionView
         ' A crossing is removed from both Entries and Exits, whatever its direction.
         Dim isPedXing As Boolean = Me._pedestrianCrossing IsNot Nothing
 
-        If Me._direction = ConnectionDirection.const_0 Or isPedXing Then
+        If Me._direction = ConnectionDirection.Entry Or isPedXing Then
             With Me.ParentLocalLocation.Location.XDataNodeItemLocation.Entries
                 Dim entriesCsv As List(Of String) = .ValueCsv
                 ' List.Remove drops only the first matching ID, so duplicates remain.
@@ -194,7 +194,7 @@ Friend Class LocalConnectionView
             End With
         End If
 
-        If Me._direction = ConnectionDirection.const_1 Or isPedXing Then
+        If Me._direction = ConnectionDirection.[Exit] Or isPedXing Then
             With Me.ParentLocalLocation.Location.XDataNodeItemLocation.Exits
                 Dim exitsCsv As List(Of String) = .ValueCsv
                 exitsCsv.Remove(GetLinkId())

@@ -12,7 +12,7 @@ Namespace App.Views
 #Region "Declarations"
 
         Private _Parent As TransytNetconView = Nothing
-        Private _controllerStreams As New Dictionary(Of String, ControllerStream2)
+        Private _controllerStreams As New Dictionary(Of String, ControllerStreamView)
         Private _trafficNodes As New Dictionary(Of String, TrafficNodeDisplay)
         Private _links As New Dictionary(Of String, ViewObjectLink)
         Private _arms As New Dictionary(Of String, ViewObjectArm)
@@ -48,7 +48,7 @@ Namespace App.Views
             End Get
         End Property
 
-        Public ReadOnly Property ControllerStreams As ICollection(Of ControllerStream2)
+        Public ReadOnly Property ControllerStreams As ICollection(Of ControllerStreamView)
             Get
                 Return _controllerStreams.Values
             End Get
@@ -145,7 +145,7 @@ Namespace App.Views
             If myArm Is Nothing Then
                 Return Nothing
             End If
-            Dim myTrafficStream As ViewObjectTrafficStream = myArm.TrafficStreamFromTrafficStreamNo(streamid.TrafficStream)
+            Dim myTrafficStream As ViewObjectTrafficStream = myArm.FindTrafficStream(streamid.TrafficStream)
             If myTrafficStream Is Nothing Then
                 Return Nothing
             Else
@@ -170,7 +170,7 @@ Namespace App.Views
             End If
         End Function
 
-        Public Function FindControllerStream(ByVal idIn As String) As ControllerStream2
+        Public Function FindControllerStream(ByVal idIn As String) As ControllerStreamView
             If _controllerStreams.ContainsKey(idIn) Then
                 Return _controllerStreams.Item(idIn)
             Else
@@ -241,7 +241,7 @@ Namespace App.Views
                 _trafficNodes.Add(objNode.ID, New TrafficNodeDisplay(netconDataIn, Me, objNode))
             Next
             For Each objControllerStream As TransytDiagram.SignalControllerNode In WorldTransyt.ControllerStreams
-                _controllerStreams.Add(objControllerStream.ID, New ControllerStream2(netconDataIn, Me, objControllerStream))
+                _controllerStreams.Add(objControllerStream.ID, New ControllerStreamView(netconDataIn, Me, objControllerStream))
             Next
 
             For Each jn As TransytDiagram.TJunctionNode In WorldTransyt.PriorityJunctions
@@ -326,7 +326,7 @@ Namespace App.Views
                 vo.Dispose()
             Next
             _trafficNodes = Nothing
-            For Each vo As ControllerStream2 In ControllerStreams
+            For Each vo As ControllerStreamView In ControllerStreams
                 vo.Dispose()
             Next
             _controllerStreams = Nothing
@@ -406,7 +406,7 @@ Namespace App.Views
         ''' ApplyHighlighting and also available to outside callers.
         ''' </summary>
         Public Sub UpdateSignalControllers()
-            For Each vo As ControllerStream2 In ControllerStreams
+            For Each vo As ControllerStreamView In ControllerStreams
                 vo.SignalController.SetDefaultColours()
             Next
         End Sub
@@ -421,7 +421,7 @@ Namespace App.Views
                 vo.Render()
             Next
             For Each vo As ViewObjectArm In Arms
-                vo.Refresh()
+                vo.Render()
                 'get the Traffic stream
                 For Each stream As ViewObjectTrafficStream In vo.TrafficStreams
                     'refresh lanes
@@ -448,35 +448,35 @@ Namespace App.Views
             Next
 
             For Each vo As MatrixViewObject In AssignmentMatrices
-                vo.Refresh()
+                vo.Render()
             Next
             For Each vo As ViewObjectLocalMatrix In OdMatrices
-                vo.Refresh()
+                vo.Render()
             Next
             For Each vo As ViewObjectLink In Links
-                vo.Refresh()
+                vo.Render()
             Next
 
             ' Stop lines are refreshed only for links without a major link, after all links have
             ' been refreshed. The same condition applies when graphics are rebuilt.
             For Each vo As ViewObjectLink In Links
                 If vo.stopline IsNot Nothing And vo.MajorLink Is Nothing Then
-                    vo.stopline.Refresh()
+                    vo.stopline.Render()
                 End If
             Next
 
-            _pedestrians.Refresh()
-            For Each vo As ControllerStream2 In ControllerStreams
-                vo.Refresh()
+            _pedestrians.Render()
+            For Each vo As ControllerStreamView In ControllerStreams
+                vo.Render()
             Next
             For Each vo As PriorityTJunction In PriorityTJunctions
-                vo.Refresh()
+                vo.Render()
             Next
             For Each vo As PriorityRoundabout In PriorityRoundabouts
-                vo.Refresh()
+                vo.Render()
             Next
             For Each vo As PriorityCrossroad In PriorityCrossroads
-                vo.Refresh()
+                vo.Render()
             Next
 
             ' Signal state is applied after controllers and junctions have been refreshed.
@@ -490,7 +490,7 @@ Namespace App.Views
             'have been refreshed as the fixed absolute angles between adjacent
             'flares is measured relative to their absolute Angles
             For Each vo As ViewObjectLink In Links
-                vo.method_10()
+                vo.DrawOverlays()
             Next
 
             _pedestrians.AfterObjectRefresh()
@@ -501,7 +501,7 @@ Namespace App.Views
             End If
 
             For Each vo As DiagramRendering.ModelView In Models
-                vo.Refresh()
+                vo.Render()
             Next
 
         End Sub
@@ -511,7 +511,7 @@ Namespace App.Views
         ''' stream, matching the order used in DrawOverlay.
         ''' </summary>
         Protected Overrides Sub UpdateOverlay()
-            For Each vo As ControllerStream2 In ControllerStreams
+            For Each vo As ControllerStreamView In ControllerStreams
                 vo.ReconstructGraphics()
             Next
             For Each vo As TrafficNodeDisplay In TrafficNodes

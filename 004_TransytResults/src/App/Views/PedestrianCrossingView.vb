@@ -42,7 +42,7 @@ Public Class PedestrianCrossingView
 
     Private _trafficNode As TrafficNodeDisplay
     Private _connectors As Dictionary(Of String, ViewObjectConnectedLink)
-    Private _controllerStream As ControllerStream2
+    Private _controllerStream As ControllerStreamView
 
     Private FlashTimeTotal As Double
     Private ctrlUntil As FlowSample
@@ -112,7 +112,7 @@ Public Class PedestrianCrossingView
         End Get
     End Property
 
-    Public ReadOnly Property ControllerStream() As ControllerStream2
+    Public ReadOnly Property ControllerStream() As ControllerStreamView
         Get
             Return _controllerStream
         End Get
@@ -140,6 +140,14 @@ Public Class PedestrianCrossingView
 
 #Region "Initalisation"
 
+    Public Sub New(ByVal netconDataIn As TransytNetconView, ByVal parentIn As PedestrianCollection, ByVal crossingIn As TransytDiagram.PedestrianCrossingView)
+        MyBase.New(netconDataIn, crossingIn)
+        _parentPedestrians = parentIn
+        _netconDataTransyt = netconDataIn
+        _line = New BendingLine(netconDataIn, Me, crossingIn.Line)
+        _connectors = New Dictionary(Of String, ViewObjectConnectedLink)
+    End Sub
+
     Public Sub ResolveReferences(stage As Integer)
         ' Only stage 1 does any work. The traffic node and controller stream are mapped from the
         ' data file by ID, and the connectors are refreshed afterwards.
@@ -147,12 +155,12 @@ Public Class PedestrianCrossingView
 
             ''use the data file for this view(as traffic nodes moved outside of the time segment structure)
             If (Crossing.TrafficNode IsNot Nothing) Then
-                _trafficNode = ParentPedestrians.ParentWorld.MapTrafficNodeForXDataView(Crossing.TrafficNode.ID)
+                _trafficNode = ParentPedestrians.ParentWorld.FindTrafficNode(Crossing.TrafficNode.ID)
             End If
 
             ''use the data file for this view(as controller streams moved outside of the time segment structure)
             If (Crossing.ControllerStream IsNot Nothing) Then
-                _controllerStream = ParentPedestrians.ParentWorld.MapControllerStreamForXDataView(Crossing.ControllerStream.ID)
+                _controllerStream = ParentPedestrians.ParentWorld.FindControllerStream(Crossing.ControllerStream.ID)
             End If
 
             ' Each connector's upstream source is updated only after the node and stream above
@@ -592,7 +600,7 @@ Public Class PedestrianCrossingView
         sphere.sphereCenter = elem.Bend.Position.Value
         sphere.Radius = NetconData.GraphicsOptions.DefaultCollisionRadius
         ' Bend picking is turned off while bend handles are shown and on while they are hidden.
-        elem.CollisionObject.IsEnabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
+        elem.CollisionObject.IsDisabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
     End Sub
 
     Private Sub bendContextMenuAttach(element As DiagramRendering.NetconBend, mouseDown As PickInput)
@@ -681,7 +689,7 @@ Public Class PedestrianCrossingView
                 OpenGL.GL.GLScaled(2, 2, 2)
             End If
 
-            If (elem.HasFlag(1, Nothing)) Then
+            If (elem.HasState(1, Nothing)) Then
                 handleColor = handleColor.BlendWithWhite()
             End If
 
@@ -724,7 +732,7 @@ Public Class PedestrianCrossingView
     ''' </summary>
     Private Sub BendDrawOverlay(elem As DiagramRendering.NetconBend)
         ''only render selected end bends in the selection colour
-        If (elem.HasFlag(0, Nothing) = False) _
+        If (elem.HasState(0, Nothing) = False) _
            OrElse (elem.StartSegment IsNot Nothing And elem.EndSegment IsNot Nothing) Then
             Return
         End If

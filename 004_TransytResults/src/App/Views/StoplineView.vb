@@ -195,7 +195,7 @@ Namespace App.Views
         Private Sub DrawStreamOutline()
             If NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplineStreamColours.Value Then
                 Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
-                Dim streamColour As Colour = ControllerStream2.GetStreamColour(stopline.FirstLink.GetStartPhaseState(), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
+                Dim streamColour As Colour = ControllerStreamView.GetStatusColour(stopline.FirstLink.GetStartPhaseState(), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
 
                 ' When the stream colour is Nothing, no stream outline is drawn.
                 If Not streamColour Is Nothing Then

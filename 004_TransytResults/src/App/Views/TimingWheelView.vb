@@ -15,7 +15,7 @@ Namespace App.Views
 Public Class TimingWheelView
     Inherits ViewObjectBase
 #Region "Declarations"
-    Private parentWheelSegment As ControllerStream2 = Nothing
+    Private parentWheelSegment As ControllerStreamView = Nothing
     Private _netconDataTransyt As TransytNetconView = Nothing
     Private collisionObjectZoomBox As BoundingCircle = New BoundingCircle()
     'Originals - Radii are before the Timing Wheel is scaled. Offsets are for the text
@@ -128,7 +128,7 @@ Public Class TimingWheelView
 #End Region
 
 #Region "Constructors"
-    Public Sub New(ByVal netconDataIn As TransytNetconView, ByVal parentIn As ControllerStream2, ByVal timingdialIn As DiagramObjectTimingWheel)
+    Public Sub New(ByVal netconDataIn As TransytNetconView, ByVal parentIn As ControllerStreamView, ByVal timingdialIn As DiagramObjectTimingWheel)
         MyBase.New(netconDataIn, timingdialIn)
         Me._netconDataTransyt = netconDataIn
         Me.parentWheelSegment = parentIn

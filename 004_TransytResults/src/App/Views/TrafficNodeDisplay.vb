@@ -234,7 +234,7 @@ Namespace App.Views
 
                 For Each locationData As ViewObjectLocalLocation In matrixData.locations.Values
 
-                    If locationData.method_11(Me) Then
+                    If locationData.IsAtTrafficNode(Me) Then
                         quad.Add(TransytNetconView.CreateMovableItem(locationData, change3D, Grade.const_1))
                         oneMatches = True
                     Else
@@ -258,7 +258,7 @@ Namespace App.Views
         ''' </summary>
         Private Function GetControllerStreamSelectPoly(ByVal change3D As Vector3D) As List(Of MoveRequest)
 
-            Dim listControllers As List(Of ControllerStream2) = New List(Of ControllerStream2)
+            Dim listControllers As List(Of ControllerStreamView) = New List(Of ControllerStreamView)
 
             For Each link As ViewObjectLink In dictUpstreamLinkData.Values
                 If link.ControllerStream IsNot Nothing Then
@@ -275,7 +275,7 @@ Namespace App.Views
             Next
 
             Dim list_quad As List(Of MoveRequest) = New List(Of MoveRequest)
-            For Each control As ControllerStream2 In listControllers
+            For Each control As ControllerStreamView In listControllers
                 list_quad.Add(TransytNetconView.CreateMovableItem(control, change3D, Grade.const_1))
                 list_quad.Add(TransytNetconView.CreateMovableItem(control.TimingWheel, change3D, Grade.const_1))
             Next

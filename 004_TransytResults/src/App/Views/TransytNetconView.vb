@@ -172,7 +172,7 @@ Public Class TransytNetconView
         ' The explicit bound 0 To 12 must equal the number of types in the initializer, which is
         ' thirteen. Adding or removing a type means changing the bound too, or the array will not
         ' compile.
-        MyBase.New(dataFileIn, dataFileIn.DiagramData, frmNetconIn, OpenGLControlIn, New List(Of System.Type)(New System.Type(0 To 12) {GetType(BackgroundControlPoint), GetType(BackgroundOverlay), GetType(ControllerStream2), GetType(LocationViewObject), GetType(ViewObjectLocalLocation), GetType(ViewObjectTrafficStream), GetType(StoplineView), GetType(ViewObjectConnectedStream), GetType(ViewObjectConnectedLink), GetType(DiagramRendering.NetconBend), GetType(NetconLineSegment), GetType(TrafficNodeDisplay), GetType(TimingWheelView)}))
+        MyBase.New(dataFileIn, dataFileIn.DiagramData, frmNetconIn, OpenGLControlIn, New List(Of System.Type)(New System.Type(0 To 12) {GetType(BackgroundControlPoint), GetType(BackgroundOverlay), GetType(ControllerStreamView), GetType(LocationViewObject), GetType(ViewObjectLocalLocation), GetType(ViewObjectTrafficStream), GetType(StoplineView), GetType(ViewObjectConnectedStream), GetType(ViewObjectConnectedLink), GetType(DiagramRendering.NetconBend), GetType(NetconLineSegment), GetType(TrafficNodeDisplay), GetType(TimingWheelView)}))
 
         Me._selectedPaths = New List(Of String)
 
@@ -266,7 +266,7 @@ Public Class TransytNetconView
                 ' Every link on the same stopline is included, not only the one that was looked
                 ' up.
                 For Each stoplinelink As ViewObjectLink In startLink.stopline.links
-                    stoplinelink.method_1(MessageColour)
+                    stoplinelink.SetSelectionColour(MessageColour)
                     Lists.Add(stoplinelink)
 
                     Select Case DirectionType
@@ -314,7 +314,7 @@ Public Class TransytNetconView
                 ' Link and LinkShare both look up the ControlLink argument.
                 Dim firstLink As ViewObjectLink = Me.ViewWorldTransyt.FindLink(ControlLink)
                 If firstLink Is Nothing = False Then
-                    firstLink.method_1(MessageColour)
+                    firstLink.SetSelectionColour(MessageColour)
                     Lists.Add(firstLink)
 
                     For Each Item As DiagramElement In Me.GetLinkDownstreamItems(firstLink)
@@ -330,7 +330,7 @@ Public Class TransytNetconView
                     If firstLink.stopline Is Nothing = False Then
 
                         For Each stoplinelink As ViewObjectLink In firstLink.stopline.links
-                            stoplinelink.method_1(MessageColour)
+                            stoplinelink.SetSelectionColour(MessageColour)
                             Lists.Add(stoplinelink)
 
                             For Each Item As DiagramElement In Me.GetLinkDownstreamItems(stoplinelink)
@@ -642,8 +642,8 @@ Public Class TransytNetconView
             Return DirectCast(Item, LocationViewObject).location.XDataNodeItem
         ElseIf TypeOf (Item) Is ViewObjectArm Then
             Return DirectCast(Item, ViewObjectArm).Arm.XDataNodeItem
-        ElseIf TypeOf (Item) Is ControllerStream2 Then
-            Return DirectCast(Item, ControllerStream2).SignalController.XDataNodeItem
+        ElseIf TypeOf (Item) Is ControllerStreamView Then
+            Return DirectCast(Item, ControllerStreamView).SignalController.XDataNodeItem
         ElseIf TypeOf (Item) Is ViewObjectTrafficStream Then
             Return DirectCast(Item, ViewObjectTrafficStream).Trafficstream.XDataNodeItem
         ElseIf TypeOf (Item) Is LaneDiagramObject Then
@@ -1005,9 +1005,9 @@ Public Class TransytNetconView
 
             Return New MoveRequest(DirectCast(viewObject, TrafficNodeDisplay).TrafficNode.Position, viewObject, BasePosition, positions)
 
-        ElseIf TypeOf (viewObject) Is ControllerStream2 Then
+        ElseIf TypeOf (viewObject) Is ControllerStreamView Then
 
-            Return New MoveRequest(DirectCast(viewObject, ControllerStream2).SignalController.Position, viewObject, BasePosition, positions)
+            Return New MoveRequest(DirectCast(viewObject, ControllerStreamView).SignalController.Position, viewObject, BasePosition, positions)
         ElseIf TypeOf (viewObject) Is ViewObjectLocalLocation Then
 
             Return New MoveRequest(DirectCast(viewObject, ViewObjectLocalLocation).Location.Position, viewObject, BasePosition, positions)

@@ -276,8 +276,8 @@ Public Class RotateSelectionMode
             Return {locationView.location.position}
         End If
 
-        If TypeOf element Is ControllerStream2 Then
-            Dim controllerStream = DirectCast(element, ControllerStream2)
+        If TypeOf element Is ControllerStreamView Then
+            Dim controllerStream = DirectCast(element, ControllerStreamView)
             Return {controllerStream.SignalController.Position}
         End If
 
@@ -356,8 +356,8 @@ Public Class RotateSelectionMode
             Return {locationView.location}
         End If
 
-        If TypeOf element Is ControllerStream2 Then
-            Dim controllerStream = DirectCast(element, ControllerStream2)
+        If TypeOf element Is ControllerStreamView Then
+            Dim controllerStream = DirectCast(element, ControllerStreamView)
             Return {controllerStream.SignalController}
         End If
 

@@ -159,14 +159,14 @@ Namespace TRANSYTNetcon.Netcon
         End Sub
 
         Private Sub EditSignalControllerClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddNewSignalController.Click
-            ' ctxSignalController.Tag must hold a ControllerStream2 when the menu is clicked, or
+            ' ctxSignalController.Tag must hold a ControllerStreamView when the menu is clicked, or
             ' CType throws.
-            Dim iSignalController As IModelObject = CType(ctxSignalController.Tag, ControllerStream2).SignalController.XDataNodeItem
+            Dim iSignalController As IModelObject = CType(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItem
             method_65(iSignalController, False)
         End Sub
 
         Private Sub DeleteControllerStreamClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDeleteSignalController.Click
-            Dim selectedStream As ControllerStream = CType(ctxSignalController.Tag, ControllerStream2).SignalController.XDataNodeItemControllerStream
+            Dim selectedStream As ControllerStream = CType(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItemControllerStream
 
             DataModelUtilities.UtilDataModelModification.method_3(Of ControllerStream)(dataFile, selectedStream, False)
 
@@ -174,7 +174,7 @@ Namespace TRANSYTNetcon.Netcon
 
         Private Sub SignalControllerLinkClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddCopySignalController.Click
 
-            Dim iSignalController As IModelObject = CType(ctxSignalController.Tag, ControllerStream2).SignalController.XDataNodeItem
+            Dim iSignalController As IModelObject = CType(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItem
             method_65(iSignalController, True)
 
         End Sub
@@ -236,7 +236,7 @@ Namespace TRANSYTNetcon.Netcon
 
             End If
 
-            Dim linkView As ViewDataNS.ViewObjectLink = NetconDataTransyt.ViewWorldTransyt.method_9(answers)
+            Dim linkView As ViewDataNS.ViewObjectLink = NetconDataTransyt.ViewWorldTransyt.FindLink(answers)
 
             If Not linkView Is Nothing Then NetconData.Camera.FitToBounds(linkView.CollisionObject.min, linkView.CollisionObject.max, 1.2)
 
@@ -260,7 +260,7 @@ Namespace TRANSYTNetcon.Netcon
 
                 End If
 
-                Dim streamView As ViewDataNS.ViewObjectTrafficStream = NetconDataTransyt.ViewWorldTransyt.method_10(answers)
+                Dim streamView As ViewDataNS.ViewObjectTrafficStream = NetconDataTransyt.ViewWorldTransyt.FindTrafficStream(answers)
 
                 If Not streamView Is Nothing Then NetconData.Camera.FitToBounds(streamView.CollisionObject.min, streamView.CollisionObject.max, 1.2)
             End If
@@ -305,7 +305,7 @@ Namespace TRANSYTNetcon.Netcon
 
             End If
 
-            Dim ctrlStream As ControllerStream2 = NetconDataTransyt.ViewWorldTransyt.method_13(answers)
+            Dim ctrlStream As ControllerStreamView = NetconDataTransyt.ViewWorldTransyt.FindControllerStream(answers)
 
             If Not ctrlStream Is Nothing Then NetconData.Camera.FitToBounds(ctrlStream.CollisionObject.min, ctrlStream.CollisionObject.max, 1.2)
 
@@ -421,7 +421,7 @@ Namespace TRANSYTNetcon.Netcon
 
                     If ArmTrafficStreamId.HasSeparator(current) Then
 
-                        Dim streamView As ViewDataNS.ViewObjectTrafficStream = NetconDataTransyt.ViewWorldTransyt.method_10(current)
+                        Dim streamView As ViewDataNS.ViewObjectTrafficStream = NetconDataTransyt.ViewWorldTransyt.FindTrafficStream(current)
 
                         ' Contains stops views shared by several chains from being added twice.
                         ' The check is linear, so the cost grows with the square of the item
@@ -448,7 +448,7 @@ Namespace TRANSYTNetcon.Netcon
                         viewObject = streamView
                     Else
 
-                        Dim linkView As ViewDataNS.ViewObjectLink = NetconDataTransyt.ViewWorldTransyt.method_9(current)
+                        Dim linkView As ViewDataNS.ViewObjectLink = NetconDataTransyt.ViewWorldTransyt.FindLink(current)
 
                         If Not items.Contains(linkView) Then
                             items.Add(linkView)
@@ -638,7 +638,7 @@ Namespace TRANSYTNetcon.Netcon
         ''' </summary>
         Private Sub ControlTypeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles mnuLinkSignalised.Click, mnuLinkSignalisedGiveway.Click, mnuLinkGivewayBottleneck.Click, mnuLinkGiveway.Click, mnuLinkBottleneck.Click, mnuLinkUnrestricted.Click
 
-            Dim vWLink As ViewDataNS.ViewObjectLink = ViewDataNS.ViewObjectLink.smethod_0(Me.ctxLinkSegment.Tag)
+            Dim vWLink As ViewDataNS.ViewObjectLink = ViewDataNS.ViewObjectLink.GetViewObjectLink(Me.ctxLinkSegment.Tag)
             EventLogHelper.LogEvent(NetconData.DataFile, Translator.Translate("Control type changed"), vWLink.link.xDataNodeItemLink.UniqueID.Value, EnumEventType.None)
 
             If sender Is mnuLinkSignalised Then

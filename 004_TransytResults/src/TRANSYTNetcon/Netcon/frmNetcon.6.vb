@@ -22,9 +22,9 @@ Partial Public Class frmNetcon
 
         ' Connectors hang off both links and arm traffic streams, so both collections are walked.
         ' Straightening uses sparse bends where recurving uses dense ones.
-        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.ConnectedLinks Select lConnectedLinkI.ViewConnection
+        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.UpstreamLinks Select lConnectedLinkI
 
-        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.ConnectedStreams Select lConnectedStreamI.ViewConnection
+        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.Upstreams.Values Select lConnectedStreamI
 
         For Each lEndSegDetectorI In lLinkConnections
 
@@ -47,9 +47,9 @@ Partial Public Class frmNetcon
 
         EventLogHelper.LogEvent(dataFile, Translator.Translate("Recurve all connectors"), "", EnumEventType.None)
 
-        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.ConnectedLinks Select lConnectedLinkI.ViewConnection
+        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.UpstreamLinks Select lConnectedLinkI
 
-        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.ConnectedStreams Select lConnectedStreamI.ViewConnection
+        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.Upstreams.Values Select lConnectedStreamI
 
         For Each lEndSegDetectorI In lLinkConnections
 
@@ -317,7 +317,7 @@ Partial Public Class frmNetcon
 
         ' The model takes the menu item's Checked value, so Checked must already hold the new
         ' state when Click is raised.
-        DirectCast(ctxSignalController.Tag, ControllerStream2).SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value = mnuShowTimingWheel.Checked
+        DirectCast(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value = mnuShowTimingWheel.Checked
 
         ' The timing wheel is a display setting, so redrawing the world is enough.
         NetconDataTransyt.ViewWorldTransyt.World.Redraw()

@@ -301,12 +301,12 @@ Partial Public Class frmTRANSYT
     End Sub
     Private Sub ConfigureNetconActions(netcon As TRANSYTNetcon.Netcon.frmNetcon)
 
-        netcon.NetconDataTransyt.MergeFileWithVectorsAction = New Action(Of Framework.DataFileNS.DataFile, Framework.GenericClasses.Geometry.Vector3D, Framework.GenericClasses.Geometry.Vector3D)(AddressOf MergeFileWithVectors)
-        netcon.NetconDataTransyt.OpenIntergreenMatrixAction = New Action(AddressOf OpenIntergreenMatrix)
-        netcon.NetconDataTransyt.OpenPhaseTimingsDiagramAction = New Action(AddressOf OpenPhaseTimingsDiagram)
-        netcon.NetconDataTransyt.OpenStageSequenceDiagramAction = New Action(AddressOf OpenStageSequenceDiagram)
-        netcon.NetconDataTransyt.OpenFlowGraphAction = New Action(AddressOf OpenFlowGraph)
-        netcon.NetconDataTransyt.OpenFlowGraphFromMenuAction = New Action(AddressOf OpenFlowGraphFromMenu)
+        netcon.NetconDataTransyt.OnObjectMoved = New Action(Of Framework.DataFileNS.DataFile, Framework.GenericClasses.Geometry.Vector3D, Framework.GenericClasses.Geometry.Vector3D)(AddressOf MergeFileWithVectors)
+        netcon.NetconDataTransyt.OnSelectionChanged = New Action(AddressOf OpenIntergreenMatrix)
+        netcon.NetconDataTransyt.OnRedrawRequested = New Action(AddressOf OpenPhaseTimingsDiagram)
+        netcon.NetconDataTransyt.OnModeChanged = New Action(AddressOf OpenStageSequenceDiagram)
+        netcon.NetconDataTransyt.OnViewLoaded = New Action(AddressOf OpenFlowGraph)
+        netcon.NetconDataTransyt.OnViewClosed = New Action(AddressOf OpenFlowGraphFromMenu)
 
     End Sub
 

@@ -90,7 +90,7 @@ Public Class NormalHighlighter
             If Not list2.Contains(current7) Then collection.Add(current7)
         Next
 
-        For Each current8 As ControllerStream2 In isolatedView.ControllerStreams
+        For Each current8 As ControllerStreamView In isolatedView.ControllerStreams
             If Not list2.Contains(current8) Then
                 ' A dimmed controller stream also dims its timing wheel.
                 collection.Add(current8)

@@ -66,7 +66,7 @@ Public Class PedestrianHightlighter : Implements IItemProvider
 			If Not result_showPartial.Contains(n) Then result_highlight.Add(n)
 		Next
 
-		For Each s As ControllerStream2 In selection.ControllerStreams
+		For Each s As ControllerStreamView In selection.ControllerStreams
 			If Not result_showPartial.Contains(s) Then
 				result_highlight.Add(s)
 				result_highlight.Add(s.TimingWheel)

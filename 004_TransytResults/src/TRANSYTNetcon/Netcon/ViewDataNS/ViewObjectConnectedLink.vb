@@ -72,14 +72,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Public Sub UpdateUpstreamSource()
             Dim pViewObjectConnectionParent As DiagramElement
             If (ConnectedLink.UpstreamLink IsNot Nothing) Then
-                pViewObjectConnectionParent = ParentLink.ParentWorld.method_9(ConnectedLink.UpstreamLink.ID)
+                pViewObjectConnectionParent = ParentLink.ParentWorld.FindLink(ConnectedLink.UpstreamLink.ID)
                 SetLink(pViewObjectConnectionParent)
             ElseIf (ConnectedLink.UpstreamTrafficstream IsNot Nothing) Then
                 Dim strTrafficstreamID As String
                 ' Traffic streams are looked up by a feeder ID built from the arm ID and the
                 ' stream ID, not by the stream ID alone.
                 strTrafficstreamID = ArmTrafficStreamId.BuildFeederId(ConnectedLink.UpstreamTrafficstream.ParentArm.ID, ConnectedLink.UpstreamTrafficstream.ID, False)
-                pViewObjectConnectionParent = ParentLink.ParentWorld.method_10(strTrafficstreamID)
+                pViewObjectConnectionParent = ParentLink.ParentWorld.FindTrafficStream(strTrafficstreamID)
                 SetUpstreamTrafficStream(pViewObjectConnectionParent)
             End If
         End Sub

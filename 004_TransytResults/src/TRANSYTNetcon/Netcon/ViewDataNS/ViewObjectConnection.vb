@@ -780,7 +780,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim result As Colour
 
             Dim statusColour As Colour =
-                ControllerStream2.GetStatusColour(state,
+                ControllerStreamView.GetStatusColour(state,
                                                   NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
 
             ' The colours are compared by reference with Is. Only these two shared default colours

@@ -38,7 +38,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private _flares As New Dictionary(Of String, TrafficStreamFlareView)
         Private _brokenUpstreams As New List(Of ViewObjectConnectedStream)
         Private cachedCollisionObject As New BoundingQuad()
-        Private _signalController As ControllerStream2 = Nothing
+        Private _signalController As ControllerStreamView = Nothing
         Private _upstreams As New Dictionary(Of String, ViewObjectConnectedStream)
         Private animationTimeElapsedSeconds As Double = 0.0
         Private fEndTrafficNode As TrafficNodeDisplay = Nothing
@@ -138,7 +138,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' <summary>
         ''' Get the controller stream of this traffic stream
         ''' </summary>
-        Public ReadOnly Property SignalController() As ControllerStream2
+        Public ReadOnly Property SignalController() As ControllerStreamView
             Get
                 Return Me._signalController
             End Get
@@ -381,11 +381,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 If Me.Trafficstream.EndTrafficNode IsNot Nothing Then
                     ' The view objects are looked up by ID in the parent world, so the world must
                     ' already hold them when this runs.
-                    fEndTrafficNode = Me.ParentArm.ParentWorld.method_11(Me.Trafficstream.EndTrafficNode.ID)
+                    fEndTrafficNode = Me.ParentArm.ParentWorld.FindTrafficNode(Me.Trafficstream.EndTrafficNode.ID)
                 End If
 
                 If Me.Trafficstream.ControllerStream IsNot Nothing Then
-                    _signalController = Me.ParentArm.ParentWorld.method_13(Me.Trafficstream.ControllerStream.ID)
+                    _signalController = Me.ParentArm.ParentWorld.FindControllerStream(Me.Trafficstream.ControllerStream.ID)
                 End If
             End If
         End Sub
@@ -534,7 +534,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     Me.Trafficstream.ParentArm.method_1()
                     currentStopState = newState
                     ' Update the arm on signal change
-                    ParentArm.vmethod_0()
+                    ParentArm.Render()
                 End If
 
                 ' The disc is drawn when phase signals are on or when the controller is selected.
@@ -648,7 +648,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If animationControlForTrafficstream.InQSIMMode Then
                 signalColour = If(animationControlForTrafficstream.SignalsActualGreen, GlobalSettings.DefaultColorOne, GlobalSettings.DefaultColorThree)
             Else
-                signalColour = ControllerStream2.smethod_0(Me.Trafficstream.GetStartPhaseState(), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
+                signalColour = ControllerStreamView.GetStatusColour(Me.Trafficstream.GetStartPhaseState(), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
             End If
 
             ' A missing colour is drawn grey. A selected phase or stage overrides any other colour
@@ -902,7 +902,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     If animationControlForTrafficstream.InQSIMMode Then
                         signalColour = If(animationControlForTrafficstream.SignalsActualGreen, GlobalSettings.DefaultColorOne, GlobalSettings.DefaultColorThree)
                     Else
-                        signalColour = ControllerStream2.smethod_0(Me.Trafficstream.GetStartPhaseState(), Me.NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
+                        signalColour = ControllerStreamView.GetStatusColour(Me.Trafficstream.GetStartPhaseState(), Me.NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
                     End If
 
                     If signalColour IsNot Nothing Then
