@@ -87,7 +87,7 @@ Public Class BackgroundControlPoint
         If HitSelected Or forceMove Then
 
             Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-            moves.Add(New MoveRequest(BackgroundNode.Position, Me, offset, Grade.MOVE))
+            moves.Add(New MoveRequest(BackgroundNode.Position, Me, offset, Grade.Medium))
 
         End If
 

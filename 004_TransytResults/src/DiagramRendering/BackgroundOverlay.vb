@@ -140,8 +140,8 @@ Public Class BackgroundOverlay
         Dim moves As New List(Of MoveRequest)
         If HitSelected OrElse forceMove Then
             Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-            moves.Add(New MoveRequest(Background.CornerNodeA.Position, _cornerNodeA, offset, Grade.MOVE))
-            moves.Add(New MoveRequest(Background.CornerNodeB.Position, _cornerNodeB, offset, Grade.MOVE))
+            moves.Add(New MoveRequest(Background.CornerNodeA.Position, _cornerNodeA, offset, Grade.Medium))
+            moves.Add(New MoveRequest(Background.CornerNodeB.Position, _cornerNodeB, offset, Grade.Medium))
         End If
         Return moves
     End Function

@@ -75,7 +75,7 @@ Public Class CompassControlPoint
         If HitSelected Or forceMove Then
 
             Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-            moves.Add(New MoveRequest(DoCompassNode.Position, Me, offset, Grade.MOVE))
+            moves.Add(New MoveRequest(DoCompassNode.Position, Me, offset, Grade.Medium))
 
         End If
 

@@ -104,7 +104,7 @@ Public Class ControlPointNode
             'Label Node Drag
             Dim vectorSnap As Vector3D = Vector3D.Subtract(mouseMove.IntersectPoint, mousePressed.IntersectPoint)
             ' The move names the owning label, whereas the label's own drag handles name the node.
-            Dim snap1 As New App.Interaction.MoveRequest(LabelNode.Position, Parent, vectorSnap, App.Interaction.Grade.const_1)
+            Dim snap1 As New App.Interaction.MoveRequest(LabelNode.Position, Parent, vectorSnap, App.Interaction.Grade.Medium)
             SnapList.Add(snap1)
 
         End If

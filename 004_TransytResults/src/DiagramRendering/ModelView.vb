@@ -113,8 +113,8 @@ Public Class ModelView
         Dim moves As New List(Of MoveRequest)
         If HitSelected OrElse forceMove Then
             Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-            moves.Add(New MoveRequest(Model.CornerNodeA.Position, _cornerNodeA, offset, Grade.MOVE))
-            moves.Add(New MoveRequest(Model.CornerNodeB.Position, _cornerNodeB, offset, Grade.MOVE))
+            moves.Add(New MoveRequest(Model.CornerNodeA.Position, _cornerNodeA, offset, Grade.Medium))
+            moves.Add(New MoveRequest(Model.CornerNodeB.Position, _cornerNodeB, offset, Grade.Medium))
         End If
         Return moves
     End Function
@@ -188,7 +188,7 @@ Public Class ModelCornerPoint
         Dim moves As New List(Of MoveRequest)
         If HitSelected OrElse forceMove Then
             Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-            moves.Add(New MoveRequest(Model3DNode.Position, Me, offset, Grade.MOVE))
+            moves.Add(New MoveRequest(Model3DNode.Position, Me, offset, Grade.Medium))
         End If
         Return moves
     End Function

@@ -198,11 +198,11 @@ Public Class NetconLabel
             Dim vectorMove As Vector3D = Vector3D.Subtract(mouseMove.IntersectPoint, mousePressed.IntersectPoint)
 
             'Node A Drag
-            Dim snap1 As New App.Interaction.MoveRequest(Label.NodeA.Position, NodeA, vectorMove, App.Interaction.Grade.const_1)
+            Dim snap1 As New App.Interaction.MoveRequest(Label.NodeA.Position, NodeA, vectorMove, App.Interaction.Grade.Medium)
             SnapList.Add(snap1)
 
             'Node B Drag
-            Dim snap2 As New App.Interaction.MoveRequest(Label.NodeB.Position, NodeB, vectorMove, App.Interaction.Grade.const_1)
+            Dim snap2 As New App.Interaction.MoveRequest(Label.NodeB.Position, NodeB, vectorMove, App.Interaction.Grade.Medium)
             SnapList.Add(snap2)
 
         End If

@@ -108,7 +108,7 @@ Public Class NetconScale
             ' Offset = end pick minus start pick. For example, (10,5,0) to (13,9,0) gives (3,4,0).
             ' Requests are appended to the shared list, and only for a selected bend.
             Dim offset As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(pickEnd.IntersectPoint, pickStart.IntersectPoint)
-            moves.Add(New MoveRequest(bend.Bend.Position, Me, offset, Grade.const_1))
+            moves.Add(New MoveRequest(bend.Bend.Position, Me, offset, Grade.Medium))
         End If
     End Sub
     Private Sub OnSegmentDragStart(ByVal segment As NetconLineSegment, ByVal pickInput As PickInput) Handles _scaleLine.SegmentOnMouseDragStart
@@ -124,8 +124,8 @@ Public Class NetconScale
     Public Sub AddSegmentMovingItems(ByVal segment As NetconLineSegment, ByVal pickStart As PickInput, ByVal pickEnd As PickInput, ByVal moves As List(Of MoveRequest)) Handles _scaleLine.SegmentGetItemsMoving
         If segment.HitSelected = True Then
             Dim offset As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(pickEnd.IntersectPoint, pickStart.IntersectPoint)
-            moves.Add(New MoveRequest(segment.StartBend.Bend.Position, Me, offset, Grade.const_1))
-            moves.Add(New MoveRequest(segment.EndBend.Bend.Position, Me, offset, Grade.const_1))
+            moves.Add(New MoveRequest(segment.StartBend.Bend.Position, Me, offset, Grade.Medium))
+            moves.Add(New MoveRequest(segment.EndBend.Bend.Position, Me, offset, Grade.Medium))
         End If
     End Sub
     Private Sub OnSegmentMouseUp(ByVal segment As NetconLineSegment, ByVal pickStart As PickInput, ByVal pickEnd As PickInput) Handles _scaleLine.SegmentOnMouseUpInternal

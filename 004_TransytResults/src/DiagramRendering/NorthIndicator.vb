@@ -128,8 +128,8 @@ Public Class NorthIndicator
             ' changing its direction or size. Moving only the centre would turn it and stretch it
             ' towards the top node.
             Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-            moves.Add(New MoveRequest(DoCompass.Position, Me, offset, Grade.MOVE))
-            moves.Add(New MoveRequest(DoCompass.CompassTopNode.Position, CompassNode, offset, Grade.MOVE))
+            moves.Add(New MoveRequest(DoCompass.Position, Me, offset, Grade.Medium))
+            moves.Add(New MoveRequest(DoCompass.CompassTopNode.Position, CompassNode, offset, Grade.Medium))
 
         End If
 

@@ -29,7 +29,7 @@ Namespace App.Interaction
         End Sub
 
         ''' <summary>
-        ''' Keeps one request per vector, ranking Primary over Secondary over Tertiary. Among equal
+        ''' Keeps one request per vector, ranking High over Medium over Low. Among equal
         ''' grades the first request wins.
         ''' </summary>
         Public Shared Function Merge(requests As List(Of MoveRequest)) As List(Of MoveRequest)
@@ -42,15 +42,15 @@ Namespace App.Interaction
                 Else
                     ' Later checks see any replacement made here, which is harmless because they
                     ' only ever upgrade.
-                    If byVector(request._vector)._priority = Grade.Tertiary And request._priority = Grade.Secondary Then
+                    If byVector(request._vector)._priority = Grade.Low And request._priority = Grade.Medium Then
                         byVector(request._vector) = request
                     End If
 
-                    If byVector(request._vector)._priority = Grade.Tertiary And request._priority = Grade.Primary Then
+                    If byVector(request._vector)._priority = Grade.Low And request._priority = Grade.High Then
                         byVector(request._vector) = request
                     End If
 
-                    If byVector(request._vector)._priority = Grade.Secondary And request._priority = Grade.Primary Then
+                    If byVector(request._vector)._priority = Grade.Medium And request._priority = Grade.High Then
                         byVector(request._vector) = request
                     End If
                 End If

@@ -920,8 +920,8 @@ Partial Public Class LaneDiagramObject
         If FrameworkModelMapping.HitSelected Then
             Dim vector As Vector3D = Vector3D.Subtract(mouse2.IntersectPoint, mouse1.IntersectPoint)
 
-            list.Add(TransytNetconView.CreateMovableItem(FrameworkModelMapping.EndBend, vector, App.Interaction.Grade.const_1))
-            list.Add(TransytNetconView.CreateMovableItem(FrameworkModelMapping.StartBend, vector, App.Interaction.Grade.const_1))
+            list.Add(TransytNetconView.CreateMovableItem(FrameworkModelMapping.EndBend, vector, App.Interaction.Grade.Medium))
+            list.Add(TransytNetconView.CreateMovableItem(FrameworkModelMapping.StartBend, vector, App.Interaction.Grade.Medium))
         End If
     End Sub
 

@@ -53,7 +53,7 @@ Namespace App.Views
             Dim moves As New List(Of App.Interaction.MoveRequest)
             If item.HitSelected OrElse forceMove Then
                 Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-                moves.Add(New App.Interaction.MoveRequest(position, item, offset, App.Interaction.Grade.Normal))
+                moves.Add(New App.Interaction.MoveRequest(position, item, offset, App.Interaction.Grade.Medium))
             End If
             Return moves
         End Function

@@ -592,7 +592,7 @@ Public Class PedestrianCrossingView
             ' Offset from the mouse-down to the mouse-up point. It is applied only when the bend
             ' is selected.
             Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
-            moving.Add(TransytNetconView.CreateMovableItem(elem, diff, Grade.Fit))
+            moving.Add(TransytNetconView.CreateMovableItem(elem, diff, Grade.Medium))
         End If
     End Sub
 
@@ -1914,8 +1914,8 @@ Public Class PedestrianCrossingView
             Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
             ' Both bends move by the same offset, so the segment keeps its shape and the
             ' neighbouring segments stretch.
-            moving.Add(TransytNetconView.CreateMovableItem(seg.EndBend, diff, Grade.Fit))
-            moving.Add(TransytNetconView.CreateMovableItem(seg.StartBend, diff, Grade.Fit))
+            moving.Add(TransytNetconView.CreateMovableItem(seg.EndBend, diff, Grade.Medium))
+            moving.Add(TransytNetconView.CreateMovableItem(seg.StartBend, diff, Grade.Medium))
         End If
     End Sub
 

@@ -413,7 +413,7 @@ Namespace App.Views
                 Dim deltaMovement As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDownLocationIn.IntersectPoint)
 
                 For Each viewObjectLink As ViewObjectLink In Me.links
-                    changeObjectCommands.Add(TransytNetconView.CreateMovableItem(viewObjectLink.line.EndBend, deltaMovement, Grade.Normal))
+                    changeObjectCommands.Add(TransytNetconView.CreateMovableItem(viewObjectLink.line.EndBend, deltaMovement, Grade.Medium))
                 Next
             End If
 

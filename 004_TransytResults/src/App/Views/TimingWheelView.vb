@@ -245,7 +245,7 @@ Public Class TimingWheelView
         ' wheel position.
         If (Me.HitSelected Or continuousMove) Then
             Dim moveVector As Vector3D = Vector3D.Subtract(mousePosition.IntersectPoint, startMousePosition.IntersectPoint)
-            timingWheelMoveList.Add(New MoveRequest(Me.timingwheel.position, Me, moveVector, Grade.const_1))
+            timingWheelMoveList.Add(New MoveRequest(Me.timingwheel.position, Me, moveVector, Grade.Medium))
             For Each TimingWheelLine As TimingWheelStageLine In Me.timingwheel.TimingWheelEndStageLines
                 TimingWheelLine.Position = Vector3D.Add(TimingWheelLine.Position, moveVector)
             Next

@@ -235,7 +235,7 @@ Namespace App.Views
                 For Each locationData As ViewObjectLocalLocation In matrixData.locations.Values
 
                     If locationData.IsAtTrafficNode(Me) Then
-                        quad.Add(TransytNetconView.CreateMovableItem(locationData, change3D, Grade.const_1))
+                        quad.Add(TransytNetconView.CreateMovableItem(locationData, change3D, Grade.Medium))
                         oneMatches = True
                     Else
                         allPedLocations = False
@@ -244,7 +244,7 @@ Namespace App.Views
                 Next
 
                 If allPedLocations And oneMatches Then
-                    quad.Add(TransytNetconView.CreateMovableItem(matrixData, change3D, Grade.const_1))
+                    quad.Add(TransytNetconView.CreateMovableItem(matrixData, change3D, Grade.Medium))
                 End If
             Next
 
@@ -276,8 +276,8 @@ Namespace App.Views
 
             Dim list_quad As List(Of MoveRequest) = New List(Of MoveRequest)
             For Each control As ControllerStreamView In listControllers
-                list_quad.Add(TransytNetconView.CreateMovableItem(control, change3D, Grade.const_1))
-                list_quad.Add(TransytNetconView.CreateMovableItem(control.TimingWheel, change3D, Grade.const_1))
+                list_quad.Add(TransytNetconView.CreateMovableItem(control, change3D, Grade.Medium))
+                list_quad.Add(TransytNetconView.CreateMovableItem(control.TimingWheel, change3D, Grade.Medium))
             Next
 
             Return list_quad
@@ -294,7 +294,7 @@ Namespace App.Views
 
             For Each pedestrian_crossing As PedestrianCrossingView In dictPedestrianCrossings.Values
                 For Each bend_node As DiagramRendering.NetconBend In pedestrian_crossing.Line.Bends
-                    list_quad.Add(New MoveRequest(bend_node.Bend.Position, bend_node, change3D, Grade.const_0))
+                    list_quad.Add(New MoveRequest(bend_node.Bend.Position, bend_node, change3D, Grade.Low))
                 Next
             Next
 
@@ -315,7 +315,7 @@ Namespace App.Views
                 ' The drag delta is the new pick point minus the old one, e.g. old (100,50,0) and
                 ' new (103,48,0) give (3,-2,0), and every request below applies this same delta.
                 Dim change3D As Vector3D = Vector3D.Subtract(mouseNewPoint3D.IntersectPoint, mouseOldPoint3D.IntersectPoint)
-                quad.Add(TransytNetconView.CreateMovableItem(Me, change3D, Grade.const_1))
+                quad.Add(TransytNetconView.CreateMovableItem(Me, change3D, Grade.Medium))
 
                 If Not DemoMode.IsKeyDown(160) Then
 

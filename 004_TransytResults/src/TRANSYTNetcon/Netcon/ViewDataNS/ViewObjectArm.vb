@@ -232,15 +232,15 @@ Public Class ViewObjectArm
     Private Sub GetBendMovingItems(ByVal bend As NetconBend, ByVal lastMouse As PickInput, ByVal currentMouse As PickInput, ByVal itemsMoving As List(Of MoveRequest)) Handles _line.BendGetItemsMoving
         If bend.HitSelected Then
             Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
-            itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation, Grade.DragTranslate))
+            itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation, Grade.Medium))
         End If
     End Sub
 
     Private Sub GetSegmentMovingItems(ByVal segment As NetconLineSegment, ByVal lastMouse As PickInput, ByVal currentMouse As PickInput, ByVal itemsMoving As List(Of MoveRequest)) Handles _line.SegmentGetItemsMoving
         If segment.HitSelected Then
             Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
-            itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.StartBend, translation, Grade.DragTranslate))
-            itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend, translation, Grade.DragTranslate))
+            itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.StartBend, translation, Grade.Medium))
+            itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend, translation, Grade.Medium))
         End If
     End Sub
 

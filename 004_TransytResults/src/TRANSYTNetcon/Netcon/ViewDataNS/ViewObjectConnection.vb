@@ -941,13 +941,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 If segment.LineSegment.EndBend.EndSegment IsNot Nothing Then
                     itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend,
                                                                         translate,
-                                                                        Grade.DragTranslate))
+                                                                        Grade.Medium))
                 End If
 
                 If segment.LineSegment.StartBend.StartSegment IsNot Nothing Then
                     itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.StartBend,
                                                                         translate,
-                                                                        Grade.DragTranslate))
+                                                                        Grade.Medium))
                 End If
 
                 Connection._isInitialLayout = True
@@ -1068,7 +1068,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
 
                 itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation,
-                                                                    Grade.DragTranslate))
+                                                                    Grade.Medium))
 
                 Connection._isInitialLayout = True
             End If

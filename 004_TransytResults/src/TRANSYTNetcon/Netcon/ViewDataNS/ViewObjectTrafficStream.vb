@@ -319,7 +319,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' offset between start and end.
             If Me.HitSelected Or hitSelectedIn Then
                 Dim differenceVector As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
-                toReturn.Add(TransytNetconView.CreateMovableItem(Me.ParentArm.line.EndBend, differenceVector, Grade.Normal))
+                toReturn.Add(TransytNetconView.CreateMovableItem(Me.ParentArm.line.EndBend, differenceVector, Grade.Medium))
             End If
 
             Return toReturn
