@@ -263,7 +263,7 @@ Public Class PedestrianCrossingView
     End Sub
 
     Protected Overrides Sub DrawDisplayList2D()
-        _line.RenderBothEnds()
+        _line.Render()
     End Sub
 
     Protected Overrides Sub DrawOverlay()
@@ -281,7 +281,7 @@ Public Class PedestrianCrossingView
         Me.ctrlAfter = LinkFlowSampler.SampleLinkFromDataLink(NetconDataTransyt, Crossing.XDataNodeItemPedestrianCrossing.Sides(0).ExitLink)
 
         For Each connector As ViewObjectConnectedLink In _connectors.Values
-            connector.MakeDisplayList3D()
+            connector.Render()
         Next
 
         ' Flag 4 is driven from the end status only in this selection mode. In any other mode it
@@ -479,7 +479,7 @@ Public Class PedestrianCrossingView
     End Sub
 
     Protected Overrides Sub DrawDisplayList3D()
-        _line.RenderOverlay3D()
+        _line.ReconstructGraphics()
     End Sub
 
 

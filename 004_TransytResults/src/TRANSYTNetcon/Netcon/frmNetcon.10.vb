@@ -280,7 +280,7 @@ Namespace TRANSYTNetcon.Netcon
 
                 End If
 
-                Dim crossing As PedestrianCrossingView = NetconDataTransyt.ViewWorldTransyt.method_15(answers)
+                Dim crossing As PedestrianCrossingView = NetconDataTransyt.ViewWorldTransyt.FindPedestrianGroup(answers)
 
                 If Not crossing Is Nothing Then NetconData.Camera.FitToBounds(crossing.CollisionObject.min, crossing.CollisionObject.max, 1.2)
             End If

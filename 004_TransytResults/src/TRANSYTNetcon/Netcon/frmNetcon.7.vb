@@ -43,7 +43,7 @@ Partial Public Class frmNetcon
             Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
                              Where item.Arm.xDataNodeItemSourceNetcon.Id = armOutput.xDataNodeItemSourceNetcon.Id _
                              From item2 In item.TrafficStreams _
-                             From item3 In item2.ToConnectedStreams _
+                             From item3 In item2.Upstreams.Values _
                              Select item3.Connection
             For Each connection In ConStreams
 
@@ -138,7 +138,7 @@ Partial Public Class frmNetcon
             Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
                              From item2 In item.TrafficStreams _
                              Where item2.TrafficStream.xDataNodeItemSourceNetcon.Id = streamOutput.xDataNodeItemSourceNetcon.Id _
-                             From item3 In item2.ToConnectedStreams _
+                             From item3 In item2.Upstreams.Values _
                              Select item3.Connection
             For Each connection In ConStreams
 

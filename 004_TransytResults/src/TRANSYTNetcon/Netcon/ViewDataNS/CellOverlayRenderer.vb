@@ -205,7 +205,7 @@ Partial Public Class CellOverlayRenderer
 
                 ' Dimmed segments lighten both the fill and the black border, so the whole overlay
                 ' fades together.
-                If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+                If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                     columnColour = columnColour.BlendWithWhite()
                 End If
                 ' And evaluates both sides. The tiny threshold keeps out zero-width quads for
@@ -219,7 +219,7 @@ Partial Public Class CellOverlayRenderer
             Next
 
             Dim colourborder As Colour = New Colour(0, 0, 0)
-            If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 colourborder = colourborder.BlendWithWhite()
             End If
             ' All quads are collected first so DrawCellList can draw every fill before any
@@ -347,7 +347,7 @@ Partial Public Class CellOverlayRenderer
                         Case Else
                             Throw New System.NotImplementedException("Unknown Option")
                     End Select
-                    If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+                    If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                         columnColour = columnColour.BlendWithWhite()
                     End If
                     If CellInputsToShowList.Values.Count > 0 And CellValue > 0.0001 Then
@@ -357,7 +357,7 @@ Partial Public Class CellOverlayRenderer
                 StartPositionFraction += BoxToBoxGap
             Next
             Dim colourborder As Colour = New Colour(0, 0, 0)
-            If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 colourborder = colourborder.BlendWithWhite()
             End If
             DrawCellList(Lanepolys, colourborder, Nothing)
@@ -505,7 +505,7 @@ Partial Public Class CellOverlayRenderer
                         Case Else
                             Throw New System.NotImplementedException("Unknown Option")
                     End Select
-                    If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+                    If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                         columnColour = columnColour.BlendWithWhite()
                     End If
                     If CellInputsToShowList.Values.Count > 0 And CellValue > 0.0001 Then
@@ -517,7 +517,7 @@ Partial Public Class CellOverlayRenderer
                 StartPositionFraction += BoxToBoxGap
             Next
             Dim colourborder As Colour = New Colour(0, 0, 0)
-            If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 colourborder = colourborder.BlendWithWhite()
             End If
             DrawCellList(Lanepolys, colourborder, Nothing)
@@ -1110,7 +1110,7 @@ Partial Public Class CellOverlayRenderer
             Dim TheCellAccumulators As FlowSeries = Cell.FlowData
             Dim columnColour As Colour = New Colour(127, 255, 212)
             Dim columnColourBorder As Colour = New Colour(0, 0, 0)
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 columnColour = columnColour.BlendWithWhite()
                 columnColourBorder = columnColourBorder.BlendWithWhite()
             End If
@@ -1200,7 +1200,7 @@ Partial Public Class CellOverlayRenderer
             Dim TheCellAccumulators As FlowSeries = Cell.FlowData
             Dim columnColour As Colour = New Colour(127, 255, 212)
             Dim columnColourBorder As Colour = New Colour(0, 0, 0)
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 columnColour = columnColour.BlendWithWhite()
                 columnColourBorder = columnColourBorder.BlendWithWhite()
             End If
@@ -1279,7 +1279,7 @@ Partial Public Class CellOverlayRenderer
             Dim TheCellAccumulators As FlowSeries = Cell.FlowData
             Dim columnColour As Colour = New Colour(127, 255, 212)
             Dim columnColourBorder As Colour = New Colour(0, 0, 0)
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 columnColour = columnColour.BlendWithWhite()
                 columnColourBorder = columnColourBorder.BlendWithWhite()
             End If
@@ -1444,7 +1444,7 @@ Partial Public Class CellOverlayRenderer
                 columnColour = New Colour(0, 255, 0)
             End If
 
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) = True Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) = True Then
                 columnColour = columnColour.BlendWithWhite()
             End If
 
@@ -1471,7 +1471,7 @@ Partial Public Class CellOverlayRenderer
                 columnColour = New Colour(0, 255, 0)
             End If
 
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) = True Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) = True Then
                 columnColour = columnColour.BlendWithWhite()
             End If
 
