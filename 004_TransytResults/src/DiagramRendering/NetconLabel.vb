@@ -169,7 +169,7 @@ Public Class NetconLabel
     End Sub
 
     Private Sub MenuShow(e As ArrowStyling.PickInput)
-        NetconData.OwnerForm.method_10(Me)
+        NetconData.OwnerForm.ShowLabelContextMenu(Me)
     End Sub
 
 #End Region 'Mouse Handlers

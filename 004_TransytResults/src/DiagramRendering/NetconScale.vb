@@ -290,7 +290,7 @@ Public Class NetconScale
     End Sub
     'methods **** elements
     Private Sub ShowContextMenu(ByVal pickInput As PickInput)
-        NetconData.OwnerForm.method_11(Me)
+        NetconData.OwnerForm.ShowScaleContextMenu(Me)
     End Sub
     'methods **** interrogator tree
     Private Sub OnDoubleClick() Handles _scaleLine.SegmentOnMouseDoubleClickInternal, _scaleLine.BendOnMouseDoubleClickInternal

@@ -42,7 +42,7 @@ Public Class ContextMenuTool
 
    Public ReadOnly Property DefaultContextMenu() As ContextMenuStrip
       Get
-         Return NetconData.OwnerForm.vmethod_21
+         Return NetconData.OwnerForm.GetDefaultContextMenu
       End Get
    End Property
 

@@ -155,14 +155,14 @@ Namespace TRANSYTNetcon.Netcon
         Protected Overrides Sub OnDataObjectSet(ByVal object_0 As Object)
             MyBase.OnDataObjectSet(object_0)
 
-            Me.method_161()
+            Me.RebuildTextsMenu()
         End Sub
 
         Private Sub EditSignalControllerClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddNewSignalController.Click
             ' ctxSignalController.Tag must hold a ControllerStreamView when the menu is clicked, or
             ' CType throws.
             Dim iSignalController As IModelObject = CType(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItem
-            method_65(iSignalController, False)
+            InsertElement(iSignalController, False)
         End Sub
 
         Private Sub DeleteControllerStreamClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDeleteSignalController.Click
@@ -175,7 +175,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub SignalControllerLinkClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddCopySignalController.Click
 
             Dim iSignalController As IModelObject = CType(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItem
-            method_65(iSignalController, True)
+            InsertElement(iSignalController, True)
 
         End Sub
 
@@ -184,14 +184,14 @@ Namespace TRANSYTNetcon.Netcon
             ' ctxPriorityElement.Tag must hold a PriorityElementView when the menu is clicked, or
             ' CType throws.
             Dim iPriorityElement As IModelObject = CType(ctxPriorityElement.Tag, PriorityElementView).PriorityElement.XDataNodeItem
-            method_65(iPriorityElement, False)
+            InsertElement(iPriorityElement, False)
 
         End Sub
 
         Private Sub PriorityElementLinkClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddCopyPriority.Click
 
             Dim iPriorityElement As IModelObject = CType(ctxPriorityElement.Tag, PriorityElementView).PriorityElement.XDataNodeItem
-            method_65(iPriorityElement, True)
+            InsertElement(iPriorityElement, True)
 
         End Sub
 

@@ -45,8 +45,8 @@ Partial Public Class frmNetcon
     ''' added to the default menu only once. The base result is discarded, and the TRANSYT default
     ''' menu is returned instead.
     ''' </summary>
-    Public Overrides Function vmethod_21() As ContextMenuStrip
-        MyBase.vmethod_21()
+    Public Overrides Function GetDefaultContextMenu() As ContextMenuStrip
+        MyBase.GetDefaultContextMenu()
         If Not ctxDefaultTransyt.Items.Contains(tssStoreCollection) Then
             ctxDefaultTransyt.Items.Add(tssStoreCollection)
         End If

@@ -88,7 +88,7 @@ Partial Public Class frmNetcon
 
         Dim objLink = ViewObjectConnection.FindConnection(DirectCast(sender, ToolStripItem).Owner.Tag)
 
-        DeleteUpstream(objLink)
+        DeleteConnection(objLink)
 
     End Sub
 
@@ -171,7 +171,7 @@ Partial Public Class frmNetcon
 
         Dim objLink = ViewObjectConnection.FindConnection(ctxSource.Tag)
 
-        DeleteUpstream(objLink)
+        DeleteConnection(objLink)
 
     End Sub
 
@@ -179,13 +179,13 @@ Partial Public Class frmNetcon
     Private Sub EnableMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixAddCopyOf.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
         ' True asks AddNewItem for a copy of the target. The add-new handlers pass False.
-        AddNewItem(lDataNodeItem, True)
+        InsertElement(lDataNodeItem, True)
 
     End Sub
 
     Private Sub DisableMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixAddNew.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        AddNewItem(lDataNodeItem, False)
+        InsertElement(lDataNodeItem, False)
     End Sub
     Private Sub DeleteMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixDelete.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
@@ -210,14 +210,14 @@ Partial Public Class frmNetcon
         Dim lDataNodeItem = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
         ' Same copy flag as the matrix copy handler, applied to the location under the context
         ' menu.
-        AddNewItem(lDataNodeItem, True)
+        InsertElement(lDataNodeItem, True)
     End Sub
 
     Private Sub DisableLocationTarget(sender As Object, e As EventArgs) Handles mnuOdLocationAddNew.Click
 
 
         Dim lDataNodeItem = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        AddNewItem(lDataNodeItem, False)
+        InsertElement(lDataNodeItem, False)
 
     End Sub
     Private Sub DeleteLocation(sender As Object, e As EventArgs) Handles mnuOdLocationDelete.Click

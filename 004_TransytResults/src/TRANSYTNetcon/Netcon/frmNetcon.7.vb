@@ -33,7 +33,7 @@ Partial Public Class frmNetcon
     Private Sub ResetArmConnections(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddCopyArm.Click
         Dim viewArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
         Dim armItem As IModelObject = viewArm.Arm.XDataNodeItem
-        Dim armnew As IModelObject = AddItemCopy(armItem, True)
+        Dim armnew As IModelObject = InsertElement(armItem, True)
         If armnew IsNot Nothing Then
             ' This implicit conversion throws if AddItemCopy returns something other than an Arm.
             Dim armOutput As Arm = armnew
@@ -65,7 +65,7 @@ Partial Public Class frmNetcon
         Dim armItem As IModelObject = viewarm.Arm.XDataNodeItem
         ' This calls the same copy helper as the copy handler but passes False, and no connection
         ' bends are reset afterwards.
-        Dim armOutput As IModelObject = AddItemCopy(armItem, False)
+        Dim armOutput As IModelObject = InsertElement(armItem, False)
 
     End Sub
 
@@ -117,19 +117,19 @@ Partial Public Class frmNetcon
     Private Sub AddLane(sender As Object, e As EventArgs) Handles mnuAddCopyLane.Click
         Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
         Dim itemtocopy As IModelObject = laneObject.lane.XDataNodeItem
-        AddItemCopy(itemtocopy, True)
+        InsertElement(itemtocopy, True)
     End Sub
     Private Sub RemoveTrafficStreamItem(sender As Object, e As EventArgs) Handles mnuAddNewTrafficStream.Click
         Dim streamobject = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
         Dim stream As IModelObject = streamobject.Trafficstream.XDataNodeItem
-        AddItemCopy(stream, False)
+        InsertElement(stream, False)
 
     End Sub
 
     Private Sub ResetTrafficStreamConnections(sender As Object, e As EventArgs) Handles mnuAddCopyTrafficStream.Click
         Dim objecttrafficstream = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
         Dim streamtocopy As IModelObject = objecttrafficstream.Trafficstream.XDataNodeItem
-        Dim newtrafficstream As IModelObject = AddItemCopy(streamtocopy, True)
+        Dim newtrafficstream As IModelObject = InsertElement(streamtocopy, True)
         If newtrafficstream IsNot Nothing Then
             ' This implicit conversion throws if the copy is not a TrafficStream.
             Dim streamOutput As TrafficStream = newtrafficstream
@@ -173,7 +173,7 @@ Partial Public Class frmNetcon
     Private Sub RemoveLaneItem(sender As Object, e As EventArgs) Handles mnuAddNewLane.Click
         Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
         Dim itemtocopy As IModelObject = laneObject.lane.XDataNodeItem
-        AddItemCopy(itemtocopy, False)
+        InsertElement(itemtocopy, False)
 
     End Sub
     Private Sub DeleteLane(sender As Object, e As EventArgs) Handles mnuDeleteLane.Click
