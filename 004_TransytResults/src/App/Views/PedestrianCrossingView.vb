@@ -42,7 +42,7 @@ Public Class PedestrianCrossingView
 
     Private _trafficNode As TrafficNodeDisplay
     Private _connectors As Dictionary(Of String, ViewObjectConnectedLink)
-    Private _controllerStream As ControllerStream2
+    Private _controllerStream As ControllerStreamView
 
     Private FlashTimeTotal As Double
     Private ctrlUntil As FlowSample
@@ -112,7 +112,7 @@ Public Class PedestrianCrossingView
         End Get
     End Property
 
-    Public ReadOnly Property ControllerStream() As ControllerStream2
+    Public ReadOnly Property ControllerStream() As ControllerStreamView
         Get
             Return _controllerStream
         End Get
@@ -140,6 +140,14 @@ Public Class PedestrianCrossingView
 
 #Region "Initalisation"
 
+    Public Sub New(ByVal netconDataIn As TransytNetconView, ByVal parentIn As PedestrianCollection, ByVal crossingIn As TransytDiagram.PedestrianCrossingView)
+        MyBase.New(netconDataIn, crossingIn)
+        _parentPedestrians = parentIn
+        _netconDataTransyt = netconDataIn
+        _line = New BendingLine(netconDataIn, Me, crossingIn.Line)
+        _connectors = New Dictionary(Of String, ViewObjectConnectedLink)
+    End Sub
+
     Public Sub ResolveReferences(stage As Integer)
         ' Only stage 1 does any work. The traffic node and controller stream are mapped from the
         ' data file by ID, and the connectors are refreshed afterwards.
@@ -147,12 +155,12 @@ Public Class PedestrianCrossingView
 
             ''use the data file for this view(as traffic nodes moved outside of the time segment structure)
             If (Crossing.TrafficNode IsNot Nothing) Then
-                _trafficNode = ParentPedestrians.ParentWorld.MapTrafficNodeForXDataView(Crossing.TrafficNode.ID)
+                _trafficNode = ParentPedestrians.ParentWorld.FindTrafficNode(Crossing.TrafficNode.ID)
             End If
 
             ''use the data file for this view(as controller streams moved outside of the time segment structure)
             If (Crossing.ControllerStream IsNot Nothing) Then
-                _controllerStream = ParentPedestrians.ParentWorld.MapControllerStreamForXDataView(Crossing.ControllerStream.ID)
+                _controllerStream = ParentPedestrians.ParentWorld.FindControllerStream(Crossing.ControllerStream.ID)
             End If
 
             ' Each connector's upstream source is updated only after the node and stream above
@@ -169,10 +177,10 @@ Public Class PedestrianCrossingView
 #Region "Disposal"
 
     ''' <inheritdoc/>
-    Protected Overrides Sub ReleaseResources()
+    Protected Overrides Sub ClearReferences()
         ' The base release runs first. Afterwards _connectors is Nothing, so Connectors must not
         ' be read once resources are released.
-        MyBase.ReleaseResources()
+        MyBase.ClearReferences()
 
         If (_line IsNot Nothing) Then
             _line.Dispose()
@@ -207,7 +215,7 @@ Public Class PedestrianCrossingView
         Dim startY As Double = Math.Min(startPos.y, endPos.y)
         Dim endY As Double = Math.Max(startPos.y, endPos.y)
 
-        Me.CollisionObject.SetMinMaxRectangularBoundaries(New Vector3D(startX, startY, 0), New Vector3D(endX, endY, 0))
+        Me.CollisionObject.SetBounds(New Vector3D(startX, startY, 0), New Vector3D(endX, endY, 0))
 
     End Sub
 
@@ -215,7 +223,7 @@ Public Class PedestrianCrossingView
 
 #Region "Rendering"
 
-    Protected Overrides Sub OnAfterMove()
+    Protected Overrides Sub ComputeLayout()
     End Sub
 
     ''' <summary>
@@ -228,7 +236,7 @@ Public Class PedestrianCrossingView
 
         OpenGL.GL.GLBlendFunc(OpenGL.GL.gl_SRC_ALPHA, OpenGL.GL.gl_ONE_MINUS_SRC_ALPHA)
 
-        If Me.HasFlag(1, Nothing) Then
+        If Me.HasState(1, Nothing) Then
             color = color.BlendWithWhite()
         End If
 
@@ -254,11 +262,11 @@ Public Class PedestrianCrossingView
         OpenGL.GL.GLEnd()
     End Sub
 
-    Protected Overrides Sub PrepareLineDisplay()
-        _line.RenderBothEnds()
+    Protected Overrides Sub DrawDisplayList2D()
+        _line.Render()
     End Sub
 
-    Protected Overrides Sub Render2D()
+    Protected Overrides Sub DrawOverlay()
         If ControllerStream IsNot Nothing Then
             ' And binds tighter than Or here. The flash is drawn when cones are on, or when the
             ' stream is selected while signal boxes are off.
@@ -273,7 +281,7 @@ Public Class PedestrianCrossingView
         Me.ctrlAfter = LinkFlowSampler.SampleLinkFromDataLink(NetconDataTransyt, Crossing.XDataNodeItemPedestrianCrossing.Sides(0).ExitLink)
 
         For Each connector As ViewObjectConnectedLink In _connectors.Values
-            connector.MakeDisplayList3D()
+            connector.Render()
         Next
 
         ' Flag 4 is driven from the end status only in this selection mode. In any other mode it
@@ -281,16 +289,16 @@ Public Class PedestrianCrossingView
         ' below are drawn.
         If (NetconDataTransyt.GraphicsOptionsTransyt.NodeSelectionMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
             If Crossing.GetEndStatus() = Status.Red Then
-                Me.SetFlag(4)
+                Me.ClearState(4)
             Else
-                Me.ClearFlag(4, False, 0)
+                Me.SetState(4, False, 0)
             End If
         End If
 
         _line.Render2D()
 
         ''add an animated arrow graphic to the logical link
-        If HasFlag(4, Nothing) Then
+        If HasState(4, Nothing) Then
             ' FlashTimeTotal is a distance along the line that grows by five times the heartbeat
             ' delta each frame and wraps at the line's graphical length.
             Dim s As Double = Crossing.Line.GraphicalLength
@@ -312,7 +320,7 @@ Public Class PedestrianCrossingView
 
     End Sub
 
-    Protected Overrides Sub RenderOverlay2D()
+    Protected Overrides Sub DrawOverlay3D()
         _line.Render3D()
     End Sub
 
@@ -321,7 +329,7 @@ Public Class PedestrianCrossingView
     ''' </summary>
     Public Sub UpdateOverlays()
         ' Overlays are skipped while flag 1 is set; elsewhere that flag blends colours with white.
-        If Not HasFlag(1, Nothing) Then
+        If Not HasState(1, Nothing) Then
 
             ''update the pedestrian model with the current details
             If ctrlPedDft IsNot Nothing Then
@@ -411,7 +419,7 @@ Public Class PedestrianCrossingView
                     End If
                 End If
 
-                Dim bend As NetconBend = Line.EndBend
+                Dim bend As DiagramRendering.NetconBend = Line.EndBend
                 Dim seg As NetconLineSegment = Line.EndBend.StartSegment
                 Dim iconScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignalIconScale
 
@@ -470,8 +478,8 @@ Public Class PedestrianCrossingView
         End If
     End Sub
 
-    Protected Overrides Sub Render3D()
-        _line.RenderOverlay3D()
+    Protected Overrides Sub DrawDisplayList3D()
+        _line.ReconstructGraphics()
     End Sub
 
 
@@ -480,7 +488,7 @@ Public Class PedestrianCrossingView
         Dim warning As String = ""
 
         ''determine whether the description is for the start or end of the pedestrian crossing
-        If (TypeOf forElement Is NetconBend) Then
+        If (TypeOf forElement Is DiagramRendering.NetconBend) Then
             ' Any bend other than the end bend, including interior bends, is described as side 1.
             Dim side As Integer = 1
             If forElement Is Me.Line.EndBend Then
@@ -518,8 +526,8 @@ Public Class PedestrianCrossingView
             ' other than a crossing, returns Nothing.
             parentLine = CType(diagramObject, NetconLineSegment).ParentLine
         End If
-        If (TypeOf diagramObject Is NetconBend) Then
-            parentLine = CType(diagramObject, NetconBend).ParentLine
+        If (TypeOf diagramObject Is DiagramRendering.NetconBend) Then
+            parentLine = CType(diagramObject, DiagramRendering.NetconBend).ParentLine
         End If
 
         If (parentLine Is Nothing) Then
@@ -539,7 +547,7 @@ Public Class PedestrianCrossingView
     ''' <inheritdoc/>
     Public Overrides Sub OnMouseUp(mouseDown As PickInput, mouseUp As PickInput)
         If (mouseUp.Button = System.Windows.Forms.MouseButtons.Right And Me.HitSelected) Then
-            Dim menu As ContextMenuStrip = CType(NetconData.OwnerForm, frmNetcon).ctxPedCrossingConnector
+            Dim menu As ContextMenuStrip = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossingConnector
             ''we are setting the tag of the context to be a reference to this element.
             menu.Tag = Me
             ' The handlers behind the menu find this crossing through the Tag, so the Tag must be
@@ -550,11 +558,11 @@ Public Class PedestrianCrossingView
 
 #End Region
 
-    Private Sub _line_BendOnMouseDragStart(elem As NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragStart
+    Private Sub _line_BendOnMouseDragStart(elem As DiagramRendering.NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragStart
         EventLogHelper.LogEvent(Me.NetconData.DataFile, Translator.Translate("Netcon - Link Bend Move"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
     End Sub
 
-    Private Sub _line_BendOnMouseDragEnd(elem As NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragEnd
+    Private Sub _line_BendOnMouseDragEnd(elem As DiagramRendering.NetconBend, mouseDown As PickInput) Handles _line.BendOnMouseDragEnd
         ' Both end bends are pinned to z = 0, not just the dragged one.
         elem.Bend.Position.ConstrainToXYAtZero()
 
@@ -573,31 +581,31 @@ Public Class PedestrianCrossingView
         Crossing.SignalGroupUpdate()
     End Sub
 
-    Private Sub _line_BendOnMouseUpInternal(elem As NetconBend, mouseDown As PickInput, mouseUp As PickInput) Handles _line.BendOnMouseUpInternal
+    Private Sub _line_BendOnMouseUpInternal(elem As DiagramRendering.NetconBend, mouseDown As PickInput, mouseUp As PickInput) Handles _line.BendOnMouseUpInternal
         If (mouseUp.Button = System.Windows.Forms.MouseButtons.Right And elem.HitSelected) Then
             Me.bendContextMenuAttach(elem, mouseUp)
         End If
     End Sub
 
-    Public Sub AddBendDragItems(elem As NetconBend, mouseDown As PickInput, mouseUp As PickInput, moving As List(Of MoveRequest)) Handles _line.BendGetItemsMoving
+    Public Sub AddBendDragItems(elem As DiagramRendering.NetconBend, mouseDown As PickInput, mouseUp As PickInput, moving As List(Of MoveRequest)) Handles _line.BendGetItemsMoving
         If (elem.HitSelected) Then
             ' Offset from the mouse-down to the mouse-up point. It is applied only when the bend
             ' is selected.
             Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
-            moving.Add(TransytNetconView.CreateMovableItem(elem, diff, Grade.Fit))
+            moving.Add(TransytNetconView.CreateMovableItem(elem, diff, Grade.Medium))
         End If
     End Sub
 
-    Private Sub _line_BendRecalculateCollisionModel(elem As NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
-        sphere.Centre = elem.Bend.Position.Value
+    Private Sub _line_BendRecalculateCollisionModel(elem As DiagramRendering.NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
+        sphere.sphereCenter = elem.Bend.Position.Value
         sphere.Radius = NetconData.GraphicsOptions.DefaultCollisionRadius
         ' Bend picking is turned off while bend handles are shown and on while they are hidden.
-        elem.CollisionObject.IsEnabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
+        elem.CollisionObject.IsDisabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
     End Sub
 
-    Private Sub bendContextMenuAttach(element As NetconBend, mouseDown As PickInput)
+    Private Sub bendContextMenuAttach(element As DiagramRendering.NetconBend, mouseDown As PickInput)
 
-        Dim menuForm As frmNetcon = CType(Me.NetconData.OwnerForm, frmNetcon)
+        Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(Me.NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
         ' Only interior bends, with segments on both sides, can be deleted.
         If (element.StartSegment Is Nothing Or element.EndSegment Is Nothing) Then
@@ -668,7 +676,7 @@ Public Class PedestrianCrossingView
 
     End Sub
 
-    Private Sub _line_BendRender2D(elem As NetconBend) Handles _line.BendRender2D
+    Private Sub _line_BendRender2D(elem As DiagramRendering.NetconBend) Handles _line.BendRender2D
         If (NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value) Then
 
             OpenGL.GL.GLPushMatrix()
@@ -681,7 +689,7 @@ Public Class PedestrianCrossingView
                 OpenGL.GL.GLScaled(2, 2, 2)
             End If
 
-            If (elem.HasFlag(1, Nothing)) Then
+            If (elem.HasState(1, Nothing)) Then
                 handleColor = handleColor.BlendWithWhite()
             End If
 
@@ -712,7 +720,7 @@ Public Class PedestrianCrossingView
         End If
     End Sub
 
-    Private Sub _line_BendRenderOverlay2D(elem As NetconBend) Handles _line.BendRenderOverlay2D
+    Private Sub _line_BendRenderOverlay2D(elem As DiagramRendering.NetconBend) Handles _line.BendRenderOverlay2D
         If (NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value) Then
             Me.BendDrawOverlay(elem)
         End If
@@ -722,9 +730,9 @@ Public Class PedestrianCrossingView
     ''' Draws a selection ring only on end bends that have flag 0 set. Interior bends and unselected
     ''' bends return at once.
     ''' </summary>
-    Private Sub BendDrawOverlay(elem As NetconBend)
+    Private Sub BendDrawOverlay(elem As DiagramRendering.NetconBend)
         ''only render selected end bends in the selection colour
-        If (elem.HasFlag(0, Nothing) = False) _
+        If (elem.HasState(0, Nothing) = False) _
            OrElse (elem.StartSegment IsNot Nothing And elem.EndSegment IsNot Nothing) Then
             Return
         End If
@@ -738,9 +746,9 @@ Public Class PedestrianCrossingView
 
         ' The pick rectangle runs the segment's length, and its half width is taken from
         ' LowQueueThreshold.
-        rect.Corner1 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Corner2 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Corner3 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.p2 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.p3 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.p4 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
         rect.Corner4 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
     End Sub
 
@@ -790,7 +798,7 @@ Public Class PedestrianCrossingView
 
         ' Each segment is the EndSegment of its start bend, so checking every bend and its
         ' EndSegment covers every bend and every segment of the line.
-        For Each b As NetconBend In _line.Bends
+        For Each b As DiagramRendering.NetconBend In _line.Bends
             If b.HitSelected Then
                 Return True
             End If
@@ -876,7 +884,7 @@ Public Class PedestrianCrossingView
         Dim colour As Colour = Crossing.colour
 
         ''get a reference to the Netcon form
-        Dim menuForm As frmNetcon = CType(NetconData.OwnerForm, frmNetcon)
+        Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
         ' The doubled half width is used as the offset on each side, so the quad is twice this
         ' value wide. A half width of 1.5 gives 3 each side, 6 in all.
@@ -899,7 +907,7 @@ Public Class PedestrianCrossingView
             colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
         End If
 
-        If (seg.HasFlag(1, Nothing)) Then
+        If (seg.HasState(1, Nothing)) Then
             colour = colour.BlendWithWhite()
         End If
 
@@ -976,7 +984,7 @@ Public Class PedestrianCrossingView
     End Sub
 
     Private Sub DrawSegmentSelection(seg As NetconLineSegment)
-        If seg.HasFlag(0, Nothing) Then
+        If seg.HasState(0, Nothing) Then
             BendArrowRenderer.DrawThickSegment(SelectionColour, seg.VertexStart, seg.VertexEnd, 2.0, NetconData.Camera)
         End If
     End Sub
@@ -1001,7 +1009,7 @@ Public Class PedestrianCrossingView
             End If
 
             If signalColour IsNot Nothing Then
-                If (seg.HasFlag(1, Nothing)) Then
+                If (seg.HasState(1, Nothing)) Then
                     signalColour = signalColour.BlendWithWhite()
                 End If
 
@@ -1161,7 +1169,7 @@ Public Class PedestrianCrossingView
         Dim corner4 As Vector3D = Vector3D.Add(position, Vector3D.Scale(direction, depth))
         Dim borderColour As New Colour(0, 0, 0, 1, Colour.ColourSpace.OpenGl)
 
-        If HasFlag(1, Nothing) Then
+        If HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
             borderColour = borderColour.BlendWithWhite()
         End If
@@ -1317,7 +1325,7 @@ Public Class PedestrianCrossingView
 
     Private Sub DrawLengthBar(seg As NetconLineSegment, colour As Colour, startOffset As Double, endOffset As Double, startWidth As Double, endWidth As Double, startFraction As Double, endFraction As Double, reverse As Boolean)
         Dim borderColour As New Colour(0, 0, 0, 1, Colour.ColourSpace.OpenGl)
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
             borderColour = borderColour.BlendWithWhite()
         End If
@@ -1333,8 +1341,8 @@ Public Class PedestrianCrossingView
         End If
 
         ' Nothing is drawn when either frame cannot be found for the fraction.
-        startFrame = seg.LineSegment.GetFrameAtFraction(startFraction, PositionMode.Before)
-        endFrame = seg.LineSegment.GetFrameAtFraction(endFraction, PositionMode.After)
+        startFrame = seg.LineSegment.GetFrameAtFraction(startFraction, PositionMode.ExtendStart)
+        endFrame = seg.LineSegment.GetFrameAtFraction(endFraction, PositionMode.ExtendEnd)
 
         If startFrame IsNot Nothing AndAlso endFrame IsNot Nothing Then
             ' Offsets and widths are given in tenths of a drawing unit.
@@ -1370,7 +1378,7 @@ Public Class PedestrianCrossingView
         OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(seg.TextAngle) - 90, 0, 0, 1)
         OpenGL.GL.GLTranslated(thickness * 1.5 * seg.TextFlip, 0, 0)
         Dim colour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
         End If
         colour.ApplyGlColorWithAlpha(1)
@@ -1417,7 +1425,7 @@ Public Class PedestrianCrossingView
             col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
             Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.IdTextSize.Value
 
-            If seg.HasFlag(1, Nothing) Then
+            If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
             End If
 
@@ -1436,7 +1444,7 @@ Public Class PedestrianCrossingView
             col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
             Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NameTextSize.Value
 
-            If seg.HasFlag(1, Nothing) Then
+            If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
             End If
 
@@ -1536,7 +1544,7 @@ Public Class PedestrianCrossingView
         alignment = 1
         ' When the camera sees the arrow pointing away from positive z, the text is turned 180
         ' degrees and its alignment flipped so it stays readable.
-        If Not NetconDataTransyt.Camera.IsRotatedToPositiveZ(direction) Then
+        If Not NetconDataTransyt.Camera.IsFacing(direction) Then
             angle -= 180
             alignment = -1
         End If
@@ -1572,7 +1580,7 @@ Public Class PedestrianCrossingView
         ' The default alignment is the reverse of the traffic arrow's, because this label sits
         ' past the head rather than before the tail.
         Dim alignment As Integer = -1
-        If Not NetconDataTransyt.Camera.IsRotatedToPositiveZ(direction) Then
+        If Not NetconDataTransyt.Camera.IsFacing(direction) Then
             angle -= 180
             alignment = 1
         End If
@@ -1592,7 +1600,7 @@ Public Class PedestrianCrossingView
         OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(seg.TextAngle) - 90, 0, 0, 1)
         OpenGL.GL.GLTranslated(-thickness * 1.5 * seg.TextFlip, 0, 0)
         Dim colour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             colour = colour.BlendWithWhite()
         End If
         colour.ApplyGlColorWithAlpha(1)
@@ -1606,7 +1614,7 @@ Public Class PedestrianCrossingView
     Private Sub DrawOverlayBox(seg As NetconLineSegment)
         Dim boxColour As Colour = CellOverlayRenderer.GetOverlayColour(NetconDataTransyt, Crossing.XDataNodeItem)
         If boxColour IsNot Nothing Then
-            If seg.HasFlag(1, Nothing) Then
+            If seg.HasState(1, Nothing) Then
                 boxColour = boxColour.BlendWithWhite()
             End If
             boxColour.ApplyGlColor()
@@ -1648,12 +1656,12 @@ Public Class PedestrianCrossingView
         ' from it.
         Dim size As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignWidth.Value * 3
         Dim markerColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianMarkingColour.Value
-        If seg.HasFlag(1, Nothing) Then
+        If seg.HasState(1, Nothing) Then
             markerColour = markerColour.BlendWithWhite()
         End If
 
         Dim borderColour As New Colour(0, 0, 0)
-        If HasFlag(1, Nothing) Then
+        If HasState(1, Nothing) Then
             borderColour = borderColour.BlendWithWhite()
         End If
 
@@ -1795,7 +1803,7 @@ Public Class PedestrianCrossingView
             End If
 
             If signalColour IsNot Nothing Then
-                If HasFlag(1, Nothing) Then
+                If HasState(1, Nothing) Then
                     signalColour = signalColour.BlendWithWhite()
                 End If
                 signalColour.ApplyGlColorWithAlpha(1)
@@ -1906,8 +1914,8 @@ Public Class PedestrianCrossingView
             Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
             ' Both bends move by the same offset, so the segment keeps its shape and the
             ' neighbouring segments stretch.
-            moving.Add(TransytNetconView.CreateMovableItem(seg.EndBend, diff, Grade.Fit))
-            moving.Add(TransytNetconView.CreateMovableItem(seg.StartBend, diff, Grade.Fit))
+            moving.Add(TransytNetconView.CreateMovableItem(seg.EndBend, diff, Grade.Medium))
+            moving.Add(TransytNetconView.CreateMovableItem(seg.StartBend, diff, Grade.Medium))
         End If
     End Sub
 
@@ -1917,13 +1925,13 @@ Public Class PedestrianCrossingView
         UpdateControlValues(seg)
 
         ''we are setting the tag of the context to be a reference to this element.
-        Dim menu As System.Windows.Forms.ContextMenuStrip = CType(NetconData.OwnerForm, frmNetcon).ctxPedCrossing
+        Dim menu As System.Windows.Forms.ContextMenuStrip = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossing
         menu.Tag = seg
         Me.NetconData.ContextMenu.AttachContextMenu(menu)
     End Sub
 
     Private Sub UpdateControlValues(seg As NetconLineSegment)
-        Dim menuForm As frmNetcon = CType(NetconData.OwnerForm, frmNetcon)
+        Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
         Dim d As System.Windows.Forms.ContextMenuStrip = menuForm.ctxPedCrossing
 

@@ -93,7 +93,7 @@ Namespace App.Views
             _netconDataTransyt = netconDataIn
 
             'add bounding dimension object
-            class557_0.method_0(Dim_object)
+            CollisionObject.AddShape(Dim_object)
 
             'Links
             For Each link As DiagramLink In TrafficNode.UpstreamLinks
@@ -152,7 +152,7 @@ Namespace App.Views
             If e.Button = MouseButtons.Right And HitSelected Then ShowContextMenu(e)
         End Sub
 
-        Public Overrides Sub LogMoveEvent(ByVal messageIn As PickInput)
+        Public Overrides Sub LogMove(ByVal messageIn As PickInput)
             EventLogHelper.LogEvent(NetconData.DataFile, Translator.Translate("Netcon - Traffic Node Move"), "", EnumEventType.None)
         End Sub
 
@@ -234,8 +234,8 @@ Namespace App.Views
 
                 For Each locationData As ViewObjectLocalLocation In matrixData.locations.Values
 
-                    If locationData.method_11(Me) Then
-                        quad.Add(TransytNetconView.CreateMovableItem(locationData, change3D, Grade.const_1))
+                    If locationData.IsAtTrafficNode(Me) Then
+                        quad.Add(TransytNetconView.CreateMovableItem(locationData, change3D, Grade.Medium))
                         oneMatches = True
                     Else
                         allPedLocations = False
@@ -244,7 +244,7 @@ Namespace App.Views
                 Next
 
                 If allPedLocations And oneMatches Then
-                    quad.Add(TransytNetconView.CreateMovableItem(matrixData, change3D, Grade.const_1))
+                    quad.Add(TransytNetconView.CreateMovableItem(matrixData, change3D, Grade.Medium))
                 End If
             Next
 
@@ -258,7 +258,7 @@ Namespace App.Views
         ''' </summary>
         Private Function GetControllerStreamSelectPoly(ByVal change3D As Vector3D) As List(Of MoveRequest)
 
-            Dim listControllers As List(Of ControllerStream2) = New List(Of ControllerStream2)
+            Dim listControllers As List(Of ControllerStreamView) = New List(Of ControllerStreamView)
 
             For Each link As ViewObjectLink In dictUpstreamLinkData.Values
                 If link.ControllerStream IsNot Nothing Then
@@ -275,9 +275,9 @@ Namespace App.Views
             Next
 
             Dim list_quad As List(Of MoveRequest) = New List(Of MoveRequest)
-            For Each control As ControllerStream2 In listControllers
-                list_quad.Add(TransytNetconView.CreateMovableItem(control, change3D, Grade.const_1))
-                list_quad.Add(TransytNetconView.CreateMovableItem(control.TimingWheel, change3D, Grade.const_1))
+            For Each control As ControllerStreamView In listControllers
+                list_quad.Add(TransytNetconView.CreateMovableItem(control, change3D, Grade.Medium))
+                list_quad.Add(TransytNetconView.CreateMovableItem(control.TimingWheel, change3D, Grade.Medium))
             Next
 
             Return list_quad
@@ -293,8 +293,8 @@ Namespace App.Views
             Dim list_quad As List(Of MoveRequest) = New List(Of MoveRequest)
 
             For Each pedestrian_crossing As PedestrianCrossingView In dictPedestrianCrossings.Values
-                For Each bend_node As NetconBend In pedestrian_crossing.Line.Bends
-                    list_quad.Add(New MoveRequest(bend_node.Bend.Position, bend_node, change3D, Grade.const_0))
+                For Each bend_node As DiagramRendering.NetconBend In pedestrian_crossing.Line.Bends
+                    list_quad.Add(New MoveRequest(bend_node.Bend.Position, bend_node, change3D, Grade.Low))
                 Next
             Next
 
@@ -306,7 +306,7 @@ Namespace App.Views
         ''' CheckChange is true the list comes back empty. While key 160 is held down only the node
         ''' moves, and its links, arms, OD items, controllers and crossing bends stay put.
         ''' </summary>
-        Public Overrides Function GetSelectionItems(ByVal CheckChange As Boolean, ByVal mouseOldPoint3D As PickInput, ByVal mouseNewPoint3D As PickInput) As List(Of MoveRequest)
+        Public Overrides Function GetDragItems(ByVal CheckChange As Boolean, ByVal mouseOldPoint3D As PickInput, ByVal mouseNewPoint3D As PickInput) As List(Of MoveRequest)
 
             Dim quad As List(Of MoveRequest) = New List(Of MoveRequest)
 
@@ -315,7 +315,7 @@ Namespace App.Views
                 ' The drag delta is the new pick point minus the old one, e.g. old (100,50,0) and
                 ' new (103,48,0) give (3,-2,0), and every request below applies this same delta.
                 Dim change3D As Vector3D = Vector3D.Subtract(mouseNewPoint3D.IntersectPoint, mouseOldPoint3D.IntersectPoint)
-                quad.Add(TransytNetconView.CreateMovableItem(Me, change3D, Grade.const_1))
+                quad.Add(TransytNetconView.CreateMovableItem(Me, change3D, Grade.Medium))
 
                 If Not DemoMode.IsKeyDown(160) Then
 
@@ -373,20 +373,20 @@ Namespace App.Views
             menu.Items.Add(netconForm.mnuAddToExistingCollection)
             ' The tag tells the menu handlers which node opened the menu.
             menu.Tag = Me
-            NetconData.ContextMenu.method_0(menu)
+            NetconData.ContextMenu.SetPendingContextMenu(menu)
         End Sub
 
         ''' <summary>
         ''' The hit circle uses the same radius setting as the drawn node circle, so the clickable
         ''' area matches what is drawn.
         ''' </summary>
-        Protected Overrides Sub UpdateDisplayState()
-            Dim_object.vector3D_0 = TrafficNode.Position.Value
+        Protected Overrides Sub UpdateCollisionBounds()
+            Dim_object.sphereCenter = TrafficNode.Position.Value
             Dim_object.Radius = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
-            class557_0.method_4()
+            CollisionObject.RecalculateBounds()
         End Sub
 
-        Protected Overrides Sub ResetDisplay()
+        Protected Overrides Sub ComputeLayout()
 
         End Sub
 
@@ -410,7 +410,7 @@ Namespace App.Views
 
                 ' When method_4(1, Nothing) is true the colour is blended with white; the node
                 ' label is also skipped in that case.
-                If method_4(1, Nothing) Then colourIn = colourIn.BlendWithWhite()
+                If HasState(1, Nothing) Then colourIn = colourIn.BlendWithWhite()
 
                 ' Crossing the direction with the z axis gives a horizontal perpendicular, e.g.
                 ' offset (0,10,0) and node (0,0,0) give (1,0,0), so with half width 5 the base
@@ -432,7 +432,7 @@ Namespace App.Views
             End If
         End Sub
 
-        Protected Overrides Sub ClearCache()
+        Protected Overrides Sub DrawDisplayList3D()
 
         End Sub
 
@@ -441,7 +441,7 @@ Namespace App.Views
         ''' triangles. All arms and crossings in the world are scanned, matched by reference to this
         ''' node.
         ''' </summary>
-        Protected Overrides Sub DrawNode()
+        Protected Overrides Sub DrawDisplayList2D()
 
             If NetconData.GraphicsOptions.OptShowBackground <> BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
                 Dim drawWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
@@ -460,7 +460,7 @@ Namespace App.Views
                 For Each ped As PedestrianCrossingView In _netconDataTransyt.ViewWorldTransyt.Pedestrians.PedestrianCrossings
                     If ped.TrafficNode Is Me Then
                         If NetconDataTransyt.GraphicsOptionsTransyt.class1001_15.Value Or ped.HitSelected Then
-                            Dim mp As Vector3D = ped.Line.method_30(0.5).method_12(0.5, PositionMode.const_2).vector3D_0
+                            Dim mp As Vector3D = ped.Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.ExtendBoth).vector3D_0
                             DrawBackgroundShadow(mp, TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.class399_0.Value)
                         End If
                     End If
@@ -495,7 +495,7 @@ Namespace App.Views
 
 
                 'add text
-                If Not method_4(1, Nothing) Then
+                If Not HasState(1, Nothing) Then
 
                     If NetconDataTransyt.GraphicsOptionsTransyt.bool_6 Then
 
@@ -532,7 +532,7 @@ Namespace App.Views
 
         Private Sub DrawAutoCreateCircle()
 
-            If method_4(0, Nothing) Then
+            If HasState(0, Nothing) Then
                 ' A ring from the node radius out to 5 units beyond it, in the selection colour.
                 BendArrowRenderer.DrawRingStrip(TrafficNode.Position.Value, SelectionColour, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value + 5.0, 0.0, NetconData.Camera)
             End If
@@ -557,7 +557,7 @@ Namespace App.Views
                     If area_overlayIn IsNot Nothing Then postSeverity = area_overlayIn.SeverityValue
 
                     Dim postColour As Colour = FileValidator.GetSeverityStyle(postSeverity)
-                    If method_4(1, Nothing) Then postColour = postColour.BlendWithWhite()
+                    If HasState(1, Nothing) Then postColour = postColour.BlendWithWhite()
                     postColour.ApplyGlColorWithAlpha(actualAlpha)
 
                     Dim boxwidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
@@ -577,14 +577,14 @@ Namespace App.Views
 #Region "Database properties"
 
 
-        Protected Overrides Sub OnShowing()
+        Protected Overrides Sub DrawOverlay()
 
         End Sub
 
 #End Region
 
 #Region "Table"
-        Protected Overrides Sub OnHiding()
+        Protected Overrides Sub DrawOverlay3D()
 
         End Sub
 
@@ -602,11 +602,11 @@ Namespace App.Views
             Dim junctionType As String = ""
             Select Case TrafficNode.TrafficNodeType
 
-                Case NodeKind.const_1 'Non-Priority (Non-Signalised)
+                Case NodeKind.Priority 'Non-Priority (Non-Signalised)
                     junctionType = Translator.Translate("Non-Signalised")
 
 
-                Case NodeKind.const_0
+                Case NodeKind.Signalised
                     junctionType = Translator.Translate("Signalised")
 
             End Select

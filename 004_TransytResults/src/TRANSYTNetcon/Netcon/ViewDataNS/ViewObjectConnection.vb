@@ -184,6 +184,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             _viewObjectTrafficStream = Nothing
         End Sub
 
+        ''' <summary>
+        ''' Setting an upstream traffic stream clears the link, so at most one of the two is held.
+        ''' </summary>
+        Protected Sub SetUpstreamTrafficStream(newStream As ViewObjectTrafficStream)
+            _viewObjectTrafficStream = newStream
+            _viewObjectLink = Nothing
+        End Sub
+
 #End Region ' Construction and Destruction "
 
 #Region "Overrides"
@@ -191,9 +199,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' <summary>
         '''     Release the lines used by this ViewObjectConnection.
         ''' </summary>
-        Protected Overrides Sub ReleaseLines()
+        Protected Overrides Sub ClearReferences()
 
-            MyBase.ReleaseLines()
+            MyBase.ClearReferences()
 
             ' The line is disposed and all references dropped. Members that use the line must not
             ' run after this.
@@ -223,12 +231,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim top As Double = Math.Min(topLeft.y, bottomRight.y)
             Dim bottom As Double = Math.Max(topLeft.y, bottomRight.y)
 
-            CollisionObject.ClearAndAddExtent(New Vector3D(left, top, 0),
+            CollisionObject.SetBounds(New Vector3D(left, top, 0),
                                               New Vector3D(right, bottom, 0))
 
         End Sub
 
-        Protected Overrides Sub RefreshCachedState()
+        Protected Overrides Sub ComputeLayout()
             _colourFore = GetLinkColour()
             ' Colour and give-way state are cached together here, so drawing does not query the
             ' link on every frame.
@@ -238,9 +246,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' <summary>
         '''     Sample the flow of the parent link or traffic stream.
         ''' </summary>
-        Protected Overrides Sub UpdateParentState()
+        Protected Overrides Sub DrawOverlay()
 
-            MyBase.UpdateParentState()
+            MyBase.DrawOverlay()
 
             ' The sample is keyed by the upstream id and chosen by the parent's type. A parent of
             ' any other type keeps the previous sample.
@@ -267,7 +275,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
 
-        Protected Overrides Sub RenderBase()
+        Protected Overrides Sub DrawOverlay3D()
 
             If Not HasState(1, Nothing) Then
                 _line.Render3D()
@@ -278,7 +286,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
 
-        Protected Overrides Sub RenderContent()
+        Protected Overrides Sub DrawDisplayList2D()
             _line.Activate()
             RenderExtras()
             RenderArrowHeads()
@@ -332,7 +340,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                     ' Text on a segment facing away from the screen is turned 180° so it does not
                     ' read upside down.
-                    If NetconData.Camera.IsFacingAwayFromScreen(segment.VectorDirection) Then
+                    If NetconData.Camera.IsFacing(segment.VectorDirection) Then
                         direction = 1
                         angle += Math.PI
                     Else
@@ -739,7 +747,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Return result
         End Function
 
-        Protected Overrides Sub ClearRendering()
+        Protected Overrides Sub DrawDisplayList3D()
         End Sub
 
         Protected Function GetCurrentFlowState() As Status
@@ -772,7 +780,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim result As Colour
 
             Dim statusColour As Colour =
-                ControllerStream2.GetStatusColour(state,
+                ControllerStreamView.GetStatusColour(state,
                                                   NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
 
             ' The colours are compared by reference with Is. Only these two shared default colours
@@ -845,8 +853,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If TypeOf figure Is NetconLineSegment Then
                 result = CType(figure, NetconLineSegment).ParentLine
             End If
-            If TypeOf figure Is NetconBend Then
-                result = CType(figure, NetconBend).ParentLine
+            If TypeOf figure Is DiagramRendering.NetconBend Then
+                result = CType(figure, DiagramRendering.NetconBend).ParentLine
             End If
 
             If result Is Nothing Then
@@ -933,13 +941,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 If segment.LineSegment.EndBend.EndSegment IsNot Nothing Then
                     itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend,
                                                                         translate,
-                                                                        Grade.DragTranslate))
+                                                                        Grade.Medium))
                 End If
 
                 If segment.LineSegment.StartBend.StartSegment IsNot Nothing Then
                     itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.StartBend,
                                                                         translate,
-                                                                        Grade.DragTranslate))
+                                                                        Grade.Medium))
                 End If
 
                 Connection._isInitialLayout = True
@@ -1026,7 +1034,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
 #Region "Connection bends and segments look and feel"
 
-        Protected Overridable Sub OnBendDragStart(bend As NetconBend, mouseLocationStart As PickInput) _
+        Protected Overridable Sub OnBendDragStart(bend As DiagramRendering.NetconBend, mouseLocationStart As PickInput) _
             Handles _line.BendOnMouseDragStart
 
             EventLogHelper.LogEvent(NetconData.DataFile,
@@ -1034,14 +1042,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                                     EnumEventType.None)
         End Sub
 
-        Protected Overridable Sub OnBendDragEnd(bend As NetconBend, mouseLocation As PickInput) _
+        Protected Overridable Sub OnBendDragEnd(bend As DiagramRendering.NetconBend, mouseLocation As PickInput) _
             Handles _line.BendOnMouseDragEnd
 
             ' The connection is rebuilt after a bend drag so it picks up the new bend position.
             Connection.Rebuild()
         End Sub
 
-        Protected Overridable Sub OnBendMouseUp(bend As NetconBend, lastMouse As PickInput,
+        Protected Overridable Sub OnBendMouseUp(bend As DiagramRendering.NetconBend, lastMouse As PickInput,
                                                 currentMouse As PickInput) _
             Handles _line.BendOnMouseUpInternal
 
@@ -1051,7 +1059,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
         End Sub
 
-        Public Sub GetBendMovingItems(bend As NetconBend, lastMouse As PickInput,
+        Public Sub GetBendMovingItems(bend As DiagramRendering.NetconBend, lastMouse As PickInput,
                                       currentMouse As PickInput,
                                       itemsMoving As List(Of MoveRequest)) _
             Handles _line.BendGetItemsMoving
@@ -1060,7 +1068,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
 
                 itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation,
-                                                                    Grade.DragTranslate))
+                                                                    Grade.Medium))
 
                 Connection._isInitialLayout = True
             End If
@@ -1071,10 +1079,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' Bends at either end of the line are never hit-testable, so they cannot be picked or
         ''' dragged. Interior bends are hit-testable only while bend handles are shown.
         ''' </summary>
-        Protected Overridable Sub RecalculateBendCollision(bend As NetconBend, bounds As BoundingCircle) _
+        Protected Overridable Sub RecalculateBendCollision(bend As DiagramRendering.NetconBend, bounds As BoundingCircle) _
             Handles _line.BendRecalculateCollisionModel
 
-            bounds.Centre = bend.Bend.Position.Value
+            bounds.sphereCenter = bend.Bend.Position.Value
             bounds.Radius = NetconDataTransyt.GraphicsOptionsTransyt.SpacingFactor
 
             bend.CollisionObject.IsDisabled = Not NetconDataTransyt.GraphicsOptionsTransyt.ConnectorBendHandles.Value
@@ -1090,7 +1098,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
 
-        Protected Overridable Sub RenderBend2D(bend As NetconBend) Handles _line.BendRender2D
+        Protected Overridable Sub RenderBend2D(bend As DiagramRendering.NetconBend) Handles _line.BendRender2D
 
             ' Handles are drawn only for interior bends, matching the bends that can be hit.
             If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorBendHandles.Value AndAlso
@@ -1118,11 +1126,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             End If
         End Sub
 
-        Protected Overridable Sub RenderBendOverlay2D(bend As NetconBend) Handles _line.BendRenderOverlay2D
+        Protected Overridable Sub RenderBendOverlay2D(bend As DiagramRendering.NetconBend) Handles _line.BendRenderOverlay2D
         End Sub
 
 
-        Protected Overridable Sub ShowBendContextMenu(bend As NetconBend, currentMouse As PickInput)
+        Protected Overridable Sub ShowBendContextMenu(bend As DiagramRendering.NetconBend, currentMouse As PickInput)
 
             Dim form As frmNetcon = DirectCast(NetconData.OwnerForm, frmNetcon)
 
