@@ -61,7 +61,7 @@ Namespace AuditTrail
             ' This uses AttIndex, not ID, so analysis index 1 and demand index 2 give "[A1,D2]".
             ' Both managers must have a current set. The format goes through Translator, so
             ' translations may change the wording.
-            Return String.Format(Translator.Translate("[A{0},D{1}]"), dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value, dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value)
+            Return String.Format(Translator.Translate("[A{0},D{1}]"), dataFile.AnalysisSetManager.CurrentDataSet.Index.Value, dataFile.DemandSetManager.CurrentDataSet.Index.Value)
         End Function
 
     End Class

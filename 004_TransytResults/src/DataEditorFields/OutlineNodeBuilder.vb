@@ -47,7 +47,7 @@ Friend Class OutlineNodeBuilder
 			If analysisSet.Locked.Value Then
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If
-			If dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value = analysisSet.AttIndex.Value Then
+			If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value = analysisSet.Index.Value Then
 				section.Heading &= " " & dataFile.AnalysisSetManager.string_0
 			End If
 		End If
@@ -58,7 +58,7 @@ Friend Class OutlineNodeBuilder
 			If demandSet.Locked.Value Then
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If
-			If dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value = demandSet.AttIndex.Value Then
+			If dataFile.DemandSetManager.CurrentDataSet.Index.Value = demandSet.Index.Value Then
 				section.Heading &= " " & dataFile.DemandSetManager.string_0
 			End If
 		End If

@@ -346,7 +346,7 @@ Public Class BendLine
         For Each bend As IBend2 In Me.XDataNodeItemBends.Bend
             verts.Add(bend.Position.Value)
 
-            If bend.AttIndex.Value = segment.StartBend.XDataNodeItemBend.AttIndex.Value Then
+            If bend.Index.Value = segment.StartBend.XDataNodeItemBend.Index.Value Then
                 verts.Add(Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(segment.EndBend.Position.RawValue, segment.StartBend.Position.RawValue), 2), segment.StartBend.Position.RawValue))
             End If
         Next

@@ -52,13 +52,13 @@ Namespace TRANSYTDataModel
         Public Function GetAnalysisSetById(ByVal data As TRANSYTData.TRANSYTDATA, ByVal asRowNumber As Integer) As IModelObject
             ' SingleOrDefault returns Nothing when no analysis set has this number, and throws
             ' InvalidOperationException if two sets share it.
-            Return data.AnalysisSets.AnalysisSets.SingleOrDefault(Function(analysisSet) analysisSet.NumberInExcelDB = asRowNumber)
+            Return data.AnalysisSets.AnalysisSets.SingleOrDefault(Function(analysisSet) analysisSet.Index.Value = asRowNumber)
         End Function
 
         Public Function GetDemandSetById(ByVal data As TRANSYTData.TRANSYTDATA, ByVal dsRowNumber As Integer) As IModelObject
             ' Same rule as for analysis sets: Nothing when no demand set matches, an exception
             ' when several do.
-            Return data.DemandSets.DemandSets.SingleOrDefault(Function(demandSet) demandSet.NumberInExcelDB = dsRowNumber)
+            Return data.DemandSets.DemandSets.SingleOrDefault(Function(demandSet) demandSet.Index.Value = dsRowNumber)
         End Function
 
         Public Function GetPathSegments(ByVal network As TRANSYTData.Network) As ICollection(Of TRANSYTData.PathSegmentsPathSegment)

@@ -200,14 +200,14 @@ Namespace TransytAnalysis
                 ' The composite is left out of its own sources so it is never added into itself,
                 ' and names that resolve to no demand set are skipped.
                 If ds2 IsNot Nothing AndAlso
-                        ds2.AttIndex.Value <> iframeworkDemandSet_0.AttIndex.Value Then
+                        ds2.Index.Value <> iframeworkDemandSet_0.Index.Value Then
                     demandSets.Add(ds2)
                 End If
             Next
 
             For Each item In GetDataItems()
-                If item.dataSimple.ContainsKey(iframeworkDemandSet_0.AttIndex.Value) Then
-                    Dim myItem As Dictionary(Of String, String) = item.dataSimple(iframeworkDemandSet_0.AttIndex.Value)
+                If item.dataSimple.ContainsKey(iframeworkDemandSet_0.Index.Value) Then
+                    Dim myItem As Dictionary(Of String, String) = item.dataSimple(iframeworkDemandSet_0.Index.Value)
 
                     ' New values are collected here and written back afterwards, because changing
                     ' myItem while it is being enumerated would throw.
@@ -219,7 +219,7 @@ Namespace TransytAnalysis
                         For Each ds As Framework.FrameworkData.IFrameworkDemandSet In demandSets
                             ' Every source demand set must hold an entry for this item and this
                             ' key, otherwise the dictionary lookup throws.
-                            Dim myItem2 As Dictionary(Of String, String) = item.dataSimple(ds.AttIndex.Value)
+                            Dim myItem2 As Dictionary(Of String, String) = item.dataSimple(ds.Index.Value)
                             Dim otherNode As XmlNode = method_11(myItem2(flowItem.Key))
                             myNewItem.Add(otherNode)
                         Next

@@ -77,17 +77,17 @@ Friend Class DataChangeNotifier
                     ' An item on a set's own element marks only the set that owns it.
                     If changedItem.Schema.OnAnalysisSetElement Then
                         Dim ownerAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModel.FindAncestor(Of IFrameworkAnalysisSet)(changedItem)
-                        analysisSetIndices.Add(ownerAnalysisSet.AttIndex.Value)
+                        analysisSetIndices.Add(ownerAnalysisSet.Index.Value)
                         setIdentified = True
                     ElseIf changedItem.Schema.InAnalysisSet Then
                         ' An item local to the current set marks only that set. Otherwise, every
                         ' set it is not independent of is marked.
                         If dataFile.AnalysisSetManager.IsLocalToCurrentSet(changedItem) Then
-                            analysisSetIndices.Add(dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value)
+                            analysisSetIndices.Add(dataFile.AnalysisSetManager.CurrentDataSet.Index.Value)
                         Else
                             For Each analysisSet As IFrameworkAnalysisSet In dataFile.Data.AnalysisSets.AnalysisSet
                                 If Not dataFile.AnalysisSetManager.IsIndependentOfSet(changedItem, analysisSet) Then
-                                    analysisSetIndices.Add(analysisSet.AttIndex.Value)
+                                    analysisSetIndices.Add(analysisSet.Index.Value)
                                 End If
                             Next
                         End If
@@ -97,15 +97,15 @@ Friend Class DataChangeNotifier
 
                     If changedItem.Schema.OnDemandSetElement Then
                         Dim ownerDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModel.FindAncestor(Of IFrameworkDemandSet)(changedItem)
-                        demandSetIndices.Add(ownerDemandSet.AttIndex.Value)
+                        demandSetIndices.Add(ownerDemandSet.Index.Value)
                         setIdentified = True
                     ElseIf changedItem.Schema.InDemandSet Then
                         If dataFile.DemandSetManager.IsLocalToCurrentSet(changedItem) Then
-                            demandSetIndices.Add(dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value)
+                            demandSetIndices.Add(dataFile.DemandSetManager.CurrentDataSet.Index.Value)
                         Else
                             For Each demandSet As IFrameworkDemandSet In dataFile.Data.DemandSets.DemandSet
                                 If Not dataFile.DemandSetManager.IsIndependentOfSet(changedItem, demandSet) Then
-                                    demandSetIndices.Add(demandSet.AttIndex.Value)
+                                    demandSetIndices.Add(demandSet.Index.Value)
                                 End If
                             Next
                         End If

@@ -263,9 +263,9 @@ Partial Friend Class frmBatchRunner
         dgvOutput.FirstDisplayedScrollingRowIndex = dgvOutput.Rows.Count - 1
 
         ' return to the initial data sets
-        If Not dataFileTransyt.AnalysisSetManager.CurrentDataSet.AttIndex.Value = initialAnalysisSet.AttIndex.Value Then _
+        If Not dataFileTransyt.AnalysisSetManager.CurrentDataSet.Index.Value = initialAnalysisSet.Index.Value Then _
             dataFileTransyt.AnalysisSetManager.ChangeDataSet(initialAnalysisSet, True, False)
-        If Not dataFileTransyt.DemandSetManager.CurrentDataSet.AttIndex.Value = initialDemandSet.AttIndex.Value Then _
+        If Not dataFileTransyt.DemandSetManager.CurrentDataSet.Index.Value = initialDemandSet.Index.Value Then _
             dataFileTransyt.DemandSetManager.ChangeDataSet(initialDemandSet, True, False)
 
     End Sub

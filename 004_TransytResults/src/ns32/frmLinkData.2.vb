@@ -283,7 +283,7 @@ Partial Class frmLinkData
         lnkAdvanced.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
 
         ListView1.Clear()
-        ListView1.View = View.List
+        ListView1.View = System.Windows.Forms.View.List
 
         ListView1.Enabled = False
 

@@ -191,8 +191,8 @@ Namespace App.Base
             ' Each item is checked at its own analysis and demand indices. One item without
             ' results is enough to report missing results; an empty run set reports none.
             For Each runSetItem In runSet.RunSetItems
-                Dim _analysisIndex = runSetItem.MasterFile.AnalysisSet.AttIndex.Value
-                Dim _demandIndex = runSetItem.MasterFile.DemandSet.AttIndex.Value
+                Dim _analysisIndex = runSetItem.MasterFile.AnalysisSet.Index.Value
+                Dim _demandIndex = runSetItem.MasterFile.DemandSet.Index.Value
                 If Not runSetItem.MasterFile.DataFile(_analysisIndex, _demandIndex) Then Return True
             Next
             Return False

@@ -105,7 +105,7 @@ Namespace App.Interaction
             Me.GridSetting = New BoolSetting(xSettings.Grid)
 
             ' Compass
-            Me.CompassSetting = New BoolSetting(CType(xSettings.Parent, IScene).Compass.show)
+            Me.CompassSetting = New BoolSetting(CType(xSettings.Parent, IScene).Compass.Visible)
 
             ' Scale
             Me.ScaleSetting = New BoolSetting(CType(xSettings.Parent, IScene).Scale.ScaleShow)

@@ -128,11 +128,11 @@ Public Class RunSetBuilder
                         Dim analysisSet As IFrameworkAnalysisSet = compareItem.AnalysisSet
                         ' A set chosen explicitly on the comparison entry overrides the name or
                         ' index mapping.
-                        If analysisSet Is Nothing Then analysisSet = setManager.GetAnalysisSet(compareItem.DataFile, anSet.AttIndex.Value)
+                        If analysisSet Is Nothing Then analysisSet = setManager.GetAnalysisSet(compareItem.DataFile, anSet.Index.Value)
 
 
                         Dim demandSet As IFrameworkDemandSet = compareItem.DemandSet
-                        If demandSet Is Nothing Then demandSet = setManager.GetDemandSet(compareItem.DataFile, demSet.AttIndex.Value)
+                        If demandSet Is Nothing Then demandSet = setManager.GetDemandSet(compareItem.DataFile, demSet.Index.Value)
 
                         ' A comparison file lacking either set is left out of this item, because
                         ' FileSetPair throws on a null set.
@@ -199,17 +199,17 @@ Public Class RunSetBuilder
                 masterDataFile.FileName.FileName = runData.MasterFile.DataFile.FileName.FileName
                 ' Sets are looked up by index on the clone, so the pair refers to the clone's sets
                 ' and switching them leaves the given file alone.
-                Dim masterAnalysisSet As IFrameworkAnalysisSet = masterDataFile.AnalysisSetManager.method_0(anSet.AttIndex.Value)
-                Dim masterDemandSet As IFrameworkDemandSet = masterDataFile.DemandSetManager.method_0(demSet.AttIndex.Value)
+                Dim masterAnalysisSet As IFrameworkAnalysisSet = masterDataFile.AnalysisSetManager.method_0(anSet.Index.Value)
+                Dim masterDemandSet As IFrameworkDemandSet = masterDataFile.DemandSetManager.method_0(demSet.Index.Value)
                 Dim masterFile = New FileSetPair(masterDataFile, runData.MasterFile.Color, masterAnalysisSet, masterDemandSet)
 
                 Dim compareList As New List(Of FileSetPair)
                 For Each compareItem In runData.CompareFiles
                     Dim analysisSet As IFrameworkAnalysisSet = compareItem.AnalysisSet
-                    If analysisSet Is Nothing Then analysisSet = setManager.GetAnalysisSet(compareItem.DataFile, anSet.AttIndex.Value)
+                    If analysisSet Is Nothing Then analysisSet = setManager.GetAnalysisSet(compareItem.DataFile, anSet.Index.Value)
 
                     Dim demandSet As IFrameworkDemandSet = compareItem.DemandSet
-                    If demandSet Is Nothing Then demandSet = setManager.GetDemandSet(compareItem.DataFile, demSet.AttIndex.Value)
+                    If demandSet Is Nothing Then demandSet = setManager.GetDemandSet(compareItem.DataFile, demSet.Index.Value)
 
                     If Not analysisSet Is Nothing And Not demandSet Is Nothing Then
 
@@ -226,8 +226,8 @@ Public Class RunSetBuilder
 
                         ' The set was resolved on the file as given. Only its index carries over
                         ' to the clone.
-                        Dim compareAnalysisSet As IFrameworkAnalysisSet = masterCompareDataFile.AnalysisSetManager.method_0(analysisSet.AttIndex.Value)
-                        Dim compareDemandSet As IFrameworkDemandSet = masterCompareDataFile.DemandSetManager.method_0(demandSet.AttIndex.Value)
+                        Dim compareAnalysisSet As IFrameworkAnalysisSet = masterCompareDataFile.AnalysisSetManager.method_0(analysisSet.Index.Value)
+                        Dim compareDemandSet As IFrameworkDemandSet = masterCompareDataFile.DemandSetManager.method_0(demandSet.Index.Value)
                         compareList.Add(New FileSetPair(masterCompareDataFile, compareItem.Color, compareAnalysisSet, compareDemandSet))
                     End If
                 Next
@@ -259,12 +259,12 @@ Friend Class SetIndexMap
 
         dictAnalysisSets.Add(filesToRun.MasterFile.DataFile, New Dictionary(Of Integer, Integer))
         For Each ans As IFrameworkAnalysisSet In filesToRun.MasterFile.DataFile.Data.AnalysisSets.AnalysisSet
-            dictAnalysisSets(filesToRun.MasterFile.DataFile).Add(ans.AttIndex.Value, ans.AttIndex.Value)
+            dictAnalysisSets(filesToRun.MasterFile.DataFile).Add(ans.Index.Value, ans.Index.Value)
         Next
 
         dictDemandSets.Add(filesToRun.MasterFile.DataFile, New Dictionary(Of Integer, Integer))
         For Each dem As IFrameworkDemandSet In filesToRun.MasterFile.DataFile.Data.DemandSets.DemandSet
-            dictDemandSets(filesToRun.MasterFile.DataFile).Add(dem.AttIndex.Value, dem.AttIndex.Value)
+            dictDemandSets(filesToRun.MasterFile.DataFile).Add(dem.Index.Value, dem.Index.Value)
         Next
 
         ' A comparison file listed twice, or the main file listed as a comparison, has its earlier
@@ -274,8 +274,8 @@ Friend Class SetIndexMap
                 dictAnalysisSets.Add(compare_file_run.DataFile, New Dictionary(Of Integer, Integer))
             End If
             For Each mast_ans As IFrameworkAnalysisSet In filesToRun.MasterFile.DataFile.Data.AnalysisSets.AnalysisSet
-                If dictAnalysisSets(compare_file_run.DataFile).ContainsKey(mast_ans.AttIndex.Value) Then
-                    dictAnalysisSets(compare_file_run.DataFile).Remove(mast_ans.AttIndex.Value)
+                If dictAnalysisSets(compare_file_run.DataFile).ContainsKey(mast_ans.Index.Value) Then
+                    dictAnalysisSets(compare_file_run.DataFile).Remove(mast_ans.Index.Value)
                 End If
 
                 Dim anl_set_list_with_same_name As New List(Of IFrameworkAnalysisSet)
@@ -288,21 +288,21 @@ Friend Class SetIndexMap
                 ' One set with the same name wins, whatever its index. With zero or several
                 ' same-named sets, the same-named set with the same index is used.
                 If anl_set_list_with_same_name.Count = 1 Then
-                    dictAnalysisSets(compare_file_run.DataFile).Add(mast_ans.AttIndex.Value, anl_set_list_with_same_name(0).AttIndex.Value)
+                    dictAnalysisSets(compare_file_run.DataFile).Add(mast_ans.Index.Value, anl_set_list_with_same_name(0).Index.Value)
                 Else
                     Dim matchingIndex As IFrameworkAnalysisSet = Nothing
                     For Each comp_ans As IFrameworkAnalysisSet In anl_set_list_with_same_name
-                        If comp_ans.AttIndex.Value = mast_ans.AttIndex.Value Then
+                        If comp_ans.Index.Value = mast_ans.Index.Value Then
                             matchingIndex = comp_ans
                         End If
                     Next
 
                     If matchingIndex IsNot Nothing Then
-                        dictAnalysisSets(compare_file_run.DataFile).Add(mast_ans.AttIndex.Value, matchingIndex.AttIndex.Value)
+                        dictAnalysisSets(compare_file_run.DataFile).Add(mast_ans.Index.Value, matchingIndex.Index.Value)
                     Else
                         ' With no usable name match this falls back to the file's first analysis
                         ' set, so the comparison file must hold at least one.
-                        dictAnalysisSets(compare_file_run.DataFile).Add(mast_ans.AttIndex.Value, compare_file_run.DataFile.Data.AnalysisSets.AnalysisSet.FirstOrDefault.AttIndex.Value)
+                        dictAnalysisSets(compare_file_run.DataFile).Add(mast_ans.Index.Value, compare_file_run.DataFile.Data.AnalysisSets.AnalysisSet.FirstOrDefault.Index.Value)
                     End If
                 End If
 
@@ -312,8 +312,8 @@ Friend Class SetIndexMap
                 If Not dictDemandSets.ContainsKey(compare_file_run.DataFile) Then
                     dictDemandSets.Add(compare_file_run.DataFile, New Dictionary(Of Integer, Integer))
                 End If
-                If dictDemandSets(compare_file_run.DataFile).ContainsKey(mast_dem.AttIndex.Value) Then
-                    dictDemandSets(compare_file_run.DataFile).Remove(mast_dem.AttIndex.Value)
+                If dictDemandSets(compare_file_run.DataFile).ContainsKey(mast_dem.Index.Value) Then
+                    dictDemandSets(compare_file_run.DataFile).Remove(mast_dem.Index.Value)
                 End If
                 Dim dem_set_list_with_same_name As New List(Of IFrameworkDemandSet)
 
@@ -324,21 +324,21 @@ Friend Class SetIndexMap
                 Next
 
                 If dem_set_list_with_same_name.Count = 1 Then
-                    dictDemandSets(compare_file_run.DataFile).Add(mast_dem.AttIndex.Value, dem_set_list_with_same_name(0).AttIndex.Value)
+                    dictDemandSets(compare_file_run.DataFile).Add(mast_dem.Index.Value, dem_set_list_with_same_name(0).Index.Value)
                 Else
                     Dim matchingIndex As IFrameworkDemandSet = Nothing
                     For Each comp_dem As IFrameworkDemandSet In dem_set_list_with_same_name
-                        If comp_dem.AttIndex.Value = mast_dem.AttIndex.Value Then
+                        If comp_dem.Index.Value = mast_dem.Index.Value Then
                             matchingIndex = comp_dem
                         End If
                     Next
 
                     If matchingIndex IsNot Nothing Then
-                        dictDemandSets(compare_file_run.DataFile).Add(mast_dem.AttIndex.Value, matchingIndex.AttIndex.Value)
+                        dictDemandSets(compare_file_run.DataFile).Add(mast_dem.Index.Value, matchingIndex.Index.Value)
                     Else
                         ' Same fallback as for analysis sets, so the comparison file must hold at
                         ' least one demand set.
-                        dictDemandSets(compare_file_run.DataFile).Add(mast_dem.AttIndex.Value, compare_file_run.DataFile.Data.DemandSets.DemandSet.FirstOrDefault.AttIndex.Value)
+                        dictDemandSets(compare_file_run.DataFile).Add(mast_dem.Index.Value, compare_file_run.DataFile.Data.DemandSets.DemandSet.FirstOrDefault.Index.Value)
                     End If
                 End If
 
@@ -392,12 +392,12 @@ Public Class FileSetPair
     ''' </summary>
     Public Function SwitchToSets() As Boolean
         Dim boolUpdateAnalysisSet As Boolean = False
-        If DataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value <> AnalysisSet.AttIndex.Value Then
+        If DataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> AnalysisSet.Index.Value Then
             DataFile.AnalysisSetManager.method_23(AnalysisSet, False, False)
             boolUpdateAnalysisSet = True
         End If
 
-        If DataFile.DemandSetManager.CurrentDataSet.AttIndex.Value <> DemandSet.AttIndex.Value Then
+        If DataFile.DemandSetManager.CurrentDataSet.Index.Value <> DemandSet.Index.Value Then
             DataFile.DemandSetManager.method_23(DemandSet, False, False)
             boolUpdateAnalysisSet = True
         End If

@@ -811,8 +811,8 @@ Namespace Framework.DataFileNS
                 ' A missing result set still throws.
                 If Me.AnalysisSetManager.CurrentDataSet Is Nothing Then Return False
                 If Me.DemandSetManager.CurrentDataSet Is Nothing Then Return False
-                Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
-                Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value
+                Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.Index.Value
+                Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value
                 Dim resultSet As IFrameworkResultSet = Me.Data.ResultSets.ResultSet.Where(Function(x) (x.AnalysisSetIndex.Value = analysisSetIndex And x.DemandSetIndex.Value = demandSetIndex)).Select(Function(x) x).FirstOrDefault
                 If resultSet Is Nothing Then Throw New Exception("Missing Result Set")
                 Return Not resultSet.DataChanged.Value
@@ -826,8 +826,8 @@ Namespace Framework.DataFileNS
         Public Overridable Sub ClearResultsDirtyFlag()
 
             ' Both current sets must be non-null here.
-            Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
-            Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value
+            Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.Index.Value
+            Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value
             Dim resultSet As IFrameworkResultSet = Me.Data.ResultSets.ResultSet.Where(Function(x) (x.AnalysisSetIndex.Value = analysisSetIndex And x.DemandSetIndex.Value = demandSetIndex)).Select(Function(x) x).FirstOrDefault
             If resultSet Is Nothing Then Throw New Exception("Missing Result Set")
             resultSet.DataChanged.Value = False

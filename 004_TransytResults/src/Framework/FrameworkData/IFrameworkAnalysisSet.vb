@@ -3,6 +3,7 @@ Namespace Framework.FrameworkData
     Inherits Core.IModelObject
     Inherits Framework.DataModel.IHasIndex
 
+    ReadOnly Property ID As Framework.DataModel.Types.MetaUniqueID
     ReadOnly Property Name As Framework.DataModel.Types.MetaString
     ReadOnly Property Description As Framework.DataModel.Types.MetaString
     ''' <summary>

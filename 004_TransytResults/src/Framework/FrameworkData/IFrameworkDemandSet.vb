@@ -14,6 +14,7 @@ Namespace Framework.FrameworkData
     Inherits IHasIndex
 
 
+    ReadOnly Property ID As MetaUniqueID
     ReadOnly Property Name As MetaString
     ReadOnly Property ScenarioName As MetaString
     ReadOnly Property TimePeriodName As MetaString

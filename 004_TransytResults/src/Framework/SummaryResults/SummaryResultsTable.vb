@@ -74,13 +74,13 @@ Namespace Framework.SummaryResults
             For Each frameworkDemandSet In dataFile.Data.DemandSets.DemandSet
                 Dim demandSetTemp As New DemandSet With {
                     ._name = frameworkDemandSet.ID.Value,
-                    ._priority = frameworkDemandSet.AttIndex.Value,
+                    ._priority = frameworkDemandSet.Index.Value,
                     ._origin = frameworkDemandSet.ScenarioName.Value,
                     ._destination = frameworkDemandSet.TimePeriodName.Value,
                     ._isActive = frameworkDemandSet.RunAutomatically.Value
                 }
                 ' Add throws on a duplicate AttIndex, so demand set indexes must be unique.
-                demandSetsByIndex.Add(frameworkDemandSet.AttIndex.Value, demandSetTemp)
+                demandSetsByIndex.Add(frameworkDemandSet.Index.Value, demandSetTemp)
             Next
 
             ' The first group collects every set that uses the shared demand sets and is always
@@ -94,14 +94,14 @@ Namespace Framework.SummaryResults
             For Each frameworkAnalysisSet As Framework.FrameworkData.IFrameworkAnalysisSet In dataFile.Data.AnalysisSets.AnalysisSet
 
                 ' When only the current run is shown, every other analysis set is skipped.
-                If showAllSets = False AndAlso frameworkAnalysisSet.AttIndex.Value <> dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value Then Continue For
+                If showAllSets = False AndAlso frameworkAnalysisSet.Index.Value <> dataFile.AnalysisSetManager.CurrentDataSet.Index.Value Then Continue For
 
                 ' When all sets are shown, sets marked as excluded from the report are skipped.
                 If showAllSets AndAlso frameworkAnalysisSet.IncludeInReport.IsFalse Then Continue For
 
                 Dim analysisSetExtra2 As New AnalysisSet With {
                     ._name = frameworkAnalysisSet.ID.Value,
-                    ._runCount = frameworkAnalysisSet.AttIndex.Value,
+                    ._runCount = frameworkAnalysisSet.Index.Value,
                     ._description = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, frameworkAnalysisSet).Heading
                 }
 
@@ -128,7 +128,7 @@ Namespace Framework.SummaryResults
                             ' Names that match no demand set are skipped. A matched set's index is
                             ' looked up in the dictionary built above, so it must be one of those
                             ' collected there.
-                            If matchedDemandSet IsNot Nothing Then analysisSetExtra2._demands.Add(demandSetsByIndex(matchedDemandSet.AttIndex.Value))
+                            If matchedDemandSet IsNot Nothing Then analysisSetExtra2._demands.Add(demandSetsByIndex(matchedDemandSet.Index.Value))
                         Next
                         Dim specificSets As New List(Of AnalysisSet)
                         specificSets.Add(analysisSetExtra2)
@@ -144,7 +144,7 @@ Namespace Framework.SummaryResults
 
                     ' When only the current run is shown, each table has just the current demand
                     ' set.
-                    analysisSetExtra2._demands.Add(demandSetsByIndex(dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value))
+                    analysisSetExtra2._demands.Add(demandSetsByIndex(dataFile.DemandSetManager.CurrentDataSet.Index.Value))
 
                     analysisSetModels.Add(analysisSetExtra2)
                 End If
@@ -437,7 +437,7 @@ Namespace Framework.SummaryResults
 
                                     ' A cell is highlighted only if it belongs to the current
                                     ' analysis set, scenario and time period.
-                                    highlightCell = currentAnalysisSet._runCount = activeAnalysisSet.AttIndex.Value And scenarioName = activeDemandSet.ScenarioName.Value And timePeriodName = activeDemandSet.TimePeriodName.Value
+                                    highlightCell = currentAnalysisSet._runCount = activeAnalysisSet.Index.Value And scenarioName = activeDemandSet.ScenarioName.Value And timePeriodName = activeDemandSet.TimePeriodName.Value
 
                                     If cell._useBackColour Then
 

@@ -344,12 +344,12 @@ Public Class frmCopyPasteAll
 
                                 num3 = num3 + (index_ - collection_0(i) + 1)
 
-                                If Not dictionary_.ContainsKey(iFrameworkDemandSet.AttIndex.Value) Then
-                                    dictionary_.Add(iFrameworkDemandSet.AttIndex.Value, "")
+                                If Not dictionary_.ContainsKey(iFrameworkDemandSet.Index.Value) Then
+                                    dictionary_.Add(iFrameworkDemandSet.Index.Value, "")
                                 End If
                                 ' Rows are gathered per demand set, keyed by AttIndex, as
                                 ' tab-separated lines with a trailing tab.
-                                dictionary_(iFrameworkDemandSet.AttIndex.Value) = dictionary_(iFrameworkDemandSet.AttIndex.Value) & str2 & vbCrLf
+                                dictionary_(iFrameworkDemandSet.Index.Value) = dictionary_(iFrameworkDemandSet.Index.Value) & str2 & vbCrLf
                             Next
                         Next
                     Next
@@ -365,7 +365,7 @@ Public Class frmCopyPasteAll
                             dataFile_0.TimeSegmentManager.method_0(collection_)
                             dataFile_0.RaiseRefresh(False, Me)
                             AppState.StatusManager.method_2("Pasting...", True)
-                            Clipboard.SetText(dictionary_(iFrameworkDemandSet.AttIndex.Value))
+                            Clipboard.SetText(dictionary_(iFrameworkDemandSet.Index.Value))
                             Me.frmTemplateMDIChild_0.PasteData(True)
                         End If
 

@@ -615,11 +615,11 @@ Partial Public Class frmMain
 
             ' Sets are matched by AttIndex, not by reference. CurrentDataSet is dereferenced here,
             ' so a current analysis set must exist.
-            If selectedAnalysisSet IsNot Nothing AndAlso selectedAnalysisSet.AttIndex.Value <> CurrentFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value Then
+            If selectedAnalysisSet IsNot Nothing AndAlso selectedAnalysisSet.Index.Value <> CurrentFile.AnalysisSetManager.CurrentDataSet.Index.Value Then
                 ' The analysis set is looked up again in the file's own list by index. If no entry
                 ' has that index, the current set stays as it is and no refresh is raised.
                 Dim matchingSet As IFrameworkAnalysisSet = (From candidate As IFrameworkAnalysisSet In CurrentFile.Data.AnalysisSets.AnalysisSet
-                                                            Where candidate.AttIndex.Value = selectedAnalysisSet.AttIndex.Value
+                                                            Where candidate.Index.Value = selectedAnalysisSet.Index.Value
                                                             Select candidate).FirstOrDefault()
                 If matchingSet IsNot Nothing Then
                     CurrentFile.AnalysisSetManager.SetCurrentDataSet(matchingSet, False, False)
@@ -627,7 +627,7 @@ Partial Public Class frmMain
                 End If
             End If
 
-            If selectedDemandSet IsNot Nothing AndAlso selectedDemandSet.AttIndex.Value <> CurrentFile.DemandSetManager.CurrentDataSet.AttIndex.Value Then
+            If selectedDemandSet IsNot Nothing AndAlso selectedDemandSet.Index.Value <> CurrentFile.DemandSetManager.CurrentDataSet.Index.Value Then
                 ' Unlike the analysis set, the selected demand set node is passed on directly
                 ' without a lookup.
                 CurrentFile.DemandSetManager.SetCurrentDataSet(selectedDemandSet, False, False)

@@ -73,7 +73,7 @@ Partial Public Class frmMain
             Dim ds As IFrameworkAnalysisSet = CType(tsi.Tag, IFrameworkAnalysisSet)
             ' Compared by AttIndex rather than by reference. Picking the entry that is already
             ' current changes nothing and raises no refresh.
-            If Not ds.AttIndex.Value = Me._currentFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value Then
+            If Not ds.Index.Value = Me._currentFile.AnalysisSetManager.CurrentDataSet.Index.Value Then
                 Me._currentFile.AnalysisSetManager.method_23(ds, False, False)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If
@@ -152,7 +152,7 @@ Partial Public Class frmMain
         Dim tsi As ToolStripMenuItem = CType(Me.ctlDemandSets.SelectedItem, ToolStripMenuItem)
         If tsi IsNot Nothing AndAlso tsi.Tag IsNot Nothing Then
             Dim ds As IFrameworkDemandSet = CType(tsi.Tag, IFrameworkDemandSet)
-            If Not ds.AttIndex.Value = Me._currentFile.DemandSetManager.CurrentDataSet.AttIndex.Value Then
+            If Not ds.Index.Value = Me._currentFile.DemandSetManager.CurrentDataSet.Index.Value Then
                 Me._currentFile.DemandSetManager.method_23(ds, False, False)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If

@@ -122,8 +122,8 @@ Namespace FrameworkGui.Reports
             Dim demandIndexes As Dictionary(Of DataFile, Integer) = New Dictionary(Of DataFile, Integer)()
 
             For Each dataFile In runSet.AllFiles
-                analysisIndexes.Add(dataFile, dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value)
-                demandIndexes.Add(dataFile, dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value)
+                analysisIndexes.Add(dataFile, dataFile.AnalysisSetManager.CurrentDataSet.Index.Value)
+                demandIndexes.Add(dataFile, dataFile.DemandSetManager.CurrentDataSet.Index.Value)
             Next
 
             AppState.StatusManager.method_2(Translator.Translate("Running graph"), True)

@@ -12,7 +12,7 @@ Partial Class DataFileTransyt
     Private _LastRunArmAnalysisUnits As New Dictionary(Of Integer, App.Traffic.Analysis.SimulationResults)
     Public ReadOnly Property LastRunLaneAnalysisResults As App.Traffic.Analysis.SimulationResults
         Get
-            Dim key As Integer = DemandSetManager.CurrentDataSet.AttIndex.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
+            Dim key As Integer = DemandSetManager.CurrentDataSet.Index.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.Index.Value
             If _LastRunArmAnalysisUnits.ContainsKey(key) Then
                 Return _LastRunArmAnalysisUnits(key)
             End If
@@ -21,7 +21,7 @@ Partial Class DataFileTransyt
     End Property
 
     Public Sub StoreLaneAnalysisResults(cityFlowResults As App.Traffic.Analysis.SimulationResults)
-        Dim key As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
+        Dim key As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.Index.Value
         ' An existing entry is replaced. The keys are copied to a list below so that entries can
         ' be removed during the loop.
         If _LastRunArmAnalysisUnits.ContainsKey(key) Then _LastRunArmAnalysisUnits.Remove(key)

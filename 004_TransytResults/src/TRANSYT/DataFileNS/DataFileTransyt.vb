@@ -332,7 +332,7 @@ Partial Public Class DataFileTransyt
     Private _lastRunNetworkModel As New Dictionary(Of Integer, ModelNetworks.ModelNetworkSet)
     Public ReadOnly Property EntireLastRunNetworkModel As ModelNetworks.ModelNetworkSet
         Get
-            Dim key As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
+            Dim key As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.Index.Value
             If _lastRunNetworkModel.ContainsKey(key) Then
                 Return _lastRunNetworkModel(key)
             End If
@@ -366,7 +366,7 @@ Partial Public Class DataFileTransyt
             AnalysisSetManager.CurrentDataSet Is Nothing OrElse
             ResultsSetManager Is Nothing Then Return
 
-        Dim key As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
+        Dim key As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.Index.Value
         ' An existing entry for the key is replaced.
         If _lastRunNetworkModel.ContainsKey(key) Then _lastRunNetworkModel.Remove(key)
         _lastRunNetworkModel.Add(key, networkModel)

@@ -105,8 +105,8 @@ Namespace TRANSYT.ImportExport
                 newFile.DemandSetManager.SuspendCalculation(True)
                 ' A non-placeholder set is selected before the placeholders are removed, so the
                 ' current set never points at a removed one.
-                newFile.AnalysisSetManager.SelectAnalysisSet((From aSet In newFile.AnalysisSetManager.GetAnalysisSets() Where aSet.Name.Value IsNot "Del_Test" Order By aSet.AttIndex.Value Select aSet).FirstOrDefault(), False, False)
-                newFile.DemandSetManager.SelectDemandSet((From dSet In newFile.Data.DemandSets.DemandSet Where dSet.Name.Value IsNot "Del_Test" Order By dSet.AttIndex.Value Select dSet).FirstOrDefault(), False, False)
+                newFile.AnalysisSetManager.SelectAnalysisSet((From aSet In newFile.AnalysisSetManager.GetAnalysisSets() Where aSet.Name.Value IsNot "Del_Test" Order By aSet.Index.Value Select aSet).FirstOrDefault(), False, False)
+                newFile.DemandSetManager.SelectDemandSet((From dSet In newFile.Data.DemandSets.DemandSet Where dSet.Name.Value IsNot "Del_Test" Order By dSet.Index.Value Select dSet).FirstOrDefault(), False, False)
 
                 Dim removedSet As IModelObject = Nothing
                 removedSet = (From aSet In newFile.TransytData.AnalysisSets.AnalysisSets Where aSet.Name.Value = "Del_Test").FirstOrDefault()
@@ -199,7 +199,7 @@ Namespace TRANSYT.ImportExport
                     For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetAnalysisSets()
                         ' Only analysis and demand pairs that already have a result set get
                         ' results; other pairs are skipped.
-                        Dim resultSet As IFrameworkResultSet = (From rs In newFile.Data.ResultSets.ResultSet Where rs.AnalysisSetIndex.Value = currentAnalysisSet.AttIndex.Value And rs.DemandSetIndex.Value = currentDemandSet.AttIndex.Value Select rs).FirstOrDefault()
+                        Dim resultSet As IFrameworkResultSet = (From rs In newFile.Data.ResultSets.ResultSet Where rs.AnalysisSetIndex.Value = currentAnalysisSet.Index.Value And rs.DemandSetIndex.Value = currentDemandSet.Index.Value Select rs).FirstOrDefault()
                         If resultSet Is Nothing Then
                             Continue For
                         End If

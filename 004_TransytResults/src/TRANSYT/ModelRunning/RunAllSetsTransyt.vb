@@ -190,12 +190,12 @@ Public Class RunAllSetsTransyt
         End If
 
         ' re-set the current run to what it was
-        If dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value <> AnalysisSet.AttIndex.Value Then
+        If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> AnalysisSet.Index.Value Then
             ' The sets are compared by AttIndex so an unchanged selection is not set again.
             dataFile.AnalysisSetManager.SetCurrentDataSet(AnalysisSet, True, False)
         End If
 
-        If dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value <> DemandSet.AttIndex.Value Then
+        If dataFile.DemandSetManager.CurrentDataSet.Index.Value <> DemandSet.Index.Value Then
             dataFile.DemandSetManager.SetCurrentDataSet(DemandSet, True, False)
         End If
 

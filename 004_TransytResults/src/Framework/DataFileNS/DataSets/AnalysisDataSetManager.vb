@@ -132,7 +132,7 @@ Namespace Framework.DataFileNS.DataSets
 
             ' Each entry is "AttIndex:ID", and the current set gets a trailing "*" (matched by
             ' reference). For example, sets 1 "AM" and 2 "PM" with PM active give "1:AM,2:PM*".
-            namesList = GetDataSets.ToList.ConvertAll(New Converter(Of IFrameworkAnalysisSet, String)(Function(analysisSet) CStr(analysisSet.AttIndex.Value) & ":" & analysisSet.ID.Value & If(analysisSet Is CurrentDataSet, "*", "")))
+            namesList = GetDataSets.ToList.ConvertAll(New Converter(Of IFrameworkAnalysisSet, String)(Function(analysisSet) CStr(analysisSet.Index.Value) & ":" & analysisSet.ID.Value & If(analysisSet Is CurrentDataSet, "*", "")))
 
             ' Aggregate has no seed here, so it throws InvalidOperationException when there are no
             ' analysis sets.

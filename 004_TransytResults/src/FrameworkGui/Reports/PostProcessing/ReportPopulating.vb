@@ -421,10 +421,10 @@ Public Class ReportPopulating
 
     Private Shared Function ChangeQueryForAnalysisAndDemandSetsSpecialised(ByVal query As String, dataFile As DataFile) As String
 
-        Dim asID As Integer = dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value
+        Dim asID As Integer = dataFile.AnalysisSetManager.CurrentDataSet.Index.Value
         query = ChangeQueryForSets(query, asID, "AnalysisSets/AnalysisSet[@Index=")
 
-        Dim dsID As Integer = dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value
+        Dim dsID As Integer = dataFile.DemandSetManager.CurrentDataSet.Index.Value
         query = ChangeQueryForSets(query, dsID, "DemandSets/DemandSet[@Index=")
 
         Return query

@@ -1,0 +1,159 @@
+Namespace TransytResults
+''' <summary>
+''' Where the flows of a demand set are read from in the Excel workbook of the file: one sheet, one
+''' sheet per time segment, or cells offset per time segment.
+''' </summary>
+Public Class DemandSetExcelConnections
+    Implements IDisposable, Core.IModelObject
+
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
+    Private _Parent As TRANSYTDataModel.TRANSYTData.DemandSet
+    Public ReadOnly Property Parent As TRANSYTDataModel.TRANSYTData.DemandSet
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Private ReadOnly Property HierarchyParent As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property UseExcel As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ExcelSheetForDemandSet As Framework.DataModel.Types.MetaString
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ExcelTimeSegmentsSource As TimeSegmentsSourceSetting
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ExcelTimeSegmentSheets As Framework.DataModel.Types.MetaString
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ExcelTimeSegmentsOffsetX As DataTypes.IntNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ExcelTimeSegmentsOffsetY As DataTypes.IntNode
+
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.DemandSet)
+        Me.New(parentIn, True)
+    End Sub
+    ''' <summary>
+    ''' The schema is looked up under the parent's "ExcelConnections" child, so parentIn must not be Nothing.
+    ''' With SetDefaults False the values are left for a load that follows at once.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.DemandSet, ByVal SetDefaults As Boolean)
+        _Parent = parentIn
+        _Schema = parentIn.Schema.Children("ExcelConnections")
+        _UseExcel = New DataTypes.BoolDataItem(Me, "UseExcel")
+        _ExcelSheetForDemandSet = New Framework.DataModel.Types.MetaString(Me, "ExcelSheetForDemandSet")
+        _ExcelTimeSegmentsSource = New TimeSegmentsSourceSetting(Me, "ExcelTimeSegmentsSource")
+        _ExcelTimeSegmentSheets = New Framework.DataModel.Types.MetaString(Me, "ExcelTimeSegmentSheets")
+        _ExcelTimeSegmentsOffsetX = New DataTypes.IntNode(Me, "ExcelTimeSegmentsOffsetX")
+        _ExcelTimeSegmentsOffsetY = New DataTypes.IntNode(Me, "ExcelTimeSegmentsOffsetY")
+        If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseExcel)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcelSheetForDemandSet)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcelTimeSegmentsSource)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcelTimeSegmentSheets)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcelTimeSegmentsOffsetX)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcelTimeSegmentsOffsetY)
+        End If
+        HookChildren()
+    End Sub
+    ''' <summary>
+    ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
+    ''' the values in afterwards through AddChild.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.DemandSet, ByVal itemToClone As DemandSetExcelConnections)
+        _Parent = parentIn
+        _Schema = itemToClone.Schema
+        _UseExcel = New DataTypes.BoolDataItem(Me, itemToClone._UseExcel.Schema)
+        _ExcelSheetForDemandSet = New Framework.DataModel.Types.MetaString(Me, itemToClone._ExcelSheetForDemandSet.Schema)
+        _ExcelTimeSegmentsSource = New TimeSegmentsSourceSetting(Me, itemToClone._ExcelTimeSegmentsSource.Schema)
+        _ExcelTimeSegmentSheets = New Framework.DataModel.Types.MetaString(Me, itemToClone._ExcelTimeSegmentSheets.Schema)
+        _ExcelTimeSegmentsOffsetX = New DataTypes.IntNode(Me, itemToClone._ExcelTimeSegmentsOffsetX.Schema)
+        _ExcelTimeSegmentsOffsetY = New DataTypes.IntNode(Me, itemToClone._ExcelTimeSegmentsOffsetY.Schema)
+        HookChildren()
+    End Sub
+
+    ''' <summary>The value items, in the order of LeafNames.</summary>
+    Private Function Leaves() As Core.IXmlTextSerializable()
+        Return New Core.IXmlTextSerializable() {_UseExcel, _ExcelSheetForDemandSet, _ExcelTimeSegmentsSource, _ExcelTimeSegmentSheets, _ExcelTimeSegmentsOffsetX, _ExcelTimeSegmentsOffsetY}
+    End Function
+    Private Shared ReadOnly LeafNames As String() = {"UseExcel", "ExcelSheetForDemandSet", "ExcelTimeSegmentsSource", "ExcelTimeSegmentSheets", "ExcelTimeSegmentsOffsetX", "ExcelTimeSegmentsOffsetY"}
+    Private Sub HookChildren()
+        For Each child In Leaves()
+            AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+        Next
+    End Sub
+
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If Not _IsDisposed AndAlso disposing Then
+            For Each child In Leaves()
+                RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
+                DirectCast(child, IDisposable).Dispose()
+            Next
+            _Parent = Nothing
+        End If
+        ' Set on every call, so a second call does nothing.
+        _IsDisposed = True
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim cloneObject As New DemandSetExcelConnections(DirectCast(parentNode, TRANSYTDataModel.TRANSYTData.DemandSet), Me)
+        cloneObject.AddChild(Me)
+        Return cloneObject
+    End Function
+    ''' <summary>
+    ''' Copies every value of dataNode, which must be a DemandSetExcelConnections, into this one; lists are replaced.
+    ''' </summary>
+    Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Dim dataToClone As DemandSetExcelConnections = DirectCast(dataNode, DemandSetExcelConnections)
+        Dim theirLeaves = dataToClone.Leaves()
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            myLeaves(index).AddChild(theirLeaves(index))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads from the child elements of sourceNode. An absent element leaves its value as it is;
+    ''' lists are rebuilt from the elements found.
+    ''' </summary>
+    Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Dim xmlNode As System.Xml.XmlNode
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            xmlNode = sourceNode.SelectSingleNode(LeafNames(index))
+            If xmlNode IsNot Nothing Then myLeaves(index).ReadXml(xmlNode)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Writes the ExcelConnections element, or nothing when its schema is not permitted. An empty value is
+    ''' written as a self-closing element.
+    ''' </summary>
+    Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+        If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
+        writer.WriteLine("<ExcelConnections>")
+        Dim myLeaves = Leaves()
+        For index As Integer = 0 To myLeaves.Length - 1
+            Dim dataString As String = myLeaves(index).GetXmlText()
+            If dataString = "" Then
+                writer.Write("<" & LeafNames(index) & "/>")
+            Else
+                writer.Write("<" & LeafNames(index) & ">" & dataString & "</" & LeafNames(index) & ">")
+            End If
+        Next
+        writer.WriteLine("</ExcelConnections>")
+    End Sub
+
+    ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs)
+        RaiseEvent DataChangedEvent(sender, e)
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,126 @@
+Namespace TransytResults
+''' <summary>
+''' The points of the scale bar line.
+''' </summary>
+Public Class NetconBendsScale
+    Implements IDisposable, Core.IModelObject, BendContracts.IBendList
+
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
+    Private _Parent As NetconScale
+    Public ReadOnly Property Parent As NetconScale
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Private ReadOnly Property HierarchyParent As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    Private WithEvents _Bends As Core.DataCollection(Of NetconScaleBend)
+    <Core.CollectionItem(True, True)>
+    Public ReadOnly Property Bends As Core.ISortableList(Of NetconScaleBend)
+        Get
+            Return _Bends
+        End Get
+    End Property
+    Private ReadOnly Property BendInterface As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
+
+    Public Sub New(ByVal parentIn As NetconScale)
+        Me.New(parentIn, True)
+    End Sub
+    ''' <summary>
+    ''' The schema is looked up under the parent's "BendsScale" child, so parentIn must not be Nothing.
+    ''' With SetDefaults False the values are left for a load that follows at once.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As NetconScale, ByVal SetDefaults As Boolean)
+        _Parent = parentIn
+        _Schema = parentIn.Schema.Children("BendsScale")
+        _Bends = New Core.DataCollection(Of NetconScaleBend)(Me, "Bend")
+        HookChildren()
+    End Sub
+    ''' <summary>
+    ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
+    ''' the values in afterwards through AddChild.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As NetconScale, ByVal itemToClone As NetconBendsScale)
+        _Parent = parentIn
+        _Schema = itemToClone.Schema
+        _Bends = New Core.DataCollection(Of NetconScaleBend)(Me, itemToClone._Bends.Schema)
+        HookChildren()
+    End Sub
+
+    Private Sub HookChildren()
+    End Sub
+
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If Not _IsDisposed AndAlso disposing Then
+            For Each childItem As NetconScaleBend In _Bends
+                childItem.Dispose()
+            Next
+            Bends.Clear()
+            _Bends = Nothing
+            _Parent = Nothing
+        End If
+        ' Set on every call, so a second call does nothing.
+        _IsDisposed = True
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim cloneObject As New NetconBendsScale(DirectCast(parentNode, NetconScale), Me)
+        cloneObject.AddChild(Me)
+        Return cloneObject
+    End Function
+    ''' <summary>
+    ''' Copies every value of dataNode, which must be a NetconBendsScale, into this one; lists are replaced.
+    ''' </summary>
+    Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Dim dataToClone As NetconBendsScale = DirectCast(dataNode, NetconBendsScale)
+        Bends.Clear()
+        For Each childItem As NetconScaleBend In dataToClone._Bends
+            _Bends.Add(DirectCast(childItem.Merge(Me), NetconScaleBend))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads from the child elements of sourceNode. An absent element leaves its value as it is;
+    ''' lists are rebuilt from the elements found.
+    ''' </summary>
+    Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        Bends.Clear()
+        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("Bend")
+            Dim childItem As New NetconScaleBend(Me, False)
+            childItem.WriteXml(childNode)
+            _Bends.Add(childItem)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Writes the BendsScale element, or nothing when its schema is not permitted. An empty value is
+    ''' written as a self-closing element.
+    ''' </summary>
+    Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+        If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
+        writer.WriteLine("<BendsScale>")
+        For Each childItem As NetconScaleBend In _Bends
+            childItem.WriteText(writer)
+        Next
+        writer.WriteLine("</BendsScale>")
+    End Sub
+
+    ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Bends.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
+    End Sub
+End Class
+End Namespace
