@@ -136,7 +136,7 @@ Namespace SummaryResultsTables
         ''' <param name="list"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Overrides Function GetRowDefinitions(ByVal list As List(Of ModelResults), ByVal identifier As String, ByVal selectedAnalysisSet As AnalysisSet, ByVal demandSetKey As String) As List(Of NetworkElementDefinition)
+        Protected Overrides Function GetRowDefinitions(ByVal list As List(Of ModelResults), ByVal identifier As String, ByVal selectedAnalysisSet As Framework.SummaryResults.AnalysisSet, ByVal demandSetKey As String) As List(Of NetworkElementDefinition)
             Dim dictRows As New Dictionary(Of String, NetworkElementDefinition)
             For Each analysisSetDemandSetModelResults In list
 

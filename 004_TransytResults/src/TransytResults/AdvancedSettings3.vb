@@ -58,7 +58,7 @@ Namespace TransytResults
         Private WithEvents _CycleTimeControllerStream As MetaString
         Private WithEvents _CycleTime As IntNode
         Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
         ''' <summary>
         ''' Returns Nothing once Dispose has run, because Dispose clears the field.
@@ -271,7 +271,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)> _
-        Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -327,7 +327,7 @@ Namespace TransytResults
             _CycleTimeControllerStream = New MetaString(Me, "CycleTimeControllerStream")
             _CycleTime = New IntNode(Me, "CycleTime")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             ' Only the 25 value children receive defaults. AnalysisSetDataGroup and
             ' DemandSetDataGroup are left as their constructors create them, whatever SetDefaults
@@ -398,7 +398,7 @@ Namespace TransytResults
             _CycleTimeControllerStream = New MetaString(Me, itemToClone._CycleTimeControllerStream.Schema)
             _CycleTime = New IntNode(Me, itemToClone._CycleTime.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         End Sub
 
 #End Region 'Constructors

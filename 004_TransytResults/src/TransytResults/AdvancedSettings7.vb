@@ -352,12 +352,12 @@ Namespace TransytResults
         ''' Gets the demand set data group.
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
             Get
                 Return [_DemandSetDataGroup]
             End Get
         End Property
-        Private WithEvents [_DemandSetDataGroup] As DemandSetNode
+        Private WithEvents [_DemandSetDataGroup] As DataTypes.DemandSetNode
 
 #End Region ' Properties
 
@@ -414,7 +414,7 @@ Namespace TransytResults
             _CycleTimeControllerStream = New MetaString(Me, "CycleTimeControllerStream")
             _CycleTime = New IntNode(Me, "CycleTime")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             ' With SetDefaults False, each child keeps whatever its own constructor set.
             ' AnalysisSetDataGroup and DemandSetDataGroup are never passed to ApplyDefaults, even
@@ -492,7 +492,7 @@ Namespace TransytResults
             _CycleTimeControllerStream = New MetaString(Me, itemToClone.[_CycleTimeControllerStream].Schema)
             _CycleTime = New IntNode(Me, itemToClone.[_CycleTime].Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone.[_AnalysisSetDataGroup].Schema)
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone.[_DemandSetDataGroup].Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone.[_DemandSetDataGroup].Schema)
 
         End Sub
 

@@ -54,7 +54,7 @@ Implements IAdvancedOptions
     Private WithEvents _CycleTimeControllerStream As Framework.DataModel.Types.MetaString
     Private WithEvents _CycleTime As IntNode
     Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
     ''' <summary>
     ''' Set to True by any call to Dispose(Boolean). Once it is True, later calls skip the release
@@ -275,7 +275,7 @@ Implements IAdvancedOptions
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
         Get
             Return _DemandSetDataGroup
         End Get
@@ -330,7 +330,7 @@ Implements IAdvancedOptions
         _CycleTimeControllerStream = New Framework.DataModel.Types.MetaString(Me, "CycleTimeControllerStream")
         _CycleTime = New IntNode(Me, "CycleTime")
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         ' ------------------------------------------------------------------------------------------------------------------
         If SetDefaults Then
             ' Defaults go to 25 of the 27 nodes. AnalysisSetDataGroup and DemandSetDataGroup are
@@ -406,7 +406,7 @@ Implements IAdvancedOptions
         _CycleTimeControllerStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._CycleTimeControllerStream.Schema)
         _CycleTime = New IntNode(Me, itemToClone._CycleTime.Schema)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         ' ------------------------------------------------------------------------------------------------------------------
 
     End Sub

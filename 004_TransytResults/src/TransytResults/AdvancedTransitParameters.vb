@@ -178,7 +178,7 @@ Public Class AdvancedTransitParameters
             Return _AnalysisSetDataGroup
         End Get
     End Property
-    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
         Get
             Return _DemandSetDataGroup
         End Get
@@ -217,7 +217,7 @@ Public Class AdvancedTransitParameters
     Private WithEvents _CycleTimeControllerStream As Framework.DataModel.Types.MetaString
     Private WithEvents _CycleTime As IntNode
     Private WithEvents _AnalysisSetDataGroup As SimpleDataItem
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
     ''' <summary>
     ''' Same as passing SetDefaults True, so every defaulted field starts from its schema default.
@@ -263,7 +263,7 @@ Public Class AdvancedTransitParameters
         _CycleTimeControllerStream = New Framework.DataModel.Types.MetaString(Me, "CycleTimeControllerStream")
         _CycleTime = New IntNode(Me, "CycleTime")
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
         ' When SetDefaults is False, the children keep whatever state their own constructors give
         ' them. ApplyDefaults is never called for AnalysisSetDataGroup or DemandSetDataGroup, even
@@ -337,7 +337,7 @@ Public Class AdvancedTransitParameters
         _CycleTimeControllerStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._CycleTimeControllerStream.Schema)
         _CycleTime = New IntNode(Me, itemToClone._CycleTime.Schema)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
     Private m_IsDisposed As Boolean

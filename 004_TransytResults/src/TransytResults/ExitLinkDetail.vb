@@ -58,7 +58,7 @@ Namespace TransytResults
             _ProfileType = New ProfileTypeSetting(Me, "ProfileType")
             _Flowss = New TimeSegmentCollection(Of FlowEntry)(Me, "Flows")
             _Advanced = New AdvancedSettings8(Me, SetDefaults)
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
             If SetDefaults Then
                 _Flowss.Add(New FlowEntry(Me, SetDefaults))
                 DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
@@ -80,7 +80,7 @@ Namespace TransytResults
             _Flowss = New TimeSegmentCollection(Of FlowEntry)(Me, itemToClone._Flowss.Schema)
             _Advanced = New AdvancedSettings8(Me, itemToClone._Advanced)
 
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         End Sub
 
         Private _IsDisposed As Boolean
@@ -252,9 +252,9 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get

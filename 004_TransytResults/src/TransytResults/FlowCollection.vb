@@ -48,7 +48,7 @@ Namespace TransytResults
         Private WithEvents _TotalFlowPCU As FlowPcuNode
         Private WithEvents _TotalFlowVeh As FlowNode
         Private WithEvents _PCUFactor As DoubleField
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
         ''' <summary>
         ''' Creates the item with schema defaults applied, the same as passing SetDefaults = True.
@@ -88,7 +88,7 @@ Namespace TransytResults
             _PCUFactor = New DoubleField(Me, "PCUFactor")
 
             'add DemandSetDataGroup attribute to the item
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             ' Passing False leaves every field as its constructor made it.
             If SetDefaults Then
@@ -130,7 +130,7 @@ Namespace TransytResults
             _PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
 
             'add DemandSetDataGroup attribute to the item
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         End Sub
 
 
@@ -359,7 +359,7 @@ Namespace TransytResults
 
         'demand set name and the time segment for each origin and destination 
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get

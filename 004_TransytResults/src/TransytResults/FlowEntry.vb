@@ -64,7 +64,7 @@ Namespace TransytResults
             _TotalFlowPCU = New FlowPcuNode(Me, "TotalFlowPCU")
             _TotalFlowVeh = New FlowNode(Me, "TotalFlowVeh")
             _PCUFactor = New DoubleField(Me, "PCUFactor")
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             If SetDefaults Then
                 DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
@@ -88,7 +88,7 @@ Namespace TransytResults
             _TotalFlowPCU = New FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
             _TotalFlowVeh = New FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
             _PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         End Sub
 
         Private _IsDisposed As Boolean
@@ -288,9 +288,9 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get

@@ -39,7 +39,7 @@ Namespace TransytResults
             Me._TotalFlowPCU = New FlowPcuNode(Me, "TotalFlowPCU")
             Me._TotalFlowVeh = New FlowNode(Me, "TotalFlowVeh")
             Me._PCUFactor = New DoubleField(Me, "PCUFactor")
-            Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
             ' Defaults go to the five scalar fields only. DemandSetDataGroup is created but gets
             ' no defaults here.
             If SetDefaults Then
@@ -63,7 +63,7 @@ Namespace TransytResults
             Me._TotalFlowPCU = New FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
             Me._TotalFlowVeh = New FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
             Me._PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
-            Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         End Sub
 #End Region
 #Region " Properties not used in serialisation"
@@ -146,9 +146,9 @@ Namespace TransytResults
         End Property
 #End Region
 #Region "member variable DemandSetNode DemandSetDataGroup"
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
             Get
                 Return Me._DemandSetDataGroup
             End Get

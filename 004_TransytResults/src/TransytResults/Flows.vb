@@ -73,9 +73,9 @@ Namespace TransytResults
 			End Get
 		End Property
 
-		Private WithEvents _DemandSetDataGroup As DemandSetNode
+		Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+		Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
 			Get
 				Return (Me._DemandSetDataGroup)
 			End Get
@@ -96,7 +96,7 @@ Namespace TransytResults
 			Me._ProfileType = New ProfileTypeSetting(Me, "ProfileType")
 			Me._Flowss = New TimeSegmentCollection(Of TimeSegmentFlow)(Me, "Flows")
 			Me._Advanced = New AdvancedSettings6(Me, SetDefaults)
-			Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 			' With SetDefaults False the flow list starts empty and no defaults are applied, so a
 			' caller loading from XML does not get an extra default segment.
 			If SetDefaults Then
@@ -116,7 +116,7 @@ Namespace TransytResults
 			Me._Advanced = New AdvancedSettings6(Me, itemToClone._Advanced)
 			' These copies get only schemas here; values come from AddChild, which Merge calls
 			' next.
-			Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 		End Sub
 
 		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
@@ -332,9 +332,9 @@ Namespace TransytResults
 				Return (Me._PCUFactor)
 			End Get
 		End Property
-		Private WithEvents _DemandSetDataGroup As DemandSetNode
+		Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+		Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
 			Get
 				Return (Me._DemandSetDataGroup)
 			End Get
@@ -357,7 +357,7 @@ Namespace TransytResults
 			Me._TotalFlowPCU = New FlowPcuNode(Me, "TotalFlowPCU")
 			Me._TotalFlowVeh = New FlowNode(Me, "TotalFlowVeh")
 			Me._PCUFactor = New DoubleField(Me, "PCUFactor")
-			Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
 			' The demand set gets no defaults here, whatever the value of SetDefaults.
 			If SetDefaults Then
@@ -379,7 +379,7 @@ Namespace TransytResults
 			Me._TotalFlowPCU = New FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
 			Me._TotalFlowVeh = New FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
 			Me._PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
-			Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 		End Sub
 
 		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed

@@ -39,7 +39,7 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkSourcesSource,
     Me._TotalFlowPCU = New FlowPcuNode(Me, "TotalFlowPCU")
     Me._TotalFlowVeh = New FlowNode(Me, "TotalFlowVeh")
     Me._PCUFactor = New DoubleField(Me, "PCUFactor")
-    Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+    Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
     ' Only the five value fields get schema defaults; DemandSetDataGroup is left out.
     If SetDefaults Then
         DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
@@ -65,7 +65,7 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkSourcesSource,
     Me._TotalFlowPCU = New FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
     Me._TotalFlowVeh = New FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
     Me._PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
-    Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+    Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 End Sub
 
 ' Implementation of Core.IHierarchyNode
@@ -157,10 +157,10 @@ Public ReadOnly Property PCUFactor() As DoubleField Implements IFlowInput.PCUFac
 End Property
 
 
-Private WithEvents _DemandSetDataGroup As DemandSetNode
+Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
 <CollectionItem(True, False)> _
-Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
     Get
         Return Me._DemandSetDataGroup
     End Get

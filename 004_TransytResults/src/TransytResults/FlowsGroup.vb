@@ -72,7 +72,7 @@ Public Class FlowsGroup
         _TotalFlowPCU = New FlowPcuNode(Me, "TotalFlowPCU")
         _TotalFlowVeh = New FlowNode(Me, "TotalFlowVeh")
         _PCUFactor = New DoubleField(Me, "PCUFactor")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
         ' Defaults go only to the five scalar fields, and the demand set group is built without
         ' them. Pass False when values will be loaded or copied straight after.
@@ -97,7 +97,7 @@ Public Class FlowsGroup
         _TotalFlowPCU = New FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
         _TotalFlowVeh = New FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
         _PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
     'Dispose Members
@@ -304,9 +304,9 @@ Public Class FlowsGroup
         End Get
     End Property
     '(Generated) Demand Set Group   ----------------------------
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
     <CollectionItem(True, False)> _
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
         Get
             Return Me._DemandSetDataGroup
         End Get

@@ -22,7 +22,7 @@ Namespace TransytResults
         ReadOnly Property BusFlowVeh As FlowNode
         ReadOnly Property TramFlowPCU As FlowPcuNode
         ReadOnly Property TramFlowVeh As FlowNode
-        ReadOnly Property DemandSetDataGroup As DemandSetNode
+        ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
 
     End Interface
 

@@ -71,8 +71,8 @@ Public Class LinkFlowSet2
       End Get 
     End Property
 
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
-    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
+    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
       Get 
         Return _DemandSetDataGroup
       End Get 
@@ -91,7 +91,7 @@ Public Class LinkFlowSet2
       _ProfileType = New ProfileTypeSetting(Me, "ProfileType")
       _Flowss = New TimeSegmentCollection(Of TimeSegmentFlow2)(Me, "Flows")
       _Advanced = New DetectorSettings(Me, SetDefaults)
-      _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+      _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
       ' With defaults the set starts with exactly one time segment flow. Without them Flowss stays
       ' empty, as the XML loader expects.
       If SetDefaults Then
@@ -115,7 +115,7 @@ Public Class LinkFlowSet2
          _ProfileType = New ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
          _Flowss = New TimeSegmentCollection(Of TimeSegmentFlow2)(Me, itemToClone._Flowss.Schema)
          _Advanced = New DetectorSettings(Me, itemToClone._Advanced)
-         _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
     Private _IsDisposed As Boolean

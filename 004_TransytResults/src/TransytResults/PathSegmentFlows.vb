@@ -84,9 +84,9 @@ Public Class PathSegmentFlows
       Return _PCUFactor
     End Get
   End Property
-  Private WithEvents _DemandSetDataGroup As DemandSetNode
+  Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
   <CollectionItem(True, False)>
-  Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+  Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
     Get
       Return _DemandSetDataGroup
     End Get
@@ -103,7 +103,7 @@ Public Class PathSegmentFlows
     _TotalFlowPCU = new FlowPcuNode(Me, "TotalFlowPCU")
     _TotalFlowVeh = new FlowNode(Me, "TotalFlowVeh")
     _PCUFactor = new DoubleField(Me, "PCUFactor")
-    _DemandSetDataGroup = new DemandSetNode(Me, "DemandSetDataGroup")
+    _DemandSetDataGroup = new DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
     ' Only the five field values receive defaults. The demand set group is left as constructed.
     If SetDefaults Then
       Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
@@ -125,7 +125,7 @@ Public Class PathSegmentFlows
     _TotalFlowPCU = new FlowPcuNode(Me,itemToClone._TotalFlowPCU.Schema)
     _TotalFlowVeh = new FlowNode(Me,itemToClone._TotalFlowVeh.Schema)
     _PCUFactor = new DoubleField(Me,itemToClone._PCUFactor.Schema)
-    _DemandSetDataGroup = new DemandSetNode(Me,itemToClone._DemandSetDataGroup.Schema)
+    _DemandSetDataGroup = new DataTypes.DemandSetNode(Me,itemToClone._DemandSetDataGroup.Schema)
   End Sub
   Private disposedValue As Boolean
   Public ReadOnly Property IsDisposed As Boolean Implements IModelObject.IsDisposed

@@ -173,9 +173,9 @@ Public Class SourceItem
             Return _AnalysisSetDataGroup
         End Get
     End Property
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup As DemandSetNode Implements TRANSYTDataModel.TRANSYTData.ILinkSource.DemandSetDataGroup
+    Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode Implements TRANSYTDataModel.TRANSYTData.ILinkSource.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -230,7 +230,7 @@ Public Class SourceItem
         _ProfileType = New ProfileTypeSetting(Me, "ProfileType")
         _Flowss = New TimeSegmentCollection(Of FlowsGroup)(Me, "Flows")
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         ' Netcon is given SetDefaults itself rather than having ApplyDefaults called on it below,
         ' so it decides its own defaults.
         _Netcon = New NetconGroup(Me, SetDefaults)
@@ -288,7 +288,7 @@ Public Class SourceItem
         _ProfileType = New ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
         _Flowss = New TimeSegmentCollection(Of FlowsGroup)(Me, itemToClone._Flowss.Schema)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         _Netcon = New NetconGroup(Me, itemToClone._Netcon)
 
     End Sub

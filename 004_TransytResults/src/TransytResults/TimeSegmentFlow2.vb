@@ -86,8 +86,8 @@ Public Class TimeSegmentFlow2
       End Get 
     End Property
 
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
-    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
+    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
       Get 
         Return _DemandSetDataGroup
       End Get 
@@ -108,7 +108,7 @@ Public Class TimeSegmentFlow2
       _TotalFlowPCU = New FlowPcuNode(Me, "TotalFlowPCU")
       _TotalFlowVeh = New FlowNode(Me, "TotalFlowVeh")
       _PCUFactor = New DoubleField(Me, "PCUFactor")
-      _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+      _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
       ' Every field except DemandSetDataGroup gets its defaults. With SetDefaults False, all of
       ' them are left as constructed, as the XML loader expects.
       If SetDefaults Then
@@ -134,7 +134,7 @@ Public Class TimeSegmentFlow2
          _TotalFlowPCU = New FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
          _TotalFlowVeh = New FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
          _PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
-         _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
     Private _IsDisposed As Boolean

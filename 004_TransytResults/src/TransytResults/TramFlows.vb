@@ -83,8 +83,8 @@ Public Class TramFlows
         End Get
     End Property
 
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
-    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
+    <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -106,7 +106,7 @@ Public Class TramFlows
         _FixedFlow = New PcuFlowItem(DirectCast(Me, IModelObject), "FixedFlow")
         _FixedFlowPCU = New FlowPcuNode(DirectCast(Me, IModelObject), "FixedFlowPCU")
         _FixedFlowVeh = New FlowNode(DirectCast(Me, IModelObject), "FixedFlowVeh")
-        _DemandSetDataGroup = New DemandSetNode(DirectCast(Me, IModelObject), "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(DirectCast(Me, IModelObject), "DemandSetDataGroup")
         ' When defaults are applied, every value except the demand set group gets them.
         If SetDefaults = True Then
             DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
@@ -133,7 +133,7 @@ Public Class TramFlows
         _FixedFlow = New PcuFlowItem(DirectCast(Me, IModelObject), itemToClone._FixedFlow.Schema)
         _FixedFlowPCU = New FlowPcuNode(DirectCast(Me, IModelObject), itemToClone._FixedFlowPCU.Schema)
         _FixedFlowVeh = New FlowNode(DirectCast(Me, IModelObject), itemToClone._FixedFlowVeh.Schema)
-        _DemandSetDataGroup = New DemandSetNode(DirectCast(Me, IModelObject), itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(DirectCast(Me, IModelObject), itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
     ''' <summary>

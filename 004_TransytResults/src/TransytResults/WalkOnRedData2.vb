@@ -138,9 +138,9 @@ Public Class WalkOnRedData2
 	End Property
 
 	''' <summary>Demand Set Data</summary>
-	Private WithEvents _DemandSetDataGroup As DemandSetNode
+	Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 	<CollectionItem(True, False)>
-	Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+	Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
 		Get
 			Return _DemandSetDataGroup
 		End Get
@@ -167,7 +167,7 @@ Public Class WalkOnRedData2
 		_PedestrianOver60 = New DoubleField(Me, "PedestrianOver60")
 		_PedestrianImpaired = New DoubleField(Me, "PedestrianImpaired")
 		_Conflicts = New DataCollection(Of ConflictRecord)(Me, "Conflict")
-		_DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+		_DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
 		' With defaults on, the object starts with exactly one conflict record and default values
 		' in the settings below.
@@ -205,7 +205,7 @@ Public Class WalkOnRedData2
 		_PedestrianOver60 = New DoubleField(Me, itemToClone._PedestrianOver60.Schema)
 		_PedestrianImpaired = New DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
 		_Conflicts = New DataCollection(Of ConflictRecord)(Me, itemToClone._Conflicts.Schema)
-		_DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+		_DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
 	End Sub
 

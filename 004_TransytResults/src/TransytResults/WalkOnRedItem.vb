@@ -116,9 +116,9 @@ Namespace TransytResults
                 Return _Conflicts
             End Get
         End Property
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
         <CollectionItem(True, False)> _
-        Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -150,7 +150,7 @@ Namespace TransytResults
             Me._PedestrianOver60 = New DoubleField(Me, "PedestrianOver60")
             Me._PedestrianImpaired = New DoubleField(Me, "PedestrianImpaired")
             Me._Conflicts = New DataCollection(Of ConflictItem4)(Me, "Conflict")
-            Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
             If SetDefaults Then
                 Me._Conflicts.Add(New ConflictItem4(Me, SetDefaults))
                 DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianTrafficDirection)
@@ -186,7 +186,7 @@ Namespace TransytResults
             Me._PedestrianOver60 = New DoubleField(Me, itemToClone._PedestrianOver60.Schema)
             Me._PedestrianImpaired = New DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
             Me._Conflicts = New DataCollection(Of ConflictItem4)(Me, itemToClone._Conflicts.Schema)
-            Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
         End Sub
         Private _isDisposed As Boolean

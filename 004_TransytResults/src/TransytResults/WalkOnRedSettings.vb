@@ -34,7 +34,7 @@ Namespace TransytResults
         Private WithEvents _PedestrianOver60 As DoubleField
         Private WithEvents _PedestrianImpaired As DoubleField
         Private WithEvents _Conflicts As DataCollection(Of Conflict4)
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
         Public ReadOnly Property Parent As EntryLink
             Get
@@ -128,7 +128,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+        <CollectionItem(True, False)> Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -159,7 +159,7 @@ Namespace TransytResults
             Me._PedestrianImpaired = New DoubleField(Me, "PedestrianImpaired")
             Me._Conflicts = New DataCollection(Of Conflict4)(Me, "Conflict")
 
-            Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             ' With defaults, the object starts with exactly one default conflict. Without them,
             ' the conflict list stays empty, ready to be filled by loading or merging.
@@ -199,7 +199,7 @@ Namespace TransytResults
             Me._PedestrianOver60 = New DoubleField(Me, itemToClone._PedestrianOver60.Schema)
             Me._PedestrianImpaired = New DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
             Me._Conflicts = New DataCollection(Of Conflict4)(Me, itemToClone._Conflicts.Schema)
-            Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
             '--- Typical code for cloning data - end
         End Sub
 

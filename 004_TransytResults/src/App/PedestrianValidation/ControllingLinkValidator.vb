@@ -9,7 +9,7 @@ Friend Class ControllingLinkValidator
     ''' All links are checked first, then the traffic streams arm by arm, so issues are added in
     ''' that order.
     ''' </summary>
-    Public Shared Sub ValidateGiveWayControls(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub ValidateGiveWayControls(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
         For Each link As TRANSYTDataModel.TRANSYTData.Link In dataFile.TransytData.Network.Links.Links
             CheckLink(issues, dataFile, link)
         Next
@@ -23,7 +23,7 @@ Friend Class ControllingLinkValidator
     ''' Only give-way links are checked. The link's own ID is passed so a conflict pointing back at
     ''' this link can be caught. The traffic stream ID is Nothing because this is a link.
     ''' </summary>
-    Private Shared Sub CheckLink(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.Link)
+    Private Shared Sub CheckLink(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.Link)
         If link.IsGiveWay.Value Then
             Dim linkGiveWayData As TRANSYTDataModel.TRANSYTData.LinkGiveWayData = link.GiveWayData
             Dim str As String = String.Format(Localisation.Translator.Translate("Link {0}"), link.UniqueID.Value)
@@ -36,7 +36,7 @@ Friend Class ControllingLinkValidator
     ''' Conflicts are held per movement or once for all traffic, depending on OpposedTraffic. The
     ''' own link ID is Nothing so only the traffic stream self-reference test applies.
     ''' </summary>
-    Private Shared Sub CheckTrafficStream(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream)
+    Private Shared Sub CheckTrafficStream(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream)
         If trafficStream.IsGiveWay.Value Then
             Dim giveWayData As TRANSYTDataModel.TRANSYTData.TrafficStreamGiveWayData = trafficStream.GiveWayData
             Dim str As String = String.Format(Localisation.Translator.Translate("Traffic Stream {0}"), trafficStream.DisplayID.ToString)
@@ -63,7 +63,7 @@ Friend Class ControllingLinkValidator
     ''' Callers pass exactly one of ownLinkID and ownTrafficStreamID; the other is Nothing. Each
     ''' self-reference test is skipped when its own ID is Nothing.
     ''' </summary>
-    Private Shared Sub CheckConflict(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal conflict As TransytResults.IConflict, ByVal description As String, ByVal ownLinkID As String, ByVal ownTrafficStreamID As App.TransytHelpers.ArmTrafficStreamId)
+    Private Shared Sub CheckConflict(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal conflict As TransytResults.IConflict, ByVal description As String, ByVal ownLinkID As String, ByVal ownTrafficStreamID As App.TransytHelpers.ArmTrafficStreamId)
         Select Case conflict.ControllingType.Value
             Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
                 Dim controllingLinkID As String = conflict.ControllingLink.Value

@@ -6,14 +6,14 @@ Namespace App.PedestrianValidation
 ''' the same cycle time.
 ''' </summary>
 Friend Class DownstreamValidator
-    Public Shared Sub CheckDownstreamTrafficStreams(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub CheckDownstreamTrafficStreams(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
         For Each arm As TRANSYTDataModel.TRANSYTData.Arm In dataFile.TransytData.Network.Arms.Arms
             For Each trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream In arm.TrafficStreams.TrafficStreams
                 CheckTrafficStream(issues, dataFile, trafficStream)
             Next trafficStream
         Next arm
     End Sub
-    Private Shared Sub CheckTrafficStream(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream)
+    Private Shared Sub CheckTrafficStream(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream)
         If trafficStream.IsGiveWay.Value Then
             Dim trafficStreamGiveWayData As TRANSYTDataModel.TRANSYTData.TrafficStreamGiveWayData = trafficStream.GiveWayData
             ' Streams that give way to all traffic have no per-movement destinations and are not

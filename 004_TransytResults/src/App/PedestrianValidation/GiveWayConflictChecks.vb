@@ -10,7 +10,7 @@ Friend Class GiveWayConflictChecks
     ''' <summary>
     ''' Links are checked before traffic streams, so link issues come first in the collector.
     ''' </summary>
-    Public Shared Sub ValidateAllConflicts(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub ValidateAllConflicts(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
         For Each link In dataFile.TransytData.Network.Links.Links
             ValidateLinkConflicts(issues, dataFile, link)
         Next
@@ -21,7 +21,7 @@ Friend Class GiveWayConflictChecks
         Next
     End Sub
 
-    Private Shared Sub ValidateLinkConflicts(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.Link)
+    Private Shared Sub ValidateLinkConflicts(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.Link)
         ' Only give-way links with UseRR67 set are checked. Any other link adds no issue.
         If link.IsGiveWay.Value AndAlso link.GiveWayData.UseRR67.Value Then
             ' Keyed on the resolved controlling object, so conflicts that reach the same stopline
@@ -91,7 +91,7 @@ Friend Class GiveWayConflictChecks
     ''' Applies the same rule as ValidateLinkConflicts to a traffic stream's conflicts.
     ''' OpposedTraffic decides whether these are held per movement or for all traffic together.
     ''' </summary>
-    Private Shared Sub ValidateTrafficStreamConflicts(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream)
+    Private Shared Sub ValidateTrafficStreamConflicts(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream)
         If trafficStream.IsGiveWay.Value AndAlso trafficStream.GiveWayData.UseRR67.Value Then
             Dim MapObjectToListOfConflicts = New Dictionary(Of Object, List(Of TransytResults.IConflict))()
             Select Case trafficStream.GiveWayData.OpposedTraffic.Value

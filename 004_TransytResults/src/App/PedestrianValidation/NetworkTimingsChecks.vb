@@ -9,7 +9,7 @@ Namespace App.PedestrianValidation
     ''' </summary>
     Friend Class NetworkTimingsChecks
 #Region "Shared Functions"
-        Public Shared Sub ReportNetworkTimings(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt)
+        Public Shared Sub ReportNetworkTimings(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt)
             ' MSG-4001 Network Timings - Total Modelled Period
             Dim modelledTimePeriod As IntNode = dataFileTransyt.TransytData.Network.NetworkOptions.NetworkTimings.ModelledTimePeriod
             ' Only the schema maximum is enforced, strictly greater, so the maximum itself passes.

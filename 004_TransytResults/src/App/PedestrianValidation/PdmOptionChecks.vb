@@ -7,7 +7,7 @@ Friend Class PdmOptionChecks
     ''' disagree, in either direction. When they agree, nothing is added. Both warnings are attached
     ''' to TrafficOptions.
     ''' </summary>
-    Public Shared Sub ValidatePdmOptions(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub ValidatePdmOptions(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
         If dataFile.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value And Not AppGlobals.GlobalSettings.settings.EnableChileanPdmOption Then
             issues.AddIssue(dataFile, ValidationResults.ViewMode.Warning, String.Format(Localisation.Translator.Translate("Traffic Model"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("Triangular PDM option is enabled for this file but Triangular PDM user preference is not set"), New Object(-1) {}), "", dataFile.TransytData.Network.NetworkOptions.TrafficOptions)
         End If

@@ -2,7 +2,7 @@ Namespace App.PedestrianValidation
 
 Friend Class PedestrianCrossingConnectorChecks
 
-    Public Shared Sub ValidateCrossingConnectors(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub ValidateCrossingConnectors(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
         For Each pcc In dataFile.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
             ValidateConnector(issues, dataFile, pcc)
         Next
@@ -12,7 +12,7 @@ Friend Class PedestrianCrossingConnectorChecks
     ''' Each end of the connector must resolve to a pedestrian crossing side, and the two ends must
     ''' belong to different crossings.
     ''' </summary>
-    Private Shared Sub ValidateConnector(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal connector As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)
+    Private Shared Sub ValidateConnector(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal connector As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)
         Dim pedestrianCrossingSide1 = dataFile.TransytData.Network.method_26(New App.TransytHelpers.PedestrianSideId(connector.PedestrianCrossing1.Value))
         Dim pedestrianCrossingSide2 = dataFile.TransytData.Network.method_26(New App.TransytHelpers.PedestrianSideId(connector.PedestrianCrossing2.Value))
 

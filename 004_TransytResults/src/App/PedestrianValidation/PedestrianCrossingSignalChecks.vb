@@ -2,7 +2,7 @@ Namespace App.PedestrianValidation
 
 Partial Friend Class PedestrianCrossingSignalChecks
 
-    Public Shared Sub ValidateCrossingSignals(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
+    Public Shared Sub ValidateCrossingSignals(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
         Dim controllerStream = dataFile.TransytData.Network.method_4(crossing.Signals.ControllerStream.Value)
 
         ' With no controller stream, only smethod_1 runs and neither phase is looked up.

@@ -12,7 +12,7 @@ Namespace App.PedestrianValidation
         ''' Classic mode gives an error for more than one time segment and one warning if any
         ''' initial queue is positive. Improved has no checks. Any other value throws.
         ''' </summary>
-        Public Shared Sub ReportRandomDelayMode(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt)
+        Public Shared Sub ReportRandomDelayMode(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt)
 
             ' MSG-ML-36 - RANDOM_DELAY_MODE
 

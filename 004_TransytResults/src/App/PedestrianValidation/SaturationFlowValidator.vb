@@ -12,7 +12,7 @@ Friend Class SaturationFlowValidator
     ''' Unlike the controlling-link checks, an unknown OpposedTraffic value is skipped silently
     ''' rather than throwing.
     ''' </summary>
-    Public Shared Sub CheckSaturationFlows(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub CheckSaturationFlows(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
         For Each link As TRANSYTDataModel.TRANSYTData.Link In dataFile.TransytData.Network.Links.Links
             CheckLink(issues, dataFile, link, link.GiveWayData)
         Next
@@ -29,7 +29,7 @@ Friend Class SaturationFlowValidator
             Next trafficStream
         Next arm
     End Sub
-    Private Shared Sub CheckMovement(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal movement As TRANSYTDataModel.TRANSYTData.Movement)
+    Private Shared Sub CheckMovement(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal movement As TRANSYTDataModel.TRANSYTData.Movement)
         If trafficStream.IsGiveWay.Value Then
             ' The zero-flow warning is skipped when UseRR67 is set. The Conflicts.Count > 0 test
             ' also guards Conflicts.First, which throws on an empty sequence.
@@ -83,7 +83,7 @@ Friend Class SaturationFlowValidator
     ''' <summary>
     ''' Same rules as CheckMovement, applied to the single all-traffic record.
     ''' </summary>
-    Private Shared Sub CheckAllMovements(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal allMovementsData As AllMovements)
+    Private Shared Sub CheckAllMovements(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal allMovementsData As AllMovements)
         If trafficStream.IsGiveWay.Value Then
             ' Not binds tighter than And, so this reads (Not UseRR67) And zero flow And has
             ' conflicts. The count test keeps Conflicts.First from running on an empty list.
@@ -121,7 +121,7 @@ Friend Class SaturationFlowValidator
     ''' Same rules as for traffic streams. The signal-controlled test reads the parent of
     ''' linkGiveWayData.
     ''' </summary>
-    Private Shared Sub CheckLink(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.Link, ByVal linkGiveWayData As TRANSYTDataModel.TRANSYTData.LinkGiveWayData)
+    Private Shared Sub CheckLink(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.Link, ByVal linkGiveWayData As TRANSYTDataModel.TRANSYTData.LinkGiveWayData)
         If link.IsGiveWay.Value Then
             If (Not linkGiveWayData.UseRR67.Value AndAlso linkGiveWayData.MaxFlowAtGiveWay.Value.hour = 0) And linkGiveWayData.Conflicts.Count > 0 Then
                 issues.AddIssue(dataFile, ValidationResults.ViewMode.Warning, String.Format(Localisation.Translator.Translate("Give-Way Data"), New Object() {}), String.Format(Localisation.Translator.Translate("Link {0}: Opposed Saturation Flow is set to 0 this means no flow can leave while the Link is giving way."), CObj(link.UniqueID.Value)), "", linkGiveWayData)

@@ -7,7 +7,7 @@ Friend Class SimulationModeChecks
     ''' data set. Errors then follow for each give-way traffic stream that uses a feature simulation
     ''' cannot model.
     ''' </summary>
-    Public Shared Sub ValidateSimulationMode(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub ValidateSimulationMode(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
         If dataFile.UseEntryLaneSimulation() Then
             issues.AddIssue(dataFile, ValidationResults.ViewMode.Warning, "Simulation", String.Format(Localisation.Translator.Translate("This analysis set uses Simulation mode.  This is provided as an investigative tool and the user should apply judgement when interpreting the results."), New Object(-1) {}), "", dataFile.AnalysisSetManager.CurrentDataSet)
 

@@ -9,7 +9,7 @@ Friend Class TrafficModelChecks
     ''' Every message from each connector that exists becomes its own error on the traffic model's
     ''' parent. Aimsun and Vissim can both report in one run.
     ''' </summary>
-    Public Shared Sub ReportTrafficModelConnectors(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub ReportTrafficModelConnectors(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt)
 
         Dim trafficmodel As MetaEnumerationTrafficModel = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel
 

@@ -10,7 +10,7 @@ Friend Class TrafficOptionsChecks
     ''' Everything here is Information only, so none of it blocks a run. 100 means a factor is
     ''' unscaled.
     ''' </summary>
-    Public Shared Sub ReportTrafficOptions(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Shared Sub ReportTrafficOptions(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt)
 
         Dim vehicleScaling As TrafficOptions2 = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions
 

@@ -9,7 +9,7 @@ Namespace App.TrafficStreamValidation
         ''' No rule returns early, so a field that matches several rules gets every change, in
         ''' order, on the same state object.
         ''' </summary>
-        Public Shared Function ApplyAssignmentChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, assignmentMatrix As TRANSYTDataModel.TRANSYTData.AssignmentMatrix, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Public Shared Function ApplyAssignmentChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, assignmentMatrix As TRANSYTDataModel.TRANSYTData.AssignmentMatrix, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             Dim normalFlows As TRANSYTDataModel.TRANSYTData.AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows = TryCast(item.Parent, TRANSYTDataModel.TRANSYTData.AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
             If normalFlows IsNot Nothing Then
                 ' Only the flow of time segment 0 is marked intermediate. Other segments keep

@@ -9,7 +9,7 @@ Namespace App.TrafficStreamValidation
         ''' Rules run in order on the same state. A matching signal phase returns early, which skips
         ''' the phase delay, intergreen and interstage rules.
         ''' </summary>
-        Public Shared Function ApplyControllerStreamChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Public Shared Function ApplyControllerStreamChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             ' Cycle time is a direct input only when its source is Manual.
             If item.Equals(controllerStream.CycleTime) AndAlso controllerStream.CycleTimeSource.Value <> BendContracts.CycleTimeSetting.CycleTimeSource.Manual Then
                 displayState.MarkIntermediate()
@@ -124,7 +124,7 @@ Namespace App.TrafficStreamValidation
         ''' Phase rules for amber, starting red-with-amber, blackout and controller minimum green
         ''' times.
         ''' </summary>
-        Private Shared Function ApplySignalPhaseChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Private Shared Function ApplySignalPhaseChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             If item.Equals(signalPhase.AmberTime) Then
                 ' Amber is hidden only when both clearance-and-amber mode and the end-of-green
                 ' amber display are off. Pedestrian phases hide it regardless.

@@ -5,7 +5,7 @@ Namespace App.TrafficStreamValidation
         ''' Applies the crossing rules first. Items under a Side then go to their own rule set. The
         ''' Side lookup returns, so an item that has a Side never reaches the conflict rules.
         ''' </summary>
-        Public Shared Function ApplyPedestrianCrossingChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, pedestrianCrossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Public Shared Function ApplyPedestrianCrossingChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, pedestrianCrossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             ' The second phase is hidden while Phase2Enabled is off.
             If item.Equals(pedestrianCrossing.Signals.Phase2) AndAlso Not pedestrianCrossing.Signals.Phase2Enabled.Value Then
                 displayState.HideAndWarn()
@@ -37,7 +37,7 @@ Namespace App.TrafficStreamValidation
         ''' Side modelling rules. Several fields are hidden in every case, and the rest follow their
         ''' own enabling flag.
         ''' </summary>
-        Private Shared Function ApplySideModellingChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, sideModelling As TRANSYTDataModel.TRANSYTData.SideModelling, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Private Shared Function ApplySideModellingChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, sideModelling As TRANSYTDataModel.TRANSYTData.SideModelling, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             If item.Equals(sideModelling.TrafficModel) Then
                 displayState.HideAndWarn()
             End If
@@ -79,7 +79,7 @@ Namespace App.TrafficStreamValidation
         ''' <summary>
         ''' Conflict rules. Only the controlling field that matches ControllingType stays shown.
         ''' </summary>
-        Private Shared Function ApplyConflictChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, conflict As TRANSYTDataModel.TRANSYTData.ConflictsConflict, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Private Shared Function ApplyConflictChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, conflict As TRANSYTDataModel.TRANSYTData.ConflictsConflict, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             If item.Equals(conflict.ControllingLink) AndAlso conflict.ControllingType.Value <> TransytResults.ControllingTypeSetting.ControllingType.LinkShare Then
                 displayState.HideAndWarn()
             End If
@@ -97,7 +97,7 @@ Namespace App.TrafficStreamValidation
         ''' <summary>
         ''' Connector cruise fields follow the same time-or-speed rule as the crossing itself.
         ''' </summary>
-        Public Shared Function ApplyPedestrianConnectorChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, pedestrianCrossingConnector As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Public Shared Function ApplyPedestrianConnectorChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, pedestrianCrossingConnector As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             If item.Equals(pedestrianCrossingConnector.CruiseTime) AndAlso dataFile.TransytData.Network.NetworkOptions.TrafficOptions.CruiseTimesOrSpeeds.Value = TransytResults.CruiseModeSetting.CruiseMode.Speeds Then
                 displayState.MarkIntermediate()
             End If
@@ -111,7 +111,7 @@ Namespace App.TrafficStreamValidation
         ''' Side results: the listed queue, blocking, stop and advanced results are hidden in every
         ''' case.
         ''' </summary>
-        Private Shared Function ApplySideResultsChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, sideResults As TRANSYTDataModel.TRANSYTData.SideResults, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Private Shared Function ApplySideResultsChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, sideResults As TRANSYTDataModel.TRANSYTData.SideResults, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             If item.Equals(sideResults.Advanced.MaxEndOfGreenQueueEoTS) Or item.Equals(sideResults.Advanced.MaxEndOfRedQueueEoTS) Or item.Equals(sideResults.QueuesAndBlocking.InitialQueue) Or item.Equals(sideResults.QueuesAndBlocking.MaxEndOfGreenQueue) Or item.Equals(sideResults.QueuesAndBlocking.MaxEndOfRedQueue) Or item.Equals(sideResults.QueuesAndBlocking.WastedTimeBlockingBack) Or item.Equals(sideResults.QueuesAndBlocking.WastedTimeStarvation) Or item.Equals(sideResults.QueuesAndBlocking.WastedTimeTotal) Or item.Equals(sideResults.QueuesAndBlocking.EstimatedBlocking) Or item.Equals(sideResults.StopsAndDelays.MeanStopsPerPCU) Or item.Equals(sideResults.StopsAndDelays.UniformStops) Or item.Equals(sideResults.StopsAndDelays.RandomStops) Or item.Equals(sideResults.StopsAndDelays.TotalStops) Or item.Equals(sideResults.StopsAndDelays.UnweightedCostOfStops) Or item.Equals(sideResults.StopsAndDelays.SignalledLoS) Or item.Equals(sideResults.StopsAndDelays.WeightedCostOfStops) Then
                 displayState.HideAndWarn()
             End If

@@ -19,7 +19,7 @@ Namespace App.TrafficStreamValidation
         ''' several of them. HillClimbIncrements, for example, can be unavailable, intermediate and
         ''' hidden at once. The same instance that was passed in is returned.
         ''' </summary>
-        Shared Function ApplyOptionChangeImpact(dataFile As TRANSYT.DataFileNS.DataFileTransyt, options As NetworkOptions2, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
+        Shared Function ApplyOptionChangeImpact(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, options As NetworkOptions2, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
             If field.Equals(options.SignalsOptions.Advanced.TxCPlatoonThreshold) AndAlso Not GlobalSettings.settings.ShowTxValues Then display.HideAndWarn()
 
             If field.Equals(options.OptimisationOptions.Advanced.RandomSeed) Then
@@ -135,7 +135,7 @@ Namespace App.TrafficStreamValidation
         ''' journey results, path limits, and bus and tram labels. The rules add to each other on
         ''' the same display state.
         ''' </summary>
-        Shared Function ApplyOdMatrixChangeImpact(dataFile As TRANSYT.DataFileNS.DataFileTransyt, odMatrix As TRANSYTData.ODMatrix, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
+        Shared Function ApplyOdMatrixChangeImpact(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, odMatrix As TRANSYTData.ODMatrix, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
 
             Dim mode As TRANSYTData.MetaEnumerationTrafficModel = dataFile.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel
             If mode.Value = TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM Or mode.Value = TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN Then
@@ -326,7 +326,7 @@ Namespace App.TrafficStreamValidation
         ''' licence, roundabout type, priority and slope settings. The traffic model and demo rules
         ''' at the end apply to every junction field.
         ''' </summary>
-        Shared Function ApplyJunctionChangeImpact(dataFile As TRANSYT.DataFileNS.DataFileTransyt, junction As JunctionBase, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
+        Shared Function ApplyJunctionChangeImpact(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, junction As JunctionBase, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
 
             Dim roundabout As TRANSYTData.Roundabout = DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTData.Roundabout)(field.Parent)
             If Not roundabout Is Nothing Then

@@ -18,7 +18,7 @@ Friend Class LinkRuleEvaluator
     ''' ancestors, and the first matching group below that returns ends evaluation, so later
     ''' link-level rules never see fields inside that group.
     ''' </summary>
-    Public Shared Function EvaluateLinkRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Public Shared Function EvaluateLinkRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' The schema can mark a field with showForMinorLink. Only an explicit false hides its
         ' value and makes it read-only on a minor shared link; a missing attribute leaves the
         ' field alone.
@@ -221,7 +221,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSourceRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal sources As ILinkSources, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSourceRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal sources As ILinkSources, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' A source field's parent is either a source item or a single entry. Both casts are tried
         ' and each matching set of rules is applied.
         Dim LinkSourceSource As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = TryCast(field.Parent, TRANSYTDataModel.TRANSYTData.LinkSourcesSource)
@@ -235,7 +235,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSourceItemRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal source As TRANSYTDataModel.TRANSYTData.LinkSourcesSource, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSourceItemRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal source As TRANSYTDataModel.TRANSYTData.LinkSourcesSource, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' The per-source traffic type is only shown when the link takes its traffic type from its
         ' sources.
         If field.Equals(source.SourceTrafficType) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource Then
@@ -281,7 +281,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSourceEntryRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal entry As TRANSYTDataModel.TRANSYTData.LinkSourcesEntry, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSourceEntryRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal entry As TRANSYTDataModel.TRANSYTData.LinkSourcesEntry, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         If field.Equals(entry.SourceTrafficType) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource Then
             state.HideAndWarn()
         End If
@@ -308,7 +308,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSignalRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal signals As ISignalSettings, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSignalRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal signals As ISignalSettings, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' On a minor shared link, controller stream and phase fields are read-only with the value
         ' hidden. HideAndWarn is then applied as well when the link is not signal controlled.
         If field.Equals(link.Signals.ControllerStream) Or field.Equals(link.Signals.Phase) Or field.Equals(link.Signals.Phase2Enabled) Or field.Equals(link.Signals.Phase2) Then
@@ -327,7 +327,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateLaneRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal Lane As ILinkTraffic, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateLaneRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal Lane As ILinkTraffic, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' When the network forces or fixes the traffic model, the lane field shows the network's
         ' choice as read-only text. The "ForceTo" prefix is removed from the model's text, so a
         ' text of ForceToMinor would read "[Forced to Minor]". Other network settings leave the
@@ -610,7 +610,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateFlareRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal flare As IFlare, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateFlareRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal flare As IFlare, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' Maximum vehicles and percentage of traffic only apply with the queue-probability option.
         ' With that option on, effective storage is intermediate instead.
         If (field.Equals(flare.MaximumVehicles) Or field.Equals(flare.PercentageOfTraffic)) AndAlso Not flare.UseQueProb.Value Then

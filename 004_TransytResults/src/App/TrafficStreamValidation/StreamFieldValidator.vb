@@ -7,7 +7,7 @@ Friend Class StreamFieldValidator
     ''' example, SaturationFlow can be both marked calculated and hidden. The order matters only
     ''' where OverrideText or ShowValue are set more than once, or where a branch returns early.
     ''' </summary>
-    Public Shared Function ValidateTrafficStreamField(dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream, field As Core.IXmlTextSerializable, state As FieldDisplayState) As FieldDisplayState
+    Public Shared Function ValidateTrafficStreamField(dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt, trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream, field As Core.IXmlTextSerializable, state As FieldDisplayState) As FieldDisplayState
 
         Dim setting As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane = Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)(field.Parent)
         If Not setting Is Nothing Then
@@ -476,7 +476,7 @@ Friend Class StreamFieldValidator
     ''' Rules for the stream's modelling options. Forced network settings show as text in place of
     ''' the stream's own value.
     ''' </summary>
-    Private Shared Function ApplyModellingRules(ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, ByVal modelling As TRANSYTDataModel.TRANSYTData.TrafficStreamModelling, ByVal field As Core.IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function ApplyModellingRules(ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal modelling As TRANSYTDataModel.TRANSYTData.TrafficStreamModelling, ByVal field As Core.IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         If field.Equals(modelling.TrafficModel) Then
             Select Case (dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value)
                 ' With a forced model, the active model is shown instead of the stream's choice.
@@ -543,7 +543,7 @@ Friend Class StreamFieldValidator
     ''' <summary>
     ''' Makes any field read-only in VISSIM/AIMSUN mode and labels it with that mode's text.
     ''' </summary>
-    Public Shared Function ApplyTrafficModelNote(ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, ByVal field As Core.IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Public Shared Function ApplyTrafficModelNote(ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal field As Core.IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         Dim trafficModel As TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel
         If trafficModel.Value = TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM Or trafficModel.Value = TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN Then
             state.MakeReadOnly()
@@ -555,7 +555,7 @@ Friend Class StreamFieldValidator
     ''' <summary>
     ''' Display rules for a lane field. This is the only rule set applied to lanes.
     ''' </summary>
-    Public Shared Function ApplyLaneRules(dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, ByVal lane As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane, ByVal field As Core.IXmlTextSerializable, state As FieldDisplayState) As FieldDisplayState
+    Public Shared Function ApplyLaneRules(dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal lane As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane, ByVal field As Core.IXmlTextSerializable, state As FieldDisplayState) As FieldDisplayState
 
         Select Case dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM, TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN
@@ -602,7 +602,7 @@ Friend Class StreamFieldValidator
     ''' With queue probability on, MaximumVehicles and PercentageOfTraffic are inputs and
     ''' EffectiveStorage is calculated. With it off, those two inputs are hidden.
     ''' </summary>
-    Private Shared Function ApplyFlareRules(ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, ByVal flare As TransytResults.IFlare, ByVal field As Core.IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function ApplyFlareRules(ByVal dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal flare As TransytResults.IFlare, ByVal field As Core.IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         If (field.Equals(flare.MaximumVehicles) OrElse field.Equals(flare.PercentageOfTraffic)) AndAlso Not flare.UseQueProb.Value Then
             state.HideAndWarn()
         End If

@@ -4,7 +4,7 @@ Namespace App.TrafficStreamValidation
         ''' <summary>
         ''' Item is never checked, so in VISSIM or AIMSUN mode every field of the node is read-only.
         ''' </summary>
-        Public Shared Function ApplyTrafficModelChanges(dataFile As TRANSYT.DataFileNS.DataFileTransyt, trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
+        Public Shared Function ApplyTrafficModelChanges(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode, item As Core.IXmlTextSerializable, displayState As DataEditorFields.FieldDisplayState) As DataEditorFields.FieldDisplayState
             Dim trafficModel As TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel = dataFile.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel
             If trafficModel.Value = TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM Or trafficModel.Value = TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN Then
                 displayState.MakeReadOnly()

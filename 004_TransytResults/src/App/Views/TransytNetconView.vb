@@ -155,7 +155,7 @@ Public Class TransytNetconView
         End Get
     End Property
 
-    Public ReadOnly Property DataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt
+    Public ReadOnly Property DataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt
         Get
             Return Me.DataFile
         End Get
@@ -168,7 +168,7 @@ Public Class TransytNetconView
     End Property
 
 
-    Public Sub New(ByVal frmNetconIn As frmNetcon, ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt, ByVal OpenGLControlIn As OpenGLControl)
+    Public Sub New(ByVal frmNetconIn As frmNetcon, ByVal dataFileIn As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal OpenGLControlIn As OpenGLControl)
         ' The explicit bound 0 To 12 must equal the number of types in the initializer, which is
         ' thirteen. Adding or removing a type means changing the bound too, or the array will not
         ' compile.

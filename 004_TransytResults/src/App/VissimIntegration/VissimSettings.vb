@@ -27,9 +27,9 @@ Friend Class VissimSettings
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt
+    Public ReadOnly Property dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt
         Get
-            Return CType(Me.dataFile, TRANSYT.DataFileNS.DataFileTransyt)
+            Return CType(Me.dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
         End Get
     End Property
 

@@ -298,10 +298,10 @@ Public Class LinkModellingAdvanced
         End Get
     End Property
 
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
         Get
             Return _DemandSetDataGroup
         End Get
@@ -354,7 +354,7 @@ Public Class LinkModellingAdvanced
         _CycleTimeControllerStream = New MetaString(Me, "CycleTimeControllerStream")
         _CycleTime = New IntNode(Me, "CycleTime")
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
         ' With SetDefaults False the nodes keep whatever their own constructors give them. That is
         ' for callers that overwrite everything right after.
@@ -426,7 +426,7 @@ Public Class LinkModellingAdvanced
         _CycleTimeControllerStream = New MetaString(Me, itemToClone._CycleTimeControllerStream.Schema)
         _CycleTime = New IntNode(Me, itemToClone._CycleTime.Schema)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
 #End Region

@@ -202,9 +202,9 @@ Public Class ODMatrix
 	End Get
 	End Property
 
-	Private WithEvents _DemandSetDataGroup As DemandSetNode
+	Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 	<CollectionItem(True, False)>
-	Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+	Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
 	Get
 		Return _DemandSetDataGroup
 	End Get
@@ -304,7 +304,7 @@ Public Class ODMatrix
 		_Netcon = New NetconElement3(Me, SetDefaults)
 		' DemandSetDataGroup is built by name like a scalar item, not with SetDefaults, and gets
 		' no ApplyDefaults call either.
-		_DemandSetDataGroup = New DemandSetNode( _
+		_DemandSetDataGroup = New DataTypes.DemandSetNode( _
 			Me, _
 			"DemandSetDataGroup")
 		_ObservedFlows = New ObservedFlowsCollection(Me, SetDefaults)
@@ -402,7 +402,7 @@ Public Class ODMatrix
 		_Paths = New OdMatrixPaths(Me, itemToClone._Paths)
 		_FlowMatrix = New TransytResults.FlowMatrix(Me, itemToClone._FlowMatrix)
 		_Netcon = New NetconElement3(Me, itemToClone._Netcon)
-		_DemandSetDataGroup = New DemandSetNode( _
+		_DemandSetDataGroup = New DataTypes.DemandSetNode( _
 			Me, _
 			itemToClone._DemandSetDataGroup.Schema)
 		_ObservedFlows = New ObservedFlowsCollection(Me, itemToClone._ObservedFlows)

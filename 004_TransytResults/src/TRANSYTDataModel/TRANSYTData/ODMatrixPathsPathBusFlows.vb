@@ -83,9 +83,9 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Return _FixedFlowVeh
             End Get
         End Property
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
+        Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -108,7 +108,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _FixedFlow = New PcuFlowItem(Me, "FixedFlow")
             _FixedFlowPCU = New FlowPcuNode(Me, "FixedFlowPCU")
             _FixedFlowVeh = New FlowNode(Me, "FixedFlowVeh")
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
 
             ' DemandSetDataGroup gets no defaults here; it keeps whatever its constructor set.
@@ -142,7 +142,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _FixedFlow = New PcuFlowItem(Me, itemToClone._FixedFlow.Schema)
             _FixedFlowPCU = New FlowPcuNode(Me, itemToClone._FixedFlowPCU.Schema)
             _FixedFlowVeh = New FlowNode(Me, itemToClone._FixedFlowVeh.Schema)
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
 
         End Sub

@@ -179,7 +179,7 @@ Public Class ODMatrixPathsPathNormalFlows
         End Get
     End Property
 
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
     ''' <summary>
     ''' Schema details....
     ''' * Specification Status: Draft
@@ -188,7 +188,7 @@ Public Class ODMatrixPathsPathNormalFlows
     ''' <returns>id</returns>
         ''' <remarks></remarks>
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -214,7 +214,7 @@ Public Class ODMatrixPathsPathNormalFlows
         _FixedFlow = New PcuFlowItem(Me, "FixedFlow")
         _FixedFlowPCU = New FlowPcuNode(Me, "FixedFlowPCU")
         _FixedFlowVeh = New FlowNode(Me, "FixedFlowVeh")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         ' DemandSetDataGroup is not included in the defaults. Passing False leaves every child as
         ' its constructor made it, which suits objects that will be filled by loading or copying.
         If SetDefaults Then
@@ -242,7 +242,7 @@ Public Class ODMatrixPathsPathNormalFlows
         _FixedFlow = New PcuFlowItem(Me, itemToClone._FixedFlow.Schema)
         _FixedFlowPCU = New FlowPcuNode(Me, itemToClone._FixedFlowPCU.Schema)
         _FixedFlowVeh = New FlowNode(Me, itemToClone._FixedFlowVeh.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
 #End Region ' Construction

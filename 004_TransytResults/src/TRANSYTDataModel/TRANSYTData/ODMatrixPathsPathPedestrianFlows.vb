@@ -102,10 +102,10 @@ Public Class ODMatrixPathsPathPedestrianFlows
         End Get
     End Property
 
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         Get
             Return _DemandSetDataGroup
         End Get
@@ -131,7 +131,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
         _FixedFlow = New PcuFlowItem(Me, "FixedFlow")
         _FixedFlowPCU = New FlowPcuNode(Me, "FixedFlowPCU")
         _FixedFlowVeh = New FlowNode(Me, "FixedFlowVeh")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
         ' DemandSetDataGroup is not passed to ApplyDefaults, so it keeps the state its constructor
         ' gives it.
@@ -167,7 +167,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
         _FixedFlow = New PcuFlowItem(Me, itemToClone._FixedFlow.Schema)
         _FixedFlowPCU = New FlowPcuNode(Me, itemToClone._FixedFlowPCU.Schema)
         _FixedFlowVeh = New FlowNode(Me, itemToClone._FixedFlowVeh.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
     End Sub
 
     Private disposedValue As Boolean

@@ -67,7 +67,7 @@ Public Class ODMatrixPathsPathTramFlows
         _FixedFlow = New PcuFlowItem(Me, "FixedFlow")
         _FixedFlowPCU = New FlowPcuNode(Me, "FixedFlowPCU")
         _FixedFlowVeh = New FlowNode(Me, "FixedFlowVeh")
-        _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
 
         ' Callers that pass False, for example before loading saved data, get children without
@@ -105,7 +105,7 @@ Public Class ODMatrixPathsPathTramFlows
         _FixedFlow = New PcuFlowItem(Me, itemToClone._FixedFlow.Schema)
         _FixedFlowPCU = New FlowPcuNode(Me, itemToClone._FixedFlowPCU.Schema)
         _FixedFlowVeh = New FlowNode(Me, itemToClone._FixedFlowVeh.Schema)
-        _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+        _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
     End Sub
 
@@ -344,14 +344,14 @@ Public Class ODMatrixPathsPathTramFlows
 
     'Demand Set Tag
     <CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup() As DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
+    Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode Implements IOdpathFlows.DemandSetDataGroup
         'variable return value
         Get
             DemandSetDataGroup = _DemandSetDataGroup
         End Get
     End Property
 
-    Private WithEvents _DemandSetDataGroup As DemandSetNode
+    Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
 End Class
 End Namespace

@@ -150,12 +150,12 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
 
-        Dim WithEvents _DemandSetDataGroup As DemandSetNode
+        Dim WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
         ''' <summary> 
         ''' Demand set to be used
         ''' </summary>
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get
@@ -187,7 +187,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _CycleTimeControllerStream = New MetaString(Me, "CycleTimeControllerStream")
             _CycleTime = New IntNode(Me, "CycleTime")
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             ' Only the first eight fields get defaults here; the analysis-set and demand-set
             ' groups keep whatever state their constructors give them. With SetDefaults False, all
@@ -224,7 +224,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _CycleTimeControllerStream = New MetaString(Me, itemToClone._CycleTimeControllerStream.Schema)
             _CycleTime = New IntNode(Me, itemToClone._CycleTime.Schema)
             _AnalysisSetDataGroup = New SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 
         End Sub
 #End Region
