@@ -629,10 +629,10 @@ Public Class TrafficstreamDiagramItem
             Exit Sub
         End If
         Dim xTrafficStreamLanes As LaneCollection = Me.xDataNodeItemTrafficstream.Lanes
-        If xTrafficStreamLanes.method_1(laneToMove.ID) Is Nothing Then
+        If xTrafficStreamLanes.Lanes(laneToMove.ID) Is Nothing Then
             Throw New Exception(String.Format("The XmlNode backing Lane {0} is not a child of the XmlNode backing Traffic Stream {1}", laneToMove.ID, Me.DisplayIDString))
         End If
-        If xTrafficStreamLanes.method_1(targetLane.ID) Is Nothing Then
+        If xTrafficStreamLanes.Lanes(targetLane.ID) Is Nothing Then
             Throw New Exception(String.Format("The XmlNode backing Lane {0} is not a child of the XmlNode backing Traffic Stream {1}", targetLane.ID, Me.DisplayIDString))
         End If
         Dim list As New List(Of TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)(xTrafficStreamLanes.Lanes)

@@ -25,7 +25,7 @@ Namespace TransytImport
             _dataFile.TransytData.Network.Arms.Arms.Clear()
             _dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Clear()
             _dataFile.TransytData.Network.TrafficNodes.TrafficNodes.Clear()
-            _dataFile.TransytData.RefreshLookups()
+            _dataFile.TransytData.RefreshCache()
         End Sub
 
         Friend Function GetOrAddLink(linkId As String) As TRANSYTDataModel.TRANSYTData.Link
@@ -49,7 +49,7 @@ Namespace TransytImport
 
                 ' Refreshed so that the next FindLink with this ID finds the new link instead of
                 ' adding a second one.
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newLink
             End If
@@ -69,7 +69,7 @@ Namespace TransytImport
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
                     (workingSources.Sources, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newSource
             End If
@@ -93,7 +93,7 @@ Namespace TransytImport
             workingSources.Sources.Add(newSource)
             Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingSources.Sources, 0)
 
-            _dataFile.TransytData.RefreshLookups()
+            _dataFile.TransytData.RefreshCache()
 
             Return newSource
         End Function
@@ -145,7 +145,7 @@ Namespace TransytImport
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingConflicts.Conflicts, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newConflict
             End If
@@ -164,7 +164,7 @@ Namespace TransytImport
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
                     (workingFlares.Flares, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newFlare
             End If
@@ -180,7 +180,7 @@ Namespace TransytImport
                 newStream.UniqueID.Value = streamId
                 workingStreams.ControllerStreams.Add(newStream)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newStream
             End If
@@ -201,7 +201,7 @@ Namespace TransytImport
                 newPhase.UniqueID.Value = phaseId
                 workingPhases.Phases.Add(newPhase)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newPhase
             End If
@@ -219,7 +219,7 @@ Namespace TransytImport
                 newStage.UniqueID.Value = stageId
                 workingStageLibrary.LibraryStages.Add(newStage)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newStage
             End If
@@ -237,7 +237,7 @@ Namespace TransytImport
                 newSequence.UniqueID.Value = sequenceId
                 workingStageSequences.StageSequences.Add(newSequence)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newSequence
             End If
@@ -255,7 +255,7 @@ Namespace TransytImport
                 newDelay.Index.Value = index
                 workingDelays.Delays.Add(newDelay)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newDelay
             End If
@@ -276,7 +276,7 @@ Namespace TransytImport
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
                     (workingGreenPeriods.GreenPeriods, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newPeriod
             End If
@@ -299,7 +299,7 @@ Namespace TransytImport
                 newElement.ToPhase.Value = toPhase
                 workingIGelements.IGelements.Add(newElement)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newElement
             End If
@@ -317,7 +317,7 @@ Namespace TransytImport
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingGraphs.CFPGraphs, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newGraph
             End If
@@ -334,7 +334,7 @@ Namespace TransytImport
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingLabels.Labels, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newLabel
             End If

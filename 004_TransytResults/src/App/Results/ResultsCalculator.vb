@@ -71,7 +71,7 @@ Namespace App.Results
                     ' exclusion flag.
                     If side_loopVariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
                     Else
-                        allElements.Add(side_loopVariable.method_1(int_0))
+                        allElements.Add(side_loopVariable.Resultss(int_0))
                     End If
                 Next
             Next
@@ -102,7 +102,7 @@ Namespace App.Results
 
         Private Shared Sub TotalCollectionSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal collection_0 As Collection, ByVal int_0 As Integer)
             'Collection Result
-            Dim ColResults As CollectionResults = collection_0.method_1(int_0)
+            Dim ColResults As CollectionResults = collection_0.Resultss(int_0)
 
             'Total Penalites 
             Dim allElementsForLevels As New List(Of IModelObject)
@@ -141,7 +141,7 @@ Namespace App.Results
                     allElementsForPenalities.Add(siden_loopvariable)
                     If siden_loopvariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
                     Else
-                        allElementsForLevels.Add(siden_loopvariable.method_1(int_0))
+                        allElementsForLevels.Add(siden_loopvariable.Resultss(int_0))
                     End If
                 Next
             Next
@@ -214,10 +214,10 @@ Namespace App.Results
             'Side Result
             For Each pedcross_loopvariable As PedestrianCrossing In dataFileTransyt_0.TransytData.Network.PedestrianCrossings.PedestrianCrossings
                 For Each sidee_loopVariable As Side In pedcross_loopvariable.Sides
-                    Dim Side0 As SideResults = sidee_loopVariable.method_1(0)
+                    Dim Side0 As SideResults = sidee_loopVariable.Resultss(0)
                     Dim allside0 As New List(Of IModelObject)
                     For x As Integer = 1 To int_0
-                        allside0.Add(sidee_loopVariable.method_1(x))
+                        allside0.Add(sidee_loopVariable.Resultss(x))
                     Next
                     TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allside0, Side0, Totaliser.TotallingMode.Time)
                 Next
@@ -363,7 +363,7 @@ Namespace App.Results
 
                 For Each ped_loopVariable As PedestrianCrossing In dataFileTransyt_0.TransytData.Network.PedestrianCrossings.PedestrianCrossings
                     For Each side_loopVariable As Side In ped_loopVariable.Sides
-                        Dim SideResults0 As SideResults = side_loopVariable.method_1(segmentIndex)
+                        Dim SideResults0 As SideResults = side_loopVariable.Resultss(segmentIndex)
                         Dim uniqueid As String = side_loopVariable.DisplayID.ToString()
                         ' For sides in the network summary, the signalised status is taken from
                         ' the entry link.
@@ -500,7 +500,7 @@ Namespace App.Results
                     LinkPrc = LinkResults0.FlowsAndSignals.PracticalReserveCapacity.Value
                 ElseIf TypeOf (item_loopVariable) Is Side Then
                     Dim SideObj As Side = CType(item_loopVariable, Side)
-                    Dim LinkResults0 As SideResults = SideObj.method_1(segIndex)
+                    Dim LinkResults0 As SideResults = SideObj.Resultss(segIndex)
 
                     uniqueid = SideObj.DisplayID.ToString()
                     ' For sides in a collection, a side counts as signalised when its parent

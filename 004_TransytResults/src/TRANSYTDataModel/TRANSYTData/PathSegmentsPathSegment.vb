@@ -1039,7 +1039,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' </summary>
         Public ReadOnly Property MajorLinkObj() As PathSegmentsPathSegment
             Get
-                Return If(Me.IsMinorShared.Value = True, Me.Parent.FindByID(_MajorLink.Value), Nothing)
+                Return If(Me.IsMinorShared.Value = True, Me.Parent.PathSegments(_MajorLink.Value), Nothing)
             End Get
         End Property
 

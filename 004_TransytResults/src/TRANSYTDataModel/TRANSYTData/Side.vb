@@ -206,6 +206,15 @@ Public Class Side
         writer.WriteLine("</Side>")
     End Sub
 
+    ''' <summary>
+    ''' The crossing and side IDs joined as "crossing:side", built afresh on every read.
+    ''' </summary>
+    Public ReadOnly Property DisplayID As App.TransytHelpers.PedestrianSideId
+        Get
+            Return New App.TransytHelpers.PedestrianSideId(Parent.UniqueID.Value, UniqueID.Value)
+        End Get
+    End Property
+
     ''' <summary>Passes a child's change on with the child kept as sender.</summary>
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Resultss.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
