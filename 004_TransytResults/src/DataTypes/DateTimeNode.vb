@@ -91,7 +91,7 @@ Public Class DateTimeNode
     ''' Writes this object to an archive string.
     ''' </summary>
     Public Function SaveToXml() As String Implements IDataItem.GetXmlText
-        Return XmlHelpers.UtilXmlIO.FormatDateTime(_value)
+        Return XmlHelpers.UtilXmlIO.WriteDateTime(_value)
     End Function
 
     Public Sub CopyFrom(ByVal source As IHierarchyNode) Implements IDataItem.AddChild

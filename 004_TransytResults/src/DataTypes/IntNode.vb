@@ -97,7 +97,7 @@ Public Class IntNode
         If _value = 0 Then
             Return ""
         Else
-            Return XmlHelpers.UtilXmlIO.FormatInteger(_value)
+            Return XmlHelpers.UtilXmlIO.WriteInteger(_value)
         End If
     End Function
 

@@ -94,7 +94,7 @@ Friend Class InverseIntNode
     Public Function SaveToXml() As String Implements IDataItem.GetXmlText
         ' The number is always written, zero included, unlike IntNode, which saves zero as empty
         ' text.
-        Return XmlHelpers.UtilXmlIO.FormatInteger(_value)
+        Return XmlHelpers.UtilXmlIO.WriteInteger(_value)
     End Function
 
     Public Sub CopyFrom(ByVal source As IHierarchyNode) Implements IDataItem.AddChild

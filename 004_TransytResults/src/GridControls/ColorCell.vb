@@ -14,7 +14,7 @@ Namespace GridControls
             ' swatch.
             MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, "", errorText, cellStyle, advancedBorderStyle, paintParts)
 
-            Dim fillColor As Color = App.Serialization.XmlHelpers.UtilXmlIO.CastFromXmlString(value.ToString).GetColor
+            Dim fillColor As Color = App.Serialization.XmlHelpers.UtilXmlIO.ConvertStringToColour(value.ToString).GetColor
             ' Shrinks the fill by 2 pixels on each side so the cell border and selection remain
             ' visible.
             cellBounds.Inflate(-2, -2)
@@ -22,7 +22,7 @@ Namespace GridControls
         End Sub
 
         Private Function CurrentColor() As Color
-            Return App.Serialization.XmlHelpers.UtilXmlIO.CastFromXmlString(Me.Value.ToString).GetColor
+            Return App.Serialization.XmlHelpers.UtilXmlIO.ConvertStringToColour(Me.Value.ToString).GetColor
         End Function
 
         ''' <summary>
@@ -44,7 +44,7 @@ Namespace GridControls
             Dim chosenColor As Color = dialog.Color
             dialog.Dispose()
             If (result = DialogResult.OK) Then
-                Me.Value = App.Serialization.XmlHelpers.UtilXmlIO.CastToXmlString(chosenColor)
+                Me.Value = App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(chosenColor)
                 MyBase.OwningRow.DataGridView.CurrentCell = Nothing
             End If
         End Sub

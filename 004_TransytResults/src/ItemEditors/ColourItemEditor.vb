@@ -27,12 +27,12 @@ Friend Class ColourItemEditor
     End Property
     Public Overrides ReadOnly Property DisplayValue() As String
         Get
-            Return App.Serialization.XmlHelpers.UtilXmlIO.method_11(_dataItem.Value)
+            Return App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(_dataItem.Value)
         End Get
     End Property
     Public Overrides ReadOnly Property DisplayDefaultValue() As String
         Get
-            Return App.Serialization.XmlHelpers.UtilXmlIO.method_11(_defaultColour)
+            Return App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(_defaultColour)
         End Get
     End Property
     Public Overrides ReadOnly Property DisplayRange() As String
@@ -43,7 +43,7 @@ Friend Class ColourItemEditor
     Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal dataItemIn As DataTypes.ColourDataItem)
         MyBase.New(dataFileIn)
         _dataItem = dataItemIn
-        _defaultColour = App.Serialization.XmlHelpers.UtilXmlIO.method_13(App.Serialization.XmlHelpers.UtilXml.method_4(_dataItem))
+        _defaultColour = App.Serialization.XmlHelpers.UtilXmlIO.ConvertStringToColour(App.Serialization.XmlHelpers.UtilXml.GetIdValue(_dataItem))
     End Sub
     ''' <summary>
     ''' Text that method_13 cannot turn into a colour changes nothing and returns False. The message
@@ -52,7 +52,7 @@ Friend Class ColourItemEditor
     Public Overloads Overrides Function ParseAndSet(ByVal strIn As String, ByVal bIgnoreErrors As Boolean, ByVal bNoAsk As Boolean, ByVal bDoSelectChild As Boolean, Optional ByVal logModeIn As ChangeLogMode = ChangeLogMode.Automatic, Optional ByVal bNeverAllowSetToDefault As Boolean = False) As Boolean
         Dim colourNew As App.Utilities.Colour
         Try
-            colourNew = App.Serialization.XmlHelpers.UtilXmlIO.method_13(strIn)
+            colourNew = App.Serialization.XmlHelpers.UtilXmlIO.ConvertStringToColour(strIn)
 
         Catch
 
@@ -70,8 +70,8 @@ Friend Class ColourItemEditor
     Private Function ApplyValue(ByVal colourNew As App.Utilities.Colour, ByVal bIgnoreErrors As Boolean, ByVal bNoAsk As Boolean, ByVal bDoSelectChild As Boolean, ByVal logModeIn As ChangeLogMode) As Boolean
 
         Dim cOld As App.Utilities.Colour = _dataItem.[Value]
-        Dim strOld As String = App.Serialization.XmlHelpers.UtilXmlIO.method_11(cOld)
-        Dim strNew As String = App.Serialization.XmlHelpers.UtilXmlIO.method_11(colourNew)
+        Dim strOld As String = App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(cOld)
+        Dim strNew As String = App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(colourNew)
 
         ' The two colours are compared by their method_11 text, not as Colour values. Two colours
         ' that give the same text count as no change: nothing is logged or notified, and True is
@@ -80,7 +80,7 @@ Friend Class ColourItemEditor
 
         ' Need to log before change since only PB cases, i.e. ignore this case.
 
-        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_11(cOld), strNew, bIgnoreErrors, bNoAsk, logModeIn)
+        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(cOld), strNew, bIgnoreErrors, bNoAsk, logModeIn)
 
         ' -------------
         ' Apply change.
@@ -91,7 +91,7 @@ Friend Class ColourItemEditor
         ' OnUserChange runs before the assignment and NotifyValueChanged after it. Keep this order
         ' so the rule registry sees the pre-change hook with the old value still stored and the
         ' post-change hook with the new one.
-        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_11(cOld), App.Serialization.XmlHelpers.UtilXmlIO.method_11(colourNew), bIgnoreErrors, bNoAsk)
+        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(cOld), App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(colourNew), bIgnoreErrors, bNoAsk)
 
         Return True
 

@@ -61,7 +61,7 @@ Namespace ItemEditors
             MyBase.New(dataFileIn)
             _settingItem = dataItemIn
 
-            _defaultFlag = App.Serialization.XmlHelpers.UtilXmlIO.method_5(App.Serialization.XmlHelpers.UtilXml.method_4(Me._settingItem))
+            _defaultFlag = App.Serialization.XmlHelpers.UtilXmlIO.ParseBoolean(App.Serialization.XmlHelpers.UtilXml.GetIdValue(Me._settingItem))
         End Sub
 #End Region
 #Region " Class Methods "
@@ -94,17 +94,17 @@ Namespace ItemEditors
             ' does the same.
             If bool_Value = newValue Then Return True
 
-            Dim string_NewValue As String = App.Serialization.XmlHelpers.UtilXmlIO.method_9(newValue)
+            Dim string_NewValue As String = App.Serialization.XmlHelpers.UtilXmlIO.WriteBoolean(newValue)
             ' Keep this order: OnUserChange runs while the item still holds the old value, and
             ' NotifyValueChanged runs after the assignment. Every editor here follows the same
             ' order.
-            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_9(bool_Value), string_NewValue, silent, recordChange, changeMode)
+            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.WriteBoolean(bool_Value), string_NewValue, silent, recordChange, changeMode)
 
             ' The stored flag is read back from the same text handed to OnUserChange, so the
             ' stored value and the logged new value come from one conversion.
-            Me._settingItem.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_5(string_NewValue)
+            Me._settingItem.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseBoolean(string_NewValue)
 
-            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_9(bool_Value), App.Serialization.XmlHelpers.UtilXmlIO.method_9(newValue), silent, recordChange, False)
+            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.WriteBoolean(bool_Value), App.Serialization.XmlHelpers.UtilXmlIO.WriteBoolean(newValue), silent, recordChange, False)
             Return True
         End Function
 
@@ -199,7 +199,7 @@ Namespace ItemEditors
         Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal dataItemIn As Framework.DataModel.Types.MetaCSV)
             MyBase.New(dataFileIn)
             _csvItem = dataItemIn
-            _defaultText = App.Serialization.XmlHelpers.UtilXml.method_4(_csvItem)
+            _defaultText = App.Serialization.XmlHelpers.UtilXml.GetIdValue(_csvItem)
 
             _hasMinimum = False
             _hasMaximum = False
@@ -279,7 +279,7 @@ Namespace ItemEditors
         '***************************************************************************************************************
         Public ReadOnly Property Value() As String
             Get
-                Return App.Serialization.XmlHelpers.UtilXmlIO.method_14(_dateItem.Value)
+                Return App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(_dateItem.Value)
             End Get
         End Property
         Public ReadOnly Property DefaultValue() As Date
@@ -314,7 +314,7 @@ Namespace ItemEditors
             _dateItem = dataItemIn
 
             ' The helper's result converts implicitly to Date and replaces the Now placeholder.
-            _defaultDate = App.Serialization.XmlHelpers.UtilXml.method_4(_dateItem)
+            _defaultDate = App.Serialization.XmlHelpers.UtilXml.GetIdValue(_dateItem)
         End Sub
 #End Region
 #Region " Class Methods "
@@ -347,11 +347,11 @@ Namespace ItemEditors
             ' as a change.
             If dateTime_Value = newDate Then Return True
 
-            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_14(dateTime_Value), App.Serialization.XmlHelpers.UtilXmlIO.method_14(newDate), silent, recordChange, changeMode)
+            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(dateTime_Value), App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(newDate), silent, recordChange, changeMode)
 
             Me._dateItem.Value = newDate
 
-            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_14(dateTime_Value), App.Serialization.XmlHelpers.UtilXmlIO.method_14(newDate), silent, recordChange, False)
+            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(dateTime_Value), App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(newDate), silent, recordChange, False)
             Return True
         End Function
 
@@ -458,7 +458,7 @@ Namespace ItemEditors
             MyBase.New(dataFileIn)
 
             _numberItem = dataItemIn
-            _defaultNumber = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(_numberItem))
+            _defaultNumber = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(_numberItem))
 
             ' Bounds, flags and the format are read once here and cached in the fields.
             _hasMinimum = _numberItem.Schema.NumberMinPresent
@@ -485,7 +485,7 @@ Namespace ItemEditors
 
             Try
                 If rawValue = True Then
-                    double_Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(text)
+                    double_Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(text)
                 Else
                     ' Raw text is read with the serialisation helper. Display text uses CDbl, so
                     ' the decimal separator follows regional settings.
@@ -564,11 +564,11 @@ Namespace ItemEditors
             ' too.
             If string_displayValue = text And string_displayValue = string_currentDatamodelDisplayValue Then Return True
 
-            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_7(double_Value), App.Serialization.XmlHelpers.UtilXmlIO.method_7(newNumber), silent, recordChange, changeMode)
+            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.WriteDouble(double_Value), App.Serialization.XmlHelpers.UtilXmlIO.WriteDouble(newNumber), silent, recordChange, changeMode)
 
             Me._numberItem.Value = newNumber
 
-            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_7(double_Value), App.Serialization.XmlHelpers.UtilXmlIO.method_7(newNumber), silent, recordChange, False)
+            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.WriteDouble(double_Value), App.Serialization.XmlHelpers.UtilXmlIO.WriteDouble(newNumber), silent, recordChange, False)
             Return True
         End Function
 
@@ -594,7 +594,7 @@ Namespace ItemEditors
             ' Text in stored form is converted to display units and formatted with _numberFormat,
             ' not DisplayFormat. The suffix follows with no space. With format "0.00", a display
             ' number of 3.14159 gives "3.14" followed by the suffix.
-            Return String.Format("{0}{1}", Me.ToDisplayNumber(App.Serialization.XmlHelpers.UtilXmlIO.method_1(text)).ToString(_numberFormat), State.string_2)
+            Return String.Format("{0}{1}", Me.ToDisplayNumber(App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(text)).ToString(_numberFormat), State.string_2)
         End Function
 #End Region
     End Class
@@ -653,7 +653,7 @@ Namespace ItemEditors
         Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal dataItemIn As DataTypes.StringNodeBase)
             MyBase.New(dataFileIn)
             _textItem = dataItemIn
-            _defaultText = App.Serialization.XmlHelpers.UtilXml.method_4(_textItem)
+            _defaultText = App.Serialization.XmlHelpers.UtilXml.GetIdValue(_textItem)
         End Sub
 #End Region
 #Region " Class Methods "
@@ -802,7 +802,7 @@ Namespace ItemEditors
         Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal dataItemIn As DataTypes.IntNode)
             MyBase.New(dataFileIn)
             _intItem = dataItemIn
-            _defaultInt = App.Serialization.XmlHelpers.UtilXmlIO.method_3(App.Serialization.XmlHelpers.UtilXml.method_4(_intItem))
+            _defaultInt = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(App.Serialization.XmlHelpers.UtilXml.GetIdValue(_intItem))
 
             _hasMinimum = _intItem.Schema.NumberMinPresent
 
@@ -873,11 +873,11 @@ Namespace ItemEditors
 
             If int_Value = newInt Then Return True
 
-            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_8(int_Value), App.Serialization.XmlHelpers.UtilXmlIO.method_8(newInt), silent, recordChange, changeMode)
+            Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(int_Value), App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(newInt), silent, recordChange, changeMode)
 
             Me._intItem.Value = newInt
 
-            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_8(int_Value), App.Serialization.XmlHelpers.UtilXmlIO.method_8(newInt), silent, recordChange, False)
+            Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(int_Value), App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(newInt), silent, recordChange, False)
             Return True
         End Function
 
@@ -977,7 +977,7 @@ Namespace ItemEditors
             MyBase.New(dataFileIn)
 
             _stringItem = dataItemIn
-            _defaultString = App.Serialization.XmlHelpers.UtilXml.method_4(_stringItem)
+            _defaultString = App.Serialization.XmlHelpers.UtilXml.GetIdValue(_stringItem)
 
             _hasMinLength = False
             _hasMaxLength = False

@@ -84,7 +84,7 @@ Friend Class IntegerItemEditor
 
         MyBase.New(dataFileIn)
         Me._integerItem = dataItemIn
-        Me._defaultInteger = App.Serialization.XmlHelpers.UtilXmlIO.method_3(App.Serialization.XmlHelpers.UtilXml.method_4(Me._integerItem))
+        Me._defaultInteger = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(App.Serialization.XmlHelpers.UtilXml.GetIdValue(Me._integerItem))
 
         ' Low limit on data.
         Me._hasMinimum = False
@@ -168,7 +168,7 @@ Friend Class IntegerItemEditor
         If oldValue = newValue Then Return True
 
         ' Need to log before change since only PB cases, i.e. ignore this case.
-        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_8(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.method_8(newValue), bIgnoreErrors, bNoAsk, logModeIn)
+        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(newValue), bIgnoreErrors, bNoAsk, logModeIn)
 
         ' -------------
         ' Apply change.
@@ -176,7 +176,7 @@ Friend Class IntegerItemEditor
 
         Me._integerItem.Value = newValue
 
-        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_8(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.method_8(newValue), bIgnoreErrors, bNoAsk)
+        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(newValue), bIgnoreErrors, bNoAsk)
 
         Return True
 

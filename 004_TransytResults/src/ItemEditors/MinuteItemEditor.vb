@@ -16,7 +16,7 @@ Friend Class MinuteItemEditor
     ''' <summary> Current value of DataBuff. </summary>
     Public ReadOnly Property [Value]() As String
         Get
-            Return App.Serialization.XmlHelpers.UtilXmlIO.method_8(Me._minuteItem.Value)
+            Return App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(Me._minuteItem.Value)
         End Get
     End Property
     ''' <summary> Default value from the DataBUff. </summary>
@@ -57,7 +57,7 @@ Friend Class MinuteItemEditor
     Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal dataItemIn As DataTypes.InverseIntNode)
         MyBase.New(dataFileIn)
         Me._minuteItem = dataItemIn
-        Me._defaultMinutes = App.Serialization.XmlHelpers.UtilXmlIO.method_3(App.Serialization.XmlHelpers.UtilXml.method_4(Me._minuteItem))
+        Me._defaultMinutes = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(App.Serialization.XmlHelpers.UtilXml.GetIdValue(Me._minuteItem))
     End Sub
 
     Public Overloads Overrides Function ParseAndSet(ByVal strIn As String, ByVal bIgnoreErrors As Boolean, ByVal bNoAsk As Boolean, ByVal bDoSelectChild As Boolean, Optional ByVal logModeIn As ChangeLogMode = ChangeLogMode.Automatic, Optional ByVal bNeverAllowSetToDefault As Boolean = False) As Boolean
@@ -111,7 +111,7 @@ Friend Class MinuteItemEditor
         If oldValue = newValue Then Return True
 
         ' Need to log before change since only PB cases, i.e. ignore this case.
-        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_8(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.method_8(newValue), bIgnoreErrors, bNoAsk, logModeIn)
+        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(newValue), bIgnoreErrors, bNoAsk, logModeIn)
 
         ' -------------
         ' Apply change.
@@ -119,7 +119,7 @@ Friend Class MinuteItemEditor
 
         Me._minuteItem.Value = newValue
 
-        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_8(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.method_8(newValue), bIgnoreErrors, bNoAsk)
+        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(oldValue), App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(newValue), bIgnoreErrors, bNoAsk)
 
         Return True
 

@@ -15,7 +15,7 @@ Friend Class TimeItemEditor
     ''' <summary> Current value of DataBuff. </summary>
     Public ReadOnly Property [Value]() As String
         Get
-            Return App.Serialization.XmlHelpers.UtilXmlIO.method_14(Me._timeItem.Value)
+            Return App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(Me._timeItem.Value)
         End Get
     End Property
     ''' <summary> Default value from the DataBUff. </summary>
@@ -45,7 +45,7 @@ Friend Class TimeItemEditor
     Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal dataItemIn As DataTypes.DateTimeNode)
         MyBase.New(dataFileIn)
         Me._timeItem = dataItemIn
-        Me._defaultTime = CDate(App.Serialization.XmlHelpers.UtilXml.method_4(Me._timeItem))
+        Me._defaultTime = CDate(App.Serialization.XmlHelpers.UtilXml.GetIdValue(Me._timeItem))
     End Sub
 
     Public Overloads Overrides Function ParseAndSet(ByVal strIn As String, ByVal bIgnoreErrors As Boolean, ByVal bNoAsk As Boolean, ByVal bDoSelectChild As Boolean, Optional ByVal logModeIn As ChangeLogMode = ChangeLogMode.Automatic, Optional ByVal bNeverAllowSetToDefault As Boolean = False) As Boolean
@@ -82,7 +82,7 @@ Friend Class TimeItemEditor
         If oldTime = newTime Then Return True
 
         ' Need to log before change since only PB cases, i.e. ignore this case.
-        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.method_14(oldTime), App.Serialization.XmlHelpers.UtilXmlIO.method_14(newTime), bIgnoreErrors, bNoAsk, logModeIn)
+        Me.OnUserChange(App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(oldTime), App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(newTime), bIgnoreErrors, bNoAsk, logModeIn)
 
         ' -------------
         ' Apply change.
@@ -90,7 +90,7 @@ Friend Class TimeItemEditor
 
         Me._timeItem.Value = newTime
 
-        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.method_14(oldTime), App.Serialization.XmlHelpers.UtilXmlIO.method_14(newTime), bIgnoreErrors, bNoAsk)
+        Me.NotifyValueChanged(App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(oldTime), App.Serialization.XmlHelpers.UtilXmlIO.WriteDateTime(newTime), bIgnoreErrors, bNoAsk)
 
         Return True
 

@@ -362,7 +362,7 @@ Namespace PerformanceCalculation
             Dim node As Xml.XmlNode
 
             For Each node In xmlDoc.SelectNodes("//Run/Objective[@Type='MINIMUM DELAY']")
-                Dim currentDelay As Double = XmlHelpers.UtilXmlIO.method_0(node.SelectSingleNode("Summary/WeightedDelay"))
+                Dim currentDelay As Double = XmlHelpers.UtilXmlIO.ReadDouble(node.SelectSingleNode("Summary/WeightedDelay"))
                 If currentDelay < minDelay Then
                     minDelay = currentDelay
                     optRunNode = node
@@ -375,7 +375,7 @@ Namespace PerformanceCalculation
             If optRunNode Is Nothing Then
                 Dim analysisErrorCodes As New List(Of Integer)
                 For Each node In xmlDoc.SelectNodes("//Warning")
-                    Dim warningCode As Integer = XmlHelpers.UtilXmlIO.method_2(node.SelectSingleNode("Code"))
+                    Dim warningCode As Integer = XmlHelpers.UtilXmlIO.ReadInteger(node.SelectSingleNode("Code"))
                     If analysisErrorCodes.Contains(warningCode) = False Then
                         analysisErrorCodes.Add(warningCode)
                     End If
@@ -425,7 +425,7 @@ Namespace PerformanceCalculation
                 Dim endTime As String = node.SelectSingleNode("EndTime").InnerText.Trim
                 Dim startTime2 As String = node.SelectSingleNode("StartTime2").InnerText.Trim
                 Dim endTime2 As String = node.SelectSingleNode("EndTime2").InnerText.Trim
-                Dim phaseNumber As Integer = XmlHelpers.UtilXmlIO.method_3(node.Attributes("Number").InnerText)
+                Dim phaseNumber As Integer = XmlHelpers.UtilXmlIO.ParseInteger(node.Attributes("Number").InnerText)
                 ' Indexes come from the mapping built by WriteInputFilegOSCDPro for this
                 ' controller. A phase number in the XML that is not in that mapping throws
                 ' KeyNotFoundException.
@@ -433,15 +433,15 @@ Namespace PerformanceCalculation
 
                 ' Process the Green Periods for this phase
                 If startTime <> "" And endTime <> "" Then
-                    Dim greenStartTime As Integer = CInt(XmlHelpers.UtilXmlIO.method_1(startTime))
-                    Dim greenEndTime As Integer = CInt(XmlHelpers.UtilXmlIO.method_1(endTime))
+                    Dim greenStartTime As Integer = CInt(XmlHelpers.UtilXmlIO.ParseDouble(startTime))
+                    Dim greenEndTime As Integer = CInt(XmlHelpers.UtilXmlIO.ParseDouble(endTime))
                     sType.Phases(phaseInfo.TransytPhaseId).GreenPeriods.Add(New PhaseGreenPeriod(sType, phaseInfo.TransytPhaseId, greenStartTime, greenEndTime))
                 End If
 
                 ' Process the second Green Period for this phase
                 If startTime2 <> "" And endTime2 <> "" Then
-                    Dim greenStartTime2 As Integer = CInt(XmlHelpers.UtilXmlIO.method_1(startTime2))
-                    Dim greenEndTime2 As Integer = CInt(XmlHelpers.UtilXmlIO.method_1(endTime2))
+                    Dim greenStartTime2 As Integer = CInt(XmlHelpers.UtilXmlIO.ParseDouble(startTime2))
+                    Dim greenEndTime2 As Integer = CInt(XmlHelpers.UtilXmlIO.ParseDouble(endTime2))
                     sType.Phases(phaseInfo.TransytPhaseId).GreenPeriods.Add(New PhaseGreenPeriod(sType, phaseInfo.TransytPhaseId, greenStartTime2, greenEndTime2))
                 End If
             Next

@@ -144,11 +144,11 @@ Public Class SchemaElement
         End If
 
         If (Me.value_SchemaNode.Attributes("minOccurs") IsNot Nothing) Then
-            Me.value_MinOccurs = XmlHelpers.UtilXmlIO.ReadInt(Me.value_SchemaNode.Attributes("minOccurs").Value)
+            Me.value_MinOccurs = XmlHelpers.UtilXmlIO.ParseInteger(Me.value_SchemaNode.Attributes("minOccurs").Value)
         End If
 
         If (Me.value_SchemaNode.Attributes("b:defaultMinOccurs") IsNot Nothing) Then
-            Me.value_DefaultMinOccurs = XmlHelpers.UtilXmlIO.ReadInt(Me.value_SchemaNode.Attributes("b:defaultMinOccurs").Value)
+            Me.value_DefaultMinOccurs = XmlHelpers.UtilXmlIO.ParseInteger(Me.value_SchemaNode.Attributes("b:defaultMinOccurs").Value)
         End If
 
         ' The default is never lower than minOccurs. With minOccurs="2" and no b:defaultMinOccurs
@@ -157,7 +157,7 @@ Public Class SchemaElement
         Me.value_DefaultMinOccurs = Math.Max(Me.value_DefaultMinOccurs, Me.value_MinOccurs)
 
         If (Me.value_SchemaNode.Attributes("maxOccurs") IsNot Nothing) Then
-            Me.value_MaxOccurs = XmlHelpers.UtilXmlIO.ReadInt(Me.value_SchemaNode.Attributes("maxOccurs").Value)
+            Me.value_MaxOccurs = XmlHelpers.UtilXmlIO.ParseInteger(Me.value_SchemaNode.Attributes("maxOccurs").Value)
         End If
 
         If parentSchemaIn IsNot Nothing Then
@@ -210,15 +210,15 @@ Public Class SchemaElement
         End If
 
         If (Me.value_SchemaNode.Attributes("b:uniqueid") IsNot Nothing) Then
-            Me.value_UniqueId = XmlHelpers.UtilXmlIO.ReadBool(Me.value_SchemaNode.Attributes("b:uniqueid").Value)
+            Me.value_UniqueId = XmlHelpers.UtilXmlIO.ParseBoolean(Me.value_SchemaNode.Attributes("b:uniqueid").Value)
         End If
 
         If (Me.value_SchemaNode.Attributes("b:hide_ID") IsNot Nothing) Then
-            Me.value_hide_ID = XmlHelpers.UtilXmlIO.ReadBool(Me.value_SchemaNode.Attributes("b:hide_ID").Value)
+            Me.value_hide_ID = XmlHelpers.UtilXmlIO.ParseBoolean(Me.value_SchemaNode.Attributes("b:hide_ID").Value)
         End If
 
         If (Me.value_SchemaNode.Attributes("b:compositeid") IsNot Nothing) Then
-            Me.value_compositeid = XmlHelpers.UtilXmlIO.ReadBool(Me.value_SchemaNode.Attributes("b:compositeid").Value)
+            Me.value_compositeid = XmlHelpers.UtilXmlIO.ParseBoolean(Me.value_SchemaNode.Attributes("b:compositeid").Value)
         End If
 
         'Set ChildUniqueId
@@ -312,7 +312,7 @@ Public Class SchemaElement
         End If
         ' Defaults to True, and only an explicit false clears it. A parent that does not affect
         ' results clears it for the whole subtree.
-        If Me.SchemaNode.Attributes("b:affectsResults") IsNot Nothing AndAlso Not (XmlHelpers.UtilXmlIO.ReadBool(Me.SchemaNode.Attributes("b:affectsResults"))) Then
+        If Me.SchemaNode.Attributes("b:affectsResults") IsNot Nothing AndAlso Not (XmlHelpers.UtilXmlIO.ReadBoolean(Me.SchemaNode.Attributes("b:affectsResults"))) Then
             Me.value_AffectsResults = False
         Else
             Me.value_AffectsResults = True
@@ -336,21 +336,21 @@ Public Class SchemaElement
 
         'Readonly
         If Me.SchemaNode.Attributes("b:readonly") IsNot Nothing Then
-            Me.value_Readonly = XmlHelpers.UtilXmlIO.ReadBool(Me.SchemaNode.Attributes("b:readonly"))
+            Me.value_Readonly = XmlHelpers.UtilXmlIO.ReadBoolean(Me.SchemaNode.Attributes("b:readonly"))
         Else
             Me.value_Readonly = False
         End If
 
         'IntermediateResults
         If Me.SchemaNode.Attributes("b:intermediateResult") IsNot Nothing Then
-            Me.value_IntermediateResult = XmlHelpers.UtilXmlIO.ReadBool(Me.SchemaNode.Attributes("b:intermediateResult"))
+            Me.value_IntermediateResult = XmlHelpers.UtilXmlIO.ReadBoolean(Me.SchemaNode.Attributes("b:intermediateResult"))
         Else
             Me.value_IntermediateResult = False
         End If
 
         'Results
         If Me.SchemaNode.Attributes("b:result") IsNot Nothing Then
-            Me.value_Result = XmlHelpers.UtilXmlIO.ReadBool(Me.SchemaNode.Attributes("b:result"))
+            Me.value_Result = XmlHelpers.UtilXmlIO.ReadBoolean(Me.SchemaNode.Attributes("b:result"))
         Else
             Me.value_Result = False
 
@@ -385,7 +385,7 @@ Public Class SchemaElement
         If Me.SchemaNode.Attributes("b:hascustomdefault") Is Nothing Then
             Me.value_CustomDefault = False
         Else
-            Me.value_CustomDefault = XmlHelpers.UtilXmlIO.ReadBool(Me.SchemaNode.Attributes("b:hascustomdefault"))
+            Me.value_CustomDefault = XmlHelpers.UtilXmlIO.ReadBoolean(Me.SchemaNode.Attributes("b:hascustomdefault"))
         End If
 
         'Default
@@ -420,7 +420,7 @@ Public Class SchemaElement
 
         'String Minimum Length
         If (Me.SchemaNode.Attributes("b:minlength") IsNot Nothing) Then
-            Me.value_StringMinLengthPresent = True : Me.value_StringMinLength = XmlHelpers.UtilXmlIO.ReadInt32(Me.SchemaNode.Attributes("b:minlength"))
+            Me.value_StringMinLengthPresent = True : Me.value_StringMinLength = XmlHelpers.UtilXmlIO.ReadInteger(Me.SchemaNode.Attributes("b:minlength"))
         Else
             ' Without b:minlength the limit is 0, and without b:maxlength it is 9999. In both
             ' cases the Present flag is False.
@@ -429,14 +429,14 @@ Public Class SchemaElement
 
         'String Maximum Length
         If (Me.SchemaNode.Attributes("b:maxlength") IsNot Nothing) Then
-            Me.value_StringMaxLengthPresent = True : Me.value_StringMaxLength = XmlHelpers.UtilXmlIO.ReadInt32(Me.SchemaNode.Attributes("b:maxlength"))
+            Me.value_StringMaxLengthPresent = True : Me.value_StringMaxLength = XmlHelpers.UtilXmlIO.ReadInteger(Me.SchemaNode.Attributes("b:maxlength"))
         Else
             Me.value_StringMaxLengthPresent = False : Me.value_StringMaxLength = 9999
         End If
 
         'String Multiline
         If (Me.SchemaNode.Attributes("b:multiline") IsNot Nothing) Then
-            Me.value_StringMultiline = XmlHelpers.UtilXmlIO.ReadBool(Me.SchemaNode.Attributes("b:multiline").Value)
+            Me.value_StringMultiline = XmlHelpers.UtilXmlIO.ParseBoolean(Me.SchemaNode.Attributes("b:multiline").Value)
         Else
             Me.value_StringMultiline = False
         End If
@@ -1113,7 +1113,7 @@ Public Class SchemaElement
 
         Dim xAttMAS As XmlAttribute = xschemaIn.SchemaNode.Attributes("b:MAS")
 
-        If xAttMAS IsNot Nothing AndAlso XmlHelpers.UtilXmlIO.ReadBool(xAttMAS) Then
+        If xAttMAS IsNot Nothing AndAlso XmlHelpers.UtilXmlIO.ReadBoolean(xAttMAS) Then
             Return True
         End If
 
@@ -1133,7 +1133,7 @@ Public Class SchemaElement
 
         Dim xAttDS As XmlAttribute = xschemaIn.SchemaNode.Attributes("b:DS")
 
-        If xAttDS IsNot Nothing AndAlso XmlHelpers.UtilXmlIO.ReadBool(xAttDS) Then
+        If xAttDS IsNot Nothing AndAlso XmlHelpers.UtilXmlIO.ReadBoolean(xAttDS) Then
             Return True
         End If
 

@@ -318,7 +318,7 @@ Namespace SchemaModel
         ''' </summary>
         Public Function GetSchemaNode(ByVal xmlNodeIn As XmlNode) As SchemaElement
             ' The key must match SchemaElement.Lookup as used when the cache was filled.
-            Dim keyString As String = XmlHelpers.UtilXml.GetKeyIdentifierFromXmlNode(xmlNodeIn)
+            Dim keyString As String = XmlHelpers.UtilXml.GetWildcardPath(xmlNodeIn)
 
             If Not Me._schemaNodeCache.ContainsKey(keyString) Then
                 ' The null check only shapes the message, and it is reached only after the lookup

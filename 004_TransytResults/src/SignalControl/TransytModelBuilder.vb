@@ -333,9 +333,9 @@ Friend Class TransytModelBuilder
             Dim multipleCyclingStageEnds As New List(Of String)
             For Each trnStage As Stage In c2.TRANSYTStages.Values
                 If transytControllerStream.getResultantStageObjByIndex(trnStage.Id).IsBaseStage.Value = True Then
-                    baseStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.IntegerToString(trnStage.EndTime))
+                    baseStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(trnStage.EndTime))
                 Else
-                    multipleCyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.IntegerToString(trnStage.EndTime))
+                    multipleCyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(trnStage.EndTime))
                 End If
             Next
 

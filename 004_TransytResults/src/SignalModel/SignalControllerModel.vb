@@ -460,7 +460,7 @@ Namespace SignalModel
                 Dim libraryStageID As String = stageIds(intStageId - 1)
                 Dim originalEnd As Integer = 0
                 If intStageId <= stageEnds.Count Then
-                    originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.method_3(stageEnds(intStageId - 1))
+                    originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(intStageId - 1))
                 End If
                 originalEnd = Me.WrapToCycle(originalEnd)
                 Dim resultantStageObj As TRANSYTDataModel.TRANSYTData.ResultantStage = XSignalController.getResultantStageObjByIndex(intStageId)
@@ -488,7 +488,7 @@ Namespace SignalModel
                     Dim libraryStageID As String = stageIds(intStageId - 1)
                     Dim originalEnd As Integer = 0
                     If intStageId <= stageEnds.Count Then
-                        originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.method_3(stageEnds(intStageId - 1))
+                        originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(intStageId - 1))
                     End If
                     originalEnd = Me.WrapToCycle(originalEnd)
                     ' Cycling stages' stored objects follow the base ones: with 3 base stages, the
@@ -638,10 +638,10 @@ Namespace SignalModel
             For Each resultantStage As TransytSignals.Model.GuiResultantStage In ResultantStages
                 If resultantStage.IsBaseStage = True Then
                     stageIds.Add(resultantStage.LibraryStageID)
-                    stageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.method_8(resultantStage.EndTime))
+                    stageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(resultantStage.EndTime))
                 Else
                     cyclingStageIds.Add(resultantStage.LibraryStageID)
-                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.method_8(resultantStage.EndTime))
+                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(resultantStage.EndTime))
                 End If
             Next
         End Sub
@@ -857,13 +857,13 @@ Namespace SignalModel
 
                 Dim num3 As Integer = 0
                 If stageEnds.Count > 0 Then
-                    num3 = App.Serialization.XmlHelpers.UtilXmlIO.method_3(stageEnds(stageEnds.Count - 1))
+                    num3 = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(stageEnds.Count - 1))
                 End If
 
                 For num4 As Integer = 1 To list.Count
                     num3 += 1
                     Dim endTime As Integer = Me.WrapToCycle(num3)
-                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.method_8(endTime))
+                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(endTime))
                 Next
             End If
 

@@ -39,7 +39,7 @@ Friend Class SignalOptimiser
         Dim setupForAimsunNext As Boolean = controllers.ControllerStreams.Count = 1
 
         For Each increment In incrementsIn
-            Dim incrementInt As Integer = App.Serialization.XmlHelpers.UtilXmlIO.getInt(increment)
+            Dim incrementInt As Integer = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(increment)
             If incrementInt > 0 And setupForAimsunNext Then
                 'If we are setting up for Aimsun Next, we don't want to optimise offsets.
                 Continue For
@@ -48,7 +48,7 @@ Friend Class SignalOptimiser
         Next
 
         For Each accuracy In accuracysIn
-            Dim accuracyDouble As Double = App.Serialization.XmlHelpers.UtilXmlIO.getDouble(accuracy)
+            Dim accuracyDouble As Double = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(accuracy)
             outProfileAccuracies.Add(accuracyDouble)
         Next
 

@@ -362,7 +362,7 @@ Namespace Totalling
 
             Public Sub New(resultIn As Boolean)
                 Me._internalResult = resultIn
-                Me._displayResult = XmlHelpers.UtilXmlIO.method_9(Me._internalResult)
+                Me._displayResult = XmlHelpers.UtilXmlIO.WriteBoolean(Me._internalResult)
             End Sub
 
             Public Sub New(resultIn As Boolean, resultDisplayIn As String)

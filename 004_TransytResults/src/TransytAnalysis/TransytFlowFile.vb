@@ -41,37 +41,37 @@ Namespace TransytAnalysis
                          "NormalCalculatedFlowVeh", "NormalCalculatedFlowPCU", "PedestrianCalculatedFlow"
                         Dim myTotal As Double = 0
                         For Each node As XmlNode In ilist_0
-                            myTotal += XmlHelpers.UtilXmlIO.method_0(node)
+                            myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                     Case "TotalFlowOutVeh", "TotalFlowOutPCU", "NormalFlowOutVeh", "NormalFlowOutPCU", "BusFlowOutVeh",
                          "BusFlowOutPCU", "TramFlowOutVeh", "TramFlowOutPCU", "PedestrianFlowOut",
                          "BusCalculatedFlowVeh", "BusCalculatedFlowPCU", "TramCalculatedFlowVeh", "TramCalculatedFlowPCU"
                         Dim myTotal As Double = 0
                         For Each node As XmlNode In ilist_0
-                            myTotal += XmlHelpers.UtilXmlIO.method_0(node)
+                            myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                     Case "SourceFlow", "TotalFlow", "UniformFlow", "TotalFlowVeh", "TotalFlowPCU"
                         Dim myTotal As Double = 0
                         For Each node As XmlNode In ilist_0
-                            myTotal += XmlHelpers.UtilXmlIO.method_0(node)
+                            myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                         ' Plain sum across the source demand sets. Example: 100 and 250 give 350.
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_7(myTotal)
+                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "FixedFlowVeh", "FixedFlowPCU"
                         Dim myTotal As Double = 0
                         For Each node As XmlNode In ilist_0
-                            myTotal += XmlHelpers.UtilXmlIO.method_0(node)
+                            myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_7(myTotal)
+                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "BusFlow", "PedestrianFlow", "TramFlow"
                         ' Summed only when the grandparent is a Flowelement; elsewhere the
                         ' composite's value is left as it is.
                         If xmlNode_0.ParentNode.ParentNode.Name = "Flowelement" Then
                             Dim myTotal As Double = 0
                             For Each node As XmlNode In ilist_0
-                                myTotal += XmlHelpers.UtilXmlIO.method_0(node)
+                                myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                             Next
-                            xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_7(myTotal)
+                            xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                         End If
                     Case "NormalFlow"
                         ' NormalFlow sits one level deeper than the bus, tram and pedestrian
@@ -79,9 +79,9 @@ Namespace TransytAnalysis
                         If xmlNode_0.ParentNode.ParentNode.ParentNode.Name = "Flowelement" Then
                             Dim myTotal As Double = 0
                             For Each node As XmlNode In ilist_0
-                                myTotal += XmlHelpers.UtilXmlIO.method_0(node)
+                                myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                             Next
-                            xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_7(myTotal)
+                            xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                         End If
                     Case "FlowMatrix", "FromLocation", "ToLocation"
                         ' Takes the first source's text only. With no sources the composite keeps
@@ -100,30 +100,30 @@ Namespace TransytAnalysis
                                 ' still add position by position; a shorter profile adds nothing
                                 ' past its end. Example: "1,2,3" and "4,5" give "5,7,3".
                                 If myTotal.Count <= i Then myTotal.Add(0)
-                                myTotal(i) += XmlHelpers.UtilXmlIO.method_1(item)
+                                myTotal(i) += XmlHelpers.UtilXmlIO.ParseDouble(item)
                                 i += 1
                             Next
                         Next
 
                         Dim totalList As New CommaSeparatedList(False)
                         For Each Value As Double In myTotal
-                            totalList.Add(XmlHelpers.UtilXmlIO.method_7(Value))
+                            totalList.Add(XmlHelpers.UtilXmlIO.WriteDouble(Value))
                         Next
 
                         xmlNode_0.InnerText = totalList.ToString
                     Case "CalculatedFlow"
                         ' The composite's calculated flow is reset to zero.
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_8(0)
+                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(0)
                     Case "AutoCalculate"
                         'true only if all are true
                         Dim myAuto As Boolean = True
                         ' Starts true, so an empty set of sources also gives true.
                         For Each node As XmlNode In ilist_0
-                            If Not XmlHelpers.UtilXmlIO.method_4(node) Then
+                            If Not XmlHelpers.UtilXmlIO.ReadBoolean(node) Then
                                 myAuto = False
                             End If
                         Next
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_9(myAuto)
+                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteBoolean(myAuto)
 
                     Case "AllocationType"
                         ' The composite always uses a fixed allocation with a DIRECT profile,
@@ -131,7 +131,7 @@ Namespace TransytAnalysis
                         xmlNode_0.InnerText = "Fixed"
                     Case "Percentage"
                         ' The percentage is reset to zero along with the fixed allocation.
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_8(0)
+                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(0)
                     Case "ProfileType"
                         xmlNode_0.InnerText = "DIRECT"
                     Case "InitialQueue"
@@ -140,9 +140,9 @@ Namespace TransytAnalysis
                         ' Starts at 0, so an empty list or all-negative queues give 0. Example: 3,
                         ' 7 and 5 give 7.
                         For Each node As XmlNode In ilist_0
-                            myTotal = Math.Max(XmlHelpers.UtilXmlIO.method_0(node), myTotal)
+                            myTotal = Math.Max(XmlHelpers.UtilXmlIO.ReadDouble(node), myTotal)
                         Next
-                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.method_7(myTotal)
+                        xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "UniformFlowName"
                         Dim names As New List(Of String)
                         For Each node As XmlNode In ilist_0
@@ -252,18 +252,18 @@ Namespace TransytAnalysis
                 Dim normalFlow As ODMatrixPathsPathNormalFlows = CType(interface3_0, ODMatrixPathsPathNormalFlows)
                 ' The PCU value is copied across as an hourly flow with no scaling.
                 normalFlow.FixedFlow.Value =
-                    New FlowValue(XmlHelpers.UtilXmlIO.method_1(normalFlow.FixedFlowPCU.GetXmlText()),
+                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(normalFlow.FixedFlowPCU.GetXmlText()),
                                   Cpdm.Units.Kind.Hours)
             End If
             If TypeOf interface3_0 Is ODMatrixPathsPathBusFlows Then
                 Dim myElement As ODMatrixPathsPathBusFlows = CType(interface3_0, ODMatrixPathsPathBusFlows)
                 myElement.FixedFlow.Value =
-                    New FlowValue(XmlHelpers.UtilXmlIO.method_1(myElement.FixedFlowPCU.GetXmlText()), Cpdm.Units.Kind.Hours)
+                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.GetXmlText()), Cpdm.Units.Kind.Hours)
             End If
             If TypeOf interface3_0 Is ODMatrixPathsPathTramFlows Then
                 Dim myElement As ODMatrixPathsPathTramFlows = CType(interface3_0, ODMatrixPathsPathTramFlows)
                 myElement.FixedFlow.Value =
-                    New FlowValue(XmlHelpers.UtilXmlIO.method_1(myElement.FixedFlowPCU.GetXmlText()), Cpdm.Units.Kind.Hours)
+                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.GetXmlText()), Cpdm.Units.Kind.Hours)
             End If
 
         End Sub

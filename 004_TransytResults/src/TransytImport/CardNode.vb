@@ -17,7 +17,7 @@ Friend Class CardNode
 
     Public Sub New(cardIn As CardFileReader)
         Me.NodeNumber = cardIn.GetIntField(6, 5)
-        Me._nodeId = App.Serialization.XmlHelpers.UtilXmlIO.GetNodeId(Me.NodeNumber)
+        Me._nodeId = App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(Me.NodeNumber)
         ' The field's sign is dropped first, so -12 and 12 both give level 2.
         Me.Level = Math.Abs(cardIn.GetIntField(1, 5)) - 10
         Me.BaseValue = cardIn.GetIntField(11, 5)

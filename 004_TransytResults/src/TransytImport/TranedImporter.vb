@@ -430,10 +430,10 @@ Namespace TransytImport
             Dim trafficNodeId As Integer = _importSettings.GetIntField(11, 5) 'Corresponding Tnode
 
             Dim link As TRANSYTDataModel.TRANSYTData.Link = GetOrAddLink(linkId.ToString)
-            link.TrafficNode.Value = XmlHelpers.UtilXmlIO.method_8(trafficNodeId)
-            link.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.method_8(trafficNodeId)
+            link.TrafficNode.Value = XmlHelpers.UtilXmlIO.WriteInteger(trafficNodeId)
+            link.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.WriteInteger(trafficNodeId)
             ' Each link is its own signal phase, named by the link id.
-            link.Signals.Phase.Value = XmlHelpers.UtilXmlIO.method_8(linkId)
+            link.Signals.Phase.Value = XmlHelpers.UtilXmlIO.WriteInteger(linkId)
             link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource
 
             Do
@@ -508,14 +508,14 @@ Namespace TransytImport
                         Dim maxFlow As Integer = _importSettings.GetIntField(31, 5)
                         Dim conflict1 As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(link, 1)
                         conflict1.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                        conflict1.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(controllingLink1)
+                        conflict1.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllingLink1)
                         conflict1.SlopeCoefficient.Value = slope1 / 100
                         ' A second conflict is created only when the second controlling link id is
                         ' not 0. Slopes are in hundredths, so 45 becomes 0.45.
                         If controllingLink2 <> 0 Then
                             Dim conflict2 As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(link, 2)
                             conflict2.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                            conflict2.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(controllingLink2)
+                            conflict2.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllingLink2)
                             conflict2.SlopeCoefficient.Value = slope2 / 100
                         End If
                         link.GiveWayData.PercentageOpposed.Value = 100
@@ -532,7 +532,7 @@ Namespace TransytImport
                         End If
                     Case "CLINK"
                         '2CX,
-                        link.MajorLink.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(6, 5))
+                        link.MajorLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(6, 5))
                         link.IsMinorShared.Value = True
                     Case "LFG" 'Link flowgroup. Must be last card.
                         '3DX,
@@ -757,9 +757,9 @@ Namespace TransytImport
             Dim delayIndex As Integer = trafficSignalStream.Delays.Delays.Count
             Dim phaseDelay As PhaseDelay = GetOrAddPhaseDelay(trafficSignalStream, delayIndex)
             phaseDelay.Type.Value = LaneGainLoss.LaneGainLossValue.Losing
-            phaseDelay.FromStage.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(11, 5))
-            phaseDelay.ToStage.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(16, 5))
-            phaseDelay.Phase.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(21, 5))
+            phaseDelay.FromStage.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(11, 5))
+            phaseDelay.ToStage.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(16, 5))
+            phaseDelay.Phase.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(21, 5))
             phaseDelay.RelativeDelay.Value = _importSettings.GetIntField(26, 5)
             ' The same field fills both the relative and the absolute delay. BuildControllers sets
             ' the controller to Absolute.
@@ -767,7 +767,7 @@ Namespace TransytImport
         End Sub
         Private Sub ReadPhaseEndDisplacementCard()
             Dim controller As Integer = _importSettings.GetIntField(6, 5)
-            Dim phaseId As String = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(21, 5))
+            Dim phaseId As String = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(21, 5))
             Dim displacement As Integer = _importSettings.GetIntField(26, 5)
 
             If Not _phaseEndDisplacements.ContainsKey(controller) Then
@@ -860,7 +860,7 @@ Namespace TransytImport
                 Dim num As Integer = Math.Max(Me._sequenceStageIds.Item(item).Count, Me._sequenceStageEnds.Item(item).Count)
                 For index As Integer = 0 To num - 1
                     stageIds.Add(Me._sequenceStageIds.Item(item).Item(index))
-                    stageEnds.Add(XmlHelpers.UtilXmlIO.method_8(Me._sequenceStageEnds.Item(item).Item(index)))
+                    stageEnds.Add(XmlHelpers.UtilXmlIO.WriteInteger(Me._sequenceStageEnds.Item(item).Item(index)))
                 Next
                 stageSequence.StageIDs.ValueCsv = stageIds
                 stageSequence.StageEnds.ValueCsv = stageEnds
@@ -873,7 +873,7 @@ Namespace TransytImport
                         ' With cycle 75, CInt(37.5) rounds to even, giving 38. A cycle time of 0
                         ' makes Mod throw, so this needs the NETFG card.
                         Dim shiftedEnd As Integer = (Me._sequenceStageEnds.Item(item).Item(k) + CInt((cycleTime / 2.0))) Mod (cycleTime)
-                        doubleCycleEnds.Add(XmlHelpers.UtilXmlIO.method_8(shiftedEnd))
+                        doubleCycleEnds.Add(XmlHelpers.UtilXmlIO.WriteInteger(shiftedEnd))
                     Next
                     stageSequence.MultipleCyclingStageIDs.ValueCsv = stageIds
                     stageSequence.MultipleCyclingStageEnds.ValueCsv = doubleCycleEnds

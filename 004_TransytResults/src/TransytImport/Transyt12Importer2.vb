@@ -681,7 +681,7 @@ Namespace TransytImport
             ' Fields are 5 columns wide from column 6: a 20-column line gives fields at 6, 11 and
             ' 16. Values are appended, so repeated cards extend the list.
             For i As Integer = 6 To _importSettings.GetLineLength() - 1 Step 5
-                values.Add(XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(i, 5)))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(i, 5)))
             Next
 
             metCSV.ValueCsv = values
@@ -706,7 +706,7 @@ Namespace TransytImport
                 If increment > 50 Then increment = 50
                 If increment < -1 Then increment = -1
 
-                values.Add(XmlHelpers.UtilXmlIO.method_8(increment))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(increment))
             Next
 
             metCSV.ValueCsv = values
@@ -730,7 +730,7 @@ Namespace TransytImport
             values = _dataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OUTProfileAccuracy.ValueCsv
 
             For i As Integer = 6 To _importSettings.GetLineLength() - 1 Step 5
-                values.Add(XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(i, 5)))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(i, 5)))
             Next
             _dataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OUTProfileAccuracy.ValueCsv = values
 
@@ -752,7 +752,7 @@ Namespace TransytImport
                         ' Continue For moves on to the next minor link in the same group.
                         If sharedLink Is Nothing Then Continue For
                         sharedLink.IsMinorShared.Value = True
-                        sharedLink.MajorLink.Value = XmlHelpers.UtilXmlIO.method_8(shortRank)
+                        sharedLink.MajorLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(shortRank)
                     End If
                 Next
             Next
@@ -761,7 +761,7 @@ Namespace TransytImport
 
         Private Sub ReadOlderStageData(ByVal stageCount As Integer, ByVal isSign As Boolean)
             Dim controllerId As Integer = _importSettings.GetIntField(6, 5)
-            Dim uniqueID As String = XmlHelpers.UtilXmlIO.method_8(controllerId)
+            Dim uniqueID As String = XmlHelpers.UtilXmlIO.WriteInteger(controllerId)
 
             Dim stream As ControllerStream = GetOrAddControllerStream(uniqueID)
             'Set the SIGN
@@ -881,7 +881,7 @@ Namespace TransytImport
             Dim controllerId As Integer = _importSettings.GetIntField(6, 5)
             _importSettings.GetIntField(16, 5)
 
-            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.method_8(controllerId))
+            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.WriteInteger(controllerId))
 
             ' The stage values start at column 16, five columns each: a 40-column line gives 5
             ' stages. A line shorter than 20 columns only creates the stream.
@@ -903,7 +903,7 @@ Namespace TransytImport
         Private Sub ReadOriginalStageSet()
             Dim controllerId As Integer = _importSettings.GetIntField(6, 5)
 
-            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.method_8(controllerId))
+            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.WriteInteger(controllerId))
 
             Dim count As Integer = (_importSettings.GetLineLength() - 15) \ 5
             If count > 0 Then
@@ -926,7 +926,7 @@ Namespace TransytImport
             _importSettings.GetIntField(16, 5)
 
             ' A cycling code of 1 means double cycling, and any other value means single.
-            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.method_8(controllerId)).UseSequenceObj.MultipleCycling.Value = If(cycling = 1, CyclingMultiplicity.CyclingMultiplicityValue.Double, CyclingMultiplicity.CyclingMultiplicityValue.Single)
+            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.WriteInteger(controllerId)).UseSequenceObj.MultipleCycling.Value = If(cycling = 1, CyclingMultiplicity.CyclingMultiplicityValue.Double, CyclingMultiplicity.CyclingMultiplicityValue.Single)
 
             Dim count As Integer = (_importSettings.GetLineLength() - 15) \ 5
             If count > 0 Then
@@ -974,7 +974,7 @@ Namespace TransytImport
             Dim dispersal As Integer = _importSettings.GetIntField(76, 5)
 
 
-            Dim giveWayLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim giveWayLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
 
             giveWayLink.IsGiveWay.Value = True
 
@@ -987,14 +987,14 @@ Namespace TransytImport
                 ' second is created only when a second controlling link is given.
                 Dim firstConflict As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(giveWayLink, 1)
                 firstConflict.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                firstConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(firstControllingLink)
+                firstConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(firstControllingLink)
                 ' Slopes are stored in hundredths, so 45 becomes 0.45.
                 firstConflict.SlopeCoefficient.Value = firstSlope / 100
 
                 If secondControllingLink <> 0 Then
                     Dim secondConflict As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(giveWayLink, 2)
                     secondConflict.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                    secondConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(secondControllingLink)
+                    secondConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(secondControllingLink)
                     secondConflict.SlopeCoefficient.Value = secondSlope / 100
                 End If
 
@@ -1022,7 +1022,7 @@ Namespace TransytImport
 
         Private Sub ReadLinkData()
             Dim linkId As Integer = _importSettings.GetIntField(6, 5)
-            Dim dataLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim dataLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
 
             Dim restrictedFlow As Boolean = False
             Dim signalControlled As Boolean = False
@@ -1083,9 +1083,9 @@ Namespace TransytImport
             dataLink.IsSignalControlled.Value = signalControlled
             If controllerType <> 0 Then
 
-                dataLink.TrafficNode.Value = XmlHelpers.UtilXmlIO.method_8(controllerType)
+                dataLink.TrafficNode.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllerType)
 
-                dataLink.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.method_8(controllerType)
+                dataLink.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllerType)
 
             End If
 
@@ -1111,7 +1111,7 @@ Namespace TransytImport
 
             Dim sinkFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(_importSettings.GetIntField(16, 5), Cpdm.Units.Kind.Hours)
 
-            Dim sourceLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim sourceLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
             'Set source type
             sourceLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource
             GetOrAddFlow(sourceLink, 1).TotalFlow.Value = New ns179.FlowValue(totalFlow, Cpdm.Units.Kind.Hours)
@@ -1202,7 +1202,7 @@ Namespace TransytImport
                 flareStorages(j) = _importSettings.GetIntField(16 + 10 * j, 5)
             Next
 
-            Dim flareLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim flareLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
 
             'Extract flares
             For j As Integer = 0 To count
@@ -1268,7 +1268,7 @@ Namespace TransytImport
                 Dim queueLimit As Integer = _importSettings.GetIntField(j + 5, 5)
                 Dim penalty As Integer = _importSettings.GetIntField(j + 10, 5)
 
-                Dim queueLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+                Dim queueLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
                 queueLink.Modelling.HasQueueLimit.Value = True
                 queueLink.Modelling.QueueLimit.Value = New Occupancy(queueLimit)
                 queueLink.Modelling.ExcessQueuePenalty.Value = penalty / 100
@@ -1284,16 +1284,16 @@ Namespace TransytImport
             Dim collectionId As Integer = _importSettings.GetIntField(6, 5)
             ' The description takes the 70 columns that follow the collection ID.
             Dim description As String = _importSettings.GetStringField(11, 70)
-            method_8(XmlHelpers.UtilXmlIO.method_8(collectionId)).Description.Value = description
+            method_8(XmlHelpers.UtilXmlIO.WriteInteger(collectionId)).Description.Value = description
         End Sub
 
         Private Sub ReadCollectionItems()
             Dim collectionId As Integer = _importSettings.GetIntField(6, 5)
-            Dim itemCollection As TRANSYTDataModel.TRANSYTData.Collection = method_8(XmlHelpers.UtilXmlIO.method_8(collectionId))
+            Dim itemCollection As TRANSYTDataModel.TRANSYTData.Collection = method_8(XmlHelpers.UtilXmlIO.WriteInteger(collectionId))
             Dim values As List(Of String) = itemCollection.CollectionItems.ValueCsv
             ' Item IDs are appended to any items the collection already has.
             For j As Integer = 11 To _importSettings.GetLineLength() - 1 Step 5
-                values.Add(XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(j, 5)))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(j, 5)))
             Next
             itemCollection.CollectionItems.ValueCsv = values
         End Sub

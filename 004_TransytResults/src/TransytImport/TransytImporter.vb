@@ -395,7 +395,7 @@ Namespace TransytImport
                     Dim stageRedCutbacks As Integer = _stageRedTimes(controllerKey)(stageName)
                     stageEnd = stageEnd - stageRedCutbacks
 
-                    timings.Add(XmlHelpers.UtilXmlIO.method_8(stageEnd))
+                    timings.Add(XmlHelpers.UtilXmlIO.WriteInteger(stageEnd))
 
                 Next
                 ' set the timings and stages
@@ -673,7 +673,7 @@ Namespace TransytImport
             controllerStream.StageLibrary.LibraryStages.Clear()
 
             For idx As Integer = 1 To thisStage.Level
-                GetOrAddLibraryStage(controllerStream, XmlHelpers.UtilXmlIO.method_8(idx))
+                GetOrAddLibraryStage(controllerStream, XmlHelpers.UtilXmlIO.WriteInteger(idx))
             Next
 
         End Sub

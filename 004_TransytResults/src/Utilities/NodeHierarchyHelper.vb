@@ -108,7 +108,7 @@ Friend Class NodeHierarchyHelper
     Public Sub InitializeFieldValue(ByVal field As Core.IXmlTextSerializable)
         If TypeOf field Is Core.IAttributeValue Then
             Dim attribute As Core.IAttributeValue = DirectCast(field, Core.IAttributeValue)
-            Dim defaultText As String = App.Serialization.XmlHelpers.UtilXml.method_5(attribute)
+            Dim defaultText As String = App.Serialization.XmlHelpers.UtilXml.GetDefaultForItem(attribute)
             ' ResultIntField takes the 1-based position of its parent among the grandparent's
             ' children with the same schema name. For example, the third such sibling gets 3. If
             ' the parent is not found, the value is the count plus one.
@@ -136,36 +136,36 @@ Friend Class NodeHierarchyHelper
         ElseIf TypeOf field Is Core.IXmlTextSerializable Then
             Dim xmlField As Core.IXmlTextSerializable = field
             If TypeOf field Is DataTypes.ColourDataItem Then
-                DirectCast(field, DataTypes.ColourDataItem).Value = App.Serialization.XmlHelpers.UtilXml.vmethod_1(field.Schema)
+                DirectCast(field, DataTypes.ColourDataItem).Value = App.Serialization.XmlHelpers.UtilXml.GetDefaultPoint(field.Schema)
             ElseIf TypeOf field Is Framework.DataModel.Types.MetaVector Then
                 ' Vectors default to the origin; no schema text is read.
                 DirectCast(field, Framework.DataModel.Types.MetaVector).Value = New Framework.GenericClasses.Geometry.Vector3D(0.0, 0.0, 0.0)
             Else
-                Dim text As String = App.Serialization.XmlHelpers.UtilXml.method_4(xmlField)
+                Dim text As String = App.Serialization.XmlHelpers.UtilXml.GetIdValue(xmlField)
                 If TypeOf field Is Framework.DataModel.Types.MetaUniqueID Then
                     DirectCast(field, Framework.DataModel.Types.MetaUniqueID).Value = text
                 ElseIf TypeOf field Is Framework.DataModel.Types.MetaString Then
                     DirectCast(field, Framework.DataModel.Types.MetaString).Value = text
                 ElseIf TypeOf field Is DataTypes.IntNode Then
-                    DirectCast(field, DataTypes.IntNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_3(text)
+                    DirectCast(field, DataTypes.IntNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(text)
                 ElseIf TypeOf field Is DataTypes.IntValueNode Then
-                    DirectCast(field, DataTypes.IntValueNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_3(text)
+                    DirectCast(field, DataTypes.IntValueNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(text)
                 ElseIf TypeOf field Is DataTypes.DoubleField Then
-                    DirectCast(field, DataTypes.DoubleField).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(text)
+                    DirectCast(field, DataTypes.DoubleField).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(text)
                 ElseIf TypeOf field Is DataTypes.BoolDataItem Then
-                    DirectCast(field, DataTypes.BoolDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_5(text)
+                    DirectCast(field, DataTypes.BoolDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseBoolean(text)
                 ElseIf TypeOf field Is DataTypes.TimestampDataItem Then
-                    DirectCast(field, DataTypes.TimestampDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_16(text)
+                    DirectCast(field, DataTypes.TimestampDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDateTime(text)
                 ElseIf TypeOf field Is DataTypes.DateTimeDataItem Then
-                    DirectCast(field, DataTypes.DateTimeDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_16(text)
+                    DirectCast(field, DataTypes.DateTimeDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDateTime(text)
                 ElseIf TypeOf field Is DataTypes.StringNodeBase Then
                     DirectCast(field, DataTypes.StringNodeBase).Value = text
                 ElseIf TypeOf field Is Framework.DataModel.Types.MetaCSV Then
                     DirectCast(field, Framework.DataModel.Types.MetaCSV).Value = text
                 ElseIf TypeOf field Is DataTypes.DateTimeNode Then
-                    DirectCast(field, DataTypes.DateTimeNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_16(text)
+                    DirectCast(field, DataTypes.DateTimeNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDateTime(text)
                 ElseIf TypeOf field Is DataTypes.InverseIntNode Then
-                    DirectCast(field, DataTypes.InverseIntNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.method_3(text)
+                    DirectCast(field, DataTypes.InverseIntNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(text)
                 Else
                     Throw New Exception("Unsupported Type!")
                 End If

@@ -36,16 +36,16 @@ Friend Class ValueAccessor
         ' Empty text is replaced by a per-type default before parsing: "0" for numbers, "false"
         ' for booleans, "#000000" for colours and the current time for dates.
         If TypeOf item Is IntNode Then If text = "" Then text = "0"
-        If TypeOf item Is IntNode Then CType(item, IntNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.ReadInt(text) : Exit Sub
+        If TypeOf item Is IntNode Then CType(item, IntNode).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(text) : Exit Sub
         If TypeOf item Is DoubleField Then If text = "" Then text = "0"
-        If TypeOf item Is DoubleField Then CType(item, DoubleField).Value = App.Serialization.XmlHelpers.UtilXmlIO.ReadDbl(text) : Exit Sub
+        If TypeOf item Is DoubleField Then CType(item, DoubleField).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(text) : Exit Sub
         If TypeOf item Is Framework.DataModel.Types.MetaString Then CType(item, Framework.DataModel.Types.MetaString).Value = text : Exit Sub
         If TypeOf item Is BoolDataItem Then If text = "" Then text = "false"
-        If TypeOf item Is BoolDataItem Then CType(item, BoolDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.ReadBool(text) : Exit Sub
+        If TypeOf item Is BoolDataItem Then CType(item, BoolDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseBoolean(text) : Exit Sub
 
         If (TypeOf item Is ColourDataItem) Then
             If text = "" Then text = "#000000"
-            CType(item, ColourDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.ReadColor(text)
+            CType(item, ColourDataItem).Value = App.Serialization.XmlHelpers.UtilXmlIO.ConvertStringToColour(text)
             Exit Sub
         End If
         If (TypeOf item Is DateTimeNode) Then

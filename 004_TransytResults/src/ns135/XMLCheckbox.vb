@@ -74,7 +74,7 @@ Friend Class XMLCheckbox
     End Sub
 
     Private Function GetColor() As Color
-        Return UtilXmlIO.ParseRgb(Validator.DisplayValue).GetColor
+        Return UtilXmlIO.ConvertStringToColour(Validator.DisplayValue).GetColor
     End Function
 
     Private Sub ColorSwatch_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
@@ -86,7 +86,7 @@ Friend Class XMLCheckbox
 
         ' The value is written only on OK. Cancel leaves the data unchanged.
         If dr = System.Windows.Forms.DialogResult.OK Then
-            Validator.ParseAndSet(UtilXmlIO.RgbToString(col), False, False, False, ChangeLogMode.Automatic, False)
+            Validator.ParseAndSet(UtilXmlIO.ConvertColourToString(col), False, False, False, ChangeLogMode.Automatic, False)
         End If
     End Sub
 

@@ -282,7 +282,7 @@ Friend Class AimsunImporter
             End If
 
             For Each transyt_aimsun_node As TRANSYT_Aimsun_Node In transyt_aimsun_signals.nodes
-                Dim controllerID As String = XmlHelpers.UtilXmlIO.GetUniqueID(transyt_aimsun_node.id)
+                Dim controllerID As String = XmlHelpers.UtilXmlIO.WriteInteger(transyt_aimsun_node.id)
 
                 ' The whole import stops at the first ID over the limit. Streams already processed
                 ' stay in the file.
@@ -380,13 +380,13 @@ Friend Class AimsunImporter
                         linkCount += 1
                         Dim link As TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateNewObject(Of TRANSYTData.Link)(dataFileTransyt, linkManager, True, False)
 
-                        link.UniqueID.Value = XmlHelpers.UtilXmlIO.GetUniqueID(linkCount)
+                        link.UniqueID.Value = XmlHelpers.UtilXmlIO.WriteInteger(linkCount)
                         link.Name.Value = String.Format("{0}-{1}", transyt_aimsun_node.id, transyt_aimsun_signal_group.id)
                         link.IsSignalControlled.Value = True
 
                         ' The same GetUniqueID conversion as the controller stream ID, so the link
                         ' points at the stream created above.
-                        link.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.GetUniqueID(transyt_aimsun_node.id)
+                        link.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.WriteInteger(transyt_aimsun_node.id)
                         link.Signals.Phase.Value = transyt_aimsun_signal_group.id
                         link.TrafficNode.Value = ""
                         link.IsGiveWay.Value = False

@@ -101,7 +101,7 @@ Public Class AimsunController
     Public Sub SendSignalUpdate(s As TRANSYT_Aimsun_Signals)
         ' Waits up to 30 s for the acknowledgement. Its content is not checked beyond the action
         ' name.
-        SendMessage(String.Format("<Action name='UPDATE_SIGNALS' use_sg_names='{0}'>{1}</Action>", XmlHelpers.UtilXmlIO.method_9(_useSignalGroupNames), TRANSYT_Aimsun_Signals.ConvertToXML(s)))
+        SendMessage(String.Format("<Action name='UPDATE_SIGNALS' use_sg_names='{0}'>{1}</Action>", XmlHelpers.UtilXmlIO.WriteBoolean(_useSignalGroupNames), TRANSYT_Aimsun_Signals.ConvertToXML(s)))
         ReceiveMessage("UPDATE_SIGNALS", 0.5)
         Return
     End Sub
@@ -536,7 +536,7 @@ Public Class AimsunController
     End Function
 
     Private Function get_cycletime_timings(cycletime As Integer) As TRANSYT_Aimsun_Signals
-        SendMessage(String.Format("<Action name='WSIGNALS' controlplan_id='{0}' cycletime='{1}' use_sg_names='{2}'/>", transyt_Aimsun_ControlPlan.id, cycletime, XmlHelpers.UtilXmlIO.method_9(_useSignalGroupNames)))
+        SendMessage(String.Format("<Action name='WSIGNALS' controlplan_id='{0}' cycletime='{1}' use_sg_names='{2}'/>", transyt_Aimsun_ControlPlan.id, cycletime, XmlHelpers.UtilXmlIO.WriteBoolean(_useSignalGroupNames)))
         Dim xresults = ReceiveMessage("WSIGNALS", 2)
         Dim results = TRANSYT_Aimsun_Signals.ConvertFromXML(xresults)
         Return results
@@ -560,7 +560,7 @@ Public Class AimsunController
         ' Pauses of 500 ms before and after each run. A run may take up to 10 minutes before the
         ' wait times out.
         System.Threading.Thread.Sleep(500)
-        SendMessage(String.Format("<Action name='RUN' seed = '{0}' experiment_id='{1}' resolution='{2}' visualisation='{3}'/>", XmlHelpers.UtilXmlIO.method_8(seed), XmlHelpers.UtilXmlIO.method_8(transyt_Aimsun_Experiment.id), XmlHelpers.UtilXmlIO.method_7(resolution), XmlHelpers.UtilXmlIO.method_9(visualisation)))
+        SendMessage(String.Format("<Action name='RUN' seed = '{0}' experiment_id='{1}' resolution='{2}' visualisation='{3}'/>", XmlHelpers.UtilXmlIO.WriteInteger(seed), XmlHelpers.UtilXmlIO.WriteInteger(transyt_Aimsun_Experiment.id), XmlHelpers.UtilXmlIO.WriteDouble(resolution), XmlHelpers.UtilXmlIO.WriteBoolean(visualisation)))
         Dim return_message = ReceiveMessage("RUN", 10)
         System.Threading.Thread.Sleep(500)
     End Sub

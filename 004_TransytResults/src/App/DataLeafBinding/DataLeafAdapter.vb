@@ -32,7 +32,7 @@ Namespace App.DataLeafBinding
         ''' again.
         ''' </summary>
         Public Sub PullFromNode()
-            CType(Me.dataLeaf, DataTypes.StringNodeBase).Value = UtilXml.ValueXmlGet(Me.dataLeaf)
+            CType(Me.dataLeaf, DataTypes.StringNodeBase).Value = Me.dataLeaf.SaveToXml()
             Me.currentValue = Me.dataLeaf.Value
         End Sub
 

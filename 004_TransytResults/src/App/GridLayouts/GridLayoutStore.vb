@@ -199,7 +199,7 @@ Friend Class GridLayoutStore
 
         ' A missing UseInReports element counts as false, so the first toggle appends it as true.
         If layoutNode.SelectSingleNode("UseInReports") IsNot Nothing Then
-            layoutNode.SelectSingleNode("UseInReports").InnerText = XmlHelpers.UtilXmlIO.FormatBoolean(Not XmlHelpers.UtilXmlIO.ReadBoolean(layoutNode.SelectSingleNode("UseInReports")))
+            layoutNode.SelectSingleNode("UseInReports").InnerText = XmlHelpers.UtilXmlIO.WriteBoolean(Not XmlHelpers.UtilXmlIO.ReadBoolean(layoutNode.SelectSingleNode("UseInReports")))
         Else
             layoutNode.InnerXml += "<UseInReports>true</UseInReports>"
         End If

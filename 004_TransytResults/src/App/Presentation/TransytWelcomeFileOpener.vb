@@ -36,8 +36,8 @@ Namespace App.Presentation
 
                         ' The enumerator is passed through method_4 and written back. The
                         ' acceleration values below use the same pattern followed by
-                        ' UtilXmlIO.method_1.
-                        newFile.TransytData.FileDescription.Enumerator.Value = App.Serialization.XmlHelpers.UtilXml.method_4(newFile.TransytData.FileDescription.Enumerator)
+                        ' UtilXmlIO.ParseDouble.
+                        newFile.TransytData.FileDescription.Enumerator.Value = App.Serialization.XmlHelpers.UtilXml.GetIdValue(newFile.TransytData.FileDescription.Enumerator)
 
                         Dim currentDrivingSide As TransytResults.DrivingSideSetting.DrivingSide = newFile.TransytData.FileDescription.DrivingSide.Value
                         Dim defaultDrivingSide As TransytResults.DrivingSideSetting.DrivingSide = TransytResults.DrivingSideSetting.DrivingSide.Left
@@ -74,28 +74,28 @@ Namespace App.Presentation
 
 
                         ' clean up the accelerations.
-                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration))
-                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Acceleration))
+                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration))
+                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Acceleration))
 
                         ' Each bus and tram acceleration on every traffic stream is written back
                         ' the same way as the network-wide values.
                         For Each arm As TRANSYTDataModel.TRANSYTData.Arm In newFile.TransytData.Network.Arms.Arms
                             For Each tfs As TRANSYTDataModel.TRANSYTData.TrafficStream In arm.TrafficStreams.TrafficStreams
-                                tfs.Buses.Advanced.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(tfs.Buses.Advanced.Acceleration))
-                                tfs.Trams.Advanced.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(tfs.Trams.Advanced.Acceleration))
+                                tfs.Buses.Advanced.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(tfs.Buses.Advanced.Acceleration))
+                                tfs.Trams.Advanced.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(tfs.Trams.Advanced.Acceleration))
 
                             Next
                         Next
 
                         ' Each link's bus and tram accelerations are treated the same way.
                         For Each lnk As TRANSYTDataModel.TRANSYTData.Link In newFile.TransytData.Network.Links.Links
-                            lnk.Modelling.Advanced.BusAcceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(lnk.Modelling.Advanced.BusAcceleration))
-                            lnk.Modelling.Advanced.TramAcceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(lnk.Modelling.Advanced.TramAcceleration))
+                            lnk.Modelling.Advanced.BusAcceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(lnk.Modelling.Advanced.BusAcceleration))
+                            lnk.Modelling.Advanced.TramAcceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(lnk.Modelling.Advanced.TramAcceleration))
 
                         Next
 
-                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration))
-                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.method_1(App.Serialization.XmlHelpers.UtilXml.method_4(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration))
+                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration))
+                        newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration.Value = App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(App.Serialization.XmlHelpers.UtilXml.GetIdValue(newFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Acceleration))
 
                         ' OnCreated and the refresh come after all the edits, so they act on the
                         ' adapted values.

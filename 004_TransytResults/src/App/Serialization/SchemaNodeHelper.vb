@@ -85,7 +85,7 @@ Namespace App.Serialization
                     Case "xs:integer", "xs:decimal", "dt:distance", "dt:speed", "dt:flow_inp", "dt:flow_res", "dt:flow_ped", "dt:flow_pcu", "dt:flow_veh",
                          Left("dt:trafficunit", 13), Left("dt:rateofdelay", 13), Left("dt:averagedelay", 13), Left("dt:totaldelay", 13)
                         ' Result attributes get "0"; others fall back from default to min to "1".
-                        If UtilXmlIO.GetBooleanFromString(navigator.GetAttribute("result", schema.XmlNamespace)) Then
+                        If UtilXmlIO.ParseBoolean(navigator.GetAttribute("result", schema.XmlNamespace)) Then
                             value = "0"
                         Else
                             value = navigator.GetAttribute("default", schema.XmlNamespace)
@@ -178,7 +178,7 @@ Namespace App.Serialization
                         Else
                             Dim minValue As String = ""
                             If xmlSchemaSpec.NumberMinPresent Then
-                                minValue = UtilXmlIO.Write(xmlSchemaSpec.NumberMin)
+                                minValue = UtilXmlIO.WriteDouble(xmlSchemaSpec.NumberMin)
                             End If
                             If minValue <> "" Then
                                 Return minValue
@@ -192,7 +192,7 @@ Namespace App.Serialization
                         Else
                             Dim minValue As String = ""
                             If xmlSchemaSpec.NumberMinPresent Then
-                                minValue = UtilXmlIO.Write(CInt(xmlSchemaSpec.NumberMin))
+                                minValue = UtilXmlIO.WriteInteger(CInt(xmlSchemaSpec.NumberMin))
                             End If
                             If minValue <> "" Then
                                 Return minValue
@@ -236,7 +236,7 @@ Namespace App.Serialization
                             Return ""
                         End If
                     Case ReportKind.clr
-                        Return UtilXmlIO.Write(UtilXml.GetDefaultPoint(xmlSchemaSpec))
+                        Return UtilXmlIO.ConvertColourToString(UtilXml.GetDefaultPoint(xmlSchemaSpec))
                     Case Else
                         ' Every ReportKind without a case here throws.
                         Throw New Exception("Unknown Type")

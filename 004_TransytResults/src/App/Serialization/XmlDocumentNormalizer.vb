@@ -213,11 +213,11 @@ Namespace App.Serialization
                         ' gives 2, 3.5 gives 4. The range checks below still read the original
                         ' text held in value.
                         If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
-                            Dim valueDouble As Double = UtilXmlIO.GetDoubleFromString(value)
+                            Dim valueDouble As Double = UtilXmlIO.ParseDouble(value)
                             If valueDouble <> CInt(valueDouble) Then
                                 Dim valueInt As Integer = CInt(valueDouble)
                                 validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, Translator.Translate("Forced to Int"), CInt(valueInt) & "")
-                                xmlNode.InnerText = UtilXmlIO.Write(valueInt)
+                                xmlNode.InnerText = UtilXmlIO.WriteInteger(valueInt)
                             End If
                         End If
 
@@ -226,13 +226,13 @@ Namespace App.Serialization
 
                             If xmlSchemaSpec.NumberMaxPresent Then
                                 Dim maxValue As Double = xmlSchemaSpec.NumberMax
-                                If UtilXmlIO.GetDoubleFromString(value) > maxValue Then
+                                If UtilXmlIO.ParseDouble(value) > maxValue Then
                                     validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, String.Format(Translator.Translate("Max = {0}"), maxValue), CStr(maxValue))
                                     If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
                                         ' CInt rounds a fractional limit for integer types.
-                                        xmlNode.InnerText = UtilXmlIO.Write(CInt(maxValue))
+                                        xmlNode.InnerText = UtilXmlIO.WriteInteger(CInt(maxValue))
                                     Else
-                                        xmlNode.InnerText = UtilXmlIO.Write(maxValue)
+                                        xmlNode.InnerText = UtilXmlIO.WriteDouble(maxValue)
                                     End If
                                     ' Leaving the Select after clamping to the maximum skips the
                                     ' minimum check, so a value is clamped at most once; with max
@@ -243,12 +243,12 @@ Namespace App.Serialization
 
                             If xmlSchemaSpec.NumberMinPresent Then
                                 Dim minValue As Double = xmlSchemaSpec.NumberMin
-                                If UtilXmlIO.GetDoubleFromString(value) < minValue Then
+                                If UtilXmlIO.ParseDouble(value) < minValue Then
                                     validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, String.Format(Translator.Translate("Min = {0}"), minValue), CStr(minValue))
                                     If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
-                                        xmlNode.InnerText = UtilXmlIO.Write(CInt(minValue))
+                                        xmlNode.InnerText = UtilXmlIO.WriteInteger(CInt(minValue))
                                     Else
-                                        xmlNode.InnerText = UtilXmlIO.Write(minValue)
+                                        xmlNode.InnerText = UtilXmlIO.WriteDouble(minValue)
                                     End If
                                 End If
                             End If

@@ -25,7 +25,7 @@ Friend Class LinkRuleEvaluator
         If link.IsMinorShared.Value Then
             Dim Attribute As System.Xml.XmlNode = field.Schema.SchemaNode.Attributes("b:showForMinorLink")
             If Attribute IsNot Nothing Then
-                If Not XmlHelpers.UtilXmlIO.GetValueBoolean(Attribute) Then
+                If Not XmlHelpers.UtilXmlIO.ReadBoolean(Attribute) Then
                     state.ShowValue = False
                     state.MakeReadOnly()
                 End If

@@ -355,7 +355,7 @@ Friend Class VissimImporter
         Dim dictControllerStreams As Dictionary(Of Integer, SignalController) = connector.GetSelectedSignalPlans()
         'Import every controller stream
         For Each ctlr In dictControllerStreams.Values
-            Dim csId As String = XmlHelpers.UtilXmlIO.Encode(ctlr.Id)
+            Dim csId As String = XmlHelpers.UtilXmlIO.WriteInteger(ctlr.Id)
 
             ' The limit applies to the encoded ID, so characters expanded by encoding count
             ' towards the 10.
@@ -401,7 +401,7 @@ Friend Class VissimImporter
             cs.Phases.Phases.Clear()
 
             For Each sigGroup In ctlr.SignalGroups.Values
-                Dim spId As String = XmlHelpers.UtilXmlIO.Encode(sigGroup.Id)
+                Dim spId As String = XmlHelpers.UtilXmlIO.WriteInteger(sigGroup.Id)
                 If spId.Length > maxLengthUniqueID Then
                     Throw New Exception(String.Format("Generated Phase ID {0} is longer than maximum length of {1} characters.", spId, maxLengthUniqueID))
                 End If
@@ -437,7 +437,7 @@ Friend Class VissimImporter
                 scm.ApplyFirstStageSequence()
 
                 For Each sigGroup In ctlr.SignalGroups.Values
-                    Dim spId As String = XmlHelpers.UtilXmlIO.Encode(sigGroup.Id)
+                    Dim spId As String = XmlHelpers.UtilXmlIO.WriteInteger(sigGroup.Id)
                     Dim phase As PlanPhase = scm.Phases(spId)
 
                     phase.XPhase.MinimumGreen.Value = 1
@@ -488,7 +488,7 @@ Friend Class VissimImporter
                 ' Link IDs run 1, 2, 3 and so on, in stop-bar order, with no gaps.
                 newLink.UniqueID.Value = CStr(countLinksImported)
 
-                newLink.Name.Value = String.Format("{0}-{1}", XmlHelpers.UtilXmlIO.Encode(controllerStreamId), XmlHelpers.UtilXmlIO.Encode(phaseId))
+                newLink.Name.Value = String.Format("{0}-{1}", XmlHelpers.UtilXmlIO.WriteInteger(controllerStreamId), XmlHelpers.UtilXmlIO.WriteInteger(phaseId))
                 newLink.IsSignalControlled.Value = True
                 newLink.Signals.ControllerStream.Value = CStr(controllerStreamId)
                 newLink.Signals.Phase.Value = CStr(phaseId)

@@ -27,7 +27,7 @@ Friend Class WindowLayoutStore
 			For Each xmlNode2 As XmlNode In layoutsDocument.SelectNodes("Layouts/Layout")
 				Dim innerText As String = xmlNode2.SelectSingleNode("Name").InnerText
 				Dim node As XmlNode = xmlNode2.SelectSingleNode("Default")
-				Dim flag As Boolean = XmlHelpers.UtilXmlIO.method_4(node)
+				Dim flag As Boolean = XmlHelpers.UtilXmlIO.ReadBoolean(node)
 				result.Add(New WindowLayout(innerText, flag))
 			Next
 			Return result

@@ -376,7 +376,7 @@ Namespace Framework.DataFileNS
                     End If
 
                     ' Home grown validation
-                    XmlHelpers.UtilXmlValidation.Validate(True, silent, xmlDocument)
+                    XmlHelpers.UtilXmlValidation.ValidateDocument(True, silent, xmlDocument)
 
                     ' Create a hierarchy from the XML
                     If Not silent Then

@@ -352,7 +352,7 @@ Namespace FrameworkGui.Forms
 
       ' The menu's checked state is written as a schema boolean through the item editor with
       ' ChangeLogMode.Automatic, rather than set directly on the data item.
-      DataItemEditorFactory.Create(Me.CurrentFile, am).ParseAndSet(XmlHelpers.UtilXmlIO.FormatBoolean(Me.mnuAdvancedMode.Checked), True, False, False, DataItemEditor.ChangeLogMode.Automatic, False)
+      DataItemEditorFactory.Create(Me.CurrentFile, am).ParseAndSet(XmlHelpers.UtilXmlIO.WriteBoolean(Me.mnuAdvancedMode.Checked), True, False, False, DataItemEditor.ChangeLogMode.Automatic, False)
     End Sub
 
     Private Sub ShowLayoutManagerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdWindowManager.ButtonClick

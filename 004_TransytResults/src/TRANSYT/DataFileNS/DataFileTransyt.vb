@@ -285,8 +285,8 @@ Partial Public Class DataFileTransyt
         '
         sequence1.StageIDs.ValueCsv = New List(Of String) From {p1s.UniqueID.Value, p2s.UniqueID.Value}
         ' Stage end times split the cycle at its midpoint: 0 and ctTs.
-        sequence1.StageEnds.ValueCsv = New List(Of String) From {App.Serialization.XmlHelpers.UtilXmlIO.method_8(0),
-                                                                 App.Serialization.XmlHelpers.UtilXmlIO.method_8(ctTs)}
+        sequence1.StageEnds.ValueCsv = New List(Of String) From {App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(0),
+                                                                 App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(ctTs)}
         '
         'Controller Stream 1 is optimised
         TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OptimisationOrder.ValueCsv = New List(Of String) From {c1.UniqueID.Value}

@@ -178,19 +178,19 @@ Namespace Transyt.Defaults
                         ' Rounded to three decimals before saving, so a proportion of 0.12345 is
                         ' stored as 0.123. The stored proportions may therefore not add up to
                         ' exactly 1.
-                        Return XmlHelpers.UtilXmlIO.SaveNum(Math.Round(d(Axis.CarDiesel), 3))
+                        Return XmlHelpers.UtilXmlIO.WriteDouble(Math.Round(d(Axis.CarDiesel), 3))
                     Case "ProportionCarPetrol"
-                        Return XmlHelpers.UtilXmlIO.SaveNum(Math.Round(d(Axis.CarPetrol), 3))
+                        Return XmlHelpers.UtilXmlIO.WriteDouble(Math.Round(d(Axis.CarPetrol), 3))
                     Case "ProportionLGVDiesel"
-                        Return XmlHelpers.UtilXmlIO.SaveNum(Math.Round(d(Axis.LgvDiesel), 3))
+                        Return XmlHelpers.UtilXmlIO.WriteDouble(Math.Round(d(Axis.LgvDiesel), 3))
                     Case "ProportionLGVPetrol"
-                        Return XmlHelpers.UtilXmlIO.SaveNum(Math.Round(d(Axis.LgvPetrol), 3))
+                        Return XmlHelpers.UtilXmlIO.WriteDouble(Math.Round(d(Axis.LgvPetrol), 3))
                     Case "ProportionOGV1"
-                        Return XmlHelpers.UtilXmlIO.SaveNum(Math.Round(d(Axis.Ogv1), 3))
+                        Return XmlHelpers.UtilXmlIO.WriteDouble(Math.Round(d(Axis.Ogv1), 3))
                     Case "ProportionOGV2"
-                        Return XmlHelpers.UtilXmlIO.SaveNum(Math.Round(d(Axis.Ogv2), 3))
+                        Return XmlHelpers.UtilXmlIO.WriteDouble(Math.Round(d(Axis.Ogv2), 3))
                     Case "ProportionPSV"
-                        Return XmlHelpers.UtilXmlIO.SaveNum(Math.Round(d(Axis.Psv), 3))
+                        Return XmlHelpers.UtilXmlIO.WriteDouble(Math.Round(d(Axis.Psv), 3))
                 End Select
             End If
 

@@ -14,12 +14,12 @@ Friend Class TransytXmlUpgrader
                 ' 100, so this order keeps the saved values. An existing Normal is left as is, but
                 ' the reset still runs.
                 If streamNode.SelectSingleNode("Normal") Is Nothing Then
-                    Dim stopW As Integer = XmlHelpers.UtilXmlIO.method_2(streamNode.SelectSingleNode("Modelling/StopWeighting"))
-                    Dim delayW As Integer = XmlHelpers.UtilXmlIO.method_2(streamNode.SelectSingleNode("Modelling/DelayWeighting"))
-                    streamNode.InnerXml &= String.Format("<Normal><StopWeighting>{0}</StopWeighting><DelayWeighting>{1}</DelayWeighting></Normal>", XmlHelpers.UtilXmlIO.method_8(stopW), XmlHelpers.UtilXmlIO.method_8(delayW))
+                    Dim stopW As Integer = XmlHelpers.UtilXmlIO.ReadInteger(streamNode.SelectSingleNode("Modelling/StopWeighting"))
+                    Dim delayW As Integer = XmlHelpers.UtilXmlIO.ReadInteger(streamNode.SelectSingleNode("Modelling/DelayWeighting"))
+                    streamNode.InnerXml &= String.Format("<Normal><StopWeighting>{0}</StopWeighting><DelayWeighting>{1}</DelayWeighting></Normal>", XmlHelpers.UtilXmlIO.WriteInteger(stopW), XmlHelpers.UtilXmlIO.WriteInteger(delayW))
                 End If
-                streamNode.SelectSingleNode("Modelling/StopWeighting").InnerText = XmlHelpers.UtilXmlIO.method_8(100)
-                streamNode.SelectSingleNode("Modelling/DelayWeighting").InnerText = XmlHelpers.UtilXmlIO.method_8(100)
+                streamNode.SelectSingleNode("Modelling/StopWeighting").InnerText = XmlHelpers.UtilXmlIO.WriteInteger(100)
+                streamNode.SelectSingleNode("Modelling/DelayWeighting").InnerText = XmlHelpers.UtilXmlIO.WriteInteger(100)
             Next
         End If
 
@@ -64,7 +64,7 @@ Friend Class TransytXmlUpgrader
             ' Only the first match is changed, and a missing node is skipped.
             Dim node2 As XmlNode = node.SelectSingleNode("*/Netcon/Settings/Arms/Arm_Width")
             If node2 IsNot Nothing Then
-                node2.InnerText = XmlHelpers.UtilXmlIO.method_8(6)
+                node2.InnerText = XmlHelpers.UtilXmlIO.WriteInteger(6)
             End If
         End If
     End Sub

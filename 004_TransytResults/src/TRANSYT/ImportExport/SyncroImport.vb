@@ -12,11 +12,11 @@ Namespace TRANSYT.ImportExport
         ''' call it from its constructor.
         ''' </summary>
         Private Shared Function normaliseNumber(text As String) As Double
-            Return XmlHelpers.UtilXmlIO.getDoubleFromStandardString(text)
+            Return XmlHelpers.UtilXmlIO.ParseDouble(text)
         End Function
 
         Private Function normaliseNumberToInt(text As String) As Integer
-            Return XmlHelpers.UtilXmlIO.GetIntFromStandardString(text)
+            Return XmlHelpers.UtilXmlIO.ParseInteger(text)
         End Function
 
         ''' <summary>

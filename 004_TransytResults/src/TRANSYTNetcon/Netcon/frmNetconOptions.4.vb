@@ -73,12 +73,12 @@ Partial Public Class frmNetconOptions
     End Sub
 
     Private Sub ReadSettingValue(value As BoolDataItem)
-        value.Value = XmlHelpers.UtilXmlIO.method_5(XmlHelpers.UtilXml.method_4(value))
+        value.Value = XmlHelpers.UtilXmlIO.ParseBoolean(XmlHelpers.UtilXml.GetIdValue(value))
     End Sub
 
     Private Sub ReloadNumericOption(value As DoubleField)
 
-        value.Value = XmlHelpers.UtilXmlIO.method_1(XmlHelpers.UtilXml.method_4(value))
+        value.Value = XmlHelpers.UtilXmlIO.ParseDouble(XmlHelpers.UtilXml.GetIdValue(value))
     End Sub
 
     ''' <summary>
@@ -87,11 +87,11 @@ Partial Public Class frmNetconOptions
     ''' </summary>
     Private Sub ReloadDefaultValue(value As ColourDataItem)
 
-        value.Value = XmlHelpers.UtilXml.vmethod_1(value.Schema)
+        value.Value = XmlHelpers.UtilXml.GetDefaultPoint(value.Schema)
     End Sub
 
     Private Sub ReloadOptionValue(value As IntNode)
-        value.Value = XmlHelpers.UtilXmlIO.method_3(XmlHelpers.UtilXml.method_4(value))
+        value.Value = XmlHelpers.UtilXmlIO.ParseInteger(XmlHelpers.UtilXml.GetIdValue(value))
     End Sub
 
 

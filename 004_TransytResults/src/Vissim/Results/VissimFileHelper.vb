@@ -31,7 +31,7 @@ Friend Class VissimFileHelper
         ' prepare regex cleanup of Version string
         Dim result As String = Text.RegularExpressions.Regex.Match(CStr(vissimCOM.AttValue("VERSION")), "[0-9]*\.[0-9]*-[0-9]*").Value
 
-        Return XmlHelpers.UtilXmlIO.StringToDecimal(result.Replace("-", ""))
+        Return XmlHelpers.UtilXmlIO.ParseDouble(result.Replace("-", ""))
 
     End Function
 

@@ -161,7 +161,7 @@ Friend MustInherit Class VissimResultReaderBase
 
         Try
 
-            num = XmlHelpers.UtilXmlIO.StringToDecimal(valueText)
+            num = XmlHelpers.UtilXmlIO.ParseDouble(valueText)
 
         Catch ex As Exception
 

@@ -106,9 +106,9 @@ Public Class MetaVector
         ' decimals is lost. A coordinate above about 214748.36 overflows Int32 and throws. Only an
         ' exact 0.0 is left out, so 0.00001 still writes an x of 0.
         Return String.Format("<point>{0}{1}{2}</point>",
-                             If(_value.x = 0.0, "", String.Format("<x>{0}</x>", XmlHelpers.UtilXmlIO.FormatInteger(CInt(_value.x * scale)))),
-                             If(_value.y = 0.0, "", String.Format("<y>{0}</y>", XmlHelpers.UtilXmlIO.FormatInteger(CInt(_value.y * scale)))),
-                             If(_value.z = 0.0, "", String.Format("<z>{0}</z>", XmlHelpers.UtilXmlIO.FormatInteger(CInt(_value.z * scale))))
+                             If(_value.x = 0.0, "", String.Format("<x>{0}</x>", XmlHelpers.UtilXmlIO.WriteInteger(CInt(_value.x * scale)))),
+                             If(_value.y = 0.0, "", String.Format("<y>{0}</y>", XmlHelpers.UtilXmlIO.WriteInteger(CInt(_value.y * scale)))),
+                             If(_value.z = 0.0, "", String.Format("<z>{0}</z>", XmlHelpers.UtilXmlIO.WriteInteger(CInt(_value.z * scale))))
                              )
     End Function
 
