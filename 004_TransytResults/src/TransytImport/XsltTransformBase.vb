@@ -51,9 +51,9 @@ Friend MustInherit Class XsltTransformBase
 
 
     Protected Sub CopyResourceToFile(resourceName As String, fileName As String)
-        Using stream As Stream = App.FileLoading.FileIo.smethod_9(resourceName)
-            Using innerStream As Stream = App.FileLoading.FileIo.smethod_12(stream)
-                App.FileLoading.FileIo.smethod_20(innerStream, fileName)
+        Using stream As Stream = App.FileLoading.FileIo.GetResourceStream(resourceName)
+            Using innerStream As Stream = App.FileLoading.FileIo.UncompressStream(stream)
+                App.FileLoading.FileIo.StreamToFile(innerStream, fileName)
             End Using
         End Using
     End Sub

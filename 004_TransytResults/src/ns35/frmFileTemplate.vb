@@ -379,7 +379,7 @@ Class frmFileTemplate
                 ' The root element may have any name. A missing node gives Nothing, and the
                 ' resulting exception falls into the Catch below.
                 Dim path As String = xmlDoc.SelectSingleNode("*/FileDescription/TemplateImage").InnerText
-                bitmap = FileIo.LoadFromPath(path)
+                bitmap = FileIo.LoadBitmap(path)
 
             Catch
                 ' If there is a problem then return a default bitmap.

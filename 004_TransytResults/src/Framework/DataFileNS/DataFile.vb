@@ -841,7 +841,7 @@ Namespace Framework.DataFileNS
         Public Shared Sub WriteFile(ByVal filename As String, ByVal memoryStream As IO.MemoryStream)
 
             ' Output is always compressed; OpenFileStream accepts both compressed and plain files.
-            FileIo.StreamToFile(FileIo.CompressStream(FileIo.GetMemoryStreamFromStream(memoryStream)), filename)
+            FileIo.StreamToFile(FileIo.CompressStream(FileIo.CopyToMemoryStream(memoryStream)), filename)
 
         End Sub
 

@@ -644,7 +644,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Public Overrides Sub ApplyPendingChanges()
         Dim controllerstream = GetSelectedControllerStream()
-        Dim Data_ = App.FileLoading.FileIo.smethod_13("" _
+        Dim Data_ = App.FileLoading.FileIo.StringToBytes("" _
             & "OSCADY/TRANSYT SIGNALS DATA" & vbNewLine _
             & App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName & vbNewLine _
             & AnalysisSetManager.GetAnalysisSetKey & vbNewLine _
@@ -661,7 +661,7 @@ Partial Public Class DataFileTransyt
 
         If Clipboard.ContainsData("OSCADYSIGNALS") Then
             Dim bytes = CType(Clipboard.GetData("OSCADYSIGNALS"), Byte())
-            Dim stringReader As New IO.StringReader(App.FileLoading.FileIo.smethod_17(bytes))
+            Dim stringReader As New IO.StringReader(App.FileLoading.FileIo.BytesToString(bytes))
             ' The first line must be the exact marker; anything else is rejected before the data
             ' is changed.
             If stringReader.ReadLine <> "OSCADY/TRANSYT SIGNALS DATA" Then

@@ -61,8 +61,8 @@ Namespace TRANSYT.ImportExport
             Try
                 inputDoc.Load(DataFile.OpenFileStream(fileName))
             Catch ex As Exception
-                Using fileStream As System.IO.Stream = FileIo.OpenFileStream(fileName)
-                    Using stream As System.IO.Stream = FileIo.GetDecodedStream(fileStream)
+                Using fileStream As System.IO.Stream = FileIo.FileToStream(fileName)
+                    Using stream As System.IO.Stream = FileIo.UncompressStream(fileStream)
                         inputDoc.Load(stream)
                     End Using
                 End Using

@@ -233,7 +233,7 @@ Partial Public Class frmNetconOptions
         End Property
         Public ReadOnly Property picture As Bitmap
             Get
-                Return FileIo.smethod_0(XBackground.Image.Value)
+                Return FileIo.LoadBitmap(XBackground.Image.Value)
             End Get
         End Property
         Public Property colour As Colour
