@@ -47,7 +47,7 @@ Friend Class PlotBuilder
             For signal_group As Integer = 0 To item.network.int_0 - 1
                 For index As Integer = 0 To num_cells - 1
                     Dim single_flow = SumCellFlow(res_util_sim, item.links, num_link_utilisation_per_timeseg, signal_group, index)
-                    cycle_flow_unit = UnitFlowPCU.smethod_9(single_flow, cycle_flow_unit)
+                    cycle_flow_unit = UnitFlowPCU.Max(single_flow, cycle_flow_unit)
                 Next
             Next
 
@@ -218,7 +218,7 @@ Friend Class PlotBuilder
                 Dim ltRes As LinkQueueResults = res
                 For i As Integer = 0 To ltRes.queues.Length - 1
                     Dim lta_queue As QueueWindow = ltRes.queues(i)
-                    list.Add(New QueueSpan(lta_queue.struct26_0, lta_queue.struct26_1))
+                    list.Add(New QueueSpan(lta_queue.QueueStart, lta_queue.QueueEnd))
                 Next i
             End If
         End If
@@ -229,7 +229,7 @@ Friend Class PlotBuilder
                 Dim stlRes As FlowCalculator = res
                 For i As Integer = 0 To stlRes.queues.Length - 1
                     Dim stl_queue As QueueWindow = stlRes.queues(i)
-                    list.Add(New QueueSpan(stl_queue.struct26_0, stl_queue.struct26_1))
+                    list.Add(New QueueSpan(stl_queue.QueueStart, stl_queue.QueueEnd))
                 Next i
             End If
         End If
@@ -248,11 +248,11 @@ Friend Class PlotBuilder
         If TypeOf target Is Approach Then
             Dim approachItem As Approach = target
             lengthMetres = approachItem.Length.metre
-            mstotalm = approachItem.Stopline.struct26_0.value
+            mstotalm = approachItem.Stopline._linkCapacity.value
         ElseIf TypeOf target Is CtmLink Then
             Dim stopline As CtmLink = target
             lengthMetres = stopline._length.metre
-            mstotalm = stopline.struct26_0.value
+            mstotalm = stopline._linkCapacity.value
         Else
             ' Only Approach and CtmLink targets are handled.
             Throw New NotImplementedException("Error, Unknown Type!")
@@ -269,22 +269,22 @@ Friend Class PlotBuilder
     ''' For a group of links, add up the cell flow
     ''' </summary>
     Private Function SumCellFlow(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As UnitFlowPCU
-        Dim result As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
+        Dim result As UnitFlowPCU = UnitFlowPCU.Zero
         For Each link As Approach In links
             Dim curinflow As UnitFlowPCU = network(link).Results.timesteps(timestep).Cells(cell).unitFlowPCU_0
-            result = UnitFlowPCU.smethod_1(result, curinflow)
+            result = UnitFlowPCU.Add(result, curinflow)
         Next
 
         Return result
     End Function
     ''' <summary>
-    ''' Same sum for the cell's struct26_1 value, starting from Occupancy.struct26_0.
+    ''' Same sum for the cell's struct26_1 value, starting from Occupancy.Zero.
     ''' </summary>
     Private Function SumCellOccupancy(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As Occupancy
-        Dim result As Occupancy = Occupancy.struct26_0
+        Dim result As Occupancy = Occupancy.Zero
         For Each link In links
             Dim curinflowSt = network(link).Results.timesteps(timestep).Cells(cell).struct26_1
-            result = Occupancy.smethod_0(result, curinflowSt)
+            result = Occupancy.Add(result, curinflowSt)
         Next
 
         Return result
@@ -293,11 +293,11 @@ Friend Class PlotBuilder
     ''' Same sum for the cell's struct26_2 value, used as the divisor for occupancy.
     ''' </summary>
     Private Function SumCellCapacity(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As Occupancy
-        Dim result As Occupancy = Occupancy.struct26_0
+        Dim result As Occupancy = Occupancy.Zero
 
         For Each link As Approach In links
             Dim curinflow As Occupancy = network(link).Results.timesteps(timestep).Cells(cell).struct26_2
-            result = Occupancy.smethod_0(result, curinflow)
+            result = Occupancy.Add(result, curinflow)
         Next
 
         Return result
