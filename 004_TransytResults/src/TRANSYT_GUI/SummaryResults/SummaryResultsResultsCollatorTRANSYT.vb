@@ -40,12 +40,12 @@ Namespace TRANSYT_GUI.SummaryResults
                 For Each reportCollection As TRANSYTDataModel.TRANSYTData.Collection In _
                         transytdataFile.TransytData.Network.Collections.Collections.Where(Function(coll) coll.IncludeInReport.IsTrue)
 
-                    freewayList.Add(reportCollection.method_1(iDOS))
+                    freewayList.Add(reportCollection.Resultss(iDOS))
 
                 Next
 
             End If
-            freewayList.Add(transytdataFile.TransytData.Network.method_17(iDOS))
+            freewayList.Add(transytdataFile.TransytData.Network.NetworkResultss(iDOS))
 
             For Each summaryResultsFreeway As IRunSummary In freewayList
 
