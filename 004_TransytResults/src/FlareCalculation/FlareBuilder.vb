@@ -180,7 +180,7 @@ Friend Class FlareBuilder
                         If Not Stopline Is lead Then
                             ' Non-lead PDM stoplines add the queue range (max minus min) at each
                             ' such step.
-                            aggergatedAnyQueue = Occupancy.Add(aggergatedAnyQueue, Occupancy.Subtract(thisPdmStoplineTimeSegment.queues(ts).MaxQueue, thisPdmStoplineTimeSegment.queues(ts).MinQueue))
+                            aggergatedAnyQueue = Occupancy.Add(aggergatedAnyQueue, Occupancy.Subtract(thisPdmStoplineTimeSegment.queues(ts).QueueEnd, thisPdmStoplineTimeSegment.queues(ts).QueueStart))
                         Else
                             ' Both values are overwritten at every qualifying step, so the last
                             ' step wins.

@@ -29,7 +29,7 @@ Namespace FlareCalculation
         ''' </summary>
         Public Shared Function GetUnweightedPerformanceIndex(stoplineResults As IStoplineResults) As Double
             Dim result As Double
-            If stoplineResults.InputData.IncludeInPerformanceIndex Then
+            If stoplineResults.InputData.IncludeInPi Then
                 result = stoplineResults.UnweightedPerformanceIndex
             Else
                 result = 0
@@ -43,7 +43,7 @@ Namespace FlareCalculation
         ''' </summary>
         Public Shared Function GetFinalPerformanceIndex(stoplineResults As IStoplineResults) As Double
             Dim result As Double
-            If stoplineResults.InputData.IncludeInPerformanceIndex Then
+            If stoplineResults.InputData.IncludeInPi Then
                 result = stoplineResults.FinalPerformanceIndex
             Else
                 result = 0
@@ -122,35 +122,35 @@ Namespace FlareCalculation
         ''' Each fuel component has its own accessor because the delegate takes no index argument.
         ''' </summary>
         Public Shared Function GetFuelComponent0(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component0
+            Return stoplineResults.Fuel.FuelCruise
         End Function
 
         Public Shared Function GetFuelComponent1(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component1
+            Return stoplineResults.Fuel.FuelDelay
         End Function
 
         Public Shared Function GetFuelComponent2(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component2
+            Return stoplineResults.Fuel.FuelStops
         End Function
 
         Public Shared Function GetFuelComponent3(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component3
+            Return stoplineResults.Fuel.FuelTotal
         End Function
 
         Public Shared Function GetFuelComponent4(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component4
+            Return stoplineResults.Fuel.FuelEconomyCruise
         End Function
 
         Public Shared Function GetFuelComponent5(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component5
+            Return stoplineResults.Fuel.FuelEconomyDelay
         End Function
 
         Public Shared Function GetFuelComponent6(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component6
+            Return stoplineResults.Fuel.FuelEconomyStops
         End Function
 
         Public Shared Function GetFuelComponent7(stoplineResults As IStoplineResults) As Double
-            Return stoplineResults.Fuel.Component7
+            Return stoplineResults.Fuel.FuelEconomyTotal
         End Function
 
         Public Shared Function GetDistanceTravelled(stoplineResults As IStoplineResults) As Double

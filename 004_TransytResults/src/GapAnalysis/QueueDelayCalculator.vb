@@ -20,8 +20,8 @@ Namespace GapAnalysis
             ' Starts at a step that follows an empty queue. When there are several such steps the
             ' last one in the cycle wins, since the loop never stops early.
             For i = 0 To lanecount - 1
-                If (resultsIn.queues(i).struct26_1.value < 0.00001) Then
-                    If (resultsIn.queues((i + 1) Mod lanecount).struct26_1.value > 0.00001) Then
+                If (resultsIn.queues(i).QueueEnd.value < 0.00001) Then
+                    If (resultsIn.queues((i + 1) Mod lanecount).QueueEnd.value > 0.00001) Then
                         index = (i + 1) Mod lanecount
                         setted = True
                     End If
@@ -31,13 +31,13 @@ Namespace GapAnalysis
             ' With no change from empty to queued, starts after the smallest queue. <= lets later
             ' ties win, e.g. queues 3, 1, 1 give index 0.
             If (setted = False) Then
-                Dim queueval = resultsIn.queues(0).struct26_1.value
+                Dim queueval = resultsIn.queues(0).QueueEnd.value
                 For i = 0 To lanecount - 1
-                    If (resultsIn.queues(i).struct26_1.value _
+                    If (resultsIn.queues(i).QueueEnd.value _
                     <= queueval) Then
 
                         index = (i + 1) Mod lanecount
-                        queueval = resultsIn.queues(i).struct26_1.value
+                        queueval = resultsIn.queues(i).QueueEnd.value
                     End If
                 Next
             End If
@@ -54,7 +54,7 @@ Namespace GapAnalysis
             For i = 0 To lanecount - 1
 
                 Dim laneint As Integer = (i + index) Mod lanecount
-                Dim Queuelenght As Occupancy = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(laneint).unitFlowPCU_0, link.TimestepLength)
+                Dim Queuelenght As Occupancy = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(resultsIn.TimestepsPdm(laneint).OutFlow, link.TimestepLength)
                 Do
                     Dim transfer As Occupancy = Occupancy.Zero
                     If Occupancy.IsAtLeast(RunningQueue, Queuelenght) Then

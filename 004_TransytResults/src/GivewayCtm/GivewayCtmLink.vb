@@ -11,7 +11,7 @@ Imports NetworkModel
 
 Namespace GivewayCtm
 Public Class GivewayCtmLink
-    Inherits Approach
+    Inherits Cpdm.Stoplines.Approach
 #Region "Fields"
 
     ''' <summary>
@@ -557,7 +557,7 @@ Public Class GivewayCtmLink
     ''' each holding 1.0 at the same time give 0.5 per second each and a share of 0.6, so each lane
     ''' gets 0.3 and nothing remains.
     ''' </summary>
-    Public Overrides Function ComputeFlow(ByVal available As Double, ByVal mode As Integer, ByVal downstream As Approach) As OutflowTargets
+    Public Overrides Function ComputeFlow(ByVal available As Double, ByVal mode As Integer, ByVal downstream As Cpdm.Stoplines.Approach) As OutflowTargets
 
         Dim stepSeconds As Double
         Dim time As Integer
@@ -1030,7 +1030,7 @@ Public Class GivewayCtmLink
         For Each intSourcePhaseConflict As Conflict2 In giveWay.GivewayData.Conflicts
 
 
-            Dim opposingStopline As Approach = intSourcePhaseConflict.GivewayLink.StoplineVbmixed
+            Dim opposingStopline As Cpdm.Stoplines.Approach = intSourcePhaseConflict.GivewayLink.StoplineVbmixed
             Dim remainingFlow As Double = opposingStopline.PreviousFlow.PotentialOutFlow - opposingStopline.PreviousFlow.ResultOutFlow
             Dim tolerance As Double = Math.Sqrt(2.22044604925031E-16)
 
@@ -1127,7 +1127,7 @@ Public Class GivewayCtmLink
 
             If opposingFlowRemaining Then
 
-                Dim opposingStopline As Approach = oppCon.GivewayLink.StoplineVbmixed
+                Dim opposingStopline As Cpdm.Stoplines.Approach = oppCon.GivewayLink.StoplineVbmixed
 
                 Dim remainingFlow As Double = opposingStopline.PreviousFlow.PotentialOutFlow - opposingStopline.PreviousFlow.ResultOutFlow
                 Dim tolerance As Double = Math.Sqrt(2.22044604925031E-16)
@@ -1136,7 +1136,7 @@ Public Class GivewayCtmLink
 
 					If oppCon.DownstreamMergeStoplines.Count > 0 Then
 
-						For Each mergeStopline As Approach In oppCon.DownstreamMergeStoplines
+						For Each mergeStopline As Cpdm.Stoplines.Approach In oppCon.DownstreamMergeStoplines
 
                             blocked = mergeStopline.State(opposingStopline) > 0
 
@@ -1203,7 +1203,7 @@ Public Class GivewayCtmLink
     Private Function ComputeBlockedCapacity(ByVal giveWay As StoplineBase, ByVal oppCon As Conflict2) As FrameworkModelUnits.Flow.UnitFlowPCU
 
         Dim giveWayLink = giveWay
-        Dim opposingStopline As Approach = oppCon.GivewayLink.StoplineVbmixed
+        Dim opposingStopline As Cpdm.Stoplines.Approach = oppCon.GivewayLink.StoplineVbmixed
 
 
         Dim totalFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero

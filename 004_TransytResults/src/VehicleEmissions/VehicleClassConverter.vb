@@ -99,7 +99,7 @@ Class VehicleClassConverter
     ''' <param name="timestepLength"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function ComputeEmissions(vehicleClass As EmissionsModel, vehicleSpeed As Speed, intersectionScale As FrameworkModelUnits.UnitDistance, flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU, fuelConsumptionPerTimestep As PcuDelayRate, emissionFlow As PcuDelayRate, plannedSplit As DelayResult, timestepLength As Duration) As FuelResults
+    Public Shared Function ComputeEmissions(vehicleClass As EmissionsModel, vehicleSpeed As Speed, intersectionScale As FrameworkModelUnits.UnitDistance, flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU, fuelConsumptionPerTimestep As PcuDelayRate, emissionFlow As PcuDelayRate, plannedSplit As DelayResult, timestepLength As Duration) As App.Stopline.Timesteps.FuelResults
 
         Dim vehicleSpeedKph = vehicleSpeed.kph
         Dim intersectionScaleKm = intersectionScale.kilometre
@@ -147,7 +147,7 @@ Class VehicleClassConverter
             totalEconomy = 0
         End If
 
-        Return New FuelResults((totalFuelFlow), totalEmissionFlow, totalEnergyRate, totalFlow, fuelEconomy, energyEconomy, emissionEconomy, totalEconomy)
+        Return New App.Stopline.Timesteps.FuelResults((totalFuelFlow), totalEmissionFlow, totalEnergyRate, totalFlow, fuelEconomy, emissionEconomy, energyEconomy, totalEconomy)
     End Function
 
 End Class

@@ -1281,8 +1281,8 @@ Public Class PedestrianCrossingView
                     ' CTM gives only the queue end occupancy, so the range always starts at 0 and
                     ' the drawn queue equals that occupancy.
                     Dim ctmResults As CtmResult = CType(detailedResults, CtmResult)
-                    Dim currentOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(currentStep).QueueEnd
-                    Dim nextOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(nextStep).QueueEnd
+                    Dim currentOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(currentStep).QueueBack
+                    Dim nextOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(nextStep).QueueBack
                     Dim queueStart As Double = 0
                     Dim queueEnd As Double = currentOccupancy.value
                     If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateAnimation.Value Then

@@ -283,5 +283,11 @@ Namespace App.Stopline.Timesteps
         Public Sub SetTimesegment(ByVal timeSegment As Integer) Implements IStoplineDetailedResults.SetTimesegment
         End Sub
 
+        ''' <summary>
+        ''' Holds no timesteps, so there is nothing to rotate.
+        ''' </summary>
+        Public Sub offset(ByVal amount As Integer) Implements IStoplineDetailedResults.offset
+        End Sub
+
     End Class
 End Namespace

@@ -30,6 +30,7 @@ Namespace App.Stopline.Timesteps
         ReadOnly Property QueueLimitExcess As MeasureModel.Occupancy
         ReadOnly Property TotalEntryFlow As FrameworkModelUnits.Flow.UnitFlowPCU
         ReadOnly Property RandomStops As Cpdm.Units.DelayResult
+        ReadOnly Property UniformStops As Cpdm.Units.DelayResult
         ReadOnly Property StarvationGreen As Cpdm.Units.Duration
         ReadOnly Property BlockingGreen As Cpdm.Units.Duration
         ReadOnly Property DosThreshold As Double
@@ -52,5 +53,9 @@ Namespace App.Stopline.Timesteps
         ''' Named SetTimesegment here but SetTimestep in IStoplineResults.
         ''' </summary>
         Sub SetTimesegment(ByVal index As Integer)
+        ''' <summary>
+        ''' Rotates the per-timestep results left by amount steps, as CtmLink.RotateTimesteps does.
+        ''' </summary>
+        Sub offset(ByVal amount As Integer)
     End Interface
 End Namespace

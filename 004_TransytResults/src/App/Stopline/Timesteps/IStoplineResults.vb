@@ -58,5 +58,9 @@ Namespace App.Stopline.Timesteps
         ''' Selects by integer index; this interface checks no range.
         ''' </summary>
         Sub SetTimestep(ByVal index As Integer)
+        ''' <summary>
+        ''' Rotates the per-timestep results left by amount steps, as CtmLink.RotateTimesteps does.
+        ''' </summary>
+        Sub offset(ByVal amount As Integer)
     End Interface
 End Namespace

@@ -15,7 +15,7 @@ Imports MeasureModel
 Namespace App.Traffic.Flow
 
     Public MustInherit Class GivewayLinkModel
-        Inherits Approach
+        Inherits Cpdm.Stoplines.Approach
 
 #Region "Fields"
         Protected LinkList As List(Of GivewayController)
@@ -539,7 +539,7 @@ Namespace App.Traffic.Flow
 
 #Region "Journey Times"
 
-        Public Overrides Function ComputeFlow(ByVal maximumFlow As Double, ByVal mode As Integer, ByVal upstreamApproach As Approach) As OutflowTargets
+        Public Overrides Function ComputeFlow(ByVal maximumFlow As Double, ByVal mode As Integer, ByVal upstreamApproach As Cpdm.Stoplines.Approach) As OutflowTargets
             Dim timestepCount As Integer = Me._network.InputData.int_0
             ' A local copy of StartIndex is used so that this estimate does not advance the real
             ' queue position.

@@ -289,5 +289,11 @@ Namespace TransytModel.TrafficModel.Results
         Public Sub SetTimestep(ByVal timestep As Integer) Implements IStoplineResults.SetTimestep
         End Sub
 
+        ''' <summary>
+        ''' Holds no timesteps, so there is nothing to rotate.
+        ''' </summary>
+        Public Sub offset(ByVal amount As Integer) Implements IStoplineResults.offset
+        End Sub
+
     End Class
 End Namespace

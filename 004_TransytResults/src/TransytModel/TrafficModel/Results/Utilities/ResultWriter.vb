@@ -135,14 +135,14 @@ Partial Public Class ResultWriter
         ' Utilised storage is a fraction from the model and is stored as a percentage.
         queueAndBlockingResults.UtilisedStorage.Value = capacityResults.AverageUtilisedStorage * 100.0
 
-        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.fuelConsumptionCruise
-        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.fuelConsumptionDelay
-        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.fuelConsumptionStops
-        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.fuelConsumptionTotal
-        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.fuelEconomyCruise
-        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.fuelEconomyDelay
-        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.fuelEconomyStops
-        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.fuelEconomyTotal
+        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.FuelCruise
+        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.FuelDelay
+        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.FuelStops
+        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.FuelTotal
+        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.FuelEconomyCruise
+        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.FuelEconomyDelay
+        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.FuelEconomyStops
+        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.FuelEconomyTotal
 
         journeyTimeResults.DistanceTravelled.Value = flowResults.DistanceTravelled
         journeyTimeResults.TimeSpent.Value = flowResults.TimeSpent
@@ -281,14 +281,14 @@ Partial Public Class ResultWriter
         queueAndBlockingResults.EstimatedBlocking.Value = capacityResults.EstimatedBlocking
         queueAndBlockingResults.UtilisedStorage.Value = capacityResults.AverageUtilisedStorage * 100.0
 
-        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.fuelConsumptionCruise
-        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.fuelConsumptionDelay
-        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.fuelConsumptionStops
-        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.fuelConsumptionTotal
-        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.fuelEconomyCruise
-        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.fuelEconomyDelay
-        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.fuelEconomyStops
-        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.fuelEconomyTotal
+        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.FuelCruise
+        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.FuelDelay
+        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.FuelStops
+        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.FuelTotal
+        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.FuelEconomyCruise
+        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.FuelEconomyDelay
+        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.FuelEconomyStops
+        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.FuelEconomyTotal
 
         journeyTimeResults.DistanceTravelled.Value = totalDistanceTravelled
         journeyTimeResults.TimeSpent.Value = totalTimeSpent
