@@ -149,7 +149,7 @@ Friend Class FlareBuilder
         Dim lead As IStopline = Nothing
         For Each stopline As IStopline In commencingStoplines
             Dim downstream_qq_entry_flow As UnitFlowPCU = UnitFlowPCU.Zero
-            For ts As Integer = 0 To network.InputData.NumberOfTimesteps - 1
+            For ts As Integer = 0 To network.InputData.TimeSteps - 1
                 downstream_qq_entry_flow = UnitFlowPCU.Add(downstream_qq_entry_flow, stopline.results.Timesteps(ts).OutFlow)
             Next
             If UnitFlowPCU.IsGreaterThan(downstream_qq_entry_flow, downstreamOtherQqEntryFlow) Then
@@ -163,11 +163,11 @@ Friend Class FlareBuilder
         Dim practicalReserveCapacity As Double = 0.0
         Dim flowBalancedPracticalReserveCapacity As Double = 0.0
         For Each Stopline As IStopline In commencingStoplines
-            For ts As Integer = 0 To network.InputData.NumberOfTimesteps - 1
+            For ts As Integer = 0 To network.InputData.TimeSteps - 1
                 Dim thisNormalStoplineTimeSegment As StoplineTimestepBase = Stopline.results.Timesteps(ts)
                 ' Mod wraps the last timestep onto the first, so with 10 timesteps step 9 is
                 ' compared with step 0.
-                Dim nextNormalStoplineTimeSegment As StoplineTimestepBase = Stopline.results.Timesteps((ts + 1) Mod network.InputData.NumberOfTimesteps)
+                Dim nextNormalStoplineTimeSegment As StoplineTimestepBase = Stopline.results.Timesteps((ts + 1) Mod network.InputData.TimeSteps)
 
                 Dim thisPdmStoplineTimeSegment As FlowCalculator = TryCast(Stopline.results, FlowCalculator)
                 Dim thisCtmStoplineTimeSegment As CtmResult = TryCast(Stopline.results, CtmResult)
@@ -241,7 +241,7 @@ Friend Class FlareBuilder
 
         Dim aggergatedFlow As UnitFlowPCU
         ' Spreads the extra queue over the time segment: 7.5 pcu over 0.25 h is 30 pcu/h.
-        aggergatedFlow = New UnitFlowPCU(aggergatedAnyQueue.value / (network.InputData.TimeSegmentDuration.hour), Kind.Hours)
+        aggergatedFlow = New UnitFlowPCU(aggergatedAnyQueue.value / (network.InputData.timeSegmentLength.hour), Kind.Hours)
 
         'Calculate the flare values
 
@@ -260,7 +260,7 @@ Friend Class FlareBuilder
             fosEntry = 0
         End If
 
-        Dim limit As Double = FlareCalculator.GetPracticalReserveCapacity(calculatedCapacity, fosEntry, network.InputData.DegreeOfSaturationLimit)
+        Dim limit As Double = FlareCalculator.GetPracticalReserveCapacity(calculatedCapacity, fosEntry, network.InputData.DosThreshold)
 
         Dim ctmString As String = Localisation.Translator.Translate("CTM")
         If StoplineNode.AllDownstreamsAtState(downstreamStopLine) Then

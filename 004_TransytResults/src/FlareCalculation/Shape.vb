@@ -8,5 +8,13 @@ Namespace FlareCalculation
         [Long]
         Both
         Full
+        ''' <summary>
+        ''' How ResultsAggregator combines one result over many links.
+        ''' </summary>
+        Average
+        Sum
+        Value
+        Max
+        Min
     End Enum
 End Namespace

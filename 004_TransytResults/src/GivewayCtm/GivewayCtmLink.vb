@@ -59,11 +59,11 @@ Public Class GivewayCtmLink
     Public Sub New(ByVal networkIn As NetworkSimulator, ByVal inputDataIn As CtmLink)
         MyBase.New(networkIn, inputDataIn)
 
-        ReDim Timesteps(_network.InputData.int_0 - 1)
-        ReDim TimestepStates(_network.InputData.int_0 - 1)
+        ReDim Timesteps(_network.InputData.TimeSteps - 1)
+        ReDim TimestepStates(_network.InputData.TimeSteps - 1)
         Dim index As Integer
 
-        For index = 0 To _network.InputData.int_0 - 1
+        For index = 0 To _network.InputData.TimeSteps - 1
             TimestepStates(index) = New NodeSet(InputData.Timesteps(index))
             Timesteps(index) = TimestepStates(index)
         Next
@@ -79,14 +79,14 @@ Public Class GivewayCtmLink
 
         ' Every cell but the last gets maximum struct26_0 and the last gets struct26_1; a one-cell
         ' link has only struct26_1.
-        For index = 0 To _network.InputData.int_0 - 1
-            ReDim TimestepStates(index).Nodes(InputData.CtmParameters.int_0 - 1)
-            For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+        For index = 0 To _network.InputData.TimeSteps - 1
+            ReDim TimestepStates(index).Nodes(InputData.CtmParameters._travelSegments - 1)
+            For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
                 TimestepStates(index).Nodes(cell) = New CellOccupancy
-                If cell < InputData.CtmParameters.int_0 - 1 Then
-                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters.struct26_0)
+                If cell < InputData.CtmParameters._travelSegments - 1 Then
+                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters._segmentStorage)
                 Else
-                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters.struct26_1)
+                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters._totalSegmentStorage)
                 End If
             Next
         Next
@@ -133,7 +133,7 @@ Public Class GivewayCtmLink
             Return True
         End If
 
-        Dim timestepCount As Integer = _network.InputData.int_0
+        Dim timestepCount As Integer = _network.InputData.TimeSteps
 
         Dim averageFlow As Double = 0
 
@@ -186,7 +186,7 @@ Public Class GivewayCtmLink
 
         _linkIsOversaturated = True
 
-        Dim timestepCount As Integer = _network.InputData.int_0
+        Dim timestepCount As Integer = _network.InputData.TimeSteps
 
         Dim averageFlow As Double = 0
 
@@ -240,7 +240,7 @@ Public Class GivewayCtmLink
 
             ' Example: an excess of 0.1 per second, a 2 s step and the smallest queue at timestep
             ' index 4 need 5 × 0.1 × 2 = 1.0.
-            Dim requiredQueue As Double = firstTimestep * (averageStateFlow - averageFlow) * _network.InputData.struct24_2.second
+            Dim requiredQueue As Double = firstTimestep * (averageStateFlow - averageFlow) * _network.InputData.TimestepLength.second
 
             If minimumQueue < requiredQueue Then
                 _linkIsOversaturated = False
@@ -265,11 +265,11 @@ Public Class GivewayCtmLink
     ''' </summary>
     Public Function IsOccupancyConverged() As Boolean
 
-        Dim timestepCount As Integer = _network.InputData.int_0
+        Dim timestepCount As Integer = _network.InputData.TimeSteps
         Dim converged As Boolean = True
 
         For timestep As Integer = 0 To timestepCount - 1
-            For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+            For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
                 If Math.Abs(TimestepStates(timestep).Nodes(cell).ResultPreviousCycleOccupancy - Me.TimestepStates(timestep).Nodes(cell).ResultOccupancy) > 0.000001 Then
                     converged = False
                 End If
@@ -333,7 +333,7 @@ Public Class GivewayCtmLink
 
         If Not InputData.HasUpstreams Then
 
-            Dim timestepCount As Integer = _network.InputData.int_0
+            Dim timestepCount As Integer = _network.InputData.TimeSteps
 
             Dim averageFlow As Double = 0
 
@@ -401,8 +401,8 @@ Public Class GivewayCtmLink
                     ' timestep 0 counts as one step. Example: cycle 2 with 10 steps per cycle at
                     ' timestep 0 gives 11 steps; an excess of 0.05 per second and a 2 s step need
                     ' a queue of 11 × 0.05 × 2 = 1.1.
-                    Dim growth As Double = ((cycleNumber - 1) * _network.InputData.int_0 + timestep + 1) * (averageStateFlow - averageFlow)
-                    requiredQueue = growth * _network.InputData.struct24_2.second
+                    Dim growth As Double = ((cycleNumber - 1) * _network.InputData.TimeSteps + timestep + 1) * (averageStateFlow - averageFlow)
+                    requiredQueue = growth * _network.InputData.TimestepLength.second
 
                     queue = 0
                     For Each lane As CtmStoplineState In CtmLinkList
@@ -471,7 +471,7 @@ Public Class GivewayCtmLink
 
         Dim goFlow As Double = Me.CurrentFlow.ResultGoFlow
 
-        Dim queueFlow As Double = Me.PreviousState.Nodes(InputData.CtmParameters.int_0 - 1).ResultOccupancy / _network.InputData.struct24_2.second
+        Dim queueFlow As Double = Me.PreviousState.Nodes(InputData.CtmParameters._travelSegments - 1).ResultOccupancy / _network.InputData.TimestepLength.second
 
         Dim outFlow As Double
         If queueFlow <= goFlow Then
@@ -527,22 +527,22 @@ Public Class GivewayCtmLink
 
         Dim occupancy As Double = Me.PreviousState.Nodes(cell).ResultOccupancy
 
-        If occupancy > InputData.CtmParameters.struct26_3.value Then
+        If occupancy > InputData.CtmParameters._vehicleOccupancy.value Then
             capacity = CurrentState.Nodes(cell).MaxOccupancy - occupancy
 
             ' A single cell is also the last cell, so its own maximum is struct26_1; with flares
             ' the struct26_0 maximum is used instead.
-            If cell = 0 And InputData.CtmParameters.int_0 = 1 And _inputData._flares.Count > 0 Then
-                capacity = InputData.CtmParameters.struct26_0.value - occupancy
+            If cell = 0 And InputData.CtmParameters._travelSegments = 1 And _inputData._flares.Count > 0 Then
+                capacity = InputData.CtmParameters._segmentStorage.value - occupancy
             End If
 
             If capacity < 0 Then capacity = 0
 
-            capacity *= InputData.CtmParameters.double_0
+            capacity *= InputData.CtmParameters._delayFactor
 
         Else
 
-            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.struct24_2.second
+            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.TimestepLength.second
 
         End If
 
@@ -567,7 +567,7 @@ Public Class GivewayCtmLink
         Dim released As Double
         Dim targetFlows As Dictionary(Of StoplineBase, Double)
 
-        Dim stepLength As Duration = _network.InputData.struct24_2
+        Dim stepLength As Duration = _network.InputData.TimestepLength
         stepSeconds = stepLength.second
         remaining = available
         ' 9999999 marks that no packet was found; if no lane holds a packet, the loop below never
@@ -652,9 +652,9 @@ Public Class GivewayCtmLink
 
     Public Overrides Sub UpdateFlows(ByVal timeValue As Double)
 
-        Dim flow As Double = Me.BaseOutFlow * _network.InputData.struct24_2.second
+        Dim flow As Double = Me.BaseOutFlow * _network.InputData.TimestepLength.second
 
-        TransferCellFlow(InputData.CtmParameters.int_0 - 1, flow)
+        TransferCellFlow(InputData.CtmParameters._travelSegments - 1, flow)
 
 
     End Sub
@@ -673,11 +673,11 @@ Public Class GivewayCtmLink
 		Dim receiving As Double
 		Dim transfer As Double
 		transfer = 0
-		stepSeconds = _network.InputData.struct24_2.second
+		stepSeconds = _network.InputData.TimestepLength.second
 
 		Dim flag As Boolean
 
-		For cell As Integer = 0 To InputData.CtmParameters.int_0 - 2
+		For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 2
 			occupancy = PreviousState.Nodes(cell).ResultOccupancy
 
 			cellCapacity = InputData._cellSaturationFlow.second * stepSeconds
@@ -708,7 +708,7 @@ Public Class GivewayCtmLink
 
         Dim continueLoop As Boolean
 
-        Dim stepLength As Duration = _network.InputData.struct24_2
+        Dim stepLength As Duration = _network.InputData.TimestepLength
         stepSeconds = stepLength.second
         remaining = amount
         currentTime = Clock.CurrentTime
@@ -777,7 +777,7 @@ Public Class GivewayCtmLink
         End While
         ' Traffic leaving the last cell is not forwarded here; it leaves the link through the stop
         ' line.
-        If cell < InputData.CtmParameters.int_0 - 1 Then
+        If cell < InputData.CtmParameters._travelSegments - 1 Then
             For Each lane As CtmStoplineState In Me.CtmLinkList
                 Dim moved As Double = lane._reservedValue1
                 If moved > 0 Then
@@ -801,16 +801,16 @@ Public Class GivewayCtmLink
         Dim occupancy As Double = Me.PreviousState.Nodes(cell).ResultOccupancy
 
 
-        If occupancy > InputData.CtmParameters.struct26_3.value Then
+        If occupancy > InputData.CtmParameters._vehicleOccupancy.value Then
             Dim space As Double = CurrentState.Nodes(cell).MaxOccupancy - occupancy
             If space < 0 Then
                 capacity = 0
             Else
-                capacity = space * InputData.CtmParameters.double_0
+                capacity = space * InputData.CtmParameters._delayFactor
             End If
         Else
 
-            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.struct24_2.second
+            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.TimestepLength.second
 
         End If
 
@@ -838,7 +838,7 @@ Public Class GivewayCtmLink
         Dim packetCount As Integer
 
 
-        Dim stepLength As Duration = _network.InputData.struct24_2
+        Dim stepLength As Duration = _network.InputData.TimestepLength
         stepSeconds = stepLength.second
         totalQueued = 0
         totalInflow = 0
@@ -934,8 +934,8 @@ Public Class GivewayCtmLink
         If TimeShift > 0 Then
             Dim packet As TimedTraffic
             For Each lane As CtmStoplineState In CtmLinkList
-                For timestep As Integer = 0 To _network.InputData.int_0 - 1
-                    For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+                For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
+                    For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
 
                         For index As Integer = 0 To lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets.Count - 1
                             packet = lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets(index)
@@ -968,7 +968,7 @@ Public Class GivewayCtmLink
         Next
 
         Dim total As Double
-        For cell As Integer = 0 To Me.InputData.CtmParameters.int_0 - 1
+        For cell As Integer = 0 To Me.InputData.CtmParameters._travelSegments - 1
             total = 0
             For Each lane As CtmStoplineState In Me.CtmLinkList
                 total += lane._currentState2.class1980_0(cell).ResultOccupancy
@@ -1049,7 +1049,7 @@ Public Class GivewayCtmLink
         Dim flow_remainingFlow = flow_opposedByAll
         If giveWay.GivewayData.Conflicts.Count > 0 Then
 
-            Dim oppedRatio As Double = giveWay.GivewayData.InputData.double_1
+            Dim oppedRatio As Double = giveWay.GivewayData.InputData.OpposedByConflict1Only
             Dim unoppRatio As Double = 1 - oppedRatio
             ' The two capacities combine as a weighted harmonic mean. Example: weight 0.25 on 400
             ' and 0.75 on 800 per hour gives 1 / (0.25/400 + 0.75/800) = 640.
@@ -1078,7 +1078,7 @@ Public Class GivewayCtmLink
         Dim unopposedRatio As Double
         Dim opposedRatio As Double
 
-        opposedRatio = giveWay.GivewayData.InputData.double_0
+        opposedRatio = giveWay.GivewayData.InputData.PercentOpposed
         unopposedRatio = 1 - opposedRatio
         Dim unopposedCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWay.GivewayData.InputData.MaxFlowUnopposed
 
@@ -1162,7 +1162,7 @@ Public Class GivewayCtmLink
                     End If
 
                 Else
-                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.double_1))
+                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.Slope))
                     oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Max(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, oppposed1)
 
                     If giveWay.GivewayData.Conflicts.IndexOf(oppCon) = 0 Then
@@ -1173,7 +1173,7 @@ Public Class GivewayCtmLink
 
             Else
 
-                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.double_1))
+                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.Slope))
                 oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Max(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, oppposed1)
 
                 If giveWay.GivewayData.Conflicts.IndexOf(oppCon) = 0 Then
@@ -1219,10 +1219,10 @@ Public Class GivewayCtmLink
 
             If onConCons.StoplineVbmixed.InputData._id = opposingStopline.InputData._id Then
 
-                conflictFlow = New FrameworkModelUnits.Flow.UnitFlowPCU(onConCons._currentState.getSomeKindOfUnifiedResultOutFlow * comNoConflict.Offsets.double_0, Kind.Seconds)
+                conflictFlow = New FrameworkModelUnits.Flow.UnitFlowPCU(onConCons._currentState.getSomeKindOfUnifiedResultOutFlow * comNoConflict.Offsets.PercentOpposing, Kind.Seconds)
 
 
-                weightedSlope += conflictFlow.hour * comNoConflict.Offsets.double_1
+                weightedSlope += conflictFlow.hour * comNoConflict.Offsets.Slope
 
                 totalFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(totalFlow, conflictFlow)
             End If
@@ -1245,7 +1245,7 @@ Public Class GivewayCtmLink
 
         ' Both opposing flows come from the previous step.
         Dim opposingGoFlow As FrameworkModelUnits.Flow.UnitFlowPCU = New FrameworkModelUnits.Flow.UnitFlowPCU(oppCon.GivewayLink.StoplineVbmixed.PreviousFlow.ResultGoFlow, Kind.Seconds)
-        Dim crossingRatio As Double = oppCon.Offsets.double_0
+        Dim crossingRatio As Double = oppCon.Offsets.PercentOpposing
 
         Dim opposingOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(oppCon.GivewayLink.StoplineVbmixed.PreviousFlow.ResultOutFlow, Kind.Seconds), crossingRatio)
 
@@ -1317,10 +1317,10 @@ Public Class GivewayCtmLink
         Dim ratio As Double
 
         If isEntryLink Then
-            For timestep As Integer = 0 To _network.InputData.int_0 - 1
+            For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
                 averageFlow += Timesteps(timestep).FlowSum
             Next
-            averageFlow /= _network.InputData.int_0
+            averageFlow /= _network.InputData.TimeSteps
             ratio = averageInflow.second / averageFlow
             If averageInflow.second = 0 Then
                 ratio = 0
@@ -1338,7 +1338,7 @@ Public Class GivewayCtmLink
         timestepResults = New ArrayList()
         minimumQueue = New Occupancy(0.00000001)
 
-        For timestep As Integer = 0 To _network.InputData.int_0 - 1
+        For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
             Dim goFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(Timesteps(timestep).ResultGoFlow, Kind.Seconds)
             Dim flowSum As New FrameworkModelUnits.Flow.UnitFlowPCU(Timesteps(timestep).FlowSum, Kind.Seconds)
             Dim inFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
@@ -1348,7 +1348,7 @@ Public Class GivewayCtmLink
             For Each lane As CtmStoplineState In LinksCtm
                 inFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(inFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_1.ResultInFlow, Kind.Seconds))
                 outFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(outFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_2.ResultOutFlow, Kind.Seconds))
-                For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+                For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
                     totalOccupancy = Occupancy.Add(totalOccupancy, New Occupancy(lane._cellStates(timestep).class1980_0(cell).ResultOccupancy))
                 Next
             Next
@@ -1356,21 +1356,21 @@ Public Class GivewayCtmLink
             Dim queue As Occupancy = Occupancy.Zero
             Dim cumulative As Occupancy = Occupancy.Zero
             Dim thresholdHours As Double = 0.1
-            Dim stepLength As Duration = _network.InputData.struct24_2
+            Dim stepLength As Duration = _network.InputData.TimestepLength
             ' The threshold scales with step length: 0.1 times the step in hours.
             Dim threshold As New Occupancy(thresholdHours * stepLength.hour)
 
             ' Cells are walked from the last back to the first. cumulative holds the summed
             ' MaxOccupancy of the cells already passed, so a queue found in a cell is measured as
             ' that sum plus the cell's own queue.
-            For cell As Integer = InputData.CtmParameters.int_0 - 1 To 0 Step -1
+            For cell As Integer = InputData.CtmParameters._travelSegments - 1 To 0 Step -1
                 Dim cellQueue As Occupancy = Occupancy.Zero
                 For Each lane As CtmStoplineState In LinksCtm
                     cellQueue = Occupancy.Add(cellQueue, lane.GetCellQueue(timestep, cell))
                 Next
                 If Occupancy.IsAtLeast(cellQueue, threshold) Then
                     Dim nextCellClear As Boolean = False
-                    If cell < InputData.CtmParameters.int_0 - 1 Then
+                    If cell < InputData.CtmParameters._travelSegments - 1 Then
                         Dim nextQueue As Occupancy = Occupancy.Zero
                         For Each lane As CtmStoplineState In LinksCtm
                             nextQueue = Occupancy.Add(nextQueue, lane.GetCellQueue(timestep, cell + 1))
@@ -1381,7 +1381,7 @@ Public Class GivewayCtmLink
                             nextCellClear = True
                         End If
                     End If
-                    If cell = InputData.CtmParameters.int_0 - 1 Then
+                    If cell = InputData.CtmParameters._travelSegments - 1 Then
                         queue = Occupancy.Add(cumulative, cellQueue)
                     ElseIf cumulative.value > queue.value Then
                         queue = Occupancy.Add(cumulative, cellQueue)
@@ -1393,30 +1393,30 @@ Public Class GivewayCtmLink
                 cumulative = New Occupancy(cumulative.value + CurrentState.Nodes(cell).MaxOccupancy)
             Next
 
-            If Occupancy.IsLessThan(queue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)) And Occupancy.IsGreaterThan(queue, threshold) AndAlso Timesteps(timestep).ResultOutFlow > 0 Then
-                queue = New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)
+            If Occupancy.IsLessThan(queue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)) And Occupancy.IsGreaterThan(queue, threshold) AndAlso Timesteps(timestep).ResultOutFlow > 0 Then
+                queue = New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)
             End If
 
             Dim partialQueue As Occupancy = Occupancy.Zero
-            cumulative = New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)
-            For cell As Integer = InputData.CtmParameters.int_0 - 1 To 0 Step -1
+            cumulative = New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)
+            For cell As Integer = InputData.CtmParameters._travelSegments - 1 To 0 Step -1
                 Dim cellQueue As Occupancy = Occupancy.Zero
                 For Each lane As CtmStoplineState In LinksCtm
                     cellQueue = Occupancy.Add(cellQueue, lane.GetCellQueue(timestep, cell))
                 Next
                 If Occupancy.IsGreaterThan(queue, cumulative) Then
                     If Occupancy.IsLessThan(cellQueue, threshold) Then
-                        partialQueue = Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy))
+                        partialQueue = Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy))
                     Else
-                        Dim remainder As Occupancy = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
+                        Dim remainder As Occupancy = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy), cellQueue)
                         If remainder.value > minimumQueue.value Then
-                            partialQueue = Occupancy.Subtract(Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)), cellQueue)
+                            partialQueue = Occupancy.Subtract(Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)), cellQueue)
                         End If
                         Exit For
                     End If
                 ElseIf Occupancy.IsAtLeast(cellQueue, threshold) Then
                     If Timesteps(timestep).ResultOutFlow > 0 Then
-                        partialQueue = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
+                        partialQueue = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy), cellQueue)
                     End If
                     Exit For
                 End If
@@ -1432,11 +1432,11 @@ Public Class GivewayCtmLink
                 queue = Occupancy.Add(queuedDemand, partialQueue)
             End If
 
-            Dim greenNow As Boolean = Timesteps(timestep).Input.bool_0
+            Dim greenNow As Boolean = Timesteps(timestep).Input._isEnabled
             ' Mod wraps the last timestep to the first, so the cycle repeats. maxEndQueue is taken
             ' where greenNow is set and greenNext is not, and maxStartQueue at the opposite
             ' change.
-            Dim greenNext As Boolean = Timesteps((timestep + 1) Mod _network.InputData.int_0).Input.bool_0
+            Dim greenNext As Boolean = Timesteps((timestep + 1) Mod _network.InputData.TimeSteps).Input._isEnabled
             If greenNow And Not greenNext AndAlso queuedDemand.value > maxEndQueue.value Then
                 maxEndQueue = queuedDemand
             End If
@@ -1444,20 +1444,20 @@ Public Class GivewayCtmLink
                 maxStartQueue = queuedDemand
             End If
 
-            Dim resultIndex As Integer = timestep Mod _network.InputData.int_0
-            Dim signalActual As Boolean = Timesteps(resultIndex).Input.bool_1
-            Dim signalEffective As Boolean = Timesteps(resultIndex).Input.bool_0
+            Dim resultIndex As Integer = timestep Mod _network.InputData.TimeSteps
+            Dim signalActual As Boolean = Timesteps(resultIndex).Input._isLocked
+            Dim signalEffective As Boolean = Timesteps(resultIndex).Input._isEnabled
             timestepResults.Add(New StoplineTimestepWithQueue(signalActual, signalEffective, goFlow, flowSum, totalOccupancy, inFlow, outFlow, queue, record))
         Next
 
-        Dim storagePerKilometre As Occupancy = InputData.CtmParameters.struct26_2
+        Dim storagePerKilometre As Occupancy = InputData.CtmParameters._minimumQueueLength
         ' Example: 150 per kilometre over 0.4 km gives 60.
         storage = New Occupancy(storagePerKilometre.value * InputData._length.kilometre)
         queueStarts = 0
-        For timestep As Integer = 0 To _network.InputData.int_0 - 1
+        For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
             ' Wraps timestep 0 back to the last timestep, so a queue that starts across the cycle
             ' boundary is still counted.
-            Dim previous As Integer = (timestep - 1 + _network.InputData.int_0) Mod _network.InputData.int_0
+            Dim previous As Integer = (timestep - 1 + _network.InputData.TimeSteps) Mod _network.InputData.TimeSteps
             Dim previousQueue As Occupancy = Occupancy.Zero
             Dim currentQueue As Occupancy = Occupancy.Zero
             For Each lane As CtmStoplineState In LinksCtm
@@ -1470,9 +1470,9 @@ Public Class GivewayCtmLink
         Next
 
         averageImbalance = 0
-        For timestep As Integer = 0 To _network.InputData.int_0 - 1
-            Dim previous As Integer = (timestep - 1 + _network.InputData.int_0) Mod _network.InputData.int_0
-            For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+        For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
+            Dim previous As Integer = (timestep - 1 + _network.InputData.TimeSteps) Mod _network.InputData.TimeSteps
+            For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
                 Dim cellInFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Dim cellOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Dim imbalance As Double
@@ -1486,10 +1486,10 @@ Public Class GivewayCtmLink
                 averageImbalance += imbalance
             Next
         Next
-        averageImbalance /= _network.InputData.int_0
+        averageImbalance /= _network.InputData.TimeSteps
 
         ' CInt rounds halves to even, so 2.5 becomes 2.
-        queueStarts = CInt(queueStarts / (_network.InputData.int_0 / Duration.Divide(_network.InputData.struct24_0, _network.InputData.struct24_2)))
+        queueStarts = CInt(queueStarts / (_network.InputData.TimeSteps / Duration.Divide(_network.InputData.CycleLength, _network.InputData.TimestepLength)))
         interface152_0 = New CtmResult(Me, averageInflow, maxStartQueue, maxEndQueue, queueStarts, averageImbalance, storage, WarmedUp, 0, timestepResults, False)
     End Sub
 
@@ -1502,16 +1502,16 @@ Public Class GivewayCtmLink
         For Each lane As CtmStoplineState In LinksCtm
             If lane.UpstreamSources.Count = 0 Then
                 Dim sum As Double = 0
-                For timestep As Integer = 0 To _network.InputData.int_0 - 1
+                For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
                     sum += lane._cellStates(timestep).double_2
                 Next
-                total += sum / _network.InputData.int_0
+                total += sum / _network.InputData.TimeSteps
             Else
                 Dim inflow As Double = 0
-                For timestep As Integer = 0 To _network.InputData.int_0 - 1
+                For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
                     inflow += lane._cellStates(timestep).class1980_1.ResultInFlow
                 Next
-                total += inflow / _network.InputData.int_0
+                total += inflow / _network.InputData.TimeSteps
             End If
         Next
         Return New FrameworkModelUnits.Flow.UnitFlowPCU(total, Kind.Seconds)

@@ -31,6 +31,13 @@ Namespace NetworkModel
         None
         Entry
         Leaving
+        ''' <summary>
+        ''' The traffic model a stopline is simulated with: Signal the platoon dispersion model,
+        ''' Mixed the cell transmission model and Uncontrolled the cyclic platoon dispersion model.
+        ''' </summary>
+        Signal
+        Mixed
+        Uncontrolled
     End Enum
 
 End Namespace

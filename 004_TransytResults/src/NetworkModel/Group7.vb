@@ -15,7 +15,7 @@ Namespace NetworkModel
     Public Class CtmLink
         Public ReadOnly _network As SignalizedNetwork
         Public ReadOnly _id As String
-        Public ReadOnly _modelType As SideKind = SideKind.Standard
+        Public ReadOnly _modelType As SideKind = SideKind.Signal
         Public ReadOnly _isFlareComponent As Boolean = False
         Public ReadOnly _hasRestrictedFlow As Boolean = False
         Public ReadOnly _isSignalControlled As Boolean = False
@@ -166,9 +166,9 @@ Namespace NetworkModel
             _lr909RandomParameterC = lr909RandomParameterCIn
             _modelType = modelTypeIn
             _isFlareComponent = flareComponentIn
-            ' NCHRP_657 links keep a whole-number capacity. Math.Round rounds to even here, so 2.5
+            ' Cell transmission links keep a whole-number capacity. Math.Round rounds to even here, so 2.5
             ' becomes 2.
-            If _modelType = SideKind.NCHRP_657 Then
+            If _modelType = SideKind.Mixed Then
                 _linkCapacity = New Occupancy(Math.Round(_linkCapacity.value, 0))
             End If
 
@@ -507,39 +507,39 @@ Namespace NetworkModel
         ''' </summary>
         Public Function ComputeDispersionStart(factor As Double) As Duration
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim start = Duration.Add(Duration.Multiply(Duration.Multiply(_stationaryTime, factor), _busParams.TravelTimeCoefficient1), Duration.Multiply(Duration.Multiply(stoppedTime, factor), _busParams.TravelTimeCoefficient2))
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
                     End If
                     Return start
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim start = Duration.Add(Duration.Multiply(Duration.Multiply(_stationaryTime, factor), _tramParams.TravelTimeCoefficient1), Duration.Multiply(Duration.Multiply(stoppedTime, factor), _tramParams.TravelTimeCoefficient2))
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
                     End If
                     Return start
-                Case FlowType2.PDM_BUS
+                Case FlowType2.Normal
                     Dim start = Duration.Multiply(Duration.Multiply(_cruiseTime, _pdmTravelTimeCoefficient), factor)
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
                     End If
                     Return start
-                Case FlowType2.PDM_TRAM
+                Case FlowType2.Pedestrian
                     Dim start = Duration.Multiply(Duration.Multiply(_cruiseTime, _pdmTravelTimeCoefficient), factor)
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
@@ -558,27 +558,27 @@ Namespace NetworkModel
         ''' </summary>
         Public Function ComputeDispersionFactor(factor As Double) As Double
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim dispersion As Double = _stationaryTime.hour * _network.StepsPerHour * factor * _busParams.DispersionCoefficient1 + stoppedTime.hour * _network.StepsPerHour * factor * _busParams.DispersionCoefficient2
                     If _network.UseChileanPdm Then
-                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.StepDuration.hour * _network.StepsPerHour * factor
+                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.TimestepLength.hour * _network.StepsPerHour * factor
                         If dispersion > 0.0 And dispersion < limit Then
                             dispersion = limit
                         End If
                     End If
                     Return 1.0 / (1.0 + dispersion)
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim dispersion As Double = _stationaryTime.hour * _network.StepsPerHour * factor * _tramParams.DispersionCoefficient1 + stoppedTime.hour * _network.StepsPerHour * factor * _tramParams.DispersionCoefficient2
                     If _network.UseChileanPdm Then
-                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.StepDuration.hour * _network.StepsPerHour * factor
+                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.TimestepLength.hour * _network.StepsPerHour * factor
                         If dispersion > 0.0 And dispersion < limit Then
                             dispersion = limit
                         End If
                     End If
                     Return 1.0 / (1.0 + dispersion)
-                Case FlowType2.PDM_BUS, FlowType2.PDM_TRAM
+                Case FlowType2.Normal, FlowType2.Pedestrian
                     Dim start As Duration = ComputeDispersionStart(factor)
                     ' Example: a 10 s start at 7200 steps/h is 20 steps. With a coefficient of
                     ' 0.35 this gives 1/(1 + 7) = 0.125.
@@ -590,15 +590,15 @@ Namespace NetworkModel
 
         Private Function ComputeCruiseTime() As Duration
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim cruiseTime = Duration.Add(_stationaryTime, stoppedTime)
                     Return cruiseTime
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim cruiseTime = Duration.Add(_stationaryTime, stoppedTime)
                     Return cruiseTime
-                Case FlowType2.PDM_BUS, FlowType2.PDM_TRAM
+                Case FlowType2.Normal, FlowType2.Pedestrian
                     Return _cruiseTime
                 Case Else
                     Throw New NotImplementedException("Unknown Source Type")
@@ -607,11 +607,11 @@ Namespace NetworkModel
 
         Private Function ComputeEffectiveSpeed() As Speed
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Return ComputeAccelerationSpeed(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Return ComputeAccelerationSpeed(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
-                Case FlowType2.PDM_BUS, FlowType2.PDM_TRAM
+                Case FlowType2.Normal, FlowType2.Pedestrian
                     Return _cruiseSpeed
                 Case Else
                     Throw New NotImplementedException("Unknown Source Type")
@@ -684,7 +684,7 @@ Namespace NetworkModel
         Public ReadOnly _effectiveSpeed As Speed
         Public ReadOnly _cruiseTime As Duration
         Public ReadOnly _cruiseSpeed As Speed
-        Public ReadOnly _trafficType As FlowType2 = FlowType2.PDM_BUS
+        Public ReadOnly _trafficType As FlowType2 = FlowType2.Normal
         Public ReadOnly _pdmDispersalCoefficient As Double = -1.0
         Public ReadOnly _pdmTravelTimeCoefficient As Double = -1.0
         Public ReadOnly _dispersionFactor As Double = -1.0

@@ -238,7 +238,7 @@ Partial Public Class SignalizedNetwork
         ' are recorded as conflicts.
         For Each Link In Me.links.Values
             If Link.Stopline._isGiveway Then
-                For Each usLink In Link.GivewayData.OpposingLinks
+                For Each usLink In Link.GivewayData.Conflicts
                     AccountForNestedLinksSharingDownstreamLinks(Link, usLink)
                 Next
             End If
@@ -388,7 +388,7 @@ Partial Public Class SignalizedNetwork
 
         For Each Giveway In link2.UpstreamSources
 
-            Dim NewGiveway = New LinkSource(Me, Giveway.FlowSudoProportion, Giveway._walkTime, Giveway._walkSpeed, Giveway._cruiseTime, Giveway._cruiseSpeed, Giveway._pdmDispersalCoefficient, Giveway._pdmTravelTimeCoefficient, Giveway._busParams, Giveway._tramParams, Giveway._flowType, Giveway._upstreamLink, link1)
+            Dim NewGiveway = New LinkSource(Me, Giveway.FlowSudoProportion, Giveway._cruiseTime, Giveway._cruiseSpeed, Giveway._stationaryTime, Giveway._freeRunningSpeed, Giveway._pdmDispersalCoefficient, Giveway._pdmTravelTimeCoefficient, Giveway._busParams, Giveway._tramParams, Giveway._trafficType, Giveway._upstreamLink, link1)
 
             Giveway._upstreamLink.RemoveDownstreamSource(Giveway)
 
@@ -418,9 +418,9 @@ Partial Public Class SignalizedNetwork
                 If link.GivewayData Is Nothing = False Then
                     ' Iterates a copy because Remove on OpposingLinks would otherwise change the
                     ' collection being enumerated.
-                    For Each usLink In (New Generic.List(Of GivewayInfo)(link.GivewayData.OpposingLinks))
+                    For Each usLink In (New Generic.List(Of GivewayInfo)(link.GivewayData.Conflicts))
                         If usLink.ControllingLink.Equals(link2) Then
-                            link.GivewayData.OpposingLinks.Remove(usLink)
+                            link.GivewayData.Conflicts.Remove(usLink)
                         End If
                     Next
                 End If
@@ -559,20 +559,20 @@ Partial Public Class SignalizedNetwork
     End Function
 
     ''' <summary>
-    ''' Road flows compare cruise time and speed, while pedestrian and public flows compare walk
-    ''' time only. An unlisted flow type throws instead of returning False, which aborts the whole
+    ''' Normal and pedestrian flows compare cruise time and speed, while bus and tram flows compare
+    ''' stationary time only. An unlisted flow type throws instead of returning False, which aborts the whole
     ''' merge pass.
     ''' </summary>
     Private Function GivewaysAreIdentical(ByVal Giveway1 As LinkSource, ByVal Giveway2 As LinkSource) As Boolean
 
-        If Giveway1._flowType <> Giveway2._flowType Then Return False
+        If Giveway1._trafficType <> Giveway2._trafficType Then Return False
 
-        Select Case Giveway1._flowType
-            Case FlowType2.Normal, FlowType2.RGVehicles
+        Select Case Giveway1._trafficType
+            Case FlowType2.Normal, FlowType2.Pedestrian
                 If (Giveway1._cruiseTime = Giveway2._cruiseTime) = False Then Return False
                 If (Giveway1._cruiseSpeed = Giveway2._cruiseSpeed) = False Then Return False
-            Case FlowType2.Pedestrian, FlowType2.[Public]
-                If (Giveway1._walkTime = Giveway2._walkTime) = False Then Return False
+            Case FlowType2.Bus, FlowType2.Tram
+                If (Giveway1._stationaryTime = Giveway2._stationaryTime) = False Then Return False
             Case Else
                 Throw New System.NotImplementedException("Unknown Traffic Type")
         End Select
@@ -595,7 +595,7 @@ Partial Public Class SignalizedNetwork
 
         For Each Giveway In link2.DownstreamSources
 
-            Dim NewGiveway = New LinkSource(Me, Giveway.FlowSudoProportion, Giveway._walkTime, Giveway._walkSpeed, Giveway._cruiseTime, Giveway._cruiseSpeed, Giveway._pdmDispersalCoefficient, Giveway._pdmTravelTimeCoefficient, Giveway._busParams, Giveway._tramParams, Giveway._flowType, link1, Giveway._downstreamLink)
+            Dim NewGiveway = New LinkSource(Me, Giveway.FlowSudoProportion, Giveway._cruiseTime, Giveway._cruiseSpeed, Giveway._stationaryTime, Giveway._freeRunningSpeed, Giveway._pdmDispersalCoefficient, Giveway._pdmTravelTimeCoefficient, Giveway._busParams, Giveway._tramParams, Giveway._trafficType, link1, Giveway._downstreamLink)
 
             Giveway._downstreamLink.RemoveUpstreamSource(Giveway)
 
@@ -621,9 +621,9 @@ Partial Public Class SignalizedNetwork
             Dim linkcollection = New Generic.List(Of Approach)(Stopline.Links)
             For Each link In linkcollection
                 If link.GivewayData Is Nothing = False Then
-                    For Each usLink In New Generic.List(Of GivewayInfo)(link.GivewayData.OpposingLinks)
+                    For Each usLink In New Generic.List(Of GivewayInfo)(link.GivewayData.Conflicts)
                         If usLink.ControllingLink.Equals(link2) Then
-                            link.GivewayData.OpposingLinks.Remove(usLink)
+                            link.GivewayData.Conflicts.Remove(usLink)
                         End If
                     Next
                 End If
@@ -676,30 +676,30 @@ Partial Public Class SignalizedNetwork
 
         If link1.GivewayData Is Nothing = False And link2.GivewayData Is Nothing = False Then
 
-            If link1.GivewayData.MaxFlowGivingWay <> link2.GivewayData.MaxFlowGivingWay Then Return False
+            If link1.GivewayData.MaxFlowOpposed <> link2.GivewayData.MaxFlowOpposed Then Return False
             If link1.GivewayData.MaxFlowUnopposed <> link2.GivewayData.MaxFlowUnopposed Then
                 Return False
             End If
-            If link1.GivewayData.OpposingCoefficient <> link2.GivewayData.OpposingCoefficient Then Return False
-            If link1.GivewayData.StepCoefficient <> link2.GivewayData.StepCoefficient Then Return False
+            If link1.GivewayData.PercentOpposed <> link2.GivewayData.PercentOpposed Then Return False
+            If link1.GivewayData.OpposedByConflict1Only <> link2.GivewayData.OpposedByConflict1Only Then Return False
 
-            If link1.GivewayData.MinimumFlow <> link2.GivewayData.MinimumFlow Then Return False
+            If link1.GivewayData.CtmMaxFlowCongested <> link2.GivewayData.CtmMaxFlowCongested Then Return False
 
-            If link1.GivewayData.OpposingLinks.Count <> link2.GivewayData.OpposingLinks.Count Then Return False
+            If link1.GivewayData.Conflicts.Count <> link2.GivewayData.Conflicts.Count Then Return False
 
             Dim inittestList As New Generic.List(Of GivewayInfo)
 
-            For Each givewayInits1 In link1.GivewayData.OpposingLinks
+            For Each givewayInits1 In link1.GivewayData.Conflicts
                 inittestList.Add(givewayInits1)
             Next
 
-            For Each givewayInits2 In link2.GivewayData.OpposingLinks
+            For Each givewayInits2 In link2.GivewayData.Conflicts
                 If inittestList.Contains(givewayInits2) = False Then Return False
             Next
 
             ' Parameters are compared for each pair of entries with the same controlling link ID.
-            For Each giveway1 In link1.GivewayData.OpposingLinks
-                For Each giveway2 In link2.GivewayData.OpposingLinks
+            For Each giveway1 In link1.GivewayData.Conflicts
+                For Each giveway2 In link2.GivewayData.Conflicts
                     If giveway1.ControllingLink.Id = giveway2.ControllingLink.Id Then
                         If giveway1.OpposedStart <> giveway2.OpposedStart Then Return False
                         If giveway1.OpposedEnd <> giveway2.OpposedEnd Then Return False
@@ -719,9 +719,9 @@ Partial Public Class SignalizedNetwork
             Dim linkcollection = New Generic.List(Of Approach)(Stopline.Links)
             For Each link In linkcollection
                 If link.GivewayData Is Nothing = False Then
-                    If link.GivewayData.OpposingLinks.Count <= 0 Then Continue For
+                    If link.GivewayData.Conflicts.Count <= 0 Then Continue For
                     Dim usStoplines As New Generic.List(Of Approach)
-                    For Each usLink In link.GivewayData.OpposingLinks
+                    For Each usLink In link.GivewayData.Conflicts
                         usStoplines.Add(usLink.ControllingLink)
                     Next
 
@@ -736,8 +736,8 @@ Partial Public Class SignalizedNetwork
                         Return False
                     End If
 
-                    For Each usLink11 In link.GivewayData.OpposingLinks
-                        For Each usLink22 In link.GivewayData.OpposingLinks
+                    For Each usLink11 In link.GivewayData.Conflicts
+                        For Each usLink22 In link.GivewayData.Conflicts
                             If usLink11.ControllingLink.Id = link1.Id And usLink22.ControllingLink.Id = link2.Id Then
 
                                 If usLink11.OpposedStart <> usLink22.OpposedStart Then Return False
@@ -890,7 +890,7 @@ TakeTheSecondStopline:
 
         For Each link In stopline.Links
             If link.GivewayData Is Nothing = False Then
-                For Each source In link.GivewayData.OpposingLinks
+                For Each source In link.GivewayData.Conflicts
                     If collection.Contains(source.ControllingLink.Stopline) = False Then
                         Distance += 1
                     End If

@@ -96,8 +96,8 @@ Public Class StoplineNode
     End Function
 
     ''' <summary>
-    ''' Direct children must be flare components, and every deeper descendant must have side kind
-    ''' Exit.
+    ''' Direct children must be flare components, and every deeper descendant must use model
+    ''' Signal (the platoon dispersion model).
     ''' </summary>
     Public Shared Function AllDownstreamsEnabled(node As StoplineNode) As Boolean
         For Each downstreamNode As StoplineNode In node._downstreams
@@ -114,7 +114,7 @@ Public Class StoplineNode
 
     Public Shared Function AllDownstreamsAtState(node As StoplineNode) As Boolean
         For Each child As StoplineNode In node._downstreams
-            If child._stopline._sideKind <> SideKind.Exit Then
+            If child._stopline._modelType <> SideKind.Signal Then
                 Return False
             End If
             If Not AllDownstreamsAtState(child) Then
@@ -125,7 +125,7 @@ Public Class StoplineNode
     End Function
 
     ''' <summary>
-    ''' False if any stopline feeding a downstream link of this stopline has side kind Undefined;
+    ''' False if any stopline feeding a downstream link of this stopline uses model Mixed (cells);
     ''' the tree below this node is not looked at.
     ''' </summary>
     Public Shared Function HasOpenUpstream(node As StoplineNode) As Boolean
@@ -133,7 +133,7 @@ Public Class StoplineNode
             For Each downstreamSource As LinkSource In link.DownstreamSources
                 For Each downstreamLink As Approach In downstreamSource._downstreamLink.Stopline.Links
                     For Each upstreamSource As LinkSource In downstreamLink.UpstreamSources
-                        If upstreamSource._upstreamLink.Stopline._sideKind = SideKind.Undefined Then
+                        If upstreamSource._upstreamLink.Stopline._modelType = SideKind.Mixed Then
                             Return False
                         End If
                     Next

@@ -12,10 +12,10 @@ Namespace NetworkModel
             Dim length_ As UnitDistance = stopline._length
             Dim timespan_ As Duration = stopline.AverageCruiseTime
             Dim kph As New Speed(stopline._length.kilometre / timespan_.hour, SpeedUnit.KilometresPerHour)
-            Me._travelSegments = Math.Max(1, CInt(Math.Floor(timespan_.second) / stopline._network.TimeStep.second))
-            Dim distancePerLoop As Double = timespan_.second / stopline._network.TimeStep.second
+            Me._travelSegments = Math.Max(1, CInt(Math.Floor(timespan_.second) / stopline._network.TimestepLength.second))
+            Dim distancePerLoop As Double = timespan_.second / stopline._network.TimestepLength.second
             Dim distanceOfEachLanePerLoop As New UnitDistance(length_.metre / distancePerLoop, Phase.Metre)
-            Me._segmentStorage = New Occupancy(stopline._storage.value / stopline._length.metre * distanceOfEachLanePerLoop.metre)
+            Me._segmentStorage = New Occupancy(stopline._linkCapacity.value / stopline._length.metre * distanceOfEachLanePerLoop.metre)
             Dim oneMeter As New UnitDistance(length_.metre, Phase.Metre)
 
             Dim averagecruisespeedInt As Speed = kph
@@ -24,15 +24,15 @@ Namespace NetworkModel
             Dim singleVehicleHeadwayInHours As Double = singleVehicleFlow.hour / averagecruisespeedInt.kph
             Me._vehicleOccupancy = New Occupancy(singleVehicleHeadwayInHours / 3600)
 
-            Dim minimumQueuingLength As Double = Math.Max(stopline._storage.value / oneMeter.kilometre, 2 * singleVehicleHeadwayInHours)
+            Dim minimumQueuingLength As Double = Math.Max(stopline._linkCapacity.value / oneMeter.kilometre, 2 * singleVehicleHeadwayInHours)
 
-            If stopline._storage.value / stopline._length.kilometre < 2 * singleVehicleHeadwayInHours Then ' if queuing length is less than 2 vehicle lengths
+            If stopline._linkCapacity.value / stopline._length.kilometre < 2 * singleVehicleHeadwayInHours Then ' if queuing length is less than 2 vehicle lengths
                 Me._segmentStorage = New Occupancy(minimumQueuingLength * distanceOfEachLanePerLoop.kilometre)
             End If
             Me._delayFactor = singleVehicleHeadwayInHours * (1 / (minimumQueuingLength - singleVehicleHeadwayInHours))
 
             ' Cell length is cruise speed times the network time step, e.g. 10 m/s × 2 s = 20 m.
-            distanceOfEachLanePerLoop = New UnitDistance(stopline.AverageCruiseSpeed.mps * stopline._network.TimeStep.second, Phase.Metre)
+            distanceOfEachLanePerLoop = New UnitDistance(stopline.AverageCruiseSpeed.mps * stopline._network.TimestepLength.second, Phase.Metre)
 
             ' Cells along the link, never fewer than 1, e.g. floor(100 m / 20 m) = 5.
             Me._travelSegments = Math.Max(1, CInt(Math.Floor(stopline._length.metre / distanceOfEachLanePerLoop.metre)))
@@ -41,7 +41,7 @@ Namespace NetworkModel
             singleVehicleHeadwayInHours = singleVehicleFlow.hour / stopline.AverageCruiseSpeed.kph
             Me._vehicleOccupancy = New Occupancy(singleVehicleHeadwayInHours * distanceOfEachLanePerLoop.kilometre)
             ' The queue length per kilometre is never taken below two vehicle headways.
-            minimumQueuingLength = Math.Max(stopline._storage.value / stopline._length.kilometre, 2 * singleVehicleHeadwayInHours)
+            minimumQueuingLength = Math.Max(stopline._linkCapacity.value / stopline._length.kilometre, 2 * singleVehicleHeadwayInHours)
             Me._minimumQueueLength = New Occupancy(minimumQueuingLength)
             Me._segmentStorage = New Occupancy(minimumQueuingLength * distanceOfEachLanePerLoop.kilometre)
 

@@ -128,7 +128,7 @@ Friend Class PlotBuilder
             ' enum204_0 differs from Enum204.enum204_0.
             If TypeOf (item.links(0)) Is Approach Then
                 Dim link As Approach = item.links(0)
-                If link.Stopline.enum204_0 <> Enum204.enum204_0 Then
+                If link.Stopline._modelType <> Enum204.enum204_0 Then
                     showQueue = True
                 Else
                     showQueue = False

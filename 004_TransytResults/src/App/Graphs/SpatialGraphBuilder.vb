@@ -154,8 +154,8 @@ Namespace App.Graphs
             If EnumValueType = frmGraphSpatial.GEnum0.flow_In_Green Or EnumValueType = frmGraphSpatial.GEnum0.velocity Then
                 Dim showStoplines = False
                 If TypeOf sltin Is Approach Then
-                    If CType(sltin, Approach).Stopline.enum204_0 <> 0 Then showStoplines = True
-                ElseIf TypeOf sltin Is CtmLink AndAlso CType(sltin, CtmLink).enum204_0 <> 0 Then
+                    If CType(sltin, Approach).Stopline._modelType <> 0 Then showStoplines = True
+                ElseIf TypeOf sltin Is CtmLink AndAlso CType(sltin, CtmLink)._modelType <> 0 Then
                     showStoplines = True
                 End If
 

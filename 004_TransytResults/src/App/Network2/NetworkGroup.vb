@@ -165,7 +165,7 @@ Namespace App.Network2
 
         Private Shared Function Solve(ByVal inputDataIn As SignalizedNetwork) As INetwork
             For Each stopline As CtmLink In inputDataIn.stoplines.Values
-                Dim stoplineType = stopline.enum204_0
+                Dim stoplineType = stopline._modelType
             Next
 
             Return New NetworkSimulator(inputDataIn)

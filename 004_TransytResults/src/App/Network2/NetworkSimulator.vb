@@ -98,13 +98,13 @@ Public Class NetworkSimulator
 
 
         ' Warm-up cycles
-        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleDuration)), 1)
+        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleLength)), 1)
         ' Rounds the cycle count up. For example, 3630 s / 90 s = 40.33 gives CInt 40, which is
         ' below 40.33, so 41 cycles are allowed. CInt rounds to nearest, so 40.6 already gives 41
         ' and needs no increment.
-        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration))
+        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength))
 
-        If maxCycles < Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration) Then
+        If maxCycles < Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength) Then
             maxCycles += 1
         End If
 
@@ -385,7 +385,7 @@ Public Class NetworkSimulator
 
                 For Each upstream As LinkSource In link.UpstreamSources
 
-                    If upstream.DispersionStart.second > maxStart.second Then maxStart = upstream.DispersionStart
+                    If upstream._dispersionStart.second > maxStart.second Then maxStart = upstream._dispersionStart
                 Next
             Next
 
@@ -421,7 +421,7 @@ Public Class NetworkSimulator
         Next
 
         For Each stoplineData As CtmLink In Me.InputData.stoplines.Values
-            Select Case stoplineData.ControlKind
+            Select Case stoplineData._modelType
 
                 Case SideKind.Mixed
 
@@ -459,7 +459,7 @@ Public Class NetworkSimulator
 
             Dim link As StoplineBase = Nothing
 
-            Select Case stopline.InputData.ControlKind
+            Select Case stopline.InputData._modelType
 
                 Case SideKind.Mixed
 
@@ -488,7 +488,7 @@ Public Class NetworkSimulator
                 Dim link2 As StoplineBase = Me._links(upstream._upstreamLink)
 
                 Dim linkSource As LinkSourceBase = Nothing
-                Select Case link.Stopline.ControlKind
+                Select Case link.Stopline._modelType
 
                     Case SideKind.Mixed
 
@@ -528,7 +528,7 @@ Public Class NetworkSimulator
                 Next
 
                 ' Assumes the link's stopline also has GivewayData whenever the link does.
-                link1.SetGiveway(New ConflictCollection(link.GivewayData, conflicts, link.Stopline.GivewayData.UpstreamSignalsVisible))
+                link1.SetGiveway(New ConflictCollection(link.GivewayData, conflicts, link.Stopline.GivewayData.Rr67Enabled))
 
             End If
         Next
@@ -539,8 +539,8 @@ Public Class NetworkSimulator
                 Dim stopline1 As Cpdm.Stoplines.Approach = Me.StoplinesMixed(stopline)
                 Dim gwDetectorDownstream As Cpdm.Stoplines.Approach = Nothing
 
-                If stopline.GivewayData.HasDownstreamStopline Then
-                    gwDetectorDownstream = Me._stoplines(stopline.GivewayData.DownstreamStopline)
+                If stopline.GivewayData.VisibilityRestricted Then
+                    gwDetectorDownstream = Me._stoplines(stopline.GivewayData.VisibilityRestrictedByStopline)
                 End If
 
                 stopline1.SetStopline(New StoplineVisibility(stopline.GivewayData, gwDetectorDownstream))
@@ -556,7 +556,7 @@ Public Class NetworkSimulator
 
                 ' Only stoplines with WalkOnRedData became PedestrianStopline, so WalkOnRedData is
                 ' not Nothing here.
-                For Each walkOnRedStopline As WalkOnRedConflict In stopline.WalkOnRedData.Conflicts
+                For Each walkOnRedStopline As WalkOnRedConflict In stopline.WalkOnRedData._conflicts
                     Dim stopline2 As Cpdm.Stoplines.Approach = Me._stoplines(walkOnRedStopline._stopline)
 
                     conflictEntries.Add(New ConflictEntry(walkOnRedStopline, stopline2))
@@ -731,10 +731,10 @@ Public Class NetworkSimulator
         Me._runCount += 1
 
         ' Warm-up cycles
-        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleDuration)), 1)
-        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration))
+        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleLength)), 1)
+        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength))
 
-        If maxCycles < Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration) Then
+        If maxCycles < Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength) Then
             maxCycles += 1
         End If
 
@@ -774,7 +774,7 @@ Public Class NetworkSimulator
                     If stopline.InputData._isGiveway Then
                         For Each link As StoplineBase In stopline.links
                             For Each conflict As Conflict2 In link.GivewayData.Conflicts
-                                If conflict.GivewayLink.StoplineVbmixed.InputData.ControlKind <> SideKind.Mixed Then
+                                If conflict.GivewayLink.StoplineVbmixed.InputData._modelType <> SideKind.Mixed Then
                                     conflict.GivewayLink.StoplineVbmixed.InitializeRun()
                                 End If
 

@@ -254,9 +254,9 @@ Namespace Cpdm.Approaches
             Me.CarryOver = 0R
             ' States and _stoplineStates hold the same objects, one per timestep, so base-class
             ' code sees these states.
-            Me.States = New TimestepFlowState(Me._network.InputData.int_0 - 1) {}
-            Me._stoplineStates = New StoplineFlowBase(Me._network.InputData.int_0 - 1) {}
-            For timestep As Integer = 0 To Me._network.InputData.int_0 - 1
+            Me.States = New TimestepFlowState(Me._network.InputData.TimeSteps - 1) {}
+            Me._stoplineStates = New StoplineFlowBase(Me._network.InputData.TimeSteps - 1) {}
+            For timestep As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 Me.States(timestep) = New TimestepFlowState()
                 Me._stoplineStates(timestep) = Me.States(timestep)
             Next
@@ -288,7 +288,7 @@ Namespace Cpdm.Approaches
             MyBase.Initialize()
             Me._accumulatedDemand = 0.0R
             Me.CarryOver = 0.0R
-            For timestep As Integer = 0 To Me._network.InputData.int_0 - 1
+            For timestep As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 ' Each timestep gets its own dictionary, with a zero for every upstream source.
                 ' Without those keys the lookup in UpdateLinkFlows would throw.
                 Dim flows As New Dictionary(Of SignalizedLinkSource, Double)()
@@ -301,8 +301,8 @@ Namespace Cpdm.Approaches
                 Me.States(timestep).SetInFlow(0R)
                 ' Each state holds one slot per timestep. Example: 60 timesteps make 3600 doubles
                 ' in all.
-                Me.States(timestep).Values = New Double(Me._network.InputData.int_0 - 1) {}
-                For index As Integer = 0 To Me._network.InputData.int_0 - 1
+                Me.States(timestep).Values = New Double(Me._network.InputData.TimeSteps - 1) {}
+                For index As Integer = 0 To Me._network.InputData.TimeSteps - 1
                     Me.States(timestep).Values(index) = 0.0R
                 Next
             Next
@@ -321,7 +321,7 @@ Namespace Cpdm.Approaches
         Public Overrides Sub PrepareTimestep()
             Me.CarryOver = 0R
             'Vbmxed flows
-            Array.Copy(Me.PreviousState.Values, Me.CurrentState.Values, Me._network.InputData.int_0)
+            Array.Copy(Me.PreviousState.Values, Me.CurrentState.Values, Me._network.InputData.TimeSteps)
         End Sub
 
         Public Overrides Function GetQueue() As Double
@@ -344,9 +344,9 @@ Namespace Cpdm.Approaches
                 If FeatureFlags.EnableFeature1 Then
                     ' The hourly flow is rounded to a whole number, halves away from zero, before
                     ' conversion. Example: 1234.5 becomes 1235.
-                    total += New FrameworkModelUnits.Flow.UnitFlowPCU(Math.Round(Me._inputData.CurrentEntryFlow.method_0(StoplineVbmixed.Clock.CurrentTimestep).hour, MidpointRounding.AwayFromZero), Kind.Hours).second
+                    total += New FrameworkModelUnits.Flow.UnitFlowPCU(Math.Round(Me._inputData.CurrentEntryFlow.GetFlow(StoplineVbmixed.Clock.CurrentTimestep).hour, MidpointRounding.AwayFromZero), Kind.Hours).second
                 Else
-                    total += CType(Me._inputData.CurrentEntryFlow.method_0(StoplineVbmixed.Clock.CurrentTimestep), FrameworkModelUnits.Flow.UnitFlowPCU).second
+                    total += CType(Me._inputData.CurrentEntryFlow.GetFlow(StoplineVbmixed.Clock.CurrentTimestep), FrameworkModelUnits.Flow.UnitFlowPCU).second
                 End If
             Else
                 total += Me._inputData.UniformFlow.second
@@ -357,7 +357,7 @@ Namespace Cpdm.Approaches
                 Dim flow As Double
                 ' bool_1 chooses dispersion over the window. Otherwise exponential smoothing is
                 ' used.
-                If Me._network.InputData.bool_1 Then
+                If Me._network.InputData.UseChileanPdm Then
                     flow = Me.ComputeDispersedFlow(listLaneCurrentAccel, previousFlow)
                 Else
                     flow = Me.ComputeSmoothedFlow(listLaneCurrentAccel, previousFlow)
@@ -371,14 +371,14 @@ Namespace Cpdm.Approaches
         End Sub
 
         Private Function ComputeSmoothedFlow(ByVal source As SignalizedLinkSource, ByVal previousFlow As Double) As Double
-            Dim timestepCount As Integer = Me._network.InputData.int_0
+            Dim timestepCount As Integer = Me._network.InputData.TimeSteps
             Dim currentTime As Integer = StoplineVbmixed.Clock.CurrentTime
             Dim offset As Integer = CInt(Duration.Divide(source.InputData._dispersionStart, Me._network.InputData.TimestepLength))
             ' VB Mod keeps the sign of the dividend, so timestepCount is added before wrapping.
             ' Example: 60 timesteps, time 5, offset 10 gives (5 + 60 - 10) Mod 60 = 55. The offset
             ' must not be more than currentTime + timestepCount, or the index goes negative.
             Dim shifted As Integer = (currentTime + timestepCount - offset) Mod timestepCount
-            Dim smoothing As Double = source.InputData.double_2
+            Dim smoothing As Double = source.InputData._dispersionFactor
             Dim timestep As Integer = (timestepCount + shifted) Mod timestepCount
             Dim upstreamFlow As Double = source.UpstreamLink._stoplineStates(timestep).getSomeKindOfUnifiedResultOutFlow * source.InputData.FlowMultiplier
             ' Exponential smoothing of the delayed upstream outflow. Example: smoothing 0.25,
@@ -387,7 +387,7 @@ Namespace Cpdm.Approaches
         End Function
 
         Private Function ComputeDispersedFlow(ByVal source As SignalizedLinkSource, ByVal previousFlow As Double) As Double
-            Dim timestepCount As Integer = Me._network.InputData.int_0
+            Dim timestepCount As Integer = Me._network.InputData.TimeSteps
 
 
             Dim currentTime As Integer = StoplineVbmixed.Clock.CurrentTime
@@ -432,7 +432,7 @@ Namespace Cpdm.Approaches
 
         Public Overrides Sub BuildResults(ByVal keepResults As Boolean)
             Dim results As New ArrayList()
-            For timestep As Integer = 0 To Me._network.InputData.int_0 - 1
+            For timestep As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 Dim outFlowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._outFlow, Kind.Seconds)
                 Dim inflowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me.States(timestep).Inflow, Kind.Seconds)
                 Dim unifiedFlowPcu As New FrameworkModelUnits.Flow.UnitFlowPCU(Me.States(timestep)._inFlow, Kind.Seconds)
@@ -454,8 +454,8 @@ Namespace Cpdm.Approaches
             state.PendingInflow += Me._inputData.UniformFlow.second
             state.PendingUniformFlow += Me._inputData.UniformFlow.second
             If MyBase._upstreamSources.Count = 0 Then
-                state.PendingInflow += CType(Me._inputData.CurrentEntryFlow.method_0(timestep), FrameworkModelUnits.Flow.UnitFlowPCU).second
-                state.PendingUniformFlow += CType(Me._inputData.CurrentEntryFlow.method_0(timestep), FrameworkModelUnits.Flow.UnitFlowPCU).second
+                state.PendingInflow += CType(Me._inputData.CurrentEntryFlow.GetFlow(timestep), FrameworkModelUnits.Flow.UnitFlowPCU).second
+                state.PendingUniformFlow += CType(Me._inputData.CurrentEntryFlow.GetFlow(timestep), FrameworkModelUnits.Flow.UnitFlowPCU).second
             End If
         End Sub
 
@@ -465,10 +465,10 @@ Namespace Cpdm.Approaches
         ''' then 0.25 of the rest, and so on.
         ''' </summary>
         Public Sub PropagateFlow(ByVal offset As Integer, ByVal upstream As GivewayController, ByVal share As Double, ByVal releaseRate As Double)
-            Dim timestepCount As Integer = Me._network.InputData.int_0
+            Dim timestepCount As Integer = Me._network.InputData.TimeSteps
             Dim remaining As Double = 0R
             Dim target As Integer = 0
-            For timestep As Integer = 0 To Me._network.InputData.int_0 - 1
+            For timestep As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 target = ModuloWrapper.WrapIntoRange(timestep + offset, timestepCount)
                 Dim flow As Double = CType(upstream.States(timestep), TimestepFlowState)._inFlow * share
                 Me.States(timestep).PendingUniformFlow = Me.States(timestep).PendingUniformFlow + flow
@@ -500,11 +500,11 @@ Namespace Cpdm.Approaches
         ''' 0.25 and 0.125.
         ''' </summary>
         Public Sub PropagateGivewayFlow(ByVal timestep As Integer, ByVal upstream As GivewayController, ByVal offset As Integer, ByVal gapProbability As Double, ByVal share As Double)
-            Dim timestepCount As Integer = Me._network.InputData.int_0
+            Dim timestepCount As Integer = Me._network.InputData.TimeSteps
             Dim shifted As Integer = (timestep + timestepCount - offset) Mod timestepCount
             Dim notAccepted As Double = 1.0R
             Dim total As Double = 0.0R
-            For index As Integer = 0 To Me._network.InputData.int_0 - 1
+            For index As Integer = 0 To Me._network.InputData.TimeSteps - 1
 
                 ' This sums over every timestep of the cycle, walking backwards from shifted with
                 ' wrap-around.
@@ -535,7 +535,7 @@ Namespace Cpdm.Approaches
         End Sub
 
         Public Sub ClearAllPending()
-            For timestep As Integer = 0 To Me._network.InputData.int_0 - 1
+            For timestep As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 Dim state As TimestepFlowState = Me.States(timestep)
                 state.ClearPending()
             Next
@@ -592,14 +592,14 @@ Namespace TransytModel.TrafficModel.TRANSYT
                 ' Downstreams must already be set, or Count throws.
                 If flare.Downstreams.Count > 0 Then
                     For Each child As VbFlareInternal In flare.Downstreams
-                        If child.RootStoplinePdm.InputData.bool_2 Then
-                            lengths(child) = child.RootStoplinePdm.InputData.struct26_0.value + flare.RootStoplinePdm.InputData.struct26_0.value
+                        If child.RootStoplinePdm.InputData._isSignalControlled Then
+                            lengths(child) = child.RootStoplinePdm.InputData._linkCapacity.value + flare.RootStoplinePdm.InputData._linkCapacity.value
                         End If
                     Next
                     Continue For
                 End If
-                If flare.RootStoplinePdm.InputData.bool_2 Then
-                    lengths(flare) = flare.RootStoplinePdm.InputData.struct26_0.value
+                If flare.RootStoplinePdm.InputData._isSignalControlled Then
+                    lengths(flare) = flare.RootStoplinePdm.InputData._linkCapacity.value
                 End If
             Next
             ' OrderBy is stable, so flares with equal lengths keep their dictionary order. With
@@ -656,13 +656,13 @@ Namespace TransytModel.TrafficModel.TRANSYT
             Else
                 For Each flare As VbFlareInternal In Me._downstreams
                     Dim root As Cpdm.Stoplines.Approach = flare.RootStoplinePdm
-                    If root.InputData.bool_2 AndAlso root.Equals(stopline) Then
+                    If root.InputData._isSignalControlled AndAlso root.Equals(stopline) Then
                         Return CInt(stopline.InputData._linkCapacity.value)
                     End If
                     If flare.Downstreams IsNot Nothing Then
                         For Each child As VbFlareInternal In flare.Downstreams
                             Dim childRoot As Cpdm.Stoplines.Approach = child.RootStoplinePdm
-                            If childRoot.InputData.bool_2 AndAlso childRoot.Equals(stopline) Then
+                            If childRoot.InputData._isSignalControlled AndAlso childRoot.Equals(stopline) Then
                                 ' A child is offset by its parent's value shared among the
                                 ' parent's children, plus its own value. Example: parent 40, two
                                 ' children, child 30 gives 40 / 2 + 30 = 50. CInt rounds halves to
@@ -688,11 +688,11 @@ Namespace TransytModel.TrafficModel.TRANSYT
         Public Function IsQueueEmptyNow(ByVal timestep As Integer) As Boolean
             ' This uses a tighter threshold than Tolerance and the clock's current time, not the
             ' argument.
-            Return RootStopline.State.double_0(ModuloWrapper.WrapIntoRange(RootStopline.Clock.CurrentTime, RootStopline.Network.InputData.int_0)) < 0.00000001
+            Return RootStopline.State.double_0(ModuloWrapper.WrapIntoRange(RootStopline.Clock.CurrentTime, RootStopline.Network.InputData.TimeSteps)) < 0.00000001
         End Function
 
         Public Function IsQueueEmpty(ByVal timestep As Integer) As Boolean
-            Return RootStopline.State.double_0(ModuloWrapper.WrapIntoRange(timestep, RootStopline.Network.InputData.int_0)) < Tolerance
+            Return RootStopline.State.double_0(ModuloWrapper.WrapIntoRange(timestep, RootStopline.Network.InputData.TimeSteps)) < Tolerance
         End Function
     End Class
 

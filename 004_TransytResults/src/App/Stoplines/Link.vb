@@ -143,7 +143,7 @@ Namespace App.Stoplines
         ''' Assumes _stoplineStates holds int_0 entries, as the subclass constructor allocates.
         ''' </summary>
         Public Sub ResetAllStates()
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
                 Me._stoplineStates(timestep).ResetState()
@@ -174,7 +174,7 @@ Namespace App.Stoplines
             End If
             Dim anyOffset As Boolean = False
             For Each conflict As Conflict2 In Me.GivewayData.Conflicts
-                If conflict.Offsets.bool_0 Then
+                If conflict.Offsets.UpstreamSignalsVisible Then
                     anyOffset = True
                 End If
             Next
@@ -182,7 +182,7 @@ Namespace App.Stoplines
                 Dim upstreamsInactive As Boolean = True
                 Dim conflictsClear As Boolean = True
                 For Each conflict As Conflict2 In Me.GivewayData.Conflicts
-                    If conflict.Offsets.bool_0 Then
+                    If conflict.Offsets.UpstreamSignalsVisible Then
                         ' Any upstream of the conflicting link with the flag set blocks the
                         ' movement.
                         For Each source As LinkSourceBase In conflict.GivewayLink.UpstreamSources
@@ -217,19 +217,19 @@ Namespace App.Stoplines
         Private Function GetConflictOccupancy(ByVal conflict As Conflict2) As Occupancy
             Dim total As Double = 0.0#
             Dim conflictStopline As Approach = conflict.GivewayLink.StoplineVbmixed
-            If (CInt(conflictStopline.InputData.enum204_0) = ns189.Enum204.const_0) Then
+            If (conflictStopline.InputData._modelType = NetworkModel.SideKind.Mixed) Then
                 If FeatureFlags.EnableFeature1 Then
                     For Each link As StoplineBase In conflictStopline.links
                         ' Every link of a const_0 stopline must be a CtmStoplineState, or this
                         ' cast throws.
                         Dim cellState As CtmStoplineState = CType(link, CtmStoplineState)
-                        Dim travelDistance As Double = ((conflictStopline.InputData.AverageCruiseSpeed.mps * Me._network.InputData.TimestepLength.second) * CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters.int_0)
+                        Dim travelDistance As Double = ((conflictStopline.InputData.AverageCruiseSpeed.mps * Me._network.InputData.TimestepLength.second) * CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters._travelSegments)
                         ' The weight scales each cell's occupancy by link length over the distance
                         ' covered in CtmParameters.int_0 steps, per second of step. Example: 10
                         ' m/s, a 2 s step and 5 cells give 100 m. A 100 m link then weights each
                         ' cell by 100 / 100 / 2 = 0.5.
-                        Dim weight As Double = ((conflictStopline.InputData.unitDistance_0.metre / travelDistance) / Me._network.InputData.TimestepLength.second)
-                        Dim lastCell As Integer = (CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters.int_0 - 1)
+                        Dim weight As Double = ((conflictStopline.InputData._length.metre / travelDistance) / Me._network.InputData.TimestepLength.second)
+                        Dim lastCell As Integer = (CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters._travelSegments - 1)
                         Dim cell As Integer = 0
                         Do While (cell <= lastCell)
                             total = (total + (cellState._currentState2._cells(cell).ResultOccupancy * weight))
@@ -238,7 +238,7 @@ Namespace App.Stoplines
                     Next
                 Else
                     Dim ctmLink As GivewayCtmLink = CType(conflictStopline, GivewayCtmLink)
-                    Dim lastCell As Integer = (ctmLink.InputData.CtmParameters.int_0 - 1)
+                    Dim lastCell As Integer = (ctmLink.InputData.CtmParameters._travelSegments - 1)
                     Dim cell As Integer = 0
                     Do While (cell <= lastCell)
                         total += ctmLink.PreviousState.class1981_0(cell).ResultOccupancy
@@ -397,9 +397,9 @@ Namespace App.CellTransmission
             ' _cellStates and _stoplineStates hold the same objects, so writes through
             ' _currentState and _currentState2 land on one TimestepState. Cells stay Nothing until
             ' Initialize runs.
-            Me._cellStates = New TimestepState(Me._network.InputData.int_0 - 1) {}
-            Me._stoplineStates = New StoplineFlowBase(Me._network.InputData.int_0 - 1) {}
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Me._cellStates = New TimestepState(Me._network.InputData.TimeSteps - 1) {}
+            Me._stoplineStates = New StoplineFlowBase(Me._network.InputData.TimeSteps - 1) {}
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
                 Me._cellStates(timestep) = New TimestepState
@@ -433,18 +433,18 @@ Namespace App.CellTransmission
         ''' </summary>
         Public Overrides Sub Initialize()
             MyBase.Initialize()
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
-                Me._cellStates(timestep)._cells = New CellResults(Me.StoplineCtm.InputData.CtmParameters.int_0 - 1) {}
-                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+                Me._cellStates(timestep)._cells = New CellResults(Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1) {}
+                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
                 Dim cell As Integer = 0
                 Do While (cell <= lastCell)
                     Me._cellStates(timestep)._cells(cell) = New CellResults
                     cell += 1
                 Loop
                 Me._cellStates(timestep)._firstCell = Me._cellStates(timestep)._cells(0)
-                Me._cellStates(timestep)._lastCell = Me._cellStates(timestep)._cells((Me.StoplineCtm.InputData.CtmParameters.int_0 - 1))
+                Me._cellStates(timestep)._lastCell = Me._cellStates(timestep)._cells((Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1))
                 timestep += 1
             Loop
         End Sub
@@ -495,7 +495,7 @@ Namespace App.CellTransmission
         Public Sub ComputeCellFlows()
             Dim second As Double = Me._network.InputData.TimestepLength.second
             Me._currentState2._totalQueue = 0.0#
-            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
             Dim cell As Integer = 0
             Do While (cell <= lastCell)
                 Dim item As CellResults = Me._currentState2._cells(cell)
@@ -520,7 +520,7 @@ Namespace App.CellTransmission
         ''' list.
         ''' </summary>
         Public Overrides Sub PrepareTimestep()
-            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
             Dim cell As Integer = 0
             Do While (cell <= lastCell)
                 Dim previousCell As CellResults = Me._previousState._cells(cell)
@@ -547,7 +547,7 @@ Namespace App.CellTransmission
         ''' cycles read the stored cell queue.
         ''' </summary>
         Public Function GetCellQueue(ByVal timestep As Integer, ByVal cell As Integer) As Occupancy
-            ModuloWrapper.WrapIntoRange((timestep - 1), Me._network.InputData.int_0)
+            ModuloWrapper.WrapIntoRange((timestep - 1), Me._network.InputData.TimeSteps)
             If ((timestep = CInt(0)) And (Me._network.NumberOfCyclesSimulated = 0)) Then
                 Return Occupancy.Zero
             End If
@@ -560,11 +560,11 @@ Namespace App.CellTransmission
         ''' </summary>
         Public Overrides Sub BuildResults(ByVal finalRun As Boolean)
             Dim sourceResults As New ArrayList
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
                 Dim laneResults As New ArrayList
-                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
                 Dim cell As Integer = 0
                 Do While (cell <= lastCell)
                     ' Max occupancy comes from the link's current state, so each cell gets the
@@ -587,7 +587,7 @@ Namespace App.CellTransmission
             ' Delay sums each timestep's total queue times step length, e.g. a queue of 2 over a 4
             ' s step adds 8.
             Dim totalQueueDelay As New PcuTotalDelay(0.0#, Kind.Hours)
-            Dim lastDelayTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastDelayTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim delayTimestep As Integer = 0
             Do While (delayTimestep <= lastDelayTimestep)
                 totalQueueDelay = PcuTotalDelay.Add(totalQueueDelay, New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.TimestepLength.second), Kind.Seconds))

@@ -1243,9 +1243,9 @@ Public Class PedestrianCrossingView
             ' is drawn rather than reading a window from another step layout.
             If approach Is Nothing Then
                 result = Nothing
-            ElseIf approach.Network.NumberOfTimeSegments <> NetconData.DataFile.TimeSegmentManager.NumberOfTimeSegments Then
+            ElseIf approach.Network.TimesegmentCount <> NetconData.DataFile.TimeSegmentManager.NumberOfTimeSegments Then
                 result = Nothing
-            ElseIf approach.Network.NumberOfTimesteps <> NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.NumberOfTimesteps(cycleTime) Then
+            ElseIf approach.Network.TimeSteps <> NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.NumberOfTimesteps(cycleTime) Then
                 result = Nothing
             Else
                 Dim stoplineData As IStopline = NetconDataTransyt.DataFileTransyt(timeSegment).Stoplines(approach.Stopline)

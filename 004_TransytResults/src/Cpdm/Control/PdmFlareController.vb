@@ -70,7 +70,7 @@ Public Class PdmFlareController
         Dim blocked As Boolean = False
         Dim empty As Boolean = False
         ' Checks the previous timestep, wrapped, so at time 0 it reads the last step of the cycle.
-        Dim previous As Integer = ModuloWrapper.WrapIntoRange(Clock.CurrentTime - 1, _network.InputData.int_0)
+        Dim previous As Integer = ModuloWrapper.WrapIntoRange(Clock.CurrentTime - 1, _network.InputData.TimeSteps)
         For Each flare As VbFlareInternal In _cpdmFlare.Downstreams
             If (flare.RootStopline.InputData._isSignalControlled) Then
                 If (flare.IsBlockedWithDemand(previous)) Then
@@ -146,7 +146,7 @@ Public Class PdmFlareController
         Dim probability1 As Double = 0.0
         Dim probability2 As Double = 0.0
         Dim result As Double
-        Dim stepCount As Integer = _network.InputData.int_0
+        Dim stepCount As Integer = _network.InputData.TimeSteps
         Dim hasNext0 As Boolean = False
         Dim hasNext1 As Boolean = False
         ' Requires at least two downstream flares. Downstreams(1) throws otherwise.
@@ -178,7 +178,7 @@ Public Class PdmFlareController
             Dim count0 As Integer = -1
             If (stopline0.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor As Double = stopline0.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.class2018_0.struct26_0, pcuFactor).veh
+                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
                 Dim queued As Fraction = New QueueState(queue0, pcuFactor).veh
                 ' Free space in vehicles: storage minus one minus the queue at queue start,
                 ' floored at 0. With storage 8.6 and queue 2.0, CInt(5.6) gives 6. CInt rounds
@@ -187,7 +187,7 @@ Public Class PdmFlareController
                 If (hasNext0) Then
                     ' When an inner flare was substituted, the outer stopline's first-link storage
                     ' is added to the available space.
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.class2018_0.struct26_0, pcuFactor).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
                     count0 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -196,11 +196,11 @@ Public Class PdmFlareController
             Dim count1 As Integer = -1
             If (stopline1.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor2 As Double = stopline1.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.class2018_0.struct26_0, pcuFactor2).veh
+                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
                 Dim queued As Fraction = New QueueState(queue1, pcuFactor2).veh
                 count1 = Math.Max(CInt(storage.value - 1.0 - queued.value), 0)
                 If (hasNext1) Then
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.class2018_0.struct26_0, pcuFactor2).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
                     count1 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -221,7 +221,7 @@ Public Class PdmFlareController
                     For k As Integer = 0 To count0
                         ' Builds (λt)^k / k! with λt = periods * double_8 * struct24_2.second. For
                         ' k of 0 or 1 the factorial is 1, so no division is done.
-                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.double_8 * _network.InputData.struct24_2.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -233,7 +233,7 @@ Public Class PdmFlareController
                 ElseIf (pass = 2 And count1 > -1) Then
                     Dim sum As Double = 0.0
                     For k As Integer = 0 To count1
-                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.double_8 * _network.InputData.struct24_2.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -246,10 +246,10 @@ Public Class PdmFlareController
                 If (pass = 1 And count0 > -1) Then
                     ' Applying e^-λt completes a Poisson cumulative probability of at most count0
                     ' arrivals. With λt=2 and count 1 it is (1 + 2)·e^-2 ≈ 0.406.
-                    probability1 *= Math.Exp(-periods * stopline0.CurrentState.double_8 * _network.InputData.struct24_2.second)
+                    probability1 *= Math.Exp(-periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second)
                 End If
                 If (pass = 2 And count1 > -1) Then
-                    probability1 *= Math.Exp(-periods * stopline1.CurrentState.double_8 * _network.InputData.struct24_2.second)
+                    probability1 *= Math.Exp(-periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second)
                 End If
             Next
         End If
@@ -259,11 +259,11 @@ Public Class PdmFlareController
             Dim count0 As Integer = -1
             If (stopline0.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor As Double = stopline0.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.class2018_0.struct26_0, pcuFactor).veh
+                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
                 Dim queued As Fraction = New QueueState(queue0, pcuFactor).veh
                 count0 = Math.Max(CInt(storage.value - 1.0 - queued.value), 0)
                 If (hasNext0) Then
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.class2018_0.struct26_0, pcuFactor).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
                     count0 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -272,11 +272,11 @@ Public Class PdmFlareController
             Dim count1 As Integer = -1
             If (stopline1.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor2 As Double = stopline1.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.class2018_0.struct26_0, pcuFactor2).veh
+                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
                 Dim queued As Fraction = New QueueState(queue1, pcuFactor2).veh
                 count1 = Math.Max(CInt(storage.value - 1.0 - queued.value), 0)
                 If (hasNext1) Then
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.class2018_0.struct26_0, pcuFactor2).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
                     count1 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -293,7 +293,7 @@ Public Class PdmFlareController
                 If (pass = 1 And count0 > -1) Then
                     Dim sum As Double = 0.0
                     For k As Integer = 0 To count0
-                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.double_8 * _network.InputData.struct24_2.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -305,7 +305,7 @@ Public Class PdmFlareController
                 ElseIf (pass = 2 And count1 > -1) Then
                     Dim sum As Double = 0.0
                     For k As Integer = 0 To count1
-                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.double_8 * _network.InputData.struct24_2.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -316,10 +316,10 @@ Public Class PdmFlareController
                     probability2 *= sum
                 End If
                 If (pass = 1 And count0 > -1) Then
-                    probability2 *= Math.Exp(-periods * stopline0.CurrentState.double_8 * _network.InputData.struct24_2.second)
+                    probability2 *= Math.Exp(-periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second)
                 End If
                 If (pass = 2 And count1 > -1) Then
-                    probability2 *= Math.Exp(-periods * stopline1.CurrentState.double_8 * _network.InputData.struct24_2.second)
+                    probability2 *= Math.Exp(-periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second)
                 End If
             Next
         End If
@@ -400,7 +400,7 @@ Public Class PdmFlareController
 
     Public Function ComputeMultiStoplineProbability(ByVal link As StoplineBase) As Double
         Dim result As Double = 0.0
-        Dim stepCount As Integer = _network.InputData.int_0
+        Dim stepCount As Integer = _network.InputData.TimeSteps
         Dim accumulator As Double = 0.0
         Dim probability1 As Double = 0.0
         Dim probability2 As Double = 0.0
@@ -429,9 +429,9 @@ Public Class PdmFlareController
             middleCount = CPDMFlare.ComputeOffset(middle)
             largeCount = CPDMFlare.ComputeOffset(largest)
         End If
-        Dim rateShort As Double = shortest.CurrentState.double_8 / _network.InputData.struct24_2.second
-        Dim rateMiddle As Double = middle.CurrentState.double_8 / _network.InputData.struct24_2.second
-        Dim rateLarge As Double = largest.CurrentState.double_8 / _network.InputData.struct24_2.second
+        Dim rateShort As Double = shortest.CurrentState.double_8 / _network.InputData.TimestepLength.second
+        Dim rateMiddle As Double = middle.CurrentState.double_8 / _network.InputData.TimestepLength.second
+        Dim rateLarge As Double = largest.CurrentState.double_8 / _network.InputData.TimestepLength.second
         Dim queueShort As Integer = 0
         Dim queueMiddle As Integer = 0
         If (shortest.CurrentFlow.ResultGoFlow < 0.00001) Then
@@ -768,7 +768,7 @@ Public Class PdmFlareController
             ' Free regime: the queue timer has expired or no queue was accumulated, and
             ' ScaleFactor is at least about 1. Capacity then follows current demand. Otherwise
             ' each link gets an even share of saturation flow.
-            If ((((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.int_0) > Me._queueDischargeTime) Or (Me._accumulatedQueue = 0.0)) And (Me.ScaleFactor > 0.9999))) Then
+            If ((((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.TimeSteps) > Me._queueDischargeTime) Or (Me._accumulatedQueue = 0.0)) And (Me.ScaleFactor > 0.9999))) Then
                 capacity = (capacity + (multipliers(controller) * demand))
                 ' Entering the free regime ends the queue timer.
                 If Me._queueDischargeTime > 0 Then
@@ -791,7 +791,7 @@ Public Class PdmFlareController
         End If
         Me.CurrentStep.PotentialFlow = 0.0
         Dim released As Double = 0.0
-        If (((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.int_0) > Me._queueDischargeTime) Or (Me._resetIndex = 0)) And (Me.ScaleFactor > 0.9999)) Then
+        If (((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.TimeSteps) > Me._queueDischargeTime) Or (Me._resetIndex = 0)) And (Me.ScaleFactor > 0.9999)) Then
             For Each controller As GivewayController In Me.LinksPdm
                 Dim state As TimestepFlowState = controller.CurrentState
                 Dim demand As Double = state.Values((Clock.CurrentTimestep))
@@ -801,13 +801,13 @@ Public Class PdmFlareController
                 released = (released + controller.CarryOver)
                 ' Backlog falls by the discharged rate times struct24_2.second, turning a rate
                 ' into a per-step quantity.
-                state.Backlog = (state.Backlog - (discharge * _network.InputData.struct24_2.second))
+                state.Backlog = (state.Backlog - (discharge * _network.InputData.TimestepLength.second))
                 Me.CurrentStep.PotentialFlow = (Me.CurrentStep.PotentialFlow + state.Backlog)
                 Me.CurrentStep.Demands((Clock.CurrentTimestep)) = (Me.CurrentStep.Demands((Clock.CurrentTimestep)) - discharge)
             Next
         Else
             Dim limit As Double = capacity
-            Dim stepCount As Integer = _network.InputData.int_0
+            Dim stepCount As Integer = _network.InputData.TimeSteps
             released = 0.0
             ' Releases stored demand oldest first from StartIndex until capacity is used. With
             ' limit 1.0 and demands 0.6 and 0.8 at ScaleFactor 1, the first is released whole and
@@ -832,7 +832,7 @@ Public Class PdmFlareController
                         Dim carried As Double = discharged * Me.ScaleFactor
                         controller.CarryOver += carried
                         controller.CurrentState.Values(index) = demand - discharged
-                        controller.CurrentState.Backlog -= discharged * _network.InputData.struct24_2.second
+                        controller.CurrentState.Backlog -= discharged * _network.InputData.TimestepLength.second
                         Me.CurrentStep.PotentialFlow += state.Backlog
                     Next
                     ' A partial release stops the walk with StartIndex unchanged, so the remainder
@@ -845,25 +845,25 @@ Public Class PdmFlareController
             Loop
             ' When the timer is reached with older demand still queued, it is extended by one step
             ' so the queued regime continues.
-            If ((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.int_0) = Me._queueDischargeTime) And (Me.CurrentStep.StartIndex < Clock.CurrentTimestep)) Then Me._queueDischargeTime += 1
+            If ((ModuloWrapper.WrapIntoRange(Clock.CurrentTimestep - Me.InForceStartTime, _network.InputData.TimeSteps) = Me._queueDischargeTime) And (Me.CurrentStep.StartIndex < Clock.CurrentTimestep)) Then Me._queueDischargeTime += 1
         End If
         Me.BaseOutFlow = released
     End Sub
 
     Protected Overrides Function ComputeDemandRatio() As Double
         Dim totalFlow As Double = 0.0
-        For stepIndex As Integer = 0 To _network.InputData.int_0 - 1
+        For stepIndex As Integer = 0 To _network.InputData.TimeSteps - 1
             totalFlow += Me.Timesteps(stepIndex).FlowSum
         Next
-        totalFlow /= _network.InputData.struct24_0.second
+        totalFlow /= _network.InputData.CycleLength.second
         Dim totalInflow As Double = 0.0
-        Dim stepCount As Integer = _network.InputData.int_0
+        Dim stepCount As Integer = _network.InputData.TimeSteps
         For Each controller As GivewayController In Me.LinksPdm
             For stepIndex As Integer = 0 To stepCount - 1
                 totalInflow = (totalInflow + controller.States(stepIndex).Inflow)
             Next
         Next
-        totalInflow /= _network.InputData.struct24_0.second
+        totalInflow /= _network.InputData.CycleLength.second
         ' Both totals are divided by the same struct24_0 value, so only their ratio matters. Zero
         ' inflow gives 0. Zero flow gives 999999, which wins because it is checked last.
         Dim ratio As Double = (totalInflow / totalFlow)
@@ -888,7 +888,7 @@ Public Class PdmFlareController
                     ' Queue clearing time in steps is total queued demand / go flow / ScaleFactor,
                     ' rounded. A queue of 10 at 0.4 per step gives CInt(25.5) = 26. A zero go flow
                     ' makes the quotient infinite, and CInt throws.
-                    Me._queueDischargeTime = CInt((((Me.SumPositiveQueues() / Me.Timesteps(ModuloWrapper.WrapIntoRange(Clock.CurrentTime, _network.InputData.int_0)).ResultGoFlow) / Me.ScaleFactor) + 0.5))
+                    Me._queueDischargeTime = CInt((((Me.SumPositiveQueues() / Me.Timesteps(ModuloWrapper.WrapIntoRange(Clock.CurrentTime, _network.InputData.TimeSteps)).ResultGoFlow) / Me.ScaleFactor) + 0.5))
                     Me._accumulatedQueue = CDbl(Me._queueDischargeTime)
                 End If
                 Dim multipliers As Dictionary(Of StoplineBase, Double) = Me.BuildLinkProbabilities()
@@ -900,7 +900,7 @@ Public Class PdmFlareController
     End Sub
 
     Protected Function SumPositiveQueues() As Double
-        Dim stepCount As Integer = _network.InputData.int_0
+        Dim stepCount As Integer = _network.InputData.TimeSteps
         Dim index As Integer = Me._resetIndex
         Dim total As Double = 0.0
         ' Sums positive stored demand from _resetIndex through the wrapped current time,
@@ -910,7 +910,7 @@ Public Class PdmFlareController
             If (demand > 0.0) Then
                 total += demand
             End If
-            If (index >= ModuloWrapper.WrapIntoRange(Clock.CurrentTime, _network.InputData.int_0)) Then Exit Do
+            If (index >= ModuloWrapper.WrapIntoRange(Clock.CurrentTime, _network.InputData.TimeSteps)) Then Exit Do
             index += 1
         Loop
         Return total
@@ -931,15 +931,15 @@ Public Class PdmFlareController
                             Dim flowMultiplier As Double = source.InputData.FlowMultiplier
                             Dim pcuFactor As Double = source.UpstreamLink.Stopline.InputData.PcuFactor
                             For j As Integer = startTime To Clock.CurrentTime
-                                Dim timestep As Integer = ModuloWrapper.WrapIntoRange(j, _network.InputData.int_0)
+                                Dim timestep As Integer = ModuloWrapper.WrapIntoRange(j, _network.InputData.TimeSteps)
                                 ' Once the queue timer has passed, measured inflow from upstream
                                 ' is used. Before that, the input flow rate is spread across
                                 ' approach links. Upstream links must be GivewayController, or
                                 ' DirectCast throws.
-                                If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.int_0) >= Me._queueDischargeTime Then
+                                If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.TimeSteps) >= Me._queueDischargeTime Then
                                     rootStopline.CurrentState.double_8 += ((DirectCast(source.UpstreamLink, GivewayController).States(timestep).Inflow * flowMultiplier) / pcuFactor)
                                 Else
-                                    Dim rate As FlowRate2 = New FlowRate(DirectCast(source.UpstreamLink, GivewayController).InputData.class2018_0.unitFlowPCU_0, pcuFactor).veh
+                                    Dim rate As FlowRate2 = New FlowRate(DirectCast(source.UpstreamLink, GivewayController).InputData.Stopline.unitFlowPCU_0, pcuFactor).veh
                                     rootStopline.CurrentState.double_8 += ((rate.second * flowMultiplier) / Me._approachLinks.Count)
                                 End If
                             Next
@@ -968,13 +968,13 @@ Public Class PdmFlareController
                                         Dim flowMultiplier2 As Double = upstreamSource.InputData.FlowMultiplier
                                         Dim pcuFactor2 As Double = upstreamSource.UpstreamLink.Stopline.InputData.PcuFactor
                                         For j As Integer = startTime To Clock.CurrentTime
-                                            Dim timestep As Integer = ModuloWrapper.WrapIntoRange(j, _network.InputData.int_0)
+                                            Dim timestep As Integer = ModuloWrapper.WrapIntoRange(j, _network.InputData.TimeSteps)
                                             ' Measured inflow here also requires ScaleFactor of at
                                             ' least 1.
-                                            If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.int_0) >= Me._queueDischargeTime And (Me.ScaleFactor >= 1) Then
+                                            If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.TimeSteps) >= Me._queueDischargeTime And (Me.ScaleFactor >= 1) Then
                                                 innerStopline.CurrentState.double_8 += (((DirectCast(upstreamSource.UpstreamLink, GivewayController).States(timestep).Inflow * reduceFrom) * flowMultiplier2) / pcuFactor2)
                                             Else
-                                                Dim rate As FlowRate2 = New FlowRate(DirectCast(upstreamSource.UpstreamLink, GivewayController).InputData.class2018_0.unitFlowPCU_0, pcuFactor2).veh
+                                                Dim rate As FlowRate2 = New FlowRate(DirectCast(upstreamSource.UpstreamLink, GivewayController).InputData.Stopline.unitFlowPCU_0, pcuFactor2).veh
                                                 innerStopline.CurrentState.double_8 += ((rate.second * reduceFrom) * flowMultiplier2)
                                             End If
                                         Next
@@ -1003,20 +1003,20 @@ Public Class PdmFlareController
         Me._accumulatedQueue = 0.0
         ' All three arrays hold the same SimpleResults objects, so a write through one is seen
         ' through the others.
-        Me._timesteps = New SimpleResults(_network.InputData.int_0 - 1) {}
-        Me.Timesteps2 = New SimulationResults(_network.InputData.int_0 - 1) {}
-        Me.Timesteps = New FlowStateBase(_network.InputData.int_0 - 1) {}
-        For stepIndex As Integer = 0 To _network.InputData.int_0 - 1
+        Me._timesteps = New SimpleResults(_network.InputData.TimeSteps - 1) {}
+        Me.Timesteps2 = New SimulationResults(_network.InputData.TimeSteps - 1) {}
+        Me.Timesteps = New FlowStateBase(_network.InputData.TimeSteps - 1) {}
+        For stepIndex As Integer = 0 To _network.InputData.TimeSteps - 1
             Me._timesteps(stepIndex) = New SimpleResults(Me.InputData.Timesteps(stepIndex))
             Me.Timesteps2(stepIndex) = Me._timesteps(stepIndex)
             Me.Timesteps(stepIndex) = Me.Timesteps2(stepIndex)
         Next
-        For stepIndex As Integer = 0 To _network.InputData.int_0 - 1
+        For stepIndex As Integer = 0 To _network.InputData.TimeSteps - 1
             Me.Timesteps2(stepIndex).StartIndex = 0
             ' Each timestep gets a cycle-length demand array, starting at zero, with StartIndex at
             ' 0.
-            Me.Timesteps2(stepIndex).Demands = New Double(_network.InputData.int_0 - 1) {}
-            For valueIndex As Integer = 0 To _network.InputData.int_0 - 1
+            Me.Timesteps2(stepIndex).Demands = New Double(_network.InputData.TimeSteps - 1) {}
+            For valueIndex As Integer = 0 To _network.InputData.TimeSteps - 1
                 Me.Timesteps2(stepIndex).Demands(valueIndex) = 0.0
             Next
         Next

@@ -113,10 +113,10 @@ Namespace Cpdm.Control
                 outFlow = 0D   'This is the only method that can take us from Queue to no Queue
 
                 If FeatureToggles.FeatureFlags.EnableFeature1 Then
-                    Me.CurrentState.StopTime = New Duration(System.Math.Round(Duration.Subtract(Me.CurrentState.StopTime, Me._network.InputData.TimestepDuration).second, MidpointRounding.AwayFromZero), Kind.Seconds)
+                    Me.CurrentState.StopTime = New Duration(System.Math.Round(Duration.Subtract(Me.CurrentState.StopTime, Me._network.InputData.TimestepLength).second, MidpointRounding.AwayFromZero), Kind.Seconds)
                 Else
 
-                    Me.CurrentState.StopTime = Duration.Subtract(Me.CurrentState.StopTime, Me._network.InputData.TimestepDuration)
+                    Me.CurrentState.StopTime = Duration.Subtract(Me.CurrentState.StopTime, Me._network.InputData.TimestepLength)
                 End If
             Else
                 Me.CurrentState.IsReleasing = False
@@ -125,9 +125,9 @@ Namespace Cpdm.Control
                 ' The division is done before the subtraction. With an initial queue of 2, a last
                 ' queue of 6 and 2 s timesteps, 2 - 3 = -1 is clamped to 0. The result is then
                 ' capped at the saturation flow times the timestep seconds.
-                outFlow = Me.InputData._initialQueue.value - stop_queueLast / _network.InputData.TimestepDuration.second
+                outFlow = Me.InputData._initialQueue.value - stop_queueLast / _network.InputData.TimestepLength.second
                 outFlow = System.Math.Max(0, outFlow)
-                Dim maxOutFlow As Double = Me.InputData._saturationFlow.second * Me._network.InputData.TimestepDuration.second
+                Dim maxOutFlow As Double = Me.InputData._saturationFlow.second * Me._network.InputData.TimestepLength.second
                 If outFlow > maxOutFlow Then outFlow = maxOutFlow
             End If
 

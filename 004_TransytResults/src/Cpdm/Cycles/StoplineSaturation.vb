@@ -21,7 +21,7 @@ Namespace Cpdm.Cycles
             For i As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 m_0 += Me.Timesteps(i).FlowSum
             Next
-            avgDepRate = m_0 / Me._network.InputData.CycleTime.second
+            avgDepRate = m_0 / Me._network.InputData.CycleLength.second
 
             m_0 = 0.0
             Dim intTotalTimeSteps As Integer = Me._network.InputData.TimeSteps
@@ -30,7 +30,7 @@ Namespace Cpdm.Cycles
                     m_0 += obj.States(j).QueuePcu
                 Next
             Next
-            Dim avgQueueRate As Double = m_0 / Me._network.InputData.CycleTime.second
+            Dim avgQueueRate As Double = m_0 / Me._network.InputData.CycleLength.second
             Dim PRR_Average As Double = avgQueueRate / avgDepRate
             If avgQueueRate = 0 Then PRR_Average = 0.0
             If avgDepRate = 0 Then PRR_Average = 999999D

@@ -122,7 +122,7 @@ Public MustInherit Class Approach
 
     Overridable Sub InitializeRun()
         'Previous, Current, Next Increment
-        For timestep As Int32 = 0 To _network.InputData.TimestepCount - 1
+        For timestep As Int32 = 0 To _network.InputData.TimeSteps - 1
             ' Timesteps must hold at least TimestepCount entries.
             Timesteps(timestep).Reset()
         Next
@@ -155,7 +155,7 @@ Public MustInherit Class Approach
             Dim demandRatio As Double = _demandChange / _demandTotal, supplyRatio As Double = _supplyChange / _supplyTotal
             If demandRatio > tolerance Or supplyRatio > tolerance Then Return False
         Else
-            Dim timestepCount As Int32 = _network.InputData.TimestepCount, demandRms As Double = Math.Sqrt(_demandErrorSq / timestepCount), supplyRms As Double = Math.Sqrt(_supplyErrorSq / timestepCount)
+            Dim timestepCount As Int32 = _network.InputData.TimeSteps, demandRms As Double = Math.Sqrt(_demandErrorSq / timestepCount), supplyRms As Double = Math.Sqrt(_supplyErrorSq / timestepCount)
             If demandRms > 10 ^ -2 Or supplyRms > 10 ^ -2 Then Return False
         End If
 
@@ -216,7 +216,7 @@ Public MustInherit Class Approach
         Else
             ' On red, only right-turn-on-red traffic may proceed. Non-give-way approaches on green
             ' run at saturation flow.
-            If current.Input.IsGreen = False Then
+            If current.Input._isEnabled = False Then
                 If InputData.IsRightTurnOnRed Then
                     Return InputData.RightTurnTrafficFlow
                 Else
@@ -224,7 +224,7 @@ Public MustInherit Class Approach
                 End If
 
             Else
-                If InputData._isGiveway = False Then Return current.Input.SaturationFlow
+                If InputData._isGiveway = False Then Return current.Input._defaultFlow
 
                 Dim totalFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
 
@@ -273,7 +273,7 @@ Public MustInherit Class Approach
 
                 ' _stopline must have been set through SetStopline before a give-way go flow is
                 ' computed.
-                If _stopline.InputData.IsVisibilityRestricted Then
+                If _stopline.InputData.VisibilityRestricted Then
                     Dim restrictingFlow As Double = 0
                     Dim restrictingGoFlow As Double = _stopline.VisibilityRestrictedByStopline.CurrentFlow.ResultGoFlow
 
@@ -317,13 +317,13 @@ Public MustInherit Class Approach
 
             If link.UpstreamSources.Count = 0 Then
                 If FeatureToggles.FeatureFlags.EnableFeature1 Then
-                    Dim roundedFlow As FrameworkModelUnits.Flow.UnitFlowPCU = link.InputData.CurrentEntryFlow.AtTimestep(Clock.CurrentTimestep)
+                    Dim roundedFlow As FrameworkModelUnits.Flow.UnitFlowPCU = link.InputData.CurrentEntryFlow.GetFlow(Clock.CurrentTimestep)
                     ' The hourly rate is rounded to whole pcu/h before conversion. For example,
                     ' 1234.5 becomes 1235 pcu/h, about 0.343 pcu/s.
                     roundedFlow = New FrameworkModelUnits.Flow.UnitFlowPCU(Math.Round(roundedFlow.hour, MidpointRounding.AwayFromZero), Cpdm.Units.Kind.Hours)
                     entryFlow = roundedFlow.second
                 Else
-                    Dim timestepFlow As FrameworkModelUnits.Flow.UnitFlowPCU = link.InputData.CurrentEntryFlow.AtTimestep(Clock.CurrentTimestep)
+                    Dim timestepFlow As FrameworkModelUnits.Flow.UnitFlowPCU = link.InputData.CurrentEntryFlow.GetFlow(Clock.CurrentTimestep)
                     entryFlow = timestepFlow.second
                 End If
             Else
@@ -354,7 +354,7 @@ Public MustInherit Class Approach
     Protected Function ComputeConflictFlow(ByVal conflict As Conflict2) As FrameworkModelUnits.Flow.UnitFlowPCU
 
         Dim givewayLink As StoplineBase = conflict.GivewayLink
-        Dim timestepCount As Int32 = _network.InputData.TimestepCount
+        Dim timestepCount As Int32 = _network.InputData.TimeSteps
         Dim currentTimestep As Int32 = Clock.CurrentTimestep
         Dim totalFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
 
@@ -364,7 +364,7 @@ Public MustInherit Class Approach
             Dim linkState As StoplineFlowBase = givewayLink._stoplineStates(index)
             ' The inflow is averaged over the previous and current values and weighted per
             ' conflict, in pcu per second.
-            Dim timestepFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(0.5 * (linkState._previousInFlow + linkState._inFlow) * conflict.Offsets.Weight, Cpdm.Units.Kind.Seconds)
+            Dim timestepFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(0.5 * (linkState._previousInFlow + linkState._inFlow) * conflict.Offsets.PercentOpposing, Cpdm.Units.Kind.Seconds)
             totalFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(totalFlow, timestepFlow)
         Next
 
@@ -372,13 +372,13 @@ Public MustInherit Class Approach
 
     End Function
     Protected Function ComputeConflictRatio(ByVal conflictSet As StoplineConflicts) As Double
-        Dim timestepCount As Int32 = _network.InputData.TimestepCount
+        Dim timestepCount As Int32 = _network.InputData.TimeSteps
         Dim maxRatio As Double = 0
         ' The window runs from (StartOffset + Span) to StartOffset timesteps back. For example,
         ' with a 4 s offset, 6 s span and 2 s timesteps it covers current-5 to current-2. Every
         ' conflict in the set is read using the first conflict's offsets.
-        Dim firstTimestep As Int32 = Clock.CurrentTimestep - CInt(Cpdm.Units.Duration.Divide(Cpdm.Units.Duration.Add(conflictSet.conflicts(0).Offsets.StartOffset, conflictSet.conflicts(0).Offsets.Span), _network.InputData.TimestepLength))
-        Dim lastTimestep As Int32 = Clock.CurrentTimestep - CInt(Cpdm.Units.Duration.Divide(conflictSet.conflicts(0).Offsets.StartOffset, _network.InputData.TimestepLength))
+        Dim firstTimestep As Int32 = Clock.CurrentTimestep - CInt(Cpdm.Units.Duration.Divide(Cpdm.Units.Duration.Add(conflictSet.conflicts(0).Offsets.GivewayOffset, conflictSet.conflicts(0).Offsets.GivewayDuration), _network.InputData.TimestepLength))
+        Dim lastTimestep As Int32 = Clock.CurrentTimestep - CInt(Cpdm.Units.Duration.Divide(conflictSet.conflicts(0).Offsets.GivewayOffset, _network.InputData.TimestepLength))
 
         For timestep As Int32 = firstTimestep To lastTimestep
             ' Adding timestepCount keeps the argument non-negative when the window reaches back
@@ -388,7 +388,7 @@ Public MustInherit Class Approach
             Dim conflictFlow As Double = 0
 
             For Each conflict As Conflict2 In conflictSet.conflicts
-                conflictFlow = conflictFlow + conflict.GivewayLink._stoplineStates(index)._previousInFlow * conflict.Offsets.Weight
+                conflictFlow = conflictFlow + conflict.GivewayLink._stoplineStates(index)._previousInFlow * conflict.Offsets.PercentOpposing
             Next
 
             Dim ratio As Double = conflictFlow / goFlow
@@ -407,14 +407,14 @@ Public MustInherit Class Approach
     Protected Function GetLinkCapacity(ByVal link As StoplineBase) As FrameworkModelUnits.Flow.UnitFlowPCU
 
         If link.CanGiveWay Then
-            Return link.GivewayData.InputData.UnopposedFlow
+            Return link.GivewayData.InputData.MaxFlowUnopposed
         Else
-            If _stopline.InputData.UseConflictCapacity = True Then
+            If _stopline.InputData.Rr67Enabled = True Then
                 Return ComputeCapacityFromConflicts(link)
             Else
                 ' A zero maximum flow gives zero capacity. ComputeGoFlow then pins the approach to
                 ' zero if this link carries any flow.
-                If link.GivewayData.InputData.MaximumFlow.hour = 0 Then
+                If link.GivewayData.InputData.MaxFlowOpposed.hour = 0 Then
                     Return FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Else
                     Return ComputeLinkFlow(link)
@@ -436,7 +436,7 @@ Public MustInherit Class Approach
 
         For Each conflictSet As StoplineConflicts In link.GivewayData.ConflictsByStopline
             Dim ratio As Double = ComputeConflictRatio(conflictSet)
-            capacity = GapAnalysis.GiveWayCapacityCalculator.ComputeCapacity(capacity, ratio, _stopline.InputData.GapFactor, link.GivewayData.InputData.OpposingFactor, _stopline.InputData.BlockingOccupancy, isFirst)
+            capacity = GapAnalysis.GiveWayCapacityCalculator.ComputeCapacity(capacity, ratio, _stopline.InputData.Rr67TurningRadius, link.GivewayData.InputData.PercentOpposed, _stopline.InputData.Rr67Storage, isFirst)
             isFirst = False
         Next
 

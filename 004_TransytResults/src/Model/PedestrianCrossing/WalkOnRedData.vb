@@ -100,8 +100,8 @@ Namespace Model.PedestrianCrossing
                 FrameworkModelUnits.UnitDistance.Divide(FrameworkModelUnits.UnitDistance.Multiply(pcuLength, probNoOpposingTraffic), nextOpposingTraffic.AverageSpeed)
                 ' Elapsed time at the start of this step and at its end. With 2 s timesteps and an
                 ' index of 3, these are 6 s and 8 s.
-                Dim stopPedestrianSafetyMargin As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepDuration, timestepIndex)
-                Dim PedTimestepIntergreen As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepDuration, timestepIndex + 1)
+                Dim stopPedestrianSafetyMargin As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepLength, timestepIndex)
+                Dim PedTimestepIntergreen As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepLength, timestepIndex + 1)
 
                 'The First has the value of 1 as both the Arrivals and the QueueDepartures are 100% likely
                 Dim bunchedProbability As Double = OpposingFlowCapacity.GapAcceptanceCalculator.BunchedArrivalProbability(linkTimestep_Pedestrians, linkTimestep24hr, PedTimestepIntergreen, nextOpposingTraffic.OpposingFlowFree)
@@ -176,12 +176,12 @@ Namespace Model.PedestrianCrossing
             ' then sums them across links.
             For Each configurationLink As Cpdm.Approaches.GivewayController In pedestrianStopline.links
 
-                queuedPCUs = MeasureModel.Occupancy.Add(queuedPCUs, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink.States(timestep).QueuePcu, Kind.Seconds), configurationLink.InputData._network.TimestepDuration))
+                queuedPCUs = MeasureModel.Occupancy.Add(queuedPCUs, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink.States(timestep).QueuePcu, Kind.Seconds), configurationLink.InputData.Network.TimestepDuration))
             Next
 
             ' (queue - queued) × PedsToDepart + queued × waitingPedestrians, divided by the
             ' timestep duration. For example, 6 × 0.2 + 4 × 0.5 = 3.2 pcu per timestep.
-            Dim PedDeparturePCUUnfilered As FrameworkModelUnits.Flow.UnitFlowPCU = MeasureModel.Occupancy.Divide(MeasureModel.Occupancy.Add(MeasureModel.Occupancy.Multiply(MeasureModel.Occupancy.Subtract(queueDelay.Queue, queuedPCUs), PedsToDepart), MeasureModel.Occupancy.Multiply(queuedPCUs, waitingPedestrians)), pedestrianStopline.InputData._network.TimestepDuration)
+            Dim PedDeparturePCUUnfilered As FrameworkModelUnits.Flow.UnitFlowPCU = MeasureModel.Occupancy.Divide(MeasureModel.Occupancy.Add(MeasureModel.Occupancy.Multiply(MeasureModel.Occupancy.Subtract(queueDelay.Queue, queuedPCUs), PedsToDepart), MeasureModel.Occupancy.Multiply(queuedPCUs, waitingPedestrians)), pedestrianStopline.InputData._network.TimestepLength)
             Dim PedPCUFilteredMinuimExitCapacityPossible As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(waitingPedestrians, potentialOutFlow)
 
 
@@ -309,7 +309,7 @@ Namespace Model.PedestrianCrossing
                 ' The conflict's offset shifts the timestep read from its links. CInt rounds a
                 ' fractional offset ratio to the nearest whole timestep, with halves going to the
                 ' even number.
-                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._offset, intergreenPeriodDataIn.TimestepDuration)), timeSteps)
+                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._offset, intergreenPeriodDataIn.TimestepLength)), timeSteps)
 
                 Dim arrivals_Part As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
 
@@ -459,7 +459,7 @@ Namespace Model.PedestrianCrossing
             Dim periodCount As Integer = 0
             For i As Integer = 0 To timeSteps - 1
                 If stopline.Timesteps(i).Input._isEnabled Then
-                    m_0 = Duration.Add(m_0, stopline.InputData._network.TimestepDuration)
+                    m_0 = Duration.Add(m_0, stopline.InputData._network.TimestepLength)
                     Dim nextIndex As Integer = Cpdm.Timing.ModuloWrapper.WrapIntoRange(i + 1, timeSteps)
                     If Not stopline.Timesteps(nextIndex).Input._isEnabled Then
                         periodCount += 1

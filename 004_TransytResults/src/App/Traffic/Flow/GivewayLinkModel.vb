@@ -48,7 +48,7 @@ Namespace App.Traffic.Flow
 #Region "Methods"
 
         Public Sub ProcessTimestep(ByVal timeIndex As Integer)
-            Dim timestepCount As Integer = _network.InputData.int_0
+            Dim timestepCount As Integer = _network.InputData.TimeSteps
             Dim timestep As Integer = ModuloWrapper.WrapIntoRange(timeIndex, timestepCount)
             ' UpdateLinkTimesteps reads Clock.PreviousTimestep and Clock.CurrentTimestep, and
             ' Prepare needs the steps it sets, so these three calls must stay in this order.
@@ -68,7 +68,7 @@ Namespace App.Traffic.Flow
                         conflict.GivewayLink.StoplineVbmixed.Timesteps(timestep).SnapshotGoFlow()
                         conflict.GivewayLink._stoplineStates(timestep).SavePrevious()
 
-                        If conflict.Offsets.bool_0 Then
+                        If conflict.Offsets.UpstreamSignalsVisible Then
                             For Each source As LinkSourceBase In conflict.GivewayLink.UpstreamSources
                                 source.UpstreamLink.StoplineVbmixed.Clock.method_0(timeIndex, _network.InputData)
                                 source.UpstreamLink.StoplineVbmixed.UpdateLinkTimesteps()
@@ -80,7 +80,7 @@ Namespace App.Traffic.Flow
                     Next
                 Next
 
-                If _stopline.InputData.bool_1 Then
+                If _stopline.InputData.VisibilityRestricted Then
                     _stopline.VisibilityRestrictedByStopline.Clock.method_0(timeIndex, _network.InputData)
                     _stopline.VisibilityRestrictedByStopline.UpdateLinkTimesteps()
                     _stopline.VisibilityRestrictedByStopline.Prepare()
@@ -169,7 +169,7 @@ Namespace App.Traffic.Flow
         ''' </summary>
         ''' <remarks></remarks>
         Public Sub ResetLinks()
-            For i As Integer = 0 To _network.InputData.int_0 - 1
+            For i As Integer = 0 To _network.InputData.TimeSteps - 1
                 Timesteps2(i).Reset()
             Next
             For Each controller As GivewayController In LinkList
@@ -196,7 +196,7 @@ Namespace App.Traffic.Flow
             ' same steps using only Conflicts(0).
             For Each conflict As Conflict2 In link.GivewayData.Conflicts
                 Dim conflictFlow As UnitFlowPCU = Me.ComputeConflictFlow(conflict)
-                combinedFlow = UnitFlowPCU.Subtract(combinedFlow, UnitFlowPCU.Multiply(conflictFlow, conflict.Offsets.double_1))
+                combinedFlow = UnitFlowPCU.Subtract(combinedFlow, UnitFlowPCU.Multiply(conflictFlow, conflict.Offsets.Slope))
                 combinedFlow = UnitFlowPCU.Max(UnitFlowPCU.Zero, combinedFlow)
             Next
             Dim capacity As UnitFlowPCU = combinedFlow
@@ -206,9 +206,9 @@ Namespace App.Traffic.Flow
 
                 Dim firstConflict As Conflict2 = link.GivewayData.Conflicts(0)
                 Dim firstConflictFlow As UnitFlowPCU = Me.ComputeConflictFlow(firstConflict)
-                firstFlow = UnitFlowPCU.Subtract(firstFlow, UnitFlowPCU.Multiply(firstConflictFlow, firstConflict.Offsets.double_1))
+                firstFlow = UnitFlowPCU.Subtract(firstFlow, UnitFlowPCU.Multiply(firstConflictFlow, firstConflict.Offsets.Slope))
                 firstFlow = UnitFlowPCU.Max(UnitFlowPCU.Zero, firstFlow)
-                Dim firstWeight As Double = link.GivewayData.InputData.double_1
+                Dim firstWeight As Double = link.GivewayData.InputData.OpposedByConflict1Only
                 Dim otherWeight As Double = 1.0 - firstWeight
                 ' Weighted harmonic combination of the first-conflict flow and the all-conflict
                 ' flow. Example: weights 0.5/0.5 with flows 600 and 1200 give 1 / (0.5/600 +
@@ -231,7 +231,7 @@ Namespace App.Traffic.Flow
                 End If
             End If
             '	Method of weighting the giveways
-            Dim giveWeight As Double = link.GivewayData.InputData.double_0
+            Dim giveWeight As Double = link.GivewayData.InputData.PercentOpposed
             Dim freeWeight As Double = 1.0 - giveWeight
             Dim freeFlow As UnitFlowPCU = link.GivewayData.InputData.MaxFlowUnopposed
             ' Same harmonic weighting, this time between the give-way capacity and the free flow.
@@ -260,7 +260,7 @@ Namespace App.Traffic.Flow
         'Builds the stopline results of each timestep.
         Public Overrides Sub SetRecording(ByVal recording As Boolean)
             Dim timestepResults As New ArrayList()
-            For i As Integer = 0 To Me._network.InputData.int_0 - 1
+            For i As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 Dim gdRecycledFlow As UnitFlowPCU = UnitFlowPCU.Zero
                 Dim cleanFlow As UnitFlowPCU = UnitFlowPCU.Zero
                 Dim gdTotalFlow As UnitFlowPCU = UnitFlowPCU.Zero
@@ -277,9 +277,9 @@ Namespace App.Traffic.Flow
                 Dim actualGreenGoFlow As UnitFlowPCU = New UnitFlowPCU(results.FlowSum, Kind.Seconds)
                 Dim actualEffetiveGreen As New Occupancy(results.AccumulatedQueue)
                 ' i is always below int_0, so wrapped always equals i.
-                Dim wrapped As Integer = i Mod Me._network.InputData.int_0
-                Dim isAdaptive As Boolean = Me.Timesteps(wrapped).Input.bool_1
-                Dim isFlarred As Boolean = Me.Timesteps(wrapped).Input.bool_0
+                Dim wrapped As Integer = i Mod Me._network.InputData.TimeSteps
+                Dim isAdaptive As Boolean = Me.Timesteps(wrapped).Input._isLocked
+                Dim isFlarred As Boolean = Me.Timesteps(wrapped).Input._isEnabled
                 Dim timestepResult As New StoplineTimestep(isAdaptive, isFlarred, results.enum208_0, stoplineGreenFlow, actualGreenGoFlow, actualEffetiveGreen, recycled, clean, total, recording)
                 timestepResults.Add(timestepResult)
             Next
@@ -303,10 +303,10 @@ Namespace App.Traffic.Flow
         Public Sub New(ByVal networkIn As NetworkSimulator, ByVal inputDataIn As CtmLink)
             MyBase.New(networkIn, inputDataIn)
 
-            ReDim Me.Timesteps(Me._network.InputData.int_0 - 1)
-            ReDim Timesteps2(Me._network.InputData.int_0 - 1)
+            ReDim Me.Timesteps(Me._network.InputData.TimeSteps - 1)
+            ReDim Timesteps2(Me._network.InputData.TimeSteps - 1)
 
-            For i As Integer = 0 To Me._network.InputData.int_0 - 1
+            For i As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 ' Timesteps and Timesteps2 are filled from the same SimulationResults objects, so
                 ' ResultGoFlow read through Timesteps in ComputeDemandRatio refers to the same
                 ' results.
@@ -328,11 +328,11 @@ Namespace App.Traffic.Flow
 
             'Zero all the PDM queues
 
-            For i As Integer = 0 To _network.InputData.int_0 - 1
+            For i As Integer = 0 To _network.InputData.TimeSteps - 1
                 ' Every step's queue starts empty, with Demands sized to one entry per timestep.
                 Timesteps2(i).StartIndex = 0
-                ReDim Timesteps2(i).Demands(_network.InputData.int_0 - 1)
-                For j As Integer = 0 To _network.InputData.int_0 - 1
+                ReDim Timesteps2(i).Demands(_network.InputData.TimeSteps - 1)
+                For j As Integer = 0 To _network.InputData.TimeSteps - 1
                     Timesteps2(i).Demands(j) = 0
                 Next
             Next
@@ -378,7 +378,7 @@ Namespace App.Traffic.Flow
             For Each internalLink As GivewayController In LinksPdm
                 ' Backlog grows by inflow times the timestep length. Example: inflow 0.5 with
                 ' struct24_2.second of 2 adds 1.
-                internalLink.CurrentState.Backlog = internalLink.PreviousState.Backlog + internalLink.CurrentState.Inflow * _network.InputData.struct24_2.second
+                internalLink.CurrentState.Backlog = internalLink.PreviousState.Backlog + internalLink.CurrentState.Inflow * _network.InputData.TimestepLength.second
                 total += internalLink.CurrentState.Backlog
             Next
             CurrentStep.PotentialFlow = total
@@ -401,7 +401,7 @@ Namespace App.Traffic.Flow
             Me.CurrentStep.StartIndex = Me.PreviousStep.StartIndex
             ' Copies int_0 entries, so both Demands arrays must hold at least int_0 entries.
             ' InitializeRun sizes them to exactly that.
-            Array.Copy(Me.PreviousStep.Demands, Me.CurrentStep.Demands, Me._network.InputData.int_0)
+            Array.Copy(Me.PreviousStep.Demands, Me.CurrentStep.Demands, Me._network.InputData.TimeSteps)
             For Each controller As GivewayController In LinkList
                 controller.PrepareTimestep()
             Next
@@ -416,7 +416,7 @@ Namespace App.Traffic.Flow
             ' Clock.CurrentTime. Removed flow also comes off the backlog, scaled by the timestep
             ' length.
             Dim availableFlow As Double = Me.BaseOutFlow
-            Dim timestepCount As Integer = Me._network.InputData.int_0
+            Dim timestepCount As Integer = Me._network.InputData.TimeSteps
             Dim released As Double = 0.0
             Do
                 Dim key As Integer = ModuloWrapper.WrapIntoRange(Me.CurrentStep.StartIndex, timestepCount)
@@ -441,7 +441,7 @@ Namespace App.Traffic.Flow
                         Dim scaled As Double = removed * Me.ScaleFactor
                         Item.CurrentState.Values(key) = value - removed
                         Item.CarryOver += scaled
-                        Item.CurrentState.Backlog -= removed * Me._network.InputData.struct24_2.second
+                        Item.CurrentState.Backlog -= removed * Me._network.InputData.TimestepLength.second
                     Next
                     If proportion <> 1.0 Then
                         Exit Do
@@ -481,20 +481,20 @@ Namespace App.Traffic.Flow
 
         Protected Overridable Function ComputeDemandRatio() As Double
             Dim InstantaneousPdmClean As Double = 0.0
-            For i As Integer = 0 To Me._network.InputData.int_0 - 1
+            For i As Integer = 0 To Me._network.InputData.TimeSteps - 1
                 InstantaneousPdmClean += Me.Timesteps(i).ResultGoFlow
             Next
             ' Both totals are divided by the same struct24_0.second, so that divisor cancels in
             ' the ratio.
-            InstantaneousPdmClean = (InstantaneousPdmClean / Me._network.InputData.struct24_0.second)
+            InstantaneousPdmClean = (InstantaneousPdmClean / Me._network.InputData.CycleLength.second)
             Dim pdmRecycled As Double = 0.0
-            Dim timestepCount As Integer = Me._network.InputData.int_0
+            Dim timestepCount As Integer = Me._network.InputData.TimeSteps
             For Each Item As GivewayController In LinksPdm
                 For j As Integer = 0 To timestepCount - 1
                     pdmRecycled += Item.States(j).Inflow
                 Next
             Next
-            pdmRecycled = (pdmRecycled / Me._network.InputData.struct24_0.second)
+            pdmRecycled = (pdmRecycled / Me._network.InputData.CycleLength.second)
 
             'NaN and infinity checks.....
             Dim ratio As Double = pdmRecycled / InstantaneousPdmClean
@@ -519,7 +519,7 @@ Namespace App.Traffic.Flow
                 Dim state As TimestepFlowState = Item.CurrentState
                 ' The queue changes by the difference between double_2 and double_0, taken over
                 ' the timestep length, for each link.
-                InternalLinksPDMFlow += (state.double_2 - state.double_0) * Me._network.InputData.struct24_2.second
+                InternalLinksPDMFlow += (state.double_2 - state.double_0) * Me._network.InputData.TimestepLength.second
             Next
 
             ' The accumulated queue is kept above zero, so later readers such as the Occupancy
@@ -540,7 +540,7 @@ Namespace App.Traffic.Flow
 #Region "Journey Times"
 
         Public Overrides Function ComputeFlow(ByVal maximumFlow As Double, ByVal mode As Integer, ByVal upstreamApproach As Cpdm.Stoplines.Approach) As OutflowTargets
-            Dim timestepCount As Integer = Me._network.InputData.int_0
+            Dim timestepCount As Integer = Me._network.InputData.TimeSteps
             ' A local copy of StartIndex is used so that this estimate does not advance the real
             ' queue position.
             Dim InstantaneousPdmQueue As Integer = Me.CurrentStep.StartIndex
@@ -630,7 +630,7 @@ Namespace App.Traffic.Flow
             ' Traffic due to leave is the previous backlog turned back into a per-step amount plus
             ' this step's inflow. Example: backlog 10 with struct24_2.second of 2 gives 5, and
             ' inflow 3 makes 8. With a go flow of 6, only 6 depart.
-            Dim PCUs_THAT_SHOULD_EXIT_THIS_LEAD_LINK As Double = Me.PreviousStep.PotentialFlow / Me._network.InputData.struct24_2.second + TOTAL_DEPARTED_ACTIVATED
+            Dim PCUs_THAT_SHOULD_EXIT_THIS_LEAD_LINK As Double = Me.PreviousStep.PotentialFlow / Me._network.InputData.TimestepLength.second + TOTAL_DEPARTED_ACTIVATED
 
 
             Dim PCU_THAT_SHOULD_HAVE_DEPARTED_ACTIVATED_LINK As Double

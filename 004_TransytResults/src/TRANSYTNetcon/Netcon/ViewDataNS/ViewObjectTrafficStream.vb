@@ -1239,7 +1239,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                         ' The queue arrays are indexed by currentTimestep and nextTimestep. So the
                         ' link model is only read when its time segment and timestep counts match
                         ' those the animator is using for this cycle time.
-                        If linkModel IsNot Nothing AndAlso linkModel._network.int_1 = Me.NetconData.DataFile.TimeSegmentManager.NumberOfTimeSegments AndAlso linkModel._network.int_0 = Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.NumberOfTimesteps(Me.Trafficstream.xDataNodeItemTrafficstream.Modelling.Advanced.CycleTime.Value) Then
+                        If linkModel IsNot Nothing AndAlso linkModel._network.TimesegmentCount = Me.NetconData.DataFile.TimeSegmentManager.NumberOfTimeSegments AndAlso linkModel._network.TimeSteps = Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.NumberOfTimesteps(Me.Trafficstream.xDataNodeItemTrafficstream.Modelling.Advanced.CycleTime.Value) Then
                             Dim results As IStoplineDetailedResults = Me.NetconDataTransyt.DataFileTransyt(timeSegment).Stoplines(linkModel).results
                             Dim proportionQueue As Double = -1.0
                             Dim proportionTotal As Double = -1.0

@@ -250,7 +250,7 @@ Namespace TransytModel.TrafficModel.Results
         ''' Enumerable.Range throw.
         ''' </summary>
         Public Function GetFlowsByTimestep(ByVal network As NetworkSimulator, ByVal value As Double) As UnitFlowPCU() Implements IStoplineResults.GetFlowsByTimestep
-            Return Enumerable.Range(0, network.InputData.NumberOfTimesteps).Select(Function(timestep) UnitFlowPCU.Zero).ToArray()
+            Return Enumerable.Range(0, network.InputData.TimeSteps).Select(Function(timestep) UnitFlowPCU.Zero).ToArray()
         End Function
 
         Public ReadOnly Property PedGapAcceptingPenalty As Double Implements IStoplineResults.PedGapAcceptingPenalty

@@ -109,7 +109,7 @@ Partial Public Class ResultWriter
         stopsAndDelaysResults.RandomPlusOversatDelay.Value = flowResults.AverageRandomPlusOversaturatedDelay
         ' Total delay is uniform plus random-and-oversaturated delay, taken from the same two
         ' values stored just above.
-        stopsAndDelaysResults.TotalDelay.Value = PcuDelayRate.Add(flowResults.AverageUniformDelay, flowResults.AverageRandomPlusOversaturatedDelay)
+        stopsAndDelaysResults.TotalDelay.Value = flowResults.AverageUniformDelay + flowResults.AverageRandomPlusOversaturatedDelay
         stopsAndDelaysResults.UnweightedCostOfDelay.Value = flowResults.UnweightedCostOfDelay
         stopsAndDelaysResults.WeightedCostOfDelay.Value = flowResults.WeightedCostOfDelay
         stopsAndDelaysResults.MeanStopsPerPCU.Value = flowResults.MeanStopsPerVeh
@@ -257,7 +257,7 @@ Partial Public Class ResultWriter
         stopsAndDelaysResults.MeanDelayPerPCU.Value = flowResults.AverageDelayPerVeh
         stopsAndDelaysResults.UniformDelay.Value = flowResults.AverageUniformDelay
         stopsAndDelaysResults.RandomPlusOversatDelay.Value = flowResults.AverageRandomPlusOversaturatedDelay
-        stopsAndDelaysResults.TotalDelay.Value = PcuDelayRate.Add(flowResults.AverageUniformDelay, flowResults.AverageRandomPlusOversaturatedDelay)
+        stopsAndDelaysResults.TotalDelay.Value = flowResults.AverageUniformDelay + flowResults.AverageRandomPlusOversaturatedDelay
         stopsAndDelaysResults.UnweightedCostOfDelay.Value = flowResults.UnweightedCostOfDelay
         stopsAndDelaysResults.WeightedCostOfDelay.Value = flowResults.WeightedCostOfDelay
         stopsAndDelaysResults.MeanStopsPerPCU.Value = flowResults.MeanStopsPerVeh
@@ -381,7 +381,7 @@ Partial Public Class ResultWriter
         DirectCast(stopsAndDelaysResults.RandomPlusOversatDelay, DoubleField).Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetAverageRandomPlusOversaturatedDelay, Shape.Sum)
         ' The total is built from the two aggregated values just stored, so it stays consistent
         ' with them.
-        stopsAndDelaysResults.TotalDelay.Value = PcuDelayRate.Add(stopsAndDelaysResults.UniformDelay.Value, stopsAndDelaysResults.RandomPlusOversatDelay.Value)
+        stopsAndDelaysResults.TotalDelay.Value = stopsAndDelaysResults.UniformDelay.Value + stopsAndDelaysResults.RandomPlusOversatDelay.Value
         stopsAndDelaysResults.UnweightedCostOfDelay.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetUnweightedCostOfDelay, Shape.Sum)
         stopsAndDelaysResults.WeightedCostOfDelay.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetWeightedCostOfDelay, Shape.Sum)
         stopsAndDelaysResults.MeanStopsPerPCU.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetMeanStopsPerVeh, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow)
@@ -464,11 +464,11 @@ Partial Public Class ResultWriter
             ' default source when it has none. Later upstream sources are not looked at, so a lane
             ' is counted under one type only.
             If lu.InputData.UpstreamSources.Count = 0 Then
-                If lu.InputData.DefaultSource.Type = trafficType Then
+                If lu.InputData.DefaultSource._trafficType = trafficType Then
                     resultsForTrafficType.Add(lu)
                 End If
             Else
-                If lu.InputData.UpstreamSources(0).Type = trafficType Then
+                If lu.InputData.UpstreamSources(0)._trafficType = trafficType Then
                     resultsForTrafficType.Add(lu)
                 End If
             End If
@@ -503,7 +503,7 @@ Partial Public Class ResultWriter
         vehicleResults.StopsAndDelays.MeanDelayPerPCU.Value = New AverageDelayPerVeh(ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetAverageDelayPerVeh, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow), Kind.Seconds)
         DirectCast(vehicleResults.StopsAndDelays.UniformDelay, DoubleField).Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetAverageUniformDelay, Shape.Sum)
         DirectCast(vehicleResults.StopsAndDelays.RandomPlusOversatDelay, DoubleField).Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetAverageRandomPlusOversaturatedDelay, Shape.Sum)
-        vehicleResults.StopsAndDelays.TotalDelay.Value = PcuDelayRate.Add(vehicleResults.StopsAndDelays.UniformDelay.Value, vehicleResults.StopsAndDelays.RandomPlusOversatDelay.Value)
+        vehicleResults.StopsAndDelays.TotalDelay.Value = vehicleResults.StopsAndDelays.UniformDelay.Value + vehicleResults.StopsAndDelays.RandomPlusOversatDelay.Value
         vehicleResults.StopsAndDelays.MeanStopsPerPCU.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetMeanStopsPerVeh, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow)
         vehicleResults.StopsAndDelays.UniformStops.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetUniformStops, Shape.Sum)
         vehicleResults.StopsAndDelays.RandomStops.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetRandomStops, Shape.Sum)
