@@ -3,18 +3,43 @@ Namespace NetworkModel
     Public Enum SignalState
         Red
         Green
+        ''' <summary>
+        ''' The direction of the traffic a pedestrian crossing meets.
+        ''' </summary>
+        IntoJunction
+        OutOfJunction
     End Enum
 
     Public Enum LinkKind
         Normal
         Bus
         Pedestrian
+        ''' <summary>
+        ''' The way pedestrians look for traffic at a crossing.
+        ''' </summary>
+        LookLeft
+        LookRight
+        LookBoth
     End Enum
 
     Public Enum StoplineKind
         Normal
         Flared
         Bottleneck
+        ''' <summary>
+        ''' The shape of a pedestrian crossing.
+        ''' </summary>
+        PavementToPavement
+        PavementToIsland
+        IslandToPavement
+    End Enum
+
+    ''' <summary>
+    ''' Which side of a stopline its links leave from.
+    ''' </summary>
+    Public Enum LinkArrangement
+        None
+        LHSLinks
     End Enum
 
     Public Enum FlowType2

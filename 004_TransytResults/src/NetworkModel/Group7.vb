@@ -34,6 +34,10 @@ Namespace NetworkModel
         Public ReadOnly _lr909IncludeVehicleInService As Boolean = False
         Public ReadOnly _lr909RandomParameterC As Double = -1.0
         Public ReadOnly _flares As IList(Of StorageFlow)
+        ''' <summary>
+        ''' The data file gives no side for a stopline's links, so this stays None.
+        ''' </summary>
+        Public ReadOnly Arrangement As LinkArrangement = LinkArrangement.None
 
         Public Property Timesteps As ResettableFlowState()
             Get
@@ -736,7 +740,7 @@ Namespace ModelNetworks
             If TypeOf _modelNetworks(index) Is INetwork Then
                 Dim network As INetwork = DirectCast(_modelNetworks(index), INetwork)
                 If index = 1 Then
-                    For Each stopline In network.InputData.IE_stoplines
+                    For Each stopline In network.InputData.stoplines
                         Dim modelStopline As IStopline = network.Stoplines(stopline)
                         If TypeOf modelStopline Is Cpdm.Stoplines.Approach Then
                             Dim approach As Cpdm.Stoplines.Approach = DirectCast(modelStopline, Cpdm.Stoplines.Approach)
@@ -746,7 +750,7 @@ Namespace ModelNetworks
                 Else
                     If TypeOf _modelNetworks(index - 1) Is INetwork Then
                         Dim previousNetwork As INetwork = DirectCast(_modelNetworks(index - 1), INetwork)
-                        For Each stopline In network.InputData.IE_stoplines
+                        For Each stopline In network.InputData.stoplines
                             Dim previousStopline As CtmLink = previousNetwork.InputData.stoplinesByID(stopline._id)
                             Dim modelStopline As IStopline = network.Stoplines(stopline)
                             Dim previousModelStopline As IStopline = previousNetwork.Stoplines(previousStopline)

@@ -10,6 +10,13 @@ Namespace NetworkModel
         ReadOnly Property stoplinesByID(ByVal id As String) As CtmLink
         ReadOnly Property FlareTrees As ICollection(Of StoplineNode)
         ReadOnly Property NumberOfTimesegments As Integer
+        ReadOnly Property networks As ICollection(Of SignalizedNetwork)
+        ReadOnly Property LinksUnmerged(ByVal id As String) As Approach
+        Default ReadOnly Property linksByID(ByVal id As String) As Approach
+        ''' <summary>
+        ''' Links fed from another network, with the links feeding them and their flow multipliers.
+        ''' </summary>
+        ReadOnly Property NetworkConnections As List(Of Tuple(Of Approach, List(Of Tuple(Of Approach, Double))))
         Function FindLink(ByVal link As TRANSYTDataModel.TRANSYTData.ILink) As Approach
         ''' <summary>
         ''' Each Find function maps a different TRANSYT object to its stopline or approach.

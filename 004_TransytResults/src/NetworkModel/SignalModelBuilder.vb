@@ -162,7 +162,7 @@ Partial Friend Class SignalModelBuilder
         ' Dispersion and travel-time coefficients come from the owning link's advanced modelling
         ' options, not from the network-wide bus and tram parameters converted in
         ' BuildModelParameters.
-        Dim [interface] As TransytResults.IAdvancedOptions = Utilities.DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTDataModel.TRANSYTData.ILink)(node_source).Modelling.Advanced
+        Dim [interface] As TransytResults.IAdvancedOptions = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ILink)(node_source).Modelling.Advanced
 
         If [interface] Is Nothing Then Throw New Exception("Source does not appear to belong to an appropriate parent item (either a link or a path segment)")
 
@@ -260,7 +260,7 @@ Partial Friend Class SignalModelBuilder
         Dim far_lane_travel_time_coefficient As Double = 0.0
 
 
-        Dim [interface] As TransytResults.IAdvancedOptions = Utilities.DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTDataModel.TRANSYTData.ILink)(transyt_source).Modelling.Advanced
+        Dim [interface] As TransytResults.IAdvancedOptions = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ILink)(transyt_source).Modelling.Advanced
 
         If [interface] Is Nothing Then Throw New ArgumentException("Source does not appear to belong to an appropriate parent item (either a link or a path segment)")
 
@@ -540,7 +540,7 @@ Partial Friend Class SignalModelBuilder
 
         ' target_link must sit inside a Network, because the traffic stream and link lookups below
         ' go through this parent.
-        Dim network = Utilities.DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTDataModel.TRANSYTData.Network)(target_link)
+        Dim network = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Network)(target_link)
 
         If visibility_restricted Then
 
@@ -563,7 +563,7 @@ Partial Friend Class SignalModelBuilder
                 Case TransytResults.VisibilityRestrictedByType.VisibilityRestriction.Link
                     ' Find the link
                     Dim visibility_restricted_by_link As String = target_link.GiveWayData.VisibilityRestrictedByLink.Value
-                    Dim controlstream = network.FindLinkById(visibility_restricted_by_link)
+                    Dim controlstream = network.FindLink(visibility_restricted_by_link)
 
                     ' A link restriction resolves to the stopline of that link's approach, which
                     ' is the same CtmLink kind a traffic-stream restriction yields.
@@ -604,7 +604,7 @@ Partial Friend Class SignalModelBuilder
 
 
         Dim target_link = createdlinks(target_stream)
-        Dim network = Utilities.DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTDataModel.TRANSYTData.Network)(target_link)
+        Dim network = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Network)(target_link)
 
         Dim walk_on_red_data As PedestrianCrossingInfo = Nothing
 
@@ -721,7 +721,7 @@ Partial Friend Class SignalModelBuilder
 
                             Dim controlstreamid = conflict.ControllingLink.Value
 
-                            Dim controlstream = network.FindLinkById(controlstreamid)
+                            Dim controlstream = network.FindLink(controlstreamid)
 
                             ' A LinkShare conflict is stored against the stopline of the
                             ' controlling approach, not against the approach itself.

@@ -42,7 +42,7 @@ Partial Public Class SignalizedNetwork
 
     Private _flareTrees As Generic.List(Of StoplineNode)
 
-    Public ReadOnly Property signals As SignalPlan
+    Public ReadOnly Property signals As SignalPlan Implements INetworkModel.signals
         Get
             Return _signals
         End Get
@@ -57,7 +57,7 @@ Partial Public Class SignalizedNetwork
     ''' <summary>
     ''' Resolves IDs removed by merging to the link that absorbed them. Unknown IDs give Nothing.
     ''' </summary>
-    Default Public ReadOnly Property LinksUnmerged(ByVal linkID As String) As Approach
+    Default Public ReadOnly Property LinksUnmerged(ByVal linkID As String) As Approach Implements INetworkModel.LinksUnmerged
         Get
             If linksIndexedByID.ContainsKey(linkID) = False Then
                 Return Nothing
@@ -82,7 +82,7 @@ Partial Public Class SignalizedNetwork
         End Get
     End Property
 
-    Public ReadOnly Property FlareTrees As Generic.ICollection(Of StoplineNode)
+    Public ReadOnly Property FlareTrees As Generic.ICollection(Of StoplineNode) Implements INetworkModel.FlareTrees
         Get
             Return _flareTrees
         End Get
@@ -97,7 +97,7 @@ Partial Public Class SignalizedNetwork
     ''' <summary>
     ''' Covers only links still present after merging, so a merged-away ID gives Nothing.
     ''' </summary>
-    Public ReadOnly Property linksByID(ByVal linkID As String) As Approach
+    Public ReadOnly Property linksByID(ByVal linkID As String) As Approach Implements INetworkModel.linksByID
         Get
             If _links.ContainsKey(linkID) = False Then
                 Return Nothing
@@ -113,7 +113,7 @@ Partial Public Class SignalizedNetwork
         End Get
     End Property
 
-    Public ReadOnly Property stoplinesByID(ByVal stoplineID As String) As CtmLink
+    Public ReadOnly Property stoplinesByID(ByVal stoplineID As String) As CtmLink Implements INetworkModel.stoplinesByID
         Get
             If _stoplinesByID.ContainsKey(stoplineID) = False Then
                 Return Nothing
@@ -294,7 +294,7 @@ Partial Public Class SignalizedNetwork
     ''' Nulls are checked, so a second call does nothing more. After this, links, stoplines and
     ''' FlareTrees return Nothing.
     ''' </summary>
-    Public Sub Dispose()
+    Public Sub Dispose() Implements INetworkModel.Dispose
 
         If _stoplinesByID Is Nothing = False Then
             For Each stopline In Me._stoplinesByID.Values
@@ -701,8 +701,8 @@ Partial Public Class SignalizedNetwork
             For Each giveway1 In link1.GivewayData.Conflicts
                 For Each giveway2 In link2.GivewayData.Conflicts
                     If giveway1.ControllingLink.Id = giveway2.ControllingLink.Id Then
-                        If giveway1.OpposedStart <> giveway2.OpposedStart Then Return False
-                        If giveway1.OpposedEnd <> giveway2.OpposedEnd Then Return False
+                        If giveway1.GivewayOffset <> giveway2.GivewayOffset Then Return False
+                        If giveway1.GivewayDuration <> giveway2.GivewayDuration Then Return False
                         If giveway1.PercentOpposing <> giveway2.PercentOpposing Then Return False
                         If giveway1.Slope <> giveway2.Slope Then Return False
                         If giveway1.UpstreamSignalsVisible <> giveway2.UpstreamSignalsVisible Then Return False
@@ -740,8 +740,8 @@ Partial Public Class SignalizedNetwork
                         For Each usLink22 In link.GivewayData.Conflicts
                             If usLink11.ControllingLink.Id = link1.Id And usLink22.ControllingLink.Id = link2.Id Then
 
-                                If usLink11.OpposedStart <> usLink22.OpposedStart Then Return False
-                                If usLink11.OpposedEnd <> usLink22.OpposedEnd Then Return False
+                                If usLink11.GivewayOffset <> usLink22.GivewayOffset Then Return False
+                                If usLink11.GivewayDuration <> usLink22.GivewayDuration Then Return False
 
                                 If usLink11.PercentOpposing <> usLink22.PercentOpposing Then Return False
                                 If usLink11.Slope <> usLink22.Slope Then Return False

@@ -162,15 +162,11 @@ Namespace App.Links
 
             CalculateRandomPlusOversaturated()
 
-            ' Uniform stops per cycle turned into stops per hour; random stops are the arrivals that
-            ' find the random queue, taken as its share of a cycle's capacity.
+            ' Uniform stops per cycle turned into stops per hour.
             _uniformStops = stopped / cycle.hour
-            Dim capacityPerCycle As Double = _averageCapacity.hour * cycle.hour
-            If capacityPerCycle > 0.0 Then
-                _randomStops = _totalEntryFlow.hour * Math.Min(1.0, _randomQueue / capacityPerCycle)
-            Else
-                _randomStops = _totalEntryFlow.hour
-            End If
+            Dim cycles As Integer = CInt(Duration.Divide(Network.timeSegmentLength, cycle))
+            Dim randomQueue As New QueueState(New Occupancy(_randomQueue), _inputData.PcuFactor)
+            _randomStops = GapAnalysis.RandomStopCalculator.CalculateRandomStops(Network, cycles, False, New ns179.FlowRate(_totalEntryFlow, _inputData.PcuFactor), randomQueue.veh).hour
 
             _maxQueueStorage = _inputData._linkCapacity
             CalculateTimeToClear()

@@ -43,7 +43,7 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim approach As Approach = view.DataFileTransyt(segment).InputData.FindApproach(viewLink.link.xDataNodeItemLink)
+            Dim approach As Approach = view.DataFileTransyt(segment).InputData.FindLink(viewLink.link.xDataNodeItemLink)
 
             If (approach Is Nothing) Then
                 Return Nothing
@@ -335,7 +335,7 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim link As Approach = view.DataFileTransyt(segment).InputData.FindApproach(dataLink)
+            Dim link As Approach = view.DataFileTransyt(segment).InputData.FindLink(dataLink)
 
             If (link Is Nothing) Then
 

@@ -1237,7 +1237,7 @@ Public Class PedestrianCrossingView
         ElseIf NetconDataTransyt.DataFileTransyt(timeSegment) Is Nothing Then
             result = Nothing
         Else
-            Dim approach As NetworkModel.Approach = NetconDataTransyt.DataFileTransyt(timeSegment).InputData.FindApproach(Crossing.XDataNodeItemPedestrianCrossing.Sides(sideNumber - 1).EntryLink)
+            Dim approach As NetworkModel.Approach = NetconDataTransyt.DataFileTransyt(timeSegment).InputData.FindLink(Crossing.XDataNodeItemPedestrianCrossing.Sides(sideNumber - 1).EntryLink)
             ' The network's time-segment and time-step counts must match the animator's before the
             ' step indices below can be used to index the queue arrays. When they differ, no queue
             ' is drawn rather than reading a window from another step layout.
