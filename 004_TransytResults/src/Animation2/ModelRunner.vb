@@ -44,7 +44,7 @@ Public Class ModelRunner
     Public Function Execute(ByVal enableValidation As Boolean, ByVal trigger As RunMode, ByVal showExpanded As Boolean, Optional ByVal callback As IWorkerBase = Nothing, Optional ByVal enableCalibration As Boolean = True) As Boolean
 
         If AppHost2.ElvitroApplication.Demo AndAlso Not AppHost2.ElvitroApplication.AllowModelRunsInDemoMode Then
-            FileRunnerProvider.UtilDataFileRunner.DemoModeUserRequestExitsBecauseNoRunAllowed()
+            FileRunnerProvider.UtilDataFileRunner.ShowDemoModeMessage()
             Return False
         End If
 
@@ -103,7 +103,7 @@ Public Class ModelRunner
         ' Saved and restored around the run so the model does not trigger recalculation mid-run.
         Me.DataFile.AutoRecalculate = False
 
-        Dim running = FileRunnerProvider.UtilDataFileRunner.RunModel(Me.DataFile, enableValidation, trigger, callback, enableCalibration)
+        Dim running = FileRunnerProvider.UtilDataFileRunner.Run(Me.DataFile, enableValidation, trigger, callback, enableCalibration)
 
         'put automatic recalculation back to whatever it was before again.
         Me.DataFile.AutoRecalculate = dByPass

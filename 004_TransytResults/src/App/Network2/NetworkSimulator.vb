@@ -634,9 +634,9 @@ Public Class NetworkSimulator
 
     Public Function ComputeTotalPerformance(ByVal tolerance As Double, ByVal recording As Boolean) As Double _
         Implements ISimulationRunner.ComputeValue
-        Me.InputData.signals.PrepareStages(True)
+        Me.InputData.signals.ValidateAllStreams(True)
 
-        Me.InputData.signals.UpdateStages()
+        Me.InputData.signals.ApplyGreenPeriods()
         Dim changedStreams As List(Of ControllerStream2) = New List(Of ControllerStream2)
 
         ' A stream seen for the first time counts as changed. Later calls count it only if a

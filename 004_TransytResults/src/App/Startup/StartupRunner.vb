@@ -45,7 +45,7 @@ Friend Class StartupRunner
 #End Region
 
 #Region "File Runner Factory"
-        FileRunnerProviders.FileRunnerProvider.UtilDataFileRunner = New ns59.DataFileRunner
+        FileRunnerProviders.FileRunnerProvider.UtilDataFileRunner = New TransytRunners.TransytAnalysisRunner
 #End Region
 
 #Region " Framework Factory "

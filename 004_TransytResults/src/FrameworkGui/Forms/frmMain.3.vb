@@ -432,8 +432,8 @@ Partial Public Class frmMain
     Private Sub OnAutorunClick(ByVal sender As Object, ByVal e As EventArgs) Handles cmdAutorun.Click
         ' The button's Checked state is the source; the runner flag follows it, then overrides are
         ' told of the change.
-        CurrentFile.Runner.bool_0 = cmdAutorun.Checked
-        OnAutorunChanged(CurrentFile.Runner.bool_0)
+        CurrentFile.Runner.RunRequested = cmdAutorun.Checked
+        OnAutorunChanged(CurrentFile.Runner.RunRequested)
         RefreshAllState()
     End Sub
 
@@ -445,7 +445,7 @@ Partial Public Class frmMain
         ' The run is skipped when focus cannot leave the menus. The status is reset in every case,
         ' including a skipped or failed run.
         If TakeFocusFromMenu(Nothing) = True Then
-            If CurrentFile.Runner.method_1() = True Then
+            If CurrentFile.Runner.RunInteractive() = True Then
                 OnRunCompleted(True)
             End If
         End If

@@ -748,7 +748,7 @@ Partial Public Class frmMain
                 cmdAutorun.Enabled = False
             Else
                 cmdAutorun.Enabled = hasFile And Not AppHost2.ElvitroApplication.Demo
-                cmdAutorun.Checked = hasFile AndAlso _currentFile.Runner.AutorunEnabled
+                cmdAutorun.Checked = hasFile AndAlso _currentFile.Runner.RunRequested
             End If
             mnuLicenceManager.Enabled = True
             cmdGenerateReport.Enabled = hasFile
