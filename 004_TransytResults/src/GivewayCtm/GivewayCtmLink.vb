@@ -1490,7 +1490,7 @@ Public Class GivewayCtmLink
 
         ' CInt rounds halves to even, so 2.5 becomes 2.
         queueStarts = CInt(queueStarts / (_network.InputData.TimeSteps / Duration.Divide(_network.InputData.CycleLength, _network.InputData.TimestepLength)))
-        interface152_0 = New CtmResult(Me, averageInflow, maxStartQueue, maxEndQueue, queueStarts, averageImbalance, storage, WarmedUp, 0, timestepResults, False)
+        _results = New CtmResult(Me, averageInflow, maxStartQueue, maxEndQueue, queueStarts, averageImbalance, storage, WarmedUp, 0, timestepResults, False)
     End Sub
 
     ''' <summary>

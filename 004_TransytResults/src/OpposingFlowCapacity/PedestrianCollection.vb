@@ -20,7 +20,7 @@ Namespace OpposingFlowCapacity
         ''' timesteps are read.
         ''' </summary>
         Public Shared Function BuildOpposingFlowWindow(ByVal pedStopline As PedestrianStopline, ByVal startStep As Integer, ByVal stepCount As Integer) As OpposingFlowState
-            Dim offset As Integer = pedStopline.InputData._network.int_0
+            Dim offset As Integer = pedStopline.InputData._network.TimeSteps
             Dim trafficCache As OpposingTrafficCache = pedStopline.PedOpposingTrafficCache
             Dim firstStep As Integer = startStep
             Dim lastStep As Integer = startStep + stepCount
@@ -66,7 +66,7 @@ Namespace OpposingFlowCapacity
         ''' Builds a single-timestep state, so TimestepsOver is 0.
         ''' </summary>
         Public Shared Function GetOpposingFlowState(ByVal pedStopline As PedestrianStopline, ByVal timestep As Integer) As OpposingFlowState
-            Dim offset As Integer = pedStopline.InputData._network.int_0
+            Dim offset As Integer = pedStopline.InputData._network.TimeSteps
 
             Dim trafficCache As OpposingTrafficCache = pedStopline.PedOpposingTrafficCache
             Dim WalkOnRed As Double = pedStopline.WalkOnRedData.class2009_0.double_0
@@ -99,7 +99,7 @@ Namespace OpposingFlowCapacity
         End Function
 
         Public Shared Function NextOpposingFlowState(ByVal previous As OpposingFlowState, ByVal pedStopline As PedestrianStopline, ByVal startStep As Integer, ByVal stepIndex As Integer, ByVal firstStepIndex As Integer) As OpposingFlowState
-            Dim offset As Integer = pedStopline.InputData._network.int_0
+            Dim offset As Integer = pedStopline.InputData._network.TimeSteps
             Dim trafficCache As OpposingTrafficCache = pedStopline.PedOpposingTrafficCache
             Dim WalkOnRed As Double = pedStopline.WalkOnRedData.class2009_0.double_0
             ' The previous state must cover exactly the steps before this one, counted from
@@ -167,7 +167,7 @@ Namespace OpposingFlowCapacity
         End Function
 
         Public Shared Function NextOpposingFlowSummary(ByVal pedAccumulate As OpposingFlowData, ByVal pedStopline As PedestrianStopline, ByVal startStep As Integer, ByVal stepIndex As Integer) As OpposingFlowData
-            Dim offset As Integer = pedStopline.InputData._network.int_0
+            Dim offset As Integer = pedStopline.InputData._network.TimeSteps
             Dim trafficCache As OpposingTrafficCache = pedStopline.PedOpposingTrafficCache
             ' Unlike NextOpposingFlowState, no firstStepIndex is subtracted: stepIndex itself must
             ' be one more than the previous TimestepsOver, or it throws.

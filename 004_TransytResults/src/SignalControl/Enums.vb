@@ -4,6 +4,13 @@ Namespace SignalControl
         None
         Fixed
         Variable
+        ''' <summary>
+        ''' When a phase green period is active: only inside its window, at no time, or at all
+        ''' times.
+        ''' </summary>
+        Normal
+        NeverActive
+        AlwaysActive
     End Enum
 
     Friend Enum TypeB
@@ -19,6 +26,10 @@ Namespace SignalControl
         Cycle
         Offset2
         Splits
+        ''' <summary>
+        ''' A controller stream that is not optimised.
+        ''' </summary>
+        None
     End Enum
 
 End Namespace

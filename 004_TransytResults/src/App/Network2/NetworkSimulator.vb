@@ -232,7 +232,7 @@ Public Class NetworkSimulator
                 For Each stopline As Cpdm.Stoplines.Approach In tracker._activeStoplines
 
                     For Each link As StoplineBase In stopline.links
-                        link._stoplineStates(timestep).EndCycle()
+                        link._stoplineStates(timestep).SavePrevious()
                     Next
                 Next
             Next
@@ -859,13 +859,13 @@ Public Class NetworkSimulator
 
                         For Each link As StoplineBase In stopline.links
 
-                            Dim difference As Double = Math.Abs(link._currentState.CurrentValue - link._currentState.PreviousValue)
+                            Dim difference As Double = Math.Abs(link._currentState._inFlow - link._currentState._previousInFlow)
 
                             ' Tests the relative change against the tolerance and bounds the
                             ' absolute change by 0.1 / (tolerance × 100). For tolerance 0.01 that
                             ' bound is 0.1. With a zero previous value, any change gives +Infinity
                             ' and passes, and no change gives NaN and fails.
-                            If difference / link._currentState.PreviousValue > tolerance And difference < 0.1 / (tolerance * 100) Then unsettled = True
+                            If difference / link._currentState._previousInFlow > tolerance And difference < 0.1 / (tolerance * 100) Then unsettled = True
                         Next
 
                         If unsettled AndAlso tracker.PropagateDownstream(stopline) Then resimulate = True
@@ -962,7 +962,7 @@ Public Class NetworkSimulator
                 For Each stopline As Cpdm.Stoplines.Approach In tracker._activeStoplines
                     For Each link As StoplineBase In stopline.links
 
-                        link._stoplineStates(timestep).EndCycle()
+                        link._stoplineStates(timestep).SavePrevious()
                     Next
                 Next
             Next

@@ -440,7 +440,7 @@ Namespace Cpdm.Approaches
                 Dim item As New LinkTimestep(outFlowPcu, inflowPcu, unifiedFlowPcu, occupancyValue, keepResults)
                 results.Add(item)
             Next
-            Me.interface151_0 = New LinkQueueResults(Me._network.InputData, Me, results, keepResults)
+            Me._results = New LinkQueueResults(Me._network.InputData, Me, results, keepResults)
         End Sub
 
         ''' <summary>

@@ -33,7 +33,7 @@ Namespace App.Stoplines
                 Return Me._givewayData
             End Get
         End Property
-        Public ReadOnly Property InputData As NetworkModel.Approach
+        Public ReadOnly Property InputData As NetworkModel.Approach Implements IStoplineSet.InputData
             Get
                 Return Me._inputData
             End Get
@@ -165,7 +165,7 @@ Namespace App.Stoplines
         Public Function CanGiveWay() As Boolean
             Dim noActiveConflicts As Boolean = True
             For Each conflict As Conflict2 In Me.GivewayData.Conflicts
-                If conflict.GivewayLink.StoplineVbmixed.CurrentFlow.class2007_0.bool_0 Then
+                If conflict.GivewayLink.StoplineVbmixed.CurrentFlow.Input._isEnabled Then
                     noActiveConflicts = False
                 End If
             Next
@@ -186,7 +186,7 @@ Namespace App.Stoplines
                         ' Any upstream of the conflicting link with the flag set blocks the
                         ' movement.
                         For Each source As LinkSourceBase In conflict.GivewayLink.UpstreamSources
-                            If source.UpstreamLink.StoplineVbmixed.CurrentFlow.class2007_0.bool_0 Then
+                            If source.UpstreamLink.StoplineVbmixed.CurrentFlow.Input._isEnabled Then
                                 upstreamsInactive = False
                             End If
                         Next
@@ -246,7 +246,7 @@ Namespace App.Stoplines
                     Loop
                 End If
             Else
-                Dim previousOccupancy As Double = CType(conflictStopline, GivewayLinkModel).PreviousStep.double_6
+                Dim previousOccupancy As Double = CType(conflictStopline, GivewayLinkModel).PreviousStep.PotentialFlow
                 total += previousOccupancy
             End If
             Return New Occupancy(total)
@@ -590,7 +590,7 @@ Namespace App.CellTransmission
             Dim lastDelayTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim delayTimestep As Integer = 0
             Do While (delayTimestep <= lastDelayTimestep)
-                totalQueueDelay = PcuTotalDelay.Add(totalQueueDelay, New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.TimestepLength.second), Kind.Seconds))
+                totalQueueDelay = totalQueueDelay + New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.TimestepLength.second), Kind.Seconds)
                 delayTimestep += 1
             Loop
             Me._results = New CtmResults(Me, totalQueueDelay, sourceResults, finalRun)

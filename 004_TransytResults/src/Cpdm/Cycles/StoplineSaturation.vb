@@ -27,7 +27,7 @@ Namespace Cpdm.Cycles
             Dim intTotalTimeSteps As Integer = Me._network.InputData.TimeSteps
             For Each obj As Cpdm.Approaches.GivewayController In Me.LinksPdm
                 For j As Integer = 0 To intTotalTimeSteps - 1
-                    m_0 += obj.States(j).QueuePcu
+                    m_0 += obj.States(j).Backlog
                 Next
             Next
             Dim avgQueueRate As Double = m_0 / Me._network.InputData.CycleLength.second

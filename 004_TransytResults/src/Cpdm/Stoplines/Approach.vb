@@ -64,12 +64,12 @@ Public MustInherit Class Approach
             Return _warmedUp
         End Get
     End Property
-    Public ReadOnly Property InputData() As NetworkModel.CtmLink
+    Public ReadOnly Property InputData() As NetworkModel.CtmLink Implements IStopline.InputData
         Get
             Return _inputData
         End Get
     End Property
-    ReadOnly Property results() As App.Stopline.Timesteps.IStoplineDetailedResults
+    ReadOnly Property results() As App.Stopline.Timesteps.IStoplineDetailedResults Implements IStopline.results
         Get
             Return _results
         End Get

@@ -65,8 +65,8 @@ Namespace Cpdm.Stoplines
 			parent = parentIn
 			getReceivingCapacityAtTimestep = getReceivingCapacityAtTimestepIn
 			' An upper bound of int_0 gives int_0 + 1 slots, indexed by the current timestep.
-			ReDim _timestepCapacities(parentIn.InputData._network.int_0)
-			For t = 0 To parentIn.InputData._network.int_0 - 1
+			ReDim _timestepCapacities(parentIn.InputData._network.TimeSteps)
+			For t = 0 To parentIn.InputData._network.TimeSteps - 1
 				_timestepCapacities(t) = 0
 			Next
 		End Sub
@@ -110,7 +110,7 @@ Namespace Cpdm.Stoplines
 
 		Public Sub DistributeCapacity(ByVal currentTime As Integer)
 			If parent.InputData.HasUpstreams Then
-				Dim numberOfTimeSteps As Integer = parent.InputData._network.int_0
+				Dim numberOfTimeSteps As Integer = parent.InputData._network.TimeSteps
 				' Every conflicting approach starts at zero blocking, so the indexer answers for
 				' each of them.
 				_blockingUpstreams.Clear()

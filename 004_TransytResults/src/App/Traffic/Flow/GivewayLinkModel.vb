@@ -52,7 +52,7 @@ Namespace App.Traffic.Flow
             Dim timestep As Integer = ModuloWrapper.WrapIntoRange(timeIndex, timestepCount)
             ' UpdateLinkTimesteps reads Clock.PreviousTimestep and Clock.CurrentTimestep, and
             ' Prepare needs the steps it sets, so these three calls must stay in this order.
-            Clock.method_0(timeIndex, _network.InputData)
+            Clock.Reset(timeIndex, _network.InputData)
             UpdateLinkTimesteps()
             Prepare()
 
@@ -62,7 +62,7 @@ Namespace App.Traffic.Flow
                 ' set, is brought to the same timestep before this approach uses its flows.
                 For Each link As StoplineBase In links
                     For Each conflict As Conflict2 In link.GivewayData.Conflicts
-                        conflict.GivewayLink.StoplineVbmixed.Clock.method_0(timeIndex, _network.InputData)
+                        conflict.GivewayLink.StoplineVbmixed.Clock.Reset(timeIndex, _network.InputData)
                         conflict.GivewayLink.StoplineVbmixed.UpdateLinkTimesteps()
                         conflict.GivewayLink.StoplineVbmixed.Prepare()
                         conflict.GivewayLink.StoplineVbmixed.Timesteps(timestep).SnapshotGoFlow()
@@ -70,7 +70,7 @@ Namespace App.Traffic.Flow
 
                         If conflict.Offsets.UpstreamSignalsVisible Then
                             For Each source As LinkSourceBase In conflict.GivewayLink.UpstreamSources
-                                source.UpstreamLink.StoplineVbmixed.Clock.method_0(timeIndex, _network.InputData)
+                                source.UpstreamLink.StoplineVbmixed.Clock.Reset(timeIndex, _network.InputData)
                                 source.UpstreamLink.StoplineVbmixed.UpdateLinkTimesteps()
                                 source.UpstreamLink.StoplineVbmixed.Prepare()
                                 source.UpstreamLink.StoplineVbmixed.Timesteps(timestep).SnapshotGoFlow()
@@ -81,7 +81,7 @@ Namespace App.Traffic.Flow
                 Next
 
                 If _stopline.InputData.VisibilityRestricted Then
-                    _stopline.VisibilityRestrictedByStopline.Clock.method_0(timeIndex, _network.InputData)
+                    _stopline.VisibilityRestrictedByStopline.Clock.Reset(timeIndex, _network.InputData)
                     _stopline.VisibilityRestrictedByStopline.UpdateLinkTimesteps()
                     _stopline.VisibilityRestrictedByStopline.Prepare()
                 End If
@@ -265,9 +265,9 @@ Namespace App.Traffic.Flow
                 Dim cleanFlow As UnitFlowPCU = UnitFlowPCU.Zero
                 Dim gdTotalFlow As UnitFlowPCU = UnitFlowPCU.Zero
                 For Each state As TimestepFlowState In LinksPdm.Select(Function(x) x.States(i))
-                    gdRecycledFlow = UnitFlowPCU.Add(gdRecycledFlow, (New UnitFlowPCU(state.double_2, Kind.Seconds)))
+                    gdRecycledFlow = UnitFlowPCU.Add(gdRecycledFlow, (New UnitFlowPCU(state._outFlow, Kind.Seconds)))
                     cleanFlow = UnitFlowPCU.Add(cleanFlow, (New UnitFlowPCU(state.Inflow, Kind.Seconds)))
-                    gdTotalFlow = UnitFlowPCU.Add(gdTotalFlow, (New UnitFlowPCU(state.double_0, Kind.Seconds)))
+                    gdTotalFlow = UnitFlowPCU.Add(gdTotalFlow, (New UnitFlowPCU(state._inFlow, Kind.Seconds)))
                 Next
                 Dim recycled As UnitFlowPCU = gdRecycledFlow
                 Dim clean As UnitFlowPCU = cleanFlow
@@ -280,10 +280,10 @@ Namespace App.Traffic.Flow
                 Dim wrapped As Integer = i Mod Me._network.InputData.TimeSteps
                 Dim isAdaptive As Boolean = Me.Timesteps(wrapped).Input._isLocked
                 Dim isFlarred As Boolean = Me.Timesteps(wrapped).Input._isEnabled
-                Dim timestepResult As New StoplineTimestep(isAdaptive, isFlarred, results.enum208_0, stoplineGreenFlow, actualGreenGoFlow, actualEffetiveGreen, recycled, clean, total, recording)
+                Dim timestepResult As New StoplineTimestep(isAdaptive, isFlarred, results.Period, stoplineGreenFlow, actualGreenGoFlow, actualEffetiveGreen, recycled, clean, total, recording)
                 timestepResults.Add(timestepResult)
             Next
-            interface152_0 = New FlowCalculator(_network.InputData, Me, Me.WarmedUp, 0.0, timestepResults, recording)
+            _results = New FlowCalculator(_network.InputData, Me, Me.WarmedUp, 0.0, timestepResults, recording)
         End Sub
 
 #End Region
@@ -519,7 +519,7 @@ Namespace App.Traffic.Flow
                 Dim state As TimestepFlowState = Item.CurrentState
                 ' The queue changes by the difference between double_2 and double_0, taken over
                 ' the timestep length, for each link.
-                InternalLinksPDMFlow += (state.double_2 - state.double_0) * Me._network.InputData.TimestepLength.second
+                InternalLinksPDMFlow += (state._outFlow - state._inFlow) * Me._network.InputData.TimestepLength.second
             Next
 
             ' The accumulated queue is kept above zero, so later readers such as the Occupancy
@@ -651,7 +651,7 @@ Namespace App.Traffic.Flow
                 ' the queued per-link values, without consuming the queue.
                 If Me.LinksPdm.Count = 1 Then
                     Dim firstLink As GivewayController = Me.LinksPdm.ElementAtOrDefault(0)
-                    firstLink.CurrentState.method_0(PCU_THAT_SHOULD_HAVE_DEPARTED_ACTIVATED_LINK)
+                    firstLink.CurrentState.SetPotentialOutFlow(PCU_THAT_SHOULD_HAVE_DEPARTED_ACTIVATED_LINK)
                 Else
                     Dim initialLinkJourneyTimesForActivatedLinks As OutflowTargets = Me.ComputeFlow(PCU_THAT_SHOULD_HAVE_DEPARTED_ACTIVATED_LINK, 0, Nothing)
                     Dim targetFlows As Dictionary(Of StoplineBase, Double) = initialLinkJourneyTimesForActivatedLinks.TargetFlows

@@ -144,7 +144,7 @@ Friend Class StoplineLinkBuilder
             If linkioin2.InputData.WalkOnRedData IsNot Nothing Then
                 Dim stoplineOut As NetworkModel.PedestrianCrossingInfo = linkioin2.InputData.WalkOnRedData
                 For i As Integer = 0 To stoplineOut._conflicts.Count - 1
-                    Dim otherEntry As NetworkModel.CtmLink = _stoplineOut._conflicts.Item(i).Stopline
+                    Dim otherEntry As NetworkModel.CtmLink = stoplineOut._conflicts.Item(i)._stopline
                     For Each link4 As Cpdm.Stoplines.Approach In ilinks
                         ' Matches by _id rather than by reference. Every stopline sharing the
                         ' conflict's id gets the crossing stopline added.
