@@ -551,7 +551,7 @@ Friend Class ShotgunOptimiser
                 ' This sits inside the group loop, so each Splits stream's stages are randomised
                 ' once per group in every run.
                 For Each controllerStream In controllers.ControllerStreams.Values
-                    If controllerStream.OptimisationType = SignalControl.TypeC.Splits Then
+                    If controllerStream.OptimisationLevel = SignalControl.TypeC.Splits Then
                         For Each streamStage In controllerStream.TRANSYTStages.Values
                             RandomiseStages(randomGenerator, New StageSet(New List(Of SignalControl.Stage)(New SignalControl.Stage() {streamStage}), True))
                         Next

@@ -881,8 +881,8 @@ Public Class NetworkSimulator
 
                                 ' Compares the first cell's occupancy with its previous cycle
                                 ' value to decide whether to propagate upstream.
-                                If Math.Abs(ctm.StoplineCtm.CurrentState.Cells(0).ResultPreviousCycleOccupancy -
-                                            ctm.StoplineCtm.CurrentState.Cells(0).ResultOccupancy) > tolerance Then occupancyChanged _
+                                If Math.Abs(ctm.StoplineCtm.CurrentState.Nodes(0).ResultPreviousCycleOccupancy -
+                                            ctm.StoplineCtm.CurrentState.Nodes(0).ResultOccupancy) > tolerance Then occupancyChanged _
                                     = True
                             Next
                         End If
@@ -1059,7 +1059,7 @@ Public Class NetworkSimulator
         For Each stopline As Cpdm.Stoplines.Approach In stoplineList
 
             If stopline.State IsNot Nothing Then
-                stopline.State.Update()
+                stopline.State.UpdateCapacity()
             End If
         Next
 

@@ -28,14 +28,14 @@ Public Class StoplineGroup
         If Me._exitStoplines.Count = 1 Then
             Dim stopline As Cpdm.Stoplines.Approach = Me._exitStoplines.Item(0)
             If stopline.State IsNot Nothing Then
-                stopline.State.ApplyCycleOffset(flowStartSecond)
+                stopline.State.DistributeCapacity(flowStartSecond)
             End If
             Return
         End If
         If FeatureToggles.FeatureFlags.EnableFeature1 Then
             For Each [exit] As Cpdm.Stoplines.Approach In Me._exitStoplines
                 If [exit].State IsNot Nothing Then
-                    [exit].State.ApplyCycleOffset(flowStartSecond)
+                    [exit].State.DistributeCapacity(flowStartSecond)
                 End If
             Next
             Return
@@ -49,7 +49,7 @@ Public Class StoplineGroup
         Next
         For Each otherEntry As Cpdm.Stoplines.Approach In Me._exitStoplines
             If otherEntry.State IsNot Nothing Then
-                dictionary.Item(otherEntry) = otherEntry.State.ComputeFcr()
+                dictionary.Item(otherEntry) = otherEntry.State.ComputeSendingCapacity()
             End If
         Next
         Dim list As New System.Collections.Generic.List(Of Cpdm.Stoplines.FcrEntry(Of Cpdm.Stoplines.Approach))()
@@ -60,7 +60,7 @@ Public Class StoplineGroup
         ' List.Sort keeps no order between ties.
         list.Sort(New Cpdm.Stoplines.FcrComparer(Of Cpdm.Stoplines.Approach)())
         For Each entry As Cpdm.Stoplines.FcrEntry(Of Cpdm.Stoplines.Approach) In list
-            entry.Stopline.State.ApplyCycleOffset(flowStartSecond)
+            entry.Stopline.State.DistributeCapacity(flowStartSecond)
         Next
     End Sub
     ''' <summary>

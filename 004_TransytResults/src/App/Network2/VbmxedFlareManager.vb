@@ -682,17 +682,17 @@ Namespace TransytModel.TrafficModel.TRANSYT
         End Function
 
         Public Function IsBlockedWithDemand(ByVal timestep As Integer) As Boolean
-            Return RootStopline.Timesteps(timestep).ResultGoFlow < Tolerance And RootStopline.State.double_0(timestep) > 0R
+            Return RootStopline.Timesteps(timestep).ResultGoFlow < Tolerance And RootStopline.State._timestepCapacities(timestep) > 0R
         End Function
 
         Public Function IsQueueEmptyNow(ByVal timestep As Integer) As Boolean
             ' This uses a tighter threshold than Tolerance and the clock's current time, not the
             ' argument.
-            Return RootStopline.State.double_0(ModuloWrapper.WrapIntoRange(RootStopline.Clock.CurrentTime, RootStopline.Network.InputData.TimeSteps)) < 0.00000001
+            Return RootStopline.State._timestepCapacities(ModuloWrapper.WrapIntoRange(RootStopline.Clock.CurrentTime, RootStopline.Network.InputData.TimeSteps)) < 0.00000001
         End Function
 
         Public Function IsQueueEmpty(ByVal timestep As Integer) As Boolean
-            Return RootStopline.State.double_0(ModuloWrapper.WrapIntoRange(timestep, RootStopline.Network.InputData.TimeSteps)) < Tolerance
+            Return RootStopline.State._timestepCapacities(ModuloWrapper.WrapIntoRange(timestep, RootStopline.Network.InputData.TimeSteps)) < Tolerance
         End Function
     End Class
 

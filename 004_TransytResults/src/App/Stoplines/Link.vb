@@ -241,7 +241,7 @@ Namespace App.Stoplines
                     Dim lastCell As Integer = (ctmLink.InputData.CtmParameters._travelSegments - 1)
                     Dim cell As Integer = 0
                     Do While (cell <= lastCell)
-                        total += ctmLink.PreviousState.class1981_0(cell).ResultOccupancy
+                        total += ctmLink.PreviousState.Nodes(cell).ResultOccupancy
                         cell += 1
                     Loop
                 End If
@@ -569,7 +569,7 @@ Namespace App.CellTransmission
                 Do While (cell <= lastCell)
                     ' Max occupancy comes from the link's current state, so each cell gets the
                     ' same value in every timestep.
-                    Dim maxOccupancy As New Occupancy(Me.StoplineCtm.CurrentState.class1981_0(cell).MaxOccupancy)
+                    Dim maxOccupancy As New Occupancy(Me.StoplineCtm.CurrentState.Nodes(cell).MaxOccupancy)
                     Dim cellOccupancy As New Occupancy(Me._cellStates(timestep)._cells(cell).ResultOccupancy)
                     Dim flowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._cells(cell).ResultOutFlow, Kind.Seconds)
                     Dim queueFor100PcUnits As Occupancy = Me.GetCellQueue(timestep, cell)
