@@ -155,7 +155,7 @@ Public Class GivewayCtmLink
             For timestep As Integer = 0 To timestepCount - 1
 
 
-                averageStateFlow += lane._stoplineStates(timestep).double_2
+                averageStateFlow += lane._stoplineStates(timestep)._outFlow
 
 
             Next
@@ -203,7 +203,7 @@ Public Class GivewayCtmLink
             For timestep As Integer = 0 To timestepCount - 1
 
 
-                averageStateFlow += lane._stoplineStates(timestep).double_2
+                averageStateFlow += lane._stoplineStates(timestep)._outFlow
 
             Next
 
@@ -228,7 +228,7 @@ Public Class GivewayCtmLink
 
 
                 For Each lane As CtmStoplineState In CtmLinkList
-                    queue = queue + lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
+                    queue = queue + lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
                 Next
                 If minimumQueue > queue Then
                     minimumQueue = queue
@@ -350,7 +350,7 @@ Public Class GivewayCtmLink
                 For timestep As Integer = 0 To timestepCount - 1
 
 
-                    averageStateFlow += lane._stoplineStates(timestep).double_2
+                    averageStateFlow += lane._stoplineStates(timestep)._outFlow
 
 
                 Next
@@ -380,8 +380,8 @@ Public Class GivewayCtmLink
 
                 For Each lane As CtmStoplineState In CtmLinkList
                     For timestep As Integer = 0 To timestepCount - 1
-                        queue = lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
-                        lane._cellStates(timestep).double_5 = queue
+                        queue = lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
+                        lane._cellStates(timestep)._totalQueue = queue
                     Next
                 Next
 
@@ -406,7 +406,7 @@ Public Class GivewayCtmLink
 
                     queue = 0
                     For Each lane As CtmStoplineState In CtmLinkList
-                        queue += lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
+                        queue += lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
                     Next
 
                     currentExcess = queue - requiredQueue
@@ -434,7 +434,7 @@ Public Class GivewayCtmLink
 
                 For Each lane As CtmStoplineState In CtmLinkList
                     For timestep As Integer = 0 To timestepCount - 1
-                        queue = lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
+                        queue = lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
 
                         ' A zero total would give 0/0; zero is used instead.
                         If totals(timestep) > 0 Then
@@ -448,8 +448,8 @@ Public Class GivewayCtmLink
 
                         remainder = queue - queuedPart
 
-                        lane._cellStates(timestep).double_5 = queuedPart
-                        lane._cellStates(timestep).double_6 = remainder
+                        lane._cellStates(timestep)._totalQueue = queuedPart
+                        lane._cellStates(timestep)._cumulativeFlow = remainder
 
                     Next
 
@@ -482,7 +482,7 @@ Public Class GivewayCtmLink
 
         If outFlow > 0 Then
             If Me.links.Count = 1 Then
-                Me.links(0)._currentState.method_0(outFlow)
+                Me.links(0)._currentState.SetPotentialOutFlow(outFlow)
             Else
 
                 Dim targets As OutflowTargets = ComputeFlow(outFlow, 0, Nothing)
@@ -491,13 +491,13 @@ Public Class GivewayCtmLink
                 Dim targetFlows As Dictionary(Of StoplineBase, Double) = targets.TargetFlows
 
                 For Each link As StoplineBase In _approachLinks
-                    link._currentState.method_0(targetFlows(link))
+                    link._currentState.SetPotentialOutFlow(targetFlows(link))
                 Next
             End If
 
         Else
             For Each link As StoplineBase In _approachLinks
-                link._currentState.method_0(0)
+                link._currentState.SetPotentialOutFlow(0)
             Next
         End If
 
@@ -579,9 +579,9 @@ Public Class GivewayCtmLink
             lane._reservedCount = 0
             ' Only the head packet is read, so the earliest time found is right only if each
             ' packet list is kept in ascending time order.
-            If lane._currentState2.class1980_2._carriedInflowPackets.Count > 0 Then
+            If lane._currentState2._lastCell._carriedInflowPackets.Count > 0 Then
 
-                Dim packet As TimedTraffic = lane._currentState2.class1980_2._carriedInflowPackets(0)
+                Dim packet As TimedTraffic = lane._currentState2._lastCell._carriedInflowPackets(0)
                 If packet._time < time Then
                     time = packet._time
                 End If
@@ -594,9 +594,9 @@ Public Class GivewayCtmLink
 
             For Each lane As CtmStoplineState In Me.CtmLinkList
                 lane._reservedValue2 = 0
-                If lane._reservedCount + 1 <= lane._currentState2.class1980_2._carriedInflowPackets.Count Then
+                If lane._reservedCount + 1 <= lane._currentState2._lastCell._carriedInflowPackets.Count Then
 
-                    Dim packet As TimedTraffic = lane._currentState2.class1980_2._carriedInflowPackets(lane._reservedCount)
+                    Dim packet As TimedTraffic = lane._currentState2._lastCell._carriedInflowPackets(lane._reservedCount)
                     If packet._time = time Then
                         ' Packet traffic is an amount per step; dividing by the step length makes
                         ' it a per-second flow comparable with available.
@@ -716,9 +716,9 @@ Public Class GivewayCtmLink
         Dim earliest As Integer = 9999999
         For Each lane As CtmStoplineState In Me.CtmLinkList
             lane._reservedValue1 = 0
-            If lane._currentState2.class1980_0(cell)._carriedInflowPackets.Count > 0 Then
+            If lane._currentState2._cells(cell)._carriedInflowPackets.Count > 0 Then
 
-                Dim packet As TimedTraffic = lane._currentState2.class1980_0(cell)._carriedInflowPackets(0)
+                Dim packet As TimedTraffic = lane._currentState2._cells(cell)._carriedInflowPackets(0)
                 If packet._time < earliest Then
                     earliest = packet._time
                 End If
@@ -729,9 +729,9 @@ Public Class GivewayCtmLink
         While continueLoop
             Dim waiting As Double = 0
             For Each lane As CtmStoplineState In Me.CtmLinkList
-                If lane._currentState2.class1980_0(cell)._carriedInflowPackets.Count > 0 Then
+                If lane._currentState2._cells(cell)._carriedInflowPackets.Count > 0 Then
 
-                    Dim packet As TimedTraffic = lane._currentState2.class1980_0(cell)._carriedInflowPackets(0)
+                    Dim packet As TimedTraffic = lane._currentState2._cells(cell)._carriedInflowPackets(0)
                     ' Packets later than earliest stay untouched in this pass; they are reached as
                     ' earliest climbs toward currentTime.
                     If packet._time = earliest Then
@@ -743,7 +743,7 @@ Public Class GivewayCtmLink
                 Dim share As Double = remaining / waiting
                 If share > 1 Then share = 1
                 For Each lane As CtmStoplineState In Me.CtmLinkList
-                    Dim cellResults As CellResults = lane._currentState2.class1980_0(cell)
+                    Dim cellResults As CellResults = lane._currentState2._cells(cell)
                     If cellResults._carriedInflowPackets.Count > 0 Then
 
                         Dim packet As TimedTraffic = cellResults._carriedInflowPackets(0)
@@ -781,7 +781,7 @@ Public Class GivewayCtmLink
             For Each lane As CtmStoplineState In Me.CtmLinkList
                 Dim moved As Double = lane._reservedValue1
                 If moved > 0 Then
-                    Dim nextCell As CellResults = lane._currentState2.class1980_0(cell + 1)
+                    Dim nextCell As CellResults = lane._currentState2._cells(cell + 1)
 
 					nextCell._inflowPackets.Add(New TimedTraffic(currentTime, moved))
 
@@ -845,8 +845,8 @@ Public Class GivewayCtmLink
 
         For Each lane As CtmStoplineState In Me.CtmLinkList
             lane._reservedValue3 = 0
-            totalQueued += lane._currentState2.double_6
-            totalInflow += lane._currentState2.class1980_1._demandInFlow * stepSeconds
+            totalQueued += lane._currentState2._cumulativeFlow
+            totalInflow += lane._currentState2._firstCell._demandInFlow * stepSeconds
         Next
 
 
@@ -860,14 +860,14 @@ Public Class GivewayCtmLink
             If totalQueued <= available Then
 
                 For Each lane As CtmStoplineState In Me.CtmLinkList
-                    lane._reservedValue3 = lane._currentState2.double_6
-                    lane._currentState2.double_6 = 0
+                    lane._reservedValue3 = lane._currentState2._cumulativeFlow
+                    lane._currentState2._cumulativeFlow = 0
                 Next
             Else
 
                 For Each lane As CtmStoplineState In Me.CtmLinkList
-                    lane._reservedValue3 = available * (lane._currentState2.double_6 / totalQueued)
-                    lane._currentState2.double_6 -= lane._reservedValue3
+                    lane._reservedValue3 = available * (lane._currentState2._cumulativeFlow / totalQueued)
+                    lane._currentState2._cumulativeFlow -= lane._reservedValue3
                 Next
             End If
 
@@ -877,10 +877,10 @@ Public Class GivewayCtmLink
 
                 If lane._reservedValue3 > 0 Then
                     Dim sameTime As Boolean = False
-                    packetCount = lane._currentState2.class1980_1._inflowPackets.Count
+                    packetCount = lane._currentState2._firstCell._inflowPackets.Count
 
                     If packetCount > 0 Then
-                        If lane._currentState2.class1980_1._inflowPackets(packetCount - 1)._time = Clock.CurrentTime Then
+                        If lane._currentState2._firstCell._inflowPackets(packetCount - 1)._time = Clock.CurrentTime Then
                             sameTime = True
 
                         End If
@@ -891,18 +891,18 @@ Public Class GivewayCtmLink
                     If sameTime Then
 
 
-                        Dim packet As TimedTraffic = lane._currentState2.class1980_1._inflowPackets(packetCount - 1)
-                        lane._currentState2.class1980_1._inflowPackets(packetCount - 1) = New TimedTraffic(packet._time, packet._traffic + lane._reservedValue3)
+                        Dim packet As TimedTraffic = lane._currentState2._firstCell._inflowPackets(packetCount - 1)
+                        lane._currentState2._firstCell._inflowPackets(packetCount - 1) = New TimedTraffic(packet._time, packet._traffic + lane._reservedValue3)
 
-                        lane._currentState2.class1980_1._demandInFlow += lane._reservedValue3 / stepSeconds
+                        lane._currentState2._firstCell._demandInFlow += lane._reservedValue3 / stepSeconds
 
 
                     Else
 
                         Dim newPacket As New TimedTraffic(Clock.CurrentTime, lane._reservedValue3)
 
-                        lane._currentState2.class1980_1._inflowPackets.Add(newPacket)
-                        lane._currentState2.class1980_1._demandInFlow += lane._reservedValue3 / stepSeconds
+                        lane._currentState2._firstCell._inflowPackets.Add(newPacket)
+                        lane._currentState2._firstCell._demandInFlow += lane._reservedValue3 / stepSeconds
 
 
                     End If
@@ -937,15 +937,15 @@ Public Class GivewayCtmLink
                 For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
                     For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
 
-                        For index As Integer = 0 To lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets.Count - 1
-                            packet = lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets(index)
-                            lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
+                        For index As Integer = 0 To lane._cellStates(timestep)._cells(cell)._carriedInflowPackets.Count - 1
+                            packet = lane._cellStates(timestep)._cells(cell)._carriedInflowPackets(index)
+                            lane._cellStates(timestep)._cells(cell)._carriedInflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
 
                         Next
 
-                        For index As Integer = 0 To lane._cellStates(timestep).class1980_0(cell)._inflowPackets.Count - 1
-                            packet = lane._cellStates(timestep).class1980_0(cell)._inflowPackets(index)
-                            lane._cellStates(timestep).class1980_0(cell)._inflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
+                        For index As Integer = 0 To lane._cellStates(timestep)._cells(cell)._inflowPackets.Count - 1
+                            packet = lane._cellStates(timestep)._cells(cell)._inflowPackets(index)
+                            lane._cellStates(timestep)._cells(cell)._inflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
                         Next
                     Next
                 Next
@@ -971,13 +971,13 @@ Public Class GivewayCtmLink
         For cell As Integer = 0 To Me.InputData.CtmParameters._travelSegments - 1
             total = 0
             For Each lane As CtmStoplineState In Me.CtmLinkList
-                total += lane._currentState2.class1980_0(cell).ResultOccupancy
+                total += lane._currentState2._cells(cell).ResultOccupancy
             Next
             CurrentState.Nodes(cell).SetOccupancy(total)
         Next
         total = 0
         For Each link As StoplineBase In links
-            total += link._currentState.double_0
+            total += link._currentState._inFlow
         Next
         ' ResultOutFlow is what ComputeLinkFlow compares against PotentialOutFlow on the next
         ' step.
@@ -1346,10 +1346,10 @@ Public Class GivewayCtmLink
             Dim totalOccupancy As Occupancy = Occupancy.Zero
 
             For Each lane As CtmStoplineState In LinksCtm
-                inFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(inFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_1.ResultInFlow, Kind.Seconds))
-                outFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(outFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_2.ResultOutFlow, Kind.Seconds))
+                inFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(inFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep)._firstCell.ResultInFlow, Kind.Seconds))
+                outFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(outFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep)._lastCell.ResultOutFlow, Kind.Seconds))
                 For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
-                    totalOccupancy = Occupancy.Add(totalOccupancy, New Occupancy(lane._cellStates(timestep).class1980_0(cell).ResultOccupancy))
+                    totalOccupancy = Occupancy.Add(totalOccupancy, New Occupancy(lane._cellStates(timestep)._cells(cell).ResultOccupancy))
                 Next
             Next
 
@@ -1424,7 +1424,7 @@ Public Class GivewayCtmLink
 
             Dim queuedDemand As Occupancy = Occupancy.Zero
             For Each lane As CtmStoplineState In LinksCtm
-                queuedDemand = Occupancy.Add(queuedDemand, New Occupancy(lane._cellStates(timestep).double_5))
+                queuedDemand = Occupancy.Add(queuedDemand, New Occupancy(lane._cellStates(timestep)._totalQueue))
             Next
             ' For an oversaturated entry link, the queue from the cell scan is replaced by the
             ' summed double_5 plus partialQueue.
@@ -1461,8 +1461,8 @@ Public Class GivewayCtmLink
             Dim previousQueue As Occupancy = Occupancy.Zero
             Dim currentQueue As Occupancy = Occupancy.Zero
             For Each lane As CtmStoplineState In LinksCtm
-                previousQueue = Occupancy.Add(previousQueue, New Occupancy(lane._cellStates(previous).double_5))
-                currentQueue = Occupancy.Add(currentQueue, New Occupancy(lane._cellStates(timestep).double_5))
+                previousQueue = Occupancy.Add(previousQueue, New Occupancy(lane._cellStates(previous)._totalQueue))
+                currentQueue = Occupancy.Add(currentQueue, New Occupancy(lane._cellStates(timestep)._totalQueue))
             Next
             If Occupancy.IsGreaterThan(previousQueue, minimumQueue) And Occupancy.IsLessThan(currentQueue, minimumQueue) Then
                 queueStarts += 1
@@ -1477,8 +1477,8 @@ Public Class GivewayCtmLink
                 Dim cellOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Dim imbalance As Double
                 For Each lane As CtmStoplineState In LinksCtm
-                    cellInFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellInFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(previous).class1980_0(cell).ResultInFlow, Kind.Seconds))
-                    cellOutFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellOutFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_0(cell).ResultOutFlow, Kind.Seconds))
+                    cellInFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellInFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(previous)._cells(cell).ResultInFlow, Kind.Seconds))
+                    cellOutFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellOutFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep)._cells(cell).ResultOutFlow, Kind.Seconds))
                 Next
                 ' Half the gap between a cell's outflow and its inflow one step earlier, summed
                 ' over all cells; dividing by the timestep count below gives a mean per step.
@@ -1503,13 +1503,13 @@ Public Class GivewayCtmLink
             If lane.UpstreamSources.Count = 0 Then
                 Dim sum As Double = 0
                 For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
-                    sum += lane._cellStates(timestep).double_2
+                    sum += lane._cellStates(timestep)._outFlow
                 Next
                 total += sum / _network.InputData.TimeSteps
             Else
                 Dim inflow As Double = 0
                 For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
-                    inflow += lane._cellStates(timestep).class1980_1.ResultInFlow
+                    inflow += lane._cellStates(timestep)._firstCell.ResultInFlow
                 Next
                 total += inflow / _network.InputData.TimeSteps
             End If

@@ -258,7 +258,7 @@ Public Class NetworkSimulator
         For Each stopline As PedestrianStopline In pedestrianStoplines
 
             If stopline.PedOpposingTrafficCache IsNot Nothing Then
-                stopline.PedOpposingTrafficCache.Refresh()
+                stopline.PedOpposingTrafficCache.Allocate()
             End If
         Next
 
@@ -1019,7 +1019,7 @@ Public Class NetworkSimulator
         For Each stopline As PedestrianStopline In pedestrianStoplines
 
             If stopline.PedOpposingTrafficCache IsNot Nothing Then
-                stopline.PedOpposingTrafficCache.Refresh()
+                stopline.PedOpposingTrafficCache.Allocate()
             End If
         Next
 

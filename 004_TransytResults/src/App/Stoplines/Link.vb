@@ -212,7 +212,7 @@ Namespace App.Stoplines
         ''' <summary>
         ''' Sums occupancy over the conflicting stopline's cells. The branches read different
         ''' timesteps. The flagged branch uses each link's current state. The unflagged CTM branch
-        ''' uses the link's PreviousState. The non-CTM branch uses the previous step's double_6.
+        ''' uses the link's PreviousState. The non-CTM branch uses the previous step's AccumulatedQueue.
         ''' </summary>
         Private Function GetConflictOccupancy(ByVal conflict As Conflict2) As Occupancy
             Dim total As Double = 0.0#
@@ -246,7 +246,7 @@ Namespace App.Stoplines
                     Loop
                 End If
             Else
-                Dim previousOccupancy As Double = CType(conflictStopline, GivewayLinkModel).PreviousStep.PotentialFlow
+                Dim previousOccupancy As Double = CType(conflictStopline, GivewayLinkModel).PreviousStep.AccumulatedQueue
                 total += previousOccupancy
             End If
             Return New Occupancy(total)

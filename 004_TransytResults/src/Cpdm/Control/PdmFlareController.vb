@@ -168,8 +168,8 @@ Public Class PdmFlareController
         If (stopline0 Is Nothing) Then Throw New Exception("Stopline at index 0 is null.")
         Dim stopline1 As StoplineModel = flare1.RootStoplinePdm
         If (stopline1 Is Nothing) Then Throw New Exception("Stopline at index 1 is null.")
-        Dim start0 As Integer = stopline0.CurrentState.int_1
-        Dim start1 As Integer = stopline1.CurrentState.int_1
+        Dim start0 As Integer = stopline0.CurrentState.RecordedTime
+        Dim start1 As Integer = stopline1.CurrentState.RecordedTime
         ' Queue size is read at the timestep where the stopline's queue started, wrapped into the
         ' cycle.
         Dim queue0 As Occupancy = New Occupancy(stopline0.Timesteps2(ModuloWrapper.WrapIntoRange(start0, stepCount)).PotentialFlow)
@@ -178,7 +178,7 @@ Public Class PdmFlareController
             Dim count0 As Integer = -1
             If (stopline0.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor As Double = stopline0.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
+                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.Stopline._linkCapacity, pcuFactor).veh
                 Dim queued As Fraction = New QueueState(queue0, pcuFactor).veh
                 ' Free space in vehicles: storage minus one minus the queue at queue start,
                 ' floored at 0. With storage 8.6 and queue 2.0, CInt(5.6) gives 6. CInt rounds
@@ -187,7 +187,7 @@ Public Class PdmFlareController
                 If (hasNext0) Then
                     ' When an inner flare was substituted, the outer stopline's first-link storage
                     ' is added to the available space.
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.Stopline._linkCapacity, pcuFactor).veh
                     count0 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -196,11 +196,11 @@ Public Class PdmFlareController
             Dim count1 As Integer = -1
             If (stopline1.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor2 As Double = stopline1.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
+                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.Stopline._linkCapacity, pcuFactor2).veh
                 Dim queued As Fraction = New QueueState(queue1, pcuFactor2).veh
                 count1 = Math.Max(CInt(storage.value - 1.0 - queued.value), 0)
                 If (hasNext1) Then
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.Stopline._linkCapacity, pcuFactor2).veh
                     count1 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -210,9 +210,9 @@ Public Class PdmFlareController
             For pass As Integer = 1 To 2
                 Dim periods As Integer
                 If pass = 1 Then
-                    periods = Clock.CurrentTime - stopline0.CurrentState.int_1
+                    periods = Clock.CurrentTime - stopline0.CurrentState.RecordedTime
                 Else
-                    periods = Clock.CurrentTime - stopline1.CurrentState.int_1
+                    periods = Clock.CurrentTime - stopline1.CurrentState.RecordedTime
                 End If
                 ' A count of -1 marks a stopline that currently has go flow. It is skipped and
                 ' leaves the product unchanged.
@@ -221,7 +221,7 @@ Public Class PdmFlareController
                     For k As Integer = 0 To count0
                         ' Builds (λt)^k / k! with λt = periods * double_8 * struct24_2.second. For
                         ' k of 0 or 1 the factorial is 1, so no division is done.
-                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -233,7 +233,7 @@ Public Class PdmFlareController
                 ElseIf (pass = 2 And count1 > -1) Then
                     Dim sum As Double = 0.0
                     For k As Integer = 0 To count1
-                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -246,10 +246,10 @@ Public Class PdmFlareController
                 If (pass = 1 And count0 > -1) Then
                     ' Applying e^-λt completes a Poisson cumulative probability of at most count0
                     ' arrivals. With λt=2 and count 1 it is (1 + 2)·e^-2 ≈ 0.406.
-                    probability1 *= Math.Exp(-periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second)
+                    probability1 *= Math.Exp(-periods * stopline0.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second)
                 End If
                 If (pass = 2 And count1 > -1) Then
-                    probability1 *= Math.Exp(-periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second)
+                    probability1 *= Math.Exp(-periods * stopline1.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second)
                 End If
             Next
         End If
@@ -259,11 +259,11 @@ Public Class PdmFlareController
             Dim count0 As Integer = -1
             If (stopline0.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor As Double = stopline0.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
+                Dim storage As Fraction = New QueueState(stopline0.links(0).InputData.Stopline._linkCapacity, pcuFactor).veh
                 Dim queued As Fraction = New QueueState(queue0, pcuFactor).veh
                 count0 = Math.Max(CInt(storage.value - 1.0 - queued.value), 0)
                 If (hasNext0) Then
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(0).RootStoplinePdm.links(0).InputData.Stopline._linkCapacity, pcuFactor).veh
                     count0 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -272,11 +272,11 @@ Public Class PdmFlareController
             Dim count1 As Integer = -1
             If (stopline1.CurrentFlow.ResultGoFlow < 0.00001) Then
                 Dim pcuFactor2 As Double = stopline1.InputData.PcuFactor
-                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
+                Dim storage As Fraction = New QueueState(stopline1.links(0).InputData.Stopline._linkCapacity, pcuFactor2).veh
                 Dim queued As Fraction = New QueueState(queue1, pcuFactor2).veh
                 count1 = Math.Max(CInt(storage.value - 1.0 - queued.value), 0)
                 If (hasNext1) Then
-                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.Stopline.struct26_0, pcuFactor2).veh
+                    Dim extraStorage As Fraction = New QueueState(CPDMFlare.Downstreams(1).RootStoplinePdm.links(0).InputData.Stopline._linkCapacity, pcuFactor2).veh
                     count1 = Math.Max(CInt(storage.value + extraStorage.value - 1.0 - queued.value), 0)
                 End If
             Else
@@ -286,14 +286,14 @@ Public Class PdmFlareController
             For pass As Integer = 1 To 2
                 Dim periods As Integer
                 If pass = 1 Then
-                    periods = Clock.CurrentTime - stopline0.CurrentState.int_1
+                    periods = Clock.CurrentTime - stopline0.CurrentState.RecordedTime
                 Else
-                    periods = Clock.CurrentTime - stopline1.CurrentState.int_1
+                    periods = Clock.CurrentTime - stopline1.CurrentState.RecordedTime
                 End If
                 If (pass = 1 And count0 > -1) Then
                     Dim sum As Double = 0.0
                     For k As Integer = 0 To count0
-                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline0.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -305,7 +305,7 @@ Public Class PdmFlareController
                 ElseIf (pass = 2 And count1 > -1) Then
                     Dim sum As Double = 0.0
                     For k As Integer = 0 To count1
-                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second, CDbl(k))
+                        Dim term As Double = Math.Pow(periods * stopline1.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
                             For divisor As Integer = 1 To k
                                 term /= divisor
@@ -316,10 +316,10 @@ Public Class PdmFlareController
                     probability2 *= sum
                 End If
                 If (pass = 1 And count0 > -1) Then
-                    probability2 *= Math.Exp(-periods * stopline0.CurrentState.double_8 * _network.InputData.TimestepLength.second)
+                    probability2 *= Math.Exp(-periods * stopline0.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second)
                 End If
                 If (pass = 2 And count1 > -1) Then
-                    probability2 *= Math.Exp(-periods * stopline1.CurrentState.double_8 * _network.InputData.TimestepLength.second)
+                    probability2 *= Math.Exp(-periods * stopline1.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second)
                 End If
             Next
         End If
@@ -429,20 +429,20 @@ Public Class PdmFlareController
             middleCount = CPDMFlare.ComputeOffset(middle)
             largeCount = CPDMFlare.ComputeOffset(largest)
         End If
-        Dim rateShort As Double = shortest.CurrentState.double_8 / _network.InputData.TimestepLength.second
-        Dim rateMiddle As Double = middle.CurrentState.double_8 / _network.InputData.TimestepLength.second
-        Dim rateLarge As Double = largest.CurrentState.double_8 / _network.InputData.TimestepLength.second
+        Dim rateShort As Double = shortest.CurrentState.CarryOverDelay / _network.InputData.TimestepLength.second
+        Dim rateMiddle As Double = middle.CurrentState.CarryOverDelay / _network.InputData.TimestepLength.second
+        Dim rateLarge As Double = largest.CurrentState.CarryOverDelay / _network.InputData.TimestepLength.second
         Dim queueShort As Integer = 0
         Dim queueMiddle As Integer = 0
         If (shortest.CurrentFlow.ResultGoFlow < 0.00001) Then
-            queueShort = CInt(shortest.Timesteps2(ModuloWrapper.WrapIntoRange(shortest.CurrentState.int_1, stepCount)).PotentialFlow)
+            queueShort = CInt(shortest.Timesteps2(ModuloWrapper.WrapIntoRange(shortest.CurrentState.RecordedTime, stepCount)).PotentialFlow)
         End If
         If (middle.CurrentFlow.ResultGoFlow < 0.00001) Then
-            queueMiddle = CInt(middle.Timesteps2(ModuloWrapper.WrapIntoRange(middle.CurrentState.int_1, stepCount)).PotentialFlow)
+            queueMiddle = CInt(middle.Timesteps2(ModuloWrapper.WrapIntoRange(middle.CurrentState.RecordedTime, stepCount)).PotentialFlow)
         End If
         If (shortCount < middleCount) Then
             ' Elapsed time runs from the later of the two queue starts.
-            Dim elapsed As Double = Clock.CurrentTime - Math.Max(shortest.CurrentState.int_1, middle.CurrentState.int_1)
+            Dim elapsed As Double = Clock.CurrentTime - Math.Max(shortest.CurrentState.RecordedTime, middle.CurrentState.RecordedTime)
             Dim table As Double(,) = BuildPowerTable(CInt(elapsed))
             For pass As Integer = 1 To 2
                 accumulator = 0.0
@@ -486,7 +486,7 @@ Public Class PdmFlareController
                 Next
                 accumulator *= Math.Exp(-(rateShort + rateLarge) * elapsed)
                 accumulator += bothClear * Math.Exp(-rateShort * elapsed) * Math.Exp(-rateLarge * elapsed)
-                Dim largestElapsed As Integer = Clock.CurrentTime - largest.CurrentState.int_1
+                Dim largestElapsed As Integer = Clock.CurrentTime - largest.CurrentState.RecordedTime
                 Dim largestProbability As Double = 0.0
                 Dim term As Double = 0.0
                 ' The largest stopline adds a Poisson cumulative factor up to largeCount, or 1
@@ -514,9 +514,9 @@ Public Class PdmFlareController
                 End If
             Next
         Else
-            Dim elapsedShort As Double = Clock.CurrentTime - shortest.CurrentState.int_1
-            Dim elapsedMiddle As Double = Clock.CurrentTime - middle.CurrentState.int_1
-            Dim elapsedLarge As Double = Clock.CurrentTime - largest.CurrentState.int_1
+            Dim elapsedShort As Double = Clock.CurrentTime - shortest.CurrentState.RecordedTime
+            Dim elapsedMiddle As Double = Clock.CurrentTime - middle.CurrentState.RecordedTime
+            Dim elapsedLarge As Double = Clock.CurrentTime - largest.CurrentState.RecordedTime
             probability1 = 0.0
             probability2 = 0.0
             probability3 = 0.0
@@ -924,8 +924,8 @@ Public Class PdmFlareController
                 ' a window. The window starts one cruise time before the queue start, no earlier
                 ' than 0, and runs through the current time.
                 If (rootStopline.CurrentFlow.ResultGoFlow < 0.000001) Then
-                    rootStopline.CurrentState.double_8 = 0.0
-                    Dim startTime As Integer = Math.Max(rootStopline.CurrentState.int_1 - CInt(rootStopline.InputData.AverageCruiseTime.second), 0)
+                    rootStopline.CurrentState.CarryOverDelay = 0.0
+                    Dim startTime As Integer = Math.Max(rootStopline.CurrentState.RecordedTime - CInt(rootStopline.InputData.AverageCruiseTime.second), 0)
                     For Each approachLink As StoplineBase In rootStopline.links
                         For Each source As LinkSourceBase In approachLink.UpstreamSources
                             Dim flowMultiplier As Double = source.InputData.FlowMultiplier
@@ -937,10 +937,10 @@ Public Class PdmFlareController
                                 ' approach links. Upstream links must be GivewayController, or
                                 ' DirectCast throws.
                                 If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.TimeSteps) >= Me._queueDischargeTime Then
-                                    rootStopline.CurrentState.double_8 += ((DirectCast(source.UpstreamLink, GivewayController).States(timestep).Inflow * flowMultiplier) / pcuFactor)
+                                    rootStopline.CurrentState.CarryOverDelay += ((DirectCast(source.UpstreamLink, GivewayController).States(timestep).Inflow * flowMultiplier) / pcuFactor)
                                 Else
-                                    Dim rate As FlowRate2 = New FlowRate(DirectCast(source.UpstreamLink, GivewayController).InputData.Stopline.unitFlowPCU_0, pcuFactor).veh
-                                    rootStopline.CurrentState.double_8 += ((rate.second * flowMultiplier) / Me._approachLinks.Count)
+                                    Dim rate As FlowRate2 = New FlowRate(DirectCast(source.UpstreamLink, GivewayController).InputData.Stopline._saturationFlow, pcuFactor).veh
+                                    rootStopline.CurrentState.CarryOverDelay += ((rate.second * flowMultiplier) / Me._approachLinks.Count)
                                 End If
                             Next
                         Next
@@ -948,19 +948,19 @@ Public Class PdmFlareController
                     ' The divisor counts both window ends, for example 10 to 14 is 5 steps. A
                     ' one-step window keeps its sum without applying ScaleFactor.
                     If Clock.CurrentTime > startTime Then
-                        rootStopline.CurrentState.double_8 /= ((Clock.CurrentTime - startTime) + 1)
-                        rootStopline.CurrentState.double_8 *= Me.ScaleFactor
+                        rootStopline.CurrentState.CarryOverDelay /= ((Clock.CurrentTime - startTime) + 1)
+                        rootStopline.CurrentState.CarryOverDelay *= Me.ScaleFactor
                     End If
                 Else
-                    rootStopline.CurrentState.double_8 = 0.0
+                    rootStopline.CurrentState.CarryOverDelay = 0.0
                 End If
             ElseIf Not ((flare.Downstreams Is Nothing)) Then
                 For Each innerFlare As VbFlareInternal In flare.Downstreams
                     Dim innerStopline As StoplineModel = innerFlare.RootStoplinePdm
                     If innerStopline.InputData._isSignalControlled Then
                         If (innerStopline.CurrentFlow.ResultGoFlow < 0.000001) Then
-                            innerStopline.CurrentState.double_8 = 0.0
-                            Dim startTime As Integer = Math.Max(innerStopline.CurrentState.int_1 - CInt(innerStopline.InputData.AverageCruiseTime.second), 0)
+                            innerStopline.CurrentState.CarryOverDelay = 0.0
+                            Dim startTime As Integer = Math.Max(innerStopline.CurrentState.RecordedTime - CInt(innerStopline.InputData.AverageCruiseTime.second), 0)
                             For Each approachLink As StoplineBase In innerStopline.links
                                 For Each source As LinkSourceBase In approachLink.UpstreamSources
                                     Dim reduceFrom As Double = source.InputData.FlowMultiplier
@@ -972,21 +972,21 @@ Public Class PdmFlareController
                                             ' Measured inflow here also requires ScaleFactor of at
                                             ' least 1.
                                             If ModuloWrapper.WrapIntoRange(Clock.CurrentTime - startTime, _network.InputData.TimeSteps) >= Me._queueDischargeTime And (Me.ScaleFactor >= 1) Then
-                                                innerStopline.CurrentState.double_8 += (((DirectCast(upstreamSource.UpstreamLink, GivewayController).States(timestep).Inflow * reduceFrom) * flowMultiplier2) / pcuFactor2)
+                                                innerStopline.CurrentState.CarryOverDelay += (((DirectCast(upstreamSource.UpstreamLink, GivewayController).States(timestep).Inflow * reduceFrom) * flowMultiplier2) / pcuFactor2)
                                             Else
-                                                Dim rate As FlowRate2 = New FlowRate(DirectCast(upstreamSource.UpstreamLink, GivewayController).InputData.Stopline.unitFlowPCU_0, pcuFactor2).veh
-                                                innerStopline.CurrentState.double_8 += ((rate.second * reduceFrom) * flowMultiplier2)
+                                                Dim rate As FlowRate2 = New FlowRate(DirectCast(upstreamSource.UpstreamLink, GivewayController).InputData.Stopline._saturationFlow, pcuFactor2).veh
+                                                innerStopline.CurrentState.CarryOverDelay += ((rate.second * reduceFrom) * flowMultiplier2)
                                             End If
                                         Next
                                     Next
                                 Next
                             Next
                             If Clock.CurrentTime > startTime Then
-                                innerStopline.CurrentState.double_8 /= ((Clock.CurrentTime - startTime) + 1)
-                                innerStopline.CurrentState.double_8 *= Me.ScaleFactor
+                                innerStopline.CurrentState.CarryOverDelay /= ((Clock.CurrentTime - startTime) + 1)
+                                innerStopline.CurrentState.CarryOverDelay *= Me.ScaleFactor
                             End If
                         Else
-                            innerStopline.CurrentState.double_8 = 0.0
+                            innerStopline.CurrentState.CarryOverDelay = 0.0
                         End If
                     End If
                 Next
