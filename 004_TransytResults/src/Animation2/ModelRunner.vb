@@ -49,7 +49,7 @@ Public Class ModelRunner
         End If
 
         If Me.DataFile.ValidationSuppressed Then
-            Me.DataFile.Validator.droplistOrTableOrDialogOrTextContainIncorrectOrBadInput(True, Me)
+            Me.DataFile.Validator.Revalidate(True, Me)
         End If
 
         Return ExecuteGuarded(enableValidation, trigger, showExpanded, callback, enableCalibration)
@@ -71,7 +71,7 @@ Public Class ModelRunner
         Dim confirmation As MsgBoxResult
 
         ' Invalid data stops the run; only debug mode offers to go on anyway.
-        If Not Me.DataFile.Validator.IsDataFileInValidState(enableValidation) Then
+        If Not Me.DataFile.Validator.Run(enableValidation) Then
 
             If AppState.DebugMode Then
                 confirmation = MsgBox("Debug mode: attempt run anyway?", MsgBoxStyle.YesNo)
@@ -109,11 +109,11 @@ Public Class ModelRunner
         Me.DataFile.AutoRecalculate = dByPass
 
         If Not enableValidation Then
-            AppState.StatusManager.HideStatus()
+            AppState.StatusManager.ResetStatus()
         End If
 
         ' Done after every run, whether it succeeded or not.
-        Me.DataFile.Validator.droplistOrTableOrDialogOrTextContainIncorrectOrBadInput(True, Me)
+        Me.DataFile.Validator.Revalidate(True, Me)
 
         If running Then
             ' Results are only marked clean when RunModel reports success.

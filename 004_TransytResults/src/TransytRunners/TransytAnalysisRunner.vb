@@ -28,15 +28,15 @@ Friend Class TransytAnalysisRunner
             If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> analyisSetSelected.Index.Value Or _
                 dataFile.DemandSetManager.CurrentDataSet.Index.Value <> demandSetSelected.Index.Value Then
                 dataFile.RaiseRefresh(True, Me)
-                dataFile.Validator.Verify(True, Me)
+                dataFile.Validator.Revalidate(True, Me)
                 ' A failed validation stops here without touching any results.
-                If Not dataFile.Validator.canRunTransyt(silentIn) Then
+                If Not dataFile.Validator.Run(silentIn) Then
                     Return False
                 End If
             End If
         End If
 
-        App.Common.AppState.StatusManager.Update(Translator.Translate("Running Analysis"), True)
+        App.Common.AppState.StatusManager.ShowStatus(Translator.Translate("Running Analysis"), True)
         ' Throws InvalidCastException for any data file that is not a DataFileTransyt.
         Dim transytDataFile As DataFileTransyt = DirectCast(dataFile, DataFileTransyt)
         Dim result As Boolean = Calculate(transytDataFile, silentIn, calculationMode, reportProgress)
@@ -211,7 +211,7 @@ Friend Class TransytAnalysisRunner
     End Sub
 
     Private Sub PerformOffsets(transytDataFile As DataFileTransyt)
-        App.Common.AppState.StatusManager.Update(Translator.Translate("Calculating Totals.."), True)
+        App.Common.AppState.StatusManager.ShowStatus(Translator.Translate("Calculating Totals.."), True)
         ' Totals are calculated and the system refreshed before any offset, and refreshed again
         ' after one.
         App.Results.ResultsCalculator.Calculate(transytDataFile)
