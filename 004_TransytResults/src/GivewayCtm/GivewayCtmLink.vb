@@ -11,7 +11,7 @@ Imports NetworkModel
 
 Namespace GivewayCtm
 Public Class GivewayCtmLink
-    Inherits Approach
+    Inherits Cpdm.Stoplines.Approach
 #Region "Fields"
 
     ''' <summary>
@@ -59,11 +59,11 @@ Public Class GivewayCtmLink
     Public Sub New(ByVal networkIn As NetworkSimulator, ByVal inputDataIn As CtmLink)
         MyBase.New(networkIn, inputDataIn)
 
-        ReDim Timesteps(_network.InputData.int_0 - 1)
-        ReDim TimestepStates(_network.InputData.int_0 - 1)
+        ReDim Timesteps(_network.InputData.TimeSteps - 1)
+        ReDim TimestepStates(_network.InputData.TimeSteps - 1)
         Dim index As Integer
 
-        For index = 0 To _network.InputData.int_0 - 1
+        For index = 0 To _network.InputData.TimeSteps - 1
             TimestepStates(index) = New NodeSet(InputData.Timesteps(index))
             Timesteps(index) = TimestepStates(index)
         Next
@@ -79,14 +79,14 @@ Public Class GivewayCtmLink
 
         ' Every cell but the last gets maximum struct26_0 and the last gets struct26_1; a one-cell
         ' link has only struct26_1.
-        For index = 0 To _network.InputData.int_0 - 1
-            ReDim TimestepStates(index).Nodes(InputData.CtmParameters.int_0 - 1)
-            For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+        For index = 0 To _network.InputData.TimeSteps - 1
+            ReDim TimestepStates(index).Nodes(InputData.CtmParameters._travelSegments - 1)
+            For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
                 TimestepStates(index).Nodes(cell) = New CellOccupancy
-                If cell < InputData.CtmParameters.int_0 - 1 Then
-                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters.struct26_0)
+                If cell < InputData.CtmParameters._travelSegments - 1 Then
+                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters._segmentStorage)
                 Else
-                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters.struct26_1)
+                    TimestepStates(index).Nodes(cell).SetMaxOccupancy(InputData.CtmParameters._totalSegmentStorage)
                 End If
             Next
         Next
@@ -133,7 +133,7 @@ Public Class GivewayCtmLink
             Return True
         End If
 
-        Dim timestepCount As Integer = _network.InputData.int_0
+        Dim timestepCount As Integer = _network.InputData.TimeSteps
 
         Dim averageFlow As Double = 0
 
@@ -155,7 +155,7 @@ Public Class GivewayCtmLink
             For timestep As Integer = 0 To timestepCount - 1
 
 
-                averageStateFlow += lane._stoplineStates(timestep).double_2
+                averageStateFlow += lane._stoplineStates(timestep)._outFlow
 
 
             Next
@@ -186,7 +186,7 @@ Public Class GivewayCtmLink
 
         _linkIsOversaturated = True
 
-        Dim timestepCount As Integer = _network.InputData.int_0
+        Dim timestepCount As Integer = _network.InputData.TimeSteps
 
         Dim averageFlow As Double = 0
 
@@ -203,7 +203,7 @@ Public Class GivewayCtmLink
             For timestep As Integer = 0 To timestepCount - 1
 
 
-                averageStateFlow += lane._stoplineStates(timestep).double_2
+                averageStateFlow += lane._stoplineStates(timestep)._outFlow
 
             Next
 
@@ -228,7 +228,7 @@ Public Class GivewayCtmLink
 
 
                 For Each lane As CtmStoplineState In CtmLinkList
-                    queue = queue + lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
+                    queue = queue + lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
                 Next
                 If minimumQueue > queue Then
                     minimumQueue = queue
@@ -240,7 +240,7 @@ Public Class GivewayCtmLink
 
             ' Example: an excess of 0.1 per second, a 2 s step and the smallest queue at timestep
             ' index 4 need 5 × 0.1 × 2 = 1.0.
-            Dim requiredQueue As Double = firstTimestep * (averageStateFlow - averageFlow) * _network.InputData.struct24_2.second
+            Dim requiredQueue As Double = firstTimestep * (averageStateFlow - averageFlow) * _network.InputData.TimestepLength.second
 
             If minimumQueue < requiredQueue Then
                 _linkIsOversaturated = False
@@ -265,11 +265,11 @@ Public Class GivewayCtmLink
     ''' </summary>
     Public Function IsOccupancyConverged() As Boolean
 
-        Dim timestepCount As Integer = _network.InputData.int_0
+        Dim timestepCount As Integer = _network.InputData.TimeSteps
         Dim converged As Boolean = True
 
         For timestep As Integer = 0 To timestepCount - 1
-            For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+            For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
                 If Math.Abs(TimestepStates(timestep).Nodes(cell).ResultPreviousCycleOccupancy - Me.TimestepStates(timestep).Nodes(cell).ResultOccupancy) > 0.000001 Then
                     converged = False
                 End If
@@ -333,7 +333,7 @@ Public Class GivewayCtmLink
 
         If Not InputData.HasUpstreams Then
 
-            Dim timestepCount As Integer = _network.InputData.int_0
+            Dim timestepCount As Integer = _network.InputData.TimeSteps
 
             Dim averageFlow As Double = 0
 
@@ -350,7 +350,7 @@ Public Class GivewayCtmLink
                 For timestep As Integer = 0 To timestepCount - 1
 
 
-                    averageStateFlow += lane._stoplineStates(timestep).double_2
+                    averageStateFlow += lane._stoplineStates(timestep)._outFlow
 
 
                 Next
@@ -380,8 +380,8 @@ Public Class GivewayCtmLink
 
                 For Each lane As CtmStoplineState In CtmLinkList
                     For timestep As Integer = 0 To timestepCount - 1
-                        queue = lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
-                        lane._cellStates(timestep).double_5 = queue
+                        queue = lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
+                        lane._cellStates(timestep)._totalQueue = queue
                     Next
                 Next
 
@@ -401,12 +401,12 @@ Public Class GivewayCtmLink
                     ' timestep 0 counts as one step. Example: cycle 2 with 10 steps per cycle at
                     ' timestep 0 gives 11 steps; an excess of 0.05 per second and a 2 s step need
                     ' a queue of 11 × 0.05 × 2 = 1.1.
-                    Dim growth As Double = ((cycleNumber - 1) * _network.InputData.int_0 + timestep + 1) * (averageStateFlow - averageFlow)
-                    requiredQueue = growth * _network.InputData.struct24_2.second
+                    Dim growth As Double = ((cycleNumber - 1) * _network.InputData.TimeSteps + timestep + 1) * (averageStateFlow - averageFlow)
+                    requiredQueue = growth * _network.InputData.TimestepLength.second
 
                     queue = 0
                     For Each lane As CtmStoplineState In CtmLinkList
-                        queue += lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
+                        queue += lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
                     Next
 
                     currentExcess = queue - requiredQueue
@@ -434,7 +434,7 @@ Public Class GivewayCtmLink
 
                 For Each lane As CtmStoplineState In CtmLinkList
                     For timestep As Integer = 0 To timestepCount - 1
-                        queue = lane._cellStates(timestep).double_5 + lane._cellStates(timestep).double_6
+                        queue = lane._cellStates(timestep)._totalQueue + lane._cellStates(timestep)._cumulativeFlow
 
                         ' A zero total would give 0/0; zero is used instead.
                         If totals(timestep) > 0 Then
@@ -448,8 +448,8 @@ Public Class GivewayCtmLink
 
                         remainder = queue - queuedPart
 
-                        lane._cellStates(timestep).double_5 = queuedPart
-                        lane._cellStates(timestep).double_6 = remainder
+                        lane._cellStates(timestep)._totalQueue = queuedPart
+                        lane._cellStates(timestep)._cumulativeFlow = remainder
 
                     Next
 
@@ -471,7 +471,7 @@ Public Class GivewayCtmLink
 
         Dim goFlow As Double = Me.CurrentFlow.ResultGoFlow
 
-        Dim queueFlow As Double = Me.PreviousState.Nodes(InputData.CtmParameters.int_0 - 1).ResultOccupancy / _network.InputData.struct24_2.second
+        Dim queueFlow As Double = Me.PreviousState.Nodes(InputData.CtmParameters._travelSegments - 1).ResultOccupancy / _network.InputData.TimestepLength.second
 
         Dim outFlow As Double
         If queueFlow <= goFlow Then
@@ -482,7 +482,7 @@ Public Class GivewayCtmLink
 
         If outFlow > 0 Then
             If Me.links.Count = 1 Then
-                Me.links(0)._currentState.method_0(outFlow)
+                Me.links(0)._currentState.SetPotentialOutFlow(outFlow)
             Else
 
                 Dim targets As OutflowTargets = ComputeFlow(outFlow, 0, Nothing)
@@ -491,13 +491,13 @@ Public Class GivewayCtmLink
                 Dim targetFlows As Dictionary(Of StoplineBase, Double) = targets.TargetFlows
 
                 For Each link As StoplineBase In _approachLinks
-                    link._currentState.method_0(targetFlows(link))
+                    link._currentState.SetPotentialOutFlow(targetFlows(link))
                 Next
             End If
 
         Else
             For Each link As StoplineBase In _approachLinks
-                link._currentState.method_0(0)
+                link._currentState.SetPotentialOutFlow(0)
             Next
         End If
 
@@ -527,22 +527,22 @@ Public Class GivewayCtmLink
 
         Dim occupancy As Double = Me.PreviousState.Nodes(cell).ResultOccupancy
 
-        If occupancy > InputData.CtmParameters.struct26_3.value Then
+        If occupancy > InputData.CtmParameters._vehicleOccupancy.value Then
             capacity = CurrentState.Nodes(cell).MaxOccupancy - occupancy
 
             ' A single cell is also the last cell, so its own maximum is struct26_1; with flares
             ' the struct26_0 maximum is used instead.
-            If cell = 0 And InputData.CtmParameters.int_0 = 1 And _inputData._flares.Count > 0 Then
-                capacity = InputData.CtmParameters.struct26_0.value - occupancy
+            If cell = 0 And InputData.CtmParameters._travelSegments = 1 And _inputData._flares.Count > 0 Then
+                capacity = InputData.CtmParameters._segmentStorage.value - occupancy
             End If
 
             If capacity < 0 Then capacity = 0
 
-            capacity *= InputData.CtmParameters.double_0
+            capacity *= InputData.CtmParameters._delayFactor
 
         Else
 
-            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.struct24_2.second
+            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.TimestepLength.second
 
         End If
 
@@ -557,7 +557,7 @@ Public Class GivewayCtmLink
     ''' each holding 1.0 at the same time give 0.5 per second each and a share of 0.6, so each lane
     ''' gets 0.3 and nothing remains.
     ''' </summary>
-    Public Overrides Function ComputeFlow(ByVal available As Double, ByVal mode As Integer, ByVal downstream As Approach) As OutflowTargets
+    Public Overrides Function ComputeFlow(ByVal available As Double, ByVal mode As Integer, ByVal downstream As Cpdm.Stoplines.Approach) As OutflowTargets
 
         Dim stepSeconds As Double
         Dim time As Integer
@@ -567,7 +567,7 @@ Public Class GivewayCtmLink
         Dim released As Double
         Dim targetFlows As Dictionary(Of StoplineBase, Double)
 
-        Dim stepLength As Duration = _network.InputData.struct24_2
+        Dim stepLength As Duration = _network.InputData.TimestepLength
         stepSeconds = stepLength.second
         remaining = available
         ' 9999999 marks that no packet was found; if no lane holds a packet, the loop below never
@@ -579,9 +579,9 @@ Public Class GivewayCtmLink
             lane._reservedCount = 0
             ' Only the head packet is read, so the earliest time found is right only if each
             ' packet list is kept in ascending time order.
-            If lane._currentState2.class1980_2._carriedInflowPackets.Count > 0 Then
+            If lane._currentState2._lastCell._carriedInflowPackets.Count > 0 Then
 
-                Dim packet As TimedTraffic = lane._currentState2.class1980_2._carriedInflowPackets(0)
+                Dim packet As TimedTraffic = lane._currentState2._lastCell._carriedInflowPackets(0)
                 If packet._time < time Then
                     time = packet._time
                 End If
@@ -594,9 +594,9 @@ Public Class GivewayCtmLink
 
             For Each lane As CtmStoplineState In Me.CtmLinkList
                 lane._reservedValue2 = 0
-                If lane._reservedCount + 1 <= lane._currentState2.class1980_2._carriedInflowPackets.Count Then
+                If lane._reservedCount + 1 <= lane._currentState2._lastCell._carriedInflowPackets.Count Then
 
-                    Dim packet As TimedTraffic = lane._currentState2.class1980_2._carriedInflowPackets(lane._reservedCount)
+                    Dim packet As TimedTraffic = lane._currentState2._lastCell._carriedInflowPackets(lane._reservedCount)
                     If packet._time = time Then
                         ' Packet traffic is an amount per step; dividing by the step length makes
                         ' it a per-second flow comparable with available.
@@ -652,9 +652,9 @@ Public Class GivewayCtmLink
 
     Public Overrides Sub UpdateFlows(ByVal timeValue As Double)
 
-        Dim flow As Double = Me.BaseOutFlow * _network.InputData.struct24_2.second
+        Dim flow As Double = Me.BaseOutFlow * _network.InputData.TimestepLength.second
 
-        TransferCellFlow(InputData.CtmParameters.int_0 - 1, flow)
+        TransferCellFlow(InputData.CtmParameters._travelSegments - 1, flow)
 
 
     End Sub
@@ -673,11 +673,11 @@ Public Class GivewayCtmLink
 		Dim receiving As Double
 		Dim transfer As Double
 		transfer = 0
-		stepSeconds = _network.InputData.struct24_2.second
+		stepSeconds = _network.InputData.TimestepLength.second
 
 		Dim flag As Boolean
 
-		For cell As Integer = 0 To InputData.CtmParameters.int_0 - 2
+		For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 2
 			occupancy = PreviousState.Nodes(cell).ResultOccupancy
 
 			cellCapacity = InputData._cellSaturationFlow.second * stepSeconds
@@ -708,7 +708,7 @@ Public Class GivewayCtmLink
 
         Dim continueLoop As Boolean
 
-        Dim stepLength As Duration = _network.InputData.struct24_2
+        Dim stepLength As Duration = _network.InputData.TimestepLength
         stepSeconds = stepLength.second
         remaining = amount
         currentTime = Clock.CurrentTime
@@ -716,9 +716,9 @@ Public Class GivewayCtmLink
         Dim earliest As Integer = 9999999
         For Each lane As CtmStoplineState In Me.CtmLinkList
             lane._reservedValue1 = 0
-            If lane._currentState2.class1980_0(cell)._carriedInflowPackets.Count > 0 Then
+            If lane._currentState2._cells(cell)._carriedInflowPackets.Count > 0 Then
 
-                Dim packet As TimedTraffic = lane._currentState2.class1980_0(cell)._carriedInflowPackets(0)
+                Dim packet As TimedTraffic = lane._currentState2._cells(cell)._carriedInflowPackets(0)
                 If packet._time < earliest Then
                     earliest = packet._time
                 End If
@@ -729,9 +729,9 @@ Public Class GivewayCtmLink
         While continueLoop
             Dim waiting As Double = 0
             For Each lane As CtmStoplineState In Me.CtmLinkList
-                If lane._currentState2.class1980_0(cell)._carriedInflowPackets.Count > 0 Then
+                If lane._currentState2._cells(cell)._carriedInflowPackets.Count > 0 Then
 
-                    Dim packet As TimedTraffic = lane._currentState2.class1980_0(cell)._carriedInflowPackets(0)
+                    Dim packet As TimedTraffic = lane._currentState2._cells(cell)._carriedInflowPackets(0)
                     ' Packets later than earliest stay untouched in this pass; they are reached as
                     ' earliest climbs toward currentTime.
                     If packet._time = earliest Then
@@ -743,7 +743,7 @@ Public Class GivewayCtmLink
                 Dim share As Double = remaining / waiting
                 If share > 1 Then share = 1
                 For Each lane As CtmStoplineState In Me.CtmLinkList
-                    Dim cellResults As CellResults = lane._currentState2.class1980_0(cell)
+                    Dim cellResults As CellResults = lane._currentState2._cells(cell)
                     If cellResults._carriedInflowPackets.Count > 0 Then
 
                         Dim packet As TimedTraffic = cellResults._carriedInflowPackets(0)
@@ -777,11 +777,11 @@ Public Class GivewayCtmLink
         End While
         ' Traffic leaving the last cell is not forwarded here; it leaves the link through the stop
         ' line.
-        If cell < InputData.CtmParameters.int_0 - 1 Then
+        If cell < InputData.CtmParameters._travelSegments - 1 Then
             For Each lane As CtmStoplineState In Me.CtmLinkList
                 Dim moved As Double = lane._reservedValue1
                 If moved > 0 Then
-                    Dim nextCell As CellResults = lane._currentState2.class1980_0(cell + 1)
+                    Dim nextCell As CellResults = lane._currentState2._cells(cell + 1)
 
 					nextCell._inflowPackets.Add(New TimedTraffic(currentTime, moved))
 
@@ -801,16 +801,16 @@ Public Class GivewayCtmLink
         Dim occupancy As Double = Me.PreviousState.Nodes(cell).ResultOccupancy
 
 
-        If occupancy > InputData.CtmParameters.struct26_3.value Then
+        If occupancy > InputData.CtmParameters._vehicleOccupancy.value Then
             Dim space As Double = CurrentState.Nodes(cell).MaxOccupancy - occupancy
             If space < 0 Then
                 capacity = 0
             Else
-                capacity = space * InputData.CtmParameters.double_0
+                capacity = space * InputData.CtmParameters._delayFactor
             End If
         Else
 
-            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.struct24_2.second
+            capacity = Me.InputData._cellSaturationFlow.second * _network.InputData.TimestepLength.second
 
         End If
 
@@ -838,15 +838,15 @@ Public Class GivewayCtmLink
         Dim packetCount As Integer
 
 
-        Dim stepLength As Duration = _network.InputData.struct24_2
+        Dim stepLength As Duration = _network.InputData.TimestepLength
         stepSeconds = stepLength.second
         totalQueued = 0
         totalInflow = 0
 
         For Each lane As CtmStoplineState In Me.CtmLinkList
             lane._reservedValue3 = 0
-            totalQueued += lane._currentState2.double_6
-            totalInflow += lane._currentState2.class1980_1._demandInFlow * stepSeconds
+            totalQueued += lane._currentState2._cumulativeFlow
+            totalInflow += lane._currentState2._firstCell._demandInFlow * stepSeconds
         Next
 
 
@@ -860,14 +860,14 @@ Public Class GivewayCtmLink
             If totalQueued <= available Then
 
                 For Each lane As CtmStoplineState In Me.CtmLinkList
-                    lane._reservedValue3 = lane._currentState2.double_6
-                    lane._currentState2.double_6 = 0
+                    lane._reservedValue3 = lane._currentState2._cumulativeFlow
+                    lane._currentState2._cumulativeFlow = 0
                 Next
             Else
 
                 For Each lane As CtmStoplineState In Me.CtmLinkList
-                    lane._reservedValue3 = available * (lane._currentState2.double_6 / totalQueued)
-                    lane._currentState2.double_6 -= lane._reservedValue3
+                    lane._reservedValue3 = available * (lane._currentState2._cumulativeFlow / totalQueued)
+                    lane._currentState2._cumulativeFlow -= lane._reservedValue3
                 Next
             End If
 
@@ -877,10 +877,10 @@ Public Class GivewayCtmLink
 
                 If lane._reservedValue3 > 0 Then
                     Dim sameTime As Boolean = False
-                    packetCount = lane._currentState2.class1980_1._inflowPackets.Count
+                    packetCount = lane._currentState2._firstCell._inflowPackets.Count
 
                     If packetCount > 0 Then
-                        If lane._currentState2.class1980_1._inflowPackets(packetCount - 1)._time = Clock.CurrentTime Then
+                        If lane._currentState2._firstCell._inflowPackets(packetCount - 1)._time = Clock.CurrentTime Then
                             sameTime = True
 
                         End If
@@ -891,18 +891,18 @@ Public Class GivewayCtmLink
                     If sameTime Then
 
 
-                        Dim packet As TimedTraffic = lane._currentState2.class1980_1._inflowPackets(packetCount - 1)
-                        lane._currentState2.class1980_1._inflowPackets(packetCount - 1) = New TimedTraffic(packet._time, packet._traffic + lane._reservedValue3)
+                        Dim packet As TimedTraffic = lane._currentState2._firstCell._inflowPackets(packetCount - 1)
+                        lane._currentState2._firstCell._inflowPackets(packetCount - 1) = New TimedTraffic(packet._time, packet._traffic + lane._reservedValue3)
 
-                        lane._currentState2.class1980_1._demandInFlow += lane._reservedValue3 / stepSeconds
+                        lane._currentState2._firstCell._demandInFlow += lane._reservedValue3 / stepSeconds
 
 
                     Else
 
                         Dim newPacket As New TimedTraffic(Clock.CurrentTime, lane._reservedValue3)
 
-                        lane._currentState2.class1980_1._inflowPackets.Add(newPacket)
-                        lane._currentState2.class1980_1._demandInFlow += lane._reservedValue3 / stepSeconds
+                        lane._currentState2._firstCell._inflowPackets.Add(newPacket)
+                        lane._currentState2._firstCell._demandInFlow += lane._reservedValue3 / stepSeconds
 
 
                     End If
@@ -934,18 +934,18 @@ Public Class GivewayCtmLink
         If TimeShift > 0 Then
             Dim packet As TimedTraffic
             For Each lane As CtmStoplineState In CtmLinkList
-                For timestep As Integer = 0 To _network.InputData.int_0 - 1
-                    For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+                For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
+                    For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
 
-                        For index As Integer = 0 To lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets.Count - 1
-                            packet = lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets(index)
-                            lane._cellStates(timestep).class1980_0(cell)._carriedInflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
+                        For index As Integer = 0 To lane._cellStates(timestep)._cells(cell)._carriedInflowPackets.Count - 1
+                            packet = lane._cellStates(timestep)._cells(cell)._carriedInflowPackets(index)
+                            lane._cellStates(timestep)._cells(cell)._carriedInflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
 
                         Next
 
-                        For index As Integer = 0 To lane._cellStates(timestep).class1980_0(cell)._inflowPackets.Count - 1
-                            packet = lane._cellStates(timestep).class1980_0(cell)._inflowPackets(index)
-                            lane._cellStates(timestep).class1980_0(cell)._inflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
+                        For index As Integer = 0 To lane._cellStates(timestep)._cells(cell)._inflowPackets.Count - 1
+                            packet = lane._cellStates(timestep)._cells(cell)._inflowPackets(index)
+                            lane._cellStates(timestep)._cells(cell)._inflowPackets(index) = New TimedTraffic(packet._time + TimeShift, packet._traffic)
                         Next
                     Next
                 Next
@@ -968,16 +968,16 @@ Public Class GivewayCtmLink
         Next
 
         Dim total As Double
-        For cell As Integer = 0 To Me.InputData.CtmParameters.int_0 - 1
+        For cell As Integer = 0 To Me.InputData.CtmParameters._travelSegments - 1
             total = 0
             For Each lane As CtmStoplineState In Me.CtmLinkList
-                total += lane._currentState2.class1980_0(cell).ResultOccupancy
+                total += lane._currentState2._cells(cell).ResultOccupancy
             Next
             CurrentState.Nodes(cell).SetOccupancy(total)
         Next
         total = 0
         For Each link As StoplineBase In links
-            total += link._currentState.double_0
+            total += link._currentState._inFlow
         Next
         ' ResultOutFlow is what ComputeLinkFlow compares against PotentialOutFlow on the next
         ' step.
@@ -1030,7 +1030,7 @@ Public Class GivewayCtmLink
         For Each intSourcePhaseConflict As Conflict2 In giveWay.GivewayData.Conflicts
 
 
-            Dim opposingStopline As Approach = intSourcePhaseConflict.GivewayLink.StoplineVbmixed
+            Dim opposingStopline As Cpdm.Stoplines.Approach = intSourcePhaseConflict.GivewayLink.StoplineVbmixed
             Dim remainingFlow As Double = opposingStopline.PreviousFlow.PotentialOutFlow - opposingStopline.PreviousFlow.ResultOutFlow
             Dim tolerance As Double = Math.Sqrt(2.22044604925031E-16)
 
@@ -1049,7 +1049,7 @@ Public Class GivewayCtmLink
         Dim flow_remainingFlow = flow_opposedByAll
         If giveWay.GivewayData.Conflicts.Count > 0 Then
 
-            Dim oppedRatio As Double = giveWay.GivewayData.InputData.double_1
+            Dim oppedRatio As Double = giveWay.GivewayData.InputData.OpposedByConflict1Only
             Dim unoppRatio As Double = 1 - oppedRatio
             ' The two capacities combine as a weighted harmonic mean. Example: weight 0.25 on 400
             ' and 0.75 on 800 per hour gives 1 / (0.25/400 + 0.75/800) = 640.
@@ -1078,7 +1078,7 @@ Public Class GivewayCtmLink
         Dim unopposedRatio As Double
         Dim opposedRatio As Double
 
-        opposedRatio = giveWay.GivewayData.InputData.double_0
+        opposedRatio = giveWay.GivewayData.InputData.PercentOpposed
         unopposedRatio = 1 - opposedRatio
         Dim unopposedCapacity As FrameworkModelUnits.Flow.UnitFlowPCU = giveWay.GivewayData.InputData.MaxFlowUnopposed
 
@@ -1127,7 +1127,7 @@ Public Class GivewayCtmLink
 
             If opposingFlowRemaining Then
 
-                Dim opposingStopline As Approach = oppCon.GivewayLink.StoplineVbmixed
+                Dim opposingStopline As Cpdm.Stoplines.Approach = oppCon.GivewayLink.StoplineVbmixed
 
                 Dim remainingFlow As Double = opposingStopline.PreviousFlow.PotentialOutFlow - opposingStopline.PreviousFlow.ResultOutFlow
                 Dim tolerance As Double = Math.Sqrt(2.22044604925031E-16)
@@ -1136,7 +1136,7 @@ Public Class GivewayCtmLink
 
 					If oppCon.DownstreamMergeStoplines.Count > 0 Then
 
-						For Each mergeStopline As Approach In oppCon.DownstreamMergeStoplines
+						For Each mergeStopline As Cpdm.Stoplines.Approach In oppCon.DownstreamMergeStoplines
 
                             blocked = mergeStopline.State(opposingStopline) > 0
 
@@ -1162,7 +1162,7 @@ Public Class GivewayCtmLink
                     End If
 
                 Else
-                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.double_1))
+                    oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.Slope))
                     oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Max(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, oppposed1)
 
                     If giveWay.GivewayData.Conflicts.IndexOf(oppCon) = 0 Then
@@ -1173,7 +1173,7 @@ Public Class GivewayCtmLink
 
             Else
 
-                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.double_1))
+                oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(oppposed1, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(OppingLaneCapa, oppCon.Offsets.Slope))
                 oppposed1 = FrameworkModelUnits.Flow.UnitFlowPCU.Max(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, oppposed1)
 
                 If giveWay.GivewayData.Conflicts.IndexOf(oppCon) = 0 Then
@@ -1203,7 +1203,7 @@ Public Class GivewayCtmLink
     Private Function ComputeBlockedCapacity(ByVal giveWay As StoplineBase, ByVal oppCon As Conflict2) As FrameworkModelUnits.Flow.UnitFlowPCU
 
         Dim giveWayLink = giveWay
-        Dim opposingStopline As Approach = oppCon.GivewayLink.StoplineVbmixed
+        Dim opposingStopline As Cpdm.Stoplines.Approach = oppCon.GivewayLink.StoplineVbmixed
 
 
         Dim totalFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
@@ -1219,10 +1219,10 @@ Public Class GivewayCtmLink
 
             If onConCons.StoplineVbmixed.InputData._id = opposingStopline.InputData._id Then
 
-                conflictFlow = New FrameworkModelUnits.Flow.UnitFlowPCU(onConCons._currentState.getSomeKindOfUnifiedResultOutFlow * comNoConflict.Offsets.double_0, Kind.Seconds)
+                conflictFlow = New FrameworkModelUnits.Flow.UnitFlowPCU(onConCons._currentState.getSomeKindOfUnifiedResultOutFlow * comNoConflict.Offsets.PercentOpposing, Kind.Seconds)
 
 
-                weightedSlope += conflictFlow.hour * comNoConflict.Offsets.double_1
+                weightedSlope += conflictFlow.hour * comNoConflict.Offsets.Slope
 
                 totalFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(totalFlow, conflictFlow)
             End If
@@ -1245,7 +1245,7 @@ Public Class GivewayCtmLink
 
         ' Both opposing flows come from the previous step.
         Dim opposingGoFlow As FrameworkModelUnits.Flow.UnitFlowPCU = New FrameworkModelUnits.Flow.UnitFlowPCU(oppCon.GivewayLink.StoplineVbmixed.PreviousFlow.ResultGoFlow, Kind.Seconds)
-        Dim crossingRatio As Double = oppCon.Offsets.double_0
+        Dim crossingRatio As Double = oppCon.Offsets.PercentOpposing
 
         Dim opposingOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(oppCon.GivewayLink.StoplineVbmixed.PreviousFlow.ResultOutFlow, Kind.Seconds), crossingRatio)
 
@@ -1317,10 +1317,10 @@ Public Class GivewayCtmLink
         Dim ratio As Double
 
         If isEntryLink Then
-            For timestep As Integer = 0 To _network.InputData.int_0 - 1
+            For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
                 averageFlow += Timesteps(timestep).FlowSum
             Next
-            averageFlow /= _network.InputData.int_0
+            averageFlow /= _network.InputData.TimeSteps
             ratio = averageInflow.second / averageFlow
             If averageInflow.second = 0 Then
                 ratio = 0
@@ -1338,7 +1338,7 @@ Public Class GivewayCtmLink
         timestepResults = New ArrayList()
         minimumQueue = New Occupancy(0.00000001)
 
-        For timestep As Integer = 0 To _network.InputData.int_0 - 1
+        For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
             Dim goFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(Timesteps(timestep).ResultGoFlow, Kind.Seconds)
             Dim flowSum As New FrameworkModelUnits.Flow.UnitFlowPCU(Timesteps(timestep).FlowSum, Kind.Seconds)
             Dim inFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
@@ -1346,31 +1346,31 @@ Public Class GivewayCtmLink
             Dim totalOccupancy As Occupancy = Occupancy.Zero
 
             For Each lane As CtmStoplineState In LinksCtm
-                inFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(inFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_1.ResultInFlow, Kind.Seconds))
-                outFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(outFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_2.ResultOutFlow, Kind.Seconds))
-                For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
-                    totalOccupancy = Occupancy.Add(totalOccupancy, New Occupancy(lane._cellStates(timestep).class1980_0(cell).ResultOccupancy))
+                inFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(inFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep)._firstCell.ResultInFlow, Kind.Seconds))
+                outFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(outFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep)._lastCell.ResultOutFlow, Kind.Seconds))
+                For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
+                    totalOccupancy = Occupancy.Add(totalOccupancy, New Occupancy(lane._cellStates(timestep)._cells(cell).ResultOccupancy))
                 Next
             Next
 
             Dim queue As Occupancy = Occupancy.Zero
             Dim cumulative As Occupancy = Occupancy.Zero
             Dim thresholdHours As Double = 0.1
-            Dim stepLength As Duration = _network.InputData.struct24_2
+            Dim stepLength As Duration = _network.InputData.TimestepLength
             ' The threshold scales with step length: 0.1 times the step in hours.
             Dim threshold As New Occupancy(thresholdHours * stepLength.hour)
 
             ' Cells are walked from the last back to the first. cumulative holds the summed
             ' MaxOccupancy of the cells already passed, so a queue found in a cell is measured as
             ' that sum plus the cell's own queue.
-            For cell As Integer = InputData.CtmParameters.int_0 - 1 To 0 Step -1
+            For cell As Integer = InputData.CtmParameters._travelSegments - 1 To 0 Step -1
                 Dim cellQueue As Occupancy = Occupancy.Zero
                 For Each lane As CtmStoplineState In LinksCtm
                     cellQueue = Occupancy.Add(cellQueue, lane.GetCellQueue(timestep, cell))
                 Next
                 If Occupancy.IsAtLeast(cellQueue, threshold) Then
                     Dim nextCellClear As Boolean = False
-                    If cell < InputData.CtmParameters.int_0 - 1 Then
+                    If cell < InputData.CtmParameters._travelSegments - 1 Then
                         Dim nextQueue As Occupancy = Occupancy.Zero
                         For Each lane As CtmStoplineState In LinksCtm
                             nextQueue = Occupancy.Add(nextQueue, lane.GetCellQueue(timestep, cell + 1))
@@ -1381,7 +1381,7 @@ Public Class GivewayCtmLink
                             nextCellClear = True
                         End If
                     End If
-                    If cell = InputData.CtmParameters.int_0 - 1 Then
+                    If cell = InputData.CtmParameters._travelSegments - 1 Then
                         queue = Occupancy.Add(cumulative, cellQueue)
                     ElseIf cumulative.value > queue.value Then
                         queue = Occupancy.Add(cumulative, cellQueue)
@@ -1393,30 +1393,30 @@ Public Class GivewayCtmLink
                 cumulative = New Occupancy(cumulative.value + CurrentState.Nodes(cell).MaxOccupancy)
             Next
 
-            If Occupancy.IsLessThan(queue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)) And Occupancy.IsGreaterThan(queue, threshold) AndAlso Timesteps(timestep).ResultOutFlow > 0 Then
-                queue = New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)
+            If Occupancy.IsLessThan(queue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)) And Occupancy.IsGreaterThan(queue, threshold) AndAlso Timesteps(timestep).ResultOutFlow > 0 Then
+                queue = New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)
             End If
 
             Dim partialQueue As Occupancy = Occupancy.Zero
-            cumulative = New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)
-            For cell As Integer = InputData.CtmParameters.int_0 - 1 To 0 Step -1
+            cumulative = New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)
+            For cell As Integer = InputData.CtmParameters._travelSegments - 1 To 0 Step -1
                 Dim cellQueue As Occupancy = Occupancy.Zero
                 For Each lane As CtmStoplineState In LinksCtm
                     cellQueue = Occupancy.Add(cellQueue, lane.GetCellQueue(timestep, cell))
                 Next
                 If Occupancy.IsGreaterThan(queue, cumulative) Then
                     If Occupancy.IsLessThan(cellQueue, threshold) Then
-                        partialQueue = Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy))
+                        partialQueue = Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy))
                     Else
-                        Dim remainder As Occupancy = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
+                        Dim remainder As Occupancy = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy), cellQueue)
                         If remainder.value > minimumQueue.value Then
-                            partialQueue = Occupancy.Subtract(Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy)), cellQueue)
+                            partialQueue = Occupancy.Subtract(Occupancy.Add(partialQueue, New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy)), cellQueue)
                         End If
                         Exit For
                     End If
                 ElseIf Occupancy.IsAtLeast(cellQueue, threshold) Then
                     If Timesteps(timestep).ResultOutFlow > 0 Then
-                        partialQueue = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters.int_0 - 1).MaxOccupancy), cellQueue)
+                        partialQueue = Occupancy.Subtract(New Occupancy(CurrentState.Nodes(InputData.CtmParameters._travelSegments - 1).MaxOccupancy), cellQueue)
                     End If
                     Exit For
                 End If
@@ -1424,7 +1424,7 @@ Public Class GivewayCtmLink
 
             Dim queuedDemand As Occupancy = Occupancy.Zero
             For Each lane As CtmStoplineState In LinksCtm
-                queuedDemand = Occupancy.Add(queuedDemand, New Occupancy(lane._cellStates(timestep).double_5))
+                queuedDemand = Occupancy.Add(queuedDemand, New Occupancy(lane._cellStates(timestep)._totalQueue))
             Next
             ' For an oversaturated entry link, the queue from the cell scan is replaced by the
             ' summed double_5 plus partialQueue.
@@ -1432,11 +1432,11 @@ Public Class GivewayCtmLink
                 queue = Occupancy.Add(queuedDemand, partialQueue)
             End If
 
-            Dim greenNow As Boolean = Timesteps(timestep).Input.bool_0
+            Dim greenNow As Boolean = Timesteps(timestep).Input._isEnabled
             ' Mod wraps the last timestep to the first, so the cycle repeats. maxEndQueue is taken
             ' where greenNow is set and greenNext is not, and maxStartQueue at the opposite
             ' change.
-            Dim greenNext As Boolean = Timesteps((timestep + 1) Mod _network.InputData.int_0).Input.bool_0
+            Dim greenNext As Boolean = Timesteps((timestep + 1) Mod _network.InputData.TimeSteps).Input._isEnabled
             If greenNow And Not greenNext AndAlso queuedDemand.value > maxEndQueue.value Then
                 maxEndQueue = queuedDemand
             End If
@@ -1444,25 +1444,25 @@ Public Class GivewayCtmLink
                 maxStartQueue = queuedDemand
             End If
 
-            Dim resultIndex As Integer = timestep Mod _network.InputData.int_0
-            Dim signalActual As Boolean = Timesteps(resultIndex).Input.bool_1
-            Dim signalEffective As Boolean = Timesteps(resultIndex).Input.bool_0
+            Dim resultIndex As Integer = timestep Mod _network.InputData.TimeSteps
+            Dim signalActual As Boolean = Timesteps(resultIndex).Input._isLocked
+            Dim signalEffective As Boolean = Timesteps(resultIndex).Input._isEnabled
             timestepResults.Add(New StoplineTimestepWithQueue(signalActual, signalEffective, goFlow, flowSum, totalOccupancy, inFlow, outFlow, queue, record))
         Next
 
-        Dim storagePerKilometre As Occupancy = InputData.CtmParameters.struct26_2
+        Dim storagePerKilometre As Occupancy = InputData.CtmParameters._minimumQueueLength
         ' Example: 150 per kilometre over 0.4 km gives 60.
         storage = New Occupancy(storagePerKilometre.value * InputData._length.kilometre)
         queueStarts = 0
-        For timestep As Integer = 0 To _network.InputData.int_0 - 1
+        For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
             ' Wraps timestep 0 back to the last timestep, so a queue that starts across the cycle
             ' boundary is still counted.
-            Dim previous As Integer = (timestep - 1 + _network.InputData.int_0) Mod _network.InputData.int_0
+            Dim previous As Integer = (timestep - 1 + _network.InputData.TimeSteps) Mod _network.InputData.TimeSteps
             Dim previousQueue As Occupancy = Occupancy.Zero
             Dim currentQueue As Occupancy = Occupancy.Zero
             For Each lane As CtmStoplineState In LinksCtm
-                previousQueue = Occupancy.Add(previousQueue, New Occupancy(lane._cellStates(previous).double_5))
-                currentQueue = Occupancy.Add(currentQueue, New Occupancy(lane._cellStates(timestep).double_5))
+                previousQueue = Occupancy.Add(previousQueue, New Occupancy(lane._cellStates(previous)._totalQueue))
+                currentQueue = Occupancy.Add(currentQueue, New Occupancy(lane._cellStates(timestep)._totalQueue))
             Next
             If Occupancy.IsGreaterThan(previousQueue, minimumQueue) And Occupancy.IsLessThan(currentQueue, minimumQueue) Then
                 queueStarts += 1
@@ -1470,15 +1470,15 @@ Public Class GivewayCtmLink
         Next
 
         averageImbalance = 0
-        For timestep As Integer = 0 To _network.InputData.int_0 - 1
-            Dim previous As Integer = (timestep - 1 + _network.InputData.int_0) Mod _network.InputData.int_0
-            For cell As Integer = 0 To InputData.CtmParameters.int_0 - 1
+        For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
+            Dim previous As Integer = (timestep - 1 + _network.InputData.TimeSteps) Mod _network.InputData.TimeSteps
+            For cell As Integer = 0 To InputData.CtmParameters._travelSegments - 1
                 Dim cellInFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Dim cellOutFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Dim imbalance As Double
                 For Each lane As CtmStoplineState In LinksCtm
-                    cellInFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellInFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(previous).class1980_0(cell).ResultInFlow, Kind.Seconds))
-                    cellOutFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellOutFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep).class1980_0(cell).ResultOutFlow, Kind.Seconds))
+                    cellInFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellInFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(previous)._cells(cell).ResultInFlow, Kind.Seconds))
+                    cellOutFlow = FrameworkModelUnits.Flow.UnitFlowPCU.Add(cellOutFlow, New FrameworkModelUnits.Flow.UnitFlowPCU(lane._cellStates(timestep)._cells(cell).ResultOutFlow, Kind.Seconds))
                 Next
                 ' Half the gap between a cell's outflow and its inflow one step earlier, summed
                 ' over all cells; dividing by the timestep count below gives a mean per step.
@@ -1486,11 +1486,11 @@ Public Class GivewayCtmLink
                 averageImbalance += imbalance
             Next
         Next
-        averageImbalance /= _network.InputData.int_0
+        averageImbalance /= _network.InputData.TimeSteps
 
         ' CInt rounds halves to even, so 2.5 becomes 2.
-        queueStarts = CInt(queueStarts / (_network.InputData.int_0 / Duration.Divide(_network.InputData.struct24_0, _network.InputData.struct24_2)))
-        interface152_0 = New CtmResult(Me, averageInflow, maxStartQueue, maxEndQueue, queueStarts, averageImbalance, storage, WarmedUp, 0, timestepResults, False)
+        queueStarts = CInt(queueStarts / (_network.InputData.TimeSteps / Duration.Divide(_network.InputData.CycleLength, _network.InputData.TimestepLength)))
+        _results = New CtmResult(Me, averageInflow, maxStartQueue, maxEndQueue, queueStarts, averageImbalance, storage, WarmedUp, 0, timestepResults, False)
     End Sub
 
     ''' <summary>
@@ -1502,16 +1502,16 @@ Public Class GivewayCtmLink
         For Each lane As CtmStoplineState In LinksCtm
             If lane.UpstreamSources.Count = 0 Then
                 Dim sum As Double = 0
-                For timestep As Integer = 0 To _network.InputData.int_0 - 1
-                    sum += lane._cellStates(timestep).double_2
+                For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
+                    sum += lane._cellStates(timestep)._outFlow
                 Next
-                total += sum / _network.InputData.int_0
+                total += sum / _network.InputData.TimeSteps
             Else
                 Dim inflow As Double = 0
-                For timestep As Integer = 0 To _network.InputData.int_0 - 1
-                    inflow += lane._cellStates(timestep).class1980_1.ResultInFlow
+                For timestep As Integer = 0 To _network.InputData.TimeSteps - 1
+                    inflow += lane._cellStates(timestep)._firstCell.ResultInFlow
                 Next
-                total += inflow / _network.InputData.int_0
+                total += inflow / _network.InputData.TimeSteps
             End If
         Next
         Return New FrameworkModelUnits.Flow.UnitFlowPCU(total, Kind.Seconds)

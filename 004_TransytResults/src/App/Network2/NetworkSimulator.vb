@@ -98,13 +98,13 @@ Public Class NetworkSimulator
 
 
         ' Warm-up cycles
-        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleDuration)), 1)
+        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleLength)), 1)
         ' Rounds the cycle count up. For example, 3630 s / 90 s = 40.33 gives CInt 40, which is
         ' below 40.33, so 41 cycles are allowed. CInt rounds to nearest, so 40.6 already gives 41
         ' and needs no increment.
-        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration))
+        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength))
 
-        If maxCycles < Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration) Then
+        If maxCycles < Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength) Then
             maxCycles += 1
         End If
 
@@ -232,7 +232,7 @@ Public Class NetworkSimulator
                 For Each stopline As Cpdm.Stoplines.Approach In tracker._activeStoplines
 
                     For Each link As StoplineBase In stopline.links
-                        link._stoplineStates(timestep).EndCycle()
+                        link._stoplineStates(timestep).SavePrevious()
                     Next
                 Next
             Next
@@ -258,7 +258,7 @@ Public Class NetworkSimulator
         For Each stopline As PedestrianStopline In pedestrianStoplines
 
             If stopline.PedOpposingTrafficCache IsNot Nothing Then
-                stopline.PedOpposingTrafficCache.Refresh()
+                stopline.PedOpposingTrafficCache.Allocate()
             End If
         Next
 
@@ -385,7 +385,7 @@ Public Class NetworkSimulator
 
                 For Each upstream As LinkSource In link.UpstreamSources
 
-                    If upstream.DispersionStart.second > maxStart.second Then maxStart = upstream.DispersionStart
+                    If upstream._dispersionStart.second > maxStart.second Then maxStart = upstream._dispersionStart
                 Next
             Next
 
@@ -421,7 +421,7 @@ Public Class NetworkSimulator
         Next
 
         For Each stoplineData As CtmLink In Me.InputData.stoplines.Values
-            Select Case stoplineData.ControlKind
+            Select Case stoplineData._modelType
 
                 Case SideKind.Mixed
 
@@ -459,7 +459,7 @@ Public Class NetworkSimulator
 
             Dim link As StoplineBase = Nothing
 
-            Select Case stopline.InputData.ControlKind
+            Select Case stopline.InputData._modelType
 
                 Case SideKind.Mixed
 
@@ -488,7 +488,7 @@ Public Class NetworkSimulator
                 Dim link2 As StoplineBase = Me._links(upstream._upstreamLink)
 
                 Dim linkSource As LinkSourceBase = Nothing
-                Select Case link.Stopline.ControlKind
+                Select Case link.Stopline._modelType
 
                     Case SideKind.Mixed
 
@@ -528,7 +528,7 @@ Public Class NetworkSimulator
                 Next
 
                 ' Assumes the link's stopline also has GivewayData whenever the link does.
-                link1.SetGiveway(New ConflictCollection(link.GivewayData, conflicts, link.Stopline.GivewayData.UpstreamSignalsVisible))
+                link1.SetGiveway(New ConflictCollection(link.GivewayData, conflicts, link.Stopline.GivewayData.Rr67Enabled))
 
             End If
         Next
@@ -539,8 +539,8 @@ Public Class NetworkSimulator
                 Dim stopline1 As Cpdm.Stoplines.Approach = Me.StoplinesMixed(stopline)
                 Dim gwDetectorDownstream As Cpdm.Stoplines.Approach = Nothing
 
-                If stopline.GivewayData.HasDownstreamStopline Then
-                    gwDetectorDownstream = Me._stoplines(stopline.GivewayData.DownstreamStopline)
+                If stopline.GivewayData.VisibilityRestricted Then
+                    gwDetectorDownstream = Me._stoplines(stopline.GivewayData.VisibilityRestrictedByStopline)
                 End If
 
                 stopline1.SetStopline(New StoplineVisibility(stopline.GivewayData, gwDetectorDownstream))
@@ -556,7 +556,7 @@ Public Class NetworkSimulator
 
                 ' Only stoplines with WalkOnRedData became PedestrianStopline, so WalkOnRedData is
                 ' not Nothing here.
-                For Each walkOnRedStopline As WalkOnRedConflict In stopline.WalkOnRedData.Conflicts
+                For Each walkOnRedStopline As WalkOnRedConflict In stopline.WalkOnRedData._conflicts
                     Dim stopline2 As Cpdm.Stoplines.Approach = Me._stoplines(walkOnRedStopline._stopline)
 
                     conflictEntries.Add(New ConflictEntry(walkOnRedStopline, stopline2))
@@ -634,9 +634,9 @@ Public Class NetworkSimulator
 
     Public Function ComputeTotalPerformance(ByVal tolerance As Double, ByVal recording As Boolean) As Double _
         Implements ISimulationRunner.ComputeValue
-        Me.InputData.signals.PrepareStages(True)
+        Me.InputData.signals.ValidateAllStreams(True)
 
-        Me.InputData.signals.UpdateStages()
+        Me.InputData.signals.ApplyGreenPeriods()
         Dim changedStreams As List(Of ControllerStream2) = New List(Of ControllerStream2)
 
         ' A stream seen for the first time counts as changed. Later calls count it only if a
@@ -731,10 +731,10 @@ Public Class NetworkSimulator
         Me._runCount += 1
 
         ' Warm-up cycles
-        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleDuration)), 1)
-        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration))
+        Dim warmupCycles As Integer = Math.Max(CInt(Duration.Divide(Me.MaxDispersionStart, Me.InputData.CycleLength)), 1)
+        Dim maxCycles As Integer = CInt(Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength))
 
-        If maxCycles < Duration.Divide(Me.InputData.SimulationDuration, Me.InputData.CycleDuration) Then
+        If maxCycles < Duration.Divide(Me.InputData.timeSegmentLength, Me.InputData.CycleLength) Then
             maxCycles += 1
         End If
 
@@ -774,7 +774,7 @@ Public Class NetworkSimulator
                     If stopline.InputData._isGiveway Then
                         For Each link As StoplineBase In stopline.links
                             For Each conflict As Conflict2 In link.GivewayData.Conflicts
-                                If conflict.GivewayLink.StoplineVbmixed.InputData.ControlKind <> SideKind.Mixed Then
+                                If conflict.GivewayLink.StoplineVbmixed.InputData._modelType <> SideKind.Mixed Then
                                     conflict.GivewayLink.StoplineVbmixed.InitializeRun()
                                 End If
 
@@ -859,13 +859,13 @@ Public Class NetworkSimulator
 
                         For Each link As StoplineBase In stopline.links
 
-                            Dim difference As Double = Math.Abs(link._currentState.CurrentValue - link._currentState.PreviousValue)
+                            Dim difference As Double = Math.Abs(link._currentState._inFlow - link._currentState._previousInFlow)
 
                             ' Tests the relative change against the tolerance and bounds the
                             ' absolute change by 0.1 / (tolerance × 100). For tolerance 0.01 that
                             ' bound is 0.1. With a zero previous value, any change gives +Infinity
                             ' and passes, and no change gives NaN and fails.
-                            If difference / link._currentState.PreviousValue > tolerance And difference < 0.1 / (tolerance * 100) Then unsettled = True
+                            If difference / link._currentState._previousInFlow > tolerance And difference < 0.1 / (tolerance * 100) Then unsettled = True
                         Next
 
                         If unsettled AndAlso tracker.PropagateDownstream(stopline) Then resimulate = True
@@ -881,8 +881,8 @@ Public Class NetworkSimulator
 
                                 ' Compares the first cell's occupancy with its previous cycle
                                 ' value to decide whether to propagate upstream.
-                                If Math.Abs(ctm.StoplineCtm.CurrentState.Cells(0).ResultPreviousCycleOccupancy -
-                                            ctm.StoplineCtm.CurrentState.Cells(0).ResultOccupancy) > tolerance Then occupancyChanged _
+                                If Math.Abs(ctm.StoplineCtm.CurrentState.Nodes(0).ResultPreviousCycleOccupancy -
+                                            ctm.StoplineCtm.CurrentState.Nodes(0).ResultOccupancy) > tolerance Then occupancyChanged _
                                     = True
                             Next
                         End If
@@ -962,7 +962,7 @@ Public Class NetworkSimulator
                 For Each stopline As Cpdm.Stoplines.Approach In tracker._activeStoplines
                     For Each link As StoplineBase In stopline.links
 
-                        link._stoplineStates(timestep).EndCycle()
+                        link._stoplineStates(timestep).SavePrevious()
                     Next
                 Next
             Next
@@ -1019,7 +1019,7 @@ Public Class NetworkSimulator
         For Each stopline As PedestrianStopline In pedestrianStoplines
 
             If stopline.PedOpposingTrafficCache IsNot Nothing Then
-                stopline.PedOpposingTrafficCache.Refresh()
+                stopline.PedOpposingTrafficCache.Allocate()
             End If
         Next
 
@@ -1059,7 +1059,7 @@ Public Class NetworkSimulator
         For Each stopline As Cpdm.Stoplines.Approach In stoplineList
 
             If stopline.State IsNot Nothing Then
-                stopline.State.Update()
+                stopline.State.UpdateCapacity()
             End If
         Next
 

@@ -1245,15 +1245,15 @@ Public Class PedestrianCrossingView
         ElseIf NetconDataTransyt.DataFileTransyt(timeSegment) Is Nothing Then
             result = Nothing
         Else
-            Dim approach As NetworkModel.Approach = NetconDataTransyt.DataFileTransyt(timeSegment).InputData.FindApproach(Crossing.XDataNodeItemPedestrianCrossing.Sides(sideNumber - 1).EntryLink)
+            Dim approach As NetworkModel.Approach = NetconDataTransyt.DataFileTransyt(timeSegment).InputData.FindLink(Crossing.XDataNodeItemPedestrianCrossing.Sides(sideNumber - 1).EntryLink)
             ' The network's time-segment and time-step counts must match the animator's before the
             ' step indices below can be used to index the queue arrays. When they differ, no queue
             ' is drawn rather than reading a window from another step layout.
             If approach Is Nothing Then
                 result = Nothing
-            ElseIf approach.Network.NumberOfTimeSegments <> NetconData.DataFile.TimeSegmentManager.NumberOfTimeSegments Then
+            ElseIf approach.Network.TimesegmentCount <> NetconData.DataFile.TimeSegmentManager.NumberOfTimeSegments Then
                 result = Nothing
-            ElseIf approach.Network.NumberOfTimesteps <> NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.NumberOfTimesteps(cycleTime) Then
+            ElseIf approach.Network.TimeSteps <> NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.NumberOfTimesteps(cycleTime) Then
                 result = Nothing
             Else
                 Dim stoplineData As IStopline = NetconDataTransyt.DataFileTransyt(timeSegment).Stoplines(approach.Stopline)
@@ -1289,8 +1289,8 @@ Public Class PedestrianCrossingView
                     ' CTM gives only the queue end occupancy, so the range always starts at 0 and
                     ' the drawn queue equals that occupancy.
                     Dim ctmResults As CtmResult = CType(detailedResults, CtmResult)
-                    Dim currentOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(currentStep).QueueEnd
-                    Dim nextOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(nextStep).QueueEnd
+                    Dim currentOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(currentStep).QueueBack
+                    Dim nextOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(nextStep).QueueBack
                     Dim queueStart As Double = 0
                     Dim queueEnd As Double = currentOccupancy.value
                     If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateAnimation.Value Then

@@ -109,7 +109,7 @@ Partial Public Class ResultWriter
         stopsAndDelaysResults.RandomPlusOversatDelay.Value = flowResults.AverageRandomPlusOversaturatedDelay
         ' Total delay is uniform plus random-and-oversaturated delay, taken from the same two
         ' values stored just above.
-        stopsAndDelaysResults.TotalDelay.Value = PcuDelayRate.Add(flowResults.AverageUniformDelay, flowResults.AverageRandomPlusOversaturatedDelay)
+        stopsAndDelaysResults.TotalDelay.Value = flowResults.AverageUniformDelay + flowResults.AverageRandomPlusOversaturatedDelay
         stopsAndDelaysResults.UnweightedCostOfDelay.Value = flowResults.UnweightedCostOfDelay
         stopsAndDelaysResults.WeightedCostOfDelay.Value = flowResults.WeightedCostOfDelay
         stopsAndDelaysResults.MeanStopsPerPCU.Value = flowResults.MeanStopsPerVeh
@@ -135,14 +135,14 @@ Partial Public Class ResultWriter
         ' Utilised storage is a fraction from the model and is stored as a percentage.
         queueAndBlockingResults.UtilisedStorage.Value = capacityResults.AverageUtilisedStorage * 100.0
 
-        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.fuelConsumptionCruise
-        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.fuelConsumptionDelay
-        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.fuelConsumptionStops
-        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.fuelConsumptionTotal
-        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.fuelEconomyCruise
-        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.fuelEconomyDelay
-        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.fuelEconomyStops
-        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.fuelEconomyTotal
+        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.FuelCruise
+        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.FuelDelay
+        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.FuelStops
+        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.FuelTotal
+        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.FuelEconomyCruise
+        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.FuelEconomyDelay
+        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.FuelEconomyStops
+        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.FuelEconomyTotal
 
         journeyTimeResults.DistanceTravelled.Value = flowResults.DistanceTravelled
         journeyTimeResults.TimeSpent.Value = flowResults.TimeSpent
@@ -257,7 +257,7 @@ Partial Public Class ResultWriter
         stopsAndDelaysResults.MeanDelayPerPCU.Value = flowResults.AverageDelayPerVeh
         stopsAndDelaysResults.UniformDelay.Value = flowResults.AverageUniformDelay
         stopsAndDelaysResults.RandomPlusOversatDelay.Value = flowResults.AverageRandomPlusOversaturatedDelay
-        stopsAndDelaysResults.TotalDelay.Value = PcuDelayRate.Add(flowResults.AverageUniformDelay, flowResults.AverageRandomPlusOversaturatedDelay)
+        stopsAndDelaysResults.TotalDelay.Value = flowResults.AverageUniformDelay + flowResults.AverageRandomPlusOversaturatedDelay
         stopsAndDelaysResults.UnweightedCostOfDelay.Value = flowResults.UnweightedCostOfDelay
         stopsAndDelaysResults.WeightedCostOfDelay.Value = flowResults.WeightedCostOfDelay
         stopsAndDelaysResults.MeanStopsPerPCU.Value = flowResults.MeanStopsPerVeh
@@ -281,14 +281,14 @@ Partial Public Class ResultWriter
         queueAndBlockingResults.EstimatedBlocking.Value = capacityResults.EstimatedBlocking
         queueAndBlockingResults.UtilisedStorage.Value = capacityResults.AverageUtilisedStorage * 100.0
 
-        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.fuelConsumptionCruise
-        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.fuelConsumptionDelay
-        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.fuelConsumptionStops
-        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.fuelConsumptionTotal
-        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.fuelEconomyCruise
-        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.fuelEconomyDelay
-        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.fuelEconomyStops
-        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.fuelEconomyTotal
+        fuelConsumptionResults.FuelConsumptionCruise.Value = flowResults.Fuel.FuelCruise
+        fuelConsumptionResults.FuelConsumptionDelay.Value = flowResults.Fuel.FuelDelay
+        fuelConsumptionResults.FuelConsumptionStops.Value = flowResults.Fuel.FuelStops
+        fuelConsumptionResults.FuelConsumptionTotal.Value = flowResults.Fuel.FuelTotal
+        fuelConsumptionResults.FuelEconomyCruise.Value = flowResults.Fuel.FuelEconomyCruise
+        fuelConsumptionResults.FuelEconomyDelay.Value = flowResults.Fuel.FuelEconomyDelay
+        fuelConsumptionResults.FuelEconomyStops.Value = flowResults.Fuel.FuelEconomyStops
+        fuelConsumptionResults.FuelEconomyTotal.Value = flowResults.Fuel.FuelEconomyTotal
 
         journeyTimeResults.DistanceTravelled.Value = totalDistanceTravelled
         journeyTimeResults.TimeSpent.Value = totalTimeSpent
@@ -381,7 +381,7 @@ Partial Public Class ResultWriter
         DirectCast(stopsAndDelaysResults.RandomPlusOversatDelay, DoubleField).Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetAverageRandomPlusOversaturatedDelay, Shape.Sum)
         ' The total is built from the two aggregated values just stored, so it stays consistent
         ' with them.
-        stopsAndDelaysResults.TotalDelay.Value = PcuDelayRate.Add(stopsAndDelaysResults.UniformDelay.Value, stopsAndDelaysResults.RandomPlusOversatDelay.Value)
+        stopsAndDelaysResults.TotalDelay.Value = stopsAndDelaysResults.UniformDelay.Value + stopsAndDelaysResults.RandomPlusOversatDelay.Value
         stopsAndDelaysResults.UnweightedCostOfDelay.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetUnweightedCostOfDelay, Shape.Sum)
         stopsAndDelaysResults.WeightedCostOfDelay.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetWeightedCostOfDelay, Shape.Sum)
         stopsAndDelaysResults.MeanStopsPerPCU.Value = ResultsAggregator.AggregateResults(laneUsageResults, AddressOf PerformanceMetricAccessors.GetMeanStopsPerVeh, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow)
@@ -464,11 +464,11 @@ Partial Public Class ResultWriter
             ' default source when it has none. Later upstream sources are not looked at, so a lane
             ' is counted under one type only.
             If lu.InputData.UpstreamSources.Count = 0 Then
-                If lu.InputData.DefaultSource.Type = trafficType Then
+                If lu.InputData.DefaultSource._trafficType = trafficType Then
                     resultsForTrafficType.Add(lu)
                 End If
             Else
-                If lu.InputData.UpstreamSources(0).Type = trafficType Then
+                If lu.InputData.UpstreamSources(0)._trafficType = trafficType Then
                     resultsForTrafficType.Add(lu)
                 End If
             End If
@@ -503,7 +503,7 @@ Partial Public Class ResultWriter
         vehicleResults.StopsAndDelays.MeanDelayPerPCU.Value = New AverageDelayPerVeh(ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetAverageDelayPerVeh, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow), Kind.Seconds)
         DirectCast(vehicleResults.StopsAndDelays.UniformDelay, DoubleField).Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetAverageUniformDelay, Shape.Sum)
         DirectCast(vehicleResults.StopsAndDelays.RandomPlusOversatDelay, DoubleField).Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetAverageRandomPlusOversaturatedDelay, Shape.Sum)
-        vehicleResults.StopsAndDelays.TotalDelay.Value = PcuDelayRate.Add(vehicleResults.StopsAndDelays.UniformDelay.Value, vehicleResults.StopsAndDelays.RandomPlusOversatDelay.Value)
+        vehicleResults.StopsAndDelays.TotalDelay.Value = vehicleResults.StopsAndDelays.UniformDelay.Value + vehicleResults.StopsAndDelays.RandomPlusOversatDelay.Value
         vehicleResults.StopsAndDelays.MeanStopsPerPCU.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetMeanStopsPerVeh, Shape.Sum, AddressOf PerformanceMetricAccessors.GetAverageEntryFlow)
         vehicleResults.StopsAndDelays.UniformStops.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetUniformStops, Shape.Sum)
         vehicleResults.StopsAndDelays.RandomStops.Value = ResultsAggregator.AggregateResults(resultsForTrafficType, AddressOf PerformanceMetricAccessors.GetRandomStops, Shape.Sum)
