@@ -206,9 +206,9 @@ Friend Class FlareBuilder
                                 If Not Stopline Is lead Then
                                     ' Each cell density is scaled by cells per kilometre; for
                                     ' example, 4 cells on a 0.2 km link scale by 20.
-                                    aggergatedAnyQueue = Occupancy.Add(aggergatedAnyQueue, Occupancy.Multiply(linkCell.Density, cells.Length / link.Length.kilometre))
+                                    aggergatedAnyQueue = Occupancy.Add(aggergatedAnyQueue, Occupancy.Multiply(linkCell.Occupancy, cells.Length / link.Length.kilometre))
                                 Else
-                                    governingTimeSegmentQueue = Occupancy.Add(governingTimeSegmentQueue, Occupancy.Multiply(linkCell.Density, cells.Length / link.Length.kilometre))
+                                    governingTimeSegmentQueue = Occupancy.Add(governingTimeSegmentQueue, Occupancy.Multiply(linkCell.Occupancy, cells.Length / link.Length.kilometre))
                                 End If
                             Next
                         Next
@@ -233,7 +233,7 @@ Friend Class FlareBuilder
             ' time) × entry flow, which is negative when cruise time exceeds CrIncrement. The
             ' running total is then capped at that stopline's saturation flow × reserve capacity;
             ' for example, (15 − 5) × 0.2 = 2, with a cap of 0.5 × 15 = 7.5.
-            If Not stopline Is lead AndAlso Not stopline.InputData.Side = SideKind.Offside Then
+            If Not stopline Is lead AndAlso Not stopline.InputData.Arrangement = LinkArrangement.Offside Then
                 aggergatedAnyQueue = Occupancy.Add(aggergatedAnyQueue, New Occupancy((CrIncrement - stopline.InputData.AverageCruiseTime.second) * stopline.results.TotalEntryFlow.second))
                 aggergatedAnyQueue = New Occupancy(Math.Min(stopline.results.AverageSaturationFlow.second * practicalReserveCapacity, aggergatedAnyQueue.value))
             End If

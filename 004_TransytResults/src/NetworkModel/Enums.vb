@@ -40,6 +40,7 @@ Namespace NetworkModel
     Public Enum LinkArrangement
         None
         LHSLinks
+        Offside
     End Enum
 
     Public Enum FlowType2

@@ -125,10 +125,10 @@ Friend Class PlotBuilder
             plotList.Add(tdd_visualisation)
             Dim showQueue As Boolean = False
             ' Queue extents are drawn only when the first link is an Approach whose stopline
-            ' enum204_0 differs from Enum204.enum204_0.
+            ' is not a cell transmission (Mixed) one.
             If TypeOf (item.links(0)) Is Approach Then
                 Dim link As Approach = item.links(0)
-                If link.Stopline._modelType <> Enum204.enum204_0 Then
+                If link.Stopline._modelType <> SideKind.Mixed Then
                     showQueue = True
                 Else
                     showQueue = False

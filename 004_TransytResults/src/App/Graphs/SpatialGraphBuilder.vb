@@ -149,13 +149,13 @@ Namespace App.Graphs
 
             SpatialData_data.Add(Spatial_Line)
 
-            ' The queue overlay is drawn only for these two views, and only when enum204_0 of the
-            ' stopline or link is non-zero.
+            ' The queue overlay is drawn only for these two views, and only when the model of the
+            ' stopline or link is not cell transmission (Mixed).
             If EnumValueType = frmGraphSpatial.GEnum0.flow_In_Green Or EnumValueType = frmGraphSpatial.GEnum0.velocity Then
                 Dim showStoplines = False
                 If TypeOf sltin Is Approach Then
-                    If CType(sltin, Approach).Stopline._modelType <> 0 Then showStoplines = True
-                ElseIf TypeOf sltin Is CtmLink AndAlso CType(sltin, CtmLink)._modelType <> 0 Then
+                    If CType(sltin, Approach).Stopline._modelType <> SideKind.Mixed Then showStoplines = True
+                ElseIf TypeOf sltin Is CtmLink AndAlso CType(sltin, CtmLink)._modelType <> SideKind.Mixed Then
                     showStoplines = True
                 End If
 

@@ -467,8 +467,7 @@ Namespace App.Links
         ''' </summary>
         Public ReadOnly Property PracticalReserveCapacity As Double Implements IStoplineDetailedResults.PracticalReserveCapacity
             Get
-                If _degreeOfSaturation <= 0.0 Then Return 999999.0
-                Return (Network.DosThreshold / (_degreeOfSaturation * 100.0) - 1.0) * 100.0
+                Return FlareCalculation.FlareCalculator.GetPracticalReserveCapacity(_averageCapacity, _degreeOfSaturation * 100.0, Network.DosThreshold)
             End Get
         End Property
 

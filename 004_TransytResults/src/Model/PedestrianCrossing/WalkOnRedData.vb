@@ -176,7 +176,7 @@ Namespace Model.PedestrianCrossing
             ' then sums them across links.
             For Each configurationLink As Cpdm.Approaches.GivewayController In pedestrianStopline.links
 
-                queuedPCUs = MeasureModel.Occupancy.Add(queuedPCUs, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink.States(timestep).Backlog, Kind.Seconds), configurationLink.InputData.Network.TimestepDuration))
+                queuedPCUs = MeasureModel.Occupancy.Add(queuedPCUs, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink.States(timestep).Backlog, Kind.Seconds), configurationLink.InputData.Network.TimestepLength))
             Next
 
             ' (queue - queued) × PedsToDepart + queued × waitingPedestrians, divided by the
