@@ -730,7 +730,7 @@ Namespace FlowOverlay
                             ' clicked.
                             Exit Sub
                         End If
-                        DirectCast(NetconDataTransyt.OwnerForm, frmNetcon).method_156(DirectCast(selectedItem, LaneDiagramObject))
+                        DirectCast(NetconDataTransyt.OwnerForm, frmNetcon).SeparateLane(DirectCast(selectedItem, LaneDiagramObject))
                     ElseIf TypeOf selectedItem Is ViewObjectTrafficStream Then
                     End If
                 Else

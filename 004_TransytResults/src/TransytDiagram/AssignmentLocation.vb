@@ -96,6 +96,15 @@ Namespace TransytDiagram
             End Get
         End Property
 
+        ''' <summary>
+        ''' The model item's unique ID; links, connectors and matrices refer to this node by it.
+        ''' </summary>
+        Public ReadOnly Property ID As String
+            Get
+                Return DirectCast(Me.xDataNodeItemAssignmentMatrixLocation, Core.IUniquelyIdentified).UniqueID.Value
+            End Get
+        End Property
+
         Public Overrides ReadOnly Property XDataNodeItem As IModelObject
             Get
                 Return _xLocation

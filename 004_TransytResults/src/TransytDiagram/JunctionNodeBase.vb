@@ -49,6 +49,15 @@ Namespace TransytDiagram
         End Property
 
         ''' <summary>
+        ''' The junction's unique ID, read from its model item.
+        ''' </summary>
+        Public ReadOnly Property ID As String
+            Get
+                Return DirectCast(Me.XDataNodeItem, Core.IUniquelyIdentified).UniqueID.Value
+            End Get
+        End Property
+
+        ''' <summary>
         ''' These return the live lists. Callers see them cleared and refilled on every OnPreRaise
         ''' of the subclasses shown, and any change a caller makes alters the node.
         ''' </summary>

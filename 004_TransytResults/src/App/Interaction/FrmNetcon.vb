@@ -49,7 +49,6 @@ Public Class FrmNetcon
     Friend WithEvents mnuShowKey As ToolStripMenuItem
     Friend WithEvents mnuNorthIndicator As ToolStripMenuItem
     Friend WithEvents mnuFloatingInfo As ToolStripMenuItem
-    Friend WithEvents mnuSeparateLaneHandler As ToolStripMenuItem
     Friend WithEvents mnuAlignNow As ToolStripMenuItem
     Friend WithEvents mnuMaximise As ToolStripMenuItem
     Friend WithEvents mnuHideToolbars As ToolStripMenuItem
@@ -151,11 +150,10 @@ Public Class FrmNetcon
         mnuShowKey = NewItem("mnuShowKey", "Key")
         mnuNorthIndicator = NewItem("mnuNorthIndicator", "North indicator")
         mnuFloatingInfo = NewItem("mnuFloatingInfo", "Floating information")
-        mnuSeparateLaneHandler = NewItem("mnuSeparateLaneHandler", "Separate lanes")
         mnuAlignNow = NewItem("mnuAlignNow", "Align to north")
         mnuMaximise = NewItem("mnuMaximise", "Maximise")
         mnuHideToolbars = NewItem("mnuHideToolbars", "Hide toolbars")
-        mnuView.DropDownItems.AddRange(New ToolStripItem() {mnuShowKey, mnuNorthIndicator, mnuFloatingInfo, mnuSeparateLaneHandler, New ToolStripSeparator, mnuAlignNow, mnuMaximise, mnuHideToolbars})
+        mnuView.DropDownItems.AddRange(New ToolStripItem() {mnuShowKey, mnuNorthIndicator, mnuFloatingInfo, New ToolStripSeparator, mnuAlignNow, mnuMaximise, mnuHideToolbars})
 
         mnuTools = NewDropDown("mnuTools", "Tools")
         mnuPrint = NewItem("mnuPrint", "Print...")
@@ -529,6 +527,58 @@ Public Class FrmNetcon
         End Using
         Return picture
     End Function
+
+    ''' <summary>
+    ''' A picture of the diagram drawn at the given size, independent of the window's size.
+    ''' Used for windows that are never shown, such as the template thumbnail.
+    ''' </summary>
+    Public Function GetImageForCanvas(ByVal canvasSize As Size) As Bitmap
+        Dim width As Integer = Math.Max(canvasSize.Width, 1)
+        Dim height As Integer = Math.Max(canvasSize.Height, 1)
+        Dim picture As New Bitmap(width, height)
+        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(picture)
+            g.Clear(Color.White)
+            Dim renderer As New GdiRenderer(g)
+            Dim exporter As New FeedbackExporter()
+            exporter.Export(renderer, OpenGlControl, width, height)
+            renderer.Flush()
+        End Using
+        Return picture
+    End Function
+
+    ''' <summary>
+    ''' Saves the diagram at imageSize to fileName. fitWholeNetwork first fits the camera to the
+    ''' whole network; otherwise the current camera (for example a saved view) is kept. EMF is
+    ''' drawn into a metafile so it stays a vector picture; every other format is a bitmap.
+    ''' </summary>
+    Public Sub SaveImage(ByVal format As Imaging.ImageFormat, ByVal fileName As String, ByVal imageSize As Size, ByVal fitWholeNetwork As Boolean)
+        If fitWholeNetwork Then
+            _netconData.Camera.FitToViewBounds()
+        End If
+        Dim width As Integer = Math.Max(imageSize.Width, 1)
+        Dim height As Integer = Math.Max(imageSize.Height, 1)
+        If format.Equals(Imaging.ImageFormat.Emf) Then
+            Using reference As System.Drawing.Graphics = CreateGraphics()
+                Dim hdc As IntPtr = reference.GetHdc()
+                Try
+                    Using metafile As New Imaging.Metafile(fileName, hdc, New Rectangle(0, 0, width, height), Imaging.MetafileFrameUnit.Pixel)
+                        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(metafile)
+                            Dim renderer As New GdiRenderer(g)
+                            Dim exporter As New FeedbackExporter()
+                            exporter.Export(renderer, OpenGlControl, width, height)
+                            renderer.Flush()
+                        End Using
+                    End Using
+                Finally
+                    reference.ReleaseHdc(hdc)
+                End Try
+            End Using
+        Else
+            Using picture As Bitmap = GetImageForCanvas(New Size(width, height))
+                picture.Save(fileName, format)
+            End Using
+        End If
+    End Sub
 
     Public Sub ExportDxf(ByVal filename As String)
         Dim writer As New DxfWriter(filename)

@@ -155,7 +155,7 @@ Friend MustInherit Class ConnectionViewBase
                 ' connections the base sits half a width ahead of the midpoint. Otherwise it sits
                 ' 1.5 widths behind, so the tip lands 1.5 widths past the midpoint. For example, a
                 ' width of 2 runs from 3 units before the midpoint to 3 units after it.
-                If (TypeOf Me.AttachedLinkOrTrafficStream Is PedestrianCrossingView) Then
+                If (TypeOf Me.AttachedLinkOrTrafficStream Is TransytDiagram.PedestrianCrossingView) Then
                     bendWidth2 *= 0.75
                     ' this one is a sort of rounded shape
                     tipBase = Vector3D.Add((Vector3D.DivideByInt(Vector3D.Add(endPos, startPos), 2)), (Vector3D.DivideByInt(Vector3D.Scale(along, bendWidth2), 2)))

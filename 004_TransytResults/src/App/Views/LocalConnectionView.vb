@@ -58,7 +58,7 @@ Friend Class LocalConnectionView
     Private _link As DiagramLink
     Private _trafficStream As TrafficstreamDiagramItem
     Private _direction As ConnectionDirection
-    Private _pedestrianCrossing As PedestrianCrossingView
+    Private _pedestrianCrossing As TransytDiagram.PedestrianCrossingView
     Private _crossingSide As String = "?"
     Public Sub New(ByVal viewDataIn As TransytNetconView, ByVal parentIn As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLocalLocation, ByVal diagramObjectIn As TRANSYT.Netcon.DiagramDataNS.DiagramObjectLocalConnnection, ByVal entryOrExit As ConnectionDirection)
 

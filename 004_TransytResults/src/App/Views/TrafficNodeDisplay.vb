@@ -347,7 +347,7 @@ Namespace App.Views
         ''' node ID.
         ''' </summary>
         Private Sub ShowContextMenu(ByVal e As PickInput)
-            Dim netconForm As frmNetcon = CType(NetconData.OwnerForm, frmNetcon)
+            Dim netconForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
             Dim nodeItem As IModelObject = TrafficNode.XDataNodeItem
 
             If RuleRegistry.AddRemoveRules.method_0(NetconData.DataFile, nodeItem) Then

@@ -388,13 +388,13 @@ Namespace TRANSYTNetcon.Netcon
         ''' <summary>
         ''' The store items show only in advanced mode and only when asked for.
         ''' mnuAddToExistingCollection is hidden here, but on the visible path its state is left to
-        ''' method_245.
+        ''' RebuildAddToCollectionMenu.
         ''' </summary>
         Private Sub SetCollectionMenuVisible(ByVal bool_5 As Boolean)
             If (NetconDataTransyt.DataFile.Data.Mode.AdvancedMode.Value And bool_5) Then
                 Me.mnuStoreNewCollection.Visible = True
                 tssStoreCollection.Visible = True
-                Me.method_245()
+                Me.RebuildAddToCollectionMenu()
                 Return
             End If
             Me.mnuStoreNewCollection.Visible = False
@@ -681,6 +681,25 @@ Namespace TRANSYTNetcon.Netcon
 
         Private Sub RefreshMainFormClick(sender As Object, e As EventArgs) Handles cmdAnimation.Click
             AppManagers.MainForm.vmethod_16()
+        End Sub
+
+        ''' <summary>
+        ''' Fills "Add to existing collection" with one item per stored collection, captioned with
+        ''' the collection's ID (the name ApplyCollectionClick looks it up by). The menu shows
+        ''' only when the file holds at least one collection.
+        ''' </summary>
+        Private Sub RebuildAddToCollectionMenu()
+            For Each item As ToolStripItem In Me.mnuAddToExistingCollection.DropDownItems
+                RemoveHandler item.Click, AddressOf ApplyCollectionClick
+            Next
+            Me.mnuAddToExistingCollection.DropDownItems.Clear()
+            Dim collections As TransytResults.NetworkCollections = DataFileTransyt.TransytData.Network.Collections
+            For Each collection As TRANSYTDataModel.TRANSYTData.Collection In collections.Collections
+                Dim item As New ToolStripMenuItem(collection.UniqueID.Value)
+                AddHandler item.Click, AddressOf ApplyCollectionClick
+                Me.mnuAddToExistingCollection.DropDownItems.Add(item)
+            Next
+            Me.mnuAddToExistingCollection.Visible = Me.mnuAddToExistingCollection.DropDownItems.Count > 0
         End Sub
 
         ''' <summary>

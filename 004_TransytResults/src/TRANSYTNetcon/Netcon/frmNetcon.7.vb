@@ -260,11 +260,42 @@ Partial Public Class frmNetcon
     End Sub
 
     ''' <summary>
-    ''' Separates a lane from a streanm
+    ''' Separates the clicked lane from its stream.
     ''' </summary>
     Friend Sub OnLaneMenuOpening(ByVal sender As Object, ByVal e As EventArgs) Handles mnuSeparateLane.Click
         Dim viewItemSelected As LaneDiagramObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
-        mnuSeparateLaneHandler(viewItemSelected)
+        SeparateLane(viewItemSelected)
+    End Sub
+
+    ''' <summary>
+    ''' Moves one lane out of its traffic stream into a new stream of its own. The new stream is a
+    ''' copy of the old one (same arm, signals and connections); the copy keeps only the lane at
+    ''' the separated lane's position and the old stream loses that lane. Streams with a single
+    ''' lane are left alone.
+    ''' </summary>
+    Friend Sub SeparateLane(ByVal laneObject As LaneDiagramObject)
+        If laneObject Is Nothing Then
+            Return
+        End If
+        Dim oldStream As TrafficStream = laneObject.ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream
+        Dim xLane As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
+        Dim oldLanes As New List(Of TrafficStreamLanesLane)(oldStream.Lanes.Lanes)
+        Dim laneIndex As Integer = oldLanes.IndexOf(xLane)
+        If oldLanes.Count < 2 OrElse laneIndex < 0 Then
+            Return
+        End If
+        Dim newStream As TrafficStream = TryCast(InsertElement(oldStream, True), TrafficStream)
+        If newStream Is Nothing Then
+            Return
+        End If
+        Dim newLanes As New List(Of TrafficStreamLanesLane)(newStream.Lanes.Lanes)
+        For index As Integer = newLanes.Count - 1 To 0 Step -1
+            If index <> laneIndex Then
+                DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, newLanes(index), False)
+            End If
+        Next
+        DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, xLane, False)
+        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
     End Sub
 
     Private Sub HideTimingWheel(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHideTimingWheel.Click
