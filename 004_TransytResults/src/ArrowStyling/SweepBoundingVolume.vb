@@ -77,14 +77,14 @@ Namespace ArrowStyling
     End Class
 
     ''' <summary>
-    ''' Bounds, ray hits and box overlap all use p1 to p4 only.
+    ''' Bounds, ray hits and box overlap all use Vertex0 to Vertex3 only; Normal is the face normal used when drawing.
     ''' </summary>
     Public Class BoundingQuad : Inherits BoundingVolume
-        Public p1 As Vector3D
-        Public p2 As Vector3D
-        Public p3 As Vector3D
-        Public p4 As Vector3D
-        Public p5 As Vector3D
+        Public Vertex0 As Vector3D
+        Public Vertex1 As Vector3D
+        Public Vertex2 As Vector3D
+        Public Vertex3 As Vector3D
+        Public Normal As Vector3D
         Public IsEnabled As Boolean = False
         Public IsSelectable As Boolean = False
         Public Source As Colour
@@ -95,42 +95,42 @@ Namespace ArrowStyling
         End Sub
 
         Public Sub New(ByVal v0_in As Vector3D, ByVal v1_in As Vector3D, ByVal v2_in As Vector3D, ByVal v3_in As Vector3D)
-            p1 = v0_in
-            p2 = v1_in
-            p3 = v2_in
-            p4 = v3_in
+            Vertex0 = v0_in
+            Vertex1 = v1_in
+            Vertex2 = v2_in
+            Vertex3 = v3_in
         End Sub
 
         Public Overrides Function GetRayDistance(ByVal ray As Ray) As Double
-            Return IntersectionTests.GetMinimumHitDistance(p1, p2, p3, p4, ray)
+            Return IntersectionTests.GetMinimumHitDistance(Vertex0, Vertex1, Vertex2, Vertex3, ray)
         End Function
 
         Public Overrides ReadOnly Property Max As Vector3D
             Get
-                Return New Vector3D(Math.Max(Math.Max(p1.x, p2.x), Math.Max(p3.x, p4.x)),
-                                    Math.Max(Math.Max(p1.y, p2.y), Math.Max(p3.y, p4.y)),
-                                    Math.Max(Math.Max(p1.z, p2.z), Math.Max(p3.z, p4.z)))
+                Return New Vector3D(Math.Max(Math.Max(Vertex0.x, Vertex1.x), Math.Max(Vertex2.x, Vertex3.x)),
+                                    Math.Max(Math.Max(Vertex0.y, Vertex1.y), Math.Max(Vertex2.y, Vertex3.y)),
+                                    Math.Max(Math.Max(Vertex0.z, Vertex1.z), Math.Max(Vertex2.z, Vertex3.z)))
             End Get
         End Property
 
         Public Overrides ReadOnly Property Min As Vector3D
             Get
-                Return New Vector3D(Math.Min(Math.Min(p1.x, p2.x), Math.Min(p3.x, p4.x)),
-                                    Math.Min(Math.Min(p1.y, p2.y), Math.Min(p3.y, p4.y)),
-                                    Math.Min(Math.Min(p1.z, p2.z), Math.Min(p3.z, p4.z)))
+                Return New Vector3D(Math.Min(Math.Min(Vertex0.x, Vertex1.x), Math.Min(Vertex2.x, Vertex3.x)),
+                                    Math.Min(Math.Min(Vertex0.y, Vertex1.y), Math.Min(Vertex2.y, Vertex3.y)),
+                                    Math.Min(Math.Min(Vertex0.z, Vertex1.z), Math.Min(Vertex2.z, Vertex3.z)))
             End Get
         End Property
 
         ''' <summary>
-        ''' Both triangles share the p1 to p3 diagonal, so the four points must be in order around
+        ''' Both triangles share the Vertex0 to Vertex2 diagonal, so the four points must be in order around
         ''' the edge. A crossed order leaves part of the quad uncovered.
         ''' </summary>
         Public Overrides Function OverlapsBox(ByVal box As BoundingBox) As Boolean
             'A quad is tested as two triangles
-            If IntersectionTests.IntersectsBoxTriangle(box, p1, p2, p3) Then
+            If IntersectionTests.IntersectsBoxTriangle(box, Vertex0, Vertex1, Vertex2) Then
                 Return True
             End If
-            If IntersectionTests.IntersectsBoxTriangle(box, p3, p4, p1) Then
+            If IntersectionTests.IntersectsBoxTriangle(box, Vertex2, Vertex3, Vertex0) Then
                 Return True
             End If
             Return False

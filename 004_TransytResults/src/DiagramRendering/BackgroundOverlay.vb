@@ -96,10 +96,10 @@ Public Class BackgroundOverlay
 
     Protected Overrides Sub UpdateCollisionBounds()
         Dim corners As List(Of Vector3D) = Points
-        _hitQuad.p1 = corners(0)
-        _hitQuad.p2 = corners(1)
-        _hitQuad.p3 = corners(2)
-        _hitQuad.p4 = corners(3)
+        _hitQuad.Vertex0 = corners(0)
+        _hitQuad.Vertex1 = corners(1)
+        _hitQuad.Vertex2 = corners(2)
+        _hitQuad.Vertex3 = corners(3)
         CollisionObject.RecalculateBounds()
     End Sub
 

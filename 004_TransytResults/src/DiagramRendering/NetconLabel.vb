@@ -178,10 +178,10 @@ Public Class NetconLabel
 
     Protected Overrides Sub UpdateCollisionBounds()
 
-        classSelectionItem.p1 = vectorLabelBLCreation
-        classSelectionItem.p2 = vectorLabelBRCreation
-        classSelectionItem.p3 = vectorLabelTRCreation
-        classSelectionItem.p4 = vectorLabelTLCreation
+        classSelectionItem.Vertex0 = vectorLabelBLCreation
+        classSelectionItem.Vertex1 = vectorLabelBRCreation
+        classSelectionItem.Vertex2 = vectorLabelTRCreation
+        classSelectionItem.Vertex3 = vectorLabelTLCreation
 
         CollisionObject.RecalculateBounds()
     End Sub

@@ -165,10 +165,10 @@ Public Class NetconScale
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal quad As BoundingQuad) Handles _scaleLine.SegmentRecalculateCollisionModel
         ' Corners run start+2p, start-2p, end-2p, end+2p, which goes round the perimeter. For
         ' example, segment (0,0)-(10,0) with p=(0,1) gives (0,2), (0,-2), (10,-2), (10,2).
-        quad.p1 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.p2 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.p3 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.p4 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.Vertex0 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.Vertex1 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.Vertex2 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.Vertex3 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
 
         segment.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.class1001_2.Value
         segment.CollisionObject.IsActive = Not segment.CollisionObject.IsDisabled

@@ -29,6 +29,18 @@ Public MustInherit Class WorldOverlay
         For Each labelNode In World.Labels
             _labels.Add(New NetconLabel(netconDataIn, Me, labelNode))
         Next
+        AddHandler worldIn.RebuildAndRecalcEvent, AddressOf OnWorldRecalculated
+    End Sub
+
+    ''' <summary>
+    ''' Every item is drawn from its diagram node on each frame, so a recalculated sheet (after an
+    ''' option change, a reset or a move) only needs a new frame. The repaint is queued rather
+    ''' than drawn at once, because the sheet raises this before its children are recalculated.
+    ''' </summary>
+    Private Sub OnWorldRecalculated()
+        If NetconData.OpenGLView IsNot Nothing AndAlso NetconData.OpenGLView.OpenGLSurface IsNot Nothing Then
+            NetconData.OpenGLView.OpenGLSurface.Invalidate()
+        End If
     End Sub
 
     ''' <summary>
@@ -36,6 +48,9 @@ Public MustInherit Class WorldOverlay
     ''' return Nothing afterwards.
     ''' </summary>
     Protected Overrides Sub ClearReferences()
+        If World IsNot Nothing Then
+            RemoveHandler World.RebuildAndRecalcEvent, AddressOf OnWorldRecalculated
+        End If
         For Each mLabel In Labels
             mLabel.Dispose()
         Next

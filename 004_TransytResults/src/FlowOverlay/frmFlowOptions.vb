@@ -191,7 +191,7 @@ Partial Friend Class frmFlowOptions
         'save values
         Me.NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value = Me.sldOverlayBoxWidth.ValueIn
 
-        Me.netconData_.DiagramDataInternal.World.method_1()
+        Me.netconData_.DiagramDataInternal.World.Recalculate()
 
         ' Achieved (Option3) and lost (Option4) flows with any colour coding other than None
         ' (Option2) need path segment results, so the user is offered to switch them on.

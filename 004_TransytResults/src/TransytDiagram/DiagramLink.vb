@@ -203,20 +203,20 @@ Public Class DiagramLink
 
     ''' <summary>
     ''' Both phase state methods read PhaseIds, which is filled in OnPreRaise. With no controller
-    ''' stream, both return Status.const_3.
+    ''' stream, both return Status.NotRunning.
     ''' </summary>
     Public Function GetStartPhaseState() As Status
         If Me.ControllerStream IsNot Nothing Then
             Return Me.ControllerStream.GetDominantSignalState(Me.PhaseIds)
         End If
-        Return Status.const_3
+        Return Status.NotRunning
     End Function
 
     Public Function GetEndPhaseState() As Status
         If Me.ControllerStream IsNot Nothing Then
             Return Me.ControllerStream.GetRestrictiveSignalState(Me.PhaseIds)
         End If
-        Return Status.const_3
+        Return Status.NotRunning
     End Function
 
     Public ReadOnly Property PhaseIds As List(Of String)

@@ -11,26 +11,26 @@ Friend Class PhaseStateQueries
 
     ''' <summary>
     ''' The order of tests sets the result. Green wins, then the pedestrian blackout, then amber,
-    ''' then red-with-amber for non-pedestrian phases, and otherwise const_0. An unknown phase gives
-    ''' const_4.
+    ''' then red-with-amber for non-pedestrian phases, and otherwise Red. An unknown phase gives
+    ''' Unknown.
     ''' </summary>
     Public Shared Function GetPhaseState(model As SignalControllerModel, phase As String, displayTime As Integer) As Status
 
         If Not model.Phases.ContainsKey(phase) Then
-            Return Status.const_4
+            Return Status.Unknown
         End If
         Dim phaseData As PlanPhase = model.Phases(phase)
 
         For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
             If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.StartTime, gp.EndTime)) Then
-                Return Status.const_1
+                Return Status.Green
             End If
         Next
 
         If phaseData.PhaseType = MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian AndAlso phaseData.BlackoutTime > 0 Then
             For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
                 If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.EndTime, gp.EndTime + phaseData.BlackoutTime)) Then
-                    Return Status.const_2
+                    Return Status.FlashingAmber
                 End If
             Next
         End If
@@ -38,7 +38,7 @@ Friend Class PhaseStateQueries
         If phaseData.Amber > 0 AndAlso phaseData.PhaseType <> MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Then
             For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
                 If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.EndTime, gp.EndTime + phaseData.Amber)) Then
-                    Return Status.const_6
+                    Return Status.Amber
                 End If
             Next
         End If
@@ -46,12 +46,12 @@ Friend Class PhaseStateQueries
         If phaseData.StartingRedWithAmber > 0 AndAlso phaseData.PhaseType <> MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Then
             For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
                 If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.StartTime - phaseData.StartingRedWithAmber, gp.StartTime)) Then
-                    Return Status.const_5
+                    Return Status.GoingFromRedToGreen
                 End If
             Next
         End If
 
-        Return Status.const_0
+        Return Status.Red
 
     End Function
 
@@ -61,27 +61,27 @@ Friend Class PhaseStateQueries
     ''' </summary>
     Public Shared Function GetEffectivePhaseState(model As SignalControllerModel, phase As String, displayTime As Integer) As Status
         If Not model.Phases.ContainsKey(phase) Then
-            Return Status.const_4
+            Return Status.Unknown
         End If
         Dim phaseData As PlanPhase = model.Phases(phase)
 
         For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
             Dim greenState As Tier2 = gp.GetEffectiveGreenState
             If (greenState = Tier2.const_2) Then
-                Return Status.const_1
+                Return Status.Green
             ElseIf (greenState = Tier2.const_1) Then
-                Return Status.const_0
+                Return Status.Red
             End If
             Exit For
         Next
 
         For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
             If (CircularRangeMath.IsBetweenWrapping(displayTime, gp.StartTimeEffective, gp.EndTimeEffective)) Then
-                Return Status.const_1
+                Return Status.Green
             End If
         Next
 
-        Return Status.const_0
+        Return Status.Red
     End Function
 
     ''' <summary>

@@ -86,10 +86,10 @@ Friend MustInherit Class ConnectionViewBase
         Dim down As Vector3D = entryToExit.Cross(New Vector3D(0, 0, 1)).Normalized()
         Dim offset As Double = NetconDataTransyt.GraphicsOptionsTransyt.double_8
 
-        _boundingQuad.p1 = Vector3D.Subtract(Vector3D.Add(entryCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.p2 = Vector3D.Subtract((Vector3D.Subtract(entryCentre, Vector3D.Scale(down, offset))), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.p3 = Vector3D.Add(Vector3D.Subtract(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
-        _boundingQuad.p4 = Vector3D.Add(Vector3D.Add(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
+        _boundingQuad.Vertex0 = Vector3D.Subtract(Vector3D.Add(entryCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
+        _boundingQuad.Vertex1 = Vector3D.Subtract((Vector3D.Subtract(entryCentre, Vector3D.Scale(down, offset))), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
+        _boundingQuad.Vertex2 = Vector3D.Add(Vector3D.Subtract(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
+        _boundingQuad.Vertex3 = Vector3D.Add(Vector3D.Add(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
         CollisionObject.RecalculateBounds()
     End Sub
 

@@ -274,10 +274,10 @@ Partial Public Class LaneDiagramObject
     ''' </summary>
     Private Sub Line_SegmentRecalculateCollisionModel(FrameworkModelMapping As NetconLineSegment, segment As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
         Dim pnt As Vector3D() = GetSegmentCorners(FrameworkModelMapping, ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 0), ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 1))
-        segment.p1 = pnt(0)
-        segment.p2 = pnt(1)
-        segment.p3 = pnt(2)
-        segment.p4 = pnt(3)
+        segment.Vertex0 = pnt(0)
+        segment.Vertex1 = pnt(1)
+        segment.Vertex2 = pnt(2)
+        segment.Vertex3 = pnt(3)
     End Sub
 
     Private Sub Line_SegmentRender2D(FrameworkModelMapping As NetconLineSegment) Handles _line.SegmentRender2D

@@ -129,10 +129,10 @@ Public Class PedestrianCrossingConnector2
         ' The pick quad extends four line separations to each side, wider than the drawn strip's
         ' half separation. For example, a separation of 0.5 gives a band 4 units wide around a
         ' 0.5-wide strip.
-        _boundingQuad.p1 = Vector3D.Subtract([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.p2 = Vector3D.Add([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.p3 = Vector3D.Add(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.p4 = Vector3D.Subtract(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.Vertex0 = Vector3D.Subtract([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.Vertex1 = Vector3D.Add([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.Vertex2 = Vector3D.Add(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.Vertex3 = Vector3D.Subtract(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
 
         CollisionObject.RecalculateBounds()
     End Sub
@@ -431,9 +431,9 @@ Public Class PedestrianCrossingConnector2
     ''' </summary>
     Protected Function GetStateColour(state As Status) As Colour
         Select Case state
-            Case Status.const_0
+            Case Status.Red
                 Return Nothing
-            Case Status.const_1
+            Case Status.Green
                 Return GlobalSettings.DefaultColorOne
         End Select
         Return Nothing

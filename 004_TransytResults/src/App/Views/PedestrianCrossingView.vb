@@ -746,10 +746,10 @@ Public Class PedestrianCrossingView
 
         ' The pick rectangle runs the segment's length, and its half width is taken from
         ' LowQueueThreshold.
-        rect.p2 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.p3 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.p4 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Corner4 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.Vertex1 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.Vertex2 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.Vertex3 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.Vertex0 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
     End Sub
 
     Private Sub _line_SegmentRender2D(seg As NetconLineSegment) Handles _line.SegmentRender2D

@@ -99,10 +99,10 @@ Public MustInherit Class PriorityElementView
                 CollisionObject.AddShape(quad)
             End If
             Dim corners As List(Of Vector3D) = MarkingCorners(ending)
-            _markings(index).p1 = corners(0)
-            _markings(index).p2 = corners(1)
-            _markings(index).p3 = corners(2)
-            _markings(index).p4 = corners(3)
+            _markings(index).Vertex0 = corners(0)
+            _markings(index).Vertex1 = corners(1)
+            _markings(index).Vertex2 = corners(2)
+            _markings(index).Vertex3 = corners(3)
             index += 1
         Next
         CollisionObject.RecalculateBounds()

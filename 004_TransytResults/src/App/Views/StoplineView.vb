@@ -428,10 +428,10 @@ Namespace App.Views
             ' Corners 0, 2, 3 and 5 are the outermost box points, so the pick quad covers the
             ' whole stopline plus the half-thickness margin. Run this after RecalculateGeometry,
             ' or it uses stale points.
-            _boundingQuad.p1 = _boxPoint0
-            _boundingQuad.p2 = _boxPoint2
-            _boundingQuad.p3 = _boxPoint3
-            _boundingQuad.p4 = _boxPoint5
+            _boundingQuad.Vertex0 = _boxPoint0
+            _boundingQuad.Vertex1 = _boxPoint2
+            _boundingQuad.Vertex2 = _boxPoint3
+            _boundingQuad.Vertex3 = _boxPoint5
             CollisionObject.RecalculateBounds()
         End Sub
 

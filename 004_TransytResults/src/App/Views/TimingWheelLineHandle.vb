@@ -74,10 +74,10 @@ Friend Class TimingWheelLineHandle
         Dim normal As Framework.GenericClasses.Geometry.Vector3D = (Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.TimingWheelLine.Position, Me.innerPoint).Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1)))
         Dim halfWidth = 0.1
 
-        hitQuad.p1 = Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.p2 = Framework.GenericClasses.Geometry.Vector3D.Add(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.p3 = Framework.GenericClasses.Geometry.Vector3D.Add(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.p4 = Framework.GenericClasses.Geometry.Vector3D.Subtract(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.Vertex0 = Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.Vertex1 = Framework.GenericClasses.Geometry.Vector3D.Add(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.Vertex2 = Framework.GenericClasses.Geometry.Vector3D.Add(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.Vertex3 = Framework.GenericClasses.Geometry.Vector3D.Subtract(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
         CollisionObject.RecalculateBounds()
     End Sub
     Public Overrides Sub OnDrag(ByVal startInput As ArrowStyling.PickInput, ByVal currentInput As ArrowStyling.PickInput)

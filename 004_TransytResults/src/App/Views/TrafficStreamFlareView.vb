@@ -68,10 +68,10 @@ Public Class TrafficStreamFlareView
         _netconDataTransyt = netconDataIn
         ' The box is a 2 by 2 square about the origin until UpdateCornerPositions places it beside
         ' the stream.
-        _boundingQuad.p1 = New Vector3D(-1, -1, 0)
-        _boundingQuad.p2 = New Vector3D(-1, 1, 0)
-        _boundingQuad.p3 = New Vector3D(1, 1, 0)
-        _boundingQuad.p4 = New Vector3D(1, -1, 0)
+        _boundingQuad.Vertex0 = New Vector3D(-1, -1, 0)
+        _boundingQuad.Vertex1 = New Vector3D(-1, 1, 0)
+        _boundingQuad.Vertex2 = New Vector3D(1, 1, 0)
+        _boundingQuad.Vertex3 = New Vector3D(1, -1, 0)
 
         CollisionObject.AddShape(_boundingQuad)
     End Sub
@@ -110,10 +110,10 @@ Public Class TrafficStreamFlareView
         ' half-thickness of 2, so flare 1 spans 0 to 2 from the origin and flare 3 spans 4 to 6.
         Dim flareIndex As Integer = Me.QuickFlare.xDataFlare.Index.Value - 1
 
-        Me._boundingQuad.p1 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
-        Me._boundingQuad.p2 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
-        Me._boundingQuad.p3 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
-        Me._boundingQuad.p4 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
+        Me._boundingQuad.Vertex0 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
+        Me._boundingQuad.Vertex1 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
+        Me._boundingQuad.Vertex2 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
+        Me._boundingQuad.Vertex3 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
 
     End Sub
 
@@ -130,12 +130,12 @@ Public Class TrafficStreamFlareView
         fillColour.ApplyGlColor()
         ' The fill, the outline and the selection outline all use corner order 0, 3, 2, 1, so the
         ' three shapes trace the same path.
-        GeometryRenderer.DrawQuad(Me._boundingQuad.p1, Me._boundingQuad.p4, _boundingQuad.p3, _boundingQuad.p2)
+        GeometryRenderer.DrawQuad(Me._boundingQuad.Vertex0, Me._boundingQuad.Vertex3, _boundingQuad.Vertex2, _boundingQuad.Vertex1)
 
         ' The outline is drawn after the fill so that it stays visible on top of it.
         Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value.ApplyGlColor()
 
-        GeometryRenderer.DrawLineLoop(Me._boundingQuad.p1, _boundingQuad.p4, _boundingQuad.p3, _boundingQuad.p2)
+        GeometryRenderer.DrawLineLoop(Me._boundingQuad.Vertex0, _boundingQuad.Vertex3, _boundingQuad.Vertex2, _boundingQuad.Vertex1)
 
 
     End Sub
@@ -149,7 +149,7 @@ Public Class TrafficStreamFlareView
         If Me.HasState(0, Nothing) Then
             ' The selection outline is drawn in the overlay pass as a thick polyline, separate
             ' from the display-list outline.
-            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {Me._boundingQuad.p1, Me._boundingQuad.p4, Me._boundingQuad.p3, Me._boundingQuad.p2}, Me.SelectionColour, 5.0, Me.NetconData.Camera)
+            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {Me._boundingQuad.Vertex0, Me._boundingQuad.Vertex3, Me._boundingQuad.Vertex2, Me._boundingQuad.Vertex1}, Me.SelectionColour, 5.0, Me.NetconData.Camera)
         End If
 
 

@@ -339,7 +339,7 @@ Public Class ExplodeViewHandler
             ' Applied on every move while dragging, so the diagram updates live rather than only
             ' on drop.
             GeometryScaler.ScaleWorldPositions(Me.NetconDataTransyt.DiagramDataTransyt, sliderval, setintensities)
-            Me.NetconData.DiagramDataInternal.World.method_0()
+            Me.NetconData.DiagramDataInternal.World.Rebuild()
         End If
     End Sub
 

@@ -320,7 +320,7 @@ Partial Public Class frmNetcon
         DirectCast(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value = mnuShowTimingWheel.Checked
 
         ' The timing wheel is a display setting, so redrawing the world is enough.
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
 

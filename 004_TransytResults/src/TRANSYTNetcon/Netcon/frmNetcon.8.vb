@@ -222,7 +222,7 @@ Partial Public Class frmNetcon
     End Function
 
     Private Sub RedrawWorld()
-        NetconDataTransyt.ViewWorld.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorld.World.Recalculate()
 
     End Sub
 
@@ -441,31 +441,31 @@ Partial Public Class frmNetcon
         ' matching graphics option, then request a redraw. The sender must be a ToolStripMenuItem,
         ' or the cast throws.
         NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 
     Private Sub OnStoplineSignalStatesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdStoplineSignalStates.Click
         NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 
     Private Sub OnPhaseSignalStatesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPhaseSignalStates.Click
         NetconDataTransyt.GraphicsOptionsTransyt.PhaseSignals.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 
     Private Sub OnConnectorSignalStatesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdConnectorSignalStates.Click
         NetconDataTransyt.GraphicsOptionsTransyt.ConnectorSignals.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 
     Private Sub OnControllerSignalStatesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdControllerSignalStates.Click
         NetconDataTransyt.GraphicsOptionsTransyt.NodeCurrentStages.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 
@@ -530,24 +530,24 @@ Partial Public Class frmNetcon
 
     Private Sub OnTrafficConesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdTrafficCones.Click
         NetconDataTransyt.GraphicsOptionsTransyt.NodeTrafficCones.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 
     Private Sub OnSignalConesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSignalsCones.Click
         NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsCones.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     Private Sub OnSignalBoxesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSignalsBoxes.Click
         NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsBoxes.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 
     Private Sub OnFlowConesClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdFlowCones.Click
         NetconDataTransyt.GraphicsOptionsTransyt.ConnectorFlowCones.Value = CType(sender, ToolStripMenuItem).Checked
-        NetconDataTransyt.ViewWorldTransyt.World.UpdateNeeded()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
 
     End Sub
 

@@ -66,7 +66,7 @@ Partial Public Class frmNetcon
 
         NetconDataTransyt.GraphicsOptionsTransyt.LinkLengthLabels.Value = Not wasShown
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -82,7 +82,7 @@ Partial Public Class frmNetcon
         ' becomes the option, and menu check states are not refreshed here.
         NetconDataTransyt.GraphicsOptionsTransyt.LinkMmq2D.Value = CType(sender, ToolStripMenuItem).Checked
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     Private Sub ResetToDefaultView(ByVal sender As Object, ByVal e As EventArgs) Handles cmdNoQueuesEtc.Click
@@ -111,20 +111,20 @@ Partial Public Class frmNetcon
         ' and both are done once more below.
         OnViewModeTwelveSelected(Nothing, Nothing)
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Private Sub SetFlagThirteenFromMenu(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCTMCellFlowArrows.Click
         NetconDataTransyt.GraphicsOptionsTransyt.CtmFlowArrows.Value = CType(sender, ToolStripMenuItem).Checked
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     Private Sub SetFlagFourteenFromMenu(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCTMSources.Click
         NetconDataTransyt.GraphicsOptionsTransyt.CtmSources.Value = CType(sender, ToolStripMenuItem).Checked
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     Private Sub ToggleStateThreeFour(ByVal sender As Object, ByVal e As EventArgs) Handles mnuTRAFFIC.Click
@@ -136,7 +136,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value = LinkDisplayOption.LinkDisplayMode.Traffic
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -147,7 +147,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value = LinkDisplayOption.LinkDisplayMode.Queues
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -158,7 +158,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value = LinkDisplayOption.LinkDisplayMode.Flow
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -169,7 +169,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value = LinkDisplayOption.LinkDisplayMode.Occupancy
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -182,7 +182,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value = LinkDisplayOption.LinkDisplayMode.Traffic
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -193,7 +193,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value = LinkDisplayOption.LinkDisplayMode.Flow
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -204,7 +204,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value = LinkDisplayOption.LinkDisplayMode.Occupancy
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -215,33 +215,33 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value = LinkDisplayOption.LinkDisplayMode.Queues
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Private Sub SetSecondStateFour(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDisableCellBlades.Click
         NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value = LinkDisplayOption.LinkDisplayMode.None
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Private Sub ApplyShow3DModelsOption(ByVal sender As Object, ByVal e As EventArgs) Handles mnuShow3DModelsAppliesIn2DModeAsWell.Click
         NetconDataTransyt.GraphicsOptionsTransyt.Show3DModels.Value = Me.mnuShow3DModelsAppliesIn2DModeAsWell.Checked
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     Private Sub ToggleConnectorsOption(ByVal sender As Object, ByVal e As EventArgs) Handles cmdToggleConnectors.Click
         NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value = Me.cmdToggleConnectors.Checked
 
-        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Redraw()
+        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Recalculate()
     End Sub
 
     Private Sub ToggleBendsOption(ByVal sender As Object, ByVal e As EventArgs) Handles cmdToggleBends.Click
         NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = Me.cmdToggleBends.Checked
 
-        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Redraw()
+        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Recalculate()
     End Sub
 
     Private Sub ToggleConnectorViewOption(ByVal sender As Object, ByVal e As EventArgs) Handles cmdToggleConnectorView.Click
@@ -269,26 +269,26 @@ Partial Public Class frmNetcon
             End If
         Next
 
-        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Redraw()
+        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Recalculate()
         NetconDataTransyt.DiagramDataTransyt.RefreshAll(True, Me)
     End Sub
 
     Private Sub ToggleConnectorBendsOption(ByVal sender As Object, ByVal e As EventArgs) Handles cmdToggleConnectorBends.Click
         NetconDataTransyt.GraphicsOptionsTransyt.ConnectorBendHandles.Value = Me.cmdToggleConnectorBends.Checked
 
-        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Redraw()
+        NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Recalculate()
     End Sub
 
     Private Sub ToggleStopLineOption(ByVal sender As Object, ByVal e As EventArgs) Handles cmdToggleStopLine.Click
         NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value = Me.cmdToggleStopLine.Checked
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     Private Sub ToggleScaleOption(ByVal sender As Object, ByVal e As EventArgs) Handles cmdScale.Click
         NetconDataTransyt.GraphicsOptionsTransyt.ScaleSetting.Value = Me.cmdScale.Checked
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     Protected Overrides Sub ApplyMinimalMode()
@@ -311,7 +311,7 @@ Partial Public Class frmNetcon
             NetconDataTransyt.GraphicsOptionsTransyt.ShowLinks = True
         End If
 
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
     ''' <summary>
@@ -379,56 +379,56 @@ Partial Public Class frmNetcon
 
         UpdateFlowSourceLink()
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Protected Overrides Sub OnSecondaryViewSelected(ByVal sender As Object, ByVal e As EventArgs)
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.FlowConsistency
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Protected Overrides Sub OnViewModeTwelveSelected(ByVal sender As Object, ByVal e As EventArgs)
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.None
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Protected Overrides Sub OnViewModeZeroSelected(ByVal sender As Object, ByVal e As EventArgs)
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Protected Sub OnViewModeThreeSelected(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOverlayTrafficModelBoxes.Click
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.TrafficModel
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Protected Sub OnViewModeNineSelected(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOverlayUtilisedStorage.Click
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.UtilisedStorage
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Protected Sub OnViewModeFourSelected(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOverlayDOS.Click
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.Dos
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Private Sub OnViewModeFiveSelected(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOverlayPRC.Click
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.Prc
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -437,7 +437,7 @@ Partial Public Class frmNetcon
 
         UpdateFlowSourceLink()
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -446,7 +446,7 @@ Partial Public Class frmNetcon
 
         UpdateFlowSourceLink()
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
@@ -455,21 +455,21 @@ Partial Public Class frmNetcon
 
         UpdateFlowSourceLink()
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Private Sub OnViewModeTenSelected(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOverlayOptimisationLevel.Click
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.OptimisationLevel
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 
     Private Sub OnViewModeElevenSelected(ByVal sender As Object, ByVal e As EventArgs) Handles cmdOverlayLevelOfService.Click
         NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.LevelOfService
 
-        NetconDataTransyt.DiagramDataInternal.World.Redraw()
+        NetconDataTransyt.DiagramDataInternal.World.Recalculate()
         RefreshCheckedStates()
     End Sub
 

@@ -55,10 +55,10 @@ Partial Public Class frmNetconOptions
     End With
 
     ' Refresh World:
-    NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Reset()
+    NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Recalculate()
     ' Both the Transyt view world and the diagram's own world are reset so the drawing is rebuilt
     ' with the new colour.
-    _diagramData.DiagramDataInternal.World.Reset()
+    _diagramData.DiagramDataInternal.World.Recalculate()
   End Sub
 
   ''' <summary>
@@ -138,7 +138,7 @@ Partial Public Class frmNetconOptions
     End With
 
     ' Refresh World:
-    _diagramData.DiagramDataInternal.World.Reset()
+    _diagramData.DiagramDataInternal.World.Recalculate()
     ' Templates are reset as well as the world, since sizes and text settings feed the drawing
     ' templates.
     _diagramData.Templates.Reset()
@@ -232,8 +232,8 @@ Partial Public Class frmNetconOptions
         End Select
 
         ' Refresh World:
-        NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Reset()
-        _diagramData.DiagramDataInternal.World.Reset()
+        NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Recalculate()
+        _diagramData.DiagramDataInternal.World.Recalculate()
         _diagramData.Templates.Reset()
       End With
 
@@ -416,9 +416,9 @@ Partial Public Class frmNetconOptions
     End With
 
     ' Update world data / templates:
-    NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Reset()
+    NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Recalculate()
     _diagramData.Templates.Reset()
-    _diagramData.DiagramDataInternal.World.Reset()
+    _diagramData.DiagramDataInternal.World.Recalculate()
 
     ' The controls are refreshed last, after the settings are restored, so they show the restored
     ' values rather than the old ones.

@@ -34,7 +34,7 @@ Partial Public Class frmNetconOptions
         ' Applies the restored values to the templates and the world before the controls are
         ' refreshed.
         _diagramData.Templates.method_0()
-        _diagramData.DiagramDataInternal.World.method_1()
+        _diagramData.DiagramDataInternal.World.Recalculate()
         PopulateControls()
     End Sub
 
@@ -53,7 +53,7 @@ Partial Public Class frmNetconOptions
         ReloadNumericOption(graphics.QuantityScalingBaseSize3D)
         ReloadDefaultValue(graphics.QuantityBarColour3D)
         _diagramData.Templates.method_0()
-        _diagramData.DiagramDataInternal.World.method_1()
+        _diagramData.DiagramDataInternal.World.Recalculate()
         PopulateControls()
     End Sub
 
@@ -68,7 +68,7 @@ Partial Public Class frmNetconOptions
         ReloadNumericOption(graphics.LocationConnectorWidth)
         ReloadNumericOption(graphics.LocationConnectorArrowSize)
         _diagramData.Templates.method_0()
-        _diagramData.DiagramDataInternal.World.method_1()
+        _diagramData.DiagramDataInternal.World.Recalculate()
         PopulateControls()
     End Sub
 

@@ -578,7 +578,7 @@ Public Class ViewGL
             _netconData.GraphicsOptions.ManualSpeedRender = True
             FontNormal.LowQuality = True
             FontBold.LowQuality = True
-            _netconData.ViewWorld.World.RecalculeNormalAndAffineTexture()
+            _netconData.ViewWorld.World.Recalculate()
         End If
 
         For Each arc As InteractionBase In _netconData.GetRenderSpecial
@@ -592,7 +592,7 @@ Public Class ViewGL
         _netconData.GraphicsOptions.ManualSpeedRender = False
 
         If _netconData.GraphicsOptions.SpeedRender Then
-            _netconData.ViewWorld.World.RecalculeNormalAndAffineTexture()
+            _netconData.ViewWorld.World.Recalculate()
             FontNormal.LowQuality = False
             FontBold.LowQuality = False
         End If

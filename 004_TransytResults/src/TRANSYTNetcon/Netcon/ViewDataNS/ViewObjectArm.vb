@@ -217,10 +217,10 @@ Public Class ViewObjectArm
     ''' </summary>
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal bounds As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
         Dim offset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, HalfWidth * 2)
-        bounds.p1 = segment.VertexStart
-        bounds.p2 = segment.VertexEnd
-        bounds.p3 = Vector3D.Add(segment.VertexEnd, offset)
-        bounds.p4 = Vector3D.Add(segment.VertexStart, offset)
+        bounds.Vertex0 = segment.VertexStart
+        bounds.Vertex1 = segment.VertexEnd
+        bounds.Vertex2 = Vector3D.Add(segment.VertexEnd, offset)
+        bounds.Vertex3 = Vector3D.Add(segment.VertexStart, offset)
     End Sub
 
     Private Sub RecalculateBendCollision(ByVal bend As NetconBend, ByVal bounds As BoundingCircle) Handles _line.BendRecalculateCollisionModel

@@ -966,10 +966,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' that wide.
             Dim boundsOffset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, arrowHalfWidth)
 
-            bounds.PointA = Vector3D.Subtract(segment.VertexEnd, boundsOffset)
-            bounds.PointB = Vector3D.Add(segment.VertexEnd, boundsOffset)
-            bounds.PointC = Vector3D.Add(segment.VertexStart, boundsOffset)
-            bounds.PointD = Vector3D.Subtract(segment.VertexStart, boundsOffset)
+            bounds.Vertex0 = Vector3D.Subtract(segment.VertexEnd, boundsOffset)
+            bounds.Vertex1 = Vector3D.Add(segment.VertexEnd, boundsOffset)
+            bounds.Vertex2 = Vector3D.Add(segment.VertexStart, boundsOffset)
+            bounds.Vertex3 = Vector3D.Subtract(segment.VertexStart, boundsOffset)
         End Sub
 
         ''' <summary>

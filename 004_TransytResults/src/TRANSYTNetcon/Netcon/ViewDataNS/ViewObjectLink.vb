@@ -374,10 +374,10 @@ Public Class ViewObjectLink
 
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal bounds As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
         Dim offset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, HalfWidth * 1.5)
-        bounds.p1 = Vector3D.Subtract(segment.VertexStart, offset)
-        bounds.p2 = Vector3D.Subtract(segment.VertexEnd, offset)
-        bounds.p3 = Vector3D.Add(segment.VertexEnd, offset)
-        bounds.p4 = Vector3D.Add(segment.VertexStart, offset)
+        bounds.Vertex0 = Vector3D.Subtract(segment.VertexStart, offset)
+        bounds.Vertex1 = Vector3D.Subtract(segment.VertexEnd, offset)
+        bounds.Vertex2 = Vector3D.Add(segment.VertexEnd, offset)
+        bounds.Vertex3 = Vector3D.Add(segment.VertexStart, offset)
     End Sub
 
     Private Sub RecalculateBendCollision(ByVal bend As NetconBend, ByVal bounds As BoundingCircle) Handles _line.BendRecalculateCollisionModel

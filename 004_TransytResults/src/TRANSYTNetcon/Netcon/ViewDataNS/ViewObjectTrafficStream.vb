@@ -292,10 +292,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' updated first for it to be current.
         ''' </summary>
         Protected Overrides Sub UpdateCollisionBounds()
-            cachedCollisionObject.p1 = stoplineCorner1
-            cachedCollisionObject.p2 = stoplineCorner2
-            cachedCollisionObject.p3 = stoplineCorner3
-            cachedCollisionObject.p4 = stoplineCorner4
+            cachedCollisionObject.Vertex0 = stoplineCorner1
+            cachedCollisionObject.Vertex1 = stoplineCorner2
+            cachedCollisionObject.Vertex2 = stoplineCorner3
+            cachedCollisionObject.Vertex3 = stoplineCorner4
             CollisionObject.RecalculateBounds()
 
             ' The box spans only the first segment's start and the last segment's end. Bends in
@@ -777,10 +777,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim offset As Double = Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQueueThreshold
             Dim CP1 As Vector3D = Vector3D.Subtract(sender.VertexEnd, Vector3D.Scale(sender.VectorPerpendicular, offset))
 
-            p1.p1 = CP1
-            p1.p2 = CP1
-            p1.p3 = CP1
-            p1.p4 = CP1
+            p1.Vertex0 = CP1
+            p1.Vertex1 = CP1
+            p1.Vertex2 = CP1
+            p1.Vertex3 = CP1
         End Sub
 
         Private Sub Line_SegmentRender2D(sender As NetconSegment) Handles _line.SegmentRender2D
