@@ -92,7 +92,7 @@ Public Class CompassControlPoint
         CollisionObject.RecalculateBounds()
 
         ' As with the indicator, a hidden compass cannot be picked.
-        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ShowCompass.Value
+        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.CompassSetting.Value
         CollisionObject.IsActive = Not CollisionObject.IsDisabled
 
     End Sub
@@ -105,7 +105,7 @@ Public Class CompassControlPoint
 
     Protected Overrides Sub Draw()
 
-        If NetconData.GraphicsOptions.ShowCompass.Value = True Then
+        If NetconData.GraphicsOptions.CompassSetting.Value = True Then
             NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value.ApplyGlColorWithAlpha(1)
 
             ' Red replaces the foreground colour only while the point is highlighted.

@@ -110,7 +110,7 @@ Namespace DiagramRendering
             End If
 
             If TypeOf (NetconData.Camera) Is FlythroughCamera Then
-                If NetconData.GraphicsOptions.ShowGrid.Value = True Then
+                If NetconData.GraphicsOptions.GridSetting.Value = True Then
                     Dim lineCountX As Integer = CInt((_maxExtent.x - _minExtent.x) / _spacing)
                     Dim lineCountY As Integer = CInt((_maxExtent.y - _minExtent.y) / _spacing)
                     Dim minXmult10 As Integer = CInt(lineCountX - _maxExtent.x / _spacing)
@@ -120,8 +120,8 @@ Namespace DiagramRendering
 
                     OpenGL.GL.GLBegin(OpenGL.GL.gl_LINES)
 
-                    Dim foreground As Colour = NetconData.GraphicsOptions.ColourOptions.ForegroundColour.Value
-                    Dim background As Colour = NetconData.GraphicsOptions.ColourOptions.BackgroundColour.Value
+                    Dim foreground As Colour = NetconData.GraphicsOptions.ViewerSettings.ForegroundColour.Value
+                    Dim background As Colour = NetconData.GraphicsOptions.ViewerSettings.BackgroundColour.Value
                     Dim darkGrid As New Colour(ColorPalette.Blend(foreground.GetColor, background.GetColor, 0.5))
                     Dim lightGrid As New Colour(ColorPalette.Blend(foreground.GetColor, background.GetColor, 0.8))
 

@@ -140,9 +140,9 @@ Public Class NetconScale
     End Sub
     'methods **** collision model
     Protected Overrides Sub UpdateCollisionBounds()
-        ' bool_0 and bool_1 always hold opposite values taken from class1001_2. That same option
+        ' IsDisabled and IsActive always hold opposite values taken from ScaleSetting. That same option
         ' gates every draw handler below, so hit-testing follows whether the bar is shown.
-        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.class1001_2.Value
+        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ScaleSetting.Value
         CollisionObject.IsActive = Not CollisionObject.IsDisabled
         CollisionObject.RecalculateBounds()
 
@@ -159,7 +159,7 @@ Public Class NetconScale
         ' The pick circle's radius is twice double_2.
         circle.Radius = NetconData.GraphicsOptions.double_2 * 2
 
-        bend.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.class1001_2.Value
+        bend.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ScaleSetting.Value
         bend.CollisionObject.IsActive = Not bend.CollisionObject.IsDisabled
     End Sub
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal quad As BoundingQuad) Handles _scaleLine.SegmentRecalculateCollisionModel
@@ -170,12 +170,12 @@ Public Class NetconScale
         quad.Vertex2 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
         quad.Vertex3 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
 
-        segment.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.class1001_2.Value
+        segment.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ScaleSetting.Value
         segment.CollisionObject.IsActive = Not segment.CollisionObject.IsDisabled
     End Sub
     'methods **** display
     Private Sub RenderBend2D(ByVal bend As NetconBend) Handles _scaleLine.BendRender2D
-        If NetconData.GraphicsOptions.class1001_2.Value Then
+        If NetconData.GraphicsOptions.ScaleSetting.Value Then
             NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value.ApplyGlColorWithAlpha(1)
             Dim startDistance As Double = 0 / Me.Scale.Scale
             ' The label shows graphical length / scale, converted by vmethod_3 into the unit named
@@ -224,7 +224,7 @@ Public Class NetconScale
     End Sub
     Private Sub RenderSegment2D(ByVal segment As NetconLineSegment) Handles _scaleLine.SegmentRender2D
         Dim useBlack As Boolean = False
-        If NetconData.GraphicsOptions.class1001_2.Value Then
+        If NetconData.GraphicsOptions.ScaleSetting.Value Then
             Dim outerStart As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorDirection, 1)), Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
             Dim innerStart As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorDirection, 1)), Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 3))
             Dim innerEnd As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorDirection, 1)), Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 3))
@@ -245,7 +245,7 @@ Public Class NetconScale
         End If
     End Sub
     Private Sub RenderSegmentOverlay2D(ByVal segment As NetconLineSegment) Handles _scaleLine.SegmentRenderOverlay2D
-        If NetconData.GraphicsOptions.class1001_2.Value Then
+        If NetconData.GraphicsOptions.ScaleSetting.Value Then
             If segment.HoveringFlag Then
                 ' The thick selection-coloured segment is drawn first, and the tick is redrawn on
                 ' top so the bar stays visible while hovered.
@@ -255,7 +255,7 @@ Public Class NetconScale
         End If
     End Sub
     Private Sub RenderBendOverlay2D(ByVal bend As NetconBend) Handles _scaleLine.BendRenderOverlay2D
-        If NetconData.GraphicsOptions.class1001_2.Value Then
+        If NetconData.GraphicsOptions.ScaleSetting.Value Then
             ' Same segment choice and tick geometry as RenderBend2D, so the hover highlight lies
             ' over the drawn tick.
             Dim segment As NetconLineSegment = bend.StartSegment

@@ -177,7 +177,7 @@ Public Class NorthIndicator
 
         ' Hiding the compass also disables picking, so a hidden indicator cannot be selected or
         ' dragged.
-        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ShowCompass.Value
+        CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.CompassSetting.Value
         CollisionObject.IsActive = Not CollisionObject.IsDisabled
 
     End Sub
@@ -221,7 +221,7 @@ Public Class NorthIndicator
         ' ShowCompass.
         _compassPoint.Render()
 
-        If NetconData.GraphicsOptions.ShowCompass.Value = True Then
+        If NetconData.GraphicsOptions.CompassSetting.Value = True Then
 
             OpenGL.GL.GLColor3f(0, 0, 0)
 

@@ -379,7 +379,7 @@ Public Class FrmNetcon
     End Sub
 
     Private Sub PrintZoneClick(ByVal sender As Object, ByVal e As EventArgs) Handles cmdPrintZone.Click
-        _netconData.GraphicsOptions.ShowScaleLine = cmdPrintZone.Checked
+        _netconData.GraphicsOptions.ShowPrintZone = cmdPrintZone.Checked
         RefreshOpenGLView()
     End Sub
 

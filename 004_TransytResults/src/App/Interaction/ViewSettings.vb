@@ -26,9 +26,28 @@ Namespace App.Interaction
 
         Public LineWidth As Double = 0.5
 
+        ''' <summary>
+        ''' Set while a drag is in progress with QualityRequested on: text and geometry are drawn
+        ''' at low quality until the mouse is released.
+        ''' </summary>
         Public QualityReduced As Boolean = False
 
+        ''' <summary>
+        ''' The user's "speed render" choice: draw at low quality while dragging.
+        ''' </summary>
         Public QualityRequested As Boolean = False
+
+        ''' <summary>
+        ''' Shows the printable page frame over the diagram (the "print zone" button). It is drawn
+        ''' on screen only, never in print or export.
+        ''' </summary>
+        Public ShowPrintZone As Boolean = False
+
+        ''' <summary>
+        ''' Pick radius of the small drag handles (compass point and the like), in diagram units;
+        ''' the same 3 units the other control points use.
+        ''' </summary>
+        Public ControlPointRadius As Double = 3.0
 
         Public Property OptShowBackground As BackgroundStyle.BackgroundStyleValue
             Get

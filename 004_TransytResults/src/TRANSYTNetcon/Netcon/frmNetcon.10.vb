@@ -316,7 +316,7 @@ Namespace TRANSYTNetcon.Netcon
 
             ' Set before RefreshCheckedStates so the menu check reflects it. The camera then
             ' frames both ends of the scale line.
-            NetconDataTransyt.GraphicsOptionsTransyt.class1001_2.Value = True
+            NetconDataTransyt.GraphicsOptionsTransyt.ScaleSetting.Value = True
 
             RefreshCheckedStates()
 

@@ -400,7 +400,7 @@ Public Class ViewGL
             If item.ForeColour IsNot Nothing Then
                 item.ForeColour.ApplyGlColor()
             Else
-                _netconData.GraphicsOptions.ColourOptions.ForegroundColour.Value.ApplyGlColor()
+                _netconData.GraphicsOptions.ViewerSettings.ForegroundColour.Value.ApplyGlColor()
             End If
 
             GL.GLScaled(item.FontSize, item.FontSize, item.FontSize)
@@ -423,7 +423,7 @@ Public Class ViewGL
             If item.ForeColour IsNot Nothing Then
                 item.ForeColour.ApplyGlColor()
             Else
-                _netconData.GraphicsOptions.ColourOptions.ForegroundColour.Value.ApplyGlColor()
+                _netconData.GraphicsOptions.ViewerSettings.ForegroundColour.Value.ApplyGlColor()
             End If
 
             GL.GLScaled(item.FontSize, item.FontSize, item.FontSize)
@@ -532,10 +532,10 @@ Public Class ViewGL
 
         GL.GLEnable(GL.gl_COLOR_MATERIAL)
 
-        ' The page frame appears only on screen with ShowScaleLine set. The edition watermarks
+        ' The page frame appears only on screen with ShowPrintZone set. The edition watermarks
         ' below are drawn in print mode too.
         If Not _openGLSurface.PrintMode Then
-            If _netconData.GraphicsOptions.ShowScaleLine Then
+            If _netconData.GraphicsOptions.ShowPrintZone Then
                 DrawPrint()
             End If
         End If
@@ -568,14 +568,14 @@ Public Class ViewGL
     End Sub
 
     ''' <summary>
-    ''' With SpeedRender set, the normal and bold fonts drop to low quality during a drag. The key
+    ''' With QualityRequested set, the normal and bold fonts drop to low quality during a drag. The key
     ''' font keeps full quality.
     ''' </summary>
     Private Sub GlsurfaceGLMouseDown(ByVal sender As Object, ByVal e As MouseMoveEventArgs) Handles _openGLSurface.GLMouseDown
 
-        If _netconData.GraphicsOptions.SpeedRender Then
+        If _netconData.GraphicsOptions.QualityRequested Then
 
-            _netconData.GraphicsOptions.ManualSpeedRender = True
+            _netconData.GraphicsOptions.QualityReduced = True
             FontNormal.LowQuality = True
             FontBold.LowQuality = True
             _netconData.ViewWorld.World.Recalculate()
@@ -588,10 +588,10 @@ Public Class ViewGL
 
     Private Sub GlsurfaceGLMouseUp(ByVal sender As Object, ByVal e As MouseMoveEventArgs) Handles _openGLSurface.GLMouseUp
 
-        ' This is cleared on every mouse up, even when SpeedRender was off at mouse down.
-        _netconData.GraphicsOptions.ManualSpeedRender = False
+        ' This is cleared on every mouse up, even when QualityRequested was off at mouse down.
+        _netconData.GraphicsOptions.QualityReduced = False
 
-        If _netconData.GraphicsOptions.SpeedRender Then
+        If _netconData.GraphicsOptions.QualityRequested Then
             _netconData.ViewWorld.World.Recalculate()
             FontNormal.LowQuality = False
             FontBold.LowQuality = False
