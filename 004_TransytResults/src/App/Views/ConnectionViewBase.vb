@@ -86,10 +86,10 @@ Friend MustInherit Class ConnectionViewBase
         Dim down As Vector3D = entryToExit.Cross(New Vector3D(0, 0, 1)).Normalized()
         Dim offset As Double = NetconDataTransyt.GraphicsOptionsTransyt.double_8
 
-        _boundingQuad.p1 = Vector3D.Subtract(Vector3D.Add(entryCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.p2 = Vector3D.Subtract((Vector3D.Subtract(entryCentre, Vector3D.Scale(down, offset))), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.p3 = Vector3D.Add(Vector3D.Subtract(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
-        _boundingQuad.p4 = Vector3D.Add(Vector3D.Add(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
+        _boundingQuad.Vertex0 = Vector3D.Subtract(Vector3D.Add(entryCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
+        _boundingQuad.Vertex1 = Vector3D.Subtract((Vector3D.Subtract(entryCentre, Vector3D.Scale(down, offset))), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
+        _boundingQuad.Vertex2 = Vector3D.Add(Vector3D.Subtract(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
+        _boundingQuad.Vertex3 = Vector3D.Add(Vector3D.Add(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
         CollisionObject.RecalculateBounds()
     End Sub
 
@@ -155,7 +155,7 @@ Friend MustInherit Class ConnectionViewBase
                 ' connections the base sits half a width ahead of the midpoint. Otherwise it sits
                 ' 1.5 widths behind, so the tip lands 1.5 widths past the midpoint. For example, a
                 ' width of 2 runs from 3 units before the midpoint to 3 units after it.
-                If (TypeOf Me.AttachedLinkOrTrafficStream Is PedestrianCrossingView) Then
+                If (TypeOf Me.AttachedLinkOrTrafficStream Is TransytDiagram.PedestrianCrossingView) Then
                     bendWidth2 *= 0.75
                     ' this one is a sort of rounded shape
                     tipBase = Vector3D.Add((Vector3D.DivideByInt(Vector3D.Add(endPos, startPos), 2)), (Vector3D.DivideByInt(Vector3D.Scale(along, bendWidth2), 2)))
