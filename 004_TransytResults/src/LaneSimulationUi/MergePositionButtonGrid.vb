@@ -24,7 +24,7 @@ Friend Class MergePositionButtonGrid
         ' selected button again, raises nothing, so the last reported offset stands even when no
         ' button is selected.
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 ' Every CheckBox placed directly on this control is cleared here, so any further
                 ' CheckBox added to it joins the group.
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
@@ -39,7 +39,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkBottomCentre_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkBottomCentre.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If
@@ -50,7 +50,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkBottomRight_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkBottomRight.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If
@@ -61,7 +61,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkMiddleRight_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkMiddleRight.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If
@@ -72,7 +72,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkTopRight_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkTopRight.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If
@@ -83,7 +83,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkTopCentre_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkTopCentre.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If
@@ -95,7 +95,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkTopLeft_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkTopLeft.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If
@@ -106,7 +106,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkMiddleLeft_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkMiddleLeft.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If
@@ -117,7 +117,7 @@ Friend Class MergePositionButtonGrid
 
     Private Sub chkCentre_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles chkCentre.CheckedChanged
         If CType(sender, CheckBox).Checked Then
-            For Each c As Control In Me.Controls
+            For Each c As Windows.Forms.Control In Me.Controls
                 If TypeOf (c) Is CheckBox And Not (c.Equals(sender)) Then
                     CType(c, CheckBox).Checked = False
                 End If

@@ -46,7 +46,7 @@ Friend Class ToolTipWrapper
             Marshal.FreeHGlobal(ptr)
         End Try
     End Sub
-    Public Sub New(ByVal owner As Control)
+    Public Sub New(ByVal owner As Windows.Forms.Control)
         Me.ownerControl = owner
         ' Size must be the marshalled size of ToolInfo so the control reads the layout declared
         ' below. Flags 288 is TTF_TRACK (32) plus TTF_TRANSPARENT (256).
@@ -264,7 +264,7 @@ Friend Class ToolTipWrapper
     Private tooltipHandle As IntPtr = IntPtr.Zero
     Public AutoPopDelay As Integer = 200
     Private info As New ToolInfo
-    Private ReadOnly ownerControl As Control
+    Private ReadOnly ownerControl As Windows.Forms.Control
     Public Title As String
     Public Icon As ToolTipIcon
     Private shown As Boolean = False

@@ -266,7 +266,7 @@ Partial Friend Class frmAboutBox
 
     Private Sub frmAboutBox_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         If blnMouseDown Then
-            Dim pntLocation As Drawing.Point = Control.MousePosition
+            Dim pntLocation As Drawing.Point = Windows.Forms.Control.MousePosition
             ' Because the form has no border, the client offset recorded on mouse down equals the
             ' offset from the form's corner. Pressing at (100,20) with the cursor at screen
             ' (600,400) puts the form at (500,380).

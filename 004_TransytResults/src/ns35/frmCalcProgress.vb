@@ -55,7 +55,7 @@ Friend Class frmCalcProgress(Of T, U, V)
 
         Localisation.Translator.TranslateFormAndComponents(Me, Me.components)
 
-        Control.CheckForIllegalCrossThreadCalls = False
+        Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
 
         Me.workArgument = arguement
 

@@ -18,7 +18,7 @@ Friend Class frmGlossary
 
     Private WithEvents _timer As New Timer
     Private lastDataField As IDataItem
-    Private focusControl As Control
+    Private focusControl As Windows.Forms.Control
 
     Public Sub New()
         InitializeComponent()
@@ -141,7 +141,7 @@ Friend Class frmGlossary
 
         ' Focus goes back to the originating control on a timer tick 100 ms after the page is
         ' written, not at once. RefreshContent passes Nothing, so it never moves focus.
-        If TypeOf (ctl) Is Control Then
+        If TypeOf (ctl) Is Windows.Forms.Control Then
             focusControl = ctl
             _timer.Enabled = True
             _timer.Interval = 100

@@ -20,12 +20,12 @@ Friend Class DemoMode
     ''' none, it returns the enabled non-Label sibling with the lowest TabIndex below, or the
     ''' control itself. currentControl must have a Parent.
     ''' </summary>
-    Shared Function FindNextControl(ByVal currentControl As Control) As Control
-        Dim nextControl As Control = Nothing
+    Shared Function FindNextControl(ByVal currentControl As Windows.Forms.Control) As Windows.Forms.Control
+        Dim nextControl As Windows.Forms.Control = Nothing
 
-        Dim temp As Control = currentControl
+        Dim temp As Windows.Forms.Control = currentControl
 
-        For Each ctl As Control In currentControl.Parent.Controls
+        For Each ctl As Windows.Forms.Control In currentControl.Parent.Controls
             If ctl.TabIndex > currentControl.TabIndex And ctl.Enabled = True Then
                 If nextControl Is Nothing Then
                     nextControl = ctl

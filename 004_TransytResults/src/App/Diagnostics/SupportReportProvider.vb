@@ -112,7 +112,7 @@ Friend Class SupportReportProvider
 
             Dim bmp As New Bitmap(frm.Width, frm.Height)
 
-            Dim g = Graphics.FromImage(bmp)
+            Dim g = System.Drawing.Graphics.FromImage(bmp)
 
             g.CopyFromScreen(frm.Location, New Point(0, 0), frm.Size)
 

@@ -11,7 +11,7 @@ Friend Class CrossCheckBoxCell
   ''' <summary>
   ''' Base painting runs first so the red cross lies on top of the normal check box.
   ''' </summary>
-  Protected Overloads Overrides Sub Paint(ByVal graphics As Graphics, _
+  Protected Overloads Overrides Sub Paint(ByVal graphics As System.Drawing.Graphics, _
                                           ByVal clipBounds As Rectangle, _
                                           ByVal cellBounds As Rectangle, _
                                           ByVal rowIndex As Integer, _

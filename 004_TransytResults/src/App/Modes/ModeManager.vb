@@ -100,12 +100,12 @@ Public Class ModeManager
    ''' new ModeButton.
    ''' </summary>
    Private Function ControlNameToButton(ByVal target As Object, ByVal newMode As ButtonMode, ByVal controlName As String) As ModeButton
-      If TypeOf target Is Control Then
-         Dim parentControl As Control = DirectCast(target, Control)
+      If TypeOf target Is Windows.Forms.Control Then
+         Dim parentControl As Windows.Forms.Control = DirectCast(target, Windows.Forms.Control)
          If parentControl.Controls.ContainsKey(controlName) Then
             Return New ModeButton(netcon, parentControl.Controls(controlName))
          End If
-         For Each item As Control In parentControl.Controls
+         For Each item As Windows.Forms.Control In parentControl.Controls
             Dim btn As ModeButton = ControlNameToButton(item, newMode, controlName)
             If Not btn Is Nothing Then Return btn
          Next

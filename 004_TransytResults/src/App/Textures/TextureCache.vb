@@ -96,7 +96,7 @@ Public Class TextureCache
         Dim widthRatio As Double = CDbl(source.Width) / CDbl(maxSide)
         Dim heightRatio As Double = CDbl(source.Height) / CDbl(maxSide)
         Dim scaled As Bitmap = New Bitmap(size, size, PixelFormat.Format32bppArgb)
-        Dim canvas As Graphics = System.Drawing.Graphics.FromImage(scaled)
+        Dim canvas As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(scaled)
         ' The image is stretched over the whole square, one pixel past each edge; the ratios keep
         ' the original aspect.
         canvas.DrawImage(source, 0, 0, scaled.Width + 1, scaled.Height + 1)

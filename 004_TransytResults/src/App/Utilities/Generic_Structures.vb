@@ -84,7 +84,7 @@ Class WheelFilter
          Dim wndUnderCursor As IntPtr = WindowFromPoint(Cursor.Position)
          ' Forwards only to a different window that is one of this application's controls;
          ' otherwise the message goes on as normal.
-         If wndUnderCursor <> IntPtr.Zero AndAlso wndUnderCursor <> m.HWnd AndAlso Control.FromHandle(wndUnderCursor) IsNot Nothing Then
+         If wndUnderCursor <> IntPtr.Zero AndAlso wndUnderCursor <> m.HWnd AndAlso Windows.Forms.Control.FromHandle(wndUnderCursor) IsNot Nothing Then
             SendMessage(wndUnderCursor, m.Msg, m.WParam, m.LParam)
             ' True swallows the original so the focused control does not scroll as well.
             Return True

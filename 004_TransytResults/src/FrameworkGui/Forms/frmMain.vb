@@ -75,7 +75,7 @@ Partial Public Class frmMain
 	''' <summary>
 	''' The field is Nothing until a control has been recorded.
 	''' </summary>
-	Private _focusedControl As Control
+	Private _focusedControl As Windows.Forms.Control
 
 #End Region 'DECLARATIONS
 

@@ -456,8 +456,8 @@ Partial Public Class frmTemplateMDIChild
 
         'override core files when they were saved in different screen resolution
         If MdiParent IsNot Nothing Then
-            Dim mdi As Control = Nothing
-            For Each ctrl As Control In AppManagers.MainForm.Controls
+            Dim mdi As Windows.Forms.Control = Nothing
+            For Each ctrl As Windows.Forms.Control In AppManagers.MainForm.Controls
                 mdi = ctrl
                 If TypeOf mdi Is MdiClient Then
                     ' With a client 1000 wide, a window at Left 900 and Width 300 moves to Left
@@ -545,10 +545,10 @@ Partial Public Class frmTemplateMDIChild
 
 
     'APP-749 Tab colour
-    Private Sub SetScrollBarSelectionBackColor(ByVal control As Control, ByVal color As System.Drawing.Color)
+    Private Sub SetScrollBarSelectionBackColor(ByVal control As Windows.Forms.Control, ByVal color As System.Drawing.Color)
         ' The recursion stops at each NavigatingDataGridView, so grids nested inside another grid
         ' are not recoloured.
-        For Each tempControl As Control In control.Controls
+        For Each tempControl As Windows.Forms.Control In control.Controls
             If TypeOf tempControl Is NavigatingDataGridView Then
                 Dim datagridView As NavigatingDataGridView = DirectCast(tempControl, NavigatingDataGridView)
                 datagridView.DefaultCellStyle.SelectionBackColor = color
@@ -564,13 +564,13 @@ Partial Public Class frmTemplateMDIChild
     Private Sub frmTemplateMDIChild_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         ' Active views show selections in the system highlight colour and inactive ones in dark
         ' grey, so only the focused view looks selected.
-        For Each tempControl As Control In MyClass.Controls
+        For Each tempControl As Windows.Forms.Control In MyClass.Controls
             SetScrollBarSelectionBackColor(tempControl, SystemColors.Highlight)
         Next
     End Sub
 
     Private Sub frmTemplateMDIChild_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
-        For Each tempControl As Control In MyClass.Controls
+        For Each tempControl As Windows.Forms.Control In MyClass.Controls
             SetScrollBarSelectionBackColor(tempControl, Color.DarkGray)
         Next
     End Sub

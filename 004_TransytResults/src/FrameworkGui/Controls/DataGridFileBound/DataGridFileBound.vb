@@ -163,7 +163,7 @@ Partial Public Class DataGridFileBound
         ' Copy and add-new apply to one row only, so they are hidden for a multi-row selection.
         addNewItem.Visible = False
         addItem.Visible = False
-        Me._contextMenuRowHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+        Me._contextMenuRowHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
     End Sub
 
     ''' <summary>
@@ -178,7 +178,7 @@ Partial Public Class DataGridFileBound
         Dim toolStripItem2 As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_Del")
         Me.ConfigureRowMenuItems(entry3_Node, toolStripItem, addNewItem, toolStripItem2)
 
-        Me._contextMenuRowHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+        Me._contextMenuRowHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
 
     End Sub
 
@@ -295,7 +295,7 @@ Partial Public Class DataGridFileBound
         Me.BuildAddFieldMenu(schema, True, Nothing, menuItem2)
         'Define the "add new" column menu
         menuItem2.Visible = UtilityRegistry.UtilDataGrid.vmethod_5(Me._dataFile)
-        Me._contextMenuColumnHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+        Me._contextMenuColumnHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
 
     End Sub
 
@@ -508,7 +508,7 @@ Partial Public Class DataGridFileBound
         End If
     End Sub
     Private Sub ShowTopLeftContextMenu(ByVal mouseArgs As MouseEventArgs)
-        Me._contextMenuTopLeftHeader.Show(CType(Me._datagridview, Control), mouseArgs.X, mouseArgs.Y)
+        Me._contextMenuTopLeftHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
     End Sub
 
     Private Sub OnGridRowHeaderMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _datagridview.MouseUp
