@@ -132,7 +132,7 @@ Public Class FilteredGridItems
 
         If Me._filter.FilterMode = DisplayStyle.Hidden Then
             ' App-specific filtering builds its match list from the mode and the manual selection.
-            filterList = UtilityRegistry.UtilDataGrid.vmethod_4(CurrentDataFile, _filter.AppSpecificMode, _filterItems)
+            filterList = UtilityRegistry.UtilDataGrid.GetSelectedItems(CurrentDataFile, _filter.AppSpecificMode, _filterItems)
         End If
 
         returnList = New List(Of IModelObject)

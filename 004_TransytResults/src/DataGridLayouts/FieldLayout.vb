@@ -126,7 +126,7 @@ Public Class FieldLayout
         ClearFields()
         ' Defaults pass through AddField, so they get the same validation and duplicate rules as
         ' user-added fields.
-        For Each field As DataGridXmlField In UtilityRegistry.UtilDataGrid.vmethod_0(_dataFile, xschema)
+        For Each field As DataGridXmlField In UtilityRegistry.UtilDataGrid.GetDataGridFields(_dataFile, xschema)
             AddField(field)
         Next
     End Sub
@@ -162,7 +162,7 @@ Public Class FieldLayout
                 Dim child As SchemaElement = schema.Children(pathParts(0))
                 ' A repeating child with no index throws rather than returning False, so the
                 ' exception reaches the caller of AddField.
-                If child.MinMaxPresent AndAlso Not UtilityRegistry.UtilDataGrid.vmethod_2(pathParts, schema) And Not fromStartOK Then Throw New Exception("Invalid Field Item, Multiple can occur")
+                If child.MinMaxPresent AndAlso Not UtilityRegistry.UtilDataGrid.AllowsUnindexedRepeat(pathParts, schema) And Not fromStartOK Then Throw New Exception("Invalid Field Item, Multiple can occur")
                 pathParts.RemoveAt(0)
                 Return FieldLayout.ValidateXPath(pathParts, child)
             End If

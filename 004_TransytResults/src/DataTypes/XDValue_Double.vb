@@ -50,7 +50,7 @@ Namespace DataTypes
 
     ''' <summary>
     ''' Value is shadowed, not overridden. Code holding this as a DoubleField sees the Double
-    ''' property, and code holding it as ScalarDoubleField sees ScalarValue; both read the same
+    ''' property, and code holding it as ScalarDoubleField sees Occupancy; both read the same
     ''' stored number.
     ''' </summary>
     Friend Class ScalarDoubleField : Inherits DoubleField
@@ -68,11 +68,11 @@ Namespace DataTypes
 
 #Region "Common Type Specific Methods"
         ''' <summary>The stored value as a scalar structure instead of a double</summary>
-        Public Shadows Property Value() As ScalarValue
+        Public Shadows Property Value() As Occupancy
             Get
-                Return New ScalarValue(MyBase.Value)
+                Return New Occupancy(MyBase.Value)
             End Get
-            Set(ByVal value As ScalarValue)
+            Set(ByVal value As Occupancy)
                 ' Goes through the base setter, so the formatted comparison and change event still
                 ' apply.
                 MyBase.Value = value.value

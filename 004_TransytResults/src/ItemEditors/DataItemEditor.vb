@@ -296,7 +296,7 @@ Public MustInherit Class DataItemEditor
         ' Trigger communication
         ' ---------------------
 
-        DataFileRules.RuleRegistry.OnValueChange.method_0(Me._dataFile, Me.DataItem, strOld, strNew, False)
+        DataFileRules.RuleRegistry.OnValueChange.OnBeforeChange(Me._dataFile, Me.DataItem, strOld, strNew, False)
 
     End Sub
     ''' <summary>
@@ -308,7 +308,7 @@ Public MustInherit Class DataItemEditor
         ' Trigger on value change - for recalculations and updates to sister items.
         ' -------------------------------------------------------------------------
 
-        DataFileRules.RuleRegistry.OnValueChange.method_1(Me._dataFile, Me.DataItem, strOld, strNew, bUpdateSisterItem)
+        DataFileRules.RuleRegistry.OnValueChange.OnAfterChange(Me._dataFile, Me.DataItem, strOld, strNew, bUpdateSisterItem)
 
         ' Notify parent of tree selection we have been updated.
         ' -------------------------------------------------------

@@ -66,7 +66,7 @@ Friend Class ScatterSampler
           End If
 
           Dim original As Double = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
-          DataFileRules.RuleRegistry.OnValueChange.method_0(workingFile, element, original.ToString, value.ToString, True)
+          DataFileRules.RuleRegistry.OnValueChange.OnBeforeChange(workingFile, element, original.ToString, value.ToString, True)
           Utilities.DataModelUtilities.UtilDataModelIO.method_2(element, value)
           s &= ParameterValueReader.smethod_0(dataFile, element, value) & vbTab
         Next

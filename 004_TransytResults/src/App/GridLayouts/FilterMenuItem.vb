@@ -19,19 +19,19 @@ Namespace App.GridLayouts
 
         Public ReadOnly Property section As String
             Get
-                Return _filterEntry.string_1
+                Return _filterEntry.Section
             End Get
         End Property
 
         Public ReadOnly Property HasMode As Boolean
             Get
-                Return _filterEntry.bool_0
+                Return _filterEntry.HasMode
             End Get
         End Property
 
         Public ReadOnly Property Filter As DataGridFiltering.FilterDefinition
             Get
-                Return _filterEntry.class769_0
+                Return _filterEntry.Filter
             End Get
         End Property
 

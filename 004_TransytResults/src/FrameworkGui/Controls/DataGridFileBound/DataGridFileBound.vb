@@ -294,7 +294,7 @@ Partial Public Class DataGridFileBound
         Dim schema As SchemaElement = DatagridFields.xschema
         Me.BuildAddFieldMenu(schema, True, Nothing, menuItem2)
         'Define the "add new" column menu
-        menuItem2.Visible = UtilityRegistry.UtilDataGrid.vmethod_5(Me._dataFile)
+        menuItem2.Visible = UtilityRegistry.UtilDataGrid.CanAddColumns(Me._dataFile)
         Me._contextMenuColumnHeader.Show(CType(Me._datagridview, Windows.Forms.Control), mouseArgs.X, mouseArgs.Y)
 
     End Sub
