@@ -76,11 +76,11 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared ControllerSignalPhases As Global.System.Func(Of ControllerStream, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.SignalPhase))
 
-        Public Shared ControllerSignalPhaseGroup As Global.System.Func(Of ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase, ControllerPhaseGrouping(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase))
+        Public Shared ControllerSignalPhaseGroup As Global.System.Func(Of ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase))
 
-        Public Shared ControllerPhaseGroupGreenPeriods As Global.System.Func(Of ControllerPhaseGrouping(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.GreenPeriod))
+        Public Shared ControllerPhaseGroupGreenPeriods As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.GreenPeriod))
 
-        Public Shared ControllerPhaseGroupGreenPeriodIdentity As Global.System.Func(Of ControllerPhaseGrouping(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase), Global.TRANSYTDataModel.TRANSYTData.GreenPeriod, Global.TRANSYTDataModel.TRANSYTData.GreenPeriod)
+        Public Shared ControllerPhaseGroupGreenPeriodIdentity As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.SignalPhase), Global.TRANSYTDataModel.TRANSYTData.GreenPeriod, Global.TRANSYTDataModel.TRANSYTData.GreenPeriod)
 
         Public Shared TrafficStreamLaneList As Global.System.Func(Of TrafficStream, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane))
 
@@ -100,9 +100,9 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared LinkResultsList As Global.System.Func(Of Link, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.LinkResults))
 
-        Public Shared LinkResultGroup As Global.System.Func(Of Link, Global.TRANSYTDataModel.TRANSYTData.LinkResults, LinkResultGrouping(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkResults))
+        Public Shared LinkResultGroup As Global.System.Func(Of Link, Global.TRANSYTDataModel.TRANSYTData.LinkResults, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkResults))
 
-        Public Shared LinkResultGroupResults As Global.System.Func(Of LinkResultGrouping(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkResults), Global.TRANSYTDataModel.TRANSYTData.LinkResults)
+        Public Shared LinkResultGroupResults As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkResults), Global.TRANSYTDataModel.TRANSYTData.LinkResults)
 
         Public Shared LinkModelling As Global.System.Func(Of Link, Global.TRANSYTDataModel.TRANSYTData.LinkModelling)
 
@@ -128,9 +128,9 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared ControllerResultsList As Global.System.Func(Of ControllerStream, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults))
 
-        Public Shared ControllerResultGroup As Global.System.Func(Of ControllerStream, Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults, ControllerResultGrouping(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults))
+        Public Shared ControllerResultGroup As Global.System.Func(Of ControllerStream, Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults))
 
-        Public Shared ControllerResultGroupResults As Global.System.Func(Of ControllerResultGrouping(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults), Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults)
+        Public Shared ControllerResultGroupResults As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.ControllerStream, Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults), Global.TRANSYTDataModel.TRANSYTData.ControllerStreamResults)
 
         Public Shared ControllerOptimisation As Global.System.Func(Of ControllerStream, Global.TRANSYTDataModel.TRANSYTData.Optimisation)
 
@@ -150,11 +150,11 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared TrafficStreamMovementsForConflicts As Global.System.Func(Of TrafficStream, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.Movement))
 
-        Public Shared MovementGroup As Global.System.Func(Of TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement, MovementGrouping(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement))
+        Public Shared MovementGroup As Global.System.Func(Of TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement))
 
-        Public Shared MovementGroupConflicts As Global.System.Func(Of MovementGrouping(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.MovementConflict))
+        Public Shared MovementGroupConflicts As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.MovementConflict))
 
-        Public Shared MovementGroupConflictIdentity As Global.System.Func(Of MovementGrouping(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement), Global.TRANSYTDataModel.TRANSYTData.MovementConflict, Global.TRANSYTDataModel.TRANSYTData.MovementConflict)
+        Public Shared MovementGroupConflictIdentity As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.Movement), Global.TRANSYTDataModel.TRANSYTData.MovementConflict, Global.TRANSYTDataModel.TRANSYTData.MovementConflict)
 
         Public Shared CrossingConflictList As Global.System.Func(Of PedestrianCrossing, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.ConflictsConflict))
 
@@ -246,19 +246,19 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared TrafficStreamResultsList As Global.System.Func(Of TrafficStream, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults))
 
-        Public Shared TrafficStreamResultGroup As Global.System.Func(Of TrafficStream, Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults, StreamResultsPair(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults))
+        Public Shared TrafficStreamResultGroup As Global.System.Func(Of TrafficStream, Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults))
 
-        Public Shared TrafficStreamResultGroupResults As Global.System.Func(Of StreamResultsPair(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults)
+        Public Shared TrafficStreamResultGroupResults As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamResults)
 
         Public Shared CrossingSideList As Global.System.Func(Of PedestrianCrossing, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.Side))
 
-        Public Shared CrossingSideGroup As Global.System.Func(Of PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side, CrossingSideGrouping(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side))
+        Public Shared CrossingSideGroup As Global.System.Func(Of PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side))
 
-        Public Shared CrossingSideGroupResults As Global.System.Func(Of CrossingSideGrouping(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.SideResults))
+        Public Shared CrossingSideGroupResults As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.SideResults))
 
-        Public Shared CrossingSideResultGroup As Global.System.Func(Of CrossingSideGrouping(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.TRANSYTDataModel.TRANSYTData.SideResults, CrossingSideResultGrouping(Of CrossingSideGrouping(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.TRANSYTDataModel.TRANSYTData.SideResults))
+        Public Shared CrossingSideResultGroup As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.TRANSYTDataModel.TRANSYTData.SideResults, Global.System.Tuple(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.TRANSYTDataModel.TRANSYTData.SideResults))
 
-        Public Shared CrossingSideResultGroupResults As Global.System.Func(Of CrossingSideResultGrouping(Of CrossingSideGrouping(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.TRANSYTDataModel.TRANSYTData.SideResults), Global.TRANSYTDataModel.TRANSYTData.SideResults)
+        Public Shared CrossingSideResultGroupResults As Global.System.Func(Of Global.System.Tuple(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossing, Global.TRANSYTDataModel.TRANSYTData.Side), Global.TRANSYTDataModel.TRANSYTData.SideResults), Global.TRANSYTDataModel.TRANSYTData.SideResults)
 
         Public Shared TrafficStreamIsValid As Global.System.Func(Of TrafficStream, Boolean)
 
@@ -266,11 +266,11 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared ArmTrafficStreamsList As Global.System.Func(Of Arm, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream))
 
-        Public Shared ArmStreamGroup As Global.System.Func(Of Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream, ArmStreamPair2(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream))
+        Public Shared ArmStreamGroup As Global.System.Func(Of Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream))
 
-        Public Shared ArmStreamGroupSegments As Global.System.Func(Of ArmStreamPair2(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment))
+        Public Shared ArmStreamGroupSegments As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment))
 
-        Public Shared ArmStreamGroupSegmentIdentity As Global.System.Func(Of ArmStreamPair2(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment, Global.TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment)
+        Public Shared ArmStreamGroupSegmentIdentity As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment, Global.TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment)
 
         Public Shared LinkConflictsForGiveWay As Global.System.Func(Of Link, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict))
 
@@ -286,19 +286,19 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared RoundaboutEntriesAlt As Global.System.Func(Of Roundabout, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.EntriesEntry))
 
-        Public Shared RoundaboutEntryGroup As Global.System.Func(Of Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry, ParentChildPair(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry))
+        Public Shared RoundaboutEntryGroup As Global.System.Func(Of Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry))
 
-        Public Shared RoundaboutEntryGroupIsValid As Global.System.Func(Of ParentChildPair(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Boolean)
+        Public Shared RoundaboutEntryGroupIsValid As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Boolean)
 
-        Public Shared RoundaboutEntryGroupSelf As Global.System.Func(Of ParentChildPair(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Global.TRANSYTDataModel.TRANSYTData.EntriesEntry)
+        Public Shared RoundaboutEntryGroupSelf As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Global.TRANSYTDataModel.TRANSYTData.EntriesEntry)
 
         Public Shared RoundaboutEntriesCopy As Global.System.Func(Of Roundabout, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.EntriesEntry))
 
-        Public Shared RoundaboutEntryGroupCopy As Global.System.Func(Of Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry, ParentChildPair(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry))
+        Public Shared RoundaboutEntryGroupCopy As Global.System.Func(Of Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry))
 
-        Public Shared RoundaboutEntryGroupIsValidCopy As Global.System.Func(Of ParentChildPair(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Boolean)
+        Public Shared RoundaboutEntryGroupIsValidCopy As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Boolean)
 
-        Public Shared RoundaboutEntryGroupSelfCopy As Global.System.Func(Of ParentChildPair(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Global.TRANSYTDataModel.TRANSYTData.EntriesEntry)
+        Public Shared RoundaboutEntryGroupSelfCopy As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Roundabout, Global.TRANSYTDataModel.TRANSYTData.EntriesEntry), Global.TRANSYTDataModel.TRANSYTData.EntriesEntry)
 
         Public Shared CrossRoadIsValid As Global.System.Func(Of CrossRoad, Boolean)
 
@@ -344,23 +344,23 @@ Partial Public Module ReportPartialHelpers
 
         Public Shared LinkSourcesList As Global.System.Func(Of Link, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource))
 
-        Public Shared LinkSourceGroup As Global.System.Func(Of Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource, LinkSourcePair(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource))
+        Public Shared LinkSourceGroup As Global.System.Func(Of Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource))
 
-        Public Shared LinkSourceGroupNetconBendList As Global.System.Func(Of LinkSourcePair(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSourceNetconBendsBend))
+        Public Shared LinkSourceGroupNetconBendList As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSourceNetconBendsBend))
 
-        Public Shared LinkSourceGroupNetconBendMetaVector As Global.System.Func(Of LinkSourcePair(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource), Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSourceNetconBendsBend, MetaVector)
+        Public Shared LinkSourceGroupNetconBendMetaVector As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Link, Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSource), Global.TRANSYTDataModel.TRANSYTData.LinkSourcesSourceNetconBendsBend, MetaVector)
 
         Public Shared ArmStreamsList As Global.System.Func(Of Arm, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStream))
 
-        Public Shared ArmStreamsGroup As Global.System.Func(Of Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream, ArmStreamEntryPair(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream))
+        Public Shared ArmStreamsGroup As Global.System.Func(Of Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream, Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream))
 
-        Public Shared ArmStreamsGroupSourceList As Global.System.Func(Of ArmStreamEntryPair(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource))
+        Public Shared ArmStreamsGroupSourceList As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource))
 
-        Public Shared ArmStreamsSourceGroup As Global.System.Func(Of ArmStreamEntryPair(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource, ArmStreamSourcePair(Of ArmStreamEntryPair(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource))
+        Public Shared ArmStreamsSourceGroup As Global.System.Func(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource, Global.System.Tuple(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource))
 
-        Public Shared ArmStreamsSourceNetconBendList As Global.System.Func(Of ArmStreamSourcePair(Of ArmStreamEntryPair(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend))
+        Public Shared ArmStreamsSourceNetconBendList As Global.System.Func(Of Global.System.Tuple(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource), Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend))
 
-        Public Shared ArmStreamsSourceNetconBendMetaVector As Global.System.Func(Of ArmStreamSourcePair(Of ArmStreamEntryPair(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend, MetaVector)
+        Public Shared ArmStreamsSourceNetconBendMetaVector As Global.System.Func(Of Global.System.Tuple(Of Global.System.Tuple(Of Global.TRANSYTDataModel.TRANSYTData.Arm, Global.TRANSYTDataModel.TRANSYTData.TrafficStream), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource), Global.TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend, MetaVector)
 
         Public Shared CrossingNetconBendList As Global.System.Func(Of PedestrianCrossing, Global.System.Collections.Generic.IEnumerable(Of Global.TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend))
 

@@ -125,7 +125,7 @@ Namespace App.WideAreaAllocation
         ''' Every flow element receives the same FlowSet and numberOfPaths. The vehicle types used
         ''' are the argument, not the PermittedVehicleTypes field.
         ''' </summary>
-        Public Overridable Sub AllocateFlows(flows As FlowSet, numberOfPaths As Integer, permittedVehicleTypesIn As List(Of VehicleType))
+        Public Overridable Sub AllocateFlows(flows As FlowAllocation2.FlowSet, numberOfPaths As Integer, permittedVehicleTypesIn As List(Of VehicleType))
             For Each flowItem As OdFlow In mFlowElements
                 flowItem.ApplyFlow(flows, numberOfPaths, permittedVehicleTypesIn)
             Next
