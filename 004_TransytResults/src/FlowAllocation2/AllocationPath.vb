@@ -51,7 +51,7 @@ Namespace FlowAllocation2
             End Get
         End Property
 
-        Default Public ReadOnly Property AllocationType(ByVal vehType As VehicleType) As MetaEnumerationAllocationType.MetaEnumAllocationType Implements IPathAllocation.AllocationType
+        Default Public ReadOnly Property AllocationType(ByVal vehType As VehicleType) As MetaEnumerationAllocationType.MetaEnumAllocationType Implements IPathAllocation.AllocationTypeFor
             Get
                 Return _odMatrixPath.GetFlows(vehType).AllocationType.Value
             End Get

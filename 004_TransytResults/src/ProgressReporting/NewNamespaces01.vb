@@ -326,7 +326,7 @@ Namespace ProgressReporting
             RaiseEvent RunWorkerCompleted(Me, New CompletionResult(Of V)(e.Cancelled, e.Error, Result))
         End Sub
 
-        Public ReadOnly Property IsBusy() As Boolean Implements IWorker(Of T, U, V).IsBusy
+        Public ReadOnly Property IsBusy() As Boolean
             Get
                 Return _bw.IsBusy
             End Get

@@ -106,7 +106,7 @@ Public Class FlowsAndSignalsSet
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
 
     Private _Parent As TrafficStreamResults
-    Public ReadOnly Property Parent As TrafficStreamResults Implements IResultsFlowsAndSignals.Parent
+    Public ReadOnly Property Parent As TrafficStreamResults
         Get
             Return _Parent
         End Get

@@ -232,7 +232,7 @@ Public Class Lane2
 
   Private m_isDisposed As Boolean
 
-  Public Sub Dispose() Implements Core.IModelObject.Dispose
+  Public Overloads Sub Dispose() Implements Core.IModelObject.Dispose
     Dispose(True)
     System.GC.SuppressFinalize(Me)
   End Sub

@@ -83,7 +83,7 @@ Public Class PathSegmentLanes
 
   Private m_isDisposed As Boolean
 
-  Public Sub Dispose() Implements Core.IModelObject.Dispose
+  Public Overloads Sub Dispose() Implements Core.IModelObject.Dispose
     Dispose(True)
     System.GC.SuppressFinalize(Me)
   End Sub

@@ -42,14 +42,14 @@ Namespace TransytResults
             End Get
         End Property
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property ResultsFilename As Framework.DataModel.Types.MetaString Implements IResultsFile.ResultsFilename
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property ResultsFilename As Framework.DataModel.Types.MetaString Implements IResultsFile.ResultsFilename
             Get
                 Return Me._ResultsFilename
             End Get
         End Property
         Private WithEvents _ResultsFilename As Framework.DataModel.Types.MetaString
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property FilePresent As DataTypes.BoolDataItem Implements IResultsFile.FilePresent
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property FilePresent As DataTypes.BoolDataItem Implements IResultsFile.FilePresent
             Get
                 Return Me._FilePresent
             End Get
@@ -324,35 +324,35 @@ Namespace TransytResults
             End Set
         End Property
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
             Get
                 Return Me._AttIndex
             End Get
         End Property
         Private WithEvents _AttIndex As DataTypes.ResultIntField
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements IResultItem.Name, Core.INamedItem.Name
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements IResultItem.Name, Core.INamedItem.Name
             Get
                 Return Me._Name
             End Get
         End Property
         Private WithEvents _Name As Framework.DataModel.Types.MetaString
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Multiplier As DataTypes.DoubleField Implements IResultItem.Multiplier
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Multiplier As DataTypes.DoubleField Implements IResultItem.Multiplier
             Get
                 Return Me._Multiplier
             End Get
         End Property
         Private WithEvents _Multiplier As DataTypes.DoubleField
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Present As DataTypes.BoolDataItem Implements IResultItem.Present
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Present As DataTypes.BoolDataItem Implements IResultItem.Present
             Get
                 Return Me._Present
             End Get
         End Property
         Private WithEvents _Present As DataTypes.BoolDataItem
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Result As Framework.DataModel.Types.MetaCSV Implements IResultItem.Result
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Result As Framework.DataModel.Types.MetaCSV Implements IResultItem.Result
             Get
                 Return Me._Result
             End Get

@@ -24,7 +24,7 @@ Namespace LaneSimulationModel.Vehicles
         ''' movement not given to the constructor throws, because the dictionary indexer does not
         ''' add keys.
         ''' </summary>
-        Default Public ReadOnly Property Flow(ByVal movement As TrafficStreamPair, Optional ByVal currentTime As SimulationStep = Nothing) As FlowRate
+        Default Public ReadOnly Property Flow(ByVal movement As TrafficStreamPair, Optional ByVal currentTime As SimulationStep = Nothing) As FlowRate Implements IFlowSource.Flow
             Get
                 Return _flows.Item(movement)
             End Get

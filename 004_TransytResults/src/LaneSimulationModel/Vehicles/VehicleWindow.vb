@@ -46,7 +46,7 @@ Namespace LaneSimulationModel.Vehicles
             End Get
         End Property
 
-        Default Public ReadOnly Property Paused(ByVal movement As TrafficStreamPair) As Boolean Implements IFlowSource.Paused
+        Public ReadOnly Property Paused(ByVal movement As TrafficStreamPair) As Boolean
             Get
                 ' A movement with no entry in the window is reported as not paused.
                 If Not Me.pathsByMovement.ContainsKey(movement) Then Return False

@@ -148,7 +148,7 @@ Public Class MatrixForODMU
     ''' <summary>
     ''' Returns a new dictionary on each call. It is empty when the pair is unknown.
     ''' </summary>
-    Default Public ReadOnly Property GetLinkFlowProportionFor(ByVal originIn As String, ByVal destinationIn As String) As Dictionary(Of String, Single)
+    Default Public ReadOnly Property GetLinkFlowProportionFor(ByVal originIn As String, ByVal destinationIn As String) As Dictionary(Of String, Single) Implements FlowAllocation.ILinkFlowSource.LinkFlowProportions
         Get
             GetLinkFlowProportionFor = New Dictionary(Of String, Single)
 

@@ -33,7 +33,7 @@ Partial Public Class ODMUMatrixForLocalFlowAllocation
     ''' <param name="origin"></param>
     ''' <param name="dest"></param>
     ''' <returns></returns>
-    Default Public ReadOnly Property GetLinkFlowProportionFor(origin As String, dest As String) As Dictionary(Of String, Single)
+    Default Public ReadOnly Property GetLinkFlowProportionFor(origin As String, dest As String) As Dictionary(Of String, Single) Implements FlowAllocation.ILinkFlowSource.LinkFlowProportions
         Get
             ' Both keys go through CInt, so a non-numeric origin or destination throws
             ' InvalidCastException, and an unknown pair throws KeyNotFoundException.
