@@ -1,12 +1,12 @@
 Namespace App.Labels
 
     Friend Class CodeLabelBase
-        Inherits Utilities.DataModelTraversal
+        Inherits Global.Utilities.DataModelTraversal
 
     End Class
 
     Friend Class LabelFormatter
-        Inherits Utilities.XPathResolver
+        Inherits Global.Utilities.XPathResolver
 
         Protected Overrides Function BuildNodeXPath(ByVal modelObject As Core.IModelObject, ByVal fullPath As Boolean) As String
             Dim result As String
