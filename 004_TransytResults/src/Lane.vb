@@ -47,7 +47,7 @@ Public Class Lane
     ''' <summary>
     ''' Negative flow balance carried between rate calculations.
     ''' </summary>
-    Private _flowShortfall As UnitFlowPCU = UnitFlowPCU.unitFlowPCU_0
+    Private _flowShortfall As UnitFlowPCU = UnitFlowPCU.Zero
 
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Indicates how vehicles are allowed to depart from this lane </summary>
@@ -64,7 +64,7 @@ Public Class Lane
     ''' <summary>
     ''' Used by ScheduleNextDeparture to decide whether a lone vehicle may leave at once.
     ''' </summary>
-    Private _lastDepartureTime As Duration = Duration.struct24_0
+    Private _lastDepartureTime As Duration = Duration.Zero
 
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Holds the scheduled departure event (If any) </summary>
@@ -300,11 +300,11 @@ Public Class Lane
         Dim trafficStreamVehNumber As Boolean = False
 
         If ParentStream.enum114_0 = PathKind.const_0 Then
-            arrivalsPCU_ = UnitFlowPCU.smethod_5(ParentStream.Flow, ParentStream.Lanes.Count)
+            arrivalsPCU_ = UnitFlowPCU.Divide(ParentStream.Flow, ParentStream.Lanes.Count)
         Else
             Dim MaxFlowPermitted As Tuple(Of UnitFlowPCU?, Boolean) = ConflictCalculator.GetConflictFlow(ParentStream.OwningNetwork, vehicle, ParentStream.Profiles, ParentStream.enum114_0, timeStep)
             trafficStreamVehNumber = True
-            arrivalsPCU_ = UnitFlowPCU.smethod_5(MaxFlowPermitted.Item1.Value, ParentStream.Lanes.Count)
+            arrivalsPCU_ = UnitFlowPCU.Divide(MaxFlowPermitted.Item1.Value, ParentStream.Lanes.Count)
             ' A signalised stream whose conflict result sets the flag is not treated as
             ' conflicting when the give-way state is derived.
             If MaxFlowPermitted.Item2 AndAlso ParentStream.IsSignalised Then
@@ -315,12 +315,12 @@ Public Class Lane
         ' Any negative flow left over from the last call is carried into this one. If the result
         ' is still negative, it is kept as the new shortfall and the departure rate is held at
         ' zero. Otherwise the shortfall is cleared.
-        arrivalsPCU_ = UnitFlowPCU.smethod_1(arrivalsPCU_, _flowShortfall)
+        arrivalsPCU_ = UnitFlowPCU.Add(arrivalsPCU_, _flowShortfall)
         If arrivalsPCU_.hour < 0 Then
             _flowShortfall = arrivalsPCU_
-            arrivalsPCU_ = UnitFlowPCU.unitFlowPCU_0
+            arrivalsPCU_ = UnitFlowPCU.Zero
         Else
-            _flowShortfall = UnitFlowPCU.unitFlowPCU_0
+            _flowShortfall = UnitFlowPCU.Zero
         End If
 
         _departureRate = New FlowRate(arrivalsPCU_, 1.0)
@@ -337,7 +337,7 @@ Public Class Lane
             If maxFlowByMovement_ Is Nothing Then
                 maxFlowByMovement_ = New Dictionary(Of TrafficStreamPair, UnitFlowPCU)
                 For Each movement As TrafficStreamPair In ParentStream.Movements
-                    maxFlowByMovement_.Add(movement, UnitFlowPCU.unitFlowPCU_0)
+                    maxFlowByMovement_.Add(movement, UnitFlowPCU.Zero)
                 Next
             End If
 
@@ -379,10 +379,10 @@ Public Class Lane
                         ' When nothing has arrived, the ratio is skipped and the movement is
                         ' limited to zero.
                         If flowThatHasArrived.hour = 0.0 Then
-                            maxFlowByMovement_(movement) = UnitFlowPCU.unitFlowPCU_0
+                            maxFlowByMovement_(movement) = UnitFlowPCU.Zero
                         Else
-                            Dim flowRatio As Double = UnitFlowPCU.smethod_7(maxFlow_, flowThatHasArrived)
-                            maxFlowByMovement_(movement) = UnitFlowPCU.smethod_3(maxFlowByMovement_(movement), flowRatio)
+                            Dim flowRatio As Double = UnitFlowPCU.Divide(maxFlow_, flowThatHasArrived)
+                            maxFlowByMovement_(movement) = UnitFlowPCU.Multiply(maxFlowByMovement_(movement), flowRatio)
                         End If
                     Next
                 End If
@@ -436,7 +436,7 @@ Public Class Lane
 
         ' If this is the first vehicle in the queue, let the front of the queue update
         If _queue.Count = 1 Then
-            context.Results.method_5(New VehicleEvent(timeStep.struct24_0, StateE.const_1, Me, Nothing))
+            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
         End If
     End Sub
 
@@ -466,17 +466,17 @@ Public Class Lane
 
                 ' A lone vehicle in const_0 mode may be released at once, depending on how the
                 ' time since the last departure compares with the headway.
-                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.smethod_12(Duration.smethod_7(timeStep.struct24_0, _lastDepartureTime), departureTime) Then
-                    departureTime = Duration.struct24_0
+                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.Time, _lastDepartureTime), departureTime) Then
+                    departureTime = Duration.Zero
                 End If
 
                 ' The scheduling time, rate and headway are kept so that RescheduleDeparture can
                 ' rescale this departure if the rate changes.
-                _departureScheduledAt = timeStep.struct24_0
+                _departureScheduledAt = timeStep.Time
                 _departureScheduledRate = _departureRate
                 _departureHeadway = departureTime
 
-                allowResumeBackOfQueue_ = New VehicleEvent(Duration.smethod_6(timeStep.struct24_0, departureTime), StateE.const_2, Me, vehBeingReleased_)
+                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.Time, departureTime), StateE.const_2, Me, vehBeingReleased_)
                 context.Results.method_3(allowResumeBackOfQueue_)
             End If
         End If
@@ -496,29 +496,29 @@ Public Class Lane
             Dim previousRate As New FlowRate(_departureRate.pcu, 1.0)
             ' The carried shortfall is cleared before the rate is recomputed, so the new rate is
             ' compared without an old negative balance pulling it down.
-            _flowShortfall = UnitFlowPCU.unitFlowPCU_0
+            _flowShortfall = UnitFlowPCU.Zero
 
             UpdateVehicleFlowForEachDesiredFlow(allowResumeBackOfQueue_._vehicle, timeStep)
 
-            If Not UnitFlowPCU.smethod_10(_departureRate.pcu, previousRate.pcu) Then
+            If Not UnitFlowPCU.AreEqual(_departureRate.pcu, previousRate.pcu) Then
                 Select Case arrivalMode_
                     Case PathType.const_0, PathType.const_1
                         ' In modes const_0 and const_1 the original headway is rescaled by the
                         ' ratio of the scheduled rate to the new rate. It stays anchored at the
                         ' original schedule time, so the wait already served is not restarted.
-                        Dim rateRatio As Double = UnitFlowPCU.smethod_7(_departureScheduledRate.pcu, _departureRate.pcu)
-                        headway = Duration.smethod_0(_departureHeadway, rateRatio)
-                        departureTime = Duration.smethod_6(_departureScheduledAt, headway)
+                        Dim rateRatio As Double = UnitFlowPCU.Divide(_departureScheduledRate.pcu, _departureRate.pcu)
+                        headway = Duration.Multiply(_departureHeadway, rateRatio)
+                        departureTime = Duration.Add(_departureScheduledAt, headway)
                     ' In modes const_2 and const_3 a fresh headway is calculated from the current
                     ' time instead.
                     Case PathType.const_2, PathType.const_3
                         headway = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
-                        departureTime = Duration.smethod_6(timeStep.struct24_0, headway)
+                        departureTime = Duration.Add(timeStep.Time, headway)
                 End Select
 
                 ' A rescaled time can fall before now, so it is clamped to the current time.
-                If departureTime.second < timeStep.struct24_0.second Then
-                    departureTime = timeStep.struct24_0
+                If departureTime.second < timeStep.Time.second Then
+                    departureTime = timeStep.Time
                 End If
 
                 ' The event is replaced only when its time changes. The old event is removed
@@ -597,9 +597,9 @@ Public Class Lane
         Dim lastEvent As Integer
         ' When this check holds, the departure is not animated and the vehicle's stop count is
         ' dropped here. As a result, no weighted delay is added for it below.
-        If Duration.smethod_8(departingVeh.LastTimeStep.struct24_0, timeStep.struct24_0) Then
+        If Duration.AreEqual(departingVeh.LastTimeStep.Time, timeStep.Time) Then
             recordDeparture = False
-            Queue.ResetMaxWhenEmpty(departingVeh.struct26_0)
+            Queue.ResetMaxWhenEmpty(departingVeh.QueueLength)
             _vehicleDelays.Remove(departingVeh)
             If context.CurrentAnimationLog IsNot Nothing Then
                 'Remove the last entry so that this movement doesn't get animated twice
@@ -622,7 +622,7 @@ Public Class Lane
 
         _departureCount += 1
 
-        _lastDepartureTime = timeStep.struct24_0
+        _lastDepartureTime = timeStep.Time
 
         If recordDeparture Then
             AddAnimationEvent(context, timeStep, QueueEvent.QueueEventType.Leave, vehicle, Nothing)
@@ -663,7 +663,7 @@ Public Class Lane
                                                                     "This error may also occur if flows and queues are very large or if vehicles are unable to enter the network for any other reason."),
                                                        vbCrLf,
                                                        vehicle.Traverser.CurrentStream.Name,
-                                                       timeStep.struct24_0.minute))
+                                                       timeStep.Time.minute))
                 End If
             End If
 
@@ -672,14 +672,14 @@ Public Class Lane
 
             If context.CurrentAnimationLog IsNot Nothing Then
                 'Remember it joins a new lane
-                context.CurrentAnimationLog.method_0(New QueueEvent(timeStep.struct24_0, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
+                context.CurrentAnimationLog.method_0(New QueueEvent(timeStep.Time, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
             End If
 
             ' The arrival time is this stream's travel time to the next stream, looked up by this
             ' stream's name.
-            Dim arrivalTime_ As New Duration(nextLaneGroup(ParentStream.Name), Kind.const_2)
+            Dim arrivalTime_ As New Duration(nextLaneGroup(ParentStream.Name), Kind.Seconds)
 
-            context.Results.method_3(New VehicleEvent(Duration.smethod_6(timeStep.struct24_0, arrivalTime_), StateE.const_0, targetLane, vehicle))
+            context.Results.method_3(New VehicleEvent(Duration.Add(timeStep.Time, arrivalTime_), StateE.const_0, targetLane, vehicle))
         End If
 
         ' Departing frees space, so every non-empty lane in the group gets a front-of-queue event.
@@ -687,7 +687,7 @@ Public Class Lane
         UnblockLaneGroupQueues(context, timeStep)
 
         If Queue.Length.veh.value > 0.0# Then
-            context.Results.method_5(New VehicleEvent(timeStep.struct24_0, StateE.const_1, Me, Nothing))
+            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
         End If
 
         If ParentStream.IsMonitored Then
@@ -729,12 +729,12 @@ Public Class Lane
 
         _queue = New VehicleQueue(ParentStream.Movements, Signals IsNot Nothing, ParentStream.Name)
 
-        _flowShortfall = UnitFlowPCU.unitFlowPCU_0
+        _flowShortfall = UnitFlowPCU.Zero
 
         ' The flow windows are rebuilt on every call, discarding counts from the previous
         ' interval.
-        _arrivingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Arriving In: " & ToString(), Me)
-        _departingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Departing from: " & ToString(), Me)
+        _arrivingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Arriving In: " & ToString(), Me)
+        _departingVehsWindow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Departing from: " & ToString(), Me)
 
         ' A controlling window exists only for monitored or locked streams. The list of
         ' conflicting lanes is rebuilt only on the first interval.
@@ -752,10 +752,10 @@ Public Class Lane
                 ' With controlling flow enabled, the window is created only when there are
                 ' conflicting lanes or the stream is locked.
                 If _downstreamLanes.Count > 0 Or ParentStream.IsLocked Then
-                    _departingVehsWindowForControllingFlow = New VehicleWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Controlling Departing from: " & ToString(), Me, ParentStream.Paths, ParentStream.PathsByMovement)
+                    _departingVehsWindowForControllingFlow = New VehicleWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Controlling Departing from: " & ToString(), Me, ParentStream.Paths, ParentStream.PathsByMovement)
                 End If
             Else
-                _departingVehsWindowForControllingFlow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.struct24_2, "Controlling Departing from: " & ToString(), Me)
+                _departingVehsWindowForControllingFlow = New FlowWindow(ParentStream.Movements, context.Options, context.Options.defaultDuration, "Controlling Departing from: " & ToString(), Me)
             End If
         End If
 
@@ -763,7 +763,7 @@ Public Class Lane
         _accumulatedDelay = VehiclePcuDelay.Unit()
         _departureCount = 0
         _pendingDelay = 0.0
-        _departureRate = FlowRate.struct19_0
+        _departureRate = FlowRate.Zero
         arrivalMode_ = PathType.const_2
         Signals_corresponding_to_expectedArrivingVeh = False
         expectedArrivingVeh_ = Nothing
@@ -823,7 +823,7 @@ Public Class Lane
 
         If eventLane Is Nothing Then eventLane = Me
 
-        Dim cpv As New QueueEvent(timeStep.struct24_0, eventLane.ParentStream.Name, eventLane.Id, eventType, vehicle, Queue, "")
+        Dim cpv As New QueueEvent(timeStep.Time, eventLane.ParentStream.Name, eventLane.Id, eventType, vehicle, Queue, "")
         context.CurrentAnimationLog.method_0(cpv)
         Return cpv
     End Function
@@ -838,7 +838,7 @@ Public Class Lane
 
         For Each i As Lane In New RandomOrderEnumerable(Of Lane)(context.RandomSource, ParentStream.LaneGroup)
             If i.Queue.Length.veh.value > 0.0# Then
-                context.Results.method_5(New VehicleEvent(timeStep.struct24_0, StateE.const_1, i, Nothing))
+                context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, i, Nothing))
             End If
         Next
 
@@ -869,7 +869,7 @@ Public Class Lane
         For Each downstreamLane As Lane In _downstreamLanes
             For Each pausedPath As Path2 In pausedPaths
                 If downstreamLane.ParentStream.Paths.Contains(pausedPath) AndAlso downstreamLane.ParentStream(ParentStream.Name) > 0.0# Then
-                    context.Results.method_3(New WindowPauseEvent(Duration.smethod_6(timeStep.struct24_0, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.const_2)), StateB.const_0, pausedPath, downstreamLane))
+                    context.Results.method_3(New WindowPauseEvent(Duration.Add(timeStep.Time, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.const_0, pausedPath, downstreamLane))
                 End If
             Next
         Next

@@ -4,22 +4,22 @@ Namespace GapAnalysis
             Dim result As Cpdm.Units.DelayResult
             Dim timeMinutes As Double = flow.veh.hour
             Dim pcuFlow As Double = flow.pcu.hour
-            Dim timeMinutes2 As Double = network.struct24_0.hour
+            Dim timeMinutes2 As Double = network.timeSegmentLength.hour
             ' Dividing by zero cycles gives Infinity or NaN here, not an exception; the branch
             ' below replaces the value when cycles is zero.
             timeMinutes2 /= cycles
             ' With zeroWhenNoCycles set, no cycles means zero stops; otherwise the whole period is
             ' taken as one cycle.
             If cycles = 0 And zeroWhenNoCycles Then
-                result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.const_2)
+                result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.Seconds)
             Else
                 If cycles = 0 Then
                     cycles = 1
-                    timeMinutes2 = network.struct24_0.hour
+                    timeMinutes2 = network.timeSegmentLength.hour
                 End If
                 ' Zero flow returns zero stops before the formula divides by flow.
                 If timeMinutes = 0.0 Then
-                    result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.const_2)
+                    result = New Cpdm.Units.DelayResult(0.0, Cpdm.Units.Kind.Seconds)
                 Else
                     Dim stops As Double = (1.0 - Math.Exp(fraction.value / (-2.0 * timeMinutes2 * timeMinutes))) * timeMinutes / 1800.0
                     ' Throws rather than return a non-finite value, e.g. NaN from 0/0 when
@@ -27,7 +27,7 @@ Namespace GapAnalysis
                     If Double.IsNaN(stops) Or Double.IsInfinity(stops) Then
                         Throw New Exception("ERROR: Unable to Calculate Random Stops")
                     Else
-                        result = New Cpdm.Units.DelayResult(stops, Cpdm.Units.Kind.const_2)
+                        result = New Cpdm.Units.DelayResult(stops, Cpdm.Units.Kind.Seconds)
                     End If
                 End If
             End If
