@@ -3,6 +3,7 @@ Namespace ProgressReporting
         Inherits IWorkerBase
         Event DoWork As WorkHandler
         Sub Process(ByVal item As U)
+        ReadOnly Property IsBusy As Boolean
         ''' <summary>
         ''' Handlers get the typed worker and a WorkPayload of T and V.
         ''' </summary>

@@ -24,7 +24,7 @@ Friend Class DataErrorsWriter
     Else
       Info._writer.Write("<div class='note'>" & Translator.Translate("No errors or warnings") & "</div>")
     End If
-    Info._pageBreaks.method_1()
+    Info._pageBreaks.EndSection()
   End Sub
 
   Protected Shared Function BuildIssueRows(ByVal rs As FrameworkGui.Reports.ReportInputs.ReportRunSetItem) As String
@@ -47,7 +47,7 @@ Friend Class DataErrorsWriter
       sReturn &= "<td>" & validationIssue.Severity & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Area) & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Item) & "</td>"
-      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.method_1(validationIssue.Problem) & "</td>"
+      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.XmlEscape(validationIssue.Problem) & "</td>"
       sReturn &= "</tr>"
     Next
 
@@ -57,7 +57,7 @@ Friend Class DataErrorsWriter
       sReturn &= "<td>" & validationIssue.Severity & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Area) & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Item) & "</td>"
-      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.method_1(validationIssue.Problem) & "</td>"
+      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.XmlEscape(validationIssue.Problem) & "</td>"
       sReturn &= "</tr>"
     Next
 
@@ -68,7 +68,7 @@ Friend Class DataErrorsWriter
     If text = "" Then
       Return "&nbsp;"
     Else
-      Return App.Base.UtilityRegistry.UtilReport.method_1(text)
+      Return App.Base.UtilityRegistry.UtilReport.XmlEscape(text)
     End If
   End Function
 

@@ -24,9 +24,9 @@ Friend Class GridLayoutWriter
     'For each Layout:
     For Each LayoutKey As String In App.Managers.AppManagers.GridLayoutManager.AllLayouts
 
-      If App.Managers.AppManagers.GridLayoutManager.method_3(LayoutKey) AndAlso App.Base.UtilityRegistry.UtilReport.vmethod_9(LayoutKey, rs) Then
+      If App.Managers.AppManagers.GridLayoutManager.method_3(LayoutKey) AndAlso App.Base.UtilityRegistry.UtilReport.ShouldIncludeItem(LayoutKey, rs) Then
 
-        Info._pageBreaks.method_0()
+        Info._pageBreaks.BeginSection()
         'Section Heading
         ReportSections2.SectionWriter.WriteSectionHeader(Info, LayoutKey)
 

@@ -77,7 +77,7 @@ Friend Class ReportPageWriter
     'variable bits
     WriteHtmlHeaderBodyTop(bodyInfoIn, R, moDelegate)
 
-    If App.Base.UtilityRegistry.UtilReport.vmethod_10(R) Then
+    If App.Base.UtilityRegistry.UtilReport.HasMissingResults(R) Then
       bodyInfoIn.Write("<p style='background-color:yellow;color:red'><b>")
       bodyInfoIn.Write(Translator.Translate("Results are NOT up to date.  You should run the file and then refresh this report."))
       bodyInfoIn.Write("")
@@ -112,16 +112,16 @@ Friend Class ReportPageWriter
   End Sub
 
   Private Shared Function GetSafeFilenameForAnalysisSetAndFile(R As App.RunSets.RunSetBuilder, rs As App.RunSets.FileSetPair) As String
-    Dim safe As String = App.Base.UtilityRegistry.UtilReport.method_1(rs.DataFile.FileName.FileName)
+    Dim safe As String = App.Base.UtilityRegistry.UtilReport.XmlEscape(rs.DataFile.FileName.FileName)
     If safe = "" Then
       safe = Translator.Translate("(new file)")
     End If
     If Not R.IncludesAllAnalysisSets Then
-      safe &= String.Format(Translator.Translate(", <b>Analysis Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.method_1(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(rs.DataFile, rs.AnalysisSet).string_0)))
+      safe &= String.Format(Translator.Translate(", <b>Analysis Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.XmlEscape(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(rs.DataFile, rs.AnalysisSet).string_0)))
     End If
 
     If Not R.IncludesAllDemandSets Then
-      safe &= String.Format(Translator.Translate(", <b>Demand Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.method_1(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(rs.DataFile, rs.DemandSet).string_0)))
+      safe &= String.Format(Translator.Translate(", <b>Demand Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.XmlEscape(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(rs.DataFile, rs.DemandSet).string_0)))
     End If
 
     Return safe
@@ -131,7 +131,7 @@ Friend Class ReportPageWriter
     If file.FileName.FileName = "" Then
       Return ""
     Else
-      Return App.Base.UtilityRegistry.UtilReport.method_1(file.FileName.Path)
+      Return App.Base.UtilityRegistry.UtilReport.XmlEscape(file.FileName.Path)
     End If
   End Function
 
@@ -139,7 +139,7 @@ Friend Class ReportPageWriter
     If file.FileName.FileName = "" Then
       Return Translator.Translate("(new file)")
     Else
-      Return App.Base.UtilityRegistry.UtilReport.method_1(file.FileName.FileNameNoPath)
+      Return App.Base.UtilityRegistry.UtilReport.XmlEscape(file.FileName.FileNameNoPath)
     End If
   End Function
 

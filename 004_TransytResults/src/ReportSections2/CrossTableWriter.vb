@@ -52,23 +52,23 @@ Friend Class CrossTableWriter
         fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>{0}</b>", Localisation.Translator.Translate("From")), "", String.Format("rowspan='{0}'", items.Count + 1), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
         fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText("&nbsp;", ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
         For Each item As CrossTableItem In items
-            fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.method_1(item.Label)), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
+            fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.XmlEscape(item.Label)), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
         Next
         headerList.Add(fromToHeaderList)
 
         For Each rowItem As CrossTableItem In items
             Dim dataList As New List(Of ReportWriters.BasicTableWriter.CellItemBase)
-            dataList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.method_1(rowItem.Label)), "text-align:left;white-space:nowrap;", ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
+            dataList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.XmlEscape(rowItem.Label)), "text-align:left;white-space:nowrap;", ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
             For Each columnItem As CrossTableItem In items
                 dataList.Add(New BasicTableWriter.GClass6(CType(values(rowItem.Key)(columnItem.Key), IHierarchyNode), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.Standard))
             Next
             headerList.Add(dataList)
         Next
 
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
         SectionWriter.WriteTableHeader(context, title, level, True)
         BasicTableWriter.WriteTable(context, runSetItem, New List(Of List(Of BasicTableWriter.CellItemBase)), headerList, BasicTableWriter.TableSectionMode.Full, "", False)
-        context._pageBreaks.method_1()
+        context._pageBreaks.EndSection()
     End Sub
 
     Public Shared Sub WriteObjectCrossTable(context As ReportContext, runSetItem As ReportRunSetItem, title As String, items As List(Of CrossTableItem), values As Dictionary(Of String, Dictionary(Of String, Object)), Optional level As Integer = 2)
@@ -83,23 +83,23 @@ Friend Class CrossTableWriter
         fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>{0}</b>", Localisation.Translator.Translate("From")), "", String.Format("rowspan='{0}'", items.Count + 1), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
         fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText("&nbsp;", ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
         For Each item As CrossTableItem In items
-            fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.method_1(item.Label)), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
+            fromToHeaderList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.XmlEscape(item.Label)), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
         Next
         headerList.Add(fromToHeaderList)
 
         For Each rowItem As CrossTableItem In items
             Dim dataList As New List(Of ReportWriters.BasicTableWriter.CellItemBase)
-            dataList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.method_1(rowItem.Label)), "text-align:left;white-space:nowrap;", ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
+            dataList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.XmlEscape(rowItem.Label)), "text-align:left;white-space:nowrap;", ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
             For Each columnItem As CrossTableItem In items
                 dataList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(values(rowItem.Key)(columnItem.Key).ToString(), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.Standard))
             Next
             headerList.Add(dataList)
         Next
 
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
         SectionWriter.WriteTableHeader(context, title, level, True)
         BasicTableWriter.WriteTable(context, runSetItem, New List(Of List(Of BasicTableWriter.CellItemBase)), headerList, BasicTableWriter.TableSectionMode.Full, "", False)
-        context._pageBreaks.method_1()
+        context._pageBreaks.EndSection()
     End Sub
 
 End Class

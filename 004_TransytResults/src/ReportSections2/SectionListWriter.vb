@@ -91,30 +91,30 @@ Friend Class SectionListWriter
 
         Dim colCount As Integer = 1
 
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
 
         For Each formattedTitle As SectionEntry In formattedTitleList
 
             If formattedTitle._isEmpty = False Then
 
                 If colCount = 1 Then
-                    context._writer.method_7("<table width='90%'>")
-                    context._writer.method_6("<tr>")
+                    context._writer.WriteLine("<table width='90%'>")
+                    context._writer.Write("<tr>")
                     maxCols = 0
                 End If
 
-                context._writer.method_7("<td style='padding:10;border:none;width:50%;text-align:left;vertical-align:top;'>")
+                context._writer.WriteLine("<td style='padding:10;border:none;width:50%;text-align:left;vertical-align:top;'>")
 
 
                 SectionWriter.WriteTableHeader(context, formattedTitle._title, 2, False)
                 BasicTableWriter.WriteTable(context, runSetItem, New List(Of List(Of BasicTableWriter.CellItemBase)), formattedTitle._rows, BasicTableWriter.TableSectionMode.Full, "", True)
 
-                context._writer.method_7("")
+                context._writer.WriteLine("")
 
                 maxCols = Math.Max(maxCols, formattedTitle._rows.Count)
 
                 If colCount = maxRows Then
-                    context._writer.method_6("</tr></table>")
+                    context._writer.Write("</tr></table>")
                     colCount = 1
                     maxCols = 0
                 Else
@@ -124,10 +124,10 @@ Friend Class SectionListWriter
         Next
 
         If colCount <> 1 Then
-            context._writer.method_7("</tr></table>")
+            context._writer.WriteLine("</tr></table>")
         End If
 
-        context._pageBreaks.method_1()
+        context._pageBreaks.EndSection()
     End Sub
 
 End Class

@@ -12,8 +12,8 @@ Friend Class SectionWriter
 
     Shared tableCount As Integer
     Public Shared Sub WriteTitle(context As ReportContext, title As String)
-        context._pageBreaks.method_0()
-        context._writer.method_7("<p  class='titleV3'>" & UtilityRegistry.UtilReport.method_1(title) & "</p>")
+        context._pageBreaks.BeginSection()
+        context._writer.WriteLine("<p  class='titleV3'>" & UtilityRegistry.UtilReport.XmlEscape(title) & "</p>")
     End Sub
 
     Public Shared Sub WriteSectionHeader(context As ReportContext, title As String)
@@ -21,10 +21,10 @@ Friend Class SectionWriter
 
         App.Common.AppState.StatusManager.method_2(String.Format(Localisation.Translator.Translate("Writing Report: Analysis Set {0}: {1}"), CStr(context.CurrentDataSetID), title), True)
 
-        context._pageBreaks.method_0()
-        context._writer.method_7("<p  class='titleV2'>" &
-                                            "<a name='Section:" & CStr(context.CurrentDataSetID) & ":" & UtilityRegistry.UtilReport.method_1(title) & "'></a>" &
-                                              UtilityRegistry.UtilReport.method_1(title) &
+        context._pageBreaks.BeginSection()
+        context._writer.WriteLine("<p  class='titleV2'>" &
+                                            "<a name='Section:" & CStr(context.CurrentDataSetID) & ":" & UtilityRegistry.UtilReport.XmlEscape(title) & "'></a>" &
+                                              UtilityRegistry.UtilReport.XmlEscape(title) &
                                               "</p>")
 
         Dim style As String = ""
@@ -40,7 +40,7 @@ Friend Class SectionWriter
         s2 = s2.Replace("aaa", "»")
         s2 = s2.Replace("bbb", "«")
 
-        context._contents.method_1(s2 & CStr(String.Format("  <A class='Contents1'  name='Contents1:{0}'  {1} HREF='#Section:{2}:{3}'>{4}<br /></A>", CStr(context.CurrentDataSetID), hide, CStr(context.CurrentDataSetID), title, title)))
+        context._contents.AppendLine(s2 & CStr(String.Format("  <A class='Contents1'  name='Contents1:{0}'  {1} HREF='#Section:{2}:{3}'>{4}<br /></A>", CStr(context.CurrentDataSetID), hide, CStr(context.CurrentDataSetID), title, title)))
 
         context.SetSectionName(title)
 
@@ -57,16 +57,16 @@ Friend Class SectionWriter
         tableCount += 1
 
         If startBlock Then
-            context._pageBreaks.method_0()
+            context._pageBreaks.BeginSection()
         End If
 
         If level = 1 Then
 
-            context._writer.method_7(String.Format("<p class='tablenameLevel1'><a name='Table:{0}'></a>{1}</p>", tablenameid, UtilityRegistry.UtilReport.method_1(title)))
-            context._contents.method_1(CStr(String.Format("<A class='Contents2'   name='Contents2:{0}:{1}' {2} HREF='#Table:{3}'>{4}<br /></A>", CStr(context.CurrentDataSetID), UtilityRegistry.UtilReport.method_1(context.CurrentSectionName), hide, tablenameid, UtilityRegistry.UtilReport.method_1(title))))
+            context._writer.WriteLine(String.Format("<p class='tablenameLevel1'><a name='Table:{0}'></a>{1}</p>", tablenameid, UtilityRegistry.UtilReport.XmlEscape(title)))
+            context._contents.AppendLine(CStr(String.Format("<A class='Contents2'   name='Contents2:{0}:{1}' {2} HREF='#Table:{3}'>{4}<br /></A>", CStr(context.CurrentDataSetID), UtilityRegistry.UtilReport.XmlEscape(context.CurrentSectionName), hide, tablenameid, UtilityRegistry.UtilReport.XmlEscape(title))))
 
         ElseIf level = 2 Then
-            context._writer.method_7(String.Format("<p class='tablenameLevel2'><a name='Table:{0}'></a>{1}</p>", tablenameid, UtilityRegistry.UtilReport.method_1(title)))
+            context._writer.WriteLine(String.Format("<p class='tablenameLevel2'><a name='Table:{0}'></a>{1}</p>", tablenameid, UtilityRegistry.UtilReport.XmlEscape(title)))
         End If
 
     End Sub

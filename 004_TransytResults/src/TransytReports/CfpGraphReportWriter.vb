@@ -26,11 +26,11 @@ Friend Class CfpGraphReportWriter
 			imageName = String.Format("CFPGraph_L_{0}", linkOrStream)
 		End If
 		If dataFileTransyt(1) Is Nothing Then
-			report._writer.method_6(String.Format(Translator.Translate("No data - file not run?")))
+			report._writer.Write(String.Format(Translator.Translate("No data - file not run?")))
 			Return
 		End If
 		If item Is Nothing Then
-			report._writer.method_6("")
+			report._writer.Write("")
 			Return
 		End If
 		Dim graphImages As List(Of ImageReport.ImageOutput) = ImageReport.CreateImageOutputs(report, imageName, New Size(500, 400), False, 2.0)
@@ -64,19 +64,19 @@ Friend Class CfpGraphReportWriter
 		If dataFileTransyt.TransytData.Options.Reporting.CFPGraphs.CFPGraphs.Count = 0 Then
 			Return
 		End If
-		report._pageBreaks.method_0()
+		report._pageBreaks.BeginSection()
 		SectionWriter.WriteSectionHeader(report, Translator.Translate("Cyclic Flow Profile Graphs"))
-		For Each timeSegment As Integer In report._timeSegments.list_0
+		For Each timeSegment As Integer In report._timeSegments.TimeSegments
 			If timeSegment = 0 Then
 				Continue For
 			End If
-			report._pageBreaks.method_0()
-			If report._timeSegments.list_0.Count > 1 Then
+			report._pageBreaks.BeginSection()
+			If report._timeSegments.TimeSegments.Count > 1 Then
 				SectionWriter.WriteTitle(report, String.Format(Translator.Translate("Time segment: {0}"), dataFileTransyt.TimeSegmentManager.method_1(timeSegment, False)))
 			End If
-			report._writer.method_6("")
+			report._writer.Write("")
 			For Each cfpGraph As CFPGraph In dataFileTransyt.TransytData.Options.Reporting.CFPGraphs.CFPGraphs
-				report._writer.method_6("<table class='keeptogether' style='border-style:none' no-collapse='true'>")
+				report._writer.Write("<table class='keeptogether' style='border-style:none' no-collapse='true'>")
 				Dim column As Integer = 1
 				Dim columns As Integer
 				If cfpGraph.LayoutType.Value = LayoutTypeSetting.LayoutType.OneColumn Then
@@ -86,28 +86,28 @@ Friend Class CfpGraphReportWriter
 				End If
 				For Each linkOrStream As String In cfpGraph.LinksAndTrafficStreams.ValueCsv
 					If column = 1 Then
-						report._writer.method_6("<tr>")
+						report._writer.Write("<tr>")
 					End If
-					report._writer.method_6("<td style='border-style:solid;border-color:black;border-width:1'>")
+					report._writer.Write("<td style='border-style:solid;border-color:black;border-width:1'>")
 					WriteCfpGraph(report, runSetItem, linkOrStream, cfpGraph, timeSegment)
-					report._writer.method_6("")
+					report._writer.Write("")
 					column += 1
 					If column > columns Then
 						column = 1
-						report._writer.method_6("")
+						report._writer.Write("")
 					End If
 				Next
 				column -= 1
 				If column > 0 And column < columns Then
 					For i As Integer = column To columns
-						report._writer.method_6("")
+						report._writer.Write("")
 					Next
-					report._writer.method_6("")
+					report._writer.Write("")
 				End If
-				report._writer.method_6("</table>")
+				report._writer.Write("</table>")
 			Next
 		Next
-		report._pageBreaks.method_1()
+		report._pageBreaks.EndSection()
 	End Sub
 End Class
 End Namespace

@@ -24,7 +24,7 @@ Friend Class ControllerStreamDiagramReports
         Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
         ' The section opens with method_0 and closes with method_1 below, so anything added to it
         ' belongs between the two calls.
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
 
         SectionWriter.WriteTableHeader(context, String.Format(Translator.Translate("Phase Timings Diagram for Controller Stream {0}"), stream.UniqueID.Value), 2, True)
 
@@ -73,13 +73,13 @@ Friend Class ControllerStreamDiagramReports
         ' the report.
         ImageReport.WriteImages(context, outputs, False, 0, 0)
 
-        context._pageBreaks.method_1()
+        context._pageBreaks.EndSection()
 
     End Sub
 
     Public Shared Sub WriteStageSequenceDiagram(ByVal context As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal stream As ControllerStream)
         Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
 
         SectionWriter.WriteTableHeader(context, String.Format(Translator.Translate("Stage Sequence Diagram for Controller Stream {0}"), stream.UniqueID.Value), 2, True)
 
@@ -108,7 +108,7 @@ Friend Class ControllerStreamDiagramReports
         Next
         ImageReport.WriteImages(context, outputs, False, 0, 0)
 
-        context._pageBreaks.method_1()
+        context._pageBreaks.EndSection()
     End Sub
 
 End Class

@@ -18,10 +18,10 @@ Friend Class FileSummaryReports
 
         Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
 
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
         SectionWriter.WriteTableHeader(context, Translator.Translate("File summary"), 1, True)
         SectionListWriter.WriteSectionGrid(context, runSetItem, transytFile.TransytData.FileDescription, False)
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
         GridWriter.WriteItem(context, runSetItem, transytFile.TransytData.Options)
 
     End Sub
@@ -39,10 +39,10 @@ Friend Class FileSummaryReports
 
         ' With an empty segment list no run summary is written, but the analysis and demand set
         ' details below still are.
-        For Each timeSegment As Integer In context._timeSegments.list_0
+        For Each timeSegment As Integer In context._timeSegments.TimeSegments
             ' The segment title is written only when there are several segments, so a single
             ' segment gets its run summary with no heading.
-            If context._timeSegments.list_0.Count > 1 Then
+            If context._timeSegments.TimeSegments.Count > 1 Then
                 SectionWriter.WriteTitle(context, String.Format(Translator.Translate("Time segment: {0}"), transytFile.TimeSegmentManager.method_1(timeSegment, False)))
             End If
             GridWriter.WriteNode(context, runSetItem, Translator.Translate("Run Summary"), transytFile.TransytData.Network.NetworkResultss(timeSegment), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False)

@@ -8,7 +8,7 @@ Friend Class NetworkDiagramReport
     Public Shared Sub Generate(class827_0 As ReportContext, reportRunSetItem_0 As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
         Dim dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt = CType(reportRunSetItem_0.MasterFile.DataFile, TRANSYT.DataFileNS.DataFileTransyt)
         ' Page breaks stay suspended for the whole section until Restore at the end.
-        class827_0._pageBreaks.Suspend()
+        class827_0._pageBreaks.BeginSection()
         SectionWriter.WriteSectionHeader(class827_0, Localisation.Translator.Translate("Network Diagrams"))
         Dim method As New DiagramRenderHandler(AddressOf RenderDiagrams)
         If dataFileTransyt.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConDiagram.Value Then
@@ -31,7 +31,7 @@ Friend Class NetworkDiagramReport
                 ImageReport.WriteImages(class827_0, fileDetails, False, 0, 0)
             Next
         End If
-        class827_0._pageBreaks.Restore()
+        class827_0._pageBreaks.EndSection()
     End Sub
 
     Private Shared Sub RenderDiagrams(dataFile_0 As Framework.DataFileNS.DataFile, list_0 As List(Of ImageReport.ImageOutput), view_0 As View)

@@ -222,7 +222,7 @@ Partial Friend Class frmBatchRunner
                 dataFileTransyt.DemandSetManager.ChangeDataSet(demandSet, False, False)
 
                 ' for datasets with results generated
-                If UtilityRegistry.UtilReport.ShouldAssessmentBeDone(analysisSet, demandSet) Then
+                If UtilityRegistry.UtilReport.ShouldIncludeSet(analysisSet, demandSet) Then
 
                     ' Add details here if valid.
                     Try

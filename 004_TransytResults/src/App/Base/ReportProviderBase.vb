@@ -48,7 +48,7 @@ Namespace App.Base
         ''' <param name="dataFile"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overridable Function GetReportSettings(ByVal dataFile As DataFile) As App.RunResults.report_settings
+        Public Overridable Function GetReportSettings(ByVal dataFile As DataFile) As AppGlobals.ReportSettings
             Throw New Exception("Report not implemented Override this function and inject the dependancy to enable reporting in your application")
         End Function
 
@@ -193,7 +193,7 @@ Namespace App.Base
             For Each runSetItem In runSet.RunSetItems
                 Dim _analysisIndex = runSetItem.MasterFile.AnalysisSet.AttIndex.Value
                 Dim _demandIndex = runSetItem.MasterFile.DemandSet.AttIndex.Value
-                If Not runSetItem.MasterFile.DataFile(_analysisIndex, _demandIndex) Then Return True
+                If Not runSetItem.MasterFile.DataFile.ResultsUptoDate(_analysisIndex, _demandIndex) Then Return True
             Next
             Return False
         End Function
@@ -219,6 +219,21 @@ Namespace App.Base
         Public Overridable Function GetNoSetsMessage() As String
             Return Translator.Translate("No Analysis or Demand Sets are selected for inclusion in the report.  Check the 'Include in Report' property of each Analysis Set and the 'Run Automatically' property of each Demand Set.")
         End Function
+
+        ''' <summary>
+        ''' True once the file holds results for its current analysis and demand sets that no later
+        ''' change has made stale, so a report can be built from them.
+        ''' </summary>
+        Public Overridable Function HasCalculationOccurred(ByVal dataFile As DataFile) As Boolean
+            Return dataFile.ResultsUptoDate
+        End Function
+
+        ''' <summary>
+        ''' Called before a comparison report opens on dataFile. The base keeps no per-file report
+        ''' state, so there is nothing to reset.
+        ''' </summary>
+        Public Overridable Sub CurrentShownFileReset(ByVal dataFile As DataFile)
+        End Sub
 
         Public Overridable Function GetTimeSegmentXPath() As String
             Return "@TimeSegment"

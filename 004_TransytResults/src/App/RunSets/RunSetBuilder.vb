@@ -120,7 +120,7 @@ Public Class RunSetBuilder
             For Each demSet In listDemandSets
                 ' Every pair is kept when all sets go in one report or when one chosen pair is
                 ' run. Only a run over all sets is filtered.
-                If bool_all_sets_in_one_report OrElse (Not (includeAllAnalysisSets Or includeAllDemandSets)) OrElse UtilityRegistry.UtilReport.method_0(anSet, demSet) Then
+                If bool_all_sets_in_one_report OrElse (Not (includeAllAnalysisSets Or includeAllDemandSets)) OrElse UtilityRegistry.UtilReport.ShouldIncludeSet(anSet, demSet) Then
                     Dim masterDataFile = runData.MasterFile.DataFile
                     Dim masterFile = New FileSetPair(masterDataFile, runData.MasterFile.Color, anSet, demSet)
                     Dim compareList As New List(Of FileSetPair)

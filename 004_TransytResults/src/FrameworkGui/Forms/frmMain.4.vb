@@ -305,7 +305,7 @@ Namespace FrameworkGui.Forms
       Dim filesPackage As ComparisonGroup = compareFilesForm.ChosenFiles
       Dim runFilesIfNotUptoDate = compareFilesForm.RunFilesIfNotUptoDate
 
-      If UtilityRegistry.UtilReport.CheckChosenFilesForDisplayReport(filesPackage) Then
+      If UtilityRegistry.UtilReport.ValidateSelection(filesPackage) Then
 
         UtilityRegistry.UtilReport.CurrentShownFileReset(filesPackage.MasterFile.DataFile)
         ' The report window is opened against the master file of the comparison, not against the

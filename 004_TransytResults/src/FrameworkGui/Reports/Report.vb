@@ -174,7 +174,7 @@ Namespace FrameworkGui.Reports
         Private Function WriteReport(ByVal runSet As RunSetBuilder, ByVal onlyShowDifferences As Boolean, ByVal writer As MultiFormatWriter, ByVal ProgressIPC As IWorkerBase) As RunOutcome
             Dim demandSets As Dictionary(Of DataFile, IFrameworkDemandSet)
             Dim analysisSets As Dictionary(Of DataFile, IFrameworkAnalysisSet)
-            If runSet.RunSetItems.Count = 0 Then Return New RunOutcome(False, New Exception(UtilityRegistry.UtilReport.vmethod_13()))
+            If runSet.RunSetItems.Count = 0 Then Return New RunOutcome(False, New Exception(UtilityRegistry.UtilReport.GetNoSetsMessage()))
 
             'first delete the previous report
             For Each filename In IO.Directory.GetFiles(Me.fileTracker.FilePath, IO.Path.GetFileName(fileTracker.FileRootName) & "*")
@@ -270,7 +270,7 @@ Namespace FrameworkGui.Reports
                 populated.Clear()
             Next
 
-            context._sections.method_2()
+            context._sections.Reset()
 
             Return New RunOutcome(True, Nothing)
         End Function
@@ -369,9 +369,9 @@ Namespace FrameworkGui.Reports
         Private Sub RunMultipleSets(ByVal context As ReportContext, ByVal runSet As RunSetBuilder, ByVal ProgressIPC As IWorkerBase)
 
             context.SetDataSetId(0)
-            context._contents.method_0()
+            context._contents.ClearContents()
 
-            context._contents.ShowContentsExpanded = UtilityRegistry.UtilReport.vmethod_12(runSet.RunSetItems.Count)
+            context._contents.ShowContentsExpanded = UtilityRegistry.UtilReport.IsAtMostOne(runSet.RunSetItems.Count)
 
             Dim max As Integer = 0
 
@@ -400,7 +400,7 @@ Namespace FrameworkGui.Reports
                 context._timeSegments.SetListsFromTuple(GetSeriesIndexes(reportRunSet))
                 writer.Start("", False)
                 BlnOK = ValidateDataFile(reportRunSet.MasterFile.DataFile)
-                If BlnOK AndAlso UtilityRegistry.UtilReport.vmethod_11(runSet, reportRunSet.MasterFile.DataFile) Then
+                If BlnOK AndAlso UtilityRegistry.UtilReport.NeedsResultsRefresh(runSet, reportRunSet.MasterFile.DataFile) Then
                     BlnOK = reportRunSet.MasterFile.DataFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, writer, True)
                 Else
                     writer.Start("", False)
@@ -409,7 +409,7 @@ Namespace FrameworkGui.Reports
                 For Each comparison As FileSetPair In reportRunSet.CompareFiles
                     comparison.SwitchToSets()
                     BlnOK2 = ValidateDataFile(comparison.DataFile)
-                    If BlnOK2 AndAlso UtilityRegistry.UtilReport.vmethod_11(runSet, comparison.DataFile) Then
+                    If BlnOK2 AndAlso UtilityRegistry.UtilReport.NeedsResultsRefresh(runSet, comparison.DataFile) Then
                         writer.Start(String.Format("Running comparison set '{0}', '{1}'", reportRunSet.MasterFile.AnalysisSet.Name.Value, reportRunSet.MasterFile.DemandSet.Name.Value), False)
                         BlnOK2 = BlnOK2 And comparison.DataFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, writer, True)
                     Else
@@ -433,7 +433,7 @@ Namespace FrameworkGui.Reports
                 End If
             Next
 
-            context._pageBreaks.method_1()
+            context._pageBreaks.EndSection()
 
             AppState.StatusManager.method_1()
 
@@ -446,8 +446,8 @@ Namespace FrameworkGui.Reports
             Dim writer As ProgressReporter = New ProgressReporter(ProgressIPC, max, "")
             'this version runs a report for a single run set
 
-            context._contents.method_0()
-            context._contents.ShowContentsExpanded = UtilityRegistry.UtilReport.vmethod_12(1)
+            context._contents.ClearContents()
+            context._contents.ShowContentsExpanded = UtilityRegistry.UtilReport.IsAtMostOne(1)
 
             context._timeSegments.SetListsFromTuple(GetSeriesIndexes(reportRunSet))
 
@@ -460,7 +460,7 @@ Namespace FrameworkGui.Reports
             writer.Start("Running model for main file", False)
             reportRunSet.MasterFile.SwitchToSets()
             BlnOK = ValidateDataFile(reportRunSet.MasterFile.DataFile)
-            If BlnOK AndAlso UtilityRegistry.UtilReport.vmethod_11(runSet, reportRunSet.MasterFile.DataFile) Then
+            If BlnOK AndAlso UtilityRegistry.UtilReport.NeedsResultsRefresh(runSet, reportRunSet.MasterFile.DataFile) Then
                 BlnOK = reportRunSet.MasterFile.DataFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, writer, True)
             End If
 
@@ -468,7 +468,7 @@ Namespace FrameworkGui.Reports
                 writer.Start("Running model for comparison file(s)", False)
                 comparison.SwitchToSets()
                 BlnOK2 = ValidateDataFile(comparison.DataFile)
-                If BlnOK2 AndAlso UtilityRegistry.UtilReport.vmethod_11(runSet, comparison.DataFile) Then
+                If BlnOK2 AndAlso UtilityRegistry.UtilReport.NeedsResultsRefresh(runSet, comparison.DataFile) Then
                     comparison.DataFile.RefreshSystem(True, Me, False)
                     BlnOK2 = BlnOK2 And comparison.DataFile.Runner.Execute(True, ModelRunner.RunMode.Background, False, writer, True)
                 End If
@@ -488,7 +488,7 @@ Namespace FrameworkGui.Reports
                 End If
             End If
 
-            context._pageBreaks.method_1()
+            context._pageBreaks.EndSection()
 
             AppState.StatusManager.method_1()
         End Sub

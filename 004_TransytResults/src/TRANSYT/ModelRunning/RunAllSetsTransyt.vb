@@ -104,7 +104,7 @@ Public Class RunAllSetsTransyt
                 Continue For
             Else
                 For Each eachDemandSet In dataFile.Data.DemandSets.DemandSet
-                    If UtilityRegistry.UtilReport.IsDemandSetToBeRun(eachSet, eachDemandSet) Then
+                    If UtilityRegistry.UtilReport.ShouldIncludeSet(eachSet, eachDemandSet) Then
                         SimSets = SimSets + 1
                     End If
                 Next
@@ -156,7 +156,7 @@ Public Class RunAllSetsTransyt
                         ' analysis set loop then stops the outer loop.
                         Exit For
                     End If
-                    If UtilityRegistry.UtilReport.IsDemandSetToBeRun(eachAnalysisSet, eachDemandSet) Then
+                    If UtilityRegistry.UtilReport.ShouldIncludeSet(eachAnalysisSet, eachDemandSet) Then
 
                         ' The runner works on the current sets, so both must be selected and the
                         ' system refreshed before Execute.

@@ -54,7 +54,7 @@ Namespace TRANSYT_GUI.Reports
 				SectionWriter.WriteSectionHeader(context, Translate("Traffic Nodes"))
 				gridCols.Clear()
 				gridCols.Add(col1)
-				context._pageBreaks.AddPageBreak()
+				context._pageBreaks.BeginSection()
 				GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Nodes"), transytDataFile.TransytData.Network.TrafficNodes.TrafficNodes, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 			End If
 
@@ -266,9 +266,9 @@ Namespace TRANSYT_GUI.Reports
 
 					' One Flows grid is written per time segment, each starting on a new page. A
 					' segment title appears only when there is more than one segment.
-					For Each timeSegmentIndex As Integer In context._timeSegments.SegmentIndices
-						context._pageBreaks.AddPageBreak()
-						If context._timeSegments.SegmentIndices.Count > 1 Then
+					For Each timeSegmentIndex As Integer In context._timeSegments.TimeSegments
+						context._pageBreaks.BeginSection()
+						If context._timeSegments.TimeSegments.Count > 1 Then
 							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.GetDisplayName(timeSegmentIndex, False)))
 						End If
 						Dim columns = New List(Of GridColumn)()
@@ -302,7 +302,7 @@ Namespace TRANSYT_GUI.Reports
 				' One TotalFlow column is added per time segment. Segments 0 and 1, for example,
 				' give Flows[@TimeSegment='0']/TotalFlow and Flows[@TimeSegment='1']/TotalFlow.
 				Dim sourceColumns = New List(Of GridColumn)()
-				For Each timeSegment As Integer In context._timeSegments.SegmentIndices
+				For Each timeSegment As Integer In context._timeSegments.TimeSegments
 					sourceColumns.Add(New GridColumn("Flows[@TimeSegment='" & timeSegment & "']/TotalFlow", "", False, Nothing, ""))
 				Next
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSSourceData.Value) Then
@@ -349,7 +349,7 @@ Namespace TRANSYT_GUI.Reports
 
 			' The whole arms and streams section is skipped when the network has no arms.
 			If transytDataFile.TransytData.Network.GetAllArms().Count <> 0 Then
-				context._pageBreaks.AddPageBreak()
+				context._pageBreaks.BeginSection()
 				' stuff for arms and traffic streams
 				SectionWriter.WriteSectionHeader(context, Translate("Arms and Traffic Streams"))
 				gridCols.Clear()
@@ -429,9 +429,9 @@ Namespace TRANSYT_GUI.Reports
 				' The flow summaries and the signals grid below use whichever set is present.
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSFlowData.Value) Then
 
-					For Each timeSegmentIndex As Integer In context._timeSegments.SegmentIndices
-						context._pageBreaks.AddPageBreak()
-						If context._timeSegments.SegmentIndices.Count > 1 Then
+					For Each timeSegmentIndex As Integer In context._timeSegments.TimeSegments
+						context._pageBreaks.BeginSection()
+						If context._timeSegments.TimeSegments.Count > 1 Then
 							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.GetDisplayName(timeSegmentIndex, False)))
 						End If
 						GridWriter.WriteGrid(context, runSetItem, "", GetTrafficStreamSummaries(transytDataFile.TransytData.Network, timeSegmentIndex), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
@@ -670,7 +670,7 @@ Namespace TRANSYT_GUI.Reports
 				Dim message = String.Format(Translate("{0} Input Flows not shown as they are blank."), titleName)
 				' The notice goes straight into the output as HTML, with a line break before and
 				' after it.
-				context._writer.WriteRaw(String.Format("<br/>{0}<br/>", message))
+				context._writer.Write(String.Format("<br/>{0}<br/>", message))
 			Else
 				Dim Headerscols As List(Of String)
 

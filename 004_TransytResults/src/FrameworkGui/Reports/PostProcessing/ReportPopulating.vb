@@ -108,7 +108,7 @@ Public Class ReportPopulating
 
                 ' The model is rerun only when this check returns True; otherwise the values come
                 ' from the current results.
-                If App.Base.UtilityRegistry.UtilReport.vmethod_11(dataFilesAndValues, file.DataFile) Then
+                If App.Base.UtilityRegistry.UtilReport.NeedsResultsRefresh(dataFilesAndValues, file.DataFile) Then
                     file.DataFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Background, False, runsProgress, True)
                 Else
 
@@ -332,16 +332,16 @@ Public Class ReportPopulating
         If TypeOf iNode Is IModelObject Then
             Dim iSectionFormattingRulesHolder As IModelObject = CType(iNode, IModelObject)
             Dim sectionPresentationStyleRule As PresentationRulesProvider.SectionPresentationStyleRules = PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataItem, iSectionFormattingRulesHolder)
-            overrideContent = App.Base.UtilityRegistry.UtilReport.method_1(sectionPresentationStyleRule.string_1)
+            overrideContent = App.Base.UtilityRegistry.UtilReport.XmlEscape(sectionPresentationStyleRule.string_1)
             hasStyle = True
         ElseIf TypeOf iNode Is IAttributeValue Then
             If TypeOf iNode Is IntValueField Then
                 Dim intValueField As IntValueField = CType(iNode, IntValueField)
-                overrideContent = App.Base.UtilityRegistry.UtilReport.method_1(CStr(intValueField.Value))
+                overrideContent = App.Base.UtilityRegistry.UtilReport.XmlEscape(CStr(intValueField.Value))
                 hasStyle = True
             ElseIf TypeOf iNode Is StringDataItem Then
                 Dim stringDataItem As StringDataItem = CType(iNode, StringDataItem)
-                overrideContent = App.Base.UtilityRegistry.UtilReport.method_1(stringDataItem.Value)
+                overrideContent = App.Base.UtilityRegistry.UtilReport.XmlEscape(stringDataItem.Value)
                 hasStyle = True
             Else
                 'throw the unknown attribute type exception
@@ -353,9 +353,9 @@ Public Class ReportPopulating
             Dim displayState As FieldDisplayState = itemEditor.State
 
             If displayState.HasOverride Then
-                overrideContent = App.Base.UtilityRegistry.UtilReport.method_1(displayState.WarningText)
+                overrideContent = App.Base.UtilityRegistry.UtilReport.XmlEscape(displayState.WarningText)
             Else
-                overrideContent = App.Base.UtilityRegistry.UtilReport.method_1(displayState.GetDisplayText(itemEditor.DisplayValue))
+                overrideContent = App.Base.UtilityRegistry.UtilReport.XmlEscape(displayState.GetDisplayText(itemEditor.DisplayValue))
             End If
 
             If itemEditor.DataItem.Schema.ElementType = "dt:hyperlink" Then

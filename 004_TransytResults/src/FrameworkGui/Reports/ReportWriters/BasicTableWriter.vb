@@ -44,7 +44,7 @@ Namespace FrameworkGui.Reports.ReportWriters
 						If xitem.ExtraInfoDelegate IsNot Nothing Then
 							ExtraInfoDelegateStr = String.Format(" run_delegate=""{0}""", Report.GetDelegateName(xitem.ExtraInfoDelegate))
 						End If
-						Dim IDStr As String = String.Format("ID=""{0}""", writer._sections.GetNewAttributeNumber(xitem.XPath))
+						Dim IDStr As String = String.Format("ID=""{0}""", writer._sections.GetOrAddIndex(xitem.XPath))
 						Dim runSetIDStr As String = String.Format("RunSetID=""{0}""", runSetItem.Id)
 						Dim isKeyColumn As Boolean = (cell.ItemType <> CellItemBase.CellItemType.Standard)
 						Dim isKeyColumnStr As String = String.Format("IsKeyColumn=""{0}""", isKeyColumn)

@@ -302,7 +302,7 @@ Namespace FrameworkGui.Reports.ReportWriters
                 Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.method_8(d, column.FieldXPath)
 
                 'PASS IN URL PATH AS WELL
-                Dim displayURL As String = UtilityRegistry.UtilReport.vmethod_7(d, firstInvalidDataRow, column, reportRunSetItem1)
+                Dim displayURL As String = UtilityRegistry.UtilReport.GetColumnStyle(d, firstInvalidDataRow, column, reportRunSetItem1)
 
                 If d3 Is Nothing Then
                   ' A path that finds nothing in this row shows "-".
@@ -336,7 +336,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           'Write out grid if there is anything in it
           If listOfRowsOfDataToRender.Count <> 0 Then
             ' method_0 and method_1 bracket the written output and must stay paired.
-            dataset._pageBreaks.method_0()
+            dataset._pageBreaks.BeginSection()
 
             ' Contains rather than equality is used, so a prefixed caption such as "Section: NONE"
             ' also skips the header.
@@ -353,7 +353,7 @@ Namespace FrameworkGui.Reports.ReportWriters
               BasicTableWriter.WriteTable(dataset, reportRunSetItem1, listOfRowsOfHeaders, listOfRowsOfDataToRender, visibleHeaders, captionIn, BlankFirstCell)
             End If
 
-            dataset._pageBreaks.method_1()
+            dataset._pageBreaks.EndSection()
           End If
         End If
       End If
@@ -383,10 +383,10 @@ Namespace FrameworkGui.Reports.ReportWriters
           If examplDataItem.Parent.Parent.Schema.Name = "Side" Then
             caption = String.Format("{0}: {1}", Localisation.Translator.Translate("Pedestrian Crossings"), caption)
           Else
-            caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.method_1(dataset.CurrentSectionName), caption)
+            caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.XmlEscape(dataset.CurrentSectionName), caption)
           End If
         ElseIf examplDataItem.Parent.Schema.Name = "NetworkResults" Then
-          caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.method_1(dataset.CurrentSectionName), caption)
+          caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.XmlEscape(dataset.CurrentSectionName), caption)
         End If
       End If
 
@@ -402,7 +402,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       'Collects those dataLeafs that can be analysed and groups them into appropriate categories
       '
       'Is only used if DataColumnsB Is Nothing so no need to consider contained classes
-      Dim sortedColumnsB As List(Of SchemaElement) = UtilityRegistry.UtilReport.vmethod_5(pDataFile, d.Schema, includeEverything)
+      Dim sortedColumnsB As List(Of SchemaElement) = UtilityRegistry.UtilReport.GetIncludedChildren(pDataFile, d.Schema, includeEverything)
       Dim outColumns As List(Of GridColumn) = New List(Of GridColumn)
       For Each co As SchemaElement In sortedColumnsB
         Dim columnFieldXPath As String = getRelativeXPath(d, co)
@@ -472,7 +472,7 @@ Namespace ReportSections2
   Friend Class TimeSegmentColumnFactory
     ''' <summary>
     ''' With one time segment the rows are filtered to segment 1. With several, they are filtered to
-    ''' segment 0 unless _timeSegments.bool_0 is set or BlankFirstCell is True, in which case there
+    ''' segment 0 unless _timeSegments.IncludeTimeSegments is set or BlankFirstCell is True, in which case there
     ''' is no filter.
     ''' </summary>
     Public Shared Function CreateTimeSegmentColumn(ByVal SWTR1 As ReportContext, ByVal currentReportRunSetItem As ReportRunSetItem, Optional ByVal BlankFirstCell As Boolean = False) As TimeSegmentSelection
@@ -487,12 +487,12 @@ Namespace ReportSections2
       Dim includeTimeSegmentXPathSelect As String = ""
       If df.TimeSegmentManager.NumberOfTimeSegments = 1 Then
         includeTimeSegmentXPathSelect = "[@TimeSegment='1']"
-      ElseIf SWTR1._timeSegments.bool_0 = False And BlankFirstCell = False Then 'Always sum up if just a vertical column
+      ElseIf SWTR1._timeSegments.IncludeTimeSegments = False And BlankFirstCell = False Then 'Always sum up if just a vertical column
         includeTimeSegmentXPathSelect = "[@TimeSegment='0']"
       End If
       ' The key column is always returned, even when the filter leaves one segment. It uses width
       ' "65" and GetTimeSegment for extra info.
-      TimeSegmentColumn = New GridWriter.GridColumn(UtilityRegistry.UtilReport.vmethod_14(), Localisation.Translator.Translate("Time Segment"), True, AddressOf Report.GetTimeSegment, "65")
+      TimeSegmentColumn = New GridWriter.GridColumn(UtilityRegistry.UtilReport.GetTimeSegmentXPath(), Localisation.Translator.Translate("Time Segment"), True, AddressOf Report.GetTimeSegment, "65")
       Return New TimeSegmentSelection(TimeSegmentColumn, includeTimeSegmentXPathSelect)
       '-----------------------------------------------------------------------------------------------------------------------
     End Function
