@@ -5,8 +5,12 @@ Namespace Graphing
         ''' <summary>
         ''' Values start at 1, so a default zero Choice matches neither member.
         ''' </summary>
-        component_A = 1
-        component_B = 2
+        Line = 1
+        Bar = 2
+        ''' <summary>
+        ''' A flow profile: one column per timestep, drawn by the graph control itself.
+        ''' </summary>
+        InOutProfile = 3
 
     End Enum
 

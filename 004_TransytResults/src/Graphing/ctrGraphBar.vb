@@ -199,9 +199,9 @@ Friend Class ctrGraphBar
             Dim barwidth As Double = GraphRectangle.Width / noOfBars
             Dim pitch As Double
 
-            If dataseriesList.GraphType = Choice.const_1 Then
+            If dataseriesList.GraphType = Choice.Bar Then
                 pitch = (barwidth * (BlockWidthValue / 100))
-            ElseIf dataseriesList.GraphType = Choice.const_0 Then
+            ElseIf dataseriesList.GraphType = Choice.Line Then
                 pitch = 0
             Else
                 Throw New Exception("This graph type is not supported")
@@ -255,7 +255,7 @@ Friend Class ctrGraphBar
 
         If Not class69_0 Is Nothing Then
 
-            If pointType = Choice.const_0 Then
+            If pointType = Choice.Line Then
                 ' The 6 px marker is offset by 3 so it is centred on the point.
                 canvas.FillEllipse(Brushes.Blue, CSng(vector3D_3.x + vector3D_5.x + class69_0.X1 * vector3D_4.x - 3), CSng(vector3D_3.y - vector3D_5.y - class69_0.Y1 * vector3D_4.y - 3), 6.0!, 6.0!)
             End If

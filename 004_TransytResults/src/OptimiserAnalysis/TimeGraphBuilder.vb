@@ -81,7 +81,7 @@ Friend Class TimeGraphBuilder
     Next
 
 
-    If graphType = Graphing.Choice.const_1 Or graphType = Graphing.Choice.const_0 Then
+    If graphType = Graphing.Choice.Bar Or graphType = Graphing.Choice.Line Then
       Dim seriesList As Graphing.GraphSeriesList = New Graphing.GraphSeriesList
 
       Dim groups As New Generic.List(Of Graphing.GraphGroup)

@@ -509,19 +509,19 @@ Friend Class PlotBuilder
         ' plot without and with the flow threshold. Any other value returns Nothing.
         Dim plotType As Weight = plotWeight
         Select Case plotType
-            Case Weight.const_0
+            Case Weight.Lightest
                 Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, False, False, includeInterGreen)
                 Return timeDetails
-            Case Weight.const_1
+            Case Weight.Light
                 Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, False, True, includeInterGreen)
                 Return timeDetails
-            Case Weight.const_2
+            Case Weight.Normal
                 Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, True, False, includeInterGreen)
                 Return timeDetails
-            Case Weight.const_3
+            Case Weight.Heavy
                 Dim timeDetails As GraphListCollection2 = BuildCellPlot(linkGroups, False)
                 Return timeDetails
-            Case Weight.const_4
+            Case Weight.Heaviest
                 Dim timeDetails As GraphListCollection2 = BuildCellPlot(linkGroups, True)
                 Return timeDetails
         End Select

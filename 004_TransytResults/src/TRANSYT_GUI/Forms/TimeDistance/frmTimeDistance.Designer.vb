@@ -523,7 +523,7 @@ Partial Class frmTimeDistance
         Me.ctlGraph.BitmapScale = 1.0R
         Me.ctlGraph.ClientRect = New System.Drawing.Rectangle(0, 0, 0, 0)
         Me.ctlGraph.DisplayMessage = Nothing
-        Me.ctlGraph.FlowMode = TddPlotting.Weight.const_2
+        Me.ctlGraph.FlowMode = TddPlotting.Weight.Normal
         Me.ctlGraph.FlowThreshold = 0.0R
         Me.ctlGraph.Footnote = ""
         Me.ctlGraph.GraphRectangle = New System.Drawing.Rectangle(0, 0, 0, 0)
@@ -538,7 +538,7 @@ Partial Class frmTimeDistance
         Me.ctlGraph.Offset = 0
         Me.ctlGraph.OffsetXAxisLabel = 0.0R
         Me.ctlGraph.OffsetYAxisLabel = 0.0R
-        Me.ctlGraph.Orientation = TddPlotting.Anchor2.const_0
+        Me.ctlGraph.Orientation = TddPlotting.Anchor2.TopLeft
         Me.ctlGraph.PreDefinedHorizontalScale = Nothing
         Me.ctlGraph.PreDefinedVerticalScale = Nothing
         Me.ctlGraph.ShowDispersion = False

@@ -309,7 +309,7 @@ Public Class frmTimeDistance
 
             ' With no ValueMember set, SelectedValue is the PlotModeItem itself. Traffic mode
             ' applies only to const_3 and const_4, the two Flow Mode entries.
-            If CType(cboPlotMode.SelectedValue, frmTimeDistance.PlotModeItem).PlotMode = TddPlotting.Weight.const_3 Or CType(cboPlotMode.SelectedValue, frmTimeDistance.PlotModeItem).PlotMode = TddPlotting.Weight.const_4 Then
+            If CType(cboPlotMode.SelectedValue, frmTimeDistance.PlotModeItem).PlotMode = TddPlotting.Weight.Heavy Or CType(cboPlotMode.SelectedValue, frmTimeDistance.PlotModeItem).PlotMode = TddPlotting.Weight.Heaviest Then
 
                 cboTrafficMode.Enabled = True
 
@@ -350,21 +350,21 @@ Public Class frmTimeDistance
         ' Only const_0 and const_2 reach Case Else, which allows dispersion.
         Select Case plotMode
 
-            Case TddPlotting.Weight.const_3
+            Case TddPlotting.Weight.Heavy
 
                 lblFlowThreshold.Enabled = False
                 txtFlowThreshold.Enabled = False
                 ctlGraph.ShowFlowThreshold = True
                 chkShowDispersion.Enabled = False
 
-            Case TddPlotting.Weight.const_4
+            Case TddPlotting.Weight.Heaviest
 
                 lblFlowThreshold.Enabled = True
                 txtFlowThreshold.Enabled = True
                 ctlGraph.ShowFlowThreshold = True
                 chkShowDispersion.Enabled = False
 
-            Case TddPlotting.Weight.const_1
+            Case TddPlotting.Weight.Light
 
                 lblFlowThreshold.Enabled = True
                 txtFlowThreshold.Enabled = True
@@ -382,7 +382,7 @@ Public Class frmTimeDistance
 
         ' Any orientation but const_0 ("Normal (interactive)") disables vertical offset and scale,
         ' overriding the enabling at the top of this method.
-        If Not currentOrientation = TddPlotting.Anchor2.const_0 Then
+        If Not currentOrientation = TddPlotting.Anchor2.TopLeft Then
 
             trkVerticalOffset.Enabled = False
             trkVerticalScale.Enabled = False
@@ -778,7 +778,7 @@ Public Class frmTimeDistance
             ctlGraph.Orientation = CType(cboOrientation.SelectedValue, OrientationItem).Orientation
 
 
-            If Not ctlGraph.Orientation = TddPlotting.Anchor2.const_0 Then
+            If Not ctlGraph.Orientation = TddPlotting.Anchor2.TopLeft Then
 
                 ' Rotated views start with offsets and scale at 0.
                 ctlGraph.HorizontalOffset = 0
@@ -822,22 +822,22 @@ Public Class frmTimeDistance
 
         ' Order matters, because Load selects the opening plot mode by position (index 4).
         plotModes = New List(Of frmTimeDistance.PlotModeItem)
-        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.const_1, Localisation.Translator.Translate("Cumulative Progression")))
-        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.const_3, Localisation.Translator.Translate("Flow Mode")))
-        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.const_4, Localisation.Translator.Translate("Flow Mode (Tolerance)")))
-        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.const_0, Localisation.Translator.Translate("Non-Cumulative")))
-        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.const_2, Localisation.Translator.Translate("Non-Cumulative Reset")))
+        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.Light, Localisation.Translator.Translate("Cumulative Progression")))
+        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.Heavy, Localisation.Translator.Translate("Flow Mode")))
+        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.Heaviest, Localisation.Translator.Translate("Flow Mode (Tolerance)")))
+        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.Lightest, Localisation.Translator.Translate("Non-Cumulative")))
+        plotModes.Add(New frmTimeDistance.PlotModeItem(TddPlotting.Weight.Normal, Localisation.Translator.Translate("Non-Cumulative Reset")))
         ' Binding a DataSource can select the first item and raise change events. isLoaded is
         ' still False here, so the handlers ignore them.
         cboPlotMode.DataSource = plotModes
 
         trafficModes = New List(Of frmTimeDistance.TrafficModeItem)
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.const_0, Localisation.Translator.Translate("All")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.None, Localisation.Translator.Translate("All")))
 
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.const_2, Localisation.Translator.Translate("Buses")))
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.const_1, Localisation.Translator.Translate("Normal")))
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.const_4, Localisation.Translator.Translate("Pedestrian")))
-        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.const_3, Localisation.Translator.Translate("Trams")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Down, Localisation.Translator.Translate("Buses")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Up, Localisation.Translator.Translate("Normal")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Right, Localisation.Translator.Translate("Pedestrian")))
+        trafficModes.Add(New frmTimeDistance.TrafficModeItem(TddPlotting.Orientation2.Left, Localisation.Translator.Translate("Trams")))
         cboTrafficMode.DataSource = trafficModes
 
         greenStyles = New List(Of GraphSignalComboItem)
@@ -846,10 +846,10 @@ Public Class frmTimeDistance
         cmbGreenStyle.DataSource = greenStyles
 
         orientations = New List(Of frmTimeDistance.OrientationItem)
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.const_0, Localisation.Translator.Translate("Normal (interactive)")))
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.const_1, Localisation.Translator.Translate("Rotate 90 degrees")))
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.const_2, Localisation.Translator.Translate("Rotate 180 degrees")))
-        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.const_3, Localisation.Translator.Translate("Rotate 270 degrees")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.TopLeft, Localisation.Translator.Translate("Normal (interactive)")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.TopRight, Localisation.Translator.Translate("Rotate 90 degrees")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.BottomLeft, Localisation.Translator.Translate("Rotate 180 degrees")))
+        orientations.Add(New frmTimeDistance.OrientationItem(TddPlotting.Anchor2.BottomRight, Localisation.Translator.Translate("Rotate 270 degrees")))
 
         cboOrientation.DataSource = orientations
 
@@ -863,7 +863,7 @@ Public Class frmTimeDistance
     ''' <summary>
     ''' Starts at const_0 to match the designer Orientation and cboOrientation index 0.
     ''' </summary>
-    Private currentOrientation As TddPlotting.Anchor2 = TddPlotting.Anchor2.const_0
+    Private currentOrientation As TddPlotting.Anchor2 = TddPlotting.Anchor2.TopLeft
 
 End Class
 End Namespace
