@@ -243,8 +243,8 @@ Module GraphFactory
 
                 Dim generatedGraphValues As New List(Of GraphFactory.GroupValue)
                 For i As Integer = 1 To NumberOfTimeSegments
-                    If (DataFileIn.TimeSegmentManager.IsEnabled(i)) Then
-                        LegendDescriptions(i) = DataFileIn.TimeSegmentManager.GetDescription(i, False)
+                    If (DataFileIn.TimeSegmentManager.ShouldShowSegment(i)) Then
+                        LegendDescriptions(i) = DataFileIn.TimeSegmentManager.FormatTimeSegment(i, False)
                         Dim newGraphGroup As New GraphGroup(objParameter.DisplayName, i)
                         ' Plain text replacement of the segment predicate. For tsIndex 2 and i 3,
                         ' "[@TimeSegment='2']" becomes "[@TimeSegment='3']", so the XPath must

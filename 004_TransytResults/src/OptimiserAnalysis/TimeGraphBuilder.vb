@@ -47,8 +47,8 @@ Friend Class TimeGraphBuilder
         Dim segment As Integer = Utilities.DataModelUtilities.UtilDataModelIO.method_1(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_7(segmentNode, "@TimeSegment"))
         Dim points As New Generic.List(Of TimeGraphPoint)
         For i = 1 To ints
-          If dataFile.TimeSegmentManager.vmethod_0(i) Then
-            array(i) = dataFile.TimeSegmentManager.method_1(i, False)
+          If dataFile.TimeSegmentManager.ShouldShowSegment(i) Then
+            array(i) = dataFile.TimeSegmentManager.FormatTimeSegment(i, False)
             Dim timeGroup As New Graphing.GraphGroup(target.DisplayName, i)
             ' Example: a path containing [@TimeSegment='2'] becomes [@TimeSegment='5'] for segment
             ' 5. This is plain text replacement, so every occurrence of that predicate in the path
@@ -148,7 +148,7 @@ Friend Class TimeGraphBuilder
 
       html &= "<HTML><BODY><TABLE><TR><TH>&nbsp;</TH>"
       For i = 1 To ints
-        If dataFile.TimeSegmentManager.vmethod_0(i) Then
+        If dataFile.TimeSegmentManager.ShouldShowSegment(i) Then
           html &= "<TH align='left' color=red>" & array(i) & "</TH>"
         End If
       Next
@@ -165,7 +165,7 @@ Friend Class TimeGraphBuilder
           ' A target without a time-segment ancestor gets "?" in every active segment column,
           ' keeping the row aligned with the headers.
           For i = 1 To ints
-            If dataFile.TimeSegmentManager.vmethod_0(i) Then
+            If dataFile.TimeSegmentManager.ShouldShowSegment(i) Then
               html &= "<TD>?</TD>"
             End If
           Next

@@ -72,7 +72,7 @@ Friend Class CfpGraphReportWriter
 			End If
 			report._pageBreaks.BeginSection()
 			If report._timeSegments.TimeSegments.Count > 1 Then
-				SectionWriter.WriteTitle(report, String.Format(Translator.Translate("Time segment: {0}"), dataFileTransyt.TimeSegmentManager.method_1(timeSegment, False)))
+				SectionWriter.WriteTitle(report, String.Format(Translator.Translate("Time segment: {0}"), dataFileTransyt.TimeSegmentManager.FormatTimeSegment(timeSegment, False)))
 			End If
 			report._writer.Write("")
 			For Each cfpGraph As CFPGraph In dataFileTransyt.TransytData.Options.Reporting.CFPGraphs.CFPGraphs

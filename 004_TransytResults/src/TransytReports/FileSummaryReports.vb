@@ -43,7 +43,7 @@ Friend Class FileSummaryReports
             ' The segment title is written only when there are several segments, so a single
             ' segment gets its run summary with no heading.
             If context._timeSegments.TimeSegments.Count > 1 Then
-                SectionWriter.WriteTitle(context, String.Format(Translator.Translate("Time segment: {0}"), transytFile.TimeSegmentManager.method_1(timeSegment, False)))
+                SectionWriter.WriteTitle(context, String.Format(Translator.Translate("Time segment: {0}"), transytFile.TimeSegmentManager.FormatTimeSegment(timeSegment, False)))
             End If
             GridWriter.WriteNode(context, runSetItem, Translator.Translate("Run Summary"), transytFile.TransytData.Network.NetworkResultss(timeSegment), Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False)
         Next

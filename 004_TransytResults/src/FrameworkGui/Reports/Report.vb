@@ -500,7 +500,7 @@ Namespace FrameworkGui.Reports
 
         Public Shared Sub GetTimeSegment(ByVal dataFile As DataFile, ByVal item As IXmlTextSerializable, ByRef value As String)
             Dim segmentId As Integer = DataModelUtilities.UtilDataModelId.method_11(item.Parent).Value
-            value = dataFile.TimeSegmentManager.method_1(segmentId, False)
+            value = dataFile.TimeSegmentManager.FormatTimeSegment(segmentId, False)
         End Sub
 
         Public Shared Function GetDelegateName(ByVal handler As TimeSegmentDelegate) As String

@@ -269,7 +269,7 @@ Namespace TRANSYT_GUI.Reports
 					For Each timeSegmentIndex As Integer In context._timeSegments.TimeSegments
 						context._pageBreaks.BeginSection()
 						If context._timeSegments.TimeSegments.Count > 1 Then
-							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.GetDisplayName(timeSegmentIndex, False)))
+							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.FormatTimeSegment(timeSegmentIndex, False)))
 						End If
 						Dim columns = New List(Of GridColumn)()
 						' TotalFlow and PCUFactor are added as extra columns on top of the link
@@ -432,7 +432,7 @@ Namespace TRANSYT_GUI.Reports
 					For Each timeSegmentIndex As Integer In context._timeSegments.TimeSegments
 						context._pageBreaks.BeginSection()
 						If context._timeSegments.TimeSegments.Count > 1 Then
-							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.GetDisplayName(timeSegmentIndex, False)))
+							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.FormatTimeSegment(timeSegmentIndex, False)))
 						End If
 						GridWriter.WriteGrid(context, runSetItem, "", GetTrafficStreamSummaries(transytDataFile.TransytData.Network, timeSegmentIndex), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 

@@ -183,7 +183,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           ' time segment manager accepts their segment.
           If DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment") IsNot Nothing Then
             ' The attribute is cast to IntValueField, so an attribute of another type throws here.
-            If pDataFile.TimeSegmentManager.vmethod_0(CType(DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment"), IntValueField).Value) Then
+            If pDataFile.TimeSegmentManager.ShouldShowSegment(CType(DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment"), IntValueField).Value) Then
               sortedAllFieldsToAnalyseFiltered.Add(od)
             End If
           Else
