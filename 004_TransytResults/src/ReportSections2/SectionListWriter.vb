@@ -34,7 +34,7 @@ Friend Class SectionListWriter
                first As Boolean
                )
 
-            Dim file As DataFile = runSetIn.MasterFile.dataFile_0
+            Dim file As DataFile = runSetIn.MasterFile.DataFile
 
             _isEmpty = True
             Dim sectionStyle As DataEditorFields.ReportSection =

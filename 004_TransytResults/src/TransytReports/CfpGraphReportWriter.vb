@@ -14,7 +14,7 @@ Imports TransytResults
 Namespace TransytReports
 Friend Class CfpGraphReportWriter
 	Private Shared Sub WriteCfpGraph(ByVal report As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal linkOrStream As String, ByVal cfpGraph As CFPGraph, ByVal timeSegment As Integer)
-		Dim dataFileTransyt As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
+		Dim dataFileTransyt As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
 		Dim imageName As String = ""
 		Dim item As IModelObject = Nothing
 		If ArmTrafficStreamId.HasSeparator(linkOrStream) Then
@@ -60,7 +60,7 @@ Friend Class CfpGraphReportWriter
 	End Sub
 
 	Public Shared Sub AddCfpGraphsSection(ByVal report As ReportContext, ByVal runSetItem As ReportRunSetItem)
-		Dim dataFileTransyt As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
+		Dim dataFileTransyt As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
 		If dataFileTransyt.TransytData.Options.Reporting.CFPGraphs.CFPGraphs.Count = 0 Then
 			Return
 		End If

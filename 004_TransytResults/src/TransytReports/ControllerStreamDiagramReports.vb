@@ -21,7 +21,7 @@ Friend Class ControllerStreamDiagramReports
 
     Public Shared Sub WritePhaseTimingsDiagram(ByVal context As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal stream As ControllerStream)
 
-        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
+        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
         ' The section opens with method_0 and closes with method_1 below, so anything added to it
         ' belongs between the two calls.
         context._pageBreaks.BeginSection()
@@ -78,7 +78,7 @@ Friend Class ControllerStreamDiagramReports
     End Sub
 
     Public Shared Sub WriteStageSequenceDiagram(ByVal context As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal stream As ControllerStream)
-        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
+        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
         context._pageBreaks.BeginSection()
 
         SectionWriter.WriteTableHeader(context, String.Format(Translator.Translate("Stage Sequence Diagram for Controller Stream {0}"), stream.UniqueID.Value), 2, True)

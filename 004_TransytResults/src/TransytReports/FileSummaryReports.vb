@@ -16,7 +16,7 @@ Friend Class FileSummaryReports
 
     Public Shared Sub WriteFileSummary(ByVal context As ReportContext, ByVal runSetItem As ReportRunSetItem)
 
-        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
+        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
         context._pageBreaks.BeginSection()
         SectionWriter.WriteTableHeader(context, Translator.Translate("File summary"), 1, True)
@@ -28,7 +28,7 @@ Friend Class FileSummaryReports
 
     Public Shared Sub WriteSummary(ByVal context As ReportContext, ByVal runSetItem As ReportRunSetItem)
 
-        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, DataFileTransyt)
+        Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
         SectionWriter.WriteSectionHeader(context, Translator.Translate("Summary"))
 

@@ -47,7 +47,7 @@ Friend Class ReportBodyAimsun
     ''' The metafile option writes EMF and the bitmap option writes PNG. Each format has its own
     ''' StringWriter.
     ''' </summary>
-    Public Overrides Function CreateImageWriters() As ReportOutput.MultiFormatWriter
+    Public Overrides Function CreateWriter() As ReportOutput.MultiFormatWriter
         Dim writers As New Dictionary(Of FrameworkGui.Reports.ReportGeneration.EnumReportImageFormat, ReportOutput.MultiFormatWriter.FormatWriter)()
         writers.Add(FrameworkGui.Reports.ReportGeneration.EnumReportImageFormat.UseMetafiles, New ReportOutput.MultiFormatWriter.FormatWriter(New IO.StringWriter, Drawing.Imaging.ImageFormat.Emf))
         writers.Add(FrameworkGui.Reports.ReportGeneration.EnumReportImageFormat.UseBitmaps, New ReportOutput.MultiFormatWriter.FormatWriter(New IO.StringWriter, Drawing.Imaging.ImageFormat.Png))
@@ -57,9 +57,9 @@ Friend Class ReportBodyAimsun
     ''' Sections appear in the report in the order of these calls. The Aimsun settings and results
     ''' are gated by the ReportVISSIMInput and ReportVISSIMOutput options.
     ''' </summary>
-    Protected Overrides Sub WriteReportSections(ByVal progress As ProgressReporting.ProgressReporter, ByVal context As ReportOutput.ReportContext, ByVal runSets As App.RunSets.RunSetBuilder, ByVal runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
+    Protected Overrides Sub WriteDataSetSection(ByVal progress As ProgressReporting.ProgressReporter, ByVal context As ReportOutput.ReportContext, ByVal runSets As App.RunSets.RunSetBuilder, ByVal runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
         ' This throws InvalidCastException if the master file is not a DataFileTransyt.
-        Dim dataFile As TRANSYT.DataFileNS.DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, TRANSYT.DataFileNS.DataFileTransyt)
+        Dim dataFile As TRANSYT.DataFileNS.DataFileTransyt = CType(runSetItem.MasterFile.DataFile, TRANSYT.DataFileNS.DataFileTransyt)
         If (dataFile.TransytData.Options.Reporting.ReportSections.ReportSummary.Value = True) Then
             TransytReports.FileSummaryReports.WriteFileSummary(context, runSetItem)
         End If
@@ -73,17 +73,17 @@ Friend Class ReportBodyAimsun
             TransytReports.NetworkDiagramReport.Generate(context, runSetItem)
         End If
         ' Unlike the other sections, this one has no option check and is always written.
-        TRANSYT_GUI.Reports.ReportBodyTransytSignals.smethod_0(context, runSetItem)
+        TRANSYT_GUI.Reports.ReportBodyTransytSignals.WriteSignalsReport(context, runSetItem)
         If (dataFile.TransytData.Options.Reporting.ReportSections.ReportCustomGrids.Value = True) Then
             ReportSections.GridLayoutWriter.WriteLayouts(context, runSetItem, Nothing)
         End If
         If (dataFile.TransytData.Options.Reporting.ReportSections.ReportSignals.ReportSignalsOutput.ResultantOffSets.Value = True) Then
-            TRANSYT_GUI.Reports.ReportBodyTransytSignals.smethod_24(context, runSetItem)
+            TRANSYT_GUI.Reports.ReportBodyTransytSignals.WriteResultantOffsets(context, runSetItem)
         End If
     End Sub
 
     Private Shared Sub WriteAimsunSettings(ByVal context As ReportOutput.ReportContext, ByVal runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
-        Dim aimsunData As AimsunSettings = CType(runSetItem.MasterFile.dataFile_0, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN
+        Dim aimsunData As AimsunSettings = CType(runSetItem.MasterFile.DataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN
         ReportSections2.SectionWriter.WriteSectionHeader(context, Localisation.Translator.Translate("Aimsun Settings"))
         FrameworkGui.Reports.ReportWriters.GridWriter.WriteNode(context, runSetItem, "", aimsunData.RunSettings, Nothing, Nothing, Nothing, Nothing, False, False, 4, FrameworkGui.Reports.ReportWriters.BasicTableWriter.TableSectionMode.Full, "", False, False)
     End Sub
@@ -91,7 +91,7 @@ Friend Class ReportBodyAimsun
     Private Shared Sub WriteAimsunResults(ByVal context As ReportOutput.ReportContext, ByVal runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
 
 
-        Dim dataFile As TRANSYT.DataFileNS.DataFileTransyt = CType(runSetItem.MasterFile.dataFile_0, TRANSYT.DataFileNS.DataFileTransyt)
+        Dim dataFile As TRANSYT.DataFileNS.DataFileTransyt = CType(runSetItem.MasterFile.DataFile, TRANSYT.DataFileNS.DataFileTransyt)
         Dim aimsunData As AimsunSettings = dataFile.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN
 
         ReportSections2.SectionWriter.WriteSectionHeader(context, Localisation.Translator.Translate("Aimsun Results"))

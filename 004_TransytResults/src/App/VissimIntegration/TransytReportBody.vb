@@ -15,7 +15,7 @@ Friend Class TransytReportBody
     Inherits ReportBodyTransyt
 
 
-    Public Overrides Function CreateImageWriters() As ReportOutput.MultiFormatWriter
+    Public Overrides Function CreateWriter() As ReportOutput.MultiFormatWriter
         Dim writers As New Dictionary(Of FrameworkGui.Reports.ReportGeneration.EnumReportImageFormat, MultiFormatWriter.FormatWriter)
         ' Each format renders into its own StringWriter: metafile output becomes EMF and bitmap
         ' output becomes PNG.
@@ -24,8 +24,8 @@ Friend Class TransytReportBody
         Return New ReportOutput.MultiFormatWriter(writers)
     End Function
 
-    Protected Overrides Sub WriteReportSections(progress As ProgressReporting.ProgressReporter, context As ReportOutput.ReportContext, runSets As App.RunSets.RunSetBuilder, reportRunSetItem_0 As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
-        Dim ltmdatafile As DataFileTransyt = reportRunSetItem_0.MasterFile.dataFile_0
+    Protected Overrides Sub WriteDataSetSection(progress As ProgressReporting.ProgressReporter, context As ReportOutput.ReportContext, runSets As App.RunSets.RunSetBuilder, reportRunSetItem_0 As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
+        Dim ltmdatafile As DataFileTransyt = reportRunSetItem_0.MasterFile.DataFile
 
 		If ltmdatafile.TransytData.Options.Reporting.ReportSections.ReportSummary.Value Then
 			TransytReports.FileSummaryReports.WriteFileSummary(context, reportRunSetItem_0)
@@ -45,7 +45,7 @@ Friend Class TransytReportBody
 
 		' Signal settings are always written here, with no reporting option to switch them off.
 		' Sections appear in the report in the order of these calls.
-		ReportBodyTransytSignals.smethod_0(context, reportRunSetItem_0)
+		ReportBodyTransytSignals.WriteSignalsReport(context, reportRunSetItem_0)
 
 		If ltmdatafile.TransytData.Options.Reporting.ReportSections.ReportCustomGrids.Value Then
 			ReportSections.GridLayoutWriter.WriteLayouts(context, reportRunSetItem_0, Nothing)
@@ -53,7 +53,7 @@ Friend Class TransytReportBody
 	End Sub
 
     Private Shared Sub WriteVISSIMInputTable(ByVal globalLayout As ReportContext, ByVal reportRunSetItem_0 As ReportRunSetItem)
-        Dim vissimData As LinkSourceNode = CType(reportRunSetItem_0.MasterFile.dataFile_0, DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
+        Dim vissimData As LinkSourceNode = CType(reportRunSetItem_0.MasterFile.DataFile, DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
         SectionWriter.WriteSectionHeader(globalLayout, "VISSIM Settings")
         ' Run settings and post-run settings are written as two separate single-object grids under
         ' one header.
@@ -62,7 +62,7 @@ Friend Class TransytReportBody
     End Sub
 
     Private Shared Sub WriteVISSIMOutputTable(ByVal globalLayout As ReportContext, ByVal reportRunSetItem_0 As ReportRunSetItem)
-        Dim ltmdatafile As DataFileTransyt = reportRunSetItem_0.MasterFile.dataFile_0
+        Dim ltmdatafile As DataFileTransyt = reportRunSetItem_0.MasterFile.DataFile
         Dim options As LinkSourceNode = ltmdatafile.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
         SectionWriter.WriteSectionHeader(globalLayout, "VISSIM Results")
 

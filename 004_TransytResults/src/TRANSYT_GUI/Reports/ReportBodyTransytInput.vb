@@ -28,7 +28,7 @@ Namespace TRANSYT_GUI.Reports
 		Public Shared Sub WriteInputReport(context As ReportContext, runSetItem As ReportRunSetItem)
 			' The master file must be a DataFileTransyt; DirectCast throws InvalidCastException
 			' otherwise.
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 			' Traffic node rows are keyed by the ID of the node itself or of its nearest
@@ -90,7 +90,7 @@ Namespace TRANSYT_GUI.Reports
 		''' report option asks for this section.
 		''' </summary>
 		Private Shared Sub WriteInputFuelConsumption(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			If transytDataFile.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value Then
 				Dim tableValues = New List(Of List(Of CellItemBase))()
@@ -175,7 +175,7 @@ Namespace TRANSYT_GUI.Reports
 
 		End Sub
 		Private Shared Sub WriteInputFuelParameter(context As ReportContext, runSetItem As ReportRunSetItem, fuelParameter As FuelParameters)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim tableValues = New List(Of List(Of CellItemBase))()
 			Dim tableValuesWithHeaders = New List(Of List(Of CellItemBase))()
@@ -217,7 +217,7 @@ Namespace TRANSYT_GUI.Reports
 			BasicTableWriter.WriteTable(context, runSetItem, tableValuesWithHeaders, tableValues, TableSectionMode.Full, "", False)
 		End Sub
 		Private Shared Sub WriteInputLinksAndSignals(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 			' col2, col3 and col4 share the same index path. They key the source, give-way
@@ -336,7 +336,7 @@ Namespace TRANSYT_GUI.Reports
 		End Sub
 
 		Private Shared Sub WriteInputArmsAndTrafficStreams(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 
@@ -493,7 +493,7 @@ Namespace TRANSYT_GUI.Reports
 		End Sub
 
 		Private Shared Sub WriteInputPedestrianCrossings(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 
@@ -543,7 +543,7 @@ Namespace TRANSYT_GUI.Reports
 		End Sub
 
 		Private Shared Sub WriteInputGenPrioritySection(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 
@@ -621,7 +621,7 @@ Namespace TRANSYT_GUI.Reports
 		''' traffic type.
 		''' </summary>
 		Private Shared Sub WriteInputInputFlows(context As ReportContext, runSetItem As ReportRunSetItem, timeSegmentIndex As Integer, flows As IFlowMatrix, titleName As String, flowVehicleType As VehicleType, trafficType As Integer)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 			Dim flowsList As Dictionary(Of String, Dictionary(Of String, IXmlTextSerializable)) = Nothing
 
 			Dim bulkFlowValues = New GroupedDictionaryBuilder(Of IFlowElement, IXmlTextSerializable)()

@@ -81,7 +81,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       'This is probably the most useful function for writing arbitrary data
       '
       'Collect fields for analysis
-      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.dataFile_0
+      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.DataFile
 
       For Each d As IModelObject In lDataNodes
 
@@ -116,7 +116,7 @@ Namespace FrameworkGui.Reports.ReportWriters
     Public Shared Sub WriteGrid(ByVal dataset As ReportContext, ByVal reportRunSetItem1 As ReportRunSetItem, ByVal caption As String, ByVal allFieldsToAnalyse As IEnumerable(Of IModelObject), ByVal dataSortOrder As IComparer(Of IModelObject), ByVal dataColumnsA As List(Of GridColumn), ByVal dataColumnsB As List(Of GridColumn), ByVal dataColumnsC As List(Of GridColumn), ByVal includeEverything As Boolean, ByVal useComplexConstantSuppression As Boolean, Optional ByVal columnSplitLength As Integer = 0, Optional ByVal visibleHeaders As TableSectionMode = TableSectionMode.Full, Optional ByVal captionIn As String = "", Optional ByVal suppressEmptyColumns As Boolean = False, Optional ByVal SameAsAbove As Boolean = False, Optional ByVal BlankFirstCell As Boolean = False, Optional ByVal useNarrowColumns As Boolean = False, Optional captionPrefix As String = "")
       '-----------------------------------------------------------------------------------------------------------------------
 
-      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.dataFile_0
+      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.DataFile
 
       ' In comparison mode empty columns are always kept, whatever the caller passed.
       If dataset._comparisonMode Then
@@ -479,7 +479,7 @@ Namespace ReportSections2
       '-----------------------------------------------------------------------------------------------------------------------
       'Creates the time segment key column and the XPath filter for the time segments to show
       '
-      Dim df As Framework.DataFileNS.DataFile = currentReportRunSetItem.MasterFile.dataFile_0
+      Dim df As Framework.DataFileNS.DataFile = currentReportRunSetItem.MasterFile.DataFile
 
 
       Dim TimeSegmentColumn As GridWriter.GridColumn = Nothing
