@@ -157,7 +157,7 @@ Partial Friend Class ctrGraphSpecialised
         ' The key is drawn first and graphTop is moved below it, so the info box entries stack
         ' underneath the key rather than over it.
         If ShowKey Then
-            class776_0.Key.method_2(Me.ClientRectangle.Left + 2, graphTop, gfx, fontFamily_0)
+            class776_0.Key.Draw(Me.ClientRectangle.Left + 2, graphTop, gfx, fontFamily_0)
             graphTop = CInt(class776_0.Key.Y + class776_0.Key.Height)
         End If
 
@@ -174,14 +174,14 @@ Partial Friend Class ctrGraphSpecialised
         ' tick sits 2.5 px right of the column's left edge.
         vector3D_5 = New Framework.GenericClasses.Geometry.Vector3D(SignalStateWidth / 2, 0, 0)
         Dim xRange As Graphing.AxisRange
-        xRange = ComputeAxisScale(Graphing.ctrGraphBase.AxisKind.const_0, graphLists.Min.x, graphLists.Max.x)
+        xRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.const_0, graphLists.Min.x, graphLists.Max.x)
         Dim yRange As Graphing.AxisRange
         ' A fixed y range from _defaultX/_defaultY is used whenever those two differ; otherwise
         ' the range follows the data.
         If Not graphLists._defaultX = graphLists._defaultY Then
-            yRange = ComputeAxisScale(Graphing.ctrGraphBase.AxisKind.const_1, graphLists._defaultX, graphLists._defaultY)
+            yRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.const_1, graphLists._defaultX, graphLists._defaultY)
         Else
-            yRange = ComputeAxisScale(Graphing.ctrGraphBase.AxisKind.const_1, graphLists.Min.y, graphLists.Max.y)
+            yRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.const_1, graphLists.Min.y, graphLists.Max.y)
         End If
         method_16(Graphing.ctrGraphBase.AxisKind.const_0, xRange)
         method_16(Graphing.ctrGraphBase.AxisKind.const_1, yRange)
@@ -189,7 +189,7 @@ Partial Friend Class ctrGraphSpecialised
         Call method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
         method_14(gfx)
         Call method_9(gfx)
-        vmethod_2(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
+        DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
 
     End Sub
 
@@ -199,8 +199,8 @@ Partial Friend Class ctrGraphSpecialised
     ''' TimeSteps. For example, a max of 59.2 with _startTime 30 and 60 timesteps gives
     ''' Ceiling(59.7) = 60. The y range is only rounded when AutomaticYScale is off.
     ''' </summary>
-    Protected Overrides Function ComputeAxisScale(ByVal axis As Graphing.ctrGraphBase.AxisKind, ByVal minValue As Double, ByVal maxValue As Double) As Graphing.AxisRange
-        Dim range As Graphing.AxisRange = MyBase.ComputeAxisScale(axis, minValue, maxValue)
+    Protected Overrides Function CreateAxisScale(ByVal axis As Graphing.ctrGraphBase.AxisKind, ByVal minValue As Double, ByVal maxValue As Double) As Graphing.AxisRange
+        Dim range As Graphing.AxisRange = MyBase.CreateAxisScale(axis, minValue, maxValue)
 
         If axis = Graphing.ctrGraphBase.AxisKind.const_0 Then
             range.Min = Math.Floor(minValue)
@@ -284,17 +284,17 @@ Partial Friend Class ctrGraphSpecialised
             If i = 0 Then
                 ' Half a column is subtracted so the left axis line falls on the left edge of the
                 ' first column, not its centre.
-                gfx.DrawLine(Pens.Black, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+                gfx.DrawLine(Pens.Black, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
             End If
             If minX + stepValue * i = maxX Then
-                gfx.DrawLine(Pens.Silver, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+                gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
             End If
         Next
 
         ' Adding and then subtracting vector3D_5 puts the closing line exactly on the plot's right
         ' edge.
         rightEdge = New PointF(CSng(GraphRectangle.Left + GraphRectangle.Width + vector3D_5.x), CSng(GraphRectangle.Top + GraphRectangle.Height))
-        gfx.DrawLine(Pens.Silver, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(rightEdge), vector3D_5).getPoint, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(rightEdge), vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+        gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
 
         If DrawSourceLinks Then
             DrawStoplineBar(gfx, pixelsPerUnit, UseEffectiveGreens)
@@ -449,7 +449,7 @@ Partial Friend Class ctrGraphSpecialised
     Public Overrides Sub DrawBackground(ByVal gfx As Graphics)
         'Hides base class key
     End Sub
-    Protected Overrides Sub PaintGraph(ByVal gfx As Graphics, Optional ByVal area As Rectangle? = Nothing)
+    Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Rectangle? = Nothing)
         If Not area.HasValue Then
             ' rectangle_0 is reset here because DrawGraph shrinks it. The values replayed are
             ' those stored by the last DrawGraph call.

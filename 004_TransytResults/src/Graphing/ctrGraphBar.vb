@@ -96,7 +96,7 @@ Friend Class ctrGraphBar
         Dim yRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.const_1, minY, maxY)
         method_16(ctrGraphBase.AxisKind.const_0, xRange)
         method_16(ctrGraphBase.AxisKind.const_1, yRange)
-        DrawCategoryLabels(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
+        DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
         method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, False, True, False)
         method_9(gfx)
         method_22(gfx)
@@ -106,7 +106,7 @@ Friend Class ctrGraphBar
         method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, False, False, True, True)
     End Sub
 
-    Protected Overrides Sub DrawCategoryLabels(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D, Optional ByVal showGridLines As Boolean = True, Optional ByVal showTicks As Boolean = True, Optional ByVal showAxis As Boolean = True, Optional ByVal showLabels As Boolean = True)
+    Protected Overrides Sub DrawXAxis(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D, Optional ByVal showGridLines As Boolean = True, Optional ByVal showTicks As Boolean = True, Optional ByVal showAxis As Boolean = True, Optional ByVal showLabels As Boolean = True)
         Dim labelFormat As New StringFormat
         Dim centre As New Point
         labelFormat.Alignment = StringAlignment.Center
@@ -157,7 +157,7 @@ Friend Class ctrGraphBar
         Next
 
         Dim rightEdge As New Vector3D(GraphRectangle.Left + GraphRectangle.Width, GraphRectangle.Top)
-        gfx.DrawLine(Pens.Silver, rightEdge.getPoint, Vector3D.Add(rightEdge, New Vector3D(0, GraphRectangle.Height)).getPoint)
+        gfx.DrawLine(Pens.Silver, rightEdge.getPoint, (rightEdge + New Vector3D(0, GraphRectangle.Height)).getPoint)
     End Sub
 
     Protected Overrides Sub DrawBars(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D)
@@ -269,25 +269,25 @@ Friend Class ctrGraphBar
     Protected Overrides Sub ApplyLegendLayout(ByVal gfx As Graphics, ByVal showLegend As Boolean)
         If showLegend Then
             Select Case enum6_0
-                Case ctrGraphBase.LegendPosition.const_0
+                Case ctrGraphBase.LegendPosition.Left
                     ' With a key 100 px wide, each side shrinks by 106 and the area moves right by
                     ' 50. That leaves 156 px on the left and 56 px on the right.
-                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -78)
-                    rectangle_0.Offset(CInt(GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -30)
-                Case ctrGraphBase.LegendPosition.const_1
-                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -78)
-                    rectangle_0.Offset(CInt(-GraphListCollection.Key.method_5(gfx, fontFamily_0) * 0.5), -30)
-                Case ctrGraphBase.LegendPosition.const_2
-                    Dim keyHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0))
-                    Dim lineHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
+                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
+                    rectangle_0.Offset(CInt(GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
+                Case ctrGraphBase.LegendPosition.Right
+                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
+                    rectangle_0.Offset(CInt(-GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
+                Case ctrGraphBase.LegendPosition.Top
+                    Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0))
+                    Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
                     ' This is half the key height less one line, never negative. For a 60 px key
                     ' with 3 items, that is 30 - 20 = 10.
                     Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
                     rectangle_0.Inflate(-55, CInt(-78.1 - shift))
                     rectangle_0.Offset(0, CInt(shift - 30))
-                Case ctrGraphBase.LegendPosition.const_3
-                    Dim keyHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0))
-                    Dim lineHeight As Double = CInt(GraphListCollection.Key.method_6(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
+                Case ctrGraphBase.LegendPosition.Bottom
+                    Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0))
+                    Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
                     Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
                     rectangle_0.Inflate(-55, CInt(-78.1 - shift))
                     rectangle_0.Offset(0, -CInt(shift + 30))
@@ -318,22 +318,22 @@ Friend Class ctrGraphBar
         picGraph.Refresh()
     End Sub
 
-    Public Overrides Sub CommitBuffer()
+    Public Overrides Sub CommitImage()
         ' This shares the reference, so later drawing on image_0 shows in image_1 as well.
         image_1 = image_0
     End Sub
 
-    Public Overrides Sub SetImage(ByVal gfx As Graphics, ByVal newImage As Image)
+    Public Overrides Sub DrawCachedImage(ByVal gfx As Graphics, ByVal newImage As Image)
         image_1 = newImage
     End Sub
 
     Protected Overrides Sub DrawOverlay(ByVal gfx As Graphics)
     End Sub
 
-    Protected Overrides Sub DrawCursor(ByVal gfx As Graphics)
+    Protected Overrides Sub DrawForeground(ByVal gfx As Graphics)
     End Sub
 
-    Public Overrides Sub PaintSeries(ByVal gfx As Graphics)
+    Public Overrides Sub DrawBackground(ByVal gfx As Graphics)
         'do nothing
     End Sub
 

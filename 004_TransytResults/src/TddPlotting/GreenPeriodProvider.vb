@@ -92,10 +92,10 @@ Friend Class GreenPeriodProvider
 
         'Ensure we use the correct files
         Select Case flowMode
-            Case Weight.Mode1, Weight.Mode2, Weight.Mode3
+            Case Weight.Lightest, Weight.Light, Weight.Normal
                 Return SignalSource.Network
 
-            Case Weight.Mode4, Weight.Mode5
+            Case Weight.Heavy, Weight.Heaviest
                 Return SignalSource.ControllerStream
 
             ' Any Weight not listed above throws, so a new flow mode must be mapped here before

@@ -44,7 +44,7 @@ Friend Class PlotBuilder
             ' The cell count is read from timestep 0 of the first link and used for every link and
             ' timestep in the group.
             Dim num_cells = GetCellCount(res_util_sim, item.links.Item(0))
-            For signal_group As Integer = 0 To item.network.int_0 - 1
+            For signal_group As Integer = 0 To item.network.TimeSteps - 1
                 For index As Integer = 0 To num_cells - 1
                     Dim single_flow = SumCellFlow(res_util_sim, item.links, num_link_utilisation_per_timeseg, signal_group, index)
                     cycle_flow_unit = UnitFlowPCU.Max(single_flow, cycle_flow_unit)
@@ -67,7 +67,7 @@ Friend Class PlotBuilder
             Dim tdd_visualisation As New PlotSeries
             tdd_visualisation.IncludeInvalidPointsInCalculation = True
             Dim bar_end As Double = item.tddItem(_dataFile)
-            For signal_group As Integer = 0 To item.network.int_0 - 1
+            For signal_group As Integer = 0 To item.network.TimeSteps - 1
                 ' tot_timestep is never changed from 0, so grp equals signal_group.
                 Dim grp As Integer = signal_group + tot_timestep
                 Dim grp_start As Double = tot_timestep_start + item.tddItem(_dataFile)
@@ -106,7 +106,7 @@ Friend Class PlotBuilder
                     num_steps = num_steps - 1
                     ' Each timestep is a column 1/double_4 wide, centred on grp times that width.
                     ' Example: double_4 = 0.5 gives width 2, so step 3 spans 5 to 7.
-                    Dim tdditemcposvig = 1 / item.network.double_4
+                    Dim tdditemcposvig = 1 / item.network.StepsPerSecond
                     Dim curtimestep = grp * tdditemcposvig
                     Dim p0 As Double = curtimestep - 0.5 * tdditemcposvig
                     Dim p1 As Double = curtimestep + 0.5 * tdditemcposvig
@@ -156,10 +156,10 @@ Friend Class PlotBuilder
                     Dim iqVig As New PlotSeries()
                     iqVig.IncludeInvalidPointsInCalculation = True
                     Dim _iqPoints As IList(Of PlotBuilder.QueueSpan) = PlotBuilder.GetQueueSpans(_dataFile(num_link_utilisation_per_timeseg), iqLink, num_link_utilisation_per_timeseg)
-                    For signal_group As Integer = 0 To item.network.int_0 - 1
+                    For signal_group As Integer = 0 To item.network.TimeSteps - 1
                         Dim grp As Integer = signal_group + tot_timestep
                         ' Mod keeps the index within 0 to int_0 - 1.
-                        Dim cyclegroup As Integer = grp Mod item.network.int_0
+                        Dim cyclegroup As Integer = grp Mod item.network.TimeSteps
                         ' GetQueueSpans never returns Nothing. An unmatched target or results type
                         ' gives an empty list.
                         If _iqPoints IsNot Nothing Then
@@ -167,7 +167,7 @@ Friend Class PlotBuilder
                             Dim distanceStart As Double = Me.ToDistance(iqPoint.QueueStart, iqLink)
                             Dim distanceEnd As Double = Me.ToDistance(iqPoint.QueueEnd, iqLink)
                             Dim start As Double = tot_timestep_start + item.tddItem(_dataFile)
-                            Dim tddItemPosition As Double = 1 / item.network.double_4
+                            Dim tddItemPosition As Double = 1 / item.network.StepsPerSecond
 
                             Dim curtimestep = grp * tddItemPosition
                             Dim p0 As Double = curtimestep - 0.5 * tddItemPosition
@@ -362,8 +362,8 @@ Friend Class PlotBuilder
                     ' Both ends are offset by the cruise time to this item, so x is the time the
                     ' band reaches it. Utilisation rates how much of that arrival falls inside
                     ' this item's green.
-                    Dim startPoint As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.StartTime, time)), New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
-                    Dim endPoint As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.EndTime, time)), New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
+                    Dim startPoint As Framework.GenericClasses.Geometry.Vector3D = (New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.StartTime, time)) + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
+                    Dim endPoint As Framework.GenericClasses.Geometry.Vector3D = (New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.EndTime, time)) + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
                     Dim windowLength As Double = CircularRangeMath.GetWrappedLength(CInt(period.StartTime), CInt(period.EndTime), _tddControl.NetworkCycleTime)
                     weightedTotal += CalculateUtilisation(item, startPoint.x, endPoint.x, _tddControl.NetworkCycleTime, includeInterGreen) * windowLength
                     totalLength += windowLength
@@ -383,9 +383,9 @@ Friend Class PlotBuilder
                         period.EndTime += _tddControl.NetworkCycleTime
                     End If
                     Dim c4 As New Framework.GenericClasses.Geometry.Vector3D(period.StartTime, time)
-                    Dim c5 As New Framework.GenericClasses.Geometry.Vector3D(Framework.GenericClasses.Geometry.Vector3D.Add(c4, New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))))
+                    Dim c5 As New Framework.GenericClasses.Geometry.Vector3D((c4 + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))))
                     Dim c6 As New Framework.GenericClasses.Geometry.Vector3D(period.EndTime, time)
-                    Dim c7 As New Framework.GenericClasses.Geometry.Vector3D(Framework.GenericClasses.Geometry.Vector3D.Add(c6, New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))))
+                    Dim c7 As New Framework.GenericClasses.Geometry.Vector3D((c6 + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))))
 
                     tddMainRect.Add(New ColouredQuad(c4, c5, c7, c6, True, True))
                     tddMainRect.PointColour = Color.FromArgb(125, 165, 200)

@@ -58,7 +58,7 @@ Partial Class frmTimeDistance
         Me.Label1 = New System.Windows.Forms.Label()
         Me.TableLayoutPanel5 = New System.Windows.Forms.TableLayoutPanel()
         Me.TableLayoutPanel6 = New System.Windows.Forms.TableLayoutPanel()
-        Me.ctlGraph = New TddPlotting.Class56()
+        Me.ctlGraph = New TddPlotting.TddControl()
         CType(Me.trkHorizontalOffset, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.trkVerticalScale, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.trkVerticalOffset, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -529,7 +529,7 @@ Partial Class frmTimeDistance
         Me.ctlGraph.GraphRectangle = New System.Drawing.Rectangle(0, 0, 0, 0)
         Me.ctlGraph.GraphTitle = Nothing
         Me.ctlGraph.HorizontalOffset = 0
-        Me.ctlGraph.KeyPosition = Graphing.ctrGraphBase.Enum6.const_0
+        Me.ctlGraph.KeyPosition = Graphing.ctrGraphBase.LegendPosition.Left
         Me.ctlGraph.Location = New System.Drawing.Point(3, 3)
         Me.ctlGraph.LockedTimeSegmentNumber = 0
         Me.ctlGraph.LockTimeSegment = False
@@ -601,7 +601,7 @@ Partial Class frmTimeDistance
 
     End Sub
     Friend WithEvents chkLockTimeSegment As System.Windows.Forms.CheckBox
-    Friend WithEvents ctlGraph As TddPlotting.Class56
+    Friend WithEvents ctlGraph As TddPlotting.TddControl
 
     Friend WithEvents oVerticalScroll As System.Windows.Forms.VScrollBar
     Friend WithEvents chkShowAllLinks As System.Windows.Forms.CheckBox

@@ -487,7 +487,7 @@ Public Class frmTimeDistance
         ' instance, so the new delegate removes the one added.
         AddHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
 
-        App.FileLoading.PrintHelper.smethod_0()
+        App.FileLoading.PrintHelper.PrintDirect()
 
         RemoveHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
 
@@ -502,7 +502,7 @@ Public Class frmTimeDistance
         ' Same attach-and-detach pattern as Print, around the preview call.
         AddHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
 
-        App.FileLoading.PrintHelper.smethod_1()
+        App.FileLoading.PrintHelper.PrintPreview()
 
         RemoveHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
 
