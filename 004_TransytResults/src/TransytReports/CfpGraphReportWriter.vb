@@ -38,10 +38,10 @@ Friend Class CfpGraphReportWriter
 			Dim graphForm As frmGraphSpecialised = Nothing
 			If cfpGraph.GraphType.Value = GraphTypeSetting.GraphType2.Cfp Then
 				graphForm = New frmGraphFlow(dataFileTransyt)
-				CType(graphForm, frmGraphFlow).GraphType = frmGraphFlow.FlowGraphType.const_0
+				CType(graphForm, frmGraphFlow).GraphType = frmGraphFlow.FlowGraphType.Flow_InProfile
 			ElseIf cfpGraph.GraphType.Value = GraphTypeSetting.GraphType2.Traffic Then
 				graphForm = New frmGraphSpatial(dataFileTransyt)
-				CType(graphForm, frmGraphSpatial).GraphType = frmGraphSpatial.GEnum0.const_0
+				CType(graphForm, frmGraphSpatial).GraphType = frmGraphSpatial.GEnum0.flow_In_Green
 			End If
 			If graphForm IsNot Nothing Then
 				Dim activeElement As New ActiveElement(dataFileTransyt, item, False)

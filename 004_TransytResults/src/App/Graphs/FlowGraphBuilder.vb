@@ -269,7 +269,7 @@ Namespace App.Graphs
             Dim returnValue As Double
             If graphType = frmGraphFlow.FlowGraphType.Flow_Occupancy Then
                 returnValue = value
-            ElseIf enumFlowGraphUnits = App_Options_TRANSYT.EnumFlowGraphUnits.hour_Unit Then
+            ElseIf enumFlowGraphUnits = App_Options_TRANSYT.EnumFlowGraphUnits.FlowPerHour Then
                 returnValue = value
             Else
                 ' Turns a per-hour flow into a per-step flow. At 1800 pcu/h with 2 s steps, this

@@ -465,7 +465,7 @@ Partial Public Class frmMain
             reportform = frmTemplateMDIChild.LoadForm(CurrentFile, GetType(ns42.frmReportViewer), False, True, True)
         End If
 
-        CType(reportform, ns42.frmReportViewer).method_12(True)
+        CType(reportform, ns42.frmReportViewer).GenerateReport(True)
 
     End Sub
 
