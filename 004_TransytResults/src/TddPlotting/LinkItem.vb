@@ -19,7 +19,7 @@ Class LinkItem
     Public Overrides ReadOnly Property ID As String
         Get
             ' A link uses its own UniqueID, while traffic stream and path segment items build
-            ' their ID through smethod_1.
+            ' their ID through BuildTrafficStreamId.
             Return link.UniqueID.Value
         End Get
     End Property

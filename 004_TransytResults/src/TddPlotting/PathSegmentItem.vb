@@ -20,7 +20,7 @@ Class PathSegmentItem
         Get
             ' The ID is not taken from the segment itself. It comes from the object two parents
             ' up, so all segments under the same grandparent are labelled from the same object.
-            Return App.TransytHelpers.ArmTrafficStreamId.smethod_1(pathSegmentsPathSegment.Parent.Parent, False)
+            Return App.TransytHelpers.ArmTrafficStreamId.BuildTrafficStreamId(pathSegmentsPathSegment.Parent.Parent, False)
         End Get
     End Property
 

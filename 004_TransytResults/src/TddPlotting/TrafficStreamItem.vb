@@ -18,9 +18,9 @@ Class TrafficStreamItem
 
     Public Overrides ReadOnly Property ID As String
         Get
-            ' The ID is built from the stream itself by the same smethod_1 call that
+            ' The ID is built from the stream itself by the same BuildTrafficStreamId call that
             ' PathSegmentItem applies to a segment's grandparent.
-            Return App.TransytHelpers.ArmTrafficStreamId.smethod_1(trafficStream, False)
+            Return App.TransytHelpers.ArmTrafficStreamId.BuildTrafficStreamId(trafficStream, False)
         End Get
     End Property
 

@@ -101,7 +101,7 @@ Friend MustInherit Class frmGraphSpecialised
 
     Private Function ElementName() As String
         If TypeOf _element Is Link Then Return String.Format(Localisation.Translator.Translate("Link {0}"), CType(_element, Link).UniqueID.Value)
-        Return String.Format(Localisation.Translator.Translate("Traffic Stream {0}"), App.TransytHelpers.ArmTrafficStreamId.smethod_1(_element, False))
+        Return String.Format(Localisation.Translator.Translate("Traffic Stream {0}"), App.TransytHelpers.ArmTrafficStreamId.BuildTrafficStreamId(_element, False))
     End Function
 
     ''' <summary>

@@ -87,7 +87,7 @@ Friend Class frmLinkFlowDiagram
         If TypeOf item Is Link Then
             identifier = CType(item, Link).UniqueID.Value
         ElseIf TypeOf item Is TrafficStream Then
-            identifier = ArmTrafficStreamId.smethod_1(CType(item, TrafficStream), False)
+            identifier = ArmTrafficStreamId.BuildTrafficStreamId(CType(item, TrafficStream), False)
         Else
             ' For other item types the title ends with the schema name followed by a space.
             identifier = ""

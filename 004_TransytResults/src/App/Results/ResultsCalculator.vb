@@ -333,7 +333,7 @@ Namespace App.Results
                 For Each arm_loopVariable As Arm In dataFileTransyt_0.TransytData.Network.Arms.Arms
                     For Each ts_loopVariable As TrafficStream In arm_loopVariable.TrafficStreams.TrafficStreams
                         Dim LinkResults0 As TrafficStreamResults = ts_loopVariable.GetResultAt(segmentIndex)
-                        Dim uniqueid As String = ArmTrafficStreamId.smethod_1(ts_loopVariable, False)
+                        Dim uniqueid As String = ArmTrafficStreamId.BuildTrafficStreamId(ts_loopVariable, False)
                         Dim IsSSiganl As Boolean = ts_loopVariable.IsSignalControlled.Value
                         Dim DOS As Double = LinkResults0.FlowsAndSignals.DegreeOfSaturation.Value
                         If DOS > SpareVarDOS Then
@@ -484,7 +484,7 @@ Namespace App.Results
                     Dim TrafficStream As TrafficStream = CType(item_loopVariable, TrafficStream)
                     Dim LinkResults0 As TrafficStreamResults = TrafficStream.GetResultAt(segIndex)
 
-                    uniqueid = ArmTrafficStreamId.smethod_1(TrafficStream, False)
+                    uniqueid = ArmTrafficStreamId.BuildTrafficStreamId(TrafficStream, False)
                     IsSSiganl = TrafficStream.IsSignalControlled.Value
 
                     DOS = LinkResults0.FlowsAndSignals.DegreeOfSaturation.Value
