@@ -44,12 +44,12 @@ Public Class ModelRunner
     Public Function Execute(ByVal enableValidation As Boolean, ByVal trigger As RunMode, ByVal showExpanded As Boolean, Optional ByVal callback As IWorkerBase = Nothing, Optional ByVal enableCalibration As Boolean = True) As Boolean
 
         If AppHost2.ElvitroApplication.Demo AndAlso Not AppHost2.ElvitroApplication.AllowModelRunsInDemoMode Then
-            FileRunnerProvider.UtilDataFileRunner.DemoModeUserRequestExitsBecauseNoRunAllowed()
+            FileRunnerProvider.UtilDataFileRunner.ShowDemoModeMessage()
             Return False
         End If
 
         If Me.DataFile.ValidationSuppressed Then
-            Me.DataFile.Validator.droplistOrTableOrDialogOrTextContainIncorrectOrBadInput(True, Me)
+            Me.DataFile.Validator.Revalidate(True, Me)
         End If
 
         Return ExecuteGuarded(enableValidation, trigger, showExpanded, callback, enableCalibration)
@@ -71,7 +71,7 @@ Public Class ModelRunner
         Dim confirmation As MsgBoxResult
 
         ' Invalid data stops the run; only debug mode offers to go on anyway.
-        If Not Me.DataFile.Validator.IsDataFileInValidState(enableValidation) Then
+        If Not Me.DataFile.Validator.Run(enableValidation) Then
 
             If AppState.DebugMode Then
                 confirmation = MsgBox("Debug mode: attempt run anyway?", MsgBoxStyle.YesNo)
@@ -103,17 +103,17 @@ Public Class ModelRunner
         ' Saved and restored around the run so the model does not trigger recalculation mid-run.
         Me.DataFile.AutoRecalculate = False
 
-        Dim running = FileRunnerProvider.UtilDataFileRunner.RunModel(Me.DataFile, enableValidation, trigger, callback, enableCalibration)
+        Dim running = FileRunnerProvider.UtilDataFileRunner.Run(Me.DataFile, enableValidation, trigger, callback, enableCalibration)
 
         'put automatic recalculation back to whatever it was before again.
         Me.DataFile.AutoRecalculate = dByPass
 
         If Not enableValidation Then
-            AppState.StatusManager.HideStatus()
+            AppState.StatusManager.ResetStatus()
         End If
 
         ' Done after every run, whether it succeeded or not.
-        Me.DataFile.Validator.droplistOrTableOrDialogOrTextContainIncorrectOrBadInput(True, Me)
+        Me.DataFile.Validator.Revalidate(True, Me)
 
         If running Then
             ' Results are only marked clean when RunModel reports success.

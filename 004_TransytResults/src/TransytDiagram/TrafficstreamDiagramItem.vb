@@ -629,10 +629,10 @@ Public Class TrafficstreamDiagramItem
             Exit Sub
         End If
         Dim xTrafficStreamLanes As LaneCollection = Me.xDataNodeItemTrafficstream.Lanes
-        If xTrafficStreamLanes.method_1(laneToMove.ID) Is Nothing Then
+        If xTrafficStreamLanes.Lanes(laneToMove.ID) Is Nothing Then
             Throw New Exception(String.Format("The XmlNode backing Lane {0} is not a child of the XmlNode backing Traffic Stream {1}", laneToMove.ID, Me.DisplayIDString))
         End If
-        If xTrafficStreamLanes.method_1(targetLane.ID) Is Nothing Then
+        If xTrafficStreamLanes.Lanes(targetLane.ID) Is Nothing Then
             Throw New Exception(String.Format("The XmlNode backing Lane {0} is not a child of the XmlNode backing Traffic Stream {1}", targetLane.ID, Me.DisplayIDString))
         End If
         Dim list As New List(Of TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)(xTrafficStreamLanes.Lanes)
@@ -655,7 +655,7 @@ Public Class TrafficstreamDiagramItem
     ''' </summary>
     Public Function GetPointAtOffset(ByVal distance As Double) As Vector3D
         Dim armSegment As Segment = Me.ParentArm.Line.GetSegmentAt(distance)
-        Dim simplePointOnArm As Vector3D = Vector3D.Add(armSegment.GetPositionAt(distance, PositionMode.const_2).vector3D_0, Vector3D.Scale(armSegment.VectorPerpendicular, Me.ParentArm.GetCachedDistance(Me.XDataNodeItem, 0.5)))
+        Dim simplePointOnArm As Vector3D = Vector3D.Add(armSegment.GetPositionAt(distance, PositionMode.ExtendBoth).vector3D_0, Vector3D.Scale(armSegment.VectorPerpendicular, Me.ParentArm.GetCachedDistance(Me.XDataNodeItem, 0.5)))
         Return simplePointOnArm
     End Function
 

@@ -25,7 +25,7 @@ Namespace TransytImport
             _dataFile.TransytData.Network.Arms.Arms.Clear()
             _dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Clear()
             _dataFile.TransytData.Network.TrafficNodes.TrafficNodes.Clear()
-            _dataFile.TransytData.RefreshLookups()
+            _dataFile.TransytData.RefreshCache()
         End Sub
 
         Friend Function GetOrAddLink(linkId As String) As TRANSYTDataModel.TRANSYTData.Link
@@ -49,9 +49,41 @@ Namespace TransytImport
 
                 ' Refreshed so that the next FindLink with this ID finds the new link instead of
                 ' adding a second one.
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newLink
+            End If
+        End Function
+
+        Friend Function GetOrAddCollection(collectionId As String) As TRANSYTDataModel.TRANSYTData.Collection
+            Dim collection As TRANSYTDataModel.TRANSYTData.Collection = _dataFile.TransytData.Network.Collections.Collections(collectionId)
+            If collection IsNot Nothing Then
+                Return collection
+            Else
+                Dim workingCollections As TransytResults.NetworkCollections = _dataFile.TransytData.Network.Collections
+                Dim newCollection As New TRANSYTDataModel.TRANSYTData.Collection(workingCollections)
+                newCollection.UniqueID.Value = collectionId
+                workingCollections.Collections.Add(newCollection)
+
+                _dataFile.TransytData.RefreshCache()
+
+                Return newCollection
+            End If
+        End Function
+
+        Friend Function GetOrAddTrafficNode(trafficNodeId As String) As TRANSYTDataModel.TRANSYTData.TrafficNode
+            Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = _dataFile.TransytData.Network.GetTrafficNode(trafficNodeId)
+            If trafficNode IsNot Nothing Then
+                Return trafficNode
+            Else
+                Dim workingNodes As TransytResults.TrafficNodeCopier = _dataFile.TransytData.Network.TrafficNodes
+                Dim newNode As New TRANSYTDataModel.TRANSYTData.TrafficNode(workingNodes)
+                newNode.UniqueID.Value = trafficNodeId
+                workingNodes.TrafficNodes.Add(newNode)
+
+                _dataFile.TransytData.RefreshCache()
+
+                Return newNode
             End If
         End Function
 
@@ -69,7 +101,7 @@ Namespace TransytImport
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
                     (workingSources.Sources, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newSource
             End If
@@ -93,7 +125,7 @@ Namespace TransytImport
             workingSources.Sources.Add(newSource)
             Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingSources.Sources, 0)
 
-            _dataFile.TransytData.RefreshLookups()
+            _dataFile.TransytData.RefreshCache()
 
             Return newSource
         End Function
@@ -145,7 +177,7 @@ Namespace TransytImport
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingConflicts.Conflicts, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newConflict
             End If
@@ -164,7 +196,7 @@ Namespace TransytImport
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
                     (workingFlares.Flares, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newFlare
             End If
@@ -180,7 +212,7 @@ Namespace TransytImport
                 newStream.UniqueID.Value = streamId
                 workingStreams.ControllerStreams.Add(newStream)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newStream
             End If
@@ -201,7 +233,7 @@ Namespace TransytImport
                 newPhase.UniqueID.Value = phaseId
                 workingPhases.Phases.Add(newPhase)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newPhase
             End If
@@ -219,7 +251,7 @@ Namespace TransytImport
                 newStage.UniqueID.Value = stageId
                 workingStageLibrary.LibraryStages.Add(newStage)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newStage
             End If
@@ -237,7 +269,7 @@ Namespace TransytImport
                 newSequence.UniqueID.Value = sequenceId
                 workingStageSequences.StageSequences.Add(newSequence)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newSequence
             End If
@@ -255,7 +287,7 @@ Namespace TransytImport
                 newDelay.Index.Value = index
                 workingDelays.Delays.Add(newDelay)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newDelay
             End If
@@ -276,7 +308,7 @@ Namespace TransytImport
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
                     (workingGreenPeriods.GreenPeriods, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newPeriod
             End If
@@ -299,7 +331,7 @@ Namespace TransytImport
                 newElement.ToPhase.Value = toPhase
                 workingIGelements.IGelements.Add(newElement)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newElement
             End If
@@ -317,7 +349,7 @@ Namespace TransytImport
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingGraphs.CFPGraphs, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newGraph
             End If
@@ -334,7 +366,7 @@ Namespace TransytImport
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingLabels.Labels, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newLabel
             End If
@@ -461,7 +493,7 @@ Namespace TransytImport
             Else
                 If silent = False Then
                     Dim message As String = String.Format(messageFormat, (itemName), value, baseValue)
-                    Dim results As Boolean = ImportUtilityHolder.UtilImport.AskQuestion(settingKey, Localisation.Translator.Translate("TRANSYT 12 Import"), message)
+                    Dim results As Boolean = ImportUtilityHolder.UtilImport.ConfirmSuppressable(settingKey, Localisation.Translator.Translate("TRANSYT 12 Import"), message)
 
                     If results Then
                         value = Math.Round(value / baseValue * 100)

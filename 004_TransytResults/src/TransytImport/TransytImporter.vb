@@ -20,7 +20,7 @@ Namespace TransytImport
         ''' </summary>
         Public Overrides Function LoadDataFile(ByVal importPath As String, ByVal flag As Boolean) As Framework.DataFileNS.DataFile
             ' Import TRANSYT File
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 7F File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 7F File..."), True)
 
             ' Create a new DataFileTransyt
             Try
@@ -39,7 +39,7 @@ Namespace TransytImport
                 Throw New Exception("Template file could not be created")
             End Try
 
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 7F File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 7F File..."), True)
 
             ClearImportedNetwork()
             _dataFile.TransytData.Mode.AdvancedMode.Value = True
@@ -54,13 +54,13 @@ Namespace TransytImport
             'Fix data that is out of bounds
             Try
                 ' A range-check failure is shown but does not stop the import.
-                Utilities.DataModelUtilities.UtilDataModelValidation.method_0(_dataFile, True)
+                Utilities.DataModelUtilities.UtilDataModelValidation.CheckMinMax(_dataFile, True)
             Catch ex As Exception
                 MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)
             End Try
 
-            LinkTraversalHelper.smethod_0(_dataFile)
-            LinkTraversalHelper.smethod_2(_dataFile)
+            LinkTraversalHelper.AssignPlaceholderTrafficNodes(_dataFile)
+            LinkTraversalHelper.SeparateSelfFedTrafficNodes(_dataFile)
             LinkTraversalHelper.ClearPlaceholderTrafficNodes(_dataFile)
 
             ReportSneakers()
@@ -274,7 +274,7 @@ Namespace TransytImport
 
             ' Display any errors in a message box.
             If _importSettings.CardErrors.Count <> 0 Then
-                ImportUtilityHolder.UtilImport.vmethod_1(Translator.Translate("TRANSYT 7F - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 7F File."), _importSettings.CardErrors)
+                ImportUtilityHolder.UtilImport.ShowMessageList(Translator.Translate("TRANSYT 7F - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 7F File."), _importSettings.CardErrors)
             End If
         End Sub
         Private Sub ReportSneakers()
@@ -395,7 +395,7 @@ Namespace TransytImport
                     Dim stageRedCutbacks As Integer = _stageRedTimes(controllerKey)(stageName)
                     stageEnd = stageEnd - stageRedCutbacks
 
-                    timings.Add(XmlHelpers.UtilXmlIO.method_8(stageEnd))
+                    timings.Add(XmlHelpers.UtilXmlIO.WriteInteger(stageEnd))
 
                 Next
                 ' set the timings and stages
@@ -424,7 +424,7 @@ Namespace TransytImport
                         If Not resultantStageA.LibraryStage.PhaseIds.Contains(phaseA.Id) And resultantStageB.LibraryStage.PhaseIds.Contains(phaseA.Id) Then
                             Dim delay As Integer = _stageRedTimes(controllerKey)(resultantStageA.LibraryStage.Id)
                             Dim delays As TransytResults.PhaseDelayCollection = controllerStream.Delays
-                            Dim phaseDelayInWork As TRANSYTDataModel.TRANSYTData.PhaseDelay = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(_dataFile, delays, True, False)
+                            Dim phaseDelayInWork As TRANSYTDataModel.TRANSYTData.PhaseDelay = Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(_dataFile, delays, True, False)
                             phaseDelayInWork.Type.Value = BendContracts.LaneGainLoss.LaneGainLossValue.Gaining
 
                             phaseDelayInWork.FromStage.Value = resultantStageA.LibraryStage.Id
@@ -673,7 +673,7 @@ Namespace TransytImport
             controllerStream.StageLibrary.LibraryStages.Clear()
 
             For idx As Integer = 1 To thisStage.Level
-                GetOrAddLibraryStage(controllerStream, XmlHelpers.UtilXmlIO.method_8(idx))
+                GetOrAddLibraryStage(controllerStream, XmlHelpers.UtilXmlIO.WriteInteger(idx))
             Next
 
         End Sub

@@ -51,9 +51,9 @@ Friend MustInherit Class XsltTransformBase
 
 
     Protected Sub CopyResourceToFile(resourceName As String, fileName As String)
-        Using stream As Stream = App.FileLoading.FileIo.smethod_9(resourceName)
-            Using innerStream As Stream = App.FileLoading.FileIo.smethod_12(stream)
-                App.FileLoading.FileIo.smethod_20(innerStream, fileName)
+        Using stream As Stream = App.FileLoading.FileIo.GetResourceStream(resourceName)
+            Using innerStream As Stream = App.FileLoading.FileIo.UncompressStream(stream)
+                App.FileLoading.FileIo.StreamToFile(innerStream, fileName)
             End Using
         End Using
     End Sub
@@ -85,11 +85,11 @@ Friend MustInherit Class XsltTransformBase
 
 
     Protected Sub BeginStatus(statusText As String)
-        App.Common.AppState.StatusManager.method_2(statusText, True)
+        App.Common.AppState.StatusManager.ShowStatus(statusText, True)
     End Sub
 
     Protected Sub EndStatus()
-        App.Common.AppState.StatusManager.method_1()
+        App.Common.AppState.StatusManager.ResetStatus()
     End Sub
 
     Protected Overridable Sub OnBeforeValidate()

@@ -283,7 +283,7 @@ Partial Class frmLinkData
         lnkAdvanced.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
 
         ListView1.Clear()
-        ListView1.View = View.List
+        ListView1.View = System.Windows.Forms.View.List
 
         ListView1.Enabled = False
 
@@ -327,7 +327,7 @@ Partial Class frmLinkData
             dgvFlowUpstreams.Visible = True
         End If
 
-        dgvLanes.CurrentItemSet.FilterItemsNodeList = newSelectedLink.Lanes.Lane
+        dgvLanes.CurrentItemSet.FilterItemsNodeList = newSelectedLink.Lanes.Lanes
         ' Flows is a single object, so it is wrapped in a one-item list to give the grid exactly
         ' one row.
         dgvFlow.CurrentItemSet.FilterItemsNodeList = New List(Of Core.IModelObject)(New Core.IModelObject() {newSelectedLink.Flows})

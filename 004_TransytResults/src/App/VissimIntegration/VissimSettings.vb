@@ -27,9 +27,9 @@ Friend Class VissimSettings
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt
+    Public ReadOnly Property dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt
         Get
-            Return CType(Me.dataFile, TRANSYT.DataFileNS.DataFileTransyt)
+            Return CType(Me.dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
         End Get
     End Property
 
@@ -274,7 +274,7 @@ Friend Class VissimSettings
             Call App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Discovering VISSIM Result Files"), True)
 
             Try
-                Call Me.dataFileTransyt.VissimConnector.DiscoverTransytResultData(Me.dataFileTransyt.TransytData)
+                Call Me.dataFileTransyt.VissimConnector.ShowDiscoveredMessages(Me.dataFileTransyt.TransytData)
             Catch ex As Exception
                 MessageBox.Show(String.Format(Localisation.Translator.Translate("Error Discovering VISSIM result items, {0}{1}"), vbNewLine, ex.Message), "TRANSYT-VISSIM", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try

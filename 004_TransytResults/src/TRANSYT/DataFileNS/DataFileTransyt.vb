@@ -285,8 +285,8 @@ Partial Public Class DataFileTransyt
         '
         sequence1.StageIDs.ValueCsv = New List(Of String) From {p1s.UniqueID.Value, p2s.UniqueID.Value}
         ' Stage end times split the cycle at its midpoint: 0 and ctTs.
-        sequence1.StageEnds.ValueCsv = New List(Of String) From {App.Serialization.XmlHelpers.UtilXmlIO.method_8(0),
-                                                                 App.Serialization.XmlHelpers.UtilXmlIO.method_8(ctTs)}
+        sequence1.StageEnds.ValueCsv = New List(Of String) From {App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(0),
+                                                                 App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(ctTs)}
         '
         'Controller Stream 1 is optimised
         TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OptimisationOrder.ValueCsv = New List(Of String) From {c1.UniqueID.Value}
@@ -332,7 +332,7 @@ Partial Public Class DataFileTransyt
     Private _lastRunNetworkModel As New Dictionary(Of Integer, ModelNetworks.ModelNetworkSet)
     Public ReadOnly Property EntireLastRunNetworkModel As ModelNetworks.ModelNetworkSet
         Get
-            Dim key As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
+            Dim key As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.Index.Value
             If _lastRunNetworkModel.ContainsKey(key) Then
                 Return _lastRunNetworkModel(key)
             End If
@@ -366,7 +366,7 @@ Partial Public Class DataFileTransyt
             AnalysisSetManager.CurrentDataSet Is Nothing OrElse
             ResultsSetManager Is Nothing Then Return
 
-        Dim key As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
+        Dim key As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value * 10000 + Me.AnalysisSetManager.CurrentDataSet.Index.Value
         ' An existing entry for the key is replaced.
         If _lastRunNetworkModel.ContainsKey(key) Then _lastRunNetworkModel.Remove(key)
         _lastRunNetworkModel.Add(key, networkModel)
@@ -644,7 +644,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Public Overrides Sub ApplyPendingChanges()
         Dim controllerstream = GetSelectedControllerStream()
-        Dim Data_ = App.FileLoading.FileIo.smethod_13("" _
+        Dim Data_ = App.FileLoading.FileIo.StringToBytes("" _
             & "OSCADY/TRANSYT SIGNALS DATA" & vbNewLine _
             & App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName & vbNewLine _
             & AnalysisSetManager.GetAnalysisSetKey & vbNewLine _
@@ -661,7 +661,7 @@ Partial Public Class DataFileTransyt
 
         If Clipboard.ContainsData("OSCADYSIGNALS") Then
             Dim bytes = CType(Clipboard.GetData("OSCADYSIGNALS"), Byte())
-            Dim stringReader As New IO.StringReader(App.FileLoading.FileIo.smethod_17(bytes))
+            Dim stringReader As New IO.StringReader(App.FileLoading.FileIo.BytesToString(bytes))
             ' The first line must be the exact marker; anything else is rejected before the data
             ' is changed.
             If stringReader.ReadLine <> "OSCADY/TRANSYT SIGNALS DATA" Then

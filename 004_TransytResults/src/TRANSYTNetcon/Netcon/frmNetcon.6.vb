@@ -22,9 +22,9 @@ Partial Public Class frmNetcon
 
         ' Connectors hang off both links and arm traffic streams, so both collections are walked.
         ' Straightening uses sparse bends where recurving uses dense ones.
-        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.ConnectedLinks Select lConnectedLinkI.ViewConnection
+        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.UpstreamLinks Select lConnectedLinkI
 
-        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.ConnectedStreams Select lConnectedStreamI.ViewConnection
+        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.Upstreams.Values Select lConnectedStreamI
 
         For Each lEndSegDetectorI In lLinkConnections
 
@@ -47,9 +47,9 @@ Partial Public Class frmNetcon
 
         EventLogHelper.LogEvent(dataFile, Translator.Translate("Recurve all connectors"), "", EnumEventType.None)
 
-        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.ConnectedLinks Select lConnectedLinkI.ViewConnection
+        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.UpstreamLinks Select lConnectedLinkI
 
-        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.ConnectedStreams Select lConnectedStreamI.ViewConnection
+        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.Upstreams.Values Select lConnectedStreamI
 
         For Each lEndSegDetectorI In lLinkConnections
 
@@ -88,7 +88,7 @@ Partial Public Class frmNetcon
 
         Dim objLink = ViewObjectConnection.FindConnection(DirectCast(sender, ToolStripItem).Owner.Tag)
 
-        DeleteUpstream(objLink)
+        DeleteConnection(objLink)
 
     End Sub
 
@@ -171,7 +171,7 @@ Partial Public Class frmNetcon
 
         Dim objLink = ViewObjectConnection.FindConnection(ctxSource.Tag)
 
-        DeleteUpstream(objLink)
+        DeleteConnection(objLink)
 
     End Sub
 
@@ -179,13 +179,13 @@ Partial Public Class frmNetcon
     Private Sub EnableMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixAddCopyOf.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
         ' True asks AddNewItem for a copy of the target. The add-new handlers pass False.
-        AddNewItem(lDataNodeItem, True)
+        InsertElement(lDataNodeItem, True)
 
     End Sub
 
     Private Sub DisableMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixAddNew.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        AddNewItem(lDataNodeItem, False)
+        InsertElement(lDataNodeItem, False)
     End Sub
     Private Sub DeleteMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixDelete.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
@@ -210,14 +210,14 @@ Partial Public Class frmNetcon
         Dim lDataNodeItem = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
         ' Same copy flag as the matrix copy handler, applied to the location under the context
         ' menu.
-        AddNewItem(lDataNodeItem, True)
+        InsertElement(lDataNodeItem, True)
     End Sub
 
     Private Sub DisableLocationTarget(sender As Object, e As EventArgs) Handles mnuOdLocationAddNew.Click
 
 
         Dim lDataNodeItem = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        AddNewItem(lDataNodeItem, False)
+        InsertElement(lDataNodeItem, False)
 
     End Sub
     Private Sub DeleteLocation(sender As Object, e As EventArgs) Handles mnuOdLocationDelete.Click
@@ -317,7 +317,7 @@ Partial Public Class frmNetcon
 
         ' The model takes the menu item's Checked value, so Checked must already hold the new
         ' state when Click is raised.
-        DirectCast(ctxSignalController.Tag, ControllerStream2).SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value = mnuShowTimingWheel.Checked
+        DirectCast(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value = mnuShowTimingWheel.Checked
 
         ' The timing wheel is a display setting, so redrawing the world is enough.
         NetconDataTransyt.ViewWorldTransyt.World.Redraw()

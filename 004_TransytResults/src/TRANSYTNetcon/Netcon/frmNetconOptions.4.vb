@@ -73,12 +73,12 @@ Partial Public Class frmNetconOptions
     End Sub
 
     Private Sub ReadSettingValue(value As BoolDataItem)
-        value.Value = XmlHelpers.UtilXmlIO.method_5(XmlHelpers.UtilXml.method_4(value))
+        value.Value = XmlHelpers.UtilXmlIO.ParseBoolean(XmlHelpers.UtilXml.GetIdValue(value))
     End Sub
 
     Private Sub ReloadNumericOption(value As DoubleField)
 
-        value.Value = XmlHelpers.UtilXmlIO.method_1(XmlHelpers.UtilXml.method_4(value))
+        value.Value = XmlHelpers.UtilXmlIO.ParseDouble(XmlHelpers.UtilXml.GetIdValue(value))
     End Sub
 
     ''' <summary>
@@ -87,11 +87,11 @@ Partial Public Class frmNetconOptions
     ''' </summary>
     Private Sub ReloadDefaultValue(value As ColourDataItem)
 
-        value.Value = XmlHelpers.UtilXml.vmethod_1(value.Schema)
+        value.Value = XmlHelpers.UtilXml.GetDefaultPoint(value.Schema)
     End Sub
 
     Private Sub ReloadOptionValue(value As IntNode)
-        value.Value = XmlHelpers.UtilXmlIO.method_3(XmlHelpers.UtilXml.method_4(value))
+        value.Value = XmlHelpers.UtilXmlIO.ParseInteger(XmlHelpers.UtilXml.GetIdValue(value))
     End Sub
 
 
@@ -199,8 +199,8 @@ Partial Public Class frmNetconOptions
             Dim model3DDisplay As ModelView
             For Each model3DDisplay In netcon.ViewWorldTransyt.Models
                 If model3DDisplay.Model.XDataNodeItem.Equals(XModel) Then
-                    netcon.SelectionManager.method_5(model3DDisplay, True)
-                    netcon.Camera.vmethod_6(model3DDisplay.CornerNodeA.Model3DNode.Position.Value,
+                    netcon.SelectionManager.SelectOne(model3DDisplay, True)
+                    netcon.Camera.FitToBounds(model3DDisplay.CornerNodeA.Model3DNode.Position.Value,
                         model3DDisplay.CornerNodeB.Model3DNode.Position.Value, 3.0)
                     Exit For
                 End If
@@ -233,7 +233,7 @@ Partial Public Class frmNetconOptions
         End Property
         Public ReadOnly Property picture As Bitmap
             Get
-                Return FileIo.smethod_0(XBackground.Image.Value)
+                Return FileIo.LoadBitmap(XBackground.Image.Value)
             End Get
         End Property
         Public Property colour As Colour
@@ -270,13 +270,13 @@ Partial Public Class frmNetconOptions
         ''' in that mode.
         ''' </summary>
         Public Sub SelectInView(netcon As TransytNetconView)
-            netcon.NetconModes.CurrentMode = netcon.NetconModes.method_6("BACKDROP_SELECTION")
+            netcon.NetconModes.CurrentMode = netcon.NetconModes.GetMode("BACKDROP_SELECTION")
 
             For Each b As BackgroundOverlay In netcon.ViewWorldTransyt.Backgrounds
                 If b.Background.XDataNodeItem.
                         Equals(XBackground) Then
-                    netcon.SelectionManager.method_5(b, True)
-                    netcon.Camera.method_1(b.Points, 2.0)
+                    netcon.SelectionManager.SelectOne(b, True)
+                    netcon.Camera.FitToPoints(b.Points, 2.0)
                     Exit For
                 End If
             Next

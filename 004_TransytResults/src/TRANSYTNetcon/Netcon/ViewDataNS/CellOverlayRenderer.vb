@@ -205,7 +205,7 @@ Partial Public Class CellOverlayRenderer
 
                 ' Dimmed segments lighten both the fill and the black border, so the whole overlay
                 ' fades together.
-                If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+                If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                     columnColour = columnColour.BlendWithWhite()
                 End If
                 ' And evaluates both sides. The tiny threshold keeps out zero-width quads for
@@ -219,7 +219,7 @@ Partial Public Class CellOverlayRenderer
             Next
 
             Dim colourborder As Colour = New Colour(0, 0, 0)
-            If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 colourborder = colourborder.BlendWithWhite()
             End If
             ' All quads are collected first so DrawCellList can draw every fill before any
@@ -347,7 +347,7 @@ Partial Public Class CellOverlayRenderer
                         Case Else
                             Throw New System.NotImplementedException("Unknown Option")
                     End Select
-                    If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+                    If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                         columnColour = columnColour.BlendWithWhite()
                     End If
                     If CellInputsToShowList.Values.Count > 0 And CellValue > 0.0001 Then
@@ -357,7 +357,7 @@ Partial Public Class CellOverlayRenderer
                 StartPositionFraction += BoxToBoxGap
             Next
             Dim colourborder As Colour = New Colour(0, 0, 0)
-            If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 colourborder = colourborder.BlendWithWhite()
             End If
             DrawCellList(Lanepolys, colourborder, Nothing)
@@ -505,7 +505,7 @@ Partial Public Class CellOverlayRenderer
                         Case Else
                             Throw New System.NotImplementedException("Unknown Option")
                     End Select
-                    If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+                    If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                         columnColour = columnColour.BlendWithWhite()
                     End If
                     If CellInputsToShowList.Values.Count > 0 And CellValue > 0.0001 Then
@@ -517,7 +517,7 @@ Partial Public Class CellOverlayRenderer
                 StartPositionFraction += BoxToBoxGap
             Next
             Dim colourborder As Colour = New Colour(0, 0, 0)
-            If smallBoxGaps.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If smallBoxGaps.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 colourborder = colourborder.BlendWithWhite()
             End If
             DrawCellList(Lanepolys, colourborder, Nothing)
@@ -688,8 +688,8 @@ Partial Public Class CellOverlayRenderer
             StartLateralPosition = 1.0# - temp
         End If
 
-        Dim p1 As Vector3D = PointAlongPair(StartLateralPosition, PositionMode.StartPoint, segmentEnds)
-        Dim p2 As Vector3D = PointAlongPair(EndLateralPosition, PositionMode.EndPoint, segmentEnds)
+        Dim p1 As Vector3D = PointAlongPair(StartLateralPosition, PositionMode.ExtendStart, segmentEnds)
+        Dim p2 As Vector3D = PointAlongPair(EndLateralPosition, PositionMode.ExtendEnd, segmentEnds)
         Dim VectorZero As New Vector3D(0, 0, 1)
 
         If p1 IsNot Nothing And p2 IsNot Nothing Then
@@ -774,7 +774,7 @@ Partial Public Class CellOverlayRenderer
         ' overshooting it.
         If linknet.StartBend.StartSegment IsNot Nothing Then
             If linknet.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+                Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
                 ' The outer edge sits at BoundaryOffset minus the first offset × 0.1 along the
                 ' perpendicular, and the inner edge a further thickness × 0.1 inwards. E.g. an
                 ' offset of -10 with thickness 10 gives edges at +1 and 0.
@@ -785,14 +785,14 @@ Partial Public Class CellOverlayRenderer
                 StartInner = GeometryRenderer.InterpolateBendPosition(linknet.StartBend.StartSegment.LineSegment, linknet.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+            Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
             StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
             StartInner = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
         End If
 
         If linknet.EndBend.EndSegment IsNot Nothing Then
             If linknet.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+                Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
                 EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
                 EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
             Else
@@ -800,7 +800,7 @@ Partial Public Class CellOverlayRenderer
                 EndInner = GeometryRenderer.InterpolateBendPosition(linknet.LineSegment, linknet.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+            Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
             EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
             EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
         End If
@@ -923,7 +923,7 @@ Partial Public Class CellOverlayRenderer
 
         If smallBoxGaps.StartBend.StartSegment IsNot Nothing Then
             If smallBoxGaps.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
                 StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
                 StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
             Else
@@ -931,14 +931,14 @@ Partial Public Class CellOverlayRenderer
                 StartInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.StartBend.StartSegment.LineSegment, smallBoxGaps.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.OffsetPoint).Position
+            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
             StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
             StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
         End If
 
         If smallBoxGaps.EndBend.EndSegment IsNot Nothing Then
             If smallBoxGaps.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
                 EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
                 EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
             Else
@@ -946,7 +946,7 @@ Partial Public Class CellOverlayRenderer
                 EndInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.LineSegment, smallBoxGaps.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.OffsetPoint).Position
+            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
             EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
             EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
         End If
@@ -1110,7 +1110,7 @@ Partial Public Class CellOverlayRenderer
             Dim TheCellAccumulators As FlowSeries = Cell.FlowData
             Dim columnColour As Colour = New Colour(127, 255, 212)
             Dim columnColourBorder As Colour = New Colour(0, 0, 0)
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 columnColour = columnColour.BlendWithWhite()
                 columnColourBorder = columnColourBorder.BlendWithWhite()
             End If
@@ -1163,10 +1163,10 @@ Partial Public Class CellOverlayRenderer
                         CellValue = TheCellAccumulators.Values(cellat)
                         ' E.g. a slot 0.25 wide starting at 0.5 puts the arrow at 0.6875, or at
                         ' 0.5625 when reversed.
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.MidPoint)
+                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.ExtendBoth)
                     Else
                         CellValue = TheCellAccumulators.Values(EndCellInputIndex - cellat)
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.MidPoint)
+                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.ExtendBoth)
                     End If
 
                     If sampleZ Is Nothing = False Then
@@ -1200,7 +1200,7 @@ Partial Public Class CellOverlayRenderer
             Dim TheCellAccumulators As FlowSeries = Cell.FlowData
             Dim columnColour As Colour = New Colour(127, 255, 212)
             Dim columnColourBorder As Colour = New Colour(0, 0, 0)
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 columnColour = columnColour.BlendWithWhite()
                 columnColourBorder = columnColourBorder.BlendWithWhite()
             End If
@@ -1249,8 +1249,8 @@ Partial Public Class CellOverlayRenderer
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
                     Dim pLocation As Vector3D = Nothing
-                    If linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.MidPoint) Is Nothing = False Then
-                        pLocation = linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.MidPoint).Position
+                    If linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth) Is Nothing = False Then
+                        pLocation = linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth).Position
                     End If
 
                     If pLocation Is Nothing = False Then
@@ -1279,7 +1279,7 @@ Partial Public Class CellOverlayRenderer
             Dim TheCellAccumulators As FlowSeries = Cell.FlowData
             Dim columnColour As Colour = New Colour(127, 255, 212)
             Dim columnColourBorder As Colour = New Colour(0, 0, 0)
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) Then
                 columnColour = columnColour.BlendWithWhite()
                 columnColourBorder = columnColourBorder.BlendWithWhite()
             End If
@@ -1329,7 +1329,7 @@ Partial Public Class CellOverlayRenderer
 
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
-                    Dim sample As LineFrame = linknet.LineSegment.GetFrameAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.MidPoint)
+                    Dim sample As LineFrame = linknet.LineSegment.GetFrameAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.ExtendBoth)
                     If sample Is Nothing = False Then
                         Dim pLocation As Vector3D = sample.Position
                         Lanepolys.Add(BuildLaneArrow(netconView, linknet, CellValue, pLocation))
@@ -1444,7 +1444,7 @@ Partial Public Class CellOverlayRenderer
                 columnColour = New Colour(0, 255, 0)
             End If
 
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) = True Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) = True Then
                 columnColour = columnColour.BlendWithWhite()
             End If
 
@@ -1471,7 +1471,7 @@ Partial Public Class CellOverlayRenderer
                 columnColour = New Colour(0, 255, 0)
             End If
 
-            If linknet.IsDimmed(Colour.ColourSpace.Gdi, Nothing) = True Then
+            If linknet.HasState(Colour.ColourSpace.Gdi, Nothing) = True Then
                 columnColour = columnColour.BlendWithWhite()
             End If
 
@@ -1847,7 +1847,7 @@ Partial Public Class CellOverlayRenderer
                     Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
 
                     Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
-                    If viewWorld.Camera.IsFacingViewer(labelDirection) = False Then labelAngle += Math.PI
+                    If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI
 
                     OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(labelAngle) + 90, 0, 0, 1)
                     OpenGL.GL.GLScaled(sizeOfBox, sizeOfBox, 0)
@@ -1924,7 +1924,7 @@ Partial Public Class CellOverlayRenderer
                 Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
 
                 Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
-                If viewWorld.Camera.IsFacingViewer(labelDirection) = False Then labelAngle += Math.PI
+                If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI
 
                 OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(labelAngle) + 90, 0, 0, 1)
                 OpenGL.GL.GLScaled(sizeOfBox, sizeOfBox, 0)
