@@ -44,10 +44,6 @@ Class DelayCalculator
         Return result
     End Function
 
-    ''' <summary>
-    ''' Traffic stream sources keep their value under NormalCruiseTime, while link and path segment
-    ''' sources use CruiseTime.
-    ''' </summary>
     Private Shared Function getCruiseTime(ByVal xItem As Core.IModelObject) As Double
         Dim result As Double
 
@@ -56,7 +52,7 @@ Class DelayCalculator
         ElseIf TypeOf xItem Is TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource Then
             result = CType(xItem, TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource).CruiseTime.Value
         ElseIf TypeOf xItem Is TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource Then
-            result = CType(xItem, TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource).NormalCruiseTime.Value
+            result = CType(xItem, TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource).CruiseTime.Value
         Else
             Throw New [NotImplementedException]("Unknown Item for Travel Time Coefff")
         End If
@@ -123,7 +119,7 @@ Class DelayCalculator
     ''' </summary>
     Public Shared Function GetStationaryTime(ByVal sourceobject As Core.IModelObject) As Cpdm.Units.Duration
         'this is an ugly but expedient approach.
-        Return New Cpdm.Units.Duration(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(sourceobject, "StationaryTime"), DataTypes.DoubleField).Value, _
+        Return New Cpdm.Units.Duration(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(sourceobject, "StationaryTime"), DataTypes.DoubleField).Value, _
                                        Cpdm.Units.Kind.Seconds)
     End Function
 
@@ -132,7 +128,7 @@ Class DelayCalculator
     ''' </summary>
     Public Shared Function GetFreeRunningSpeed(ByVal sourceobject As Core.IModelObject) As Cpdm.Units.Speed
         'this is an ugly but expedient approach.
-        Return New Cpdm.Units.Speed(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(sourceobject, "FreeRunningSpeed"), DataTypes.DoubleField).Value, _
+        Return New Cpdm.Units.Speed(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(sourceobject, "FreeRunningSpeed"), DataTypes.DoubleField).Value, _
                                     Cpdm.Units.SpeedUnit.KilometresPerHour)
     End Function
 

@@ -128,7 +128,7 @@ Friend Class PlotBuilder
             ' enum204_0 differs from Enum204.enum204_0.
             If TypeOf (item.links(0)) Is Approach Then
                 Dim link As Approach = item.links(0)
-                If link.Stopline._modelType <> Enum204.enum204_0 Then
+                If link.Stopline._modelType <> SideKind.None Then
                     showQueue = True
                 Else
                     showQueue = False
@@ -260,7 +260,7 @@ Friend Class PlotBuilder
         ' The queue value is taken as a share of the stopline's struct26_0 value, scaled to the
         ' link length in metres and converted to the file's unit. Example: 10 of 40 on a 200 m
         ' link gives 50 m.
-        Return _dataFile.UnitManager.Distance.vmethod_3(value.value / mstotalm * lengthMetres)
+        Return _dataFile.UnitManager.Distance.ToDisplayUnit(value.value / mstotalm * lengthMetres)
     End Function
     Private Function GetCellCount(network As INetwork, link As Approach) As Integer
         Return network(link).Results.timesteps(0).Cells.Length
@@ -271,7 +271,7 @@ Friend Class PlotBuilder
     Private Function SumCellFlow(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As UnitFlowPCU
         Dim result As UnitFlowPCU = UnitFlowPCU.Zero
         For Each link As Approach In links
-            Dim curinflow As UnitFlowPCU = network(link).Results.timesteps(timestep).Cells(cell).unitFlowPCU_0
+            Dim curinflow As UnitFlowPCU = network(link).Results.timesteps(timestep).Cells(cell).Flow
             result = UnitFlowPCU.Add(result, curinflow)
         Next
 
@@ -283,7 +283,7 @@ Friend Class PlotBuilder
     Private Function SumCellOccupancy(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As Occupancy
         Dim result As Occupancy = Occupancy.Zero
         For Each link In links
-            Dim curinflowSt = network(link).Results.timesteps(timestep).Cells(cell).struct26_1
+            Dim curinflowSt = network(link).Results.timesteps(timestep).Cells(cell).Occupancy
             result = Occupancy.Add(result, curinflowSt)
         Next
 
@@ -296,7 +296,7 @@ Friend Class PlotBuilder
         Dim result As Occupancy = Occupancy.Zero
 
         For Each link As Approach In links
-            Dim curinflow As Occupancy = network(link).Results.timesteps(timestep).Cells(cell).struct26_2
+            Dim curinflow As Occupancy = network(link).Results.timesteps(timestep).Cells(cell).MaxOccupancy
             result = Occupancy.Add(result, curinflow)
         Next
 

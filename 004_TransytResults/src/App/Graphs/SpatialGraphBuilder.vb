@@ -223,7 +223,7 @@ Namespace App.Graphs
             ' A value of 0 plots metres formatted by the unit manager. Any other setting combines
             ' the position with the length and struct26_0 of the approach or link.
             If SpatialGraphUnits = 0 Then
-                retd = dataFile.UnitManager.Distance.formatValue(distanceIn.metre)
+                retd = dataFile.UnitManager.Distance.ToDisplayUnit(distanceIn.metre)
             Else
                 Dim distance1 As New UnitDistance
                 Dim unitAllLength1 As Occupancy
@@ -263,7 +263,7 @@ Namespace App.Graphs
                     Throw New NotImplementedException("Error, Unknown Type!")
                 End If
 
-                Return dataFile.UnitManager.Distance.formatValue(distanceIn.value / unitAllLength1 * distance1)
+                Return dataFile.UnitManager.Distance.ToDisplayUnit(distanceIn.value / unitAllLength1 * distance1)
             End If
         End Function
 
@@ -301,13 +301,13 @@ Namespace App.Graphs
 
                 Select Case typeIn
                     Case CellAttribute.Density
-                        Return stoplineSet.Results.timesteps(t).Cells(d).struct26_1.value
+                        Return stoplineSet.Results.timesteps(t).Cells(d).Occupancy.value
                     Case CellAttribute.Queue
-                        Return stoplineSet.Results.timesteps(t).Cells(d).struct26_0.value
+                        Return stoplineSet.Results.timesteps(t).Cells(d).Queue.value
                     Case CellAttribute.Flow
                         Return stoplineSet.Results.timesteps(t).Cells(d).Flow.hour
                     Case CellAttribute.Occupancy
-                        Return stoplineSet.Results.timesteps(t).Cells(d).struct26_2.value
+                        Return stoplineSet.Results.timesteps(t).Cells(d).MaxOccupancy.value
                 End Select
             ElseIf TypeOf sltin Is CtmLink Then
                 Dim cumSum As Double = 0
