@@ -66,7 +66,7 @@ Module GraphFactory
                                       YParameterListIn,
                                       graphListInIN)
         Dim GraphTag As String = Localisation.Translator.Translate("Running graph")
-        AppState.StatusManager.StartStatusBar(GraphTag, True)
+        AppState.StatusManager.ShowStatus(GraphTag, True)
         AppState.StatusManager.DisableStatusBar = True
         GraphFactory.GenerateGraphPoints(swTransytIn, SetupInfo)
 
@@ -254,7 +254,7 @@ Module GraphFactory
                         ' Segments where the rewritten path finds nothing get no value and so no
                         ' point.
                         If item IsNot Nothing Then
-                            Dim presentationStyle As String = PresentationRulesProvider.FieldPresentationStyleRules.GetDisplayState(DataFileIn, item).OverrideText
+                            Dim presentationStyle As String = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(DataFileIn, item).OverrideText
                             ' Override text that is not a number means the field shows a label
                             ' instead of a value; such segments are plotted as 0.
                             If presentationStyle = "" Or IsNumeric(presentationStyle) Then

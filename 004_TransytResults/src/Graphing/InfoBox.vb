@@ -22,7 +22,7 @@ Public Class InfoBox
 
     Public Sub Add(ByVal DataFileIn As Framework.DataFileNS.DataFile, ByVal ElementIn As Core.IDataItem, Optional ByVal NameIn As String = "")
         Dim ContentInfo As DataItemEditor = DataItemEditorFactory.Create(DataFileIn, ElementIn)
-        Dim FieldPresentation As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.GetDisplayState(DataFileIn, ElementIn)
+        Dim FieldPresentation As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(DataFileIn, ElementIn)
 
         ' An empty NameIn falls back to the field's display name; the value text follows the
         ' field's presentation rules.

@@ -24,28 +24,28 @@ Friend Class GridLayoutWriter
     'For each Layout:
     For Each LayoutKey As String In App.Managers.AppManagers.GridLayoutManager.AllLayouts
 
-      If App.Managers.AppManagers.GridLayoutManager.method_3(LayoutKey) AndAlso App.Base.UtilityRegistry.UtilReport.ShouldIncludeItem(LayoutKey, rs) Then
+      If App.Managers.AppManagers.GridLayoutManager.IsUsedInReports(LayoutKey) AndAlso App.Base.UtilityRegistry.UtilReport.ShouldIncludeItem(LayoutKey, rs) Then
 
         Info._pageBreaks.BeginSection()
         'Section Heading
         ReportSections2.SectionWriter.WriteSectionHeader(Info, LayoutKey)
 
         'Get location walk for the given layout, and the columns for that location walk.
-        Dim Location_Walk As String = App.Managers.AppManagers.GridLayoutManager.method_5(LayoutKey)
+        Dim Location_Walk As String = App.Managers.AppManagers.GridLayoutManager.GetXPath(LayoutKey)
         Dim sName As String = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode(Location_Walk).DisplayName
         Dim C As List(Of GridWriter.GridColumn) = New List(Of GridWriter.GridColumn)
 
-        Dim LocationsContainer As Core.IModelObject = UtilDataModelXPathHelper.method_1(F.Data, Location_Walk)
+        Dim LocationsContainer As Core.IModelObject = UtilDataModelXPathHelper.SelectNode(F.Data, Location_Walk)
 
         If LocationsContainer IsNot Nothing Then
           'cloned columns
-          For Each e As Core.IModelObject In UtilDataModelDisplay.vmethod_1(LocationsContainer, False)
+          For Each e As Core.IModelObject In UtilDataModelDisplay.GetAncestorChain(LocationsContainer, False)
             Dim col As GridWriter.GridColumn = ProduceCloneColumn(F, e)
             If col IsNot Nothing Then C.Add(col)
           Next
 
           'View settings columns
-          For Each name As String In App.Managers.AppManagers.GridLayoutManager.method_6(LayoutKey)
+          For Each name As String In App.Managers.AppManagers.GridLayoutManager.GetLayoutFields(LayoutKey)
             C.Add(New GridWriter.GridColumn(name, "", False, Nothing, ""))
           Next
 
@@ -59,7 +59,7 @@ Friend Class GridLayoutWriter
           End If
 
 
-          GridWriter.WriteGrid(Info, rs, sName, UtilDataModelXPathHelper.method_0(F.Data, Location_Walk), icomparer, L, C, Nothing, False, True, 0, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+          GridWriter.WriteGrid(Info, rs, sName, UtilDataModelXPathHelper.SelectNodes(F.Data, Location_Walk), icomparer, L, C, Nothing, False, True, 0, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
 
 
         End If

@@ -117,11 +117,11 @@ Friend Class ReportPageWriter
       safe = Translator.Translate("(new file)")
     End If
     If Not R.IncludesAllAnalysisSets Then
-      safe &= String.Format(Translator.Translate(", <b>Analysis Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.XmlEscape(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(rs.DataFile, rs.AnalysisSet).string_0)))
+      safe &= String.Format(Translator.Translate(", <b>Analysis Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.XmlEscape(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(rs.DataFile, rs.AnalysisSet).Heading)))
     End If
 
     If Not R.IncludesAllDemandSets Then
-      safe &= String.Format(Translator.Translate(", <b>Demand Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.XmlEscape(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(rs.DataFile, rs.DemandSet).string_0)))
+      safe &= String.Format(Translator.Translate(", <b>Demand Set:</b> {0}"), (App.Base.UtilityRegistry.UtilReport.XmlEscape(DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(rs.DataFile, rs.DemandSet).Heading)))
     End If
 
     Return safe

@@ -60,7 +60,7 @@ Friend Class CrossTableWriter
             Dim dataList As New List(Of ReportWriters.BasicTableWriter.CellItemBase)
             dataList.Add(New ReportWriters.BasicTableWriter.BasicTableCellItemText(String.Format("<b>&nbsp;{0}&nbsp;</b>", UtilityRegistry.UtilReport.XmlEscape(rowItem.Label)), "text-align:left;white-space:nowrap;", ReportWriters.BasicTableWriter.CellItemBase.CellItemType.ColumnTitle))
             For Each columnItem As CrossTableItem In items
-                dataList.Add(New BasicTableWriter.GClass6(CType(values(rowItem.Key)(columnItem.Key), IHierarchyNode), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.Standard))
+                dataList.Add(New BasicTableWriter.XPathCellItem(CType(values(rowItem.Key)(columnItem.Key), IHierarchyNode), ReportWriters.BasicTableWriter.CellItemBase.CellItemType.Standard))
             Next
             headerList.Add(dataList)
         Next

@@ -38,7 +38,7 @@ Friend Class SectionListWriter
 
             _isEmpty = True
             Dim sectionStyle As DataEditorFields.ReportSection =
-                    DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(file, xsection)
+                    DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(file, xsection)
             If sectionStyle.VisibleInReport Then
                 _rows = BuildRows(file, xsection)
                 If _rows.Count > 0 Then
@@ -53,7 +53,7 @@ Friend Class SectionListWriter
                                  section As IModelObject
                                  ) As List(Of List(Of BasicTableWriter.CellItemBase))
             Dim rows As New List(Of List(Of BasicTableWriter.CellItemBase))
-            For Each dataItem As IDataItem In UtilityRegistry.UtilDataEditor.vmethod_0(sourceFile, section)
+            For Each dataItem As IDataItem In UtilityRegistry.UtilDataEditor.CollectItems(sourceFile, section)
                 Dim editor As ItemEditors.DataItemEditor = ItemEditors.DataItemEditorFactory.Create(sourceFile, dataItem)
                 If editor IsNot Nothing Then
                     Dim displayState As DataEditorFields.FieldDisplayState = editor.State
@@ -65,7 +65,7 @@ Friend Class SectionListWriter
                         End If
                         Dim li As New List(Of BasicTableWriter.CellItemBase)
                         li.Add(New BasicTableWriter.BasicTableCellItemText(s_label & str, BasicTableWriter.CellItemBase.CellItemType.RowTitle))
-                        li.Add(New BasicTableWriter.GClass6(CType(dataItem, IHierarchyNode), BasicTableWriter.CellItemBase.CellItemType.Standard))
+                        li.Add(New BasicTableWriter.XPathCellItem(CType(dataItem, IHierarchyNode), BasicTableWriter.CellItemBase.CellItemType.Standard))
 
                         rows.Add(li)
                     End If
@@ -81,7 +81,7 @@ Friend Class SectionListWriter
         Dim formattedTitleList As New List(Of SectionEntry)
         formattedTitleList.Add(New SectionEntry(runSetItem, section, True))
         If Not first Then
-            For Each xsection2 As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.method_6(section)
+            For Each xsection2 As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(section)
                 formattedTitleList.Add(New SectionEntry(runSetItem, xsection2, True))
             Next
         End If

@@ -19,7 +19,7 @@ Friend Class SectionWriter
     Public Shared Sub WriteSectionHeader(context As ReportContext, title As String)
 
 
-        App.Common.AppState.StatusManager.method_2(String.Format(Localisation.Translator.Translate("Writing Report: Analysis Set {0}: {1}"), CStr(context.CurrentDataSetID), title), True)
+        App.Common.AppState.StatusManager.ShowStatus(String.Format(Localisation.Translator.Translate("Writing Report: Analysis Set {0}: {1}"), CStr(context.CurrentDataSetID), title), True)
 
         context._pageBreaks.BeginSection()
         context._writer.WriteLine("<p  class='titleV2'>" &

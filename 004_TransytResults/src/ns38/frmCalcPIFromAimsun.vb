@@ -99,13 +99,13 @@ Friend Class ReportBodyAimsun
 
         Dim runSettings As ResultsSection = aimsunData.RunSettings.AResults
 
-        For Each item As IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.method_6(runSettings)
+        For Each item As IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(runSettings)
             ' Only children whose schema element type is exactly this string get a grid; all
             ' others are skipped.
             If item.Schema.ElementType = "b:AIMSUNResultItems" Then
 
                 ' Every matched item must implement IResultItemCollection, or this cast throws.
-                FrameworkGui.Reports.ReportWriters.GridWriter.WriteGrid(context, runSetItem, Utilities.DataModelUtilities.UtilDataModelDisplay.method_1(dataFile, item, True), CType(item, IResultItemCollection).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, FrameworkGui.Reports.ReportWriters.BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+                FrameworkGui.Reports.ReportWriters.GridWriter.WriteGrid(context, runSetItem, Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, item, True), CType(item, IResultItemCollection).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, FrameworkGui.Reports.ReportWriters.BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
 
             End If
 

@@ -94,7 +94,7 @@ Namespace App.Base
                 ' Child nodes and unique-id fields are never listed; only plain fields are
                 ' candidates.
                 If item.GetDataEntryKind() <> SortOrder2.Node AndAlso Not item.UniqueId Then
-                    Dim _props = PresentationRulesProvider.FieldPresentationStyleRules.GetFieldState(dataFile, item)
+                    Dim _props = PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFile, item)
                     ' ShowValue is always required. showAllInstances only lifts the visibility
                     ' requirement.
                     If _props.ShowValue And (_props.IsVisible Or showAllInstances) Then _returnValue.Add(item)

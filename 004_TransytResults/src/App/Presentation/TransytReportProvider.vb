@@ -11,7 +11,7 @@ Namespace App.Presentation
             ' The report body depends on the network's traffic model. Any model other than AIMSUN
             ' or VISSIM gets the standard TRANSYT body. The cast throws if the file is not a
             ' TRANSYT data file.
-            Select Case CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value
+            Select Case CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value
                 Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN
                     Return New ns38.ReportBodyAimsun
                 Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM
@@ -27,7 +27,7 @@ Namespace App.Presentation
         End Function
 
         Public Overrides Function ShowConfigurator(dataFile As Framework.DataFileNS.DataFile) As Boolean
-            Dim _genericSettings As New ns28.frmReportConfigurator(CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt))
+            Dim _genericSettings As New ns28.frmReportConfigurator(CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt))
             _genericSettings.ShowDialog()
             ' Only Cancel abandons the report; any other dialog result lets it proceed.
             If _genericSettings.DialogResult = DialogResult.Cancel Then Return False
@@ -36,12 +36,12 @@ Namespace App.Presentation
 
 
         Public Overrides Function GetSectionHeaders(runSet As App.RunSets.RunSetBuilder, runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem, showAnalysisFirst As Boolean) As List(Of String)
-            Dim _dataFile = CType(runSetItem.MasterFile.DataFile, TRANSYT.DataFileNS.DataFileTransyt)
+            Dim _dataFile = CType(runSetItem.MasterFile.DataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
             ' Outside advanced mode this returns Nothing rather than an empty list, so callers
             ' must handle Nothing. In advanced mode there are two headers: the current analysis
             ' set's display name, then the demand set's. showAnalysisFirst is not consulted.
             If _dataFile.TransytData.Mode.AdvancedMode.Value = False Then Return Nothing Else Return New List(Of String) From {
-                DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetSectionState(_dataFile, _dataFile.AnalysisSetManager.CurrentDataSet).DisplayName, DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetSectionState(_dataFile, _dataFile.DemandSetManager.CurrentDataSet).DisplayName
+                DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, _dataFile.AnalysisSetManager.CurrentDataSet).Heading, DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, _dataFile.DemandSetManager.CurrentDataSet).Heading
             }
 
         End Function
@@ -55,7 +55,7 @@ Namespace App.Presentation
         End Property
 
         Public Overrides Function ShouldShowAllAnalysisSets(dataFile As Framework.DataFileNS.DataFile) As Boolean
-            Return CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Options.Reporting.ReportStyles.ShowAllAnalysisSets.Value
+            Return CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt).TransytData.Options.Reporting.ReportStyles.ShowAllAnalysisSets.Value
         End Function
 
         Public Overrides Function GetColumnStyle(iXMLReport As Core.IModelObject, onMainColumn As Boolean, [Property] As FrameworkGui.Reports.ReportWriters.GridWriter.GridColumn, runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem) As String

@@ -66,12 +66,12 @@ Friend Class TransytReportBody
         Dim options As LinkSourceNode = ltmdatafile.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
         SectionWriter.WriteSectionHeader(globalLayout, "VISSIM Results")
 
-        For Each locationToRecord As IModelObject In DataModelUtilities.UtilDataModelExploring.method_6(options.RunSettings.VResults)
+        For Each locationToRecord As IModelObject In DataModelUtilities.UtilDataModelExploring.GetChildObjects(options.RunSettings.VResults)
             ' Only result-item nodes are written, and any other child of VResults is skipped. The
             ' cast to IResultsFile below relies on this check.
             If locationToRecord.Schema.ElementType = "b:VISSIMResultItems" Then
                 ' Each grid is titled with the display name of its result node.
-                GridWriter.WriteGrid(globalLayout, reportRunSetItem_0, DataModelUtilities.UtilDataModelDisplay.method_1(ltmdatafile, locationToRecord, True), CType(locationToRecord, IResultsFile).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+                GridWriter.WriteGrid(globalLayout, reportRunSetItem_0, DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(ltmdatafile, locationToRecord, True), CType(locationToRecord, IResultsFile).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
             End If
         Next
     End Sub

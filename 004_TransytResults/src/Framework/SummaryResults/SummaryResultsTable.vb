@@ -402,11 +402,11 @@ Namespace Framework.SummaryResults
                                     ' The rowspan is worked out before the skip checks below,
                                     ' because the last-column flags must be set even in rows where
                                     ' the spanning cell is not written.
-                                    Select Case column.enum49_0
+                                    Select Case column._resultKind
                                         Case ResultKind.Standard
                                             cellRowSpan = 1
-                                        Case ResultKind.const_1
-                                            ' A const_1 cell spans only the rows of the current
+                                        Case ResultKind.Detail
+                                            ' A Detail cell spans only the rows of the current
                                             ' row key.
                                             cellRowSpan = rowDefinitions.Count
                                             If column Is columns.Last() Then lastColumnSpansGroup = True
@@ -420,14 +420,14 @@ Namespace Framework.SummaryResults
                                     ' Spanning cells are emitted once, in the first row they
                                     ' cover. The rows below are already filled by the rowspan and
                                     ' must not receive another cell.
-                                    If column.enum49_0 = ResultKind.Header AndAlso Not top_row Then Continue For
-                                    If column.enum49_0 = ResultKind.const_1 AndAlso Not firstInGroup Then Continue For
+                                    If column._resultKind = ResultKind.Header AndAlso Not top_row Then Continue For
+                                    If column._resultKind = ResultKind.Detail AndAlso Not firstInGroup Then Continue For
 
                                     Dim cellHtml = "?"
                                     If cell._useForeColour Then
-                                        cellHtml = $"<SPAN style='color:{ColorTranslator.ToHtml(cell._foreColour)}'>{cell.string_0}</SPAN>"
+                                        cellHtml = $"<SPAN style='color:{ColorTranslator.ToHtml(cell._foreColour)}'>{cell._value}</SPAN>"
                                     Else
-                                        cellHtml = cell.string_0
+                                        cellHtml = cell._value
                                     End If
 
                                     Dim highlightCell = False

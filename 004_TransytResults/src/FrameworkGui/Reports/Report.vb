@@ -126,7 +126,7 @@ Namespace FrameworkGui.Reports
                 demandIndexes.Add(dataFile, dataFile.DemandSetManager.CurrentDataSet.Index.Value)
             Next
 
-            AppState.StatusManager.method_2(Translator.Translate("Running graph"), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Running graph"), True)
             AppState.StatusManager.DisableStatusBar = True
 
             For Each file As DataFile In runSet.AllFiles
@@ -135,10 +135,10 @@ Namespace FrameworkGui.Reports
 
             Dim frmCalcProgress As frmCalcProgress(Of RunParameters, Boolean, RunOutcome) = New frmCalcProgress(Of RunParameters, Boolean, RunOutcome)(parameters)
             frmCalcProgress.StopEnabled = True
-            AddHandler frmCalcProgress.RunCalculateEvent, AddressOf OnRunCalculate
+            AddHandler frmCalcProgress.RunCalculate, AddressOf OnRunCalculate
             frmCalcProgress.StartPosition = FormStartPosition.CenterParent
             frmCalcProgress.ShowDialog()
-            RemoveHandler frmCalcProgress.RunCalculateEvent, AddressOf OnRunCalculate
+            RemoveHandler frmCalcProgress.RunCalculate, AddressOf OnRunCalculate
             Dim result As RunOutcome = frmCalcProgress.Result
             frmCalcProgress.Dispose()
 
@@ -147,7 +147,7 @@ Namespace FrameworkGui.Reports
             Next
 
             AppState.StatusManager.DisableStatusBar = False
-            AppState.StatusManager.method_1()
+            AppState.StatusManager.ResetStatus()
 
             For Each file As DataFile In runSet.AllFiles
                 file.AnalysisSetManager.method_23(file.AnalysisSetManager.method_0(analysisIndexes(file)), False, False)
@@ -242,7 +242,7 @@ Namespace FrameworkGui.Reports
 
                 ' let interface have loads of time to write so
                 ' it doesnt run to end
-                AppState.StatusManager.method_2(String.Format(Translator.Translate("Writing Report: Final Pass.."), New Object(-1) {}), True)
+                AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Writing Report: Final Pass.."), New Object(-1) {}), True)
 
                 progress.Start("Writing Data Sets...", False)
                 Dim populated As HtmlBuffer = ReportPopulating.PopulateReport(Me, body, context._sections, runSet, isComparison, runSet.RunSetItems.Count > 1, progress)
@@ -257,7 +257,7 @@ Namespace FrameworkGui.Reports
 
                 ' let interface have loads of time to write so
                 ' it doesnt run to end
-                AppState.StatusManager.method_2(String.Format(Translator.Translate("Writing Report: Saving.."), New Object(-1) {}), True)
+                AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Writing Report: Saving.."), New Object(-1) {}), True)
 
                 Try
                     Dim streamWriter As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(text, False)
@@ -435,7 +435,7 @@ Namespace FrameworkGui.Reports
 
             context._pageBreaks.EndSection()
 
-            AppState.StatusManager.method_1()
+            AppState.StatusManager.ResetStatus()
 
         End Sub
 
@@ -490,7 +490,7 @@ Namespace FrameworkGui.Reports
 
             context._pageBreaks.EndSection()
 
-            AppState.StatusManager.method_1()
+            AppState.StatusManager.ResetStatus()
         End Sub
 
         Private Function ValidateDataFile(ByVal dataFile As DataFile) As Boolean
@@ -499,7 +499,7 @@ Namespace FrameworkGui.Reports
         End Function
 
         Public Shared Sub GetTimeSegment(ByVal dataFile As DataFile, ByVal item As IXmlTextSerializable, ByRef value As String)
-            Dim segmentId As Integer = DataModelUtilities.UtilDataModelId.method_11(item.Parent).Value
+            Dim segmentId As Integer = DataModelUtilities.UtilDataModelId.FindTimesegment(item.Parent).Value
             value = dataFile.TimeSegmentManager.FormatTimeSegment(segmentId, False)
         End Sub
 

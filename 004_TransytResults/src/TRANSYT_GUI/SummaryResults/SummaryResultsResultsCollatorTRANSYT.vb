@@ -57,16 +57,16 @@ Namespace TRANSYT_GUI.SummaryResults
 
                     Dim newSummaryResultsTableItem As CellValue = Nothing
 
-                    Select Case result.enum50_0
+                    Select Case result._xpath
                         Case SignalPhase2.SetId
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.HighestDOS), False)
                             newSummaryResultsTableItem._useForeColour = False
                             If (context.DataFile.AnalysisSetManager.vmethod_3()).Count = 1 Then
-                                newSummaryResultsTableItem.string_0 = _
+                                newSummaryResultsTableItem._value = _
                                     String.Format("D{1}", context.DataFile.AnalysisSetManager.CurrentDataSet.ID.Value, _
                                                   context.DataFile.DemandSetManager.CurrentDataSet.ID.Value)
                             Else
-                                newSummaryResultsTableItem.string_0 = _
+                                newSummaryResultsTableItem._value = _
                                     String.Format("A{0}<br/>D{1}", context.DataFile.AnalysisSetManager.CurrentDataSet.ID.Value, _
                                                   context.DataFile.DemandSetManager.CurrentDataSet.ID.Value)
                             End If
@@ -80,7 +80,7 @@ Namespace TRANSYT_GUI.SummaryResults
                             Dim value As String = summaryResultsFreeway.LTSWithHighestDOS.Value
 
                             If transytdataFile.UseEntryLaneSimulation() Then
-                                newSummaryResultsTableItem.string_0 = ""
+                                newSummaryResultsTableItem._value = ""
                             Else
 
 
@@ -97,26 +97,26 @@ Namespace TRANSYT_GUI.SummaryResults
                                     postfix = String.Format("(TS {0})", value)
 
                                 Else
-                                    selectXpathResult = transytdataFile.TransytData.Network.method_5(value)
+                                    selectXpathResult = transytdataFile.TransytData.Network.FindLink(value)
                                     postfix = String.Format("(L {0})", value)
                                 End If
 
                                 If context.Settings._isInteractive Then
                                     Dim selectXpathResultXpath As String = ""
-                                    selectXpathResultXpath = DataModelUtilities.UtilDataModelXPathHelper.method_19(selectXpathResult)
+                                    selectXpathResultXpath = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(selectXpathResult)
 
-                                    newSummaryResultsTableItem.string_0 = String.Format("{0}<span style='text-decoration:underline;cursor:pointer;' {1}=""{2}"">{3}</span>", prefix, "CLICK_XPATH", selectXpathResultXpath, postfix)
+                                    newSummaryResultsTableItem._value = String.Format("{0}<span style='text-decoration:underline;cursor:pointer;' {1}=""{2}"">{3}</span>", prefix, "CLICK_XPATH", selectXpathResultXpath, postfix)
                                 Else
-                                    newSummaryResultsTableItem.string_0 = String.Format("{0}{1}", prefix, postfix)
+                                    newSummaryResultsTableItem._value = String.Format("{0}{1}", prefix, postfix)
                                 End If
                             End If
                         Case SignalPhase2.NumberOversaturated
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.NumberOfOversaturatedLTS))
                             If transytdataFile.UseEntryLaneSimulation() Then
-                                newSummaryResultsTableItem.string_0 = ""
+                                newSummaryResultsTableItem._value = ""
 
                             Else
-                                newSummaryResultsTableItem.string_0 = String.Format(Localisation.Translator.Translate(("{0} ({1}%)")), summaryResultsFreeway.NumberOfOversaturatedLTS.Value, summaryResultsFreeway.PercentageOfOversaturatedLTS.Value)
+                                newSummaryResultsTableItem._value = String.Format(Localisation.Translator.Translate(("{0} ({1}%)")), summaryResultsFreeway.NumberOfOversaturatedLTS.Value, summaryResultsFreeway.PercentageOfOversaturatedLTS.Value)
                             End If
 
                         Case SignalPhase2.CycleTime
@@ -132,7 +132,7 @@ Namespace TRANSYT_GUI.SummaryResults
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.NetworkWithinCapacity))
 
                             If transytdataFile.UseEntryLaneSimulation() Then
-                                newSummaryResultsTableItem.string_0 = ""
+                                newSummaryResultsTableItem._value = ""
                             Else
 
 
@@ -148,7 +148,7 @@ Namespace TRANSYT_GUI.SummaryResults
 
                                 newSummaryResultsTableItem._useForeColour = True
                                 newSummaryResultsTableItem._foreColour = backGroundColour
-                                newSummaryResultsTableItem.string_0 = tempString
+                                newSummaryResultsTableItem._value = tempString
                             End If
                         Case Else
                             Throw New System.Exception("Unknown Result Item")

@@ -191,7 +191,7 @@ Public Class ReportPopulating
         End If
 
         'Getting an object from the dataset 
-        Dim dataNode As Core.IHierarchyNode = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_8(runSetItem.DataFile.Data, newQuery)
+        Dim dataNode As Core.IHierarchyNode = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(runSetItem.DataFile.Data, newQuery)
 
         If dataNode Is Nothing Then
             Return "?"
@@ -331,8 +331,8 @@ Public Class ReportPopulating
 
         If TypeOf iNode Is IModelObject Then
             Dim iSectionFormattingRulesHolder As IModelObject = CType(iNode, IModelObject)
-            Dim sectionPresentationStyleRule As PresentationRulesProvider.SectionPresentationStyleRules = PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataItem, iSectionFormattingRulesHolder)
-            overrideContent = App.Base.UtilityRegistry.UtilReport.XmlEscape(sectionPresentationStyleRule.string_1)
+            Dim sectionPresentationStyleRule As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataItem, iSectionFormattingRulesHolder)
+            overrideContent = App.Base.UtilityRegistry.UtilReport.XmlEscape(sectionPresentationStyleRule.Subheading)
             hasStyle = True
         ElseIf TypeOf iNode Is IAttributeValue Then
             If TypeOf iNode Is IntValueField Then

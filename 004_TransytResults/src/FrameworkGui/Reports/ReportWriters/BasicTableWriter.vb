@@ -135,7 +135,7 @@ Namespace FrameworkGui.Reports.ReportWriters
 
 							If Not (piState.ShowValue And (piState.IsVisible Or checkStateInradius)) Then extraCellStateInfoHasMultipleValues = False
 
-							Dim fieldPresentationStyleString As String = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.GetFieldState(dataFile, piItem).DisplayName
+							Dim fieldPresentationStyleString As String = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFile, piItem).DisplayName
 
 							Dim state As String = pi.State.Value
 							Dim cellData As String = CStr(IIf(fieldPresentationStyleString <> "", fieldPresentationStyleString, "&nbsp;")) & CStr(IIf(state = "", "", " (" & state & ")"))
@@ -240,19 +240,19 @@ Namespace FrameworkGui.Reports.ReportWriters
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, "", "")
-				_xpath = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = Nothing
 			End Sub
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal extraInfoDelegateIn As Report.TimeSegmentDelegate, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, "", "")
-				_xpath = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = extraInfoDelegateIn
 			End Sub
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal extraStyleIn As String, ByVal extraInfoDelegateIn As Report.TimeSegmentDelegate, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, extraStyleIn, "")
-				_xpath = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = extraInfoDelegateIn
 			End Sub
 

@@ -70,7 +70,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       'This is probably the most useful function for writing arbitrary data
       '
       'Collect fields for analysis
-      Dim lDataNodes As IEnumerable(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.method_6(d)
+      Dim lDataNodes As IEnumerable(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.GetChildObjects(d)
       WriteItems(dataset, reportRunSetItem1, lDataNodes)
 
     End Sub
@@ -85,10 +85,10 @@ Namespace FrameworkGui.Reports.ReportWriters
 
       For Each d As IModelObject In lDataNodes
 
-        If PresentationRulesProvider.SectionPresentationStyleRules.method_1(pDataFile, d).bool_0 Then
+        If PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(pDataFile, d).VisibleInReport Then
           ' Only nodes for which method_1 returns more than one item are written; a node with one
           ' or none is skipped.
-          If DataModelUtilities.UtilDataModelExploring.method_1(d).Count > 1 Then
+          If DataModelUtilities.UtilDataModelExploring.GetValueProperties(d).Count > 1 Then
             ' All column lists are Nothing, so the columns are built from the node's schema.
             WriteNode(dataset, reportRunSetItem1, "", d, Nothing, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False)
 
@@ -170,10 +170,10 @@ Namespace FrameworkGui.Reports.ReportWriters
         'Print latest category description
         caption = captionPrefix & BuildSectionTitle(dataset, caption, pDataFile, allFieldsToAnalyse)
         ' A caption exactly equal to "NONE" shows as blank in the status text.
-        AppState.StatusManager.method_2(String.Format(Localisation.Translator.Translate("Writing Analysis Set {0}: {1}"), CStr(dataset.CurrentDataSetID), IIf(caption = "NONE", "", caption)), True)
+        AppState.StatusManager.ShowStatus(String.Format(Localisation.Translator.Translate("Writing Analysis Set {0}: {1}"), CStr(dataset.CurrentDataSetID), IIf(caption = "NONE", "", caption)), True)
 
         'Sort data rows
-        Dim sortedAllFieldsToAnalyse As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.method_9(allFieldsToAnalyse, dataSortOrder)
+        Dim sortedAllFieldsToAnalyse As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(allFieldsToAnalyse, dataSortOrder)
 
         'Keep only the rows whose time segment is known to the time segment manager
         Dim sortedAllFieldsToAnalyseFiltered = New List(Of IModelObject)
@@ -181,9 +181,9 @@ Namespace FrameworkGui.Reports.ReportWriters
         For Each od As IModelObject In sortedAllFieldsToAnalyse
           ' Rows without a parent TimeSegment attribute are always kept; the others only when the
           ' time segment manager accepts their segment.
-          If DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment") IsNot Nothing Then
+          If DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(od, "../@TimeSegment") IsNot Nothing Then
             ' The attribute is cast to IntValueField, so an attribute of another type throws here.
-            If pDataFile.TimeSegmentManager.ShouldShowSegment(CType(DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment"), IntValueField).Value) Then
+            If pDataFile.TimeSegmentManager.ShouldShowSegment(CType(DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(od, "../@TimeSegment"), IntValueField).Value) Then
               sortedAllFieldsToAnalyseFiltered.Add(od)
             End If
           Else
@@ -206,7 +206,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           ' A column is kept as soon as one row yields a cell that qualifies. The scan stops
           ' there, so the header comes from the first such row.
           For Each d2 As IModelObject In sortedAllFieldsToAnalyse
-            Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.method_8(d2, column.FieldXPath)
+            Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(d2, column.FieldXPath)
             If TypeOf d3 Is IModelObject Then
               ' If the XPath reaches a branch rather than a leaf, the column is kept with the
               ' branch's schema display name, whatever the suppression setting.
@@ -290,7 +290,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           For Each d As IModelObject In sortedAllFieldsToAnalyse
 
             ' includeEverything skips the visibility rules, so every filtered row is written.
-            If includeEverything OrElse PresentationRulesProvider.SectionPresentationStyleRules.method_2(pDataFile, d, visibilityModes).VisibleInReportBool Then
+            If includeEverything OrElse PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNodeWithOptions(pDataFile, d, visibilityModes).VisibleInReportBool Then
 
               'And OK have data to print, print it according to the caption and types
               Dim templistOfRowsOfDataToRender As New List(Of BasicTableWriter.CellItemBase)
@@ -299,7 +299,7 @@ Namespace FrameworkGui.Reports.ReportWriters
               ' header row.
               For Each column As GridColumn In gridColumns
                 'Must also deal with the blank case
-                Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.method_8(d, column.FieldXPath)
+                Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(d, column.FieldXPath)
 
                 'PASS IN URL PATH AS WELL
                 Dim displayURL As String = UtilityRegistry.UtilReport.GetColumnStyle(d, firstInvalidDataRow, column, reportRunSetItem1)
@@ -312,12 +312,12 @@ Namespace FrameworkGui.Reports.ReportWriters
                   If column.IsKeyColumn Then
 
                     'The column is a key column and this can just be added. It is always valid to print it
-                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.GClass6(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Emphasis))
+                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.XPathCellItem(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Emphasis))
 
                   Else
 
                     'Regular option, just add the information to the data
-                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.GClass6(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Standard))
+                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.XPathCellItem(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Standard))
 
                   End If
                 End If
@@ -371,11 +371,11 @@ Namespace FrameworkGui.Reports.ReportWriters
       '
       Dim examplDataItem As IModelObject = allFieldsToAnalyse.First
       If caption = "" AndAlso caption <> "NONE" Then
-        caption = PresentationRulesProvider.SectionPresentationStyleRules.method_0(pDataFile, examplDataItem.Schema).string_1
+        caption = PresentationRulesProvider.SectionPresentationStyleRules.BuildOutlineNode(pDataFile, examplDataItem.Schema).Subheading
       End If
 
       If caption = "BREADCRUMB" Then
-        caption = DataModelUtilities.UtilDataModelDisplay.vmethod_2(pDataFile, allFieldsToAnalyse(0), False, True)
+        caption = DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(pDataFile, allFieldsToAnalyse(0), False, True)
       End If
       If examplDataItem.Parent IsNot Nothing Then
         If examplDataItem.Parent.Schema.Name = "Results" Then
