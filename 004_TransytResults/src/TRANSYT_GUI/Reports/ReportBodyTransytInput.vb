@@ -148,7 +148,7 @@ Namespace TRANSYT_GUI.Reports
 
 					tableRowCells.Add(New BasicTableCellItemText(proportionAndWeights.Key, CellItemBase.CellItemType.Emphasis))
 					For Each item In proportionAndWeights.Value
-						tableRowCells.Add(New BasicTableCellItemSingleUnit(DirectCast(item, IHierarchyNode), CellItemBase.CellItemType.Standard))
+						tableRowCells.Add(New XPathCellItem(DirectCast(item, IHierarchyNode), CellItemBase.CellItemType.Standard))
 					Next
 
 					tableValues.Add(tableRowCells)
@@ -682,7 +682,7 @@ Namespace TRANSYT_GUI.Reports
 					Headerscols = ReservedPlaceholder.GetFlowHeaders(DirectCast(flows, FlowMatrix2).Parent)
 				End If
 
-				CrossTableWriter.WriteCrossTable(context, runSetItem, String.Format(Translate("{0} Input Flows ({1})"), titleName, transytDataFile.UnitManager.FlowInput.GetUnitSymbol()), Headerscols, flowsList, 1)
+				CrossTableWriter.WriteCrossTable(context, runSetItem, String.Format(Translate("{0} Input Flows ({1})"), titleName, transytDataFile.UnitManager.FlowInput.GetUnitsLabel()), Headerscols, flowsList, 1)
 			End If
 		End Sub
 		''' <summary>
