@@ -39,9 +39,8 @@ Friend Class frmGraphPIOffset
     ''' second, keyed by offset. Empty when the file has not been run or the stream is not in the
     ''' run's model.
     ''' </summary>
-    Public Function SweepOffsets(ByVal controllerStreamId As String) As SortedDictionary(Of Integer, Double)
+    Public Shared Function SweepOffsets(ByVal file As DataFileTransyt, ByVal controllerStreamId As String) As SortedDictionary(Of Integer, Double)
         Dim values As New SortedDictionary(Of Integer, Double)
-        Dim file As DataFileTransyt = CType(dataFile, DataFileTransyt)
         Dim network As App.Network2.INetwork = file(file.TimeSegmentManager.CurrentTimeSegment)
         If network Is Nothing OrElse network.InputData.signals Is Nothing Then Return values
         If Not network.InputData.signals.ControllerStreams.ContainsKey(controllerStreamId) Then Return values
@@ -62,7 +61,7 @@ Friend Class frmGraphPIOffset
     Private Sub cmdPlot_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdPlot.Click
         If cboControllerStream.SelectedItem Is Nothing Then Return
         Dim streamId As String = CStr(cboControllerStream.SelectedItem)
-        Dim values As SortedDictionary(Of Integer, Double) = SweepOffsets(streamId)
+        Dim values As SortedDictionary(Of Integer, Double) = SweepOffsets(CType(dataFile, DataFileTransyt), streamId)
         If values.Count = 0 Then
             MsgBox(Localisation.Translator.Translate("Run the file before plotting the PI / offset graph."), MsgBoxStyle.Information)
             Return
