@@ -80,7 +80,7 @@ Friend Class ReportPageWriter
     If App.Base.UtilityRegistry.UtilReport.HasMissingResults(R) Then
       bodyInfoIn.Write("<p style='background-color:yellow;color:red'><b>")
       bodyInfoIn.Write(Translator.Translate("Results are NOT up to date.  You should run the file and then refresh this report."))
-      bodyInfoIn.Write("")
+      bodyInfoIn.Write("</b></p>")
     End If
 
 
@@ -162,7 +162,7 @@ Friend Class ReportPageWriter
       bodyInfoIn.WriteLine("")
     End If
     bodyInfoIn.WriteLine(String.Format("{0} " & Translator.Translate("Copyright Contoso Ltd, 2019"), "©"c))
-    bodyInfoIn.WriteLine("")
+    bodyInfoIn.WriteLine("</td></tr>")
     bodyInfoIn.WriteLine(String.Format("<tr><td {0} class='bannernormal' colspan='3'>{1}<br />{2}&nbsp;&nbsp;&nbsp;&nbsp;{3} <a href='mailto:{4}' style='color:black'>{4}</a>&nbsp;&nbsp;&nbsp;&nbsp;{5} <a href=""https://{6}"" style='color:black' target='new'>{6}</a></td></tr>", "", Translator.Translate("For sales and distribution information, program advice and maintenance, contact Contoso:"), Translator.Translate("+44 (0)1632 960000"), Translator.Translate(""), Translator.Translate("software@contoso.example"), Translator.Translate(""), Translator.Translate("www.contoso.example")))
     bodyInfoIn.WriteLine(String.Format("<tr><td {0} class='bannersmall' colspan='3'>{1}</td></tr>", "", Translator.Translate("The users of this computer program for the solution of an engineering problem are in no way relieved of their responsibility for the correctness of the solution")))
     bodyInfoIn.WriteLine("</table>")

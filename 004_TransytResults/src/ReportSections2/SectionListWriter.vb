@@ -109,7 +109,7 @@ Friend Class SectionListWriter
                 SectionWriter.WriteTableHeader(context, formattedTitle._title, 2, False)
                 BasicTableWriter.WriteTable(context, runSetItem, New List(Of List(Of BasicTableWriter.CellItemBase)), formattedTitle._rows, BasicTableWriter.TableSectionMode.Full, "", True)
 
-                context._writer.WriteLine("")
+                context._writer.WriteLine("</td>")
 
                 maxCols = Math.Max(maxCols, formattedTitle._rows.Count)
 

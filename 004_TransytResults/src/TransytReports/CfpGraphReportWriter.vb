@@ -90,19 +90,19 @@ Friend Class CfpGraphReportWriter
 					End If
 					report._writer.Write("<td style='border-style:solid;border-color:black;border-width:1'>")
 					WriteCfpGraph(report, runSetItem, linkOrStream, cfpGraph, timeSegment)
-					report._writer.Write("")
+					report._writer.Write("</td>")
 					column += 1
 					If column > columns Then
 						column = 1
-						report._writer.Write("")
+						report._writer.Write("</tr>")
 					End If
 				Next
 				column -= 1
 				If column > 0 And column < columns Then
 					For i As Integer = column To columns
-						report._writer.Write("")
+						report._writer.Write("<td></td>")
 					Next
-					report._writer.Write("")
+					report._writer.Write("</tr>")
 				End If
 				report._writer.Write("</table>")
 			Next

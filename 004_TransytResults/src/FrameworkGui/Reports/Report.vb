@@ -232,7 +232,7 @@ Namespace FrameworkGui.Reports
 
             writer.Write("</body>")
 
-            writer.Write("")
+            writer.Write("</html>")
 
             For Each keyValuePair2 As KeyValuePair(Of ReportGeneration.EnumReportImageFormat, System.IO.TextWriter) In writer.GetTextWriters()
                 Dim body As HtmlBuffer = New HtmlBuffer(keyValuePair2.Value.ToString)

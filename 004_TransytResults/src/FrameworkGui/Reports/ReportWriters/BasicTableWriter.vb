@@ -13,14 +13,14 @@ Namespace FrameworkGui.Reports.ReportWriters
 				For Each row In multiRunColumnHeadings
 					writer._writer.Write("<tr>")
 					WriteRow(writer, runSetItem, row, True, includeRunGuid)
-					writer._writer.Write("")
+					writer._writer.Write("</tr>")
 				Next
 			End If
 
 			For Each row In rows
 				writer._writer.Write("<tr>")
 				WriteRow(writer, runSetItem, row, False, includeRunGuid)
-				writer._writer.Write("")
+				writer._writer.Write("</tr>")
 			Next
 
 			If (writeTableType = TableSectionMode.CloseOnly) Or (writeTableType = TableSectionMode.Full) Or (writeTableType = TableSectionMode.BodyClose) Then
