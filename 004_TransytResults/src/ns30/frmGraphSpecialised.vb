@@ -78,7 +78,7 @@ Friend MustInherit Class frmGraphSpecialised
     ''' Rebuilds and shows the graph. Nothing is drawn until the file has been run.
     ''' </summary>
     Public Sub RedrawGraph()
-        If _element Is Nothing Then Return
+        If _element Is Nothing OrElse ctlGraph.Width <= 0 OrElse ctlGraph.Height <= 0 Then Return
         Dim network As App.Network2.INetwork = TransytFile(_timeSegment)
         If network Is Nothing Then Return
         Dim model As SignalizedNetwork = Nothing
