@@ -167,7 +167,9 @@ Friend Class TddControl
         Dim cycles As Integer = Math.Max(1, numberOfCyclesToDisplay)
         method_16(AxisKind.const_0, New Graphing.AxisRange(0, cycles * cycle, cycle / 10.0))
         method_16(AxisKind.const_1, New Graphing.AxisRange(0, Math.Max(1, totalDistance), Math.Max(1, totalDistance)))
-        vector3D_4 = New Vector3D(rectangle_0.Width / (cycles * cycle), _graphSize.y / Math.Max(1, totalDistance))
+        ' The band renderer adds distance times the scale to the origin, so the scale is negative to
+        ' draw distance up the plot.
+        vector3D_4 = New Vector3D(rectangle_0.Width / (cycles * cycle), -_graphSize.y / Math.Max(1, totalDistance))
         vector3D_3 = New Vector3D(rectangle_0.Left, rectangle_0.Bottom + VerticalOffset)
         vector3D_5 = New Vector3D(0, 0)
 
@@ -185,14 +187,14 @@ Friend Class TddControl
             Next
         End If
         For Each row As KeyValuePair(Of Double, String) In _rowLabels
-            Dim y As Single = CSng(vector3D_3.y - row.Key * vector3D_4.y)
+            Dim y As Single = CSng(vector3D_3.y + row.Key * vector3D_4.y)
             gfx.DrawLine(Pens.Silver, rectangle_0.Left, y, rectangle_0.Right, y)
         Next
         gfx.ResetClip()
 
         Dim labelFormat As New StringFormat With {.Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
         For Each row As KeyValuePair(Of Double, String) In _rowLabels
-            Dim y As Single = CSng(vector3D_3.y - row.Key * vector3D_4.y)
+            Dim y As Single = CSng(vector3D_3.y + row.Key * vector3D_4.y)
             If y >= rectangle_0.Top - 1 AndAlso y <= rectangle_0.Bottom + 1 Then gfx.DrawString(row.Value, New Font(fontFamily_0, 8), Brushes.Black, rectangle_0.Left - 3, y, labelFormat)
         Next
         method_9(gfx)
