@@ -66,7 +66,7 @@ Module GraphFactory
                                       YParameterListIn,
                                       graphListInIN)
         Dim GraphTag As String = Localisation.Translator.Translate("Running graph")
-        AppState.StatusManager.StartStatusBar(GraphTag, True)
+        AppState.StatusManager.ShowStatus(GraphTag, True)
         AppState.StatusManager.DisableStatusBar = True
         GraphFactory.GenerateGraphPoints(swTransytIn, SetupInfo)
 
@@ -243,8 +243,8 @@ Module GraphFactory
 
                 Dim generatedGraphValues As New List(Of GraphFactory.GroupValue)
                 For i As Integer = 1 To NumberOfTimeSegments
-                    If (DataFileIn.TimeSegmentManager.IsEnabled(i)) Then
-                        LegendDescriptions(i) = DataFileIn.TimeSegmentManager.GetDescription(i, False)
+                    If (DataFileIn.TimeSegmentManager.ShouldShowSegment(i)) Then
+                        LegendDescriptions(i) = DataFileIn.TimeSegmentManager.FormatTimeSegment(i, False)
                         Dim newGraphGroup As New GraphGroup(objParameter.DisplayName, i)
                         ' Plain text replacement of the segment predicate. For tsIndex 2 and i 3,
                         ' "[@TimeSegment='2']" becomes "[@TimeSegment='3']", so the XPath must
@@ -254,7 +254,7 @@ Module GraphFactory
                         ' Segments where the rewritten path finds nothing get no value and so no
                         ' point.
                         If item IsNot Nothing Then
-                            Dim presentationStyle As String = PresentationRulesProvider.FieldPresentationStyleRules.GetDisplayState(DataFileIn, item).OverrideText
+                            Dim presentationStyle As String = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(DataFileIn, item).OverrideText
                             ' Override text that is not a number means the field shows a label
                             ' instead of a value; such segments are plotted as 0.
                             If presentationStyle = "" Or IsNumeric(presentationStyle) Then

@@ -16,7 +16,7 @@ Friend Class DataErrorsWriter
 
     Dim sID As String = String.Format("<tr><td width='5%' class='columntitlesResults'>{0}</td><td width='15%' class='columntitlesResults'>{1}</td><td width='15%' class='columntitlesResults'>{2}</td><td class='columntitlesResults'>{3}</td></tr>", sSeverity, sArea, sItem, sDescription)
     ReportSections2.SectionWriter.WriteTableHeader(Info, Translator.Translate("Data Errors and Warnings"), 1, True)
-    F.Validator.method_4(True, Nothing)
+    F.Validator.Revalidate(True, Nothing)
     'so have to call each time - otherwise just use most recent when writing the validation report
     Dim s As String = DataErrorsWriter.BuildIssueRows(rs)
     If s <> "" Then
@@ -24,7 +24,7 @@ Friend Class DataErrorsWriter
     Else
       Info._writer.Write("<div class='note'>" & Translator.Translate("No errors or warnings") & "</div>")
     End If
-    Info._pageBreaks.method_1()
+    Info._pageBreaks.EndSection()
   End Sub
 
   Protected Shared Function BuildIssueRows(ByVal rs As FrameworkGui.Reports.ReportInputs.ReportRunSetItem) As String
@@ -47,7 +47,7 @@ Friend Class DataErrorsWriter
       sReturn &= "<td>" & validationIssue.Severity & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Area) & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Item) & "</td>"
-      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.method_1(validationIssue.Problem) & "</td>"
+      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.XmlEscape(validationIssue.Problem) & "</td>"
       sReturn &= "</tr>"
     Next
 
@@ -57,7 +57,7 @@ Friend Class DataErrorsWriter
       sReturn &= "<td>" & validationIssue.Severity & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Area) & "</td>"
       sReturn &= "<td style='text-align:left'>" & DataErrorsWriter.WriteButWalkCorrect(validationIssue.Item) & "</td>"
-      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.method_1(validationIssue.Problem) & "</td>"
+      sReturn &= "<td style='text-align:left'>" & App.Base.UtilityRegistry.UtilReport.XmlEscape(validationIssue.Problem) & "</td>"
       sReturn &= "</tr>"
     Next
 
@@ -68,7 +68,7 @@ Friend Class DataErrorsWriter
     If text = "" Then
       Return "&nbsp;"
     Else
-      Return App.Base.UtilityRegistry.UtilReport.method_1(text)
+      Return App.Base.UtilityRegistry.UtilReport.XmlEscape(text)
     End If
   End Function
 

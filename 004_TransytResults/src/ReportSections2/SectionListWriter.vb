@@ -34,11 +34,11 @@ Friend Class SectionListWriter
                first As Boolean
                )
 
-            Dim file As DataFile = runSetIn.MasterFile.dataFile_0
+            Dim file As DataFile = runSetIn.MasterFile.DataFile
 
             _isEmpty = True
             Dim sectionStyle As DataEditorFields.ReportSection =
-                    DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(file, xsection)
+                    DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(file, xsection)
             If sectionStyle.VisibleInReport Then
                 _rows = BuildRows(file, xsection)
                 If _rows.Count > 0 Then
@@ -53,7 +53,7 @@ Friend Class SectionListWriter
                                  section As IModelObject
                                  ) As List(Of List(Of BasicTableWriter.CellItemBase))
             Dim rows As New List(Of List(Of BasicTableWriter.CellItemBase))
-            For Each dataItem As IDataItem In UtilityRegistry.UtilDataEditor.vmethod_0(sourceFile, section)
+            For Each dataItem As IDataItem In UtilityRegistry.UtilDataEditor.CollectItems(sourceFile, section)
                 Dim editor As ItemEditors.DataItemEditor = ItemEditors.DataItemEditorFactory.Create(sourceFile, dataItem)
                 If editor IsNot Nothing Then
                     Dim displayState As DataEditorFields.FieldDisplayState = editor.State
@@ -65,7 +65,7 @@ Friend Class SectionListWriter
                         End If
                         Dim li As New List(Of BasicTableWriter.CellItemBase)
                         li.Add(New BasicTableWriter.BasicTableCellItemText(s_label & str, BasicTableWriter.CellItemBase.CellItemType.RowTitle))
-                        li.Add(New BasicTableWriter.GClass6(CType(dataItem, IHierarchyNode), BasicTableWriter.CellItemBase.CellItemType.Standard))
+                        li.Add(New BasicTableWriter.XPathCellItem(CType(dataItem, IHierarchyNode), BasicTableWriter.CellItemBase.CellItemType.Standard))
 
                         rows.Add(li)
                     End If
@@ -81,7 +81,7 @@ Friend Class SectionListWriter
         Dim formattedTitleList As New List(Of SectionEntry)
         formattedTitleList.Add(New SectionEntry(runSetItem, section, True))
         If Not first Then
-            For Each xsection2 As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.method_6(section)
+            For Each xsection2 As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(section)
                 formattedTitleList.Add(New SectionEntry(runSetItem, xsection2, True))
             Next
         End If
@@ -91,30 +91,30 @@ Friend Class SectionListWriter
 
         Dim colCount As Integer = 1
 
-        context._pageBreaks.method_0()
+        context._pageBreaks.BeginSection()
 
         For Each formattedTitle As SectionEntry In formattedTitleList
 
             If formattedTitle._isEmpty = False Then
 
                 If colCount = 1 Then
-                    context._writer.method_7("<table width='90%'>")
-                    context._writer.method_6("<tr>")
+                    context._writer.WriteLine("<table width='90%'>")
+                    context._writer.Write("<tr>")
                     maxCols = 0
                 End If
 
-                context._writer.method_7("<td style='padding:10;border:none;width:50%;text-align:left;vertical-align:top;'>")
+                context._writer.WriteLine("<td style='padding:10;border:none;width:50%;text-align:left;vertical-align:top;'>")
 
 
                 SectionWriter.WriteTableHeader(context, formattedTitle._title, 2, False)
                 BasicTableWriter.WriteTable(context, runSetItem, New List(Of List(Of BasicTableWriter.CellItemBase)), formattedTitle._rows, BasicTableWriter.TableSectionMode.Full, "", True)
 
-                context._writer.method_7("")
+                context._writer.WriteLine("</td>")
 
                 maxCols = Math.Max(maxCols, formattedTitle._rows.Count)
 
                 If colCount = maxRows Then
-                    context._writer.method_6("</tr></table>")
+                    context._writer.Write("</tr></table>")
                     colCount = 1
                     maxCols = 0
                 Else
@@ -124,10 +124,10 @@ Friend Class SectionListWriter
         Next
 
         If colCount <> 1 Then
-            context._writer.method_7("</tr></table>")
+            context._writer.WriteLine("</tr></table>")
         End If
 
-        context._pageBreaks.method_1()
+        context._pageBreaks.EndSection()
     End Sub
 
 End Class

@@ -146,7 +146,7 @@ Namespace App.Graphs
                     If TypeOf stoplineResults Is StoplineTimestepWithQueue Then
                         Dim queueStep As StoplineTimestepWithQueue = CType(stoplineResults, StoplineTimestepWithQueue)
                         pcuRWResults = queueStep.GoFlowWithoutBlocking.hour
-                        capResults = queueStep.Occupancy.value
+                        capResults = queueStep.ResultOccupancy.value
                         rwResults = queueStep.GoFlowWithBlocking.hour
                     End If
                 End If
@@ -197,7 +197,7 @@ Namespace App.Graphs
                     If TypeOf stepResults Is StoplineTimestepWithQueue Then
                         Dim queueStep As StoplineTimestepWithQueue = CType(stepResults, StoplineTimestepWithQueue)
                         pcuRWResults = queueStep.GoFlowWithoutBlocking.hour
-                        capResults = queueStep.Occupancy.value
+                        capResults = queueStep.ResultOccupancy.value
                         rwResults = queueStep.GoFlowWithBlocking.hour
                     End If
                 End If
@@ -269,7 +269,7 @@ Namespace App.Graphs
             Dim returnValue As Double
             If graphType = frmGraphFlow.FlowGraphType.Flow_Occupancy Then
                 returnValue = value
-            ElseIf enumFlowGraphUnits = App_Options_TRANSYT.EnumFlowGraphUnits.hour_Unit Then
+            ElseIf enumFlowGraphUnits = App_Options_TRANSYT.EnumFlowGraphUnits.FlowPerHour Then
                 returnValue = value
             Else
                 ' Turns a per-hour flow into a per-step flow. At 1800 pcu/h with 2 s steps, this

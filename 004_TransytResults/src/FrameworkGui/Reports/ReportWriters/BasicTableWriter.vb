@@ -13,14 +13,14 @@ Namespace FrameworkGui.Reports.ReportWriters
 				For Each row In multiRunColumnHeadings
 					writer._writer.Write("<tr>")
 					WriteRow(writer, runSetItem, row, True, includeRunGuid)
-					writer._writer.Write("")
+					writer._writer.Write("</tr>")
 				Next
 			End If
 
 			For Each row In rows
 				writer._writer.Write("<tr>")
 				WriteRow(writer, runSetItem, row, False, includeRunGuid)
-				writer._writer.Write("")
+				writer._writer.Write("</tr>")
 			Next
 
 			If (writeTableType = TableSectionMode.CloseOnly) Or (writeTableType = TableSectionMode.Full) Or (writeTableType = TableSectionMode.BodyClose) Then
@@ -44,7 +44,7 @@ Namespace FrameworkGui.Reports.ReportWriters
 						If xitem.ExtraInfoDelegate IsNot Nothing Then
 							ExtraInfoDelegateStr = String.Format(" run_delegate=""{0}""", Report.GetDelegateName(xitem.ExtraInfoDelegate))
 						End If
-						Dim IDStr As String = String.Format("ID=""{0}""", writer._sections.GetNewAttributeNumber(xitem.XPath))
+						Dim IDStr As String = String.Format("ID=""{0}""", writer._sections.GetOrAddIndex(xitem.XPath))
 						Dim runSetIDStr As String = String.Format("RunSetID=""{0}""", runSetItem.Id)
 						Dim isKeyColumn As Boolean = (cell.ItemType <> CellItemBase.CellItemType.Standard)
 						Dim isKeyColumnStr As String = String.Format("IsKeyColumn=""{0}""", isKeyColumn)
@@ -135,7 +135,7 @@ Namespace FrameworkGui.Reports.ReportWriters
 
 							If Not (piState.ShowValue And (piState.IsVisible Or checkStateInradius)) Then extraCellStateInfoHasMultipleValues = False
 
-							Dim fieldPresentationStyleString As String = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.GetFieldState(dataFile, piItem).DisplayName
+							Dim fieldPresentationStyleString As String = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFile, piItem).DisplayName
 
 							Dim state As String = pi.State.Value
 							Dim cellData As String = CStr(IIf(fieldPresentationStyleString <> "", fieldPresentationStyleString, "&nbsp;")) & CStr(IIf(state = "", "", " (" & state & ")"))
@@ -240,19 +240,19 @@ Namespace FrameworkGui.Reports.ReportWriters
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, "", "")
-				_xpath = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = Nothing
 			End Sub
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal extraInfoDelegateIn As Report.TimeSegmentDelegate, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, "", "")
-				_xpath = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = extraInfoDelegateIn
 			End Sub
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal extraStyleIn As String, ByVal extraInfoDelegateIn As Report.TimeSegmentDelegate, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, extraStyleIn, "")
-				_xpath = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = extraInfoDelegateIn
 			End Sub
 
