@@ -1,0 +1,119 @@
+Namespace TransytResults
+''' <summary>
+''' The network-wide results (flow, fuel, speed, distance travelled) the simulator reports, each with its multiplier in the performance index.
+''' </summary>
+Public Class AimsunNetworkResults
+    Implements IDisposable, Core.IModelObject, IResultItemCollection
+
+    Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
+    Private _Parent As ResultsSection
+    Public ReadOnly Property Parent As ResultsSection
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Private ReadOnly Property HierarchyParent As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Get
+            Return _Parent
+        End Get
+    End Property
+    Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
+    Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    Private WithEvents _ResultItems As Core.DataCollection(Of AimsunNetworkResultItem)
+    <Core.CollectionItem(True, True)>
+    Public ReadOnly Property ResultItems As Core.ISortableList(Of AimsunNetworkResultItem)
+        Get
+            Return _ResultItems
+        End Get
+    End Property
+    Private ReadOnly Property ResultItemInterface As Core.ISchemaEnumerable(Of IResultItemBasic) Implements IResultItemCollection.ResultItem
+        Get
+            Return _ResultItems
+        End Get
+    End Property
+
+    Public Sub New(ByVal parentIn As ResultsSection)
+        Me.New(parentIn, True)
+    End Sub
+    ''' <summary>
+    ''' The schema is looked up under the parent's "ANetworkResults" child, so parentIn must not be Nothing.
+    ''' The list starts empty, with or without SetDefaults.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As ResultsSection, ByVal SetDefaults As Boolean)
+        _Parent = parentIn
+        _Schema = parentIn.Schema.Children("ANetworkResults")
+        _ResultItems = New Core.DataCollection(Of AimsunNetworkResultItem)(Me, "ResultItem")
+    End Sub
+    ''' <summary>
+    ''' Cloning constructor: the same structure and schemas as itemToClone, no items. Merge copies
+    ''' the items in afterwards through AddChild.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As ResultsSection, ByVal itemToClone As AimsunNetworkResults)
+        _Parent = parentIn
+        _Schema = itemToClone.Schema
+        _ResultItems = New Core.DataCollection(Of AimsunNetworkResultItem)(Me, itemToClone._ResultItems.Schema)
+    End Sub
+
+    Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If Not _IsDisposed AndAlso disposing Then
+            For Each childItem As AimsunNetworkResultItem In _ResultItems
+                childItem.Dispose()
+            Next
+            ResultItems.Clear()
+            _ResultItems = Nothing
+            _Parent = Nothing
+        End If
+        ' Set on every call, so a second call does nothing.
+        _IsDisposed = True
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    Public Function Merge(ByVal parentNode As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
+        Dim cloneObject As New AimsunNetworkResults(DirectCast(parentNode, ResultsSection), Me)
+        cloneObject.AddChild(Me)
+        Return cloneObject
+    End Function
+    ''' <summary>
+    ''' Copies every item of dataNode, which must be a AimsunNetworkResults, into this one; the list is replaced.
+    ''' </summary>
+    Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
+        Dim dataToClone As AimsunNetworkResults = DirectCast(dataNode, AimsunNetworkResults)
+        ResultItems.Clear()
+        For Each childItem As AimsunNetworkResultItem In dataToClone._ResultItems
+            _ResultItems.Add(DirectCast(childItem.Merge(Me), AimsunNetworkResultItem))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads from the ResultItem elements of sourceNode; the list is rebuilt from the elements found.
+    ''' </summary>
+    Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
+        ResultItems.Clear()
+        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("ResultItem")
+            Dim childItem As New AimsunNetworkResultItem(Me, False)
+            childItem.WriteXml(childNode)
+            _ResultItems.Add(childItem)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Writes the ANetworkResults element, or nothing when its schema is not permitted.
+    ''' </summary>
+    Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
+        If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
+        writer.WriteLine("<ANetworkResults>")
+        For Each childItem As AimsunNetworkResultItem In _ResultItems
+            childItem.WriteText(writer)
+        Next
+        writer.WriteLine("</ANetworkResults>")
+    End Sub
+
+    ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _ResultItems.DataChangedEvent
+        RaiseEvent DataChangedEvent(sender, e)
+    End Sub
+End Class
+End Namespace
