@@ -51,7 +51,7 @@ Namespace TransytResults
             If (TypeOf obj Is AimsunJourneyTimeResultItem) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/AJourneyTimeResults/ResultItem"
             If (TypeOf obj Is AimsunQueueResults) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/AQueueResults"
             If (TypeOf obj Is AimsunQueueResultItem) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/AQueueResults/ResultItem"
-            If (TypeOf obj Is AimsunDelayResults) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/ADelayResults"
+            If (TypeOf obj Is ResultCollection) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/ADelayResults"
             If (TypeOf obj Is ResultItem4) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/ADelayResults/ResultItem"
             If (TypeOf obj Is OtherResults) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/AOtherResults"
             If (TypeOf obj Is ResultItem5) Then Return "*/TRANSYTDATA/TRANSYTNetwork/NetworkOptions/TrafficOptions/AIMSUN/RunSettings/AResults/AOtherResults/ResultItem"

@@ -7,13 +7,13 @@ Namespace TransytResults
     Public Class ResultItem4
         Implements IDisposable, IModelObject, Framework.DataModel.IHasIndex, IMembershipItem, INamedItem, IResultItemBasic
 
-        Private _Parent As AimsunDelayResults
+        Private _Parent As ResultCollection
         Private ReadOnly _Schema As SchemaElement
         Private _IsInCollection As Boolean = False
         Private _IsDisposed As Boolean
 
 #Region " Properties "
-        Public ReadOnly Property Parent() As AimsunDelayResults
+        Public ReadOnly Property Parent() As ResultCollection
             Get
                 Return _Parent
             End Get
@@ -90,12 +90,12 @@ Namespace TransytResults
 #Region " Methods "
 #Region " New "
 
-        Public Sub New(ByVal parentIn As AimsunDelayResults)
+        Public Sub New(ByVal parentIn As ResultCollection)
             Me.New(parentIn, True)
 
         End Sub
 
-        Public Sub New(ByVal parentIn As AimsunDelayResults, ByVal SetDefaults As Boolean)
+        Public Sub New(ByVal parentIn As ResultCollection, ByVal SetDefaults As Boolean)
             _Parent = parentIn
             ' parentIn must not be Nothing, and its schema needs a "ResultItem" child, or this
             ' lookup fails.
@@ -111,13 +111,13 @@ Namespace TransytResults
 
             ' When False, each field keeps whatever its constructor gave it.
             If SetDefaults = True Then
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
+                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
 
             End If
         End Sub
@@ -126,7 +126,7 @@ Namespace TransytResults
         ''' Only the fields are built here, from the source's schemas, and no defaults are applied.
         ''' Values are not copied here; Merge copies them next through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As AimsunDelayResults, ByVal itemToClone As ResultItem4)
+        Public Sub New(ByVal parentIn As ResultCollection, ByVal itemToClone As ResultItem4)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -181,9 +181,9 @@ Namespace TransytResults
 
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             ' The new item takes this item's schemas through the cloning constructor, and AddChild
-            ' then copies the four values into it. parentIn must be a AimsunDelayResults or the cast
+            ' then copies the four values into it. parentIn must be a ResultCollection or the cast
             ' throws.
-            Dim newItem As ResultItem4 = New ResultItem4(CType(parentIn, AimsunDelayResults), Me)
+            Dim newItem As ResultItem4 = New ResultItem4(CType(parentIn, ResultCollection), Me)
             newItem.AddChild(Me)
             Return newItem
         End Function
@@ -223,7 +223,7 @@ Namespace TransytResults
 
             Dim xnName As XmlNode = xnNode.SelectSingleNode("Name")
             If (xnName Is Nothing) = False Then
-                _Name.ReadXml(xnName)
+                _Name.LoadFromXml(xnName)
             End If
 
             Dim xnMultiplier As XmlNode = xnNode.SelectSingleNode("Multiplier")
@@ -257,7 +257,7 @@ Namespace TransytResults
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
 
-            strNode = _Name.GetXmlText
+            strNode = _Name.ToXmlValue
             ' An empty value becomes a self-closing element, such as <Name/>, so every child
             ' element is always present.
             If strNode = "" Then

@@ -257,25 +257,25 @@ Public Class AimsunController
 
         ' The item type created must match the collection type. The caller passes Nothing, so a
         ' new item is always created here.
-        If TypeOf parent Is AimsunNetworkResults Then 'ANetworkResults
-            Dim ptyped As AimsunNetworkResults = parent
-            If component Is Nothing Then component = New AimsunNetworkResultItem(parent)
+        If TypeOf parent Is Class1439 Then 'ANetworkResults
+            Dim ptyped As Class1439 = parent
+            If component Is Nothing Then component = New Class1440(parent)
             ptyped.ResultItems.Add(component)
-        ElseIf TypeOf parent Is AimsunQueueResults Then 'AQueueResults
-            Dim ptyped As AimsunQueueResults = parent
-            If component Is Nothing Then component = New AimsunQueueResultItem(parent)
+        ElseIf TypeOf parent Is Class1443 Then 'AQueueResults
+            Dim ptyped As Class1443 = parent
+            If component Is Nothing Then component = New Class1444(parent)
             ptyped.ResultItems.Add(component)
-        ElseIf TypeOf parent Is AimsunDelayResults Then 'ADelayResults
-            Dim ptyped As AimsunDelayResults = parent
+        ElseIf TypeOf parent Is ResultCollection Then 'ADelayResults
+            Dim ptyped As ResultCollection = parent
             If component Is Nothing Then component = New ResultItem4(parent)
             ptyped.ResultItems.Add(component)
         ElseIf TypeOf parent Is OtherResults Then 'AOtherResults
             Dim ptyped As OtherResults = parent
             If component Is Nothing Then component = New ResultItem5(parent)
             ptyped.ResultItems.Add(component)
-        ElseIf TypeOf parent Is AimsunJourneyTimeResults Then 'AJourneyTimeResults
-            Dim ptyped As AimsunJourneyTimeResults = parent
-            If component Is Nothing Then component = New AimsunJourneyTimeResultItem(parent)
+        ElseIf TypeOf parent Is Class1441 Then 'AJourneyTimeResults
+            Dim ptyped As Class1441 = parent
+            If component Is Nothing Then component = New Class1442(parent)
             ptyped.ResultItems.Add(component)
         Else
             Throw New NotImplementedException("Aimsun -Transyt :Type not found.")
