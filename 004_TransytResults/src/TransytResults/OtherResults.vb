@@ -145,7 +145,7 @@ Public Class OtherResults
 
         ' Clearing first makes AddChild a replace, not an append, so calling it twice does not
         ' duplicate items.
-        _ResultItems.Clear()
+        ResultItems.Clear()
         For Each resultItem As ResultItem5 In source._ResultItems
 
             ' Each item is merged with Me as its target, so the copies point to this object as
@@ -164,7 +164,7 @@ Public Class OtherResults
 
         ' Loading replaces the current list. A node with no ResultItem children leaves the list
         ' empty.
-        _ResultItems.Clear()
+        ResultItems.Clear()
         For Each curNode As Xml.XmlNode In xmlNode.SelectNodes("ResultItem")
             ' SetDefaults False leaves each field to whatever the XML supplies.
             Dim newObj As New ResultItem5(Me, False)

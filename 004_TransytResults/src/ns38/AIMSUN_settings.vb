@@ -209,7 +209,7 @@ Partial Friend Class AIMSUN_settings
             Return
         End If
 
-        App.Common.AppState.StatusManager.SetMessage(Localisation.Translator.Translate("Discovering Aimsun Result Items"), True)
+        App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Discovering Aimsun Result Items"), True)
 
         Try
             dataFileTransyt.AimsunConnector.Discover(dataFileTransyt.TransytData)

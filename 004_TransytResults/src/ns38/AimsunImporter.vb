@@ -27,7 +27,7 @@ Friend Class AimsunImporter
 
     Public Shared Function Connect() As DataFileNS.DataFileTransyt
         Dim dataFileTransyt = New DataFileNS.DataFileTransyt(False)
-        AppState.StatusManager.AddStatus(Translator.Translate("Connecting to Aimsun..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Connecting to Aimsun..."), True)
 
         Dim dctOldControllerStreams As Dictionary(Of String, TRANSYTData.ControllerStream) = New Dictionary(Of String, TRANSYTData.ControllerStream)
         Dim bImportSignals As Boolean = True
@@ -65,7 +65,7 @@ Friend Class AimsunImporter
 
     Private Shared Sub AimsunImportAllFiles(ByVal dataFileTransyt As DataFileNS.DataFileTransyt, ByVal aimsunConnector As AimsunController, ByVal dctOldControllerStreams As Dictionary(Of String, TRANSYTData.ControllerStream), ByVal bImportSignals As Boolean)
 
-        AppState.StatusManager.AddStatus(Translator.Translate("Connecting to Aimsun..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Connecting to Aimsun..."), True)
 
         Dim aimsunHandShake As TRANSYT_Aimsun_Handshake = aimsunConnector.RequestHandshake()
 
@@ -138,17 +138,17 @@ Friend Class AimsunImporter
         links.LinkCTMSources.Value = False
 
         dataFileTransyt.TransytData.Options.Sorting.IgnorePrefixesWhenSorting.Value = True
-        AppState.StatusManager.AddStatus(Translator.Translate("Importing Aimsun Network..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing Aimsun Network..."), True)
 
-        AppState.StatusManager.AddStatus(Translator.Translate("Importing Network Background Image..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing Network Background Image..."), True)
         AimsunImportOverlay(aimsunConnector, dataFileTransyt)
-        AppState.StatusManager.AddStatus(Translator.Translate("Importing Network Signals Data..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing Network Signals Data..."), True)
         AimsunImportSignals(aimsunConnector, dataFileTransyt, dctOldControllerStreams, bImportSignals)
         dataFileTransyt.AimsunConnector = aimsunConnector
 
         dataFileTransyt.RaiseRefresh(True, Nothing)
 
-        AppState.StatusManager.AddStatus(Translator.Translate("Importing Aimsun Network..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing Aimsun Network..."), True)
 
         Dim list_of_crs_ids As New List(Of String)
         For Each controller In dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams
@@ -180,7 +180,7 @@ Friend Class AimsunImporter
 
         Dim aimsunConnector As AimsunController = Nothing
         Dim bImportSignals As Boolean = False
-        AppState.StatusManager.AddStatus(Translator.Translate("Reconnecting to Aimsun File..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Reconnecting to Aimsun File..."), True)
 
         If Not (dataFileTransyt.AimsunConnector Is Nothing) Then
             aimsunConnector = dataFileTransyt.AimsunConnector
@@ -224,7 +224,7 @@ Friend Class AimsunImporter
 
         ' Midpoint of the bounding box. For x from 100 to 300 the centre is 100 + (300 - 100) / 2
         ' = 200, so a road point at x = 300 is drawn at 100.
-        ms_vector = Vector3D.Add(overlayOrigin, Vector3D.DivideByInt(Vector3D.Subtract(overlayOppositeCorner, overlayOrigin), 2))
+        ms_vector = overlayOrigin + (overlayOppositeCorner - overlayOrigin) / 2
 
         dataFileTransyt.DiagramData.ShapesManager.Clear()
 
@@ -247,15 +247,15 @@ Friend Class AimsunImporter
             Dim position As New Vector3D(0.0, 0.0, 0.0)
 
             For Each conlink As DiagramLink In crs.SignalControlledLinks
-                position = Vector3D.Add(position, conlink.line.EndBend.Position.Value)
+                position = position + conlink.line.EndBend.Position.Value
             Next
 
             ' Places the controller at the average end point of its signal controlled links. Ends
             ' at (0, 0) and (20, 10) give (10, 5), and the timing wheel is drawn 10 units to the
             ' right at (20, 5).
-            position = Vector3D.DivideByInt(position, crs.SignalControlledLinks.Count)
+            position = position / crs.SignalControlledLinks.Count
             crs.Position.RawValue = position
-            crs.TimingWheel.position.RawValue = Vector3D.Add(position, New Vector3D(10, 0, 0))
+            crs.TimingWheel.position.RawValue = position + New Vector3D(10, 0, 0)
         Next
     End Sub
 
@@ -297,12 +297,12 @@ Friend Class AimsunImporter
                 If dctOldControlStreams.ContainsKey(controllerID) Then
                     controllerStream = dctOldControlStreams(controllerID)
                 Else
-                    controllerStream = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTData.ControllerStream)(controllerStreamManager)
+                    controllerStream = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTData.ControllerStream)(controllerStreamManager)
                     controllerStream.CycleTime.Value = transyt_aimsun_signals.cycletime
                     controllerStream.Phases.Phases.Clear()
                 End If
 
-                DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTData.ControllerStream)(dataFileTransyt, controllerStream, True, False, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTData.ControllerStream)(dataFileTransyt, controllerStream, True, False, False, True)
 
                 controllerStream.UniqueID.Value = controllerID
                 controllerStream.Name.Value = transyt_aimsun_node.name
@@ -332,14 +332,14 @@ Friend Class AimsunImporter
                     If dctPhases.ContainsKey(spID) Then
                         signalPhase = dctPhases(spID)
                     Else
-                        signalPhase = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTData.SignalPhase)(controllerStream.Phases)
+                        signalPhase = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTData.SignalPhase)(controllerStream.Phases)
                         ' A signal group with no matching phase forces timing import even when the
                         ' user declined it. The flag then stays True for every remaining node and
                         ' signal set in this import.
                         bImportSignals = True
                     End If
 
-                    DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTData.SignalPhase)(dataFileTransyt, signalPhase, True, False, False, True)
+                    DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTData.SignalPhase)(dataFileTransyt, signalPhase, True, False, False, True)
 
                     signalPhase.UniqueID.Value = spID
                     signalPhase.Name.Value = transyt_aimsun_signal_group.name
@@ -360,7 +360,7 @@ Friend Class AimsunImporter
 
                         For Each greenPeriod As TRANSYT_Aimsun_GreenPeriod In transyt_aimsun_signal_group.green_periods
                             ' Green periods are copied as given by Aimsun, start then end.
-                            phaseController.GreenPeriods.Add(New PhaseGreenPeriod(sgcpc, phaseController.Id, greenPeriod.str, greenPeriod.[end], True))
+                            phaseController.GreenPeriods.Add(New SignalModel.PhaseGreenPeriod(sgcpc, phaseController.Id, greenPeriod.str, greenPeriod.[end], True))
                         Next
                     Next
 
@@ -378,7 +378,7 @@ Friend Class AimsunImporter
                         ' The counter runs across all nodes and signal sets, giving one link per
                         ' signal head with IDs 1, 2, 3 and so on.
                         linkCount += 1
-                        Dim link As TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateNewObject(Of TRANSYTData.Link)(dataFileTransyt, linkManager, True, False)
+                        Dim link As TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTData.Link)(dataFileTransyt, linkManager, True, False)
 
                         link.UniqueID.Value = XmlHelpers.UtilXmlIO.WriteInteger(linkCount)
                         link.Name.Value = String.Format("{0}-{1}", transyt_aimsun_node.id, transyt_aimsun_signal_group.id)

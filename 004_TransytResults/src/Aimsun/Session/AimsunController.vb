@@ -164,6 +164,14 @@ Public Class AimsunController
         RunAimsun(TD, 42, True, False)
     End Sub
 
+    ''' <summary>
+    ''' Runs seed 42 once to list every result Aimsun returns: results not yet in the collections are
+    ''' added with a multiplier of 0, and no values are written.
+    ''' </summary>
+    Public Sub Discover(TD As TRANSYTDATA)
+        RunAimsun(TD, 42, True, False)
+    End Sub
+
     Private Sub ClearResults(TD As TRANSYTDATA)
         'Clear Available Results...
         Dim RunSettings = TD.Network.NetworkOptions.TrafficOptions.AIMSUN.RunSettings
@@ -621,15 +629,17 @@ Public Class AimsunController
             ' interval, so only the overall timeout ends a long wait.
             If checkConnection.ElapsedMilliseconds > 10000 Then
                 If TCPHandle.status = ELVITROProductLink.connection_status.connected Then
-                    checkConnection.Reset()
+                    checkConnection.Restart()
                 Else
+                    TCPHandle.close()
                     TCPHandle = Nothing
                     Throw New Exception("Connection to Aimsun Lost.")
                 End If
             End If
         Loop While timeOut.ElapsedMilliseconds <= timeoutMinutes * 60 * 1000
-        ' After a timeout the handle is dropped, so every later SendMessage throws until
+        ' After a timeout the handle is closed and dropped, so every later SendMessage throws until
         ' ConnectToAimsun is called again.
+        TCPHandle.close()
         TCPHandle = Nothing
         Throw New Exception("Time-out waiting for Aimsun.")
     End Function

@@ -44,6 +44,19 @@ Public Class TransytAimsunSession
 
     End Sub
 
+    ''' <summary>
+    ''' Sends the plan's current green periods to Aimsun, runs it once per seed and returns the
+    ''' mean performance index. The arguments are not used; the zero-PI check is made on the first
+    ''' run only.
+    ''' </summary>
+    Public Function ComputeValue(threshold As Double, updateResults As Boolean) As Double Implements ISimulationRunner.ComputeValue
+        _inputData.signals.ApplyGreenPeriods()
+        _aimsunController.BuildAndSendSignals(_inputData.signals)
+        Dim performanceIndex = _aimsunController.RunSimulation(_transytData, _firstRun)
+        _firstRun = False
+        Return performanceIndex
+    End Function
+
 
     ''' <summary>
     ''' Private, so this can only be called through an ISimulationRunner reference. It drops the

@@ -14,7 +14,7 @@ Friend Class TrafficModelChecks
         Dim trafficmodel As MetaEnumerationTrafficModel = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel
 
         If dataFileTransyt.AimsunConnector IsNot Nothing Then
-            For Each message In dataFileTransyt.AimsunConnector.CheckCTMTrafficModel(dataFileTransyt.TransytData)
+            For Each message In dataFileTransyt.AimsunConnector.ValidateConnection(dataFileTransyt.TransytData)
                 listOfFailures.AddIssue(dataFileTransyt, ViewMode.Error2, String.Format(Localisation.Translator.Translate("Traffic Model")), message, "", trafficmodel.Parent)
             Next
         End If

@@ -133,7 +133,7 @@ Partial Public Class frmTRANSYT
         ' The status bar is reset whether the import succeeded or not.
         If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") AndAlso DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
             ImportAimsunFile()
-            AppState.StatusManager.StatusToReady()
+            AppState.StatusManager.ResetStatus()
         End If
     End Sub
 
@@ -151,7 +151,7 @@ Partial Public Class frmTRANSYT
             Catch ex As Exception
                 MsgBox(String.Format(Localisation.Translator.Translate("Aimsun Reconnect failed:{0}{1}"), Environment.NewLine, ex.Message), vbExclamation)
             End Try
-            AppState.StatusManager.StatusToReady()
+            AppState.StatusManager.ResetStatus()
         End If
     End Sub
 
