@@ -1,0 +1,163 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports Aimsun.Session
+Imports GARMEVEL
+
+''' <summary>
+''' 004's simulator link end to end: its AimsunController connects over loopback to the simulator
+''' stand-in (stubs/AimsunHost), whose plug-in runs on a thread of its own and is pumped there as the
+''' stand-in program pumps it. The controller is called directly, behind the menu's licence check.
+''' </summary>
+Public Class AimsunLinkTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' The stand-in's plug-in, keeping its link status to wait on.
+    ''' </summary>
+    Private Class Simulator
+        Inherits AimsunHost.SimulatorHost
+
+        Public status As String = ""
+
+        Public Overrides Sub set_status(status As String)
+            Me.status = status
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Runs what the link posts back to the simulator's thread inside its pump loop.
+    ''' </summary>
+    Private Class PumpContext
+        Inherits SynchronizationContext
+
+        Private ReadOnly _posted As New Queue(Of Tuple(Of SendOrPostCallback, Object))
+
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            SyncLock _posted
+                _posted.Enqueue(Tuple.Create(d, state))
+            End SyncLock
+        End Sub
+
+        Public Sub RunPosted()
+            Do
+                Dim item As Tuple(Of SendOrPostCallback, Object)
+                SyncLock _posted
+                    If _posted.Count = 0 Then Exit Do
+                    item = _posted.Dequeue
+                End SyncLock
+                item.Item1.Invoke(item.Item2)
+            Loop
+        End Sub
+    End Class
+
+    Private ReadOnly _port As Integer
+    Private ReadOnly _simulator_thread As Thread
+    Private ReadOnly _started As New ManualResetEvent(False)
+    Private _simulator As Simulator
+    Private _running As Boolean = True
+    Private ReadOnly _controller As New AimsunController
+
+    Public Sub New()
+        Dim free As New TcpListener(IPAddress.Loopback, 0)
+        free.Start()
+        _port = CType(free.LocalEndpoint, IPEndPoint).Port
+        free.Stop()
+
+        _simulator_thread = New Thread(AddressOf RunSimulator)
+        _simulator_thread.IsBackground = True
+        _simulator_thread.Start()
+        _started.WaitOne()
+        WaitForSimulatorReady()
+    End Sub
+
+    Private Sub RunSimulator()
+        Dim context As New PumpContext
+        SynchronizationContext.SetSynchronizationContext(context)
+        _simulator = New Simulator
+        Dim old_port As Integer = _simulator.port
+        _simulator.port = _port
+        _simulator.startLink(False)
+        _started.Set()
+        While _running
+            context.RunPosted()
+            _simulator.processMessages_FromQT()
+            Thread.Sleep(20)
+        End While
+        _simulator.stopLink()
+        _simulator.port = old_port
+    End Sub
+
+    ''' <summary>
+    ''' Waits until the simulator is listening for a connection. It finds a connection closed at
+    ''' the other end only after trying to write to it for 5 s.
+    ''' </summary>
+    Private Sub WaitForSimulatorReady()
+        Dim wait = Stopwatch.StartNew
+        Do Until _simulator.status.StartsWith("Link: Ready") OrElse wait.ElapsedMilliseconds > 15000
+            Thread.Sleep(10)
+        Loop
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _controller.Disconnect()
+        _running = False
+        _simulator_thread.Join()
+    End Sub
+
+    Private Shared Function NetworkDelay(results As TRANSYT_Aimsun_Results) As Double
+        Return results.results.Single(Function(r) r.name.EndsWith("Delay Time - Network")).value
+    End Function
+
+    <Fact>
+    Public Sub ConnectsReadsTheSignalsSendsChangedSignalsAndRuns()
+        _controller.ConnectToAimsun("127.0.0.1", _port.ToString)
+
+        Dim handshake = _controller.RequestHandshake()
+        Assert.Equal({1, 2}, handshake.experiments.Select(Function(e) e.id))
+        _controller.transyt_Aimsun_Experiment = handshake.experiments(0)
+        _controller.transyt_Aimsun_ControlPlan = handshake.controlplans(0)
+        _controller._selectedNodeIds = New List(Of Integer) From {101, 102}
+
+        ' The morning plan runs junctions 101 and 102 at 90 s and 103, not selected, at 60 s.
+        Dim signals = _controller.GetSelectedSignals()
+        Assert.Equal({101, 102}, signals.Single(Function(s) s.cycletime = 90).nodes.Select(Function(n) n.id))
+        Assert.Empty(signals.Single(Function(s) s.cycletime = 60).nodes)
+
+        ' The simulator's error reply comes back as the exception's message.
+        Dim notRun = Assert.Throws(Of Exception)(Sub() _controller.GetResults())
+        Assert.Contains("Experiment 1 has not been run", notRun.Message)
+
+        _controller.RunSimulationOnce(1, 42, False)
+        Dim delayBefore = NetworkDelay(_controller.GetResults())
+
+        ' High Street at junction 101 loses 30 s of its 50 s green to Mill Lane.
+        Dim changed As New TRANSYT_Aimsun_Signals(1, 90, New List(Of TRANSYT_Aimsun_Node) From {
+            New TRANSYT_Aimsun_Node(101, "", New List(Of TRANSYT_Aimsun_SignalGroup) From {
+                New TRANSYT_Aimsun_SignalGroup("1", "", New List(Of TRANSYT_Aimsun_GreenPeriod) From {New TRANSYT_Aimsun_GreenPeriod(0, 20)}, New List(Of TRANSYT_Aimsun_SignalHead)),
+                New TRANSYT_Aimsun_SignalGroup("2", "", New List(Of TRANSYT_Aimsun_GreenPeriod) From {New TRANSYT_Aimsun_GreenPeriod(26, 84)}, New List(Of TRANSYT_Aimsun_SignalHead))})})
+        _controller.SendSignalUpdate(changed)
+
+        Dim highStreet = _controller.GetSelectedSignals().Single(Function(s) s.cycletime = 90).nodes.Single(Function(n) n.id = 101).signal_groups.Single(Function(g) g.id = "1")
+        Assert.Equal(20, highStreet.green_periods.Single.[end])
+
+        _controller.RunSimulationOnce(1, 42, False)
+        Assert.True(NetworkDelay(_controller.GetResults()) > delayBefore)
+    End Sub
+
+    <Fact>
+    Public Sub AfterATimeOutTheSimulatorListensAgainAndTheControllerReconnects()
+        _controller.ConnectToAimsun("127.0.0.1", _port.ToString)
+
+        ' The simulator does not answer a request it does not know.
+        _controller.SendMessage("<Action name='NOT_A_REQUEST'/>")
+        Dim timeOut = Assert.Throws(Of Exception)(Function() _controller.ReceiveMessage("NOT_A_REQUEST", 0.01))
+        Assert.Equal("Time-out waiting for Aimsun.", timeOut.Message)
+        Assert.False(_controller.IsLinkActive())
+
+        WaitForSimulatorReady()
+        _controller.ConnectToAimsun("127.0.0.1", _port.ToString)
+        Assert.Equal(2, _controller.RequestHandshake().experiments.Count)
+    End Sub
+
+End Class
