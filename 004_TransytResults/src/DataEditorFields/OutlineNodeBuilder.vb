@@ -48,7 +48,7 @@ Friend Class OutlineNodeBuilder
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If
 			If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value = analysisSet.Index.Value Then
-				section.Heading &= " " & dataFile.AnalysisSetManager.string_0
+				section.Heading &= " " & dataFile.AnalysisSetManager.CurrentSetMarker
 			End If
 		End If
 		If TypeOf modelObject Is IFrameworkDemandSet Then
@@ -59,7 +59,7 @@ Friend Class OutlineNodeBuilder
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If
 			If dataFile.DemandSetManager.CurrentDataSet.Index.Value = demandSet.Index.Value Then
-				section.Heading &= " " & dataFile.DemandSetManager.string_0
+				section.Heading &= " " & dataFile.DemandSetManager.CurrentSetMarker
 			End If
 		End If
 		If schemaElement.Advanced AndAlso Not dataFile.Data.Mode.AdvancedMode.Value Then

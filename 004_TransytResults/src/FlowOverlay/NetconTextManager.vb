@@ -81,7 +81,7 @@ Friend Class NetconTextLayouts
             MessageBox.Show(Translator.Translate("Duplicate name - please try again."), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End If
-        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerialiseToXml(model)
+        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerializeToString(model)
         Dim texts As XmlNode = _layoutsDocument.SelectSingleNode("Layouts")
         texts.InnerXml &= (String.Format("<Layout><Name>{0}</Name><Default>false</Default>{1}</Layout>", layoutName, outerXml))
         Me.SaveSettings()
@@ -93,7 +93,7 @@ Friend Class NetconTextLayouts
         If layoutNode Is Nothing Then
             Throw New Exception(Translator.Translate("Missing netcon texts Layout"))
         End If
-        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerialiseToXml(model)
+        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerializeToString(model)
         Dim textsDocument As New XmlDocument
         textsDocument.LoadXml(outerXml)
         ' Only the children of Texts are replaced, so Name and Default stay as they are. The
@@ -112,7 +112,7 @@ Friend Class NetconTextLayouts
         ' the serialiser.
         Dim outerXml As String = layoutNode.SelectSingleNode("Texts").OuterXml
 
-        DataModelUtilities.UtilDataModelSerialisation.DeserialiseFromXml(outerXml, model)
+        DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(outerXml, model)
     End Sub
     Public Sub RemoveLayout(ByVal layoutName As String)
         Dim layoutNode As XmlNode = _layoutsDocument.SelectSingleNode("Layouts/Layout[Name='" & layoutName & "']")

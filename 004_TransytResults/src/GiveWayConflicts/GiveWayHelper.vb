@@ -114,12 +114,12 @@ Namespace GiveWayConflicts
         ''' already matches isInAnalysisSet.
         ''' </summary>
         Public Shared Sub UpdateAnalysisSets(ByVal dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, ByVal linkGiveWayMaxFlowAtGiveWay As TRANSYTDataModel.TRANSYTData.LinkGiveWayData, ByVal isInAnalysisSet As Boolean)
-            If dataFileTransyt.AnalysisSetManager.method_24(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay) = False And isInAnalysisSet = True Then
-                dataFileTransyt.AnalysisSetManager.method_18(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay)
-                dataFileTransyt.AnalysisSetManager.method_18(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWayUnopposed)
-            ElseIf dataFileTransyt.AnalysisSetManager.method_24(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay) = True And isInAnalysisSet = False Then
-                dataFileTransyt.AnalysisSetManager.method_16(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay)
-                dataFileTransyt.AnalysisSetManager.method_16(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWayUnopposed)
+            If dataFileTransyt.AnalysisSetManager.IsItemInCurrentAnalysisSet(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay) = False And isInAnalysisSet = True Then
+                dataFileTransyt.AnalysisSetManager.ActivateIndependence(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay)
+                dataFileTransyt.AnalysisSetManager.ActivateIndependence(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWayUnopposed)
+            ElseIf dataFileTransyt.AnalysisSetManager.IsItemInCurrentAnalysisSet(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay) = True And isInAnalysisSet = False Then
+                dataFileTransyt.AnalysisSetManager.SetDefault(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWay)
+                dataFileTransyt.AnalysisSetManager.SetDefault(linkGiveWayMaxFlowAtGiveWay.MaxFlowAtGiveWayUnopposed)
             End If
         End Sub
 

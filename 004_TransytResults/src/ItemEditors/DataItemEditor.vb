@@ -107,9 +107,9 @@ Public MustInherit Class DataItemEditor
 
                     If Me.DataItem.Schema.InAnalysisSetLockedOn Then
                         Return InfoIconState.AnalysisLockedIndependent
-                    ElseIf Me._dataFile.AnalysisSetManager.method_24(Me.DataItem) Then
+                    ElseIf Me._dataFile.AnalysisSetManager.IsItemInCurrentAnalysisSet(Me.DataItem) Then
                         Return InfoIconState.AnalysisIndependent
-                    ElseIf Me._dataFile.AnalysisSetManager.method_12(Me.DataItem) Then
+                    ElseIf Me._dataFile.AnalysisSetManager.IsItemInAnySet(Me.DataItem) Then
                         Return InfoIconState.AnalysisInherited
                     Else
                         Return InfoIconState.AnalysisUniform
@@ -121,9 +121,9 @@ Public MustInherit Class DataItemEditor
 
                     If Me.DataItem.Schema.InDemandSetLockedOn Then
                         Return InfoIconState.DemandLockedIndependent
-                    ElseIf Me._dataFile.DemandSetManager.method_25(Me.DataItem) Then
+                    ElseIf Me._dataFile.DemandSetManager.IsItemInCurrentDemandSet(Me.DataItem) Then
                         Return InfoIconState.DemandIndependent
-                    ElseIf Me._dataFile.DemandSetManager.method_12(Me.DataItem) Then
+                    ElseIf Me._dataFile.DemandSetManager.IsItemInAnySet(Me.DataItem) Then
                         Return InfoIconState.DemandInherited
                     Else
                         Return InfoIconState.DemandUniform
@@ -194,10 +194,10 @@ Public MustInherit Class DataItemEditor
         End Get
     End Property
     Public Sub AddToAnalysisSet()
-        Me.DataFile.AnalysisSetManager.vmethod_14(Me.DataItem, Me)
+        Me.DataFile.AnalysisSetManager.ToggleAnalysisSetOverride(Me.DataItem, Me)
     End Sub
     Public Sub AddToDemandSet()
-        Me.DataFile.DemandSetManager.vmethod_16(Me.DataItem, Me)
+        Me.DataFile.DemandSetManager.ToggleDemandSetOverride(Me.DataItem, Me)
     End Sub
     Public ReadOnly Property GetCurrentInfoIconClickable() As Boolean
         Get

@@ -41,7 +41,7 @@ Namespace SummaryResultsTables
             Dim totalDelayValue As DataItemEditor = DataItemEditorFactory.Create(sourceDataFile, totalDelay)
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowAnalysisDemandSetID.Value _
-                AndAlso (sourceDataFile.AnalysisSetManager.vmethod_3().Count > 1 Or sourceDataFile.DemandSetManager.vmethod_3().Count > 1) Then
+                AndAlso (sourceDataFile.AnalysisSetManager.GetDataSets().Count > 1 Or sourceDataFile.DemandSetManager.GetDataSets().Count > 1) Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Set ID{1}")), "<TD><B>", "</B></TD>"), _
                                              ResultKind.Header, _
                                              SignalPhase2.SetId, True))

@@ -18,17 +18,17 @@ Class TransytDataSetManager
 
 
     Protected Overrides Function GetDataItems() As System.Collections.Generic.IEnumerable(Of Core.ISimpleDataSource)
-        Return TransytResults.DataItemFactory.smethod_0(CType(DataFile, DataFileTransyt).TransytData)
+        Return TransytResults.DataItemFactory.GetAnalysisSetDataGroups(CType(DataFile, DataFileTransyt).TransytData)
     End Function
-    Protected Overrides Function CreateItem(ByVal item As Core.IHierarchyNode) As Core.ISimpleDataSource
-        Return TransytResults.DataItemFactory.smethod_3(item)
+    Protected Overrides Function CreateDataItem(ByVal item As Core.IHierarchyNode) As Core.ISimpleDataSource
+        Return TransytResults.DataItemFactory.GetAnalysisSetDataGroup(item)
     End Function
 
     Private Sub AttachToEntryAttributeIfExit(ByVal item As Core.IHierarchyNode, toEntry As Boolean)
         If toEntry Then
-            MyBase.method_18(item)
+            MyBase.ActivateIndependence(item)
         Else
-            MyBase.method_16(item)
+            MyBase.SetDefault(item)
         End If
     End Sub
 
@@ -103,7 +103,7 @@ Class TransytDataSetManager
         ' re-entering here and bouncing back.
         If item.Schema.Name.Contains("CruiseTime") Then
             IsDirty = True
-            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(item.Parent)
+            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(item.Parent)
                 If node.Schema.Name.Contains("CruiseSpeed") Then
                     AttachToEntryAttributeIfExit(node, toEntry)
                 End If
@@ -112,7 +112,7 @@ Class TransytDataSetManager
 
         If item.Schema.Name.Contains("CruiseSpeed") Then
             IsDirty = True
-            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(item.Parent)
+            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(item.Parent)
                 If node.Schema.Name.Contains("CruiseTime") Then
                     AttachToEntryAttributeIfExit(node, toEntry)
                 End If
@@ -137,16 +137,16 @@ Class TransytDataSetManager
                 Dim junction As TJunction = CType(item.Parent, TJunction)
                 ' First throws when SlopeAndIntercepts is empty. Only the first entry's children
                 ' are refreshed.
-                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
+                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
                     ' method_18 is called directly because this block only runs when toEntry is
                     ' True.
-                    method_18(interfaceSlope)
+                    ActivateIndependence(interfaceSlope)
                 Next
             End If
             If TypeOf item.Parent Is MajorRoad Or TypeOf item.Parent Is MinorRoad Then
                 Dim junction As TJunction = CType(item.Parent.Parent, TJunction)
-                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
-                    method_18(interfaceSlope)
+                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
+                    ActivateIndependence(interfaceSlope)
                 Next
             End If
         End If
@@ -155,8 +155,8 @@ Class TransytDataSetManager
         If TypeOf item.Parent.Parent Is CrossRoad And toEntry Then
             IsDirty = True
             Dim cD As CrossRoad = CType(item.Parent.Parent, CrossRoad)
-            For Each interfaceSlope1 As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(System.Linq.Enumerable.First(Of CrossRoadSlopeAndIntercept)(cD.SlopeAndIntercepts))
-                method_18(interfaceSlope1)
+            For Each interfaceSlope1 As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(System.Linq.Enumerable.First(Of CrossRoadSlopeAndIntercept)(cD.SlopeAndIntercepts))
+                ActivateIndependence(interfaceSlope1)
             Next
         End If
 

@@ -18,12 +18,12 @@ Namespace TransytAnalysis
 
         Protected Overrides Function GetDataItems() _
             As IEnumerable(Of ISimpleDataSource)
-            Return DataItemFactory.smethod_1(CType(DataFile, DataFileTransyt).TransytData)
+            Return DataItemFactory.GetDemandSetDataGroups(CType(DataFile, DataFileTransyt).TransytData)
         End Function
 
         Protected Overrides Function CreateDataItem(interface4_0 As IHierarchyNode) _
             As ISimpleDataSource
-            Return DataItemFactory.smethod_4(interface4_0)
+            Return DataItemFactory.GetDemandSetDataGroup(interface4_0)
         End Function
 
         Protected Overrides Sub ApplyToMatchedNodes(xmlNode_0 As XmlNode,
@@ -213,19 +213,19 @@ Namespace TransytAnalysis
                     ' myItem while it is being enumerated would throw.
                     Dim myNewItems As New Dictionary(Of String, String)
                     For Each flowItem As KeyValuePair(Of String, String) In myItem
-                        Dim actual As XmlNode = method_11(flowItem.Value)
+                        Dim actual As XmlNode = ParseXmlFragment(flowItem.Value)
 
                         Dim myNewItem As New List(Of XmlNode)
                         For Each ds As Framework.FrameworkData.IFrameworkDemandSet In demandSets
                             ' Every source demand set must hold an entry for this item and this
                             ' key, otherwise the dictionary lookup throws.
                             Dim myItem2 As Dictionary(Of String, String) = item.dataSimple(ds.Index.Value)
-                            Dim otherNode As XmlNode = method_11(myItem2(flowItem.Key))
+                            Dim otherNode As XmlNode = ParseXmlFragment(myItem2(flowItem.Key))
                             myNewItem.Add(otherNode)
                         Next
 
                         MatchChildNodes(actual, myNewItem)
-                        vmethod_8(item.Parent, actual.ParentNode)
+                        LoadIntoItem(item.Parent, actual.ParentNode)
                         myNewItems.Add(flowItem.Key, actual.OuterXml)
                     Next
 

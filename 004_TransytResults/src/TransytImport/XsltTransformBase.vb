@@ -26,8 +26,8 @@ Friend MustInherit Class XsltTransformBase
             ' The writer must be disposed before the stream is read back, because disposing
             ' flushes its buffered output into the stream.
             Using xmlWriter As XmlWriter = XmlWriter.Create(memoryStream, transform.OutputSettings)
-                DataFile.AnalysisSetManager.vmethod_11()
-                DataFile.DemandSetManager.vmethod_11()
+                DataFile.AnalysisSetManager.StoreCurrentValues()
+                DataFile.DemandSetManager.StoreCurrentValues()
 
                 transform.Transform(
                     CType(DataFile.SerialiseToXml(), IXPathNavigable),

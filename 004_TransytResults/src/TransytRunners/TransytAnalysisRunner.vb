@@ -24,7 +24,7 @@ Friend Class TransytAnalysisRunner
         If preventDoubleAnalysisSetRun Then
             ' Re-selecting the current analysis set brings its demand up to date; if that changes
             ' either current index, the data is refreshed and re-validated before running.
-            dataFile.AnalysisSetManager.setCurrent(analyisSetSelected, True, False)
+            dataFile.AnalysisSetManager.SelectAnalysisSet(analyisSetSelected, True, False)
             If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> analyisSetSelected.Index.Value Or _
                 dataFile.DemandSetManager.CurrentDataSet.Index.Value <> demandSetSelected.Index.Value Then
                 dataFile.RaiseRefresh(True, Me)
@@ -44,7 +44,7 @@ Friend Class TransytAnalysisRunner
         'Restore AS/DS incase it was changed before running
         If preventDoubleAnalysisSetRun Then
             ' Runs whether or not the calculation succeeded; only the analysis set is re-selected.
-            dataFile.AnalysisSetManager.setCurrent(analyisSetSelected, True, False)
+            dataFile.AnalysisSetManager.SelectAnalysisSet(analyisSetSelected, True, False)
         End If
         Return result
 

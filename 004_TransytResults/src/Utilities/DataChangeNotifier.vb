@@ -82,11 +82,11 @@ Friend Class DataChangeNotifier
                     ElseIf changedItem.Schema.InAnalysisSet Then
                         ' An item local to the current set marks only that set. Otherwise, every
                         ' set it is not independent of is marked.
-                        If dataFile.AnalysisSetManager.IsLocalToCurrentSet(changedItem) Then
+                        If dataFile.AnalysisSetManager.IsItemInCurrentAnalysisSet(changedItem) Then
                             analysisSetIndices.Add(dataFile.AnalysisSetManager.CurrentDataSet.Index.Value)
                         Else
                             For Each analysisSet As IFrameworkAnalysisSet In dataFile.Data.AnalysisSets.AnalysisSet
-                                If Not dataFile.AnalysisSetManager.IsIndependentOfSet(changedItem, analysisSet) Then
+                                If Not dataFile.AnalysisSetManager.IsItemInAnalysisSet(changedItem, analysisSet) Then
                                     analysisSetIndices.Add(analysisSet.Index.Value)
                                 End If
                             Next
@@ -100,11 +100,11 @@ Friend Class DataChangeNotifier
                         demandSetIndices.Add(ownerDemandSet.Index.Value)
                         setIdentified = True
                     ElseIf changedItem.Schema.InDemandSet Then
-                        If dataFile.DemandSetManager.IsLocalToCurrentSet(changedItem) Then
+                        If dataFile.DemandSetManager.IsItemInCurrentDemandSet(changedItem) Then
                             demandSetIndices.Add(dataFile.DemandSetManager.CurrentDataSet.Index.Value)
                         Else
                             For Each demandSet As IFrameworkDemandSet In dataFile.Data.DemandSets.DemandSet
-                                If Not dataFile.DemandSetManager.IsIndependentOfSet(changedItem, demandSet) Then
+                                If Not dataFile.DemandSetManager.IsItemInDemandSet(changedItem, demandSet) Then
                                     demandSetIndices.Add(demandSet.Index.Value)
                                 End If
                             Next

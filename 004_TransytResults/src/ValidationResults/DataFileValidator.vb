@@ -52,7 +52,7 @@ Namespace ValidationResults
 					For Each demandSetName As String In demandSetNameArray
 						' One issue per bad name, so a composite listing two missing sets gets two
 						' errors.
-						Dim component As Framework.FrameworkData.IFrameworkDemandSet = dataFile.DemandSetManager.method_27(demandSetName, True)
+						Dim component As Framework.FrameworkData.IFrameworkDemandSet = dataFile.DemandSetManager.FindDemandSet(demandSetName, True)
 						If component Is Nothing Then
 							collector.AddIssue(dataFile, ViewMode.Error2, String.Format(Localisation.Translator.Translate("Demand Set Data"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("Demand Set: {0} references missing demand set: {1}"), demandSet.ID.Value, demandSetName), "", demandSet)
 

@@ -213,13 +213,13 @@ Partial Friend Class frmBatchRunner
         For Each analysisSet In analysisSets
 
             'change to this analysis set
-            dataFileTransyt.AnalysisSetManager.ChangeDataSet(analysisSet, False, False)
+            dataFileTransyt.AnalysisSetManager.SelectAnalysisSet(analysisSet, False, False)
 
             'loop through for all the demand sets
             For Each demandSet In demandSets
 
                 ' change to this demand set
-                dataFileTransyt.DemandSetManager.ChangeDataSet(demandSet, False, False)
+                dataFileTransyt.DemandSetManager.SelectDemandSet(demandSet, False, False)
 
                 ' for datasets with results generated
                 If UtilityRegistry.UtilReport.ShouldAssessmentBeDone(analysisSet, demandSet) Then
@@ -264,9 +264,9 @@ Partial Friend Class frmBatchRunner
 
         ' return to the initial data sets
         If Not dataFileTransyt.AnalysisSetManager.CurrentDataSet.Index.Value = initialAnalysisSet.Index.Value Then _
-            dataFileTransyt.AnalysisSetManager.ChangeDataSet(initialAnalysisSet, True, False)
+            dataFileTransyt.AnalysisSetManager.SelectAnalysisSet(initialAnalysisSet, True, False)
         If Not dataFileTransyt.DemandSetManager.CurrentDataSet.Index.Value = initialDemandSet.Index.Value Then _
-            dataFileTransyt.DemandSetManager.ChangeDataSet(initialDemandSet, True, False)
+            dataFileTransyt.DemandSetManager.SelectDemandSet(initialDemandSet, True, False)
 
     End Sub
 

@@ -387,7 +387,7 @@ Partial Friend Class frmExcelRefs
 
                 ' The loop reads odmatrix, not cDemset2, so it depends on this switch and refresh
                 ' to present the demand set being read.
-                datafiletransyt.DemandSetManager.method_23(cDemset2, True, False)
+                datafiletransyt.DemandSetManager.SelectDemandSet(cDemset2, True, False)
                 datafiletransyt.RaiseRefresh(True, Me)
 
                 For intTimeSeg As Integer = StartTimeSeg To EndTimeSeg
@@ -461,7 +461,7 @@ Partial Friend Class frmExcelRefs
 
         ' Puts back the demand set that was current before the loop, so the user ends where they
         ' started.
-        datafiletransyt.DemandSetManager.method_23(cDemSet, True, False)
+        datafiletransyt.DemandSetManager.SelectDemandSet(cDemSet, True, False)
         datafiletransyt.RaiseRefresh(True, Me)
         Cursor = Cursors.Default
 
@@ -516,7 +516,7 @@ Partial Friend Class frmExcelRefs
 
             If CType(cDemSet2, DemandSet).ExcelConnections.UseExcel.Value = True Then
 
-                datafiletransyt.DemandSetManager.method_23(cDemSet2, True, False)
+                datafiletransyt.DemandSetManager.SelectDemandSet(cDemSet2, True, False)
                 dataFile.RaiseRefresh(False, Me)
 
                 Dim strupid As String = CType(dataFile.DemandSetManager.CurrentDataSet, DemandSet).UniqueID.Value
@@ -577,7 +577,7 @@ Partial Friend Class frmExcelRefs
 
         Next
 
-        datafiletransyt.DemandSetManager.method_23(cDemSetbefore, True, False)
+        datafiletransyt.DemandSetManager.SelectDemandSet(cDemSetbefore, True, False)
         dataFile.RaiseRefresh(True, Me)
 
         Cursor = Cursors.Default
@@ -723,7 +723,7 @@ Partial Friend Class frmExcelRefs
             ' included and gets its own values back.
             If CType(cDemandSet, DemandSet).ExcelConnections.UseExcel.Value = True Then
 
-                datafiletransyt.DemandSetManager.method_23(cDemandSet, True, False)
+                datafiletransyt.DemandSetManager.SelectDemandSet(cDemandSet, True, False)
                 datafiletransyt.RaiseRefresh(True, Me)
 
                 For intTimeSeg As Integer = startTimeSeg To EndTimeSeg
@@ -757,7 +757,7 @@ Partial Friend Class frmExcelRefs
         Next
 
         ' Restores the demand set that was current before copying.
-        datafiletransyt.DemandSetManager.method_23(scurrentDemandSet0, True, False)
+        datafiletransyt.DemandSetManager.SelectDemandSet(scurrentDemandSet0, True, False)
         datafiletransyt.RaiseRefresh(True, Me)
         Cursor = Cursors.Default
     End Sub

@@ -442,7 +442,7 @@ Namespace App.Results
             ' Every "D" is removed and the rest is trimmed. The remainder must convert to an
             ' integer, or CInt throws.
             DemandSetTStartTime = Trim(DemandSetTStartTime.Replace("D", ""))
-            Dim StartDateTime As DateTime = CType(dataFileTransyt_0.DemandSetManager.method_0(CInt(DemandSetTStartTime)), TRANSYTDataModel.TRANSYTData.DemandSet).StartTime.Value
+            Dim StartDateTime As DateTime = CType(dataFileTransyt_0.DemandSetManager.GetDataSetByIndex(CInt(DemandSetTStartTime)), TRANSYTDataModel.TRANSYTData.DemandSet).StartTime.Value
 
             Dim segIndex As Integer = collectionResults_0.AttTimesegment.Value
             UpdateRunTimes(collectionResults_0, RunFinishtime)

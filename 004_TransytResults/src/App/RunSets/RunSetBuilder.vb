@@ -199,8 +199,8 @@ Public Class RunSetBuilder
                 masterDataFile.FileName.FileName = runData.MasterFile.DataFile.FileName.FileName
                 ' Sets are looked up by index on the clone, so the pair refers to the clone's sets
                 ' and switching them leaves the given file alone.
-                Dim masterAnalysisSet As IFrameworkAnalysisSet = masterDataFile.AnalysisSetManager.method_0(anSet.Index.Value)
-                Dim masterDemandSet As IFrameworkDemandSet = masterDataFile.DemandSetManager.method_0(demSet.Index.Value)
+                Dim masterAnalysisSet As IFrameworkAnalysisSet = masterDataFile.AnalysisSetManager.GetDataSetByIndex(anSet.Index.Value)
+                Dim masterDemandSet As IFrameworkDemandSet = masterDataFile.DemandSetManager.GetDataSetByIndex(demSet.Index.Value)
                 Dim masterFile = New FileSetPair(masterDataFile, runData.MasterFile.Color, masterAnalysisSet, masterDemandSet)
 
                 Dim compareList As New List(Of FileSetPair)
@@ -226,8 +226,8 @@ Public Class RunSetBuilder
 
                         ' The set was resolved on the file as given. Only its index carries over
                         ' to the clone.
-                        Dim compareAnalysisSet As IFrameworkAnalysisSet = masterCompareDataFile.AnalysisSetManager.method_0(analysisSet.Index.Value)
-                        Dim compareDemandSet As IFrameworkDemandSet = masterCompareDataFile.DemandSetManager.method_0(demandSet.Index.Value)
+                        Dim compareAnalysisSet As IFrameworkAnalysisSet = masterCompareDataFile.AnalysisSetManager.GetDataSetByIndex(analysisSet.Index.Value)
+                        Dim compareDemandSet As IFrameworkDemandSet = masterCompareDataFile.DemandSetManager.GetDataSetByIndex(demandSet.Index.Value)
                         compareList.Add(New FileSetPair(masterCompareDataFile, compareItem.Color, compareAnalysisSet, compareDemandSet))
                     End If
                 Next
@@ -350,12 +350,12 @@ Friend Class SetIndexMap
         ' Throws KeyNotFoundException for a file not in the group given to the constructor, or for
         ' an index not taken from the main file's sets.
         Dim newIndex As Integer = dictAnalysisSets(file)(index)
-        Return file.AnalysisSetManager.method_0(newIndex)
+        Return file.AnalysisSetManager.GetDataSetByIndex(newIndex)
     End Function
 
     Public Function GetDemandSet(ByVal file As DataFile, ByVal index As Integer) As IFrameworkDemandSet
         Dim newIndex As Integer = dictDemandSets(file)(index)
-        Return file.DemandSetManager.method_0(newIndex)
+        Return file.DemandSetManager.GetDataSetByIndex(newIndex)
     End Function
 End Class
 
@@ -393,12 +393,12 @@ Public Class FileSetPair
     Public Function SwitchToSets() As Boolean
         Dim boolUpdateAnalysisSet As Boolean = False
         If DataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> AnalysisSet.Index.Value Then
-            DataFile.AnalysisSetManager.method_23(AnalysisSet, False, False)
+            DataFile.AnalysisSetManager.SelectAnalysisSet(AnalysisSet, False, False)
             boolUpdateAnalysisSet = True
         End If
 
         If DataFile.DemandSetManager.CurrentDataSet.Index.Value <> DemandSet.Index.Value Then
-            DataFile.DemandSetManager.method_23(DemandSet, False, False)
+            DataFile.DemandSetManager.SelectDemandSet(DemandSet, False, False)
             boolUpdateAnalysisSet = True
         End If
 

@@ -923,11 +923,11 @@ Public Class TransytNetconView
                 ' With more than one analysis set and more than one demand set, both names share
                 ' one line as "analysis, demand". Otherwise a set name is shown only when there is
                 ' more than one set of that kind.
-                If Me.DataFile.DemandSetManager.vmethod_3().Count() > 1 And Me.DataFile.AnalysisSetManager.vmethod_3().Count() > 1 Then
+                If Me.DataFile.DemandSetManager.GetDataSets().Count() > 1 And Me.DataFile.AnalysisSetManager.GetDataSets().Count() > 1 Then
                     m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("{0}, {1}"), PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet), PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet))))
                 Else
-                    If Me.DataFile.AnalysisSetManager.vmethod_3().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet)))
-                    If Me.DataFile.DemandSetManager.vmethod_3().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet)))
+                    If Me.DataFile.AnalysisSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet)))
+                    If Me.DataFile.DemandSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet)))
                 End If
 
 

@@ -321,7 +321,7 @@ Namespace Framework.DataFileNS
             Dim output As New XmlDocument
 
             ' This serialises the same way as Save but returns the XML uncompressed.
-            output.Load(DataModelUtilities.UtilDataModelSerialisation.GetReadMemoryStream(Me.Data))
+            output.Load(DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(Me.Data))
 
             Return output
 
@@ -652,7 +652,7 @@ Namespace Framework.DataFileNS
 
             ' With exactly one analysis set and one demand set, nothing is deleted. Otherwise
             ' results are trimmed before the analysis and demand sets they refer to.
-            If Me.AnalysisSetManager.GetAnalysisSets().Count() = 1 And Me.DemandSetManager.GetDemandSets().Count() = 1 Then
+            If Me.AnalysisSetManager.GetDataSets().Count() = 1 And Me.DemandSetManager.GetDataSets().Count() = 1 Then
                 ' If there is only one demand set / analysis set pair then dont trim anything!
                 Exit Sub
             End If
@@ -694,7 +694,7 @@ Namespace Framework.DataFileNS
             Try
                 Windows.Forms.Application.UseWaitCursor = True
 
-                memstream = DataModelUtilities.UtilDataModelSerialisation.GetReadMemoryStream(Me.Data)
+                memstream = DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(Me.Data)
 
                 WriteFile(Me.FileName.FileName, memstream)
                 ' The dirty flag is cleared only once WriteFile has returned without an exception.

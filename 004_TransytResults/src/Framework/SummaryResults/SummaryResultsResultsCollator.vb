@@ -113,8 +113,8 @@ Namespace Framework.SummaryResults
             Next
 
             ' Restore the original analysis set and demand set
-            context.DataFile.AnalysisSetManager.method_23(analysisSet_original, True, False)
-            context.DataFile.DemandSetManager.method_23(demandSet_original, True, False)
+            context.DataFile.AnalysisSetManager.SelectAnalysisSet(analysisSet_original, True, False)
+            context.DataFile.DemandSetManager.SelectDemandSet(demandSet_original, True, False)
 
             ' calculate
             context.DataFile.RefreshSystem(True, Nothing, False)
@@ -133,12 +133,12 @@ Namespace Framework.SummaryResults
         Private Function CollateResultsForDemandAnalysisSet(ByVal context As CollatorContext, ByVal selectedAnalysisSet As AnalysisSet, ByVal selectedDemandSet As DemandSet, ByVal progressWindow As IWorkerBase) As ModelResults
             ' make sure dataset is set
             Dim databaseChanged As Boolean = False
-            Dim analysisSetOriginal As Framework.FrameworkData.IFrameworkAnalysisSet = context.DataFile.AnalysisSetManager.method_0(selectedAnalysisSet._runCount)
+            Dim analysisSetOriginal As Framework.FrameworkData.IFrameworkAnalysisSet = context.DataFile.AnalysisSetManager.GetDataSetByIndex(selectedAnalysisSet._runCount)
 
-            databaseChanged = databaseChanged Or context.DataFile.AnalysisSetManager.method_23(analysisSetOriginal, True, False)
+            databaseChanged = databaseChanged Or context.DataFile.AnalysisSetManager.SelectAnalysisSet(analysisSetOriginal, True, False)
 
-            Dim demandSetOriginal As Framework.FrameworkData.IFrameworkDemandSet = context.DataFile.DemandSetManager.method_0(selectedDemandSet._priority)
-            context.DataFile.DemandSetManager.method_23(demandSetOriginal, True, False)
+            Dim demandSetOriginal As Framework.FrameworkData.IFrameworkDemandSet = context.DataFile.DemandSetManager.GetDataSetByIndex(selectedDemandSet._priority)
+            context.DataFile.DemandSetManager.SelectDemandSet(demandSetOriginal, True, False)
 
             ' calculate
             context.DataFile.RefreshSystem(True, Nothing, False)

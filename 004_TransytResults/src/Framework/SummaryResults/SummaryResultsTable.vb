@@ -124,7 +124,7 @@ Namespace Framework.SummaryResults
                         Dim demandSetNames As New App.Utilities.CommaSeparatedList(frameworkAnalysisSet.DemandSet.Value, False)
                         For Each demandSetName In demandSetNames.ListItems
 
-                            Dim matchedDemandSet As Framework.FrameworkData.IFrameworkDemandSet = dataFile.DemandSetManager.method_27(demandSetName.Trim(), True)
+                            Dim matchedDemandSet As Framework.FrameworkData.IFrameworkDemandSet = dataFile.DemandSetManager.FindDemandSet(demandSetName.Trim(), True)
                             ' Names that match no demand set are skipped. A matched set's index is
                             ' looked up in the dictionary built above, so it must be one of those
                             ' collected there.

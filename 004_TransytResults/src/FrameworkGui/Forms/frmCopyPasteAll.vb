@@ -70,7 +70,7 @@ Public Class frmCopyPasteAll
                     Else
                         ' Select this set and refresh before pasting, since PasteData works on the
                         ' active screen.
-                        dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                        dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         dataFile_0.RaiseRefresh(True, Me)
                         Clipboard.SetText(text1)
                         Me.frmTemplateMDIChild_0.PasteData(True)
@@ -105,7 +105,7 @@ Public Class frmCopyPasteAll
                 str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0)
                 str = str & vbCrLf & vbCrLf
                 ' Select each set and refresh before CopyData so the copy comes from that set.
-                dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                 dataFile_0.RaiseRefresh(True, Me)
                 str = str & Me.frmTemplateMDIChild_0.CopyData(True)
                 str = str & vbCrLf & vbCrLf & vbCrLf
@@ -222,7 +222,7 @@ Public Class frmCopyPasteAll
         Dim collection_0 As List(Of List(Of String)) = New List(Of List(Of String))()
         For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
             Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0), vbCrLf & vbCrLf & vbCrLf)
-            dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+            dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
             dataFile_0.RaiseRefresh(False, Me)
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
             ' blocks from method_2. It is split into lines so the sets can be laid out in parallel
@@ -357,7 +357,7 @@ Public Class frmCopyPasteAll
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
                     For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-                        dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                        dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         dataFile_0.RaiseRefresh(False, Me)
                         AppState.StatusManager.method_2("Pasting.", True)
                         ' Blocks for segments beyond NumberOfTimeSegments are read but not pasted.

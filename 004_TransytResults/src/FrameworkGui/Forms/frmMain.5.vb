@@ -622,7 +622,7 @@ Partial Public Class frmMain
                                                             Where candidate.Index.Value = selectedAnalysisSet.Index.Value
                                                             Select candidate).FirstOrDefault()
                 If matchingSet IsNot Nothing Then
-                    CurrentFile.AnalysisSetManager.SetCurrentDataSet(matchingSet, False, False)
+                    CurrentFile.AnalysisSetManager.SelectAnalysisSet(matchingSet, False, False)
                     CurrentFile.RaiseRefresh(True, Me)
                 End If
             End If
@@ -630,7 +630,7 @@ Partial Public Class frmMain
             If selectedDemandSet IsNot Nothing AndAlso selectedDemandSet.Index.Value <> CurrentFile.DemandSetManager.CurrentDataSet.Index.Value Then
                 ' Unlike the analysis set, the selected demand set node is passed on directly
                 ' without a lookup.
-                CurrentFile.DemandSetManager.SetCurrentDataSet(selectedDemandSet, False, False)
+                CurrentFile.DemandSetManager.SelectDemandSet(selectedDemandSet, False, False)
                 CurrentFile.RaiseRefresh(True, Me)
             End If
         End If

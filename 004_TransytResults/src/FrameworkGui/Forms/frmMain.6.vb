@@ -74,7 +74,7 @@ Partial Public Class frmMain
             ' Compared by AttIndex rather than by reference. Picking the entry that is already
             ' current changes nothing and raises no refresh.
             If Not ds.Index.Value = Me._currentFile.AnalysisSetManager.CurrentDataSet.Index.Value Then
-                Me._currentFile.AnalysisSetManager.method_23(ds, False, False)
+                Me._currentFile.AnalysisSetManager.SelectAnalysisSet(ds, False, False)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If
         End If
@@ -153,7 +153,7 @@ Partial Public Class frmMain
         If tsi IsNot Nothing AndAlso tsi.Tag IsNot Nothing Then
             Dim ds As IFrameworkDemandSet = CType(tsi.Tag, IFrameworkDemandSet)
             If Not ds.Index.Value = Me._currentFile.DemandSetManager.CurrentDataSet.Index.Value Then
-                Me._currentFile.DemandSetManager.method_23(ds, False, False)
+                Me._currentFile.DemandSetManager.SelectDemandSet(ds, False, False)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If
         End If

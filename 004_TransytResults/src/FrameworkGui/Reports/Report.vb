@@ -150,8 +150,8 @@ Namespace FrameworkGui.Reports
             AppState.StatusManager.method_1()
 
             For Each file As DataFile In runSet.AllFiles
-                file.AnalysisSetManager.method_23(file.AnalysisSetManager.method_0(analysisIndexes(file)), False, False)
-                file.DemandSetManager.method_23(file.DemandSetManager.method_0(demandIndexes(file)), False, False)
+                file.AnalysisSetManager.SelectAnalysisSet(file.AnalysisSetManager.GetDataSetByIndex(analysisIndexes(file)), False, False)
+                file.DemandSetManager.SelectDemandSet(file.DemandSetManager.GetDataSetByIndex(demandIndexes(file)), False, False)
                 file.RaiseRefresh(True, Me)
             Next
 

@@ -43,7 +43,7 @@ Namespace Transyt.CycleTiming
             End Select
             ' Whether the entry's slope/intercept flag is in the analysis set decides whether the
             ' max flow and slope parameters below join it or leave it.
-            Dim y_int_as_analysis_set As Boolean = data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(entries_entry.CalculateSlopeIntercept)
+            Dim y_int_as_analysis_set As Boolean = data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(entries_entry.CalculateSlopeIntercept)
 
             ' Remove takes out only the first Nothing, so the loop runs until every unresolved
             ' lookup is gone; the resolved links keep their order.
@@ -63,12 +63,12 @@ Namespace Transyt.CycleTiming
                 ' MaxFlowAtGiveWay and MaxFlowAtGiveWayUnopposed always move together, so they
                 ' keep the same analysis-set state; nothing changes if they already match the
                 ' entry flag.
-                If data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(linkgiveway_data.MaxFlowAtGiveWay) = False And y_int_as_analysis_set = True Then
-                    data_file.AnalysisSetManager.Add_Parameter_To_Analysis_Set(linkgiveway_data.MaxFlowAtGiveWay)
-                    data_file.AnalysisSetManager.Add_Parameter_To_Analysis_Set(linkgiveway_data.MaxFlowAtGiveWayUnopposed)
-                ElseIf data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(linkgiveway_data.MaxFlowAtGiveWay) = True And y_int_as_analysis_set = False Then
-                    data_file.AnalysisSetManager.Remove_Parameter_From_Analysis_Set(linkgiveway_data.MaxFlowAtGiveWay)
-                    data_file.AnalysisSetManager.Remove_Parameter_From_Analysis_Set(linkgiveway_data.MaxFlowAtGiveWayUnopposed)
+                If data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(linkgiveway_data.MaxFlowAtGiveWay) = False And y_int_as_analysis_set = True Then
+                    data_file.AnalysisSetManager.ActivateIndependence(linkgiveway_data.MaxFlowAtGiveWay)
+                    data_file.AnalysisSetManager.ActivateIndependence(linkgiveway_data.MaxFlowAtGiveWayUnopposed)
+                ElseIf data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(linkgiveway_data.MaxFlowAtGiveWay) = True And y_int_as_analysis_set = False Then
+                    data_file.AnalysisSetManager.SetDefault(linkgiveway_data.MaxFlowAtGiveWay)
+                    data_file.AnalysisSetManager.SetDefault(linkgiveway_data.MaxFlowAtGiveWayUnopposed)
                 End If
 
 
@@ -84,10 +84,10 @@ Namespace Transyt.CycleTiming
                     ' All circulating items share the entry's single slope; each slope coefficient
                     ' follows the entry flag in the analysis set.
                     list_controlling_links(cont).SlopeCoefficient.Value = entries_entry.Slope.Value
-                    If data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(list_controlling_links(cont).SlopeCoefficient) = False And y_int_as_analysis_set = True Then
-                        data_file.AnalysisSetManager.Add_Parameter_To_Analysis_Set(list_controlling_links(cont).SlopeCoefficient)
-                    ElseIf data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(list_controlling_links(cont).SlopeCoefficient) = True And y_int_as_analysis_set = False Then
-                        data_file.AnalysisSetManager.Remove_Parameter_From_Analysis_Set(list_controlling_links(cont).SlopeCoefficient)
+                    If data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(list_controlling_links(cont).SlopeCoefficient) = False And y_int_as_analysis_set = True Then
+                        data_file.AnalysisSetManager.ActivateIndependence(list_controlling_links(cont).SlopeCoefficient)
+                    ElseIf data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(list_controlling_links(cont).SlopeCoefficient) = True And y_int_as_analysis_set = False Then
+                        data_file.AnalysisSetManager.SetDefault(list_controlling_links(cont).SlopeCoefficient)
                     End If
                 Next
             End If
@@ -123,7 +123,7 @@ Namespace Transyt.CycleTiming
                     Throw New NotImplementedException("Unknown Controlling Item")
 
             End Select
-            Dim y_int_as_analysis_set As Boolean = data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(entries_entry.CalculateSlopeIntercept)
+            Dim y_int_as_analysis_set As Boolean = data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(entries_entry.CalculateSlopeIntercept)
 
             Do While list_circ_streams.Contains(Nothing)
                 list_circ_streams.Remove(Nothing)
@@ -142,12 +142,12 @@ Namespace Transyt.CycleTiming
 
                 ' Same pairing as for links: the max flow and its unopposed value follow the entry
                 ' flag together.
-                If data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay) = False And y_int_as_analysis_set = True Then
-                    data_file.AnalysisSetManager.Add_Parameter_To_Analysis_Set(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay)
-                    data_file.AnalysisSetManager.Add_Parameter_To_Analysis_Set(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWayUnopposed)
-                ElseIf data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay) = True And y_int_as_analysis_set = False Then
-                    data_file.AnalysisSetManager.Remove_Parameter_From_Analysis_Set(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay)
-                    data_file.AnalysisSetManager.Remove_Parameter_From_Analysis_Set(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWayUnopposed)
+                If data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay) = False And y_int_as_analysis_set = True Then
+                    data_file.AnalysisSetManager.ActivateIndependence(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay)
+                    data_file.AnalysisSetManager.ActivateIndependence(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWayUnopposed)
+                ElseIf data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay) = True And y_int_as_analysis_set = False Then
+                    data_file.AnalysisSetManager.SetDefault(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWay)
+                    data_file.AnalysisSetManager.SetDefault(StreamGiveWay_Data.AllMovements.MaxFlowAtGiveWayUnopposed)
                 End If
 
                 Dim list_controlling_streams As List(Of IConflict) = GiveWayHelper.SetupAllMovementsConflicts(allmoves, list_circ_streams.Count, Translator.Translate("Roundabout Circulating"), ControllingTypeNode.ControllingKind.TrafficStream, data_file)
@@ -158,10 +158,10 @@ Namespace Transyt.CycleTiming
                     list_controlling_streams(cont).ControllingTrafficStream.Value = list_circ_streams(cont).DisplayID.ToString
                     list_controlling_streams(cont).PercentageOpposing.Value = 100
                     list_controlling_streams(cont).SlopeCoefficient.Value = entries_entry.Slope.Value
-                    If data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(list_controlling_streams(cont).SlopeCoefficient) = False And y_int_as_analysis_set = True Then
-                        data_file.AnalysisSetManager.Add_Parameter_To_Analysis_Set(list_controlling_streams(cont).SlopeCoefficient)
-                    ElseIf data_file.AnalysisSetManager.Parameter_Is_Set_In_Analysis_Set(list_controlling_streams(cont).SlopeCoefficient) = True And y_int_as_analysis_set = False Then
-                        data_file.AnalysisSetManager.Remove_Parameter_From_Analysis_Set(list_controlling_streams(cont).SlopeCoefficient)
+                    If data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(list_controlling_streams(cont).SlopeCoefficient) = False And y_int_as_analysis_set = True Then
+                        data_file.AnalysisSetManager.ActivateIndependence(list_controlling_streams(cont).SlopeCoefficient)
+                    ElseIf data_file.AnalysisSetManager.IsItemInCurrentAnalysisSet(list_controlling_streams(cont).SlopeCoefficient) = True And y_int_as_analysis_set = False Then
+                        data_file.AnalysisSetManager.SetDefault(list_controlling_streams(cont).SlopeCoefficient)
                     End If
                 Next
             End If

@@ -315,8 +315,8 @@ Namespace TRANSYT.ImportExport
                     ' each read.
                     If eachReportRead._analysisSetId IsNot Nothing AndAlso eachReportRead._analysisSetName IsNot Nothing AndAlso eachReportRead.UsedDemandSet IsNot Nothing Then
                         Dim selectedAnalysisSet As IFrameworkAnalysisSet
-                        selectedAnalysisSet = transytFile.AnalysisSetManager.GetAnalysisSetByNumber(CInt(eachReportRead._analysisSetId))
-                        transytFile.AnalysisSetManager.SetCurrentAnalysisSet(selectedAnalysisSet, False, False)
+                        selectedAnalysisSet = transytFile.AnalysisSetManager.GetDataSetByIndex(CInt(eachReportRead._analysisSetId))
+                        transytFile.AnalysisSetManager.SelectAnalysisSet(selectedAnalysisSet, False, False)
                     End If
 
                     Dim stageData As List(Of List(Of String))
@@ -391,7 +391,7 @@ Namespace TRANSYT.ImportExport
 
                     transytFile.RaiseRefresh(True, Nothing)
 
-                    transytFile.AnalysisSetManager.SetCurrentAnalysisSet(oldAnalysisSet, False, False)
+                    transytFile.AnalysisSetManager.SelectAnalysisSet(oldAnalysisSet, False, False)
                 Next
             Next
 
@@ -419,8 +419,8 @@ Namespace TRANSYT.ImportExport
                 For setIndex As Integer = 0 To linSigReportReads.Count - 2
                     Dim previousDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.NewIdentifiable(Of IFrameworkDemandSet)(transytFile.DemandSetManager.CurrentDataSet)
                     DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousDemandSet, False, True, False, False, Nothing)
-                    transytFile.DemandSetManager.AddAnalysisSet(transytFile.DemandSetManager.CurrentDataSet, previousDemandSet)
-                    transytFile.DemandSetManager.SetCurrentAnalysisSet(previousDemandSet, False, False)
+                    transytFile.DemandSetManager.CopySetData(transytFile.DemandSetManager.CurrentDataSet, previousDemandSet)
+                    transytFile.DemandSetManager.SelectDemandSet(previousDemandSet, False, False)
                 Next
 
             End If
@@ -429,7 +429,7 @@ Namespace TRANSYT.ImportExport
             ' document order. With a single read only set 1 is renamed.
             For reportReadIndex As Integer = 1 To linSigReportReads.Count
 
-                Dim currentDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.GetAnalysisSetByNumber(reportReadIndex)
+                Dim currentDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.GetDataSetByIndex(reportReadIndex)
                 Dim currentLinSigReportRead As SectionImportRow = linSigReportReads(reportReadIndex - 1)
 
                 currentDemandSet.ID.Value = currentLinSigReportRead._demandSetId
@@ -463,8 +463,8 @@ Namespace TRANSYT.ImportExport
 
                     DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousAnalysisSet, False, True, False, False, Nothing)
 
-                    transytFile.AnalysisSetManager.AddAnalysisSet(transytFile.AnalysisSetManager.CurrentDataSet, previousAnalysisSet)
-                    transytFile.AnalysisSetManager.SetCurrentAnalysisSet(previousAnalysisSet, False, False)
+                    transytFile.AnalysisSetManager.CopySetData(transytFile.AnalysisSetManager.CurrentDataSet, previousAnalysisSet)
+                    transytFile.AnalysisSetManager.SelectAnalysisSet(previousAnalysisSet, False, False)
 
                     transytFile.RaiseRefresh(True, Nothing)
 
@@ -476,7 +476,7 @@ Namespace TRANSYT.ImportExport
             ' Each set is also pinned to the demand set named in its Scenario heading.
             For reportReadIndex As Integer = 1 To linSigReportReads.Count
 
-                Dim currentAnalysisSet As IFrameworkAnalysisSet = transytFile.AnalysisSetManager.GetAnalysisSetByNumber(reportReadIndex)
+                Dim currentAnalysisSet As IFrameworkAnalysisSet = transytFile.AnalysisSetManager.GetDataSetByIndex(reportReadIndex)
                 Dim currentLinSigReportRead As SectionImportRow = linSigReportReads(reportReadIndex - 1)
 
                 currentAnalysisSet.ID.Value = currentLinSigReportRead._analysisSetId
@@ -1136,8 +1136,8 @@ Namespace TRANSYT.ImportExport
 
             If eachReportRead._demandSetId IsNot Nothing AndAlso eachReportRead._demandSetName IsNot Nothing Then
                 ' Finds the set by the ID processAddRemoveDemandSets gave it.
-                Dim selectedDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.GetDemandSetByID(eachReportRead._demandSetId, False)
-                transytFile.DemandSetManager.SetCurrentAnalysisSet(selectedDemandSet, False, False)
+                Dim selectedDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.FindDemandSet(eachReportRead._demandSetId, False)
+                transytFile.DemandSetManager.SelectDemandSet(selectedDemandSet, False, False)
             End If
 
             Select Case templateTypeAnalysisSets
@@ -1214,7 +1214,7 @@ Namespace TRANSYT.ImportExport
 
             transytFile.RaiseRefresh(True, Nothing)
 
-            transytFile.DemandSetManager.SetCurrentAnalysisSet(oldDemandSet, False, False)
+            transytFile.DemandSetManager.SelectDemandSet(oldDemandSet, False, False)
         End Sub
 
         ''' <summary>
@@ -1411,7 +1411,7 @@ Namespace TRANSYT.ImportExport
                 ' the lane type in an earlier pass.
                 If trafficStreamToChange.HasRestrictedFlow.IsTrue Then
                     ' Cloned first so the value becomes specific to the current analysis set.
-                    transytFile.AnalysisSetManager.CloneAndReplaceWhereUsed(trafficStreamToChange.SaturationFlow)
+                    transytFile.AnalysisSetManager.ActivateIndependence(trafficStreamToChange.SaturationFlow)
                     ' Saturation flow is the second-to-last cell.
                     trafficStreamToChange.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(CInt(rowData(rowData.Count - 2)), Cpdm.Units.Kind.Hours)
                 End If
@@ -1656,7 +1656,7 @@ Namespace TRANSYT.ImportExport
                 transytFile.TransytData.Network.ControllerStreams.ControllerStreams(controllerKey)
 
             ' Cloned first so the cycle time is specific to the current analysis set.
-            transytFile.AnalysisSetManager.CloneAndReplaceWhereUsed(cycleTimes.CycleTime)
+            transytFile.AnalysisSetManager.ActivateIndependence(cycleTimes.CycleTime)
 
             cycleTimes.CycleTimeSource.Value = CycleTimeSetting.CycleTimeSource.Manual
 

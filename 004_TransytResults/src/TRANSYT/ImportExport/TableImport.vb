@@ -105,7 +105,7 @@ Namespace TRANSYT.ImportExport
                 newFile.DemandSetManager.SuspendCalculation(True)
                 ' A non-placeholder set is selected before the placeholders are removed, so the
                 ' current set never points at a removed one.
-                newFile.AnalysisSetManager.SelectAnalysisSet((From aSet In newFile.AnalysisSetManager.GetAnalysisSets() Where aSet.Name.Value IsNot "Del_Test" Order By aSet.Index.Value Select aSet).FirstOrDefault(), False, False)
+                newFile.AnalysisSetManager.SelectAnalysisSet((From aSet In newFile.AnalysisSetManager.GetDataSets() Where aSet.Name.Value IsNot "Del_Test" Order By aSet.Index.Value Select aSet).FirstOrDefault(), False, False)
                 newFile.DemandSetManager.SelectDemandSet((From dSet In newFile.Data.DemandSets.DemandSet Where dSet.Name.Value IsNot "Del_Test" Order By dSet.Index.Value Select dSet).FirstOrDefault(), False, False)
 
                 Dim removedSet As IModelObject = Nothing
@@ -137,7 +137,7 @@ Namespace TRANSYT.ImportExport
 
                 newFile.DemandSetManager.EnableEnablingAndDisabling = False
                 newFile.AnalysisSetManager.EnableEnablingAndDisabling = False
-                For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetAnalysisSets()
+                For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetDataSets()
                     AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Adding Analysis Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
                     ' Re-applied on every pass so each set is selected with the widened segment
                     ' count.
@@ -148,14 +148,14 @@ Namespace TRANSYT.ImportExport
                     UpdateDocumentFromDictionary(newFile, updateList, True, True)
                 Next
 
-                For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDemandSets()
+                For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDataSets()
                     AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Adding Demand Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.DemandSetManager.SelectDemandSet(currentDemandSet, True, False)
                     UpdateDocumentFromDictionary(newFile, updateList, True, True)
                 Next
 
-                For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetAnalysisSets()
+                For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetDataSets()
                     AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing Analysis Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.AnalysisSetManager.SelectAnalysisSet(currentAnalysisSet, False, False)
@@ -171,7 +171,7 @@ Namespace TRANSYT.ImportExport
                     tableLoader.LoadFile(newFile)
                 Next
 
-                For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDemandSets()
+                For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDataSets()
                     AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing Demand Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.DemandSetManager.SelectDemandSet(currentDemandSet, True, False)
@@ -195,8 +195,8 @@ Namespace TRANSYT.ImportExport
                 Next
                 ' set up results import
                 AppState.StatusManager.SetWaitingStatus(String.Format(Translator.Translate("Importing Result Sets Data"), New Object(-1) {}), True)
-                For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDemandSets()
-                    For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetAnalysisSets()
+                For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDataSets()
+                    For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetDataSets()
                         ' Only analysis and demand pairs that already have a result set get
                         ' results; other pairs are skipped.
                         Dim resultSet As IFrameworkResultSet = (From rs In newFile.Data.ResultSets.ResultSet Where rs.AnalysisSetIndex.Value = currentAnalysisSet.Index.Value And rs.DemandSetIndex.Value = currentDemandSet.Index.Value Select rs).FirstOrDefault()

@@ -160,8 +160,8 @@ Public Class RunAllSetsTransyt
 
                         ' The runner works on the current sets, so both must be selected and the
                         ' system refreshed before Execute.
-                        dataFile.AnalysisSetManager.SetCurrentDataSet(eachAnalysisSet, True, False)
-                        dataFile.DemandSetManager.SetCurrentDataSet(eachDemandSet, True, False)
+                        dataFile.AnalysisSetManager.SelectAnalysisSet(eachAnalysisSet, True, False)
+                        dataFile.DemandSetManager.SelectDemandSet(eachDemandSet, True, False)
 
                         dataFile.RefreshSystem(True, Nothing, False)
 
@@ -192,11 +192,11 @@ Public Class RunAllSetsTransyt
         ' re-set the current run to what it was
         If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> AnalysisSet.Index.Value Then
             ' The sets are compared by AttIndex so an unchanged selection is not set again.
-            dataFile.AnalysisSetManager.SetCurrentDataSet(AnalysisSet, True, False)
+            dataFile.AnalysisSetManager.SelectAnalysisSet(AnalysisSet, True, False)
         End If
 
         If dataFile.DemandSetManager.CurrentDataSet.Index.Value <> DemandSet.Index.Value Then
-            dataFile.DemandSetManager.SetCurrentDataSet(DemandSet, True, False)
+            dataFile.DemandSetManager.SelectDemandSet(DemandSet, True, False)
         End If
 
     End Sub

@@ -61,7 +61,7 @@ Namespace TRANSYT_GUI.SummaryResults
                         Case SignalPhase2.SetId
                             newSummaryResultsTableItem = CreateCell(DataItemEditorFactory.Create(context.DataFile, summaryResultsFreeway.HighestDOS), False)
                             newSummaryResultsTableItem._useForeColour = False
-                            If (context.DataFile.AnalysisSetManager.vmethod_3()).Count = 1 Then
+                            If (context.DataFile.AnalysisSetManager.GetDataSets()).Count = 1 Then
                                 newSummaryResultsTableItem.string_0 = _
                                     String.Format("D{1}", context.DataFile.AnalysisSetManager.CurrentDataSet.ID.Value, _
                                                   context.DataFile.DemandSetManager.CurrentDataSet.ID.Value)

@@ -88,7 +88,7 @@ Namespace FrameworkGui.Reports.ReportWriters
         If PresentationRulesProvider.SectionPresentationStyleRules.method_1(pDataFile, d).bool_0 Then
           ' Only nodes for which method_1 returns more than one item are written; a node with one
           ' or none is skipped.
-          If DataModelUtilities.UtilDataModelExploring.method_1(d).Count > 1 Then
+          If DataModelUtilities.UtilDataModelExploring.GetValueProperties(d).Count > 1 Then
             ' All column lists are Nothing, so the columns are built from the node's schema.
             WriteNode(dataset, reportRunSetItem1, "", d, Nothing, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False)
 
