@@ -112,7 +112,7 @@ Namespace DataEditorFields
             ' Only the display text changes; the stored value does not. NaN shows as "0" and
             ' infinity as "9999999999". With a debugger attached, the real value is shown with a
             ' note. CType throws if the row is not a DoubleField.
-            If schema.GetInternalType = ReportKind.Double Then
+            If schema.GetInternalType = ReportKind.DecimalNumber Then
                 Dim demConsRow As DoubleField = CType(rowData, DoubleField)
                 If Double.IsNaN(demConsRow.Value) Then
                     If Debugger.IsAttached Then

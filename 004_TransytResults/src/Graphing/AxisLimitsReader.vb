@@ -51,7 +51,7 @@ Friend Class AxisLimitsReader
 
         ' Boolean items always get a 0 to 1 range. This is set after conversion so the converter
         ' cannot alter it.
-        If activeItem.Schema.GetInternalType = SchemaModel.ReportKind.Boolean Then
+        If activeItem.Schema.GetInternalType = SchemaModel.ReportKind.TrueFalse Then
             minimum = 0
             maximum = 1
         End If

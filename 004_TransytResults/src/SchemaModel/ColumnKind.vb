@@ -26,6 +26,25 @@ Namespace SchemaModel
         Identifier
         Hidden
         Unknown
+        Blank
+        FlowResults
+        FlowInput
+        FlowPcu
+        FlowVeh
+        FlowPed
+        TrafficResults
+        TrafficPcu
+        DelayAveragePcu
+        DelayAverageVeh
+        DelayTotalPcu
+        DelayTotalVeh
+        DelayTotalResults
+        DelayRatePcu
+        DelayRateVeh
+        DelayRateResults
+        VolumeDistance
+        VolumeTime
+        Mass
     End Enum
 
 End Namespace

@@ -1,7 +1,7 @@
 Namespace SchemaModel
 
     ''' <summary>
-    ''' Values run implicitly from 0 to 12, and inserting a member shifts every later value.
+    ''' Values run implicitly from 0, and inserting a member shifts every later value.
     ''' </summary>
     Public Enum ReportKind
         Declaration
@@ -17,6 +17,17 @@ Namespace SchemaModel
         Subject
         testing
         unknown
+        Text
+        IntegerNumber
+        DecimalNumber
+        TrueFalse
+        DateValue
+        Time
+        TimeRelative
+        NullableInteger
+        Hyperlink
+        Csv
+        Colour
     End Enum
 
 End Namespace

@@ -10,6 +10,14 @@ Namespace SchemaModel
         None
         dataSimpleCheckedAgainstMatchingTemplate
         parameterIniCheckedAgainstMatchingTemplate
+        Unknown
+        Text
+        Combo
+        CheckBox
+        Hyperlink
+        Colour
+        RadioButton
+        Node
     End Enum
 
 End Namespace

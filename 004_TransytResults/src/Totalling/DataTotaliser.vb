@@ -100,13 +100,13 @@ Namespace Totalling
             End If
 
             Select Case schema.GetInternalType
-                Case ReportKind.StringValue
+                Case ReportKind.Text
                     totalResult = Totaliser.MetaStringResult.Total(dataFile, schema, mode, nodes)
-                Case ReportKind.DecimalValue
+                Case ReportKind.DecimalNumber
                     totalResult = Totaliser.DecimalResult.Total(dataFile, schema, mode, nodes)
-                Case ReportKind.IntegerValue
+                Case ReportKind.IntegerNumber
                     totalResult = Totaliser.DecimalResult.Total(dataFile, schema, mode, nodes)
-                Case ReportKind.BooleanValue
+                Case ReportKind.TrueFalse
                     totalResult = Totaliser.BooleanResult.Total(dataFile, schema, mode, nodes)
                 Case Else
                     totalResult = New Totaliser.MetaStringResult(Nothing)

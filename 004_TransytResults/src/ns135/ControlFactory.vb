@@ -21,12 +21,12 @@ Friend Class ControlFactory
     Public Shared Function CreateControl(ByVal dataFile As DataFile, ByVal v As DataItemEditor, ByVal existingControls As List(Of XMLControl)) As XMLControl
 
         ' None returns Nothing before Name and Validator are set. Any type not listed here throws.
-        Select Case v.DataItem.Schema.GetPresentationType()
+        Select Case v.DataItem.Schema.GetDataEntryKind()
 
-            Case SortOrder2.Textbox
+            Case SortOrder2.Text
                 CreateControl = getTextBox(existingControls)
 
-            Case SortOrder2.DropDown
+            Case SortOrder2.Combo
                 CreateControl = getDropDown(existingControls)
 
             Case SortOrder2.Checkbox

@@ -172,7 +172,7 @@ Namespace App.Serialization
                 ' Numeric types fall back from the schema default to the minimum to "1"; integer
                 ' minimums are rounded with CInt, so a minimum of 2.5 gives "2".
                 Select Case xmlSchemaSpec.GetInternalType
-                    Case ReportKind.flt
+                    Case ReportKind.DecimalNumber
                         If defaultString <> "" Then
                             Return defaultString
                         Else
@@ -186,7 +186,7 @@ Namespace App.Serialization
                                 Return "1"
                             End If
                         End If
-                    Case ReportKind.int, ReportKind.wthrcl
+                    Case ReportKind.IntegerNumber, ReportKind.TimeRelative
                         If defaultString <> "" Then
                             Return defaultString
                         Else
@@ -200,42 +200,42 @@ Namespace App.Serialization
                                 Return "1"
                             End If
                         End If
-                    Case ReportKind.bool
+                    Case ReportKind.TrueFalse
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return "false"
                         End If
-                    Case ReportKind.dte
+                    Case ReportKind.DateValue
                         ' Dates ignore any schema default and use today.
                         Return Format(Now(), "yyyy-MM-dd")
-                    Case ReportKind.tme
+                    Case ReportKind.Time
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return "08:00:00"
                         End If
-                    Case ReportKind.cse
+                    Case ReportKind.Csv
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return "0"
                         End If
-                    Case ReportKind.strg,
-                         ReportKind.hype,
+                    Case ReportKind.Text,
+                         ReportKind.Hyperlink,
                          ReportKind.Combo
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return ""
                         End If
-                    Case ReportKind.dtunt
+                    Case ReportKind.NullableInteger
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return ""
                         End If
-                    Case ReportKind.clr
+                    Case ReportKind.Colour
                         Return UtilXmlIO.ConvertColourToString(UtilXml.GetDefaultPoint(xmlSchemaSpec))
                     Case Else
                         ' Every ReportKind without a case here throws.

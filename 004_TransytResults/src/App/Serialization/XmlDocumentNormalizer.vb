@@ -174,7 +174,7 @@ Namespace App.Serialization
             ' over, not the original exception.
             Try
                 Select Case xmlSchemaSpec.GetInternalType
-                    Case ReportKind.strg
+                    Case ReportKind.Text
 
                         Dim value As String = xmlNode.InnerText
 
@@ -189,7 +189,7 @@ Namespace App.Serialization
                             End If
                         End If
 
-                    Case ReportKind.bool
+                    Case ReportKind.TrueFalse
 
                         ' The lowercased text is written back before the check, so "True" becomes
                         ' "true" without a logged change; anything other than "true" or "false"
@@ -202,17 +202,17 @@ Namespace App.Serialization
                             xmlNode.InnerText = value
                         End If
 
-                    Case ReportKind.int,
-                         ReportKind.wthrcl,
-                         ReportKind.flt,
-                         ReportKind.cse
+                    Case ReportKind.IntegerNumber,
+                         ReportKind.TimeRelative,
+                         ReportKind.DecimalNumber,
+                         ReportKind.Csv
 
                         Dim value As String = xmlNode.InnerText
 
                         ' Integer types are rounded with CInt, which rounds halves to even: 2.5
                         ' gives 2, 3.5 gives 4. The range checks below still read the original
                         ' text held in value.
-                        If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
+                        If (xmlSchemaSpec.GetInternalType = ReportKind.IntegerNumber) Or (xmlSchemaSpec.GetInternalType = ReportKind.TimeRelative) Then
                             Dim valueDouble As Double = UtilXmlIO.ParseDouble(value)
                             If valueDouble <> CInt(valueDouble) Then
                                 Dim valueInt As Integer = CInt(valueDouble)
@@ -228,7 +228,7 @@ Namespace App.Serialization
                                 Dim maxValue As Double = xmlSchemaSpec.NumberMax
                                 If UtilXmlIO.ParseDouble(value) > maxValue Then
                                     validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, String.Format(Translator.Translate("Max = {0}"), maxValue), CStr(maxValue))
-                                    If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
+                                    If (xmlSchemaSpec.GetInternalType = ReportKind.IntegerNumber) Or (xmlSchemaSpec.GetInternalType = ReportKind.TimeRelative) Then
                                         ' CInt rounds a fractional limit for integer types.
                                         xmlNode.InnerText = UtilXmlIO.WriteInteger(CInt(maxValue))
                                     Else
@@ -245,7 +245,7 @@ Namespace App.Serialization
                                 Dim minValue As Double = xmlSchemaSpec.NumberMin
                                 If UtilXmlIO.ParseDouble(value) < minValue Then
                                     validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, String.Format(Translator.Translate("Min = {0}"), minValue), CStr(minValue))
-                                    If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
+                                    If (xmlSchemaSpec.GetInternalType = ReportKind.IntegerNumber) Or (xmlSchemaSpec.GetInternalType = ReportKind.TimeRelative) Then
                                         xmlNode.InnerText = UtilXmlIO.WriteInteger(CInt(minValue))
                                     Else
                                         xmlNode.InnerText = UtilXmlIO.WriteDouble(minValue)
