@@ -44,6 +44,9 @@ Public Class AnalysisSetNode
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("AnalysisSets")
         _AnalysisSets = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.AnalysisSet)(Me, "AnalysisSet")
+        If SetDefaults Then
+            _AnalysisSets.Add(New TRANSYTDataModel.TRANSYTData.AnalysisSet(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>

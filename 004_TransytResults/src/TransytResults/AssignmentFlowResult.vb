@@ -141,7 +141,6 @@ Public Class AssignmentFlowResult
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusJourneyDist)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramJourneyDist)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianJourneyDist)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultSetDataGroup)
         End If
         HookChildren()
     End Sub

@@ -85,7 +85,6 @@ Public Class ConflictCollection
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianUnder18s)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianOver60)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianImpaired)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DemandSetDataGroup)
             _Conflicts.Add(New Conflict2(Me, SetDefaults))
         End If
         HookChildren()

@@ -44,6 +44,9 @@ Public Class DemandSetNode
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("DemandSets")
         _DemandSets = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.DemandSet)(Me, "DemandSet")
+        If SetDefaults Then
+            _DemandSets.Add(New TRANSYTDataModel.TRANSYTData.DemandSet(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>

@@ -80,7 +80,9 @@ Namespace App.Serialization
                 Return Double.Parse(text.Trim(), NumberStyles.Float Or NumberStyles.AllowThousands, Invariant)
             End Function
 
+            ''' <summary>A missing node reads as 0, as a value saved empty does.</summary>
             Public Shared Function ReadDouble(ByVal node As XmlNode) As Double
+                If node Is Nothing Then Return 0.0
                 Return ParseDouble(node.InnerText)
             End Function
 
@@ -92,7 +94,9 @@ Namespace App.Serialization
                 Return CInt(ParseDouble(text))
             End Function
 
+            ''' <summary>A missing node reads as 0, as a value saved empty does.</summary>
             Public Shared Function ReadInteger(ByVal node As XmlNode) As Integer
+                If node Is Nothing Then Return 0
                 Return ParseInteger(node.InnerText)
             End Function
 
@@ -104,6 +108,7 @@ Namespace App.Serialization
             End Function
 
             Public Shared Function ReadBoolean(ByVal node As XmlNode) As Boolean
+                If node Is Nothing Then Return False
                 Return ParseBoolean(node.InnerText)
             End Function
 
