@@ -50,7 +50,7 @@ Partial Public Module ReportPartialHelpers
 
     Public Function GetTJunctionSlopeAndIntercepts(net As TRANSYTData.Network) As ICollection(Of TRANSYTData.TJunctionSlopeAndIntercept)
         Return (From tj In net.Priority.TJunctions.TJunctions
-                From mj In tj.SlopesAndIntercepts
+                From mj In tj.SlopeAndIntercepts
                 Select mj) _
             .ToArray
     End Function

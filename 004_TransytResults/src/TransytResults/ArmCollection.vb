@@ -57,19 +57,19 @@ Public Class ArmCollection
     Public Sub New(ByVal parentIn As DiagramSettings, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Arms")
-        _ArmWidth = New DataTypes.DoubleField(Me, "ArmWidth")
-        _ArmIDSize = New DataTypes.DoubleField(Me, "ArmIDSize")
-        _ArmArrowSize = New DataTypes.DoubleField(Me, "ArmArrowSize")
-        _ArmColourID = New DataTypes.ColourDataItem(Me, "ArmColourID")
-        _ArmColourStdLinkArrows = New DataTypes.ColourDataItem(Me, "ArmColourStdLinkArrows")
-        _ArmColourPedLinkArrows = New DataTypes.ColourDataItem(Me, "ArmColourPedLinkArrows")
-        _ArmIDShow = New DataTypes.BoolDataItem(Me, "ArmIDShow")
-        _ArmTextNameShow = New DataTypes.BoolDataItem(Me, "ArmTextNameShow")
-        _ArmArrowsShow = New DataTypes.BoolDataItem(Me, "ArmArrowsShow")
-        _ArmUserArrowsShow = New DataTypes.BoolDataItem(Me, "ArmUserArrowsShow")
-        _ArmSignalPhaseTextShow = New DataTypes.BoolDataItem(Me, "ArmSignalPhaseTextShow")
-        _ArmLaneOpaque = New DataTypes.BoolDataItem(Me, "ArmLaneOpaque")
-        _ArmLaneColourWhite = New DataTypes.BoolDataItem(Me, "ArmLaneColourWhite")
+        _ArmWidth = New DataTypes.DoubleField(Me, "Arm_Width")
+        _ArmIDSize = New DataTypes.DoubleField(Me, "Arm_IDSize")
+        _ArmArrowSize = New DataTypes.DoubleField(Me, "Arm_ArrowSize")
+        _ArmColourID = New DataTypes.ColourDataItem(Me, "Arm_Colour_ID")
+        _ArmColourStdLinkArrows = New DataTypes.ColourDataItem(Me, "Arm_Colour_StdLinkArrows")
+        _ArmColourPedLinkArrows = New DataTypes.ColourDataItem(Me, "Arm_Colour_PedLinkArrows")
+        _ArmIDShow = New DataTypes.BoolDataItem(Me, "Arm_IDShow")
+        _ArmTextNameShow = New DataTypes.BoolDataItem(Me, "Arm_TextNameShow")
+        _ArmArrowsShow = New DataTypes.BoolDataItem(Me, "Arm_ArrowsShow")
+        _ArmUserArrowsShow = New DataTypes.BoolDataItem(Me, "Arm_UserArrowsShow")
+        _ArmSignalPhaseTextShow = New DataTypes.BoolDataItem(Me, "Arm_SignalPhaseTextShow")
+        _ArmLaneOpaque = New DataTypes.BoolDataItem(Me, "Arm_LaneOpaque")
+        _ArmLaneColourWhite = New DataTypes.BoolDataItem(Me, "Arm_LaneColourWhite")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmWidth)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmIDSize)
@@ -114,7 +114,7 @@ Public Class ArmCollection
     Private Function Leaves() As Core.IXmlTextSerializable()
         Return New Core.IXmlTextSerializable() {_ArmWidth, _ArmIDSize, _ArmArrowSize, _ArmColourID, _ArmColourStdLinkArrows, _ArmColourPedLinkArrows, _ArmIDShow, _ArmTextNameShow, _ArmArrowsShow, _ArmUserArrowsShow, _ArmSignalPhaseTextShow, _ArmLaneOpaque, _ArmLaneColourWhite}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ArmWidth", "ArmIDSize", "ArmArrowSize", "ArmColourID", "ArmColourStdLinkArrows", "ArmColourPedLinkArrows", "ArmIDShow", "ArmTextNameShow", "ArmArrowsShow", "ArmUserArrowsShow", "ArmSignalPhaseTextShow", "ArmLaneOpaque", "ArmLaneColourWhite"}
+    Private Shared ReadOnly LeafNames As String() = {"Arm_Width", "Arm_IDSize", "Arm_ArrowSize", "Arm_Colour_ID", "Arm_Colour_StdLinkArrows", "Arm_Colour_PedLinkArrows", "Arm_IDShow", "Arm_TextNameShow", "Arm_ArrowsShow", "Arm_UserArrowsShow", "Arm_SignalPhaseTextShow", "Arm_LaneOpaque", "Arm_LaneColourWhite"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged

@@ -29,7 +29,7 @@ Public Class AssignmentMatrix
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property AutoCalculate As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AllocationMode As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationMode
+    Public ReadOnly Property AllocationMode As TRANSYTDataModel.TRANSYTData.MetaEnumerationODMatrixallocationmode
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property AllowPathsPastExitLocations As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)>
@@ -72,7 +72,7 @@ Public Class AssignmentMatrix
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, "ID")
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _AutoCalculate = New DataTypes.BoolDataItem(Me, "AutoCalculate")
-        _AllocationMode = New TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationMode(Me, "AllocationMode")
+        _AllocationMode = New TRANSYTDataModel.TRANSYTData.MetaEnumerationODMatrixallocationmode(Me, "AllocationMode")
         _AllowPathsPastExitLocations = New DataTypes.BoolDataItem(Me, "AllowPathsPastExitLocations")
         _AllowLoopedPathsOnArms = New DataTypes.BoolDataItem(Me, "AllowLoopedPathsOnArms")
         _AllowLoopedPathsOnTrafficNodes = New DataTypes.BoolDataItem(Me, "AllowLoopedPathsOnTrafficNodes")
@@ -114,7 +114,7 @@ Public Class AssignmentMatrix
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._UniqueID.Schema)
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _AutoCalculate = New DataTypes.BoolDataItem(Me, itemToClone._AutoCalculate.Schema)
-        _AllocationMode = New TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationMode(Me, itemToClone._AllocationMode.Schema)
+        _AllocationMode = New TRANSYTDataModel.TRANSYTData.MetaEnumerationODMatrixallocationmode(Me, itemToClone._AllocationMode.Schema)
         _AllowPathsPastExitLocations = New DataTypes.BoolDataItem(Me, itemToClone._AllowPathsPastExitLocations.Schema)
         _AllowLoopedPathsOnArms = New DataTypes.BoolDataItem(Me, itemToClone._AllowLoopedPathsOnArms.Schema)
         _AllowLoopedPathsOnTrafficNodes = New DataTypes.BoolDataItem(Me, itemToClone._AllowLoopedPathsOnTrafficNodes.Schema)

@@ -58,18 +58,18 @@ Public Class TJunction
     Public ReadOnly Property ExitC As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property CalculateSlopeIntercept As DataTypes.BoolDataItem
-    Private WithEvents _MajorRoadAs As Core.CollectionNode(Of MajorRoad)
+    Private WithEvents _MajorRoads As Core.CollectionNode(Of MajorRoad)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property MajorRoadAs As Core.ISchemaList(Of MajorRoad)
+    Public ReadOnly Property MajorRoads As Core.ISchemaList(Of MajorRoad)
         Get
-            Return _MajorRoadAs
+            Return _MajorRoads
         End Get
     End Property
-    Private WithEvents _MinorRoadBs As Core.CollectionNode(Of MinorRoad)
+    Private WithEvents _MinorRoads As Core.CollectionNode(Of MinorRoad)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property MinorRoadBs As Core.ISchemaList(Of MinorRoad)
+    Public ReadOnly Property MinorRoads As Core.ISchemaList(Of MinorRoad)
         Get
-            Return _MinorRoadBs
+            Return _MinorRoads
         End Get
     End Property
     Private WithEvents _SlopeAndIntercepts As Core.CollectionNode(Of TJunctionSlopeAndIntercept)
@@ -108,8 +108,8 @@ Public Class TJunction
         _EntryCB = New Framework.DataModel.Types.MetaString(Me, "EntryCB")
         _ExitC = New Framework.DataModel.Types.MetaString(Me, "ExitC")
         _CalculateSlopeIntercept = New DataTypes.BoolDataItem(Me, "CalculateSlopeIntercept")
-        _MajorRoadAs = New Core.CollectionNode(Of MajorRoad)(Me, "MajorRoadA")
-        _MinorRoadBs = New Core.CollectionNode(Of MinorRoad)(Me, "MinorRoadB")
+        _MajorRoads = New Core.CollectionNode(Of MajorRoad)(Me, "MajorRoad")
+        _MinorRoads = New Core.CollectionNode(Of MinorRoad)(Me, "MinorRoad")
         _SlopeAndIntercepts = New Core.CollectionNode(Of TJunctionSlopeAndIntercept)(Me, "SlopeAndIntercept")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
@@ -158,8 +158,8 @@ Public Class TJunction
         _EntryCB = New Framework.DataModel.Types.MetaString(Me, itemToClone._EntryCB.Schema)
         _ExitC = New Framework.DataModel.Types.MetaString(Me, itemToClone._ExitC.Schema)
         _CalculateSlopeIntercept = New DataTypes.BoolDataItem(Me, itemToClone._CalculateSlopeIntercept.Schema)
-        _MajorRoadAs = New Core.CollectionNode(Of MajorRoad)(Me, itemToClone._MajorRoadAs.Schema)
-        _MinorRoadBs = New Core.CollectionNode(Of MinorRoad)(Me, itemToClone._MinorRoadBs.Schema)
+        _MajorRoads = New Core.CollectionNode(Of MajorRoad)(Me, itemToClone._MajorRoads.Schema)
+        _MinorRoads = New Core.CollectionNode(Of MinorRoad)(Me, itemToClone._MinorRoads.Schema)
         _SlopeAndIntercepts = New Core.CollectionNode(Of TJunctionSlopeAndIntercept)(Me, itemToClone._SlopeAndIntercepts.Schema)
         HookChildren()
     End Sub
@@ -181,16 +181,16 @@ Public Class TJunction
                 RemoveHandler child.DataChangedEvent, AddressOf OnChildDataChanged
                 DirectCast(child, IDisposable).Dispose()
             Next
-            For Each childItem As MajorRoad In _MajorRoadAs
+            For Each childItem As MajorRoad In _MajorRoads
                 childItem.Dispose()
             Next
-            MajorRoadAs.Clear()
-            _MajorRoadAs = Nothing
-            For Each childItem As MinorRoad In _MinorRoadBs
+            MajorRoads.Clear()
+            _MajorRoads = Nothing
+            For Each childItem As MinorRoad In _MinorRoads
                 childItem.Dispose()
             Next
-            MinorRoadBs.Clear()
-            _MinorRoadBs = Nothing
+            MinorRoads.Clear()
+            _MinorRoads = Nothing
             For Each childItem As TJunctionSlopeAndIntercept In _SlopeAndIntercepts
                 childItem.Dispose()
             Next
@@ -221,13 +221,13 @@ Public Class TJunction
         For index As Integer = 0 To myLeaves.Length - 1
             myLeaves(index).AddChild(theirLeaves(index))
         Next
-        MajorRoadAs.Clear()
-        For Each childItem As MajorRoad In dataToClone._MajorRoadAs
-            _MajorRoadAs.Add(DirectCast(childItem.Merge(Me), MajorRoad))
+        MajorRoads.Clear()
+        For Each childItem As MajorRoad In dataToClone._MajorRoads
+            _MajorRoads.Add(DirectCast(childItem.Merge(Me), MajorRoad))
         Next
-        MinorRoadBs.Clear()
-        For Each childItem As MinorRoad In dataToClone._MinorRoadBs
-            _MinorRoadBs.Add(DirectCast(childItem.Merge(Me), MinorRoad))
+        MinorRoads.Clear()
+        For Each childItem As MinorRoad In dataToClone._MinorRoads
+            _MinorRoads.Add(DirectCast(childItem.Merge(Me), MinorRoad))
         Next
         SlopeAndIntercepts.Clear()
         For Each childItem As TJunctionSlopeAndIntercept In dataToClone._SlopeAndIntercepts
@@ -246,17 +246,17 @@ Public Class TJunction
             xmlNode = sourceNode.SelectSingleNode(LeafNames(index))
             If xmlNode IsNot Nothing Then myLeaves(index).ReadXml(xmlNode)
         Next
-        MajorRoadAs.Clear()
-        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("MajorRoadA")
+        MajorRoads.Clear()
+        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("MajorRoad")
             Dim childItem As New MajorRoad(Me, False)
             childItem.WriteXml(childNode)
-            _MajorRoadAs.Add(childItem)
+            _MajorRoads.Add(childItem)
         Next
-        MinorRoadBs.Clear()
-        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("MinorRoadB")
+        MinorRoads.Clear()
+        For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("MinorRoad")
             Dim childItem As New MinorRoad(Me, False)
             childItem.WriteXml(childNode)
-            _MinorRoadBs.Add(childItem)
+            _MinorRoads.Add(childItem)
         Next
         SlopeAndIntercepts.Clear()
         For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("SlopeAndIntercept")
@@ -281,10 +281,10 @@ Public Class TJunction
                 writer.Write("<" & LeafNames(index) & ">" & dataString & "</" & LeafNames(index) & ">")
             End If
         Next
-        For Each childItem As MajorRoad In _MajorRoadAs
+        For Each childItem As MajorRoad In _MajorRoads
             childItem.WriteText(writer)
         Next
-        For Each childItem As MinorRoad In _MinorRoadBs
+        For Each childItem As MinorRoad In _MinorRoads
             childItem.WriteText(writer)
         Next
         For Each childItem As TJunctionSlopeAndIntercept In _SlopeAndIntercepts
@@ -294,7 +294,7 @@ Public Class TJunction
     End Sub
 
     ''' <summary>Passes a child's change on with the child kept as sender.</summary>
-    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _MajorRoadAs.DataChangedEvent, _MinorRoadBs.DataChangedEvent, _SlopeAndIntercepts.DataChangedEvent
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _MajorRoads.DataChangedEvent, _MinorRoads.DataChangedEvent, _SlopeAndIntercepts.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
 End Class

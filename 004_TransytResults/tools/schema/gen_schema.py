@@ -1,0 +1,317 @@
+"""Writes the data file schema (TRANSYT_Schema, src/ResourceAccess8/TRANSYT_Schema.xsd) from the
+data-model classes: one complex type per class with the children its constructor builds, in that
+order; lists as repeated elements; b: attributes for unique IDs, defaults, enumerations (the values
+of the *Setting classes) and the analysis, demand and result set markers. Run after changing the
+data classes: python3 tools/schema/gen_schema.py"""
+import os, re, sys, collections
+from xml.sax.saxutils import quoteattr
+sys.path.insert(0, os.path.dirname(os.path.abspath(__file__)))
+from scan import load_classes, analyse, resolver, attributes_of, ROOT
+
+NS = 'http://www.schemas.example/schemas/TRANSYT13FILE'
+ROOT_CLASS = 'TRANSYTDataModel.TRANSYTData.TRANSYTDATA'
+
+classes = load_classes()
+info = analyse(classes)
+resolve = resolver(classes)
+by_full = {c.full: c for c in classes}
+
+# ---------------------------------------------------------------- inheritance
+inherits = {}
+for c in classes:
+    m = re.search(r'(?:^|:)\s*Inherits\s+([\w.]+)', '\n'.join(c.lines[:12]), re.M | re.I)
+    if not m:
+        src = open(ROOT + '/' + c.path, encoding='utf-8-sig', errors='replace').read()
+        m = re.search(r'Class\s+%s\b[^\n]*?:\s*Inherits\s+([\w.]+)' % c.name, src, re.I)
+    if m:
+        inherits[c.full] = m.group(1)
+
+
+def ancestors(c):
+    out = []
+    seen = set()
+    while c is not None and c.full not in seen:
+        seen.add(c.full)
+        out.append(c.full)
+        base = inherits.get(c.full)
+        c = resolve(base, c) if base else None
+    return out
+
+
+DT_BY_CLASS = {
+    'DataTypes.DistanceNode': 'dt:distance',
+    'DataTypes.SpeedNode': 'dt:speed',
+    'DataTypes.FlowPcuNode': 'dt:flow_pcu',
+    'DataTypes.PcuFlowItem': 'dt:flow_pcu',
+    'DataTypes.FlowNode': 'dt:flow_veh',
+    'DataTypes.VehicleFlowItem': 'dt:flow_veh',
+}
+SIMPLE_BY_CLASS = {
+    'DataTypes.DoubleField': 'xs:decimal',
+    'DataTypes.IntNode': 'xs:integer',
+    'DataTypes.IntValueNode': 'xs:integer',
+    'DataTypes.InverseIntNode': 'xs:integer',
+    'DataTypes.IntValueField': 'xs:integer',
+    'DataTypes.BoolDataItem': 'xs:boolean',
+    'DataTypes.StringDataItem': 'xs:string',
+    'Framework.DataModel.Types.MetaString': 'xs:string',
+    'Framework.DataModel.Types.MetaCSV': 'dt:csv',
+    'Framework.DataModel.Types.MetaVector': 'b:vector3d',
+    'DataTypes.ColourDataItem': 'b:netcon_colour',
+    'DataTypes.DateTimeNode': 'xs:time',
+    'DataTypes.DateTimeDataItem': 'xs:date',
+    'DataTypes.TimestampDataItem': 'xs:date',
+}
+GROUPS = {'DataTypes.SimpleDataItem', 'DataTypes.DemandSetNode', 'DataTypes.ResultSetField'}
+
+enumerations = collections.OrderedDict()   # type name -> values
+problems = []
+
+
+def enum_values(c):
+    text = '\n'.join(c.lines)
+    cases = []
+    for line in c.lines:
+        if re.match(r'^\s*Case\s+"', line, re.I):
+            cases += re.findall(r'"([^"]*)"', line)
+    returns = []
+    for line in c.lines:
+        m = re.match(r'^\s*Return\s+"([^"]*)"\s*$', line, re.I)
+        if m:
+            returns.append(m.group(1))
+    vals = [v for v in returns if v in cases] if returns and cases else (cases or returns)
+    out = []
+    for v in vals:
+        if v not in out:
+            out.append(v)
+    return out
+
+
+def leaf_type(typename, ctx):
+    c = resolve(typename, ctx)
+    if c is None:
+        problems.append('unresolved leaf type %s in %s' % (typename, ctx.full))
+        return 'xs:string', {}
+    anc = ancestors(c)
+    if c.full in GROUPS:
+        return 'xs:anyType', {'minOccurs': '0', 'b:hide_from_user': 'true'}
+    if c.full == 'Framework.DataModel.Types.MetaUniqueID':
+        return 'xs:string', {'b:uniqueid': 'true'}
+    for a in anc:
+        if a in DT_BY_CLASS:
+            return DT_BY_CLASS[a], {}
+        if a in SIMPLE_BY_CLASS:
+            return SIMPLE_BY_CLASS[a], {}
+    if any(a.endswith('StringNodeBase') for a in anc):
+        vals = enum_values(c)
+        if not vals:
+            problems.append('no enumeration values for %s' % c.full)
+            return 'xs:string', {}
+        name = 'Enumeration' + c.name
+        enumerations[name] = vals
+        return 'b:' + name, {'b:default': vals[0], 'default': vals[0]}
+    problems.append('unknown leaf class %s' % c.full)
+    return 'xs:string', {}
+
+
+# ---------------------------------------------------------------- defaults
+# Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere.
+DEFAULTS = {'NetworkCycleTime': '90', 'FileChangedForDemoRunsCount': '0'}
+
+# ---------------------------------------------------------------- custom defaults
+CUSTOM = [
+    ('*/TRANSYTNetwork/NetworkOptions/TrafficOptions/Advanced/BusParameters/', {'Acceleration', 'DispersionCoefficient1', 'DispersionCoefficient2', 'Name', 'PCUFactor', 'TravelTimeCoefficient1', 'TravelTimeCoefficient2'}),
+    ('*/TRANSYTNetwork/NetworkOptions/TrafficOptions/Advanced/TramParameters/', {'Acceleration', 'DispersionCoefficient1', 'DispersionCoefficient2', 'Name', 'PCUFactor', 'TravelTimeCoefficient1', 'TravelTimeCoefficient2'}),
+    ('*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Buses/Advanced/', {'DispersionCoefficient1', 'DispersionCoefficient2', 'Acceleration', 'TravelTimeCoefficient1', 'TravelTimeCoefficient2', 'UseNetworkDefaultAcceleration'}),
+    ('*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/Trams/Advanced/', {'DispersionCoefficient1', 'DispersionCoefficient2', 'Acceleration', 'TravelTimeCoefficient1', 'TravelTimeCoefficient2', 'UseNetworkDefaultAcceleration'}),
+    ('*/TRANSYTNetwork/Links/Link/Modelling/Advanced/', {'BusAcceleration', 'BusDispersionCoefficient1', 'BusDispersionCoefficient2', 'BusTravelTimeCoefficient1', 'BusTravelTimeCoefficient2', 'TramAcceleration', 'TramDispersionCoefficient1', 'TramDispersionCoefficient2', 'TramTravelTimeCoefficient1', 'TramTravelTimeCoefficient2', 'UseBusNetworkDefaultAcceleration', 'UseTramNetworkDefaultAcceleration'}),
+    ('*/TRANSYTNetwork/NetworkOptions/FuelConsumption/', {'ProportionCarDiesel', 'ProportionCarPetrol', 'ProportionLGVDiesel', 'ProportionLGVPetrol', 'ProportionOGV1', 'ProportionOGV2', 'ProportionPSV'}),
+]
+CUSTOM_EXACT = {'*/FileDescription/DrivingSide', '*/TRANSYTNetwork/NetworkOptions/TrafficOptions/UseChileanPDM',
+                '*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/AllMovements/Conflict/ControllingType',
+                '*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/GiveWayData/Movement/Conflict/ControllingType',
+                '*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/PathSegments/PathSegment/GiveWayData/Conflict/ControllingType',
+                '*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/PathSegmentsFeeder/PathSegment/GiveWayData/Conflict/ControllingType',
+                '*/TRANSYTNetwork/Links/Link/GiveWayData/Conflict/ControllingType',
+                '*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/Side/EntryLink/GiveWayData/Conflict/ControllingType',
+                '*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/Side/ExitLink/GiveWayData/Conflict/ControllingType'}
+custom_marks = collections.defaultdict(set)   # class full -> leaf names with custom defaults
+
+
+def note_custom(cls_full, lookup, name):
+    for prefix, names in CUSTOM:
+        if lookup.startswith(prefix) and name in names and lookup == prefix + name:
+            custom_marks[cls_full].add(name)
+    if lookup in CUSTOM_EXACT or name == 'ScenarioName':
+        custom_marks[cls_full].add(name)
+
+
+# ---------------------------------------------------------------- walk the classes from the root
+type_names = {}
+used_type_names = set(['distance', 'speed', 'flow_pcu', 'flow_veh', 'csv', 'vector3d', 'point3d', 'netcon_colour', 'colour_rgba'])
+complex_types = collections.OrderedDict()   # class full -> dict(elements=[...], attributes=[...])
+
+
+def type_name_for(c):
+    if c.full not in type_names:
+        name = c.name
+        if name in used_type_names:
+            name = c.ns.split('.')[-1] + '_' + c.name
+        used_type_names.add(name)
+        type_names[c.full] = name
+    return type_names[c.full]
+
+
+def is_data(c):
+    return c is not None and c.full in info
+
+
+def visit(c, lookup, stack):
+    tname = type_name_for(c)
+    if c.full in complex_types:
+        # already built; record custom defaults for this lookup as well
+        for kind, name in complex_types[c.full]['names']:
+            note_custom(c.full, lookup + '/' + name, name)
+        return tname
+    entry = dict(elements=[], attributes=[], names=[])
+    complex_types[c.full] = entry
+    attrs = attributes_of(c)
+    seen = set()
+    for kind, typ, item, name in info[c.full]['children']:
+        if kind == 'leaf':
+            if name in seen:
+                continue
+            seen.add(name)
+            xtype, extra = leaf_type(typ, c)
+            leafcls = resolve(typ, c)
+            if name == 'ID':
+                extra = dict(extra, **{'b:uniqueid': 'true'})
+            note_custom(c.full, lookup + '/' + name, name)
+            if name in attrs:
+                extra.pop('minOccurs', None)
+                entry['attributes'].append((name, xtype, extra))
+                entry['names'].append(('attr', name))
+            else:
+                entry['elements'].append(dict(name=name, type=xtype, extra=extra, leafcls=leafcls.full if leafcls else None, kind='leaf'))
+                entry['names'].append(('leaf', name))
+        elif kind == 'node':
+            d = resolve(typ, c, prefer=is_data)
+            if not is_data(d):
+                problems.append('node type %s of %s is not a data class' % (typ, c.full))
+                continue
+            ename = info[d.full]['elem']
+            if ename is None:
+                problems.append('no element name for %s' % d.full)
+                continue
+            if ename in seen:
+                continue
+            seen.add(ename)
+            entry['elements'].append(dict(name=ename, type='b:' + type_name_for(d), extra={}, kind='node', cls=d.full))
+            entry['names'].append(('node', ename))
+            if d.full in [s.full for s in stack]:
+                continue
+            visit(d, lookup + '/' + ename, stack + [d])
+        else:
+            d = resolve(item, c, prefer=is_data)
+            if not is_data(d):
+                problems.append('list item %s of %s is not a data class' % (item, c.full))
+                continue
+            ename = name
+            if info[d.full]['elem'] and info[d.full]['elem'] != ename:
+                problems.append('list %s of %s: item class %s reads element %s' % (ename, c.full, d.full, info[d.full]['elem']))
+            if ename in seen:
+                continue
+            seen.add(ename)
+            entry['elements'].append(dict(name=ename, type='b:' + type_name_for(d), extra={'minOccurs': '0', 'maxOccurs': '9999'}, kind='list', cls=d.full))
+            entry['names'].append(('list', ename))
+            if d.full in [s.full for s in stack]:
+                continue
+            visit(d, lookup + '/' + ename, stack + [d])
+    return tname
+
+
+root = by_full[ROOT_CLASS]
+visit(root, '*', [root])
+
+# ---------------------------------------------------------------- set markers
+FLOWISH = re.compile(r'Flow|Demand|Pedestrian|Proportion|Percent|Occupancy|Initial', re.I)
+NOT_IN_SETS = {'ID', 'Name', 'Description', 'Index'}
+for full, entry in complex_types.items():
+    names = [e['name'] for e in entry['elements']]
+    has = {g: g in names for g in ('AnalysisSetDataGroup', 'DemandSetDataGroup', 'ResultSetDataGroup')}
+    eligible = [e for e in entry['elements'] if e['kind'] == 'leaf' and e['name'] not in NOT_IN_SETS
+                and e['type'] != 'xs:anyType' and 'b:uniqueid' not in e['extra']]
+    ds, mas = [], []
+    if has['DemandSetDataGroup']:
+        ds = [e for e in eligible if FLOWISH.search(e['name'])]
+        if not ds:
+            ds = eligible if not has['AnalysisSetDataGroup'] else eligible[:1]
+    if has['AnalysisSetDataGroup']:
+        mas = [e for e in eligible if e not in ds]
+        if not mas and ds and len(ds) > 1:
+            mas = [ds.pop()]
+    for e in ds:
+        e['extra']['b:DS'] = 'true'
+    for e in mas:
+        e['extra']['b:MAS'] = 'true'
+    if has['DemandSetDataGroup'] and not ds:
+        problems.append('demand set group of %s has no items' % full)
+    if has['AnalysisSetDataGroup'] and not mas:
+        problems.append('analysis set group of %s has no items' % full)
+    if has['ResultSetDataGroup']:
+        for e in entry['elements']:
+            if e['kind'] in ('node', 'list') and 'Result' in e['name']:
+                e['extra']['b:RS'] = 'true'
+    for e in entry['elements']:
+        if e['kind'] == 'leaf' and e['name'] in DEFAULTS:
+            e['extra']['b:default'] = DEFAULTS[e['name']]
+        if e['kind'] == 'leaf' and e['name'] in custom_marks.get(full, ()):
+            e['extra']['b:hascustomdefault'] = 'true'
+    for i, (n, t, x) in enumerate(entry['attributes']):
+        if n in custom_marks.get(full, ()):
+            x['b:hascustomdefault'] = 'true'
+
+# ---------------------------------------------------------------- write
+out = []
+w = out.append
+w('<?xml version="1.0" encoding="utf-8"?>')
+w('<xs:schema xmlns:xs="http://www.w3.org/2001/XMLSchema" xmlns:b="%s" xmlns:dt="%s" targetNamespace="%s" elementFormDefault="unqualified" attributeFormDefault="unqualified">' % (NS, NS, NS))
+w('  <xs:element name="TRANSYTDATA" type="b:%s"/>' % type_names[ROOT_CLASS])
+
+
+def attrs_text(extra):
+    return ''.join(' %s=%s' % (k, quoteattr(v)) for k, v in extra.items())
+
+
+for full, entry in complex_types.items():
+    w('  <xs:complexType name="%s">' % type_names[full])
+    if entry['elements']:
+        w('    <xs:sequence>')
+        for e in entry['elements']:
+            w('      <xs:element name="%s" type="%s"%s/>' % (e['name'], e['type'], attrs_text(e['extra'])))
+        w('    </xs:sequence>')
+    for n, t, x in entry['attributes']:
+        w('    <xs:attribute name="%s" type="%s"%s/>' % (n, t, attrs_text(x)))
+    w('  </xs:complexType>')
+
+for name, base in [('distance', 'xs:decimal'), ('speed', 'xs:decimal'), ('flow_pcu', 'xs:decimal'), ('flow_veh', 'xs:decimal'), ('csv', 'xs:string')]:
+    w('  <xs:simpleType name="%s"><xs:restriction base="%s"/></xs:simpleType>' % (name, base))
+for name, vals in enumerations.items():
+    w('  <xs:simpleType name="%s">' % name)
+    w('    <xs:restriction base="xs:string">')
+    for v in vals:
+        w('      <xs:enumeration value=%s/>' % quoteattr(v))
+    w('    </xs:restriction>')
+    w('  </xs:simpleType>')
+w('  <xs:complexType name="vector3d"><xs:sequence><xs:element name="point" type="b:point3d"/></xs:sequence></xs:complexType>')
+w('  <xs:complexType name="point3d"><xs:sequence><xs:element name="x" type="xs:integer" minOccurs="0"/><xs:element name="y" type="xs:integer" minOccurs="0"/><xs:element name="z" type="xs:integer" minOccurs="0"/></xs:sequence></xs:complexType>')
+w('  <xs:complexType name="netcon_colour"><xs:sequence><xs:element name="colour" type="b:colour_rgba"/></xs:sequence></xs:complexType>')
+w('  <xs:complexType name="colour_rgba"><xs:sequence><xs:element name="r" type="xs:integer"/><xs:element name="g" type="xs:integer"/><xs:element name="b" type="xs:integer"/><xs:element name="a" type="xs:integer"/></xs:sequence></xs:complexType>')
+w('</xs:schema>')
+
+if __name__ == '__main__':
+    target = sys.argv[1] if len(sys.argv) > 1 else os.path.join(ROOT, 'ResourceAccess8', 'TRANSYT_Schema.xsd')
+    open(target, 'w').write('\n'.join(out) + '\n')
+    print(len(complex_types), 'complex types;', len(enumerations), 'enumerations')
+    for p in sorted(set(problems)):
+        print('PROBLEM', p)
