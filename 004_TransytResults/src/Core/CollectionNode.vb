@@ -60,7 +60,7 @@ Namespace Core
             RaiseEvent DataChangedEvent(item.Parent, New ItemAddedChange(Of T)(item))
         End Sub
 
-        Private Sub Clear() Implements ICollection(Of T).Clear
+        Public Sub Clear() Implements ICollection(Of T).Clear
             ' Works on a copy because Remove edits _items. Every item is also disposed.
             For Each item As T In New List(Of T)(_items)
                 Remove(item)

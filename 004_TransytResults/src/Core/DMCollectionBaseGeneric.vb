@@ -135,7 +135,7 @@ Namespace Core
         ''' The loop runs over a copy because Remove changes _items while the loop is running.
         ''' Iterating _items itself would throw.
         ''' </summary>
-        Private Sub Clear() Implements ICollection(Of T).Clear
+        Public Sub Clear() Implements ICollection(Of T).Clear
             'Remove and dispose all the elements attached to this collection
             For Each element As T In New List(Of T)(_items)
                 Remove(element)

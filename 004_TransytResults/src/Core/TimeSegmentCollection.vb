@@ -75,7 +75,7 @@ Namespace Core
         ''' Works on a copy because RemoveAndDispose takes items out of _list while the loop runs.
         ''' Every item is disposed, not only detached.
         ''' </summary>
-        Private Sub ClearItems() Implements ICollection(Of T).Clear
+        Public Sub Clear() Implements ICollection(Of T).Clear
             For Each item In New List(Of T)(_list)
                 RemoveAndDispose(item)
             Next
@@ -206,7 +206,7 @@ Namespace Core
         End Function
 
         Private Sub ClearList() Implements System.Collections.IList.Clear
-            ClearItems()
+            Clear()
         End Sub
 
         Private Function ContainsObject(ByVal value As Object) As Boolean Implements System.Collections.IList.Contains
@@ -260,7 +260,7 @@ Namespace Core
         ''' New items get this collection's parent as their parent.
         ''' </summary>
         Public Sub WriteXml(ByVal xmlNode As System.Xml.XmlNode) Implements IModelObject.WriteXml
-            ClearItems()
+            Clear()
             Dim cellType = Me.GetType.GetGenericArguments.First
             For Each child As System.Xml.XmlNode In xmlNode.SelectNodes(Me.Schema.Name)
                 Dim cell = CType(Activator.CreateInstance(cellType, New Object() {Parent, False}), T)
@@ -325,7 +325,7 @@ Namespace Core
                     For Each itm In _list
                         itm.Dispose()
                     Next
-                    ClearItems()
+                    Clear()
                 End If
             End If
             _disposed = True

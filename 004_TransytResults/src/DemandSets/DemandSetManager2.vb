@@ -81,7 +81,7 @@ Namespace DemandSets
         Protected Overrides Sub ApplyDemandSetChange(demandSet As IFrameworkDemandSet)
             MyBase.ApplyDemandSetChange(demandSet)
             If demandSet.Composite.Value Then
-                DataFile.TimeSegmentManager.RefreshTimeSegments(True)
+                DataFile.TimeSegmentManager.OnStateChanged(True)
                 RuleRegistry.DataFileUpdater.PreUpdate(DataFile, True)
                 UpdateCompositeDemandSet(demandSet)
             End If

@@ -35,7 +35,7 @@ Partial Public Module ReportPartialHelpers
 	Public Function GetLinkItemsByIndex(network As Network, index As Integer) As ICollection(Of TransytResults.LinkFlow)
 		' One entry per link, in link order, each taken from that link's PartialLinkFlow at the
 		' given index.
-		Return (From link In network.Links.Links Select link.PartialLinkFlow(index)).ToArray
+		Return (From link In network.Links.Links Select link.AddChild(index)).ToArray
 	End Function
 
 	Public Function GetLinkFlowsAdvanced(network As Network) As ICollection(Of LinkFlowsAdvanced)

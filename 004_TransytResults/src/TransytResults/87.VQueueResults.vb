@@ -84,8 +84,8 @@ Public Class QueueResults
         ' Pass False when values will be loaded straight after. The XML loader and the clone path
         ' both rely on this so defaults are not applied and then overwritten.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ResultsFilename)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FilePresent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultsFilename)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FilePresent)
         End If
     End Sub
     ''' <summary>
@@ -184,7 +184,7 @@ Public Class QueueResults
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
             streamWriter.WriteLine("<VQueueResults>")
             Dim tmpString As String
-            tmpString = _ResultsFilename.WriteXml()
+            tmpString = _ResultsFilename.GetXmlText()
             ' An empty value is written as a self-closing element, so the element is present in
             ' the output even when it has no value.
             If tmpString = "" Then
@@ -307,11 +307,11 @@ Public Class QueueResultItem
         _Result = New MetaCSV(Me, "Result")
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Present)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Present)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
         End If
     End Sub
     ''' <summary>
@@ -411,7 +411,7 @@ Public Class QueueResultItem
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
             Dim tmpString As String
-            tmpString = _Name.WriteXml()
+            tmpString = _Name.GetXmlText()
             If tmpString = "" Then
                 streamWriter.Write("<Name/>")
             Else

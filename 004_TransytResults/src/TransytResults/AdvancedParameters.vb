@@ -282,19 +282,19 @@ Namespace TransytResults
       ' their values must come from XML or from AddChild.
       If SetDefaults Then
 
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Resolution)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DOSThreshold)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseScalingFactor)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseLinkStopWeightings)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseLinkDelayWeightings)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludePedestrianModelling)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludePedestrianLinks)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomDelayMode)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfVehicleInService)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfRandomParameter)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PCULength)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatePathSegmentResults)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GeneratePDMProfileData)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Resolution)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DOSThreshold)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseScalingFactor)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseLinkStopWeightings)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseLinkDelayWeightings)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludePedestrianModelling)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludePedestrianLinks)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomDelayMode)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfVehicleInService)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfRandomParameter)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCULength)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatePathSegmentResults)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GeneratePDMProfileData)
       End If
     End Sub
 
@@ -626,21 +626,21 @@ Namespace TransytResults
           writer.Write("<ExcludePedestrianLinks>" & Output & "</ExcludePedestrianLinks>")
         End If
 
-        Output = _RandomDelayMode.SaveToXml()
+        Output = CType(_RandomDelayMode, DataTypes.StringNodeBase).SaveToXml()
         If Output = "" Then
           writer.Write("<RandomDelayMode/>")
         Else
           writer.Write("<RandomDelayMode>" & Output & "</RandomDelayMode>")
         End If
 
-        Output = _TypeOfVehicleInService.SaveToXml()
+        Output = CType(_TypeOfVehicleInService, DataTypes.StringNodeBase).SaveToXml()
         If Output = "" Then
           writer.Write("<TypeOfVehicleInService/>")
         Else
           writer.Write("<TypeOfVehicleInService>" & Output & "</TypeOfVehicleInService>")
         End If
 
-        Output = _TypeOfRandomParameter.SaveToXml()
+        Output = CType(_TypeOfRandomParameter, DataTypes.StringNodeBase).SaveToXml()
         If Output = "" Then
           writer.Write("<TypeOfRandomParameter/>")
         Else

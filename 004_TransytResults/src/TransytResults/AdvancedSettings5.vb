@@ -66,31 +66,31 @@ Public Class AdvancedSettings5
         ' Defaults are applied only after every node exists, and only when SetDefaults is True.
         ' Otherwise the nodes keep the state their constructors give them.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalCoefficient)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalTravelTimeCoefficient)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersalType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersalType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseBusNetworkDefaultAcceleration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusAcceleration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseTramNetworkDefaultAcceleration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramAcceleration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfVehicleInService)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleInService)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfRandomParameter)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomParameter)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoCycleTime)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeControllerStream)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalCoefficient)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalTravelTimeCoefficient)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersalType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersalType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseBusNetworkDefaultAcceleration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusAcceleration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseTramNetworkDefaultAcceleration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramAcceleration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfVehicleInService)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleInService)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfRandomParameter)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomParameter)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoCycleTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeControllerStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTime)
         End If
     End Sub
 
@@ -812,7 +812,7 @@ Public Class AdvancedSettings5
         ' InitialQueue is copied with AddChild rather than CopyFrom, as are
         ' CycleTimeControllerStream and both data groups below. Keep each node's own copy call
         ' when adding or changing fields.
-        _InitialQueue.AddChild(Source._InitialQueue)
+        _InitialQueue.CopyFrom(Source._InitialQueue)
 
         _TypeOfVehicleInService.CopyFrom(Source._TypeOfVehicleInService)
 
@@ -824,7 +824,7 @@ Public Class AdvancedSettings5
 
         _AutoCycleTime.CopyFrom(Source._AutoCycleTime)
 
-        _CycleTimeControllerStream.AddChild(Source._CycleTimeControllerStream)
+        _CycleTimeControllerStream.CopyFrom(Source._CycleTimeControllerStream)
 
         _CycleTime.CopyFrom(Source._CycleTime)
 
@@ -994,7 +994,7 @@ Public Class AdvancedSettings5
         xmlNode18 = xmlNode_In.SelectSingleNode("InitialQueue")
 
         If Not (xmlNode18 Is Nothing) Then
-            _InitialQueue.ReadXml(xmlNode18)
+            _InitialQueue.LoadFromXml(xmlNode18)
         End If
 
         Dim xmlNode19 As System.Xml.XmlNode
@@ -1092,7 +1092,7 @@ Public Class AdvancedSettings5
             ' the tags unchanged, so it must already be valid XML content. For example "90" from
             ' CycleTime gives <CycleTime>90</CycleTime>, and "" gives <CycleTime/>. On reading, an
             ' empty element is still found and handed to the node's loader.
-            Dim SaveString As String = Me._NormalDispersalType.SaveToXml()
+            Dim SaveString As String = CType(Me._NormalDispersalType, DataTypes.StringNodeBase).SaveToXml()
             If (SaveString = "") Then
                 streamWriter_In.Write("<NormalDispersalType/>")
             Else
@@ -1113,7 +1113,7 @@ Public Class AdvancedSettings5
                 streamWriter_In.Write("<NormalTravelTimeCoefficient>" & SaveString & "</NormalTravelTimeCoefficient>")
             End If
 
-            SaveString = Me._BusDispersalType.SaveToXml()
+            SaveString = CType(Me._BusDispersalType, DataTypes.StringNodeBase).SaveToXml()
             If (SaveString = "") Then
                 streamWriter_In.Write("<BusDispersalType/>")
             Else
@@ -1148,7 +1148,7 @@ Public Class AdvancedSettings5
                 streamWriter_In.Write("<BusTravelTimeCoefficient2>" & SaveString & "</BusTravelTimeCoefficient2>")
             End If
 
-            SaveString = Me._TramDispersalType.SaveToXml()
+            SaveString = CType(Me._TramDispersalType, DataTypes.StringNodeBase).SaveToXml()
             If (SaveString = "") Then
                 streamWriter_In.Write("<TramDispersalType/>")
             Else
@@ -1214,7 +1214,7 @@ Public Class AdvancedSettings5
                 streamWriter_In.Write("<TramAcceleration>" & SaveString & "</TramAcceleration>")
             End If
 
-            SaveString = Me._InitialQueue.GetXmlText()
+            SaveString = Me._InitialQueue.ToXmlValue()
             If (SaveString = "") Then
                 streamWriter_In.Write("<InitialQueue/>")
             Else

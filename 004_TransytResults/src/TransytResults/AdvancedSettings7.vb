@@ -420,31 +420,31 @@ Namespace TransytResults
             ' AnalysisSetDataGroup and DemandSetDataGroup are never passed to ApplyDefaults, even
             ' when SetDefaults is True.
             If SetDefaults = True Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalCoefficient)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalTravelTimeCoefficient)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersalType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient1)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient2)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient1)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient2)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersalType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient1)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient2)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient1)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient2)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseBusNetworkDefaultAcceleration)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusAcceleration)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseTramNetworkDefaultAcceleration)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramAcceleration)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfVehicleInService)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleInService)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfRandomParameter)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomParameter)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoCycleTime)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeControllerStream)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTime)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalCoefficient)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalTravelTimeCoefficient)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersalType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient1)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient2)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient1)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient2)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersalType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient1)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient2)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient1)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient2)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseBusNetworkDefaultAcceleration)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusAcceleration)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseTramNetworkDefaultAcceleration)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramAcceleration)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfVehicleInService)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleInService)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfRandomParameter)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomParameter)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoCycleTime)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeControllerStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTime)
             End If
 
         End Sub
@@ -638,19 +638,19 @@ Namespace TransytResults
             Dim itemToCopyFrom As AdvancedSettings7 = CType(itemToCopyFromIn, AdvancedSettings7)
 
             ' Assign data
-            _NormalDispersalType.AddChild(itemToCopyFrom.[_NormalDispersalType])
+            _NormalDispersalType.CopyFrom(itemToCopyFrom.[_NormalDispersalType])
             ' The copy call follows the member's type. IntNode, DoubleField and BoolDataItem use
             ' CopyFrom, and the other types use AddChild. A new member should use the call its
             ' type provides. itemToCopyFromIn must be an AdvancedSettings7, or the cast above
             ' throws an InvalidCastException.
             _NormalDispersalCoefficient.CopyFrom(itemToCopyFrom.[_NormalDispersalCoefficient])
             _NormalTravelTimeCoefficient.CopyFrom(itemToCopyFrom.[_NormalTravelTimeCoefficient])
-            _BusDispersalType.AddChild(itemToCopyFrom.[_BusDispersalType])
+            _BusDispersalType.CopyFrom(itemToCopyFrom.[_BusDispersalType])
             _BusDispersionCoefficient1.CopyFrom(itemToCopyFrom.[_BusDispersionCoefficient1])
             _BusDispersionCoefficient2.CopyFrom(itemToCopyFrom.[_BusDispersionCoefficient2])
             _BusTravelTimeCoefficient1.CopyFrom(itemToCopyFrom.[_BusTravelTimeCoefficient1])
             _BusTravelTimeCoefficient2.CopyFrom(itemToCopyFrom.[_BusTravelTimeCoefficient2])
-            _TramDispersalType.AddChild(itemToCopyFrom.[_TramDispersalType])
+            _TramDispersalType.CopyFrom(itemToCopyFrom.[_TramDispersalType])
             _TramDispersionCoefficient1.CopyFrom(itemToCopyFrom.[_TramDispersionCoefficient1])
             _TramDispersionCoefficient2.CopyFrom(itemToCopyFrom.[_TramDispersionCoefficient2])
             _TramTravelTimeCoefficient1.CopyFrom(itemToCopyFrom.[_TramTravelTimeCoefficient1])
@@ -659,13 +659,13 @@ Namespace TransytResults
             _BusAcceleration.CopyFrom(itemToCopyFrom.[_BusAcceleration])
             _UseTramNetworkDefaultAcceleration.CopyFrom(itemToCopyFrom.[_UseTramNetworkDefaultAcceleration])
             _TramAcceleration.CopyFrom(itemToCopyFrom.[_TramAcceleration])
-            _InitialQueue.AddChild(itemToCopyFrom.[_InitialQueue])
-            _TypeOfVehicleInService.AddChild(itemToCopyFrom.[_TypeOfVehicleInService])
-            _VehicleInService.AddChild(itemToCopyFrom.[_VehicleInService])
-            _TypeOfRandomParameter.AddChild(itemToCopyFrom.[_TypeOfRandomParameter])
+            _InitialQueue.CopyFrom(itemToCopyFrom.[_InitialQueue])
+            _TypeOfVehicleInService.CopyFrom(itemToCopyFrom.[_TypeOfVehicleInService])
+            _VehicleInService.CopyFrom(itemToCopyFrom.[_VehicleInService])
+            _TypeOfRandomParameter.CopyFrom(itemToCopyFrom.[_TypeOfRandomParameter])
             _RandomParameter.CopyFrom(itemToCopyFrom.[_RandomParameter])
             _AutoCycleTime.CopyFrom(itemToCopyFrom.[_AutoCycleTime])
-            _CycleTimeControllerStream.AddChild(itemToCopyFrom.[_CycleTimeControllerStream])
+            _CycleTimeControllerStream.CopyFrom(itemToCopyFrom.[_CycleTimeControllerStream])
             _CycleTime.CopyFrom(itemToCopyFrom.[_CycleTime])
             _AnalysisSetDataGroup.AddChild(itemToCopyFrom.[_AnalysisSetDataGroup])
             _DemandSetDataGroup.AddChild(itemToCopyFrom.[_DemandSetDataGroup])
@@ -695,7 +695,7 @@ Namespace TransytResults
                 ' Child types differ in their read method. DispersionTypeNode, BoolDataItem,
                 ' ScalarNode and the setting, string and group types use ReadXml. IntNode and
                 ' DoubleField use LoadFromXml.
-                [_NormalDispersalType].ReadXml(AdvancedNode)
+                [_NormalDispersalType].LoadFromXml(AdvancedNode)
             End If
 
             ' NormalDispersalCoefficient
@@ -713,7 +713,7 @@ Namespace TransytResults
             ' BusDispersalType
             AdvancedNode = xmlNodeIn.SelectSingleNode("BusDispersalType")
             If AdvancedNode Is Nothing = False Then
-                [_BusDispersalType].ReadXml(AdvancedNode)
+                [_BusDispersalType].LoadFromXml(AdvancedNode)
             End If
 
             ' BusDispersionCoefficient1
@@ -743,7 +743,7 @@ Namespace TransytResults
             ' TramDispersalType
             AdvancedNode = xmlNodeIn.SelectSingleNode("TramDispersalType")
             If AdvancedNode Is Nothing = False Then
-                [_TramDispersalType].ReadXml(AdvancedNode)
+                [_TramDispersalType].LoadFromXml(AdvancedNode)
             End If
 
             ' TramDispersionCoefficient1
@@ -797,25 +797,25 @@ Namespace TransytResults
             ' InitialQueue
             AdvancedNode = xmlNodeIn.SelectSingleNode("InitialQueue")
             If AdvancedNode Is Nothing = False Then
-                [_InitialQueue].ReadXml(AdvancedNode)
+                [_InitialQueue].LoadFromXml(AdvancedNode)
             End If
 
             ' TypeOfVehicleInService
             AdvancedNode = xmlNodeIn.SelectSingleNode("TypeOfVehicleInService")
             If AdvancedNode Is Nothing = False Then
-                [_TypeOfVehicleInService].ReadXml(AdvancedNode)
+                [_TypeOfVehicleInService].LoadFromXml(AdvancedNode)
             End If
 
             ' VehicleInService
             AdvancedNode = xmlNodeIn.SelectSingleNode("VehicleInService")
             If AdvancedNode Is Nothing = False Then
-                [_VehicleInService].ReadXml(AdvancedNode)
+                [_VehicleInService].LoadFromXml(AdvancedNode)
             End If
 
             ' TypeOfRandomParameter
             AdvancedNode = xmlNodeIn.SelectSingleNode("TypeOfRandomParameter")
             If AdvancedNode Is Nothing = False Then
-                [_TypeOfRandomParameter].ReadXml(AdvancedNode)
+                [_TypeOfRandomParameter].LoadFromXml(AdvancedNode)
             End If
 
             ' RandomParameter
@@ -1020,7 +1020,7 @@ Namespace TransytResults
                 End If
 
                 ' InitialQueue
-                dataToSave = [_InitialQueue].GetXmlText()
+                dataToSave = [_InitialQueue].ToXmlValue()
                 If dataToSave = "" Then
                     streamWriter.Write("<InitialQueue/>")
                 Else
@@ -1028,7 +1028,7 @@ Namespace TransytResults
                 End If
 
                 ' TypeOfVehicleInService
-                dataToSave = [_TypeOfVehicleInService].GetXmlText()
+                dataToSave = [_TypeOfVehicleInService].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<TypeOfVehicleInService/>")
                 Else
@@ -1036,7 +1036,7 @@ Namespace TransytResults
                 End If
 
                 ' VehicleInService
-                dataToSave = [_VehicleInService].GetXmlText()
+                dataToSave = [_VehicleInService].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<VehicleInService/>")
                 Else
@@ -1044,7 +1044,7 @@ Namespace TransytResults
                 End If
 
                 ' TypeOfRandomParameter
-                dataToSave = [_TypeOfRandomParameter].GetXmlText()
+                dataToSave = [_TypeOfRandomParameter].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<TypeOfRandomParameter/>")
                 Else

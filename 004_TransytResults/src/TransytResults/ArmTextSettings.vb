@@ -213,25 +213,25 @@ Namespace TransytResults
 
             ' Set default values to child classes
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextAShow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextA3D)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextAUnits)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextAXPath)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextBShow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextB3D)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextBUnits)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextBXPath)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextCShow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextC3D)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextCUnits)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextCXPath)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextEShow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextE3D)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextEUnits)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextEXPath)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextConnectorShow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextConnectorUnits)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextConnectorXPath)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextAShow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextA3D)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextAUnits)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextAXPath)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextBShow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextB3D)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextBUnits)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextBXPath)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextCShow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextC3D)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextCUnits)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextCXPath)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextEShow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextE3D)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextEUnits)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextEXPath)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextConnectorShow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextConnectorUnits)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextConnectorXPath)
             End If
         End Sub
 
@@ -498,7 +498,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_AUnits>" & text & "</Arm_Text_AUnits>")
             End If
-            text = _ArmTextAXPath.WriteXml
+            text = _ArmTextAXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_AXPath/>")
             Else
@@ -523,7 +523,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_BUnits>" & text & "</Arm_Text_BUnits>")
             End If
-            text = _ArmTextBXPath.WriteXml
+            text = _ArmTextBXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_BXPath/>")
             Else
@@ -548,7 +548,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_CUnits>" & text & "</Arm_Text_CUnits>")
             End If
-            text = _ArmTextCXPath.WriteXml
+            text = _ArmTextCXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_CXPath/>")
             Else
@@ -573,7 +573,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_EUnits>" & text & "</Arm_Text_EUnits>")
             End If
-            text = _ArmTextEXPath.WriteXml
+            text = _ArmTextEXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_EXPath/>")
             Else
@@ -593,7 +593,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_ConnectorUnits>" & text & "</Arm_Text_ConnectorUnits>")
             End If
-            text = _ArmTextConnectorXPath.WriteXml
+            text = _ArmTextConnectorXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_ConnectorXPath/>")
             Else

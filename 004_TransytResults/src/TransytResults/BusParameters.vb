@@ -111,14 +111,14 @@ Public Class BusParameters
         Me._TravelTimeCoefficient2 = New DataTypes.IntNode(Me, "TravelTimeCoefficient2")
 
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DispersalType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DispersionCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DispersionCoefficient2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Acceleration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TravelTimeCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TravelTimeCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DispersalType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DispersionCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DispersionCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Acceleration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TravelTimeCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TravelTimeCoefficient2)
         End If
     End Sub
     ''' <summary>
@@ -228,7 +228,7 @@ Public Class BusParameters
         Dim TempXMLNode As Xml.XmlNode
 
         TempXMLNode = xmlNode_0.SelectSingleNode("Name")
-        If Not TempXMLNode Is Nothing Then Me._Name.LoadFromXml(TempXMLNode)
+        If Not TempXMLNode Is Nothing Then Me._Name.ReadXml(TempXMLNode)
 
         TempXMLNode = xmlNode_0.SelectSingleNode("PCUFactor")
         If Not TempXMLNode Is Nothing Then Me._PCUFactor.LoadFromXml(TempXMLNode)
@@ -260,7 +260,7 @@ Public Class BusParameters
         streamWriter_0.WriteLine("<BusParameters>")
 
         Dim TempString As String
-        TempString = Me._Name.SaveToXml()
+        TempString = Me._Name.GetXmlText()
         ' An empty value is written as a self-closing element, for example "<Name/>", rather than
         ' as an open and close pair.
         If TempString = "" Then
@@ -277,7 +277,7 @@ Public Class BusParameters
             streamWriter_0.Write("<PCUFactor>" + TempString + "</PCUFactor>")
         End If
 
-        TempString = Me._DispersalType.SaveToXml()
+        TempString = CType(Me._DispersalType, DataTypes.StringNodeBase).SaveToXml()
         If TempString = "" Then
             streamWriter_0.Write("<DispersalType/>")
         Else

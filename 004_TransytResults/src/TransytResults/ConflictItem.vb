@@ -173,18 +173,18 @@ Public Class ConflictItem
 	    Me._AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 	    '## Set defaults
 	    If SetDefaults Then
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingType)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingLink)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingTrafficStream)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingFromTrafficStream)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingToTrafficStream)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PercentageOpposing)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SlopeCoefficient)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UpstreamSignalsVisible)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConflictShift)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConflictDuration)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingType)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingLink)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingTrafficStream)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingFromTrafficStream)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingToTrafficStream)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PercentageOpposing)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SlopeCoefficient)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UpstreamSignalsVisible)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConflictShift)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConflictDuration)
 	    End If
 	End Sub
 	''' <summary>
@@ -296,12 +296,12 @@ Public Class ConflictItem
 	    Dim changeItem As ConflictItem = CType(itemToCloneAsNode, ConflictItem)
 	    '## Set data
 	    Me._AttIndex.CopyFrom(changeItem._AttIndex)
-	    Me._Description.AddChild(changeItem._Description)
-	    Me._ControllingType.AddChild(changeItem._ControllingType)
-	    Me._ControllingLink.AddChild(changeItem._ControllingLink)
-	    Me._ControllingTrafficStream.AddChild(changeItem._ControllingTrafficStream)
-	    Me._ControllingFromTrafficStream.AddChild(changeItem._ControllingFromTrafficStream)
-	    Me._ControllingToTrafficStream.AddChild(changeItem._ControllingToTrafficStream)
+	    Me._Description.CopyFrom(changeItem._Description)
+	    Me._ControllingType.CopyFrom(changeItem._ControllingType)
+	    Me._ControllingLink.CopyFrom(changeItem._ControllingLink)
+	    Me._ControllingTrafficStream.CopyFrom(changeItem._ControllingTrafficStream)
+	    Me._ControllingFromTrafficStream.CopyFrom(changeItem._ControllingFromTrafficStream)
+	    Me._ControllingToTrafficStream.CopyFrom(changeItem._ControllingToTrafficStream)
 	    Me._PercentageOpposing.CopyFrom(changeItem._PercentageOpposing)
 	    Me._SlopeCoefficient.CopyFrom(changeItem._SlopeCoefficient)
 	    Me._UpstreamSignalsVisible.CopyFrom(changeItem._UpstreamSignalsVisible)
@@ -328,7 +328,7 @@ Public Class ConflictItem
 	    End If
 	    xmlSubnode = xmlNodeIn.SelectSingleNode("ControllingType")
 	    If Not xmlSubnode Is Nothing Then
-	        Me._ControllingType.ReadXml(xmlSubnode)
+	        Me._ControllingType.LoadFromXml(xmlSubnode)
 	    End If
 	    xmlSubnode = xmlNodeIn.SelectSingleNode("ControllingLink")
 	    If Not xmlSubnode Is Nothing Then
@@ -390,7 +390,7 @@ Public Class ConflictItem
 	        Else
 	            FileHandle.Write("<Description>" & fieldValue & "</Description>")
 	        End If
-	        fieldValue = Me._ControllingType.GetXmlText()
+	        fieldValue = CType(Me._ControllingType, DataTypes.StringNodeBase).SaveToXml()
 	        If fieldValue = "" Then
 	            FileHandle.Write("<ControllingType/>")
 	        Else

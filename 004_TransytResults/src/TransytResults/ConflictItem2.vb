@@ -152,14 +152,14 @@ Public Class ConflictItem2
 
 		' Set the defaults.
 		If SetDefaults Then
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingType)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingLink)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingTrafficStream)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianTrafficDirection)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleSaturationFlow)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleClearanceTime)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleSaturationFlow)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleClearanceTime)
 		End If
 
 	End Sub
@@ -310,16 +310,16 @@ Public Class ConflictItem2
 		If nodeX IsNot Nothing Then _AttIndex.LoadFromXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("Description")
-		If nodeX IsNot Nothing Then _Description.LoadFromXml(nodeX)
+		If nodeX IsNot Nothing Then _Description.ReadXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("ControllingType")
 		If nodeX IsNot Nothing Then _ControllingType.LoadFromXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("ControllingLink")
-		If nodeX IsNot Nothing Then _ControllingLink.LoadFromXml(nodeX)
+		If nodeX IsNot Nothing Then _ControllingLink.ReadXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("ControllingTrafficStream")
-		If nodeX IsNot Nothing Then _ControllingTrafficStream.LoadFromXml(nodeX)
+		If nodeX IsNot Nothing Then _ControllingTrafficStream.ReadXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("PedestrianTrafficDirection")
 		If nodeX IsNot Nothing Then _PedestrianTrafficDirection.LoadFromXml(nodeX)
@@ -357,35 +357,35 @@ Public Class ConflictItem2
 
 			' An empty value is written as a self-closing element, so "<Description/>" and
 			' "<Description></Description>" both stand for an empty value.
-			strValue = _Description.SaveToXml()
+			strValue = _Description.GetXmlText()
 			If strValue = "" Then
 				streamWriter.Write("<Description/>")
 			Else
 				streamWriter.Write("<Description>" & strValue & "</Description>")
 			End If
 
-			strValue = _ControllingType.SaveToXml()
+			strValue = CType(_ControllingType, DataTypes.StringNodeBase).SaveToXml()
 			If strValue = "" Then
 				streamWriter.Write("<ControllingType/>")
 			Else
 				streamWriter.Write("<ControllingType>" & strValue & "</ControllingType>")
 			End If
 
-			strValue = _ControllingLink.SaveToXml()
+			strValue = _ControllingLink.GetXmlText()
 			If strValue = "" Then
 				streamWriter.Write("<ControllingLink/>")
 			Else
 				streamWriter.Write("<ControllingLink>" & strValue & "</ControllingLink>")
 			End If
 
-			strValue = _ControllingTrafficStream.SaveToXml()
+			strValue = _ControllingTrafficStream.GetXmlText()
 			If strValue = "" Then
 				streamWriter.Write("<ControllingTrafficStream/>")
 			Else
 				streamWriter.Write("<ControllingTrafficStream>" & strValue & "</ControllingTrafficStream>")
 			End If
 
-			strValue = _PedestrianTrafficDirection.SaveToXml()
+			strValue = CType(_PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
 			If strValue = "" Then
 				streamWriter.Write("<PedestrianTrafficDirection/>")
 			Else

@@ -34,11 +34,11 @@ Namespace TransytResults
 			' DelayResults passes False when loading from XML, so any field missing from the node
 			' stays without defaults.
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Present)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Present)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
 			End If
 		End Sub
 		''' <summary>
@@ -243,7 +243,7 @@ Namespace TransytResults
 				streamWriter.Write(_AttIndex.ToXmlValue())
 				streamWriter.Write("""")
 				streamWriter.WriteLine(">")
-				Dim strName As String = _Name.WriteXml()
+				Dim strName As String = _Name.GetXmlText()
 				' An empty value is written as a self-closing element rather than being omitted,
 				' so every element is always present in the output.
 				If strName = "" Then

@@ -29,8 +29,8 @@ Namespace TransytResults
 			_ResultItems = New Core.DataCollection(Of DelayResultItem)(Me, "ResultItem")
 			' Defaults apply only to the two scalar fields. The item list receives no defaults.
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ResultsFilename)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FilePresent)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultsFilename)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FilePresent)
 			End If
 		End Sub
 		''' <summary>
@@ -180,7 +180,7 @@ Namespace TransytResults
 			' skipped. Each item also checks its own permission.
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, m_Schema) Then
 				streamWriter.WriteLine("<VDelayResults>")
-				Dim strResultsFilename As String = _ResultsFilename.WriteXml()
+				Dim strResultsFilename As String = _ResultsFilename.GetXmlText()
 				If strResultsFilename = "" Then
 					streamWriter.Write("<ResultsFilename/>")
 				Else

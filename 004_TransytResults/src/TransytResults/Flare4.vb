@@ -194,13 +194,13 @@ Namespace TransytResults
 
                 ' AnalysisSetDataGroup is not passed to ApplyDefaults and keeps whatever its
                 ' constructor gives it.
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseQueProb)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaximumVehicles)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOfTraffic)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_EffectiveStorage)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseQueProb)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaximumVehicles)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOfTraffic)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_EffectiveStorage)
 
             End If
         End Sub
@@ -323,7 +323,7 @@ Namespace TransytResults
             _AttIndex.CopyFrom(c._AttIndex)
             ' Description and AnalysisSetDataGroup copy through AddChild; the other fields use
             ' CopyFrom.
-            _Description.AddChild(c._Description)
+            _Description.CopyFrom(c._Description)
             _SaturationFlow.CopyFrom(c._SaturationFlow)
             _UseQueProb.CopyFrom(c._UseQueProb)
             _MaximumVehicles.CopyFrom(c._MaximumVehicles)

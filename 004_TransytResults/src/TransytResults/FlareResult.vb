@@ -112,12 +112,12 @@ Public Class FlareResult
         ' Pass False when values will be loaded straight after, so defaults are not set only to be
         ' replaced.
         If SetDefaults Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FlarePresent)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FlareComponents)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlarePresent)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlareComponents)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
         End If
     End Sub
 
@@ -242,7 +242,7 @@ Public Class FlareResult
 
         Dim SubNodeFlareComponents As Xml.XmlNode = node.SelectSingleNode("FlareComponents")
         If SubNodeFlareComponents IsNot Nothing Then
-            Call _FlareComponents.LoadFromXml(SubNodeFlareComponents)
+            Call _FlareComponents.ReadXml(SubNodeFlareComponents)
         End If
 
         Dim SubNodeDegreeOfSaturation As Xml.XmlNode = node.SelectSingleNode("DegreeOfSaturation")
@@ -288,7 +288,7 @@ Public Class FlareResult
                 streamWriter.Write("<FlarePresent>" + xmlString + "</FlarePresent>")
             End If
 
-            xmlString = _FlareComponents.ToXmlValue()
+            xmlString = _FlareComponents.GetXmlText()
             If xmlString = "" Then
                 streamWriter.Write("<FlareComponents/>")
             Else

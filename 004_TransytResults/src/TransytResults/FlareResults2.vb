@@ -126,22 +126,22 @@ Public Class FlareResults2
             'VARIABLES**********************************
 
             'Variable FlarePresent---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlarePresent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlarePresent)
 
             'Variable FlareComponents---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlareComponents)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlareComponents)
 
             'Variable DegreeOfSaturation---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
 
             'Variable MeanMaxQueue---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
 
             'Variable CalculatedCapacity---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
 
             'Variable PracticalReserveCapacity---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
 
         End If
     End Sub
@@ -231,7 +231,7 @@ Public Class FlareResults2
         'Variable FlareComponents---------------------------------- 
         Dim cFlareComponentsNode As XmlNode = xmlNode.SelectSingleNode("FlareComponents")
         If IsNothing(cFlareComponentsNode) = False Then
-            _FlareComponents.LoadFromXml(cFlareComponentsNode)
+            _FlareComponents.ReadXml(cFlareComponentsNode)
         End If
 
         'Variable DegreeOfSaturation---------------------------------- 
@@ -285,7 +285,7 @@ Public Class FlareResults2
             End If
 
             'Variable FlareComponents---------------------------------- 
-            Dim FlareComponentsValue As String = _FlareComponents.ToXmlValue()
+            Dim FlareComponentsValue As String = _FlareComponents.GetXmlText()
             ' An empty value still yields a self-closing element, so every field element is
             ' present in the saved text.
             If FlareComponentsValue = "" Then

@@ -101,7 +101,7 @@ Namespace TransytResults
 			' caller loading from XML does not get an extra default segment.
 			If SetDefaults Then
 				Me._Flowss.Add(New TimeSegmentFlow(Me, SetDefaults))
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ProfileType)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ProfileType)
 			End If
 		End Sub
 
@@ -166,7 +166,7 @@ Namespace TransytResults
 
 		Public Overloads Sub AddChild(ByVal mimicSource As IHierarchyNode) Implements IHierarchyNode.AddChild
 			Dim mimicItem As FlowProfile = DirectCast(mimicSource, FlowProfile)
-			Me._ProfileType.AddChild(mimicItem._ProfileType)
+			Me._ProfileType.CopyFrom(mimicItem._ProfileType)
 			' Clearing first makes the copy replace the existing segments instead of adding to
 			' them. Each segment is merged with Me as its parent, so it does not stay attached to
 			' the source profile.
@@ -187,7 +187,7 @@ Namespace TransytResults
 
 			Dim nodeProfileType As XmlNode = sourceNode.SelectSingleNode("ProfileType")
 			If nodeProfileType IsNot Nothing Then
-				Me._ProfileType.ReadXml(nodeProfileType)
+				Me._ProfileType.LoadFromXml(nodeProfileType)
 			End If
 
 			Me._Flowss.Clear()
@@ -219,7 +219,7 @@ Namespace TransytResults
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, mySchema) Then
 				writer.WriteLine("<Flows>")
 				Dim strValue As String
-				strValue = _ProfileType.GetXmlText()
+				strValue = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
 
 				' An empty value is written as a self-closing tag, so the element is always
 				' present in the output.
@@ -361,11 +361,11 @@ Namespace TransytResults
 
 			' The demand set gets no defaults here, whatever the value of SetDefaults.
 			If SetDefaults Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlow)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowPCU)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowVeh)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlow)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowPCU)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowVeh)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
 			End If
 
 		End Sub

@@ -306,30 +306,30 @@ Public Class FlowsAndResults2
 		_PedestrianJourneyDist = New DataTypes.DistanceNode(Me, "PedestrianJourneyDist")
 		_ResultSetDataGroup = New DataTypes.ResultSetField(Me, "ResultSetDataGroup")
 		If SetDefaults Then
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
 			_NormalFlowss.Add(New ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows(Me, SetDefaults))
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NewNormalStorage)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlow)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlowPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlowVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcelRef)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusFlow)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusFlowPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusFlowVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramFlow)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramFlowPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramFlowVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianFlow)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AvgJourneyTime)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalJourneyTime)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusJourneyTime)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramJourneyTime)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianJourneyTime)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AvgJourneyDist)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalJourneyDist)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusJourneyDist)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramJourneyDist)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianJourneyDist)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NewNormalStorage)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlow)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcelRef)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlow)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlow)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianFlow)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AvgJourneyTime)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalJourneyTime)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusJourneyTime)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramJourneyTime)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianJourneyTime)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AvgJourneyDist)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalJourneyDist)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusJourneyDist)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramJourneyDist)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianJourneyDist)
 
 		End If
 
@@ -538,7 +538,7 @@ Public Class FlowsAndResults2
 		End If
 		_XmlNode_ = node.SelectSingleNode("ExcelRef")
 		If _XmlNode_ IsNot Nothing Then
-			Me._ExcelRef.LoadFromXml(_XmlNode_)
+			Me._ExcelRef.ReadXml(_XmlNode_)
 		End If
 		_XmlNode_ = node.SelectSingleNode("BusFlow")
 		If _XmlNode_ IsNot Nothing Then
@@ -664,7 +664,7 @@ Public Class FlowsAndResults2
 				writer.Write("<NormalFlowVeh>" & _Value_ & "</NormalFlowVeh>")
 			End If
 
-			_Value_ = _ExcelRef.SaveToXml()
+			_Value_ = _ExcelRef.GetXmlText()
 			If _Value_ = "" Then
 				writer.Write("<ExcelRef/>")
 			Else

@@ -221,19 +221,19 @@ Namespace TransytResults
             ' ApplyDefaults.
             If SetDefaults Then
                 _Conflicts.Add(New ConflictItem(Me, SetDefaults))
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SameAsMajorLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOpposed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OpposedByConflict1Only)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWayUnopposed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxCongestedCapacity)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfStorageSpaces)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RadiusOfTurn)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestricted)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedBy)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByTrafficStream)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SameAsMajorLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OpposedByConflict1Only)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWayUnopposed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxCongestedCapacity)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfStorageSpaces)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RadiusOfTurn)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestricted)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedBy)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByTrafficStream)
             End If
         End Sub
 
@@ -424,11 +424,11 @@ Namespace TransytResults
             End If
             Dim visibilityRestrictedByLinkNode As System.Xml.XmlNode = node.SelectSingleNode("VisibilityRestrictedByLink")
             If visibilityRestrictedByLinkNode IsNot Nothing Then
-                _VisibilityRestrictedByLink.LoadFromXml(visibilityRestrictedByLinkNode)
+                _VisibilityRestrictedByLink.ReadXml(visibilityRestrictedByLinkNode)
             End If
             Dim visibilityRestrictedByTrafficStreamNode As System.Xml.XmlNode = node.SelectSingleNode("VisibilityRestrictedByTrafficStream")
             If visibilityRestrictedByTrafficStreamNode IsNot Nothing Then
-                _VisibilityRestrictedByTrafficStream.LoadFromXml(visibilityRestrictedByTrafficStreamNode)
+                _VisibilityRestrictedByTrafficStream.ReadXml(visibilityRestrictedByTrafficStreamNode)
             End If
             ' Unlike the scalar fields, the conflict list is cleared even when the node has no
             ' Conflict elements, so such a node leaves an empty list and drops the one the
@@ -520,19 +520,19 @@ Namespace TransytResults
                 Else
                     writer.Write("<VisibilityRestricted>" & text & "</VisibilityRestricted>")
                 End If
-                text = _VisibilityRestrictedBy.SaveToXml()
+                text = CType(_VisibilityRestrictedBy, DataTypes.StringNodeBase).SaveToXml()
                 If text = "" Then
                     writer.Write("<VisibilityRestrictedBy/>")
                 Else
                     writer.Write("<VisibilityRestrictedBy>" & text & "</VisibilityRestrictedBy>")
                 End If
-                text = _VisibilityRestrictedByLink.SaveToXml()
+                text = _VisibilityRestrictedByLink.GetXmlText()
                 If text = "" Then
                     writer.Write("<VisibilityRestrictedByLink/>")
                 Else
                     writer.Write("<VisibilityRestrictedByLink>" & text & "</VisibilityRestrictedByLink>")
                 End If
-                text = _VisibilityRestrictedByTrafficStream.SaveToXml()
+                text = _VisibilityRestrictedByTrafficStream.GetXmlText()
                 If text = "" Then
                     writer.Write("<VisibilityRestrictedByTrafficStream/>")
                 Else

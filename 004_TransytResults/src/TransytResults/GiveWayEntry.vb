@@ -247,19 +247,19 @@ Public Class GiveWayEntry
             ' A new entry with defaults starts with exactly one conflict, and that conflict also
             ' gets defaults.
             _Conflicts.Add(New ConflictEntry(Me, SetDefaults))
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SameAsMajorLink)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOpposed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OpposedByConflict1Only)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWayUnopposed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxCongestedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfStorageSpaces)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RadiusOfTurn)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestricted)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedBy)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByLink)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByTrafficStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SameAsMajorLink)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OpposedByConflict1Only)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWayUnopposed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxCongestedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfStorageSpaces)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RadiusOfTurn)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestricted)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedBy)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByLink)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByTrafficStream)
         End If
 
     End Sub
@@ -462,10 +462,10 @@ Public Class GiveWayEntry
         If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedBy.LoadFromXml(xmlNodeStep)
 
         xmlNodeStep = node.SelectSingleNode("VisibilityRestrictedByLink")
-        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByLink.LoadFromXml(xmlNodeStep)
+        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByLink.ReadXml(xmlNodeStep)
 
         xmlNodeStep = node.SelectSingleNode("VisibilityRestrictedByTrafficStream")
-        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByTrafficStream.LoadFromXml(xmlNodeStep)
+        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByTrafficStream.ReadXml(xmlNodeStep)
 
         _Conflicts.Clear()
         For Each xmlNodeItem As XmlNode In node.SelectNodes("Conflict")
@@ -565,21 +565,21 @@ Public Class GiveWayEntry
             writer.Write("<VisibilityRestricted>" & ValueString & "</VisibilityRestricted>")
         End If
 
-        ValueString = _VisibilityRestrictedBy.SaveToXml
+        ValueString = CType(_VisibilityRestrictedBy, DataTypes.StringNodeBase).SaveToXml
         If ValueString = "" Then
             writer.Write("<VisibilityRestrictedBy/>")
         Else
             writer.Write("<VisibilityRestrictedBy>" & ValueString & "</VisibilityRestrictedBy>")
         End If
 
-        ValueString = _VisibilityRestrictedByLink.SaveToXml
+        ValueString = _VisibilityRestrictedByLink.GetXmlText
         If ValueString = "" Then
             writer.Write("<VisibilityRestrictedByLink/>")
         Else
             writer.Write("<VisibilityRestrictedByLink>" & ValueString & "</VisibilityRestrictedByLink>")
         End If
 
-        ValueString = _VisibilityRestrictedByTrafficStream.SaveToXml
+        ValueString = _VisibilityRestrictedByTrafficStream.GetXmlText
         If ValueString = "" Then
             writer.Write("<VisibilityRestrictedByTrafficStream/>")
         Else

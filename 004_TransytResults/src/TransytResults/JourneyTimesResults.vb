@@ -118,19 +118,19 @@ Public Class JourneyTimesResults
             'VARIABLES**********************************
 
             'Variable DistanceTravelled---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DistanceTravelled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
 
             'Variable TimeSpent---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimeSpent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
 
             'Variable MeanJourneySpeed---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanJourneySpeed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
 
             'Variable JourneyTimePerPCU---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._JourneyTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
 
             'Variable RouteJourneyTime---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RouteJourneyTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
 
         End If
     End Sub

@@ -188,23 +188,23 @@ Public Class Lane2
     ' starts with.
     If SetDefaults Then
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ID)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ID)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Gradient)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Gradient)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Width)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Width)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ProportionThatTurn)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ProportionThatTurn)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TurningRadius)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TurningRadius)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NearsideLane)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NearsideLane)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SaturationFlow)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SaturationFlow)
 
     End If
 
@@ -325,9 +325,9 @@ Public Class Lane2
   ''' </summary>
   Public Sub AddChild(ByVal itemToCloneIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
     Dim itemToClone As Lane2 = itemToCloneIn
-    _ID.AddChild(itemToClone._ID)
-    _Name.AddChild(itemToClone._Name)
-    _Description.AddChild(itemToClone._Description)
+    _ID.CopyFrom(itemToClone._ID)
+    _Name.CopyFrom(itemToClone._Name)
+    _Description.CopyFrom(itemToClone._Description)
     _Gradient.CopyFrom(itemToClone._Gradient)
     _Width.CopyFrom(itemToClone._Width)
     _ProportionThatTurn.CopyFrom(itemToClone._ProportionThatTurn)

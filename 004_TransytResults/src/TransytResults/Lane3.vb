@@ -190,16 +190,16 @@ Public Class Lane3
         ' When SetDefaults is False the value nodes are built but left unset, for callers that
         ' fill them afterwards, for example from XML.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
             ' AnalysisSetDataGroup gets no defaults in either case.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
         End If
     End Sub
 
@@ -300,9 +300,9 @@ Public Class Lane3
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim other As Lane3 = DirectCast(source, Lane3)
-        _ID.AddChild(other._ID)
-        _Name.AddChild(other._Name)
-        _Description.AddChild(other._Description)
+        _ID.CopyFrom(other._ID)
+        _Name.CopyFrom(other._Name)
+        _Description.CopyFrom(other._Description)
         _Gradient.CopyFrom(other._Gradient)
         _Width.CopyFrom(other._Width)
         _ProportionThatTurn.CopyFrom(other._ProportionThatTurn)

@@ -35,15 +35,15 @@ Namespace TransytResults
 			_AnalysisSetDataGroup = New DataTypes.SimpleDataItem(DirectCast(Me, Core.IModelObject), "AnalysisSetDataGroup")
 
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
 			End If
 		End Sub
 
@@ -195,9 +195,9 @@ Namespace TransytResults
 		''' </summary>
 		Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 			Dim typedItem As Lane4 = DirectCast(itemToCopy, Lane4)
-			_ID.AddChild(typedItem._ID)
-			_Name.AddChild(typedItem._Name)
-			_Description.AddChild(typedItem._Description)
+			_ID.CopyFrom(typedItem._ID)
+			_Name.CopyFrom(typedItem._Name)
+			_Description.CopyFrom(typedItem._Description)
 			_Gradient.CopyFrom(typedItem._Gradient)
 			_Width.CopyFrom(typedItem._Width)
 			_ProportionThatTurn.CopyFrom(typedItem._ProportionThatTurn)

@@ -198,15 +198,15 @@ Public Class Lane6
         ' Netcon and AnalysisSetDataGroup are not in this list. Netcon handles its own defaults,
         ' and AnalysisSetDataGroup gets none here.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
 
         End If
     End Sub
@@ -317,9 +317,9 @@ Public Class Lane6
     ''' </summary>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim sourceTyped As Lane6 = source
-        Me._ID.AddChild(sourceTyped._ID)
-        Me._Name.AddChild(sourceTyped._Name)
-        Me._Description.AddChild(sourceTyped._Description)
+        Me._ID.CopyFrom(sourceTyped._ID)
+        Me._Name.CopyFrom(sourceTyped._Name)
+        Me._Description.CopyFrom(sourceTyped._Description)
         ' The numeric, distance, boolean and flow nodes are copied with CopyFrom. The ID, name,
         ' description, Netcon and analysis group nodes use AddChild.
         Me._Gradient.CopyFrom(sourceTyped._Gradient)

@@ -242,23 +242,23 @@ Public Class LaneSimulationOptions
         Me._ResultSetDataGroup = New DataTypes.ResultSetField(Me, "ResultSetDataGroup")
         ' Every field except ResultSetDataGroup receives its defaults here.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CriteriaType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StopCriteria)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StopCriteriaTime)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StopCriteriaNumberOfTrials)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomSeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultsRefreshSpeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._IndividualVehicleAnimationNumberOfTrials)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AverageAnimationCaptureInterval)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UseCrossingsQuickResponse)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UseCrossingsQuickResponseV2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DoFlowSampling)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformVehicleGeneration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowSamplingMovements)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SuppressAutomaticLaneCreation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LastRunRandomSeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LastRunNumberOfTrials)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LastRunTimeTaken)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CriteriaType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StopCriteria)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StopCriteriaTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StopCriteriaNumberOfTrials)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomSeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultsRefreshSpeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._IndividualVehicleAnimationNumberOfTrials)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AverageAnimationCaptureInterval)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UseCrossingsQuickResponse)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UseCrossingsQuickResponseV2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DoFlowSampling)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformVehicleGeneration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowSamplingMovements)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SuppressAutomaticLaneCreation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LastRunRandomSeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LastRunNumberOfTrials)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LastRunTimeTaken)
         End If
     End Sub
     ''' <summary>
@@ -386,7 +386,7 @@ Public Class LaneSimulationOptions
     Public Sub AddChild(ByVal item As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim source As LaneSimulationOptions = DirectCast(item, LaneSimulationOptions)
         ' Clone all nodes
-        Me._CriteriaType.AddChild(source._CriteriaType)
+        Me._CriteriaType.CopyFrom(source._CriteriaType)
         ' Copies the value into the existing field instead of replacing it, so the WithEvents
         ' handler stays attached to this field.
         Me._StopCriteria.CopyFrom(source._StopCriteria)
@@ -426,7 +426,7 @@ Public Class LaneSimulationOptions
 
         ' If the element exists then load it
         If Not _xmlChildNode Is Nothing Then
-            Me._CriteriaType.ReadXml(_xmlChildNode)
+            Me._CriteriaType.LoadFromXml(_xmlChildNode)
         End If
 
         ' Load StopCriteria
@@ -586,7 +586,7 @@ Public Class LaneSimulationOptions
             ' The value text is placed between the tags exactly as the field returns it. An empty
             ' string is written as a self-closing element, so reading the file back finds the
             ' element present but empty.
-            Dim _itemData As String = Me._CriteriaType.GetXmlText()
+            Dim _itemData As String = CType(Me._CriteriaType, DataTypes.StringNodeBase).SaveToXml()
             If _itemData = "" Then
                 writer.Write("<CriteriaType/>")
             Else

@@ -215,25 +215,25 @@ Public Class LinkModelSettings
         ' When SetDefaults is False the children keep whatever their constructors leave.
         ' AnalysisSetDataGroup is not passed to ApplyDefaults on either path.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModel)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModelActive)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AssignmentDelayWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromResultsCalculation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasQueueLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_QueueLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasDegreeOfSaturationLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessDegreeOfSaturationPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LowDegreeOfSaturationPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasPedGapAcceptingPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GapAcceptingLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessGapAcceptingPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeStartDisplacement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeEndDisplacement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AssignmentDelayWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromResultsCalculation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasQueueLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_QueueLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasDegreeOfSaturationLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessDegreeOfSaturationPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowDegreeOfSaturationPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasPedGapAcceptingPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GapAcceptingLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessGapAcceptingPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeStartDisplacement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeEndDisplacement)
         End If
 
     End Sub
@@ -570,7 +570,7 @@ Public Class LinkModelSettings
                 streamWriter.Write("<ExcludeFromResultsCalculation>" & tempString & "</ExcludeFromResultsCalculation>")
             End If
 
-            tempString = _MaxQueueStorage.SaveToXml()
+            tempString = _MaxQueueStorage.ToXmlValue()
             If tempString = "" Then
                 streamWriter.Write("<MaxQueueStorage/>")
             Else
@@ -584,7 +584,7 @@ Public Class LinkModelSettings
                 streamWriter.Write("<HasQueueLimit>" & tempString & "</HasQueueLimit>")
             End If
 
-            tempString = _QueueLimit.SaveToXml()
+            tempString = _QueueLimit.ToXmlValue()
             If tempString = "" Then
                 streamWriter.Write("<QueueLimit/>")
             Else
@@ -633,7 +633,7 @@ Public Class LinkModelSettings
                 streamWriter.Write("<HasPedGapAcceptingPenalty>" & tempString & "</HasPedGapAcceptingPenalty>")
             End If
 
-            tempString = _GapAcceptingLimit.SaveToXml()
+            tempString = _GapAcceptingLimit.ToXmlValue()
             If tempString = "" Then
                 streamWriter.Write("<GapAcceptingLimit/>")
             Else

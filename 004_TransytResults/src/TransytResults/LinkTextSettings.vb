@@ -78,29 +78,29 @@ Public Class LinkTextSettings
       ' creation block.
       If SetDefaults Then
         ' Set default values
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextAShow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextA3D)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextAUnits)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextAXPath)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextBShow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextB3D)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextBUnits)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextBXPath)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextCShow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextC3D)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextCUnits)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextCXPath)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextDShow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextD3D)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextDUnits)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextDXPath)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextEShow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextE3D)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextEUnits)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextEXPath)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextConnectorShow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextConnectorUnits)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LinkTextConnectorXPath)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextAShow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextA3D)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextAUnits)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextAXPath)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextBShow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextB3D)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextBUnits)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextBXPath)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextCShow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextC3D)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextCUnits)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextCXPath)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextDShow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextD3D)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextDUnits)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextDXPath)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextEShow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextE3D)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextEUnits)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextEXPath)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextConnectorShow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextConnectorUnits)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LinkTextConnectorXPath)
       End If
     End Sub
 
@@ -650,7 +650,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextAUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_AUnits/>") Else .Write("<Link_Text_AUnits>" & s & "</Link_Text_AUnits>")
 
-        s = Me._LinkTextAXPath.WriteXml()
+        s = Me._LinkTextAXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_AXPath/>") Else .Write("<Link_Text_AXPath>" & s & "</Link_Text_AXPath>")
 
         s = Me._LinkTextBShow.WriteXml()
@@ -662,7 +662,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextBUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_BUnits/>") Else .Write("<Link_Text_BUnits>" & s & "</Link_Text_BUnits>")
 
-        s = Me._LinkTextBXPath.WriteXml()
+        s = Me._LinkTextBXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_BXPath/>") Else .Write("<Link_Text_BXPath>" & s & "</Link_Text_BXPath>")
 
         s = Me._LinkTextCShow.WriteXml()
@@ -674,7 +674,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextCUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_CUnits/>") Else .Write("<Link_Text_CUnits>" & s & "</Link_Text_CUnits>")
 
-        s = Me._LinkTextCXPath.WriteXml()
+        s = Me._LinkTextCXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_CXPath/>") Else .Write("<Link_Text_CXPath>" & s & "</Link_Text_CXPath>")
 
         s = Me._LinkTextDShow.WriteXml()
@@ -686,7 +686,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextDUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_DUnits/>") Else .Write("<Link_Text_DUnits>" & s & "</Link_Text_DUnits>")
 
-        s = Me._LinkTextDXPath.WriteXml()
+        s = Me._LinkTextDXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_DXPath/>") Else .Write("<Link_Text_DXPath>" & s & "</Link_Text_DXPath>")
 
         s = Me._LinkTextEShow.WriteXml()
@@ -698,7 +698,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextEUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_EUnits/>") Else .Write("<Link_Text_EUnits>" & s & "</Link_Text_EUnits>")
 
-        s = Me._LinkTextEXPath.WriteXml()
+        s = Me._LinkTextEXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_EXPath/>") Else .Write("<Link_Text_EXPath>" & s & "</Link_Text_EXPath>")
 
         s = Me._LinkTextConnectorShow.WriteXml()
@@ -707,7 +707,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextConnectorUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_ConnectorUnits/>") Else .Write("<Link_Text_ConnectorUnits>" & s & "</Link_Text_ConnectorUnits>")
 
-        s = Me._LinkTextConnectorXPath.WriteXml()
+        s = Me._LinkTextConnectorXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_ConnectorXPath/>") Else .Write("<Link_Text_ConnectorXPath>" & s & "</Link_Text_ConnectorXPath>")
 
         ' Closes the element opened above. It is reached only through the same path as the opening

@@ -266,29 +266,29 @@ Public Class ModellingSettings
         ' When SetDefaults is False, the value-holding children keep whatever state their
         ' constructors leave.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModel)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModelActive)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AssignmentDelayWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AssignmentDelayWeighting)
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromResultsCalculation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasQueueLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_QueueLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasDegreeOfSaturationLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessDegreeOfSaturationPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LowDegreeOfSaturationPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromResultsCalculation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasQueueLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_QueueLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasDegreeOfSaturationLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessDegreeOfSaturationPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowDegreeOfSaturationPenalty)
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasPedGapAcceptingPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GapAcceptingLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessGapAcceptingPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasPedGapAcceptingPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GapAcceptingLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessGapAcceptingPenalty)
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeStartDisplacement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeStartDisplacement)
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeEndDisplacement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeEndDisplacement)
 
         End If
     End Sub
@@ -646,7 +646,7 @@ Public Class ModellingSettings
                 textWriterIn.Write("<ExcludeFromResultsCalculation>" & TextDataOut & "</ExcludeFromResultsCalculation>")
             End If
 
-            TextDataOut = _MaxQueueStorage.SaveToXml()
+            TextDataOut = _MaxQueueStorage.ToXmlValue()
             If TextDataOut = "" Then
                 textWriterIn.Write("<MaxQueueStorage/>")
             Else
@@ -660,7 +660,7 @@ Public Class ModellingSettings
                 textWriterIn.Write("<HasQueueLimit>" & TextDataOut & "</HasQueueLimit>")
             End If
 
-            TextDataOut = _QueueLimit.SaveToXml()
+            TextDataOut = _QueueLimit.ToXmlValue()
             If TextDataOut = "" Then
                 textWriterIn.Write("<QueueLimit/>")
             Else
@@ -710,7 +710,7 @@ Public Class ModellingSettings
                 textWriterIn.Write("<HasPedGapAcceptingPenalty>" & TextDataOut & "</HasPedGapAcceptingPenalty>")
             End If
 
-            TextDataOut = _GapAcceptingLimit.SaveToXml()
+            TextDataOut = _GapAcceptingLimit.ToXmlValue()
             If TextDataOut = "" Then
                 textWriterIn.Write("<GapAcceptingLimit/>")
             Else

@@ -40,11 +40,11 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkSourcesSource,
     Me._BezierEndPos = New Framework.DataModel.Types.MetaVector(Me, "BezierEndPos")
     Me._BezierEndProjection = New Framework.DataModel.Types.MetaVector(Me, "BezierEndProjection")
     If SetDefaults Then
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UFS)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrPos)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrProjection)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndPos)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndProjection)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UFS)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrPos)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrProjection)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndPos)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndProjection)
     End If
 End Sub
 

@@ -63,11 +63,11 @@ Public Class NetconGroup
         _BezierEndProjection = New Framework.DataModel.Types.MetaVector(Me, "BezierEndProjection")
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UFS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrPos)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrProjection)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndPos)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndProjection)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UFS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrPos)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrProjection)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndPos)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndProjection)
         End If
     End Sub
 

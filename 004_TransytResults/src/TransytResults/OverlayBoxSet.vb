@@ -122,11 +122,11 @@ Public Class OverlayBoxSet
         If SetDefaults Then
             ' This runs only after every field exists, because ApplyDefaults works on the field
             ' objects themselves.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBox)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxAlpha)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxWidth)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxPowScaler)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxRootColour)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBox)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxAlpha)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxWidth)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxPowScaler)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxRootColour)
         End If
     End Sub
     ''' <summary>
@@ -267,7 +267,7 @@ Public Class OverlayBoxSet
         '
         ' Then the rest of the data
         '
-        value = _OverlayBox.SaveToXml()
+        value = CType(_OverlayBox, DataTypes.StringNodeBase).SaveToXml()
         ' An empty value is still written as a self-closing element, so every field's element is
         ' always present in the output.
         If value = "" Then

@@ -112,7 +112,7 @@ Public Class PathSegmentFlow
 
             _Flowss.Add(New TransytResults.FlowSegment(Me, SetDefaults))
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
 
 
 
@@ -244,7 +244,7 @@ Public Class PathSegmentFlow
         If PermittedTrafficChecker.IsSchemaPermitted(Me, schemaElement) Then
             writer.WriteLine("<Flows>")
 
-            Dim s As String = _ProfileType.ToXmlValue()
+            Dim s As String = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
             ' VB string equality treats Nothing and "" as equal, so either one gives the
             ' self-closing element.
             If s = vbNullString Then

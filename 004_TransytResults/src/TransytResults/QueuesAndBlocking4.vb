@@ -55,19 +55,19 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
     ' When SetDefaults is False, the values stay exactly as their constructors left them.
     If SetDefaults Then
-      ApplyDefaults(_InitialQueue) 
-      ApplyDefaults(_MeanMaxQueue) 
-      ApplyDefaults(_MaxQueueStorage) 
-      ApplyDefaults(_UtilisedStorage) 
-      ApplyDefaults(_AverageLinkExcessQueue) 
-      ApplyDefaults(_AverageLimitExcessQueue) 
-      ApplyDefaults(_ExcessQueuePenalty) 
-      ApplyDefaults(_MaxEndOfGreenQueue) 
-      ApplyDefaults(_MaxEndOfRedQueue) 
-      ApplyDefaults(_WastedTimeStarvation) 
-      ApplyDefaults(_WastedTimeBlockingBack) 
-      ApplyDefaults(_WastedTimeTotal) 
-      ApplyDefaults(_EstimatedBlocking) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal) 
+      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking) 
     End If
   End Sub
 
@@ -286,21 +286,21 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
       ' An empty value becomes a self-closing element. Any other value is written between tags, so
       ' a value of 12 gives "<InitialQueue>12</InitialQueue>". The inner elements use Write, not
       ' WriteLine, so they all end up on one line between the wrapper lines.
-      attValue = Me._InitialQueue.WriteXml()
+      attValue = Me._InitialQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<InitialQueue/>")
       Else
         streamWriter.Write("<InitialQueue>" & attValue & "</InitialQueue>")
       End If
 
-      attValue = Me._MeanMaxQueue.WriteXml()
+      attValue = Me._MeanMaxQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MeanMaxQueue/>")
       Else
         streamWriter.Write("<MeanMaxQueue>" & attValue & "</MeanMaxQueue>")
       End If
 
-      attValue = Me._MaxQueueStorage.WriteXml()
+      attValue = Me._MaxQueueStorage.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MaxQueueStorage/>")
       Else
@@ -316,14 +316,14 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
         streamWriter.Write("<UtilisedStorage>" & attValue & "</UtilisedStorage>")
       End If
 
-      attValue = Me._AverageLinkExcessQueue.WriteXml()
+      attValue = Me._AverageLinkExcessQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<AverageLinkExcessQueue/>")
       Else
         streamWriter.Write("<AverageLinkExcessQueue>" & attValue & "</AverageLinkExcessQueue>")
       End If
 
-      attValue = Me._AverageLimitExcessQueue.WriteXml()
+      attValue = Me._AverageLimitExcessQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<AverageLimitExcessQueue/>")
       Else
@@ -337,14 +337,14 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
         streamWriter.Write("<ExcessQueuePenalty>" & attValue & "</ExcessQueuePenalty>")
       End If
 
-      attValue = Me._MaxEndOfGreenQueue.WriteXml()
+      attValue = Me._MaxEndOfGreenQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MaxEndOfGreenQueue/>")
       Else
         streamWriter.Write("<MaxEndOfGreenQueue>" & attValue & "</MaxEndOfGreenQueue>")
       End If
 
-      attValue = Me._MaxEndOfRedQueue.WriteXml()
+      attValue = Me._MaxEndOfRedQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MaxEndOfRedQueue/>")
       Else

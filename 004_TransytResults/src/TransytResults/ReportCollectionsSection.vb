@@ -47,8 +47,8 @@ Public Class ReportCollectionsSection
         _Collections = New BoolDataItem(Me, "Collections")
         _IncludeNonCollectionItems = New BoolDataItem(Me, "IncludeNonCollectionItems")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Collections)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_IncludeNonCollectionItems)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Collections)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeNonCollectionItems)
         End If
     End Sub
 

@@ -106,10 +106,10 @@ Public Class ReportSections3
         _ReportOutput = New ReportOutputSettings(Me, SetDefaults)
         _ReportCustomGrids = New BoolDataItem(Me, "ReportCustomGrids")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportSummaryResultsTable)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportSummary)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportTRANSYT12StyleSignals)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportCustomGrids)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportSummaryResultsTable)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportSummary)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportTRANSYT12StyleSignals)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportCustomGrids)
         End If
     End Sub
 

@@ -111,13 +111,13 @@ Namespace TransytResults
 
             ' When False, each field keeps whatever its constructor gave it.
             If SetDefaults = True Then
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
 
             End If
         End Sub
@@ -223,7 +223,7 @@ Namespace TransytResults
 
             Dim xnName As XmlNode = xnNode.SelectSingleNode("Name")
             If (xnName Is Nothing) = False Then
-                _Name.LoadFromXml(xnName)
+                _Name.CopyFrom(xnName)
             End If
 
             Dim xnMultiplier As XmlNode = xnNode.SelectSingleNode("Multiplier")
@@ -257,7 +257,7 @@ Namespace TransytResults
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
 
-            strNode = _Name.ToXmlValue
+            strNode = _Name.GetXmlText
             ' An empty value becomes a self-closing element, such as <Name/>, so every child
             ' element is always present.
             If strNode = "" Then

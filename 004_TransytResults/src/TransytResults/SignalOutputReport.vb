@@ -90,12 +90,12 @@ Namespace TransytResults
       _ResultantOffSets = New BoolDataItem(Me, "ResultantOffSets")
       _ResultantPenalties = New BoolDataItem(Me, "ResultantPenalties")
       If SetDefaults Then
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantInterstageMatrix)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantStages)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantGreenPeriod)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TrafficStreamGreenTimes)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantOffSets)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantPenalties)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantInterstageMatrix)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantStages)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantGreenPeriod)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TrafficStreamGreenTimes)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantOffSets)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantPenalties)
       End If
     End Sub
     ''' <summary>

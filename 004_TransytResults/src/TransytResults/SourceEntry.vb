@@ -105,11 +105,11 @@ Namespace TransytResults
             ' Defaults are applied to five fields only. AnalysisSetDataGroup stays unset even when
             ' SetDefaults is True.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
             End If
         End Sub
 
@@ -224,7 +224,7 @@ Namespace TransytResults
                 ' becomes a self-closing tag. For example, a cruise time of "30" is written as
                 ' <CruiseTime>30</CruiseTime>, and an empty one as <CruiseTime/>. The elements
                 ' have no line breaks between them; only the Entry tags end a line.
-                Dim xmlValue As String = _SourceTrafficType.SaveToXml()
+                Dim xmlValue As String = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
                 If xmlValue = "" Then
                     writer.Write("<SourceTrafficType/>")
                 Else

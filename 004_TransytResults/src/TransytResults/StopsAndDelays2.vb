@@ -157,9 +157,9 @@ Public Class StopsAndDelays2
         ' Passing False leaves all fields as their constructors made them, for callers that load
         ' or copy values straight afterwards.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanCruiseTimePerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfDelay) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanStopsPerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
         End If
     End Sub
     ''' <summary>
@@ -240,7 +240,7 @@ Public Class StopsAndDelays2
         xmlNode = sourceNode.SelectSingleNode("MeanCruiseTimePerPCU")
         If Not (xmlNode Is Nothing) Then Me._MeanCruiseTimePerPCU.LoadFromXml(xmlNode)
         xmlNode = sourceNode.SelectSingleNode("SignalledLoS")
-        If Not (xmlNode Is Nothing) Then Me._SignalledLoS.LoadFromXml(xmlNode)
+        If Not (xmlNode Is Nothing) Then Me._SignalledLoS.ReadXml(xmlNode)
         xmlNode = sourceNode.SelectSingleNode("MeanDelayPerPCU")
         If Not (xmlNode Is Nothing) Then Me._MeanDelayPerPCU.LoadFromXml(xmlNode)
         xmlNode = sourceNode.SelectSingleNode("UniformDelay")
@@ -279,7 +279,7 @@ Public Class StopsAndDelays2
             ' An empty value is written as a self-closing tag, so every field always appears once
             ' in the output.
             str = Me._MeanCruiseTimePerPCU.ToXmlValue() : If str = "" Then writer.Write("<MeanCruiseTimePerPCU/>") Else writer.Write("<MeanCruiseTimePerPCU>" + str + "</MeanCruiseTimePerPCU>")
-            str = Me._SignalledLoS.ToXmlValue() : If str = "" Then writer.Write("<SignalledLoS/>") Else writer.Write("<SignalledLoS>" + str + "</SignalledLoS>")
+            str = Me._SignalledLoS.GetXmlText() : If str = "" Then writer.Write("<SignalledLoS/>") Else writer.Write("<SignalledLoS>" + str + "</SignalledLoS>")
             str = Me._MeanDelayPerPCU.ToXmlValue() : If str = "" Then writer.Write("<MeanDelayPerPCU/>") Else writer.Write("<MeanDelayPerPCU>" + str + "</MeanDelayPerPCU>")
             str = Me._UniformDelay.ToXmlValue() : If str = "" Then writer.Write("<UniformDelay/>") Else writer.Write("<UniformDelay>" + str + "</UniformDelay>")
             str = Me._RandomPlusOversatDelay.ToXmlValue() : If str = "" Then writer.Write("<RandomPlusOversatDelay/>") Else writer.Write("<RandomPlusOversatDelay>" + str + "</RandomPlusOversatDelay>")

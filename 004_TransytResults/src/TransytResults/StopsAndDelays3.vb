@@ -188,17 +188,17 @@ Namespace TransytResults
             ' They keep whatever state their own constructors give them. With SetDefaults False,
             ' no field is defaulted here.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
             End If
         End Sub
 
@@ -333,7 +333,7 @@ Namespace TransytResults
             End If
             Dim signalledLoSNode As XmlNode = node.SelectSingleNode("SignalledLoS")
             If signalledLoSNode IsNot Nothing Then
-                _SignalledLoS.LoadFromXml(signalledLoSNode)
+                _SignalledLoS.ReadXml(signalledLoSNode)
             End If
             Dim meanDelayNode As XmlNode = node.SelectSingleNode("MeanDelayPerPCU")
             If meanDelayNode IsNot Nothing Then
@@ -410,7 +410,7 @@ Namespace TransytResults
                     ' further processing here.
                     writer.Write("<MeanCruiseTimePerPCU>" & value & "</MeanCruiseTimePerPCU>")
                 End If
-                value = _SignalledLoS.ToXmlValue()
+                value = _SignalledLoS.GetXmlText()
                 If value = "" Then
                     writer.Write("<SignalledLoS/>")
                 Else

@@ -196,17 +196,17 @@ Implements IResultsStopsAndDelays
         ' TotalDelay are never passed to ApplyDefaults, so they keep whatever their constructors
         ' set.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
         End If
     End Sub
 
@@ -355,7 +355,7 @@ Implements IResultsStopsAndDelays
         End If
         node = parentElement.SelectSingleNode("SignalledLoS")
         If Not (node Is Nothing) Then
-            _SignalledLoS.LoadFromXml(node)
+            _SignalledLoS.ReadXml(node)
         End If
         node = parentElement.SelectSingleNode("MeanDelayPerPCU")
         If Not (node Is Nothing) Then
@@ -428,7 +428,7 @@ Implements IResultsStopsAndDelays
         Else
             streamWriter.Write("<MeanCruiseTimePerPCU>" + valueString + "</MeanCruiseTimePerPCU>")
         End If
-        valueString = _SignalledLoS.ToXmlValue
+        valueString = _SignalledLoS.GetXmlText
         If (valueString = "") Then
             streamWriter.Write("<SignalledLoS/>")
         Else

@@ -215,17 +215,17 @@ Public Class StopsAndDelays5
         ' Only the DoubleField, MetaString and VehicleFlowItem fields are passed to ApplyDefaults.
         ' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed here.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
         End If
 
     End Sub
@@ -410,7 +410,7 @@ Public Class StopsAndDelays5
 
         Dim xmlNode_SignalledLoS As XmlNode = xmlNode.SelectSingleNode("SignalledLoS")
         If Not xmlNode_SignalledLoS Is Nothing Then
-            _SignalledLoS.LoadFromXml(xmlNode_SignalledLoS)
+            _SignalledLoS.ReadXml(xmlNode_SignalledLoS)
         End If
 
         Dim xmlNode_MeanDelayPerPCU As XmlNode = xmlNode.SelectSingleNode("MeanDelayPerPCU")
@@ -499,7 +499,7 @@ Public Class StopsAndDelays5
             End If
 
 
-            tempStr = _SignalledLoS.ToXmlValue()
+            tempStr = _SignalledLoS.GetXmlText()
             If tempStr = "" Then
                 streamWriter.Write("<SignalledLoS/>")
             Else

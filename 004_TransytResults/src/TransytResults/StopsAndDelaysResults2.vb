@@ -196,17 +196,17 @@ Namespace TransytResults
             ' fields. UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to it
             ' here.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
             End If
         End Sub
 
@@ -368,7 +368,7 @@ Namespace TransytResults
             thisXmlNode = xmlNodeIn.SelectSingleNode("SignalledLoS")
 
             '...if node exists read value from it...
-            If Not (thisXmlNode Is Nothing) Then _SignalledLoS.LoadFromXml(thisXmlNode)
+            If Not (thisXmlNode Is Nothing) Then _SignalledLoS.ReadXml(thisXmlNode)
 
             '...get node for 'MeanDelayPerPCU' ...
             thisXmlNode = xmlNodeIn.SelectSingleNode("MeanDelayPerPCU")
@@ -467,7 +467,7 @@ Namespace TransytResults
                     streamWriterIn.Write("<MeanCruiseTimePerPCU>" + thisData + "</MeanCruiseTimePerPCU>")
                 End If
 
-                thisData = _SignalledLoS.ToXmlValue()
+                thisData = _SignalledLoS.GetXmlText()
                 If thisData = "" Then
                     streamWriterIn.Write("<SignalledLoS/>")
                 Else

@@ -230,17 +230,17 @@ Public Class StopsAndDelaysResults4
         ' get no ApplyDefaults call, so they keep whatever state their own constructors give them.
         If SetDefaults Then
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanCruiseTimePerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanStopsPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
 
         End If
     End Sub
@@ -396,7 +396,7 @@ Public Class StopsAndDelaysResults4
 
         Dim signalledLoSNode As System.Xml.XmlNode = node.SelectSingleNode("SignalledLoS")
         If signalledLoSNode IsNot Nothing Then
-            Me._SignalledLoS.LoadFromXml(signalledLoSNode)
+            Me._SignalledLoS.ReadXml(signalledLoSNode)
         End If
 
         Dim meandelayperpcuNode As System.Xml.XmlNode = node.SelectSingleNode("MeanDelayPerPCU")
@@ -479,7 +479,7 @@ Public Class StopsAndDelaysResults4
                 writer.Write("<MeanCruiseTimePerPCU>" & str & "</MeanCruiseTimePerPCU>")
             End If
 
-            str = Me._SignalledLoS.ToXmlValue()
+            str = Me._SignalledLoS.GetXmlText()
             If str = "" Then
                 writer.Write("<SignalledLoS/>")
             Else

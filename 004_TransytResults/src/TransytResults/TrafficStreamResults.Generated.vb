@@ -78,11 +78,11 @@ Namespace TransytResults
             ' listener can be subscribed yet. With False, each field keeps whatever state its own
             ' constructor gives it.
             If SetDefaults Then
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DistanceTravelled)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimeSpent)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanJourneySpeed)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._JourneyTimePerPCU)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RouteJourneyTime)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
             End If
         End Sub
 
@@ -447,12 +447,12 @@ Namespace TransytResults
             ' All six fields must exist before defaults are applied. With False, each keeps its
             ' constructor state.
             If SetDefaults Then
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlarePresent)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlareComponents)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlarePresent)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlareComponents)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
             End If
         End Sub
 
@@ -667,7 +667,7 @@ Namespace TransytResults
 
             Dim xmlNode_FlareComponents = xmlNode.SelectSingleNode("FlareComponents")
             If xmlNode_FlareComponents IsNot Nothing Then
-                Call _FlareComponents.LoadFromXml(xmlNode_FlareComponents)
+                Call _FlareComponents.ReadXml(xmlNode_FlareComponents)
             End If
 
             Dim xmlNode_DegreeOfSaturation = xmlNode.SelectSingleNode("DegreeOfSaturation")
@@ -715,7 +715,7 @@ Namespace TransytResults
                     streamWriter.Write("<FlarePresent>" & strData & "</FlarePresent>")
                 End If
 
-                strData = _FlareComponents.ToXmlValue()
+                strData = _FlareComponents.GetXmlText()
                 'TEST FOR THE CASE WHERE THERE IS NO VALUE, BUT THERE IS A DEFAULT TO SET A BLANK, RATHER THAN DEFAULT
                 If strData = "" Then
                     streamWriter.Write("<FlareComponents/>")

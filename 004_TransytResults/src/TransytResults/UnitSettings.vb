@@ -156,18 +156,18 @@ Namespace TransytResults
       ' With False, no defaults are applied and the children keep their constructed state until
       ' values are loaded or copied.
       If SetDefaults Then
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CostUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SpeedUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DistanceUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelRateUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MassUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficUnitsInput)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficUnitsResults)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageDelayUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalDelayUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RateOfDelayUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CostUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SpeedUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelRateUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MassUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficUnitsInput)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficUnitsResults)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageDelayUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalDelayUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RateOfDelayUnits)
       End If
     End Sub
     ''' <summary>
@@ -282,7 +282,7 @@ Namespace TransytResults
       ' is present, so a missing element keeps the child's current value, whether a default or an
       ' earlier load. SelectSingleNode with a bare name matches direct child elements only, and
       ' with duplicates the first one wins.
-      If CostUnitsNode IsNot Nothing Then _CostUnits.LoadFromXml(CostUnitsNode)
+      If CostUnitsNode IsNot Nothing Then _CostUnits.ReadXml(CostUnitsNode)
 
       Dim SpeedUnitsNode As System.Xml.XmlNode = xmlNode.SelectSingleNode("SpeedUnits")
       If SpeedUnitsNode IsNot Nothing Then _SpeedUnits.LoadFromXml(SpeedUnitsNode)
@@ -328,7 +328,7 @@ Namespace TransytResults
       streamWriter.WriteLine("<Units>")
       Dim strTemp As String
 
-      strTemp = _CostUnits.SaveToXml
+      strTemp = _CostUnits.GetXmlText
       ' An empty result is still written as a self-closing element, so a later load finds the node
       ' and passes it to LoadFromXml. SaveToXml output is inserted as-is without escaping, so it
       ' must already be valid XML content.
@@ -408,7 +408,7 @@ Namespace TransytResults
         streamWriter.Write("<TotalDelayUnits>" & strTemp & "</TotalDelayUnits>")
       End If
 
-      strTemp = _RateOfDelayUnits.SaveToXml
+      strTemp = CType(_RateOfDelayUnits, DataTypes.StringNodeBase).SaveToXml
       If strTemp = "" Then
         streamWriter.Write("<RateOfDelayUnits/>")
       Else

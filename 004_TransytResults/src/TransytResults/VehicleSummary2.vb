@@ -229,18 +229,18 @@ Public Class VehicleSummary2
             ' Defaults are applied only after all twelve fields exist. With SetDefaults False,
             ' each field keeps whatever its type starts with, which suits callers that load values
             ' straight away.
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
         End If
 
     End Sub
@@ -397,7 +397,7 @@ Public Class VehicleSummary2
         Dim childNode As System.Xml.XmlNode
         childNode = node.SelectSingleNode("SignalledLoS")
         If childNode IsNot Nothing Then
-            _SignalledLoS.LoadFromXml(childNode)
+            _SignalledLoS.ReadXml(childNode)
         End If
 
         childNode = node.SelectSingleNode("DegreeOfSaturation")
@@ -472,7 +472,7 @@ Public Class VehicleSummary2
         streamWriter.WriteLine("<VehicleSummary>")
 
         Dim childPersistence As String
-        childPersistence = _SignalledLoS.ToXmlValue()
+        childPersistence = _SignalledLoS.GetXmlText()
         ' An empty value becomes a self-closing element such as <SignalledLoS/>. WriteXml still
         ' finds that element and passes it to LoadFromXml.
         If childPersistence = "" Then

@@ -150,18 +150,18 @@ Public Class VehicleSummary4
         _WeightedCostOfStops = New DataTypes.DoubleField(CType(Me, Core.IModelObject), "WeightedCostOfStops")
         _PerformanceIndex = New DataTypes.DoubleField(CType(Me, Core.IModelObject), "PerformanceIndex")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
         End If
     End Sub
     ''' <summary>
@@ -286,7 +286,7 @@ Public Class VehicleSummary4
         ' without any error. A plain name matches direct children of node only.
         childNode = node.SelectSingleNode("SignalledLoS")
         If Not childNode Is Nothing Then
-            _SignalledLoS.LoadFromXml(childNode)
+            _SignalledLoS.ReadXml(childNode)
         End If
         childNode = node.SelectSingleNode("DegreeOfSaturation")
         If Not childNode Is Nothing Then
@@ -345,7 +345,7 @@ Public Class VehicleSummary4
             ' An empty value is written as a self-closing element rather than an open and close
             ' pair. Field elements use Write, not WriteLine, so they run together on one line
             ' between the wrapper lines.
-            xmlStr = _SignalledLoS.ToXmlValue()
+            xmlStr = _SignalledLoS.GetXmlText()
             If xmlStr = "" Then
                 streamWriter.Write("<SignalledLoS/>")
             Else

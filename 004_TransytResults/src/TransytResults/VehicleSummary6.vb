@@ -49,18 +49,18 @@ Namespace TransytResults
             ' defaults are not applied only to be overwritten.
             If SetDefaults Then
                 ' instantiate the defaults in the schema
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
             End If
 
         End Sub
@@ -232,7 +232,7 @@ Namespace TransytResults
                 ' "<DegreeOfSaturation>0.85</DegreeOfSaturation>". Fields follow one another on a
                 ' single line, between the opening and closing tag lines. WriteXml finds elements
                 ' by name, so this order is not needed for reading back.
-                Dim Tempstring As String = _SignalledLoS.ToXmlValue()
+                Dim Tempstring As String = _SignalledLoS.GetXmlText()
                 If Tempstring = "" Then
                     XMLWriter.Write("<SignalledLoS/>")
                 Else
@@ -335,7 +335,7 @@ Namespace TransytResults
 
             XMLData = singleItemNode.SelectSingleNode("SignalledLoS")
             If Not XMLData Is Nothing Then
-                _SignalledLoS.LoadFromXml(XMLData)
+                _SignalledLoS.ReadXml(XMLData)
             End If
 
             ' READ AND VALIDATE THE CONTENTS OF THIS NODE

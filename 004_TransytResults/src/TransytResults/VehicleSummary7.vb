@@ -167,18 +167,18 @@ Namespace TransytResults
 
 			' Defaults are applied only after every field exists.
 			If SetDefaults = True Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedFlowEnteringLTS)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedSatFlow)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ActualGreen)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UtilisedStorage)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedFlowEnteringLTS)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedSatFlow)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ActualGreen)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UtilisedStorage)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
 
 			End If
 
@@ -308,7 +308,7 @@ Namespace TransytResults
 		Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements IModelObject.WriteXml
 			Dim NodeSignalledLoS As System.Xml.XmlNode = sourceNode.SelectSingleNode("SignalledLoS")
 			If Not NodeSignalledLoS Is Nothing Then
-				Me._SignalledLoS.LoadFromXml(NodeSignalledLoS)
+				Me._SignalledLoS.ReadXml(NodeSignalledLoS)
 			End If
 			Dim NodeDegreeOfSaturation As System.Xml.XmlNode = sourceNode.SelectSingleNode("DegreeOfSaturation")
 			If Not NodeDegreeOfSaturation Is Nothing Then
@@ -368,7 +368,7 @@ Namespace TransytResults
 				' An empty value is written as a self-closing tag rather than an empty pair. Child
 				' tags go out with Write, so all twelve sit on the line after the opening tag. Tag
 				' names must match the names read back in WriteXml.
-				TagCopy = Me._SignalledLoS.ToXmlValue()
+				TagCopy = Me._SignalledLoS.GetXmlText()
 				If TagCopy = "" Then
 					writer.Write("<SignalledLoS/>")
 				Else

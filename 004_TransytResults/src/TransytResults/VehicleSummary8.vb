@@ -74,18 +74,18 @@ Namespace TransytResults
       ' With SetDefaults False the fields are left as constructed, for callers that load values
       ' straight after.
       If SetDefaults Then
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
 
       End If
     End Sub
@@ -214,7 +214,7 @@ Namespace TransytResults
       Dim ChildNode As System.Xml.XmlNode
 
       ChildNode = xmlNodeIn.SelectSingleNode("SignalledLoS")
-      If ChildNode IsNot Nothing Then _SignalledLoS.LoadFromXml(ChildNode)
+      If ChildNode IsNot Nothing Then _SignalledLoS.ReadXml(ChildNode)
       ChildNode = xmlNodeIn.SelectSingleNode("DegreeOfSaturation")
       If ChildNode IsNot Nothing Then _DegreeOfSaturation.LoadFromXml(ChildNode)
       ChildNode = xmlNodeIn.SelectSingleNode("PracticalReserveCapacity")
@@ -253,7 +253,7 @@ Namespace TransytResults
 
         streamWriterIn.WriteLine("<VehicleSummary>")
 
-        tempString = _SignalledLoS.ToXmlValue
+        tempString = _SignalledLoS.GetXmlText
         ' An empty value is still written as a self-closing element, so the element is present on
         ' reload and its LoadFromXml is called with empty content rather than skipped.
         If tempString = "" Then

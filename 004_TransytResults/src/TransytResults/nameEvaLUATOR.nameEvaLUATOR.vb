@@ -144,25 +144,25 @@ Public Class NormalFlowSet
         ' constructor gives it.
         If SetDefaults Then
             ' oPermittedFlowType
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PermittedFlowType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PermittedFlowType)
 
             ' oAllocationType
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AllocationType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AllocationType)
 
             ' oDisabledType
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DisabledType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DisabledType)
 
             ' oPercentage
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Percentage)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Percentage)
 
             ' oFixedFlow
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FixedFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FixedFlow)
 
             ' oFixedFlowPCU
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FixedFlowPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FixedFlowPCU)
 
             ' oFixedFlowVeh
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FixedFlowVeh)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FixedFlowVeh)
         End If
     End Sub
 

@@ -32,7 +32,7 @@ Namespace App.DataLeafBinding
         ''' again.
         ''' </summary>
         Public Sub PullFromNode()
-            CType(Me.dataLeaf, DataTypes.StringNodeBase).Value = Me.dataLeaf.SaveToXml()
+            CType(Me.dataLeaf, DataTypes.StringNodeBase).Value = CType(Me.dataLeaf, DataTypes.StringNodeBase).SaveToXml()
             Me.currentValue = Me.dataLeaf.Value
         End Sub
 

@@ -57,10 +57,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' With SetDefaults False the fields stay as newly constructed, which suits callers
             ' that load values from XML next.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GraphType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LinksAndTrafficStreams)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LayoutType)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GraphType)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinksAndTrafficStreams)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LayoutType)
             End If
         End Sub
 
@@ -178,7 +178,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 streamWriter.WriteLine(">")
 
                 Dim VarString As String
-                VarString = _GraphType.SaveToXml()
+                VarString = CType(_GraphType, DataTypes.StringNodeBase).SaveToXml()
                 ' An empty value is written as a self-closing element, so each child element is
                 ' always present when the graph is written.
                 If VarString = "" Then
@@ -194,7 +194,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<LinksAndTrafficStreams>" & VarString & "</LinksAndTrafficStreams>")
                 End If
 
-                VarString = _LayoutType.SaveToXml()
+                VarString = CType(_LayoutType, DataTypes.StringNodeBase).SaveToXml()
                 If VarString = "" Then
                     streamWriter.Write("<LayoutType/>")
                 Else

@@ -89,22 +89,22 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Runs after every field and subsection exists, so each ApplyDefaults call has a
             ' constructed field to work on.
             If SetDefaults Then
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_AnalysisSetUsed)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RunStartTime)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RunFinishTime)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RunDuration)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_ModellingStartTime)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeUsed)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_HighestDOS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithHighestDOS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfOversaturatedLTS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOfOversaturatedLTS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithWorstSignalisedPRC)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithWorstUnsignalisedPRC)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithWorstOverallPRC)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_NetworkWithinCapacity)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_AnalysisSetUsed)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RunStartTime)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RunFinishTime)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RunDuration)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_ModellingStartTime)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeUsed)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_HighestDOS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithHighestDOS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfOversaturatedLTS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOfOversaturatedLTS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithWorstSignalisedPRC)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithWorstUnsignalisedPRC)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithWorstOverallPRC)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_NetworkWithinCapacity)
 
 
             End If
@@ -470,7 +470,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' fields are child elements.
             childNode = xmlData.SelectSingleNode("@TimeSegment")
             If childNode IsNot Nothing Then
-                _AttTimeSegment.ReadXml(childNode)
+                _AttTimeSegment.LoadFromXml(childNode)
             End If
 
             ' The field types load through different methods: ReadXml for string, attribute, bool
@@ -513,7 +513,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             childNode = xmlData.SelectSingleNode("TotalNetworkDelay")
             If childNode IsNot Nothing Then
-                _TotalNetworkDelay.ReadXml(childNode)
+                _TotalNetworkDelay.LoadFromXml(childNode)
             End If
 
             childNode = xmlData.SelectSingleNode("HighestDOS")
@@ -622,7 +622,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' returns it.
             writer.Write("<Results")
             writer.Write(" TimeSegment=""")
-            writer.Write(_AttTimeSegment.XmlValue)
+            writer.Write(_AttTimeSegment.ToXmlValue)
             writer.Write("""")
             ' Only the opening tag ends its line. The field elements that follow are written back
             ' to back on one line.
@@ -630,21 +630,21 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             ' An empty value becomes a self-closing element rather than being left out. The
             ' element is then still present on reload and its field's ReadXml is still called.
-            strXml = _AnalysisSetUsed.XmlValue
+            strXml = _AnalysisSetUsed.GetXmlText
             If strXml = "" Then
                 writer.Write("<AnalysisSetUsed/>")
             Else
                 writer.Write("<AnalysisSetUsed>" & strXml & "</AnalysisSetUsed>")
             End If
 
-            strXml = _RunStartTime.XmlValue
+            strXml = _RunStartTime.GetXmlText
             If strXml = "" Then
                 writer.Write("<RunStartTime/>")
             Else
                 writer.Write("<RunStartTime>" & strXml & "</RunStartTime>")
             End If
 
-            strXml = _RunFinishTime.XmlValue
+            strXml = _RunFinishTime.GetXmlText
             If strXml = "" Then
                 writer.Write("<RunFinishTime/>")
             Else
@@ -681,7 +681,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write("<PerformanceIndex>" & strXml & "</PerformanceIndex>")
             End If
 
-            strXml = _TotalNetworkDelay.XmlValue
+            strXml = _TotalNetworkDelay.ToXmlValue
             If strXml = "" Then
                 writer.Write("<TotalNetworkDelay/>")
             Else
@@ -695,7 +695,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write("<HighestDOS>" & strXml & "</HighestDOS>")
             End If
 
-            strXml = _LTSWithHighestDOS.XmlValue
+            strXml = _LTSWithHighestDOS.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithHighestDOS/>")
             Else
@@ -716,21 +716,21 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write("<PercentageOfOversaturatedLTS>" & strXml & "</PercentageOfOversaturatedLTS>")
             End If
 
-            strXml = _LTSWithWorstSignalisedPRC.XmlValue
+            strXml = _LTSWithWorstSignalisedPRC.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithWorstSignalisedPRC/>")
             Else
                 writer.Write("<LTSWithWorstSignalisedPRC>" & strXml & "</LTSWithWorstSignalisedPRC>")
             End If
 
-            strXml = _LTSWithWorstUnsignalisedPRC.XmlValue
+            strXml = _LTSWithWorstUnsignalisedPRC.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithWorstUnsignalisedPRC/>")
             Else
                 writer.Write("<LTSWithWorstUnsignalisedPRC>" & strXml & "</LTSWithWorstUnsignalisedPRC>")
             End If
 
-            strXml = _LTSWithWorstOverallPRC.XmlValue
+            strXml = _LTSWithWorstOverallPRC.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithWorstOverallPRC/>")
             Else

@@ -191,17 +191,17 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' here. UniformDelay, RandomPlusOversatDelay and TotalDelay stay as their constructors
             ' made them, whether SetDefaults is True or False.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
             End If
         End Sub
 
@@ -346,7 +346,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             childNode = xmlNode.SelectSingleNode("SignalledLoS")
             If Not childNode Is Nothing Then
-                _SignalledLoS.LoadFromXml(childNode)
+                _SignalledLoS.ReadXml(childNode)
             End If
             childNode = xmlNode.SelectSingleNode("MeanDelayPerPCU")
             If Not childNode Is Nothing Then
@@ -415,7 +415,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     streamWriter.Write("<MeanCruiseTimePerPCU>" & value & "</MeanCruiseTimePerPCU>")
                 End If
-                value = _SignalledLoS.ToXmlValue()
+                value = _SignalledLoS.GetXmlText()
                 If value = "" Then
                     streamWriter.Write("<SignalledLoS/>")
                 Else

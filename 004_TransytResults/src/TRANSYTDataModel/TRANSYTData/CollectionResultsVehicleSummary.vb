@@ -171,18 +171,18 @@ Public Class CollectionResultsVehicleSummary
 
         If SetDefaults Then
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
 
         End If
     End Sub
@@ -319,7 +319,7 @@ Public Class CollectionResultsVehicleSummary
 
         xmlNode = xmlNodeIn.SelectSingleNode("SignalledLoS")
         If xmlNode IsNot Nothing Then
-            Me._SignalledLoS.LoadFromXml(xmlNode)
+            Me._SignalledLoS.ReadXml(xmlNode)
         End If
 
         xmlNode = xmlNodeIn.SelectSingleNode("DegreeOfSaturation")
@@ -398,7 +398,7 @@ Public Class CollectionResultsVehicleSummary
             streamWriterIn.WriteLine("<" & "VehicleSummary" & ">")
 
             Dim strValue As String
-            strValue = _SignalledLoS.ToXmlValue
+            strValue = _SignalledLoS.GetXmlText
             ' An empty value is written as a self-closing element such as <SignalledLoS/>. Every
             ' field element is therefore present whenever the block is written, even if it has no
             ' value.

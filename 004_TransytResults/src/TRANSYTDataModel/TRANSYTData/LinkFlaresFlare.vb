@@ -135,13 +135,13 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             If SetDefaults Then
 
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseQueProb)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaximumVehicles)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOfTraffic)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_EffectiveStorage)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseQueProb)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaximumVehicles)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOfTraffic)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_EffectiveStorage)
 
             End If
         End Sub
@@ -249,7 +249,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim typeditem As LinkFlaresFlare = DirectCast(itemToCopy, LinkFlaresFlare)
             _AttIndex.CopyFrom(typeditem._AttIndex)
-            _Description.AddChild(typeditem._Description)
+            _Description.CopyFrom(typeditem._Description)
             _SaturationFlow.CopyFrom(typeditem._SaturationFlow)
             _UseQueProb.CopyFrom(typeditem._UseQueProb)
             _MaximumVehicles.CopyFrom(typeditem._MaximumVehicles)

@@ -64,7 +64,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _schema = _parent.Schema.Children("Advanced")
             _Detectors = New MetaCSV(Me, "Detectors")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Detectors)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Detectors)
             End If
         End Sub
 
@@ -252,10 +252,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Phase2Enabled = New BoolDataItem(Me, "Phase2Enabled")
             _Phase2 = New MetaString(Me, "Phase2")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllerStream)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2Enabled)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllerStream)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2Enabled)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2)
             End If
         End Sub
 
@@ -331,13 +331,13 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub WriteText(writer As StreamWriter) Implements IModelObject.WriteText
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) Then
                 writer.WriteLine("<Signals>")
-                Dim value As String = _ControllerStream.WriteXml()
+                Dim value As String = _ControllerStream.GetXmlText()
                 If value = "" Then
                     writer.Write("<ControllerStream/>")
                 Else
                     writer.Write("<ControllerStream>" & value & "</ControllerStream>")
                 End If
-                value = _Phase.WriteXml()
+                value = _Phase.GetXmlText()
                 If value = "" Then
                     writer.Write("<Phase/>")
                 Else
@@ -349,7 +349,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<Phase2Enabled>" & value & "</Phase2Enabled>")
                 End If
-                value = _Phase2.WriteXml()
+                value = _Phase2.GetXmlText()
                 If value = "" Then
                     writer.Write("<Phase2/>")
                 Else

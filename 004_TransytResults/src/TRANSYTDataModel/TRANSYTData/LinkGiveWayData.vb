@@ -254,19 +254,19 @@ Public Class LinkGiveWayData
             Me._Conflicts.Add(New LinkGiveWayDataConflict(Me, SetDefaults))
 
             ' AnalysisSetDataGroup gets no defaults here, unlike every other attribute.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SameAsMajorLink)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PercentageOpposed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._OpposedByConflict1Only)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxFlowAtGiveWay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxFlowAtGiveWayUnopposed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxCongestedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UseRR67)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NumberOfStorageSpaces)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RadiusOfTurn)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestricted)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestrictedBy)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestrictedByLink)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestrictedByTrafficStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SameAsMajorLink)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PercentageOpposed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._OpposedByConflict1Only)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxFlowAtGiveWay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxFlowAtGiveWayUnopposed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxCongestedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UseRR67)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NumberOfStorageSpaces)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RadiusOfTurn)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestricted)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestrictedBy)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestrictedByLink)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestrictedByTrafficStream)
         End If
 
     End Sub
@@ -342,7 +342,7 @@ Public Class LinkGiveWayData
         Me._VisibilityRestricted.CopyFrom(itemToCopy._VisibilityRestricted)
         ' VisibilityRestrictedBy and AnalysisSetDataGroup are copied with AddChild. The other
         ' attributes use CopyFrom.
-        Me._VisibilityRestrictedBy.AddChild(itemToCopy._VisibilityRestrictedBy)
+        Me._VisibilityRestrictedBy.CopyFrom(itemToCopy._VisibilityRestrictedBy)
         Me._VisibilityRestrictedByLink.CopyFrom(itemToCopy._VisibilityRestrictedByLink)
         Me._VisibilityRestrictedByTrafficStream.CopyFrom(itemToCopy._VisibilityRestrictedByTrafficStream)
 
@@ -457,9 +457,9 @@ Public Class LinkGiveWayData
         NodeCurrent = xmlNode.SelectSingleNode("NumberOfStorageSpaces") : If NodeCurrent IsNot Nothing Then Me._NumberOfStorageSpaces.LoadFromXml(NodeCurrent)
         NodeCurrent = xmlNode.SelectSingleNode("RadiusOfTurn") : If NodeCurrent IsNot Nothing Then Me._RadiusOfTurn.LoadFromXml(NodeCurrent)
         NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestricted") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestricted.ReadXml(NodeCurrent)
-        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedBy") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedBy.ReadXml(NodeCurrent)
-        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByLink") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByLink.LoadFromXml(NodeCurrent)
-        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByTrafficStream") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByTrafficStream.LoadFromXml(NodeCurrent)
+        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedBy") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedBy.LoadFromXml(NodeCurrent)
+        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByLink") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByLink.ReadXml(NodeCurrent)
+        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByTrafficStream") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByTrafficStream.ReadXml(NodeCurrent)
 
 
         ' Existing conflicts are cleared first, so loading twice does not leave duplicate
@@ -507,9 +507,9 @@ Public Class LinkGiveWayData
         strValue = Me._NumberOfStorageSpaces.SaveToXml : If strValue = "" Then streamWriter.Write("<NumberOfStorageSpaces/>") Else streamWriter.Write("<NumberOfStorageSpaces>" & strValue & "</NumberOfStorageSpaces>")
         strValue = Me._RadiusOfTurn.ToXmlValue : If strValue = "" Then streamWriter.Write("<RadiusOfTurn/>") Else streamWriter.Write("<RadiusOfTurn>" & strValue & "</RadiusOfTurn>")
         strValue = Me._VisibilityRestricted.WriteXml : If strValue = "" Then streamWriter.Write("<VisibilityRestricted/>") Else streamWriter.Write("<VisibilityRestricted>" & strValue & "</VisibilityRestricted>")
-        strValue = Me._VisibilityRestrictedBy.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedBy/>") Else streamWriter.Write("<VisibilityRestrictedBy>" & strValue & "</VisibilityRestrictedBy>")
-        strValue = Me._VisibilityRestrictedByLink.SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByLink/>") Else streamWriter.Write("<VisibilityRestrictedByLink>" & strValue & "</VisibilityRestrictedByLink>")
-        strValue = Me._VisibilityRestrictedByTrafficStream.SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByTrafficStream/>") Else streamWriter.Write("<VisibilityRestrictedByTrafficStream>" & strValue & "</VisibilityRestrictedByTrafficStream>")
+        strValue = CType(Me._VisibilityRestrictedBy, DataTypes.StringNodeBase).SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedBy/>") Else streamWriter.Write("<VisibilityRestrictedBy>" & strValue & "</VisibilityRestrictedBy>")
+        strValue = Me._VisibilityRestrictedByLink.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByLink/>") Else streamWriter.Write("<VisibilityRestrictedByLink>" & strValue & "</VisibilityRestrictedByLink>")
+        strValue = Me._VisibilityRestrictedByTrafficStream.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByTrafficStream/>") Else streamWriter.Write("<VisibilityRestrictedByTrafficStream>" & strValue & "</VisibilityRestrictedByTrafficStream>")
 
 
         ' Conflicts are written between the attributes and AnalysisSetDataGroup. The load finds

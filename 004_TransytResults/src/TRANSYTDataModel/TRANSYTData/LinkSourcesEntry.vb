@@ -106,11 +106,11 @@ Public Class LinkSourcesEntry
     _StationaryTime = New DoubleField(Me, "StationaryTime")
     _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
     If SetDefaults Then
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
     End If
   End Sub
 
@@ -195,7 +195,7 @@ Public Class LinkSourcesEntry
   Public Sub AddChild(ByVal itemIn As IHierarchyNode) Implements IHierarchyNode.AddChild
     Dim itemToCopy As LinkSourcesEntry = itemIn
 
-    _SourceTrafficType.AddChild(itemToCopy._SourceTrafficType)
+    _SourceTrafficType.CopyFrom(itemToCopy._SourceTrafficType)
     _CruiseTime.CopyFrom(itemToCopy._CruiseTime)
     _CruiseSpeed.CopyFrom(itemToCopy._CruiseSpeed)
     _FreeRunningSpeed.CopyFrom(itemToCopy._FreeRunningSpeed)
@@ -219,7 +219,7 @@ Public Class LinkSourcesEntry
     ' Read SourceTrafficType
     xmlChildNode = xmlNode.SelectSingleNode("SourceTrafficType")
     If (Not xmlChildNode Is Nothing) Then
-      _SourceTrafficType.ReadXml(xmlChildNode)
+      _SourceTrafficType.LoadFromXml(xmlChildNode)
     End If
 
     ' Read CruiseTime
@@ -270,7 +270,7 @@ Public Class LinkSourcesEntry
       streamWriter.WriteLine("<Entry>")
 
       ' Write SourceTrafficType
-      strValue = _SourceTrafficType.GetXmlText()
+      strValue = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
       ' An empty value gives a self-closing tag, so the element is written even when the field
       ' holds nothing.
       If (strValue = "") Then

@@ -146,17 +146,17 @@ Namespace TRANSYTDataModel.TRANSYTData
 			' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to ApplyDefaults
 			' here. They keep whatever their constructors set.
 			If SetDefaults = True Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanCruiseTimePerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfDelay)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanStopsPerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
 			End If
 		End Sub
 
@@ -316,7 +316,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 			childNode = parentNode.SelectSingleNode("MeanCruiseTimePerPCU")
 			If Not childNode Is Nothing Then Me._MeanCruiseTimePerPCU.LoadFromXml(childNode)
 			childNode = parentNode.SelectSingleNode("SignalledLoS")
-			If Not childNode Is Nothing Then Me._SignalledLoS.LoadFromXml(childNode)
+			If Not childNode Is Nothing Then Me._SignalledLoS.ReadXml(childNode)
 			childNode = parentNode.SelectSingleNode("MeanDelayPerPCU")
 			If Not childNode Is Nothing Then Me._MeanDelayPerPCU.LoadFromXml(childNode)
 			childNode = parentNode.SelectSingleNode("UniformDelay")
@@ -369,7 +369,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 					' must therefore already be valid element content.
 					xmlTW.Write("<MeanCruiseTimePerPCU>" & valueToWrite & "</MeanCruiseTimePerPCU>")
 				End If
-				valueToWrite = Me._SignalledLoS.ToXmlValue()
+				valueToWrite = Me._SignalledLoS.GetXmlText()
 				If valueToWrite = "" Then
 					xmlTW.Write("<SignalledLoS/>")
 				Else

@@ -189,18 +189,18 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._PerformanceIndex = New DoubleField(Me, "PerformanceIndex")
             ' With SetDefaults False the fields are left as their constructors make them.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedFlowEnteringLTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedSatFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ActualGreen)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UtilisedStorage)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedFlowEnteringLTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedSatFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ActualGreen)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UtilisedStorage)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
             End If
         End Sub
 
@@ -339,7 +339,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Dim xmlChild As XmlNode = xmlNode.SelectSingleNode("SignalledLoS")
 
             If Not xmlChild Is Nothing Then
-                Me._SignalledLoS.LoadFromXml(xmlChild)
+                Me._SignalledLoS.ReadXml(xmlChild)
             End If
 
             xmlChild = xmlNode.SelectSingleNode("DegreeOfSaturation")
@@ -419,7 +419,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' Child elements are written with Write, not WriteLine, so they all land on one
                 ' line between the opening and closing VehicleSummary lines.
                 Dim strXML As String
-                strXML = Me._SignalledLoS.ToXmlValue()
+                strXML = Me._SignalledLoS.GetXmlText()
                 ' An empty value is still written, as a self-closing element, so every element is
                 ' present when the text is read back.
                 If strXML = "" Then

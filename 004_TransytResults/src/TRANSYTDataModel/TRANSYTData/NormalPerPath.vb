@@ -162,10 +162,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Only four children receive defaults. AnalysisSetDataGroup keeps whatever state its
             ' own constructor gives it.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PathID)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathID)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
             End If
 
         End Sub
@@ -270,7 +270,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _AttIndex.CopyFrom(source._AttIndex)
             ' PathID and AnalysisSetDataGroup take the source's values through AddChild, while the
             ' other three children use CopyFrom.
-            _PathID.AddChild(source._PathID)
+            _PathID.CopyFrom(source._PathID)
             _StopWeighting.CopyFrom(source._StopWeighting)
             _DelayWeighting.CopyFrom(source._DelayWeighting)
             _AnalysisSetDataGroup.AddChild(source._AnalysisSetDataGroup)

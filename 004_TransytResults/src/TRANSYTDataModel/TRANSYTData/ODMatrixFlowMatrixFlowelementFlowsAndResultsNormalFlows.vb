@@ -87,8 +87,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Type = New IntNode(Me, "Type")
             _NormalFlow = New PcuFlowItem(Me, "NormalFlow")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Type)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Type)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlow)
             End If
         End Sub
 
@@ -179,7 +179,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<Type>" & value & "</Type>")
                 End If
-                value = _NormalFlow.SaveToXml()
+                value = _NormalFlow.ToXmlValue()
                 If value = "" Then
                     writer.Write("<NormalFlow/>")
                 Else

@@ -98,10 +98,10 @@ Implements IModelObject, IDisposable
         _Advanced = New OptimisationOptionsAdvanced(Me, SetDefaults)
 
         If (SetDefaults) Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableOptimisation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoRedistribute)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OptimisationLevel)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableOutProfileAccuracy)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableOptimisation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoRedistribute)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OptimisationLevel)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableOutProfileAccuracy)
         End If
     End Sub
 
@@ -201,7 +201,7 @@ Implements IModelObject, IDisposable
         End If
         tmpNode = xmlNode.SelectSingleNode("OptimisationLevel")
         If (Not tmpNode Is Nothing) Then
-            _OptimisationLevel.ReadXml(tmpNode)
+            _OptimisationLevel.LoadFromXml(tmpNode)
         End If
         tmpNode = xmlNode.SelectSingleNode("EnableOutProfileAccuracy")
         If (Not tmpNode Is Nothing) Then
@@ -239,7 +239,7 @@ Implements IModelObject, IDisposable
             Else
                 streamWriter.Write("<AutoRedistribute>" + tmpString + "</AutoRedistribute>")
             End If
-            tmpString = _OptimisationLevel.WriteXml()
+            tmpString = CType(_OptimisationLevel, DataTypes.StringNodeBase).SaveToXml()
             If (tmpString = "") Then
                 streamWriter.Write("<OptimisationLevel/>")
             Else

@@ -425,25 +425,25 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' the list stays empty until WriteXml or AddChild fills it.
                 _Resultss.Add(New ResultsSection2(Me, SetDefaults))
 
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficNode)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Length)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_HasRestrictedFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CellSaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsSignalControlled)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsGiveWay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AllowWalkOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsMinorShared)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MajorLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableTrafficTurningOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficTurningFlowOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IncludeInTxC)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FirstDetectorLocation)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficNode)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasRestrictedFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CellSaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsSignalControlled)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsGiveWay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllowWalkOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsMinorShared)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MajorLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableTrafficTurningOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficTurningFlowOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FirstDetectorLocation)
 
             End If
 
@@ -624,10 +624,10 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub AddChild(ByVal item As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim clone As PathSegmentsPathSegment = CType(item, PathSegmentsPathSegment)
 
-            Me._ID.AddChild(clone._ID)
-            Me._Name.AddChild(clone._Name)
-            Me._Description.AddChild(clone._Description)
-            Me._TrafficNode.AddChild(clone._TrafficNode)
+            Me._ID.CopyFrom(clone._ID)
+            Me._Name.CopyFrom(clone._Name)
+            Me._Description.CopyFrom(clone._Description)
+            Me._TrafficNode.CopyFrom(clone._TrafficNode)
             ' From here, scalar values are copied with CopyFrom, while MetaString and MetaUniqueID
             ' members and sub-sections use AddChild. A new member should use the same call as
             ' others of its type.
@@ -641,7 +641,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._TrafficType.CopyFrom(clone._TrafficType)
             Me._AllowWalkOnRed.CopyFrom(clone._AllowWalkOnRed)
             Me._IsMinorShared.CopyFrom(clone._IsMinorShared)
-            Me._MajorLink.AddChild(clone._MajorLink)
+            Me._MajorLink.CopyFrom(clone._MajorLink)
             Me._EnableTrafficTurningOnRed.CopyFrom(clone._EnableTrafficTurningOnRed)
             Me._TrafficTurningFlowOnRed.CopyFrom(clone._TrafficTurningFlowOnRed)
             Me._IncludeInTxC.CopyFrom(clone._IncludeInTxC)
@@ -926,7 +926,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<IsGiveWay>" & value & "</IsGiveWay>")
                 End If
 
-                value = Me._TrafficType.SaveToXml()
+                value = CType(Me._TrafficType, DataTypes.StringNodeBase).SaveToXml()
                 If value = "" Then
                     streamWriter.Write("<TrafficType/>")
                 Else

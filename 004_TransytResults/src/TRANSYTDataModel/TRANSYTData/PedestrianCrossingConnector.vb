@@ -137,12 +137,12 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' no defaults applied here.
             _Netcon = New TransytResults.PedestrianNetcon(Me, SetDefaults)
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianCrossing1)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianCrossing2)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Length)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing1)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing2)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
             End If
         End Sub
 
@@ -225,8 +225,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             Dim other As PedestrianCrossingConnector = DirectCast(source, PedestrianCrossingConnector)
             _AttIndex.CopyFrom(other._AttIndex)
-            _PedestrianCrossing1.AddChild(other._PedestrianCrossing1)
-            _PedestrianCrossing2.AddChild(other._PedestrianCrossing2)
+            _PedestrianCrossing1.CopyFrom(other._PedestrianCrossing1)
+            _PedestrianCrossing2.CopyFrom(other._PedestrianCrossing2)
             _Length.CopyFrom(other._Length)
             _CruiseTime.CopyFrom(other._CruiseTime)
             _CruiseSpeed.CopyFrom(other._CruiseSpeed)

@@ -143,14 +143,14 @@ Public Class Properties
         ' When SetDefaults is False, the items keep whatever values their own constructors give
         ' them. This is for callers that will load values straight afterwards.
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ManufacturerName)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ManufacturerNameCustom)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Type)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ModelNumber)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LineNumber)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SiteNumber)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GridReference)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GainingDelayType)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ManufacturerName)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ManufacturerNameCustom)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Type)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ModelNumber)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LineNumber)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SiteNumber)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GridReference)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GainingDelayType)
         End If
 
     End Sub
@@ -253,14 +253,14 @@ Public Class Properties
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim dataToClone As Properties = DirectCast(dataNode, Properties)
 
-        _ManufacturerName.AddChild(dataToClone._ManufacturerName)
-        _ManufacturerNameCustom.AddChild(dataToClone._ManufacturerNameCustom)
-        _Type.AddChild(dataToClone._Type)
-        _ModelNumber.AddChild(dataToClone._ModelNumber)
-        _LineNumber.AddChild(dataToClone._LineNumber)
-        _SiteNumber.AddChild(dataToClone._SiteNumber)
-        _GridReference.AddChild(dataToClone._GridReference)
-        _GainingDelayType.AddChild(dataToClone._GainingDelayType)
+        _ManufacturerName.CopyFrom(dataToClone._ManufacturerName)
+        _ManufacturerNameCustom.CopyFrom(dataToClone._ManufacturerNameCustom)
+        _Type.CopyFrom(dataToClone._Type)
+        _ModelNumber.CopyFrom(dataToClone._ModelNumber)
+        _LineNumber.CopyFrom(dataToClone._LineNumber)
+        _SiteNumber.CopyFrom(dataToClone._SiteNumber)
+        _GridReference.CopyFrom(dataToClone._GridReference)
+        _GainingDelayType.CopyFrom(dataToClone._GainingDelayType)
         _AnalysisSetDataGroup.AddChild(dataToClone._AnalysisSetDataGroup)
 
     End Sub
@@ -278,7 +278,7 @@ Public Class Properties
 
         xmlNode = sourceNode.SelectSingleNode("ManufacturerName")
         If Not xmlNode Is Nothing Then
-            _ManufacturerName.ReadXml(xmlNode)
+            _ManufacturerName.LoadFromXml(xmlNode)
         End If
 
         xmlNode = sourceNode.SelectSingleNode("ManufacturerNameCustom")
@@ -313,7 +313,7 @@ Public Class Properties
 
         xmlNode = sourceNode.SelectSingleNode("GainingDelayType")
         If Not xmlNode Is Nothing Then
-            _GainingDelayType.ReadXml(xmlNode)
+            _GainingDelayType.LoadFromXml(xmlNode)
         End If
 
         xmlNode = sourceNode.SelectSingleNode("AnalysisSetDataGroup")
@@ -334,7 +334,7 @@ Public Class Properties
 
             ' An empty value is written as a self-closing element. For example, an empty
             ' ModelNumber gives <ModelNumber/> and not <ModelNumber></ModelNumber>.
-            dataString = _ManufacturerName.GetXmlText()
+            dataString = CType(_ManufacturerName, DataTypes.StringNodeBase).SaveToXml()
             If dataString = "" Then
                 writer.Write("<ManufacturerName/>")
             Else
@@ -384,7 +384,7 @@ Public Class Properties
                 writer.Write("<GridReference>" & dataString & "</GridReference>")
             End If
 
-            dataString = _GainingDelayType.GetXmlText()
+            dataString = CType(_GainingDelayType, DataTypes.StringNodeBase).SaveToXml()
             If dataString = "" Then
                 writer.Write("<GainingDelayType/>")
             Else

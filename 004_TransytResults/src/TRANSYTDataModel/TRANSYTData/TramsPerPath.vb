@@ -113,11 +113,11 @@ Public Class TramsPerPath
         ' The analysis set group never gets defaults here. With SetDefaults False, the fields are
         ' left for XML loading or copying to fill.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PathID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
         End If
     End Sub
 
@@ -172,7 +172,7 @@ Public Class TramsPerPath
         If Not NodeOfLocal Is Nothing Then _AttIndex.LoadFromXml(NodeOfLocal)
 
         NodeOfLocal = xmlNode.SelectSingleNode("PathID")
-        If Not NodeOfLocal Is Nothing Then _PathID.LoadFromXml(NodeOfLocal)
+        If Not NodeOfLocal Is Nothing Then _PathID.ReadXml(NodeOfLocal)
 
         NodeOfLocal = xmlNode.SelectSingleNode("StationaryTime")
         If Not NodeOfLocal Is Nothing Then _StationaryTime.LoadFromXml(NodeOfLocal)
@@ -201,7 +201,7 @@ Public Class TramsPerPath
             XMLWriter.Write(_AttIndex.ToXmlValue)
             XMLWriter.Write("""")
             XMLWriter.WriteLine(">")
-            ValueAsString = _PathID.SaveToXml
+            ValueAsString = _PathID.GetXmlText
             ' An empty value is written as a self-closing element, so every child element is
             ' present in the output even when it has no value.
             If ValueAsString = "" Then

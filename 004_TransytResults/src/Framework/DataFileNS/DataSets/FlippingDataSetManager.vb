@@ -304,7 +304,7 @@ Namespace Framework.DataFileNS.DataSets
 
         ''' <summary>The items beside group that this kind of set holds values of.</summary>
         Private Function GetSetItems(ByVal group As ISimpleDataSource) As IEnumerable(Of IHierarchyNode)
-            Return Utilities.DataModelUtilities.UtilDataModelExploring.GetChildren(group.Parent).Where(Function(child) child IsNot group AndAlso Me(child.Schema) AndAlso child.Schema.MinMaxPresent = False)
+            Return Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildren(group.Parent).Where(Function(child) child IsNot group AndAlso Me(child.Schema) AndAlso child.Schema.MinMaxPresent = False)
         End Function
 
         ''' <summary>item with the set items beside it that share its non-empty group name.</summary>

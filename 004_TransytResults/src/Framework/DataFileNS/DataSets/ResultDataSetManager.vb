@@ -76,11 +76,11 @@ Namespace Framework.DataFileNS.DataSets
                     If element.MinMaxPresent Then
                         Dim text As New System.Text.StringBuilder()
                         For Each item As IModelObject In GetResultList(group, element)
-                            text.Append(Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(item))
+                            text.Append(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(item))
                         Next
                         results(element.Name) = text.ToString()
                     Else
-                        For Each item As IHierarchyNode In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildrenByName(group.Parent, element.Name)
+                        For Each item As IHierarchyNode In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildrenByName(group.Parent, element.Name)
                             results(element.Name) = GetItemXml(item)
                         Next
                     End If
@@ -103,7 +103,7 @@ Namespace Framework.DataFileNS.DataSets
                     If element.MinMaxPresent Then
                         DirectCast(GetResultList(group, element), IModelObject).WriteXml(document.DocumentElement)
                     Else
-                        For Each item As IHierarchyNode In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildrenByName(group.Parent, element.Name)
+                        For Each item As IHierarchyNode In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildrenByName(group.Parent, element.Name)
                             If TypeOf item Is IModelObject Then
                                 DirectCast(item, IModelObject).WriteXml(document.DocumentElement.FirstChild)
                             Else
@@ -122,13 +122,13 @@ Namespace Framework.DataFileNS.DataSets
 
         ''' <summary>The list beside group that holds the items of element.</summary>
         Private Shared Function GetResultList(ByVal group As ISimpleDataSource, ByVal element As SchemaModel.SchemaElement) As IList
-            Return Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(group.Parent, element.Name)
+            Return Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(group.Parent, element.Name)
         End Function
 
         ''' <summary>The outer XML of item, as kept in a data group.</summary>
         Friend Shared Function GetItemXml(ByVal item As IHierarchyNode) As String
             If TypeOf item Is IModelObject Then
-                Return Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(DirectCast(item, IModelObject))
+                Return Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(DirectCast(item, IModelObject))
             End If
             Dim text As String = DirectCast(item, IXmlTextSerializable).GetXmlText()
             Return "<" & item.Schema.Name & ">" & text & "</" & item.Schema.Name & ">"
