@@ -1,6 +1,6 @@
 Imports Framework.DataModel.Types
 Imports System.Xml
-Imports Global.Utilities.DataModelUtilities
+Imports Utilities.DataModelUtilities
 Imports Core
 Imports DataTypes
 Imports SchemaModel
