@@ -53,7 +53,7 @@ Namespace App.Serialization
                 Return Nothing
             Else
                 Dim itemPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(item)
-                Dim parentPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetModelObjectXPath(modelObject)
+                Dim parentPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(modelObject)
                 ' Every occurrence of the parent path plus "/" is removed, not just a leading one;
                 ' "X/Y/Z" under "X/Y" gives "Z".
                 Return itemPath.Replace(String.Format("{0}/", parentPath), "")
@@ -138,7 +138,7 @@ Namespace App.Serialization
                     Return "A"
                 ElseIf xmlSchemaSpec.Parent.MinMaxPresent Then
                     ' If there is a minmaxnode (and it is not the first item), use the next number
-                    Return CStr(DataModelUtilities.UtilDataModelExploring.GetAllNamedProperties(item.Parent.Parent, item.Parent.Schema.Name).Count + 1)
+                    Return CStr(DataModelUtilities.UtilDataModelExploring.GetChildrenByName(item.Parent.Parent, item.Parent.Schema.Name).Count + 1)
                 End If
             End If
             Return GetDefaultValueForSchema(xmlSchemaSpec)
