@@ -33,7 +33,7 @@ Namespace DemandSets
 
             Dim newFilteredSettingDataItem As New List(Of ISimpleDataSource)
 
-            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetNode(DataFile.Data, GetType(DataTypes.DemandSetNode))
+            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.FindValuesOfType(DataFile.Data, GetType(DataTypes.DemandSetNode))
                 newFilteredSettingDataItem.Add(CType(dataItem, ISimpleDataSource))
             Next
             Return newFilteredSettingDataItem
@@ -81,7 +81,7 @@ Namespace DemandSets
         Protected Overrides Sub ApplyDemandSetChange(demandSet As IFrameworkDemandSet)
             MyBase.ApplyDemandSetChange(demandSet)
             If demandSet.Composite.Value Then
-                DataFile.TimeSegmentManager.RefreshTimeSegments(True)
+                DataFile.TimeSegmentManager.OnStateChanged(True)
                 RuleRegistry.DataFileUpdater.PreUpdate(DataFile, True)
                 UpdateCompositeDemandSet(demandSet)
             End If

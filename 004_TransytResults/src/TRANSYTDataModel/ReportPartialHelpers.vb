@@ -15,7 +15,7 @@ Partial Public Module ReportPartialHelpers
         If TypeOf vehicleFuelResult Is AssignmentFlowResult Then
             ' Assignment results have their own per-vehicle-type lookup, so this type is checked
             ' first.
-            odourResult = DirectCast(vehicleFuelResult, AssignmentFlowResult).method_1(vehicleType)
+            odourResult = DirectCast(vehicleFuelResult, AssignmentFlowResult).AddChild(vehicleType)
         Else
             odourResult = DirectCast(vehicleFuelResult, FlowsAndResults2).GetFlow(vehicleType)
         End If
@@ -50,7 +50,7 @@ Partial Public Module ReportPartialHelpers
 
     Public Function GetTJunctionSlopeAndIntercepts(net As TRANSYTData.Network) As ICollection(Of TRANSYTData.TJunctionSlopeAndIntercept)
         Return (From tj In net.Priority.TJunctions.TJunctions
-                From mj In tj.SlopesAndIntercepts
+                From mj In tj.SlopeAndIntercepts
                 Select mj) _
             .ToArray
     End Function
