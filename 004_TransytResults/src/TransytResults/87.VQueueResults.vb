@@ -84,8 +84,8 @@ Public Class QueueResults
         ' Pass False when values will be loaded straight after. The XML loader and the clone path
         ' both rely on this so defaults are not applied and then overwritten.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ResultsFilename)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FilePresent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultsFilename)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FilePresent)
         End If
     End Sub
     ''' <summary>
@@ -307,11 +307,11 @@ Public Class QueueResultItem
         _Result = New MetaCSV(Me, "Result")
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Present)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Present)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
         End If
     End Sub
     ''' <summary>

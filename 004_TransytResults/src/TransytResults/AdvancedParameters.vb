@@ -272,7 +272,7 @@ Namespace TransytResults
       _CalculatePathSegmentResults = New DataTypes.BoolDataItem(Me, "CalculatePathSegmentResults")
       _GeneratePDMProfileData = New DataTypes.BoolDataItem(Me, "GeneratePDMProfileData")
       ' The four parameter groups receive SetDefaults and apply their own defaults. That is why
-      ' they are absent from the ApplyDefaults list below.
+      ' they are absent from the InitializeFieldValue list below.
       _NormalParameters = New NormalParameters(Me, SetDefaults)
       _BusParameters = New BusParameters(Me, SetDefaults)
       _TramParameters = New TramParameters(Me, SetDefaults)
@@ -282,19 +282,19 @@ Namespace TransytResults
       ' their values must come from XML or from AddChild.
       If SetDefaults Then
 
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Resolution)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DOSThreshold)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseScalingFactor)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseLinkStopWeightings)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseLinkDelayWeightings)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludePedestrianModelling)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludePedestrianLinks)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomDelayMode)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfVehicleInService)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfRandomParameter)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PCULength)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatePathSegmentResults)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GeneratePDMProfileData)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Resolution)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DOSThreshold)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseScalingFactor)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseLinkStopWeightings)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseLinkDelayWeightings)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludePedestrianModelling)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludePedestrianLinks)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomDelayMode)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfVehicleInService)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfRandomParameter)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCULength)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatePathSegmentResults)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GeneratePDMProfileData)
       End If
     End Sub
 

@@ -232,22 +232,22 @@ Namespace TransytResults
 
             ' Defaults are applied only after every field exists.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationPenalty)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PedGapAcceptingPenalty)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WarmedUp)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WarmedUpError)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Converged)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ConvergenceMeasure)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueueEoTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfGreenQueueEoTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfRedQueueEoTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TxC)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TxCValid)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CostOfPenalties)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllerStreamPenalties)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedPerformanceIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationPenalty)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedGapAcceptingPenalty)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WarmedUp)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WarmedUpError)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Converged)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConvergenceMeasure)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueueEoTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueueEoTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueueEoTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TxC)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TxCValid)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CostOfPenalties)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllerStreamPenalties)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedPerformanceIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
             End If
         End Sub
 

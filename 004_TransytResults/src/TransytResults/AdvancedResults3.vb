@@ -181,22 +181,22 @@ Public Class AdvancedResults3
         ' With SetDefaults False, the fields keep whatever state their own constructors give them.
         ' This suits values that will be loaded or copied next.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedGapAcceptingPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WarmedUp)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WarmedUpError)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Converged)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConvergenceMeasure)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueueEoTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfGreenQueueEoTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfRedQueueEoTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TxC)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TxCValid)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CostOfPenalties)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllerStreamPenalties)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedPerformanceIndex)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedGapAcceptingPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WarmedUp)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WarmedUpError)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Converged)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConvergenceMeasure)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueueEoTS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueueEoTS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueueEoTS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TxC)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TxCValid)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CostOfPenalties)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllerStreamPenalties)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedPerformanceIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
         End If
     End Sub
 

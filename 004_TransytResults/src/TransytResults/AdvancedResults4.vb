@@ -233,22 +233,22 @@ Namespace TransytResults
             ' Pass False when the values are about to be supplied from elsewhere, for example
             ' loaded from XML, so that no defaults are applied first.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturationPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedGapAcceptingPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WarmedUp)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WarmedUpError)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Converged)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConvergenceMeasure)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueueEoTS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfGreenQueueEoTS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfRedQueueEoTS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TxC)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TxCValid)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CostOfPenalties)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllerStreamPenalties)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedPerformanceIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturationPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedGapAcceptingPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WarmedUp)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WarmedUpError)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Converged)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConvergenceMeasure)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueueEoTS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfGreenQueueEoTS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfRedQueueEoTS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TxC)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TxCValid)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CostOfPenalties)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllerStreamPenalties)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedPerformanceIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
             End If
         End Sub
 

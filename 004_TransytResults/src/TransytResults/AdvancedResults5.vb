@@ -172,22 +172,22 @@ Public Class AdvancedResults5
         ' change notices the fields raise while defaults are applied are passed on through
         ' DataChangedEvent.
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturationPenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedGapAcceptingPenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WarmedUp)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WarmedUpError)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Converged)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConvergenceMeasure)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueueEoTS)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfGreenQueueEoTS)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfRedQueueEoTS)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TxC)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TxCValid)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CostOfPenalties)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllerStreamPenalties)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedPerformanceIndex)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturationPenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedGapAcceptingPenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WarmedUp)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WarmedUpError)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Converged)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConvergenceMeasure)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueueEoTS)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfGreenQueueEoTS)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfRedQueueEoTS)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TxC)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TxCValid)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CostOfPenalties)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllerStreamPenalties)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedPerformanceIndex)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
         End If
     End Sub
 

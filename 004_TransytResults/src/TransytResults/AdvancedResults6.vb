@@ -193,22 +193,22 @@ Public Class AdvancedResults6
         ' Defaults are applied field by field after all fields exist. A change event raised while
         ' applying them is forwarded upward by OnDataChanged like any other.
         If SetDefaults Then
-            UtilDataModel.ApplyDefaults(_DegreeOfSaturationPenalty)
-            UtilDataModel.ApplyDefaults(_PedGapAcceptingPenalty)
-            UtilDataModel.ApplyDefaults(_WarmedUp)
-            UtilDataModel.ApplyDefaults(_WarmedUpError)
-            UtilDataModel.ApplyDefaults(_Converged)
-            UtilDataModel.ApplyDefaults(_ConvergenceMeasure)
-            UtilDataModel.ApplyDefaults(_MeanMaxQueueEoTS)
-            UtilDataModel.ApplyDefaults(_MaxEndOfGreenQueueEoTS)
-            UtilDataModel.ApplyDefaults(_MaxEndOfRedQueueEoTS)
-            UtilDataModel.ApplyDefaults(_TxC)
-            UtilDataModel.ApplyDefaults(_TxCValid)
-            UtilDataModel.ApplyDefaults(_PCUFactor)
-            UtilDataModel.ApplyDefaults(_CostOfPenalties)
-            UtilDataModel.ApplyDefaults(_ControllerStreamPenalties)
-            UtilDataModel.ApplyDefaults(_UnweightedPerformanceIndex)
-            UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            UtilDataModel.InitializeFieldValue(_DegreeOfSaturationPenalty)
+            UtilDataModel.InitializeFieldValue(_PedGapAcceptingPenalty)
+            UtilDataModel.InitializeFieldValue(_WarmedUp)
+            UtilDataModel.InitializeFieldValue(_WarmedUpError)
+            UtilDataModel.InitializeFieldValue(_Converged)
+            UtilDataModel.InitializeFieldValue(_ConvergenceMeasure)
+            UtilDataModel.InitializeFieldValue(_MeanMaxQueueEoTS)
+            UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueueEoTS)
+            UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueueEoTS)
+            UtilDataModel.InitializeFieldValue(_TxC)
+            UtilDataModel.InitializeFieldValue(_TxCValid)
+            UtilDataModel.InitializeFieldValue(_PCUFactor)
+            UtilDataModel.InitializeFieldValue(_CostOfPenalties)
+            UtilDataModel.InitializeFieldValue(_ControllerStreamPenalties)
+            UtilDataModel.InitializeFieldValue(_UnweightedPerformanceIndex)
+            UtilDataModel.InitializeFieldValue(_PerformanceIndex)
         End If
     End Sub
 

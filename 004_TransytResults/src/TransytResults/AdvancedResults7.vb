@@ -66,28 +66,28 @@ Namespace TransytResults
             ' When this is False, the fields keep whatever state their own constructors give them.
             ' Callers that load or copy values next can pass False to skip this step.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturationPenalty)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedGapAcceptingPenalty)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WarmedUp)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WarmedUpError)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Converged)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConvergenceMeasure)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueueEoTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfGreenQueueEoTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfRedQueueEoTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TxC)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TxCValid)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CostOfPenalties)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllerStreamPenalties)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedPerformanceIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturationPenalty)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedGapAcceptingPenalty)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WarmedUp)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WarmedUpError)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Converged)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConvergenceMeasure)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueueEoTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfGreenQueueEoTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfRedQueueEoTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TxC)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TxCValid)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CostOfPenalties)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllerStreamPenalties)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedPerformanceIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
             End If
         End Sub
 
         ''' <summary>
         ''' Clone constructor. It reuses the source's schema elements but copies no values, and
-        ''' ApplyDefaults is not called. Merge follows it with AddChild to bring the values across.
+        ''' InitializeFieldValue is not called. Merge follows it with AddChild to bring the values across.
         ''' </summary>
         Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, ByVal itemToClone As AdvancedResults7)
             parentResults = parentIn

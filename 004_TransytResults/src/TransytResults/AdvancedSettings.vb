@@ -139,16 +139,16 @@ Public Class AdvancedSettings
         ' set defaults?
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PhaseMinimumBrokenPenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PhaseMaximumBrokenPenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_IntergreenBrokenPenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PhaseMinimumBrokenPenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PhaseMaximumBrokenPenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_IntergreenBrokenPenalty)
 
             'Handling of amber on red, which depends on the country code
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StartingRedWithAmberGlobalValue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StartingRedWithAmberGlobalValue)
 
             'Platoon limit setting
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TxCPlatoonThreshold)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MissingStageTransitionOptions)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TxCPlatoonThreshold)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MissingStageTransitionOptions)
 
         End If
 

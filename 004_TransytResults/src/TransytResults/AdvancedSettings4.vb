@@ -24,7 +24,7 @@ Public Class AdvancedSettings4
         _Detectors = new Framework.DataModel.Types.MetaCSV(Me, "Detectors")
 
         if SetDefaults then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Detectors)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Detectors)
         end if
 
     End Sub

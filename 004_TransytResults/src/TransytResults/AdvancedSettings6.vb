@@ -68,7 +68,7 @@ Public Class AdvancedSettings6
 
         If SetDefaults Then
             ' Set Defaults
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Detectors)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Detectors)
         End If
     End Sub
     ''' <summary>

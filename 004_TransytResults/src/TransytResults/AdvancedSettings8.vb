@@ -59,7 +59,7 @@ Public Class AdvancedSettings8
         ' When SetDefaults is False, Detectors keeps whatever MetaCSV starts with. This is for
         ' callers that load or copy values straight after.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Detectors)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Detectors)
 
         End If
 

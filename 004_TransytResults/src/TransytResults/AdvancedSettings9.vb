@@ -334,34 +334,34 @@ Implements IAdvancedOptions
         ' ------------------------------------------------------------------------------------------------------------------
         If SetDefaults Then
             ' Defaults go to 25 of the 27 nodes. AnalysisSetDataGroup and DemandSetDataGroup are
-            ' not passed to ApplyDefaults, so they keep whatever state their constructors give
-            ' them. Defaults are applied only after every node exists, so no ApplyDefaults call
+            ' not passed to InitializeFieldValue, so they keep whatever state their constructors give
+            ' them. Defaults are applied only after every node exists, so no InitializeFieldValue call
             ' runs while a later field is still Nothing.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalCoefficient)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalTravelTimeCoefficient)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersalType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersalType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseBusNetworkDefaultAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseTramNetworkDefaultAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfVehicleInService)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleInService)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfRandomParameter)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomParameter)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoCycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeControllerStream)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalCoefficient)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalTravelTimeCoefficient)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersalType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersalType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseBusNetworkDefaultAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseTramNetworkDefaultAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfVehicleInService)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleInService)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfRandomParameter)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomParameter)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeControllerStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTime)
         End If
 
 

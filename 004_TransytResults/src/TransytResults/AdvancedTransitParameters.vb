@@ -266,37 +266,37 @@ Public Class AdvancedTransitParameters
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
         ' When SetDefaults is False, the children keep whatever state their own constructors give
-        ' them. ApplyDefaults is never called for AnalysisSetDataGroup or DemandSetDataGroup, even
+        ' them. InitializeFieldValue is never called for AnalysisSetDataGroup or DemandSetDataGroup, even
         ' when SetDefaults is True.
         If SetDefaults
             ' These calls may raise DataChangedEvent, which ChildDataChanged forwards. No outside
             ' code can have subscribed while the constructor is still running, so no listener sees
             ' these changes.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalCoefficient)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalTravelTimeCoefficient)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersalType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusDispersionCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusTravelTimeCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersalType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramDispersionCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient1)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramTravelTimeCoefficient2)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseBusNetworkDefaultAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BusAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseTramNetworkDefaultAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TramAcceleration)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfVehicleInService)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleInService)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfRandomParameter)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomParameter)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoCycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeControllerStream)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalCoefficient)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalTravelTimeCoefficient)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersalType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusDispersionCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusTravelTimeCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersalType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramDispersionCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient1)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramTravelTimeCoefficient2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseBusNetworkDefaultAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseTramNetworkDefaultAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramAcceleration)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfVehicleInService)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleInService)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfRandomParameter)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomParameter)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeControllerStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTime)
         End If
     End Sub
 

@@ -46,11 +46,11 @@ Public Class ArmNetcon
 
         If SetDefaults Then
             ' Set Default Values for attributes. 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
         End If
     End Sub
 

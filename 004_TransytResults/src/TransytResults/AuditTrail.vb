@@ -62,8 +62,8 @@ Public Class NetworkAuditTrail
         _LogEvents = New BoolDataItem(Me, "LogEvents")
         ' Only the two switches get schema defaults here. Both lists start empty either way.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowCommentScreenOnSave)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_LogEvents)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowCommentScreenOnSave)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_LogEvents)
         End If
     End Sub
 
@@ -527,7 +527,7 @@ Public Class CustomStatus
         ' created by name.
         _Status = New Framework.DataModel.Types.MetaString(Me, "Status")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Status)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Status)
         End If
     End Sub
 

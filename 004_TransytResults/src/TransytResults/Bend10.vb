@@ -101,8 +101,8 @@ Public Class Bend10
         If SetDefaults Then
             ' Defaults are applied only on request. WriteXml builds bends without them, so loaded
             ' values are not mixed with defaults.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
         End If
 
     End Sub

@@ -71,8 +71,8 @@ Public Class Bend8
         ' Loading from XML passes False, so defaults never overwrite values that are about to be
         ' read.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
         End If
     End Sub
     ''' <summary>

@@ -82,8 +82,8 @@ Public Class BendItem
 		
 		'	Set default values
 		If SetDefaults Then
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
 		End If
 	End Sub
 	

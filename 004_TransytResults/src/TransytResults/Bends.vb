@@ -214,9 +214,9 @@ Namespace TransytResults
       Me._Position = New Framework.DataModel.Types.MetaVector(Me, "Position")
       If SetDefaults Then
         'Index
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(DirectCast(Me._AttIndex, Core.IHierarchyNode))
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(DirectCast(Me._AttIndex, Core.IHierarchyNode))
         'Position
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(DirectCast(Me._Position, Core.IHierarchyNode))
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(DirectCast(Me._Position, Core.IHierarchyNode))
       End If
     End Sub
     ''' <summary>

@@ -138,13 +138,13 @@ Namespace TransytResults
             ' constructor gives it. Passing False skips defaults entirely, for callers that fill
             ' the fields afterwards.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DisabledType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Percentage)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlow)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowPCU)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowVeh)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PermittedFlowType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisabledType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Percentage)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlow)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowPCU)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowVeh)
             End If
         End Sub
         'clone

@@ -111,14 +111,14 @@ Public Class BusParameters
         Me._TravelTimeCoefficient2 = New DataTypes.IntNode(Me, "TravelTimeCoefficient2")
 
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DispersalType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DispersionCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DispersionCoefficient2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Acceleration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TravelTimeCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TravelTimeCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DispersalType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DispersionCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DispersionCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Acceleration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TravelTimeCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TravelTimeCoefficient2)
         End If
     End Sub
     ''' <summary>

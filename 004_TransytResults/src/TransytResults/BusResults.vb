@@ -73,7 +73,7 @@ Namespace TransytResults
             ' Only the time segment gets its defaults here. Each group was already handed
             ' SetDefaults in its own constructor.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
             End If
         End Sub
 

@@ -153,12 +153,12 @@ Public Class CarDieselItem
         If SetDefaults Then
             ' Skipped when SetDefaults is False. The fields then hold only what their constructors
             ' set until values are loaded or copied in.
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_A)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_B)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_C)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_D)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_E)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ECoefficientMode)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_A)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_B)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_C)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_D)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_E)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ECoefficientMode)
         End If
     End Sub
 

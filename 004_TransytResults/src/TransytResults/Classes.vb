@@ -117,11 +117,11 @@ Namespace TransytResults
 
             'default attributes
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
             End If
         End Sub
 
@@ -621,8 +621,8 @@ Namespace TransytResults
 
             'default attributes
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
             End If
         End Sub
 

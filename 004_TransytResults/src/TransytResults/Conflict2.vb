@@ -156,7 +156,7 @@ Namespace TransytResults
         ''' <summary>
         ''' parentIn must not be Nothing, and its schema must have a "Conflict" child. The schema
         ''' has to be set before the fields are built, because each field is created with Me and its
-        ''' own name. Passing SetDefaults False skips the ApplyDefaults calls, for example when
+        ''' own name. Passing SetDefaults False skips the InitializeFieldValue calls, for example when
         ''' values will be loaded straight after.
         ''' </summary>
         Public Sub New(parentIn As ConflictCollection, SetDefaults As Boolean)
@@ -176,14 +176,14 @@ Namespace TransytResults
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingLink)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingTrafficStream)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianTrafficDirection)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleSaturationFlow)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleClearanceTime)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleSaturationFlow)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleClearanceTime)
             End If
 
         End Sub
@@ -191,7 +191,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Clone constructor: each field is rebuilt with the schema of the matching field in
         ''' itemToClone, but no values are copied. Merge fills them in afterwards through AddChild.
-        ''' Fields built here get no ApplyDefaults.
+        ''' Fields built here get no InitializeFieldValue.
         ''' </summary>
         Public Sub New(parentIn As ConflictCollection, itemToClone As Conflict2)
 

@@ -259,20 +259,20 @@ Namespace TransytResults
       _ConflictDuration = New DataTypes.IntNode(Me, "ConflictDuration")
       _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
       ' With SetDefaults False the fields keep their initial state, for example when values will
-      ' be loaded next. AnalysisSetDataGroup is never passed to ApplyDefaults.
+      ' be loaded next. AnalysisSetDataGroup is never passed to InitializeFieldValue.
       If SetDefaults Then
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingType)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingLink)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingTrafficStream)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingFromTrafficStream)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingToTrafficStream)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOpposing)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SlopeCoefficient)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UpstreamSignalsVisible)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConflictShift)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConflictDuration)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingFromTrafficStream)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingToTrafficStream)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposing)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SlopeCoefficient)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UpstreamSignalsVisible)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictShift)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictDuration)
       End If
     End Sub
 

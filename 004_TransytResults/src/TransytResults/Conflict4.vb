@@ -44,14 +44,14 @@ Namespace TransytResults
             ' its own constructor sets. With SetDefaults False, every member is left exactly as
             ' constructed.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingTrafficStream)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianTrafficDirection)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VehicleSaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VehicleClearanceTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingTrafficStream)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianTrafficDirection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VehicleSaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VehicleClearanceTime)
             End If
         End Sub
 

@@ -69,18 +69,18 @@ Namespace TransytResults
             ' all fields as constructed, which suits callers that load values straight from XML
             ' afterwards.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingLink)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingTrafficStream)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingFromTrafficStream)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingToTrafficStream)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PercentageOpposing)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SlopeCoefficient)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UpstreamSignalsVisible)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConflictShift)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConflictDuration)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingLink)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingTrafficStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingFromTrafficStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingToTrafficStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PercentageOpposing)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SlopeCoefficient)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UpstreamSignalsVisible)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConflictShift)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConflictDuration)
             End If
         End Sub ' New
 

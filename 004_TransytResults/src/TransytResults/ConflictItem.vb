@@ -173,18 +173,18 @@ Public Class ConflictItem
 	    Me._AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 	    '## Set defaults
 	    If SetDefaults Then
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingType)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingLink)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingTrafficStream)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingFromTrafficStream)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingToTrafficStream)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PercentageOpposing)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SlopeCoefficient)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UpstreamSignalsVisible)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConflictShift)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ConflictDuration)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingType)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingLink)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingTrafficStream)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingFromTrafficStream)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingToTrafficStream)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PercentageOpposing)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SlopeCoefficient)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UpstreamSignalsVisible)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConflictShift)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ConflictDuration)
 	    End If
 	End Sub
 	''' <summary>

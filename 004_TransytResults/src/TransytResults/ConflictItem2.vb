@@ -152,14 +152,14 @@ Public Class ConflictItem2
 
 		' Set the defaults.
 		If SetDefaults Then
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingType)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingLink)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingTrafficStream)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianTrafficDirection)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleSaturationFlow)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleClearanceTime)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleSaturationFlow)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleClearanceTime)
 		End If
 
 	End Sub

@@ -193,18 +193,18 @@ Namespace TransytResults
 
             ' This triggers a default set.
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingLink)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingFromTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingToTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOpposing)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SlopeCoefficient)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UpstreamSignalsVisible)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConflictShift)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConflictDuration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingFromTrafficStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingToTrafficStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposing)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SlopeCoefficient)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UpstreamSignalsVisible)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictShift)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictDuration)
 
         End Sub
 

@@ -143,14 +143,14 @@ Namespace TransytResults
 
             ' AnalysisSetDataGroup is the one field that gets no defaults here.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingLink)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllingTrafficStream)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianTrafficDirection)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VehicleSaturationFlow)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VehicleClearanceTime)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingLink)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllingTrafficStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianTrafficDirection)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VehicleSaturationFlow)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VehicleClearanceTime)
             End If
         End Sub
 

@@ -164,14 +164,14 @@ Namespace TransytResults
 
 			' attribute defaults
 			If SetDefaults Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingType)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingLink)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllingTrafficStream)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianTrafficDirection)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleSaturationFlow)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleClearanceTime)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleSaturationFlow)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleClearanceTime)
 			End If
 
 		End Sub

@@ -200,17 +200,17 @@ Namespace TransytResults
             ' constructors gave them. Pass False when values will be loaded or copied straight
             ' after, as the clone path does.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
             End If
         End Sub
 

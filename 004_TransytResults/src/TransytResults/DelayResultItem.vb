@@ -34,11 +34,11 @@ Namespace TransytResults
 			' DelayResults passes False when loading from XML, so any field missing from the node
 			' stays without defaults.
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Present)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Present)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
 			End If
 		End Sub
 		''' <summary>

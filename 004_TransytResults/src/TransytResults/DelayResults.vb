@@ -29,8 +29,8 @@ Namespace TransytResults
 			_ResultItems = New Core.DataCollection(Of DelayResultItem)(Me, "ResultItem")
 			' Defaults apply only to the two scalar fields. The item list receives no defaults.
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ResultsFilename)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FilePresent)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultsFilename)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FilePresent)
 			End If
 		End Sub
 		''' <summary>

@@ -308,20 +308,20 @@ Public Class DiagramSettings
         ' Collections deal with defaults themselves through the flag passed above; only the simple
         ' values are set here.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BackgroundColour)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ForegroundColour)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._OverrideStoplineColour)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StoplineColour)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Grid)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Key)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Tooltips)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Camera3DMode)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._InterpolateValues)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Show3DModels)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BackgroundStyle)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SelectionHighlightAlpha)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AlwaysStraightConnectorView)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ScaleBackgroundWithDrawing)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BackgroundColour)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ForegroundColour)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._OverrideStoplineColour)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StoplineColour)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Grid)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Key)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Tooltips)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Camera3DMode)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._InterpolateValues)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Show3DModels)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BackgroundStyle)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SelectionHighlightAlpha)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AlwaysStraightConnectorView)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ScaleBackgroundWithDrawing)
         End If
     End Sub
     ''' <summary>

@@ -143,13 +143,13 @@ Public Class EventLogItem
 
         If SetDefaults = True Then
             ' Date is not in this list, so it keeps whatever value DateTimeDataItem starts with.
-            UtilDataModel.ApplyDefaults(_AttIndex)
+            UtilDataModel.InitializeFieldValue(_AttIndex)
 
-            UtilDataModel.ApplyDefaults(_EventName)
-            UtilDataModel.ApplyDefaults(_Description)
-            UtilDataModel.ApplyDefaults(_UserName)
-            UtilDataModel.ApplyDefaults(_DataSets)
-            UtilDataModel.ApplyDefaults(_EventType)
+            UtilDataModel.InitializeFieldValue(_EventName)
+            UtilDataModel.InitializeFieldValue(_Description)
+            UtilDataModel.InitializeFieldValue(_UserName)
+            UtilDataModel.InitializeFieldValue(_DataSets)
+            UtilDataModel.InitializeFieldValue(_EventType)
         End If
     End Sub
 

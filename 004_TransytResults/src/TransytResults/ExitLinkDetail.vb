@@ -61,7 +61,7 @@ Namespace TransytResults
             _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
             If SetDefaults Then
                 _Flowss.Add(New FlowEntry(Me, SetDefaults))
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
             End If
         End Sub
 

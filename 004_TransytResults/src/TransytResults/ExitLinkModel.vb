@@ -67,9 +67,9 @@ Namespace TransytResults
             _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
             ' Advanced receives the flag and deals with its own defaults, which is why it is not
-            ' in the ApplyDefaults list below.
+            ' in the InitializeFieldValue list below.
             _Advanced = New AdvancedSettings7(Me, SetDefaults)
-            ' AnalysisSetDataGroup gets no ApplyDefaults call, so it keeps its constructor state
+            ' AnalysisSetDataGroup gets no InitializeFieldValue call, so it keeps its constructor state
             ' even when SetDefaults is True.
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
@@ -78,25 +78,25 @@ Namespace TransytResults
             ' next from a file or through AddChild.
             If SetDefaults Then
                 ' reset object to default values.
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModel)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModelActive)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AssignmentDelayWeighting)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromResultsCalculation)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasQueueLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_QueueLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasDegreeOfSaturationLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessDegreeOfSaturationPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LowDegreeOfSaturationPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasPedGapAcceptingPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GapAcceptingLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessGapAcceptingPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeStartDisplacement)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeEndDisplacement)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AssignmentDelayWeighting)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromResultsCalculation)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasQueueLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_QueueLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasDegreeOfSaturationLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessDegreeOfSaturationPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowDegreeOfSaturationPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasPedGapAcceptingPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GapAcceptingLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessGapAcceptingPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeStartDisplacement)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeEndDisplacement)
             End If
 
         End Sub

@@ -239,22 +239,22 @@ Namespace TransytResults
       ' With SetDefaults False the children keep whatever their constructors give them. The
       ' one-argument constructor always passes True.
       If SetDefaults Then
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Title)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Location)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SiteNumber)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UTCRegion)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DrivingSide)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Date)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Version)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Status)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Identifier)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Client)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Jobnumber)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Enumerator)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultsUptoDate)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TemplateImage)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ExcelFile)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Title)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Location)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SiteNumber)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UTCRegion)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DrivingSide)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Date)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Version)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Status)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Identifier)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Client)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Jobnumber)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Enumerator)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultsUptoDate)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TemplateImage)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ExcelFile)
       End If
 
     End Sub

@@ -192,15 +192,15 @@ Namespace TransytResults
             If SetDefaults Then
 
 
-                ' AnalysisSetDataGroup is not passed to ApplyDefaults and keeps whatever its
+                ' AnalysisSetDataGroup is not passed to InitializeFieldValue and keeps whatever its
                 ' constructor gives it.
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseQueProb)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaximumVehicles)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOfTraffic)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_EffectiveStorage)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseQueProb)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaximumVehicles)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOfTraffic)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_EffectiveStorage)
 
             End If
         End Sub

@@ -130,13 +130,13 @@ Public Class Flare5
         ' Defaults are applied to every field except _AnalysisSetDataGroup, which keeps whatever
         ' its constructor gives it.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseQueProb)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaximumVehicles)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOfTraffic)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EffectiveStorage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseQueProb)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaximumVehicles)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOfTraffic)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EffectiveStorage)
         End If
     End Sub
 

@@ -107,12 +107,12 @@ Public Class FlareResults
         Me._PracticalReserveCapacity = New DataTypes.DoubleField(Me, "PracticalReserveCapacity")
 
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlarePresent)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlareComponents)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlarePresent)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlareComponents)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
         End If
 
     End Sub

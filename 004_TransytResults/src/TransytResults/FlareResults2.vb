@@ -121,27 +121,27 @@ Public Class FlareResults2
         Me._PracticalReserveCapacity = New DoubleField(Me, "PracticalReserveCapacity")
 
         ' With SetDefaults False, the fields are left exactly as their constructors made them,
-        ' without ApplyDefaults.
+        ' without InitializeFieldValue.
         If SetDefaults Then
             'VARIABLES**********************************
 
             'Variable FlarePresent---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlarePresent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlarePresent)
 
             'Variable FlareComponents---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlareComponents)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlareComponents)
 
             'Variable DegreeOfSaturation---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
 
             'Variable MeanMaxQueue---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
 
             'Variable CalculatedCapacity---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
 
             'Variable PracticalReserveCapacity---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
 
         End If
     End Sub

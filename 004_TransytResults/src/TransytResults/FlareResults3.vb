@@ -127,12 +127,12 @@ Namespace TransytResults
             ' will be loaded or copied straight after. Any change events raised here reach no
             ' listener, because nothing can subscribe before the constructor returns.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FlarePresent)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FlareComponents)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlarePresent)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlareComponents)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)            'Set the default value against the default context
             End If
 
         End Sub

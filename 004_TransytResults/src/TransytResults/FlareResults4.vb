@@ -116,12 +116,12 @@ Public Class FlareResults4
         _PracticalReserveCapacity = New DoubleField(Me, "PracticalReserveCapacity")
 
         If SetDefaults Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FlarePresent)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FlareComponents)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlarePresent)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlareComponents)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
         End If
 
     End Sub

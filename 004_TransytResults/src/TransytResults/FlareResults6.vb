@@ -118,12 +118,12 @@ Public Class FlareResults6
         _CalculatedCapacity = New FlowPcuNode(Me, "CalculatedCapacity")
         _PracticalReserveCapacity = New DoubleField(Me, "PracticalReserveCapacity")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlarePresent)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlareComponents)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlarePresent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlareComponents)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
         End If
     End Sub
 

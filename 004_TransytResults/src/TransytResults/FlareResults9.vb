@@ -105,13 +105,13 @@ Public Class FlareResults9
         Me._PracticalReserveCapacity = New DoubleField(Me, "PracticalReserveCapacity")
 
         If (SetDefaults) Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlarePresent)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlareComponents)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlarePresent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlareComponents)
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
         End If
     End Sub
 

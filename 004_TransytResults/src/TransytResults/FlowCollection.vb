@@ -92,11 +92,11 @@ Namespace TransytResults
 
             ' Passing False leaves every field as its constructor made it.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowVeh)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowVeh)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
 
             End If
 

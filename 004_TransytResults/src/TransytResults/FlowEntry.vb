@@ -67,11 +67,11 @@ Namespace TransytResults
             _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowVeh)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowVeh)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
             End If
         End Sub
 

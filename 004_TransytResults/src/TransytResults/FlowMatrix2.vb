@@ -298,8 +298,8 @@ Public Class FlowElement
 
             _FlowsAndResultss.Add(New AssignmentFlowResult(Me, SetDefaults))
             ' Set default properties
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FromLocation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ToLocation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FromLocation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ToLocation)
 
 
         End If

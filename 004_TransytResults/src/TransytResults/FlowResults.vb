@@ -252,7 +252,7 @@ Public Class FlowResults
 
 
 	''' <summary>
-	''' Builds every child field before any defaults are applied. Each ApplyDefaults call below
+	''' Builds every child field before any defaults are applied. Each InitializeFieldValue call below
 	''' needs its field to already exist.
 	''' </summary>
 	Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation, SetDefaults As Boolean)
@@ -309,25 +309,25 @@ Public Class FlowResults
 		' Pass False when values are about to be loaded, so defaults are not applied and then
 		' overwritten. The demand set group is not among the fields given defaults here.
 		If SetDefaults Then
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowInPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowInVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlowInPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlowInVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusFlowInPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusFlowInVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramFlowInPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramFlowInVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianFlowIn)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowOutPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowOutVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlowOutPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlowOutVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusFlowOutPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BusFlowOutVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramFlowOutPCU)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TramFlowOutVeh)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianFlowOut)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowInPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowInVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowInPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowInVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowInPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowInVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowInPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowInVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianFlowIn)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowOutPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowOutVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowOutPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowOutVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowOutPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowOutVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowOutPCU)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowOutVeh)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianFlowOut)
 		End If
 	End Sub
 

@@ -113,11 +113,11 @@ Public Class FlowSegment
         _PCUFactor = New DataTypes.DoubleField(Me, "PCUFactor")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlow)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowVeh)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowVeh)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
         End If
 
     End Sub

@@ -43,11 +43,11 @@ Namespace TransytResults
             ' Defaults go to the five scalar fields only. DemandSetDataGroup is created but gets
             ' no defaults here.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowVeh)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowVeh)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
             End If
         End Sub
         ''' <summary>

@@ -101,7 +101,7 @@ Namespace TransytResults
 			' caller loading from XML does not get an extra default segment.
 			If SetDefaults Then
 				Me._Flowss.Add(New TimeSegmentFlow(Me, SetDefaults))
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ProfileType)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ProfileType)
 			End If
 		End Sub
 
@@ -361,11 +361,11 @@ Namespace TransytResults
 
 			' The demand set gets no defaults here, whatever the value of SetDefaults.
 			If SetDefaults Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlow)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowPCU)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowVeh)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlow)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowPCU)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowVeh)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
 			End If
 
 		End Sub

@@ -169,7 +169,7 @@ Public Class FlowsAndSignals2
     End Property
 
     ''' <summary>
-    ''' Same as passing SetDefaults True, so ApplyDefaults runs on every field.
+    ''' Same as passing SetDefaults True, so InitializeFieldValue runs on every field.
     ''' </summary>
     Public Sub New(parentIn As ResultsNode)
         Me.New(parentIn, True)
@@ -205,23 +205,23 @@ Public Class FlowsAndSignals2
 
         ' With SetDefaults False, the children are left exactly as their constructors build them.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowOutOfLTS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDiscrepancy)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AdjustedFlowWarning)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DOSThresholdExceeded)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanModulusOfError)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowOnRed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringAfterGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringGapAccepting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringBeforeGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EffectiveGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowOutOfLTS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDiscrepancy)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AdjustedFlowWarning)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DOSThresholdExceeded)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanModulusOfError)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowOnRed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringAfterGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringGapAccepting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringBeforeGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EffectiveGreen)
         End If
 
     End Sub

@@ -29,7 +29,7 @@ Namespace TransytResults
         End Sub
 
         ''' <summary>
-        ''' When SetDefaults is False, ApplyDefaults is skipped for every child, so each keeps
+        ''' When SetDefaults is False, InitializeFieldValue is skipped for every child, so each keeps
         ''' whatever state its own constructor gives it.
         ''' </summary>
         Public Sub New(ByVal parentIn As TransytResults2, ByVal SetDefaults As Boolean)
@@ -59,23 +59,23 @@ Namespace TransytResults
             Me._EffectiveGreen = New DataTypes.DoubleField(Me, "EffectiveGreen")
 
             If (SetDefaults = True) Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedFlowEnteringLTS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedFlowOutOfLTS)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowDiscrepancy)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AdjustedFlowWarning)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedSatFlow)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DOSThresholdExceeded)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanModulusOfError)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowOnRed)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowDuringGreen)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowDuringAfterGreen)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowDuringGapAccepting)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowDuringBeforeGreen)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ActualGreen)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._EffectiveGreen)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedFlowEnteringLTS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedFlowOutOfLTS)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowDiscrepancy)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AdjustedFlowWarning)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedSatFlow)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DOSThresholdExceeded)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanModulusOfError)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowOnRed)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowDuringGreen)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowDuringAfterGreen)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowDuringGapAccepting)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowDuringBeforeGreen)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ActualGreen)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._EffectiveGreen)
             End If
 
         End Sub

@@ -42,11 +42,11 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkSourcesSource,
     Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
     ' Only the five value fields get schema defaults; DemandSetDataGroup is left out.
     If SetDefaults Then
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowPCU)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowVeh)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowPCU)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowVeh)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
     End If
 End Sub
 

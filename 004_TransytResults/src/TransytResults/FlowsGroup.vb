@@ -77,11 +77,11 @@ Public Class FlowsGroup
         ' Defaults go only to the five scalar fields, and the demand set group is built without
         ' them. Pass False when values will be loaded or copied straight after.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowVeh)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowVeh)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
         End If
     End Sub
 

@@ -93,9 +93,9 @@ Namespace TransytResults
 			Me._TotalFrames = New IntNode(Me, "TotalFrames")
 
 			If SetDefaults Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Points)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFrames)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Points)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFrames)
 			End If
 
 		End Sub

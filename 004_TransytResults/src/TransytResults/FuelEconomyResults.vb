@@ -108,14 +108,14 @@ Public Class FuelEconomyResults
         ' When False, the nodes are left without defaults, for callers that fill every value
         ' themselves.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelConsumptionCruise)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelConsumptionDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelConsumptionStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelConsumptionTotal)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelEconomyCruise)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelEconomyDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelEconomyStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FuelEconomyTotal)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelConsumptionCruise)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelConsumptionDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelConsumptionStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelConsumptionTotal)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelEconomyCruise)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelEconomyDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelEconomyStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FuelEconomyTotal)
         End If
     End Sub
 

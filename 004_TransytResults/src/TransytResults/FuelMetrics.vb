@@ -119,19 +119,19 @@ Namespace TransytResults
             _FuelEconomyStops = New DataTypes.PlainNode(Me, "FuelEconomyStops")
             _FuelEconomyTotal = New DataTypes.PlainNode(Me, "FuelEconomyTotal")
 
-            ' Defaults are applied only after all eight children exist, because ApplyDefaults
+            ' Defaults are applied only after all eight children exist, because InitializeFieldValue
             ' works on the child objects. Pass False when values will be loaded straight away, for
             ' example from XML.
             If SetDefaults Then
                 ' add defaults
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionCruise)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionTotal)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyCruise)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyTotal)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionCruise)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionDelay)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionTotal)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyCruise)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyDelay)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyTotal)
             End If
         End Sub
 

@@ -130,14 +130,14 @@ Namespace TransytResults
             'where the values are about to be set anyhow
 
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionCruise)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionTotal)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyCruise)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyDelay)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyStops)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyTotal)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionCruise)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionDelay)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionTotal)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyCruise)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyDelay)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyStops)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyTotal)
             End If
 
         End Sub

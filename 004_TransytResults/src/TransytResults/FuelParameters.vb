@@ -136,7 +136,7 @@ Public Class FuelParameters
         ' Only Description gets its defaults here; each vehicle child is handed SetDefaults and
         ' decides for itself.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
         End If
     End Sub
 

@@ -154,14 +154,14 @@ Public Class FuelResults2 ' Fuel Consumption
         ' With SetDefaults False the nodes keep whatever they hold on construction, for when
         ' values are loaded straight after.
         If SetDefaults Then
-            ApplyDefaults(_FuelConsumptionCruise)
-            ApplyDefaults(_FuelConsumptionDelay)
-            ApplyDefaults(_FuelConsumptionStops)
-            ApplyDefaults(_FuelConsumptionTotal)
-            ApplyDefaults(_FuelEconomyCruise)
-            ApplyDefaults(_FuelEconomyDelay)
-            ApplyDefaults(_FuelEconomyStops)
-            ApplyDefaults(_FuelEconomyTotal)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionCruise)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionTotal)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyCruise)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyTotal)
         End If
     End Sub
 

@@ -121,14 +121,14 @@ Public Sub New(ByVal parentIn As ResultsSection3, ByVal SetDefaults As Boolean)
     If SetDefaults Then
         ' Defaults are applied only after all eight nodes exist, and only when SetDefaults is
         ' True. Passing False leaves the values to be filled later, for example from XML.
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionCruise)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionDelay)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionStops)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionTotal)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyCruise)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyDelay)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyStops)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyTotal)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionCruise)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionDelay)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionStops)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionTotal)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyCruise)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyDelay)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyStops)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyTotal)
     End If
 End Sub
 

@@ -218,22 +218,22 @@ Namespace TransytResults
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
             ' With defaults on, the object starts with exactly one conflict. With defaults off,
             ' the list starts empty. The conflict list and AnalysisSetDataGroup are not passed to
-            ' ApplyDefaults.
+            ' InitializeFieldValue.
             If SetDefaults Then
                 _Conflicts.Add(New ConflictItem(Me, SetDefaults))
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SameAsMajorLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOpposed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OpposedByConflict1Only)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWayUnopposed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxCongestedCapacity)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfStorageSpaces)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RadiusOfTurn)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestricted)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedBy)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByTrafficStream)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SameAsMajorLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OpposedByConflict1Only)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWayUnopposed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxCongestedCapacity)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfStorageSpaces)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RadiusOfTurn)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestricted)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedBy)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByTrafficStream)
             End If
         End Sub
 

@@ -72,19 +72,19 @@ Public Class GiveWayRecord
             ' A new record with defaults starts with exactly one conflict, itself built with
             ' defaults.
             _Conflicts.Add(New ConflictItem3(Me, SetDefaults))
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SameAsMajorLink)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOpposed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_OpposedByConflict1Only)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxFlowAtGiveWayUnopposed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxCongestedCapacity)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfStorageSpaces)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RadiusOfTurn)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestricted)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedBy)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByLink)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VisibilityRestrictedByTrafficStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SameAsMajorLink)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_OpposedByConflict1Only)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWayUnopposed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxCongestedCapacity)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfStorageSpaces)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RadiusOfTurn)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestricted)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedBy)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByLink)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedByTrafficStream)
         End If
     End Sub
 

@@ -36,16 +36,16 @@ Namespace TransytResults
             _IntergreenMatrix = New DataTypes.BoolDataItem(Me, "IntergreenMatrix")
             _BannedStageChangeMatrix = New DataTypes.BoolDataItem(Me, "BannedStageChangeMatrix")
 
-            ' Each flag needs its own ApplyDefaults call; a flag created above but left out here
+            ' Each flag needs its own InitializeFieldValue call; a flag created above but left out here
             ' gets no schema default.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ControllerStreamData)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PhaseData)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LibraryStageData)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StageSequenceData)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ClearanceTimes)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._IntergreenMatrix)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BannedStageChangeMatrix)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllerStreamData)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PhaseData)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LibraryStageData)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StageSequenceData)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ClearanceTimes)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._IntergreenMatrix)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BannedStageChangeMatrix)
 
             End If
         End Sub

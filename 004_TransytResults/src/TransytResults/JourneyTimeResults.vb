@@ -86,8 +86,8 @@ Public Class JourneyTimeResults
         ' Pass False when values will be loaded straight after, so defaults are not applied and
         ' then overwritten.
         If SetDefaults = True Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ResultsFilename)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FilePresent)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultsFilename)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FilePresent)
         End If
 
     End Sub

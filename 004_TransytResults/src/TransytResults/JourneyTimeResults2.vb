@@ -108,11 +108,11 @@ Public Class JourneyTimeResults2
         _JourneyTimePerPCU = New DoubleField(Me, "JourneyTimePerPCU")
         _RouteJourneyTime = New DoubleField(Me, "RouteJourneyTime")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DistanceTravelled)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TimeSpent)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanJourneySpeed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_JourneyTimePerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RouteJourneyTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceTravelled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TimeSpent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanJourneySpeed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_JourneyTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RouteJourneyTime)
         End If
     End Sub
 

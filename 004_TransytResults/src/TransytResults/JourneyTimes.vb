@@ -100,11 +100,11 @@ Namespace TransytResults
             Me._RouteJourneyTime = New DataTypes.DoubleField(Me, "RouteJourneyTime")
 
             ' Set default values.
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DistanceTravelled)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimeSpent)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanJourneySpeed)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._JourneyTimePerPCU)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RouteJourneyTime)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
         End Sub
 
         ''' <summary>
@@ -412,12 +412,12 @@ Namespace TransytResults
             Me._PracticalReserveCapacity = New DataTypes.DoubleField(Me, "PracticalReserveCapacity")
 
             ' Set default values.
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlarePresent)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlareComponents)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
-            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlarePresent)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlareComponents)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
+            If setDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
         End Sub
 
         ''' <summary>

@@ -101,11 +101,11 @@ Public Class JourneyTimesResult
         ' Pass False when values will be loaded straight after, so defaults are not set only to be
         ' replaced.
         If SetDefaults Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_DistanceTravelled)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_TimeSpent)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanJourneySpeed)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_JourneyTimePerPCU)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RouteJourneyTime)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceTravelled)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_TimeSpent)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanJourneySpeed)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_JourneyTimePerPCU)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RouteJourneyTime)
         End If
 
     End Sub

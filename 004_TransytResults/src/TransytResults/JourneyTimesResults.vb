@@ -112,25 +112,25 @@ Public Class JourneyTimesResults
         'Variable RouteJourneyTime---------------------------------- 
         Me._RouteJourneyTime = New DoubleField(Me, "RouteJourneyTime")
 
-        ' With SetDefaults False, ApplyDefaults is skipped and each field keeps the state its
+        ' With SetDefaults False, InitializeFieldValue is skipped and each field keeps the state its
         ' constructor gave it.
         If SetDefaults Then
             'VARIABLES**********************************
 
             'Variable DistanceTravelled---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DistanceTravelled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
 
             'Variable TimeSpent---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimeSpent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
 
             'Variable MeanJourneySpeed---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanJourneySpeed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
 
             'Variable JourneyTimePerPCU---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._JourneyTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
 
             'Variable RouteJourneyTime---------------------------------- 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RouteJourneyTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
 
         End If
     End Sub

@@ -116,11 +116,11 @@ Namespace TransytResults
             ' overwritten. Any change events raised here reach no listener, because nothing can
             ' subscribe before the constructor returns.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_DistanceTravelled)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TimeSpent)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanJourneySpeed)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_JourneyTimePerPCU)            'Set the default value against the default context
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RouteJourneyTime)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceTravelled)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TimeSpent)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanJourneySpeed)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_JourneyTimePerPCU)            'Set the default value against the default context
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RouteJourneyTime)            'Set the default value against the default context
             End If
 
         End Sub

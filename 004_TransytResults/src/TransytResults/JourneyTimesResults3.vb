@@ -108,11 +108,11 @@ Public Class JourneyTimesResults3
         _RouteJourneyTime = New DoubleField(Me, "RouteJourneyTime")
 
       If SetDefaults Then
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(_DistanceTravelled)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(_TimeSpent)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanJourneySpeed)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(_JourneyTimePerPCU)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RouteJourneyTime)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceTravelled)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_TimeSpent)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanJourneySpeed)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_JourneyTimePerPCU)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RouteJourneyTime)
       End If
 
     End Sub

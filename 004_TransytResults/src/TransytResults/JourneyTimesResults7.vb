@@ -93,11 +93,11 @@ Public Class JourneyTimesResults7
         Me._RouteJourneyTime = New DoubleField(Me, "RouteJourneyTime")
 
         If (SetDefaults) Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DistanceTravelled)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimeSpent)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanJourneySpeed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._JourneyTimePerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RouteJourneyTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
         End If
 
     End Sub

@@ -180,7 +180,7 @@ Public Class Lane2
     _NearsideLane = New BoolDataItem(Me, "NearsideLane")
     _SaturationFlow = New FlowPcuNode(Me, "SaturationFlow")
     ' Netcon3 takes SetDefaults directly and applies its own defaults, so it is not listed in the
-    ' ApplyDefaults block.
+    ' InitializeFieldValue block.
     _Netcon = New Netcon3(Me, SetDefaults)
     _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
@@ -188,23 +188,23 @@ Public Class Lane2
     ' starts with.
     If SetDefaults Then
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ID)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ID)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Gradient)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Gradient)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Width)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Width)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ProportionThatTurn)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ProportionThatTurn)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TurningRadius)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TurningRadius)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NearsideLane)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NearsideLane)
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SaturationFlow)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SaturationFlow)
 
     End If
 

@@ -184,22 +184,22 @@ Public Class Lane3
         _NearsideLane = New BoolDataItem(Me, "NearsideLane")
         _SaturationFlow = New FlowPcuNode(Me, "SaturationFlow")
         ' Netcon5 is given SetDefaults itself, so it applies or skips its own defaults and needs
-        ' no ApplyDefaults call below.
+        ' no InitializeFieldValue call below.
         _Netcon = New Netcon5(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
         ' When SetDefaults is False the value nodes are built but left unset, for callers that
         ' fill them afterwards, for example from XML.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
             ' AnalysisSetDataGroup gets no defaults in either case.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
         End If
     End Sub
 

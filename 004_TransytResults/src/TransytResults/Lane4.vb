@@ -35,15 +35,15 @@ Namespace TransytResults
 			_AnalysisSetDataGroup = New DataTypes.SimpleDataItem(DirectCast(Me, Core.IModelObject), "AnalysisSetDataGroup")
 
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
 			End If
 		End Sub
 

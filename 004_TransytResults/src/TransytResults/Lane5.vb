@@ -241,15 +241,15 @@ Public Class Lane5
         ' to fill them. AnalysisSetDataGroup never gets defaults applied here.
         If SetDefaults Then
             '  set defaults for fixed data
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
         End If
 
 

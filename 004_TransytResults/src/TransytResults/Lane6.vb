@@ -189,7 +189,7 @@ Public Class Lane6
         _TurningRadius = New DataTypes.DistanceNode(Me, "TurningRadius")
         _NearsideLane = New DataTypes.BoolDataItem(Me, "NearsideLane")
         _SaturationFlow = New DataTypes.FlowPcuNode(Me, "SaturationFlow")
-        ' Netcon receives SetDefaults directly instead of going through ApplyDefaults below.
+        ' Netcon receives SetDefaults directly instead of going through InitializeFieldValue below.
         _Netcon = New NetconElement2(Me, SetDefaults)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
@@ -198,15 +198,15 @@ Public Class Lane6
         ' Netcon and AnalysisSetDataGroup are not in this list. Netcon handles its own defaults,
         ' and AnalysisSetDataGroup gets none here.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
 
         End If
     End Sub

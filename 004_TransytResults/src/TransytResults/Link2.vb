@@ -406,7 +406,7 @@ Public Class Link2
         Me._IncludeInTxC = New BoolDataItem(Me, "IncludeInTxC")
         Me._FirstDetectorLocation = New DistanceNode(Me, "FirstDetectorLocation")
         ' Composite children get SetDefaults passed in, so they handle their own defaults.
-        ' ApplyDefaults below covers only the leaf items.
+        ' InitializeFieldValue below covers only the leaf items.
         Me._Modelling = New ModellingSettings(Me, SetDefaults)
         Me._Flows = New FlowProfile(Me, SetDefaults)
         Me._Signals = New SignalSettings2(Me, SetDefaults)
@@ -427,25 +427,25 @@ Public Class Link2
             Me._Resultss.Add(New ResultsNode(Me, SetDefaults))
             ' AnalysisSetDataGroup and ResultSetDataGroup are left out of this list, so they keep
             ' whatever their constructors set.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TrafficNode)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Length)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._HasRestrictedFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UseRR67)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SaturationFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CellSaturationFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._IsSignalControlled)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._IsGiveWay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TrafficType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AllowWalkOnRed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._IsMinorShared)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MajorLink)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._EnableTrafficTurningOnRed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TrafficTurningFlowOnRed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._IncludeInTxC)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FirstDetectorLocation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TrafficNode)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Length)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._HasRestrictedFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UseRR67)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SaturationFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CellSaturationFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._IsSignalControlled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._IsGiveWay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TrafficType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AllowWalkOnRed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._IsMinorShared)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MajorLink)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._EnableTrafficTurningOnRed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TrafficTurningFlowOnRed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._IncludeInTxC)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FirstDetectorLocation)
         End If
 
     End Sub

@@ -54,11 +54,11 @@ Public Class LinkFlow
     ' entries this way before loading them from XML.
     If SetDefaults Then
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlow)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowPCU)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowVeh)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlow)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowPCU)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowVeh)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
 
 
     End If

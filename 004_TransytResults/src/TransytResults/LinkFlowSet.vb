@@ -79,7 +79,7 @@ Public Class LinkFlowSet
     If SetDefaults Then
       _Flowss.Add(New LinkFlow(Me, SetDefaults))
 
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
 
     End If
 

@@ -100,7 +100,7 @@ Public Class LinkFlowSet2
 
         ' Only ProfileType gets defaults here, because Advanced receives SetDefaults through its
         ' own constructor.
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
       End If
     End Sub
 

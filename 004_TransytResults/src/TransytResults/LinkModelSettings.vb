@@ -208,32 +208,32 @@ Public Class LinkModelSettings
         _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
         _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
         ' Advanced takes the SetDefaults flag itself, which is why it is absent from the
-        ' ApplyDefaults list below.
+        ' InitializeFieldValue list below.
         _Advanced = New AdvancedTransitParameters(Me, SetDefaults)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
         ' When SetDefaults is False the children keep whatever their constructors leave.
-        ' AnalysisSetDataGroup is not passed to ApplyDefaults on either path.
+        ' AnalysisSetDataGroup is not passed to InitializeFieldValue on either path.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModel)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModelActive)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AssignmentDelayWeighting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromResultsCalculation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasQueueLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_QueueLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasDegreeOfSaturationLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessDegreeOfSaturationPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LowDegreeOfSaturationPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasPedGapAcceptingPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GapAcceptingLimit)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessGapAcceptingPenalty)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeStartDisplacement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeEndDisplacement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AssignmentDelayWeighting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromResultsCalculation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasQueueLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_QueueLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasDegreeOfSaturationLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessDegreeOfSaturationPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowDegreeOfSaturationPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasPedGapAcceptingPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GapAcceptingLimit)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessGapAcceptingPenalty)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeStartDisplacement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeEndDisplacement)
         End If
 
     End Sub

@@ -110,11 +110,11 @@ Public Class LinkNetcon
         _AutoSetUserMovements = New BoolDataItem(Me, "AutoSetUserMovements")
         _ShowPedDoubleHead = New BoolDataItem(Me, "ShowPedDoubleHead")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
         End If
     End Sub
 

@@ -123,22 +123,22 @@ Namespace TransytResults
 
             If SetDefaults Then
                 'Connector_ArrowSize 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConnectorArrowSize)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConnectorArrowSize)
 
                 'Connector_Width 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConnectorWidth)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConnectorWidth)
 
                 'Connector_Colour 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ConnectorColour)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConnectorColour)
 
                 'Location_Size 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LocationSize)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LocationSize)
 
                 'Location_IDSize 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LocationIDSize)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LocationIDSize)
 
                 'ShowDemandArrows 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowDemandArrows)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowDemandArrows)
             End If
         End Sub
 

@@ -81,10 +81,10 @@ Public Class ModeSettings
         _FileChangedForDemoRunsCount = New DataTypes.IntNode(Me, "FileChangedForDemoRunsCount")
         ' When SetDefaults is False, the items keep whatever values their constructors give them.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AdvancedMode)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StudentVersion)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseClearanceAndAmberTimes)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FileChangedForDemoRunsCount)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AdvancedMode)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StudentVersion)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseClearanceAndAmberTimes)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FileChangedForDemoRunsCount)
         End If
     End Sub
 

@@ -61,22 +61,22 @@ Public Class ModelResultsSettings
         ' one. With SetDefaults False the items stay as BoolDataItem creates them.
         If SetDefaults Then
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableControllerOffsets)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableFuelConsumption)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableQuickFlares)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayJourneyTimeResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayODMatrixDistances)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayLevelOfServiceResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayBlockingAndStarvationResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayEndOfRedAndGreenQueueResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayExcessQueueResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplaySeparateUniformAndRandomResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayUnweightedResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayTRANSYT12StyleTimings)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayEffectiveGreensInResults)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayStartingAmberTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayEndOfGreenAmber)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisplayControllerPhaseMinimums)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableControllerOffsets)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableFuelConsumption)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableQuickFlares)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayJourneyTimeResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayODMatrixDistances)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayLevelOfServiceResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayBlockingAndStarvationResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayEndOfRedAndGreenQueueResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayExcessQueueResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplaySeparateUniformAndRandomResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayUnweightedResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayTRANSYT12StyleTimings)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayEffectiveGreensInResults)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayStartingAmberTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayEndOfGreenAmber)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisplayControllerPhaseMinimums)
 
         End If
 

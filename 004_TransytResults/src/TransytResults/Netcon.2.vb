@@ -125,11 +125,11 @@ Public Class Netcon6
         _ShowPedDoubleHead = New BoolDataItem(Me, "ShowPedDoubleHead")
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
         End If
     End Sub
     ''' <summary>
@@ -563,8 +563,8 @@ Public Class Bend6
         _AttIndex = New ResultIntField(Me, "Index")
         _Position = New MetaVector(Me, "Position")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
         End If
     End Sub
     ''' <summary>

@@ -25,7 +25,7 @@ Namespace TransytResults
             _Schema = _Parent.Schema.Children("Netcon")
             _Position = New MetaVector(Me, "Position")
             If SetDefaults = True Then
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
             End If
         End Sub
 

@@ -138,8 +138,8 @@ Public Class Bend5
         ' Without defaults, a field that is absent from the XML keeps whatever value it was
         ' created with.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Position)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Position)
         End If
     End Sub
 

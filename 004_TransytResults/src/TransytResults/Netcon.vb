@@ -184,11 +184,11 @@ Public Class Netcon5
         _ShowPedDoubleHead = New DataTypes.BoolDataItem(Me, "ShowPedDoubleHead")
 
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LeftUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AheadUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RightUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AutoSetUserMovements)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ShowPedDoubleHead)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LeftUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AheadUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RightUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AutoSetUserMovements)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ShowPedDoubleHead)
         End If
     End Sub
 

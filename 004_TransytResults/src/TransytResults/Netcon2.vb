@@ -85,11 +85,11 @@ Public Class Netcon2
     ' Without defaults the fields stay unset. This is meant for objects that will be filled from
     ' XML or by copying.
     If SetDefaults Then
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UFS)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrPos)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrProjection)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndPos)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndProjection)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UFS)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrPos)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrProjection)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndPos)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndProjection)
     End If
   End Sub
 

@@ -109,11 +109,11 @@ Public Class Netcon3
     _ShowPedDoubleHead = New DataTypes.BoolDataItem(Me, "ShowPedDoubleHead")
 
     If SetDefaults Then
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
     End If
 
   End Sub

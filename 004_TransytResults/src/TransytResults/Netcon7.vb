@@ -113,11 +113,11 @@ Public Class Netcon7
         ' With SetDefaults False the flags keep whatever the data item constructor gives them.
         ' Values are then expected to come from a later WriteXml or AddChild.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
         End If
     End Sub
 

@@ -90,9 +90,9 @@ Public Class NetconBend2
         'initialize property defaults
         If SetDefaults Then
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
 
         End If
     End Sub

@@ -69,11 +69,11 @@ Namespace TransytResults
             If SetDefaults Then
 
                 'initialize attributes to default values
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UFS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrPos)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrProjection)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndPos)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndProjection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UFS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrPos)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrProjection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndPos)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndProjection)
 
             End If
 

@@ -32,7 +32,7 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkSourcesSource,
     ' here before any field exists.
     Me.m_Schema = Me.m_parent.Schema.Children("Netcon")
     ' The Bends collection takes the SetDefaults flag itself. The value fields below get defaults
-    ' through ApplyDefaults instead.
+    ' through InitializeFieldValue instead.
     Me._Bends = New LinkSourcesBendCollection(Me, SetDefaults)
     Me._UFS = New DoubleField(Me, "UFS")
     Me._BezierStrPos = New Framework.DataModel.Types.MetaVector(Me, "BezierStrPos")
@@ -40,11 +40,11 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkSourcesSource,
     Me._BezierEndPos = New Framework.DataModel.Types.MetaVector(Me, "BezierEndPos")
     Me._BezierEndProjection = New Framework.DataModel.Types.MetaVector(Me, "BezierEndProjection")
     If SetDefaults Then
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UFS)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrPos)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrProjection)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndPos)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndProjection)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UFS)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrPos)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrProjection)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndPos)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndProjection)
     End If
 End Sub
 

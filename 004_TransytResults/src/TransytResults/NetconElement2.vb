@@ -122,15 +122,15 @@ Public Class NetconElement2
 
         'initialize property defaults
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
 
         End If
     End Sub

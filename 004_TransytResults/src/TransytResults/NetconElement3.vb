@@ -65,7 +65,7 @@ Namespace TransytResults
             mSchema = mParent.Schema.Children("Netcon")
             _Position = New MetaVector(Me, "Position")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
             End If
         End Sub
 

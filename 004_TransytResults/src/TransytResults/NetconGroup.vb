@@ -54,7 +54,7 @@ Public Class NetconGroup
         mySchema = mParent.Schema.Children("Netcon")
 
         ' The bend group receives SetDefaults in its constructor and handles defaults itself. The
-        ' other five fields get theirs through ApplyDefaults below.
+        ' other five fields get theirs through InitializeFieldValue below.
         _Bends = New BendGroup(Me, SetDefaults)
         _UFS = New DoubleField(Me, "UFS")
         _BezierStrPos = New Framework.DataModel.Types.MetaVector(Me, "BezierStrPos")
@@ -63,11 +63,11 @@ Public Class NetconGroup
         _BezierEndProjection = New Framework.DataModel.Types.MetaVector(Me, "BezierEndProjection")
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UFS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrPos)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrProjection)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndPos)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndProjection)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UFS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrPos)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrProjection)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndPos)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndProjection)
         End If
     End Sub
 

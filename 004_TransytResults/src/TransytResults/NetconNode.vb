@@ -106,11 +106,11 @@ Public Class NetconNode
             ' When SetDefaults is False the flags keep whatever their constructors give them.
             ' Callers that pass False are expected to fill them from XML or from another node. The
             ' bend list still honours SetDefaults on its own and then starts with two bends.
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LeftUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AheadUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RightUserMovement)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoSetUserMovements)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ShowPedDoubleHead)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LeftUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AheadUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RightUserMovement)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoSetUserMovements)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShowPedDoubleHead)
         End If
     End Sub
 

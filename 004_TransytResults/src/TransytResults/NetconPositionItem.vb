@@ -72,7 +72,7 @@ Public Class NetconPositionItem
         'Set defaults
         If SetDefaults Then
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
 
         End If
 

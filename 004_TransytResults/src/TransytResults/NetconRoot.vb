@@ -260,7 +260,7 @@ Namespace TransytResults
             _TempData = New Framework.DataModel.Types.MetaString(DirectCast(Me, IModelObject), "TempData")
             ' TempData has no constructor flag, so defaults are applied here, and only when
             ' SetDefaults is True.
-            If SetDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TempData)
+            If SetDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TempData)
 
 
         End Sub

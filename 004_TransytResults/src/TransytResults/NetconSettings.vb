@@ -26,7 +26,7 @@ Namespace TransytResults
         End Sub
         ''' <summary>
         ''' The parent must not be Nothing, and its schema must have a "Netcon" child. The bend
-        ''' collection receives SetDefaults directly instead of going through ApplyDefaults like the
+        ''' collection receives SetDefaults directly instead of going through InitializeFieldValue like the
         ''' other fields.
         ''' </summary>
         Public Sub New(ByVal parentIn As SourceItem3, ByVal SetDefaults As Boolean)
@@ -39,11 +39,11 @@ Namespace TransytResults
             Me._BezierEndPos = New MetaVector(Me, "BezierEndPos")
             Me._BezierEndProjection = New MetaVector(Me, "BezierEndProjection")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UFS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrPos)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierStrProjection)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndPos)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._BezierEndProjection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UFS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrPos)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierStrProjection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndPos)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._BezierEndProjection)
             End If
         End Sub
         ''' <summary>

@@ -115,12 +115,12 @@ Public Class NetworkResultsFlare
         ' Defaults are applied only after all six fields exist, and each field uses its own
         ' schema.
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FlarePresent)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FlareComponents)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlarePresent)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlareComponents)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
         End If
     End Sub
 

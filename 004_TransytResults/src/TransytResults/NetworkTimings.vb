@@ -122,13 +122,13 @@ Public Class NetworkTimings
         ' Only the seven value nodes get defaults; AnalysisSetDataGroup is left as constructed in
         ' both cases.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NetworkCycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MinimumPossibleCycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AbsoluteMinimumPossibleCycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RestrictToSCOOTCycleTimes)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimeSegmentLength)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NumberOfTimeSegments)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ModelledTimePeriod)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NetworkCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MinimumPossibleCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AbsoluteMinimumPossibleCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RestrictToSCOOTCycleTimes)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSegmentLength)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NumberOfTimeSegments)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ModelledTimePeriod)
         End If
 
 

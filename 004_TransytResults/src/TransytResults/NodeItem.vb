@@ -145,14 +145,14 @@ Namespace TransytResults
       ' Pass False when values will be loaded or copied straight away, so defaults are not applied
       ' only to be overwritten.
       If SetDefaults Then
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeIDSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeColourTrafficCone)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeColourSignalsCone)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeSignalsCone)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeSignalsBox)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeTrafficCone)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NodeCurrentStage)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeIDSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeColourTrafficCone)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeColourSignalsCone)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeSignalsCone)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeSignalsBox)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeTrafficCone)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NodeCurrentStage)
       End If
     End Sub
 

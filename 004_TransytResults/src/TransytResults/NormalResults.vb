@@ -88,7 +88,7 @@ Namespace TransytResults
             ' decides for itself.
             If SetDefaults Then
                 ''Set Defaults
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
             End If
         End Sub
         ''' <summary>

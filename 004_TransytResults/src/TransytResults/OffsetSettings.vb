@@ -106,10 +106,10 @@ Namespace TransytResults
 
             'Set the defaults
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OffsetRelativeTo)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OffsetValid)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OffsetPositive)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OffsetNegative)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OffsetRelativeTo)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OffsetValid)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OffsetPositive)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OffsetNegative)
             End If
 
         End Sub

@@ -115,12 +115,12 @@ Public Class Ogv1Settings
         _ECoefficientMode = New ModeSetting(Me, "ECoefficientMode")
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_A)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_B)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_C)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_D)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_E)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ECoefficientMode)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_A)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_B)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_C)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_D)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_E)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ECoefficientMode)
         End If
     End Sub
 

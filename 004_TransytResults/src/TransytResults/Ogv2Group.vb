@@ -107,12 +107,12 @@ Namespace TransytResults
 
             ' With SetDefaults False, the fields stay as their own constructors left them.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_A)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_B)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_C)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_D)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_E)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ECoefficientMode)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_A)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_B)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_C)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_D)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_E)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ECoefficientMode)
             End If
         End Sub
 

@@ -120,13 +120,13 @@ Public Class OverlayBoxSet
         ' Then initialise to default values
         '
         If SetDefaults Then
-            ' This runs only after every field exists, because ApplyDefaults works on the field
+            ' This runs only after every field exists, because InitializeFieldValue works on the field
             ' objects themselves.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBox)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxAlpha)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxWidth)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxPowScaler)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OverlayBoxRootColour)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBox)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxAlpha)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxWidth)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxPowScaler)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxRootColour)
         End If
     End Sub
     ''' <summary>

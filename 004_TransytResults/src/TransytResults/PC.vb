@@ -117,11 +117,11 @@ Namespace TransytResults
       ' Defaults for the bends are not applied here. They follow from the SetDefaults flag passed
       ' to NetconBends4 above.
       If SetDefaults = True Then
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UFS)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrPos)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierStrProjection)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndPos)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_BezierEndProjection)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UFS)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrPos)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierStrProjection)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndPos)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BezierEndProjection)
       End If
     End Sub
 
@@ -517,8 +517,8 @@ Namespace TransytResults
       _AttIndex = New DataTypes.ResultIntField(Me, "Index")
       _Position = New Framework.DataModel.Types.MetaVector(Me, "Position")
       If SetDefaults Then
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
       End If
     End Sub
 

@@ -112,7 +112,7 @@ Public Class PathSegmentFlow
 
             _Flowss.Add(New TransytResults.FlowSegment(Me, SetDefaults))
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
 
 
 

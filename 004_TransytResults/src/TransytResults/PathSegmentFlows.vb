@@ -106,11 +106,11 @@ Public Class PathSegmentFlows
     _DemandSetDataGroup = new DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
     ' Only the five field values receive defaults. The demand set group is left as constructed.
     If SetDefaults Then
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlow)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowPCU)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowVeh)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlow)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowPCU)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowVeh)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
     End If
   End Sub
   ''' <summary>

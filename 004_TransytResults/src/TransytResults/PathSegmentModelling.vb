@@ -235,31 +235,31 @@ Namespace TransytResults
             _ExcessGapAcceptingPenalty = New DataTypes.DoubleField(Me, "ExcessGapAcceptingPenalty")
             _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
-            ' Advanced receives SetDefaults itself and is therefore absent from the ApplyDefaults
-            ' list below. AnalysisSetDataGroup is not passed to ApplyDefaults in either case.
+            ' Advanced receives SetDefaults itself and is therefore absent from the InitializeFieldValue
+            ' list below. AnalysisSetDataGroup is not passed to InitializeFieldValue in either case.
             _Advanced = New AdvancedSettings3(Me, SetDefaults)
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModel)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModelActive)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AssignmentDelayWeighting)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromResultsCalculation)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasQueueLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_QueueLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasDegreeOfSaturationLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessDegreeOfSaturationPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LowDegreeOfSaturationPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasPedGapAcceptingPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GapAcceptingLimit)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessGapAcceptingPenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeStartDisplacement)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeEndDisplacement)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AssignmentDelayWeighting)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromResultsCalculation)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasQueueLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_QueueLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasDegreeOfSaturationLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessDegreeOfSaturationPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowDegreeOfSaturationPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasPedGapAcceptingPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GapAcceptingLimit)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessGapAcceptingPenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeStartDisplacement)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeEndDisplacement)
             End If
         End Sub
 

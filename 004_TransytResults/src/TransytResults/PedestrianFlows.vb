@@ -33,7 +33,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
     ''' <summary>
     ''' parentIn must not be Nothing, because its schema is read straight away. With SetDefaults
     ''' False the items stay as their constructors left them. DemandSetDataGroup never gets
-    ''' ApplyDefaults, even when SetDefaults is True.
+    ''' InitializeFieldValue, even when SetDefaults is True.
     ''' </summary>
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.AssignmentMatrixPathsPath, ByVal SetDefaults As Boolean)
         _parent = parentIn
@@ -50,13 +50,13 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         ' Runs only after all items exist, so no default is applied to a half-built object.
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationType)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DisabledType)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Percentage)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlow)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowPCU)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowVeh)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PermittedFlowType)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationType)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisabledType)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Percentage)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlow)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowPCU)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowVeh)
         End If
     End Sub
 

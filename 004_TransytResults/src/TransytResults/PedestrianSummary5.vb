@@ -67,15 +67,15 @@ Public Class PedestrianSummary5
         _WeightedCostOfDelay = New DataTypes.DoubleField(Me, "WeightedCostOfDelay")
         _PerformanceIndex = New DataTypes.DoubleField(Me, "PerformanceIndex")
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringGapAccepting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringGapAccepting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
         End If
     End Sub
 

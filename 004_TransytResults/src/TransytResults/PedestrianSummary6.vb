@@ -114,7 +114,7 @@ Public Class PedestrianSummary6
     End Sub
     ''' <summary>
     ''' SetDefaults False leaves the nine values as their constructors built them, without
-    ''' ApplyDefaults.
+    ''' InitializeFieldValue.
     ''' </summary>
     Public Sub New(ByVal parentIn As TramResults, ByVal SetDefaults As Boolean)
 
@@ -137,15 +137,15 @@ Public Class PedestrianSummary6
 
         If SetDefaults = True Then
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedFlowEnteringLTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedSatFlow)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ActualGreen)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlowDuringGapAccepting)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedFlowEnteringLTS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedSatFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ActualGreen)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlowDuringGapAccepting)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
 
         End If
 

@@ -123,23 +123,23 @@ Public Class PedestrianSummary7
         _PerformanceIndex = New DoubleField(Me, "PerformanceIndex")
 
         If SetDefaults Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringGapAccepting)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringGapAccepting)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
 
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
 
         End If
 

@@ -128,15 +128,15 @@ Public Class PedestrianSummary8
         ' Pass False when the values will be loaded or copied straight away, so the defaults are
         ' not applied only to be overwritten.
         If SetDefaults = True Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringGapAccepting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringGapAccepting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
         End If
 
 

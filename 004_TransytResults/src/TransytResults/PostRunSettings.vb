@@ -109,15 +109,15 @@ Namespace TransytResults
             ' values are expected to be copied or loaded afterwards.
             If (SetDefaults) Then
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimePeriod)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimePeriod)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Resolution)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Resolution)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Speed)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Speed)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Seed)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Seed)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Visualisation)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Visualisation)
 
             End If
 

@@ -172,19 +172,19 @@ Public Class QueuesAndBlocking2
 
         If SetDefaults = True Then
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLinkExcessQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLimitExcessQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfGreenQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfRedQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeStarvation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeBlockingBack)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeTotal)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EstimatedBlocking)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking)
 
         End If
     End Sub

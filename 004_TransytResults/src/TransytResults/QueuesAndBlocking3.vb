@@ -56,19 +56,19 @@ Public Class QueuesAndBlocking3
         ' callers that will load or copy every value straight afterwards.
         If (SetDefaults) Then
             'set defaults as appropriate
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLinkExcessQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLimitExcessQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfGreenQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfRedQueue)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeStarvation)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeBlockingBack)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeTotal)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_EstimatedBlocking)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking)
         End If
     End Sub
 

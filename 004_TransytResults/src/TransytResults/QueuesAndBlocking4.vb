@@ -55,19 +55,19 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
     ' When SetDefaults is False, the values stay exactly as their constructors left them.
     If SetDefaults Then
-      ApplyDefaults(_InitialQueue) 
-      ApplyDefaults(_MeanMaxQueue) 
-      ApplyDefaults(_MaxQueueStorage) 
-      ApplyDefaults(_UtilisedStorage) 
-      ApplyDefaults(_AverageLinkExcessQueue) 
-      ApplyDefaults(_AverageLimitExcessQueue) 
-      ApplyDefaults(_ExcessQueuePenalty) 
-      ApplyDefaults(_MaxEndOfGreenQueue) 
-      ApplyDefaults(_MaxEndOfRedQueue) 
-      ApplyDefaults(_WastedTimeStarvation) 
-      ApplyDefaults(_WastedTimeBlockingBack) 
-      ApplyDefaults(_WastedTimeTotal) 
-      ApplyDefaults(_EstimatedBlocking) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking) 
     End If
   End Sub
 

@@ -187,19 +187,19 @@ Namespace TransytResults
             ' Defaults are applied only after all thirteen fields exist. Each field is passed in
             ' separately, so a new field needs a line here as well as in the block above.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLinkExcessQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLimitExcessQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfGreenQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfRedQueue)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeStarvation)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeBlockingBack)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeTotal)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_EstimatedBlocking)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking)
 
             End If
         End Sub

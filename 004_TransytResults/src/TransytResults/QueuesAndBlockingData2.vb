@@ -195,19 +195,19 @@ Namespace TransytResults
 			' With SetDefaults False, each field keeps only what its constructor gives it, so the
 			' caller must fill the values.
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._InitialQueue)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxQueueStorage)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UtilisedStorage)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AverageLinkExcessQueue)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AverageLimitExcessQueue)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ExcessQueuePenalty)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfGreenQueue)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfRedQueue)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WastedTimeStarvation)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WastedTimeBlockingBack)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WastedTimeTotal)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._EstimatedBlocking)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._InitialQueue)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxQueueStorage)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UtilisedStorage)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AverageLinkExcessQueue)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AverageLimitExcessQueue)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ExcessQueuePenalty)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfGreenQueue)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfRedQueue)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WastedTimeStarvation)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WastedTimeBlockingBack)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WastedTimeTotal)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._EstimatedBlocking)
 			End If		
 		End Sub
 		

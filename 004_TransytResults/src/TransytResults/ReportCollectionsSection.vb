@@ -39,7 +39,7 @@ Public Class ReportCollectionsSection
 
     ''' <summary>
     ''' parent_ must be set before schema_, because the schema lookup goes through Parent. Pass
-    ''' False for SetDefaults to skip ApplyDefaults on both items.
+    ''' False for SetDefaults to skip InitializeFieldValue on both items.
     ''' </summary>
     Public Sub New(ByVal parentIn As ReportSections3, ByVal SetDefaults As Boolean)
         parent_ = parentIn
@@ -47,8 +47,8 @@ Public Class ReportCollectionsSection
         _Collections = New BoolDataItem(Me, "Collections")
         _IncludeNonCollectionItems = New BoolDataItem(Me, "IncludeNonCollectionItems")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Collections)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_IncludeNonCollectionItems)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Collections)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeNonCollectionItems)
         End If
     End Sub
 

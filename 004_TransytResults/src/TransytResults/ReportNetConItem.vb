@@ -60,8 +60,8 @@ Public Class ReportNetConItem
         ' Passing False leaves both items without defaults, so values read in later are not mixed
         ' with defaults.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportNetConDiagram)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportNetConViews)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportNetConDiagram)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportNetConViews)
         End If
     End Sub
 

@@ -91,7 +91,7 @@ Public Class ReportSections3
     ''' <summary>
     ''' parent_ must be set first, since the schema lookup goes through Parent. SetDefaults is
     ''' passed on to each sub-section constructor. Here it only decides whether the four
-    ''' BoolDataItems get ApplyDefaults.
+    ''' BoolDataItems get InitializeFieldValue.
     ''' </summary>
     Public Sub New(ByVal parentIn As ReportingOptions, ByVal SetDefaults As Boolean)
         parent_ = parentIn
@@ -106,10 +106,10 @@ Public Class ReportSections3
         _ReportOutput = New ReportOutputSettings(Me, SetDefaults)
         _ReportCustomGrids = New BoolDataItem(Me, "ReportCustomGrids")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportSummaryResultsTable)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportSummary)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportTRANSYT12StyleSignals)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ReportCustomGrids)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportSummaryResultsTable)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportSummary)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportTRANSYT12StyleSignals)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ReportCustomGrids)
         End If
     End Sub
 

@@ -35,7 +35,7 @@ Namespace TransytResults
             _ReportSignalsDiagrams = New SignalDiagramsReport(Me, SetDefaults)
 
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._GroupByControllerStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._GroupByControllerStream)
 
             End If
         End Sub

@@ -98,11 +98,11 @@ Public Class ReportStyleSettings
         _ShowAllAnalysisSets = New DataTypes.BoolDataItem(Me, "ShowAllAnalysisSets")
 
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UseMetaFiles)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._HighlightResultFields)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ShowTimeSegments)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ShowSummaryTimeSegments)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ShowAllAnalysisSets)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UseMetaFiles)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._HighlightResultFields)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ShowTimeSegments)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ShowSummaryTimeSegments)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ShowAllAnalysisSets)
         End If
     End Sub
 

@@ -59,11 +59,11 @@ Public Class ResultItem2
         ' When False, the fields keep whatever their constructors give them until values are
         ' loaded or copied in.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Present)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Present)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
         End If
     End Sub
 

@@ -105,11 +105,11 @@ Public Class ResultItem3
         ' Pass False when values come from XML straight after, as JourneyTimeResults.WriteXml
         ' does.
         If SetDefaults = True Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Present)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Present)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
         End If
 
     End Sub

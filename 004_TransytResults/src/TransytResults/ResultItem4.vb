@@ -111,13 +111,13 @@ Namespace TransytResults
 
             ' When False, each field keeps whatever its constructor gave it.
             If SetDefaults = True Then
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
 
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
 
             End If
         End Sub

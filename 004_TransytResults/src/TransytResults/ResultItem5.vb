@@ -114,10 +114,10 @@ Public Class ResultItem5
         ' OtherResults.WriteXml loading from XML.
         If SetDefaults Then
 
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Multiplier)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Result)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Multiplier)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Result)
 
         End If
     End Sub

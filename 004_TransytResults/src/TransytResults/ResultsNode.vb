@@ -210,7 +210,7 @@ Namespace TransytResults
             ' Only the time segment's defaults are applied here, because each section receives
             ' SetDefaults in its own constructor.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
             End If
         End Sub
 

@@ -37,7 +37,7 @@ Public Class ResultsSection3
         ' own constructor above.
         If SetDefaults Then
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
 
         End If
 

@@ -117,15 +117,15 @@ Namespace TransytResults
 
             If (SetDefaults) Then
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimePeriod)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimePeriod)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Resolution)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Resolution)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Seeds)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Seeds)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Visualisation)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Visualisation)
 
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StandardPI)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StandardPI)
 
             End If
 

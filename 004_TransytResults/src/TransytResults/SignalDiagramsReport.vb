@@ -53,8 +53,8 @@ Namespace TransytResults
       _PhaseTimingsDiagram = New BoolDataItem(Me, "PhaseTimingsDiagram")
       _StageSequenceDiagram = New BoolDataItem(Me, "StageSequenceDiagram")
       If SetDefaults Then
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PhaseTimingsDiagram)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StageSequenceDiagram)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PhaseTimingsDiagram)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StageSequenceDiagram)
       End If
     End Sub
     ''' <summary>

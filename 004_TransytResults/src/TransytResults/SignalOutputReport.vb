@@ -74,7 +74,7 @@ Namespace TransytResults
       Call Me.New(parentIn, True)
     End Sub
     ''' <summary>
-    ''' With SetDefaults False, ApplyDefaults is skipped and each flag keeps whatever BoolDataItem
+    ''' With SetDefaults False, InitializeFieldValue is skipped and each flag keeps whatever BoolDataItem
     ''' starts with.
     ''' </summary>
     Public Sub New(ByVal parentIn As ReportSignalsSet, ByVal SetDefaults As Boolean)
@@ -90,12 +90,12 @@ Namespace TransytResults
       _ResultantOffSets = New BoolDataItem(Me, "ResultantOffSets")
       _ResultantPenalties = New BoolDataItem(Me, "ResultantPenalties")
       If SetDefaults Then
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantInterstageMatrix)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantStages)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantGreenPeriod)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TrafficStreamGreenTimes)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantOffSets)
-        Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultantPenalties)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantInterstageMatrix)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantStages)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantGreenPeriod)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TrafficStreamGreenTimes)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantOffSets)
+        Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultantPenalties)
       End If
     End Sub
     ''' <summary>

@@ -31,10 +31,10 @@ Public Class SignalSettings
 
         ' With False no defaults are applied to any of the four items.
         if SetDefaults then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllerStream)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2Enabled)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllerStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2Enabled)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2)
         end if
 
     End Sub

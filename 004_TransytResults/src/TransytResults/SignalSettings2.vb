@@ -100,10 +100,10 @@ Public Class SignalSettings2
         ' With SetDefaults False, the four items keep whatever their constructors give them.
         If SetDefaults Then
             ' Set Defaults
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllerStream)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2Enabled)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllerStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2Enabled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2)
         End If
     End Sub
     ''' <summary>

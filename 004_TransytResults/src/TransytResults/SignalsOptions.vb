@@ -80,8 +80,8 @@ Public Class SignalsOptions
 
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StartDisplacement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._EndDisplacement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StartDisplacement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._EndDisplacement)
         End If
 
 

@@ -39,10 +39,10 @@ Public Class SignalsSettings
         ' Defaults go to all four items or to none. When SetDefaults is False, the caller is
         ' expected to load or copy values afterwards.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ControllerStream)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2Enabled)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Phase2)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllerStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2Enabled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Phase2)
         End If
     End Sub
 

@@ -105,11 +105,11 @@ Namespace TransytResults
             ' Defaults are applied to five fields only. AnalysisSetDataGroup stays unset even when
             ' SetDefaults is True.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
             End If
         End Sub
 

@@ -231,7 +231,7 @@ Public Class SourceItem
         _Flowss = New TimeSegmentCollection(Of FlowsGroup)(Me, "Flows")
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
-        ' Netcon is given SetDefaults itself rather than having ApplyDefaults called on it below,
+        ' Netcon is given SetDefaults itself rather than having InitializeFieldValue called on it below,
         ' so it decides its own defaults.
         _Netcon = New NetconGroup(Me, SetDefaults)
 
@@ -239,7 +239,7 @@ Public Class SourceItem
         ' while their values are set, and the WithEvents handlers are only attached once a field
         ' holds an object.
         If SetDefaults Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
             '-----------------------------------------------------
             '   CREATE CHILD CONTAINERS WITH MANDATORY CONTENT
             '-----------------------------------------------------
@@ -247,17 +247,17 @@ Public Class SourceItem
             '-----------------------------------------------------
             '   SET GENERIC ITEMS
             '-----------------------------------------------------
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceType)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceLink)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficStream)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceUniformFlowName)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_DestinationLink)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficStream)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceUniformFlowName)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationLink)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
             '-----------------------------------------------------
         End If
 

@@ -78,21 +78,21 @@ Public Class SourceItem2
         ' Use the default values in the schema to fill in values
         If SetDefaults Then
             ' Attributes
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
             ' Defaults give exactly one flow collection, the upper end of the "one or zero"
             ' Flowss. AnalysisSetDataGroup and DemandSetDataGroup get no defaults here.
             _Flowss.Add(New FlowCollection(Me, SetDefaults))
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceLink)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceUniformFlowName)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DestinationLink)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceUniformFlowName)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationLink)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
         End If
 
     End Sub

@@ -47,26 +47,26 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
         _Flowss = New TimeSegmentCollection(Of FlowSet)(Me, "Flows")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
-        ' Netcon receives the SetDefaults flag itself rather than going through ApplyDefaults
+        ' Netcon receives the SetDefaults flag itself rather than going through InitializeFieldValue
         ' below.
         _Netcon = New NetconSettings(Me, SetDefaults)
 
         If Setdefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
             ' A new item always starts with exactly one flow set, built with the same defaults
             ' flag.
             _Flowss.Add(New FlowSet(Me, SetDefaults))
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceLink)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceUniformFlowName)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DestinationLink)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficStream)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceUniformFlowName)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationLink)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
         End If
     End Sub
     ''' <summary>

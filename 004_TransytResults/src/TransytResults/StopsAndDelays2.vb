@@ -153,13 +153,13 @@ Public Class StopsAndDelays2
         Me._MeanCruiseTimePerPCU = New DoubleField(Me, "MeanCruiseTimePerPCU") : Me._SignalledLoS = New MetaString(Me, "SignalledLoS")
         Me._MeanDelayPerPCU = New VehicleFlowItem(Me, "MeanDelayPerPCU") : Me._UniformDelay = New NestedMeasureNode(Me, "UniformDelay") : Me._RandomPlusOversatDelay = New NestedMeasureNode(Me, "RandomPlusOversatDelay") : Me._TotalDelay = New NestedMeasureNode(Me, "TotalDelay") : Me._UnweightedCostOfDelay = New DoubleField(Me, "UnweightedCostOfDelay") : Me._WeightedCostOfDelay = New DoubleField(Me, "WeightedCostOfDelay")
         Me._MeanStopsPerPCU = New DoubleField(Me, "MeanStopsPerPCU") : Me._UniformStops = New DoubleField(Me, "UniformStops") : Me._RandomStops = New DoubleField(Me, "RandomStops") : Me._TotalStops = New DoubleField(Me, "TotalStops") : Me._UnweightedCostOfStops = New DoubleField(Me, "UnweightedCostOfStops") : Me._WeightedCostOfStops = New DoubleField(Me, "WeightedCostOfStops")
-        ' ApplyDefaults is called for every field except the three NestedMeasureNode delay fields.
+        ' InitializeFieldValue is called for every field except the three NestedMeasureNode delay fields.
         ' Passing False leaves all fields as their constructors made them, for callers that load
         ' or copy values straight afterwards.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanCruiseTimePerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfDelay) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanStopsPerPCU) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfStops) : DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops) : DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
         End If
     End Sub
     ''' <summary>

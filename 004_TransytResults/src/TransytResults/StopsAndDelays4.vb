@@ -193,20 +193,20 @@ Implements IResultsStopsAndDelays
         _UnweightedCostOfStops = New DataTypes.DoubleField(Me, "UnweightedCostOfStops")
         _WeightedCostOfStops = New DataTypes.DoubleField(Me, "WeightedCostOfStops")
         ' Defaults go to eleven of the values only. UniformDelay, RandomPlusOversatDelay and
-        ' TotalDelay are never passed to ApplyDefaults, so they keep whatever their constructors
+        ' TotalDelay are never passed to InitializeFieldValue, so they keep whatever their constructors
         ' set.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
         End If
     End Sub
 

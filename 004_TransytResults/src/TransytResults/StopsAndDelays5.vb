@@ -212,20 +212,20 @@ Public Class StopsAndDelays5
 
         _WeightedCostOfStops = New DoubleField(Me, "WeightedCostOfStops")
 
-        ' Only the DoubleField, MetaString and VehicleFlowItem fields are passed to ApplyDefaults.
+        ' Only the DoubleField, MetaString and VehicleFlowItem fields are passed to InitializeFieldValue.
         ' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed here.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
         End If
 
     End Sub

@@ -64,20 +64,20 @@ Namespace TransytResults
             _WeightedCostOfStops = New DoubleField(CType(Me, IModelObject), "WeightedCostOfStops")
 
             ' Only eleven of the fourteen fields get defaults here. The three NestedMeasureNode
-            ' delay fields are never passed to ApplyDefaults, so they keep whatever state their
+            ' delay fields are never passed to InitializeFieldValue, so they keep whatever state their
             ' own constructor gives them, even when SetDefaults is True.
             If SetDefaults Then
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
             End If
         End Sub
 

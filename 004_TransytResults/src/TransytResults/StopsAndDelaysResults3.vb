@@ -81,17 +81,17 @@ Public Class StopsAndDelaysResults3
         ' TotalDelay keep whatever state their own constructors give them, whichever way
         ' SetDefaults is set.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanCruiseTimePerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanStopsPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UniformStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UnweightedCostOfStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
         End If
 
 

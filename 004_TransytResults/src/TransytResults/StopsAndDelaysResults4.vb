@@ -227,20 +227,20 @@ Public Class StopsAndDelaysResults4
         Me._UnweightedCostOfStops = New DoubleField(Me, "UnweightedCostOfStops")
         Me._WeightedCostOfStops = New DoubleField(Me, "WeightedCostOfStops")
         ' The three NestedMeasureNode fields (UniformDelay, RandomPlusOversatDelay, TotalDelay)
-        ' get no ApplyDefaults call, so they keep whatever state their own constructors give them.
+        ' get no InitializeFieldValue call, so they keep whatever state their own constructors give them.
         If SetDefaults Then
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanCruiseTimePerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanStopsPerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
 
         End If
     End Sub

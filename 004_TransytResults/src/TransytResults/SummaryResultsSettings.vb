@@ -131,17 +131,17 @@ Public Class SummaryResultsSettings
 
 		' With SetDefaults False, the items keep whatever BoolDataItem's constructor gives them.
 		If SetDefaults = True Then
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowAllSets)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowCollections)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowAnalysisDemandSetID)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowCycleTime)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowPI)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowPIunweighted)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowAverageSpeed)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowTotalDelay)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowHighestDOS)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowNumberOversaturated)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SummaryResultsShowWithinCapacity)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowAllSets)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowCollections)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowAnalysisDemandSetID)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowCycleTime)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowPI)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowPIunweighted)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowAverageSpeed)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowTotalDelay)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowHighestDOS)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowNumberOversaturated)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SummaryResultsShowWithinCapacity)
 		End If
 	End Sub
 	''' <summary>

@@ -55,7 +55,7 @@ Namespace TransytResults
             _schema = _parent.Schema.Children("Netcon")
             _Position = New MetaVector(Me, "Position")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
             End If
         End Sub
 
@@ -197,7 +197,7 @@ Namespace TransytResults
             _schema = _parent.Schema.Children("Netcon")
             _Position = New MetaVector(Me, "Position")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
             End If
         End Sub
 

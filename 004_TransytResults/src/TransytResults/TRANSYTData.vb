@@ -214,8 +214,8 @@ Public Class Bend2
     _AttIndex = New DataTypes.ResultIntField(Me, "Index")
     _Position = New Framework.DataModel.Types.MetaVector(Me, "Position")
     If SetDefaults Then
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
     End If
   End Sub
 

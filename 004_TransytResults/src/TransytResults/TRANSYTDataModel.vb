@@ -81,11 +81,11 @@ Me._RightUserMovement = New DataTypes.BoolDataItem(Me, "RightUserMovement")
 Me._AutoSetUserMovements = New DataTypes.BoolDataItem(Me, "AutoSetUserMovements")
 Me._ShowPedDoubleHead = New DataTypes.BoolDataItem(Me, "ShowPedDoubleHead")
 If SetDefaults Then
-Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LeftUserMovement)
-Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AheadUserMovement)
-Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RightUserMovement)
-Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AutoSetUserMovements)
-Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ShowPedDoubleHead)
+Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LeftUserMovement)
+Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AheadUserMovement)
+Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RightUserMovement)
+Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AutoSetUserMovements)
+Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ShowPedDoubleHead)
 End If
 End Sub
 ''' <summary>
@@ -458,8 +458,8 @@ Me._AttIndex = New DataTypes.ResultIntField(Me, "Index")
 Me._Position = New Framework.DataModel.Types.MetaVector(Me, "Position")
 
 If (SetDefaults) Then
-Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Position)
+Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Position)
 End If
 End Sub
 Public Sub New(ByVal parentIn As BendList5, ByVal itemToClone As Bend11)

@@ -122,16 +122,16 @@ Namespace TransytResults
       _ArmTextESize = New DoubleField(Me, "Arm_Text_ESize")
 
       If SetDefaults Then
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_ConnectorTextSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_LinkTextASize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_LinkTextBSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_LinkTextCSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_LinkTextDSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_LinkTextESize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextASize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextBSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextCSize)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_ArmTextESize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConnectorTextSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinkTextASize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinkTextBSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinkTextCSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinkTextDSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinkTextESize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextASize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextBSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextCSize)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmTextESize)
       End If
     End Sub
 

@@ -113,11 +113,11 @@ Public Class TimeSegmentFlow2
       ' them are left as constructed, as the XML loader expects.
       If SetDefaults Then
 
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlow)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowPCU)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalFlowVeh)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlow)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowPCU)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowVeh)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
       End If
     End Sub
 

@@ -20,11 +20,11 @@ Public Class TrafficEntry
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         ' AnalysisSetDataGroup never receives defaults, even when SetDefaults is True.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
         End If
     End Sub
     ''' <summary>

@@ -56,11 +56,11 @@ Namespace TransytResults
             Me._AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SourceTrafficType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CruiseTime)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CruiseSpeed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FreeRunningSpeed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StationaryTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SourceTrafficType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CruiseTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CruiseSpeed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FreeRunningSpeed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StationaryTime)
             End If
 
         End Sub

@@ -106,11 +106,11 @@ Public Class TrafficEntry3
 
     'Set default values 
     If SetDefaults Then
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
     End If
   End Sub
 

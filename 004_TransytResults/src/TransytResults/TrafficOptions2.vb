@@ -63,18 +63,18 @@ Public Class TrafficOptions2
         _CruiseTimesOrSpeeds = New CruiseModeSetting(Me, "CruiseTimesOrSpeeds")
 
         ' The sub-objects receive SetDefaults themselves, so they are left out of the
-        ' ApplyDefaults block below. AnalysisSetDataGroup gets no defaults here.
+        ' InitializeFieldValue block below. AnalysisSetDataGroup gets no defaults here.
         _VISSIM = New LinkSourceNode(Me, SetDefaults)
         _AIMSUN = New AimsunSettings(Me, SetDefaults)
         _Advanced = New AdvancedParameters(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
         If SetDefaults Then
-            UtilDataModel.ApplyDefaults(_TrafficModel)
-            UtilDataModel.ApplyDefaults(_UseChileanPDM)
-            UtilDataModel.ApplyDefaults(_VehicleFlowScalingFactor)
-            UtilDataModel.ApplyDefaults(_PedestrianFlowScalingFactor)
-            UtilDataModel.ApplyDefaults(_CruiseTimesOrSpeeds)
+            UtilDataModel.InitializeFieldValue(_TrafficModel)
+            UtilDataModel.InitializeFieldValue(_UseChileanPDM)
+            UtilDataModel.InitializeFieldValue(_VehicleFlowScalingFactor)
+            UtilDataModel.InitializeFieldValue(_PedestrianFlowScalingFactor)
+            UtilDataModel.InitializeFieldValue(_CruiseTimesOrSpeeds)
         End If
     End Sub
 

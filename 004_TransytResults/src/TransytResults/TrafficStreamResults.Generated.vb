@@ -74,15 +74,15 @@ Namespace TransytResults
             Me._RouteJourneyTime = New DoubleField(Me, "RouteJourneyTime")
 
             ' The fields must exist before defaults are applied. Because they are WithEvents, any
-            ' change raised by ApplyDefaults already goes through OnDataChanged, but no outside
+            ' change raised by InitializeFieldValue already goes through OnDataChanged, but no outside
             ' listener can be subscribed yet. With False, each field keeps whatever state its own
             ' constructor gives it.
             If SetDefaults Then
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DistanceTravelled)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TimeSpent)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanJourneySpeed)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._JourneyTimePerPCU)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RouteJourneyTime)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
             End If
         End Sub
 
@@ -447,12 +447,12 @@ Namespace TransytResults
             ' All six fields must exist before defaults are applied. With False, each keeps its
             ' constructor state.
             If SetDefaults Then
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlarePresent)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FlareComponents)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedCapacity)
-                Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlarePresent)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FlareComponents)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedCapacity)
+                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
             End If
         End Sub
 

@@ -109,13 +109,13 @@ Public Class TramFlows
         _DemandSetDataGroup = New DataTypes.DemandSetNode(DirectCast(Me, IModelObject), "DemandSetDataGroup")
         ' When defaults are applied, every value except the demand set group gets them.
         If SetDefaults = True Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisabledType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Percentage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowVeh)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PermittedFlowType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisabledType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Percentage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowVeh)
         End If
     End Sub
 

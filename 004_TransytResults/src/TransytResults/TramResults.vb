@@ -71,7 +71,7 @@ Public Class TramResults
 
         ' Only the time segment receives defaults here. Each section gets SetDefaults and handles
         ' its own defaults.
-        If SetDefaults Then Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+        If SetDefaults Then Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
     End Sub
 
 

@@ -245,7 +245,7 @@ Public Class TransytResults2
 
         If SetDefaults Then
             ' Set any attributes with a default value:
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
         End If
 
     End Sub

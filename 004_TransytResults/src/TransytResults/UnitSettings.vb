@@ -156,18 +156,18 @@ Namespace TransytResults
       ' With False, no defaults are applied and the children keep their constructed state until
       ' values are loaded or copied.
       If SetDefaults Then
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CostUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SpeedUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DistanceUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelRateUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MassUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficUnitsInput)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficUnitsResults)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageDelayUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TotalDelayUnits)
-        Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RateOfDelayUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CostUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SpeedUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelRateUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MassUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficUnitsInput)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficUnitsResults)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageDelayUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalDelayUnits)
+        Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RateOfDelayUnits)
       End If
     End Sub
     ''' <summary>

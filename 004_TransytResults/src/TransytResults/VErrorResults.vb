@@ -100,8 +100,8 @@ Namespace TransytResults
             Me._ResultItems = New Core.DataCollection(Of ErrorResultItem)(Me, "ResultItem")
 
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultsFilename)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FilePresent)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultsFilename)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FilePresent)
             End If
         End Sub
 
@@ -380,11 +380,11 @@ Namespace TransytResults
             Me._Result = New Framework.DataModel.Types.MetaCSV(Me, "Result")
 
             If setDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Multiplier)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Present)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Result)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Multiplier)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Present)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Result)
             End If
         End Sub
 

@@ -129,11 +129,11 @@ Public Class Netcon4
 
     If SetDefaults Then
       ' using objects initialisation
-      Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LeftUserMovement)
-      Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AheadUserMovement)
-      Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RightUserMovement)
-      Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AutoSetUserMovements)
-      Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ShowPedDoubleHead)
+      Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LeftUserMovement)
+      Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AheadUserMovement)
+      Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RightUserMovement)
+      Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AutoSetUserMovements)
+      Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ShowPedDoubleHead)
     End If
 
   End Sub
@@ -594,8 +594,8 @@ Public Class Bend3
     Me._Position = New Framework.DataModel.Types.MetaVector(Me, "Position")
     If SetDefaults Then
       ' using objects initialisation
-      Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-      Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Position)
+      Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+      Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Position)
     End If
 
   End Sub

@@ -122,14 +122,14 @@ Public Class TramParameters
         ' When SetDefaults is False, the fields start with no values applied, ready to be filled
         ' from XML or by a merge.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PCUFactor)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DispersalType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DispersionCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DispersionCoefficient2)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Acceleration)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TravelTimeCoefficient1)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TravelTimeCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersionCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersionCoefficient2)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Acceleration)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TravelTimeCoefficient1)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TravelTimeCoefficient2)
         End If
     End Sub
     ''' <summary>
@@ -393,9 +393,9 @@ Public Class PedestrianParameters
         _TravelTimeCoefficient = New DataTypes.IntNode(Me, "TravelTimeCoefficient")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DispersalType)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DispersalCoefficient)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TravelTimeCoefficient)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalCoefficient)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TravelTimeCoefficient)
         End If
     End Sub
     ''' <summary>

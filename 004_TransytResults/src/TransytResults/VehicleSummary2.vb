@@ -229,18 +229,18 @@ Public Class VehicleSummary2
             ' Defaults are applied only after all twelve fields exist. With SetDefaults False,
             ' each field keeps whatever its type starts with, which suits callers that load values
             ' straight away.
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
         End If
 
     End Sub

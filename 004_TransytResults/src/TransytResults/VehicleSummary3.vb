@@ -168,18 +168,18 @@ Namespace TransytResults
             ' Defaults are applied only after all twelve fields exist, so no field is Nothing
             ' during this step.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
             End If
         End Sub
 

@@ -167,18 +167,18 @@ Namespace TransytResults
 
 			' Defaults are applied only after every field exists.
 			If SetDefaults = True Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedFlowEnteringLTS)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedSatFlow)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ActualGreen)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UtilisedStorage)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedFlowEnteringLTS)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedSatFlow)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ActualGreen)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UtilisedStorage)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
 
 			End If
 

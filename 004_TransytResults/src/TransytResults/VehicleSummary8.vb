@@ -74,18 +74,18 @@ Namespace TransytResults
       ' With SetDefaults False the fields are left as constructed, for callers that load values
       ' straight after.
       If SetDefaults Then
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SignalledLoS)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanDelayPerPCU)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfDelay)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WeightedCostOfStops)
-        Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+        Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
 
       End If
     End Sub

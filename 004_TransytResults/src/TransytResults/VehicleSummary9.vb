@@ -149,18 +149,18 @@ Public Class VehicleSummary9
     ' Defaults are applied only after every field exists. Pass False when the values will be
     ' loaded or copied straight away.
     If SetDefaults Then
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DegreeOfSaturation)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PracticalReserveCapacity)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedFlowEnteringLTS)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CalculatedSatFlow)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ActualGreen)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UtilisedStorage)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
-      Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DegreeOfSaturation)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PracticalReserveCapacity)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedFlowEnteringLTS)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CalculatedSatFlow)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ActualGreen)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UtilisedStorage)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
     End If
   End Sub
 

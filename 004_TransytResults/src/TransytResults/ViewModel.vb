@@ -53,11 +53,11 @@ Public Class JourneyTimesResults6
         ' field creation above.
         If SetDefaults Then
             'Set their defaults
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DistanceTravelled)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TimeSpent)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanJourneySpeed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_JourneyTimePerPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RouteJourneyTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceTravelled)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TimeSpent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanJourneySpeed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_JourneyTimePerPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RouteJourneyTime)
         End If
     End Sub
 
@@ -367,12 +367,12 @@ Public Class FlareResults8
         ' This block must stay after all six fields are created.
         If SetDefaults Then
             'Set their defaults
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlarePresent)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlareComponents)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlarePresent)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlareComponents)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
         End If
     End Sub
 

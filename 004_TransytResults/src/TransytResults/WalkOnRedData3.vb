@@ -166,15 +166,15 @@ Namespace TransytResults
 
 				' DemandSetDataGroup is not given defaults here and keeps the state its
 				' constructor gave it.
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianTrafficDirection)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianLookDirection)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianCrossingStyle)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfLanes)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CrossingWidth)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleBunchingScalingFactor)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianUnder18s)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianOver60)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianImpaired)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianLookDirection)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossingStyle)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfLanes)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CrossingWidth)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleBunchingScalingFactor)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianUnder18s)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianOver60)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianImpaired)
 			End If
 
 		End Sub

@@ -153,15 +153,15 @@ Namespace TransytResults
             Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
             If SetDefaults Then
                 Me._Conflicts.Add(New ConflictItem4(Me, SetDefaults))
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianTrafficDirection)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianLookDirection)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianCrossingStyle)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NumberOfLanes)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CrossingWidth)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VehicleBunchingScalingFactor)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianUnder18s)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianOver60)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PedestrianImpaired)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianTrafficDirection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianLookDirection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianCrossingStyle)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NumberOfLanes)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CrossingWidth)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VehicleBunchingScalingFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianUnder18s)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianOver60)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PedestrianImpaired)
 
             End If
 

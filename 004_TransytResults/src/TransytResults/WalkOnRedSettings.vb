@@ -167,15 +167,15 @@ Namespace TransytResults
                 ' Set Default values for sub-sections
                 _Conflicts.Add(New Conflict4(Me, SetDefaults))
                 ' Set Default value for items
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianTrafficDirection)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianLookDirection)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianCrossingStyle)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfLanes)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CrossingWidth)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleBunchingScalingFactor)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianUnder18s)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianOver60)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianImpaired)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianLookDirection)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossingStyle)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfLanes)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CrossingWidth)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleBunchingScalingFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianUnder18s)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianOver60)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianImpaired)
             End If
         End Sub
 

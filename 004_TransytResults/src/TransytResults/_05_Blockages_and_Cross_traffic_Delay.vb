@@ -345,13 +345,13 @@ Public Class Flare2
 		' Defaults are applied only to the seven fields listed. AnalysisSetDataGroup keeps its
 		' constructed state either way.
 		If SetDefaults Then
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_UseQueProb)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaximumVehicles)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOfTraffic)
-			Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_EffectiveStorage)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseQueProb)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaximumVehicles)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOfTraffic)
+			Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_EffectiveStorage)
 		End If
 
 	End Sub 'New

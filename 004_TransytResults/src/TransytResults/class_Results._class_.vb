@@ -256,7 +256,7 @@ Namespace TransytResults
             ' With SetDefaults False, the time segment keeps whatever ReportedIntField starts
             ' with. The same flag is passed to every child section above.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
             End If
 
         End Sub

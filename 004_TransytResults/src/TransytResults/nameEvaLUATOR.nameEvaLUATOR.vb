@@ -140,29 +140,29 @@ Public Class NormalFlowSet
         ' oDemandSetDataGroup
         Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
-        ' DemandSetDataGroup is not passed to ApplyDefaults here, so it keeps whatever its own
+        ' DemandSetDataGroup is not passed to InitializeFieldValue here, so it keeps whatever its own
         ' constructor gives it.
         If SetDefaults Then
             ' oPermittedFlowType
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PermittedFlowType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PermittedFlowType)
 
             ' oAllocationType
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AllocationType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AllocationType)
 
             ' oDisabledType
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DisabledType)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DisabledType)
 
             ' oPercentage
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Percentage)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Percentage)
 
             ' oFixedFlow
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FixedFlow)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FixedFlow)
 
             ' oFixedFlowPCU
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FixedFlowPCU)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FixedFlowPCU)
 
             ' oFixedFlowVeh
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FixedFlowVeh)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FixedFlowVeh)
         End If
     End Sub
 

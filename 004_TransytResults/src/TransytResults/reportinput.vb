@@ -168,18 +168,18 @@ Public Class ReportInput
 
 
             ' Defaults are applied only after every item exists.
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_NetworkOptions)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficNodes)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_InputFuelConsumption)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSBasicData)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSModellingData)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSFlowData)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSSourceData)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSGivewayData)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_QuickFlares)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PriorityObjects)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LocalMatrices)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_WideAreaMatrices)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NetworkOptions)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficNodes)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InputFuelConsumption)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSBasicData)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSModellingData)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSFlowData)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSSourceData)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSGivewayData)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_QuickFlares)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PriorityObjects)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LocalMatrices)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WideAreaMatrices)
 
         End If
     End Sub

@@ -117,10 +117,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Only the four single-value fields get defaults here; the stream collection and
             ' network settings apply their own when they are built.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ID)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TrafficNode)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ID)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TrafficNode)
             End If
         End Sub
         ''' <summary>

@@ -38,8 +38,8 @@ Public Class ArmNetconBendsBend
 
         If SetDefaults Then
             ' Set Default Values for attributes. 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
         End If
     End Sub
 

@@ -393,11 +393,11 @@ Public Class AssignmentMatrixPathsPath
         ' to fill.
         If SetDefaults Then
             _FlowsAndResultss.Add(New AssignmentMatrixPathsPathFlowsAndResults(Me, SetDefaults))
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FromLocation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ToLocation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PathItems)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FromLocation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ToLocation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathItems)
         End If
 
     End Sub

@@ -50,13 +50,13 @@ Namespace TRANSYTDataModel.TRANSYTData
 			MyClass._UseNetworkDefaultAcceleration = New BoolDataItem(Me, "UseNetworkDefaultAcceleration")
 			MyClass._Acceleration = New DoubleField(Me, "Acceleration")
 			If SetDefaults Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(MyClass._DispersalType)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(MyClass._DispersionCoefficient1)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(MyClass._DispersionCoefficient2)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(MyClass._TravelTimeCoefficient1)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(MyClass._TravelTimeCoefficient2)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(MyClass._UseNetworkDefaultAcceleration)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(MyClass._Acceleration)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(MyClass._DispersalType)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(MyClass._DispersionCoefficient1)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(MyClass._DispersionCoefficient2)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(MyClass._TravelTimeCoefficient1)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(MyClass._TravelTimeCoefficient2)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(MyClass._UseNetworkDefaultAcceleration)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(MyClass._Acceleration)
 			End If
 #End Region
 		End Sub

@@ -57,10 +57,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' With SetDefaults False the fields stay as newly constructed, which suits callers
             ' that load values from XML next.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GraphType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LinksAndTrafficStreams)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LayoutType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GraphType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinksAndTrafficStreams)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LayoutType)
             End If
         End Sub
 

@@ -54,7 +54,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             ' Each field is assigned to a WithEvents variable, so its DataChanged is wired to
             ' ChildChanged from this point on. Any change event raised later in the constructor,
-            ' including during ApplyDefaults, is already relayed.
+            ' including during InitializeFieldValue, is already relayed.
             _AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
             _AnalysisSetUsed = New Framework.DataModel.Types.MetaString(Me, "AnalysisSetUsed")
             _RunStartTime = New Framework.DataModel.Types.MetaString(Me, "RunStartTime")
@@ -86,25 +86,25 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Advanced = New AdvancedResults(Me, SetDefaults)
 
 
-            ' Runs after every field and subsection exists, so each ApplyDefaults call has a
+            ' Runs after every field and subsection exists, so each InitializeFieldValue call has a
             ' constructed field to work on.
             If SetDefaults Then
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_AnalysisSetUsed)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RunStartTime)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RunFinishTime)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_RunDuration)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_ModellingStartTime)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeUsed)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PerformanceIndex)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_HighestDOS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithHighestDOS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_NumberOfOversaturatedLTS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PercentageOfOversaturatedLTS)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithWorstSignalisedPRC)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithWorstUnsignalisedPRC)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_LTSWithWorstOverallPRC)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_NetworkWithinCapacity)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_AnalysisSetUsed)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RunStartTime)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RunFinishTime)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_RunDuration)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_ModellingStartTime)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeUsed)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_HighestDOS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithHighestDOS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfOversaturatedLTS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOfOversaturatedLTS)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithWorstSignalisedPRC)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithWorstUnsignalisedPRC)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_LTSWithWorstOverallPRC)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_NetworkWithinCapacity)
 
 
             End If

@@ -159,19 +159,19 @@ Public Class CollectionResultsQueuesAndBlocking
     Me._EstimatedBlocking = New BoolDataItem(Me, "EstimatedBlocking")
     ' Applies each field's defaults separately, in declaration order.
     If (SetDefaults = True) Then
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._InitialQueue)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanMaxQueue)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxQueueStorage)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UtilisedStorage)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AverageLinkExcessQueue)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AverageLimitExcessQueue)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ExcessQueuePenalty)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfGreenQueue)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxEndOfRedQueue)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WastedTimeStarvation)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WastedTimeBlockingBack)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WastedTimeTotal)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(Me._EstimatedBlocking)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._InitialQueue)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanMaxQueue)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxQueueStorage)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UtilisedStorage)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AverageLinkExcessQueue)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AverageLimitExcessQueue)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ExcessQueuePenalty)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfGreenQueue)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxEndOfRedQueue)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WastedTimeStarvation)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WastedTimeBlockingBack)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WastedTimeTotal)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._EstimatedBlocking)
     End If
   End Sub
 

@@ -420,16 +420,16 @@ Public Class ControllerStream
         If SetDefaults Then
             ' A new stream with defaults always starts with exactly one results time segment.
             _Resultss.Add(New ControllerStreamResults(Me, SetDefaults))
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseSequence)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeSource)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeControllerStream)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_UseMinimumCycleSequence)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MinimumPossibleCycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_SequenceWithShortestMinimumPossibleCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseSequence)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeSource)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeControllerStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseMinimumCycleSequence)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MinimumPossibleCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_SequenceWithShortestMinimumPossibleCycleTime)
         End If
     End Sub
 

@@ -382,7 +382,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' <summary>
         ''' The parent must be non-null and its schema must have an "ExitLink" child, or
         ''' construction fails. Composite children receive SetDefaults and apply their own defaults.
-        ''' Scalar items get defaults only through the ApplyDefaults calls below.
+        ''' Scalar items get defaults only through the InitializeFieldValue calls below.
         ''' </summary>
         Public Sub New(parentIn As Side, SetDefaults As Boolean)
             _parentSide = parentIn
@@ -426,25 +426,25 @@ Namespace TRANSYTDataModel.TRANSYTData
                 _Resultss.Add(New TransytResults2(Me, SetDefaults))
                 ' Defaults are applied after every child exists. The order otherwise matches the
                 ' declaration order.
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficNode)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Length)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_HasRestrictedFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CellSaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsSignalControlled)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsGiveWay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AllowWalkOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsMinorShared)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MajorLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableTrafficTurningOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficTurningFlowOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IncludeInTxC)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FirstDetectorLocation)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficNode)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasRestrictedFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CellSaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsSignalControlled)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsGiveWay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllowWalkOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsMinorShared)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MajorLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableTrafficTurningOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficTurningFlowOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FirstDetectorLocation)
             End If
         End Sub
 

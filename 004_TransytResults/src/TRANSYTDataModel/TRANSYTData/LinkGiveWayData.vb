@@ -254,19 +254,19 @@ Public Class LinkGiveWayData
             Me._Conflicts.Add(New LinkGiveWayDataConflict(Me, SetDefaults))
 
             ' AnalysisSetDataGroup gets no defaults here, unlike every other attribute.
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SameAsMajorLink)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PercentageOpposed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._OpposedByConflict1Only)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxFlowAtGiveWay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxFlowAtGiveWayUnopposed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MaxCongestedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UseRR67)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NumberOfStorageSpaces)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RadiusOfTurn)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestricted)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestrictedBy)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestrictedByLink)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._VisibilityRestrictedByTrafficStream)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SameAsMajorLink)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PercentageOpposed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._OpposedByConflict1Only)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxFlowAtGiveWay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxFlowAtGiveWayUnopposed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MaxCongestedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UseRR67)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NumberOfStorageSpaces)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RadiusOfTurn)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestricted)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestrictedBy)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestrictedByLink)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._VisibilityRestrictedByTrafficStream)
         End If
 
     End Sub

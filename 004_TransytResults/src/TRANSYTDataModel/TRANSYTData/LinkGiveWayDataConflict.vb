@@ -157,18 +157,18 @@ Namespace TRANSYTDataModel.TRANSYTData
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
             ' Defaults are applied to every field except AnalysisSetDataGroup.
             If SetDefaults Then
-                UtilDataModel.ApplyDefaults(_AttIndex)
-                UtilDataModel.ApplyDefaults(_Description)
-                UtilDataModel.ApplyDefaults(_ControllingType)
-                UtilDataModel.ApplyDefaults(_ControllingLink)
-                UtilDataModel.ApplyDefaults(_ControllingTrafficStream)
-                UtilDataModel.ApplyDefaults(_ControllingFromTrafficStream)
-                UtilDataModel.ApplyDefaults(_ControllingToTrafficStream)
-                UtilDataModel.ApplyDefaults(_PercentageOpposing)
-                UtilDataModel.ApplyDefaults(_SlopeCoefficient)
-                UtilDataModel.ApplyDefaults(_UpstreamSignalsVisible)
-                UtilDataModel.ApplyDefaults(_ConflictShift)
-                UtilDataModel.ApplyDefaults(_ConflictDuration)
+                UtilDataModel.InitializeFieldValue(_AttIndex)
+                UtilDataModel.InitializeFieldValue(_Description)
+                UtilDataModel.InitializeFieldValue(_ControllingType)
+                UtilDataModel.InitializeFieldValue(_ControllingLink)
+                UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+                UtilDataModel.InitializeFieldValue(_ControllingFromTrafficStream)
+                UtilDataModel.InitializeFieldValue(_ControllingToTrafficStream)
+                UtilDataModel.InitializeFieldValue(_PercentageOpposing)
+                UtilDataModel.InitializeFieldValue(_SlopeCoefficient)
+                UtilDataModel.InitializeFieldValue(_UpstreamSignalsVisible)
+                UtilDataModel.InitializeFieldValue(_ConflictShift)
+                UtilDataModel.InitializeFieldValue(_ConflictDuration)
             End If
         End Sub
         ''' <summary>

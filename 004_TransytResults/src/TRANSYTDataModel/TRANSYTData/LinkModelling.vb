@@ -210,7 +210,7 @@ Public Class LinkModelling
         _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
         _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
         ' Advanced receives the SetDefaults flag and handles its own defaults, which is why it has
-        ' no ApplyDefaults call below. AnalysisSetDataGroup is also missing from that list and
+        ' no InitializeFieldValue call below. AnalysisSetDataGroup is also missing from that list and
         ' keeps whatever its constructor gives it.
         _Advanced = New LinkModellingAdvanced(Me, SetDefaults)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
@@ -218,25 +218,25 @@ Public Class LinkModelling
         ' Defaults are applied only after every child exists, so none of the children is still
         ' Nothing while the defaults are set.
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModel)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModelActive)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AssignmentDelayWeighting)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromResultsCalculation)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasQueueLimit)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_QueueLimit)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasDegreeOfSaturationLimit)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationLimit)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessDegreeOfSaturationPenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_LowDegreeOfSaturationPenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_HasPedGapAcceptingPenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_GapAcceptingLimit)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessGapAcceptingPenalty)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeStartDisplacement)
-            Call Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeEndDisplacement)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AssignmentDelayWeighting)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromResultsCalculation)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasQueueLimit)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_QueueLimit)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasDegreeOfSaturationLimit)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationLimit)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessDegreeOfSaturationPenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowDegreeOfSaturationPenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasPedGapAcceptingPenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GapAcceptingLimit)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessGapAcceptingPenalty)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeStartDisplacement)
+            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeEndDisplacement)
         End If
     End Sub
 

@@ -79,8 +79,8 @@ Public Class LinkNetconBendsBend
         _AttIndex = New ResultIntField(Me, "Index")
         _Position = New MetaVector(Me, "Position")
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Position)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
         End If
     End Sub
 

@@ -207,7 +207,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Only the time segment gets its defaults here. Each part receives SetDefaults in its
             ' own constructor and handles it there.
             If (SetDefaults) Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
             End If
         End Sub
 

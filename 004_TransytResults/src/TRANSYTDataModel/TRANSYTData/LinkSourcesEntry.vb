@@ -106,11 +106,11 @@ Public Class LinkSourcesEntry
     _StationaryTime = New DoubleField(Me, "StationaryTime")
     _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
     If SetDefaults Then
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-      DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+      DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
     End If
   End Sub
 

@@ -223,20 +223,20 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' constructor, not in the block below.
             _Netcon = New TransytResults.NetconElement(Me, SetDefaults)
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
                 ' This ensures a newly defaulted source always has at least one flow.
                 _Flowss.Add(New TransytResults.FlowsElement(Me, SetDefaults))
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceLink)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficStream)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceUniformFlowName)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_SourceTrafficType)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_DestinationLink)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FreeRunningSpeed)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ProfileType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficStream)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceUniformFlowName)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationLink)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
             End If
         End Sub
 

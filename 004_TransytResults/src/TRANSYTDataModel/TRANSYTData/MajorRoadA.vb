@@ -133,10 +133,10 @@ Public Class MajorRoadA
 
         ' Defaults go to the four distance nodes only; the analysis group is left as created.
         If SetDefaults Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjW)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjWCR)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjWAD)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjVAD)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjW)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjWCR)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjWAD)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjVAD)
         End If
 
     End Sub

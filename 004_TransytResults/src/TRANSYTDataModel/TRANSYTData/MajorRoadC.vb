@@ -133,10 +133,10 @@ Public Class MajorRoadC
 
         ' Defaults go to the four distance nodes only; the analysis group is left as created.
         If SetDefaults Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjW)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjWCR)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjWCB)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(Me._crjVCB)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjW)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjWCR)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjWCB)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._crjVCB)
         End If
 
     End Sub

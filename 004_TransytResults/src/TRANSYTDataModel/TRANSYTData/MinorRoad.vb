@@ -99,10 +99,10 @@ Public Class MinorRoad
 
 
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_tjWBC)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_tjWBA)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_tjVBC)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_tjVBA)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_tjWBC)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_tjWBA)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_tjVBC)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_tjVBA)
 
         End If
 

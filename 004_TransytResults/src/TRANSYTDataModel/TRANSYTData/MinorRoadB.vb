@@ -123,10 +123,10 @@ Public Class MinorRoadB
 		_AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 		' Defaults go only to the four coefficients. The analysis group is left as constructed.
 		If SetDefaults Then
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjWBC)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjWBA)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjVBC)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjVBA)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjWBC)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjWBA)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjVBC)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjVBA)
 		End If
 	End Sub
 

@@ -123,10 +123,10 @@ Public Class MinorRoadD
 		_AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 		' Defaults go only to the four coefficients. The analysis group is left as constructed.
 		If SetDefaults Then
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjWDA)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjWDC)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjVDA)
-			DataModelUtilities.UtilDataModel.ApplyDefaults(_crjVDC)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjWDA)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjWDC)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjVDA)
+			DataModelUtilities.UtilDataModel.InitializeFieldValue(_crjVDC)
 		End If
 	End Sub
 

@@ -406,22 +406,22 @@ Namespace TRANSYTDataModel.TRANSYTData
       ' Child sections are not listed either, because they receive SetDefaults through their own
       ' constructors above.
       If SetDefaults = True Then
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AnalysisSetUsed)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RunStartTime)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RunFinishTime)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RunDuration)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ModellingStartTime)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._CycleTimeUsed)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PerformanceIndex)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._HighestDOS)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LTSWithHighestDOS)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NumberOfOversaturatedLTS)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PercentageOfOversaturatedLTS)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LTSWithWorstSignalisedPRC)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LTSWithWorstUnsignalisedPRC)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._LTSWithWorstOverallPRC)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(Me._NetworkWithinCapacity)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AnalysisSetUsed)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RunStartTime)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RunFinishTime)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RunDuration)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ModellingStartTime)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._CycleTimeUsed)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PerformanceIndex)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._HighestDOS)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LTSWithHighestDOS)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NumberOfOversaturatedLTS)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PercentageOfOversaturatedLTS)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LTSWithWorstSignalisedPRC)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LTSWithWorstUnsignalisedPRC)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._LTSWithWorstOverallPRC)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._NetworkWithinCapacity)
       End If
     End Sub
 

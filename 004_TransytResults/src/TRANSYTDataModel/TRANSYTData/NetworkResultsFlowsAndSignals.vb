@@ -175,7 +175,7 @@ Public Class NetworkResultsFlowsAndSignals
     ''' <summary>
     ''' The schema comes from the parent's "FlowsAndSignals" child, so parentIn must already have
     ''' its schema. Each field is wired to its DataChangedEvent as soon as it is assigned, because
-    ''' the fields are WithEvents. Changes made by ApplyDefaults therefore already bubble out
+    ''' the fields are WithEvents. Changes made by InitializeFieldValue therefore already bubble out
     ''' through DataChangedEvent.
     ''' </summary>
     Public Sub New(parentIn As NetworkResults, SetDefaults As Boolean)
@@ -200,23 +200,23 @@ Public Class NetworkResultsFlowsAndSignals
         _EffectiveGreen = New DoubleField(Me, "EffectiveGreen")
         ' Pass False when values are about to be read or copied in, to skip the default pass.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowEnteringLTS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedFlowOutOfLTS)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDiscrepancy)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AdjustedFlowWarning)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedSatFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_CalculatedCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DOSThresholdExceeded)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PracticalReserveCapacity)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanModulusOfError)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowOnRed)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringAfterGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringGapAccepting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowDuringBeforeGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ActualGreen)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EffectiveGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowOutOfLTS)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDiscrepancy)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AdjustedFlowWarning)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DOSThresholdExceeded)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanModulusOfError)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowOnRed)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringAfterGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringGapAccepting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowDuringBeforeGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EffectiveGreen)
         End If
     End Sub
 

@@ -125,14 +125,14 @@ Public Class NetworkResultsFuelConsumption
 
         ' When SetDefaults is False, the nodes keep whatever values their constructors give them.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionCruise)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelConsumptionTotal)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyCruise)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyDelay)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyStops)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FuelEconomyTotal)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionCruise)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelConsumptionTotal)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyCruise)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyDelay)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyStops)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FuelEconomyTotal)
         End If
 
     End Sub

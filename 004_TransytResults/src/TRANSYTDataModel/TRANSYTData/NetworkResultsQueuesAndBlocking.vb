@@ -217,19 +217,19 @@ Public Class NetworkResultsQueuesAndBlocking
         ' Passing False skips the schema defaults. This suits callers that fill every value
         ' straight afterwards, for example from XML or by copying.
         If SetDefaults = True Then
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MeanMaxQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_UtilisedStorage)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLinkExcessQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_AverageLimitExcessQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfGreenQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxEndOfRedQueue)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeStarvation)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeBlockingBack)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_WastedTimeTotal)
-            Call DataModelUtilities.UtilDataModel.ApplyDefaults(_EstimatedBlocking)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal)
+            Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking)
         End If
     End Sub
 

@@ -143,20 +143,20 @@ Namespace TRANSYTDataModel.TRANSYTData
 			Me._UnweightedCostOfStops = New DataTypes.DoubleField(Me, "UnweightedCostOfStops")
 			Me._WeightedCostOfStops = New DataTypes.DoubleField(Me, "WeightedCostOfStops")
 
-			' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to ApplyDefaults
+			' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to InitializeFieldValue
 			' here. They keep whatever their constructors set.
 			If SetDefaults = True Then
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanCruiseTimePerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._SignalledLoS)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanDelayPerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfDelay)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfDelay)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._MeanStopsPerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UniformStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._RandomStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._UnweightedCostOfStops)
-				Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._WeightedCostOfStops)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops)
+				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
 			End If
 		End Sub
 

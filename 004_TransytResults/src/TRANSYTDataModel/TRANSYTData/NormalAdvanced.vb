@@ -89,9 +89,9 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Only the three value nodes get defaults. The analysis set group is always left as
             ' created.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalDispersalCoefficient)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalTravelTimeCoefficient)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalCoefficient)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalTravelTimeCoefficient)
 
             End If
 

@@ -162,10 +162,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Only four children receive defaults. AnalysisSetDataGroup keeps whatever state its
             ' own constructor gives it.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_PathID)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathID)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
             End If
 
         End Sub

@@ -303,7 +303,7 @@ Public Class ODMatrix
 		_FlowMatrix = New TransytResults.FlowMatrix(Me, SetDefaults)
 		_Netcon = New NetconElement3(Me, SetDefaults)
 		' DemandSetDataGroup is built by name like a scalar item, not with SetDefaults, and gets
-		' no ApplyDefaults call either.
+		' no InitializeFieldValue call either.
 		_DemandSetDataGroup = New DataTypes.DemandSetNode( _
 			Me, _
 			"DemandSetDataGroup")
@@ -313,22 +313,22 @@ Public Class ODMatrix
 		' caller that will load all values from XML straight afterwards.
 		If SetDefaults Then ' Set the defaults
 
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_UseForPointToPointTable)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoCalculate)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationMode)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_AllowPathsPastExitLocations)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_AllowLoopedPathsOnArms)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_AllowLoopedPathsOnTrafficNodes)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_CopyFlows)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_CopiedFromMatrixID)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_LimitPathsByLength)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_PathLengthLimitMultiplier)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_LimitPathsByNumber)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_PathNumberLimit)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_LimitPathsByFlow)
-		DataModelUtilities.UtilDataModel.ApplyDefaults(_LowPathFlowThreshold)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseForPointToPointTable)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoCalculate)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationMode)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllowPathsPastExitLocations)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllowLoopedPathsOnArms)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllowLoopedPathsOnTrafficNodes)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_CopyFlows)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_CopiedFromMatrixID)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_LimitPathsByLength)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathLengthLimitMultiplier)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_LimitPathsByNumber)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathNumberLimit)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_LimitPathsByFlow)
+		DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowPathFlowThreshold)
 
 
 		End If ' Set the defaults

@@ -61,8 +61,8 @@ Namespace TRANSYTDataModel.TRANSYTData
       If SetDefaults Then
         Me._FlowsAndResultss.Add(New FlowsAndResults2(Me, SetDefaults))
 
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_FromLocation)
-        DataModelUtilities.UtilDataModel.ApplyDefaults(_ToLocation)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_FromLocation)
+        DataModelUtilities.UtilDataModel.InitializeFieldValue(_ToLocation)
       End If
     End Sub
 

@@ -87,8 +87,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Type = New IntNode(Me, "Type")
             _NormalFlow = New PcuFlowItem(Me, "NormalFlow")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Type)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NormalFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Type)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlow)
             End If
         End Sub
 

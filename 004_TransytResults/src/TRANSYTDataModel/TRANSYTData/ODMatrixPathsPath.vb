@@ -227,11 +227,11 @@ Namespace TRANSYTDataModel.TRANSYTData
             If SetDefaults = True Then
                 ' A defaulted path gets exactly one time segment.
                 _FlowsAndResultss.Add(New ODMatrixPathsPathFlowsAndResults(Me, SetDefaults))
-                Global.Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-                Global.Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                Global.Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_FromLocation)
-                Global.Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_ToLocation)
-                Global.Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PathItems)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FromLocation)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ToLocation)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathItems)
             End If
 
         End Sub

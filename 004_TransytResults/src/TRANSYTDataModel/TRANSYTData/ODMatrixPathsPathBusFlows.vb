@@ -113,13 +113,13 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             ' DemandSetDataGroup gets no defaults here; it keeps whatever its constructor set.
             If SetDefaults Then
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationType)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_DisabledType)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_Percentage)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlow)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowPCU)
-                Call DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowVeh)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_PermittedFlowType)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationType)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisabledType)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_Percentage)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlow)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowPCU)
+                Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowVeh)
             End If
 
         End Sub

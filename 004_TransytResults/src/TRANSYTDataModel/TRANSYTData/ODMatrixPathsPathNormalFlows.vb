@@ -218,13 +218,13 @@ Public Class ODMatrixPathsPathNormalFlows
         ' DemandSetDataGroup is not included in the defaults. Passing False leaves every child as
         ' its constructor made it, which suits objects that will be filled by loading or copying.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisabledType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Percentage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowVeh)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PermittedFlowType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisabledType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Percentage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowVeh)
         End If
     End Sub
 

@@ -133,17 +133,17 @@ Public Class ODMatrixPathsPathPedestrianFlows
         _FixedFlowVeh = New FlowNode(Me, "FixedFlowVeh")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
-        ' DemandSetDataGroup is not passed to ApplyDefaults, so it keeps the state its constructor
+        ' DemandSetDataGroup is not passed to InitializeFieldValue, so it keeps the state its constructor
         ' gives it.
         If SetDefaults Then
             ' Set Defaults
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisabledType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Percentage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowVeh)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PermittedFlowType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisabledType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Percentage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowVeh)
 
         End If
 

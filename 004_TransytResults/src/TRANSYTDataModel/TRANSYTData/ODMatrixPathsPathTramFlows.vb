@@ -73,13 +73,13 @@ Public Class ODMatrixPathsPathTramFlows
         ' Callers that pass False, for example before loading saved data, get children without
         ' default values. The demand set group is not given defaults in either case.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PermittedFlowType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AllocationType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DisabledType)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Percentage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlow)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowPCU)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_FixedFlowVeh)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PermittedFlowType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllocationType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DisabledType)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Percentage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlow)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowPCU)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_FixedFlowVeh)
         End If
 
     End Sub

@@ -88,8 +88,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             _TrafficStream = New MetaString(Me, "TrafficStream")
             _FlowValue = New FlowPcuNode(Me, "FlowValue")
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficStream)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FlowValue)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficStream)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FlowValue)
             End If
         End Sub
 

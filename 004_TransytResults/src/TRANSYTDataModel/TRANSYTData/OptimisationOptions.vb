@@ -98,10 +98,10 @@ Implements IModelObject, IDisposable
         _Advanced = New OptimisationOptionsAdvanced(Me, SetDefaults)
 
         If (SetDefaults) Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableOptimisation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoRedistribute)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_OptimisationLevel)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableOutProfileAccuracy)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableOptimisation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoRedistribute)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_OptimisationLevel)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableOutProfileAccuracy)
         End If
     End Sub
 

@@ -267,20 +267,20 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             ' With SetDefaults False, each setting holds only what its own constructor gives it.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OptimisationType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_HillClimbIncrements)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OUTProfileAccuracy)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ShotgunNumberOfRuns)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SAStartTemperature)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SACoolingFactor)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomSeed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseEnhancedOptimisation)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoOptimisationOrder)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OptimisationOrder)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MasterController)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_OffsetsRelativeToMasterController)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MasterControllerOffsetAfterEachRun)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MasterControllerOffsetBeforeRun)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OptimisationType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_HillClimbIncrements)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OUTProfileAccuracy)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ShotgunNumberOfRuns)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SAStartTemperature)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SACoolingFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomSeed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseEnhancedOptimisation)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoOptimisationOrder)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OptimisationOrder)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MasterController)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_OffsetsRelativeToMasterController)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MasterControllerOffsetAfterEachRun)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MasterControllerOffsetBeforeRun)
             End If
         End Sub
 

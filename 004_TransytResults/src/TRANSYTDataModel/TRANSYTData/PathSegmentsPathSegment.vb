@@ -406,7 +406,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _IncludeInTxC = New BoolDataItem(Me, "IncludeInTxC")
             _FirstDetectorLocation = New DistanceNode(Me, "FirstDetectorLocation")
             ' Sub-sections receive SetDefaults and handle their own defaults. The scalar members
-            ' above get theirs from ApplyDefaults below.
+            ' above get theirs from InitializeFieldValue below.
             _Modelling = New PathSegmentModelling(Me, SetDefaults)
             _Flows = New PathSegmentFlow(Me, SetDefaults)
             _Signals = New SignalSettings(Me, SetDefaults)
@@ -425,25 +425,25 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' the list stays empty until WriteXml or AddChild fills it.
                 _Resultss.Add(New ResultsSection2(Me, SetDefaults))
 
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficNode)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Length)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_HasRestrictedFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CellSaturationFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsSignalControlled)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsGiveWay)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficType)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AllowWalkOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IsMinorShared)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_MajorLink)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_EnableTrafficTurningOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficTurningFlowOnRed)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_IncludeInTxC)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_FirstDetectorLocation)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficNode)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasRestrictedFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CellSaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsSignalControlled)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsGiveWay)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficType)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllowWalkOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsMinorShared)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_MajorLink)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_EnableTrafficTurningOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficTurningFlowOnRed)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_FirstDetectorLocation)
 
             End If
 

@@ -137,12 +137,12 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' no defaults applied here.
             _Netcon = New TransytResults.PedestrianNetcon(Me, SetDefaults)
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianCrossing1)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_PedestrianCrossing2)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_Length)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseTime)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CruiseSpeed)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing1)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing2)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
             End If
         End Sub
 

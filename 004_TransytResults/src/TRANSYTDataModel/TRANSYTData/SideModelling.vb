@@ -247,31 +247,31 @@ Public Class SideModelling
         _RelativeStartDisplacement = New IntNode(Me, "RelativeStartDisplacement")
         _RelativeEndDisplacement = New IntNode(Me, "RelativeEndDisplacement")
         ' The advanced group receives the flag itself and applies its own defaults. Neither it nor
-        ' AnalysisSetDataGroup is in the ApplyDefaults list below.
+        ' AnalysisSetDataGroup is in the InitializeFieldValue list below.
         _Advanced = New AdvancedSettings9(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 
         If SetDefaults = True Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModel)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_TrafficModelActive)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)
 
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AssignmentDelayWeighting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromResultsCalculation)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MaxQueueStorage)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_HasQueueLimit)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_QueueLimit)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessQueuePenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_HasDegreeOfSaturationLimit)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DegreeOfSaturationLimit)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessDegreeOfSaturationPenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_LowDegreeOfSaturationPenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_HasPedGapAcceptingPenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_GapAcceptingLimit)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcessGapAcceptingPenalty)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeStartDisplacement)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_RelativeEndDisplacement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AssignmentDelayWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromResultsCalculation)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasQueueLimit)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_QueueLimit)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasDegreeOfSaturationLimit)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturationLimit)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessDegreeOfSaturationPenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_LowDegreeOfSaturationPenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_HasPedGapAcceptingPenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_GapAcceptingLimit)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessGapAcceptingPenalty)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeStartDisplacement)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_RelativeEndDisplacement)
         End If
 
     End Sub

@@ -260,7 +260,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Each child block already received SetDefaults in its own constructor. Only the
             ' attribute needs defaults applied here.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(m_AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(m_AttTimeSegment)
 
             End If
         End Sub

@@ -50,16 +50,16 @@ Public Class StageSequence
 
 
         If SetDefaults = True Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MultipleCycling)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_EqualLengthMultipleCycling)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StageIDs)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StageEnds)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MultipleCyclingStageIDs)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MultipleCyclingStageEnds)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_MinimumPossibleCycleTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_ExcludeFromAnalysis)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MultipleCycling)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_EqualLengthMultipleCycling)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StageIDs)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StageEnds)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MultipleCyclingStageIDs)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MultipleCyclingStageEnds)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_MinimumPossibleCycleTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcludeFromAnalysis)
         End If
 
     End Sub

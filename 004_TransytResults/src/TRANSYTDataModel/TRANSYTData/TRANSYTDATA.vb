@@ -209,11 +209,11 @@ Public Class TRANSYTDATA
         _Netcon = New TransytResults.NetconRoot(Me, SetDefaults)
 
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttVersion)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttVersionLastSavedFrom)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_AttFileOrigin)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CurrentAnalysisSet)
-            Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(_CurrentDemandSet)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttVersion)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttVersionLastSavedFrom)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttFileOrigin)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CurrentAnalysisSet)
+            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CurrentDemandSet)
         End If
     End Sub
     ''' <summary>

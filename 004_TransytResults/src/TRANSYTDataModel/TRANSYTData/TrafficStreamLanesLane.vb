@@ -230,19 +230,19 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' AnalysisSetDataGroup gets no defaults here, and neither does Netcon, which has
             ' already been given SetDefaults.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ID)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Name)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Description)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseRR67)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SurfaceCondition)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SiteQualityFactor)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Gradient)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_Width)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_UseConnectorTurningRadius)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_ProportionThatTurn)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TurningRadius)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_NearsideLane)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_SaturationFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SurfaceCondition)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SiteQualityFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Gradient)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_Width)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseConnectorTurningRadius)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProportionThatTurn)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_NearsideLane)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
             End If
         End Sub
 

@@ -203,22 +203,22 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Defaults are applied only after every child exists, so a default that raises
             ' DataChanged finds all handlers already wired.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.TrafficModel)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.TrafficModelActive)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.StopWeighting)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.DelayWeighting)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.AssignmentDelayWeighting)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.ExcludeFromResultsCalculation)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.MaxQueueStorage)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.HasQueueLimit)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.QueueLimit)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.ExcessQueuePenalty)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.HasDegreeOfSaturationLimit)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.DegreeOfSaturationLimit)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.ExcessDegreeOfSaturationPenalty)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.LowDegreeOfSaturationPenalty)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.RelativeStartDisplacement)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me.RelativeEndDisplacement)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.TrafficModel)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.TrafficModelActive)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.StopWeighting)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.DelayWeighting)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.AssignmentDelayWeighting)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.ExcludeFromResultsCalculation)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.MaxQueueStorage)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.HasQueueLimit)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.QueueLimit)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.ExcessQueuePenalty)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.HasDegreeOfSaturationLimit)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.DegreeOfSaturationLimit)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.ExcessDegreeOfSaturationPenalty)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.LowDegreeOfSaturationPenalty)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.RelativeStartDisplacement)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me.RelativeEndDisplacement)
             End If
         End Sub
 

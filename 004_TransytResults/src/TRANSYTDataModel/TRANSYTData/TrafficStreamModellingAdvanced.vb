@@ -194,14 +194,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' fields keep that constructed state, which suits callers that load values straight
             ' afterwards.
             If SetDefaults = True Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_InitialQueue)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfVehicleInService)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_VehicleInService)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_TypeOfRandomParameter)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_RandomParameter)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_AutoCycleTime)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTimeControllerStream)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(_CycleTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfVehicleInService)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleInService)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_TypeOfRandomParameter)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomParameter)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoCycleTime)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeControllerStream)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTime)
 
             End If
         End Sub

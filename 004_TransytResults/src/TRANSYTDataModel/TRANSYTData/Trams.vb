@@ -119,9 +119,9 @@ Public Class Trams
         ' them straight afterwards.
         If SetDefaults = True Then
             '' Set up the defaults
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StationaryTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._StopWeighting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(Me._DelayWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StationaryTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._StopWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DelayWeighting)
         End If
     End Sub
 

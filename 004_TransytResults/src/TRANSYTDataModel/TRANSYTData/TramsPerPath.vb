@@ -113,11 +113,11 @@ Public Class TramsPerPath
         ' The analysis set group never gets defaults here. With SetDefaults False, the fields are
         ' left for XML loading or copying to fill.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_AttIndex)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_PathID)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StationaryTime)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_StopWeighting)
-            DataModelUtilities.UtilDataModel.ApplyDefaults(_DelayWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_PathID)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_StopWeighting)
+            DataModelUtilities.UtilDataModel.InitializeFieldValue(_DelayWeighting)
         End If
     End Sub
 
