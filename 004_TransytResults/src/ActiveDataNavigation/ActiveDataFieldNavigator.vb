@@ -36,7 +36,7 @@ Namespace ActiveDataNavigation
         ''' </summary>
         Public Sub SetActiveDataField(ByVal sender As Object, ByVal field As IDataItem)
 
-            If DataModelUtilities.UtilDataModel.method_4(CurrentDataFile, field) Then
+            If DataModelUtilities.UtilDataModel.IsOutsideDataRoot(CurrentDataFile, field) Then
                 If AppState.DebugMode Then
                     Throw New Exception("Detached XML Node!")
                 Else

@@ -70,7 +70,7 @@ Namespace ActiveDataNavigation
             _lockType = lockTypeIn
 
             'check if obsolete node -- if so throw exception 
-            If DataModelUtilities.UtilDataModel.method_5(_ownerDataFile, f_DataNode) Then
+            If DataModelUtilities.UtilDataModel.IsDetachedFromRoot(_ownerDataFile, f_DataNode) Then
                 If AppState.DebugMode Then
                     Throw New Exception("XML Node Detached !")
                 Else
@@ -106,7 +106,7 @@ Namespace ActiveDataNavigation
             End If
 
             If f_DataNode IsNot Nothing Then
-                If DataModelUtilities.UtilDataModel.method_5(DataFile, f_DataNode) Then
+                If DataModelUtilities.UtilDataModel.IsDetachedFromRoot(DataFile, f_DataNode) Then
 
                     f_DataNode = Nothing
                     wasCleared = True

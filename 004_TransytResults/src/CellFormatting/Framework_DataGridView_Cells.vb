@@ -75,7 +75,7 @@ Namespace CellFormatting
             Dim cellStyle As New DataGridViewCellStyle
             ' An item in error overrides all other styling: the cell turns red, becomes read-only
             ' and shows "ERROR" instead of its value.
-            If DataModelUtilities.UtilDataModel.IsInErrorState(Me._dataFile, Me.validator.DataItem) Then
+            If DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, Me.validator.DataItem) Then
                 cellStyle.BackColor = Color.White
                 cellStyle.ForeColor = Color.Black
                 cellStyle.BackColor = Color.Red
@@ -279,7 +279,7 @@ Namespace CellFormatting
                     Dim formatter As CellFormatter = enumerator.Current
                     ' One member in error makes the whole total show "ERROR" and stops before any
                     ' arithmetic.
-                    If ((TypeOf formatter Is ValidatedCellFormatter) AndAlso DataModelUtilities.UtilDataModel.IsInErrorState(Me._dataFile, DirectCast(formatter, ValidatedCellFormatter).validator.DataItem)) Then
+                    If ((TypeOf formatter Is ValidatedCellFormatter) AndAlso DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, DirectCast(formatter, ValidatedCellFormatter).validator.DataItem)) Then
                         Dim errorStyle As New DataGridViewCellStyle
                         errorStyle.BackColor = Color.White
                         errorStyle.ForeColor = Color.Black

@@ -73,12 +73,12 @@ Namespace DataEditorFields
             Dim analysisSetLocked As Boolean = False
             Dim currentDS As IFrameworkDemandSet = dataFile.DemandSetManager.CurrentDataSet
             ' Composite and locked stay False unless method_5 returns False for the current set.
-            If Not Utilities.DataModelUtilities.UtilDataModel.method_5(dataFile, currentDS) Then
+            If Not Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(dataFile, currentDS) Then
                 demandSetComposite = currentDS.Composite.Value
                 demandSetLocked = currentDS.Locked.Value
             End If
             Dim currentAS As IFrameworkAnalysisSet = dataFile.AnalysisSetManager.CurrentDataSet
-            If Not Utilities.DataModelUtilities.UtilDataModel.method_5(dataFile, currentAS) Then
+            If Not Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(dataFile, currentAS) Then
                 analysisSetLocked = currentAS.Locked.Value
             End If
 
@@ -91,7 +91,7 @@ Namespace DataEditorFields
             ' If the row lies under a demand set, that set's own lock applies instead of the
             ' current set's. The "Locked" field itself stays editable so that a locked set can
             ' still be unlocked.
-            Dim ds As IFrameworkDemandSet = Utilities.DataModelUtilities.UtilDataModel.method_1(Of IFrameworkDemandSet)(rowData.Parent)
+            Dim ds As IFrameworkDemandSet = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of IFrameworkDemandSet)(rowData.Parent)
             If Not ds Is Nothing Then
                 If ds.Locked.Value AndAlso rowData.Schema.Name() <> "Locked" Then
                     fieldInfo.MakeReadOnly()
@@ -100,7 +100,7 @@ Namespace DataEditorFields
                 fieldInfo.MakeReadOnly()
             End If
 
-            Dim aset As IFrameworkAnalysisSet = Utilities.DataModelUtilities.UtilDataModel.method_1(Of IFrameworkAnalysisSet)(rowData.Parent)
+            Dim aset As IFrameworkAnalysisSet = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of IFrameworkAnalysisSet)(rowData.Parent)
             If Not aset Is Nothing Then
                 If aset.Locked.Value AndAlso rowData.Schema.Name() <> "Locked" Then
                     fieldInfo.MakeReadOnly()

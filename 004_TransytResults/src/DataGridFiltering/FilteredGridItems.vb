@@ -141,7 +141,7 @@ Public Class FilteredGridItems
             ' a manual filter with nothing selected, yields no items.
             For Each tvd As ActiveElement In ActiveDataItems
                 For Each filternode In filterList
-                    If DataModelUtilities.UtilDataModel.method_3(tvd.DataNode, filternode) Then
+                    If DataModelUtilities.UtilDataModel.IsDescendantOf(tvd.DataNode, filternode) Then
                         returnList.Add(tvd.DataNode)
                     End If
                 Next
@@ -158,11 +158,11 @@ Public Class FilteredGridItems
             Next
             Dim useFilterItem As IModelObject = filterList(0)
 
-            Dim NSBuild As IModelObject = DataModelUtilities.UtilDataModel.method_2(Me.CurrentDataFile, AppHost2.ElvitroApplication.Schema, useFilterItem, useDataNode, True)
+            Dim NSBuild As IModelObject = DataModelUtilities.UtilDataModel.FindInsertionPoint(Me.CurrentDataFile, AppHost2.ElvitroApplication.Schema, useFilterItem, useDataNode, True)
             If Not NSBuild Is Nothing Then
                 For Each tvd As ActiveElement In ActiveDataItems
                     For Each filternode In filterList
-                        If DataModelUtilities.UtilDataModel.method_3(filternode, DataModelUtilities.UtilDataModelXPathHelper.method_1(tvd.DataNode, "ancestor-or-self::" & NSBuild.Schema.Name)) Then
+                        If DataModelUtilities.UtilDataModel.IsDescendantOf(filternode, DataModelUtilities.UtilDataModelXPathHelper.method_1(tvd.DataNode, "ancestor-or-self::" & NSBuild.Schema.Name)) Then
                             returnList.Add(tvd.DataNode)
                         End If
                     Next

@@ -146,31 +146,31 @@ Friend Class TransytOutlineRules
 		If TypeOf modelObject Is CrossRoadSlopeAndIntercept Then
 			section.VisibleInReport = False
 		End If
-		Dim controllerStream As ControllerStream = DataModelUtilities.UtilDataModel.method_1(Of ControllerStream)(modelObject)
+		Dim controllerStream As ControllerStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ControllerStream)(modelObject)
 		If controllerStream IsNot Nothing Then
 			Return ControllerStreamLabeller.LabelControllerStream(dataFileTransyt, controllerStream, modelObject, section)
 		End If
-		Dim trafficStream As TrafficStream = DataModelUtilities.UtilDataModel.method_1(Of TrafficStream)(modelObject)
+		Dim trafficStream As TrafficStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TrafficStream)(modelObject)
 		If trafficStream IsNot Nothing Then
 			Return TrafficStreamLabeller.LabelTrafficStream(dataFileTransyt, trafficStream, modelObject, section)
 		End If
-		Dim link As Link = DataModelUtilities.UtilDataModel.method_1(Of Link)(modelObject)
+		Dim link As Link = DataModelUtilities.UtilDataModel.FindAncestorByType(Of Link)(modelObject)
 		If link IsNot Nothing Then
 			Return LinkLabelFormatter.FormatLinkLabel(dataFileTransyt, link, modelObject, section)
 		End If
-		Dim odMatrix As ODMatrix = DataModelUtilities.UtilDataModel.method_1(Of ODMatrix)(modelObject)
+		Dim odMatrix As ODMatrix = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ODMatrix)(modelObject)
 		If odMatrix IsNot Nothing Then
 			Return LabelHelperPlaceholder.smethod_0(dataFileTransyt, odMatrix, modelObject, section)
 		End If
-		Dim assignmentMatrix As AssignmentMatrix = DataModelUtilities.UtilDataModel.method_1(Of AssignmentMatrix)(modelObject)
+		Dim assignmentMatrix As AssignmentMatrix = DataModelUtilities.UtilDataModel.FindAncestorByType(Of AssignmentMatrix)(modelObject)
 		If assignmentMatrix IsNot Nothing Then
 			Return HiddenItemFilter.HideFilteredItems(dataFileTransyt, assignmentMatrix, modelObject, section)
 		End If
-		Dim pedestrianCrossing As PedestrianCrossing = DataModelUtilities.UtilDataModel.method_1(Of PedestrianCrossing)(modelObject)
+		Dim pedestrianCrossing As PedestrianCrossing = DataModelUtilities.UtilDataModel.FindAncestorByType(Of PedestrianCrossing)(modelObject)
 		If pedestrianCrossing IsNot Nothing Then
 			Return CrossingLabelFormatter.FormatCrossingLabel(dataFileTransyt, pedestrianCrossing, modelObject, section)
 		End If
-		Dim pedestrianCrossingConnector As PedestrianCrossingConnector = DataModelUtilities.UtilDataModel.method_1(Of PedestrianCrossingConnector)(modelObject)
+		Dim pedestrianCrossingConnector As PedestrianCrossingConnector = DataModelUtilities.UtilDataModel.FindAncestorByType(Of PedestrianCrossingConnector)(modelObject)
 		If pedestrianCrossingConnector IsNot Nothing Then
 			Return PedestrianConnectorLabeller.LabelPedestrianConnector(dataFileTransyt, pedestrianCrossingConnector, modelObject, section)
 		End If

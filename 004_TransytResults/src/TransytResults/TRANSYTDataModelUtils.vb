@@ -409,8 +409,8 @@ Friend Class PermittedTrafficChecker
         If schemaNode.Lookup.Contains("BusResults") Or schemaNode.Lookup.Contains("Buses") Then
             ' A stream takes precedence over a link. If both lookups return Nothing, the bus check
             ' decides nothing and falls through to the tram check.
-            Dim busStream As TrafficStream = DataModelUtilities.UtilDataModel.method_1(Of TrafficStream)(item)
-            Dim busLink As Link = DataModelUtilities.UtilDataModel.method_1(Of Link)(item)
+            Dim busStream As TrafficStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TrafficStream)(item)
+            Dim busLink As Link = DataModelUtilities.UtilDataModel.FindAncestorByType(Of Link)(item)
             If busStream IsNot Nothing Then
                 Return busStream.TrafficType.BusPermitted
             End If
@@ -422,8 +422,8 @@ Friend Class PermittedTrafficChecker
         End If
 
         If schemaNode.Lookup.Contains("TramResults") Or schemaNode.Lookup.Contains("Trams") Then
-            Dim tramStream As TrafficStream = DataModelUtilities.UtilDataModel.method_1(Of TrafficStream)(item)
-            Dim tramLink As Link = DataModelUtilities.UtilDataModel.method_1(Of Link)(item)
+            Dim tramStream As TrafficStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TrafficStream)(item)
+            Dim tramLink As Link = DataModelUtilities.UtilDataModel.FindAncestorByType(Of Link)(item)
             If tramStream IsNot Nothing Then
                 ' Because the bus branch returns first, a schema matching both bus and tram
                 ' keywords is judged on bus rules whenever a stream or link is found.

@@ -4,7 +4,7 @@ Namespace TransytSorting
     ''' </summary>
     Class ControllerStreamComparer : Implements IComparer(Of Core.IModelObject)
         Private Function GetSignalController(ByVal item As Core.IModelObject) As TRANSYTDataModel.TRANSYTData.ControllerStream
-            Return Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(item)
+            Return Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(item)
 
         End Function
         Private Function Compare(ByVal x As Core.IModelObject, ByVal y As Core.IModelObject) As Integer Implements IComparer(Of Core.IModelObject).Compare

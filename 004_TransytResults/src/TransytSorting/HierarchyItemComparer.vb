@@ -60,10 +60,10 @@ Namespace TransytSorting
             Return 0
         End Function
         Private Function GetAnalysisSet(ByVal item As Core.IModelObject) As TRANSYTDataModel.TRANSYTData.AnalysisSet
-            Return Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.AnalysisSet)(item)
+            Return Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.AnalysisSet)(item)
         End Function
         Private Function GetDemandSet(ByVal item As Core.IModelObject) As TRANSYTDataModel.TRANSYTData.DemandSet
-            Return Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.DemandSet)(item)
+            Return Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.DemandSet)(item)
         End Function
         ''' <summary>
         ''' The key source is tried in a fixed order: index, unique ID, time segment, then name.

@@ -76,7 +76,7 @@ Friend Class DataChangeNotifier
                     Dim setIdentified As Boolean = False
                     ' An item on a set's own element marks only the set that owns it.
                     If changedItem.Schema.OnAnalysisSetElement Then
-                        Dim ownerAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModel.FindAncestor(Of IFrameworkAnalysisSet)(changedItem)
+                        Dim ownerAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IFrameworkAnalysisSet)(changedItem)
                         analysisSetIndices.Add(ownerAnalysisSet.Index.Value)
                         setIdentified = True
                     ElseIf changedItem.Schema.InAnalysisSet Then
@@ -96,7 +96,7 @@ Friend Class DataChangeNotifier
                     End If
 
                     If changedItem.Schema.OnDemandSetElement Then
-                        Dim ownerDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModel.FindAncestor(Of IFrameworkDemandSet)(changedItem)
+                        Dim ownerDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IFrameworkDemandSet)(changedItem)
                         demandSetIndices.Add(ownerDemandSet.Index.Value)
                         setIdentified = True
                     ElseIf changedItem.Schema.InDemandSet Then

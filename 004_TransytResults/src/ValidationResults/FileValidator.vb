@@ -119,19 +119,19 @@ Namespace ValidationResults
             Dim validationResultList As New System.Collections.Generic.List(Of Framework.FileValidation.FileValidatorIssue)()
 
             For Each fileValidatorIssue As Framework.FileValidation.FileValidatorIssue In validationResults.Errors
-                If Utilities.DataModelUtilities.UtilDataModel.method_3(fileValidatorIssue.DataNode, dataNode) Then
+                If Utilities.DataModelUtilities.UtilDataModel.IsDescendantOf(fileValidatorIssue.DataNode, dataNode) Then
                     validationResultList.Add(fileValidatorIssue)
                 End If
             Next
 
             For Each fileValidatorIssue As Framework.FileValidation.FileValidatorIssue In validationResults.Warnings
-                If Utilities.DataModelUtilities.UtilDataModel.method_3(fileValidatorIssue.DataNode, dataNode) Then
+                If Utilities.DataModelUtilities.UtilDataModel.IsDescendantOf(fileValidatorIssue.DataNode, dataNode) Then
                     validationResultList.Add(fileValidatorIssue)
                 End If
             Next
 
             For Each fileValidatorIssue As Framework.FileValidation.FileValidatorIssue In validationResults.Informations
-                If Utilities.DataModelUtilities.UtilDataModel.method_3(fileValidatorIssue.DataNode, dataNode) Then
+                If Utilities.DataModelUtilities.UtilDataModel.IsDescendantOf(fileValidatorIssue.DataNode, dataNode) Then
                     validationResultList.Add(fileValidatorIssue)
                 End If
             Next

@@ -292,7 +292,7 @@ Friend Class XMLControl
         If _validator IsNot Nothing Then
             ' If the item was removed from the model, the control unbinds instead of refreshing,
             ' which disables it and shows the placeholder text.
-            If DataModelUtilities.UtilDataModel.IsItemRemoved(_validator.DataFile, _validator.DataItem) Then
+            If DataModelUtilities.UtilDataModel.IsOutsideDataRoot(_validator.DataFile, _validator.DataItem) Then
                 'this element has been blanked
                 Validator = Nothing
                 Return

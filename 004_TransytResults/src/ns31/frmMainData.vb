@@ -274,7 +274,7 @@ Partial Friend Class frmMainData
         ElseIf TypeOf sectionIn Is DemandSetNode Or TypeOf sectionIn Is DemandSet Then
             tabControlMain.SelectedTab = tabDemandSets
 
-        ElseIf Not (DataModelUtilities.UtilDataModel.GetParentDataNodeMustExist(Of TRANSYTDataModel.TRANSYTData.NetworkResults)(sectionIn) Is Nothing) Then
+        ElseIf Not (DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.NetworkResults)(sectionIn) Is Nothing) Then
             If TypeOf sectionIn Is TRANSYTDataModel.TRANSYTData.NetworkResultsVehicleSummary Then
                 tabControlMain.SelectedTab = tabResults
                 tabcontrolResults.SelectedTab = tabResultsVeh

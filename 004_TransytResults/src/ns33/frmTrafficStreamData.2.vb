@@ -225,7 +225,7 @@ Namespace ns33
                 ' current stream. Without this check, switching streams would leave lstMovements
                 ' and the conflict grid pointing at another stream's movement.
                 If Me._secondaryStreamData IsNot Nothing Then
-                    If Not DataModelUtilities.UtilDataModel.CheckDescendancy(Me._secondaryStreamData.DataNode, Me._primaryStreamData.DataNode) Then
+                    If Not DataModelUtilities.UtilDataModel.IsDescendantOf(Me._secondaryStreamData.DataNode, Me._primaryStreamData.DataNode) Then
                         Me._secondaryStreamData = Nothing
                     End If
                 End If

@@ -157,7 +157,7 @@ Partial Friend Class frmControllerStreamData
 
         Dim controllerStream As ControllerStream = Nothing
         ' controllerStream stays Nothing when there is no active element.
-        If Not _activeController Is Nothing Then controllerStream = Utilities.DataModelUtilities.UtilDataModel.method_1(Of ControllerStream)(_activeController.DataNode)
+        If Not _activeController Is Nothing Then controllerStream = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of ControllerStream)(_activeController.DataNode)
 
         ' The list is reloaded on every refresh with the current stream marked, using GetNodeName
         ' for the labels.

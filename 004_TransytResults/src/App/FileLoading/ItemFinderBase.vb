@@ -29,8 +29,8 @@ Namespace App.FileLoading
             Dim activeField As IXmlTextSerializable = dataFile.SelectedItems.ActiveDataField
             ' An invalid selected node or field is discarded. With no usable node the search
             ' starts from the file's root data.
-            If DataModelUtilities.UtilDataModel.IsNodeInvalid(dataFile, currentNode) Then currentNode = Nothing
-            If DataModelUtilities.UtilDataModel.IsFieldInvalid(dataFile, activeField) Then activeField = Nothing
+            If DataModelUtilities.UtilDataModel.IsDetachedFromRoot(dataFile, currentNode) Then currentNode = Nothing
+            If DataModelUtilities.UtilDataModel.IsOutsideDataRoot(dataFile, activeField) Then activeField = Nothing
             If currentNode Is Nothing Then currentNode = dataFile.Data
 
             ' With no kinds requested, the starting node itself is returned.

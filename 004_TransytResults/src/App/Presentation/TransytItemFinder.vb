@@ -12,7 +12,7 @@ Namespace App.Presentation
             ' traffic stream, and only when that owner is signal-controlled. Otherwise the generic
             ' search continues.
             If kind.Equals(DataItemKind.ControllerStream) Then
-                Dim parentLink = DataModelUtilities.UtilDataModel.FindParentOfType(Of TRANSYTDataModel.TRANSYTData.Link)(item)
+                Dim parentLink = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Link)(item)
                 If parentLink IsNot Nothing AndAlso parentLink.IsSignalControlled.Value Then
                     Dim linkControllerStream = parentLink.Signals.ControllerStream.Value
                     ' These parent depths (two above a link, four above a traffic stream) must
@@ -20,7 +20,7 @@ Namespace App.Presentation
                     ' FindControllerStream.
                     Return parentLink.Parent.Parent.FindControllerStream(linkControllerStream)
                 End If
-                Dim parentStream = DataModelUtilities.UtilDataModel.FindParentOfType(Of TRANSYTDataModel.TRANSYTData.TrafficStream)(item)
+                Dim parentStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStream)(item)
                 If parentStream IsNot Nothing AndAlso parentStream.IsSignalControlled.Value Then
                     Dim streamControllerStream = parentStream.Signals.ControllerStream.Value
                     Return parentStream.Parent.Parent.Parent.Parent.FindControllerStream(streamControllerStream)
@@ -28,7 +28,7 @@ Namespace App.Presentation
             End If
 
             If kind.Equals(DataItemKind.TrafficStream) Then
-                Dim parentArm = DataModelUtilities.UtilDataModel.FindParentOfType(Of TRANSYTDataModel.TRANSYTData.Arm)(item)
+                Dim parentArm = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Arm)(item)
                 ' Within an arm, the first traffic stream is taken. First throws if the arm has
                 ' none.
                 If parentArm IsNot Nothing Then Return parentArm.TrafficStreams.TrafficStreams.First()

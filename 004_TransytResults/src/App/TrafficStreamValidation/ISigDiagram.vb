@@ -94,8 +94,8 @@ Namespace App.TrafficStreamValidation
 
             ' The E coefficient rule applies only to fields under FuelParameters that also sit
             ' under an IEquationCoefficients ancestor.
-            If Not DataModelUtilities.UtilDataModel.FindParent(Of FuelParameters)(field.Parent) Is Nothing Then
-                Dim coefficients As IEquationCoefficients = DataModelUtilities.UtilDataModel.FindParent(Of IEquationCoefficients)(field.Parent)
+            If Not DataModelUtilities.UtilDataModel.FindAncestorByType(Of FuelParameters)(field.Parent) Is Nothing Then
+                Dim coefficients As IEquationCoefficients = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IEquationCoefficients)(field.Parent)
 
                 'E Coeff
 
@@ -328,13 +328,13 @@ Namespace App.TrafficStreamValidation
         ''' </summary>
         Shared Function ApplyJunctionChangeImpact(dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, junction As JunctionBase, field As IXmlTextSerializable, display As FieldDisplayState) As FieldDisplayState
 
-            Dim roundabout As TRANSYTData.Roundabout = DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTData.Roundabout)(field.Parent)
+            Dim roundabout As TRANSYTData.Roundabout = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTData.Roundabout)(field.Parent)
             If Not roundabout Is Nothing Then
                 ' Without the licence checked by HasArcadyLicence, roundabout fields stay visible
                 ' but cannot be edited.
                 If Not TrafficHelpers.HasArcadyLicence() Then display.MakeReadOnly()
 
-                Dim entry As TRANSYTData.EntriesEntry = DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTData.EntriesEntry)(field.Parent)
+                Dim entry As TRANSYTData.EntriesEntry = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTData.EntriesEntry)(field.Parent)
                 If Not entry Is Nothing Then
 
                     Dim rtype As RoundaboutTypeProperty.RoundaboutTypeKind = roundabout.RoundaboutType.Value
@@ -399,8 +399,8 @@ Namespace App.TrafficStreamValidation
 
             End If
 
-            Dim tJunction As TRANSYTData.TJunction = DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTData.TJunction)(field.Parent)
-            Dim crossRoad As TRANSYTData.CrossRoad = DataModelUtilities.UtilDataModel.FindParent(Of TRANSYTData.CrossRoad)(field.Parent)
+            Dim tJunction As TRANSYTData.TJunction = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTData.TJunction)(field.Parent)
+            Dim crossRoad As TRANSYTData.CrossRoad = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTData.CrossRoad)(field.Parent)
             If Not tJunction Is Nothing Or Not crossRoad Is Nothing Then
 
                 ' Without the licence checked by HasPicadyLicence, T-junction and crossroad fields

@@ -37,7 +37,7 @@ Friend Class LinkRuleEvaluator
         End If
 
         'Link Demand Output
-        Dim Demand As LinkFlow = DataModelUtilities.UtilDataModel.FindAncestor(Of LinkFlow)(field.Parent)
+        Dim Demand As LinkFlow = DataModelUtilities.UtilDataModel.FindAncestorByType(Of LinkFlow)(field.Parent)
         ' Total flow and PCU factor for one time segment. The display name gets the segment's name
         ' appended, so each segment's row is labelled separately.
         If Demand IsNot Nothing Then
@@ -69,7 +69,7 @@ Friend Class LinkRuleEvaluator
         End If
 
         'Link Demand Sources Output
-        Dim DemandSource As FlowsElement = DataModelUtilities.UtilDataModel.FindAncestor(Of FlowsElement)(field.Parent)
+        Dim DemandSource As FlowsElement = DataModelUtilities.UtilDataModel.FindAncestorByType(Of FlowsElement)(field.Parent)
         ' Same rules as the link demand block, but the profile type comes from the flows element's
         ' own parent rather than from the link, so a source can follow a different profile.
         If DemandSource IsNot Nothing Then
@@ -97,17 +97,17 @@ Friend Class LinkRuleEvaluator
         End If
 
         'Link Lane Output
-        Dim Lane As ILinkTraffic = DataModelUtilities.UtilDataModel.FindAncestor(Of ILinkTraffic)(field.Parent)
+        Dim Lane As ILinkTraffic = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ILinkTraffic)(field.Parent)
         ' Lane, give-way, flare results, signal and source groups are checked in this order, and
         ' each returns at once. A field inside one of these groups skips every rule below.
         If Lane IsNot Nothing Then
             Return EvaluateLaneRules(dataFile, link, Lane, field, state)
         End If
-        Dim MinorLane As IConflictHolder = DataModelUtilities.UtilDataModel.FindAncestor(Of IConflictHolder)(field.Parent)
+        Dim MinorLane As IConflictHolder = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IConflictHolder)(field.Parent)
         If MinorLane IsNot Nothing Then
             Return EvaluateGiveWayRules(link, MinorLane, field, state)
         End If
-        Dim LinkResults As TRANSYTDataModel.TRANSYTData.IResultsFlare = DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.IResultsFlare)(field.Parent)
+        Dim LinkResults As TRANSYTDataModel.TRANSYTData.IResultsFlare = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.IResultsFlare)(field.Parent)
         If LinkResults IsNot Nothing Then
             ' In flare results, every field except FlarePresent itself is not available when no
             ' flare is present.
@@ -118,11 +118,11 @@ Friend Class LinkRuleEvaluator
             End If
             Return state
         End If
-        Dim LinkStream As ISignalSettings = DataModelUtilities.UtilDataModel.FindAncestor(Of ISignalSettings)(field.Parent)
+        Dim LinkStream As ISignalSettings = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ISignalSettings)(field.Parent)
         If LinkStream IsNot Nothing Then
             Return EvaluateSignalRules(dataFile, link, LinkStream, field, state)
         End If
-        Dim LinkSource As ILinkSources = DataModelUtilities.UtilDataModel.FindAncestor(Of ILinkSources)(field.Parent)
+        Dim LinkSource As ILinkSources = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ILinkSources)(field.Parent)
         If LinkSource IsNot Nothing Then
             Return EvaluateSourceRules(dataFile, link, LinkSource, field, state)
         End If
@@ -169,7 +169,7 @@ Friend Class LinkRuleEvaluator
             state.HideAndWarn()
         End If
 
-        Dim LTSResults As TRANSYTDataModel.TRANSYTData.ILTSResults = DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.ILTSResults)(field.Parent)
+        Dim LTSResults As TRANSYTDataModel.TRANSYTData.ILTSResults = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ILTSResults)(field.Parent)
         If LTSResults IsNot Nothing Then
             ' End-of-green and end-of-red queue results are not available unless the link is
             ' signal controlled.
@@ -206,7 +206,7 @@ Friend Class LinkRuleEvaluator
             End If
         End If
 
-        Dim ControLink As IFlare = DataModelUtilities.UtilDataModel.FindAncestor(Of IFlare)(field.Parent)
+        Dim ControLink As IFlare = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IFlare)(field.Parent)
         ' Flare fields return here, so the UseRR67 rule below never reaches them. The LTS results
         ' block above does not return, so its fields continue on to these checks.
         If ControLink IsNot Nothing Then

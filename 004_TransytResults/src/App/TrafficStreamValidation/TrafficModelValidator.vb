@@ -20,10 +20,10 @@ Namespace App.TrafficStreamValidation
                 Case Else
                     ' The search starts from item.Parent, so the rule covers fields inside these
                     ' nodes, not the node item itself.
-                    If DataModelUtilities.UtilDataModel.FindAncestor(Of LinkSourceNode)(item.Parent) IsNot Nothing Then
+                    If DataModelUtilities.UtilDataModel.FindAncestorByType(Of LinkSourceNode)(item.Parent) IsNot Nothing Then
                         displayState.MakeReadOnly()
                     End If
-                    If DataModelUtilities.UtilDataModel.FindAncestor(Of AimsunSettings)(item.Parent) IsNot Nothing Then
+                    If DataModelUtilities.UtilDataModel.FindAncestorByType(Of AimsunSettings)(item.Parent) IsNot Nothing Then
                         displayState.MakeReadOnly()
                     End If
             End Select
@@ -71,7 +71,7 @@ Namespace App.TrafficStreamValidation
 
                     If item.Schema.Name = "RelativeStartDisplacement" Then isAvailable = False
                     If item.Schema.Name = "RelativeEndDisplacement" Then isAvailable = False
-                    If DataModelUtilities.UtilDataModel.FindAncestor(Of FuelConsumptionOptions)(item.Parent) IsNot Nothing Then isAvailable = False
+                    If DataModelUtilities.UtilDataModel.FindAncestorByType(Of FuelConsumptionOptions)(item.Parent) IsNot Nothing Then isAvailable = False
 
 
                     ' Under Link and TrafficStream, Name is the only field left usable.

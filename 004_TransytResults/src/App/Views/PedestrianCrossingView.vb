@@ -365,7 +365,7 @@ Public Class PedestrianCrossingView
                 If Not NetconDataTransyt.GraphicsOptionsTransyt.PhaseSignals.Value AndAlso NetconData.DataFile.SelectedItems.ActiveDataItems.Count = 1 Then
 
                     ''check to see if the only selected element is a phase of this crossing
-                    Dim phase As SignalPhase = DataModelUtilities.UtilDataModel.FindAncestorWithClassType(Of SignalPhase)(selectedElements.First().DataNode)
+                    Dim phase As SignalPhase = DataModelUtilities.UtilDataModel.FindAncestorByType(Of SignalPhase)(selectedElements.First().DataNode)
                     If phase IsNot Nothing Then
                         ' A phase from another controller stream hides the label. Its
                         ' grandparent's id is compared with this crossing's stream id.
@@ -390,7 +390,7 @@ Public Class PedestrianCrossingView
                         End If
                     End If
 
-                    Dim stage As ResultantStage = DataModelUtilities.UtilDataModel.FindAncestorWithClassType(Of ResultantStage)(selectedElements.First().DataNode)
+                    Dim stage As ResultantStage = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ResultantStage)(selectedElements.First().DataNode)
 
                     Dim phases As New List(Of String)
                     If stage IsNot Nothing Then

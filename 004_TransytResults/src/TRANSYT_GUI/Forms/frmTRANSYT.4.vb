@@ -203,11 +203,11 @@ Partial Public Class frmTRANSYT
 
         'Depending on what's selected in the Outline Tree we wish to show a results summary for a specific object/network overall.
         If resultsToShow = SummaryLevel.Four Then
-            If Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.Arm)(ds) IsNot Nothing Then
+            If Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Arm)(ds) IsNot Nothing Then
                 resultsToShow = SummaryLevel.Zero
-            ElseIf Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.Link)(ds) IsNot Nothing Then
+            ElseIf Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Link)(ds) IsNot Nothing Then
                 resultsToShow = SummaryLevel.One
-            ElseIf Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(ds) IsNot Nothing Then
+            ElseIf Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(ds) IsNot Nothing Then
                 resultsToShow = SummaryLevel.Two
             Else
                 resultsToShow = SummaryLevel.Three
@@ -221,10 +221,10 @@ Partial Public Class frmTRANSYT
                 ' Fallback chain: the selected stream, then the first stream of the selected arm,
                 ' then the first stream of the network's first arm. First() requires that arm to
                 ' hold at least one stream.
-                Dim ts As TRANSYTDataModel.TRANSYTData.TrafficStream = Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.TrafficStream)(ds)
+                Dim ts As TRANSYTDataModel.TRANSYTData.TrafficStream = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStream)(ds)
 
                 If ts Is Nothing Then
-                    Dim arm As TRANSYTDataModel.TRANSYTData.Arm = Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.Arm)(ds)
+                    Dim arm As TRANSYTDataModel.TRANSYTData.Arm = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Arm)(ds)
                     If arm Is Nothing Then
                         arm = file.TransytData.Network.Arms.Arms.FirstOrDefault()
                     End If
@@ -241,7 +241,7 @@ Partial Public Class frmTRANSYT
 
             Case SummaryLevel.One
 
-                Dim Link As TRANSYTDataModel.TRANSYTData.Link = Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.Link)(ds)
+                Dim Link As TRANSYTDataModel.TRANSYTData.Link = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Link)(ds)
 
                 If Link Is Nothing Then
                     Link = file.TransytData.Network.Links.Links.FirstOrDefault()
@@ -255,11 +255,11 @@ Partial Public Class frmTRANSYT
 
                 ' Crossing results are shown per side. Without a selected side, the first side of
                 ' the selected or first crossing is used.
-                Dim Side As TRANSYTDataModel.TRANSYTData.Side = Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.Side)(ds)
+                Dim Side As TRANSYTDataModel.TRANSYTData.Side = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Side)(ds)
 
                 If Side Is Nothing Then
 
-                    Dim ped As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = Global.Utilities.DataModelUtilities.UtilDataModel.GetParentOfObjectOrDefault(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(ds)
+                    Dim ped As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(ds)
 
                     If ped Is Nothing Then
                         ped = file.TransytData.Network.PedestrianCrossings.PedestrianCrossings.FirstOrDefault()

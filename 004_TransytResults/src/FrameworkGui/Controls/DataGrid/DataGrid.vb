@@ -699,12 +699,12 @@ Public Class DataGrid
     Private Function HasSchemaDefinitionChanged() As Boolean
         For Each rowCells In PendingValidationState.Values
             For Each rowNode In rowCells.Keys
-                If rowNode._node Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.SchemaNodeFiltered(_dataFile, rowNode._node)) Then
+                If rowNode._node Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.IsDetachedFromRoot(_dataFile, rowNode._node)) Then
                     Return False
                 End If
             Next
             For Each c As CellFormatter In rowCells.Values
-                If TypeOf c Is ValidatedCellFormatter AndAlso (DataModelUtilities.UtilDataModel.XmlNodeFiltered(Me._dataFile, CType(c, ValidatedCellFormatter).validator.DataItem)) Then
+                If TypeOf c Is ValidatedCellFormatter AndAlso (DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, CType(c, ValidatedCellFormatter).validator.DataItem)) Then
                     Return False
                 End If
             Next
@@ -849,7 +849,7 @@ Public Class DataGrid
             Dim dgvCell As DataGridViewCell = Me._datagridview.Item(e.ColumnIndex, e.RowIndex)
             If dgvCell.Tag Is Nothing = False AndAlso TypeOf (dgvCell.Tag) Is ValidatedCellFormatter Then
                 Dim owner As ValidatedCellFormatter = dgvCell.Tag
-                If owner.validator.State.IsEditable AndAlso Not DataModelUtilities.UtilDataModel.XmlNodeFiltered(Me._dataFile, owner.validator.DataItem) Then
+                If owner.validator.State.IsEditable AndAlso Not DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, owner.validator.DataItem) Then
                     Dim icon As Bitmap = ShellHelper.GetIconForKind(owner.validator.GetCurrentInfoIcon, True)
                     If Not icon Is Nothing Then
 

@@ -23,8 +23,8 @@ Public Class RulesResults
 
         ' Both searches start at the binder's parent. Either may return Nothing when the field is
         ' not inside that kind of result.
-        Dim CollectionResults = DataModelUtilities.UtilDataModel.ItemAsAncestor(Of IRunSummary)(Binder.Parent)
-        Dim LTSResults = DataModelUtilities.UtilDataModel.ItemAsAncestor(Of ILTSResults)(Binder.Parent)
+        Dim CollectionResults = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IRunSummary)(Binder.Parent)
+        Dim LTSResults = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ILTSResults)(Binder.Parent)
 
         ' Fields outside any results object are returned unchanged, with none of the rules below
         ' applied.
@@ -176,7 +176,7 @@ Public Class RulesResults
                 If Binder.Equals(JourneyTimeResults.RouteJourneyTime) Then
                     ' The search starts above the binder's own results group, at the grandparent
                     ' of the field.
-                    Dim Collection = DataModelUtilities.UtilDataModel.ItemAsAncestor(Of TRANSYTDataModel.TRANSYTData.Collection)(Binder.Parent.Parent)
+                    Dim Collection = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Collection)(Binder.Parent.Parent)
                     ' Route journey time is shown for a collection only when the collection is
                     ' marked as a route.
                     If Collection.IsRoute.IsFalse Then CustomProperty.HideAndWarn()
@@ -210,7 +210,7 @@ Public Class RulesResults
                 Or Binder.Equals(FlowsAndSignalsResults.FlowDuringBeforeGreen) Then
 
                 'This code add decides whether or not to show these results items based upon whether pedestrian crossings are part of the collection being browsed...
-                Dim Collection = DataModelUtilities.UtilDataModel.ItemAsAncestor(Of TRANSYTDataModel.TRANSYTData.Collection)(Binder.Parent.Parent)
+                Dim Collection = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Collection)(Binder.Parent.Parent)
                 ' This query is deferred and runs when ToList is called below, reading the
                 ' crossings current at that moment.
                 Dim PedestrianCrossings = From crossing As PedestrianCrossing In DataFileTransyt.TransytData.Network.PedestrianCrossings.PedestrianCrossings

@@ -566,7 +566,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' and the disc is drawn with its normal colour.
             If Not Me.NetconDataTransyt.GraphicsOptionsTransyt.PhaseSignals.Value AndAlso NetconData.DataFile.SelectedItems.ActiveDataItems.Count = 1 Then
 
-                Dim phase As TRANSYTDataModel.TRANSYTData.SignalPhase = DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(itemsSelect.First().DataNode)
+                Dim phase As TRANSYTDataModel.TRANSYTData.SignalPhase = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(itemsSelect.First().DataNode)
                 Dim stage As TRANSYTDataModel.TRANSYTData.ResultantStage
                 Dim phasesInStage As List(Of String)
 
@@ -598,7 +598,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 End If
 
                 ' The stage lookup runs on the same selected item even after a phase was found.
-                stage = DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(itemsSelect.First().DataNode)
+                stage = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(itemsSelect.First().DataNode)
                 phasesInStage = New List(Of String)
 
                 If stage IsNot Nothing Then

@@ -363,7 +363,7 @@ Partial Public Class frmODMatrixData
               If validator IsNot Nothing Then
                  Dim dataItem As IDataItem = validator.DataItem
 
-                 Dim flowResults As FlowsAndResults2 = DataModelUtilities.UtilDataModel.GetParent(Of FlowsAndResults2)(dataItem.Parent)
+                 Dim flowResults As FlowsAndResults2 = DataModelUtilities.UtilDataModel.FindAncestorByType(Of FlowsAndResults2)(dataItem.Parent)
 
                  ' Exactly one of these four tests has to hold before the path loop runs. That
                  ' guarantees one of the branches below assigns flows.

@@ -105,7 +105,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
 
             If (link Is Nothing) Then Throw New ArgumentNullException("link")
 
-            Dim network As TRANSYTDataModel.TRANSYTData.Network = Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.Network)(link)
+            Dim network As TRANSYTDataModel.TRANSYTData.Network = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Network)(link)
             Dim flowHG As UnitFlowPCU = UnitFlowPCU.Zero
 
             If (link.IsSignalControlled.Value) Then
@@ -172,7 +172,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
 
             If (trafficStream Is Nothing) Then Throw New ArgumentNullException("trafficstream")
 
-            Dim network As TRANSYTDataModel.TRANSYTData.Network = Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.Network)(trafficStream)
+            Dim network As TRANSYTDataModel.TRANSYTData.Network = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Network)(trafficStream)
             Dim flowHG As Double = 0
 
             If (trafficStream.IsSignalControlled.Value) Then
