@@ -115,7 +115,7 @@ Namespace BendContracts
         ''' <summary>
         ''' The child element must already exist, because it is not created here.
         ''' </summary>
-        Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+        Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
 
             xmlNode.SelectSingleNode(Me._schemaNode.Name).InnerText = OptionToString(payoffModeValue)
 

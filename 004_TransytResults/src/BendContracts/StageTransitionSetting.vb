@@ -112,7 +112,7 @@ Namespace BendContracts
         ''' <summary>
         ''' The child element must already exist, because this does not create it.
         ''' </summary>
-        Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+        Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
 
             xmlNode.SelectSingleNode(Me._schemaNode.Name).InnerText = OptionToString(enumStageTransitionOptionValue)
 

@@ -252,18 +252,18 @@ Namespace TransytAnalysis
                 Dim normalFlow As ODMatrixPathsPathNormalFlows = CType(interface3_0, ODMatrixPathsPathNormalFlows)
                 ' The PCU value is copied across as an hourly flow with no scaling.
                 normalFlow.FixedFlow.Value =
-                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(normalFlow.FixedFlowPCU.GetXmlText()),
+                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(normalFlow.FixedFlowPCU.ToXmlValue()),
                                   Cpdm.Units.Kind.Hours)
             End If
             If TypeOf interface3_0 Is ODMatrixPathsPathBusFlows Then
                 Dim myElement As ODMatrixPathsPathBusFlows = CType(interface3_0, ODMatrixPathsPathBusFlows)
                 myElement.FixedFlow.Value =
-                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.GetXmlText()), Cpdm.Units.Kind.Hours)
+                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.ToXmlValue()), Cpdm.Units.Kind.Hours)
             End If
             If TypeOf interface3_0 Is ODMatrixPathsPathTramFlows Then
                 Dim myElement As ODMatrixPathsPathTramFlows = CType(interface3_0, ODMatrixPathsPathTramFlows)
                 myElement.FixedFlow.Value =
-                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.GetXmlText()), Cpdm.Units.Kind.Hours)
+                    New FlowValue(XmlHelpers.UtilXmlIO.ParseDouble(myElement.FixedFlowPCU.ToXmlValue()), Cpdm.Units.Kind.Hours)
             End If
 
         End Sub

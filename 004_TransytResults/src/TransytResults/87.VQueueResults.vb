@@ -184,7 +184,7 @@ Public Class QueueResults
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
             streamWriter.WriteLine("<VQueueResults>")
             Dim tmpString As String
-            tmpString = _ResultsFilename.WriteXml()
+            tmpString = _ResultsFilename.GetXmlText()
             ' An empty value is written as a self-closing element, so the element is present in
             ' the output even when it has no value.
             If tmpString = "" Then
@@ -411,7 +411,7 @@ Public Class QueueResultItem
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
             Dim tmpString As String
-            tmpString = _Name.WriteXml()
+            tmpString = _Name.GetXmlText()
             If tmpString = "" Then
                 streamWriter.Write("<Name/>")
             Else

@@ -525,15 +525,15 @@ Namespace TransytResults
                 ' Node-type children are copied with AddChild, and IntNode, DoubleField and
                 ' BoolDataItem children with CopyFrom. A new child must use the method that
                 ' matches its type.
-                _NormalDispersalType.AddChild(.NormalDispersalType)
+                _NormalDispersalType.CopyFrom(.NormalDispersalType)
                 _NormalDispersalCoefficient.CopyFrom(.NormalDispersalCoefficient)
                 _NormalTravelTimeCoefficient.CopyFrom(.NormalTravelTimeCoefficient)
-                _BusDispersalType.AddChild(.BusDispersalType)
+                _BusDispersalType.CopyFrom(.BusDispersalType)
                 _BusDispersionCoefficient1.CopyFrom(.BusDispersionCoefficient1)
                 _BusDispersionCoefficient2.CopyFrom(.BusDispersionCoefficient2)
                 _BusTravelTimeCoefficient1.CopyFrom(.BusTravelTimeCoefficient1)
                 _BusTravelTimeCoefficient2.CopyFrom(.BusTravelTimeCoefficient2)
-                _TramDispersalType.AddChild(.TramDispersalType)
+                _TramDispersalType.CopyFrom(.TramDispersalType)
                 _TramDispersionCoefficient1.CopyFrom(.TramDispersionCoefficient1)
                 _TramDispersionCoefficient2.CopyFrom(.TramDispersionCoefficient2)
                 _TramTravelTimeCoefficient1.CopyFrom(.TramTravelTimeCoefficient1)
@@ -542,13 +542,13 @@ Namespace TransytResults
                 _BusAcceleration.CopyFrom(.BusAcceleration)
                 _UseTramNetworkDefaultAcceleration.CopyFrom(.UseTramNetworkDefaultAcceleration)
                 _TramAcceleration.CopyFrom(.TramAcceleration)
-                _InitialQueue.AddChild(.InitialQueue)
-                _TypeOfVehicleInService.AddChild(.TypeOfVehicleInService)
-                _VehicleInService.AddChild(.VehicleInService)
-                _TypeOfRandomParameter.AddChild(.TypeOfRandomParameter)
+                _InitialQueue.CopyFrom(.InitialQueue)
+                _TypeOfVehicleInService.CopyFrom(.TypeOfVehicleInService)
+                _VehicleInService.CopyFrom(.VehicleInService)
+                _TypeOfRandomParameter.CopyFrom(.TypeOfRandomParameter)
                 _RandomParameter.CopyFrom(.RandomParameter)
                 _AutoCycleTime.CopyFrom(.AutoCycleTime)
-                _CycleTimeControllerStream.AddChild(.CycleTimeControllerStream)
+                _CycleTimeControllerStream.CopyFrom(.CycleTimeControllerStream)
                 _CycleTime.CopyFrom(.CycleTime)
                 _AnalysisSetDataGroup.AddChild(.AnalysisSetDataGroup)
                 _DemandSetDataGroup.AddChild(.DemandSetDataGroup)
@@ -569,7 +569,7 @@ Namespace TransytResults
             ' record therefore keeps defaults, or values from an earlier load, for anything it
             ' does not mention.
             If Not xmlRecord Is Nothing Then
-                _NormalDispersalType.ReadXml(xmlRecord)
+                _NormalDispersalType.LoadFromXml(xmlRecord)
             End If
 
             xmlRecord = xmlNode.SelectSingleNode("NormalDispersalCoefficient")
@@ -584,7 +584,7 @@ Namespace TransytResults
 
             xmlRecord = xmlNode.SelectSingleNode("BusDispersalType")
             If Not xmlRecord Is Nothing Then
-                _BusDispersalType.ReadXml(xmlRecord)
+                _BusDispersalType.LoadFromXml(xmlRecord)
             End If
 
             xmlRecord = xmlNode.SelectSingleNode("BusDispersionCoefficient1")
@@ -609,7 +609,7 @@ Namespace TransytResults
 
             xmlRecord = xmlNode.SelectSingleNode("TramDispersalType")
             If Not xmlRecord Is Nothing Then
-                _TramDispersalType.ReadXml(xmlRecord)
+                _TramDispersalType.LoadFromXml(xmlRecord)
             End If
 
             xmlRecord = xmlNode.SelectSingleNode("TramDispersionCoefficient1")
@@ -654,22 +654,22 @@ Namespace TransytResults
 
             xmlRecord = xmlNode.SelectSingleNode("InitialQueue")
             If Not xmlRecord Is Nothing Then
-                _InitialQueue.ReadXml(xmlRecord)
+                _InitialQueue.LoadFromXml(xmlRecord)
             End If
 
             xmlRecord = xmlNode.SelectSingleNode("TypeOfVehicleInService")
             If Not xmlRecord Is Nothing Then
-                _TypeOfVehicleInService.ReadXml(xmlRecord)
+                _TypeOfVehicleInService.LoadFromXml(xmlRecord)
             End If
 
             xmlRecord = xmlNode.SelectSingleNode("VehicleInService")
             If Not xmlRecord Is Nothing Then
-                _VehicleInService.ReadXml(xmlRecord)
+                _VehicleInService.LoadFromXml(xmlRecord)
             End If
 
             xmlRecord = xmlNode.SelectSingleNode("TypeOfRandomParameter")
             If Not xmlRecord Is Nothing Then
-                _TypeOfRandomParameter.ReadXml(xmlRecord)
+                _TypeOfRandomParameter.LoadFromXml(xmlRecord)
             End If
 
             xmlRecord = xmlNode.SelectSingleNode("RandomParameter")
@@ -721,7 +721,7 @@ Namespace TransytResults
 
                 ' An empty string is written as a self-closing element rather than being left out.
                 ' The element is then always present on reload, so this child still gets loaded.
-                strXML = _NormalDispersalType.GetXmlText()
+                strXML = _NormalDispersalType.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<NormalDispersalType/>")
                 Else
@@ -748,7 +748,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = _BusDispersalType.GetXmlText()
+                strXML = _BusDispersalType.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<BusDispersalType/>")
                 Else
@@ -788,7 +788,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = _TramDispersalType.GetXmlText()
+                strXML = _TramDispersalType.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<TramDispersalType/>")
                 Else
@@ -863,7 +863,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = _InitialQueue.GetXmlText()
+                strXML = _InitialQueue.ToXmlValue()
                 If strXML = "" Then
                     streamWriter.Write("<InitialQueue/>")
                 Else
@@ -871,7 +871,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = _TypeOfVehicleInService.GetXmlText()
+                strXML = _TypeOfVehicleInService.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<TypeOfVehicleInService/>")
                 Else
@@ -879,7 +879,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = _VehicleInService.GetXmlText()
+                strXML = _VehicleInService.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<VehicleInService/>")
                 Else
@@ -887,7 +887,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = _TypeOfRandomParameter.GetXmlText()
+                strXML = _TypeOfRandomParameter.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<TypeOfRandomParameter/>")
                 Else

@@ -812,7 +812,7 @@ Public Class AdvancedSettings5
         ' InitialQueue is copied with AddChild rather than CopyFrom, as are
         ' CycleTimeControllerStream and both data groups below. Keep each node's own copy call
         ' when adding or changing fields.
-        _InitialQueue.AddChild(Source._InitialQueue)
+        _InitialQueue.CopyFrom(Source._InitialQueue)
 
         _TypeOfVehicleInService.CopyFrom(Source._TypeOfVehicleInService)
 
@@ -824,7 +824,7 @@ Public Class AdvancedSettings5
 
         _AutoCycleTime.CopyFrom(Source._AutoCycleTime)
 
-        _CycleTimeControllerStream.AddChild(Source._CycleTimeControllerStream)
+        _CycleTimeControllerStream.CopyFrom(Source._CycleTimeControllerStream)
 
         _CycleTime.CopyFrom(Source._CycleTime)
 
@@ -994,7 +994,7 @@ Public Class AdvancedSettings5
         xmlNode18 = xmlNode_In.SelectSingleNode("InitialQueue")
 
         If Not (xmlNode18 Is Nothing) Then
-            _InitialQueue.ReadXml(xmlNode18)
+            _InitialQueue.LoadFromXml(xmlNode18)
         End If
 
         Dim xmlNode19 As System.Xml.XmlNode
@@ -1214,7 +1214,7 @@ Public Class AdvancedSettings5
                 streamWriter_In.Write("<TramAcceleration>" & SaveString & "</TramAcceleration>")
             End If
 
-            SaveString = Me._InitialQueue.GetXmlText()
+            SaveString = Me._InitialQueue.ToXmlValue()
             If (SaveString = "") Then
                 streamWriter_In.Write("<InitialQueue/>")
             Else

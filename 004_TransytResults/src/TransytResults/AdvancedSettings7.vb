@@ -638,19 +638,19 @@ Namespace TransytResults
             Dim itemToCopyFrom As AdvancedSettings7 = CType(itemToCopyFromIn, AdvancedSettings7)
 
             ' Assign data
-            _NormalDispersalType.AddChild(itemToCopyFrom.[_NormalDispersalType])
+            _NormalDispersalType.CopyFrom(itemToCopyFrom.[_NormalDispersalType])
             ' The copy call follows the member's type. IntNode, DoubleField and BoolDataItem use
             ' CopyFrom, and the other types use AddChild. A new member should use the call its
             ' type provides. itemToCopyFromIn must be an AdvancedSettings7, or the cast above
             ' throws an InvalidCastException.
             _NormalDispersalCoefficient.CopyFrom(itemToCopyFrom.[_NormalDispersalCoefficient])
             _NormalTravelTimeCoefficient.CopyFrom(itemToCopyFrom.[_NormalTravelTimeCoefficient])
-            _BusDispersalType.AddChild(itemToCopyFrom.[_BusDispersalType])
+            _BusDispersalType.CopyFrom(itemToCopyFrom.[_BusDispersalType])
             _BusDispersionCoefficient1.CopyFrom(itemToCopyFrom.[_BusDispersionCoefficient1])
             _BusDispersionCoefficient2.CopyFrom(itemToCopyFrom.[_BusDispersionCoefficient2])
             _BusTravelTimeCoefficient1.CopyFrom(itemToCopyFrom.[_BusTravelTimeCoefficient1])
             _BusTravelTimeCoefficient2.CopyFrom(itemToCopyFrom.[_BusTravelTimeCoefficient2])
-            _TramDispersalType.AddChild(itemToCopyFrom.[_TramDispersalType])
+            _TramDispersalType.CopyFrom(itemToCopyFrom.[_TramDispersalType])
             _TramDispersionCoefficient1.CopyFrom(itemToCopyFrom.[_TramDispersionCoefficient1])
             _TramDispersionCoefficient2.CopyFrom(itemToCopyFrom.[_TramDispersionCoefficient2])
             _TramTravelTimeCoefficient1.CopyFrom(itemToCopyFrom.[_TramTravelTimeCoefficient1])
@@ -659,13 +659,13 @@ Namespace TransytResults
             _BusAcceleration.CopyFrom(itemToCopyFrom.[_BusAcceleration])
             _UseTramNetworkDefaultAcceleration.CopyFrom(itemToCopyFrom.[_UseTramNetworkDefaultAcceleration])
             _TramAcceleration.CopyFrom(itemToCopyFrom.[_TramAcceleration])
-            _InitialQueue.AddChild(itemToCopyFrom.[_InitialQueue])
-            _TypeOfVehicleInService.AddChild(itemToCopyFrom.[_TypeOfVehicleInService])
-            _VehicleInService.AddChild(itemToCopyFrom.[_VehicleInService])
-            _TypeOfRandomParameter.AddChild(itemToCopyFrom.[_TypeOfRandomParameter])
+            _InitialQueue.CopyFrom(itemToCopyFrom.[_InitialQueue])
+            _TypeOfVehicleInService.CopyFrom(itemToCopyFrom.[_TypeOfVehicleInService])
+            _VehicleInService.CopyFrom(itemToCopyFrom.[_VehicleInService])
+            _TypeOfRandomParameter.CopyFrom(itemToCopyFrom.[_TypeOfRandomParameter])
             _RandomParameter.CopyFrom(itemToCopyFrom.[_RandomParameter])
             _AutoCycleTime.CopyFrom(itemToCopyFrom.[_AutoCycleTime])
-            _CycleTimeControllerStream.AddChild(itemToCopyFrom.[_CycleTimeControllerStream])
+            _CycleTimeControllerStream.CopyFrom(itemToCopyFrom.[_CycleTimeControllerStream])
             _CycleTime.CopyFrom(itemToCopyFrom.[_CycleTime])
             _AnalysisSetDataGroup.AddChild(itemToCopyFrom.[_AnalysisSetDataGroup])
             _DemandSetDataGroup.AddChild(itemToCopyFrom.[_DemandSetDataGroup])
@@ -695,7 +695,7 @@ Namespace TransytResults
                 ' Child types differ in their read method. DispersionTypeNode, BoolDataItem,
                 ' ScalarNode and the setting, string and group types use ReadXml. IntNode and
                 ' DoubleField use LoadFromXml.
-                [_NormalDispersalType].ReadXml(AdvancedNode)
+                [_NormalDispersalType].LoadFromXml(AdvancedNode)
             End If
 
             ' NormalDispersalCoefficient
@@ -713,7 +713,7 @@ Namespace TransytResults
             ' BusDispersalType
             AdvancedNode = xmlNodeIn.SelectSingleNode("BusDispersalType")
             If AdvancedNode Is Nothing = False Then
-                [_BusDispersalType].ReadXml(AdvancedNode)
+                [_BusDispersalType].LoadFromXml(AdvancedNode)
             End If
 
             ' BusDispersionCoefficient1
@@ -743,7 +743,7 @@ Namespace TransytResults
             ' TramDispersalType
             AdvancedNode = xmlNodeIn.SelectSingleNode("TramDispersalType")
             If AdvancedNode Is Nothing = False Then
-                [_TramDispersalType].ReadXml(AdvancedNode)
+                [_TramDispersalType].LoadFromXml(AdvancedNode)
             End If
 
             ' TramDispersionCoefficient1
@@ -797,25 +797,25 @@ Namespace TransytResults
             ' InitialQueue
             AdvancedNode = xmlNodeIn.SelectSingleNode("InitialQueue")
             If AdvancedNode Is Nothing = False Then
-                [_InitialQueue].ReadXml(AdvancedNode)
+                [_InitialQueue].LoadFromXml(AdvancedNode)
             End If
 
             ' TypeOfVehicleInService
             AdvancedNode = xmlNodeIn.SelectSingleNode("TypeOfVehicleInService")
             If AdvancedNode Is Nothing = False Then
-                [_TypeOfVehicleInService].ReadXml(AdvancedNode)
+                [_TypeOfVehicleInService].LoadFromXml(AdvancedNode)
             End If
 
             ' VehicleInService
             AdvancedNode = xmlNodeIn.SelectSingleNode("VehicleInService")
             If AdvancedNode Is Nothing = False Then
-                [_VehicleInService].ReadXml(AdvancedNode)
+                [_VehicleInService].LoadFromXml(AdvancedNode)
             End If
 
             ' TypeOfRandomParameter
             AdvancedNode = xmlNodeIn.SelectSingleNode("TypeOfRandomParameter")
             If AdvancedNode Is Nothing = False Then
-                [_TypeOfRandomParameter].ReadXml(AdvancedNode)
+                [_TypeOfRandomParameter].LoadFromXml(AdvancedNode)
             End If
 
             ' RandomParameter
@@ -876,7 +876,7 @@ Namespace TransytResults
                 streamWriter.WriteLine("<Advanced>")
 
                 ' NormalDispersalType
-                Dim dataToSave As String = [_NormalDispersalType].GetXmlText()
+                Dim dataToSave As String = [_NormalDispersalType].SaveToXml()
                 ' Empty text is written as a self-closing element, so the element is still present
                 ' on reload and is passed to the child's reader. For example, an empty value gives
                 ' "<NormalDispersalType/>", and the text "60" gives
@@ -906,7 +906,7 @@ Namespace TransytResults
                 End If
 
                 ' BusDispersalType
-                dataToSave = [_BusDispersalType].GetXmlText()
+                dataToSave = [_BusDispersalType].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<BusDispersalType/>")
                 Else
@@ -946,7 +946,7 @@ Namespace TransytResults
                 End If
 
                 ' TramDispersalType
-                dataToSave = [_TramDispersalType].GetXmlText()
+                dataToSave = [_TramDispersalType].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<TramDispersalType/>")
                 Else
@@ -1020,7 +1020,7 @@ Namespace TransytResults
                 End If
 
                 ' InitialQueue
-                dataToSave = [_InitialQueue].GetXmlText()
+                dataToSave = [_InitialQueue].ToXmlValue()
                 If dataToSave = "" Then
                     streamWriter.Write("<InitialQueue/>")
                 Else
@@ -1028,7 +1028,7 @@ Namespace TransytResults
                 End If
 
                 ' TypeOfVehicleInService
-                dataToSave = [_TypeOfVehicleInService].GetXmlText()
+                dataToSave = [_TypeOfVehicleInService].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<TypeOfVehicleInService/>")
                 Else
@@ -1036,7 +1036,7 @@ Namespace TransytResults
                 End If
 
                 ' VehicleInService
-                dataToSave = [_VehicleInService].GetXmlText()
+                dataToSave = [_VehicleInService].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<VehicleInService/>")
                 Else
@@ -1044,7 +1044,7 @@ Namespace TransytResults
                 End If
 
                 ' TypeOfRandomParameter
-                dataToSave = [_TypeOfRandomParameter].GetXmlText()
+                dataToSave = [_TypeOfRandomParameter].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<TypeOfRandomParameter/>")
                 Else

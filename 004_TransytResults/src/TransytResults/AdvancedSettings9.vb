@@ -578,17 +578,17 @@ Implements IAdvancedOptions
         ' IntNode, DoubleField and BoolDataItem children take values through CopyFrom. The other
         ' node types take them through their own AddChild. Each line must use the method that its
         ' node type provides.
-        _NormalDispersalType.AddChild(sourceSettings._NormalDispersalType)
+        _NormalDispersalType.CopyFrom(sourceSettings._NormalDispersalType)
         ' The copy order matches the field order. No step reads another child, so the order does
         ' not affect the result.
         _NormalDispersalCoefficient.CopyFrom(sourceSettings._NormalDispersalCoefficient)
         _NormalTravelTimeCoefficient.CopyFrom(sourceSettings._NormalTravelTimeCoefficient)
-        _BusDispersalType.AddChild(sourceSettings._BusDispersalType)
+        _BusDispersalType.CopyFrom(sourceSettings._BusDispersalType)
         _BusDispersionCoefficient1.CopyFrom(sourceSettings._BusDispersionCoefficient1)
         _BusDispersionCoefficient2.CopyFrom(sourceSettings._BusDispersionCoefficient2)
         _BusTravelTimeCoefficient1.CopyFrom(sourceSettings._BusTravelTimeCoefficient1)
         _BusTravelTimeCoefficient2.CopyFrom(sourceSettings._BusTravelTimeCoefficient2)
-        _TramDispersalType.AddChild(sourceSettings._TramDispersalType)
+        _TramDispersalType.CopyFrom(sourceSettings._TramDispersalType)
         _TramDispersionCoefficient1.CopyFrom(sourceSettings._TramDispersionCoefficient1)
         _TramDispersionCoefficient2.CopyFrom(sourceSettings._TramDispersionCoefficient2)
         _TramTravelTimeCoefficient1.CopyFrom(sourceSettings._TramTravelTimeCoefficient1)
@@ -597,13 +597,13 @@ Implements IAdvancedOptions
         _BusAcceleration.CopyFrom(sourceSettings._BusAcceleration)
         _UseTramNetworkDefaultAcceleration.CopyFrom(sourceSettings._UseTramNetworkDefaultAcceleration)
         _TramAcceleration.CopyFrom(sourceSettings._TramAcceleration)
-        _InitialQueue.AddChild(sourceSettings._InitialQueue)
-        _TypeOfVehicleInService.AddChild(sourceSettings._TypeOfVehicleInService)
-        _VehicleInService.AddChild(sourceSettings._VehicleInService)
-        _TypeOfRandomParameter.AddChild(sourceSettings._TypeOfRandomParameter)
+        _InitialQueue.CopyFrom(sourceSettings._InitialQueue)
+        _TypeOfVehicleInService.CopyFrom(sourceSettings._TypeOfVehicleInService)
+        _VehicleInService.CopyFrom(sourceSettings._VehicleInService)
+        _TypeOfRandomParameter.CopyFrom(sourceSettings._TypeOfRandomParameter)
         _RandomParameter.CopyFrom(sourceSettings._RandomParameter)
         _AutoCycleTime.CopyFrom(sourceSettings._AutoCycleTime)
-        _CycleTimeControllerStream.AddChild(sourceSettings._CycleTimeControllerStream)
+        _CycleTimeControllerStream.CopyFrom(sourceSettings._CycleTimeControllerStream)
         _CycleTime.CopyFrom(sourceSettings._CycleTime)
         _AnalysisSetDataGroup.AddChild(sourceSettings._AnalysisSetDataGroup)
         _DemandSetDataGroup.AddChild(sourceSettings._DemandSetDataGroup)
@@ -624,7 +624,7 @@ Implements IAdvancedOptions
 
             ' SelectSingleNode with a bare name matches direct child elements only and returns the
             ' first match. If an element is repeated, only its first occurrence is read.
-            _NormalDispersalType.ReadXml(normalDispersalTypeNode)
+            _NormalDispersalType.LoadFromXml(normalDispersalTypeNode)
 
         End If
 
@@ -650,7 +650,7 @@ Implements IAdvancedOptions
 
         If busDispersalTypeNode IsNot Nothing Then
 
-            _BusDispersalType.ReadXml(busDispersalTypeNode)
+            _BusDispersalType.LoadFromXml(busDispersalTypeNode)
 
         End If
 
@@ -689,7 +689,7 @@ Implements IAdvancedOptions
 
         If tramDispersalTypeNode IsNot Nothing Then
 
-            _TramDispersalType.ReadXml(tramDispersalTypeNode)
+            _TramDispersalType.LoadFromXml(tramDispersalTypeNode)
 
         End If
 
@@ -761,7 +761,7 @@ Implements IAdvancedOptions
 
         If initialQueueNode IsNot Nothing Then
 
-            _InitialQueue.ReadXml(initialQueueNode)
+            _InitialQueue.LoadFromXml(initialQueueNode)
 
         End If
 
@@ -769,7 +769,7 @@ Implements IAdvancedOptions
 
         If typeOfVehicleInServiceNode IsNot Nothing Then
 
-            _TypeOfVehicleInService.ReadXml(typeOfVehicleInServiceNode)
+            _TypeOfVehicleInService.LoadFromXml(typeOfVehicleInServiceNode)
 
         End If
 
@@ -777,7 +777,7 @@ Implements IAdvancedOptions
 
         If vehicleInServiceNode IsNot Nothing Then
 
-            _VehicleInService.ReadXml(vehicleInServiceNode)
+            _VehicleInService.LoadFromXml(vehicleInServiceNode)
 
         End If
 
@@ -785,7 +785,7 @@ Implements IAdvancedOptions
 
         If typeOfRandomParameterNode IsNot Nothing Then
 
-            _TypeOfRandomParameter.ReadXml(typeOfRandomParameterNode)
+            _TypeOfRandomParameter.LoadFromXml(typeOfRandomParameterNode)
 
         End If
 
@@ -855,7 +855,7 @@ Implements IAdvancedOptions
             ' exactly as returned.
             Dim value As String
 
-            value = _NormalDispersalType.GetXmlText()
+            value = _NormalDispersalType.SaveToXml()
 
             ' An empty string is written as a self-closing element, so every child element is
             ' always present. For example, an empty CycleTime gives "<CycleTime/>", while "90"
@@ -896,7 +896,7 @@ Implements IAdvancedOptions
 
             End If
 
-            value = _BusDispersalType.GetXmlText()
+            value = _BusDispersalType.SaveToXml()
 
             If value = "" Then
 
@@ -956,7 +956,7 @@ Implements IAdvancedOptions
 
             End If
 
-            value = _TramDispersalType.GetXmlText()
+            value = _TramDispersalType.SaveToXml()
 
             If value = "" Then
 
@@ -1063,7 +1063,7 @@ Implements IAdvancedOptions
                 writer.Write("<TramAcceleration>" & value & "</TramAcceleration>")
 
             End If
-            value = _InitialQueue.GetXmlText()
+            value = _InitialQueue.ToXmlValue()
 
             If value = "" Then
 
@@ -1075,7 +1075,7 @@ Implements IAdvancedOptions
 
             End If
 
-            value = _TypeOfVehicleInService.GetXmlText()
+            value = _TypeOfVehicleInService.SaveToXml()
 
             If value = "" Then
 
@@ -1087,7 +1087,7 @@ Implements IAdvancedOptions
 
             End If
 
-            value = _VehicleInService.GetXmlText()
+            value = _VehicleInService.SaveToXml()
 
             If value = "" Then
 
@@ -1098,7 +1098,7 @@ Implements IAdvancedOptions
                 writer.Write("<VehicleInService>" & value & "</VehicleInService>")
 
             End If
-            value = _TypeOfRandomParameter.GetXmlText()
+            value = _TypeOfRandomParameter.SaveToXml()
 
             If value = "" Then
 

@@ -450,15 +450,15 @@ Public Class AdvancedTransitParameters
     ''' </summary>
     Public Sub AddChild(ByVal itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim ItemToCloneFromNext As AdvancedTransitParameters = CType(itemToCloneFrom, AdvancedTransitParameters)
-        _NormalDispersalType.AddChild(ItemToCloneFromNext._NormalDispersalType)
+        _NormalDispersalType.CopyFrom(ItemToCloneFromNext._NormalDispersalType)
         _NormalDispersalCoefficient.CopyFrom(ItemToCloneFromNext._NormalDispersalCoefficient)
         _NormalTravelTimeCoefficient.CopyFrom(ItemToCloneFromNext._NormalTravelTimeCoefficient)
-        _BusDispersalType.AddChild(ItemToCloneFromNext._BusDispersalType)
+        _BusDispersalType.CopyFrom(ItemToCloneFromNext._BusDispersalType)
         _BusDispersionCoefficient1.CopyFrom(ItemToCloneFromNext._BusDispersionCoefficient1)
         _BusDispersionCoefficient2.CopyFrom(ItemToCloneFromNext._BusDispersionCoefficient2)
         _BusTravelTimeCoefficient1.CopyFrom(ItemToCloneFromNext._BusTravelTimeCoefficient1)
         _BusTravelTimeCoefficient2.CopyFrom(ItemToCloneFromNext._BusTravelTimeCoefficient2)
-        _TramDispersalType.AddChild(ItemToCloneFromNext._TramDispersalType)
+        _TramDispersalType.CopyFrom(ItemToCloneFromNext._TramDispersalType)
         _TramDispersionCoefficient1.CopyFrom(ItemToCloneFromNext._TramDispersionCoefficient1)
         _TramDispersionCoefficient2.CopyFrom(ItemToCloneFromNext._TramDispersionCoefficient2)
         _TramTravelTimeCoefficient1.CopyFrom(ItemToCloneFromNext._TramTravelTimeCoefficient1)
@@ -467,13 +467,13 @@ Public Class AdvancedTransitParameters
         _BusAcceleration.CopyFrom(ItemToCloneFromNext._BusAcceleration)
         _UseTramNetworkDefaultAcceleration.CopyFrom(ItemToCloneFromNext._UseTramNetworkDefaultAcceleration)
         _TramAcceleration.CopyFrom(ItemToCloneFromNext._TramAcceleration)
-        _InitialQueue.AddChild(ItemToCloneFromNext._InitialQueue)
-        _TypeOfVehicleInService.AddChild(ItemToCloneFromNext._TypeOfVehicleInService)
-        _VehicleInService.AddChild(ItemToCloneFromNext._VehicleInService)
-        _TypeOfRandomParameter.AddChild(ItemToCloneFromNext._TypeOfRandomParameter)
+        _InitialQueue.CopyFrom(ItemToCloneFromNext._InitialQueue)
+        _TypeOfVehicleInService.CopyFrom(ItemToCloneFromNext._TypeOfVehicleInService)
+        _VehicleInService.CopyFrom(ItemToCloneFromNext._VehicleInService)
+        _TypeOfRandomParameter.CopyFrom(ItemToCloneFromNext._TypeOfRandomParameter)
         _RandomParameter.CopyFrom(ItemToCloneFromNext._RandomParameter)
         _AutoCycleTime.CopyFrom(ItemToCloneFromNext._AutoCycleTime)
-        _CycleTimeControllerStream.AddChild(ItemToCloneFromNext._CycleTimeControllerStream)
+        _CycleTimeControllerStream.CopyFrom(ItemToCloneFromNext._CycleTimeControllerStream)
         _CycleTime.CopyFrom(ItemToCloneFromNext._CycleTime)
         _AnalysisSetDataGroup.AddChild(ItemToCloneFromNext._AnalysisSetDataGroup)
         _DemandSetDataGroup.AddChild(ItemToCloneFromNext._DemandSetDataGroup)
@@ -491,7 +491,7 @@ Public Class AdvancedTransitParameters
         ' with SaveToXml or ToXmlValue.
         Dim XmlNodeNext As XmlNode = parentNode.SelectSingleNode("NormalDispersalType")
         If Not XmlNodeNext Is Nothing Then
-            _NormalDispersalType.ReadXml(XmlNodeNext)
+            _NormalDispersalType.LoadFromXml(XmlNodeNext)
         End If
         XmlNodeNext = parentNode.SelectSingleNode("NormalDispersalCoefficient")
         If Not XmlNodeNext Is Nothing Then
@@ -503,7 +503,7 @@ Public Class AdvancedTransitParameters
         End If
         XmlNodeNext = parentNode.SelectSingleNode("BusDispersalType")
         If Not XmlNodeNext Is Nothing Then
-            _BusDispersalType.ReadXml(XmlNodeNext)
+            _BusDispersalType.LoadFromXml(XmlNodeNext)
         End If
         XmlNodeNext = parentNode.SelectSingleNode("BusDispersionCoefficient1")
         If Not XmlNodeNext Is Nothing Then
@@ -523,7 +523,7 @@ Public Class AdvancedTransitParameters
         End If
         XmlNodeNext = parentNode.SelectSingleNode("TramDispersalType")
         If Not XmlNodeNext Is Nothing Then
-            _TramDispersalType.ReadXml(XmlNodeNext)
+            _TramDispersalType.LoadFromXml(XmlNodeNext)
         End If
         XmlNodeNext = parentNode.SelectSingleNode("TramDispersionCoefficient1")
         If Not XmlNodeNext Is Nothing Then
@@ -559,19 +559,19 @@ Public Class AdvancedTransitParameters
         End If
         XmlNodeNext = parentNode.SelectSingleNode("InitialQueue")
         If Not XmlNodeNext Is Nothing Then
-            _InitialQueue.ReadXml(XmlNodeNext)
+            _InitialQueue.LoadFromXml(XmlNodeNext)
         End If
         XmlNodeNext = parentNode.SelectSingleNode("TypeOfVehicleInService")
         If Not XmlNodeNext Is Nothing Then
-            _TypeOfVehicleInService.ReadXml(XmlNodeNext)
+            _TypeOfVehicleInService.LoadFromXml(XmlNodeNext)
         End If
         XmlNodeNext = parentNode.SelectSingleNode("VehicleInService")
         If Not XmlNodeNext Is Nothing Then
-            _VehicleInService.ReadXml(XmlNodeNext)
+            _VehicleInService.LoadFromXml(XmlNodeNext)
         End If
         XmlNodeNext = parentNode.SelectSingleNode("TypeOfRandomParameter")
         If Not XmlNodeNext Is Nothing Then
-            _TypeOfRandomParameter.ReadXml(XmlNodeNext)
+            _TypeOfRandomParameter.LoadFromXml(XmlNodeNext)
         End If
         XmlNodeNext = parentNode.SelectSingleNode("RandomParameter")
         If Not XmlNodeNext Is Nothing Then
@@ -614,7 +614,7 @@ Public Class AdvancedTransitParameters
         ' An empty string becomes a self-closing element, so every field appears in the output
         ' even when it has no value. The text is inserted as returned, with no further escaping
         ' here.
-        strTemp = _NormalDispersalType.GetXmlText()
+        strTemp = _NormalDispersalType.SaveToXml()
         If strTemp = "" Then
             writer.Write("<NormalDispersalType/>")
         Else
@@ -632,7 +632,7 @@ Public Class AdvancedTransitParameters
         Else
             writer.Write("<NormalTravelTimeCoefficient>" & strTemp & "</NormalTravelTimeCoefficient>")
         End If
-        strTemp = _BusDispersalType.GetXmlText()
+        strTemp = _BusDispersalType.SaveToXml()
         If strTemp = "" Then
             writer.Write("<BusDispersalType/>")
         Else
@@ -662,7 +662,7 @@ Public Class AdvancedTransitParameters
         Else
             writer.Write("<BusTravelTimeCoefficient2>" & strTemp & "</BusTravelTimeCoefficient2>")
         End If
-        strTemp = _TramDispersalType.GetXmlText()
+        strTemp = _TramDispersalType.SaveToXml()
         If strTemp = "" Then
             writer.Write("<TramDispersalType/>")
         Else
@@ -719,25 +719,25 @@ Public Class AdvancedTransitParameters
         Else
             writer.Write("<TramAcceleration>" & strTemp & "</TramAcceleration>")
         End If
-        strTemp = _InitialQueue.GetXmlText()
+        strTemp = _InitialQueue.ToXmlValue()
         If strTemp = "" Then
             writer.Write("<InitialQueue/>")
         Else
             writer.Write("<InitialQueue>" & strTemp & "</InitialQueue>")
         End If
-        strTemp = _TypeOfVehicleInService.GetXmlText()
+        strTemp = _TypeOfVehicleInService.SaveToXml()
         If strTemp = "" Then
             writer.Write("<TypeOfVehicleInService/>")
         Else
             writer.Write("<TypeOfVehicleInService>" & strTemp & "</TypeOfVehicleInService>")
         End If
-        strTemp = _VehicleInService.GetXmlText()
+        strTemp = _VehicleInService.SaveToXml()
         If strTemp = "" Then
             writer.Write("<VehicleInService/>")
         Else
             writer.Write("<VehicleInService>" & strTemp & "</VehicleInService>")
         End If
-        strTemp = _TypeOfRandomParameter.GetXmlText()
+        strTemp = _TypeOfRandomParameter.SaveToXml()
         If strTemp = "" Then
             writer.Write("<TypeOfRandomParameter/>")
         Else

@@ -498,7 +498,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_AUnits>" & text & "</Arm_Text_AUnits>")
             End If
-            text = _ArmTextAXPath.WriteXml
+            text = _ArmTextAXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_AXPath/>")
             Else
@@ -523,7 +523,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_BUnits>" & text & "</Arm_Text_BUnits>")
             End If
-            text = _ArmTextBXPath.WriteXml
+            text = _ArmTextBXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_BXPath/>")
             Else
@@ -548,7 +548,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_CUnits>" & text & "</Arm_Text_CUnits>")
             End If
-            text = _ArmTextCXPath.WriteXml
+            text = _ArmTextCXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_CXPath/>")
             Else
@@ -573,7 +573,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_EUnits>" & text & "</Arm_Text_EUnits>")
             End If
-            text = _ArmTextEXPath.WriteXml
+            text = _ArmTextEXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_EXPath/>")
             Else
@@ -593,7 +593,7 @@ Namespace TransytResults
             Else
                 writer.Write("<Arm_Text_ConnectorUnits>" & text & "</Arm_Text_ConnectorUnits>")
             End If
-            text = _ArmTextConnectorXPath.WriteXml
+            text = _ArmTextConnectorXPath.GetXmlText
             If text = "" Then
                 writer.Write("<Arm_Text_ConnectorXPath/>")
             Else

@@ -607,7 +607,7 @@ Public Class CustomStatus
         'NonCollectionChildren
         If PermittedTrafficChecker.IsSchemaPermitted(Me, m_Schema) Then
             streamWriter.WriteLine("<CustomStatus>")
-            Dim ValueText As String = _Status.WriteXml()
+            Dim ValueText As String = _Status.GetXmlText()
             If (ValueText = "") Then
                 streamWriter.Write("<Status/>")
             Else

@@ -258,19 +258,19 @@ Namespace TransytResults
             Dim permittedflowtypeNode As XmlNode = xmlNode.SelectSingleNode("PermittedFlowType")
             If Not permittedflowtypeNode Is Nothing Then _PermittedFlowType.ReadXml(permittedflowtypeNode)
             Dim allocationtypeNode As XmlNode = xmlNode.SelectSingleNode("AllocationType")
-            If Not allocationtypeNode Is Nothing Then _AllocationType.ReadXml(allocationtypeNode)
+            If Not allocationtypeNode Is Nothing Then _AllocationType.LoadFromXml(allocationtypeNode)
             Dim disabledtypeNode As XmlNode = xmlNode.SelectSingleNode("DisabledType")
-            If Not disabledtypeNode Is Nothing Then _DisabledType.ReadXml(disabledtypeNode)
+            If Not disabledtypeNode Is Nothing Then _DisabledType.LoadFromXml(disabledtypeNode)
             Dim percentageNode As XmlNode = xmlNode.SelectSingleNode("Percentage")
             ' Percentage is the one field loaded through LoadFromXml and written through
             ' SaveToXml, not the ReadXml/GetXmlText pair the other fields use.
             If Not percentageNode Is Nothing Then _Percentage.LoadFromXml(percentageNode)
             Dim fixedflowNode As XmlNode = xmlNode.SelectSingleNode("FixedFlow")
-            If Not fixedflowNode Is Nothing Then _FixedFlow.ReadXml(fixedflowNode)
+            If Not fixedflowNode Is Nothing Then _FixedFlow.LoadFromXml(fixedflowNode)
             Dim fixedflowpcuNode As XmlNode = xmlNode.SelectSingleNode("FixedFlowPCU")
-            If Not fixedflowpcuNode Is Nothing Then _FixedFlowPCU.ReadXml(fixedflowpcuNode)
+            If Not fixedflowpcuNode Is Nothing Then _FixedFlowPCU.LoadFromXml(fixedflowpcuNode)
             Dim fixedflowvehNode As XmlNode = xmlNode.SelectSingleNode("FixedFlowVeh")
-            If Not fixedflowvehNode Is Nothing Then _FixedFlowVeh.ReadXml(fixedflowvehNode)
+            If Not fixedflowvehNode Is Nothing Then _FixedFlowVeh.LoadFromXml(fixedflowvehNode)
             Dim demandsetdatagroupNode As XmlNode = xmlNode.SelectSingleNode("DemandSetDataGroup")
             If Not demandsetdatagroupNode Is Nothing Then _DemandSetDataGroup.ReadXml(demandsetdatagroupNode)
         End Sub
@@ -300,14 +300,14 @@ Namespace TransytResults
                     ' added here.
                     streamWriter.Write("<PermittedFlowType>" + elementString + "</PermittedFlowType>")
                 End If
-                elementString = _AllocationType.GetXmlText()
+                elementString = _AllocationType.SaveToXml()
                 If elementString = "" Then
                     'write an empty element
                     streamWriter.Write("<AllocationType/>")
                 Else
                     streamWriter.Write("<AllocationType>" + elementString + "</AllocationType>")
                 End If
-                elementString = _DisabledType.GetXmlText()
+                elementString = _DisabledType.SaveToXml()
                 If elementString = "" Then
                     'write an empty element
                     streamWriter.Write("<DisabledType/>")
@@ -321,21 +321,21 @@ Namespace TransytResults
                 Else
                     streamWriter.Write("<Percentage>" + elementString + "</Percentage>")
                 End If
-                elementString = _FixedFlow.GetXmlText()
+                elementString = _FixedFlow.ToXmlValue()
                 If elementString = "" Then
                     'write an empty element
                     streamWriter.Write("<FixedFlow/>")
                 Else
                     streamWriter.Write("<FixedFlow>" + elementString + "</FixedFlow>")
                 End If
-                elementString = _FixedFlowPCU.GetXmlText()
+                elementString = _FixedFlowPCU.ToXmlValue()
                 If elementString = "" Then
                     'write an empty element
                     streamWriter.Write("<FixedFlowPCU/>")
                 Else
                     streamWriter.Write("<FixedFlowPCU>" + elementString + "</FixedFlowPCU>")
                 End If
-                elementString = _FixedFlowVeh.GetXmlText()
+                elementString = _FixedFlowVeh.ToXmlValue()
                 If elementString = "" Then
                     'write an empty element
                     streamWriter.Write("<FixedFlowVeh/>")

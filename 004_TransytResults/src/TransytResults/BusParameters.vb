@@ -228,7 +228,7 @@ Public Class BusParameters
         Dim TempXMLNode As Xml.XmlNode
 
         TempXMLNode = xmlNode_0.SelectSingleNode("Name")
-        If Not TempXMLNode Is Nothing Then Me._Name.LoadFromXml(TempXMLNode)
+        If Not TempXMLNode Is Nothing Then Me._Name.ReadXml(TempXMLNode)
 
         TempXMLNode = xmlNode_0.SelectSingleNode("PCUFactor")
         If Not TempXMLNode Is Nothing Then Me._PCUFactor.LoadFromXml(TempXMLNode)
@@ -260,7 +260,7 @@ Public Class BusParameters
         streamWriter_0.WriteLine("<BusParameters>")
 
         Dim TempString As String
-        TempString = Me._Name.SaveToXml()
+        TempString = Me._Name.GetXmlText()
         ' An empty value is written as a self-closing element, for example "<Name/>", rather than
         ' as an open and close pair.
         If TempString = "" Then

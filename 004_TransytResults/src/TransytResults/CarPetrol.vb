@@ -293,7 +293,7 @@ Public Class CarPetrol
                 streamWriter.Write("<E>" & tempValue & "</E>")
             End If
 
-            tempValue = _ECoefficientMode.ToXmlValue
+            tempValue = _ECoefficientMode.SaveToXml
             If tempValue = "" Then
                 streamWriter.Write("<ECoefficientMode/>")
             Else

@@ -285,10 +285,10 @@ Namespace TransytResults
             Dim _itemTyped As Conflict2 = CType(source, Conflict2)
             _AttIndex.CopyFrom(_itemTyped._AttIndex)
             _Description.CopyFrom(_itemTyped._Description)
-            _ControllingType.AddChild(_itemTyped._ControllingType)
+            _ControllingType.CopyFrom(_itemTyped._ControllingType)
             _ControllingLink.CopyFrom(_itemTyped._ControllingLink)
             _ControllingTrafficStream.CopyFrom(_itemTyped._ControllingTrafficStream)
-            _PedestrianTrafficDirection.AddChild(_itemTyped._PedestrianTrafficDirection)
+            _PedestrianTrafficDirection.CopyFrom(_itemTyped._PedestrianTrafficDirection)
             _VehicleSaturationFlow.CopyFrom(_itemTyped._VehicleSaturationFlow)
             _VehicleClearanceTime.CopyFrom(_itemTyped._VehicleClearanceTime)
             _AnalysisSetDataGroup.AddChild(_itemTyped._AnalysisSetDataGroup)
@@ -306,19 +306,19 @@ Namespace TransytResults
             If xmlAttribute IsNot Nothing Then _AttIndex.LoadFromXml(xmlAttribute)
 
             Dim xmlNode As System.Xml.XmlNode = sourceNode.SelectSingleNode("Description")
-            If xmlNode IsNot Nothing Then _Description.LoadFromXml(xmlNode)
+            If xmlNode IsNot Nothing Then _Description.ReadXml(xmlNode)
 
             Dim xmlNode2 As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingType")
-            If xmlNode2 IsNot Nothing Then _ControllingType.ReadXml(xmlNode2)
+            If xmlNode2 IsNot Nothing Then _ControllingType.LoadFromXml(xmlNode2)
 
             Dim xmlNode3 As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingLink")
-            If xmlNode3 IsNot Nothing Then _ControllingLink.LoadFromXml(xmlNode3)
+            If xmlNode3 IsNot Nothing Then _ControllingLink.ReadXml(xmlNode3)
 
             Dim xmlNode4 As System.Xml.XmlNode = sourceNode.SelectSingleNode("ControllingTrafficStream")
-            If xmlNode4 IsNot Nothing Then _ControllingTrafficStream.LoadFromXml(xmlNode4)
+            If xmlNode4 IsNot Nothing Then _ControllingTrafficStream.ReadXml(xmlNode4)
 
             Dim xmlNode5 As System.Xml.XmlNode = sourceNode.SelectSingleNode("PedestrianTrafficDirection")
-            If xmlNode5 IsNot Nothing Then _PedestrianTrafficDirection.ReadXml(xmlNode5)
+            If xmlNode5 IsNot Nothing Then _PedestrianTrafficDirection.LoadFromXml(xmlNode5)
 
             Dim xmlNode6 As System.Xml.XmlNode = sourceNode.SelectSingleNode("VehicleSaturationFlow")
             If xmlNode6 IsNot Nothing Then _VehicleSaturationFlow.LoadFromXml(xmlNode6)
@@ -344,35 +344,35 @@ Namespace TransytResults
 
             Dim stringValue As String
 
-            stringValue = _Description.SaveToXml()
+            stringValue = _Description.GetXmlText()
             If stringValue = "" Then
                 writer.Write("<Description/>")
             Else
                 writer.Write("<Description>" & stringValue & "</Description>")
             End If
 
-            stringValue = _ControllingType.GetXmlText()
+            stringValue = _ControllingType.SaveToXml()
             If stringValue = "" Then
                 writer.Write("<ControllingType/>")
             Else
                 writer.Write("<ControllingType>" & stringValue & "</ControllingType>")
             End If
 
-            stringValue = _ControllingLink.SaveToXml()
+            stringValue = _ControllingLink.GetXmlText()
             If stringValue = "" Then
                 writer.Write("<ControllingLink/>")
             Else
                 writer.Write("<ControllingLink>" & stringValue & "</ControllingLink>")
             End If
 
-            stringValue = _ControllingTrafficStream.SaveToXml()
+            stringValue = _ControllingTrafficStream.GetXmlText()
             If stringValue = "" Then
                 writer.Write("<ControllingTrafficStream/>")
             Else
                 writer.Write("<ControllingTrafficStream>" & stringValue & "</ControllingTrafficStream>")
             End If
 
-            stringValue = _PedestrianTrafficDirection.GetXmlText()
+            stringValue = _PedestrianTrafficDirection.SaveToXml()
             If stringValue = "" Then
                 writer.Write("<PedestrianTrafficDirection/>")
             Else

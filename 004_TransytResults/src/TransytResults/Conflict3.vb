@@ -372,12 +372,12 @@ Namespace TransytResults
       ' Scalar fields copy their value with CopyFrom. String, node and group fields take the
       ' source through AddChild.
       _AttIndex.CopyFrom(source._AttIndex)
-      _Description.AddChild(source._Description)
-      _ControllingType.AddChild(source._ControllingType)
-      _ControllingLink.AddChild(source._ControllingLink)
-      _ControllingTrafficStream.AddChild(source._ControllingTrafficStream)
-      _ControllingFromTrafficStream.AddChild(source._ControllingFromTrafficStream)
-      _ControllingToTrafficStream.AddChild(source._ControllingToTrafficStream)
+      _Description.CopyFrom(source._Description)
+      _ControllingType.CopyFrom(source._ControllingType)
+      _ControllingLink.CopyFrom(source._ControllingLink)
+      _ControllingTrafficStream.CopyFrom(source._ControllingTrafficStream)
+      _ControllingFromTrafficStream.CopyFrom(source._ControllingFromTrafficStream)
+      _ControllingToTrafficStream.CopyFrom(source._ControllingToTrafficStream)
       _PercentageOpposing.CopyFrom(source._PercentageOpposing)
       _SlopeCoefficient.CopyFrom(source._SlopeCoefficient)
       _UpstreamSignalsVisible.CopyFrom(source._UpstreamSignalsVisible)
@@ -404,7 +404,7 @@ Namespace TransytResults
       End If
       Dim controllingTypeNode As XmlNode = node.SelectSingleNode("ControllingType")
       If controllingTypeNode IsNot Nothing Then
-        _ControllingType.ReadXml(controllingTypeNode)
+        _ControllingType.LoadFromXml(controllingTypeNode)
       End If
       Dim controllingLinkNode As XmlNode = node.SelectSingleNode("ControllingLink")
       If controllingLinkNode IsNot Nothing Then
@@ -472,7 +472,7 @@ Namespace TransytResults
         Else
           writer.Write("<Description>" & value & "</Description>")
         End If
-        value = _ControllingType.GetXmlText()
+        value = _ControllingType.SaveToXml()
         If value = "" Then
           writer.Write("<ControllingType/>")
         Else

@@ -290,11 +290,11 @@ Namespace TransytResults
             ' through AddChild. If CopyFromIn is not a Conflict4 the cast above throws
             ' InvalidCastException. If CopyFromIn is Nothing, the first member access fails.
             Me._Description.CopyFrom(CopyFrom._Description)
-            Me._ControllingType.AddChild(CopyFrom._ControllingType)
+            Me._ControllingType.CopyFrom(CopyFrom._ControllingType)
             Me._ControllingLink.CopyFrom(CopyFrom._ControllingLink)
             Me._ControllingTrafficStream.CopyFrom(CopyFrom._ControllingTrafficStream)
-            Me._PedestrianTrafficDirection.AddChild(CopyFrom._PedestrianTrafficDirection)
-            Me._VehicleSaturationFlow.AddChild(CopyFrom._VehicleSaturationFlow)
+            Me._PedestrianTrafficDirection.CopyFrom(CopyFrom._PedestrianTrafficDirection)
+            Me._VehicleSaturationFlow.CopyFrom(CopyFrom._VehicleSaturationFlow)
             Me._VehicleClearanceTime.CopyFrom(CopyFrom._VehicleClearanceTime)
             Me._AnalysisSetDataGroup.AddChild(CopyFrom._AnalysisSetDataGroup)
         End Sub
@@ -318,37 +318,37 @@ Namespace TransytResults
             ' Try to get the information on my items.
             nodeMember = Node.SelectSingleNode("Description")
             If nodeMember IsNot Nothing Then
-                Me._Description.LoadFromXml(nodeMember)
+                Me._Description.ReadXml(nodeMember)
             End If
 
             ' Try to get the information on my items.
             nodeMember = Node.SelectSingleNode("ControllingType")
             If nodeMember IsNot Nothing Then
-                Me._ControllingType.ReadXml(nodeMember)
+                Me._ControllingType.LoadFromXml(nodeMember)
             End If
 
             ' Try to get the information on my items.
             nodeMember = Node.SelectSingleNode("ControllingLink")
             If nodeMember IsNot Nothing Then
-                Me._ControllingLink.LoadFromXml(nodeMember)
+                Me._ControllingLink.ReadXml(nodeMember)
             End If
 
             ' Try to get the information on my items.
             nodeMember = Node.SelectSingleNode("ControllingTrafficStream")
             If nodeMember IsNot Nothing Then
-                Me._ControllingTrafficStream.LoadFromXml(nodeMember)
+                Me._ControllingTrafficStream.ReadXml(nodeMember)
             End If
 
             ' Try to get the information on my items.
             nodeMember = Node.SelectSingleNode("PedestrianTrafficDirection")
             If nodeMember IsNot Nothing Then
-                Me._PedestrianTrafficDirection.ReadXml(nodeMember)
+                Me._PedestrianTrafficDirection.LoadFromXml(nodeMember)
             End If
 
             ' Try to get the information on my items.
             nodeMember = Node.SelectSingleNode("VehicleSaturationFlow")
             If nodeMember IsNot Nothing Then
-                Me._VehicleSaturationFlow.ReadXml(nodeMember)
+                Me._VehicleSaturationFlow.LoadFromXml(nodeMember)
             End If
 
             ' Try to get the information on my items.
@@ -380,7 +380,7 @@ Namespace TransytResults
                 Dim Value As String
 
                 ' Data items that are objects.
-                Value = Me._Description.SaveToXml()
+                Value = Me._Description.GetXmlText()
                 ' An empty value becomes a self-closing element, so every member appears in the
                 ' output whenever the conflict is written. Reading the text back then finds the
                 ' element and hands an empty node to the member's loader instead of skipping it.
@@ -390,7 +390,7 @@ Namespace TransytResults
                     streamWriter.Write("<Description>" & Value & "</Description>")
                 End If
 
-                Value = Me._ControllingType.GetXmlText()
+                Value = Me._ControllingType.SaveToXml()
                 ' The loader selects each child by name, so it does not depend on the fixed order
                 ' in which these elements are written.
                 If Value = "" Then
@@ -399,28 +399,28 @@ Namespace TransytResults
                     streamWriter.Write("<ControllingType>" & Value & "</ControllingType>")
                 End If
 
-                Value = Me._ControllingLink.SaveToXml()
+                Value = Me._ControllingLink.GetXmlText()
                 If Value = "" Then
                     streamWriter.Write("<ControllingLink/>")
                 Else
                     streamWriter.Write("<ControllingLink>" & Value & "</ControllingLink>")
                 End If
 
-                Value = Me._ControllingTrafficStream.SaveToXml()
+                Value = Me._ControllingTrafficStream.GetXmlText()
                 If Value = "" Then
                     streamWriter.Write("<ControllingTrafficStream/>")
                 Else
                     streamWriter.Write("<ControllingTrafficStream>" & Value & "</ControllingTrafficStream>")
                 End If
 
-                Value = Me._PedestrianTrafficDirection.GetXmlText()
+                Value = Me._PedestrianTrafficDirection.SaveToXml()
                 If Value = "" Then
                     streamWriter.Write("<PedestrianTrafficDirection/>")
                 Else
                     streamWriter.Write("<PedestrianTrafficDirection>" & Value & "</PedestrianTrafficDirection>")
                 End If
 
-                Value = Me._VehicleSaturationFlow.GetXmlText()
+                Value = Me._VehicleSaturationFlow.ToXmlValue()
                 If Value = "" Then
                     streamWriter.Write("<VehicleSaturationFlow/>")
                 Else

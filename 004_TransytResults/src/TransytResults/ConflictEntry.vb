@@ -217,7 +217,7 @@ Namespace TransytResults
             Me._Description.CopyFrom(itemToStealFrom._Description)
             ' ControllingType and AnalysisSetDataGroup are node types and go through AddChild. The
             ' remaining fields are plain values and use CopyFrom.
-            Me._ControllingType.AddChild(itemToStealFrom._ControllingType)
+            Me._ControllingType.CopyFrom(itemToStealFrom._ControllingType)
             Me._ControllingLink.CopyFrom(itemToStealFrom._ControllingLink)
             Me._ControllingTrafficStream.CopyFrom(itemToStealFrom._ControllingTrafficStream)
             Me._ControllingFromTrafficStream.CopyFrom(itemToStealFrom._ControllingFromTrafficStream)
@@ -246,19 +246,19 @@ Namespace TransytResults
             subNode = node.SelectSingleNode("@Index")
             If Not subNode Is Nothing Then Me._AttIndex.LoadFromXml(subNode)
             subNode = node.SelectSingleNode("Description")
-            If Not subNode Is Nothing Then Me._Description.LoadFromXml(subNode)
+            If Not subNode Is Nothing Then Me._Description.ReadXml(subNode)
             subNode = node.SelectSingleNode("ControllingType")
             ' ControllingType, UpstreamSignalsVisible and AnalysisSetDataGroup load through
             ' ReadXml. The other fields use LoadFromXml.
-            If Not subNode Is Nothing Then Me._ControllingType.ReadXml(subNode)
+            If Not subNode Is Nothing Then Me._ControllingType.LoadFromXml(subNode)
             subNode = node.SelectSingleNode("ControllingLink")
-            If Not subNode Is Nothing Then Me._ControllingLink.LoadFromXml(subNode)
+            If Not subNode Is Nothing Then Me._ControllingLink.ReadXml(subNode)
             subNode = node.SelectSingleNode("ControllingTrafficStream")
-            If Not subNode Is Nothing Then Me._ControllingTrafficStream.LoadFromXml(subNode)
+            If Not subNode Is Nothing Then Me._ControllingTrafficStream.ReadXml(subNode)
             subNode = node.SelectSingleNode("ControllingFromTrafficStream")
-            If Not subNode Is Nothing Then Me._ControllingFromTrafficStream.LoadFromXml(subNode)
+            If Not subNode Is Nothing Then Me._ControllingFromTrafficStream.ReadXml(subNode)
             subNode = node.SelectSingleNode("ControllingToTrafficStream")
-            If Not subNode Is Nothing Then Me._ControllingToTrafficStream.LoadFromXml(subNode)
+            If Not subNode Is Nothing Then Me._ControllingToTrafficStream.ReadXml(subNode)
             subNode = node.SelectSingleNode("PercentageOpposing")
             If Not subNode Is Nothing Then Me._PercentageOpposing.LoadFromXml(subNode)
             subNode = node.SelectSingleNode("SlopeCoefficient")
@@ -300,7 +300,7 @@ Namespace TransytResults
 
             Dim data As String
 
-            data = Me._Description.SaveToXml()
+            data = Me._Description.GetXmlText()
             ' A field producing "" becomes e.g. "<Description/>" rather than
             ' "<Description></Description>". Both forms produce a node that the reader finds.
             If data = "" Then
@@ -310,31 +310,31 @@ Namespace TransytResults
             End If
             ' Node-typed fields supply their inner XML through GetXmlText, which is written
             ' between the tags unchanged.
-            data = Me._ControllingType.GetXmlText()
+            data = Me._ControllingType.SaveToXml()
             If data = "" Then
                 xmlStreamWriter.Write("<ControllingType/>")
             Else
                 xmlStreamWriter.Write("<ControllingType>" & data & "</ControllingType>")
             End If
-            data = Me._ControllingLink.SaveToXml()
+            data = Me._ControllingLink.GetXmlText()
             If data = "" Then
                 xmlStreamWriter.Write("<ControllingLink/>")
             Else
                 xmlStreamWriter.Write("<ControllingLink>" & data & "</ControllingLink>")
             End If
-            data = Me._ControllingTrafficStream.SaveToXml()
+            data = Me._ControllingTrafficStream.GetXmlText()
             If data = "" Then
                 xmlStreamWriter.Write("<ControllingTrafficStream/>")
             Else
                 xmlStreamWriter.Write("<ControllingTrafficStream>" & data & "</ControllingTrafficStream>")
             End If
-            data = Me._ControllingFromTrafficStream.SaveToXml()
+            data = Me._ControllingFromTrafficStream.GetXmlText()
             If data = "" Then
                 xmlStreamWriter.Write("<ControllingFromTrafficStream/>")
             Else
                 xmlStreamWriter.Write("<ControllingFromTrafficStream>" & data & "</ControllingFromTrafficStream>")
             End If
-            data = Me._ControllingToTrafficStream.SaveToXml()
+            data = Me._ControllingToTrafficStream.GetXmlText()
             If data = "" Then
                 xmlStreamWriter.Write("<ControllingToTrafficStream/>")
             Else

@@ -296,12 +296,12 @@ Public Class ConflictItem
 	    Dim changeItem As ConflictItem = CType(itemToCloneAsNode, ConflictItem)
 	    '## Set data
 	    Me._AttIndex.CopyFrom(changeItem._AttIndex)
-	    Me._Description.AddChild(changeItem._Description)
-	    Me._ControllingType.AddChild(changeItem._ControllingType)
-	    Me._ControllingLink.AddChild(changeItem._ControllingLink)
-	    Me._ControllingTrafficStream.AddChild(changeItem._ControllingTrafficStream)
-	    Me._ControllingFromTrafficStream.AddChild(changeItem._ControllingFromTrafficStream)
-	    Me._ControllingToTrafficStream.AddChild(changeItem._ControllingToTrafficStream)
+	    Me._Description.CopyFrom(changeItem._Description)
+	    Me._ControllingType.CopyFrom(changeItem._ControllingType)
+	    Me._ControllingLink.CopyFrom(changeItem._ControllingLink)
+	    Me._ControllingTrafficStream.CopyFrom(changeItem._ControllingTrafficStream)
+	    Me._ControllingFromTrafficStream.CopyFrom(changeItem._ControllingFromTrafficStream)
+	    Me._ControllingToTrafficStream.CopyFrom(changeItem._ControllingToTrafficStream)
 	    Me._PercentageOpposing.CopyFrom(changeItem._PercentageOpposing)
 	    Me._SlopeCoefficient.CopyFrom(changeItem._SlopeCoefficient)
 	    Me._UpstreamSignalsVisible.CopyFrom(changeItem._UpstreamSignalsVisible)
@@ -328,7 +328,7 @@ Public Class ConflictItem
 	    End If
 	    xmlSubnode = xmlNodeIn.SelectSingleNode("ControllingType")
 	    If Not xmlSubnode Is Nothing Then
-	        Me._ControllingType.ReadXml(xmlSubnode)
+	        Me._ControllingType.LoadFromXml(xmlSubnode)
 	    End If
 	    xmlSubnode = xmlNodeIn.SelectSingleNode("ControllingLink")
 	    If Not xmlSubnode Is Nothing Then
@@ -390,7 +390,7 @@ Public Class ConflictItem
 	        Else
 	            FileHandle.Write("<Description>" & fieldValue & "</Description>")
 	        End If
-	        fieldValue = Me._ControllingType.GetXmlText()
+	        fieldValue = Me._ControllingType.SaveToXml()
 	        If fieldValue = "" Then
 	            FileHandle.Write("<ControllingType/>")
 	        Else

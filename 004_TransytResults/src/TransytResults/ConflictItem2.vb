@@ -310,16 +310,16 @@ Public Class ConflictItem2
 		If nodeX IsNot Nothing Then _AttIndex.LoadFromXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("Description")
-		If nodeX IsNot Nothing Then _Description.LoadFromXml(nodeX)
+		If nodeX IsNot Nothing Then _Description.ReadXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("ControllingType")
 		If nodeX IsNot Nothing Then _ControllingType.LoadFromXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("ControllingLink")
-		If nodeX IsNot Nothing Then _ControllingLink.LoadFromXml(nodeX)
+		If nodeX IsNot Nothing Then _ControllingLink.ReadXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("ControllingTrafficStream")
-		If nodeX IsNot Nothing Then _ControllingTrafficStream.LoadFromXml(nodeX)
+		If nodeX IsNot Nothing Then _ControllingTrafficStream.ReadXml(nodeX)
 
 		nodeX = xmlNode.SelectSingleNode("PedestrianTrafficDirection")
 		If nodeX IsNot Nothing Then _PedestrianTrafficDirection.LoadFromXml(nodeX)
@@ -357,7 +357,7 @@ Public Class ConflictItem2
 
 			' An empty value is written as a self-closing element, so "<Description/>" and
 			' "<Description></Description>" both stand for an empty value.
-			strValue = _Description.SaveToXml()
+			strValue = _Description.GetXmlText()
 			If strValue = "" Then
 				streamWriter.Write("<Description/>")
 			Else
@@ -371,14 +371,14 @@ Public Class ConflictItem2
 				streamWriter.Write("<ControllingType>" & strValue & "</ControllingType>")
 			End If
 
-			strValue = _ControllingLink.SaveToXml()
+			strValue = _ControllingLink.GetXmlText()
 			If strValue = "" Then
 				streamWriter.Write("<ControllingLink/>")
 			Else
 				streamWriter.Write("<ControllingLink>" & strValue & "</ControllingLink>")
 			End If
 
-			strValue = _ControllingTrafficStream.SaveToXml()
+			strValue = _ControllingTrafficStream.GetXmlText()
 			If strValue = "" Then
 				streamWriter.Write("<ControllingTrafficStream/>")
 			Else

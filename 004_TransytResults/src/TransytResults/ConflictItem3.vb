@@ -354,29 +354,29 @@ Namespace TransytResults
             End If
             xmlNode1 = node.SelectSingleNode("Description")
             If (Not (xmlNode1 Is Nothing)) Then
-                _Description.LoadFromXml(xmlNode1)
+                _Description.ReadXml(xmlNode1)
             End If
             xmlNode1 = node.SelectSingleNode("ControllingType")
             If (Not (xmlNode1 Is Nothing)) Then
                 ' ControllingType, UpstreamSignalsVisible and AnalysisSetDataGroup read through
                 ' ReadXml, while the other members use LoadFromXml.
-                _ControllingType.ReadXml(xmlNode1)
+                _ControllingType.LoadFromXml(xmlNode1)
             End If
             xmlNode1 = node.SelectSingleNode("ControllingLink")
             If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingLink.LoadFromXml(xmlNode1)
+                _ControllingLink.ReadXml(xmlNode1)
             End If
             xmlNode1 = node.SelectSingleNode("ControllingTrafficStream")
             If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingTrafficStream.LoadFromXml(xmlNode1)
+                _ControllingTrafficStream.ReadXml(xmlNode1)
             End If
             xmlNode1 = node.SelectSingleNode("ControllingFromTrafficStream")
             If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingFromTrafficStream.LoadFromXml(xmlNode1)
+                _ControllingFromTrafficStream.ReadXml(xmlNode1)
             End If
             xmlNode1 = node.SelectSingleNode("ControllingToTrafficStream")
             If (Not (xmlNode1 Is Nothing)) Then
-                _ControllingToTrafficStream.LoadFromXml(xmlNode1)
+                _ControllingToTrafficStream.ReadXml(xmlNode1)
             End If
             xmlNode1 = node.SelectSingleNode("PercentageOpposing")
             If (Not (xmlNode1 Is Nothing)) Then
@@ -428,7 +428,7 @@ Namespace TransytResults
                 ' are written together on one line between them.
                 writer.WriteLine(">")
                 ' -- Sub-nodes
-                text = _Description.SaveToXml()
+                text = _Description.GetXmlText()
                 ' An empty value becomes a self-closing element such as <Description/>, so every
                 ' child element is always present in the output.
                 If (text = "") Then
@@ -436,31 +436,31 @@ Namespace TransytResults
                 Else
                     writer.Write("<Description>" & text & "</Description>")
                 End If
-                text = _ControllingType.GetXmlText()
+                text = _ControllingType.SaveToXml()
                 If (text = "") Then
                     writer.Write("<ControllingType/>")
                 Else
                     writer.Write("<ControllingType>" & text & "</ControllingType>")
                 End If
-                text = _ControllingLink.SaveToXml()
+                text = _ControllingLink.GetXmlText()
                 If (text = "") Then
                     writer.Write("<ControllingLink/>")
                 Else
                     writer.Write("<ControllingLink>" & text & "</ControllingLink>")
                 End If
-                text = _ControllingTrafficStream.SaveToXml()
+                text = _ControllingTrafficStream.GetXmlText()
                 If (text = "") Then
                     writer.Write("<ControllingTrafficStream/>")
                 Else
                     writer.Write("<ControllingTrafficStream>" & text & "</ControllingTrafficStream>")
                 End If
-                text = _ControllingFromTrafficStream.SaveToXml()
+                text = _ControllingFromTrafficStream.GetXmlText()
                 If (text = "") Then
                     writer.Write("<ControllingFromTrafficStream/>")
                 Else
                     writer.Write("<ControllingFromTrafficStream>" & text & "</ControllingFromTrafficStream>")
                 End If
-                text = _ControllingToTrafficStream.SaveToXml()
+                text = _ControllingToTrafficStream.GetXmlText()
                 If (text = "") Then
                     writer.Write("<ControllingToTrafficStream/>")
                 Else

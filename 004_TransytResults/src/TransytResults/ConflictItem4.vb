@@ -238,13 +238,13 @@ Namespace TransytResults
         ''' </summary>
         Public Sub AddChild(ByVal itemToCopy1 As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             Dim itemToCopy As ConflictItem4 = CType(itemToCopy1, ConflictItem4)
-            Me._AttIndex.AddChild(itemToCopy._AttIndex)
-            Me._Description.AddChild(itemToCopy._Description)
-            Me._ControllingType.AddChild(itemToCopy._ControllingType)
-            Me._ControllingLink.AddChild(itemToCopy._ControllingLink)
-            Me._ControllingTrafficStream.AddChild(itemToCopy._ControllingTrafficStream)
-            Me._PedestrianTrafficDirection.AddChild(itemToCopy._PedestrianTrafficDirection)
-            Me._VehicleSaturationFlow.AddChild(itemToCopy._VehicleSaturationFlow)
+            Me._AttIndex.CopyFrom(itemToCopy._AttIndex)
+            Me._Description.CopyFrom(itemToCopy._Description)
+            Me._ControllingType.CopyFrom(itemToCopy._ControllingType)
+            Me._ControllingLink.CopyFrom(itemToCopy._ControllingLink)
+            Me._ControllingTrafficStream.CopyFrom(itemToCopy._ControllingTrafficStream)
+            Me._PedestrianTrafficDirection.CopyFrom(itemToCopy._PedestrianTrafficDirection)
+            Me._VehicleSaturationFlow.CopyFrom(itemToCopy._VehicleSaturationFlow)
             ' DoubleField uses its own calls throughout this class: CopyFrom here, LoadFromXml
             ' when reading and ToXmlValue when writing.
             Me._VehicleClearanceTime.CopyFrom(itemToCopy._VehicleClearanceTime)
@@ -260,19 +260,19 @@ Namespace TransytResults
             ' Index is an attribute of the Conflict element and the other fields are child
             ' elements, which matches the layout WriteText produces.
             Dim Index_node As XmlNode = xmlNode.SelectSingleNode("@Index")
-            If Index_node IsNot Nothing Then Me._AttIndex.ReadXml(Index_node)
+            If Index_node IsNot Nothing Then Me._AttIndex.LoadFromXml(Index_node)
             Dim description_node As XmlNode = xmlNode.SelectSingleNode("Description")
             If description_node IsNot Nothing Then Me._Description.ReadXml(description_node)
             Dim controllingtype_node As XmlNode = xmlNode.SelectSingleNode("ControllingType")
-            If controllingtype_node IsNot Nothing Then Me._ControllingType.ReadXml(controllingtype_node)
+            If controllingtype_node IsNot Nothing Then Me._ControllingType.LoadFromXml(controllingtype_node)
             Dim controllinglink_node As XmlNode = xmlNode.SelectSingleNode("ControllingLink")
             If controllinglink_node IsNot Nothing Then Me._ControllingLink.ReadXml(controllinglink_node)
             Dim controllingtrafficstream_node As XmlNode = xmlNode.SelectSingleNode("ControllingTrafficStream")
             If controllingtrafficstream_node IsNot Nothing Then Me._ControllingTrafficStream.ReadXml(controllingtrafficstream_node)
             Dim pedestriantrafficdirection_node As XmlNode = xmlNode.SelectSingleNode("PedestrianTrafficDirection")
-            If pedestriantrafficdirection_node IsNot Nothing Then Me._PedestrianTrafficDirection.ReadXml(pedestriantrafficdirection_node)
+            If pedestriantrafficdirection_node IsNot Nothing Then Me._PedestrianTrafficDirection.LoadFromXml(pedestriantrafficdirection_node)
             Dim vehiclesaturationflow_node As XmlNode = xmlNode.SelectSingleNode("VehicleSaturationFlow")
-            If vehiclesaturationflow_node IsNot Nothing Then Me._VehicleSaturationFlow.ReadXml(vehiclesaturationflow_node)
+            If vehiclesaturationflow_node IsNot Nothing Then Me._VehicleSaturationFlow.LoadFromXml(vehiclesaturationflow_node)
             Dim vehicleclearancetime_node As XmlNode = xmlNode.SelectSingleNode("VehicleClearanceTime")
             If vehicleclearancetime_node IsNot Nothing Then Me._VehicleClearanceTime.LoadFromXml(vehicleclearancetime_node)
             Dim analysissetdatagroup_node As XmlNode = xmlNode.SelectSingleNode("AnalysisSetDataGroup")
@@ -287,7 +287,7 @@ Namespace TransytResults
                 streamWriter.Write("<Conflict")
                 ' Chr(34) is the double quote, so this writes Index="value".
                 streamWriter.Write(" Index=" & Chr(34))
-                streamWriter.Write(_AttIndex.GetXmlText)
+                streamWriter.Write(_AttIndex.ToXmlValue)
                 streamWriter.Write(Chr(34))
                 ' Only the opening tag ends its line, and the fields are written with Write. The
                 ' output is therefore two lines, e.g. <Conflict Index="3"> then
@@ -305,7 +305,7 @@ Namespace TransytResults
                     streamWriter.Write("<Description>" & myText & "</Description>")
                 End If
 
-                myText = _ControllingType.GetXmlText
+                myText = _ControllingType.SaveToXml
                 If myText = "" Then
                     streamWriter.Write("<ControllingType/>")
                 Else
@@ -326,14 +326,14 @@ Namespace TransytResults
                     streamWriter.Write("<ControllingTrafficStream>" & myText & "</ControllingTrafficStream>")
                 End If
 
-                myText = _PedestrianTrafficDirection.GetXmlText
+                myText = _PedestrianTrafficDirection.SaveToXml
                 If myText = "" Then
                     streamWriter.Write("<PedestrianTrafficDirection/>")
                 Else
                     streamWriter.Write("<PedestrianTrafficDirection>" & myText & "</PedestrianTrafficDirection>")
                 End If
 
-                myText = _VehicleSaturationFlow.GetXmlText
+                myText = _VehicleSaturationFlow.ToXmlValue
                 If myText = "" Then
                     streamWriter.Write("<VehicleSaturationFlow/>")
                 Else

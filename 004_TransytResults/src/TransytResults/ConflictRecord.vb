@@ -276,11 +276,11 @@ Namespace TransytResults
 
 			_AttIndex.CopyFrom(typedObjectIn._AttIndex)
 			_Description.CopyFrom(typedObjectIn._Description)
-			_ControllingType.AddChild(typedObjectIn._ControllingType)
+			_ControllingType.CopyFrom(typedObjectIn._ControllingType)
 			_ControllingLink.CopyFrom(typedObjectIn._ControllingLink)
 			_ControllingTrafficStream.CopyFrom(typedObjectIn._ControllingTrafficStream)
-			_PedestrianTrafficDirection.AddChild(typedObjectIn._PedestrianTrafficDirection)
-			_VehicleSaturationFlow.AddChild(typedObjectIn._VehicleSaturationFlow)
+			_PedestrianTrafficDirection.CopyFrom(typedObjectIn._PedestrianTrafficDirection)
+			_VehicleSaturationFlow.CopyFrom(typedObjectIn._VehicleSaturationFlow)
 			_VehicleClearanceTime.CopyFrom(typedObjectIn._VehicleClearanceTime)
 			_AnalysisSetDataGroup.AddChild(typedObjectIn._AnalysisSetDataGroup)
 
@@ -303,27 +303,27 @@ Namespace TransytResults
 			End If
 			Dim elem_Description As XmlNode = nodeIn.SelectSingleNode("Description")
 			If (elem_Description IsNot Nothing) Then
-				_Description.LoadFromXml(elem_Description)
+				_Description.ReadXml(elem_Description)
 			End If
 			Dim elem_ControllingType As XmlNode = nodeIn.SelectSingleNode("ControllingType")
 			If (elem_ControllingType IsNot Nothing) Then
-				_ControllingType.ReadXml(elem_ControllingType)
+				_ControllingType.LoadFromXml(elem_ControllingType)
 			End If
 			Dim elem_ControllingLink As XmlNode = nodeIn.SelectSingleNode("ControllingLink")
 			If (elem_ControllingLink IsNot Nothing) Then
-				_ControllingLink.LoadFromXml(elem_ControllingLink)
+				_ControllingLink.ReadXml(elem_ControllingLink)
 			End If
 			Dim elem_ControllingTrafficStream As XmlNode = nodeIn.SelectSingleNode("ControllingTrafficStream")
 			If (elem_ControllingTrafficStream IsNot Nothing) Then
-				_ControllingTrafficStream.LoadFromXml(elem_ControllingTrafficStream)
+				_ControllingTrafficStream.ReadXml(elem_ControllingTrafficStream)
 			End If
 			Dim elem_PedestrianTrafficDirection As XmlNode = nodeIn.SelectSingleNode("PedestrianTrafficDirection")
 			If (elem_PedestrianTrafficDirection IsNot Nothing) Then
-				_PedestrianTrafficDirection.ReadXml(elem_PedestrianTrafficDirection)
+				_PedestrianTrafficDirection.LoadFromXml(elem_PedestrianTrafficDirection)
 			End If
 			Dim elem_VehicleSaturationFlow As XmlNode = nodeIn.SelectSingleNode("VehicleSaturationFlow")
 			If (elem_VehicleSaturationFlow IsNot Nothing) Then
-				_VehicleSaturationFlow.ReadXml(elem_VehicleSaturationFlow)
+				_VehicleSaturationFlow.LoadFromXml(elem_VehicleSaturationFlow)
 			End If
 			Dim elem_VehicleClearanceTime As XmlNode = nodeIn.SelectSingleNode("VehicleClearanceTime")
 			If (elem_VehicleClearanceTime IsNot Nothing) Then
@@ -358,7 +358,7 @@ Namespace TransytResults
 				writer.WriteLine(">")
 
 				Dim elementValue As String
-				elementValue = _Description.SaveToXml()
+				elementValue = _Description.GetXmlText()
 				' An empty value becomes a self-closing element rather than an omitted one, so the
 				' reader still finds the element.
 				If (elementValue = "") Then
@@ -366,31 +366,31 @@ Namespace TransytResults
 				Else
 					writer.Write("<Description>" + elementValue + "</Description>")
 				End If
-				elementValue = _ControllingType.GetXmlText()
+				elementValue = _ControllingType.SaveToXml()
 				If (elementValue = "") Then
 					writer.Write("<ControllingType/>")
 				Else
 					writer.Write("<ControllingType>" + elementValue + "</ControllingType>")
 				End If
-				elementValue = _ControllingLink.SaveToXml()
+				elementValue = _ControllingLink.GetXmlText()
 				If (elementValue = "") Then
 					writer.Write("<ControllingLink/>")
 				Else
 					writer.Write("<ControllingLink>" + elementValue + "</ControllingLink>")
 				End If
-				elementValue = _ControllingTrafficStream.SaveToXml()
+				elementValue = _ControllingTrafficStream.GetXmlText()
 				If (elementValue = "") Then
 					writer.Write("<ControllingTrafficStream/>")
 				Else
 					writer.Write("<ControllingTrafficStream>" + elementValue + "</ControllingTrafficStream>")
 				End If
-				elementValue = _PedestrianTrafficDirection.GetXmlText()
+				elementValue = _PedestrianTrafficDirection.SaveToXml()
 				If (elementValue = "") Then
 					writer.Write("<PedestrianTrafficDirection/>")
 				Else
 					writer.Write("<PedestrianTrafficDirection>" + elementValue + "</PedestrianTrafficDirection>")
 				End If
-				elementValue = _VehicleSaturationFlow.GetXmlText()
+				elementValue = _VehicleSaturationFlow.ToXmlValue()
 				If (elementValue = "") Then
 					writer.Write("<VehicleSaturationFlow/>")
 				Else

@@ -50,7 +50,7 @@ Public Class ControllingTypeNode
         _value = ParseControllingKind(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatControllingKind(_value)
     End Sub
 

@@ -64,7 +64,7 @@ Public Class CrossingTypeProperty
 		_value = ParseCrossingType(node.SelectSingleNode(_schemaNode.Name).InnerText)
 	End Sub
 
-	Public Sub SaveToXml(ByVal node As XmlNode)
+	Public Overloads Sub SaveToXml(ByVal node As XmlNode)
 		node.SelectSingleNode(_schemaNode.Name).InnerText = FormatCrossingType(_value)
 	End Sub
 

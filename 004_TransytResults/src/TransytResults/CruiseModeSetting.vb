@@ -48,7 +48,7 @@ Public Class CruiseModeSetting
     End Sub
     ''' Sets the data node data to the information contained in the class. Should be called by data manager!
     ''' <param name="xmlNode"> The node to set the information to.</param>
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         ' The child element must already exist.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = CruiseModeToText(_value)
     End Sub

@@ -348,13 +348,13 @@ Namespace TransytResults
         Public Sub WriteText(writer As StreamWriter) Implements IModelObject.WriteText
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) Then
                 writer.WriteLine("<Signals>")
-                Dim value As String = _ControllerStream.WriteXml()
+                Dim value As String = _ControllerStream.GetXmlText()
                 If value = "" Then
                     writer.Write("<ControllerStream/>")
                 Else
                     writer.Write("<ControllerStream>" & value & "</ControllerStream>")
                 End If
-                value = _Phase.WriteXml()
+                value = _Phase.GetXmlText()
                 If value = "" Then
                     writer.Write("<Phase/>")
                 Else
@@ -366,7 +366,7 @@ Namespace TransytResults
                 Else
                     writer.Write("<Phase2Enabled>" & value & "</Phase2Enabled>")
                 End If
-                value = _Phase2.WriteXml()
+                value = _Phase2.GetXmlText()
                 If value = "" Then
                     writer.Write("<Phase2/>")
                 Else

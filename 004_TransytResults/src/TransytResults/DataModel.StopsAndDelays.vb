@@ -351,7 +351,7 @@ Namespace TransytResults
             End If
             Dim signalledLoSNode As XmlNode = XmlNode.SelectSingleNode("SignalledLoS")
             If signalledLoSNode IsNot Nothing Then
-                _SignalledLoS.LoadFromXml(signalledLoSNode)
+                _SignalledLoS.ReadXml(signalledLoSNode)
             End If
             Dim meanDelayNode As XmlNode = XmlNode.SelectSingleNode("MeanDelayPerPCU")
             If meanDelayNode IsNot Nothing Then
@@ -421,7 +421,7 @@ Namespace TransytResults
                 Else
                     file.Write("<MeanCruiseTimePerPCU>" & value & "</MeanCruiseTimePerPCU>")
                 End If
-                value = _SignalledLoS.ToXmlValue()
+                value = _SignalledLoS.GetXmlText()
                 If value = "" Then
                     file.Write("<SignalledLoS/>")
                 Else

@@ -243,7 +243,7 @@ Namespace TransytResults
 				streamWriter.Write(_AttIndex.ToXmlValue())
 				streamWriter.Write("""")
 				streamWriter.WriteLine(">")
-				Dim strName As String = _Name.WriteXml()
+				Dim strName As String = _Name.GetXmlText()
 				' An empty value is written as a self-closing element rather than being omitted,
 				' so every element is always present in the output.
 				If strName = "" Then

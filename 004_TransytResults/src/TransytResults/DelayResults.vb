@@ -180,7 +180,7 @@ Namespace TransytResults
 			' skipped. Each item also checks its own permission.
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, m_Schema) Then
 				streamWriter.WriteLine("<VDelayResults>")
-				Dim strResultsFilename As String = _ResultsFilename.WriteXml()
+				Dim strResultsFilename As String = _ResultsFilename.GetXmlText()
 				If strResultsFilename = "" Then
 					streamWriter.Write("<ResultsFilename/>")
 				Else

@@ -30,7 +30,7 @@ Public Class DelayUnitsSetting
         _value = ParseUnits(node.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = UnitsToText(_value)
     End Sub
 

@@ -32,7 +32,7 @@ Public Class DemandSetSortingSetting
         _value = ParseSorting(node.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = SortingToText(_value)
     End Sub
 

@@ -565,7 +565,7 @@ Public Class DiagramSettings
 
         xmlNodeChild = xmlNode.SelectSingleNode("BackgroundStyle")
         If Not xmlNodeChild Is Nothing Then
-            Me._BackgroundStyle.ReadXml(xmlNodeChild)
+            Me._BackgroundStyle.LoadFromXml(xmlNodeChild)
         End If
 
         ' IntNode reads through LoadFromXml rather than ReadXml, but from the same kind of child
@@ -689,7 +689,7 @@ Public Class DiagramSettings
         End If
 
 
-        str = Me._BackgroundStyle.WriteXml()
+        str = Me._BackgroundStyle.SaveToXml()
         If str = "" Then
             streamWriter.Write("<BackgroundStyle/>")
         Else

@@ -50,7 +50,7 @@ Public Class DispersionTypeNode
         _value = ParseDispersionKind(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatDispersionKind(_value)
     End Sub
 

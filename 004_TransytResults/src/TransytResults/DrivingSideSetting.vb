@@ -54,7 +54,7 @@ Public Class DrivingSideSetting
     End Sub
     ''' Sets the data node data to the information contained in the class. Should be called by data manager!
     ''' <param name="xmlNode"> The node to set the information to.</param>
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         ' The child element must already exist. This only replaces its text.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = DrivingSideToText(_value)
     End Sub

@@ -270,22 +270,22 @@ Public Class EventLogItem
 
         data = node.SelectSingleNode("EventName")
         If Not (data Is Nothing) Then
-            _EventName.LoadFromXml(data)
+            _EventName.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("Description")
         If Not (data Is Nothing) Then
-            _Description.LoadFromXml(data)
+            _Description.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("UserName")
         If Not (data Is Nothing) Then
-            _UserName.LoadFromXml(data)
+            _UserName.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("DataSets")
         If Not (data Is Nothing) Then
-            _DataSets.LoadFromXml(data)
+            _DataSets.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("Date")
@@ -296,7 +296,7 @@ Public Class EventLogItem
 
         data = node.SelectSingleNode("EventType")
         If Not (data Is Nothing) Then
-            _EventType.LoadFromXml(data)
+            _EventType.ReadXml(data)
         End If
     End Sub
 
@@ -313,7 +313,7 @@ Public Class EventLogItem
         textStream.WriteLine(">")
 
         Dim Value As String
-        Value = _EventName.ToXmlValue
+        Value = _EventName.GetXmlText
         ' An empty value still writes a self-closing element, so every field appears in the
         ' output. Example with Index 3 and an empty name: <EventLogs Index="3"> on its own line,
         ' then <EventName/> and the other fields on the next line, ending with </EventLogs>.
@@ -322,19 +322,19 @@ Public Class EventLogItem
         Else
             textStream.Write("<EventName>" & Value & "</EventName>")
         End If
-        Value = _Description.ToXmlValue
+        Value = _Description.GetXmlText
         If Value = "" Then
             textStream.Write("<Description/>")
         Else
             textStream.Write("<Description>" & Value & "</Description>")
         End If
-        Value = _UserName.ToXmlValue
+        Value = _UserName.GetXmlText
         If Value = "" Then
             textStream.Write("<UserName/>")
         Else
             textStream.Write("<UserName>" & Value & "</UserName>")
         End If
-        Value = _DataSets.ToXmlValue
+        Value = _DataSets.GetXmlText
         If Value = "" Then
             textStream.Write("<DataSets/>")
         Else
@@ -347,7 +347,7 @@ Public Class EventLogItem
         Else
             textStream.Write("<Date>" & Value & "</Date>")
         End If
-        Value = _EventType.ToXmlValue
+        Value = _EventType.GetXmlText
         If Value = "" Then
             textStream.Write("<EventType/>")
         Else

@@ -135,7 +135,7 @@ Namespace TransytResults
 
         Public Sub AddChild(ByVal original As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim originalLocal As ExitLinkDetail = original
-            _ProfileType.AddChild(originalLocal._ProfileType)
+            _ProfileType.CopyFrom(originalLocal._ProfileType)
             ' Clearing first replaces the target's entries instead of appending to them. For
             ' example, merging a two-segment original into a detail built with defaults gives two
             ' entries, not three.
@@ -154,7 +154,7 @@ Namespace TransytResults
         Public Sub WriteXml(ByVal xmlNode As XmlNode) Implements IModelObject.WriteXml
             Dim singleNode = xmlNode.SelectSingleNode("ProfileType")
             If singleNode IsNot Nothing Then
-                _ProfileType.ReadXml(singleNode)
+                _ProfileType.LoadFromXml(singleNode)
             End If
 
             ' Entries are rebuilt in document order, and with no "Flows" nodes the collection ends
@@ -187,7 +187,7 @@ Namespace TransytResults
         Public Sub WriteText(ByVal streamWriter As StreamWriter) Implements IModelObject.WriteText
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
                 streamWriter.WriteLine("<" & "Flows" & ">")
-                Dim value As String = _ProfileType.GetXmlText()
+                Dim value As String = _ProfileType.SaveToXml()
                 If value = "" Then
                     streamWriter.Write("<" & "ProfileType" & "/>")
                 Else

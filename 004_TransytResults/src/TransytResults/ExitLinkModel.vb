@@ -529,13 +529,13 @@ Namespace TransytResults
             ' Element TrafficModel has schema = element
             node = parentNode.SelectSingleNode("TrafficModel")
             If node IsNot Nothing Then
-                _TrafficModel.ReadXml(node)
+                _TrafficModel.LoadFromXml(node)
             End If
 
             ' Element TrafficModelActive has schema = element
             node = parentNode.SelectSingleNode("TrafficModelActive")
             If node IsNot Nothing Then
-                _TrafficModelActive.ReadXml(node)
+                _TrafficModelActive.LoadFromXml(node)
             End If
 
             ' Element StopWeighting has schema = element
@@ -565,7 +565,7 @@ Namespace TransytResults
             ' Element MaxQueueStorage has schema = attribute
             node = parentNode.SelectSingleNode("MaxQueueStorage")
             If node IsNot Nothing Then
-                _MaxQueueStorage.ReadXml(node)
+                _MaxQueueStorage.LoadFromXml(node)
             End If
 
             ' Element HasQueueLimit has schema = element
@@ -577,7 +577,7 @@ Namespace TransytResults
             ' Element QueueLimit has schema = attribute
             node = parentNode.SelectSingleNode("QueueLimit")
             If node IsNot Nothing Then
-                _QueueLimit.ReadXml(node)
+                _QueueLimit.LoadFromXml(node)
             End If
 
             ' Element ExcessQueuePenalty has schema = attribute
@@ -619,7 +619,7 @@ Namespace TransytResults
             ' Element GapAcceptingLimit has schema = element
             node = parentNode.SelectSingleNode("GapAcceptingLimit")
             If node IsNot Nothing Then
-                _GapAcceptingLimit.ReadXml(node)
+                _GapAcceptingLimit.LoadFromXml(node)
             End If
 
             ' Element ExcessGapAcceptingPenalty has schema = element
@@ -677,7 +677,7 @@ Namespace TransytResults
             Dim data As String
 
             ' Element TrafficModel has schema = element
-            data = _TrafficModel.WriteXml
+            data = _TrafficModel.SaveToXml
             ' In Visual Basic a Nothing string compares equal to "", so a member with no text also
             ' takes the self-closing form. Example: if SaveToXml returned "5" the output would be
             ' "<StopWeighting>5</StopWeighting>"; if it returned "" it would be
@@ -691,7 +691,7 @@ Namespace TransytResults
             End If
 
             ' Element TrafficModelActive has schema = element
-            data = _TrafficModelActive.WriteXml
+            data = _TrafficModelActive.SaveToXml
             If data = "" Then
                 writer.Write("<TrafficModelActive/>")
             Else
@@ -731,7 +731,7 @@ Namespace TransytResults
             End If
 
             ' Element MaxQueueStorage has schema = attribute
-            data = _MaxQueueStorage.WriteXml
+            data = _MaxQueueStorage.ToXmlValue
             If data = "" Then
                 writer.Write("<MaxQueueStorage/>")
             Else
@@ -747,7 +747,7 @@ Namespace TransytResults
             End If
 
             ' Element QueueLimit has schema = attribute
-            data = _QueueLimit.WriteXml
+            data = _QueueLimit.ToXmlValue
             If data = "" Then
                 writer.Write("<QueueLimit/>")
             Else
@@ -803,7 +803,7 @@ Namespace TransytResults
             End If
 
             ' Element GapAcceptingLimit has schema = element
-            data = _GapAcceptingLimit.WriteXml
+            data = _GapAcceptingLimit.ToXmlValue
             If data = "" Then
                 writer.Write("<GapAcceptingLimit/>")
             Else

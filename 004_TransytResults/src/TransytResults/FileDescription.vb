@@ -423,54 +423,54 @@ Namespace TransytResults
       ' first match.
       Dim _TitleNode As XmlNode
       _TitleNode = xmlNode.SelectSingleNode("Title")
-      If _TitleNode IsNot Nothing Then Me._Title.LoadFromXml(_TitleNode)
+      If _TitleNode IsNot Nothing Then Me._Title.ReadXml(_TitleNode)
       Dim _LocationNode As XmlNode
       _LocationNode = xmlNode.SelectSingleNode("Location")
-      If _LocationNode IsNot Nothing Then Me._Location.LoadFromXml(_LocationNode)
+      If _LocationNode IsNot Nothing Then Me._Location.ReadXml(_LocationNode)
       Dim _SiteNumberNode As XmlNode
       _SiteNumberNode = xmlNode.SelectSingleNode("SiteNumber")
-      If _SiteNumberNode IsNot Nothing Then Me._SiteNumber.LoadFromXml(_SiteNumberNode)
+      If _SiteNumberNode IsNot Nothing Then Me._SiteNumber.ReadXml(_SiteNumberNode)
       Dim _UTCRegionNode As XmlNode
       _UTCRegionNode = xmlNode.SelectSingleNode("UTCRegion")
-      If _UTCRegionNode IsNot Nothing Then Me._UTCRegion.LoadFromXml(_UTCRegionNode)
+      If _UTCRegionNode IsNot Nothing Then Me._UTCRegion.ReadXml(_UTCRegionNode)
       Dim _DrivingSideNode As XmlNode
       _DrivingSideNode = xmlNode.SelectSingleNode("DrivingSide")
       ' DrivingSide, Date and ResultsUptoDate are read with ReadXml and written with WriteXml. The
       ' string fields use LoadFromXml and SaveToXml.
-      If _DrivingSideNode IsNot Nothing Then Me._DrivingSide.ReadXml(_DrivingSideNode)
+      If _DrivingSideNode IsNot Nothing Then Me._DrivingSide.LoadFromXml(_DrivingSideNode)
       Dim _DateNode As XmlNode
       _DateNode = xmlNode.SelectSingleNode("Date")
       If _DateNode IsNot Nothing Then Me._Date.ReadXml(_DateNode)
       Dim _VersionNode As XmlNode
       _VersionNode = xmlNode.SelectSingleNode("Version")
-      If _VersionNode IsNot Nothing Then Me._Version.LoadFromXml(_VersionNode)
+      If _VersionNode IsNot Nothing Then Me._Version.ReadXml(_VersionNode)
       Dim _StatusNode As XmlNode
       _StatusNode = xmlNode.SelectSingleNode("Status")
-      If _StatusNode IsNot Nothing Then Me._Status.LoadFromXml(_StatusNode)
+      If _StatusNode IsNot Nothing Then Me._Status.ReadXml(_StatusNode)
       Dim _IdentifierNode As XmlNode
       _IdentifierNode = xmlNode.SelectSingleNode("Identifier")
-      If _IdentifierNode IsNot Nothing Then Me._Identifier.LoadFromXml(_IdentifierNode)
+      If _IdentifierNode IsNot Nothing Then Me._Identifier.ReadXml(_IdentifierNode)
       Dim _ClientNode As XmlNode
       _ClientNode = xmlNode.SelectSingleNode("Client")
-      If _ClientNode IsNot Nothing Then Me._Client.LoadFromXml(_ClientNode)
+      If _ClientNode IsNot Nothing Then Me._Client.ReadXml(_ClientNode)
       Dim _JobnumberNode As XmlNode
       _JobnumberNode = xmlNode.SelectSingleNode("Jobnumber")
-      If _JobnumberNode IsNot Nothing Then Me._Jobnumber.LoadFromXml(_JobnumberNode)
+      If _JobnumberNode IsNot Nothing Then Me._Jobnumber.ReadXml(_JobnumberNode)
       Dim _EnumeratorNode As XmlNode
       _EnumeratorNode = xmlNode.SelectSingleNode("Enumerator")
-      If _EnumeratorNode IsNot Nothing Then Me._Enumerator.LoadFromXml(_EnumeratorNode)
+      If _EnumeratorNode IsNot Nothing Then Me._Enumerator.ReadXml(_EnumeratorNode)
       Dim _DescriptionNode As XmlNode
       _DescriptionNode = xmlNode.SelectSingleNode("Description")
-      If _DescriptionNode IsNot Nothing Then Me._Description.LoadFromXml(_DescriptionNode)
+      If _DescriptionNode IsNot Nothing Then Me._Description.ReadXml(_DescriptionNode)
       Dim _ResultsUptoDateNode As XmlNode
       _ResultsUptoDateNode = xmlNode.SelectSingleNode("ResultsUptoDate")
       If _ResultsUptoDateNode IsNot Nothing Then Me._ResultsUptoDate.ReadXml(_ResultsUptoDateNode)
       Dim _TemplateImageNode As XmlNode
       _TemplateImageNode = xmlNode.SelectSingleNode("TemplateImage")
-      If _TemplateImageNode IsNot Nothing Then Me._TemplateImage.LoadFromXml(_TemplateImageNode)
+      If _TemplateImageNode IsNot Nothing Then Me._TemplateImage.ReadXml(_TemplateImageNode)
       Dim _ExcelFileNode As XmlNode
       _ExcelFileNode = xmlNode.SelectSingleNode("ExcelFile")
-      If _ExcelFileNode IsNot Nothing Then Me._ExcelFile.LoadFromXml(_ExcelFileNode)
+      If _ExcelFileNode IsNot Nothing Then Me._ExcelFile.ReadXml(_ExcelFileNode)
     End Sub
 
     ''' <summary>
@@ -489,31 +489,31 @@ Namespace TransytResults
         ' SaveToXml and WriteXml results are placed between the tags exactly as returned, so they
         ' must already be valid XML content. An empty result gives a self-closing tag. For
         ' example, an empty Title writes "<Title/>", and "A1" writes "<Title>A1</Title>".
-        attributeString = Me._Title.SaveToXml()
+        attributeString = Me._Title.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Title/>")
         Else
           streamWriter.Write("<Title>" & attributeString & "</Title>")
         End If
-        attributeString = Me._Location.SaveToXml()
+        attributeString = Me._Location.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Location/>")
         Else
           streamWriter.Write("<Location>" & attributeString & "</Location>")
         End If
-        attributeString = Me._SiteNumber.SaveToXml()
+        attributeString = Me._SiteNumber.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<SiteNumber/>")
         Else
           streamWriter.Write("<SiteNumber>" & attributeString & "</SiteNumber>")
         End If
-        attributeString = Me._UTCRegion.SaveToXml()
+        attributeString = Me._UTCRegion.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<UTCRegion/>")
         Else
           streamWriter.Write("<UTCRegion>" & attributeString & "</UTCRegion>")
         End If
-        attributeString = Me._DrivingSide.WriteXml()
+        attributeString = Me._DrivingSide.SaveToXml()
         If attributeString = "" Then
           streamWriter.Write("<DrivingSide/>")
         Else
@@ -525,43 +525,43 @@ Namespace TransytResults
         Else
           streamWriter.Write("<Date>" & attributeString & "</Date>")
         End If
-        attributeString = Me._Version.SaveToXml()
+        attributeString = Me._Version.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Version/>")
         Else
           streamWriter.Write("<Version>" & attributeString & "</Version>")
         End If
-        attributeString = Me._Status.SaveToXml()
+        attributeString = Me._Status.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Status/>")
         Else
           streamWriter.Write("<Status>" & attributeString & "</Status>")
         End If
-        attributeString = Me._Identifier.SaveToXml()
+        attributeString = Me._Identifier.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Identifier/>")
         Else
           streamWriter.Write("<Identifier>" & attributeString & "</Identifier>")
         End If
-        attributeString = Me._Client.SaveToXml()
+        attributeString = Me._Client.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Client/>")
         Else
           streamWriter.Write("<Client>" & attributeString & "</Client>")
         End If
-        attributeString = Me._Jobnumber.SaveToXml()
+        attributeString = Me._Jobnumber.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Jobnumber/>")
         Else
           streamWriter.Write("<Jobnumber>" & attributeString & "</Jobnumber>")
         End If
-        attributeString = Me._Enumerator.SaveToXml()
+        attributeString = Me._Enumerator.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Enumerator/>")
         Else
           streamWriter.Write("<Enumerator>" & attributeString & "</Enumerator>")
         End If
-        attributeString = Me._Description.SaveToXml()
+        attributeString = Me._Description.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<Description/>")
         Else
@@ -573,13 +573,13 @@ Namespace TransytResults
         Else
           streamWriter.Write("<ResultsUptoDate>" & attributeString & "</ResultsUptoDate>")
         End If
-        attributeString = Me._TemplateImage.SaveToXml()
+        attributeString = Me._TemplateImage.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<TemplateImage/>")
         Else
           streamWriter.Write("<TemplateImage>" & attributeString & "</TemplateImage>")
         End If
-        attributeString = Me._ExcelFile.SaveToXml()
+        attributeString = Me._ExcelFile.GetXmlText()
         If attributeString = "" Then
           streamWriter.Write("<ExcelFile/>")
         Else

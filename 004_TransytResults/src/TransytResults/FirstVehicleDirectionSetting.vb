@@ -54,7 +54,7 @@ Public Class FirstVehicleDirectionSetting
         _value = ParseValue(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
         ' Overwrites the text of an existing child only and does not create the element. Throws if
         ' the field still holds 0.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatValue(_value)

@@ -60,7 +60,7 @@ Namespace TransytResults
             Me._value = ParseRandomMode(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode_0 As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
             xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatRandomMode(Me._value)
         End Sub
 
@@ -189,7 +189,7 @@ Namespace TransytResults
             Me._value = ParseDispersionType(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode_0 As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
             xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatDispersionType(Me._value)
         End Sub
 
@@ -294,7 +294,7 @@ Namespace TransytResults
             Me._value = ParseOptimisationLevel(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode_0 As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
             xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOptimisationLevel(Me._value)
         End Sub
 
@@ -409,7 +409,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._value = ParseOptimisationType(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode_0 As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
             xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOptimisationType(Me._value)
         End Sub
 
@@ -515,7 +515,7 @@ Namespace TransytResults
             Me._value = ParseOffsetAfterRun(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode_0 As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
             xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatOffsetAfterRun(Me._value)
         End Sub
 
@@ -618,7 +618,7 @@ Namespace TransytResults
             Me._value = ParseModeType(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode_0 As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
             xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatModeType(Me._value)
         End Sub
 
@@ -710,7 +710,7 @@ Namespace TransytResults
             Me._value = ParseSaturationFlowSource(xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode_0 As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode_0 As XmlNode)
             xmlNode_0.SelectSingleNode(Me._schemaNode.Name).InnerText = FormatSaturationFlowSource(Me._value)
         End Sub
 

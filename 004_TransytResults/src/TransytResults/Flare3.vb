@@ -289,7 +289,7 @@ Namespace TransytResults
 
             temp = xmlNode.SelectSingleNode("SaturationFlow")
             If temp IsNot Nothing Then
-                _SaturationFlow.ReadXml(temp)
+                _SaturationFlow.LoadFromXml(temp)
             End If
 
             temp = xmlNode.SelectSingleNode("UseQueProb")
@@ -299,7 +299,7 @@ Namespace TransytResults
 
             temp = xmlNode.SelectSingleNode("MaximumVehicles")
             If temp IsNot Nothing Then
-                _MaximumVehicles.ReadXml(temp)
+                _MaximumVehicles.LoadFromXml(temp)
             End If
 
             temp = xmlNode.SelectSingleNode("PercentageOfTraffic")
@@ -309,7 +309,7 @@ Namespace TransytResults
 
             temp = xmlNode.SelectSingleNode("EffectiveStorage")
             If temp IsNot Nothing Then
-                _EffectiveStorage.ReadXml(temp)
+                _EffectiveStorage.LoadFromXml(temp)
             End If
 
             temp = xmlNode.SelectSingleNode("AnalysisSetDataGroup")
@@ -340,14 +340,14 @@ Namespace TransytResults
                 streamWriter.Write("""")
                 streamWriter.WriteLine(">")
 
-                value = _Description.WriteXml
+                value = _Description.GetXmlText
                 If value = "" Then
                     streamWriter.Write("<Description/>")
                 Else
                     streamWriter.Write("<Description>" & value & "</Description>")
                 End If
 
-                value = _SaturationFlow.WriteXml
+                value = _SaturationFlow.ToXmlValue
                 If value = "" Then
                     streamWriter.Write("<SaturationFlow/>")
                 Else
@@ -361,7 +361,7 @@ Namespace TransytResults
                     streamWriter.Write("<UseQueProb>" & value & "</UseQueProb>")
                 End If
 
-                value = _MaximumVehicles.WriteXml
+                value = _MaximumVehicles.ToXmlValue
                 If value = "" Then
                     streamWriter.Write("<MaximumVehicles/>")
                 Else
@@ -375,7 +375,7 @@ Namespace TransytResults
                     streamWriter.Write("<PercentageOfTraffic>" & value & "</PercentageOfTraffic>")
                 End If
 
-                value = _EffectiveStorage.WriteXml
+                value = _EffectiveStorage.ToXmlValue
                 If value = "" Then
                     streamWriter.Write("<EffectiveStorage/>")
                 Else

@@ -323,7 +323,7 @@ Namespace TransytResults
             _AttIndex.CopyFrom(c._AttIndex)
             ' Description and AnalysisSetDataGroup copy through AddChild; the other fields use
             ' CopyFrom.
-            _Description.AddChild(c._Description)
+            _Description.CopyFrom(c._Description)
             _SaturationFlow.CopyFrom(c._SaturationFlow)
             _UseQueProb.CopyFrom(c._UseQueProb)
             _MaximumVehicles.CopyFrom(c._MaximumVehicles)

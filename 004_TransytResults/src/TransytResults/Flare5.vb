@@ -225,7 +225,7 @@ Public Class Flare5
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim sourceFlare As Flare5 = source
         _AttIndex.CopyFrom(sourceFlare._AttIndex)
-        _Description.AddChild(sourceFlare._Description)
+        _Description.CopyFrom(sourceFlare._Description)
         _SaturationFlow.CopyFrom(sourceFlare._SaturationFlow)
         _UseQueProb.CopyFrom(sourceFlare._UseQueProb)
         _MaximumVehicles.CopyFrom(sourceFlare._MaximumVehicles)

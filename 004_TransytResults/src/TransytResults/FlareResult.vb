@@ -242,7 +242,7 @@ Public Class FlareResult
 
         Dim SubNodeFlareComponents As Xml.XmlNode = node.SelectSingleNode("FlareComponents")
         If SubNodeFlareComponents IsNot Nothing Then
-            Call _FlareComponents.LoadFromXml(SubNodeFlareComponents)
+            Call _FlareComponents.ReadXml(SubNodeFlareComponents)
         End If
 
         Dim SubNodeDegreeOfSaturation As Xml.XmlNode = node.SelectSingleNode("DegreeOfSaturation")
@@ -288,7 +288,7 @@ Public Class FlareResult
                 streamWriter.Write("<FlarePresent>" + xmlString + "</FlarePresent>")
             End If
 
-            xmlString = _FlareComponents.ToXmlValue()
+            xmlString = _FlareComponents.GetXmlText()
             If xmlString = "" Then
                 streamWriter.Write("<FlareComponents/>")
             Else

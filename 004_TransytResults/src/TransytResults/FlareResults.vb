@@ -219,7 +219,7 @@ Public Class FlareResults
         ' FlarePresent is the only field read with ReadXml; the others use LoadFromXml.
         If Not xmlSubNode Is Nothing Then Me._FlarePresent.ReadXml(xmlSubNode)
         xmlSubNode = xmlNode.SelectSingleNode("FlareComponents")
-        If Not xmlSubNode Is Nothing Then Me._FlareComponents.LoadFromXml(xmlSubNode)
+        If Not xmlSubNode Is Nothing Then Me._FlareComponents.ReadXml(xmlSubNode)
         xmlSubNode = xmlNode.SelectSingleNode("DegreeOfSaturation")
         If Not xmlSubNode Is Nothing Then Me._DegreeOfSaturation.LoadFromXml(xmlSubNode)
         xmlSubNode = xmlNode.SelectSingleNode("MeanMaxQueue")
@@ -255,7 +255,7 @@ Public Class FlareResults
             streamWriter.Write("<FlarePresent>" & strValue & "</FlarePresent>")
         End If
 
-        strValue = Me._FlareComponents.ToXmlValue()
+        strValue = Me._FlareComponents.GetXmlText()
         If strValue = "" Then
             streamWriter.Write("<FlareComponents/>")
         Else

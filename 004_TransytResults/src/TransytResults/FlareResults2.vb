@@ -231,7 +231,7 @@ Public Class FlareResults2
         'Variable FlareComponents---------------------------------- 
         Dim cFlareComponentsNode As XmlNode = xmlNode.SelectSingleNode("FlareComponents")
         If IsNothing(cFlareComponentsNode) = False Then
-            _FlareComponents.LoadFromXml(cFlareComponentsNode)
+            _FlareComponents.ReadXml(cFlareComponentsNode)
         End If
 
         'Variable DegreeOfSaturation---------------------------------- 
@@ -285,7 +285,7 @@ Public Class FlareResults2
             End If
 
             'Variable FlareComponents---------------------------------- 
-            Dim FlareComponentsValue As String = _FlareComponents.ToXmlValue()
+            Dim FlareComponentsValue As String = _FlareComponents.GetXmlText()
             ' An empty value still yields a self-closing element, so every field element is
             ' present in the saved text.
             If FlareComponentsValue = "" Then

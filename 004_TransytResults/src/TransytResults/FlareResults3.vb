@@ -268,7 +268,7 @@ Namespace TransytResults
                 Else
                     streamWriter.Write("<FlarePresent>" & ymlFlarePresent & "</FlarePresent>")
                 End If
-                Dim ymlFlareComponents As String = _FlareComponents.WriteXml()
+                Dim ymlFlareComponents As String = _FlareComponents.GetXmlText()
                 If ymlFlareComponents = "" Then
                     streamWriter.Write("<FlareComponents/>")
                 Else

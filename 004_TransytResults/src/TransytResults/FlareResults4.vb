@@ -251,7 +251,7 @@ Public Class FlareResults4
 
         myNode = parentNode.SelectSingleNode("FlareComponents")
         If Not (myNode Is Nothing) Then
-            _FlareComponents.LoadFromXml(myNode)
+            _FlareComponents.ReadXml(myNode)
         End If
 
         myNode = parentNode.SelectSingleNode("DegreeOfSaturation")
@@ -296,7 +296,7 @@ Public Class FlareResults4
             streamWriter.Write("<FlarePresent>" & iString & "</FlarePresent>")
         End If
 
-        iString = _FlareComponents.ToXmlValue()
+        iString = _FlareComponents.GetXmlText()
         If iString = "" Then
             streamWriter.Write("<FlareComponents/>")
         Else

@@ -225,7 +225,7 @@ Public Class FlareResults6
         End If
         thisNode = parentNode.SelectSingleNode("FlareComponents")
         If Not (thisNode Is Nothing) Then
-            _FlareComponents.LoadFromXml(thisNode)
+            _FlareComponents.ReadXml(thisNode)
         End If
         thisNode = parentNode.SelectSingleNode("DegreeOfSaturation")
         If Not (thisNode Is Nothing) Then
@@ -260,7 +260,7 @@ Public Class FlareResults6
             Else
                 writer.Write("<FlarePresent>" & Content & "</FlarePresent>")
             End If
-            Content = _FlareComponents.ToXmlValue()
+            Content = _FlareComponents.GetXmlText()
             If Content = "" Then
                 writer.Write("<FlareComponents/>")
             Else

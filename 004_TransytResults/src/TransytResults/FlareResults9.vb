@@ -161,7 +161,7 @@ Public Class FlareResults9
 
         ' Process data if found
         If (Not XmlNode_FlarePresent Is Nothing) Then Me._FlarePresent.ReadXml(XmlNode_FlarePresent)
-        If (Not XmlNode_FlareComponents Is Nothing) Then Me._FlareComponents.LoadFromXml(XmlNode_FlareComponents)
+        If (Not XmlNode_FlareComponents Is Nothing) Then Me._FlareComponents.ReadXml(XmlNode_FlareComponents)
         If (Not XmlNode_DegreeOfSaturation Is Nothing) Then Me._DegreeOfSaturation.LoadFromXml(XmlNode_DegreeOfSaturation)
         If (Not XmlNode_MeanMaxQueue Is Nothing) Then Me._MeanMaxQueue.LoadFromXml(XmlNode_MeanMaxQueue)
         If (Not XmlNode_CalculatedCapacity Is Nothing) Then Me._CalculatedCapacity.LoadFromXml(XmlNode_CalculatedCapacity)
@@ -188,7 +188,7 @@ Public Class FlareResults9
                 streamWriter.Write("<FlarePresent>" & strData & "</FlarePresent>")
             End If
 
-            strData = Me._FlareComponents.ToXmlValue()
+            strData = Me._FlareComponents.GetXmlText()
             If (strData = "") Then
                 streamWriter.Write("<FlareComponents/>")
             Else

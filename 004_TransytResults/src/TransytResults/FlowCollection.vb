@@ -158,8 +158,8 @@ Namespace TransytResults
             Dim FromObject As FlowCollection = itemToCloneFrom
             Me._AttTimeSegment.CopyFrom(FromObject._AttTimeSegment)
             Me._TotalFlow.CopyFrom(FromObject._TotalFlow)
-            Me._TotalFlowPCU.AddChild(FromObject._TotalFlowPCU)
-            Me._TotalFlowVeh.AddChild(FromObject._TotalFlowVeh)
+            Me._TotalFlowPCU.CopyFrom(FromObject._TotalFlowPCU)
+            Me._TotalFlowVeh.CopyFrom(FromObject._TotalFlowVeh)
             Me._PCUFactor.CopyFrom(FromObject._PCUFactor)
             Me._DemandSetDataGroup.AddChild(FromObject._DemandSetDataGroup)
 
@@ -190,13 +190,13 @@ Namespace TransytResults
             XMLAttr = xmlNode.SelectSingleNode("TotalFlowPCU")
 
             If XMLAttr IsNot Nothing Then
-                Me._TotalFlowPCU.ReadXml(XMLAttr)
+                Me._TotalFlowPCU.LoadFromXml(XMLAttr)
             End If
 
             XMLAttr = xmlNode.SelectSingleNode("TotalFlowVeh")
 
             If XMLAttr IsNot Nothing Then
-                Me._TotalFlowVeh.ReadXml(XMLAttr)
+                Me._TotalFlowVeh.LoadFromXml(XMLAttr)
             End If
 
             XMLAttr = xmlNode.SelectSingleNode("PCUFactor")
@@ -236,14 +236,14 @@ Namespace TransytResults
                     streamWriter.Write("<TotalFlow>" & Output & "</TotalFlow>")
                 End If
 
-                Output = Me._TotalFlowPCU.GetXmlText()
+                Output = Me._TotalFlowPCU.ToXmlValue()
                 If Output = "" Then
                     streamWriter.Write("<TotalFlowPCU/>")
                 Else
                     streamWriter.Write("<TotalFlowPCU>" & Output & "</TotalFlowPCU>")
                 End If
 
-                Output = Me._TotalFlowVeh.GetXmlText()
+                Output = Me._TotalFlowVeh.ToXmlValue()
                 If Output = "" Then
                     streamWriter.Write("<TotalFlowVeh/>")
                 Else

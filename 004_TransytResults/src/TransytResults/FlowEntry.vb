@@ -142,10 +142,10 @@ Namespace TransytResults
 
         Public Sub AddChild(ByVal original As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim originalLocal As FlowEntry = original
-            _AttTimeSegment.AddChild(originalLocal._AttTimeSegment)
-            _TotalFlow.AddChild(originalLocal._TotalFlow)
-            _TotalFlowPCU.AddChild(originalLocal._TotalFlowPCU)
-            _TotalFlowVeh.AddChild(originalLocal._TotalFlowVeh)
+            _AttTimeSegment.CopyFrom(originalLocal._AttTimeSegment)
+            _TotalFlow.CopyFrom(originalLocal._TotalFlow)
+            _TotalFlowPCU.CopyFrom(originalLocal._TotalFlowPCU)
+            _TotalFlowVeh.CopyFrom(originalLocal._TotalFlowVeh)
             ' PCUFactor is a DoubleField and is copied with CopyFrom rather than AddChild.
             _PCUFactor.CopyFrom(originalLocal._PCUFactor)
             _DemandSetDataGroup.AddChild(originalLocal._DemandSetDataGroup)
@@ -160,22 +160,22 @@ Namespace TransytResults
 
             node = xmlNode.SelectSingleNode("@" & "TimeSegment")
             If node IsNot Nothing Then
-                _AttTimeSegment.ReadXml(node)
+                _AttTimeSegment.LoadFromXml(node)
             End If
 
             node = xmlNode.SelectSingleNode("TotalFlow")
             If node IsNot Nothing Then
-                _TotalFlow.ReadXml(node)
+                _TotalFlow.LoadFromXml(node)
             End If
 
             node = xmlNode.SelectSingleNode("TotalFlowPCU")
             If node IsNot Nothing Then
-                _TotalFlowPCU.ReadXml(node)
+                _TotalFlowPCU.LoadFromXml(node)
             End If
 
             node = xmlNode.SelectSingleNode("TotalFlowVeh")
             If node IsNot Nothing Then
-                _TotalFlowVeh.ReadXml(node)
+                _TotalFlowVeh.LoadFromXml(node)
             End If
 
             node = xmlNode.SelectSingleNode("PCUFactor")
@@ -195,27 +195,27 @@ Namespace TransytResults
                 streamWriter.Write("<" & "Flows")
                 ' The TimeSegment attribute is always written, even when its text is empty, which
                 ' gives TimeSegment="".
-                streamWriter.Write(" " & "TimeSegment" & "=""" & _AttTimeSegment.GetXmlText() & """")
+                streamWriter.Write(" " & "TimeSegment" & "=""" & _AttTimeSegment.ToXmlValue() & """")
 
                 streamWriter.WriteLine(">")
 
                 ' The fields are written as elements on the same line in a fixed order. An empty
                 ' value gives a self-closing tag such as <TotalFlow/>.
-                Dim value As String = _TotalFlow.GetXmlText()
+                Dim value As String = _TotalFlow.ToXmlValue()
                 If value = "" Then
                     streamWriter.Write("<" & "TotalFlow" & "/>")
                 Else
                     streamWriter.Write("<" & "TotalFlow" & ">" & value & "</" & "TotalFlow" & ">")
                 End If
 
-                value = _TotalFlowPCU.GetXmlText()
+                value = _TotalFlowPCU.ToXmlValue()
                 If value = "" Then
                     streamWriter.Write("<" & "TotalFlowPCU" & "/>")
                 Else
                     streamWriter.Write("<" & "TotalFlowPCU" & ">" & value & "</" & "TotalFlowPCU" & ">")
                 End If
 
-                value = _TotalFlowVeh.GetXmlText()
+                value = _TotalFlowVeh.ToXmlValue()
                 If value = "" Then
                     streamWriter.Write("<" & "TotalFlowVeh" & "/>")
                 Else

@@ -377,8 +377,8 @@ Public Class FlowElement
         Dim source As FlowElement = CType(dataClass, FlowElement)
         ' The location values are copied into the existing objects, so the objects made by the
         ' clone constructor are kept.
-        _FromLocation.CloneData(source._FromLocation)
-        _ToLocation.CloneData(source._ToLocation)
+        _FromLocation.CopyFrom(source._FromLocation)
+        _ToLocation.CopyFrom(source._ToLocation)
 
         _FlowsAndResultss.Clear()
         For Each flowResult As AssignmentFlowResult In source._FlowsAndResultss
@@ -401,14 +401,14 @@ Public Class FlowElement
         ' A missing FromLocation or ToLocation node leaves the current value unchanged. The result
         ' list, by contrast, is always cleared below.
         If fromNode IsNot Nothing Then
-            _FromLocation.LoadData(fromNode)
+            _FromLocation.ReadXml(fromNode)
         End If
 
         Dim toNode As XmlNode
         toNode = node.SelectSingleNode("ToLocation")
 
         If toNode IsNot Nothing Then
-            _ToLocation.LoadData(toNode)
+            _ToLocation.ReadXml(toNode)
         End If
 
 
@@ -435,7 +435,7 @@ Public Class FlowElement
             writer.WriteLine("<Flowelement>")
             Dim myString As String
 
-            myString = _FromLocation.SaveData()
+            myString = _FromLocation.GetXmlText()
             ' An empty value is written as a self-closing tag. Otherwise the SaveData output is
             ' placed between the tags as returned.
             If myString = "" Then
@@ -446,7 +446,7 @@ Public Class FlowElement
 
             End If
 
-            myString = _ToLocation.SaveData()
+            myString = _ToLocation.GetXmlText()
             If myString = "" Then
                 writer.Write("<ToLocation/>")
 

@@ -166,7 +166,7 @@ Namespace TransytResults
 
 		Public Overloads Sub AddChild(ByVal mimicSource As IHierarchyNode) Implements IHierarchyNode.AddChild
 			Dim mimicItem As FlowProfile = DirectCast(mimicSource, FlowProfile)
-			Me._ProfileType.AddChild(mimicItem._ProfileType)
+			Me._ProfileType.CopyFrom(mimicItem._ProfileType)
 			' Clearing first makes the copy replace the existing segments instead of adding to
 			' them. Each segment is merged with Me as its parent, so it does not stay attached to
 			' the source profile.
@@ -187,7 +187,7 @@ Namespace TransytResults
 
 			Dim nodeProfileType As XmlNode = sourceNode.SelectSingleNode("ProfileType")
 			If nodeProfileType IsNot Nothing Then
-				Me._ProfileType.ReadXml(nodeProfileType)
+				Me._ProfileType.LoadFromXml(nodeProfileType)
 			End If
 
 			Me._Flowss.Clear()
@@ -219,7 +219,7 @@ Namespace TransytResults
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, mySchema) Then
 				writer.WriteLine("<Flows>")
 				Dim strValue As String
-				strValue = _ProfileType.GetXmlText()
+				strValue = _ProfileType.SaveToXml()
 
 				' An empty value is written as a self-closing tag, so the element is always
 				' present in the output.

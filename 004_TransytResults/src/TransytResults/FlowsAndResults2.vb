@@ -538,7 +538,7 @@ Public Class FlowsAndResults2
 		End If
 		_XmlNode_ = node.SelectSingleNode("ExcelRef")
 		If _XmlNode_ IsNot Nothing Then
-			Me._ExcelRef.LoadFromXml(_XmlNode_)
+			Me._ExcelRef.ReadXml(_XmlNode_)
 		End If
 		_XmlNode_ = node.SelectSingleNode("BusFlow")
 		If _XmlNode_ IsNot Nothing Then
@@ -664,7 +664,7 @@ Public Class FlowsAndResults2
 				writer.Write("<NormalFlowVeh>" & _Value_ & "</NormalFlowVeh>")
 			End If
 
-			_Value_ = _ExcelRef.SaveToXml()
+			_Value_ = _ExcelRef.GetXmlText()
 			If _Value_ = "" Then
 				writer.Write("<ExcelRef/>")
 			Else

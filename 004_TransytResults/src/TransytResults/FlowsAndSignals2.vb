@@ -390,17 +390,17 @@ Public Class FlowsAndSignals2
         ' A bare name in SelectSingleNode matches direct children of xmlNode only. If the name
         ' occurs more than once, only the first match is used.
         currentNode = xmlNode.SelectSingleNode("CalculatedFlowEnteringLTS")
-        If currentNode IsNot Nothing Then _CalculatedFlowEnteringLTS.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _CalculatedFlowEnteringLTS.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("CalculatedFlowOutOfLTS")
-        If currentNode IsNot Nothing Then _CalculatedFlowOutOfLTS.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _CalculatedFlowOutOfLTS.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("FlowDiscrepancy")
-        If currentNode IsNot Nothing Then _FlowDiscrepancy.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _FlowDiscrepancy.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("AdjustedFlowWarning")
         If currentNode IsNot Nothing Then _AdjustedFlowWarning.ReadXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("CalculatedSatFlow")
-        If currentNode IsNot Nothing Then _CalculatedSatFlow.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _CalculatedSatFlow.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("CalculatedCapacity")
-        If currentNode IsNot Nothing Then _CalculatedCapacity.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _CalculatedCapacity.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("DegreeOfSaturation")
         If currentNode IsNot Nothing Then _DegreeOfSaturation.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("DOSThresholdExceeded")
@@ -410,15 +410,15 @@ Public Class FlowsAndSignals2
         currentNode = xmlNode.SelectSingleNode("MeanModulusOfError")
         If currentNode IsNot Nothing Then _MeanModulusOfError.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("FlowOnRed")
-        If currentNode IsNot Nothing Then _FlowOnRed.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _FlowOnRed.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("FlowDuringGreen")
-        If currentNode IsNot Nothing Then _FlowDuringGreen.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _FlowDuringGreen.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("FlowDuringAfterGreen")
-        If currentNode IsNot Nothing Then _FlowDuringAfterGreen.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _FlowDuringAfterGreen.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("FlowDuringGapAccepting")
-        If currentNode IsNot Nothing Then _FlowDuringGapAccepting.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _FlowDuringGapAccepting.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("FlowDuringBeforeGreen")
-        If currentNode IsNot Nothing Then _FlowDuringBeforeGreen.ReadXml(currentNode)
+        If currentNode IsNot Nothing Then _FlowDuringBeforeGreen.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("ActualGreen")
         If currentNode IsNot Nothing Then _ActualGreen.LoadFromXml(currentNode)
         currentNode = xmlNode.SelectSingleNode("EffectiveGreen")
@@ -439,7 +439,7 @@ Public Class FlowsAndSignals2
             ' Write, so all seventeen fields land on a single line between them.
             xmlWriter.WriteLine("<FlowsAndSignals>")
 
-            Dim s = _CalculatedFlowEnteringLTS.WriteXml()
+            Dim s = _CalculatedFlowEnteringLTS.ToXmlValue()
             ' An empty value is written as a self-closing element, so every field's element is
             ' present even when the field holds nothing. The value string is inserted as returned,
             ' so it must already be valid XML content.
@@ -449,14 +449,14 @@ Public Class FlowsAndSignals2
                 xmlWriter.Write("<CalculatedFlowEnteringLTS>" + s + "</CalculatedFlowEnteringLTS>")
             End If
 
-            s = _CalculatedFlowOutOfLTS.WriteXml()
+            s = _CalculatedFlowOutOfLTS.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<CalculatedFlowOutOfLTS/>")
             Else
                 xmlWriter.Write("<CalculatedFlowOutOfLTS>" + s + "</CalculatedFlowOutOfLTS>")
             End If
 
-            s = _FlowDiscrepancy.WriteXml()
+            s = _FlowDiscrepancy.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<FlowDiscrepancy/>")
             Else
@@ -470,14 +470,14 @@ Public Class FlowsAndSignals2
                 xmlWriter.Write("<AdjustedFlowWarning>" + s + "</AdjustedFlowWarning>")
             End If
 
-            s = _CalculatedSatFlow.WriteXml()
+            s = _CalculatedSatFlow.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<CalculatedSatFlow/>")
             Else
                 xmlWriter.Write("<CalculatedSatFlow>" + s + "</CalculatedSatFlow>")
             End If
 
-            s = _CalculatedCapacity.WriteXml()
+            s = _CalculatedCapacity.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<CalculatedCapacity/>")
             Else
@@ -514,35 +514,35 @@ Public Class FlowsAndSignals2
                 xmlWriter.Write("<MeanModulusOfError>" + s + "</MeanModulusOfError>")
             End If
 
-            s = _FlowOnRed.WriteXml()
+            s = _FlowOnRed.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<FlowOnRed/>")
             Else
                 xmlWriter.Write("<FlowOnRed>" + s + "</FlowOnRed>")
             End If
 
-            s = _FlowDuringGreen.WriteXml()
+            s = _FlowDuringGreen.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<FlowDuringGreen/>")
             Else
                 xmlWriter.Write("<FlowDuringGreen>" + s + "</FlowDuringGreen>")
             End If
 
-            s = _FlowDuringAfterGreen.WriteXml()
+            s = _FlowDuringAfterGreen.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<FlowDuringAfterGreen/>")
             Else
                 xmlWriter.Write("<FlowDuringAfterGreen>" + s + "</FlowDuringAfterGreen>")
             End If
 
-            s = _FlowDuringGapAccepting.WriteXml()
+            s = _FlowDuringGapAccepting.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<FlowDuringGapAccepting/>")
             Else
                 xmlWriter.Write("<FlowDuringGapAccepting>" + s + "</FlowDuringGapAccepting>")
             End If
 
-            s = _FlowDuringBeforeGreen.WriteXml()
+            s = _FlowDuringBeforeGreen.ToXmlValue()
             If s = "" Then
                 xmlWriter.Write("<FlowDuringBeforeGreen/>")
             Else

@@ -359,22 +359,22 @@ Public Class FlowsAndSignalsData
 		Dim itemNode As XmlNode
 
 		itemNode = sourceNode.SelectSingleNode("CalculatedFlowEnteringLTS")
-		If Not (itemNode Is Nothing) Then _CalculatedFlowEnteringLTS.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _CalculatedFlowEnteringLTS.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("CalculatedFlowOutOfLTS")
-		If Not (itemNode Is Nothing) Then _CalculatedFlowOutOfLTS.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _CalculatedFlowOutOfLTS.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("FlowDiscrepancy")
-		If Not (itemNode Is Nothing) Then _FlowDiscrepancy.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _FlowDiscrepancy.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("AdjustedFlowWarning")
 		If Not (itemNode Is Nothing) Then _AdjustedFlowWarning.ReadXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("CalculatedSatFlow")
-		If Not (itemNode Is Nothing) Then _CalculatedSatFlow.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _CalculatedSatFlow.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("CalculatedCapacity")
-		If Not (itemNode Is Nothing) Then _CalculatedCapacity.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _CalculatedCapacity.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("DegreeOfSaturation")
 		If Not (itemNode Is Nothing) Then _DegreeOfSaturation.LoadFromXml(itemNode)
@@ -389,19 +389,19 @@ Public Class FlowsAndSignalsData
 		If Not (itemNode Is Nothing) Then _MeanModulusOfError.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("FlowOnRed")
-		If Not (itemNode Is Nothing) Then _FlowOnRed.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _FlowOnRed.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("FlowDuringGreen")
-		If Not (itemNode Is Nothing) Then _FlowDuringGreen.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _FlowDuringGreen.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("FlowDuringAfterGreen")
-		If Not (itemNode Is Nothing) Then _FlowDuringAfterGreen.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _FlowDuringAfterGreen.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("FlowDuringGapAccepting")
-		If Not (itemNode Is Nothing) Then _FlowDuringGapAccepting.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _FlowDuringGapAccepting.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("FlowDuringBeforeGreen")
-		If Not (itemNode Is Nothing) Then _FlowDuringBeforeGreen.ReadXml(itemNode)
+		If Not (itemNode Is Nothing) Then _FlowDuringBeforeGreen.LoadFromXml(itemNode)
 
 		itemNode = sourceNode.SelectSingleNode("ActualGreen")
 		If Not (itemNode Is Nothing) Then _ActualGreen.LoadFromXml(itemNode)
@@ -421,21 +421,21 @@ Public Class FlowsAndSignalsData
 			' An empty value is written as a self-closing tag, so the element is always present.
 			' Child elements are written with no line breaks between them; only the wrapper lines
 			' end with a newline.
-			txtOut = _CalculatedFlowEnteringLTS.WriteXMLAttributeOnly()
+			txtOut = _CalculatedFlowEnteringLTS.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<CalculatedFlowEnteringLTS/>")
 			Else
 				streamWriter.Write("<CalculatedFlowEnteringLTS>" & txtOut & "</CalculatedFlowEnteringLTS>")
 			End If
 
-			txtOut = _CalculatedFlowOutOfLTS.WriteXMLAttributeOnly()
+			txtOut = _CalculatedFlowOutOfLTS.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<CalculatedFlowOutOfLTS/>")
 			Else
 				streamWriter.Write("<CalculatedFlowOutOfLTS>" & txtOut & "</CalculatedFlowOutOfLTS>")
 			End If
 
-			txtOut = _FlowDiscrepancy.WriteXMLAttributeOnly()
+			txtOut = _FlowDiscrepancy.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<FlowDiscrepancy/>")
 			Else
@@ -449,14 +449,14 @@ Public Class FlowsAndSignalsData
 				streamWriter.Write("<AdjustedFlowWarning>" & txtOut & "</AdjustedFlowWarning>")
 			End If
 
-			txtOut = _CalculatedSatFlow.WriteXMLAttributeOnly()
+			txtOut = _CalculatedSatFlow.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<CalculatedSatFlow/>")
 			Else
 				streamWriter.Write("<CalculatedSatFlow>" & txtOut & "</CalculatedSatFlow>")
 			End If
 
-			txtOut = _CalculatedCapacity.WriteXMLAttributeOnly()
+			txtOut = _CalculatedCapacity.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<CalculatedCapacity/>")
 			Else
@@ -494,35 +494,35 @@ Public Class FlowsAndSignalsData
 				streamWriter.Write("<MeanModulusOfError>" & txtOut & "</MeanModulusOfError>")
 			End If
 
-			txtOut = _FlowOnRed.WriteXMLAttributeOnly()
+			txtOut = _FlowOnRed.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<FlowOnRed/>")
 			Else
 				streamWriter.Write("<FlowOnRed>" & txtOut & "</FlowOnRed>")
 			End If
 
-			txtOut = _FlowDuringGreen.WriteXMLAttributeOnly()
+			txtOut = _FlowDuringGreen.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<FlowDuringGreen/>")
 			Else
 				streamWriter.Write("<FlowDuringGreen>" & txtOut & "</FlowDuringGreen>")
 			End If
 
-			txtOut = _FlowDuringAfterGreen.WriteXMLAttributeOnly()
+			txtOut = _FlowDuringAfterGreen.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<FlowDuringAfterGreen/>")
 			Else
 				streamWriter.Write("<FlowDuringAfterGreen>" & txtOut & "</FlowDuringAfterGreen>")
 			End If
 
-			txtOut = _FlowDuringGapAccepting.WriteXMLAttributeOnly()
+			txtOut = _FlowDuringGapAccepting.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<FlowDuringGapAccepting/>")
 			Else
 				streamWriter.Write("<FlowDuringGapAccepting>" & txtOut & "</FlowDuringGapAccepting>")
 			End If
 
-			txtOut = _FlowDuringBeforeGreen.WriteXMLAttributeOnly()
+			txtOut = _FlowDuringBeforeGreen.ToXmlValue()
 			If txtOut = "" Then
 				streamWriter.Write("<FlowDuringBeforeGreen/>")
 			Else

@@ -232,8 +232,8 @@ Public Sub AddChild(ByVal data As Core.IHierarchyNode) Implements Core.IHierarch
     ' DemandSetDataGroup) go through their own AddChild.
     Me._AttTimeSegment.CopyFrom(dataCorrectType._AttTimeSegment)
     Me._TotalFlow.CopyFrom(dataCorrectType._TotalFlow)
-    Me._TotalFlowPCU.AddChild(dataCorrectType._TotalFlowPCU)
-    Me._TotalFlowVeh.AddChild(dataCorrectType._TotalFlowVeh)
+    Me._TotalFlowPCU.CopyFrom(dataCorrectType._TotalFlowPCU)
+    Me._TotalFlowVeh.CopyFrom(dataCorrectType._TotalFlowVeh)
     Me._PCUFactor.CopyFrom(dataCorrectType._PCUFactor)
     Me._DemandSetDataGroup.AddChild(dataCorrectType._DemandSetDataGroup)
 End Sub
@@ -258,12 +258,12 @@ Dim selectedNode As XmlNode
 
     selectedNode = node.SelectSingleNode("TotalFlowPCU")
     If Not (selectedNode Is Nothing) Then
-        Me._TotalFlowPCU.ReadXml(selectedNode)
+        Me._TotalFlowPCU.LoadFromXml(selectedNode)
     End If
 
     selectedNode = node.SelectSingleNode("TotalFlowVeh")
     If Not (selectedNode Is Nothing) Then
-        Me._TotalFlowVeh.ReadXml(selectedNode)
+        Me._TotalFlowVeh.LoadFromXml(selectedNode)
     End If
 
     selectedNode = node.SelectSingleNode("PCUFactor")
@@ -306,7 +306,7 @@ Public Sub WriteText(ByVal xmlWriter As StreamWriter) Implements Core.IModelObje
 
         ' Nested nodes supply their own inner markup through GetXmlText, which is inserted as is
         ' between the tags.
-        valueAsXmlString = Me._TotalFlowPCU.GetXmlText()
+        valueAsXmlString = Me._TotalFlowPCU.ToXmlValue()
         If (valueAsXmlString = "") Then
             xmlWriter.Write("<TotalFlowPCU/>")
         Else
@@ -315,7 +315,7 @@ Public Sub WriteText(ByVal xmlWriter As StreamWriter) Implements Core.IModelObje
              & "</TotalFlowPCU>")
         End If
 
-        valueAsXmlString = Me._TotalFlowVeh.GetXmlText()
+        valueAsXmlString = Me._TotalFlowVeh.ToXmlValue()
         If (valueAsXmlString = "") Then
             xmlWriter.Write("<TotalFlowVeh/>")
         Else

@@ -187,12 +187,12 @@ Namespace TransytResults
 			Dim _Element As XmlNode
 			_Element = xmlInNode.SelectSingleNode("Name")
 			If Not _Element Is Nothing Then
-				Me._Name.LoadFromXml(_Element)
+				Me._Name.ReadXml(_Element)
 			End If
 
 			_Element = xmlInNode.SelectSingleNode("Points")
 			If Not _Element Is Nothing Then
-				Me._Points.LoadFromXml(_Element)
+				Me._Points.ReadXml(_Element)
 			End If
 
 			_Element = xmlInNode.SelectSingleNode("TotalFrames")
@@ -209,7 +209,7 @@ Namespace TransytResults
 			xmlOut.WriteLine("<FlyThrough>")
 
 			Dim val As String
-			val = Me._Name.SaveToXml()
+			val = Me._Name.GetXmlText()
 			' An empty saved value is written as a self-closing tag, so the element is always
 			' present.
 			If val = "" Then
@@ -218,7 +218,7 @@ Namespace TransytResults
 				xmlOut.Write("<Name>" + val + "</Name>")
 			End If
 
-			val = Me._Points.SaveToXml()
+			val = Me._Points.GetXmlText()
 			If val = "" Then
 				xmlOut.Write("<Points/>")
 			Else

@@ -243,7 +243,7 @@ Public Class FuelParameters
 
         node = xmlNode.SelectSingleNode("Description")
         If Not node Is Nothing Then
-            _Description.LoadFromXml(node)
+            _Description.ReadXml(node)
         End If
 
         node = xmlNode.SelectSingleNode("CarPetrol")
@@ -291,7 +291,7 @@ Public Class FuelParameters
 
             streamWriter.WriteLine("<FuelParameters>")
 
-            tempValue = _Description.SaveToXml
+            tempValue = _Description.GetXmlText
             ' An empty value becomes a self-closing element, so a reader gets an empty node rather
             ' than a missing one.
             If tempValue = "" Then

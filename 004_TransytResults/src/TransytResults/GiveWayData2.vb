@@ -424,11 +424,11 @@ Namespace TransytResults
             End If
             Dim visibilityRestrictedByLinkNode As System.Xml.XmlNode = node.SelectSingleNode("VisibilityRestrictedByLink")
             If visibilityRestrictedByLinkNode IsNot Nothing Then
-                _VisibilityRestrictedByLink.LoadFromXml(visibilityRestrictedByLinkNode)
+                _VisibilityRestrictedByLink.ReadXml(visibilityRestrictedByLinkNode)
             End If
             Dim visibilityRestrictedByTrafficStreamNode As System.Xml.XmlNode = node.SelectSingleNode("VisibilityRestrictedByTrafficStream")
             If visibilityRestrictedByTrafficStreamNode IsNot Nothing Then
-                _VisibilityRestrictedByTrafficStream.LoadFromXml(visibilityRestrictedByTrafficStreamNode)
+                _VisibilityRestrictedByTrafficStream.ReadXml(visibilityRestrictedByTrafficStreamNode)
             End If
             ' Unlike the scalar fields, the conflict list is cleared even when the node has no
             ' Conflict elements, so such a node leaves an empty list and drops the one the
@@ -526,13 +526,13 @@ Namespace TransytResults
                 Else
                     writer.Write("<VisibilityRestrictedBy>" & text & "</VisibilityRestrictedBy>")
                 End If
-                text = _VisibilityRestrictedByLink.SaveToXml()
+                text = _VisibilityRestrictedByLink.GetXmlText()
                 If text = "" Then
                     writer.Write("<VisibilityRestrictedByLink/>")
                 Else
                     writer.Write("<VisibilityRestrictedByLink>" & text & "</VisibilityRestrictedByLink>")
                 End If
-                text = _VisibilityRestrictedByTrafficStream.SaveToXml()
+                text = _VisibilityRestrictedByTrafficStream.GetXmlText()
                 If text = "" Then
                     writer.Write("<VisibilityRestrictedByTrafficStream/>")
                 Else

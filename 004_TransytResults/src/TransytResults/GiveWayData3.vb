@@ -406,8 +406,8 @@ Namespace TransytResults
             XMLNodeTemp = XMLNodeIn.SelectSingleNode("RadiusOfTurn") : If XMLNodeTemp Is Nothing = False Then _RadiusOfTurn.LoadFromXml(XMLNodeTemp)
             XMLNodeTemp = XMLNodeIn.SelectSingleNode("VisibilityRestricted") : If XMLNodeTemp Is Nothing = False Then _VisibilityRestricted.ReadXml(XMLNodeTemp)
             XMLNodeTemp = XMLNodeIn.SelectSingleNode("VisibilityRestrictedBy") : If XMLNodeTemp Is Nothing = False Then _VisibilityRestrictedBy.LoadFromXml(XMLNodeTemp)
-            XMLNodeTemp = XMLNodeIn.SelectSingleNode("VisibilityRestrictedByLink") : If XMLNodeTemp Is Nothing = False Then _VisibilityRestrictedByLink.LoadFromXml(XMLNodeTemp)
-            XMLNodeTemp = XMLNodeIn.SelectSingleNode("VisibilityRestrictedByTrafficStream") : If XMLNodeTemp Is Nothing = False Then _VisibilityRestrictedByTrafficStream.LoadFromXml(XMLNodeTemp)
+            XMLNodeTemp = XMLNodeIn.SelectSingleNode("VisibilityRestrictedByLink") : If XMLNodeTemp Is Nothing = False Then _VisibilityRestrictedByLink.ReadXml(XMLNodeTemp)
+            XMLNodeTemp = XMLNodeIn.SelectSingleNode("VisibilityRestrictedByTrafficStream") : If XMLNodeTemp Is Nothing = False Then _VisibilityRestrictedByTrafficStream.ReadXml(XMLNodeTemp)
 
             ' Conflicts are always replaced, never merged: the list is emptied first, so a
             ' document with no Conflict elements leaves none, even when the constructor added a
@@ -462,21 +462,21 @@ Namespace TransytResults
                     StreamWriter.Write("<OpposedByConflict1Only>" & GiveWayData_OpposedByConflict1OnlyString & "</OpposedByConflict1Only>")
                 End If
 
-                Dim GiveWayData_MaxFlowAtGiveWayString As String = _MaxFlowAtGiveWay.SaveToXml()
+                Dim GiveWayData_MaxFlowAtGiveWayString As String = _MaxFlowAtGiveWay.ToXmlValue()
                 If GiveWayData_MaxFlowAtGiveWayString = "" Then
                     StreamWriter.Write("<MaxFlowAtGiveWay/>")
                 Else
                     StreamWriter.Write("<MaxFlowAtGiveWay>" & GiveWayData_MaxFlowAtGiveWayString & "</MaxFlowAtGiveWay>")
                 End If
 
-                Dim GiveWayData_MaxFlowAtGiveWayUnopposedString As String = _MaxFlowAtGiveWayUnopposed.SaveToXml()
+                Dim GiveWayData_MaxFlowAtGiveWayUnopposedString As String = _MaxFlowAtGiveWayUnopposed.ToXmlValue()
                 If GiveWayData_MaxFlowAtGiveWayUnopposedString = "" Then
                     StreamWriter.Write("<MaxFlowAtGiveWayUnopposed/>")
                 Else
                     StreamWriter.Write("<MaxFlowAtGiveWayUnopposed>" & GiveWayData_MaxFlowAtGiveWayUnopposedString & "</MaxFlowAtGiveWayUnopposed>")
                 End If
 
-                Dim GiveWayData_MaxCongestedCapacityString As String = _MaxCongestedCapacity.SaveToXml()
+                Dim GiveWayData_MaxCongestedCapacityString As String = _MaxCongestedCapacity.ToXmlValue()
                 If GiveWayData_MaxCongestedCapacityString = "" Then
                     StreamWriter.Write("<MaxCongestedCapacity/>")
                 Else
@@ -518,14 +518,14 @@ Namespace TransytResults
                     StreamWriter.Write("<VisibilityRestrictedBy>" & GiveWayData_VisibilityRestrictedByString & "</VisibilityRestrictedBy>")
                 End If
 
-                Dim GiveWayData_VisibilityRestrictedByLinkString As String = _VisibilityRestrictedByLink.SaveToXml()
+                Dim GiveWayData_VisibilityRestrictedByLinkString As String = _VisibilityRestrictedByLink.GetXmlText()
                 If GiveWayData_VisibilityRestrictedByLinkString = "" Then
                     StreamWriter.Write("<VisibilityRestrictedByLink/>")
                 Else
                     StreamWriter.Write("<VisibilityRestrictedByLink>" & GiveWayData_VisibilityRestrictedByLinkString & "</VisibilityRestrictedByLink>")
                 End If
 
-                Dim GiveWayData_VisibilityRestrictedByTrafficStreamString As String = _VisibilityRestrictedByTrafficStream.SaveToXml()
+                Dim GiveWayData_VisibilityRestrictedByTrafficStreamString As String = _VisibilityRestrictedByTrafficStream.GetXmlText()
                 If GiveWayData_VisibilityRestrictedByTrafficStreamString = "" Then
                     StreamWriter.Write("<VisibilityRestrictedByTrafficStream/>")
                 Else

@@ -462,10 +462,10 @@ Public Class GiveWayEntry
         If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedBy.LoadFromXml(xmlNodeStep)
 
         xmlNodeStep = node.SelectSingleNode("VisibilityRestrictedByLink")
-        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByLink.LoadFromXml(xmlNodeStep)
+        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByLink.ReadXml(xmlNodeStep)
 
         xmlNodeStep = node.SelectSingleNode("VisibilityRestrictedByTrafficStream")
-        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByTrafficStream.LoadFromXml(xmlNodeStep)
+        If Not xmlNodeStep Is Nothing Then _VisibilityRestrictedByTrafficStream.ReadXml(xmlNodeStep)
 
         _Conflicts.Clear()
         For Each xmlNodeItem As XmlNode In node.SelectNodes("Conflict")
@@ -572,14 +572,14 @@ Public Class GiveWayEntry
             writer.Write("<VisibilityRestrictedBy>" & ValueString & "</VisibilityRestrictedBy>")
         End If
 
-        ValueString = _VisibilityRestrictedByLink.SaveToXml
+        ValueString = _VisibilityRestrictedByLink.GetXmlText
         If ValueString = "" Then
             writer.Write("<VisibilityRestrictedByLink/>")
         Else
             writer.Write("<VisibilityRestrictedByLink>" & ValueString & "</VisibilityRestrictedByLink>")
         End If
 
-        ValueString = _VisibilityRestrictedByTrafficStream.SaveToXml
+        ValueString = _VisibilityRestrictedByTrafficStream.GetXmlText
         If ValueString = "" Then
             writer.Write("<VisibilityRestrictedByTrafficStream/>")
         Else

@@ -219,7 +219,7 @@ Public Class GiveWayRecord
         _VisibilityRestricted.CopyFrom(RefItemCast._VisibilityRestricted)
         ' VisibilityRestrictedBy and AnalysisSetDataGroup are copied through AddChild, the other
         ' fields through CopyFrom.
-        _VisibilityRestrictedBy.AddChild(RefItemCast._VisibilityRestrictedBy)
+        _VisibilityRestrictedBy.CopyFrom(RefItemCast._VisibilityRestrictedBy)
         _VisibilityRestrictedByLink.CopyFrom(RefItemCast._VisibilityRestrictedByLink)
         _VisibilityRestrictedByTrafficStream.CopyFrom(RefItemCast._VisibilityRestrictedByTrafficStream)
         ' Clearing first means a repeated call replaces the conflicts instead of adding to them.
@@ -267,11 +267,11 @@ Public Class GiveWayRecord
         XmlNodeTemp = xmlNodeIn.SelectSingleNode("VisibilityRestricted")
         If Not XmlNodeTemp Is Nothing Then _VisibilityRestricted.ReadXml(XmlNodeTemp)
         XmlNodeTemp = xmlNodeIn.SelectSingleNode("VisibilityRestrictedBy")
-        If Not XmlNodeTemp Is Nothing Then _VisibilityRestrictedBy.ReadXml(XmlNodeTemp)
+        If Not XmlNodeTemp Is Nothing Then _VisibilityRestrictedBy.LoadFromXml(XmlNodeTemp)
         XmlNodeTemp = xmlNodeIn.SelectSingleNode("VisibilityRestrictedByLink")
-        If Not XmlNodeTemp Is Nothing Then _VisibilityRestrictedByLink.LoadFromXml(XmlNodeTemp)
+        If Not XmlNodeTemp Is Nothing Then _VisibilityRestrictedByLink.ReadXml(XmlNodeTemp)
         XmlNodeTemp = xmlNodeIn.SelectSingleNode("VisibilityRestrictedByTrafficStream")
-        If Not XmlNodeTemp Is Nothing Then _VisibilityRestrictedByTrafficStream.LoadFromXml(XmlNodeTemp)
+        If Not XmlNodeTemp Is Nothing Then _VisibilityRestrictedByTrafficStream.ReadXml(XmlNodeTemp)
         Dim XmlNodeList As System.Xml.XmlNodeList
         ' The conflict list is cleared before reading, so any conflict added by defaults is
         ' replaced, and a node with no Conflict elements leaves the list empty. Each conflict is
@@ -361,19 +361,19 @@ Public Class GiveWayRecord
             Else
                 writer.Write("<VisibilityRestricted>" + stringTemp + "</VisibilityRestricted>")
             End If
-            stringTemp = _VisibilityRestrictedBy.GetXmlText()
+            stringTemp = _VisibilityRestrictedBy.SaveToXml()
             If stringTemp = "" Then ' nothing here
                 writer.Write("<VisibilityRestrictedBy/>")
             Else
                 writer.Write("<VisibilityRestrictedBy>" + stringTemp + "</VisibilityRestrictedBy>")
             End If
-            stringTemp = _VisibilityRestrictedByLink.SaveToXml()
+            stringTemp = _VisibilityRestrictedByLink.GetXmlText()
             If stringTemp = "" Then ' nothing here
                 writer.Write("<VisibilityRestrictedByLink/>")
             Else
                 writer.Write("<VisibilityRestrictedByLink>" + stringTemp + "</VisibilityRestrictedByLink>")
             End If
-            stringTemp = _VisibilityRestrictedByTrafficStream.SaveToXml()
+            stringTemp = _VisibilityRestrictedByTrafficStream.GetXmlText()
             If stringTemp = "" Then ' nothing here
                 writer.Write("<VisibilityRestrictedByTrafficStream/>")
             Else

@@ -33,7 +33,7 @@ Public Class GraphTypeSetting
         _value = ParseGraphType(node.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = GraphTypeToText(_value)
     End Sub
 

@@ -211,7 +211,7 @@ Public Class JourneyTimeResults
             ' Write the file header
             Call streamWriter.WriteLine("<VJourneyTimeResults>")
 
-            Dim tempString As String = _ResultsFilename.WriteXml()
+            Dim tempString As String = _ResultsFilename.GetXmlText()
             ' An empty value is written as a self-closing element, so the element is always
             ' present for the reader.
             If tempString = "" Then

@@ -523,7 +523,7 @@ Namespace TransytResults
             ' BoolDataItem is loaded through ReadXml, not LoadFromXml like the other fields.
             If dataNode IsNot Nothing Then Me._FlarePresent.ReadXml(dataNode)
             dataNode = xmlNode.SelectSingleNode("FlareComponents")
-            If dataNode IsNot Nothing Then Me._FlareComponents.LoadFromXml(dataNode)
+            If dataNode IsNot Nothing Then Me._FlareComponents.ReadXml(dataNode)
             dataNode = xmlNode.SelectSingleNode("DegreeOfSaturation")
             If dataNode IsNot Nothing Then Me._DegreeOfSaturation.LoadFromXml(dataNode)
             dataNode = xmlNode.SelectSingleNode("MeanMaxQueue")
@@ -550,7 +550,7 @@ Namespace TransytResults
                 Else
                     streamWriter.Write("<FlarePresent>" & stringValue & "</FlarePresent>")
                 End If
-                stringValue = Me._FlareComponents.ToXmlValue()
+                stringValue = Me._FlareComponents.GetXmlText()
                 If stringValue = "" Then
                     streamWriter.Write("<FlareComponents/>")
                 Else

@@ -325,9 +325,9 @@ Public Class Lane2
   ''' </summary>
   Public Sub AddChild(ByVal itemToCloneIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
     Dim itemToClone As Lane2 = itemToCloneIn
-    _ID.AddChild(itemToClone._ID)
-    _Name.AddChild(itemToClone._Name)
-    _Description.AddChild(itemToClone._Description)
+    _ID.CopyFrom(itemToClone._ID)
+    _Name.CopyFrom(itemToClone._Name)
+    _Description.CopyFrom(itemToClone._Description)
     _Gradient.CopyFrom(itemToClone._Gradient)
     _Width.CopyFrom(itemToClone._Width)
     _ProportionThatTurn.CopyFrom(itemToClone._ProportionThatTurn)

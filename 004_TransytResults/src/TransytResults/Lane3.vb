@@ -300,9 +300,9 @@ Public Class Lane3
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim other As Lane3 = DirectCast(source, Lane3)
-        _ID.AddChild(other._ID)
-        _Name.AddChild(other._Name)
-        _Description.AddChild(other._Description)
+        _ID.CopyFrom(other._ID)
+        _Name.CopyFrom(other._Name)
+        _Description.CopyFrom(other._Description)
         _Gradient.CopyFrom(other._Gradient)
         _Width.CopyFrom(other._Width)
         _ProportionThatTurn.CopyFrom(other._ProportionThatTurn)

@@ -195,9 +195,9 @@ Namespace TransytResults
 		''' </summary>
 		Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 			Dim typedItem As Lane4 = DirectCast(itemToCopy, Lane4)
-			_ID.AddChild(typedItem._ID)
-			_Name.AddChild(typedItem._Name)
-			_Description.AddChild(typedItem._Description)
+			_ID.CopyFrom(typedItem._ID)
+			_Name.CopyFrom(typedItem._Name)
+			_Description.CopyFrom(typedItem._Description)
 			_Gradient.CopyFrom(typedItem._Gradient)
 			_Width.CopyFrom(typedItem._Width)
 			_ProportionThatTurn.CopyFrom(typedItem._ProportionThatTurn)

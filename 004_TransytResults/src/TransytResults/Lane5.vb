@@ -365,9 +365,9 @@ Public Class Lane5
         Dim itemTyped As Lane5
         itemTyped = CType(item, Lane5)
 
-        Me._ID.AddChild(itemTyped._ID)
-        Me._Name.AddChild(itemTyped._Name)
-        Me._Description.AddChild(itemTyped._Description)
+        Me._ID.CopyFrom(itemTyped._ID)
+        Me._Name.CopyFrom(itemTyped._Name)
+        Me._Description.CopyFrom(itemTyped._Description)
         Me._Gradient.CopyFrom(itemTyped._Gradient)
         Me._Width.CopyFrom(itemTyped._Width)
         Me._ProportionThatTurn.CopyFrom(itemTyped._ProportionThatTurn)

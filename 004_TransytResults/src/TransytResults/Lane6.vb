@@ -317,9 +317,9 @@ Public Class Lane6
     ''' </summary>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim sourceTyped As Lane6 = source
-        Me._ID.AddChild(sourceTyped._ID)
-        Me._Name.AddChild(sourceTyped._Name)
-        Me._Description.AddChild(sourceTyped._Description)
+        Me._ID.CopyFrom(sourceTyped._ID)
+        Me._Name.CopyFrom(sourceTyped._Name)
+        Me._Description.CopyFrom(sourceTyped._Description)
         ' The numeric, distance, boolean and flow nodes are copied with CopyFrom. The ID, name,
         ' description, Netcon and analysis group nodes use AddChild.
         Me._Gradient.CopyFrom(sourceTyped._Gradient)

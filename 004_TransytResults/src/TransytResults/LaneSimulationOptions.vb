@@ -386,7 +386,7 @@ Public Class LaneSimulationOptions
     Public Sub AddChild(ByVal item As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim source As LaneSimulationOptions = DirectCast(item, LaneSimulationOptions)
         ' Clone all nodes
-        Me._CriteriaType.AddChild(source._CriteriaType)
+        Me._CriteriaType.CopyFrom(source._CriteriaType)
         ' Copies the value into the existing field instead of replacing it, so the WithEvents
         ' handler stays attached to this field.
         Me._StopCriteria.CopyFrom(source._StopCriteria)
@@ -426,7 +426,7 @@ Public Class LaneSimulationOptions
 
         ' If the element exists then load it
         If Not _xmlChildNode Is Nothing Then
-            Me._CriteriaType.ReadXml(_xmlChildNode)
+            Me._CriteriaType.LoadFromXml(_xmlChildNode)
         End If
 
         ' Load StopCriteria
@@ -586,7 +586,7 @@ Public Class LaneSimulationOptions
             ' The value text is placed between the tags exactly as the field returns it. An empty
             ' string is written as a self-closing element, so reading the file back finds the
             ' element present but empty.
-            Dim _itemData As String = Me._CriteriaType.GetXmlText()
+            Dim _itemData As String = Me._CriteriaType.SaveToXml()
             If _itemData = "" Then
                 writer.Write("<CriteriaType/>")
             Else

@@ -32,7 +32,7 @@ Public Class LayoutTypeSetting
         _value = ParseLayout(node.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = LayoutToText(_value)
     End Sub
 

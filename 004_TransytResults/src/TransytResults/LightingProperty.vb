@@ -63,7 +63,7 @@ Public Class LightingProperty
 		_value = ParseLighting(node.SelectSingleNode(_schemaNode.Name).InnerText)
 	End Sub
 
-	Public Sub SaveToXml(ByVal node As XmlNode)
+	Public Overloads Sub SaveToXml(ByVal node As XmlNode)
 		node.SelectSingleNode(_schemaNode.Name).InnerText = FormatLighting(_value)
 	End Sub
 

@@ -616,25 +616,25 @@ Public Class Link2
 
         Dim copyFromObject As Link2 = CType(itemToCopyFrom, Link2)
 
-        Me._ID.AddChild(copyFromObject._ID)
-        Me._Name.AddChild(copyFromObject._Name)
-        Me._Description.AddChild(copyFromObject._Description)
-        Me._TrafficNode.AddChild(copyFromObject._TrafficNode)
-        Me._Length.AddChild(copyFromObject._Length)
+        Me._ID.CopyFrom(copyFromObject._ID)
+        Me._Name.CopyFrom(copyFromObject._Name)
+        Me._Description.CopyFrom(copyFromObject._Description)
+        Me._TrafficNode.CopyFrom(copyFromObject._TrafficNode)
+        Me._Length.CopyFrom(copyFromObject._Length)
         Me._HasRestrictedFlow.CopyFrom(copyFromObject._HasRestrictedFlow)
         Me._UseRR67.CopyFrom(copyFromObject._UseRR67)
-        Me._SaturationFlow.AddChild(copyFromObject._SaturationFlow)
-        Me._CellSaturationFlow.AddChild(copyFromObject._CellSaturationFlow)
+        Me._SaturationFlow.CopyFrom(copyFromObject._SaturationFlow)
+        Me._CellSaturationFlow.CopyFrom(copyFromObject._CellSaturationFlow)
         Me._IsSignalControlled.CopyFrom(copyFromObject._IsSignalControlled)
         Me._IsGiveWay.CopyFrom(copyFromObject._IsGiveWay)
-        Me._TrafficType.AddChild(copyFromObject._TrafficType)
+        Me._TrafficType.CopyFrom(copyFromObject._TrafficType)
         Me._AllowWalkOnRed.CopyFrom(copyFromObject._AllowWalkOnRed)
         Me._IsMinorShared.CopyFrom(copyFromObject._IsMinorShared)
-        Me._MajorLink.AddChild(copyFromObject._MajorLink)
+        Me._MajorLink.CopyFrom(copyFromObject._MajorLink)
         Me._EnableTrafficTurningOnRed.CopyFrom(copyFromObject._EnableTrafficTurningOnRed)
-        Me._TrafficTurningFlowOnRed.AddChild(copyFromObject._TrafficTurningFlowOnRed)
+        Me._TrafficTurningFlowOnRed.CopyFrom(copyFromObject._TrafficTurningFlowOnRed)
         Me._IncludeInTxC.CopyFrom(copyFromObject._IncludeInTxC)
-        Me._FirstDetectorLocation.AddChild(copyFromObject._FirstDetectorLocation)
+        Me._FirstDetectorLocation.CopyFrom(copyFromObject._FirstDetectorLocation)
         Me._Modelling.AddChild(copyFromObject._Modelling)
         Me._Flows.AddChild(copyFromObject._Flows)
         Me._Signals.AddChild(copyFromObject._Signals)
@@ -691,7 +691,7 @@ Public Class Link2
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("Length")
         If Not xmlNodeToLoadFrom Is Nothing Then
-            Me._Length.ReadXml(xmlNodeToLoadFrom)
+            Me._Length.LoadFromXml(xmlNodeToLoadFrom)
         End If
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("HasRestrictedFlow")
@@ -706,12 +706,12 @@ Public Class Link2
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("SaturationFlow")
         If Not xmlNodeToLoadFrom Is Nothing Then
-            Me._SaturationFlow.ReadXml(xmlNodeToLoadFrom)
+            Me._SaturationFlow.LoadFromXml(xmlNodeToLoadFrom)
         End If
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("CellSaturationFlow")
         If Not xmlNodeToLoadFrom Is Nothing Then
-            Me._CellSaturationFlow.ReadXml(xmlNodeToLoadFrom)
+            Me._CellSaturationFlow.LoadFromXml(xmlNodeToLoadFrom)
         End If
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("IsSignalControlled")
@@ -726,7 +726,7 @@ Public Class Link2
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("TrafficType")
         If Not xmlNodeToLoadFrom Is Nothing Then
-            Me._TrafficType.ReadXml(xmlNodeToLoadFrom)
+            Me._TrafficType.LoadFromXml(xmlNodeToLoadFrom)
         End If
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("AllowWalkOnRed")
@@ -751,7 +751,7 @@ Public Class Link2
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("TrafficTurningFlowOnRed")
         If Not xmlNodeToLoadFrom Is Nothing Then
-            Me._TrafficTurningFlowOnRed.ReadXml(xmlNodeToLoadFrom)
+            Me._TrafficTurningFlowOnRed.LoadFromXml(xmlNodeToLoadFrom)
         End If
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("IncludeInTxC")
@@ -761,7 +761,7 @@ Public Class Link2
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("FirstDetectorLocation")
         If Not xmlNodeToLoadFrom Is Nothing Then
-            Me._FirstDetectorLocation.ReadXml(xmlNodeToLoadFrom)
+            Me._FirstDetectorLocation.LoadFromXml(xmlNodeToLoadFrom)
         End If
 
         xmlNodeToLoadFrom = loadDataXmlNode.SelectSingleNode("Modelling")
@@ -875,7 +875,7 @@ Public Class Link2
                 streamWriter.Write("<TrafficNode>" & xmlToWrite & "</TrafficNode>")
             End If
 
-            xmlToWrite = Me._Length.GetXmlText()
+            xmlToWrite = Me._Length.ToXmlValue()
             If xmlToWrite = "" Then
                 streamWriter.Write("<Length/>")
             Else
@@ -898,14 +898,14 @@ Public Class Link2
                 streamWriter.Write("<UseRR67>" & xmlToWrite & "</UseRR67>")
             End If
 
-            xmlToWrite = Me._SaturationFlow.GetXmlText()
+            xmlToWrite = Me._SaturationFlow.ToXmlValue()
             If xmlToWrite = "" Then
                 streamWriter.Write("<SaturationFlow/>")
             Else
                 streamWriter.Write("<SaturationFlow>" & xmlToWrite & "</SaturationFlow>")
             End If
 
-            xmlToWrite = Me._CellSaturationFlow.GetXmlText()
+            xmlToWrite = Me._CellSaturationFlow.ToXmlValue()
             If xmlToWrite = "" Then
                 streamWriter.Write("<CellSaturationFlow/>")
             Else
@@ -926,7 +926,7 @@ Public Class Link2
                 streamWriter.Write("<IsGiveWay>" & xmlToWrite & "</IsGiveWay>")
             End If
 
-            xmlToWrite = Me._TrafficType.GetXmlText()
+            xmlToWrite = Me._TrafficType.SaveToXml()
             If xmlToWrite = "" Then
                 streamWriter.Write("<TrafficType/>")
             Else
@@ -961,7 +961,7 @@ Public Class Link2
                 streamWriter.Write("<EnableTrafficTurningOnRed>" & xmlToWrite & "</EnableTrafficTurningOnRed>")
             End If
 
-            xmlToWrite = Me._TrafficTurningFlowOnRed.GetXmlText()
+            xmlToWrite = Me._TrafficTurningFlowOnRed.ToXmlValue()
             If xmlToWrite = "" Then
                 streamWriter.Write("<TrafficTurningFlowOnRed/>")
             Else
@@ -975,7 +975,7 @@ Public Class Link2
                 streamWriter.Write("<IncludeInTxC>" & xmlToWrite & "</IncludeInTxC>")
             End If
 
-            xmlToWrite = Me._FirstDetectorLocation.GetXmlText()
+            xmlToWrite = Me._FirstDetectorLocation.ToXmlValue()
             If xmlToWrite = "" Then
                 streamWriter.Write("<FirstDetectorLocation/>")
             Else

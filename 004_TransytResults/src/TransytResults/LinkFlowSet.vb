@@ -185,7 +185,7 @@ Public Class LinkFlowSet
 
     Dim objectToCopy As LinkFlowSet = CType(itemIn, LinkFlowSet)
 
-    _ProfileType.AddChild(objectToCopy._ProfileType)
+    _ProfileType.CopyFrom(objectToCopy._ProfileType)
 
     ' Clearing first makes the flows match objectToCopy exactly instead of adding to the segments
     ' already held.
@@ -213,7 +213,7 @@ Public Class LinkFlowSet
 
     Dim typeNode As System.Xml.XmlNode = xmlNode.SelectSingleNode("ProfileType")
     If (typeNode IsNot Nothing) Then
-      _ProfileType.ReadXml(typeNode)
+      _ProfileType.LoadFromXml(typeNode)
     End If
 
     _Flowss.Clear()
@@ -241,7 +241,7 @@ Public Class LinkFlowSet
     ' out.
     If PermittedTrafficChecker.IsSchemaPermitted(Me, m_Schema) Then
       streamWriter.WriteLine("<Flows>")
-      OutString = _ProfileType.GetXmlText()
+      OutString = _ProfileType.SaveToXml()
       ' An empty value is written as a self-closing element.
       If OutString = "" Then
         streamWriter.Write("<ProfileType/>")

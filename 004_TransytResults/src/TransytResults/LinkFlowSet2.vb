@@ -178,7 +178,7 @@ Public Class LinkFlowSet2
      Public Sub AddChild(ByVal SourceObject As IHierarchyNode) Implements IHierarchyNode.AddChild
       Dim itemBeingCopied As LinkFlowSet2 = CType(SourceObject, LinkFlowSet2)
 
-      _ProfileType.AddChild(itemBeingCopied._ProfileType)
+      _ProfileType.CopyFrom(itemBeingCopied._ProfileType)
 
       ' Segments are replaced, not appended. Merging each one with Me as parent makes the copies
       ' belong to this set.
@@ -201,7 +201,7 @@ Public Class LinkFlowSet2
 
     Dim _ProfileTypeXmlNode As XmlNode = xmlNode.SelectSingleNode("ProfileType")
     If Not _ProfileTypeXmlNode Is Nothing Then
-      _ProfileType.ReadXml(_ProfileTypeXmlNode)
+      _ProfileType.LoadFromXml(_ProfileTypeXmlNode)
     End If
 
       ' Flowss is cleared even when the node has no Flows elements, so the result is then an empty
@@ -238,7 +238,7 @@ Public Class LinkFlowSet2
     End If
       streamWriter.WriteLine("<Flows>")
 
-      Dim _ProfileTypeContent As String = _ProfileType.GetXmlText()
+      Dim _ProfileTypeContent As String = _ProfileType.SaveToXml()
       ' Empty content is written as a self-closing element, so the element is always present in
       ' the output.
       If _ProfileTypeContent = "" Then

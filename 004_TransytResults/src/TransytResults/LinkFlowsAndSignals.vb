@@ -559,19 +559,19 @@ Public Class LinkFlowsAndSignals
 
         ' -------------- run through all properties and assign
         '
-        _CalculatedFlowEnteringLTS.AddChild(assignFrom._CalculatedFlowEnteringLTS)
+        _CalculatedFlowEnteringLTS.CopyFrom(assignFrom._CalculatedFlowEnteringLTS)
 
-        _CalculatedFlowOutOfLTS.AddChild(assignFrom._CalculatedFlowOutOfLTS)
+        _CalculatedFlowOutOfLTS.CopyFrom(assignFrom._CalculatedFlowOutOfLTS)
 
-        _FlowDiscrepancy.AddChild(assignFrom._FlowDiscrepancy)
+        _FlowDiscrepancy.CopyFrom(assignFrom._FlowDiscrepancy)
 
         ' BoolDataItem and DoubleField results are copied with CopyFrom, while FlowPcuNode and
         ' ScalarNode results go through AddChild. Keep each call matched to its field's type.
         _AdjustedFlowWarning.CopyFrom(assignFrom._AdjustedFlowWarning)
 
-        _CalculatedSatFlow.AddChild(assignFrom._CalculatedSatFlow)
+        _CalculatedSatFlow.CopyFrom(assignFrom._CalculatedSatFlow)
 
-        _CalculatedCapacity.AddChild(assignFrom._CalculatedCapacity)
+        _CalculatedCapacity.CopyFrom(assignFrom._CalculatedCapacity)
 
         _DegreeOfSaturation.CopyFrom(assignFrom._DegreeOfSaturation)
 
@@ -583,15 +583,15 @@ Public Class LinkFlowsAndSignals
 
         ' FlowOnRed is a ScalarNode rather than a FlowPcuNode, but it is still copied through
         ' AddChild like the other nodes.
-        _FlowOnRed.AddChild(assignFrom._FlowOnRed)
+        _FlowOnRed.CopyFrom(assignFrom._FlowOnRed)
 
-        _FlowDuringGreen.AddChild(assignFrom._FlowDuringGreen)
+        _FlowDuringGreen.CopyFrom(assignFrom._FlowDuringGreen)
 
-        _FlowDuringAfterGreen.AddChild(assignFrom._FlowDuringAfterGreen)
+        _FlowDuringAfterGreen.CopyFrom(assignFrom._FlowDuringAfterGreen)
 
-        _FlowDuringGapAccepting.AddChild(assignFrom._FlowDuringGapAccepting)
+        _FlowDuringGapAccepting.CopyFrom(assignFrom._FlowDuringGapAccepting)
 
-        _FlowDuringBeforeGreen.AddChild(assignFrom._FlowDuringBeforeGreen)
+        _FlowDuringBeforeGreen.CopyFrom(assignFrom._FlowDuringBeforeGreen)
 
         _ActualGreen.CopyFrom(assignFrom._ActualGreen)
 
@@ -616,21 +616,21 @@ Public Class LinkFlowsAndSignals
         childNode = xmlNode.SelectSingleNode("CalculatedFlowEnteringLTS")
         If childNode IsNot Nothing Then
 
-            _CalculatedFlowEnteringLTS.ReadXml(childNode)
+            _CalculatedFlowEnteringLTS.LoadFromXml(childNode)
 
         End If
 
         childNode = xmlNode.SelectSingleNode("CalculatedFlowOutOfLTS")
         If childNode IsNot Nothing Then
 
-            _CalculatedFlowOutOfLTS.ReadXml(childNode)
+            _CalculatedFlowOutOfLTS.LoadFromXml(childNode)
 
         End If
 
         childNode = xmlNode.SelectSingleNode("FlowDiscrepancy")
         If childNode IsNot Nothing Then
 
-            _FlowDiscrepancy.ReadXml(childNode)
+            _FlowDiscrepancy.LoadFromXml(childNode)
 
         End If
 
@@ -644,14 +644,14 @@ Public Class LinkFlowsAndSignals
         childNode = xmlNode.SelectSingleNode("CalculatedSatFlow")
         If childNode IsNot Nothing Then
 
-            _CalculatedSatFlow.ReadXml(childNode)
+            _CalculatedSatFlow.LoadFromXml(childNode)
 
         End If
 
         childNode = xmlNode.SelectSingleNode("CalculatedCapacity")
         If childNode IsNot Nothing Then
 
-            _CalculatedCapacity.ReadXml(childNode)
+            _CalculatedCapacity.LoadFromXml(childNode)
 
         End If
 
@@ -688,7 +688,7 @@ Public Class LinkFlowsAndSignals
         childNode = xmlNode.SelectSingleNode("FlowOnRed")
         If childNode IsNot Nothing Then
 
-            _FlowOnRed.ReadXml(childNode)
+            _FlowOnRed.LoadFromXml(childNode)
 
         End If
 
@@ -696,28 +696,28 @@ Public Class LinkFlowsAndSignals
         childNode = xmlNode.SelectSingleNode("FlowDuringGreen")
         If childNode IsNot Nothing Then
 
-            _FlowDuringGreen.ReadXml(childNode)
+            _FlowDuringGreen.LoadFromXml(childNode)
 
         End If
 
         childNode = xmlNode.SelectSingleNode("FlowDuringAfterGreen")
         If childNode IsNot Nothing Then
 
-            _FlowDuringAfterGreen.ReadXml(childNode)
+            _FlowDuringAfterGreen.LoadFromXml(childNode)
 
         End If
 
         childNode = xmlNode.SelectSingleNode("FlowDuringGapAccepting")
         If childNode IsNot Nothing Then
 
-            _FlowDuringGapAccepting.ReadXml(childNode)
+            _FlowDuringGapAccepting.LoadFromXml(childNode)
 
         End If
 
         childNode = xmlNode.SelectSingleNode("FlowDuringBeforeGreen")
         If childNode IsNot Nothing Then
 
-            _FlowDuringBeforeGreen.ReadXml(childNode)
+            _FlowDuringBeforeGreen.LoadFromXml(childNode)
 
         End If
 
@@ -761,7 +761,7 @@ Public Class LinkFlowsAndSignals
 
         ' The order of elements here matches the order read in WriteXml. Reading looks each one up
         ' by name, so the order only matters to anything else that consumes this text.
-        value = _CalculatedFlowEnteringLTS.WriteXml
+        value = _CalculatedFlowEnteringLTS.ToXmlValue
         If value = "" Then
 
             ' An empty value still produces a self-closing element, so every result appears
@@ -776,7 +776,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _CalculatedFlowOutOfLTS.WriteXml
+        value = _CalculatedFlowOutOfLTS.ToXmlValue
         If value = "" Then
 
             writer.Write("<CalculatedFlowOutOfLTS/>")
@@ -787,7 +787,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _FlowDiscrepancy.WriteXml
+        value = _FlowDiscrepancy.ToXmlValue
         If value = "" Then
 
             writer.Write("<FlowDiscrepancy/>")
@@ -809,7 +809,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _CalculatedSatFlow.WriteXml
+        value = _CalculatedSatFlow.ToXmlValue
         If value = "" Then
 
             writer.Write("<CalculatedSatFlow/>")
@@ -820,7 +820,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _CalculatedCapacity.WriteXml
+        value = _CalculatedCapacity.ToXmlValue
         If value = "" Then
 
             writer.Write("<CalculatedCapacity/>")
@@ -878,7 +878,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _FlowOnRed.WriteXml
+        value = _FlowOnRed.ToXmlValue
         If value = "" Then
 
             writer.Write("<FlowOnRed/>")
@@ -890,7 +890,7 @@ Public Class LinkFlowsAndSignals
         End If
 
 
-        value = _FlowDuringGreen.WriteXml
+        value = _FlowDuringGreen.ToXmlValue
         If value = "" Then
 
             writer.Write("<FlowDuringGreen/>")
@@ -901,7 +901,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _FlowDuringAfterGreen.WriteXml
+        value = _FlowDuringAfterGreen.ToXmlValue
         If value = "" Then
 
             writer.Write("<FlowDuringAfterGreen/>")
@@ -912,7 +912,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _FlowDuringGapAccepting.WriteXml
+        value = _FlowDuringGapAccepting.ToXmlValue
         If value = "" Then
 
             writer.Write("<FlowDuringGapAccepting/>")
@@ -923,7 +923,7 @@ Public Class LinkFlowsAndSignals
 
         End If
 
-        value = _FlowDuringBeforeGreen.WriteXml
+        value = _FlowDuringBeforeGreen.ToXmlValue
         If value = "" Then
 
             writer.Write("<FlowDuringBeforeGreen/>")

@@ -38,7 +38,7 @@ Public Class LinkGroupingSetting
     ''' <summary>
     ''' Only overwrites the text of an existing child node; it does not create one.
     ''' </summary>
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = GroupingToText(_value)
     End Sub
 

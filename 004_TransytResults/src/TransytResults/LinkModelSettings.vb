@@ -570,7 +570,7 @@ Public Class LinkModelSettings
                 streamWriter.Write("<ExcludeFromResultsCalculation>" & tempString & "</ExcludeFromResultsCalculation>")
             End If
 
-            tempString = _MaxQueueStorage.SaveToXml()
+            tempString = _MaxQueueStorage.ToXmlValue()
             If tempString = "" Then
                 streamWriter.Write("<MaxQueueStorage/>")
             Else
@@ -584,7 +584,7 @@ Public Class LinkModelSettings
                 streamWriter.Write("<HasQueueLimit>" & tempString & "</HasQueueLimit>")
             End If
 
-            tempString = _QueueLimit.SaveToXml()
+            tempString = _QueueLimit.ToXmlValue()
             If tempString = "" Then
                 streamWriter.Write("<QueueLimit/>")
             Else
@@ -633,7 +633,7 @@ Public Class LinkModelSettings
                 streamWriter.Write("<HasPedGapAcceptingPenalty>" & tempString & "</HasPedGapAcceptingPenalty>")
             End If
 
-            tempString = _GapAcceptingLimit.SaveToXml()
+            tempString = _GapAcceptingLimit.ToXmlValue()
             If tempString = "" Then
                 streamWriter.Write("<GapAcceptingLimit/>")
             Else

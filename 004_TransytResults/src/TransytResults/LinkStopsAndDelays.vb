@@ -372,7 +372,7 @@ Public Class LinkStopsAndDelays
 
         Dim XmlNode_SignalledLoS As XmlNode = node.SelectSingleNode("SignalledLoS")
         If XmlNode_SignalledLoS IsNot Nothing Then
-            _SignalledLoS.LoadFromXml(XmlNode_SignalledLoS)
+            _SignalledLoS.ReadXml(XmlNode_SignalledLoS)
         End If
 
         Dim XmlNode_MeanDelayPerPCU As XmlNode = node.SelectSingleNode("MeanDelayPerPCU")
@@ -461,7 +461,7 @@ Public Class LinkStopsAndDelays
             streamWriter.Write("<MeanCruiseTimePerPCU>" & StreamWrtieBuffer & "</MeanCruiseTimePerPCU>")
         End If
 
-        StreamWrtieBuffer = _SignalledLoS.ToXmlValue
+        StreamWrtieBuffer = _SignalledLoS.GetXmlText
         If StreamWrtieBuffer = "" Then
             streamWriter.Write("<SignalledLoS/>")
         Else

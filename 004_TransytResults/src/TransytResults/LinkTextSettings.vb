@@ -650,7 +650,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextAUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_AUnits/>") Else .Write("<Link_Text_AUnits>" & s & "</Link_Text_AUnits>")
 
-        s = Me._LinkTextAXPath.WriteXml()
+        s = Me._LinkTextAXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_AXPath/>") Else .Write("<Link_Text_AXPath>" & s & "</Link_Text_AXPath>")
 
         s = Me._LinkTextBShow.WriteXml()
@@ -662,7 +662,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextBUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_BUnits/>") Else .Write("<Link_Text_BUnits>" & s & "</Link_Text_BUnits>")
 
-        s = Me._LinkTextBXPath.WriteXml()
+        s = Me._LinkTextBXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_BXPath/>") Else .Write("<Link_Text_BXPath>" & s & "</Link_Text_BXPath>")
 
         s = Me._LinkTextCShow.WriteXml()
@@ -674,7 +674,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextCUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_CUnits/>") Else .Write("<Link_Text_CUnits>" & s & "</Link_Text_CUnits>")
 
-        s = Me._LinkTextCXPath.WriteXml()
+        s = Me._LinkTextCXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_CXPath/>") Else .Write("<Link_Text_CXPath>" & s & "</Link_Text_CXPath>")
 
         s = Me._LinkTextDShow.WriteXml()
@@ -686,7 +686,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextDUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_DUnits/>") Else .Write("<Link_Text_DUnits>" & s & "</Link_Text_DUnits>")
 
-        s = Me._LinkTextDXPath.WriteXml()
+        s = Me._LinkTextDXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_DXPath/>") Else .Write("<Link_Text_DXPath>" & s & "</Link_Text_DXPath>")
 
         s = Me._LinkTextEShow.WriteXml()
@@ -698,7 +698,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextEUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_EUnits/>") Else .Write("<Link_Text_EUnits>" & s & "</Link_Text_EUnits>")
 
-        s = Me._LinkTextEXPath.WriteXml()
+        s = Me._LinkTextEXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_EXPath/>") Else .Write("<Link_Text_EXPath>" & s & "</Link_Text_EXPath>")
 
         s = Me._LinkTextConnectorShow.WriteXml()
@@ -707,7 +707,7 @@ Public Class LinkTextSettings
         s = Me._LinkTextConnectorUnits.WriteXml()
         If s = "" Then .Write("<Link_Text_ConnectorUnits/>") Else .Write("<Link_Text_ConnectorUnits>" & s & "</Link_Text_ConnectorUnits>")
 
-        s = Me._LinkTextConnectorXPath.WriteXml()
+        s = Me._LinkTextConnectorXPath.GetXmlText()
         If s = "" Then .Write("<Link_Text_ConnectorXPath/>") Else .Write("<Link_Text_ConnectorXPath>" & s & "</Link_Text_ConnectorXPath>")
 
         ' Closes the element opened above. It is reached only through the same path as the opening

@@ -646,7 +646,7 @@ Public Class ModellingSettings
                 textWriterIn.Write("<ExcludeFromResultsCalculation>" & TextDataOut & "</ExcludeFromResultsCalculation>")
             End If
 
-            TextDataOut = _MaxQueueStorage.SaveToXml()
+            TextDataOut = _MaxQueueStorage.ToXmlValue()
             If TextDataOut = "" Then
                 textWriterIn.Write("<MaxQueueStorage/>")
             Else
@@ -660,7 +660,7 @@ Public Class ModellingSettings
                 textWriterIn.Write("<HasQueueLimit>" & TextDataOut & "</HasQueueLimit>")
             End If
 
-            TextDataOut = _QueueLimit.SaveToXml()
+            TextDataOut = _QueueLimit.ToXmlValue()
             If TextDataOut = "" Then
                 textWriterIn.Write("<QueueLimit/>")
             Else
@@ -710,7 +710,7 @@ Public Class ModellingSettings
                 textWriterIn.Write("<HasPedGapAcceptingPenalty>" & TextDataOut & "</HasPedGapAcceptingPenalty>")
             End If
 
-            TextDataOut = _GapAcceptingLimit.SaveToXml()
+            TextDataOut = _GapAcceptingLimit.ToXmlValue()
             If TextDataOut = "" Then
                 textWriterIn.Write("<GapAcceptingLimit/>")
             Else

@@ -378,7 +378,7 @@ Namespace TransytResults
             _Views.AddChild(sourceRoot._Views)
             _Flythroughs.AddChild(sourceRoot._Flythroughs)
 
-            _TempData.AddChild(sourceRoot._TempData)
+            _TempData.CopyFrom(sourceRoot._TempData)
 
         End Sub
 
@@ -470,7 +470,7 @@ Namespace TransytResults
             _Flythroughs.WriteText(writer)
 
             ' An empty value is written as the self-closing <TempData/>.
-            Dim TempDataStr As String = _TempData.ToXmlString()
+            Dim TempDataStr As String = _TempData.GetXmlText()
             If TempDataStr = "" Then
                 ' Write, not WriteLine, is used, so </Netcon> follows on the same line as
                 ' TempData.

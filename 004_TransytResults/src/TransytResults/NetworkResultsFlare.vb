@@ -245,7 +245,7 @@ Public Class NetworkResultsFlare
 
         node = parentNode.SelectSingleNode("FlareComponents")
         If Not (node Is Nothing) Then
-            Call _FlareComponents.LoadFromXml(node)
+            Call _FlareComponents.ReadXml(node)
         End If
 
         node = parentNode.SelectSingleNode("DegreeOfSaturation")
@@ -293,7 +293,7 @@ Public Class NetworkResultsFlare
             ' ToXmlValue returns "0.85" the output is <FlareComponents>0.85</FlareComponents>, and
             ' an empty string gives <FlareComponents/>. The children are written with Write, so
             ' they share one line between the opening and closing tags.
-            strChild = _FlareComponents.ToXmlValue()
+            strChild = _FlareComponents.GetXmlText()
             If strChild = "" Then
                 writer.Write("<" & "FlareComponents" & "/>")
             Else

@@ -191,7 +191,7 @@ Namespace TransytResults
             ' InvalidCastException.
             Dim itemToCopy As OffsetSettings = DirectCast(source, OffsetSettings)
 
-            _OffsetRelativeTo.AddChild(itemToCopy._OffsetRelativeTo)
+            _OffsetRelativeTo.CopyFrom(itemToCopy._OffsetRelativeTo)
             _OffsetValid.CopyFrom(itemToCopy._OffsetValid)
             _OffsetPositive.CopyFrom(itemToCopy._OffsetPositive)
             _OffsetNegative.CopyFrom(itemToCopy._OffsetNegative)

@@ -244,7 +244,7 @@ Public Class PathSegmentFlow
         If PermittedTrafficChecker.IsSchemaPermitted(Me, schemaElement) Then
             writer.WriteLine("<Flows>")
 
-            Dim s As String = _ProfileType.ToXmlValue()
+            Dim s As String = _ProfileType.SaveToXml()
             ' VB string equality treats Nothing and "" as equal, so either one gives the
             ' self-closing element.
             If s = vbNullString Then

@@ -392,22 +392,22 @@ Namespace TransytResults
         Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
             Dim transferSourceDataGroup As PathSegmentModelling = source
-            _TrafficModel.AddChild(transferSourceDataGroup._TrafficModel)
-            _TrafficModelActive.AddChild(transferSourceDataGroup._TrafficModelActive)
+            _TrafficModel.CopyFrom(transferSourceDataGroup._TrafficModel)
+            _TrafficModelActive.CopyFrom(transferSourceDataGroup._TrafficModelActive)
             _StopWeighting.CopyFrom(transferSourceDataGroup._StopWeighting)
             _DelayWeighting.CopyFrom(transferSourceDataGroup._DelayWeighting)
             _AssignmentDelayWeighting.CopyFrom(transferSourceDataGroup._AssignmentDelayWeighting)
             _ExcludeFromResultsCalculation.CopyFrom(transferSourceDataGroup._ExcludeFromResultsCalculation)
-            _MaxQueueStorage.AddChild(transferSourceDataGroup._MaxQueueStorage)
+            _MaxQueueStorage.CopyFrom(transferSourceDataGroup._MaxQueueStorage)
             _HasQueueLimit.CopyFrom(transferSourceDataGroup._HasQueueLimit)
-            _QueueLimit.AddChild(transferSourceDataGroup._QueueLimit)
+            _QueueLimit.CopyFrom(transferSourceDataGroup._QueueLimit)
             _ExcessQueuePenalty.CopyFrom(transferSourceDataGroup._ExcessQueuePenalty)
             _HasDegreeOfSaturationLimit.CopyFrom(transferSourceDataGroup._HasDegreeOfSaturationLimit)
             _DegreeOfSaturationLimit.CopyFrom(transferSourceDataGroup._DegreeOfSaturationLimit)
             _ExcessDegreeOfSaturationPenalty.CopyFrom(transferSourceDataGroup._ExcessDegreeOfSaturationPenalty)
             _LowDegreeOfSaturationPenalty.CopyFrom(transferSourceDataGroup._LowDegreeOfSaturationPenalty)
             _HasPedGapAcceptingPenalty.CopyFrom(transferSourceDataGroup._HasPedGapAcceptingPenalty)
-            _GapAcceptingLimit.AddChild(transferSourceDataGroup._GapAcceptingLimit)
+            _GapAcceptingLimit.CopyFrom(transferSourceDataGroup._GapAcceptingLimit)
             _ExcessGapAcceptingPenalty.CopyFrom(transferSourceDataGroup._ExcessGapAcceptingPenalty)
             _RelativeStartDisplacement.CopyFrom(transferSourceDataGroup._RelativeStartDisplacement)
             _RelativeEndDisplacement.CopyFrom(transferSourceDataGroup._RelativeEndDisplacement)
@@ -430,9 +430,9 @@ Namespace TransytResults
             ' A bare name in SelectSingleNode matches direct child elements of node only, and when
             ' several share the name only the first is read.
             tempNode = node.SelectSingleNode("TrafficModel")
-            If Not tempNode Is Nothing Then _TrafficModel.ReadXml(tempNode)
+            If Not tempNode Is Nothing Then _TrafficModel.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("TrafficModelActive")
-            If Not tempNode Is Nothing Then _TrafficModelActive.ReadXml(tempNode)
+            If Not tempNode Is Nothing Then _TrafficModelActive.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("StopWeighting")
             If Not tempNode Is Nothing Then _StopWeighting.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("DelayWeighting")
@@ -442,11 +442,11 @@ Namespace TransytResults
             tempNode = node.SelectSingleNode("ExcludeFromResultsCalculation")
             If Not tempNode Is Nothing Then _ExcludeFromResultsCalculation.ReadXml(tempNode)
             tempNode = node.SelectSingleNode("MaxQueueStorage")
-            If Not tempNode Is Nothing Then _MaxQueueStorage.ReadXml(tempNode)
+            If Not tempNode Is Nothing Then _MaxQueueStorage.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("HasQueueLimit")
             If Not tempNode Is Nothing Then _HasQueueLimit.ReadXml(tempNode)
             tempNode = node.SelectSingleNode("QueueLimit")
-            If Not tempNode Is Nothing Then _QueueLimit.ReadXml(tempNode)
+            If Not tempNode Is Nothing Then _QueueLimit.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("ExcessQueuePenalty")
             If Not tempNode Is Nothing Then _ExcessQueuePenalty.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("HasDegreeOfSaturationLimit")
@@ -460,7 +460,7 @@ Namespace TransytResults
             tempNode = node.SelectSingleNode("HasPedGapAcceptingPenalty")
             If Not tempNode Is Nothing Then _HasPedGapAcceptingPenalty.ReadXml(tempNode)
             tempNode = node.SelectSingleNode("GapAcceptingLimit")
-            If Not tempNode Is Nothing Then _GapAcceptingLimit.ReadXml(tempNode)
+            If Not tempNode Is Nothing Then _GapAcceptingLimit.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("ExcessGapAcceptingPenalty")
             If Not tempNode Is Nothing Then _ExcessGapAcceptingPenalty.LoadFromXml(tempNode)
             tempNode = node.SelectSingleNode("RelativeStartDisplacement")
@@ -489,7 +489,7 @@ Namespace TransytResults
             writer.WriteLine("<Modelling>")
 
             Dim xmlString As String
-            xmlString = _TrafficModel.GetXmlText()
+            xmlString = _TrafficModel.SaveToXml()
             ' An empty result becomes a self-closing element, so every child element appears in
             ' the output even when it carries no text. In Visual Basic a string that is Nothing
             ' also compares equal to "", so a Nothing result takes this branch too.
@@ -498,7 +498,7 @@ Namespace TransytResults
             Else
                 writer.Write("<TrafficModel>" & xmlString & "</TrafficModel>")
             End If
-            xmlString = _TrafficModelActive.GetXmlText()
+            xmlString = _TrafficModelActive.SaveToXml()
             If xmlString = "" Then
                 writer.Write("<TrafficModelActive/>")
             Else
@@ -528,7 +528,7 @@ Namespace TransytResults
             Else
                 writer.Write("<ExcludeFromResultsCalculation>" & xmlString & "</ExcludeFromResultsCalculation>")
             End If
-            xmlString = _MaxQueueStorage.GetXmlText()
+            xmlString = _MaxQueueStorage.ToXmlValue()
             If xmlString = "" Then
                 writer.Write("<MaxQueueStorage/>")
             Else
@@ -540,7 +540,7 @@ Namespace TransytResults
             Else
                 writer.Write("<HasQueueLimit>" & xmlString & "</HasQueueLimit>")
             End If
-            xmlString = _QueueLimit.GetXmlText()
+            xmlString = _QueueLimit.ToXmlValue()
             If xmlString = "" Then
                 writer.Write("<QueueLimit/>")
             Else
@@ -582,7 +582,7 @@ Namespace TransytResults
             Else
                 writer.Write("<HasPedGapAcceptingPenalty>" & xmlString & "</HasPedGapAcceptingPenalty>")
             End If
-            xmlString = _GapAcceptingLimit.GetXmlText()
+            xmlString = _GapAcceptingLimit.ToXmlValue()
             If xmlString = "" Then
                 writer.Write("<GapAcceptingLimit/>")
             Else

@@ -55,7 +55,7 @@ Public Class PedestrianCrossingSetting
         _value = ParseValue(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
         ' Replaces the text of an existing child only and does not add the element. Throws if the
         ' field still holds 0.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatValue(_value)

@@ -62,7 +62,7 @@ Public Class PedestrianCrossingStyleProperty
 		_value = ParsePedestrianCrossingStyle(node.SelectSingleNode(_schemaNode.Name).InnerText)
 	End Sub
 
-	Public Sub SaveToXml(ByVal node As XmlNode)
+	Public Overloads Sub SaveToXml(ByVal node As XmlNode)
 		node.SelectSingleNode(_schemaNode.Name).InnerText = FormatPedestrianCrossingStyle(_value)
 	End Sub
 

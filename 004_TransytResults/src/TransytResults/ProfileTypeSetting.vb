@@ -54,7 +54,7 @@ Public Class ProfileTypeSetting
         _value = ParseValue(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatValue(_value)
     End Sub
 

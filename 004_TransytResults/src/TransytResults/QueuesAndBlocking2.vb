@@ -307,15 +307,15 @@ Public Class QueuesAndBlocking2
 
         Dim itemIn As QueuesAndBlocking2 = CType(itemToCopy, QueuesAndBlocking2)
 
-        _InitialQueue.Assign(itemIn._InitialQueue)
-        _MeanMaxQueue.Assign(itemIn._MeanMaxQueue)
-        _MaxQueueStorage.Assign(itemIn._MaxQueueStorage)
+        _InitialQueue.CopyFrom(itemIn._InitialQueue)
+        _MeanMaxQueue.CopyFrom(itemIn._MeanMaxQueue)
+        _MaxQueueStorage.CopyFrom(itemIn._MaxQueueStorage)
         _UtilisedStorage.CopyFrom(itemIn._UtilisedStorage)
-        _AverageLinkExcessQueue.Assign(itemIn._AverageLinkExcessQueue)
-        _AverageLimitExcessQueue.Assign(itemIn._AverageLimitExcessQueue)
+        _AverageLinkExcessQueue.CopyFrom(itemIn._AverageLinkExcessQueue)
+        _AverageLimitExcessQueue.CopyFrom(itemIn._AverageLimitExcessQueue)
         _ExcessQueuePenalty.CopyFrom(itemIn._ExcessQueuePenalty)
-        _MaxEndOfGreenQueue.Assign(itemIn._MaxEndOfGreenQueue)
-        _MaxEndOfRedQueue.Assign(itemIn._MaxEndOfRedQueue)
+        _MaxEndOfGreenQueue.CopyFrom(itemIn._MaxEndOfGreenQueue)
+        _MaxEndOfRedQueue.CopyFrom(itemIn._MaxEndOfRedQueue)
         _WastedTimeStarvation.CopyFrom(itemIn._WastedTimeStarvation)
         _WastedTimeBlockingBack.CopyFrom(itemIn._WastedTimeBlockingBack)
         _WastedTimeTotal.CopyFrom(itemIn._WastedTimeTotal)
@@ -331,17 +331,17 @@ Public Class QueuesAndBlocking2
     Public Sub WriteXml(nodeIn As XmlNode) Implements IModelObject.WriteXml
         Dim node As XmlNode = nodeIn.SelectSingleNode("InitialQueue")
         If node IsNot Nothing Then
-            _InitialQueue.AssignXMLValue(node)
+            _InitialQueue.LoadFromXml(node)
         End If
 
         node = nodeIn.SelectSingleNode("MeanMaxQueue")
         If node IsNot Nothing Then
-            _MeanMaxQueue.AssignXMLValue(node)
+            _MeanMaxQueue.LoadFromXml(node)
         End If
 
         node = nodeIn.SelectSingleNode("MaxQueueStorage")
         If node IsNot Nothing Then
-            _MaxQueueStorage.AssignXMLValue(node)
+            _MaxQueueStorage.LoadFromXml(node)
         End If
 
         node = nodeIn.SelectSingleNode("UtilisedStorage")
@@ -351,12 +351,12 @@ Public Class QueuesAndBlocking2
 
         node = nodeIn.SelectSingleNode("AverageLinkExcessQueue")
         If node IsNot Nothing Then
-            _AverageLinkExcessQueue.AssignXMLValue(node)
+            _AverageLinkExcessQueue.LoadFromXml(node)
         End If
 
         node = nodeIn.SelectSingleNode("AverageLimitExcessQueue")
         If node IsNot Nothing Then
-            _AverageLimitExcessQueue.AssignXMLValue(node)
+            _AverageLimitExcessQueue.LoadFromXml(node)
         End If
 
         node = nodeIn.SelectSingleNode("ExcessQueuePenalty")
@@ -366,12 +366,12 @@ Public Class QueuesAndBlocking2
 
         node = nodeIn.SelectSingleNode("MaxEndOfGreenQueue")
         If node IsNot Nothing Then
-            _MaxEndOfGreenQueue.AssignXMLValue(node)
+            _MaxEndOfGreenQueue.LoadFromXml(node)
         End If
 
         node = nodeIn.SelectSingleNode("MaxEndOfRedQueue")
         If node IsNot Nothing Then
-            _MaxEndOfRedQueue.AssignXMLValue(node)
+            _MaxEndOfRedQueue.LoadFromXml(node)
         End If
 
         node = nodeIn.SelectSingleNode("WastedTimeStarvation")
@@ -405,7 +405,7 @@ Public Class QueuesAndBlocking2
             ' after another on a single line.
             streamWriter.WriteLine("<QueuesAndBlocking>")
 
-            Dim valueString As String = _InitialQueue.GetSaveXMLString()
+            Dim valueString As String = _InitialQueue.ToXmlValue()
             ' An empty value still produces a self-closing element, so every field's element is
             ' always present whenever the block is written.
             If valueString = "" Then
@@ -414,14 +414,14 @@ Public Class QueuesAndBlocking2
                 streamWriter.Write("<InitialQueue>" + valueString + "</InitialQueue>")
             End If
 
-            valueString = _MeanMaxQueue.GetSaveXMLString()
+            valueString = _MeanMaxQueue.ToXmlValue()
             If valueString = "" Then
                 streamWriter.Write("<MeanMaxQueue/>")
             Else
                 streamWriter.Write("<MeanMaxQueue>" + valueString + "</MeanMaxQueue>")
             End If
 
-            valueString = _MaxQueueStorage.GetSaveXMLString()
+            valueString = _MaxQueueStorage.ToXmlValue()
             If valueString = "" Then
                 streamWriter.Write("<MaxQueueStorage/>")
             Else
@@ -435,14 +435,14 @@ Public Class QueuesAndBlocking2
                 streamWriter.Write("<UtilisedStorage>" + valueString + "</UtilisedStorage>")
             End If
 
-            valueString = _AverageLinkExcessQueue.GetSaveXMLString()
+            valueString = _AverageLinkExcessQueue.ToXmlValue()
             If valueString = "" Then
                 streamWriter.Write("<AverageLinkExcessQueue/>")
             Else
                 streamWriter.Write("<AverageLinkExcessQueue>" + valueString + "</AverageLinkExcessQueue>")
             End If
 
-            valueString = _AverageLimitExcessQueue.GetSaveXMLString()
+            valueString = _AverageLimitExcessQueue.ToXmlValue()
             If valueString = "" Then
                 streamWriter.Write("<AverageLimitExcessQueue/>")
             Else
@@ -456,14 +456,14 @@ Public Class QueuesAndBlocking2
                 streamWriter.Write("<ExcessQueuePenalty>" + valueString + "</ExcessQueuePenalty>")
             End If
 
-            valueString = _MaxEndOfGreenQueue.GetSaveXMLString()
+            valueString = _MaxEndOfGreenQueue.ToXmlValue()
             If valueString = "" Then
                 streamWriter.Write("<MaxEndOfGreenQueue/>")
             Else
                 streamWriter.Write("<MaxEndOfGreenQueue>" + valueString + "</MaxEndOfGreenQueue>")
             End If
 
-            valueString = _MaxEndOfRedQueue.GetSaveXMLString()
+            valueString = _MaxEndOfRedQueue.ToXmlValue()
             If valueString = "" Then
                 streamWriter.Write("<MaxEndOfRedQueue/>")
             Else

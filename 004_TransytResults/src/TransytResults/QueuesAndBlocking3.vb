@@ -123,15 +123,15 @@ Public Class QueuesAndBlocking3
 
         ' ScalarNode fields copy with Initialise, while DoubleField and BoolDataItem fields use
         ' CopyFrom. Keep each pair on the call its type provides.
-        _InitialQueue.Initialise(itemToCloneFrom._InitialQueue)
-        _MeanMaxQueue.Initialise(itemToCloneFrom._MeanMaxQueue)
-        _MaxQueueStorage.Initialise(itemToCloneFrom._MaxQueueStorage)
+        _InitialQueue.CopyFrom(itemToCloneFrom._InitialQueue)
+        _MeanMaxQueue.CopyFrom(itemToCloneFrom._MeanMaxQueue)
+        _MaxQueueStorage.CopyFrom(itemToCloneFrom._MaxQueueStorage)
         _UtilisedStorage.CopyFrom(itemToCloneFrom._UtilisedStorage)
-        _AverageLinkExcessQueue.Initialise(itemToCloneFrom._AverageLinkExcessQueue)
-        _AverageLimitExcessQueue.Initialise(itemToCloneFrom._AverageLimitExcessQueue)
+        _AverageLinkExcessQueue.CopyFrom(itemToCloneFrom._AverageLinkExcessQueue)
+        _AverageLimitExcessQueue.CopyFrom(itemToCloneFrom._AverageLimitExcessQueue)
         _ExcessQueuePenalty.CopyFrom(itemToCloneFrom._ExcessQueuePenalty)
-        _MaxEndOfGreenQueue.Initialise(itemToCloneFrom._MaxEndOfGreenQueue)
-        _MaxEndOfRedQueue.Initialise(itemToCloneFrom._MaxEndOfRedQueue)
+        _MaxEndOfGreenQueue.CopyFrom(itemToCloneFrom._MaxEndOfGreenQueue)
+        _MaxEndOfRedQueue.CopyFrom(itemToCloneFrom._MaxEndOfRedQueue)
         _WastedTimeStarvation.CopyFrom(itemToCloneFrom._WastedTimeStarvation)
         _WastedTimeBlockingBack.CopyFrom(itemToCloneFrom._WastedTimeBlockingBack)
         _WastedTimeTotal.CopyFrom(itemToCloneFrom._WastedTimeTotal)
@@ -146,15 +146,15 @@ Public Class QueuesAndBlocking3
         ' A relative name matches direct child elements only, and only the first match is read.
         Dim Node As XmlNode = parentNode.SelectSingleNode("InitialQueue")
         If (Not Node Is Nothing) Then
-            _InitialQueue.ReadXml(Node)
+            _InitialQueue.LoadFromXml(Node)
         End If
         Node = parentNode.SelectSingleNode("MeanMaxQueue")
         If (Not Node Is Nothing) Then
-            _MeanMaxQueue.ReadXml(Node)
+            _MeanMaxQueue.LoadFromXml(Node)
         End If
         Node = parentNode.SelectSingleNode("MaxQueueStorage")
         If (Not Node Is Nothing) Then
-            _MaxQueueStorage.ReadXml(Node)
+            _MaxQueueStorage.LoadFromXml(Node)
         End If
         Node = parentNode.SelectSingleNode("UtilisedStorage")
         If (Not Node Is Nothing) Then
@@ -163,11 +163,11 @@ Public Class QueuesAndBlocking3
         End If
         Node = parentNode.SelectSingleNode("AverageLinkExcessQueue")
         If (Not Node Is Nothing) Then
-            _AverageLinkExcessQueue.ReadXml(Node)
+            _AverageLinkExcessQueue.LoadFromXml(Node)
         End If
         Node = parentNode.SelectSingleNode("AverageLimitExcessQueue")
         If (Not Node Is Nothing) Then
-            _AverageLimitExcessQueue.ReadXml(Node)
+            _AverageLimitExcessQueue.LoadFromXml(Node)
         End If
         Node = parentNode.SelectSingleNode("ExcessQueuePenalty")
         If (Not Node Is Nothing) Then
@@ -175,11 +175,11 @@ Public Class QueuesAndBlocking3
         End If
         Node = parentNode.SelectSingleNode("MaxEndOfGreenQueue")
         If (Not Node Is Nothing) Then
-            _MaxEndOfGreenQueue.ReadXml(Node)
+            _MaxEndOfGreenQueue.LoadFromXml(Node)
         End If
         Node = parentNode.SelectSingleNode("MaxEndOfRedQueue")
         If (Not Node Is Nothing) Then
-            _MaxEndOfRedQueue.ReadXml(Node)
+            _MaxEndOfRedQueue.LoadFromXml(Node)
         End If
         Node = parentNode.SelectSingleNode("WastedTimeStarvation")
         If (Not Node Is Nothing) Then
@@ -214,7 +214,7 @@ Public Class QueuesAndBlocking3
 
         Dim Str As String
 
-        Str = _InitialQueue.WriteXml
+        Str = _InitialQueue.ToXmlValue
         ' An empty value is written as a self-closing element, so the element is still present for
         ' the reader.
         If (Str = "") Then
@@ -222,13 +222,13 @@ Public Class QueuesAndBlocking3
         Else
             writer.Write("<InitialQueue>" & Str & "</InitialQueue>")
         End If
-        Str = _MeanMaxQueue.WriteXml
+        Str = _MeanMaxQueue.ToXmlValue
         If (Str = "") Then
             writer.Write("<MeanMaxQueue/>")
         Else
             writer.Write("<MeanMaxQueue>" & Str & "</MeanMaxQueue>")
         End If
-        Str = _MaxQueueStorage.WriteXml
+        Str = _MaxQueueStorage.ToXmlValue
         If (Str = "") Then
             writer.Write("<MaxQueueStorage/>")
         Else
@@ -242,13 +242,13 @@ Public Class QueuesAndBlocking3
         Else
             writer.Write("<UtilisedStorage>" & Str & "</UtilisedStorage>")
         End If
-        Str = _AverageLinkExcessQueue.WriteXml
+        Str = _AverageLinkExcessQueue.ToXmlValue
         If (Str = "") Then
             writer.Write("<AverageLinkExcessQueue/>")
         Else
             writer.Write("<AverageLinkExcessQueue>" & Str & "</AverageLinkExcessQueue>")
         End If
-        Str = _AverageLimitExcessQueue.WriteXml
+        Str = _AverageLimitExcessQueue.ToXmlValue
         If (Str = "") Then
             writer.Write("<AverageLimitExcessQueue/>")
         Else
@@ -260,13 +260,13 @@ Public Class QueuesAndBlocking3
         Else
             writer.Write("<ExcessQueuePenalty>" & Str & "</ExcessQueuePenalty>")
         End If
-        Str = _MaxEndOfGreenQueue.WriteXml
+        Str = _MaxEndOfGreenQueue.ToXmlValue
         If (Str = "") Then
             writer.Write("<MaxEndOfGreenQueue/>")
         Else
             writer.Write("<MaxEndOfGreenQueue>" & Str & "</MaxEndOfGreenQueue>")
         End If
-        Str = _MaxEndOfRedQueue.WriteXml
+        Str = _MaxEndOfRedQueue.ToXmlValue
         If (Str = "") Then
             writer.Write("<MaxEndOfRedQueue/>")
         Else

@@ -286,21 +286,21 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
       ' An empty value becomes a self-closing element. Any other value is written between tags, so
       ' a value of 12 gives "<InitialQueue>12</InitialQueue>". The inner elements use Write, not
       ' WriteLine, so they all end up on one line between the wrapper lines.
-      attValue = Me._InitialQueue.WriteXml()
+      attValue = Me._InitialQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<InitialQueue/>")
       Else
         streamWriter.Write("<InitialQueue>" & attValue & "</InitialQueue>")
       End If
 
-      attValue = Me._MeanMaxQueue.WriteXml()
+      attValue = Me._MeanMaxQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MeanMaxQueue/>")
       Else
         streamWriter.Write("<MeanMaxQueue>" & attValue & "</MeanMaxQueue>")
       End If
 
-      attValue = Me._MaxQueueStorage.WriteXml()
+      attValue = Me._MaxQueueStorage.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MaxQueueStorage/>")
       Else
@@ -316,14 +316,14 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
         streamWriter.Write("<UtilisedStorage>" & attValue & "</UtilisedStorage>")
       End If
 
-      attValue = Me._AverageLinkExcessQueue.WriteXml()
+      attValue = Me._AverageLinkExcessQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<AverageLinkExcessQueue/>")
       Else
         streamWriter.Write("<AverageLinkExcessQueue>" & attValue & "</AverageLinkExcessQueue>")
       End If
 
-      attValue = Me._AverageLimitExcessQueue.WriteXml()
+      attValue = Me._AverageLimitExcessQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<AverageLimitExcessQueue/>")
       Else
@@ -337,14 +337,14 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
         streamWriter.Write("<ExcessQueuePenalty>" & attValue & "</ExcessQueuePenalty>")
       End If
 
-      attValue = Me._MaxEndOfGreenQueue.WriteXml()
+      attValue = Me._MaxEndOfGreenQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MaxEndOfGreenQueue/>")
       Else
         streamWriter.Write("<MaxEndOfGreenQueue>" & attValue & "</MaxEndOfGreenQueue>")
       End If
 
-      attValue = Me._MaxEndOfRedQueue.WriteXml()
+      attValue = Me._MaxEndOfRedQueue.ToXmlValue()
       If attValue = "" Then
         streamWriter.Write("<MaxEndOfRedQueue/>")
       Else

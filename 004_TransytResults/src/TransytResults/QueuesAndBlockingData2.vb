@@ -361,17 +361,17 @@ Namespace TransytResults
             ' Each lookup checks only direct children of xmlIn by name, so elements nested deeper
             ' are ignored.
             If (linkNode IsNot Nothing) Then
-                Me._InitialQueue.LoadData(linkNode)
+                Me._InitialQueue.LoadFromXml(linkNode)
             End If
             ' MeanMaxQueue (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("MeanMaxQueue")
             If (linkNode IsNot Nothing) Then
-                Me._MeanMaxQueue.LoadData(linkNode)
+                Me._MeanMaxQueue.LoadFromXml(linkNode)
             End If
             ' MaxQueueStorage (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("MaxQueueStorage")
             If (linkNode IsNot Nothing) Then
-                Me._MaxQueueStorage.LoadData(linkNode)
+                Me._MaxQueueStorage.LoadFromXml(linkNode)
             End If
             ' UtilisedStorage (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("UtilisedStorage")
@@ -381,12 +381,12 @@ Namespace TransytResults
             ' AverageLinkExcessQueue (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("AverageLinkExcessQueue")
             If (linkNode IsNot Nothing) Then
-                Me._AverageLinkExcessQueue.LoadData(linkNode)
+                Me._AverageLinkExcessQueue.LoadFromXml(linkNode)
             End If
             ' AverageLimitExcessQueue (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("AverageLimitExcessQueue")
             If (linkNode IsNot Nothing) Then
-                Me._AverageLimitExcessQueue.LoadData(linkNode)
+                Me._AverageLimitExcessQueue.LoadFromXml(linkNode)
             End If
             ' ExcessQueuePenalty (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("ExcessQueuePenalty")
@@ -396,12 +396,12 @@ Namespace TransytResults
             ' MaxEndOfGreenQueue (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("MaxEndOfGreenQueue")
             If (linkNode IsNot Nothing) Then
-                Me._MaxEndOfGreenQueue.LoadData(linkNode)
+                Me._MaxEndOfGreenQueue.LoadFromXml(linkNode)
             End If
             ' MaxEndOfRedQueue (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("MaxEndOfRedQueue")
             If (linkNode IsNot Nothing) Then
-                Me._MaxEndOfRedQueue.LoadData(linkNode)
+                Me._MaxEndOfRedQueue.LoadFromXml(linkNode)
             End If
             ' WastedTimeStarvation (CHILD Static)
             linkNode = xmlIn.SelectSingleNode("WastedTimeStarvation")
@@ -437,21 +437,21 @@ Namespace TransytResults
                 ' one line between them.
                 streamWriterIn.WriteLine("<QueuesAndBlocking>")
                 ' InitialQueue (CHILD COLLECTION)
-                data = _InitialQueue.SaveData()
+                data = _InitialQueue.ToXmlValue()
                 If (data = "") Then
                     streamWriterIn.Write("<InitialQueue/>")
                 Else
                     streamWriterIn.Write("<InitialQueue>" & data & "</InitialQueue>")
                 End If
                 ' MeanMaxQueue (CHILD COLLECTION)
-                data = _MeanMaxQueue.SaveData()
+                data = _MeanMaxQueue.ToXmlValue()
                 If (data = "") Then
                     streamWriterIn.Write("<MeanMaxQueue/>")
                 Else
                     streamWriterIn.Write("<MeanMaxQueue>" & data & "</MeanMaxQueue>")
                 End If
                 ' MaxQueueStorage (CHILD COLLECTION)
-                data = _MaxQueueStorage.SaveData()
+                data = _MaxQueueStorage.ToXmlValue()
                 If (data = "") Then
                     streamWriterIn.Write("<MaxQueueStorage/>")
                 Else
@@ -465,14 +465,14 @@ Namespace TransytResults
                     streamWriterIn.Write("<UtilisedStorage>" & data & "</UtilisedStorage>")
                 End If
                 ' AverageLinkExcessQueue (CHILD COLLECTION)
-                data = _AverageLinkExcessQueue.SaveData()
+                data = _AverageLinkExcessQueue.ToXmlValue()
                 If (data = "") Then
                     streamWriterIn.Write("<AverageLinkExcessQueue/>")
                 Else
                     streamWriterIn.Write("<AverageLinkExcessQueue>" & data & "</AverageLinkExcessQueue>")
                 End If
                 ' AverageLimitExcessQueue (CHILD COLLECTION)
-                data = _AverageLimitExcessQueue.SaveData()
+                data = _AverageLimitExcessQueue.ToXmlValue()
                 If (data = "") Then
                     streamWriterIn.Write("<AverageLimitExcessQueue/>")
                 Else
@@ -486,14 +486,14 @@ Namespace TransytResults
                     streamWriterIn.Write("<ExcessQueuePenalty>" & data & "</ExcessQueuePenalty>")
                 End If
                 ' MaxEndOfGreenQueue (CHILD COLLECTION)
-                data = _MaxEndOfGreenQueue.SaveData()
+                data = _MaxEndOfGreenQueue.ToXmlValue()
                 If (data = "") Then
                     streamWriterIn.Write("<MaxEndOfGreenQueue/>")
                 Else
                     streamWriterIn.Write("<MaxEndOfGreenQueue>" & data & "</MaxEndOfGreenQueue>")
                 End If
                 ' MaxEndOfRedQueue (CHILD COLLECTION)
-                data = _MaxEndOfRedQueue.SaveData()
+                data = _MaxEndOfRedQueue.ToXmlValue()
                 If (data = "") Then
                     streamWriterIn.Write("<MaxEndOfRedQueue/>")
                 Else

@@ -404,15 +404,15 @@ Namespace TransytResults
             ' the first match is read. A missing element leaves that field at its current value
             ' rather than clearing it. ScalarNode and BoolDataItem fields load with ReadXml, and
             ' DoubleField fields with LoadFromXml.
-            If Not initialQueueNode Is Nothing Then _InitialQueue.ReadXml(initialQueueNode)
+            If Not initialQueueNode Is Nothing Then _InitialQueue.LoadFromXml(initialQueueNode)
 
             ' MeanMaxQueue property
             Dim meanMaxQueueNode As System.Xml.XmlNode = itemNode.SelectSingleNode("MeanMaxQueue")
-            If Not meanMaxQueueNode Is Nothing Then _MeanMaxQueue.ReadXml(meanMaxQueueNode)
+            If Not meanMaxQueueNode Is Nothing Then _MeanMaxQueue.LoadFromXml(meanMaxQueueNode)
 
             ' MaxQueueStorage property
             Dim maxQueueStorageNode As System.Xml.XmlNode = itemNode.SelectSingleNode("MaxQueueStorage")
-            If Not maxQueueStorageNode Is Nothing Then _MaxQueueStorage.ReadXml(maxQueueStorageNode)
+            If Not maxQueueStorageNode Is Nothing Then _MaxQueueStorage.LoadFromXml(maxQueueStorageNode)
 
             ' UtilisedStorage property
             Dim utilisedStorageNode As System.Xml.XmlNode = itemNode.SelectSingleNode("UtilisedStorage")
@@ -420,11 +420,11 @@ Namespace TransytResults
 
             ' AverageLinkExcessQueue property
             Dim averageLinkExcessQueueNode As System.Xml.XmlNode = itemNode.SelectSingleNode("AverageLinkExcessQueue")
-            If Not averageLinkExcessQueueNode Is Nothing Then _AverageLinkExcessQueue.ReadXml(averageLinkExcessQueueNode)
+            If Not averageLinkExcessQueueNode Is Nothing Then _AverageLinkExcessQueue.LoadFromXml(averageLinkExcessQueueNode)
 
             ' AverageLimitExcessQueue property
             Dim averageLimitExcessQueueNode As System.Xml.XmlNode = itemNode.SelectSingleNode("AverageLimitExcessQueue")
-            If Not averageLimitExcessQueueNode Is Nothing Then _AverageLimitExcessQueue.ReadXml(averageLimitExcessQueueNode)
+            If Not averageLimitExcessQueueNode Is Nothing Then _AverageLimitExcessQueue.LoadFromXml(averageLimitExcessQueueNode)
 
             ' ExcessQueuePenalty property
             Dim excessQueuePenaltyNode As System.Xml.XmlNode = itemNode.SelectSingleNode("ExcessQueuePenalty")
@@ -432,11 +432,11 @@ Namespace TransytResults
 
             ' MaxEndOfGreenQueue property
             Dim maxEndOfGreenQueueNode As System.Xml.XmlNode = itemNode.SelectSingleNode("MaxEndOfGreenQueue")
-            If Not maxEndOfGreenQueueNode Is Nothing Then _MaxEndOfGreenQueue.ReadXml(maxEndOfGreenQueueNode)
+            If Not maxEndOfGreenQueueNode Is Nothing Then _MaxEndOfGreenQueue.LoadFromXml(maxEndOfGreenQueueNode)
 
             ' MaxEndOfRedQueue property
             Dim maxEndOfRedQueueNode As System.Xml.XmlNode = itemNode.SelectSingleNode("MaxEndOfRedQueue")
-            If Not maxEndOfRedQueueNode Is Nothing Then _MaxEndOfRedQueue.ReadXml(maxEndOfRedQueueNode)
+            If Not maxEndOfRedQueueNode Is Nothing Then _MaxEndOfRedQueue.LoadFromXml(maxEndOfRedQueueNode)
 
             ' WastedTimeStarvation property
             Dim wastedTimeStarvationNode As System.Xml.XmlNode = itemNode.SelectSingleNode("WastedTimeStarvation")
@@ -470,7 +470,7 @@ Namespace TransytResults
                 writer.WriteLine("<QueuesAndBlocking>")
 
                 ' Initial Queue property
-                Dim xmlString As String = _InitialQueue.WriteXml()
+                Dim xmlString As String = _InitialQueue.ToXmlValue()
                 ' An empty value is written as a self-closing element rather than left out, so on
                 ' reading the node is still found and passed on with no content.
                 If xmlString = "" Then
@@ -480,7 +480,7 @@ Namespace TransytResults
                 End If
 
                 ' Mean Max Queue property
-                xmlString = _MeanMaxQueue.WriteXml()
+                xmlString = _MeanMaxQueue.ToXmlValue()
                 If xmlString = "" Then
                     writer.Write("<MeanMaxQueue/>")
                 Else
@@ -488,7 +488,7 @@ Namespace TransytResults
                 End If
 
                 ' Max Queue Storage property
-                xmlString = _MaxQueueStorage.WriteXml()
+                xmlString = _MaxQueueStorage.ToXmlValue()
                 If xmlString = "" Then
                     writer.Write("<MaxQueueStorage/>")
                 Else
@@ -506,7 +506,7 @@ Namespace TransytResults
                 End If
 
                 ' Average Link Excess Queue property
-                xmlString = _AverageLinkExcessQueue.WriteXml()
+                xmlString = _AverageLinkExcessQueue.ToXmlValue()
                 If xmlString = "" Then
                     writer.Write("<AverageLinkExcessQueue/>")
                 Else
@@ -514,7 +514,7 @@ Namespace TransytResults
                 End If
 
                 ' Average Limit Excess Queue property
-                xmlString = _AverageLimitExcessQueue.WriteXml()
+                xmlString = _AverageLimitExcessQueue.ToXmlValue()
                 If xmlString = "" Then
                     writer.Write("<AverageLimitExcessQueue/>")
                 Else
@@ -530,7 +530,7 @@ Namespace TransytResults
                 End If
 
                 ' Max End of Green Queue property
-                xmlString = _MaxEndOfGreenQueue.WriteXml()
+                xmlString = _MaxEndOfGreenQueue.ToXmlValue()
                 If xmlString = "" Then
                     writer.Write("<MaxEndOfGreenQueue/>")
                 Else
@@ -538,7 +538,7 @@ Namespace TransytResults
                 End If
 
                 ' Max End of Red Queue property
-                xmlString = _MaxEndOfRedQueue.WriteXml()
+                xmlString = _MaxEndOfRedQueue.ToXmlValue()
                 If xmlString = "" Then
                     writer.Write("<MaxEndOfRedQueue/>")
                 Else

@@ -49,7 +49,7 @@ Public Class RandomDelayModeSetting
     End Sub
     ''' Sets the data node data to the information contained in the class. Should be called by data manager!
     ''' <param name="xmlNode"> The node to set the information to.</param>
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         ' Requires the child element to exist already.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = RandomDelayModeToText(_value)
     End Sub

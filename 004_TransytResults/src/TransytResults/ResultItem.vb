@@ -220,7 +220,7 @@ Public Class ResultItem2
             Dim InnerXMLString As String
 
             'Name - data type "String"
-            InnerXMLString = _Name.WriteXml()
+            InnerXMLString = _Name.GetXmlText()
             ' An empty value is written as a self-closing element, so the element is present even
             ' when it holds no text.
             If InnerXMLString = "" Then

@@ -245,7 +245,7 @@ Public Class ResultItem3
 
             ' Each empty value is written as a self-closing element, so all four elements are
             ' always present and read back as found.
-            Dim tempString As String = _Name.WriteXml()
+            Dim tempString As String = _Name.GetXmlText()
             If tempString = "" Then
                 Call streamWriter.Write("<Name/>")
             Else

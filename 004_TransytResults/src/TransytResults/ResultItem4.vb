@@ -223,7 +223,7 @@ Namespace TransytResults
 
             Dim xnName As XmlNode = xnNode.SelectSingleNode("Name")
             If (xnName Is Nothing) = False Then
-                _Name.LoadFromXml(xnName)
+                _Name.ReadXml(xnName)
             End If
 
             Dim xnMultiplier As XmlNode = xnNode.SelectSingleNode("Multiplier")
@@ -257,7 +257,7 @@ Namespace TransytResults
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
 
-            strNode = _Name.ToXmlValue
+            strNode = _Name.GetXmlText
             ' An empty value becomes a self-closing element, such as <Name/>, so every child
             ' element is always present.
             If strNode = "" Then

@@ -203,7 +203,7 @@ Public Class ResultItem5
         Dim source As ResultItem5 = CType(cloneSource, ResultItem5)
 
         _AttIndex.CopyFrom(source._AttIndex)
-        _Name.imethod_0(source._Name)
+        _Name.CopyFrom(source._Name)
         _Multiplier.CopyFrom(source._Multiplier)
         _Result.CopyFrom(source._Result)
     End Sub
@@ -227,7 +227,7 @@ Public Class ResultItem5
         Dim xmlNameNode As Xml.XmlNode = _
           xmlNode.SelectSingleNode("Name")
         If xmlNameNode IsNot Nothing Then
-            _Name.imethod_1(xmlNameNode)
+            _Name.ReadXml(xmlNameNode)
         End If
 
         Dim xmlMultiplierNode As Xml.XmlNode = _
@@ -261,7 +261,7 @@ Public Class ResultItem5
 
         Dim s As String
 
-        s = _Name.imethod_2
+        s = _Name.GetXmlText
         ' An empty value is written as a self-closing element rather than being omitted. For
         ' example, a Name of "" gives "<Name/>". The same rule applies to Multiplier and Result
         ' below.

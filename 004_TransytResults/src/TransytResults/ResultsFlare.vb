@@ -208,7 +208,7 @@ Namespace TransytResults
             End If
             Dim componentsNode As XmlNode = node.SelectSingleNode("FlareComponents")
             If componentsNode IsNot Nothing Then
-                _FlareComponents.LoadFromXml(componentsNode)
+                _FlareComponents.ReadXml(componentsNode)
             End If
             Dim saturationNode As XmlNode = node.SelectSingleNode("DegreeOfSaturation")
             If saturationNode IsNot Nothing Then
@@ -246,7 +246,7 @@ Namespace TransytResults
                 Else
                     writer.Write("<FlarePresent>" & value & "</FlarePresent>")
                 End If
-                value = _FlareComponents.ToXmlValue()
+                value = _FlareComponents.GetXmlText()
                 If value = "" Then
                     writer.Write("<FlareComponents/>")
                 Else

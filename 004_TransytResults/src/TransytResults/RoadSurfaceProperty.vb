@@ -61,7 +61,7 @@ Public Class RoadSurfaceProperty
 		_value = ParseRoadSurface(node.SelectSingleNode(_schemaNode.Name).InnerText)
 	End Sub
 
-	Public Sub SaveToXml(ByVal node As XmlNode)
+	Public Overloads Sub SaveToXml(ByVal node As XmlNode)
 		node.SelectSingleNode(_schemaNode.Name).InnerText = FormatRoadSurface(_value)
 	End Sub
 

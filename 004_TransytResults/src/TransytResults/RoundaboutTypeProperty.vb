@@ -60,7 +60,7 @@ Public Class RoundaboutTypeProperty
 		_value = ParseRoundaboutType(node.SelectSingleNode(_schemaNode.Name).InnerText)
 	End Sub
 
-	Public Sub SaveToXml(ByVal node As XmlNode)
+	Public Overloads Sub SaveToXml(ByVal node As XmlNode)
 		node.SelectSingleNode(_schemaNode.Name).InnerText = FormatRoundaboutType(_value)
 	End Sub
 

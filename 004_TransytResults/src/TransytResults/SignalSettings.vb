@@ -195,13 +195,13 @@ Public Class SignalSettings
         ' All four elements are always written, in this fixed order; an empty value gives a
         ' self-closing element.
         sw.WriteLine("<Signals>")
-        strXml = _ControllerStream.WriteXml
+        strXml = _ControllerStream.GetXmlText
         If strXml = "" Then
             sw.Write("<ControllerStream/>")
         Else
             sw.Write("<ControllerStream>" & strXml & "</ControllerStream>")
         End If
-        strXml = _Phase.WriteXml
+        strXml = _Phase.GetXmlText
         If strXml = "" Then
             sw.Write("<Phase/>")
         Else
@@ -213,7 +213,7 @@ Public Class SignalSettings
         Else
             sw.Write("<Phase2Enabled>" & strXml & "</Phase2Enabled>")
         End If
-        strXml = _Phase2.WriteXml
+        strXml = _Phase2.GetXmlText
         If strXml = "" Then
             sw.Write("<Phase2/>")
         Else

@@ -221,14 +221,14 @@ Public Class SignalSettings2
             ' share one line with the closing tag. With all values empty, the output is
             ' "<Signals>" on one line, then
             ' "<ControllerStream/><Phase/><Phase2Enabled/><Phase2/></Signals>".
-            Dim Value As String = _ControllerStream.WriteXml()
+            Dim Value As String = _ControllerStream.GetXmlText()
             If Value = "" Then
                 sw.Write("<ControllerStream/>")
             Else
                 sw.Write("<ControllerStream>" & Value & "</ControllerStream>")
             End If
 
-            Value = _Phase.WriteXml()
+            Value = _Phase.GetXmlText()
             If Value = "" Then
                 sw.Write("<Phase/>")
             Else
@@ -242,7 +242,7 @@ Public Class SignalSettings2
                 sw.Write("<Phase2Enabled>" & Value & "</Phase2Enabled>")
             End If
 
-            Value = _Phase2.WriteXml()
+            Value = _Phase2.GetXmlText()
             If Value = "" Then
                 sw.Write("<Phase2/>")
             Else

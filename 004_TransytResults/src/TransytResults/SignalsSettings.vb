@@ -186,7 +186,7 @@ Public Class SignalsSettings
             ' when Phase2Enabled is off. Only the outer tags end a line. For example, with an
             ' empty ControllerStream and Phase "A", the inner line starts
             ' "<ControllerStream/><Phase>A</Phase>".
-            dataText = ControllerStream.WriteXml()
+            dataText = ControllerStream.GetXmlText()
             ' An empty value is written as a self-closing element, so the element is still
             ' present.
             If dataText = "" Then
@@ -194,7 +194,7 @@ Public Class SignalsSettings
             Else
                 streamWriter.Write("<ControllerStream>" + dataText + "</ControllerStream>")
             End If
-            dataText = Phase.WriteXml()
+            dataText = Phase.GetXmlText()
             If dataText = "" Then
                 streamWriter.Write("<Phase/>")
             Else
@@ -206,7 +206,7 @@ Public Class SignalsSettings
             Else
                 streamWriter.Write("<Phase2Enabled>" + dataText + "</Phase2Enabled>")
             End If
-            dataText = Phase2.WriteXml()
+            dataText = Phase2.GetXmlText()
             If dataText = "" Then
                 streamWriter.Write("<Phase2/>")
             Else

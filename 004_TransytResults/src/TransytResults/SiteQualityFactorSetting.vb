@@ -55,7 +55,7 @@ Public Class SiteQualityFactorSetting
         _value = ParseValue(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As Xml.XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatValue(_value)
     End Sub
 

@@ -33,7 +33,7 @@ Public Class SortingDirectionSetting
         _value = ParseDirection(node.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = DirectionToText(_value)
     End Sub
 

@@ -33,7 +33,7 @@ Public Class SortingTypeSetting
         _value = ParseSortingType(node.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = SortingTypeToText(_value)
     End Sub
 

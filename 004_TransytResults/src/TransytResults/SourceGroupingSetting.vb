@@ -35,7 +35,7 @@ Public Class SourceGroupingSetting
     ''' <summary>
     ''' The child node must already exist; this only replaces its text.
     ''' </summary>
-    Public Sub SaveToXml(ByVal node As System.Xml.XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As System.Xml.XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = GroupingToText(_value)
     End Sub
 

@@ -385,18 +385,18 @@ Public Class SourceItem
     Public Sub AddChild(clnThing As IHierarchyNode) Implements IHierarchyNode.AddChild
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
         Dim clnIn As SourceItem = DirectCast(clnThing, SourceItem)
-        _AttIndex.AddChild(clnIn._AttIndex)
-        _SourceType.AddChild(clnIn._SourceType)
-        _SourceLink.AddChild(clnIn._SourceLink)
-        _SourceTrafficStream.AddChild(clnIn._SourceTrafficStream)
-        _SourceUniformFlowName.AddChild(clnIn._SourceUniformFlowName)
-        _SourceTrafficType.AddChild(clnIn._SourceTrafficType)
-        _DestinationLink.AddChild(clnIn._DestinationLink)
+        _AttIndex.CopyFrom(clnIn._AttIndex)
+        _SourceType.CopyFrom(clnIn._SourceType)
+        _SourceLink.CopyFrom(clnIn._SourceLink)
+        _SourceTrafficStream.CopyFrom(clnIn._SourceTrafficStream)
+        _SourceUniformFlowName.CopyFrom(clnIn._SourceUniformFlowName)
+        _SourceTrafficType.CopyFrom(clnIn._SourceTrafficType)
+        _DestinationLink.CopyFrom(clnIn._DestinationLink)
         _CruiseTime.CopyFrom(clnIn._CruiseTime)
-        _CruiseSpeed.AddChild(clnIn._CruiseSpeed)
-        _FreeRunningSpeed.AddChild(clnIn._FreeRunningSpeed)
+        _CruiseSpeed.CopyFrom(clnIn._CruiseSpeed)
+        _FreeRunningSpeed.CopyFrom(clnIn._FreeRunningSpeed)
         _StationaryTime.CopyFrom(clnIn._StationaryTime)
-        _ProfileType.AddChild(clnIn._ProfileType)
+        _ProfileType.CopyFrom(clnIn._ProfileType)
         ' Any existing flows are removed before copying. Each source FlowsGroup is merged with
         ' this item as its parent, so the copies belong to this item and not to clnIn.
         _Flowss.Clear()
@@ -423,10 +423,10 @@ Public Class SourceItem
 
         ' Index is read from an attribute, matching the way WriteText writes it.
         Dim AttIndex As XmlNode = xmlIn.SelectSingleNode("@Index")
-        If Not (AttIndex Is Nothing) Then _AttIndex.ReadXml(AttIndex)
+        If Not (AttIndex Is Nothing) Then _AttIndex.LoadFromXml(AttIndex)
 
         Dim ItemSourceType As XmlNode = xmlIn.SelectSingleNode("SourceType")
-        If Not (ItemSourceType Is Nothing) Then _SourceType.ReadXml(ItemSourceType)
+        If Not (ItemSourceType Is Nothing) Then _SourceType.LoadFromXml(ItemSourceType)
 
         Dim ItemSourceLink As XmlNode = xmlIn.SelectSingleNode("SourceLink")
         If Not (ItemSourceLink Is Nothing) Then _SourceLink.ReadXml(ItemSourceLink)
@@ -438,7 +438,7 @@ Public Class SourceItem
         If Not (ItemSourceUniformFlowName Is Nothing) Then _SourceUniformFlowName.ReadXml(ItemSourceUniformFlowName)
 
         Dim ItemSourceTrafficType As XmlNode = xmlIn.SelectSingleNode("SourceTrafficType")
-        If Not (ItemSourceTrafficType Is Nothing) Then _SourceTrafficType.ReadXml(ItemSourceTrafficType)
+        If Not (ItemSourceTrafficType Is Nothing) Then _SourceTrafficType.LoadFromXml(ItemSourceTrafficType)
 
         Dim ItemDestinationLink As XmlNode = xmlIn.SelectSingleNode("DestinationLink")
         If Not (ItemDestinationLink Is Nothing) Then _DestinationLink.ReadXml(ItemDestinationLink)
@@ -447,16 +447,16 @@ Public Class SourceItem
         If Not (ItemCruiseTime Is Nothing) Then _CruiseTime.LoadFromXml(ItemCruiseTime)
 
         Dim ItemCruiseSpeed As XmlNode = xmlIn.SelectSingleNode("CruiseSpeed")
-        If Not (ItemCruiseSpeed Is Nothing) Then _CruiseSpeed.ReadXml(ItemCruiseSpeed)
+        If Not (ItemCruiseSpeed Is Nothing) Then _CruiseSpeed.LoadFromXml(ItemCruiseSpeed)
 
         Dim ItemFreeRunningSpeed As XmlNode = xmlIn.SelectSingleNode("FreeRunningSpeed")
-        If Not (ItemFreeRunningSpeed Is Nothing) Then _FreeRunningSpeed.ReadXml(ItemFreeRunningSpeed)
+        If Not (ItemFreeRunningSpeed Is Nothing) Then _FreeRunningSpeed.LoadFromXml(ItemFreeRunningSpeed)
 
         Dim ItemStationaryTime As XmlNode = xmlIn.SelectSingleNode("StationaryTime")
         If Not (ItemStationaryTime Is Nothing) Then _StationaryTime.LoadFromXml(ItemStationaryTime)
 
         Dim ItemProfileType As XmlNode = xmlIn.SelectSingleNode("ProfileType")
-        If Not (ItemProfileType Is Nothing) Then _ProfileType.ReadXml(ItemProfileType)
+        If Not (ItemProfileType Is Nothing) Then _ProfileType.LoadFromXml(ItemProfileType)
 
         ' Flows are always replaced as a whole. Every <Flows> element becomes one new FlowsGroup,
         ' in document order. If there are no <Flows> elements, Flowss ends up empty, even if
@@ -493,11 +493,11 @@ Public Class SourceItem
 
             streamWriter.Write("<Source")
             streamWriter.Write(" Index=""")
-            streamWriter.Write(_AttIndex.GetXmlText())
+            streamWriter.Write(_AttIndex.ToXmlValue())
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
 
-            content = _SourceType.GetXmlText()
+            content = _SourceType.SaveToXml()
             ' Empty text becomes a self-closing element, so the element is still present when read
             ' back. The same pattern is used for each simple child below.
             If content = "" Then
@@ -527,7 +527,7 @@ Public Class SourceItem
                 streamWriter.Write("<SourceUniformFlowName>" & content & "</SourceUniformFlowName>")
             End If
 
-            content = _SourceTrafficType.GetXmlText()
+            content = _SourceTrafficType.SaveToXml()
             If content = "" Then
                 streamWriter.Write("<SourceTrafficType/>")
             Else
@@ -550,14 +550,14 @@ Public Class SourceItem
                 streamWriter.Write("<CruiseTime>" & content & "</CruiseTime>")
             End If
 
-            content = _CruiseSpeed.GetXmlText()
+            content = _CruiseSpeed.ToXmlValue()
             If content = "" Then
                 streamWriter.Write("<CruiseSpeed/>")
             Else
                 streamWriter.Write("<CruiseSpeed>" & content & "</CruiseSpeed>")
             End If
 
-            content = _FreeRunningSpeed.GetXmlText()
+            content = _FreeRunningSpeed.ToXmlValue()
             If content = "" Then
                 streamWriter.Write("<FreeRunningSpeed/>")
             Else
@@ -571,7 +571,7 @@ Public Class SourceItem
                 streamWriter.Write("<StationaryTime>" & content & "</StationaryTime>")
             End If
 
-            content = _ProfileType.GetXmlText()
+            content = _ProfileType.SaveToXml()
             If content = "" Then
                 streamWriter.Write("<ProfileType/>")
             Else

@@ -220,17 +220,17 @@ Public Class SourceItem2
         ' Throws if toCopy is not a SourceItem2.
         Dim source As SourceItem2 = CType(toCopy, SourceItem2)
         _AttIndex.CopyFrom(source._AttIndex)
-        _SourceType.AddChild(source._SourceType)
-        _SourceLink.AddChild(source._SourceLink)
-        _SourceTrafficStream.AddChild(source._SourceTrafficStream)
-        _SourceUniformFlowName.AddChild(source._SourceUniformFlowName)
-        _SourceTrafficType.AddChild(source._SourceTrafficType)
-        _DestinationLink.AddChild(source._DestinationLink)
+        _SourceType.CopyFrom(source._SourceType)
+        _SourceLink.CopyFrom(source._SourceLink)
+        _SourceTrafficStream.CopyFrom(source._SourceTrafficStream)
+        _SourceUniformFlowName.CopyFrom(source._SourceUniformFlowName)
+        _SourceTrafficType.CopyFrom(source._SourceTrafficType)
+        _DestinationLink.CopyFrom(source._DestinationLink)
         _CruiseTime.CopyFrom(source._CruiseTime)
         _CruiseSpeed.CopyFrom(source._CruiseSpeed)
         _FreeRunningSpeed.CopyFrom(source._FreeRunningSpeed)
         _StationaryTime.CopyFrom(source._StationaryTime)
-        _ProfileType.AddChild(source._ProfileType)
+        _ProfileType.CopyFrom(source._ProfileType)
         ' Clearing first means a second AddChild replaces the flows instead of appending
         ' duplicates. Each flow is merged with Me, so the copies belong to this source and not to
         ' the original.
@@ -254,7 +254,7 @@ Public Class SourceItem2
         End If
         Dim xnSourceType As XmlNode = xmlNode.SelectSingleNode("SourceType")
         If xnSourceType IsNot Nothing Then
-            _SourceType.ReadXml(xnSourceType)
+            _SourceType.LoadFromXml(xnSourceType)
         End If
         Dim xnSourceLink As XmlNode = xmlNode.SelectSingleNode("SourceLink")
         If xnSourceLink IsNot Nothing Then
@@ -270,7 +270,7 @@ Public Class SourceItem2
         End If
         Dim xnSourceTrafficType As XmlNode = xmlNode.SelectSingleNode("SourceTrafficType")
         If xnSourceTrafficType IsNot Nothing Then
-            _SourceTrafficType.ReadXml(xnSourceTrafficType)
+            _SourceTrafficType.LoadFromXml(xnSourceTrafficType)
         End If
         Dim xnDestinationLink As XmlNode = xmlNode.SelectSingleNode("DestinationLink")
         If xnDestinationLink IsNot Nothing Then
@@ -294,7 +294,7 @@ Public Class SourceItem2
         End If
         Dim xnProfileType As XmlNode = xmlNode.SelectSingleNode("ProfileType")
         If xnProfileType IsNot Nothing Then
-            _ProfileType.ReadXml(xnProfileType)
+            _ProfileType.LoadFromXml(xnProfileType)
         End If
 
         ' Read ChildItems.
@@ -332,7 +332,7 @@ Public Class SourceItem2
         streamWriter.Write("<Source")
         streamWriter.Write(" Index=""" & _AttIndex.ToXmlValue() & """")
         streamWriter.WriteLine(">")
-        StrValue = _SourceType.GetXmlText()
+        StrValue = _SourceType.SaveToXml()
         ' An empty value still writes a self-closing element, so every field's element is always
         ' present in the output.
         If StrValue = "" Then
@@ -358,7 +358,7 @@ Public Class SourceItem2
         Else
             streamWriter.Write("<SourceUniformFlowName>" & StrValue & "</SourceUniformFlowName>")
         End If
-        StrValue = _SourceTrafficType.GetXmlText()
+        StrValue = _SourceTrafficType.SaveToXml()
         If StrValue = "" Then
             streamWriter.Write("<SourceTrafficType/>")
         Else
@@ -394,7 +394,7 @@ Public Class SourceItem2
         Else
             streamWriter.Write("<StationaryTime>" & StrValue & "</StationaryTime>")
         End If
-        StrValue = _ProfileType.GetXmlText()
+        StrValue = _ProfileType.SaveToXml()
         If StrValue = "" Then
             streamWriter.Write("<ProfileType/>")
         Else

@@ -196,17 +196,17 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
         Dim otherClass As SourceItem3 = DirectCast(other, SourceItem3)
 
         _AttIndex.CopyFrom(otherClass._AttIndex)
-        _SourceType.AddChild(otherClass._SourceType)
-        _SourceLink.AddChild(otherClass._SourceLink)
-        _SourceTrafficStream.AddChild(otherClass._SourceTrafficStream)
-        _SourceUniformFlowName.AddChild(otherClass._SourceUniformFlowName)
-        _SourceTrafficType.AddChild(otherClass._SourceTrafficType)
-        _DestinationLink.AddChild(otherClass._DestinationLink)
+        _SourceType.CopyFrom(otherClass._SourceType)
+        _SourceLink.CopyFrom(otherClass._SourceLink)
+        _SourceTrafficStream.CopyFrom(otherClass._SourceTrafficStream)
+        _SourceUniformFlowName.CopyFrom(otherClass._SourceUniformFlowName)
+        _SourceTrafficType.CopyFrom(otherClass._SourceTrafficType)
+        _DestinationLink.CopyFrom(otherClass._DestinationLink)
         _CruiseTime.CopyFrom(otherClass._CruiseTime)
         _CruiseSpeed.CopyFrom(otherClass._CruiseSpeed)
         _FreeRunningSpeed.CopyFrom(otherClass._FreeRunningSpeed)
         _StationaryTime.CopyFrom(otherClass._StationaryTime)
-        _ProfileType.AddChild(otherClass._ProfileType)
+        _ProfileType.CopyFrom(otherClass._ProfileType)
         ' Flows are replaced, not appended. Each of other's flow sets is merged with this item as
         ' parent, so the copies belong here and the source item keeps its own.
         _Flowss.Clear()
@@ -236,7 +236,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
         End If
         targetNode = xmlNode.SelectSingleNode("SourceType")
         If targetNode IsNot Nothing Then
-            _SourceType.ReadXml(targetNode)
+            _SourceType.LoadFromXml(targetNode)
         End If
         targetNode = xmlNode.SelectSingleNode("SourceLink")
         If targetNode IsNot Nothing Then
@@ -252,7 +252,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
         End If
         targetNode = xmlNode.SelectSingleNode("SourceTrafficType")
         If targetNode IsNot Nothing Then
-            _SourceTrafficType.ReadXml(targetNode)
+            _SourceTrafficType.LoadFromXml(targetNode)
         End If
         targetNode = xmlNode.SelectSingleNode("DestinationLink")
         If targetNode IsNot Nothing Then
@@ -276,7 +276,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
         End If
         targetNode = xmlNode.SelectSingleNode("ProfileType")
         If targetNode IsNot Nothing Then
-            _ProfileType.ReadXml(targetNode)
+            _ProfileType.LoadFromXml(targetNode)
         End If
         _Flowss.Clear()
         For Each nodeData As System.Xml.XmlNode In xmlNode.SelectNodes("Flows")
@@ -313,7 +313,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
             streamWriter.Write(_AttIndex.ToXmlValue())
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
-            innerText = _SourceType.GetXmlText()
+            innerText = _SourceType.SaveToXml()
             If innerText = "" Then
                 streamWriter.Write("<SourceType/>")
             Else
@@ -337,7 +337,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
             Else
                 streamWriter.Write("<SourceUniformFlowName>" & innerText & "</SourceUniformFlowName>")
             End If
-            innerText = _SourceTrafficType.GetXmlText()
+            innerText = _SourceTrafficType.SaveToXml()
             If innerText = "" Then
                 streamWriter.Write("<SourceTrafficType/>")
             Else
@@ -373,7 +373,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
             Else
                 streamWriter.Write("<StationaryTime>" & innerText & "</StationaryTime>")
             End If
-            innerText = _ProfileType.GetXmlText()
+            innerText = _ProfileType.SaveToXml()
             If innerText = "" Then
                 streamWriter.Write("<ProfileType/>")
             Else

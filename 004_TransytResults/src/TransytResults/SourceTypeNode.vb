@@ -48,7 +48,7 @@ Public Class SourceTypeNode
         _value = ParseSourceKind(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(xmlNode As XmlNode)
         ' Overwrites the text of an existing child, so the child must be present.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatSourceKind(_value)
     End Sub

@@ -65,7 +65,7 @@ Public Class SourceTypeProperty
 		_value = ParseSourceType(node.SelectSingleNode(_schemaNode.Name).InnerText)
 	End Sub
 
-	Public Sub SaveToXml(ByVal node As XmlNode)
+	Public Overloads Sub SaveToXml(ByVal node As XmlNode)
 		' The child node must already exist; this only replaces its text.
 		node.SelectSingleNode(_schemaNode.Name).InnerText = FormatSourceType(_value)
 	End Sub

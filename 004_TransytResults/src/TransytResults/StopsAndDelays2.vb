@@ -240,7 +240,7 @@ Public Class StopsAndDelays2
         xmlNode = sourceNode.SelectSingleNode("MeanCruiseTimePerPCU")
         If Not (xmlNode Is Nothing) Then Me._MeanCruiseTimePerPCU.LoadFromXml(xmlNode)
         xmlNode = sourceNode.SelectSingleNode("SignalledLoS")
-        If Not (xmlNode Is Nothing) Then Me._SignalledLoS.LoadFromXml(xmlNode)
+        If Not (xmlNode Is Nothing) Then Me._SignalledLoS.ReadXml(xmlNode)
         xmlNode = sourceNode.SelectSingleNode("MeanDelayPerPCU")
         If Not (xmlNode Is Nothing) Then Me._MeanDelayPerPCU.LoadFromXml(xmlNode)
         xmlNode = sourceNode.SelectSingleNode("UniformDelay")
@@ -279,7 +279,7 @@ Public Class StopsAndDelays2
             ' An empty value is written as a self-closing tag, so every field always appears once
             ' in the output.
             str = Me._MeanCruiseTimePerPCU.ToXmlValue() : If str = "" Then writer.Write("<MeanCruiseTimePerPCU/>") Else writer.Write("<MeanCruiseTimePerPCU>" + str + "</MeanCruiseTimePerPCU>")
-            str = Me._SignalledLoS.ToXmlValue() : If str = "" Then writer.Write("<SignalledLoS/>") Else writer.Write("<SignalledLoS>" + str + "</SignalledLoS>")
+            str = Me._SignalledLoS.GetXmlText() : If str = "" Then writer.Write("<SignalledLoS/>") Else writer.Write("<SignalledLoS>" + str + "</SignalledLoS>")
             str = Me._MeanDelayPerPCU.ToXmlValue() : If str = "" Then writer.Write("<MeanDelayPerPCU/>") Else writer.Write("<MeanDelayPerPCU>" + str + "</MeanDelayPerPCU>")
             str = Me._UniformDelay.ToXmlValue() : If str = "" Then writer.Write("<UniformDelay/>") Else writer.Write("<UniformDelay>" + str + "</UniformDelay>")
             str = Me._RandomPlusOversatDelay.ToXmlValue() : If str = "" Then writer.Write("<RandomPlusOversatDelay/>") Else writer.Write("<RandomPlusOversatDelay>" + str + "</RandomPlusOversatDelay>")

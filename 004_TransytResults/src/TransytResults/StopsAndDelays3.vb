@@ -333,7 +333,7 @@ Namespace TransytResults
             End If
             Dim signalledLoSNode As XmlNode = node.SelectSingleNode("SignalledLoS")
             If signalledLoSNode IsNot Nothing Then
-                _SignalledLoS.LoadFromXml(signalledLoSNode)
+                _SignalledLoS.ReadXml(signalledLoSNode)
             End If
             Dim meanDelayNode As XmlNode = node.SelectSingleNode("MeanDelayPerPCU")
             If meanDelayNode IsNot Nothing Then
@@ -410,7 +410,7 @@ Namespace TransytResults
                     ' further processing here.
                     writer.Write("<MeanCruiseTimePerPCU>" & value & "</MeanCruiseTimePerPCU>")
                 End If
-                value = _SignalledLoS.ToXmlValue()
+                value = _SignalledLoS.GetXmlText()
                 If value = "" Then
                     writer.Write("<SignalledLoS/>")
                 Else

@@ -355,7 +355,7 @@ Implements IResultsStopsAndDelays
         End If
         node = parentElement.SelectSingleNode("SignalledLoS")
         If Not (node Is Nothing) Then
-            _SignalledLoS.LoadFromXml(node)
+            _SignalledLoS.ReadXml(node)
         End If
         node = parentElement.SelectSingleNode("MeanDelayPerPCU")
         If Not (node Is Nothing) Then
@@ -428,7 +428,7 @@ Implements IResultsStopsAndDelays
         Else
             streamWriter.Write("<MeanCruiseTimePerPCU>" + valueString + "</MeanCruiseTimePerPCU>")
         End If
-        valueString = _SignalledLoS.ToXmlValue
+        valueString = _SignalledLoS.GetXmlText
         If (valueString = "") Then
             streamWriter.Write("<SignalledLoS/>")
         Else

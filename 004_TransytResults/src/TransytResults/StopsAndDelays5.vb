@@ -410,7 +410,7 @@ Public Class StopsAndDelays5
 
         Dim xmlNode_SignalledLoS As XmlNode = xmlNode.SelectSingleNode("SignalledLoS")
         If Not xmlNode_SignalledLoS Is Nothing Then
-            _SignalledLoS.LoadFromXml(xmlNode_SignalledLoS)
+            _SignalledLoS.ReadXml(xmlNode_SignalledLoS)
         End If
 
         Dim xmlNode_MeanDelayPerPCU As XmlNode = xmlNode.SelectSingleNode("MeanDelayPerPCU")
@@ -499,7 +499,7 @@ Public Class StopsAndDelays5
             End If
 
 
-            tempStr = _SignalledLoS.ToXmlValue()
+            tempStr = _SignalledLoS.GetXmlText()
             If tempStr = "" Then
                 streamWriter.Write("<SignalledLoS/>")
             Else

@@ -343,7 +343,7 @@ Namespace TransytResults
 
             childNode = xmlNodeIn.SelectSingleNode("SignalledLoS")
             If childNode IsNot Nothing Then
-                _SignalledLoS.LoadFromXml(childNode)
+                _SignalledLoS.ReadXml(childNode)
             End If
 
             childNode = xmlNodeIn.SelectSingleNode("MeanDelayPerPCU")
@@ -418,7 +418,7 @@ Namespace TransytResults
             Else
                 writer.Write("<MeanCruiseTimePerPCU>" & strXML & "</MeanCruiseTimePerPCU>")
             End If
-            strXML = _SignalledLoS.ToXmlValue()
+            strXML = _SignalledLoS.GetXmlText()
             If strXML = "" Then
                 writer.Write("<SignalledLoS/>")
             Else

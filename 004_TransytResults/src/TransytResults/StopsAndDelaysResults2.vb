@@ -368,7 +368,7 @@ Namespace TransytResults
             thisXmlNode = xmlNodeIn.SelectSingleNode("SignalledLoS")
 
             '...if node exists read value from it...
-            If Not (thisXmlNode Is Nothing) Then _SignalledLoS.LoadFromXml(thisXmlNode)
+            If Not (thisXmlNode Is Nothing) Then _SignalledLoS.ReadXml(thisXmlNode)
 
             '...get node for 'MeanDelayPerPCU' ...
             thisXmlNode = xmlNodeIn.SelectSingleNode("MeanDelayPerPCU")
@@ -467,7 +467,7 @@ Namespace TransytResults
                     streamWriterIn.Write("<MeanCruiseTimePerPCU>" + thisData + "</MeanCruiseTimePerPCU>")
                 End If
 
-                thisData = _SignalledLoS.ToXmlValue()
+                thisData = _SignalledLoS.GetXmlText()
                 If thisData = "" Then
                     streamWriterIn.Write("<SignalledLoS/>")
                 Else

@@ -238,7 +238,7 @@ Public Class StopsAndDelaysResults3
         Else
             streamWriter.Write("<MeanCruiseTimePerPCU>" & s & "</MeanCruiseTimePerPCU>")
         End If
-        s = _SignalledLoS.ToXmlValue()
+        s = _SignalledLoS.GetXmlText()
         If s = "" Then
             streamWriter.Write("<SignalledLoS/>")
         Else
@@ -331,7 +331,7 @@ Public Class StopsAndDelaysResults3
         End If
         thisNode = node.SelectSingleNode("SignalledLoS")
         If thisNode IsNot Nothing Then
-            _SignalledLoS.LoadFromXml(thisNode)
+            _SignalledLoS.ReadXml(thisNode)
         End If
         thisNode = node.SelectSingleNode("MeanDelayPerPCU")
         If thisNode IsNot Nothing Then

@@ -396,7 +396,7 @@ Public Class StopsAndDelaysResults4
 
         Dim signalledLoSNode As System.Xml.XmlNode = node.SelectSingleNode("SignalledLoS")
         If signalledLoSNode IsNot Nothing Then
-            Me._SignalledLoS.LoadFromXml(signalledLoSNode)
+            Me._SignalledLoS.ReadXml(signalledLoSNode)
         End If
 
         Dim meandelayperpcuNode As System.Xml.XmlNode = node.SelectSingleNode("MeanDelayPerPCU")
@@ -479,7 +479,7 @@ Public Class StopsAndDelaysResults4
                 writer.Write("<MeanCruiseTimePerPCU>" & str & "</MeanCruiseTimePerPCU>")
             End If
 
-            str = Me._SignalledLoS.ToXmlValue()
+            str = Me._SignalledLoS.GetXmlText()
             If str = "" Then
                 writer.Write("<SignalledLoS/>")
             Else

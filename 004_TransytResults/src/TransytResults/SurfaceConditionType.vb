@@ -48,7 +48,7 @@ Public Class SurfaceConditionType
         _value = ParseSurfaceKind(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatSurfaceKind(_value)
     End Sub
 

@@ -62,7 +62,7 @@ Public Class CriteriaTypeOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         ' The child element must already exist; this never creates it.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_criteriaType)
         Return
@@ -155,7 +155,7 @@ Public Class LinkDisplayOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_displayMode)
         Return
     End Sub
@@ -243,7 +243,7 @@ Public Class LaneStoplineTextOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_textMode)
         Return
     End Sub
@@ -337,7 +337,7 @@ Public Class OverlayBoxOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_boxType)
         Return
     End Sub

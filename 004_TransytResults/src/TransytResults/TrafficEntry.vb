@@ -153,7 +153,7 @@ Public Class TrafficEntry
         ' sourceItem must be a TrafficEntry or the cast throws. The enumeration and the data group
         ' take their values through AddChild, and the numeric and speed fields through CopyFrom.
         Dim myType As TrafficEntry = DirectCast(sourceItem, TrafficEntry)
-        _SourceTrafficType.AddChild(myType._SourceTrafficType)
+        _SourceTrafficType.CopyFrom(myType._SourceTrafficType)
         _CruiseTime.CopyFrom(myType._CruiseTime)
         _CruiseSpeed.CopyFrom(myType._CruiseSpeed)
         _FreeRunningSpeed.CopyFrom(myType._FreeRunningSpeed)
@@ -168,7 +168,7 @@ Public Class TrafficEntry
     Public Sub WriteXml(ByVal xmlNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
         Dim childNode As System.Xml.XmlNode
         childNode = xmlNode.SelectSingleNode("SourceTrafficType")
-        If Not (childNode Is Nothing) Then _SourceTrafficType.ReadXml(childNode)
+        If Not (childNode Is Nothing) Then _SourceTrafficType.LoadFromXml(childNode)
         childNode = xmlNode.SelectSingleNode("CruiseTime")
         If Not (childNode Is Nothing) Then _CruiseTime.LoadFromXml(childNode)
         childNode = xmlNode.SelectSingleNode("CruiseSpeed")
@@ -188,7 +188,7 @@ Public Class TrafficEntry
             ' are written on one line.
             streamWriter.WriteLine("<" & "Entry" & ">")
             Dim myString As String
-            myString = _SourceTrafficType.GetXmlText()
+            myString = _SourceTrafficType.SaveToXml()
             ' An empty value is written as a self-closing element rather than an empty pair of
             ' tags.
             If myString = "" Then

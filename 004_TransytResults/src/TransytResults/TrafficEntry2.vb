@@ -147,7 +147,7 @@ Namespace TransytResults
         Public Overloads Sub AddChild(ByVal sourceItem As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim sourceObject As TrafficEntry2 = CType(sourceItem, TrafficEntry2)
             'copy all the fields
-            _SourceTrafficType.AddChild(sourceObject._SourceTrafficType)
+            _SourceTrafficType.CopyFrom(sourceObject._SourceTrafficType)
             _CruiseTime.CopyFrom(sourceObject._CruiseTime)
             _CruiseSpeed.CopyFrom(sourceObject._CruiseSpeed)
             _FreeRunningSpeed.CopyFrom(sourceObject._FreeRunningSpeed)
@@ -165,7 +165,7 @@ Namespace TransytResults
 
             CurrentSubNode = currentNode.SelectSingleNode("SourceTrafficType")
             If Not (CurrentSubNode Is Nothing) Then
-                Me._SourceTrafficType.ReadXml(CurrentSubNode)
+                Me._SourceTrafficType.LoadFromXml(CurrentSubNode)
             End If
 
             CurrentSubNode = currentNode.SelectSingleNode("CruiseTime")
@@ -204,7 +204,7 @@ Namespace TransytResults
                 ' on one line between them.
                 streamWriter.WriteLine("<Entry>")
 
-                CurrentValue = Me._SourceTrafficType.GetXmlText()
+                CurrentValue = Me._SourceTrafficType.SaveToXml()
                 ' An empty value is written as a self-closing element, so every permitted entry
                 ' always contains all six elements in this fixed order.
                 If CurrentValue = "" Then

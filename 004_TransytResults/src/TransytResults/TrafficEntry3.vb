@@ -176,7 +176,7 @@ Public Class TrafficEntry3
     Dim other As TrafficEntry3 = CType(source, TrafficEntry3)
     ' The source traffic type and analysis-set group are taken through AddChild. The four numeric
     ' fields use CopyFrom.
-    _SourceTrafficType.AddChild(other._SourceTrafficType)
+    _SourceTrafficType.CopyFrom(other._SourceTrafficType)
     _CruiseTime.CopyFrom(other._CruiseTime)
     _CruiseSpeed.CopyFrom(other._CruiseSpeed)
     _FreeRunningSpeed.CopyFrom(other._FreeRunningSpeed)
@@ -190,7 +190,7 @@ Public Class TrafficEntry3
   ''' </summary>
   Public Sub WriteXml(ByVal parentNode As XmlNode) Implements IModelObject.WriteXml
     Dim xmlNode = parentNode.SelectSingleNode("SourceTrafficType")
-    If Nothing IsNot xmlNode Then _SourceTrafficType.ReadXml(xmlNode)
+    If Nothing IsNot xmlNode Then _SourceTrafficType.LoadFromXml(xmlNode)
     Dim xmlNode1 = parentNode.SelectSingleNode("CruiseTime")
     If Nothing IsNot xmlNode1 Then _CruiseTime.LoadFromXml(xmlNode1)
     Dim xmlNode2 = parentNode.SelectSingleNode("CruiseSpeed")
@@ -208,7 +208,7 @@ Public Class TrafficEntry3
     ' element.
     If True = PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) Then
       writer.WriteLine("<Entry>")
-      Dim str = _SourceTrafficType.GetXmlText()
+      Dim str = _SourceTrafficType.SaveToXml()
       ' An empty value is written as a self-closing tag, so all six elements always appear, in
       ' this fixed order, inside a written Entry.
       If "" = str Then

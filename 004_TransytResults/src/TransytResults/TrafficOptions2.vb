@@ -190,11 +190,11 @@ Public Class TrafficOptions2
         Dim itemToClone As TrafficOptions2 = referenceItem
 
         ' Copy all child data structures
-        Me._TrafficModel.AddChild(itemToClone._TrafficModel)
+        Me._TrafficModel.CopyFrom(itemToClone._TrafficModel)
         Me._UseChileanPDM.CopyFrom(itemToClone._UseChileanPDM)
         Me._VehicleFlowScalingFactor.CopyFrom(itemToClone._VehicleFlowScalingFactor)
         Me._PedestrianFlowScalingFactor.CopyFrom(itemToClone._PedestrianFlowScalingFactor)
-        Me._CruiseTimesOrSpeeds.AddChild(itemToClone._CruiseTimesOrSpeeds)
+        Me._CruiseTimesOrSpeeds.CopyFrom(itemToClone._CruiseTimesOrSpeeds)
 
         Me._VISSIM.AddChild(itemToClone._VISSIM)
         Me._AIMSUN.AddChild(itemToClone._AIMSUN)
@@ -212,7 +212,7 @@ Public Class TrafficOptions2
         ' traffic model
         Dim node As XmlNode = itemRoot.SelectSingleNode("TrafficModel")
         If Not node Is Nothing Then
-            _TrafficModel.ReadXml(node)
+            _TrafficModel.LoadFromXml(node)
         End If
 
         ' use Chilean PDM
@@ -235,7 +235,7 @@ Public Class TrafficOptions2
         ' cruise times/speeds
         Dim node3 As XmlNode = itemRoot.SelectSingleNode("CruiseTimesOrSpeeds")
         If Not node3 Is Nothing Then
-            _CruiseTimesOrSpeeds.ReadXml(node3)
+            _CruiseTimesOrSpeeds.LoadFromXml(node3)
         End If
 
         ' VISSIM
@@ -273,7 +273,7 @@ Public Class TrafficOptions2
 
         streamWriter.WriteLine("<TrafficOptions>")
 
-        Dim dataString As String = _TrafficModel.GetXmlText()
+        Dim dataString As String = _TrafficModel.SaveToXml()
         ' An empty value text is written as a self-closing tag, so the element is always present
         ' in the output whether or not it holds a value.
         If dataString = "" Then
@@ -303,7 +303,7 @@ Public Class TrafficOptions2
             streamWriter.Write("<PedestrianFlowScalingFactor>" & dataString & "</PedestrianFlowScalingFactor>")
         End If
 
-        dataString = _CruiseTimesOrSpeeds.GetXmlText()
+        dataString = _CruiseTimesOrSpeeds.SaveToXml()
         If dataString = "" Then
             streamWriter.Write("<CruiseTimesOrSpeeds/>")
         Else

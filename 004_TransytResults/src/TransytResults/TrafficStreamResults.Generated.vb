@@ -667,7 +667,7 @@ Namespace TransytResults
 
             Dim xmlNode_FlareComponents = xmlNode.SelectSingleNode("FlareComponents")
             If xmlNode_FlareComponents IsNot Nothing Then
-                Call _FlareComponents.LoadFromXml(xmlNode_FlareComponents)
+                Call _FlareComponents.ReadXml(xmlNode_FlareComponents)
             End If
 
             Dim xmlNode_DegreeOfSaturation = xmlNode.SelectSingleNode("DegreeOfSaturation")
@@ -715,7 +715,7 @@ Namespace TransytResults
                     streamWriter.Write("<FlarePresent>" & strData & "</FlarePresent>")
                 End If
 
-                strData = _FlareComponents.ToXmlValue()
+                strData = _FlareComponents.GetXmlText()
                 'TEST FOR THE CASE WHERE THERE IS NO VALUE, BUT THERE IS A DEFAULT TO SET A BLANK, RATHER THAN DEFAULT
                 If strData = "" Then
                     streamWriter.Write("<FlareComponents/>")

@@ -47,7 +47,7 @@ Public Class TrafficTurnStyleType
         _value = ParseTurnStyle(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatTurnStyle(_value)
     End Sub
 

@@ -172,9 +172,9 @@ Public Class TramFlows
         Node = rootNode.SelectSingleNode("PermittedFlowType")
         If Not Node Is Nothing Then _PermittedFlowType.ReadXml(Node)
         Node = rootNode.SelectSingleNode("AllocationType")
-        If Not Node Is Nothing Then _AllocationType.ReadXml(Node)
+        If Not Node Is Nothing Then _AllocationType.LoadFromXml(Node)
         Node = rootNode.SelectSingleNode("DisabledType")
-        If Not Node Is Nothing Then _DisabledType.ReadXml(Node)
+        If Not Node Is Nothing Then _DisabledType.LoadFromXml(Node)
         Node = rootNode.SelectSingleNode("Percentage")
         If Not Node Is Nothing Then _Percentage.LoadFromXml(Node)
         Node = rootNode.SelectSingleNode("FixedFlow")
@@ -202,13 +202,13 @@ Public Class TramFlows
             Else
                 writer.Write("<PermittedFlowType>" & temp & "</PermittedFlowType>")
             End If
-            temp = _AllocationType.GetXmlText()
+            temp = _AllocationType.SaveToXml()
             If temp = "" Then
                 writer.Write("<AllocationType/>")
             Else
                 writer.Write("<AllocationType>" & temp & "</AllocationType>")
             End If
-            temp = _DisabledType.GetXmlText()
+            temp = _DisabledType.SaveToXml()
             If temp = "" Then
                 writer.Write("<DisabledType/>")
             Else

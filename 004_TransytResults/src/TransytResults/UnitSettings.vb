@@ -282,7 +282,7 @@ Namespace TransytResults
       ' is present, so a missing element keeps the child's current value, whether a default or an
       ' earlier load. SelectSingleNode with a bare name matches direct child elements only, and
       ' with duplicates the first one wins.
-      If CostUnitsNode IsNot Nothing Then _CostUnits.LoadFromXml(CostUnitsNode)
+      If CostUnitsNode IsNot Nothing Then _CostUnits.ReadXml(CostUnitsNode)
 
       Dim SpeedUnitsNode As System.Xml.XmlNode = xmlNode.SelectSingleNode("SpeedUnits")
       If SpeedUnitsNode IsNot Nothing Then _SpeedUnits.LoadFromXml(SpeedUnitsNode)
@@ -328,7 +328,7 @@ Namespace TransytResults
       streamWriter.WriteLine("<Units>")
       Dim strTemp As String
 
-      strTemp = _CostUnits.SaveToXml
+      strTemp = _CostUnits.GetXmlText
       ' An empty result is still written as a self-closing element, so a later load finds the node
       ' and passes it to LoadFromXml. SaveToXml output is inserted as-is without escaping, so it
       ' must already be valid XML content.

@@ -235,7 +235,7 @@ Namespace TransytResults
             writer.WriteLine("<VErrorResults>")
             Dim tempString As String
 
-            tempString = Me._ResultsFilename.WriteXml
+            tempString = Me._ResultsFilename.GetXmlText
             ' An empty value is written as a self-closing element. For example, an empty file name
             ' gives "<ResultsFilename/>" rather than an open and close pair.
             If tempString = "" Then
@@ -512,7 +512,7 @@ Namespace TransytResults
             writer.WriteLine(">")
             Dim tempString As String
 
-            tempString = Me._Name.WriteXml
+            tempString = Me._Name.GetXmlText
             If tempString = "" Then
                 writer.Write("<Name/>")
             Else

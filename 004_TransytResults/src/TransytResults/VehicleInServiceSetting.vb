@@ -63,7 +63,7 @@ Public Class VehicleInServiceSetting
     End Sub
     ''' Sets the data node data to the information contained in the class. Should be called by data manager!
     ''' <param name="xmlNode"> The node to set the information to.</param>
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         ' Only overwrites the text of an existing child element.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = VehicleInServiceToText(_value)
     End Sub

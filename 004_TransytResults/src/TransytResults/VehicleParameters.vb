@@ -211,9 +211,9 @@ Public Class TramParameters
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim dataNodeTyped As TramParameters = CType(dataNode, TramParameters)
 
-        _Name.AddChild(dataNodeTyped._Name)
+        _Name.CopyFrom(dataNodeTyped._Name)
         _PCUFactor.CopyFrom(dataNodeTyped._PCUFactor)
-        _DispersalType.AddChild(dataNodeTyped._DispersalType)
+        _DispersalType.CopyFrom(dataNodeTyped._DispersalType)
         _DispersionCoefficient1.CopyFrom(dataNodeTyped._DispersionCoefficient1)
         _DispersionCoefficient2.CopyFrom(dataNodeTyped._DispersionCoefficient2)
         _Acceleration.CopyFrom(dataNodeTyped._Acceleration)
@@ -233,7 +233,7 @@ Public Class TramParameters
         nodeChild = node.SelectSingleNode("PCUFactor")
         If Not nodeChild Is Nothing Then _PCUFactor.LoadFromXml(nodeChild)
         nodeChild = node.SelectSingleNode("DispersalType")
-        If Not nodeChild Is Nothing Then _DispersalType.ReadXml(nodeChild)
+        If Not nodeChild Is Nothing Then _DispersalType.LoadFromXml(nodeChild)
         nodeChild = node.SelectSingleNode("DispersionCoefficient1")
         If Not nodeChild Is Nothing Then _DispersionCoefficient1.LoadFromXml(nodeChild)
         nodeChild = node.SelectSingleNode("DispersionCoefficient2")
@@ -271,7 +271,7 @@ Public Class TramParameters
             Else
                 writer.Write("<PCUFactor>" & value & "</PCUFactor>")
             End If
-            value = _DispersalType.GetXmlText()
+            value = _DispersalType.SaveToXml()
             If value = "" Then
                 writer.Write("<DispersalType/>")
             Else
@@ -459,7 +459,7 @@ Public Class PedestrianParameters
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim dataNodeTyped As PedestrianParameters = CType(dataNode, PedestrianParameters)
 
-        _DispersalType.AddChild(dataNodeTyped._DispersalType)
+        _DispersalType.CopyFrom(dataNodeTyped._DispersalType)
         _DispersalCoefficient.CopyFrom(dataNodeTyped._DispersalCoefficient)
         _TravelTimeCoefficient.CopyFrom(dataNodeTyped._TravelTimeCoefficient)
         _AnalysisSetDataGroup.AddChild(dataNodeTyped._AnalysisSetDataGroup)
@@ -472,7 +472,7 @@ Public Class PedestrianParameters
     Public Sub WriteXml(ByVal node As XmlNode) Implements Core.IModelObject.WriteXml
         Dim nodeChild As XmlNode
         nodeChild = node.SelectSingleNode("DispersalType")
-        If Not nodeChild Is Nothing Then _DispersalType.ReadXml(nodeChild)
+        If Not nodeChild Is Nothing Then _DispersalType.LoadFromXml(nodeChild)
         nodeChild = node.SelectSingleNode("DispersalCoefficient")
         If Not nodeChild Is Nothing Then _DispersalCoefficient.LoadFromXml(nodeChild)
         nodeChild = node.SelectSingleNode("TravelTimeCoefficient")
@@ -488,7 +488,7 @@ Public Class PedestrianParameters
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
             writer.WriteLine("<PedestrianParameters>")
             Dim value As String
-            value = _DispersalType.GetXmlText()
+            value = _DispersalType.SaveToXml()
             If value = "" Then
                 writer.Write("<DispersalType/>")
             Else

@@ -397,7 +397,7 @@ Public Class VehicleSummary2
         Dim childNode As System.Xml.XmlNode
         childNode = node.SelectSingleNode("SignalledLoS")
         If childNode IsNot Nothing Then
-            _SignalledLoS.LoadFromXml(childNode)
+            _SignalledLoS.ReadXml(childNode)
         End If
 
         childNode = node.SelectSingleNode("DegreeOfSaturation")
@@ -472,7 +472,7 @@ Public Class VehicleSummary2
         streamWriter.WriteLine("<VehicleSummary>")
 
         Dim childPersistence As String
-        childPersistence = _SignalledLoS.ToXmlValue()
+        childPersistence = _SignalledLoS.GetXmlText()
         ' An empty value becomes a self-closing element such as <SignalledLoS/>. WriteXml still
         ' finds that element and passes it to LoadFromXml.
         If childPersistence = "" Then

@@ -297,7 +297,7 @@ Namespace TransytResults
         Public Sub WriteXml(node As XmlNode) Implements IModelObject.WriteXml
             Dim signalledLoSNode As XmlNode = node.SelectSingleNode("SignalledLoS")
             If signalledLoSNode IsNot Nothing Then
-                _SignalledLoS.LoadFromXml(signalledLoSNode)
+                _SignalledLoS.ReadXml(signalledLoSNode)
             End If
             Dim degreeOfSaturationNode As XmlNode = node.SelectSingleNode("DegreeOfSaturation")
             If degreeOfSaturationNode IsNot Nothing Then
@@ -354,7 +354,7 @@ Namespace TransytResults
                 writer.WriteLine("<VehicleSummary>")
                 ' An empty value is written as a self-closing element, so the field still appears
                 ' in the output. For example, an empty level of service gives <SignalledLoS/>.
-                Dim value As String = _SignalledLoS.ToXmlValue()
+                Dim value As String = _SignalledLoS.GetXmlText()
                 If value = "" Then
                     ' The child elements are written with Write, not WriteLine, so all twelve
                     ' share one line between the opening and closing tags.

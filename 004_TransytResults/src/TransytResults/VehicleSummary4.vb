@@ -286,7 +286,7 @@ Public Class VehicleSummary4
         ' without any error. A plain name matches direct children of node only.
         childNode = node.SelectSingleNode("SignalledLoS")
         If Not childNode Is Nothing Then
-            _SignalledLoS.LoadFromXml(childNode)
+            _SignalledLoS.ReadXml(childNode)
         End If
         childNode = node.SelectSingleNode("DegreeOfSaturation")
         If Not childNode Is Nothing Then
@@ -345,7 +345,7 @@ Public Class VehicleSummary4
             ' An empty value is written as a self-closing element rather than an open and close
             ' pair. Field elements use Write, not WriteLine, so they run together on one line
             ' between the wrapper lines.
-            xmlStr = _SignalledLoS.ToXmlValue()
+            xmlStr = _SignalledLoS.GetXmlText()
             If xmlStr = "" Then
                 streamWriter.Write("<SignalledLoS/>")
             Else

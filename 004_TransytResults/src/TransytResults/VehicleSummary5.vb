@@ -330,7 +330,7 @@ Public Class VehicleSummary5
 
         Dim _SignalledLoS_Node As XmlNode = parentXMLNode.SelectSingleNode("SignalledLoS")
         If Not _SignalledLoS_Node Is Nothing Then
-            _SignalledLoS.LoadFromXml(_SignalledLoS_Node)
+            _SignalledLoS.ReadXml(_SignalledLoS_Node)
         End If
 
         Dim _DegreeOfSaturation_Node As XmlNode = parentXMLNode.SelectSingleNode("DegreeOfSaturation")
@@ -400,7 +400,7 @@ Public Class VehicleSummary5
             ' An empty value is written as a self-closing element, so the element is still present
             ' for a reader. The field elements follow one another on a single line; only the
             ' wrapper tags end with a line break.
-            Dim dataToWrite As String = _SignalledLoS.ToXmlValue()
+            Dim dataToWrite As String = _SignalledLoS.GetXmlText()
             If dataToWrite = "" Then
                 streamWriter.Write("<SignalledLoS/>")
             Else

@@ -232,7 +232,7 @@ Namespace TransytResults
                 ' "<DegreeOfSaturation>0.85</DegreeOfSaturation>". Fields follow one another on a
                 ' single line, between the opening and closing tag lines. WriteXml finds elements
                 ' by name, so this order is not needed for reading back.
-                Dim Tempstring As String = _SignalledLoS.ToXmlValue()
+                Dim Tempstring As String = _SignalledLoS.GetXmlText()
                 If Tempstring = "" Then
                     XMLWriter.Write("<SignalledLoS/>")
                 Else
@@ -335,7 +335,7 @@ Namespace TransytResults
 
             XMLData = singleItemNode.SelectSingleNode("SignalledLoS")
             If Not XMLData Is Nothing Then
-                _SignalledLoS.LoadFromXml(XMLData)
+                _SignalledLoS.ReadXml(XMLData)
             End If
 
             ' READ AND VALIDATE THE CONTENTS OF THIS NODE

@@ -308,7 +308,7 @@ Namespace TransytResults
 		Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements IModelObject.WriteXml
 			Dim NodeSignalledLoS As System.Xml.XmlNode = sourceNode.SelectSingleNode("SignalledLoS")
 			If Not NodeSignalledLoS Is Nothing Then
-				Me._SignalledLoS.LoadFromXml(NodeSignalledLoS)
+				Me._SignalledLoS.ReadXml(NodeSignalledLoS)
 			End If
 			Dim NodeDegreeOfSaturation As System.Xml.XmlNode = sourceNode.SelectSingleNode("DegreeOfSaturation")
 			If Not NodeDegreeOfSaturation Is Nothing Then
@@ -368,7 +368,7 @@ Namespace TransytResults
 				' An empty value is written as a self-closing tag rather than an empty pair. Child
 				' tags go out with Write, so all twelve sit on the line after the opening tag. Tag
 				' names must match the names read back in WriteXml.
-				TagCopy = Me._SignalledLoS.ToXmlValue()
+				TagCopy = Me._SignalledLoS.GetXmlText()
 				If TagCopy = "" Then
 					writer.Write("<SignalledLoS/>")
 				Else

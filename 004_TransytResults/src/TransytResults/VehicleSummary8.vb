@@ -214,7 +214,7 @@ Namespace TransytResults
       Dim ChildNode As System.Xml.XmlNode
 
       ChildNode = xmlNodeIn.SelectSingleNode("SignalledLoS")
-      If ChildNode IsNot Nothing Then _SignalledLoS.LoadFromXml(ChildNode)
+      If ChildNode IsNot Nothing Then _SignalledLoS.ReadXml(ChildNode)
       ChildNode = xmlNodeIn.SelectSingleNode("DegreeOfSaturation")
       If ChildNode IsNot Nothing Then _DegreeOfSaturation.LoadFromXml(ChildNode)
       ChildNode = xmlNodeIn.SelectSingleNode("PracticalReserveCapacity")
@@ -253,7 +253,7 @@ Namespace TransytResults
 
         streamWriterIn.WriteLine("<VehicleSummary>")
 
-        tempString = _SignalledLoS.ToXmlValue
+        tempString = _SignalledLoS.GetXmlText
         ' An empty value is still written as a self-closing element, so the element is present on
         ' reload and its LoadFromXml is called with empty content rather than skipped.
         If tempString = "" Then

@@ -297,7 +297,7 @@ Public Class VehicleSummary9
     ' written by WriteText.
     childNode = xmlIn.SelectSingleNode("SignalledLoS")
     If Not (childNode Is Nothing) Then _
-      Me._SignalledLoS.LoadFromXml(childNode)
+      Me._SignalledLoS.ReadXml(childNode)
 
     childNode = xmlIn.SelectSingleNode("DegreeOfSaturation")
     If Not (childNode Is Nothing) Then _
@@ -357,7 +357,7 @@ Public Class VehicleSummary9
     ' between them.
     tw.WriteLine("<VehicleSummary>")
 
-    Dim text As String = Me._SignalledLoS.ToXmlValue()
+    Dim text As String = Me._SignalledLoS.GetXmlText()
     ' An empty value is written as a self-closing element so the tag is still present for the
     ' reader.
     If text = "" Then

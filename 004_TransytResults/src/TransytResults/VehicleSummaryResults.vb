@@ -352,7 +352,7 @@ Namespace TransytResults
             ' partial node therefore keeps defaults or earlier values, for example when only
             ' SignalledLoS and ActualGreen are present.
             If sltypeNode IsNot Nothing Then
-                Me._SignalledLoS.LoadFromXml(sltypeNode)
+                Me._SignalledLoS.ReadXml(sltypeNode)
             End If
             Dim dltypeNode As System.Xml.XmlNode = xmlNode.SelectSingleNode("DegreeOfSaturation")
             If dltypeNode IsNot Nothing Then
@@ -411,7 +411,7 @@ Namespace TransytResults
                 ' elements are written on one line between them.
                 xmlWriter.WriteLine("<VehicleSummary>")
                 ' strOutput is inserted between the tags exactly as ToXmlValue returns it.
-                Dim strOutput As String = Me._SignalledLoS.ToXmlValue()
+                Dim strOutput As String = Me._SignalledLoS.GetXmlText()
                 ' An empty value is written as a self-closing element, so every child element
                 ' always appears when the summary is written. Reading it back goes through
                 ' LoadFromXml, which receives the empty element.

@@ -293,7 +293,7 @@ Namespace TransytResults
             ' tags written in WriteText, or saved values will not be read back.
             internalNode = xmlNode.SelectSingleNode("SignalledLoS")
             If internalNode Is Nothing = False Then
-                Me._SignalledLoS.LoadFromXml(internalNode)
+                Me._SignalledLoS.ReadXml(internalNode)
             End If
 
             internalNode = xmlNode.SelectSingleNode("DegreeOfSaturation")
@@ -365,7 +365,7 @@ Namespace TransytResults
             If PermittedTrafficChecker.IsSchemaPermitted(Me, Me.m_Schema) = True Then
                 streamWriter.WriteLine("<VehicleSummary>")
 
-                serData = Me._SignalledLoS.ToXmlValue()
+                serData = Me._SignalledLoS.GetXmlText()
                 ' An empty value is written as a self-closing element rather than being omitted,
                 ' so the reader still finds the node; loading it then passes an empty node to
                 ' LoadFromXml.

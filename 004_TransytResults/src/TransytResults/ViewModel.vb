@@ -437,7 +437,7 @@ Public Class FlareResults8
 
         Node = XmlNodeIn.SelectSingleNode("FlareComponents")
         If Node IsNot Nothing Then
-            _FlareComponents.LoadFromXml(Node)
+            _FlareComponents.ReadXml(Node)
         End If
 
         Node = XmlNodeIn.SelectSingleNode("DegreeOfSaturation")
@@ -487,7 +487,7 @@ Public Class FlareResults8
             StreamWriterIn.Write("<FlarePresent>" & s & "</FlarePresent>")
         End If
 
-        s = _FlareComponents.ToXmlValue()
+        s = _FlareComponents.GetXmlText()
         If s = "" Then
             StreamWriterIn.Write("<FlareComponents/>")
         Else

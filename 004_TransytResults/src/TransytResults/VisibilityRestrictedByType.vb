@@ -49,7 +49,7 @@ Public Class VisibilityRestrictedByType
         _value = ParseVisibilityRestriction(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(xmlNode As XmlNode)
         ' The child element must already exist. A missing one makes SelectSingleNode return
         ' Nothing, and this line throws.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatVisibilityRestriction(_value)

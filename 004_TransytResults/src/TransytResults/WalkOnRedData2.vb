@@ -296,11 +296,11 @@ Public Class WalkOnRedData2
 			' Source must be a WalkOnRedData2, or DirectCast throws InvalidCastException.
 			Dim nDataforPedestrianCrossing As WalkOnRedData2 = DirectCast(Source, WalkOnRedData2)
 
-			_PedestrianTrafficDirection.AddChild(nDataforPedestrianCrossing._PedestrianTrafficDirection)
-			_PedestrianLookDirection.AddChild(nDataforPedestrianCrossing._PedestrianLookDirection)
-			_PedestrianCrossingStyle.AddChild(nDataforPedestrianCrossing._PedestrianCrossingStyle)
+			_PedestrianTrafficDirection.CopyFrom(nDataforPedestrianCrossing._PedestrianTrafficDirection)
+			_PedestrianLookDirection.CopyFrom(nDataforPedestrianCrossing._PedestrianLookDirection)
+			_PedestrianCrossingStyle.CopyFrom(nDataforPedestrianCrossing._PedestrianCrossingStyle)
 			_NumberOfLanes.CopyFrom(nDataforPedestrianCrossing._NumberOfLanes)
-			_CrossingWidth.AddChild(nDataforPedestrianCrossing._CrossingWidth)
+			_CrossingWidth.CopyFrom(nDataforPedestrianCrossing._CrossingWidth)
 			_VehicleBunchingScalingFactor.CopyFrom(nDataforPedestrianCrossing._VehicleBunchingScalingFactor)
 			_PedestrianUnder18s.CopyFrom(nDataforPedestrianCrossing._PedestrianUnder18s)
 			_PedestrianOver60.CopyFrom(nDataforPedestrianCrossing._PedestrianOver60)
@@ -329,19 +329,19 @@ Public Class WalkOnRedData2
 		Dim thisNode As XmlNode
 
 		thisNode = sourceNode.SelectSingleNode("PedestrianTrafficDirection")
-			If thisNode IsNot Nothing Then _PedestrianTrafficDirection.ReadXml(thisNode)
+			If thisNode IsNot Nothing Then _PedestrianTrafficDirection.LoadFromXml(thisNode)
 
 			thisNode = sourceNode.SelectSingleNode("PedestrianLookDirection")
-			If thisNode IsNot Nothing Then _PedestrianLookDirection.ReadXml(thisNode)
+			If thisNode IsNot Nothing Then _PedestrianLookDirection.LoadFromXml(thisNode)
 
 			thisNode = sourceNode.SelectSingleNode("PedestrianCrossingStyle")
-			If thisNode IsNot Nothing Then _PedestrianCrossingStyle.ReadXml(thisNode)
+			If thisNode IsNot Nothing Then _PedestrianCrossingStyle.LoadFromXml(thisNode)
 
 			thisNode = sourceNode.SelectSingleNode("NumberOfLanes")
 			If thisNode IsNot Nothing Then _NumberOfLanes.LoadFromXml(thisNode)
 
 			thisNode = sourceNode.SelectSingleNode("CrossingWidth")
-			If thisNode IsNot Nothing Then _CrossingWidth.ReadXml(thisNode)
+			If thisNode IsNot Nothing Then _CrossingWidth.LoadFromXml(thisNode)
 
 			thisNode = sourceNode.SelectSingleNode("VehicleBunchingScalingFactor")
 			If thisNode IsNot Nothing Then _VehicleBunchingScalingFactor.LoadFromXml(thisNode)
@@ -380,7 +380,7 @@ Public Class WalkOnRedData2
 
 				writer.WriteLine("<WalkOnRedData>")
 
-				Dim Element = _PedestrianTrafficDirection.GetXmlText()
+				Dim Element = _PedestrianTrafficDirection.SaveToXml()
 				' An empty value still writes a self-closing element, so every field appears in
 				' the output.
 				If Element = "" Then
@@ -389,14 +389,14 @@ Public Class WalkOnRedData2
 					writer.Write("<PedestrianTrafficDirection>" + Element + "</PedestrianTrafficDirection>")
 				End If
 
-				Element = _PedestrianLookDirection.GetXmlText()
+				Element = _PedestrianLookDirection.SaveToXml()
 				If Element = "" Then
 					writer.Write("<PedestrianLookDirection/>")
 				Else
 					writer.Write("<PedestrianLookDirection>" + Element + "</PedestrianLookDirection>")
 				End If
 
-				Element = _PedestrianCrossingStyle.GetXmlText()
+				Element = _PedestrianCrossingStyle.SaveToXml()
 				If Element = "" Then
 					writer.Write("<PedestrianCrossingStyle/>")
 				Else
@@ -410,7 +410,7 @@ Public Class WalkOnRedData2
 					writer.Write("<NumberOfLanes>" + Element + "</NumberOfLanes>")
 				End If
 
-				Element = _CrossingWidth.GetXmlText()
+				Element = _CrossingWidth.ToXmlValue()
 				If Element = "" Then
 					writer.Write("<CrossingWidth/>")
 				Else

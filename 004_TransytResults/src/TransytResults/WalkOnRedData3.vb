@@ -272,11 +272,11 @@ Namespace TransytResults
 		Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 			Dim copySource = CType(itemToCopy, WalkOnRedData3)
 
-			_PedestrianTrafficDirection.AddChild(copySource._PedestrianTrafficDirection)
-			_PedestrianLookDirection.AddChild(copySource._PedestrianLookDirection)
-			_PedestrianCrossingStyle.AddChild(copySource._PedestrianCrossingStyle)
+			_PedestrianTrafficDirection.CopyFrom(copySource._PedestrianTrafficDirection)
+			_PedestrianLookDirection.CopyFrom(copySource._PedestrianLookDirection)
+			_PedestrianCrossingStyle.CopyFrom(copySource._PedestrianCrossingStyle)
 			_NumberOfLanes.CopyFrom(copySource._NumberOfLanes)
-			_CrossingWidth.AddChild(copySource._CrossingWidth)
+			_CrossingWidth.CopyFrom(copySource._CrossingWidth)
 			_VehicleBunchingScalingFactor.CopyFrom(copySource._VehicleBunchingScalingFactor)
 			_PedestrianUnder18s.CopyFrom(copySource._PedestrianUnder18s)
 			_PedestrianOver60.CopyFrom(copySource._PedestrianOver60)
@@ -296,15 +296,15 @@ Namespace TransytResults
 		''' </summary>
 		Public Sub WriteXml(ByVal xmlNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 			Dim Node = xmlNode.SelectSingleNode("PedestrianTrafficDirection")
-			If (Node IsNot Nothing) Then _PedestrianTrafficDirection.ReadXml(Node)
+			If (Node IsNot Nothing) Then _PedestrianTrafficDirection.LoadFromXml(Node)
 			Node = xmlNode.SelectSingleNode("PedestrianLookDirection")
-			If (Node IsNot Nothing) Then _PedestrianLookDirection.ReadXml(Node)
+			If (Node IsNot Nothing) Then _PedestrianLookDirection.LoadFromXml(Node)
 			Node = xmlNode.SelectSingleNode("PedestrianCrossingStyle")
-			If (Node IsNot Nothing) Then _PedestrianCrossingStyle.ReadXml(Node)
+			If (Node IsNot Nothing) Then _PedestrianCrossingStyle.LoadFromXml(Node)
 			Node = xmlNode.SelectSingleNode("NumberOfLanes")
 			If (Node IsNot Nothing) Then _NumberOfLanes.LoadFromXml(Node)
 			Node = xmlNode.SelectSingleNode("CrossingWidth")
-			If (Node IsNot Nothing) Then _CrossingWidth.ReadXml(Node)
+			If (Node IsNot Nothing) Then _CrossingWidth.LoadFromXml(Node)
 			Node = xmlNode.SelectSingleNode("VehicleBunchingScalingFactor")
 			If (Node IsNot Nothing) Then _VehicleBunchingScalingFactor.LoadFromXml(Node)
 			Node = xmlNode.SelectSingleNode("PedestrianUnder18s")
@@ -335,19 +335,19 @@ Namespace TransytResults
 			' Every field is always written. An empty value gives a self-closing element, for
 			' example <NumberOfLanes/>, rather than being left out.
 			streamWriter.WriteLine("<WalkOnRedData>")
-			xmlString = _PedestrianTrafficDirection.GetXmlText()
+			xmlString = _PedestrianTrafficDirection.SaveToXml()
 			If xmlString = "" Then
 				streamWriter.Write("<PedestrianTrafficDirection/>")
 			Else
 				streamWriter.Write("<PedestrianTrafficDirection>" & xmlString & "</PedestrianTrafficDirection>")
 			End If
-			xmlString = _PedestrianLookDirection.GetXmlText()
+			xmlString = _PedestrianLookDirection.SaveToXml()
 			If xmlString = "" Then
 				streamWriter.Write("<PedestrianLookDirection/>")
 			Else
 				streamWriter.Write("<PedestrianLookDirection>" & xmlString & "</PedestrianLookDirection>")
 			End If
-			xmlString = _PedestrianCrossingStyle.GetXmlText()
+			xmlString = _PedestrianCrossingStyle.SaveToXml()
 			If xmlString = "" Then
 				streamWriter.Write("<PedestrianCrossingStyle/>")
 			Else
@@ -359,7 +359,7 @@ Namespace TransytResults
 			Else
 				streamWriter.Write("<NumberOfLanes>" & xmlString & "</NumberOfLanes>")
 			End If
-			xmlString = _CrossingWidth.GetXmlText()
+			xmlString = _CrossingWidth.ToXmlValue()
 			If xmlString = "" Then
 				streamWriter.Write("<CrossingWidth/>")
 			Else

@@ -262,9 +262,9 @@ Namespace TransytResults
             Dim WalkOnRedData As WalkOnRedItem = CType(itemToCopyFrom, WalkOnRedItem)
 
 
-            Me._PedestrianTrafficDirection.AddChild(WalkOnRedData._PedestrianTrafficDirection)
-            Me._PedestrianLookDirection.AddChild(WalkOnRedData._PedestrianLookDirection)
-            Me._PedestrianCrossingStyle.AddChild(WalkOnRedData._PedestrianCrossingStyle)
+            Me._PedestrianTrafficDirection.CopyFrom(WalkOnRedData._PedestrianTrafficDirection)
+            Me._PedestrianLookDirection.CopyFrom(WalkOnRedData._PedestrianLookDirection)
+            Me._PedestrianCrossingStyle.CopyFrom(WalkOnRedData._PedestrianCrossingStyle)
             Me._NumberOfLanes.CopyFrom(WalkOnRedData._NumberOfLanes)
             Me._CrossingWidth.CopyFrom(WalkOnRedData._CrossingWidth)
             Me._VehicleBunchingScalingFactor.CopyFrom(WalkOnRedData._VehicleBunchingScalingFactor)
@@ -297,15 +297,15 @@ Namespace TransytResults
 
             childNode = xmlNodeIn.SelectSingleNode("PedestrianTrafficDirection")
             If childNode IsNot Nothing Then
-                Me._PedestrianTrafficDirection.ReadXml(childNode)
+                Me._PedestrianTrafficDirection.LoadFromXml(childNode)
             End If
             childNode = xmlNodeIn.SelectSingleNode("PedestrianLookDirection")
             If childNode IsNot Nothing Then
-                Me._PedestrianLookDirection.ReadXml(childNode)
+                Me._PedestrianLookDirection.LoadFromXml(childNode)
             End If
             childNode = xmlNodeIn.SelectSingleNode("PedestrianCrossingStyle")
             If childNode IsNot Nothing Then
-                Me._PedestrianCrossingStyle.ReadXml(childNode)
+                Me._PedestrianCrossingStyle.LoadFromXml(childNode)
             End If
             childNode = xmlNodeIn.SelectSingleNode("NumberOfLanes")
             If childNode IsNot Nothing Then
@@ -369,7 +369,7 @@ Namespace TransytResults
             writer.WriteLine("<WalkOnRedData>")
 
             Dim Value As String = Nothing
-            Value = _PedestrianTrafficDirection.GetXmlText()
+            Value = _PedestrianTrafficDirection.SaveToXml()
             ' An empty value is written as a self-closing element, so the element is present in
             ' the output even without a value.
             If Value = "" Then
@@ -377,13 +377,13 @@ Namespace TransytResults
             Else
                 writer.Write("<PedestrianTrafficDirection>" + Value + "</PedestrianTrafficDirection>")
             End If
-            Value = _PedestrianLookDirection.GetXmlText()
+            Value = _PedestrianLookDirection.SaveToXml()
             If Value = "" Then
                 writer.Write("<PedestrianLookDirection/>")
             Else
                 writer.Write("<PedestrianLookDirection>" + Value + "</PedestrianLookDirection>")
             End If
-            Value = _PedestrianCrossingStyle.GetXmlText()
+            Value = _PedestrianCrossingStyle.SaveToXml()
             If Value = "" Then
                 writer.Write("<PedestrianCrossingStyle/>")
             Else

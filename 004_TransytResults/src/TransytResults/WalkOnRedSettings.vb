@@ -271,12 +271,12 @@ Namespace TransytResults
             ' InvalidCastException.
             Dim itemTyped As WalkOnRedSettings = CType(itemToClone, WalkOnRedSettings)
 
-            Me._PedestrianTrafficDirection.AddChild(itemTyped._PedestrianTrafficDirection)
-            Me._PedestrianLookDirection.AddChild(itemTyped._PedestrianLookDirection)
-            Me._PedestrianCrossingStyle.AddChild(itemTyped._PedestrianCrossingStyle)
+            Me._PedestrianTrafficDirection.CopyFrom(itemTyped._PedestrianTrafficDirection)
+            Me._PedestrianLookDirection.CopyFrom(itemTyped._PedestrianLookDirection)
+            Me._PedestrianCrossingStyle.CopyFrom(itemTyped._PedestrianCrossingStyle)
 
             Me._NumberOfLanes.CopyFrom(itemTyped._NumberOfLanes)
-            Me._CrossingWidth.AddChild(itemTyped._CrossingWidth)
+            Me._CrossingWidth.CopyFrom(itemTyped._CrossingWidth)
             Me._VehicleBunchingScalingFactor.CopyFrom(itemTyped._VehicleBunchingScalingFactor)
             Me._PedestrianUnder18s.CopyFrom(itemTyped._PedestrianUnder18s)
             Me._PedestrianOver60.CopyFrom(itemTyped._PedestrianOver60)
@@ -300,16 +300,16 @@ Namespace TransytResults
             Dim xmlNodeItem As XmlNode
 
             xmlNodeItem = xmlNode.SelectSingleNode("PedestrianTrafficDirection")
-            If xmlNodeItem IsNot Nothing Then Me._PedestrianTrafficDirection.ReadXml(xmlNodeItem)
+            If xmlNodeItem IsNot Nothing Then Me._PedestrianTrafficDirection.LoadFromXml(xmlNodeItem)
             xmlNodeItem = xmlNode.SelectSingleNode("PedestrianLookDirection")
-            If xmlNodeItem IsNot Nothing Then Me._PedestrianLookDirection.ReadXml(xmlNodeItem)
+            If xmlNodeItem IsNot Nothing Then Me._PedestrianLookDirection.LoadFromXml(xmlNodeItem)
             xmlNodeItem = xmlNode.SelectSingleNode("PedestrianCrossingStyle")
-            If xmlNodeItem IsNot Nothing Then Me._PedestrianCrossingStyle.ReadXml(xmlNodeItem)
+            If xmlNodeItem IsNot Nothing Then Me._PedestrianCrossingStyle.LoadFromXml(xmlNodeItem)
 
             xmlNodeItem = xmlNode.SelectSingleNode("NumberOfLanes")
             If xmlNodeItem IsNot Nothing Then Me._NumberOfLanes.LoadFromXml(xmlNodeItem)
             xmlNodeItem = xmlNode.SelectSingleNode("CrossingWidth")
-            If xmlNodeItem IsNot Nothing Then Me._CrossingWidth.ReadXml(xmlNodeItem)
+            If xmlNodeItem IsNot Nothing Then Me._CrossingWidth.LoadFromXml(xmlNodeItem)
             xmlNodeItem = xmlNode.SelectSingleNode("VehicleBunchingScalingFactor")
             If xmlNodeItem IsNot Nothing Then Me._VehicleBunchingScalingFactor.LoadFromXml(xmlNodeItem)
             xmlNodeItem = xmlNode.SelectSingleNode("PedestrianUnder18s")
@@ -346,19 +346,19 @@ Namespace TransytResults
             ' the output.
             streamWriter.WriteLine("<WalkOnRedData>")
 
-            strXmlElement = Me._PedestrianTrafficDirection.GetXmlText()
+            strXmlElement = Me._PedestrianTrafficDirection.SaveToXml()
             If strXmlElement = "" Then
                 streamWriter.Write("<PedestrianTrafficDirection/>")
             Else
                 streamWriter.Write("<PedestrianTrafficDirection>" & strXmlElement & "</PedestrianTrafficDirection>")
             End If
-            strXmlElement = Me._PedestrianLookDirection.GetXmlText()
+            strXmlElement = Me._PedestrianLookDirection.SaveToXml()
             If strXmlElement = "" Then
                 streamWriter.Write("<PedestrianLookDirection/>")
             Else
                 streamWriter.Write("<PedestrianLookDirection>" & strXmlElement & "</PedestrianLookDirection>")
             End If
-            strXmlElement = Me._PedestrianCrossingStyle.GetXmlText()
+            strXmlElement = Me._PedestrianCrossingStyle.SaveToXml()
             If strXmlElement = "" Then
                 streamWriter.Write("<PedestrianCrossingStyle/>")
             Else
@@ -371,7 +371,7 @@ Namespace TransytResults
             Else
                 streamWriter.Write("<NumberOfLanes>" & strXmlElement & "</NumberOfLanes>")
             End If
-            strXmlElement = Me._CrossingWidth.GetXmlText()
+            strXmlElement = Me._CrossingWidth.ToXmlValue()
             If strXmlElement = "" Then
                 streamWriter.Write("<CrossingWidth/>")
             Else

@@ -446,7 +446,7 @@ Public Class Flare2
 		Dim itemToCloneFrom As Flare2 = CType(fromItem, Flare2)
 
 		_AttIndex.CopyFrom(itemToCloneFrom._AttIndex)
-		_Description.AddChild(itemToCloneFrom._Description)
+		_Description.CopyFrom(itemToCloneFrom._Description)
 		_SaturationFlow.CopyFrom(itemToCloneFrom._SaturationFlow)
 		_UseQueProb.CopyFrom(itemToCloneFrom._UseQueProb)
 		_MaximumVehicles.CopyFrom(itemToCloneFrom._MaximumVehicles)

@@ -86,7 +86,7 @@ Namespace Framework.FrameworkData
 
         End Sub
 
-        Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
+        Overloads Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
 
             ' Only overwrites the text of an existing child element named by the schema node. It
             ' never creates one, so a missing element fails as it does on load.
@@ -252,7 +252,7 @@ Namespace BendContracts
 
         End Sub
 
-        Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
+        Overloads Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
 
             xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = LockType.FormatLockType(iValue)
 
@@ -373,7 +373,7 @@ Namespace BendContracts
 
         End Sub
 
-        Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
+        Overloads Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
 
             xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ManipulationMode.FormatManipulationMode(iValue)
 
@@ -486,7 +486,7 @@ Namespace BendContracts
 
         End Sub
 
-        Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
+        Overloads Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
 
             xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = LaneGainLoss.FormatLaneGainLoss(iValue)
 
@@ -605,7 +605,7 @@ Namespace BendContracts
 
         End Sub
 
-        Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
+        Overloads Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
 
             xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = CyclingMultiplicity.FormatCyclingMultiplicity(iValue)
 
@@ -727,7 +727,7 @@ Namespace BendContracts
 
         End Sub
 
-        Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
+        Overloads Sub SaveToXml(ByVal xmlNode As System.Xml.XmlNode)
 
             xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = BackgroundStyle.FormatBackgroundStyle(iValue)
 

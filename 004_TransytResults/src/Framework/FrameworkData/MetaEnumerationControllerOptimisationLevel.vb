@@ -122,7 +122,7 @@ Namespace Framework.FrameworkData
         ''' <summary>
         ''' The child element must already exist, because this does not create it.
         ''' </summary>
-        Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+        Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
 
             xmlNode.SelectSingleNode(Me._schemaNode.Name).InnerText = OptionToString(enumOptimisationStrategyValue)
 

@@ -272,7 +272,7 @@ Public Class AllMovementsConflict
         ' Load Owned simple type variables (without datatypes)
         tempXmlNode = xmlNode.SelectSingleNode("Description")
         If Not tempXmlNode Is Nothing Then
-            _Description.LoadFromXml(tempXmlNode)
+            _Description.ReadXml(tempXmlNode)
         End If
         tempXmlNode = xmlNode.SelectSingleNode("ControllingType")
         If Not tempXmlNode Is Nothing Then
@@ -280,19 +280,19 @@ Public Class AllMovementsConflict
         End If
         tempXmlNode = xmlNode.SelectSingleNode("ControllingLink")
         If Not tempXmlNode Is Nothing Then
-            _ControllingLink.LoadFromXml(tempXmlNode)
+            _ControllingLink.ReadXml(tempXmlNode)
         End If
         tempXmlNode = xmlNode.SelectSingleNode("ControllingTrafficStream")
         If Not tempXmlNode Is Nothing Then
-            _ControllingTrafficStream.LoadFromXml(tempXmlNode)
+            _ControllingTrafficStream.ReadXml(tempXmlNode)
         End If
         tempXmlNode = xmlNode.SelectSingleNode("ControllingFromTrafficStream")
         If Not tempXmlNode Is Nothing Then
-            _ControllingFromTrafficStream.LoadFromXml(tempXmlNode)
+            _ControllingFromTrafficStream.ReadXml(tempXmlNode)
         End If
         tempXmlNode = xmlNode.SelectSingleNode("ControllingToTrafficStream")
         If Not tempXmlNode Is Nothing Then
-            _ControllingToTrafficStream.LoadFromXml(tempXmlNode)
+            _ControllingToTrafficStream.ReadXml(tempXmlNode)
         End If
         tempXmlNode = xmlNode.SelectSingleNode("PercentageOpposing")
         If Not tempXmlNode Is Nothing Then
@@ -344,7 +344,7 @@ Public Class AllMovementsConflict
             ' Close the class tag
             streamWriter.WriteLine(">")
 
-            initialStringValue = _Description.SaveToXml()
+            initialStringValue = _Description.GetXmlText()
             ' An empty value still emits a self-closing element, so every child element is always
             ' present in the output for WriteXml to find.
             If initialStringValue = "" Then
@@ -360,25 +360,25 @@ Public Class AllMovementsConflict
             Else
                 streamWriter.Write("<ControllingType>" + initialStringValue + "</ControllingType>")
             End If
-            initialStringValue = _ControllingLink.SaveToXml()
+            initialStringValue = _ControllingLink.GetXmlText()
             If initialStringValue = "" Then
                 streamWriter.Write("<ControllingLink/>")
             Else
                 streamWriter.Write("<ControllingLink>" + initialStringValue + "</ControllingLink>")
             End If
-            initialStringValue = _ControllingTrafficStream.SaveToXml()
+            initialStringValue = _ControllingTrafficStream.GetXmlText()
             If initialStringValue = "" Then
                 streamWriter.Write("<ControllingTrafficStream/>")
             Else
                 streamWriter.Write("<ControllingTrafficStream>" + initialStringValue + "</ControllingTrafficStream>")
             End If
-            initialStringValue = _ControllingFromTrafficStream.SaveToXml()
+            initialStringValue = _ControllingFromTrafficStream.GetXmlText()
             If initialStringValue = "" Then
                 streamWriter.Write("<ControllingFromTrafficStream/>")
             Else
                 streamWriter.Write("<ControllingFromTrafficStream>" + initialStringValue + "</ControllingFromTrafficStream>")
             End If
-            initialStringValue = _ControllingToTrafficStream.SaveToXml()
+            initialStringValue = _ControllingToTrafficStream.GetXmlText()
             If initialStringValue = "" Then
                 streamWriter.Write("<ControllingToTrafficStream/>")
             Else

@@ -205,19 +205,19 @@ Namespace TRANSYTDataModel.TRANSYTData
             Dim tmpXmlNode As System.Xml.XmlNode
             tmpXmlNode = xmlNode.SelectSingleNode("ID")
             If Not tmpXmlNode Is Nothing Then
-                Me._ID.LoadFromXML(tmpXmlNode)
+                Me._ID.ReadXml(tmpXmlNode)
             End If
             tmpXmlNode = xmlNode.SelectSingleNode("Name")
             If Not tmpXmlNode Is Nothing Then
-                Me._Name.LoadFromXML(tmpXmlNode)
+                Me._Name.ReadXml(tmpXmlNode)
             End If
             tmpXmlNode = xmlNode.SelectSingleNode("Description")
             If Not tmpXmlNode Is Nothing Then
-                Me._Description.LoadFromXML(tmpXmlNode)
+                Me._Description.ReadXml(tmpXmlNode)
             End If
             tmpXmlNode = xmlNode.SelectSingleNode("TrafficNode")
             If Not tmpXmlNode Is Nothing Then
-                Me._TrafficNode.LoadFromXML(tmpXmlNode)
+                Me._TrafficNode.ReadXml(tmpXmlNode)
             End If
             tmpXmlNode = xmlNode.SelectSingleNode("TrafficStreams")
             If Not tmpXmlNode Is Nothing Then
@@ -237,25 +237,25 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Dim tmpData As String
                 streamWriter.WriteLine("<Arm>")
                 ' Values are placed between the tags exactly as SaveToString returns them.
-                tmpData = Me._ID.SaveToString
+                tmpData = Me._ID.GetXmlText
                 If tmpData = "" Then
                     streamWriter.Write("<ID/>")
                 Else
                     streamWriter.Write("<ID>" & tmpData & "</ID>")
                 End If
-                tmpData = Me._Name.SaveToString
+                tmpData = Me._Name.GetXmlText
                 If tmpData = "" Then
                     streamWriter.Write("<Name/>")
                 Else
                     streamWriter.Write("<Name>" & tmpData & "</Name>")
                 End If
-                tmpData = Me._Description.SaveToString
+                tmpData = Me._Description.GetXmlText
                 If tmpData = "" Then
                     streamWriter.Write("<Description/>")
                 Else
                     streamWriter.Write("<Description>" & tmpData & "</Description>")
                 End If
-                tmpData = Me._TrafficNode.SaveToString
+                tmpData = Me._TrafficNode.GetXmlText
                 If tmpData = "" Then
                     streamWriter.Write("<TrafficNode/>")
                 Else

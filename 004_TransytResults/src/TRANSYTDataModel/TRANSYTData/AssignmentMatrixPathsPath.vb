@@ -139,7 +139,7 @@ Public Class AssignmentMatrixPathsPath
 
         ' Serialise individual fields
         ' Fields
-        s = _ID.WriteXml()
+        s = _ID.GetXmlText()
         ' An empty value is written as a self-closing element. Field text is written exactly as
         ' WriteXml returns it.
         If s = "" Then
@@ -148,21 +148,21 @@ Public Class AssignmentMatrixPathsPath
             StreamWriter.Write("<ID>" & s & "</ID>")
         End If
 
-        s = _Description.WriteXml()
+        s = _Description.GetXmlText()
         If s = "" Then
             StreamWriter.Write("<Description/>")
         Else
             StreamWriter.Write("<Description>" & s & "</Description>")
         End If
 
-        s = _FromLocation.WriteXml()
+        s = _FromLocation.GetXmlText()
         If s = "" Then
             StreamWriter.Write("<FromLocation/>")
         Else
             StreamWriter.Write("<FromLocation>" & s & "</FromLocation>")
         End If
 
-        s = _ToLocation.WriteXml()
+        s = _ToLocation.GetXmlText()
         If s = "" Then
             StreamWriter.Write("<ToLocation/>")
         Else

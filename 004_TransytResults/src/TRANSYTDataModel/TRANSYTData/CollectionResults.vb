@@ -470,7 +470,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' fields are child elements.
             childNode = xmlData.SelectSingleNode("@TimeSegment")
             If childNode IsNot Nothing Then
-                _AttTimeSegment.ReadXml(childNode)
+                _AttTimeSegment.LoadFromXml(childNode)
             End If
 
             ' The field types load through different methods: ReadXml for string, attribute, bool
@@ -513,7 +513,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             childNode = xmlData.SelectSingleNode("TotalNetworkDelay")
             If childNode IsNot Nothing Then
-                _TotalNetworkDelay.ReadXml(childNode)
+                _TotalNetworkDelay.LoadFromXml(childNode)
             End If
 
             childNode = xmlData.SelectSingleNode("HighestDOS")
@@ -622,7 +622,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' returns it.
             writer.Write("<Results")
             writer.Write(" TimeSegment=""")
-            writer.Write(_AttTimeSegment.XmlValue)
+            writer.Write(_AttTimeSegment.ToXmlValue)
             writer.Write("""")
             ' Only the opening tag ends its line. The field elements that follow are written back
             ' to back on one line.
@@ -630,21 +630,21 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             ' An empty value becomes a self-closing element rather than being left out. The
             ' element is then still present on reload and its field's ReadXml is still called.
-            strXml = _AnalysisSetUsed.XmlValue
+            strXml = _AnalysisSetUsed.GetXmlText
             If strXml = "" Then
                 writer.Write("<AnalysisSetUsed/>")
             Else
                 writer.Write("<AnalysisSetUsed>" & strXml & "</AnalysisSetUsed>")
             End If
 
-            strXml = _RunStartTime.XmlValue
+            strXml = _RunStartTime.GetXmlText
             If strXml = "" Then
                 writer.Write("<RunStartTime/>")
             Else
                 writer.Write("<RunStartTime>" & strXml & "</RunStartTime>")
             End If
 
-            strXml = _RunFinishTime.XmlValue
+            strXml = _RunFinishTime.GetXmlText
             If strXml = "" Then
                 writer.Write("<RunFinishTime/>")
             Else
@@ -681,7 +681,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write("<PerformanceIndex>" & strXml & "</PerformanceIndex>")
             End If
 
-            strXml = _TotalNetworkDelay.XmlValue
+            strXml = _TotalNetworkDelay.ToXmlValue
             If strXml = "" Then
                 writer.Write("<TotalNetworkDelay/>")
             Else
@@ -695,7 +695,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write("<HighestDOS>" & strXml & "</HighestDOS>")
             End If
 
-            strXml = _LTSWithHighestDOS.XmlValue
+            strXml = _LTSWithHighestDOS.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithHighestDOS/>")
             Else
@@ -716,21 +716,21 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write("<PercentageOfOversaturatedLTS>" & strXml & "</PercentageOfOversaturatedLTS>")
             End If
 
-            strXml = _LTSWithWorstSignalisedPRC.XmlValue
+            strXml = _LTSWithWorstSignalisedPRC.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithWorstSignalisedPRC/>")
             Else
                 writer.Write("<LTSWithWorstSignalisedPRC>" & strXml & "</LTSWithWorstSignalisedPRC>")
             End If
 
-            strXml = _LTSWithWorstUnsignalisedPRC.XmlValue
+            strXml = _LTSWithWorstUnsignalisedPRC.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithWorstUnsignalisedPRC/>")
             Else
                 writer.Write("<LTSWithWorstUnsignalisedPRC>" & strXml & "</LTSWithWorstUnsignalisedPRC>")
             End If
 
-            strXml = _LTSWithWorstOverallPRC.XmlValue
+            strXml = _LTSWithWorstOverallPRC.GetXmlText
             If strXml = "" Then
                 writer.Write("<LTSWithWorstOverallPRC/>")
             Else

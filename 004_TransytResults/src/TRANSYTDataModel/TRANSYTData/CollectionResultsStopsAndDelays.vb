@@ -346,7 +346,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             childNode = xmlNode.SelectSingleNode("SignalledLoS")
             If Not childNode Is Nothing Then
-                _SignalledLoS.LoadFromXml(childNode)
+                _SignalledLoS.ReadXml(childNode)
             End If
             childNode = xmlNode.SelectSingleNode("MeanDelayPerPCU")
             If Not childNode Is Nothing Then
@@ -415,7 +415,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     streamWriter.Write("<MeanCruiseTimePerPCU>" & value & "</MeanCruiseTimePerPCU>")
                 End If
-                value = _SignalledLoS.ToXmlValue()
+                value = _SignalledLoS.GetXmlText()
                 If value = "" Then
                     streamWriter.Write("<SignalledLoS/>")
                 Else

@@ -319,7 +319,7 @@ Public Class CollectionResultsVehicleSummary
 
         xmlNode = xmlNodeIn.SelectSingleNode("SignalledLoS")
         If xmlNode IsNot Nothing Then
-            Me._SignalledLoS.LoadFromXml(xmlNode)
+            Me._SignalledLoS.ReadXml(xmlNode)
         End If
 
         xmlNode = xmlNodeIn.SelectSingleNode("DegreeOfSaturation")
@@ -398,7 +398,7 @@ Public Class CollectionResultsVehicleSummary
             streamWriterIn.WriteLine("<" & "VehicleSummary" & ">")
 
             Dim strValue As String
-            strValue = _SignalledLoS.ToXmlValue
+            strValue = _SignalledLoS.GetXmlText
             ' An empty value is written as a self-closing element such as <SignalledLoS/>. Every
             ' field element is therefore present whenever the block is written, even if it has no
             ' value.

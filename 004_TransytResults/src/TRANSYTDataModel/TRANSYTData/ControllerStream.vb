@@ -579,18 +579,18 @@ Public Class ControllerStream
     Public Sub AddChild(ByVal itemToBecomeClone As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim item As ControllerStream = DirectCast(itemToBecomeClone, ControllerStream)
 
-        Me._ID.AddChild(item._ID)
-        Me._Name.AddChild(item._Name)
-        Me._Description.AddChild(item._Description)
-        Me._UseSequence.AddChild(item._UseSequence)
-        Me._CycleTimeSource.AddChild(item._CycleTimeSource)
-        Me._CycleTimeControllerStream.AddChild(item._CycleTimeControllerStream)
+        Me._ID.CopyFrom(item._ID)
+        Me._Name.CopyFrom(item._Name)
+        Me._Description.CopyFrom(item._Description)
+        Me._UseSequence.CopyFrom(item._UseSequence)
+        Me._CycleTimeSource.CopyFrom(item._CycleTimeSource)
+        Me._CycleTimeControllerStream.CopyFrom(item._CycleTimeControllerStream)
         ' These three fields are IntNode and BoolDataItem values, so they use CopyFrom rather than
         ' AddChild.
         Me._CycleTime.CopyFrom(item._CycleTime)
         Me._UseMinimumCycleSequence.CopyFrom(item._UseMinimumCycleSequence)
         Me._MinimumPossibleCycleTime.CopyFrom(item._MinimumPossibleCycleTime)
-        Me._SequenceWithShortestMinimumPossibleCycleTime.AddChild(item._SequenceWithShortestMinimumPossibleCycleTime)
+        Me._SequenceWithShortestMinimumPossibleCycleTime.CopyFrom(item._SequenceWithShortestMinimumPossibleCycleTime)
         Me._Properties.AddChild(item._Properties)
         Me._Offsets.AddChild(item._Offsets)
         Me._Optimisation.AddChild(item._Optimisation)
@@ -645,7 +645,7 @@ Public Class ControllerStream
 
         childNode = xmlNode.SelectSingleNode("CycleTimeSource")
         If childNode IsNot Nothing Then
-            Me._CycleTimeSource.ReadXml(childNode)
+            Me._CycleTimeSource.LoadFromXml(childNode)
         End If
 
         childNode = xmlNode.SelectSingleNode("CycleTimeControllerStream")
@@ -805,7 +805,7 @@ Public Class ControllerStream
                 streamWriter.Write("<UseSequence>" & SavingValue & "</UseSequence>")
             End If
 
-            SavingValue = Me._CycleTimeSource.GetXmlText()
+            SavingValue = Me._CycleTimeSource.SaveToXml()
             If SavingValue = "" Then
                 streamWriter.Write("<CycleTimeSource/>")
             Else

@@ -703,12 +703,12 @@ Public Class CrossRoad
 
         childNode = sourceNode.SelectSingleNode("Type")
         If childNode IsNot Nothing Then
-            _Type.ReadXml(childNode)
+            _Type.LoadFromXml(childNode)
         End If
 
         childNode = sourceNode.SelectSingleNode("TrafficRestrictionsArmA")
         If childNode IsNot Nothing Then
-            _TrafficRestrictionsArmA.ReadXml(childNode)
+            _TrafficRestrictionsArmA.LoadFromXml(childNode)
         End If
 
         childNode = sourceNode.SelectSingleNode("EntryAB")
@@ -733,7 +733,7 @@ Public Class CrossRoad
 
         childNode = sourceNode.SelectSingleNode("TrafficRestrictionsArmB")
         If childNode IsNot Nothing Then
-            _TrafficRestrictionsArmB.ReadXml(childNode)
+            _TrafficRestrictionsArmB.LoadFromXml(childNode)
         End If
 
         childNode = sourceNode.SelectSingleNode("EntryBA")
@@ -758,7 +758,7 @@ Public Class CrossRoad
 
         childNode = sourceNode.SelectSingleNode("TrafficRestrictionsArmC")
         If childNode IsNot Nothing Then
-            _TrafficRestrictionsArmC.ReadXml(childNode)
+            _TrafficRestrictionsArmC.LoadFromXml(childNode)
         End If
 
         childNode = sourceNode.SelectSingleNode("EntryCA")
@@ -783,7 +783,7 @@ Public Class CrossRoad
 
         childNode = sourceNode.SelectSingleNode("TrafficRestrictionsArmD")
         If childNode IsNot Nothing Then
-            _TrafficRestrictionsArmD.ReadXml(childNode)
+            _TrafficRestrictionsArmD.LoadFromXml(childNode)
         End If
 
         childNode = sourceNode.SelectSingleNode("EntryDA")
@@ -864,7 +864,7 @@ Public Class CrossRoad
 
             Dim s As String
 
-            s = _ID.WriteXml()
+            s = _ID.GetXmlText()
             ' An empty value becomes a self-closing element, so an empty Name is written as
             ' "<Name/>" rather than "<Name></Name>".
             If s = "" Then
@@ -873,14 +873,14 @@ Public Class CrossRoad
                 writer.Write("<ID>" & s & "</ID>")
             End If
 
-            s = _Name.WriteXml()
+            s = _Name.GetXmlText()
             If s = "" Then
                 writer.Write("<Name/>")
             Else
                 writer.Write("<Name>" & s & "</Name>")
             End If
 
-            s = _Description.WriteXml()
+            s = _Description.GetXmlText()
             If s = "" Then
                 writer.Write("<Description/>")
             Else
@@ -894,147 +894,147 @@ Public Class CrossRoad
                 writer.Write("<AutoAssignPriority>" & s & "</AutoAssignPriority>")
             End If
 
-            s = _Type.WriteXml()
+            s = _Type.SaveToXml()
             If s = "" Then
                 writer.Write("<Type/>")
             Else
                 writer.Write("<Type>" & s & "</Type>")
             End If
 
-            s = _TrafficRestrictionsArmA.WriteXml()
+            s = _TrafficRestrictionsArmA.SaveToXml()
             If s = "" Then
                 writer.Write("<TrafficRestrictionsArmA/>")
             Else
                 writer.Write("<TrafficRestrictionsArmA>" & s & "</TrafficRestrictionsArmA>")
             End If
 
-            s = _EntryAB.WriteXml()
+            s = _EntryAB.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryAB/>")
             Else
                 writer.Write("<EntryAB>" & s & "</EntryAB>")
             End If
 
-            s = _EntryAC.WriteXml()
+            s = _EntryAC.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryAC/>")
             Else
                 writer.Write("<EntryAC>" & s & "</EntryAC>")
             End If
 
-            s = _EntryAD.WriteXml()
+            s = _EntryAD.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryAD/>")
             Else
                 writer.Write("<EntryAD>" & s & "</EntryAD>")
             End If
 
-            s = _ExitA.WriteXml()
+            s = _ExitA.GetXmlText()
             If s = "" Then
                 writer.Write("<ExitA/>")
             Else
                 writer.Write("<ExitA>" & s & "</ExitA>")
             End If
 
-            s = _TrafficRestrictionsArmB.WriteXml()
+            s = _TrafficRestrictionsArmB.SaveToXml()
             If s = "" Then
                 writer.Write("<TrafficRestrictionsArmB/>")
             Else
                 writer.Write("<TrafficRestrictionsArmB>" & s & "</TrafficRestrictionsArmB>")
             End If
 
-            s = _EntryBA.WriteXml()
+            s = _EntryBA.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryBA/>")
             Else
                 writer.Write("<EntryBA>" & s & "</EntryBA>")
             End If
 
-            s = _EntryBC.WriteXml()
+            s = _EntryBC.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryBC/>")
             Else
                 writer.Write("<EntryBC>" & s & "</EntryBC>")
             End If
 
-            s = _EntryBD.WriteXml()
+            s = _EntryBD.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryBD/>")
             Else
                 writer.Write("<EntryBD>" & s & "</EntryBD>")
             End If
 
-            s = _ExitB.WriteXml()
+            s = _ExitB.GetXmlText()
             If s = "" Then
                 writer.Write("<ExitB/>")
             Else
                 writer.Write("<ExitB>" & s & "</ExitB>")
             End If
 
-            s = _TrafficRestrictionsArmC.WriteXml()
+            s = _TrafficRestrictionsArmC.SaveToXml()
             If s = "" Then
                 writer.Write("<TrafficRestrictionsArmC/>")
             Else
                 writer.Write("<TrafficRestrictionsArmC>" & s & "</TrafficRestrictionsArmC>")
             End If
 
-            s = _EntryCA.WriteXml()
+            s = _EntryCA.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryCA/>")
             Else
                 writer.Write("<EntryCA>" & s & "</EntryCA>")
             End If
 
-            s = _EntryCB.WriteXml()
+            s = _EntryCB.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryCB/>")
             Else
                 writer.Write("<EntryCB>" & s & "</EntryCB>")
             End If
 
-            s = _EntryCD.WriteXml()
+            s = _EntryCD.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryCD/>")
             Else
                 writer.Write("<EntryCD>" & s & "</EntryCD>")
             End If
 
-            s = _ExitC.WriteXml()
+            s = _ExitC.GetXmlText()
             If s = "" Then
                 writer.Write("<ExitC/>")
             Else
                 writer.Write("<ExitC>" & s & "</ExitC>")
             End If
 
-            s = _TrafficRestrictionsArmD.WriteXml()
+            s = _TrafficRestrictionsArmD.SaveToXml()
             If s = "" Then
                 writer.Write("<TrafficRestrictionsArmD/>")
             Else
                 writer.Write("<TrafficRestrictionsArmD>" & s & "</TrafficRestrictionsArmD>")
             End If
 
-            s = _EntryDA.WriteXml()
+            s = _EntryDA.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryDA/>")
             Else
                 writer.Write("<EntryDA>" & s & "</EntryDA>")
             End If
 
-            s = _EntryDB.WriteXml()
+            s = _EntryDB.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryDB/>")
             Else
                 writer.Write("<EntryDB>" & s & "</EntryDB>")
             End If
 
-            s = _EntryDC.WriteXml()
+            s = _EntryDC.GetXmlText()
             If s = "" Then
                 writer.Write("<EntryDC/>")
             Else
                 writer.Write("<EntryDC>" & s & "</EntryDC>")
             End If
 
-            s = _ExitD.WriteXml()
+            s = _ExitD.GetXmlText()
             If s = "" Then
                 writer.Write("<ExitD/>")
             Else

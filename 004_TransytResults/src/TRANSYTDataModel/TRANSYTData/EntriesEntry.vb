@@ -931,7 +931,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Type
             XmlreadHelper = xmlData.SelectSingleNode("Type")
             If Not XmlreadHelper Is Nothing Then
-                _Type.ReadXml(XmlreadHelper)
+                _Type.LoadFromXml(XmlreadHelper)
             End If
 
             ' Entry
@@ -945,7 +945,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' NumberOfCirculatingItems
             XmlreadHelper = xmlData.SelectSingleNode("NumberOfCirculatingItems")
             If Not XmlreadHelper Is Nothing Then
-                _NumberOfCirculatingItems.ReadXml(XmlreadHelper)
+                _NumberOfCirculatingItems.LoadFromXml(XmlreadHelper)
             End If
 
             ' Circulating
@@ -981,31 +981,31 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' st_V
             XmlreadHelper = xmlData.SelectSingleNode("st_V")
             If Not XmlreadHelper Is Nothing Then
-                _stV.ReadXml(XmlreadHelper)
+                _stV.LoadFromXml(XmlreadHelper)
             End If
 
             ' st_E
             XmlreadHelper = xmlData.SelectSingleNode("st_E")
             If Not XmlreadHelper Is Nothing Then
-                _stE.ReadXml(XmlreadHelper)
+                _stE.LoadFromXml(XmlreadHelper)
             End If
 
             ' st_L
             XmlreadHelper = xmlData.SelectSingleNode("st_L")
             If Not XmlreadHelper Is Nothing Then
-                _stL.ReadXml(XmlreadHelper)
+                _stL.LoadFromXml(XmlreadHelper)
             End If
 
             ' st_R
             XmlreadHelper = xmlData.SelectSingleNode("st_R")
             If Not XmlreadHelper Is Nothing Then
-                _stR.ReadXml(XmlreadHelper)
+                _stR.LoadFromXml(XmlreadHelper)
             End If
 
             ' st_D
             XmlreadHelper = xmlData.SelectSingleNode("st_D")
             If Not XmlreadHelper Is Nothing Then
-                _stD.ReadXml(XmlreadHelper)
+                _stD.LoadFromXml(XmlreadHelper)
             End If
 
             ' st_PHI
@@ -1020,37 +1020,37 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' mi_VF
             XmlreadHelper = xmlData.SelectSingleNode("mi_VF")
             If Not XmlreadHelper Is Nothing Then
-                _miVF.ReadXml(XmlreadHelper)
+                _miVF.LoadFromXml(XmlreadHelper)
             End If
 
             ' mi_VM
             XmlreadHelper = xmlData.SelectSingleNode("mi_VM")
             If Not XmlreadHelper Is Nothing Then
-                _miVM.ReadXml(XmlreadHelper)
+                _miVM.LoadFromXml(XmlreadHelper)
             End If
 
             ' mi_E
             XmlreadHelper = xmlData.SelectSingleNode("mi_E")
             If Not XmlreadHelper Is Nothing Then
-                _miE.ReadXml(XmlreadHelper)
+                _miE.LoadFromXml(XmlreadHelper)
             End If
 
             ' mi_LM
             XmlreadHelper = xmlData.SelectSingleNode("mi_LM")
             If Not XmlreadHelper Is Nothing Then
-                _miLM.ReadXml(XmlreadHelper)
+                _miLM.LoadFromXml(XmlreadHelper)
             End If
 
             ' mi_DIST
             XmlreadHelper = xmlData.SelectSingleNode("mi_DIST")
             If Not XmlreadHelper Is Nothing Then
-                _miDIST.ReadXml(XmlreadHelper)
+                _miDIST.LoadFromXml(XmlreadHelper)
             End If
 
             ' mi_K
             XmlreadHelper = xmlData.SelectSingleNode("mi_K")
             If Not XmlreadHelper Is Nothing Then
-                _miK.ReadXml(XmlreadHelper)
+                _miK.LoadFromXml(XmlreadHelper)
             End If
 
             ' mi_G50
@@ -1068,13 +1068,13 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' lr_CirculatingFlow
             XmlreadHelper = xmlData.SelectSingleNode("lr_CirculatingFlow")
             If Not XmlreadHelper Is Nothing Then
-                _lrCirculatingFlow.ReadXml(XmlreadHelper)
+                _lrCirculatingFlow.LoadFromXml(XmlreadHelper)
             End If
 
             ' lr_SEP
             XmlreadHelper = xmlData.SelectSingleNode("lr_SEP")
             If Not XmlreadHelper Is Nothing Then
-                _lrSEP.ReadXml(XmlreadHelper)
+                _lrSEP.LoadFromXml(XmlreadHelper)
             End If
 
             ' Slope
@@ -1086,7 +1086,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Intercept
             XmlreadHelper = xmlData.SelectSingleNode("Intercept")
             If Not XmlreadHelper Is Nothing Then
-                _Intercept.ReadXml(XmlreadHelper)
+                _Intercept.LoadFromXml(XmlreadHelper)
             End If
 
             ' AnalysisSetDataGroup
@@ -1124,7 +1124,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Dim ValueToWrite As String = ""
 
                 ' ID
-                ValueToWrite = _ID.WriteXml()
+                ValueToWrite = _ID.GetXmlText()
                 ' An empty value is written as a self-closing element rather than left out. Every
                 ' field element is therefore present whenever the entry is written at all.
                 If ValueToWrite = "" Then
@@ -1133,14 +1133,14 @@ Namespace TRANSYTDataModel.TRANSYTData
                     xmlFile.Write("<ID>" & ValueToWrite & "</ID>")
                 End If
                 ' Name
-                ValueToWrite = _Name.WriteXml()
+                ValueToWrite = _Name.GetXmlText()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Name/>")
                 Else
                     xmlFile.Write("<Name>" & ValueToWrite & "</Name>")
                 End If
                 ' Description
-                ValueToWrite = _Description.WriteXml()
+                ValueToWrite = _Description.GetXmlText()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Description/>")
                 Else
@@ -1154,49 +1154,49 @@ Namespace TRANSYTDataModel.TRANSYTData
                     xmlFile.Write("<AutoAssignPriority>" & ValueToWrite & "</AutoAssignPriority>")
                 End If
                 ' Type
-                ValueToWrite = _Type.WriteXml()
+                ValueToWrite = _Type.SaveToXml()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Type/>")
                 Else
                     xmlFile.Write("<Type>" & ValueToWrite & "</Type>")
                 End If
                 ' Entry
-                ValueToWrite = _Entry.WriteXml()
+                ValueToWrite = _Entry.GetXmlText()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Entry/>")
                 Else
                     xmlFile.Write("<Entry>" & ValueToWrite & "</Entry>")
                 End If
                 ' NumberOfCirculatingItems
-                ValueToWrite = _NumberOfCirculatingItems.WriteXml()
+                ValueToWrite = _NumberOfCirculatingItems.SaveToXml()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<NumberOfCirculatingItems/>")
                 Else
                     xmlFile.Write("<NumberOfCirculatingItems>" & ValueToWrite & "</NumberOfCirculatingItems>")
                 End If
                 ' Circulating
-                ValueToWrite = _Circulating.WriteXml()
+                ValueToWrite = _Circulating.GetXmlText()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Circulating/>")
                 Else
                     xmlFile.Write("<Circulating>" & ValueToWrite & "</Circulating>")
                 End If
                 ' Circulating2
-                ValueToWrite = _Circulating2.WriteXml()
+                ValueToWrite = _Circulating2.GetXmlText()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Circulating2/>")
                 Else
                     xmlFile.Write("<Circulating2>" & ValueToWrite & "</Circulating2>")
                 End If
                 ' Circulating3
-                ValueToWrite = _Circulating3.WriteXml()
+                ValueToWrite = _Circulating3.GetXmlText()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Circulating3/>")
                 Else
                     xmlFile.Write("<Circulating3>" & ValueToWrite & "</Circulating3>")
                 End If
                 ' Circulating4
-                ValueToWrite = _Circulating4.WriteXml()
+                ValueToWrite = _Circulating4.GetXmlText()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Circulating4/>")
                 Else
@@ -1210,35 +1210,35 @@ Namespace TRANSYTDataModel.TRANSYTData
                     xmlFile.Write("<CalculateSlopeIntercept>" & ValueToWrite & "</CalculateSlopeIntercept>")
                 End If
                 ' st_V
-                ValueToWrite = _stV.WriteXml()
+                ValueToWrite = _stV.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<st_V/>")
                 Else
                     xmlFile.Write("<st_V>" & ValueToWrite & "</st_V>")
                 End If
                 ' st_E
-                ValueToWrite = _stE.WriteXml()
+                ValueToWrite = _stE.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<st_E/>")
                 Else
                     xmlFile.Write("<st_E>" & ValueToWrite & "</st_E>")
                 End If
                 ' st_L
-                ValueToWrite = _stL.WriteXml()
+                ValueToWrite = _stL.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<st_L/>")
                 Else
                     xmlFile.Write("<st_L>" & ValueToWrite & "</st_L>")
                 End If
                 ' st_R
-                ValueToWrite = _stR.WriteXml()
+                ValueToWrite = _stR.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<st_R/>")
                 Else
                     xmlFile.Write("<st_R>" & ValueToWrite & "</st_R>")
                 End If
                 ' st_D
-                ValueToWrite = _stD.WriteXml()
+                ValueToWrite = _stD.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<st_D/>")
                 Else
@@ -1254,42 +1254,42 @@ Namespace TRANSYTDataModel.TRANSYTData
                     xmlFile.Write("<st_PHI>" & ValueToWrite & "</st_PHI>")
                 End If
                 ' mi_VF
-                ValueToWrite = _miVF.WriteXml()
+                ValueToWrite = _miVF.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<mi_VF/>")
                 Else
                     xmlFile.Write("<mi_VF>" & ValueToWrite & "</mi_VF>")
                 End If
                 ' mi_VM
-                ValueToWrite = _miVM.WriteXml()
+                ValueToWrite = _miVM.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<mi_VM/>")
                 Else
                     xmlFile.Write("<mi_VM>" & ValueToWrite & "</mi_VM>")
                 End If
                 ' mi_E
-                ValueToWrite = _miE.WriteXml()
+                ValueToWrite = _miE.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<mi_E/>")
                 Else
                     xmlFile.Write("<mi_E>" & ValueToWrite & "</mi_E>")
                 End If
                 ' mi_LM
-                ValueToWrite = _miLM.WriteXml()
+                ValueToWrite = _miLM.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<mi_LM/>")
                 Else
                     xmlFile.Write("<mi_LM>" & ValueToWrite & "</mi_LM>")
                 End If
                 ' mi_DIST
-                ValueToWrite = _miDIST.WriteXml()
+                ValueToWrite = _miDIST.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<mi_DIST/>")
                 Else
                     xmlFile.Write("<mi_DIST>" & ValueToWrite & "</mi_DIST>")
                 End If
                 ' mi_K
-                ValueToWrite = _miK.WriteXml()
+                ValueToWrite = _miK.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<mi_K/>")
                 Else
@@ -1310,14 +1310,14 @@ Namespace TRANSYTDataModel.TRANSYTData
                     xmlFile.Write("<mi_KCI>" & ValueToWrite & "</mi_KCI>")
                 End If
                 ' lr_CirculatingFlow
-                ValueToWrite = _lrCirculatingFlow.WriteXml()
+                ValueToWrite = _lrCirculatingFlow.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<lr_CirculatingFlow/>")
                 Else
                     xmlFile.Write("<lr_CirculatingFlow>" & ValueToWrite & "</lr_CirculatingFlow>")
                 End If
                 ' lr_SEP
-                ValueToWrite = _lrSEP.WriteXml()
+                ValueToWrite = _lrSEP.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<lr_SEP/>")
                 Else
@@ -1331,7 +1331,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     xmlFile.Write("<Slope>" & ValueToWrite & "</Slope>")
                 End If
                 ' Intercept
-                ValueToWrite = _Intercept.WriteXml()
+                ValueToWrite = _Intercept.ToXmlValue()
                 If ValueToWrite = "" Then
                     xmlFile.Write("<Intercept/>")
                 Else

@@ -674,7 +674,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _IsGiveWay.CopyFrom(other._IsGiveWay)
             ' TrafficType, and the two data groups below, are copied with AddChild rather than
             ' CopyFrom, which matches how their types are used elsewhere in this class.
-            _TrafficType.AddChild(other._TrafficType)
+            _TrafficType.CopyFrom(other._TrafficType)
             _AllowWalkOnRed.CopyFrom(other._AllowWalkOnRed)
             _IsMinorShared.CopyFrom(other._IsMinorShared)
             _MajorLink.CopyFrom(other._MajorLink)
@@ -711,19 +711,19 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' used, and extra duplicates are ignored.
             Dim idNode As XmlNode = node.SelectSingleNode("ID")
             If idNode IsNot Nothing Then
-                _ID.LoadFromXml(idNode)
+                _ID.ReadXml(idNode)
             End If
             Dim nameNode As XmlNode = node.SelectSingleNode("Name")
             If nameNode IsNot Nothing Then
-                _Name.LoadFromXml(nameNode)
+                _Name.ReadXml(nameNode)
             End If
             Dim descriptionNode As XmlNode = node.SelectSingleNode("Description")
             If descriptionNode IsNot Nothing Then
-                _Description.LoadFromXml(descriptionNode)
+                _Description.ReadXml(descriptionNode)
             End If
             Dim trafficNodeNode As XmlNode = node.SelectSingleNode("TrafficNode")
             If trafficNodeNode IsNot Nothing Then
-                _TrafficNode.LoadFromXml(trafficNodeNode)
+                _TrafficNode.ReadXml(trafficNodeNode)
             End If
             Dim lengthNode As XmlNode = node.SelectSingleNode("Length")
             If lengthNode IsNot Nothing Then
@@ -755,7 +755,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim trafficTypeNode As XmlNode = node.SelectSingleNode("TrafficType")
             If trafficTypeNode IsNot Nothing Then
-                _TrafficType.ReadXml(trafficTypeNode)
+                _TrafficType.LoadFromXml(trafficTypeNode)
             End If
             Dim allowWalkOnRedNode As XmlNode = node.SelectSingleNode("AllowWalkOnRed")
             If allowWalkOnRedNode IsNot Nothing Then
@@ -767,7 +767,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim majorLinkNode As XmlNode = node.SelectSingleNode("MajorLink")
             If majorLinkNode IsNot Nothing Then
-                _MajorLink.LoadFromXml(majorLinkNode)
+                _MajorLink.ReadXml(majorLinkNode)
             End If
             Dim enableTrafficTurningOnRedNode As XmlNode = node.SelectSingleNode("EnableTrafficTurningOnRed")
             If enableTrafficTurningOnRedNode IsNot Nothing Then
@@ -857,7 +857,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' composites and results.
             If PermittedTrafficChecker.IsSchemaPermitted(Me, m_schema) Then
                 writer.WriteLine("<EntryLink>")
-                text = _ID.SaveToXml()
+                text = _ID.GetXmlText()
                 ' VB string equality treats Nothing as equal to "", so a member returning Nothing
                 ' also produces the self-closing form.
                 If text = "" Then
@@ -867,19 +867,19 @@ Namespace TRANSYTDataModel.TRANSYTData
                     ' returns is written exactly as given.
                     writer.Write("<ID>" & text & "</ID>")
                 End If
-                text = _Name.SaveToXml()
+                text = _Name.GetXmlText()
                 If text = "" Then
                     writer.Write("<Name/>")
                 Else
                     writer.Write("<Name>" & text & "</Name>")
                 End If
-                text = _Description.SaveToXml()
+                text = _Description.GetXmlText()
                 If text = "" Then
                     writer.Write("<Description/>")
                 Else
                     writer.Write("<Description>" & text & "</Description>")
                 End If
-                text = _TrafficNode.SaveToXml()
+                text = _TrafficNode.GetXmlText()
                 If text = "" Then
                     writer.Write("<TrafficNode/>")
                 Else
@@ -927,7 +927,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsGiveWay>" & text & "</IsGiveWay>")
                 End If
-                text = _TrafficType.GetXmlText()
+                text = _TrafficType.SaveToXml()
                 If text = "" Then
                     writer.Write("<TrafficType/>")
                 Else
@@ -945,7 +945,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsMinorShared>" & text & "</IsMinorShared>")
                 End If
-                text = _MajorLink.SaveToXml()
+                text = _MajorLink.GetXmlText()
                 If text = "" Then
                     writer.Write("<MajorLink/>")
                 Else

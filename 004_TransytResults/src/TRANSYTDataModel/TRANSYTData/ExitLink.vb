@@ -623,7 +623,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _IsGiveWay.CopyFrom(other._IsGiveWay)
             ' TrafficType is a composite setting and takes the source through AddChild rather than
             ' CopyFrom.
-            _TrafficType.AddChild(other._TrafficType)
+            _TrafficType.CopyFrom(other._TrafficType)
             _AllowWalkOnRed.CopyFrom(other._AllowWalkOnRed)
             _IsMinorShared.CopyFrom(other._IsMinorShared)
             _MajorLink.CopyFrom(other._MajorLink)
@@ -662,19 +662,19 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub WriteXml(node As XmlNode) Implements IModelObject.WriteXml
             Dim idNode As XmlNode = node.SelectSingleNode("ID")
             If idNode IsNot Nothing Then
-                _ID.LoadFromXml(idNode)
+                _ID.ReadXml(idNode)
             End If
             Dim nameNode As XmlNode = node.SelectSingleNode("Name")
             If nameNode IsNot Nothing Then
-                _Name.LoadFromXml(nameNode)
+                _Name.ReadXml(nameNode)
             End If
             Dim descriptionNode As XmlNode = node.SelectSingleNode("Description")
             If descriptionNode IsNot Nothing Then
-                _Description.LoadFromXml(descriptionNode)
+                _Description.ReadXml(descriptionNode)
             End If
             Dim trafficNodeNode As XmlNode = node.SelectSingleNode("TrafficNode")
             If trafficNodeNode IsNot Nothing Then
-                _TrafficNode.LoadFromXml(trafficNodeNode)
+                _TrafficNode.ReadXml(trafficNodeNode)
             End If
             Dim lengthNode As XmlNode = node.SelectSingleNode("Length")
             If lengthNode IsNot Nothing Then
@@ -706,7 +706,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim trafficTypeNode As XmlNode = node.SelectSingleNode("TrafficType")
             If trafficTypeNode IsNot Nothing Then
-                _TrafficType.ReadXml(trafficTypeNode)
+                _TrafficType.LoadFromXml(trafficTypeNode)
             End If
             Dim walkOnRedNode As XmlNode = node.SelectSingleNode("AllowWalkOnRed")
             If walkOnRedNode IsNot Nothing Then
@@ -718,7 +718,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim majorLinkNode As XmlNode = node.SelectSingleNode("MajorLink")
             If majorLinkNode IsNot Nothing Then
-                _MajorLink.LoadFromXml(majorLinkNode)
+                _MajorLink.ReadXml(majorLinkNode)
             End If
             Dim turningOnRedNode As XmlNode = node.SelectSingleNode("EnableTrafficTurningOnRed")
             If turningOnRedNode IsNot Nothing Then
@@ -811,7 +811,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' leaves its defaults in place.
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) Then
                 writer.WriteLine("<ExitLink>")
-                text = _ID.SaveToXml()
+                text = _ID.GetXmlText()
                 ' An empty value is written as a self-closing element, so the element is always
                 ' present in the output even when it has no value. The same rule applies to every
                 ' scalar element below.
@@ -820,19 +820,19 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<ID>" & text & "</ID>")
                 End If
-                text = _Name.SaveToXml()
+                text = _Name.GetXmlText()
                 If text = "" Then
                     writer.Write("<Name/>")
                 Else
                     writer.Write("<Name>" & text & "</Name>")
                 End If
-                text = _Description.SaveToXml()
+                text = _Description.GetXmlText()
                 If text = "" Then
                     writer.Write("<Description/>")
                 Else
                     writer.Write("<Description>" & text & "</Description>")
                 End If
-                text = _TrafficNode.SaveToXml()
+                text = _TrafficNode.GetXmlText()
                 If text = "" Then
                     writer.Write("<TrafficNode/>")
                 Else
@@ -880,7 +880,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsGiveWay>" & text & "</IsGiveWay>")
                 End If
-                text = _TrafficType.GetXmlText()
+                text = _TrafficType.SaveToXml()
                 If text = "" Then
                     writer.Write("<TrafficType/>")
                 Else
@@ -898,7 +898,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsMinorShared>" & text & "</IsMinorShared>")
                 End If
-                text = _MajorLink.SaveToXml()
+                text = _MajorLink.GetXmlText()
                 If text = "" Then
                     writer.Write("<MajorLink/>")
                 Else

@@ -576,25 +576,25 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' </summary>
         Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             Dim item As Link = CType(source, Link)
-            _ID.AddChild(item._ID)
-            _Name.AddChild(item._Name)
-            _Description.AddChild(item._Description)
-            _TrafficNode.AddChild(item._TrafficNode)
-            _Length.AddChild(item._Length)
+            _ID.CopyFrom(item._ID)
+            _Name.CopyFrom(item._Name)
+            _Description.CopyFrom(item._Description)
+            _TrafficNode.CopyFrom(item._TrafficNode)
+            _Length.CopyFrom(item._Length)
             _HasRestrictedFlow.CopyFrom(item._HasRestrictedFlow)
             _UseRR67.CopyFrom(item._UseRR67)
-            _SaturationFlow.AddChild(item._SaturationFlow)
-            _CellSaturationFlow.AddChild(item._CellSaturationFlow)
+            _SaturationFlow.CopyFrom(item._SaturationFlow)
+            _CellSaturationFlow.CopyFrom(item._CellSaturationFlow)
             _IsSignalControlled.CopyFrom(item._IsSignalControlled)
             _IsGiveWay.CopyFrom(item._IsGiveWay)
-            _TrafficType.AddChild(item._TrafficType)
+            _TrafficType.CopyFrom(item._TrafficType)
             _AllowWalkOnRed.CopyFrom(item._AllowWalkOnRed)
             _IsMinorShared.CopyFrom(item._IsMinorShared)
-            _MajorLink.AddChild(item._MajorLink)
+            _MajorLink.CopyFrom(item._MajorLink)
             _EnableTrafficTurningOnRed.CopyFrom(item._EnableTrafficTurningOnRed)
-            _TrafficTurningFlowOnRed.AddChild(item._TrafficTurningFlowOnRed)
+            _TrafficTurningFlowOnRed.CopyFrom(item._TrafficTurningFlowOnRed)
             _IncludeInTxC.CopyFrom(item._IncludeInTxC)
-            _FirstDetectorLocation.AddChild(item._FirstDetectorLocation)
+            _FirstDetectorLocation.CopyFrom(item._FirstDetectorLocation)
             _Modelling.AddChild(item._Modelling)
             _Flows.AddChild(item._Flows)
             _Signals.AddChild(item._Signals)
@@ -639,7 +639,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim lengthNode As System.Xml.XmlNode = node.SelectSingleNode("Length")
             If lengthNode IsNot Nothing Then
-                _Length.ReadXml(lengthNode)
+                _Length.LoadFromXml(lengthNode)
             End If
             Dim restrictedFlowNode As System.Xml.XmlNode = node.SelectSingleNode("HasRestrictedFlow")
             If restrictedFlowNode IsNot Nothing Then
@@ -651,11 +651,11 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim saturationFlowNode As System.Xml.XmlNode = node.SelectSingleNode("SaturationFlow")
             If saturationFlowNode IsNot Nothing Then
-                _SaturationFlow.ReadXml(saturationFlowNode)
+                _SaturationFlow.LoadFromXml(saturationFlowNode)
             End If
             Dim cellSaturationFlowNode As System.Xml.XmlNode = node.SelectSingleNode("CellSaturationFlow")
             If cellSaturationFlowNode IsNot Nothing Then
-                _CellSaturationFlow.ReadXml(cellSaturationFlowNode)
+                _CellSaturationFlow.LoadFromXml(cellSaturationFlowNode)
             End If
             Dim signalControlledNode As System.Xml.XmlNode = node.SelectSingleNode("IsSignalControlled")
             If signalControlledNode IsNot Nothing Then
@@ -667,7 +667,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim trafficTypeNode As System.Xml.XmlNode = node.SelectSingleNode("TrafficType")
             If trafficTypeNode IsNot Nothing Then
-                _TrafficType.ReadXml(trafficTypeNode)
+                _TrafficType.LoadFromXml(trafficTypeNode)
             End If
             Dim walkOnRedNode As System.Xml.XmlNode = node.SelectSingleNode("AllowWalkOnRed")
             If walkOnRedNode IsNot Nothing Then
@@ -687,7 +687,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim turningFlowOnRedNode As System.Xml.XmlNode = node.SelectSingleNode("TrafficTurningFlowOnRed")
             If turningFlowOnRedNode IsNot Nothing Then
-                _TrafficTurningFlowOnRed.ReadXml(turningFlowOnRedNode)
+                _TrafficTurningFlowOnRed.LoadFromXml(turningFlowOnRedNode)
             End If
             Dim includeInTxCNode As System.Xml.XmlNode = node.SelectSingleNode("IncludeInTxC")
             If includeInTxCNode IsNot Nothing Then
@@ -695,7 +695,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim detectorNode As System.Xml.XmlNode = node.SelectSingleNode("FirstDetectorLocation")
             If detectorNode IsNot Nothing Then
-                _FirstDetectorLocation.ReadXml(detectorNode)
+                _FirstDetectorLocation.LoadFromXml(detectorNode)
             End If
             ' Each sub-section is loaded through its own WriteXml, which receives the child node.
             ' The same rule for missing elements applies at this level.
@@ -794,7 +794,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<TrafficNode>" & value & "</TrafficNode>")
                 End If
-                value = _Length.GetXmlText()
+                value = _Length.ToXmlValue()
                 If value = "" Then
                     writer.Write("<Length/>")
                 Else
@@ -814,13 +814,13 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<UseRR67>" & value & "</UseRR67>")
                 End If
-                value = _SaturationFlow.GetXmlText()
+                value = _SaturationFlow.ToXmlValue()
                 If value = "" Then
                     writer.Write("<SaturationFlow/>")
                 Else
                     writer.Write("<SaturationFlow>" & value & "</SaturationFlow>")
                 End If
-                value = _CellSaturationFlow.GetXmlText()
+                value = _CellSaturationFlow.ToXmlValue()
                 If value = "" Then
                     writer.Write("<CellSaturationFlow/>")
                 Else
@@ -838,7 +838,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsGiveWay>" & value & "</IsGiveWay>")
                 End If
-                value = _TrafficType.GetXmlText()
+                value = _TrafficType.SaveToXml()
                 If value = "" Then
                     writer.Write("<TrafficType/>")
                 Else
@@ -868,7 +868,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<EnableTrafficTurningOnRed>" & value & "</EnableTrafficTurningOnRed>")
                 End If
-                value = _TrafficTurningFlowOnRed.GetXmlText()
+                value = _TrafficTurningFlowOnRed.ToXmlValue()
                 If value = "" Then
                     writer.Write("<TrafficTurningFlowOnRed/>")
                 Else
@@ -880,7 +880,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IncludeInTxC>" & value & "</IncludeInTxC>")
                 End If
-                value = _FirstDetectorLocation.GetXmlText()
+                value = _FirstDetectorLocation.ToXmlValue()
                 If value = "" Then
                     writer.Write("<FirstDetectorLocation/>")
                 Else

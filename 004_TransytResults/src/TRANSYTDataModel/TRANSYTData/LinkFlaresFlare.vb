@@ -249,7 +249,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim typeditem As LinkFlaresFlare = DirectCast(itemToCopy, LinkFlaresFlare)
             _AttIndex.CopyFrom(typeditem._AttIndex)
-            _Description.AddChild(typeditem._Description)
+            _Description.CopyFrom(typeditem._Description)
             _SaturationFlow.CopyFrom(typeditem._SaturationFlow)
             _UseQueProb.CopyFrom(typeditem._UseQueProb)
             _MaximumVehicles.CopyFrom(typeditem._MaximumVehicles)

@@ -342,7 +342,7 @@ Public Class LinkGiveWayData
         Me._VisibilityRestricted.CopyFrom(itemToCopy._VisibilityRestricted)
         ' VisibilityRestrictedBy and AnalysisSetDataGroup are copied with AddChild. The other
         ' attributes use CopyFrom.
-        Me._VisibilityRestrictedBy.AddChild(itemToCopy._VisibilityRestrictedBy)
+        Me._VisibilityRestrictedBy.CopyFrom(itemToCopy._VisibilityRestrictedBy)
         Me._VisibilityRestrictedByLink.CopyFrom(itemToCopy._VisibilityRestrictedByLink)
         Me._VisibilityRestrictedByTrafficStream.CopyFrom(itemToCopy._VisibilityRestrictedByTrafficStream)
 
@@ -457,9 +457,9 @@ Public Class LinkGiveWayData
         NodeCurrent = xmlNode.SelectSingleNode("NumberOfStorageSpaces") : If NodeCurrent IsNot Nothing Then Me._NumberOfStorageSpaces.LoadFromXml(NodeCurrent)
         NodeCurrent = xmlNode.SelectSingleNode("RadiusOfTurn") : If NodeCurrent IsNot Nothing Then Me._RadiusOfTurn.LoadFromXml(NodeCurrent)
         NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestricted") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestricted.ReadXml(NodeCurrent)
-        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedBy") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedBy.ReadXml(NodeCurrent)
-        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByLink") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByLink.LoadFromXml(NodeCurrent)
-        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByTrafficStream") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByTrafficStream.LoadFromXml(NodeCurrent)
+        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedBy") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedBy.LoadFromXml(NodeCurrent)
+        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByLink") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByLink.ReadXml(NodeCurrent)
+        NodeCurrent = xmlNode.SelectSingleNode("VisibilityRestrictedByTrafficStream") : If NodeCurrent IsNot Nothing Then Me._VisibilityRestrictedByTrafficStream.ReadXml(NodeCurrent)
 
 
         ' Existing conflicts are cleared first, so loading twice does not leave duplicate
@@ -507,9 +507,9 @@ Public Class LinkGiveWayData
         strValue = Me._NumberOfStorageSpaces.SaveToXml : If strValue = "" Then streamWriter.Write("<NumberOfStorageSpaces/>") Else streamWriter.Write("<NumberOfStorageSpaces>" & strValue & "</NumberOfStorageSpaces>")
         strValue = Me._RadiusOfTurn.ToXmlValue : If strValue = "" Then streamWriter.Write("<RadiusOfTurn/>") Else streamWriter.Write("<RadiusOfTurn>" & strValue & "</RadiusOfTurn>")
         strValue = Me._VisibilityRestricted.WriteXml : If strValue = "" Then streamWriter.Write("<VisibilityRestricted/>") Else streamWriter.Write("<VisibilityRestricted>" & strValue & "</VisibilityRestricted>")
-        strValue = Me._VisibilityRestrictedBy.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedBy/>") Else streamWriter.Write("<VisibilityRestrictedBy>" & strValue & "</VisibilityRestrictedBy>")
-        strValue = Me._VisibilityRestrictedByLink.SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByLink/>") Else streamWriter.Write("<VisibilityRestrictedByLink>" & strValue & "</VisibilityRestrictedByLink>")
-        strValue = Me._VisibilityRestrictedByTrafficStream.SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByTrafficStream/>") Else streamWriter.Write("<VisibilityRestrictedByTrafficStream>" & strValue & "</VisibilityRestrictedByTrafficStream>")
+        strValue = Me._VisibilityRestrictedBy.SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedBy/>") Else streamWriter.Write("<VisibilityRestrictedBy>" & strValue & "</VisibilityRestrictedBy>")
+        strValue = Me._VisibilityRestrictedByLink.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByLink/>") Else streamWriter.Write("<VisibilityRestrictedByLink>" & strValue & "</VisibilityRestrictedByLink>")
+        strValue = Me._VisibilityRestrictedByTrafficStream.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByTrafficStream/>") Else streamWriter.Write("<VisibilityRestrictedByTrafficStream>" & strValue & "</VisibilityRestrictedByTrafficStream>")
 
 
         ' Conflicts are written between the attributes and AnalysisSetDataGroup. The load finds

@@ -287,7 +287,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             tempNode = getNode.SelectSingleNode("Description")
             If Not tempNode Is Nothing Then
-                _Description.LoadFromXml(tempNode)
+                _Description.ReadXml(tempNode)
             End If
             tempNode = getNode.SelectSingleNode("ControllingType")
             If Not tempNode Is Nothing Then
@@ -295,19 +295,19 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             tempNode = getNode.SelectSingleNode("ControllingLink")
             If Not tempNode Is Nothing Then
-                _ControllingLink.LoadFromXml(tempNode)
+                _ControllingLink.ReadXml(tempNode)
             End If
             tempNode = getNode.SelectSingleNode("ControllingTrafficStream")
             If Not tempNode Is Nothing Then
-                _ControllingTrafficStream.LoadFromXml(tempNode)
+                _ControllingTrafficStream.ReadXml(tempNode)
             End If
             tempNode = getNode.SelectSingleNode("ControllingFromTrafficStream")
             If Not tempNode Is Nothing Then
-                _ControllingFromTrafficStream.LoadFromXml(tempNode)
+                _ControllingFromTrafficStream.ReadXml(tempNode)
             End If
             tempNode = getNode.SelectSingleNode("ControllingToTrafficStream")
             If Not tempNode Is Nothing Then
-                _ControllingToTrafficStream.LoadFromXml(tempNode)
+                _ControllingToTrafficStream.ReadXml(tempNode)
             End If
             tempNode = getNode.SelectSingleNode("PercentageOpposing")
             If Not tempNode Is Nothing Then
@@ -351,7 +351,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write(" Index=" & Chr(34) & _AttIndex.ToXmlValue() & Chr(34))
                 writer.WriteLine(">")
                 ' Begin Node: Description
-                value = _Description.SaveToXml()
+                value = _Description.GetXmlText()
                 ' An empty value still produces a self-closing element, so every field element is
                 ' present in the output.
                 If value = "" Then
@@ -369,7 +369,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 End If
                 ' End Node: ControllingType
                 ' Begin Node: ControllingLink
-                value = _ControllingLink.SaveToXml()
+                value = _ControllingLink.GetXmlText()
                 If value = "" Then
                     writer.Write("<ControllingLink/>")
                 Else
@@ -377,7 +377,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 End If
                 ' End Node: ControllingLink
                 ' Begin Node: ControllingTrafficStream
-                value = _ControllingTrafficStream.SaveToXml()
+                value = _ControllingTrafficStream.GetXmlText()
                 If value = "" Then
                     writer.Write("<ControllingTrafficStream/>")
                 Else
@@ -385,7 +385,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 End If
                 ' End Node: ControllingTrafficStream
                 ' Begin Node: ControllingFromTrafficStream
-                value = _ControllingFromTrafficStream.SaveToXml()
+                value = _ControllingFromTrafficStream.GetXmlText()
                 If value = "" Then
                     writer.Write("<ControllingFromTrafficStream/>")
                 Else
@@ -393,7 +393,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 End If
                 ' End Node: ControllingFromTrafficStream
                 ' Begin Node: ControllingToTrafficStream
-                value = _ControllingToTrafficStream.SaveToXml()
+                value = _ControllingToTrafficStream.GetXmlText()
                 If value = "" Then
                     writer.Write("<ControllingToTrafficStream/>")
                 Else

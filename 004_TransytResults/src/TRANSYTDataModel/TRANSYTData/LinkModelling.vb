@@ -338,22 +338,22 @@ Public Class LinkModelling
     ''' </summary>
     Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         With CType(itemToCopy, LinkModelling) 'throws exception if schemas vary from a recognised Clone operation
-            _TrafficModel.AddChild(._TrafficModel)
-            _TrafficModelActive.AddChild(._TrafficModelActive)
+            _TrafficModel.CopyFrom(._TrafficModel)
+            _TrafficModelActive.CopyFrom(._TrafficModelActive)
             _StopWeighting.CopyFrom(._StopWeighting)
             _DelayWeighting.CopyFrom(._DelayWeighting)
             _AssignmentDelayWeighting.CopyFrom(._AssignmentDelayWeighting)
             _ExcludeFromResultsCalculation.CopyFrom(._ExcludeFromResultsCalculation)
-            _MaxQueueStorage.AddChild(._MaxQueueStorage)
+            _MaxQueueStorage.CopyFrom(._MaxQueueStorage)
             _HasQueueLimit.CopyFrom(._HasQueueLimit)
-            _QueueLimit.AddChild(._QueueLimit)
+            _QueueLimit.CopyFrom(._QueueLimit)
             _ExcessQueuePenalty.CopyFrom(._ExcessQueuePenalty)
             _HasDegreeOfSaturationLimit.CopyFrom(._HasDegreeOfSaturationLimit)
             _DegreeOfSaturationLimit.CopyFrom(._DegreeOfSaturationLimit)
             _ExcessDegreeOfSaturationPenalty.CopyFrom(._ExcessDegreeOfSaturationPenalty)
             _LowDegreeOfSaturationPenalty.CopyFrom(._LowDegreeOfSaturationPenalty)
             _HasPedGapAcceptingPenalty.CopyFrom(._HasPedGapAcceptingPenalty)
-            _GapAcceptingLimit.AddChild(._GapAcceptingLimit)
+            _GapAcceptingLimit.CopyFrom(._GapAcceptingLimit)
             _ExcessGapAcceptingPenalty.CopyFrom(._ExcessGapAcceptingPenalty)
             _RelativeStartDisplacement.CopyFrom(._RelativeStartDisplacement)
             _RelativeEndDisplacement.CopyFrom(._RelativeEndDisplacement)
@@ -450,17 +450,17 @@ Public Class LinkModelling
     Public Sub WriteXml(ByVal xmlNode As XmlNode) Implements Core.IModelObject.WriteXml
         Dim xmlNodeItem As XmlNode
 
-        xmlNodeItem = xmlNode.SelectSingleNode("TrafficModel") : If Not xmlNodeItem Is Nothing Then _TrafficModel.ReadXml(xmlNodeItem)
-        xmlNodeItem = xmlNode.SelectSingleNode("TrafficModelActive") : If Not xmlNodeItem Is Nothing Then _TrafficModelActive.ReadXml(xmlNodeItem)
+        xmlNodeItem = xmlNode.SelectSingleNode("TrafficModel") : If Not xmlNodeItem Is Nothing Then _TrafficModel.LoadFromXml(xmlNodeItem)
+        xmlNodeItem = xmlNode.SelectSingleNode("TrafficModelActive") : If Not xmlNodeItem Is Nothing Then _TrafficModelActive.LoadFromXml(xmlNodeItem)
 
         xmlNodeItem = xmlNode.SelectSingleNode("StopWeighting") : If Not xmlNodeItem Is Nothing Then _StopWeighting.LoadFromXml(xmlNodeItem)
         xmlNodeItem = xmlNode.SelectSingleNode("DelayWeighting") : If Not xmlNodeItem Is Nothing Then _DelayWeighting.LoadFromXml(xmlNodeItem)
         xmlNodeItem = xmlNode.SelectSingleNode("AssignmentDelayWeighting") : If Not xmlNodeItem Is Nothing Then _AssignmentDelayWeighting.LoadFromXml(xmlNodeItem)
 
         xmlNodeItem = xmlNode.SelectSingleNode("ExcludeFromResultsCalculation") : If Not xmlNodeItem Is Nothing Then _ExcludeFromResultsCalculation.ReadXml(xmlNodeItem)
-        xmlNodeItem = xmlNode.SelectSingleNode("MaxQueueStorage") : If Not xmlNodeItem Is Nothing Then _MaxQueueStorage.ReadXml(xmlNodeItem)
+        xmlNodeItem = xmlNode.SelectSingleNode("MaxQueueStorage") : If Not xmlNodeItem Is Nothing Then _MaxQueueStorage.LoadFromXml(xmlNodeItem)
         xmlNodeItem = xmlNode.SelectSingleNode("HasQueueLimit") : If Not xmlNodeItem Is Nothing Then _HasQueueLimit.ReadXml(xmlNodeItem)
-        xmlNodeItem = xmlNode.SelectSingleNode("QueueLimit") : If Not xmlNodeItem Is Nothing Then _QueueLimit.ReadXml(xmlNodeItem)
+        xmlNodeItem = xmlNode.SelectSingleNode("QueueLimit") : If Not xmlNodeItem Is Nothing Then _QueueLimit.LoadFromXml(xmlNodeItem)
         xmlNodeItem = xmlNode.SelectSingleNode("ExcessQueuePenalty") : If Not xmlNodeItem Is Nothing Then _ExcessQueuePenalty.LoadFromXml(xmlNodeItem)
 
         xmlNodeItem = xmlNode.SelectSingleNode("HasDegreeOfSaturationLimit") : If Not xmlNodeItem Is Nothing Then _HasDegreeOfSaturationLimit.ReadXml(xmlNodeItem)
@@ -469,7 +469,7 @@ Public Class LinkModelling
         xmlNodeItem = xmlNode.SelectSingleNode("LowDegreeOfSaturationPenalty") : If Not xmlNodeItem Is Nothing Then _LowDegreeOfSaturationPenalty.LoadFromXml(xmlNodeItem)
 
         xmlNodeItem = xmlNode.SelectSingleNode("HasPedGapAcceptingPenalty") : If Not xmlNodeItem Is Nothing Then _HasPedGapAcceptingPenalty.ReadXml(xmlNodeItem)
-        xmlNodeItem = xmlNode.SelectSingleNode("GapAcceptingLimit") : If Not xmlNodeItem Is Nothing Then _GapAcceptingLimit.ReadXml(xmlNodeItem)
+        xmlNodeItem = xmlNode.SelectSingleNode("GapAcceptingLimit") : If Not xmlNodeItem Is Nothing Then _GapAcceptingLimit.LoadFromXml(xmlNodeItem)
         xmlNodeItem = xmlNode.SelectSingleNode("ExcessGapAcceptingPenalty") : If Not xmlNodeItem Is Nothing Then _ExcessGapAcceptingPenalty.LoadFromXml(xmlNodeItem)
 
         xmlNodeItem = xmlNode.SelectSingleNode("RelativeStartDisplacement") : If Not xmlNodeItem Is Nothing Then _RelativeStartDisplacement.LoadFromXml(xmlNodeItem)
@@ -491,17 +491,17 @@ Public Class LinkModelling
             Call streamWriter.WriteLine("<Modelling>")
             ' An empty value is written as a self-closing tag rather than left out, so every
             ' element is present on reading and the child's loader still receives its node.
-            strData = _TrafficModel.GetXmlText() : If strData = vbNullString Then Call streamWriter.Write("<TrafficModel/>") Else Call streamWriter.Write("<TrafficModel>" & strData & "</TrafficModel>")
-            strData = _TrafficModelActive.GetXmlText() : If strData = vbNullString Then Call streamWriter.Write("<TrafficModelActive/>") Else Call streamWriter.Write("<TrafficModelActive>" & strData & "</TrafficModelActive>")
+            strData = _TrafficModel.SaveToXml() : If strData = vbNullString Then Call streamWriter.Write("<TrafficModel/>") Else Call streamWriter.Write("<TrafficModel>" & strData & "</TrafficModel>")
+            strData = _TrafficModelActive.SaveToXml() : If strData = vbNullString Then Call streamWriter.Write("<TrafficModelActive/>") Else Call streamWriter.Write("<TrafficModelActive>" & strData & "</TrafficModelActive>")
 
             strData = _StopWeighting.SaveToXml() : If strData = vbNullString Then Call streamWriter.Write("<StopWeighting/>") Else Call streamWriter.Write("<StopWeighting>" & strData & "</StopWeighting>")
             strData = _DelayWeighting.SaveToXml() : If strData = vbNullString Then Call streamWriter.Write("<DelayWeighting/>") Else Call streamWriter.Write("<DelayWeighting>" & strData & "</DelayWeighting>")
             strData = _AssignmentDelayWeighting.SaveToXml() : If strData = vbNullString Then Call streamWriter.Write("<AssignmentDelayWeighting/>") Else Call streamWriter.Write("<AssignmentDelayWeighting>" & strData & "</AssignmentDelayWeighting>")
 
             strData = _ExcludeFromResultsCalculation.WriteXml() : If strData = vbNullString Then Call streamWriter.Write("<ExcludeFromResultsCalculation/>") Else Call streamWriter.Write("<ExcludeFromResultsCalculation>" & strData & "</ExcludeFromResultsCalculation>")
-            strData = _MaxQueueStorage.GetXmlText() : If strData = vbNullString Then Call streamWriter.Write("<MaxQueueStorage/>") Else Call streamWriter.Write("<MaxQueueStorage>" & strData & "</MaxQueueStorage>")
+            strData = _MaxQueueStorage.ToXmlValue() : If strData = vbNullString Then Call streamWriter.Write("<MaxQueueStorage/>") Else Call streamWriter.Write("<MaxQueueStorage>" & strData & "</MaxQueueStorage>")
             strData = _HasQueueLimit.WriteXml() : If strData = vbNullString Then Call streamWriter.Write("<HasQueueLimit/>") Else Call streamWriter.Write("<HasQueueLimit>" & strData & "</HasQueueLimit>")
-            strData = _QueueLimit.GetXmlText() : If strData = vbNullString Then Call streamWriter.Write("<QueueLimit/>") Else Call streamWriter.Write("<QueueLimit>" & strData & "</QueueLimit>")
+            strData = _QueueLimit.ToXmlValue() : If strData = vbNullString Then Call streamWriter.Write("<QueueLimit/>") Else Call streamWriter.Write("<QueueLimit>" & strData & "</QueueLimit>")
             strData = _ExcessQueuePenalty.ToXmlValue() : If strData = vbNullString Then Call streamWriter.Write("<ExcessQueuePenalty/>") Else Call streamWriter.Write("<ExcessQueuePenalty>" & strData & "</ExcessQueuePenalty>")
 
             strData = _HasDegreeOfSaturationLimit.WriteXml() : If strData = vbNullString Then Call streamWriter.Write("<HasDegreeOfSaturationLimit/>") Else Call streamWriter.Write("<HasDegreeOfSaturationLimit>" & strData & "</HasDegreeOfSaturationLimit>")
@@ -510,7 +510,7 @@ Public Class LinkModelling
             strData = _LowDegreeOfSaturationPenalty.ToXmlValue() : If strData = vbNullString Then Call streamWriter.Write("<LowDegreeOfSaturationPenalty/>") Else Call streamWriter.Write("<LowDegreeOfSaturationPenalty>" & strData & "</LowDegreeOfSaturationPenalty>")
 
             strData = _HasPedGapAcceptingPenalty.WriteXml() : If strData = vbNullString Then Call streamWriter.Write("<HasPedGapAcceptingPenalty/>") Else Call streamWriter.Write("<HasPedGapAcceptingPenalty>" & strData & "</HasPedGapAcceptingPenalty>")
-            strData = _GapAcceptingLimit.GetXmlText() : If strData = vbNullString Then Call streamWriter.Write("<GapAcceptingLimit/>") Else Call streamWriter.Write("<GapAcceptingLimit>" & strData & "</GapAcceptingLimit>")
+            strData = _GapAcceptingLimit.ToXmlValue() : If strData = vbNullString Then Call streamWriter.Write("<GapAcceptingLimit/>") Else Call streamWriter.Write("<GapAcceptingLimit>" & strData & "</GapAcceptingLimit>")
             strData = _ExcessGapAcceptingPenalty.ToXmlValue() : If strData = vbNullString Then Call streamWriter.Write("<ExcessGapAcceptingPenalty/>") Else Call streamWriter.Write("<ExcessGapAcceptingPenalty>" & strData & "</ExcessGapAcceptingPenalty>")
 
             strData = _RelativeStartDisplacement.SaveToXml() : If strData = vbNullString Then Call streamWriter.Write("<RelativeStartDisplacement/>") Else Call streamWriter.Write("<RelativeStartDisplacement>" & strData & "</RelativeStartDisplacement>")

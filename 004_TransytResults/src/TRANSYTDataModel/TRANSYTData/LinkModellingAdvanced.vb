@@ -559,15 +559,15 @@ Public Class LinkModellingAdvanced
         ' IntNode, DoubleField and BoolDataItem fields copy with CopyFrom. The other node types
         ' use their own AddChild. A new field has to use the method its type offers, and be listed
         ' here, or clones silently keep its unset value.
-        _NormalDispersalType.AddChild(itemToCopyFromTyped._NormalDispersalType)
+        _NormalDispersalType.CopyFrom(itemToCopyFromTyped._NormalDispersalType)
         _NormalDispersalCoefficient.CopyFrom(itemToCopyFromTyped._NormalDispersalCoefficient)
         _NormalTravelTimeCoefficient.CopyFrom(itemToCopyFromTyped._NormalTravelTimeCoefficient)
-        _BusDispersalType.AddChild(itemToCopyFromTyped._BusDispersalType)
+        _BusDispersalType.CopyFrom(itemToCopyFromTyped._BusDispersalType)
         _BusDispersionCoefficient1.CopyFrom(itemToCopyFromTyped._BusDispersionCoefficient1)
         _BusDispersionCoefficient2.CopyFrom(itemToCopyFromTyped._BusDispersionCoefficient2)
         _BusTravelTimeCoefficient1.CopyFrom(itemToCopyFromTyped._BusTravelTimeCoefficient1)
         _BusTravelTimeCoefficient2.CopyFrom(itemToCopyFromTyped._BusTravelTimeCoefficient2)
-        _TramDispersalType.AddChild(itemToCopyFromTyped._TramDispersalType)
+        _TramDispersalType.CopyFrom(itemToCopyFromTyped._TramDispersalType)
         _TramDispersionCoefficient1.CopyFrom(itemToCopyFromTyped._TramDispersionCoefficient1)
         _TramDispersionCoefficient2.CopyFrom(itemToCopyFromTyped._TramDispersionCoefficient2)
         _TramTravelTimeCoefficient1.CopyFrom(itemToCopyFromTyped._TramTravelTimeCoefficient1)
@@ -576,13 +576,13 @@ Public Class LinkModellingAdvanced
         _BusAcceleration.CopyFrom(itemToCopyFromTyped._BusAcceleration)
         _UseTramNetworkDefaultAcceleration.CopyFrom(itemToCopyFromTyped._UseTramNetworkDefaultAcceleration)
         _TramAcceleration.CopyFrom(itemToCopyFromTyped._TramAcceleration)
-        _InitialQueue.AddChild(itemToCopyFromTyped._InitialQueue)
-        _TypeOfVehicleInService.AddChild(itemToCopyFromTyped._TypeOfVehicleInService)
-        _VehicleInService.AddChild(itemToCopyFromTyped._VehicleInService)
-        _TypeOfRandomParameter.AddChild(itemToCopyFromTyped._TypeOfRandomParameter)
+        _InitialQueue.CopyFrom(itemToCopyFromTyped._InitialQueue)
+        _TypeOfVehicleInService.CopyFrom(itemToCopyFromTyped._TypeOfVehicleInService)
+        _VehicleInService.CopyFrom(itemToCopyFromTyped._VehicleInService)
+        _TypeOfRandomParameter.CopyFrom(itemToCopyFromTyped._TypeOfRandomParameter)
         _RandomParameter.CopyFrom(itemToCopyFromTyped._RandomParameter)
         _AutoCycleTime.CopyFrom(itemToCopyFromTyped._AutoCycleTime)
-        _CycleTimeControllerStream.AddChild(itemToCopyFromTyped._CycleTimeControllerStream)
+        _CycleTimeControllerStream.CopyFrom(itemToCopyFromTyped._CycleTimeControllerStream)
         _CycleTime.CopyFrom(itemToCopyFromTyped._CycleTime)
         _AnalysisSetDataGroup.AddChild(itemToCopyFromTyped._AnalysisSetDataGroup)
         _DemandSetDataGroup.AddChild(itemToCopyFromTyped._DemandSetDataGroup)
@@ -606,7 +606,7 @@ Public Class LinkModellingAdvanced
         ' held before. Files lacking newer settings therefore still load. If names are duplicated,
         ' SelectSingleNode takes the first.
         NodeTemp = xmlNodeIn.SelectSingleNode("NormalDispersalType")
-        If Not NodeTemp Is Nothing Then _NormalDispersalType.ReadXml(NodeTemp)
+        If Not NodeTemp Is Nothing Then _NormalDispersalType.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("NormalDispersalCoefficient")
         If Not NodeTemp Is Nothing Then _NormalDispersalCoefficient.LoadFromXml(NodeTemp)
@@ -615,7 +615,7 @@ Public Class LinkModellingAdvanced
         If Not NodeTemp Is Nothing Then _NormalTravelTimeCoefficient.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("BusDispersalType")
-        If Not NodeTemp Is Nothing Then _BusDispersalType.ReadXml(NodeTemp)
+        If Not NodeTemp Is Nothing Then _BusDispersalType.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("BusDispersionCoefficient1")
         If Not NodeTemp Is Nothing Then _BusDispersionCoefficient1.LoadFromXml(NodeTemp)
@@ -630,7 +630,7 @@ Public Class LinkModellingAdvanced
         If Not NodeTemp Is Nothing Then _BusTravelTimeCoefficient2.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("TramDispersalType")
-        If Not NodeTemp Is Nothing Then _TramDispersalType.ReadXml(NodeTemp)
+        If Not NodeTemp Is Nothing Then _TramDispersalType.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("TramDispersionCoefficient1")
         If Not NodeTemp Is Nothing Then _TramDispersionCoefficient1.LoadFromXml(NodeTemp)
@@ -657,16 +657,16 @@ Public Class LinkModellingAdvanced
         If Not NodeTemp Is Nothing Then _TramAcceleration.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("InitialQueue")
-        If Not NodeTemp Is Nothing Then _InitialQueue.ReadXml(NodeTemp)
+        If Not NodeTemp Is Nothing Then _InitialQueue.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("TypeOfVehicleInService")
-        If Not NodeTemp Is Nothing Then _TypeOfVehicleInService.ReadXml(NodeTemp)
+        If Not NodeTemp Is Nothing Then _TypeOfVehicleInService.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("VehicleInService")
-        If Not NodeTemp Is Nothing Then _VehicleInService.ReadXml(NodeTemp)
+        If Not NodeTemp Is Nothing Then _VehicleInService.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("TypeOfRandomParameter")
-        If Not NodeTemp Is Nothing Then _TypeOfRandomParameter.ReadXml(NodeTemp)
+        If Not NodeTemp Is Nothing Then _TypeOfRandomParameter.LoadFromXml(NodeTemp)
 
         NodeTemp = xmlNodeIn.SelectSingleNode("RandomParameter")
         If Not NodeTemp Is Nothing Then _RandomParameter.LoadFromXml(NodeTemp)
@@ -704,7 +704,7 @@ Public Class LinkModellingAdvanced
 
             Dim TempString As String
 
-            TempString = _NormalDispersalType.GetXmlText
+            TempString = _NormalDispersalType.SaveToXml
             ' An empty value is written as a self-closing element rather than omitted. On reading,
             ' SelectSingleNode still finds the element and passes it to the node's loader, rather
             ' than skipping it as a missing setting.
@@ -728,7 +728,7 @@ Public Class LinkModellingAdvanced
                 sw.Write("<NormalTravelTimeCoefficient>" & TempString & "</NormalTravelTimeCoefficient>")
             End If
 
-            TempString = _BusDispersalType.GetXmlText
+            TempString = _BusDispersalType.SaveToXml
             If TempString = "" Then
                 sw.Write("<BusDispersalType/>")
             Else
@@ -763,7 +763,7 @@ Public Class LinkModellingAdvanced
                 sw.Write("<BusTravelTimeCoefficient2>" & TempString & "</BusTravelTimeCoefficient2>")
             End If
 
-            TempString = _TramDispersalType.GetXmlText
+            TempString = _TramDispersalType.SaveToXml
             If TempString = "" Then
                 sw.Write("<TramDispersalType/>")
             Else
@@ -829,28 +829,28 @@ Public Class LinkModellingAdvanced
                 sw.Write("<TramAcceleration>" & TempString & "</TramAcceleration>")
             End If
 
-            TempString = _InitialQueue.GetXmlText
+            TempString = _InitialQueue.ToXmlValue
             If TempString = "" Then
                 sw.Write("<InitialQueue/>")
             Else
                 sw.Write("<InitialQueue>" & TempString & "</InitialQueue>")
             End If
 
-            TempString = _TypeOfVehicleInService.GetXmlText
+            TempString = _TypeOfVehicleInService.SaveToXml
             If TempString = "" Then
                 sw.Write("<TypeOfVehicleInService/>")
             Else
                 sw.Write("<TypeOfVehicleInService>" & TempString & "</TypeOfVehicleInService>")
             End If
 
-            TempString = _VehicleInService.GetXmlText
+            TempString = _VehicleInService.SaveToXml
             If TempString = "" Then
                 sw.Write("<VehicleInService/>")
             Else
                 sw.Write("<VehicleInService>" & TempString & "</VehicleInService>")
             End If
 
-            TempString = _TypeOfRandomParameter.GetXmlText
+            TempString = _TypeOfRandomParameter.SaveToXml
             If TempString = "" Then
                 sw.Write("<TypeOfRandomParameter/>")
             Else

@@ -195,7 +195,7 @@ Public Class LinkSourcesEntry
   Public Sub AddChild(ByVal itemIn As IHierarchyNode) Implements IHierarchyNode.AddChild
     Dim itemToCopy As LinkSourcesEntry = itemIn
 
-    _SourceTrafficType.AddChild(itemToCopy._SourceTrafficType)
+    _SourceTrafficType.CopyFrom(itemToCopy._SourceTrafficType)
     _CruiseTime.CopyFrom(itemToCopy._CruiseTime)
     _CruiseSpeed.CopyFrom(itemToCopy._CruiseSpeed)
     _FreeRunningSpeed.CopyFrom(itemToCopy._FreeRunningSpeed)
@@ -219,7 +219,7 @@ Public Class LinkSourcesEntry
     ' Read SourceTrafficType
     xmlChildNode = xmlNode.SelectSingleNode("SourceTrafficType")
     If (Not xmlChildNode Is Nothing) Then
-      _SourceTrafficType.ReadXml(xmlChildNode)
+      _SourceTrafficType.LoadFromXml(xmlChildNode)
     End If
 
     ' Read CruiseTime
@@ -270,7 +270,7 @@ Public Class LinkSourcesEntry
       streamWriter.WriteLine("<Entry>")
 
       ' Write SourceTrafficType
-      strValue = _SourceTrafficType.GetXmlText()
+      strValue = _SourceTrafficType.SaveToXml()
       ' An empty value gives a self-closing tag, so the element is written even when the field
       ' holds nothing.
       If (strValue = "") Then

@@ -393,15 +393,15 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim sourceLinkNode As XmlNode = node.SelectSingleNode("SourceLink")
             If sourceLinkNode IsNot Nothing Then
-                _SourceLink.LoadFromXml(sourceLinkNode)
+                _SourceLink.ReadXml(sourceLinkNode)
             End If
             Dim trafficStreamNode As XmlNode = node.SelectSingleNode("SourceTrafficStream")
             If trafficStreamNode IsNot Nothing Then
-                _SourceTrafficStream.LoadFromXml(trafficStreamNode)
+                _SourceTrafficStream.ReadXml(trafficStreamNode)
             End If
             Dim uniformFlowNameNode As XmlNode = node.SelectSingleNode("SourceUniformFlowName")
             If uniformFlowNameNode IsNot Nothing Then
-                _SourceUniformFlowName.LoadFromXml(uniformFlowNameNode)
+                _SourceUniformFlowName.ReadXml(uniformFlowNameNode)
             End If
             Dim trafficTypeNode As XmlNode = node.SelectSingleNode("SourceTrafficType")
             If trafficTypeNode IsNot Nothing Then
@@ -409,7 +409,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End If
             Dim destinationLinkNode As XmlNode = node.SelectSingleNode("DestinationLink")
             If destinationLinkNode IsNot Nothing Then
-                _DestinationLink.LoadFromXml(destinationLinkNode)
+                _DestinationLink.ReadXml(destinationLinkNode)
             End If
             Dim cruiseTimeNode As XmlNode = node.SelectSingleNode("CruiseTime")
             If cruiseTimeNode IsNot Nothing Then
@@ -471,7 +471,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write(_AttIndex.ToXmlValue())
                 writer.Write("""")
                 writer.WriteLine(">")
-                value = _SourceType.ToXmlValue()
+                value = _SourceType.SaveToXml()
                 ' An empty value still writes a self-closing element, so every field element is
                 ' always present in the output. The order of the elements matches the order
                 ' WriteXml reads them in.
@@ -480,31 +480,31 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<SourceType>" & value & "</SourceType>")
                 End If
-                value = _SourceLink.ToXmlValue()
+                value = _SourceLink.GetXmlText()
                 If value = "" Then
                     writer.Write("<SourceLink/>")
                 Else
                     writer.Write("<SourceLink>" & value & "</SourceLink>")
                 End If
-                value = _SourceTrafficStream.ToXmlValue()
+                value = _SourceTrafficStream.GetXmlText()
                 If value = "" Then
                     writer.Write("<SourceTrafficStream/>")
                 Else
                     writer.Write("<SourceTrafficStream>" & value & "</SourceTrafficStream>")
                 End If
-                value = _SourceUniformFlowName.ToXmlValue()
+                value = _SourceUniformFlowName.GetXmlText()
                 If value = "" Then
                     writer.Write("<SourceUniformFlowName/>")
                 Else
                     writer.Write("<SourceUniformFlowName>" & value & "</SourceUniformFlowName>")
                 End If
-                value = _SourceTrafficType.ToXmlValue()
+                value = _SourceTrafficType.SaveToXml()
                 If value = "" Then
                     writer.Write("<SourceTrafficType/>")
                 Else
                     writer.Write("<SourceTrafficType>" & value & "</SourceTrafficType>")
                 End If
-                value = _DestinationLink.ToXmlValue()
+                value = _DestinationLink.GetXmlText()
                 If value = "" Then
                     writer.Write("<DestinationLink/>")
                 Else
@@ -534,7 +534,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<StationaryTime>" & value & "</StationaryTime>")
                 End If
-                value = _ProfileType.ToXmlValue()
+                value = _ProfileType.SaveToXml()
                 If value = "" Then
                     writer.Write("<ProfileType/>")
                 Else

@@ -50,7 +50,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _value = ParseMovementType(xmlNode.SelectSingleNode(_schemaNode.Name).InnerText)
         End Sub
 
-        Public Sub SaveToXml(xmlNode As XmlNode)
+        Public Overloads Sub SaveToXml(xmlNode As XmlNode)
             xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = FormatMovementType(_value)
         End Sub
 

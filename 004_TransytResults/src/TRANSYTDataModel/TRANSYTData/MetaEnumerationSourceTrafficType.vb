@@ -70,7 +70,7 @@ Public Class MetaEnumerationSourceTrafficType
         _value = ParseSourceTrafficType(node.SelectSingleNode(_schemaNode.Name).InnerText)
     End Sub
 
-    Public Sub SaveToXml(ByVal node As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal node As XmlNode)
         node.SelectSingleNode(_schemaNode.Name).InnerText = FormatSourceTrafficType(_value)
     End Sub
 

@@ -71,7 +71,7 @@ Public Class MetaEnumerationTrafficModel
     End Sub
     ''' Sets the data node data to the information contained in the class. Should be called by data manager!
     ''' <param name="xmlNode"> The node to set the information to.</param>
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         ' The child element named by the schema must already exist under xmlNode.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = TrafficModelToText(_value)
     End Sub

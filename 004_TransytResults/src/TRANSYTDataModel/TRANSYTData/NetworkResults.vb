@@ -621,13 +621,13 @@ Namespace TRANSYTDataModel.TRANSYTData
 
       ' SelectSingleNode returns only the first match, so any duplicate elements are ignored.
       CurrentNode = xmlSourceIn.SelectSingleNode("AnalysisSetUsed")
-      If CurrentNode Is Nothing = False Then Me._AnalysisSetUsed.LoadFromXml(CurrentNode)
+      If CurrentNode Is Nothing = False Then Me._AnalysisSetUsed.ReadXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("RunStartTime")
-      If CurrentNode Is Nothing = False Then Me._RunStartTime.LoadFromXml(CurrentNode)
+      If CurrentNode Is Nothing = False Then Me._RunStartTime.ReadXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("RunFinishTime")
-      If CurrentNode Is Nothing = False Then Me._RunFinishTime.LoadFromXml(CurrentNode)
+      If CurrentNode Is Nothing = False Then Me._RunFinishTime.ReadXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("RunDuration")
       If CurrentNode Is Nothing = False Then Me._RunDuration.LoadFromXml(CurrentNode)
@@ -648,7 +648,7 @@ Namespace TRANSYTDataModel.TRANSYTData
       If CurrentNode Is Nothing = False Then Me._HighestDOS.LoadFromXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("LTSWithHighestDOS")
-      If CurrentNode Is Nothing = False Then Me._LTSWithHighestDOS.LoadFromXml(CurrentNode)
+      If CurrentNode Is Nothing = False Then Me._LTSWithHighestDOS.ReadXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("NumberOfOversaturatedLTS")
       If CurrentNode Is Nothing = False Then Me._NumberOfOversaturatedLTS.LoadFromXml(CurrentNode)
@@ -657,13 +657,13 @@ Namespace TRANSYTDataModel.TRANSYTData
       If CurrentNode Is Nothing = False Then Me._PercentageOfOversaturatedLTS.LoadFromXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("LTSWithWorstSignalisedPRC")
-      If CurrentNode Is Nothing = False Then Me._LTSWithWorstSignalisedPRC.LoadFromXml(CurrentNode)
+      If CurrentNode Is Nothing = False Then Me._LTSWithWorstSignalisedPRC.ReadXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("LTSWithWorstUnsignalisedPRC")
-      If CurrentNode Is Nothing = False Then Me._LTSWithWorstUnsignalisedPRC.LoadFromXml(CurrentNode)
+      If CurrentNode Is Nothing = False Then Me._LTSWithWorstUnsignalisedPRC.ReadXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("LTSWithWorstOverallPRC")
-      If CurrentNode Is Nothing = False Then Me._LTSWithWorstOverallPRC.LoadFromXml(CurrentNode)
+      If CurrentNode Is Nothing = False Then Me._LTSWithWorstOverallPRC.ReadXml(CurrentNode)
 
       CurrentNode = xmlSourceIn.SelectSingleNode("NetworkWithinCapacity")
       ' NetworkWithinCapacity is loaded with ReadXml and saved with WriteXml, unlike the other
@@ -738,7 +738,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ' one after another on a single line.
         streamWriter.WriteLine(">")
 
-        CurrentValue = _AnalysisSetUsed.ToXmlValue
+        CurrentValue = _AnalysisSetUsed.GetXmlText
         ' An empty value is written as a self-closing element, not left out. On reload the element
         ' is then found and its loader receives a node with no content, rather than the current
         ' value being kept.
@@ -748,14 +748,14 @@ Namespace TRANSYTDataModel.TRANSYTData
           streamWriter.Write("<AnalysisSetUsed>" & CurrentValue & "</AnalysisSetUsed>")
         End If
 
-        CurrentValue = _RunStartTime.ToXmlValue
+        CurrentValue = _RunStartTime.GetXmlText
         If CurrentValue = "" Then
           streamWriter.Write("<RunStartTime/>")
         Else
           streamWriter.Write("<RunStartTime>" & CurrentValue & "</RunStartTime>")
         End If
 
-        CurrentValue = _RunFinishTime.ToXmlValue
+        CurrentValue = _RunFinishTime.GetXmlText
         If CurrentValue = "" Then
           streamWriter.Write("<RunFinishTime/>")
         Else
@@ -806,7 +806,7 @@ Namespace TRANSYTDataModel.TRANSYTData
           streamWriter.Write("<HighestDOS>" & CurrentValue & "</HighestDOS>")
         End If
 
-        CurrentValue = _LTSWithHighestDOS.ToXmlValue
+        CurrentValue = _LTSWithHighestDOS.GetXmlText
         If CurrentValue = "" Then
           streamWriter.Write("<LTSWithHighestDOS/>")
         Else
@@ -827,21 +827,21 @@ Namespace TRANSYTDataModel.TRANSYTData
           streamWriter.Write("<PercentageOfOversaturatedLTS>" & CurrentValue & "</PercentageOfOversaturatedLTS>")
         End If
 
-        CurrentValue = _LTSWithWorstSignalisedPRC.ToXmlValue
+        CurrentValue = _LTSWithWorstSignalisedPRC.GetXmlText
         If CurrentValue = "" Then
           streamWriter.Write("<LTSWithWorstSignalisedPRC/>")
         Else
           streamWriter.Write("<LTSWithWorstSignalisedPRC>" & CurrentValue & "</LTSWithWorstSignalisedPRC>")
         End If
 
-        CurrentValue = _LTSWithWorstUnsignalisedPRC.ToXmlValue
+        CurrentValue = _LTSWithWorstUnsignalisedPRC.GetXmlText
         If CurrentValue = "" Then
           streamWriter.Write("<LTSWithWorstUnsignalisedPRC/>")
         Else
           streamWriter.Write("<LTSWithWorstUnsignalisedPRC>" & CurrentValue & "</LTSWithWorstUnsignalisedPRC>")
         End If
 
-        CurrentValue = _LTSWithWorstOverallPRC.ToXmlValue
+        CurrentValue = _LTSWithWorstOverallPRC.GetXmlText
         If CurrentValue = "" Then
           streamWriter.Write("<LTSWithWorstOverallPRC/>")
         Else

@@ -316,7 +316,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 			childNode = parentNode.SelectSingleNode("MeanCruiseTimePerPCU")
 			If Not childNode Is Nothing Then Me._MeanCruiseTimePerPCU.LoadFromXml(childNode)
 			childNode = parentNode.SelectSingleNode("SignalledLoS")
-			If Not childNode Is Nothing Then Me._SignalledLoS.LoadFromXml(childNode)
+			If Not childNode Is Nothing Then Me._SignalledLoS.ReadXml(childNode)
 			childNode = parentNode.SelectSingleNode("MeanDelayPerPCU")
 			If Not childNode Is Nothing Then Me._MeanDelayPerPCU.LoadFromXml(childNode)
 			childNode = parentNode.SelectSingleNode("UniformDelay")
@@ -369,7 +369,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 					' must therefore already be valid element content.
 					xmlTW.Write("<MeanCruiseTimePerPCU>" & valueToWrite & "</MeanCruiseTimePerPCU>")
 				End If
-				valueToWrite = Me._SignalledLoS.ToXmlValue()
+				valueToWrite = Me._SignalledLoS.GetXmlText()
 				If valueToWrite = "" Then
 					xmlTW.Write("<SignalledLoS/>")
 				Else

@@ -339,7 +339,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Dim xmlChild As XmlNode = xmlNode.SelectSingleNode("SignalledLoS")
 
             If Not xmlChild Is Nothing Then
-                Me._SignalledLoS.LoadFromXml(xmlChild)
+                Me._SignalledLoS.ReadXml(xmlChild)
             End If
 
             xmlChild = xmlNode.SelectSingleNode("DegreeOfSaturation")
@@ -419,7 +419,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' Child elements are written with Write, not WriteLine, so they all land on one
                 ' line between the opening and closing VehicleSummary lines.
                 Dim strXML As String
-                strXML = Me._SignalledLoS.ToXmlValue()
+                strXML = Me._SignalledLoS.GetXmlText()
                 ' An empty value is still written, as a self-closing element, so every element is
                 ' present when the text is read back.
                 If strXML = "" Then

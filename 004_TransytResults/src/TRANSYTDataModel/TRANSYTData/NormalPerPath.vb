@@ -270,7 +270,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _AttIndex.CopyFrom(source._AttIndex)
             ' PathID and AnalysisSetDataGroup take the source's values through AddChild, while the
             ' other three children use CopyFrom.
-            _PathID.AddChild(source._PathID)
+            _PathID.CopyFrom(source._PathID)
             _StopWeighting.CopyFrom(source._StopWeighting)
             _DelayWeighting.CopyFrom(source._DelayWeighting)
             _AnalysisSetDataGroup.AddChild(source._AnalysisSetDataGroup)

@@ -538,7 +538,7 @@ Public Class ODMatrix
 		_AutoCalculate.CopyFrom(TypedODMatrix._AutoCalculate)
 		' The allocation mode enumeration copies through AddChild instead of CopyFrom. Keep this
 		' call if the field type stays the same.
-		_AllocationMode.AddChild(TypedODMatrix._AllocationMode)
+		_AllocationMode.CopyFrom(TypedODMatrix._AllocationMode)
 		_AllowPathsPastExitLocations.CopyFrom(TypedODMatrix._AllowPathsPastExitLocations)
 		_AllowLoopedPathsOnArms.CopyFrom(TypedODMatrix._AllowLoopedPathsOnArms)
 		_AllowLoopedPathsOnTrafficNodes.CopyFrom(TypedODMatrix._AllowLoopedPathsOnTrafficNodes)
@@ -574,14 +574,14 @@ Public Class ODMatrix
 		Dim iD_Node As XmlNode = xmlNode.SelectSingleNode("ID")
 		If iD_Node IsNot Nothing Then
 
-			_ID.LoadFromXml(iD_Node)
+			_ID.ReadXml(iD_Node)
 
 		End If
 
 		Dim name_Node As XmlNode = xmlNode.SelectSingleNode("Name")
 		If name_Node IsNot Nothing Then
 
-			_Name.LoadFromXml(name_Node)
+			_Name.ReadXml(name_Node)
 
 		End If
 
@@ -602,7 +602,7 @@ Public Class ODMatrix
 		Dim allocationMode_Node As XmlNode = xmlNode.SelectSingleNode("AllocationMode")
 		If allocationMode_Node IsNot Nothing Then
 
-			_AllocationMode.ReadXml(allocationMode_Node)
+			_AllocationMode.LoadFromXml(allocationMode_Node)
 
 		End If
 
@@ -637,7 +637,7 @@ Public Class ODMatrix
 		Dim copiedFromMatrixID_Node As XmlNode = xmlNode.SelectSingleNode("CopiedFromMatrixID")
 		If copiedFromMatrixID_Node IsNot Nothing Then
 
-			_CopiedFromMatrixID.LoadFromXml(copiedFromMatrixID_Node)
+			_CopiedFromMatrixID.ReadXml(copiedFromMatrixID_Node)
 
 		End If
 
@@ -751,14 +751,14 @@ Public Class ODMatrix
 			streamWriter.WriteLine("<ODMatrix>")
 
 
-		Dim iD_Value As String = _ID.SaveToXml()
+		Dim iD_Value As String = _ID.GetXmlText()
 		If iD_Value = "" Then
 			streamWriter.Write("<ID/>")
 		Else
 			streamWriter.Write("<ID>" + iD_Value + "</ID>")
 		End If
 
-		Dim name_Value As String = _Name.SaveToXml()
+		Dim name_Value As String = _Name.GetXmlText()
 		If name_Value = "" Then
 			streamWriter.Write("<Name/>")
 		Else
@@ -779,7 +779,7 @@ Public Class ODMatrix
 			streamWriter.Write("<AutoCalculate>" + autoCalculate_Value + "</AutoCalculate>")
 		End If
 
-		Dim allocationMode_Value As String = _AllocationMode.GetXmlText()
+		Dim allocationMode_Value As String = _AllocationMode.SaveToXml()
 		If allocationMode_Value = "" Then
 			streamWriter.Write("<AllocationMode/>")
 		Else
@@ -814,7 +814,7 @@ Public Class ODMatrix
 			streamWriter.Write("<CopyFlows>" + copyFlows_Value + "</CopyFlows>")
 		End If
 
-		Dim copiedFromMatrixID_Value As String = _CopiedFromMatrixID.SaveToXml()
+		Dim copiedFromMatrixID_Value As String = _CopiedFromMatrixID.GetXmlText()
 		If copiedFromMatrixID_Value = "" Then
 			streamWriter.Write("<CopiedFromMatrixID/>")
 		Else

@@ -135,8 +135,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 
     Public Sub AddChild(ByVal itemc As IHierarchyNode) Implements IHierarchyNode.AddChild
       Dim itemTyped As ODMatrixFlowMatrixFlowelement = CType(itemc, ODMatrixFlowMatrixFlowelement)
-      _FromLocation.AddChild(itemTyped._FromLocation)
-      _ToLocation.AddChild(itemTyped._ToLocation)
+      _FromLocation.CopyFrom(itemTyped._FromLocation)
+      _ToLocation.CopyFrom(itemTyped._ToLocation)
       ' Cleared first, so AddChild replaces the flows-and-results list instead of appending to it.
       _FlowsAndResultss.Clear()
       For Each dataB As FlowsAndResults2 In itemTyped._FlowsAndResultss
@@ -154,11 +154,11 @@ Namespace TRANSYTDataModel.TRANSYTData
       Dim tNode As System.XML.XMLNode
       tNode = xmlNode.SelectSingleNode("FromLocation")
       If Not tNode Is Nothing Then
-        _FromLocation.Recall(tNode)
+        _FromLocation.ReadXml(tNode)
       End If
       tNode = xmlNode.SelectSingleNode("ToLocation")
       If Not tNode Is Nothing Then
-        _ToLocation.Recall(tNode)
+        _ToLocation.ReadXml(tNode)
       End If
       ' Always cleared, so a node with no FlowsAndResults children leaves the list empty.
       _FlowsAndResultss.Clear()
@@ -174,14 +174,14 @@ Namespace TRANSYTDataModel.TRANSYTData
       If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
         streamWriter.WriteLine("<Flowelement>") ' Begin
         Dim tempString As String
-        tempString = _FromLocation.Dump()
+        tempString = _FromLocation.GetXmlText()
         ' An empty dump is written as a self-closing tag, for example "<FromLocation/>".
         If tempString = "" Then
           streamWriter.Write("<FromLocation/>")
         Else
           streamWriter.Write("<FromLocation>" + tempString + "</FromLocation>")
         End If
-        tempString = _ToLocation.Dump()
+        tempString = _ToLocation.GetXmlText()
         If tempString = "" Then
           streamWriter.Write("<ToLocation/>")
         Else

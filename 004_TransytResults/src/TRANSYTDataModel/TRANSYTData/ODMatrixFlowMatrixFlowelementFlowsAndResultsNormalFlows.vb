@@ -179,7 +179,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<Type>" & value & "</Type>")
                 End If
-                value = _NormalFlow.SaveToXml()
+                value = _NormalFlow.ToXmlValue()
                 If value = "" Then
                     writer.Write("<NormalFlow/>")
                 Else

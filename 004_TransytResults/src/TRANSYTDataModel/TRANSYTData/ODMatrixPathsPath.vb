@@ -441,7 +441,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
                 ' Attributes use Write, not WriteLine, so they share one line between the Path
                 ' open and close lines.
-                xmlData = _ID.WriteXml()
+                xmlData = _ID.GetXmlText()
                 ' An empty value is written as a self-closing tag, so the element is still present
                 ' when read back.
                 If xmlData = "" Then
@@ -449,19 +449,19 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     streamWriter.Write("<ID>" & xmlData & "</ID>")
                 End If
-                xmlData = _Description.WriteXml()
+                xmlData = _Description.GetXmlText()
                 If xmlData = "" Then
                     streamWriter.Write("<Description/>")
                 Else
                     streamWriter.Write("<Description>" & xmlData & "</Description>")
                 End If
-                xmlData = _FromLocation.WriteXml()
+                xmlData = _FromLocation.GetXmlText()
                 If xmlData = "" Then
                     streamWriter.Write("<FromLocation/>")
                 Else
                     streamWriter.Write("<FromLocation>" & xmlData & "</FromLocation>")
                 End If
-                xmlData = _ToLocation.WriteXml()
+                xmlData = _ToLocation.GetXmlText()
                 If xmlData = "" Then
                     streamWriter.Write("<ToLocation/>")
                 Else

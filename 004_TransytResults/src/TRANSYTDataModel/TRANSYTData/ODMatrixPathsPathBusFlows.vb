@@ -219,12 +219,12 @@ Namespace TRANSYTDataModel.TRANSYTData
             Dim source As ODMatrixPathsPathBusFlows = CType(itemToCloneFrom, ODMatrixPathsPathBusFlows)
 
             _PermittedFlowType.CopyFrom(source._PermittedFlowType)
-            _AllocationType.AddChild(source._AllocationType)
-            _DisabledType.AddChild(source._DisabledType)
+            _AllocationType.CopyFrom(source._AllocationType)
+            _DisabledType.CopyFrom(source._DisabledType)
             _Percentage.CopyFrom(source._Percentage)
-            _FixedFlow.AddChild(source._FixedFlow)
-            _FixedFlowPCU.AddChild(source._FixedFlowPCU)
-            _FixedFlowVeh.AddChild(source._FixedFlowVeh)
+            _FixedFlow.CopyFrom(source._FixedFlow)
+            _FixedFlowPCU.CopyFrom(source._FixedFlowPCU)
+            _FixedFlowVeh.CopyFrom(source._FixedFlowVeh)
             _DemandSetDataGroup.AddChild(source._DemandSetDataGroup)
 
         End Sub
@@ -245,12 +245,12 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             thenode = xmlNode.SelectSingleNode("AllocationType")
             If IsNothing(thenode) = False Then
-                Call _AllocationType.ReadXml(thenode)
+                Call _AllocationType.LoadFromXml(thenode)
             End If
 
             thenode = xmlNode.SelectSingleNode("DisabledType")
             If IsNothing(thenode) = False Then
-                Call _DisabledType.ReadXml(thenode)
+                Call _DisabledType.LoadFromXml(thenode)
             End If
 
             ' Percentage is an IntNode and loads with LoadFromXml, the counterpart of SaveToXml in
@@ -262,17 +262,17 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             thenode = xmlNode.SelectSingleNode("FixedFlow")
             If IsNothing(thenode) = False Then
-                Call _FixedFlow.ReadXml(thenode)
+                Call _FixedFlow.LoadFromXml(thenode)
             End If
 
             thenode = xmlNode.SelectSingleNode("FixedFlowPCU")
             If IsNothing(thenode) = False Then
-                Call _FixedFlowPCU.ReadXml(thenode)
+                Call _FixedFlowPCU.LoadFromXml(thenode)
             End If
 
             thenode = xmlNode.SelectSingleNode("FixedFlowVeh")
             If IsNothing(thenode) = False Then
-                Call _FixedFlowVeh.ReadXml(thenode)
+                Call _FixedFlowVeh.LoadFromXml(thenode)
             End If
 
             thenode = xmlNode.SelectSingleNode("DemandSetDataGroup")
@@ -304,13 +304,13 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     Thestreamwriter.Write("<PermittedFlowType>" + theString + "</PermittedFlowType>")
                 End If
-                theString = _AllocationType.GetXmlText()
+                theString = _AllocationType.SaveToXml()
                 If theString = "" Then
                     Thestreamwriter.Write("<AllocationType/>")
                 Else
                     Thestreamwriter.Write("<AllocationType>" + theString + "</AllocationType>")
                 End If
-                theString = _DisabledType.GetXmlText()
+                theString = _DisabledType.SaveToXml()
                 If theString = "" Then
                     Thestreamwriter.Write("<DisabledType/>")
                 Else
@@ -322,19 +322,19 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     Thestreamwriter.Write("<Percentage>" + theString + "</Percentage>")
                 End If
-                theString = _FixedFlow.GetXmlText()
+                theString = _FixedFlow.ToXmlValue()
                 If theString = "" Then
                     Thestreamwriter.Write("<FixedFlow/>")
                 Else
                     Thestreamwriter.Write("<FixedFlow>" + theString + "</FixedFlow>")
                 End If
-                theString = _FixedFlowPCU.GetXmlText()
+                theString = _FixedFlowPCU.ToXmlValue()
                 If theString = "" Then
                     Thestreamwriter.Write("<FixedFlowPCU/>")
                 Else
                     Thestreamwriter.Write("<FixedFlowPCU>" + theString + "</FixedFlowPCU>")
                 End If
-                theString = _FixedFlowVeh.GetXmlText()
+                theString = _FixedFlowVeh.ToXmlValue()
                 If theString = "" Then
                     Thestreamwriter.Write("<FixedFlowVeh/>")
                 Else

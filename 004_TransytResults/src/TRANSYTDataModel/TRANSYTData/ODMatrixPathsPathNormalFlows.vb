@@ -316,12 +316,12 @@ Public Class ODMatrixPathsPathNormalFlows
         ' through their own AddChild. Keep each call matched to its child's type when adding
         ' fields.
         _PermittedFlowType.CopyFrom(source._PermittedFlowType)
-        _AllocationType.AddChild(source._AllocationType)
-        _DisabledType.AddChild(source._DisabledType)
+        _AllocationType.CopyFrom(source._AllocationType)
+        _DisabledType.CopyFrom(source._DisabledType)
         _Percentage.CopyFrom(source._Percentage)
-        _FixedFlow.AddChild(source._FixedFlow)
-        _FixedFlowPCU.AddChild(source._FixedFlowPCU)
-        _FixedFlowVeh.AddChild(source._FixedFlowVeh)
+        _FixedFlow.CopyFrom(source._FixedFlow)
+        _FixedFlowPCU.CopyFrom(source._FixedFlowPCU)
+        _FixedFlowVeh.CopyFrom(source._FixedFlowVeh)
         _DemandSetDataGroup.AddChild(source._DemandSetDataGroup)
 	End Sub
 
@@ -352,12 +352,12 @@ Public Class ODMatrixPathsPathNormalFlows
 
 		Dim allocationTypeNode As XmlNode = xmlNode.SelectSingleNode("AllocationType")
 		If Not allocationTypeNode Is Nothing Then
-			_AllocationType.ReadXml(allocationTypeNode)
+			_AllocationType.LoadFromXml(allocationTypeNode)
 		End If
 
 		Dim disabledTypeNode As XmlNode = xmlNode.SelectSingleNode("DisabledType")
 		If Not disabledTypeNode Is Nothing Then
-			_DisabledType.ReadXml(disabledTypeNode)
+			_DisabledType.LoadFromXml(disabledTypeNode)
 		End If
 
 		Dim percentageNode As XmlNode = xmlNode.SelectSingleNode("Percentage")
@@ -367,17 +367,17 @@ Public Class ODMatrixPathsPathNormalFlows
 
 		Dim fixedFlowNode As XmlNode = xmlNode.SelectSingleNode("FixedFlow")
 		If Not fixedFlowNode Is Nothing Then
-			_FixedFlow.ReadXml(fixedFlowNode)
+			_FixedFlow.LoadFromXml(fixedFlowNode)
 		End If
 
         Dim FixedFlowPCUNode As XmlNode = xmlNode.SelectSingleNode("FixedFlowPCU")
         If Not FixedFlowPCUNode Is Nothing Then
-            _FixedFlowPCU.ReadXml(FixedFlowPCUNode)
+            _FixedFlowPCU.LoadFromXml(FixedFlowPCUNode)
         End If
 
         Dim FixedflowvehNode As XmlNode = xmlNode.SelectSingleNode("FixedFlowVeh")
         If Not FixedflowvehNode Is Nothing Then
-            _FixedFlowVeh.ReadXml(FixedflowvehNode)
+            _FixedFlowVeh.LoadFromXml(FixedflowvehNode)
         End If
 
         Dim demandsetdatagroupNode As XmlNode = xmlNode.SelectSingleNode("DemandSetDataGroup")
@@ -406,14 +406,14 @@ Public Class ODMatrixPathsPathNormalFlows
                 streamWriter.Write("<PermittedFlowType>" + text + "</PermittedFlowType>")
             End If
 
-            text = _AllocationType.GetXmlText()
+            text = _AllocationType.SaveToXml()
             If text = "" Then
                 streamWriter.Write("<AllocationType/>")
             Else
                 streamWriter.Write("<AllocationType>" + text + "</AllocationType>")
             End If
 
-            text = _DisabledType.GetXmlText()
+            text = _DisabledType.SaveToXml()
             If text = "" Then
                 streamWriter.Write("<DisabledType/>")
             Else
@@ -429,21 +429,21 @@ Public Class ODMatrixPathsPathNormalFlows
                 streamWriter.Write("<Percentage>" + text + "</Percentage>")
             End If
 
-            text = _FixedFlow.GetXmlText()
+            text = _FixedFlow.ToXmlValue()
             If text = "" Then
                 streamWriter.Write("<FixedFlow/>")
             Else
                 streamWriter.Write("<FixedFlow>" + text + "</FixedFlow>")
             End If
 
-            text = _FixedFlowPCU.GetXmlText()
+            text = _FixedFlowPCU.ToXmlValue()
             If text = "" Then
                 streamWriter.Write("<FixedFlowPCU/>")
             Else
                 streamWriter.Write("<FixedFlowPCU>" + text + "</FixedFlowPCU>")
             End If
 
-            text = _FixedFlowVeh.GetXmlText()
+            text = _FixedFlowVeh.ToXmlValue()
             If text = "" Then
                 streamWriter.Write("<FixedFlowVeh/>")
             Else

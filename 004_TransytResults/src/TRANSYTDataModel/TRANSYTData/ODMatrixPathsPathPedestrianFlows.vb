@@ -238,12 +238,12 @@ Public Class ODMatrixPathsPathPedestrianFlows
         ' PermittedFlowType and Percentage copy through CopyFrom, and the other children through
         ' AddChild, following each child type's own API.
         _PermittedFlowType.CopyFrom(copyFroIODmatrixPaths._PermittedFlowType)
-        _AllocationType.AddChild(copyFroIODmatrixPaths._AllocationType)
-        _DisabledType.AddChild(copyFroIODmatrixPaths._DisabledType)
+        _AllocationType.CopyFrom(copyFroIODmatrixPaths._AllocationType)
+        _DisabledType.CopyFrom(copyFroIODmatrixPaths._DisabledType)
         _Percentage.CopyFrom(copyFroIODmatrixPaths._Percentage)
-        _FixedFlow.AddChild(copyFroIODmatrixPaths._FixedFlow)
-        _FixedFlowPCU.AddChild(copyFroIODmatrixPaths._FixedFlowPCU)
-        _FixedFlowVeh.AddChild(copyFroIODmatrixPaths._FixedFlowVeh)
+        _FixedFlow.CopyFrom(copyFroIODmatrixPaths._FixedFlow)
+        _FixedFlowPCU.CopyFrom(copyFroIODmatrixPaths._FixedFlowPCU)
+        _FixedFlowVeh.CopyFrom(copyFroIODmatrixPaths._FixedFlowVeh)
         _DemandSetDataGroup.AddChild(copyFroIODmatrixPaths._DemandSetDataGroup)
 
     End Sub
@@ -257,19 +257,19 @@ Public Class ODMatrixPathsPathPedestrianFlows
         Dim ndPermittedFlowType As XmlNode = xmlNode.SelectSingleNode("PermittedFlowType")
         If Not ndPermittedFlowType Is Nothing Then _PermittedFlowType.ReadXml(ndPermittedFlowType)
         Dim ndAllocationType As XmlNode = xmlNode.SelectSingleNode("AllocationType")
-        If Not ndAllocationType Is Nothing Then _AllocationType.ReadXml(ndAllocationType)
+        If Not ndAllocationType Is Nothing Then _AllocationType.LoadFromXml(ndAllocationType)
         Dim ndDisabledType As XmlNode = xmlNode.SelectSingleNode("DisabledType")
-        If Not ndDisabledType Is Nothing Then _DisabledType.ReadXml(ndDisabledType)
+        If Not ndDisabledType Is Nothing Then _DisabledType.LoadFromXml(ndDisabledType)
         Dim ndPercentage As XmlNode = xmlNode.SelectSingleNode("Percentage")
         ' Percentage is the one child loaded through LoadFromXml and saved through SaveToXml. The
         ' other children use ReadXml together with WriteXml or GetXmlText.
         If Not ndPercentage Is Nothing Then _Percentage.LoadFromXml(ndPercentage)
         Dim ndFixedFlow As XmlNode = xmlNode.SelectSingleNode("FixedFlow")
-        If Not ndFixedFlow Is Nothing Then _FixedFlow.ReadXml(ndFixedFlow)
+        If Not ndFixedFlow Is Nothing Then _FixedFlow.LoadFromXml(ndFixedFlow)
         Dim ndFixedFlowPCU As XmlNode = xmlNode.SelectSingleNode("FixedFlowPCU")
-        If Not ndFixedFlowPCU Is Nothing Then _FixedFlowPCU.ReadXml(ndFixedFlowPCU)
+        If Not ndFixedFlowPCU Is Nothing Then _FixedFlowPCU.LoadFromXml(ndFixedFlowPCU)
         Dim ndFixedFlowVeh As XmlNode = xmlNode.SelectSingleNode("FixedFlowVeh")
-        If Not ndFixedFlowVeh Is Nothing Then _FixedFlowVeh.ReadXml(ndFixedFlowVeh)
+        If Not ndFixedFlowVeh Is Nothing Then _FixedFlowVeh.LoadFromXml(ndFixedFlowVeh)
         Dim ndDemandSetDataGroup As XmlNode = xmlNode.SelectSingleNode("DemandSetDataGroup")
         If Not ndDemandSetDataGroup Is Nothing Then _DemandSetDataGroup.ReadXml(ndDemandSetDataGroup)
     End Sub
@@ -288,13 +288,13 @@ Public Class ODMatrixPathsPathPedestrianFlows
             Else
                 streamWriter.Write("<PermittedFlowType>" & data & "</PermittedFlowType>")
             End If
-            data = _AllocationType.GetXmlText()
+            data = _AllocationType.SaveToXml()
             If data = "" Then
                 streamWriter.Write("<AllocationType/>")
             Else
                 streamWriter.Write("<AllocationType>" & data & "</AllocationType>")
             End If
-            data = _DisabledType.GetXmlText()
+            data = _DisabledType.SaveToXml()
             If data = "" Then
                 streamWriter.Write("<DisabledType/>")
             Else
@@ -306,19 +306,19 @@ Public Class ODMatrixPathsPathPedestrianFlows
             Else
                 streamWriter.Write("<Percentage>" & data & "</Percentage>")
             End If
-            data = _FixedFlow.GetXmlText()
+            data = _FixedFlow.ToXmlValue()
             If data = "" Then
                 streamWriter.Write("<FixedFlow/>")
             Else
                 streamWriter.Write("<FixedFlow>" & data & "</FixedFlow>")
             End If
-            data = _FixedFlowPCU.GetXmlText()
+            data = _FixedFlowPCU.ToXmlValue()
             If data = "" Then
                 streamWriter.Write("<FixedFlowPCU/>")
             Else
                 streamWriter.Write("<FixedFlowPCU>" & data & "</FixedFlowPCU>")
             End If
-            data = _FixedFlowVeh.GetXmlText()
+            data = _FixedFlowVeh.ToXmlValue()
             If data = "" Then
                 streamWriter.Write("<FixedFlowVeh/>")
             Else

@@ -159,7 +159,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub WriteXml(ByVal node As XmlNode) Implements IModelObject.WriteXml
             Dim trafficStreamNode As XmlNode = node.SelectSingleNode("TrafficStream")
             If trafficStreamNode IsNot Nothing Then
-                _TrafficStream.LoadFromXml(trafficStreamNode)
+                _TrafficStream.ReadXml(trafficStreamNode)
             End If
             Dim flowValueNode As XmlNode = node.SelectSingleNode("FlowValue")
             If flowValueNode IsNot Nothing Then
@@ -171,7 +171,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Returns without output when the schema is not permitted.
             If PermittedTrafficChecker.IsSchemaPermitted(Me, mSchema) Then
                 writer.WriteLine("<ObservedFlows>")
-                Dim value As String = _TrafficStream.SaveToXml()
+                Dim value As String = _TrafficStream.GetXmlText()
                 ' Empty saved values become self-closing elements. Both fields are written on one
                 ' line.
                 If value = "" Then
@@ -179,7 +179,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<TrafficStream>" & value & "</TrafficStream>")
                 End If
-                value = _FlowValue.SaveToXml()
+                value = _FlowValue.ToXmlValue()
                 If value = "" Then
                     writer.Write("<FlowValue/>")
                 Else

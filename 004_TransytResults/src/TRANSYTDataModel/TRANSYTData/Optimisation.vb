@@ -311,13 +311,13 @@ Namespace TRANSYTDataModel.TRANSYTData
             Dim source As Optimisation = DirectCast(item, Optimisation)
             _AllowOffsetOptimisation.CopyFrom(source._AllowOffsetOptimisation)
             _AllowGreenSplitOptimisation.CopyFrom(source._AllowGreenSplitOptimisation)
-            _OptimisationLevel.AddChild(source._OptimisationLevel)
+            _OptimisationLevel.CopyFrom(source._OptimisationLevel)
             _AutoRedistribute.CopyFrom(source._AutoRedistribute)
             _EnableStageConstraint.CopyFrom(source._EnableStageConstraint)
-            _LockType.AddChild(source._LockType)
-            _LibraryStage1.AddChild(source._LibraryStage1)
-            _ControllerStream2.AddChild(source._ControllerStream2)
-            _LibraryStage2.AddChild(source._LibraryStage2)
+            _LockType.CopyFrom(source._LockType)
+            _LibraryStage1.CopyFrom(source._LibraryStage1)
+            _ControllerStream2.CopyFrom(source._ControllerStream2)
+            _LibraryStage2.CopyFrom(source._LibraryStage2)
             _LockedStartOffset.CopyFrom(source._LockedStartOffset)
             _CurrentStartOffset.CopyFrom(source._CurrentStartOffset)
             _LockedEndOffset.CopyFrom(source._LockedEndOffset)
@@ -347,7 +347,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             xmlTemp = node.SelectSingleNode("OptimisationLevel")
             If Not xmlTemp Is Nothing Then
-                _OptimisationLevel.ReadXml(xmlTemp)
+                _OptimisationLevel.LoadFromXml(xmlTemp)
             End If
 
             xmlTemp = node.SelectSingleNode("AutoRedistribute")
@@ -362,7 +362,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             xmlTemp = node.SelectSingleNode("LockType")
             If Not xmlTemp Is Nothing Then
-                _LockType.ReadXml(xmlTemp)
+                _LockType.LoadFromXml(xmlTemp)
             End If
 
             xmlTemp = node.SelectSingleNode("LibraryStage1")
@@ -442,7 +442,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' Enumeration, string and group items return their text through GetXmlText,
                 ' booleans through WriteXml, and offsets through SaveToXml. In each case the
                 ' returned string is only the element's inner text, and the tags are added here.
-                strSave = _OptimisationLevel.GetXmlText()
+                strSave = _OptimisationLevel.SaveToXml()
                 If strSave = "" Then
                     writer.Write("<OptimisationLevel/>")
                 Else
@@ -463,7 +463,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     writer.Write("<EnableStageConstraint>" & strSave & "</EnableStageConstraint>")
                 End If
 
-                strSave = _LockType.GetXmlText()
+                strSave = _LockType.SaveToXml()
                 If strSave = "" Then
                     writer.Write("<LockType/>")
                 Else

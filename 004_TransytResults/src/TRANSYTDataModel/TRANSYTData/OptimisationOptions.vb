@@ -201,7 +201,7 @@ Implements IModelObject, IDisposable
         End If
         tmpNode = xmlNode.SelectSingleNode("OptimisationLevel")
         If (Not tmpNode Is Nothing) Then
-            _OptimisationLevel.ReadXml(tmpNode)
+            _OptimisationLevel.LoadFromXml(tmpNode)
         End If
         tmpNode = xmlNode.SelectSingleNode("EnableOutProfileAccuracy")
         If (Not tmpNode Is Nothing) Then
@@ -239,7 +239,7 @@ Implements IModelObject, IDisposable
             Else
                 streamWriter.Write("<AutoRedistribute>" + tmpString + "</AutoRedistribute>")
             End If
-            tmpString = _OptimisationLevel.WriteXml()
+            tmpString = _OptimisationLevel.SaveToXml()
             If (tmpString = "") Then
                 streamWriter.Write("<OptimisationLevel/>")
             Else

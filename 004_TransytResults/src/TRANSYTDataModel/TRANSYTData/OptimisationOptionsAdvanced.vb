@@ -417,7 +417,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' with nested content use AddChild, and plain value settings use CopyFrom. Keep the
             ' call that matches each setting's type when adding one.
             With CType(itemToCloneFrom, OptimisationOptionsAdvanced)
-                _OptimisationType.AddChild(._OptimisationType)
+                _OptimisationType.CopyFrom(._OptimisationType)
                 _HillClimbIncrements.CopyFrom(._HillClimbIncrements)
                 _OUTProfileAccuracy.CopyFrom(._OUTProfileAccuracy)
                 _ShotgunNumberOfRuns.CopyFrom(._ShotgunNumberOfRuns)
@@ -427,9 +427,9 @@ Namespace TRANSYTDataModel.TRANSYTData
                 _UseEnhancedOptimisation.CopyFrom(._UseEnhancedOptimisation)
                 _AutoOptimisationOrder.CopyFrom(._AutoOptimisationOrder)
                 _OptimisationOrder.CopyFrom(._OptimisationOrder)
-                _MasterController.AddChild(._MasterController)
+                _MasterController.CopyFrom(._MasterController)
                 _OffsetsRelativeToMasterController.CopyFrom(._OffsetsRelativeToMasterController)
-                _MasterControllerOffsetAfterEachRun.AddChild(._MasterControllerOffsetAfterEachRun)
+                _MasterControllerOffsetAfterEachRun.CopyFrom(._MasterControllerOffsetAfterEachRun)
                 _MasterControllerOffsetBeforeRun.CopyFrom(._MasterControllerOffsetBeforeRun)
                 _AnalysisSetDataGroup.AddChild(._AnalysisSetDataGroup)
             End With
@@ -453,7 +453,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Dim optiTypeNode As XmlNode = xmlNode.SelectSingleNode("OptimisationType")
             ' OptimisationType is read first and must stay first, because later settings may
             ' depend on the type already being set.
-            If optiTypeNode IsNot Nothing Then _OptimisationType.ReadXml(optiTypeNode)
+            If optiTypeNode IsNot Nothing Then _OptimisationType.LoadFromXml(optiTypeNode)
             Dim hillClimbIncNode As XmlNode = xmlNode.SelectSingleNode("HillClimbIncrements")
             If hillClimbIncNode IsNot Nothing Then _HillClimbIncrements.ReadXml(hillClimbIncNode)
             Dim outProfAccNode As XmlNode = xmlNode.SelectSingleNode("OUTProfileAccuracy")
@@ -480,7 +480,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Dim offsetsRelativeToMasterControllerNode As XmlNode = xmlNode.SelectSingleNode("OffsetsRelativeToMasterController")
             If offsetsRelativeToMasterControllerNode IsNot Nothing Then _OffsetsRelativeToMasterController.ReadXml(offsetsRelativeToMasterControllerNode)
             Dim masterControllerOffsetAfterEachRunNode As XmlNode = xmlNode.SelectSingleNode("MasterControllerOffsetAfterEachRun")
-            If masterControllerOffsetAfterEachRunNode IsNot Nothing Then _MasterControllerOffsetAfterEachRun.ReadXml(masterControllerOffsetAfterEachRunNode)
+            If masterControllerOffsetAfterEachRunNode IsNot Nothing Then _MasterControllerOffsetAfterEachRun.LoadFromXml(masterControllerOffsetAfterEachRunNode)
             Dim masterControllerOffsetBeforeRunNode As XmlNode = xmlNode.SelectSingleNode("MasterControllerOffsetBeforeRun")
             If masterControllerOffsetBeforeRunNode IsNot Nothing Then _MasterControllerOffsetBeforeRun.LoadFromXml(masterControllerOffsetBeforeRunNode)
             Dim analysisSetDataGroupNode As XmlNode = xmlNode.SelectSingleNode("AnalysisSetDataGroup")
@@ -499,7 +499,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
                 Dim xmlTemp As String
 
-                xmlTemp = _OptimisationType.GetXmlText()
+                xmlTemp = _OptimisationType.SaveToXml()
                 ' An empty value is written as a self-closing element, so every setting always has
                 ' an element. For example, an empty master controller gives <MasterController/>.
                 ' The reader then finds that node and passes it to ReadXml.
@@ -576,7 +576,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     sw.Write("<OffsetsRelativeToMasterController>" & xmlTemp & "</OffsetsRelativeToMasterController>")
                 End If
-                xmlTemp = _MasterControllerOffsetAfterEachRun.GetXmlText()
+                xmlTemp = _MasterControllerOffsetAfterEachRun.SaveToXml()
                 If xmlTemp = "" Then
                     sw.Write("<MasterControllerOffsetAfterEachRun/>")
                 Else

@@ -624,10 +624,10 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub AddChild(ByVal item As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim clone As PathSegmentsPathSegment = CType(item, PathSegmentsPathSegment)
 
-            Me._ID.AddChild(clone._ID)
-            Me._Name.AddChild(clone._Name)
-            Me._Description.AddChild(clone._Description)
-            Me._TrafficNode.AddChild(clone._TrafficNode)
+            Me._ID.CopyFrom(clone._ID)
+            Me._Name.CopyFrom(clone._Name)
+            Me._Description.CopyFrom(clone._Description)
+            Me._TrafficNode.CopyFrom(clone._TrafficNode)
             ' From here, scalar values are copied with CopyFrom, while MetaString and MetaUniqueID
             ' members and sub-sections use AddChild. A new member should use the same call as
             ' others of its type.
@@ -641,7 +641,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._TrafficType.CopyFrom(clone._TrafficType)
             Me._AllowWalkOnRed.CopyFrom(clone._AllowWalkOnRed)
             Me._IsMinorShared.CopyFrom(clone._IsMinorShared)
-            Me._MajorLink.AddChild(clone._MajorLink)
+            Me._MajorLink.CopyFrom(clone._MajorLink)
             Me._EnableTrafficTurningOnRed.CopyFrom(clone._EnableTrafficTurningOnRed)
             Me._TrafficTurningFlowOnRed.CopyFrom(clone._TrafficTurningFlowOnRed)
             Me._IncludeInTxC.CopyFrom(clone._IncludeInTxC)

@@ -225,8 +225,8 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             Dim other As PedestrianCrossingConnector = DirectCast(source, PedestrianCrossingConnector)
             _AttIndex.CopyFrom(other._AttIndex)
-            _PedestrianCrossing1.AddChild(other._PedestrianCrossing1)
-            _PedestrianCrossing2.AddChild(other._PedestrianCrossing2)
+            _PedestrianCrossing1.CopyFrom(other._PedestrianCrossing1)
+            _PedestrianCrossing2.CopyFrom(other._PedestrianCrossing2)
             _Length.CopyFrom(other._Length)
             _CruiseTime.CopyFrom(other._CruiseTime)
             _CruiseSpeed.CopyFrom(other._CruiseSpeed)

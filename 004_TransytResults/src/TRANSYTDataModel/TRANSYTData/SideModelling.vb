@@ -607,7 +607,7 @@ Public Class SideModelling
             Else
                 fileIn.Write("<ExcludeFromResultsCalculation>" & dataString & "</ExcludeFromResultsCalculation>")
             End If
-            dataString = _MaxQueueStorage.SaveToXml()
+            dataString = _MaxQueueStorage.ToXmlValue()
             If dataString = "" Then
                 fileIn.Write("<MaxQueueStorage/>")
             Else
@@ -619,7 +619,7 @@ Public Class SideModelling
             Else
                 fileIn.Write("<HasQueueLimit>" & dataString & "</HasQueueLimit>")
             End If
-            dataString = _QueueLimit.SaveToXml()
+            dataString = _QueueLimit.ToXmlValue()
             If dataString = "" Then
                 fileIn.Write("<QueueLimit/>")
             Else
@@ -661,7 +661,7 @@ Public Class SideModelling
             Else
                 fileIn.Write("<HasPedGapAcceptingPenalty>" & dataString & "</HasPedGapAcceptingPenalty>")
             End If
-            dataString = _GapAcceptingLimit.SaveToXml()
+            dataString = _GapAcceptingLimit.ToXmlValue()
             If dataString = "" Then
                 fileIn.Write("<GapAcceptingLimit/>")
             Else

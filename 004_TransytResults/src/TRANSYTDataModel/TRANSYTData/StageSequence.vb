@@ -334,7 +334,7 @@ Public Class StageSequence
         If Name_node IsNot Nothing Then _Name.ReadXml(Name_node)
 
         Dim MultipleCycling_node As XmlNode = node.SelectSingleNode("MultipleCycling")
-        If MultipleCycling_node IsNot Nothing Then _MultipleCycling.ReadXml(MultipleCycling_node)
+        If MultipleCycling_node IsNot Nothing Then _MultipleCycling.LoadFromXml(MultipleCycling_node)
 
         Dim EqualLengthMultipleCycling_node As XmlNode = node.SelectSingleNode("EqualLengthMultipleCycling")
         If EqualLengthMultipleCycling_node IsNot Nothing Then _EqualLengthMultipleCycling.ReadXml(EqualLengthMultipleCycling_node)
@@ -375,7 +375,7 @@ Public Class StageSequence
             writer.WriteLine("<StageSequence>")
 
             Dim str As String
-            str = _ID.WriteXml()
+            str = _ID.GetXmlText()
             ' An empty value is written as a self-closing element, so the element is still present
             ' when the file is loaded again.
             If str = "" Then
@@ -383,13 +383,13 @@ Public Class StageSequence
             Else
                 writer.Write("<ID>" & str & "</ID>")
             End If
-            str = _Name.WriteXml()
+            str = _Name.GetXmlText()
             If str = "" Then
                 writer.Write("<Name/>")
             Else
                 writer.Write("<Name>" & str & "</Name>")
             End If
-            str = _MultipleCycling.WriteXml()
+            str = _MultipleCycling.SaveToXml()
             If str = "" Then
                 writer.Write("<MultipleCycling/>")
             Else

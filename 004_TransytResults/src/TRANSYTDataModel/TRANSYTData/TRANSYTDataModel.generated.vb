@@ -253,14 +253,14 @@ Public Class Properties
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim dataToClone As Properties = DirectCast(dataNode, Properties)
 
-        _ManufacturerName.AddChild(dataToClone._ManufacturerName)
-        _ManufacturerNameCustom.AddChild(dataToClone._ManufacturerNameCustom)
-        _Type.AddChild(dataToClone._Type)
-        _ModelNumber.AddChild(dataToClone._ModelNumber)
-        _LineNumber.AddChild(dataToClone._LineNumber)
-        _SiteNumber.AddChild(dataToClone._SiteNumber)
-        _GridReference.AddChild(dataToClone._GridReference)
-        _GainingDelayType.AddChild(dataToClone._GainingDelayType)
+        _ManufacturerName.CopyFrom(dataToClone._ManufacturerName)
+        _ManufacturerNameCustom.CopyFrom(dataToClone._ManufacturerNameCustom)
+        _Type.CopyFrom(dataToClone._Type)
+        _ModelNumber.CopyFrom(dataToClone._ModelNumber)
+        _LineNumber.CopyFrom(dataToClone._LineNumber)
+        _SiteNumber.CopyFrom(dataToClone._SiteNumber)
+        _GridReference.CopyFrom(dataToClone._GridReference)
+        _GainingDelayType.CopyFrom(dataToClone._GainingDelayType)
         _AnalysisSetDataGroup.AddChild(dataToClone._AnalysisSetDataGroup)
 
     End Sub
@@ -278,7 +278,7 @@ Public Class Properties
 
         xmlNode = sourceNode.SelectSingleNode("ManufacturerName")
         If Not xmlNode Is Nothing Then
-            _ManufacturerName.ReadXml(xmlNode)
+            _ManufacturerName.LoadFromXml(xmlNode)
         End If
 
         xmlNode = sourceNode.SelectSingleNode("ManufacturerNameCustom")
@@ -313,7 +313,7 @@ Public Class Properties
 
         xmlNode = sourceNode.SelectSingleNode("GainingDelayType")
         If Not xmlNode Is Nothing Then
-            _GainingDelayType.ReadXml(xmlNode)
+            _GainingDelayType.LoadFromXml(xmlNode)
         End If
 
         xmlNode = sourceNode.SelectSingleNode("AnalysisSetDataGroup")
@@ -334,7 +334,7 @@ Public Class Properties
 
             ' An empty value is written as a self-closing element. For example, an empty
             ' ModelNumber gives <ModelNumber/> and not <ModelNumber></ModelNumber>.
-            dataString = _ManufacturerName.GetXmlText()
+            dataString = _ManufacturerName.SaveToXml()
             If dataString = "" Then
                 writer.Write("<ManufacturerName/>")
             Else
@@ -384,7 +384,7 @@ Public Class Properties
                 writer.Write("<GridReference>" & dataString & "</GridReference>")
             End If
 
-            dataString = _GainingDelayType.GetXmlText()
+            dataString = _GainingDelayType.SaveToXml()
             If dataString = "" Then
                 writer.Write("<GainingDelayType/>")
             Else

@@ -574,22 +574,22 @@ Public Class TrafficStream
     ''' </summary>
     Public Sub AddChild(node As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim source As TrafficStream = CType(node, TrafficStream)
-        _ID.AddChild(source._ID)
-        _Name.AddChild(source._Name)
-        _Description.AddChild(source._Description)
+        _ID.CopyFrom(source._ID)
+        _Name.CopyFrom(source._Name)
+        _Description.CopyFrom(source._Description)
         _AutoLength.CopyFrom(source._AutoLength)
-        _Length.AddChild(source._Length)
+        _Length.CopyFrom(source._Length)
         _HasRestrictedFlow.CopyFrom(source._HasRestrictedFlow)
-        _SaturationFlowSource.AddChild(source._SaturationFlowSource)
-        _SaturationFlow.AddChild(source._SaturationFlow)
+        _SaturationFlowSource.CopyFrom(source._SaturationFlowSource)
+        _SaturationFlow.CopyFrom(source._SaturationFlow)
         _AutoCalculateCellSaturationFlow.CopyFrom(source._AutoCalculateCellSaturationFlow)
-        _CellSaturationFlow.AddChild(source._CellSaturationFlow)
+        _CellSaturationFlow.CopyFrom(source._CellSaturationFlow)
         _IsSignalControlled.CopyFrom(source._IsSignalControlled)
         _IsGiveWay.CopyFrom(source._IsGiveWay)
-        _TrafficType.AddChild(source._TrafficType)
-        _FirstDetectorLocation.AddChild(source._FirstDetectorLocation)
+        _TrafficType.CopyFrom(source._TrafficType)
+        _FirstDetectorLocation.CopyFrom(source._FirstDetectorLocation)
         _EnableTrafficTurningOnRed.CopyFrom(source._EnableTrafficTurningOnRed)
-        _TrafficTurningFlowOnRed.AddChild(source._TrafficTurningFlowOnRed)
+        _TrafficTurningFlowOnRed.CopyFrom(source._TrafficTurningFlowOnRed)
         _Modelling.AddChild(source._Modelling)
         ' Each list is cleared and then refilled with items merged with this stream as their
         ' parent, so the copied items belong to this stream rather than to the source.
@@ -653,7 +653,7 @@ Public Class TrafficStream
         End If
         Dim lengthNode As XmlNode = node.SelectSingleNode("Length")
         If lengthNode IsNot Nothing Then
-            _Length.ReadXml(lengthNode)
+            _Length.LoadFromXml(lengthNode)
         End If
         Dim hasRestrictedFlowNode As XmlNode = node.SelectSingleNode("HasRestrictedFlow")
         If hasRestrictedFlowNode IsNot Nothing Then
@@ -661,11 +661,11 @@ Public Class TrafficStream
         End If
         Dim saturationFlowSourceNode As XmlNode = node.SelectSingleNode("SaturationFlowSource")
         If saturationFlowSourceNode IsNot Nothing Then
-            _SaturationFlowSource.ReadXml(saturationFlowSourceNode)
+            _SaturationFlowSource.LoadFromXml(saturationFlowSourceNode)
         End If
         Dim saturationFlowNode As XmlNode = node.SelectSingleNode("SaturationFlow")
         If saturationFlowNode IsNot Nothing Then
-            _SaturationFlow.ReadXml(saturationFlowNode)
+            _SaturationFlow.LoadFromXml(saturationFlowNode)
         End If
         Dim autoCalculateNode As XmlNode = node.SelectSingleNode("AutoCalculateCellSaturationFlow")
         If autoCalculateNode IsNot Nothing Then
@@ -673,7 +673,7 @@ Public Class TrafficStream
         End If
         Dim cellSaturationFlowNode As XmlNode = node.SelectSingleNode("CellSaturationFlow")
         If cellSaturationFlowNode IsNot Nothing Then
-            _CellSaturationFlow.ReadXml(cellSaturationFlowNode)
+            _CellSaturationFlow.LoadFromXml(cellSaturationFlowNode)
         End If
         Dim isSignalControlledNode As XmlNode = node.SelectSingleNode("IsSignalControlled")
         If isSignalControlledNode IsNot Nothing Then
@@ -685,11 +685,11 @@ Public Class TrafficStream
         End If
         Dim trafficTypeNode As XmlNode = node.SelectSingleNode("TrafficType")
         If trafficTypeNode IsNot Nothing Then
-            _TrafficType.ReadXml(trafficTypeNode)
+            _TrafficType.LoadFromXml(trafficTypeNode)
         End If
         Dim firstDetectorLocationNode As XmlNode = node.SelectSingleNode("FirstDetectorLocation")
         If firstDetectorLocationNode IsNot Nothing Then
-            _FirstDetectorLocation.ReadXml(firstDetectorLocationNode)
+            _FirstDetectorLocation.LoadFromXml(firstDetectorLocationNode)
         End If
         Dim enableTurningOnRedNode As XmlNode = node.SelectSingleNode("EnableTrafficTurningOnRed")
         If enableTurningOnRedNode IsNot Nothing Then
@@ -697,7 +697,7 @@ Public Class TrafficStream
         End If
         Dim turningFlowOnRedNode As XmlNode = node.SelectSingleNode("TrafficTurningFlowOnRed")
         If turningFlowOnRedNode IsNot Nothing Then
-            _TrafficTurningFlowOnRed.ReadXml(turningFlowOnRedNode)
+            _TrafficTurningFlowOnRed.LoadFromXml(turningFlowOnRedNode)
         End If
         Dim modellingNode As XmlNode = node.SelectSingleNode("Modelling")
         If modellingNode IsNot Nothing Then
@@ -823,7 +823,7 @@ Public Class TrafficStream
             Else
                 writer.Write("<AutoLength>" & text & "</AutoLength>")
             End If
-            text = _Length.GetXmlText()
+            text = _Length.ToXmlValue()
             If text = "" Then
                 writer.Write("<Length/>")
             Else
@@ -835,13 +835,13 @@ Public Class TrafficStream
             Else
                 writer.Write("<HasRestrictedFlow>" & text & "</HasRestrictedFlow>")
             End If
-            text = _SaturationFlowSource.GetXmlText()
+            text = _SaturationFlowSource.SaveToXml()
             If text = "" Then
                 writer.Write("<SaturationFlowSource/>")
             Else
                 writer.Write("<SaturationFlowSource>" & text & "</SaturationFlowSource>")
             End If
-            text = _SaturationFlow.GetXmlText()
+            text = _SaturationFlow.ToXmlValue()
             If text = "" Then
                 writer.Write("<SaturationFlow/>")
             Else
@@ -853,7 +853,7 @@ Public Class TrafficStream
             Else
                 writer.Write("<AutoCalculateCellSaturationFlow>" & text & "</AutoCalculateCellSaturationFlow>")
             End If
-            text = _CellSaturationFlow.GetXmlText()
+            text = _CellSaturationFlow.ToXmlValue()
             If text = "" Then
                 writer.Write("<CellSaturationFlow/>")
             Else
@@ -871,13 +871,13 @@ Public Class TrafficStream
             Else
                 writer.Write("<IsGiveWay>" & text & "</IsGiveWay>")
             End If
-            text = _TrafficType.GetXmlText()
+            text = _TrafficType.SaveToXml()
             If text = "" Then
                 writer.Write("<TrafficType/>")
             Else
                 writer.Write("<TrafficType>" & text & "</TrafficType>")
             End If
-            text = _FirstDetectorLocation.GetXmlText()
+            text = _FirstDetectorLocation.ToXmlValue()
             If text = "" Then
                 writer.Write("<FirstDetectorLocation/>")
             Else
@@ -889,7 +889,7 @@ Public Class TrafficStream
             Else
                 writer.Write("<EnableTrafficTurningOnRed>" & text & "</EnableTrafficTurningOnRed>")
             End If
-            text = _TrafficTurningFlowOnRed.GetXmlText()
+            text = _TrafficTurningFlowOnRed.ToXmlValue()
             If text = "" Then
                 writer.Write("<TrafficTurningFlowOnRed/>")
             Else

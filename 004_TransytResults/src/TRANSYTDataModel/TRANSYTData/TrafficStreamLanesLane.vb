@@ -356,12 +356,12 @@ Namespace TRANSYTDataModel.TRANSYTData
         Public Sub AddChild(objectToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim old As TrafficStreamLanesLane = DirectCast(objectToCopy, TrafficStreamLanesLane)
 
-            _ID.AddChild(old._ID)
+            _ID.CopyFrom(old._ID)
             _Name.CopyFrom(old._Name)
             _Description.CopyFrom(old._Description)
             _UseRR67.CopyFrom(old._UseRR67)
-            _SurfaceCondition.AddChild(old._SurfaceCondition)
-            _SiteQualityFactor.AddChild(old._SiteQualityFactor)
+            _SurfaceCondition.CopyFrom(old._SurfaceCondition)
+            _SiteQualityFactor.CopyFrom(old._SiteQualityFactor)
             _Gradient.CopyFrom(old._Gradient)
             _Width.CopyFrom(old._Width)
             _UseConnectorTurningRadius.CopyFrom(old._UseConnectorTurningRadius)
@@ -387,15 +387,15 @@ Namespace TRANSYTDataModel.TRANSYTData
             currentNode = ownerDocument.SelectSingleNode("ID")
             If Not currentNode Is Nothing Then _ID.ReadXml(currentNode)
             currentNode = ownerDocument.SelectSingleNode("Name")
-            If Not currentNode Is Nothing Then _Name.LoadFromXml(currentNode)
+            If Not currentNode Is Nothing Then _Name.ReadXml(currentNode)
             currentNode = ownerDocument.SelectSingleNode("Description")
-            If Not currentNode Is Nothing Then _Description.LoadFromXml(currentNode)
+            If Not currentNode Is Nothing Then _Description.ReadXml(currentNode)
             currentNode = ownerDocument.SelectSingleNode("UseRR67")
             If Not currentNode Is Nothing Then _UseRR67.ReadXml(currentNode)
             currentNode = ownerDocument.SelectSingleNode("SurfaceCondition")
-            If Not currentNode Is Nothing Then _SurfaceCondition.ReadXml(currentNode)
+            If Not currentNode Is Nothing Then _SurfaceCondition.LoadFromXml(currentNode)
             currentNode = ownerDocument.SelectSingleNode("SiteQualityFactor")
-            If Not currentNode Is Nothing Then _SiteQualityFactor.ReadXml(currentNode)
+            If Not currentNode Is Nothing Then _SiteQualityFactor.LoadFromXml(currentNode)
             currentNode = ownerDocument.SelectSingleNode("Gradient")
             If Not currentNode Is Nothing Then _Gradient.LoadFromXml(currentNode)
             currentNode = ownerDocument.SelectSingleNode("Width")
@@ -435,14 +435,14 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<ID>" & temp & "</ID>")
                 End If
 
-                temp = _Name.SaveToXml
+                temp = _Name.GetXmlText
                 If temp = "" Then
                     streamWriter.Write("<Name/>")
                 Else
                     streamWriter.Write("<Name>" & temp & "</Name>")
                 End If
 
-                temp = _Description.SaveToXml
+                temp = _Description.GetXmlText
                 If temp = "" Then
                     streamWriter.Write("<Description/>")
                 Else
@@ -456,14 +456,14 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<UseRR67>" & temp & "</UseRR67>")
                 End If
 
-                temp = _SurfaceCondition.GetXmlText
+                temp = _SurfaceCondition.SaveToXml
                 If temp = "" Then
                     streamWriter.Write("<SurfaceCondition/>")
                 Else
                     streamWriter.Write("<SurfaceCondition>" & temp & "</SurfaceCondition>")
                 End If
 
-                temp = _SiteQualityFactor.GetXmlText
+                temp = _SiteQualityFactor.SaveToXml
                 If temp = "" Then
                     streamWriter.Write("<SiteQualityFactor/>")
                 Else

@@ -341,15 +341,15 @@ Namespace TRANSYTDataModel.TRANSYTData
             With CType(copyFromIn, TrafficStreamModelling)
                 ' Items that hold their own structure use AddChild. Plain value items use
                 ' CopyFrom. Keep each item on the call its type offers.
-                Me._TrafficModel.AddChild(._TrafficModel)
-                Me._TrafficModelActive.AddChild(._TrafficModelActive)
+                Me._TrafficModel.CopyFrom(._TrafficModel)
+                Me._TrafficModelActive.CopyFrom(._TrafficModelActive)
                 Me._StopWeighting.CopyFrom(._StopWeighting)
                 Me._DelayWeighting.CopyFrom(._DelayWeighting)
                 Me._AssignmentDelayWeighting.CopyFrom(._AssignmentDelayWeighting)
                 Me._ExcludeFromResultsCalculation.CopyFrom(._ExcludeFromResultsCalculation)
-                Me._MaxQueueStorage.AddChild(._MaxQueueStorage)
+                Me._MaxQueueStorage.CopyFrom(._MaxQueueStorage)
                 Me._HasQueueLimit.CopyFrom(._HasQueueLimit)
-                Me._QueueLimit.AddChild(._QueueLimit)
+                Me._QueueLimit.CopyFrom(._QueueLimit)
                 Me._ExcessQueuePenalty.CopyFrom(._ExcessQueuePenalty)
                 Me._HasDegreeOfSaturationLimit.CopyFrom(._HasDegreeOfSaturationLimit)
                 Me._DegreeOfSaturationLimit.CopyFrom(._DegreeOfSaturationLimit)
@@ -377,10 +377,10 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' SelectSingleNode takes the first child element of that name. A duplicate element
                 ' is ignored.
                 childXmlNode = xmlNode.SelectSingleNode("TrafficModel")
-                If Not childXmlNode Is Nothing Then Me._TrafficModel.ReadXml(childXmlNode)
+                If Not childXmlNode Is Nothing Then Me._TrafficModel.LoadFromXml(childXmlNode)
 
                 childXmlNode = xmlNode.SelectSingleNode("TrafficModelActive")
-                If Not childXmlNode Is Nothing Then Me._TrafficModelActive.ReadXml(childXmlNode)
+                If Not childXmlNode Is Nothing Then Me._TrafficModelActive.LoadFromXml(childXmlNode)
 
                 childXmlNode = xmlNode.SelectSingleNode("StopWeighting")
                 ' The read call differs by item type: ReadXml for some, LoadFromXml for others.
@@ -397,13 +397,13 @@ Namespace TRANSYTDataModel.TRANSYTData
                 If Not childXmlNode Is Nothing Then Me._ExcludeFromResultsCalculation.ReadXml(childXmlNode)
 
                 childXmlNode = xmlNode.SelectSingleNode("MaxQueueStorage")
-                If Not childXmlNode Is Nothing Then Me._MaxQueueStorage.ReadXml(childXmlNode)
+                If Not childXmlNode Is Nothing Then Me._MaxQueueStorage.LoadFromXml(childXmlNode)
 
                 childXmlNode = xmlNode.SelectSingleNode("HasQueueLimit")
                 If Not childXmlNode Is Nothing Then Me._HasQueueLimit.ReadXml(childXmlNode)
 
                 childXmlNode = xmlNode.SelectSingleNode("QueueLimit")
-                If Not childXmlNode Is Nothing Then Me._QueueLimit.ReadXml(childXmlNode)
+                If Not childXmlNode Is Nothing Then Me._QueueLimit.LoadFromXml(childXmlNode)
 
                 childXmlNode = xmlNode.SelectSingleNode("ExcessQueuePenalty")
                 If Not childXmlNode Is Nothing Then Me._ExcessQueuePenalty.LoadFromXml(childXmlNode)
@@ -451,7 +451,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 streamWriter.WriteLine("<Modelling>")
 
                 ' write out each contained data item
-                nodeText = Me._TrafficModel.GetXmlText()
+                nodeText = Me._TrafficModel.SaveToXml()
                 ' An empty value still gives an element, as a self-closing tag. The element is
                 ' then present but empty, which is not the same as absent for the reader above.
                 If nodeText = "" Then
@@ -460,7 +460,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<TrafficModel>" & nodeText & "</TrafficModel>")
                 End If
 
-                nodeText = Me._TrafficModelActive.GetXmlText()
+                nodeText = Me._TrafficModelActive.SaveToXml()
                 If nodeText = "" Then
                     streamWriter.Write("<TrafficModelActive/>")
                 Else
@@ -495,7 +495,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<ExcludeFromResultsCalculation>" & nodeText & "</ExcludeFromResultsCalculation>")
                 End If
 
-                nodeText = Me._MaxQueueStorage.GetXmlText()
+                nodeText = Me._MaxQueueStorage.ToXmlValue()
                 If nodeText = "" Then
                     streamWriter.Write("<MaxQueueStorage/>")
                 Else
@@ -509,7 +509,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<HasQueueLimit>" & nodeText & "</HasQueueLimit>")
                 End If
 
-                nodeText = Me._QueueLimit.GetXmlText()
+                nodeText = Me._QueueLimit.ToXmlValue()
                 If nodeText = "" Then
                     streamWriter.Write("<QueueLimit/>")
                 Else

@@ -300,13 +300,13 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' </summary>
         Sub AddChild(ByVal otherData As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim itemToClone As TrafficStreamModellingAdvanced = DirectCast(otherData, TrafficStreamModellingAdvanced)
-            _InitialQueue.AddChild(itemToClone._InitialQueue)
-            _TypeOfVehicleInService.AddChild(itemToClone._TypeOfVehicleInService)
-            _VehicleInService.AddChild(itemToClone._VehicleInService)
-            _TypeOfRandomParameter.AddChild(itemToClone._TypeOfRandomParameter)
+            _InitialQueue.CopyFrom(itemToClone._InitialQueue)
+            _TypeOfVehicleInService.CopyFrom(itemToClone._TypeOfVehicleInService)
+            _VehicleInService.CopyFrom(itemToClone._VehicleInService)
+            _TypeOfRandomParameter.CopyFrom(itemToClone._TypeOfRandomParameter)
             _RandomParameter.CopyFrom(itemToClone._RandomParameter)
             _AutoCycleTime.CopyFrom(itemToClone._AutoCycleTime)
-            _CycleTimeControllerStream.AddChild(itemToClone._CycleTimeControllerStream)
+            _CycleTimeControllerStream.CopyFrom(itemToClone._CycleTimeControllerStream)
             _CycleTime.CopyFrom(itemToClone._CycleTime)
             _AnalysisSetDataGroup.AddChild(itemToClone._AnalysisSetDataGroup)
             _DemandSetDataGroup.AddChild(itemToClone._DemandSetDataGroup)
@@ -327,22 +327,22 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             nodeOfInterest = node.SelectSingleNode("InitialQueue")
             If nodeOfInterest IsNot Nothing Then
-                _InitialQueue.ReadXml(nodeOfInterest)
+                _InitialQueue.LoadFromXml(nodeOfInterest)
             End If
 
             nodeOfInterest = node.SelectSingleNode("TypeOfVehicleInService")
             If nodeOfInterest IsNot Nothing Then
-                _TypeOfVehicleInService.ReadXml(nodeOfInterest)
+                _TypeOfVehicleInService.LoadFromXml(nodeOfInterest)
             End If
 
             nodeOfInterest = node.SelectSingleNode("VehicleInService")
             If nodeOfInterest IsNot Nothing Then
-                _VehicleInService.ReadXml(nodeOfInterest)
+                _VehicleInService.LoadFromXml(nodeOfInterest)
             End If
 
             nodeOfInterest = node.SelectSingleNode("TypeOfRandomParameter")
             If nodeOfInterest IsNot Nothing Then
-                _TypeOfRandomParameter.ReadXml(nodeOfInterest)
+                _TypeOfRandomParameter.LoadFromXml(nodeOfInterest)
             End If
 
             nodeOfInterest = node.SelectSingleNode("RandomParameter")
@@ -389,28 +389,28 @@ Namespace TRANSYTDataModel.TRANSYTData
                 streamWriter.WriteLine("<Advanced>")     ' Start data block
 
                 Dim strDataToWrite As String
-                strDataToWrite = _InitialQueue.GetXmlText()
+                strDataToWrite = _InitialQueue.ToXmlValue()
                 If strDataToWrite = "" Then
                     streamWriter.Write("<InitialQueue/>")
                 Else
                     streamWriter.Write("<InitialQueue>" & strDataToWrite & "</InitialQueue>")
                 End If
 
-                strDataToWrite = _TypeOfVehicleInService.GetXmlText()
+                strDataToWrite = _TypeOfVehicleInService.SaveToXml()
                 If strDataToWrite = "" Then
                     streamWriter.Write("<TypeOfVehicleInService/>")
                 Else
                     streamWriter.Write("<TypeOfVehicleInService>" & strDataToWrite & "</TypeOfVehicleInService>")
                 End If
 
-                strDataToWrite = _VehicleInService.GetXmlText()
+                strDataToWrite = _VehicleInService.SaveToXml()
                 If strDataToWrite = "" Then
                     streamWriter.Write("<VehicleInService/>")
                 Else
                     streamWriter.Write("<VehicleInService>" & strDataToWrite & "</VehicleInService>")
                 End If
 
-                strDataToWrite = _TypeOfRandomParameter.GetXmlText()
+                strDataToWrite = _TypeOfRandomParameter.SaveToXml()
                 If strDataToWrite = "" Then
                     streamWriter.Write("<TypeOfRandomParameter/>")
                 Else

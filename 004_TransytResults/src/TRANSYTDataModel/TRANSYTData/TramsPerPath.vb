@@ -172,7 +172,7 @@ Public Class TramsPerPath
         If Not NodeOfLocal Is Nothing Then _AttIndex.LoadFromXml(NodeOfLocal)
 
         NodeOfLocal = xmlNode.SelectSingleNode("PathID")
-        If Not NodeOfLocal Is Nothing Then _PathID.LoadFromXml(NodeOfLocal)
+        If Not NodeOfLocal Is Nothing Then _PathID.ReadXml(NodeOfLocal)
 
         NodeOfLocal = xmlNode.SelectSingleNode("StationaryTime")
         If Not NodeOfLocal Is Nothing Then _StationaryTime.LoadFromXml(NodeOfLocal)
@@ -201,7 +201,7 @@ Public Class TramsPerPath
             XMLWriter.Write(_AttIndex.ToXmlValue)
             XMLWriter.Write("""")
             XMLWriter.WriteLine(">")
-            ValueAsString = _PathID.SaveToXml
+            ValueAsString = _PathID.GetXmlText
             ' An empty value is written as a self-closing element, so every child element is
             ' present in the output even when it has no value.
             If ValueAsString = "" Then
