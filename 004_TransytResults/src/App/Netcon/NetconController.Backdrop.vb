@@ -287,7 +287,7 @@ Namespace App.Netcon
                 Else
                     Dim modelObject = Me.NetconData.FindXDataNodeItem(item)
                     modelObject = Me.NetconData.ResolveSelectionTarget(modelObject)
-                    If Not Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
+                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
 
                         removeList.Add(modelObject)
                     End If
@@ -303,7 +303,7 @@ Namespace App.Netcon
                 '//Event logging
                 Dim listOfnames As New List(Of String)
                 For Each modelObject In removeList
-                    listOfnames.Add(Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(Me.NetconData.DataFile, modelObject, True, False))
+                    listOfnames.Add(Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(Me.NetconData.DataFile, modelObject, True, False))
                 Next
 
                 ' The names are joined with commas. A delete that only refreshes visitors logs an
@@ -325,8 +325,8 @@ Namespace App.Netcon
                 For Each modelObject In removeList
                     ' Lock and remove rules are checked again for each object, just before its
                     ' removal and after the visitors have run.
-                    If Not Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
-                        Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItem(Me.NetconData.DataFile, modelObject, True)
+                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
+                        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItem(Me.NetconData.DataFile, modelObject, True)
                     End If
                 Next
 
@@ -709,7 +709,7 @@ Namespace App.Netcon
                 Else
                     Dim modelObject = Me.NetconData.FindXDataNodeItem(item)
                     modelObject = Me.NetconData.ResolveSelectionTarget(modelObject)
-                    If Not Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
+                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
 
                         removeList.Add(modelObject)
                     End If
@@ -721,7 +721,7 @@ Namespace App.Netcon
                 '//Event logging
                 Dim listOfnames As New List(Of String)
                 For Each modelObject In removeList
-                    listOfnames.Add(Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(Me.NetconData.DataFile, modelObject, True, False))
+                    listOfnames.Add(Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(Me.NetconData.DataFile, modelObject, True, False))
                 Next
 
                 '//Call methods for refreshing first
@@ -734,7 +734,7 @@ Namespace App.Netcon
 
 
                 ' All qualifying objects are removed in one call, after the visitors have run.
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItems(Me.NetconData.DataFile, removeList, False)
+                Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItems(Me.NetconData.DataFile, removeList, False)
 
                 Me.NetconData.DataFile.NotifyModified(True, Me)
                 ' This runs after NotifyModified, so anything run inside that call still sees the

@@ -9,10 +9,10 @@ Class VehicleTypeHelper
     ''' </summary>
     Public Shared Function AllVehicleTypes() As List(Of TRANSYTDataModel.Utilities.VehicleType)
         Dim tmp As New List(Of TRANSYTDataModel.Utilities.VehicleType) From {
-            Utilities.VehicleType.Kind0,
-            Utilities.VehicleType.Kind1,
-            Utilities.VehicleType.Kind2,
-            Utilities.VehicleType.Kind3
+            TRANSYTDataModel.Utilities.VehicleType.Kind0,
+            TRANSYTDataModel.Utilities.VehicleType.Kind1,
+            TRANSYTDataModel.Utilities.VehicleType.Kind2,
+            TRANSYTDataModel.Utilities.VehicleType.Kind3
         }
         Return tmp
     End Function
@@ -22,9 +22,9 @@ Class VehicleTypeHelper
     ''' </summary>
     Public Shared Function StreamVehicleTypes() As List(Of TRANSYTDataModel.Utilities.VehicleType)
         Dim tmp As New List(Of TRANSYTDataModel.Utilities.VehicleType) From {
-            Utilities.VehicleType.Kind0,
-            Utilities.VehicleType.Kind1,
-            Utilities.VehicleType.Kind2
+            TRANSYTDataModel.Utilities.VehicleType.Kind0,
+            TRANSYTDataModel.Utilities.VehicleType.Kind1,
+            TRANSYTDataModel.Utilities.VehicleType.Kind2
         }
         Return tmp
     End Function
@@ -35,13 +35,13 @@ Class VehicleTypeHelper
     ''' </summary>
     Public Shared Function PrefixWithVehicleType(numberToPrepend As String, vehicleType As TRANSYTDataModel.Utilities.VehicleType) As String
         Select Case vehicleType
-            Case Utilities.VehicleType.Kind0
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind0
                 Return String.Format("N-{0}", numberToPrepend)
-            Case Utilities.VehicleType.Kind1
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind1
                 Return String.Format("B-{0}", numberToPrepend)
-            Case Utilities.VehicleType.Kind2
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind2
                 Return String.Format("T-{0}", numberToPrepend)
-            Case Utilities.VehicleType.Kind3
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind3
                 Return String.Format("P-{0}", numberToPrepend)
             Case Else
                 Throw New NotImplementedException("Unknown Vehicle Type")
@@ -53,11 +53,11 @@ Class VehicleTypeHelper
     ''' </summary>
     Public Shared Function MatchesTrafficType(sourceTrafficType As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType, vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Boolean
         Select Case vehicleType
-            Case Utilities.VehicleType.Kind0
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind0
                 Return sourceTrafficType = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Normal
-            Case Utilities.VehicleType.Kind1
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind1
                 Return sourceTrafficType = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-            Case Utilities.VehicleType.Kind2
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind2
                 Return sourceTrafficType = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams
             Case Else
                 Return False
@@ -71,15 +71,15 @@ Class VehicleTypeHelper
     ''' </summary>
     Public Shared Function MatchesSourceTypeName(popData As TransytResults.TrafficTypeSetting.TrafficType, vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Boolean
         Select Case vehicleType
-            Case Utilities.VehicleType.Kind0
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind0
                 If TransytResults.TrafficTypeSetting.ToText(popData).Contains("Normal") Then
                     Return True
                 End If
-            Case Utilities.VehicleType.Kind1
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind1
                 If TransytResults.TrafficTypeSetting.ToText(popData).Contains("Bus") Then
                     Return True
                 End If
-            Case Utilities.VehicleType.Kind2
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind2
                 If TransytResults.TrafficTypeSetting.ToText(popData).Contains("Tram") Then
                     Return True
                 End If
@@ -95,13 +95,13 @@ Class VehicleTypeHelper
     ''' </summary>
     Public Shared Function ToSourceTrafficType(vehicleType As TRANSYTDataModel.Utilities.VehicleType) As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType
         Select Case vehicleType
-            Case Utilities.VehicleType.Kind0
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind0
                 Return MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Normal
-            Case Utilities.VehicleType.Kind1
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind1
                 Return MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-            Case Utilities.VehicleType.Kind2
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind2
                 Return MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams
-            Case Utilities.VehicleType.Kind3
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind3
                 Throw New NotImplementedException("Not for Traffic Stream.")
             Case Else
                 Throw New NotImplementedException("Invalid Traffic Type")

@@ -141,7 +141,7 @@ Partial Public Class DataFileTransyt
         ' The whole schema tree ("*") is the root for the new data object, both here and in
         ' CreateNewData.
         _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
-        Call Utilities.DataModelUtilities.UtilDataModelSerialisation.method_3(xmlDocument.DocumentElement, _transytData)
+        Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.method_3(xmlDocument.DocumentElement, _transytData)
     End Sub
 
     Protected Overrides Sub CreateNewData()
@@ -187,7 +187,7 @@ Partial Public Class DataFileTransyt
         '
         'add phases and stages to Controller Stream 1
         Dim c1 As TRANSYTDataModel.TRANSYTData.ControllerStream
-        c1 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(Me, TransytData.Network.ControllerStreams, True, True)
+        c1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(Me, TransytData.Network.ControllerStreams, True, True)
         '---position
         c1.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(40, 30, 0)
         '
@@ -195,27 +195,27 @@ Partial Public Class DataFileTransyt
         ' The collection is cleared first so that the stream ends up with exactly the two phases
         ' added below.
         phases.Phases.Clear()
-        p1 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
-        p2 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
+        p1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
+        p2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
         '
         'add ODMatrix 1 and add the flows, positions etc...
         Dim odmatrix1 As TRANSYTDataModel.TRANSYTData.ODMatrix
-        odmatrix1 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrix)(Me, TransytData.Network.ODMatrices, True, False)
+        odmatrix1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrix)(Me, TransytData.Network.ODMatrices, True, False)
         '---position
         odmatrix1.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-40, 30, 0)
         ' Cleared first so that the matrix holds exactly two locations.
         odmatrix1.Locations.Locations.Clear()
-        Dim od1Location1 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
+        Dim od1Location1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
         od1Location1.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-80, 0, 0)
-        Dim od1Location2 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
+        Dim od1Location2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
         od1Location2.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(80, 0, 0)
         ' These two flow elements fill the OD flow matrix for the two locations.
-        Dim od1morigin1Destination1 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
-        Dim od1morigin1Destination2 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
+        Dim od1morigin1Destination1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
+        Dim od1morigin1Destination2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
         '
         'add arms to Controller Stream 1 and add flows, positions etc...
         Dim a1 As TRANSYTDataModel.TRANSYTData.Arm
-        a1 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         '---assign the traffic streams
         a1.TrafficStreams.TrafficStreams(0).Signals.Phase.Value = p1.UniqueID.Value
         '---position
@@ -224,7 +224,7 @@ Partial Public Class DataFileTransyt
         '
         od1Location2.Entries.Value = "1/1"
         Dim a2 As TRANSYTDataModel.TRANSYTData.Arm
-        a2 = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         '---assign the traffic streams
         a2.TrafficStreams.TrafficStreams(0).Signals.Phase.Value = p2.UniqueID.Value
         '---position
@@ -235,7 +235,7 @@ Partial Public Class DataFileTransyt
         Dim a1d As TRANSYTDataModel.TRANSYTData.Arm
         ' The exit arms carry no signals and no flow restriction; they only receive traffic from
         ' the entries.
-        a1d = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a1d = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         a1d.TrafficStreams.TrafficStreams(0).IsSignalControlled.Value = False
         a1d.TrafficStreams.TrafficStreams(0).HasRestrictedFlow.Value = False
         '---position
@@ -244,7 +244,7 @@ Partial Public Class DataFileTransyt
         '
         od1Location2.Exits.Value = "3/1"
         Dim a2d As TRANSYTDataModel.TRANSYTData.Arm
-        a2d = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a2d = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         a2d.TrafficStreams.TrafficStreams(0).IsSignalControlled.Value = False
         a2d.TrafficStreams.TrafficStreams(0).HasRestrictedFlow.Value = False
         '---position
@@ -253,18 +253,18 @@ Partial Public Class DataFileTransyt
         '
         od1Location1.Exits.Value = "4/1"
         '
-        Dim ts2s1 = Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a1d.TrafficStreams.TrafficStreams(0).Sources)
+        Dim ts2s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a1d.TrafficStreams.TrafficStreams(0).Sources)
         ts2s1.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
         ' The source is a traffic stream, so the link reference is left empty.
         ts2s1.SourceLink.Value = ""
         ts2s1.SourceTrafficStream.Value = "2/1"
-        Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts2s1, True, True, False, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts2s1, True, True, False, True)
 
-        Dim ts3s1 = Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a2d.TrafficStreams.TrafficStreams(0).Sources)
+        Dim ts3s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a2d.TrafficStreams.TrafficStreams(0).Sources)
         ts3s1.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
         ts3s1.SourceLink.Value = ""
         ts3s1.SourceTrafficStream.Value = "1/1"
-        Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts3s1, True, True, False, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts3s1, True, True, False, True)
 
         'create stages and phases to Controller Stream 1
         'phase timings
@@ -275,8 +275,8 @@ Partial Public Class DataFileTransyt
         Dim p1s As TRANSYTDataModel.TRANSYTData.LibraryStage
         Dim p2s As TRANSYTDataModel.TRANSYTData.LibraryStage
         '
-        p1s = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
-        p2s = Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
+        p1s = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
+        p2s = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
         '
         p1s.PhasesInStage.ValueCsv = New List(Of String) From {p1.UniqueID.Value}
         p2s.PhasesInStage.ValueCsv = New List(Of String) From {p2.UniqueID.Value}
@@ -412,7 +412,7 @@ Partial Public Class DataFileTransyt
     Private Sub AttributesObjectTransyt_DataChanged(ByVal sender As Core.IHierarchyNode, ByVal [delegate] As Core.IDataChangeArgs) Handles _transytData.DataChangedEvent
         ' Changes made while updates are disabled are not passed on.
         If Not UpdatesEnabled Then Exit Sub
-        Call Utilities.DataModelUtilities.UtilDataModelDataModification.MarkChangedResults(Me, sender, [delegate])
+        Call Global.Utilities.DataModelUtilities.UtilDataModelDataModification.MarkChangedResults(Me, sender, [delegate])
     End Sub
 
     Public Overrides Sub OnNodeAdded(item As Core.IHierarchyNode)
@@ -632,7 +632,7 @@ Partial Public Class DataFileTransyt
 
         Dim selected = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me, Nothing, Nothing, New List(Of App.FileLoading.DataItemKind)({App.FileLoading.DataItemKind.ControllerStream}))
         Dim ret As TRANSYTDataModel.TRANSYTData.ControllerStream = Nothing
-        If selected IsNot Nothing Then ret = Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(selected.DataNode)
+        If selected IsNot Nothing Then ret = Global.Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(selected.DataNode)
         Return ret
 
     End Function
@@ -648,7 +648,7 @@ Partial Public Class DataFileTransyt
             & "OSCADY/TRANSYT SIGNALS DATA" & vbNewLine _
             & App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName & vbNewLine _
             & AnalysisSetManager.GetAnalysisSetKey & vbNewLine _
-            & Utilities.DataModelUtilities.UtilDataModelSerialisation.method_0(controllerstream))
+            & Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.method_0(controllerstream))
         ' The custom format name must match the name checked and read in OnClosing.
         Clipboard.SetData("OSCADYSIGNALS", Data_)
         MsgBox(String.Format("Signals data from Controller Stream {0} placed on clipboard.", controllerstream.UniqueID.Value), MsgBoxStyle.Information)
@@ -681,7 +681,7 @@ Partial Public Class DataFileTransyt
                 Dim stg As String = stringReader.ReadToEnd
                 ' The paste is logged before the stream is overwritten.
                 Call AuditTrail.EventLogHelper.LogEvent(Me, Localisation.Translator.Translate("Paste signals data"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-                Call Utilities.DataModelUtilities.UtilDataModelSerialisation.method_2(stg, controllerstream)
+                Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.method_2(stg, controllerstream)
                 ' The selected stream keeps its own ID, not the ID carried in the pasted data.
                 controllerstream.UniqueID.Value = selectedControllerStreamId
                 For Each ls As TRANSYTDataModel.TRANSYTData.LibraryStage In controllerstream.StageLibrary.LibraryStages

@@ -92,19 +92,19 @@ Public Class AllMovementsConflict
         ' When SetDefaults is False, the fields stay as their constructors left them, and the
         ' caller is expected to fill them.
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingFromTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingToTrafficStream)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposing)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SlopeCoefficient)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UpstreamSignalsVisible)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictShift)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingFromTrafficStream)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingToTrafficStream)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposing)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SlopeCoefficient)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UpstreamSignalsVisible)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictShift)
             ' AnalysisSetDataGroup gets no defaults applied, even when SetDefaults is True.
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictDuration)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ConflictDuration)
         End If
     End Sub
 

@@ -57,10 +57,10 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' With SetDefaults False the fields stay as newly constructed, which suits callers
             ' that load values from XML next.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GraphType)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinksAndTrafficStreams)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LayoutType)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GraphType)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LinksAndTrafficStreams)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LayoutType)
             End If
         End Sub
 

@@ -99,11 +99,11 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._RouteJourneyTime = New DataTypes.DoubleField(Me, "RouteJourneyTime")
 
             If SetDefaults Then
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
-                Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
+                Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._DistanceTravelled)
+                Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TimeSpent)
+                Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanJourneySpeed)
+                Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._JourneyTimePerPCU)
+                Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RouteJourneyTime)
             End If
 
         End Sub

@@ -191,17 +191,17 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' here. UniformDelay, RandomPlusOversatDelay and TotalDelay stay as their constructors
             ' made them, whether SetDefaults is True or False.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfDelay)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanStopsPerPCU)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniformStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UnweightedCostOfStops)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
             End If
         End Sub
 

@@ -171,18 +171,18 @@ Public Class CollectionResultsVehicleSummary
 
         If SetDefaults Then
 
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SignalledLoS)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PracticalReserveCapacity)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedSatFlow)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ActualGreen)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanDelayPerPCU)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfDelay)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WeightedCostOfStops)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PerformanceIndex)
 
         End If
     End Sub

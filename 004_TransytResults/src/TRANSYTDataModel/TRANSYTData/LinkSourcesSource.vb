@@ -223,20 +223,20 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' constructor, not in the block below.
             _Netcon = New TransytResults.NetconElement(Me, SetDefaults)
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
                 ' This ensures a newly defaulted source always has at least one flow.
                 _Flowss.Add(New TransytResults.FlowsElement(Me, SetDefaults))
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficStream)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceUniformFlowName)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationLink)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficStream)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceUniformFlowName)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationLink)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
             End If
         End Sub
 

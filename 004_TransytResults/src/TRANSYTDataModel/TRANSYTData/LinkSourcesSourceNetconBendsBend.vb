@@ -83,8 +83,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' Without defaults, both fields keep whatever state they were constructed with until
             ' WriteXml or AddChild fills them.
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
 
             End If
         End Sub 'New

@@ -106,11 +106,11 @@ Public Class NetworkResultsJourneyTimes
         ' Defaults are applied only after all five fields exist, and each field uses its own
         ' schema.
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceTravelled)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TimeSpent)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanJourneySpeed)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_JourneyTimePerPCU)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RouteJourneyTime)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DistanceTravelled)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TimeSpent)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanJourneySpeed)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_JourneyTimePerPCU)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RouteJourneyTime)
         End If
     End Sub
 

@@ -146,17 +146,17 @@ Namespace TRANSYTDataModel.TRANSYTData
 			' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to InitializeFieldValue
 			' here. They keep whatever their constructors set.
 			If SetDefaults = True Then
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops)
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._SignalledLoS)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanDelayPerPCU)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfDelay)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfDelay)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanStopsPerPCU)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UniformStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._RandomStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._UnweightedCostOfStops)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._WeightedCostOfStops)
 			End If
 		End Sub
 

@@ -137,12 +137,12 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' no defaults applied here.
             _Netcon = New TransytResults.PedestrianNetcon(Me, SetDefaults)
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing1)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing2)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
-                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing1)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossing2)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+                Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
             End If
         End Sub
 

@@ -209,11 +209,11 @@ Public Class TRANSYTDATA
         _Netcon = New TransytResults.NetconRoot(Me, SetDefaults)
 
         If SetDefaults Then
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttVersion)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttVersionLastSavedFrom)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttFileOrigin)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CurrentAnalysisSet)
-            Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CurrentDemandSet)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttVersion)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttVersionLastSavedFrom)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttFileOrigin)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CurrentAnalysisSet)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CurrentDemandSet)
         End If
     End Sub
     ''' <summary>

@@ -143,14 +143,14 @@ Public Class Properties
         ' When SetDefaults is False, the items keep whatever values their own constructors give
         ' them. This is for callers that will load values straight afterwards.
         If SetDefaults Then
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ManufacturerName)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ManufacturerNameCustom)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Type)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ModelNumber)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LineNumber)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SiteNumber)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GridReference)
-            Call Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GainingDelayType)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ManufacturerName)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ManufacturerNameCustom)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Type)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ModelNumber)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_LineNumber)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SiteNumber)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GridReference)
+            Call Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_GainingDelayType)
         End If
 
     End Sub

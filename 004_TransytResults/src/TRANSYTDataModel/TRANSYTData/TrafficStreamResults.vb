@@ -212,7 +212,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 			' Only the time segment gets its defaults here. Each section received SetDefaults in
 			' its own constructor.
 			If SetDefaults Then
-				Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
+				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttTimeSegment)
 			End If
 		End Sub
 
