@@ -287,7 +287,7 @@ Namespace App.Netcon
                 Else
                     Dim modelObject = Me.NetconData.FindXDataNodeItem(item)
                     modelObject = Me.NetconData.ResolveSelectionTarget(modelObject)
-                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
+                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
 
                         removeList.Add(modelObject)
                     End If
@@ -325,7 +325,7 @@ Namespace App.Netcon
                 For Each modelObject In removeList
                     ' Lock and remove rules are checked again for each object, just before its
                     ' removal and after the visitors have run.
-                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
+                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
                         Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItem(Me.NetconData.DataFile, modelObject, True)
                     End If
                 Next
@@ -709,7 +709,7 @@ Namespace App.Netcon
                 Else
                     Dim modelObject = Me.NetconData.FindXDataNodeItem(item)
                     modelObject = Me.NetconData.ResolveSelectionTarget(modelObject)
-                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsLocked(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
+                    If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
 
                         removeList.Add(modelObject)
                     End If

@@ -45,12 +45,12 @@ Namespace App.TrafficStreamValidation
             If (item.Equals(controllerStream.Optimisation.LockedEndOffset) Or item.Equals(controllerStream.Optimisation.CurrentEndOffset)) AndAlso controllerStream.Optimisation.LockType.Value = BendContracts.LockType.LockTypeValue.StartTime Then
                 displayState.HideAndWarn()
             End If
-            Dim stageSequence As TRANSYTDataModel.TRANSYTData.StageSequence = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.StageSequence)(item.Parent)
+            Dim stageSequence As TRANSYTDataModel.TRANSYTData.StageSequence = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.StageSequence)(item.Parent)
             ' Multiple cycling details are hidden while cycling is Single.
             If stageSequence IsNot Nothing AndAlso (item.Equals(stageSequence.EqualLengthMultipleCycling) Or item.Equals(stageSequence.MultipleCyclingStageIDs) Or item.Equals(stageSequence.MultipleCyclingStageEnds)) AndAlso stageSequence.MultipleCycling.Value = BendContracts.CyclingMultiplicity.CyclingMultiplicityValue.Single Then
                 displayState.HideAndWarn()
             End If
-            Dim resultantStage As TRANSYTDataModel.TRANSYTData.ResultantStage = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(item.Parent)
+            Dim resultantStage As TRANSYTDataModel.TRANSYTData.ResultantStage = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(item.Parent)
             If resultantStage IsNot Nothing Then
                 ' A locked current data set makes every resultant stage field read-only. The hide
                 ' rules below still apply on top of that.
@@ -65,7 +65,7 @@ Namespace App.TrafficStreamValidation
                     displayState.HideAndWarn()
                 End If
             End If
-            Dim greenPeriod As TRANSYTDataModel.TRANSYTData.GreenPeriod = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(item.Parent)
+            Dim greenPeriod As TRANSYTDataModel.TRANSYTData.GreenPeriod = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(item.Parent)
             If greenPeriod IsNot Nothing Then
                 If dataFile.AnalysisSetManager.CurrentDataSet.Locked.Value Then
                     displayState.MakeReadOnly()
@@ -79,11 +79,11 @@ Namespace App.TrafficStreamValidation
                     displayState.HideAndWarn()
                 End If
             End If
-            Dim signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(item.Parent)
+            Dim signalPhase As TRANSYTDataModel.TRANSYTData.SignalPhase = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(item.Parent)
             If signalPhase IsNot Nothing Then
                 Return ApplySignalPhaseChanges(dataFile, signalPhase, item, displayState)
             End If
-            Dim phaseDelay As TRANSYTDataModel.TRANSYTData.PhaseDelay = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(item.Parent)
+            Dim phaseDelay As TRANSYTDataModel.TRANSYTData.PhaseDelay = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(item.Parent)
             If phaseDelay IsNot Nothing Then
                 ' For gaining delays, only the delay matching GainingDelayType is a direct input.
                 ' For losing delays the absolute delay is hidden.
@@ -99,7 +99,7 @@ Namespace App.TrafficStreamValidation
                     displayState.HideAndWarn()
                 End If
             End If
-            Dim intergreenElement As TRANSYTDataModel.TRANSYTData.IGelement = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.IGelement)(item.Parent)
+            Dim intergreenElement As TRANSYTDataModel.TRANSYTData.IGelement = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.IGelement)(item.Parent)
             If intergreenElement IsNot Nothing Then
                 ' Value and ClearanceTime swap editability on the debug flag, so exactly one of
                 ' them is editable at a time. Both are forced visible.
@@ -112,7 +112,7 @@ Namespace App.TrafficStreamValidation
                     displayState.IsVisible = True
                 End If
             End If
-            Dim interstageElement As TransytResults.InterstageElement = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TransytResults.InterstageElement)(item.Parent)
+            Dim interstageElement As TransytResults.InterstageElement = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.InterstageElement)(item.Parent)
             ' The interstage value and banned flag are always shown.
             If interstageElement IsNot Nothing AndAlso (item.Equals(interstageElement.Value) Or item.Equals(interstageElement.Banned)) Then
                 displayState.IsVisible = True

@@ -22,11 +22,11 @@ Namespace App.TrafficStreamValidation
             If (item.Equals(pedestrianCrossing.NumberOfLanes) Or item.Equals(pedestrianCrossing.CrossingWidth) Or item.Equals(pedestrianCrossing.VehicleBunchingScalingFactor)) AndAlso Not pedestrianCrossing.AllowWalkOnRed.Value Then
                 displayState.HideAndWarn()
             End If
-            Dim side As TRANSYTDataModel.TRANSYTData.Side = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.Side)(item.Parent)
+            Dim side As TRANSYTDataModel.TRANSYTData.Side = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Side)(item.Parent)
             If side IsNot Nothing Then
                 Return ApplySideChanges(dataFile, side, item, displayState)
             End If
-            Dim conflict As TRANSYTDataModel.TRANSYTData.ConflictsConflict = Global.Utilities.DataModelUtilities.UtilDataModel.GetClassOfType(Of TRANSYTDataModel.TRANSYTData.ConflictsConflict)(item.Parent)
+            Dim conflict As TRANSYTDataModel.TRANSYTData.ConflictsConflict = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ConflictsConflict)(item.Parent)
             If conflict IsNot Nothing Then
                 Return ApplyConflictChanges(dataFile, conflict, item, displayState)
             End If

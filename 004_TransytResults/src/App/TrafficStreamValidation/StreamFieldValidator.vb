@@ -9,7 +9,7 @@ Friend Class StreamFieldValidator
     ''' </summary>
     Public Shared Function ValidateTrafficStreamField(dataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt, trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream, field As Core.IXmlTextSerializable, state As FieldDisplayState) As FieldDisplayState
 
-        Dim setting As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)(field.Parent)
+        Dim setting As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)(field.Parent)
         If Not setting Is Nothing Then
             ' Lane fields leave here, so none of the rules below, including the traffic model note
             ' at the end, ever apply to them. ApplyLaneRules does its own VISSIM/AIMSUN handling
@@ -106,7 +106,7 @@ Friend Class StreamFieldValidator
             state.HideAndWarn()
         End If
 
-        Dim sources As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(field.Parent)
+        Dim sources As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(field.Parent)
         If Not sources Is Nothing Then
             If field.Equals(sources.SourceLink) Then
                 If Not sources.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.Link Then
@@ -175,7 +175,7 @@ Friend Class StreamFieldValidator
 
         End If
 
-        Dim resultsFlare As TRANSYTDataModel.TRANSYTData.IResultsFlare = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.IResultsFlare)(field.Parent)
+        Dim resultsFlare As TRANSYTDataModel.TRANSYTData.IResultsFlare = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.IResultsFlare)(field.Parent)
         If Not resultsFlare Is Nothing Then
 
             If (Not field.Equals(resultsFlare.FlarePresent) AndAlso Not resultsFlare.FlarePresent.Value) Then
@@ -188,7 +188,7 @@ Friend Class StreamFieldValidator
             Return state
 
         Else
-            Dim entrySources As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesEntry = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesEntry)(field.Parent)
+            Dim entrySources As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesEntry = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesEntry)(field.Parent)
             If Not entrySources Is Nothing Then
                 If trafficStream.Sources.Sources.Count > 0 Then
                     ' Entry values are only shown while the stream has no sources. As soon as one
@@ -239,17 +239,17 @@ Friend Class StreamFieldValidator
                 End If
             End If
 
-            Dim buses As TRANSYTDataModel.TRANSYTData.Buses = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.Buses)(field.Parent)
+            Dim buses As TRANSYTDataModel.TRANSYTData.Buses = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Buses)(field.Parent)
             If Not buses Is Nothing AndAlso Not trafficStream.TrafficType.BusPermitted Then
                 state.HideAndWarn()
             End If
 
-            Dim trams As TRANSYTDataModel.TRANSYTData.Trams = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.Trams)(field.Parent)
+            Dim trams As TRANSYTDataModel.TRANSYTData.Trams = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Trams)(field.Parent)
             If Not trams Is Nothing AndAlso Not trafficStream.TrafficType.TramPermitted Then
                 state.HideAndWarn()
             End If
 
-            Dim normal As TRANSYTDataModel.TRANSYTData.Normal = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.Normal)(field.Parent)
+            Dim normal As TRANSYTDataModel.TRANSYTData.Normal = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Normal)(field.Parent)
             If Not normal Is Nothing Then
                 If Not trafficStream.TrafficType.NormalPermitted Then
                     state.HideAndWarn()
@@ -278,7 +278,7 @@ Friend Class StreamFieldValidator
                 End If
             End If
 
-            Dim gwData As TRANSYTDataModel.TRANSYTData.TrafficStreamGiveWayData = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.TrafficStreamGiveWayData)(field.Parent)
+            Dim gwData As TRANSYTDataModel.TRANSYTData.TrafficStreamGiveWayData = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStreamGiveWayData)(field.Parent)
             If Not gwData Is Nothing Then
                 ' All give-way data is hidden for a stream that is not give-way, whatever the
                 ' settings below are.
@@ -318,7 +318,7 @@ Friend Class StreamFieldValidator
                     End If
                 End If
 
-                Dim busData As TransytResults.AllMovements = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.AllMovements)(field.Parent)
+                Dim busData As TransytResults.AllMovements = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.AllMovements)(field.Parent)
                 If Not busData Is Nothing Then
                     ' MaxFlowAtGiveWay is hidden when RR67 is used.
                     If field.Equals(busData.MaxFlowAtGiveWay) AndAlso gwData.UseRR67.Value Then
@@ -338,7 +338,7 @@ Friend Class StreamFieldValidator
 
                 End If
 
-                Dim gwMovementData As TRANSYTDataModel.TRANSYTData.Movement = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.Movement)(field.Parent)
+                Dim gwMovementData As TRANSYTDataModel.TRANSYTData.Movement = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.Movement)(field.Parent)
                 If Not gwMovementData Is Nothing Then
                     ' This is matched by schema name rather than by reference. If the schema field
                     ' is renamed, this rule silently stops applying.
@@ -363,7 +363,7 @@ Friend Class StreamFieldValidator
 
             End If
 
-            Dim gwControllerStream As TransytResults.IConflict = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.IConflict)(field.Parent)
+            Dim gwControllerStream As TransytResults.IConflict = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.IConflict)(field.Parent)
             If Not gwControllerStream Is Nothing Then
 
                 ' ControllingLink is shown for both the Link and the LinkShare controlling types.
@@ -409,7 +409,7 @@ Friend Class StreamFieldValidator
                     state.OverrideText = String.Format(Localisation.Translator.Translate("[{0} MODE]"), trafficModel.ToString)
             End Select
 
-            Dim results As TRANSYTDataModel.TRANSYTData.TrafficStreamResults = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.TrafficStreamResults)(field.Parent)
+            Dim results As TRANSYTDataModel.TRANSYTData.TrafficStreamResults = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStreamResults)(field.Parent)
             If Not results Is Nothing Then
                 ' End of green and end of red queues are marked not available on a stream that is
                 ' not signal controlled, rather than hidden.

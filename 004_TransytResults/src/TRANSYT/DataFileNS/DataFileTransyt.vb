@@ -632,7 +632,7 @@ Partial Public Class DataFileTransyt
 
         Dim selected = App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me, Nothing, Nothing, New List(Of App.FileLoading.DataItemKind)({App.FileLoading.DataItemKind.ControllerStream}))
         Dim ret As TRANSYTDataModel.TRANSYTData.ControllerStream = Nothing
-        If selected IsNot Nothing Then ret = Global.Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(selected.DataNode)
+        If selected IsNot Nothing Then ret = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(selected.DataNode)
         Return ret
 
     End Function
