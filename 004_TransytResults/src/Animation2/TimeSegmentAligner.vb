@@ -49,9 +49,9 @@ Friend Class TimeSegmentAligner
                 End If
                 Dim ts1 As T = Nothing
                 If TimeSegList.Count > 0 Then
-                    ts1 = DataModelUtilities.UtilDataModelModification.Clone(Of T)(TimeSegList(0))
+                    ts1 = DataModelUtilities.UtilDataModelModification.CopyNode(Of T)(TimeSegList(0))
                 Else
-                    ts1 = DataModelUtilities.UtilDataModelModification.CreateItem(Of T)(collectionParent)
+                    ts1 = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of T)(collectionParent)
                 End If
 
                 ts1.AttTimesegment.Value = MoveToTimeSeg

@@ -106,7 +106,7 @@ Namespace AuditTrail
 
         Public Sub ClearEventLog()
             CurrentDataFile.UndoManager.StoreUndoPoint(Translator.Translate("Clear Event Log"), False)
-            DataModelUtilities.UtilDataModelModification.method_10(CurrentDataFile, "EventLogs", AuditTrailInstance.EventLogss, _
+            DataModelUtilities.UtilDataModelModification.DeleteAllOfType(CurrentDataFile, "EventLogs", AuditTrailInstance.EventLogss, _
                                        AuditTrailInstance.EventLogss.EventLogs.Schema, True, False)
             ' The Clear entry is written after the removal so that it survives it. It goes
             ' straight to LogEvent, so it is recorded even while StopLogging is set.
@@ -130,7 +130,7 @@ Namespace AuditTrail
                                    evt.EventName.Value = eventItem.EventName And _
                                    evt.UserName.Value = eventItem.EventUserName).FirstOrDefault
 
-                DataModelUtilities.UtilDataModelModification.method_3(CurrentDataFile, desiredEvent, True)
+                DataModelUtilities.UtilDataModelModification.RemoveNode(CurrentDataFile, desiredEvent, True)
             Next
 
             LogEvent(Translator.Translate("Clear"), Translator.Translate("Clear Event Log"), _
@@ -146,7 +146,7 @@ Namespace AuditTrail
             For i As Integer = 1 To noOfLogsToClear
                 Dim lastEvent = AuditTrailInstance.EventLogss.EventLogs().LastOrDefault
                 If lastEvent Is Nothing Then Exit For
-                DataModelUtilities.UtilDataModelModification.method_3(CurrentDataFile, lastEvent, True)
+                DataModelUtilities.UtilDataModelModification.RemoveNode(CurrentDataFile, lastEvent, True)
             Next
             OnFileEventLogged()
         End Sub

@@ -513,7 +513,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim newLabel = DataModelUtilities.UtilDataModelModification.CreateItem(Of Label15)(labels)
+            Dim newLabel = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Label15)(labels)
             Dim xA = New PositionVector(newLabel.A, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             Dim xB = New PositionVector(newLabel.B, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             ' The half-width of the new label grows with camera height, with a minimum of 10
@@ -530,7 +530,7 @@ Namespace FlowOverlay
             ' Cancel.
             If result.Length <> 0 Then
                 newLabel.Description.Value = result
-                DataModelUtilities.UtilDataModelModification.SaveItem(Of Label15)(NetconData.DataFile, newLabel, False, True, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of Label15)(NetconData.DataFile, newLabel, False, True, False, True)
             End If
         End Sub
 
@@ -551,7 +551,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim newLink = DataModelUtilities.UtilDataModelModification.CreateItem(Of Link)(links)
+            Dim newLink = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Link)(links)
             Dim linkBends = newLink.Netcon.Bends
             Dim bend1 As IBend = DirectCast(linkBends, IBendCollection).Bend.ElementAtOrDefault(0)
             Dim bend2 As IBend = DirectCast(linkBends, IBendCollection).Bend.ElementAtOrDefault(1)
@@ -576,7 +576,7 @@ Namespace FlowOverlay
                 newLink.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -595,7 +595,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim signalcontroller = DataModelUtilities.UtilDataModelModification.CreateItem(Of ControllerStream)(controllerStreams)
+            Dim signalcontroller = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ControllerStream)(controllerStreams)
 
             Dim xSignalcontroller As New PositionVector(signalcontroller.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xSignalcontroller.RawValue = pLoc1
@@ -608,7 +608,7 @@ Namespace FlowOverlay
                 signalcontroller.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of ControllerStream)(NetconData.DataFile, signalcontroller, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of ControllerStream)(NetconData.DataFile, signalcontroller, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -944,7 +944,7 @@ Namespace FlowOverlay
             ' polyline. With fewer than two points the drawing stays open and nothing is created.
             If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
                 If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
-                    Dim newLink = DataModelUtilities.UtilDataModelModification.CreateItem(Of Link)(links)
+                    Dim newLink = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Link)(links)
                     Dim linkBends = newLink.Netcon.Bends
                     ' The default bends are cleared so the link has exactly one bend per picked
                     ' point, indexed 0..n-1 in click order. Example: three clicks give bends 0, 1
@@ -953,7 +953,7 @@ Namespace FlowOverlay
 
                     Dim i = 0
                     For Each vBend In segmentPoints
-                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateItem(Of LinkNetconBendsBend)(linkBends)
+                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of LinkNetconBendsBend)(linkBends)
                         bend.Index.Value = i
                         linkBends.Bends.Add(bend)
                         Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
@@ -979,7 +979,7 @@ Namespace FlowOverlay
                         newLink.UniqueID.Value = newUniqueID
                     End If
 
-                    DataModelUtilities.UtilDataModelModification.SaveItem(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                    DataModelUtilities.UtilDataModelModification.AttachNode(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
                     NetconDataTransyt.DiagramDataTransyt.method_1(True, Me)
 
                     segmentState = DragState.Idle
@@ -1330,13 +1330,13 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim pedestrianlink = DataModelUtilities.UtilDataModelModification.CreateItem(Of PedestrianCrossingConnector)(connectors)
+            Dim pedestrianlink = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of PedestrianCrossingConnector)(connectors)
 
             ' The ends are stored in reverse of the argument order. The duplicate test in connect
             ' accepts either order, so this does not affect duplicate detection.
             pedestrianlink.PedestrianCrossing1.Value = crossingEnd2
             pedestrianlink.PedestrianCrossing2.Value = crossingEnd1
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of PedestrianCrossingConnector)(dataFile, pedestrianlink, False, True, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of PedestrianCrossingConnector)(dataFile, pedestrianlink, False, True, False, True)
             NetconDataTransyt.DataFileTransyt.RaiseRefresh(True, Me)
         End Sub
 
@@ -1698,7 +1698,7 @@ Namespace FlowOverlay
             ' When origNet is given, an existing connection is being re-pointed. Its source is
             ' reused and edited in place, and SaveItem is skipped because no new item exists.
             If origNet Is Nothing Then
-                source = DataModelUtilities.UtilDataModelModification.CreateItem(Of LinkSourcesSource)(sources)
+                source = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of LinkSourcesSource)(sources)
             Else
                 source = origNet.ConnectedLink.xDataNodeItemSource
                 isConnected = True
@@ -1732,7 +1732,7 @@ Namespace FlowOverlay
 
             'Update the datamodel
             If Not isConnected Then
-                DataModelUtilities.UtilDataModelModification.SaveItem(Of LinkSourcesSource)(NetconData.DataFile, source, True, True, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of LinkSourcesSource)(NetconData.DataFile, source, True, True, False, True)
             End If
 
             'Update the netcon
@@ -1825,7 +1825,7 @@ Namespace FlowOverlay
             Dim source As TrafficStreamSourcesSource
             ' As for links, origNet means the existing source is reused and left unsaved here.
             If origNet Is Nothing Then
-                source = DataModelUtilities.UtilDataModelModification.CreateItem(Of TrafficStreamSourcesSource)(sources)
+                source = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TrafficStreamSourcesSource)(sources)
             Else
                 source = origNet.ConnectedTrafficstream.xDataNodeItemSource
                 isConnected = True
@@ -1846,7 +1846,7 @@ Namespace FlowOverlay
 
             'Update the datamodel
             If Not isConnected Then
-                DataModelUtilities.UtilDataModelModification.SaveItem(Of TrafficStreamSourcesSource)(NetconData.DataFile, source, True, True, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of TrafficStreamSourcesSource)(NetconData.DataFile, source, True, True, False, True)
             End If
 
             'Update the netcon

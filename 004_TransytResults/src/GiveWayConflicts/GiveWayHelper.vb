@@ -47,12 +47,12 @@ Namespace GiveWayConflicts
         Public Shared Function SetupLinkConflicts(ByVal linkGiveWayData As TRANSYTDataModel.TRANSYTData.LinkGiveWayData, ByVal numberOfConflicts As Integer, ByVal description As String, ByVal eControllingType As TransytResults.ControllingTypeNode.ControllingKind, ByVal dataFile As Framework.DataFileNS.DataFile) As List(Of TransytResults.IConflict)
             While linkGiveWayData.Conflicts.Count <> numberOfConflicts
                 If linkGiveWayData.Conflicts.Count < numberOfConflicts Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)(dataFile, linkGiveWayData, True, False)
+                    Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)(dataFile, linkGiveWayData, True, False)
                 End If
                 If linkGiveWayData.Conflicts.Count > numberOfConflicts Then
                     ' Surplus conflicts are removed from the front, so the ones kept are the last
                     ' in the list.
-                    Utilities.DataModelUtilities.UtilDataModelModification.method_3(Of TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)(dataFile, linkGiveWayData.Conflicts(0), True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)(dataFile, linkGiveWayData.Conflicts(0), True)
                 End If
             End While
             Dim conflictList As New List(Of TransytResults.IConflict)
@@ -70,10 +70,10 @@ Namespace GiveWayConflicts
         Public Shared Function SetupMovementConflicts(ByVal movement As TRANSYTDataModel.TRANSYTData.Movement, ByVal numberOfConflicts As Integer, ByVal description As String, ByVal eControllingType As TransytResults.ControllingTypeNode.ControllingKind, ByVal dataFile As Framework.DataFileNS.DataFile) As List(Of TransytResults.IConflict)
             While movement.Conflicts.Count <> numberOfConflicts
                 If movement.Conflicts.Count < numberOfConflicts Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.MovementConflict)(dataFile, movement, True, False)
+                    Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.MovementConflict)(dataFile, movement, True, False)
                 End If
                 If movement.Conflicts.Count > numberOfConflicts Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.method_3(Of TRANSYTDataModel.TRANSYTData.MovementConflict)(dataFile, movement.Conflicts(0), True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.MovementConflict)(dataFile, movement.Conflicts(0), True)
                 End If
             End While
             Dim conflictList As New List(Of TransytResults.IConflict)
@@ -92,10 +92,10 @@ Namespace GiveWayConflicts
         Public Shared Function SetupAllMovementsConflicts(ByVal allMovements As TransytResults.AllMovements, ByVal numberOfConflicts As Integer, ByVal description As String, ByVal eControllingType As TransytResults.ControllingTypeNode.ControllingKind, ByVal dataFile As Framework.DataFileNS.DataFile) As List(Of TransytResults.IConflict)
             While allMovements.Conflicts.Count <> numberOfConflicts
                 If allMovements.Conflicts.Count < numberOfConflicts Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(dataFile, allMovements, True, False)
+                    Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(dataFile, allMovements, True, False)
                 End If
                 If allMovements.Conflicts.Count > numberOfConflicts Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.method_3(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(dataFile, allMovements.Conflicts(0), True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(dataFile, allMovements.Conflicts(0), True)
                 End If
             End While
             Dim conflictList As New List(Of TransytResults.IConflict)

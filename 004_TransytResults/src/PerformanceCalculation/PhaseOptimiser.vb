@@ -398,7 +398,7 @@ Namespace PerformanceCalculation
             signalController.StageLibrary.LibraryStages.Clear()
 
             'Add single default sequence
-            Dim newDefaultStageSequence = DataModelUtilities.UtilDataModelModification.method_2(Of StageSequence)(currentDataFile, signalController.StageSequences, True, False)
+            Dim newDefaultStageSequence = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of StageSequence)(currentDataFile, signalController.StageSequences, True, False)
             ' The new sequence gets ID "1" and becomes the active one, so the controller is left
             ' with exactly one sequence.
             newDefaultStageSequence.UniqueID.Value = "1"

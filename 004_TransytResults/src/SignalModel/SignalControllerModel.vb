@@ -616,10 +616,10 @@ Namespace SignalModel
 
             For Each htmlgDTLibraryStage As PlanLibraryStage In list
                 If htmlgDTLibraryStage.XLibraryStage Is Nothing Then
-                    htmlgDTLibraryStage.AttachLibraryStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary))
+                    htmlgDTLibraryStage.AttachLibraryStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary))
 
                     htmlgDTLibraryStage.XLibraryStage.UniqueID.Value = htmlgDTLibraryStage.Id
-                    Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.DataFile, htmlgDTLibraryStage.XLibraryStage, True, False, False, True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.DataFile, htmlgDTLibraryStage.XLibraryStage, True, False, False, True)
                 Else
                     list2.Remove(htmlgDTLibraryStage.XLibraryStage)
                 End If
@@ -673,8 +673,8 @@ Namespace SignalModel
                         delay.AttachDelay(delayX)
                         phaseDelayList.Remove(delayX)
                     Else
-                        delay.AttachDelay(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(delaysStream))
-                        Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(Me.DataFile, delay.XDelay, True, False, False, True)
+                        delay.AttachDelay(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(delaysStream))
+                        Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(Me.DataFile, delay.XDelay, True, False, False, True)
                     End If
                 End If
 
@@ -722,9 +722,9 @@ Namespace SignalModel
                         resultantStage.SetResultantStage(resultantStageA)
                         resultantStageList.Remove(resultantStageA)
                     Else
-                        resultantStage.SetResultantStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(stagesStream))
+                        resultantStage.SetResultantStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(stagesStream))
 
-                        Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(Me.DataFile, resultantStage.XResultantStage, True, False, False, True)
+                        Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(Me.DataFile, resultantStage.XResultantStage, True, False, False, True)
                     End If
                 End If
 
@@ -774,9 +774,9 @@ Namespace SignalModel
                             greenPeriod.AttachGreenPeriod(greenPeriodA)
                             list.Remove(greenPeriodA)
                         Else
-                            greenPeriod.AttachGreenPeriod(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream))
+                            greenPeriod.AttachGreenPeriod(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream))
 
-                            Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(Me.DataFile, greenPeriod.XGreenPeriod, True, False, False, True)
+                            Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(Me.DataFile, greenPeriod.XGreenPeriod, True, False, False, True)
                         End If
                     End If
 

@@ -212,25 +212,25 @@ Partial Friend Class frmMainData
     End Sub
 
     Private Sub OnAddAnalysisSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateAnalysisSet.Click
-        DataModelUtilities.UtilDataModelModification.CreateItem(dataFile, Localisation.Translator.Translate("Analysis Set"), dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.AnalysisSets.Schema)
+        DataModelUtilities.UtilDataModelModification.CreateSingleNode(dataFile, Localisation.Translator.Translate("Analysis Set"), dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.AnalysisSets.Schema)
     End Sub
     Private Sub OnEditAnalysisSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteAnalysisSet.Click
         ' Deletes the first selected analysis set in the file's selection. Nothing happens if no
         ' analysis set is selected.
-        Dim aSet As AnalysisSet = DataModelUtilities.UtilDataModelModification.GetFirstItem(Of AnalysisSet)(dataFile)
+        Dim aSet As AnalysisSet = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of AnalysisSet)(dataFile)
         If Not (aSet Is Nothing) Then
-            DataModelUtilities.UtilDataModelModification.DeleteItem(dataFile, Localisation.Translator.Translate("Analysis Set"), aSet, False, True)
+            DataModelUtilities.UtilDataModelModification.DeleteNode(dataFile, Localisation.Translator.Translate("Analysis Set"), aSet, False, True)
         End If
     End Sub
     Private Sub OnAddDemandSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateDemandSet.Click
-        DataModelUtilities.UtilDataModelModification.CreateItem(dataFile, Localisation.Translator.Translate("Demand Set"), dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.DemandSets.Schema)
+        DataModelUtilities.UtilDataModelModification.CreateSingleNode(dataFile, Localisation.Translator.Translate("Demand Set"), dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.DemandSets.Schema)
     End Sub
     Private Sub OnEditDemandSet(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteDemandSet.Click
         ' Deletes the first selected demand set in the file's selection. Nothing happens if no
         ' demand set is selected.
-        Dim dSet As DemandSet = DataModelUtilities.UtilDataModelModification.GetFirstItem(Of DemandSet)(dataFile)
+        Dim dSet As DemandSet = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of DemandSet)(dataFile)
         If Not (dSet Is Nothing) Then
-            DataModelUtilities.UtilDataModelModification.DeleteItem(dataFile, Localisation.Translator.Translate("Demand Set"), dSet, False, True)
+            DataModelUtilities.UtilDataModelModification.DeleteNode(dataFile, Localisation.Translator.Translate("Demand Set"), dSet, False, True)
         End If
     End Sub
 

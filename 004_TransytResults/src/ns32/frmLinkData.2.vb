@@ -126,13 +126,13 @@ Partial Class frmLinkData
             Dim nextCable As TRANSYTDataModel.TRANSYTData.Link = Nothing
 
             If link Is Nothing Then
-                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.Link)(links)
+                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.Link)(links)
             Else
-                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CreateCopy(Of TRANSYTDataModel.TRANSYTData.Link)(link)
+                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CopyNode(Of TRANSYTDataModel.TRANSYTData.Link)(link)
             End If
             ' The new ID is set after copying so the copy does not keep the source link's ID.
             nextCable.UniqueID.Value = newID
-            Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, nextCable, False, False, True, True)
+            Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, nextCable, False, False, True, True)
 
         End If
 

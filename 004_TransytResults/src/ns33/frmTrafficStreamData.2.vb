@@ -596,11 +596,11 @@ Namespace ns33
                 If TypeOf Me._secondaryStreamData.DataNode Is TRANSYTDataModel.TRANSYTData.Movement Then
                     Dim move As TRANSYTDataModel.TRANSYTData.Movement = DirectCast(Me._secondaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.Movement)
 
-                    DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
+                    DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
                 ElseIf TypeOf Me._secondaryStreamData.DataNode Is TransytResults.AllMovements Then
                     Dim move As TransytResults.AllMovements = DirectCast(Me._secondaryStreamData.DataNode, TransytResults.AllMovements)
 
-                    DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
+                    DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
                 Else
                     ' Any movement node type other than the two handled here is an error.
                     Throw New NotImplementedException("Unknown type of movement")
@@ -655,7 +655,7 @@ Namespace ns33
 
                 ' Lanes are added through the time-segment multi-occurrence helper on the Lanes
                 ' container, not as a plain occurrence.
-                DataModelUtilities.UtilDataModelModification.OccurenceNewLength_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Lanes"), stream.Lanes, stream.Lanes.Lanes.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Translator.Translate("Lanes"), stream.Lanes, stream.Lanes.Lanes.Schema)
 
             End If
 
@@ -663,7 +663,7 @@ Namespace ns33
 
         Private Sub btnDellane_Click(sender As Object, e As EventArgs) Handles btnDellane.Click
             If Me._primaryStreamData IsNot Nothing Then
-                Dim checkLane As TrafficStreamLanesLane = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of TrafficStreamLanesLane)(Me.dataFile)
+                Dim checkLane As TrafficStreamLanesLane = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TrafficStreamLanesLane)(Me.dataFile)
 
                 If checkLane IsNot Nothing Then
                     ' A lane's Parent is the Lanes container and Parent.Parent is the
@@ -671,7 +671,7 @@ Namespace ns33
                     ' here.
                     If checkLane.Parent.Parent.Equals(Me._primaryStreamData.DataNode) Then
 
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Lane"), checkLane, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Lane"), checkLane, False, True)
 
                     End If
                 End If
@@ -684,21 +684,21 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.OccurenceNewLength_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Quick flares"), stream.Flares, stream.Flares.Flares.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Translator.Translate("Quick flares"), stream.Flares, stream.Flares.Flares.Schema)
             End If
 
         End Sub
 
         Private Sub btnDelQuickFlare_Click(sender As Object, e As EventArgs) Handles btnDelQuickFlare.Click
             If Me._primaryStreamData IsNot Nothing Then
-                Dim checkItem As TrafficStreamFlaresFlare = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of TrafficStreamFlaresFlare)(Me.dataFile)
+                Dim checkItem As TrafficStreamFlaresFlare = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TrafficStreamFlaresFlare)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Same two-level ownership check as for lanes: Flare, then Flares, then
                     ' TrafficStream.
                     If checkItem.Parent.Parent.Equals(Me._primaryStreamData.DataNode) Then
 
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Quick flare"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Quick flare"), checkItem, False, True)
 
                     End If
                 End If
@@ -717,7 +717,7 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Per Path"), stream.Normal, stream.Normal.PerPaths.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Per Path"), stream.Normal, stream.Normal.PerPaths.Schema)
 
             End If
 
@@ -727,13 +727,13 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                Dim checkItem As NormalPerPath = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of NormalPerPath)(Me.dataFile)
+                Dim checkItem As NormalPerPath = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of NormalPerPath)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Per-path items sit directly under Normal, so one Parent step reaches the
                     ' owner, unlike lanes and flares which need two.
                     If checkItem.Parent.Equals(stream.Normal) Then
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
 
                     End If
 
@@ -749,7 +749,7 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Per Path"), stream.Buses, stream.Buses.PerPaths.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Per Path"), stream.Buses, stream.Buses.PerPaths.Schema)
 
             End If
 
@@ -759,13 +759,13 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                Dim checkItem As BusesPerPath = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of BusesPerPath)(Me.dataFile)
+                Dim checkItem As BusesPerPath = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of BusesPerPath)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Ownership check against this stream's Buses container; a per-path item
                     ' selected under another stream or mode is left alone.
                     If checkItem.Parent.Equals(stream.Buses) Then
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
 
                     End If
 
@@ -781,7 +781,7 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Per Path"), stream.Trams, stream.Trams.PerPaths.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Per Path"), stream.Trams, stream.Trams.PerPaths.Schema)
 
             End If
 
@@ -791,12 +791,12 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                Dim checkItem As TramsPerPath = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of TramsPerPath)(Me.dataFile)
+                Dim checkItem As TramsPerPath = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TramsPerPath)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Ownership check against this stream's Trams container.
                     If checkItem.Parent.Equals(stream.Trams) Then
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
 
                     End If
 

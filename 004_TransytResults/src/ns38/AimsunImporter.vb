@@ -297,12 +297,12 @@ Friend Class AimsunImporter
                 If dctOldControlStreams.ContainsKey(controllerID) Then
                     controllerStream = dctOldControlStreams(controllerID)
                 Else
-                    controllerStream = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTData.ControllerStream)(controllerStreamManager)
+                    controllerStream = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTData.ControllerStream)(controllerStreamManager)
                     controllerStream.CycleTime.Value = transyt_aimsun_signals.cycletime
                     controllerStream.Phases.Phases.Clear()
                 End If
 
-                DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTData.ControllerStream)(dataFileTransyt, controllerStream, True, False, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTData.ControllerStream)(dataFileTransyt, controllerStream, True, False, False, True)
 
                 controllerStream.UniqueID.Value = controllerID
                 controllerStream.Name.Value = transyt_aimsun_node.name
@@ -332,14 +332,14 @@ Friend Class AimsunImporter
                     If dctPhases.ContainsKey(spID) Then
                         signalPhase = dctPhases(spID)
                     Else
-                        signalPhase = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTData.SignalPhase)(controllerStream.Phases)
+                        signalPhase = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTData.SignalPhase)(controllerStream.Phases)
                         ' A signal group with no matching phase forces timing import even when the
                         ' user declined it. The flag then stays True for every remaining node and
                         ' signal set in this import.
                         bImportSignals = True
                     End If
 
-                    DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTData.SignalPhase)(dataFileTransyt, signalPhase, True, False, False, True)
+                    DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTData.SignalPhase)(dataFileTransyt, signalPhase, True, False, False, True)
 
                     signalPhase.UniqueID.Value = spID
                     signalPhase.Name.Value = transyt_aimsun_signal_group.name
@@ -378,7 +378,7 @@ Friend Class AimsunImporter
                         ' The counter runs across all nodes and signal sets, giving one link per
                         ' signal head with IDs 1, 2, 3 and so on.
                         linkCount += 1
-                        Dim link As TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateNewObject(Of TRANSYTData.Link)(dataFileTransyt, linkManager, True, False)
+                        Dim link As TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTData.Link)(dataFileTransyt, linkManager, True, False)
 
                         link.UniqueID.Value = XmlHelpers.UtilXmlIO.WriteInteger(linkCount)
                         link.Name.Value = String.Format("{0}-{1}", transyt_aimsun_node.id, transyt_aimsun_signal_group.id)

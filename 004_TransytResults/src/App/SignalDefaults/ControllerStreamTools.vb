@@ -13,7 +13,7 @@ Namespace App.SignalDefaults
 Friend Class ControllerStreamTools
 
     Public Shared Sub SaveLibraryStages(dataFile As DataFile, controllerStream As TRANSYTData.ControllerStream)
-        DataModelUtilities.UtilDataModelModification.method_8(dataFile, Translator.Translate("Library Stages"), controllerStream.StageLibrary, controllerStream.StageLibrary.LibraryStages.Schema)
+        DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(dataFile, Translator.Translate("Library Stages"), controllerStream.StageLibrary, controllerStream.StageLibrary.LibraryStages.Schema)
     End Sub
 
     ''' <summary>

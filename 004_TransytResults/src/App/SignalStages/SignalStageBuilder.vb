@@ -341,7 +341,7 @@ Namespace App.SignalStages
       newStageList.Sort(New StageListComparer)
 
       For Each sorted As List(Of String) In newStageList
-        Dim stage As LibraryStage = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of LibraryStage)(dataFile, controllerStream.StageLibrary, True, False)
+        Dim stage As LibraryStage = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of LibraryStage)(dataFile, controllerStream.StageLibrary, True, False)
         stage.PhasesInStage.ValueCsv = sorted
 
       Next

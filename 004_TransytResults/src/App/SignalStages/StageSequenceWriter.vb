@@ -61,7 +61,7 @@ Friend Class StageSequenceWriter
         controllerData.StageSequences.Clear()
 
         For Each libraryStageIntersection As List(Of String) In validLibraryStageIntersections.Values
-            With DataModelUtilities.UtilDataModelModification.NewDataRow(Of TRANSYTDataModel.TRANSYTData.StageSequence)(dataFile, controllerData, True, False)
+            With DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.StageSequence)(dataFile, controllerData, True, False)
                 .StageIDs.ValueCsv = libraryStageIntersection
             End With
         Next

@@ -373,7 +373,7 @@ Friend Class VissimImporter
                 cs = controllerStreamsExisting(csId)
 
             Else
-                cs = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(controllerStreamsData)
+                cs = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(controllerStreamsData)
                 ' A newly created stream starts with no phases; only VISSIM signal groups become
                 ' phases.
                 cs.Phases.Phases.Clear()
@@ -382,7 +382,7 @@ Friend Class VissimImporter
 
             cs.CycleTimeSource.Value = CycleTimeSetting.CycleTimeSource.Manual
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(dataFile, cs, True, False, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(dataFile, cs, True, False, False, True)
 
             cs.UniqueID.Value = csId
             'Set cycle time
@@ -413,14 +413,14 @@ Friend Class VissimImporter
                     sp = phasesExisting(spId)
                 Else
 
-                    sp = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(cs.Phases)
+                    sp = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(cs.Phases)
                     ' Creating any new phase switches timing import on for this controller and for
                     ' every controller after it in this loop, because the flag is never reset; a
                     ' new phase would otherwise be left with no green periods.
                     importSignalTimings = True
                 End If
 
-                DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(dataFile, sp, True, False, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(dataFile, sp, True, False, False, True)
 
                 sp.UniqueID.Value = spId
 
@@ -483,7 +483,7 @@ Friend Class VissimImporter
                 countLinksImported += 1
 
                 'Create Transyt Link
-                Dim newLink As TRANSYTDataModel.TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateAndAddItem(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, linksData, True, False)
+                Dim newLink As TRANSYTDataModel.TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, linksData, True, False)
 
                 ' Link IDs run 1, 2, 3 and so on, in stop-bar order, with no gaps.
                 newLink.UniqueID.Value = CStr(countLinksImported)

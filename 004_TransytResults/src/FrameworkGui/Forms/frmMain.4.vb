@@ -546,7 +546,7 @@ Namespace FrameworkGui.Forms
 
     Private Sub CopyDemandSetClick(sender As Object, e As EventArgs) Handles mnuCopyDemandSet.Click
 
-      Dim sourceDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.GetTypedDDMIFromDDMI(Of IFrameworkDemandSet)(Me.CurrentFile.DemandSetManager.CurrentDataSet)
+      Dim sourceDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(Me.CurrentFile.DemandSetManager.CurrentDataSet)
       DataModelUtilities.UtilDataModelGenericModification.UserAddsCopy(Me.CurrentFile, sourceDemandSet, False, True, False, False, Nothing)
       Me.CurrentFile.DemandSetManager.ChangeCurrentDataSet(Me.CurrentFile.DemandSetManager.CurrentDataSet, sourceDemandSet)
 
@@ -555,7 +555,7 @@ Namespace FrameworkGui.Forms
     End Sub
     Private Sub CopyAnalysisSetClick(sender As Object, e As EventArgs) Handles mnuCopyAnalysisSet.Click
 
-      Dim sourceAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.GetTypedDDMIFromDDMI(Of IFrameworkAnalysisSet)(Me.CurrentFile.AnalysisSetManager.CurrentDataSet)
+      Dim sourceAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkAnalysisSet)(Me.CurrentFile.AnalysisSetManager.CurrentDataSet)
       DataModelUtilities.UtilDataModelGenericModification.UserAddsCopy(Me.CurrentFile, sourceAnalysisSet, False, True, False, False, Nothing)
       Me.CurrentFile.AnalysisSetManager.ChangeCurrentDataSet(Me.CurrentFile.AnalysisSetManager.CurrentDataSet, sourceAnalysisSet)
 
@@ -563,10 +563,10 @@ Namespace FrameworkGui.Forms
     End Sub
 
     Private Sub DeleteDemandSetClick(sender As Object, e As EventArgs) Handles mnuDeleteDemandSet.Click
-      DataModelUtilities.UtilDataModelModification.DeleteSetIfOK(Of IFrameworkDemandSet)(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet, False)
+      DataModelUtilities.UtilDataModelModification.RemoveNode(Of IFrameworkDemandSet)(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet, False)
     End Sub
     Private Sub DeleteAnalysisSetClick(sender As Object, e As EventArgs) Handles mnuDeleteAnalysisSet.Click
-      DataModelUtilities.UtilDataModelModification.DeleteSetIfOK(Of IFrameworkAnalysisSet)(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, False)
+      DataModelUtilities.UtilDataModelModification.RemoveNode(Of IFrameworkAnalysisSet)(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, False)
     End Sub
 
     Private Sub ShowCurrentDemandSetClick(sender As Object, e As EventArgs) Handles mnuPropertiesDemandSet.Click

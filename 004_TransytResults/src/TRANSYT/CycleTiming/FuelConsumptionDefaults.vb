@@ -19,7 +19,7 @@ Friend Class FuelConsumptionDefaults
 
         Dim fuelOptions As FuelConsumptionOptions = dataFile.TransytData.Network.NetworkOptions.FuelConsumption
         If fuelOptions.FuelParameterss.Count = 0 Then
-            Dim newParameters As FuelParameters = DataModelUtilities.UtilDataModelModification.AddNestedElement(Of FuelParameters)(dataFile, fuelOptions, True, False)
+            Dim newParameters As FuelParameters = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of FuelParameters)(dataFile, fuelOptions, True, False)
             newParameters.Description.Value = Localisation.Translator.Translate("Year 2010 base figures (WebTAG, October 2013)")
 
             'Fill in base values for this fuel consumption model

@@ -59,7 +59,7 @@ Friend Class GiveWayMovementPruner
         For Each trafficStreamId As String In strs
             ' Each downstream stream that lacked a movement gets a new one pointing at its
             ' DisplayID text.
-            DataModelUtilities.UtilDataModelModification.method_2(Of Movement)(dataFile, stream.GiveWayData, True, False).DestinationTrafficStream.Value = trafficStreamId
+            DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of Movement)(dataFile, stream.GiveWayData, True, False).DestinationTrafficStream.Value = trafficStreamId
         Next
 
     End Sub

@@ -187,7 +187,7 @@ Partial Public Class DataFileTransyt
         '
         'add phases and stages to Controller Stream 1
         Dim c1 As TRANSYTDataModel.TRANSYTData.ControllerStream
-        c1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(Me, TransytData.Network.ControllerStreams, True, True)
+        c1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(Me, TransytData.Network.ControllerStreams, True, True)
         '---position
         c1.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(40, 30, 0)
         '
@@ -195,27 +195,27 @@ Partial Public Class DataFileTransyt
         ' The collection is cleared first so that the stream ends up with exactly the two phases
         ' added below.
         phases.Phases.Clear()
-        p1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
-        p2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
+        p1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
+        p2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me, phases, True, False)
         '
         'add ODMatrix 1 and add the flows, positions etc...
         Dim odmatrix1 As TRANSYTDataModel.TRANSYTData.ODMatrix
-        odmatrix1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrix)(Me, TransytData.Network.ODMatrices, True, False)
+        odmatrix1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.ODMatrix)(Me, TransytData.Network.ODMatrices, True, False)
         '---position
         odmatrix1.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-40, 30, 0)
         ' Cleared first so that the matrix holds exactly two locations.
         odmatrix1.Locations.Locations.Clear()
-        Dim od1Location1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
+        Dim od1Location1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
         od1Location1.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-80, 0, 0)
-        Dim od1Location2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
+        Dim od1Location2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation)(Me, odmatrix1.Locations, True, False)
         od1Location2.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(80, 0, 0)
         ' These two flow elements fill the OD flow matrix for the two locations.
-        Dim od1morigin1Destination1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
-        Dim od1morigin1Destination2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
+        Dim od1morigin1Destination1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
+        Dim od1morigin1Destination2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement)(Me, odmatrix1.FlowMatrix, True, False)
         '
         'add arms to Controller Stream 1 and add flows, positions etc...
         Dim a1 As TRANSYTDataModel.TRANSYTData.Arm
-        a1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         '---assign the traffic streams
         a1.TrafficStreams.TrafficStreams(0).Signals.Phase.Value = p1.UniqueID.Value
         '---position
@@ -224,7 +224,7 @@ Partial Public Class DataFileTransyt
         '
         od1Location2.Entries.Value = "1/1"
         Dim a2 As TRANSYTDataModel.TRANSYTData.Arm
-        a2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         '---assign the traffic streams
         a2.TrafficStreams.TrafficStreams(0).Signals.Phase.Value = p2.UniqueID.Value
         '---position
@@ -235,7 +235,7 @@ Partial Public Class DataFileTransyt
         Dim a1d As TRANSYTDataModel.TRANSYTData.Arm
         ' The exit arms carry no signals and no flow restriction; they only receive traffic from
         ' the entries.
-        a1d = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a1d = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         a1d.TrafficStreams.TrafficStreams(0).IsSignalControlled.Value = False
         a1d.TrafficStreams.TrafficStreams(0).HasRestrictedFlow.Value = False
         '---position
@@ -244,7 +244,7 @@ Partial Public Class DataFileTransyt
         '
         od1Location2.Exits.Value = "3/1"
         Dim a2d As TRANSYTDataModel.TRANSYTData.Arm
-        a2d = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
+        a2d = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         a2d.TrafficStreams.TrafficStreams(0).IsSignalControlled.Value = False
         a2d.TrafficStreams.TrafficStreams(0).HasRestrictedFlow.Value = False
         '---position
@@ -253,18 +253,18 @@ Partial Public Class DataFileTransyt
         '
         od1Location1.Exits.Value = "4/1"
         '
-        Dim ts2s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a1d.TrafficStreams.TrafficStreams(0).Sources)
+        Dim ts2s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a1d.TrafficStreams.TrafficStreams(0).Sources)
         ts2s1.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
         ' The source is a traffic stream, so the link reference is left empty.
         ts2s1.SourceLink.Value = ""
         ts2s1.SourceTrafficStream.Value = "2/1"
-        Global.Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts2s1, True, True, False, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts2s1, True, True, False, True)
 
-        Dim ts3s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a2d.TrafficStreams.TrafficStreams(0).Sources)
+        Dim ts3s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a2d.TrafficStreams.TrafficStreams(0).Sources)
         ts3s1.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
         ts3s1.SourceLink.Value = ""
         ts3s1.SourceTrafficStream.Value = "1/1"
-        Global.Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts3s1, True, True, False, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts3s1, True, True, False, True)
 
         'create stages and phases to Controller Stream 1
         'phase timings
@@ -275,8 +275,8 @@ Partial Public Class DataFileTransyt
         Dim p1s As TRANSYTDataModel.TRANSYTData.LibraryStage
         Dim p2s As TRANSYTDataModel.TRANSYTData.LibraryStage
         '
-        p1s = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
-        p2s = Global.Utilities.DataModelUtilities.UtilDataModelModification.method_2(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
+        p1s = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
+        p2s = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me, stageLibrary, True, False)
         '
         p1s.PhasesInStage.ValueCsv = New List(Of String) From {p1.UniqueID.Value}
         p2s.PhasesInStage.ValueCsv = New List(Of String) From {p2.UniqueID.Value}

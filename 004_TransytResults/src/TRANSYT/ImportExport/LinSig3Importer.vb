@@ -417,7 +417,7 @@ Namespace TRANSYT.ImportExport
                 Dim demandSetSchema = transytFile.DemandSetManager.CurrentDataSet.Schema
 
                 For setIndex As Integer = 0 To linSigReportReads.Count - 2
-                    Dim previousDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.NewIdentifiable(Of IFrameworkDemandSet)(transytFile.DemandSetManager.CurrentDataSet)
+                    Dim previousDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(transytFile.DemandSetManager.CurrentDataSet)
                     DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousDemandSet, False, True, False, False, Nothing)
                     transytFile.DemandSetManager.AddAnalysisSet(transytFile.DemandSetManager.CurrentDataSet, previousDemandSet)
                     transytFile.DemandSetManager.SetCurrentAnalysisSet(previousDemandSet, False, False)
@@ -459,7 +459,7 @@ Namespace TRANSYT.ImportExport
 
                 For setIndex As Integer = 0 To linSigReportReads.Count - 2
 
-                    Dim previousAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.NewIdentifiable(Of IFrameworkAnalysisSet)(transytFile.AnalysisSetManager.CurrentDataSet)
+                    Dim previousAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkAnalysisSet)(transytFile.AnalysisSetManager.CurrentDataSet)
 
                     DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousAnalysisSet, False, True, False, False, Nothing)
 

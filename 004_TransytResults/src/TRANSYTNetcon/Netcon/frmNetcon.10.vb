@@ -168,7 +168,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub DeleteControllerStreamClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDeleteSignalController.Click
             Dim selectedStream As ControllerStream = CType(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItemControllerStream
 
-            DataModelUtilities.UtilDataModelModification.method_3(Of ControllerStream)(dataFile, selectedStream, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of ControllerStream)(dataFile, selectedStream, False)
 
         End Sub
 

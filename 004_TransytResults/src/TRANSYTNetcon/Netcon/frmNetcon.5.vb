@@ -123,7 +123,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuDeletePedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossing.Click
         Dim xpedcross As PedestrianCrossing = App.Views.PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItemPedestrianCrossing
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, xpedcross, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, xpedcross, False)
     End Sub
     Private Sub mnuAddNewPedCrossingSegment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddNewPedCrossingSegment.Click
         ' For the segment menus the Tag must be a NetconLineSegment, or the CType throws.
@@ -227,7 +227,7 @@ Partial Public Class frmNetcon
         ' The connector is looked up from the Tag, and its connected-crossing data node is
         ' removed. The refresh is raised with the same flag as the split's final refresh.
         Dim linkToDelete As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector = PedestrianCrossingConnector2.FindConnector(ctxPedCrossingConnector.Tag).Connection.XDataNodeItemConnectedCrossing
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, linkToDelete, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, linkToDelete, False)
         DataFile.RaiseRefresh(True, Me)
     End Sub
 
@@ -375,7 +375,7 @@ Partial Public Class frmNetcon
 
     Private Sub mnuDeleteLink_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteLink.Click
         Dim linkToDelete As Link = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, linkToDelete, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, linkToDelete, False)
     End Sub
     Private Sub mnuAddLinkBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuAddLinkBend.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
@@ -457,7 +457,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuDeleteNode_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteNode.Click
         Dim xDeleteNode As TRANSYTDataModel.TRANSYTData.TrafficNode = CType(ctxNode.Tag, TrafficNodeDisplay).TrafficNode.XDataNodeItemTrafficNode
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, xDeleteNode, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, xDeleteNode, False)
     End Sub
 
     Private Sub mnuShowIntergreen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuShowIntergreen.Click

@@ -155,9 +155,9 @@ Partial Public Class frmNetcon
         ' If this is the arm's only stream, the arm two parents up is deleted instead, so no arm
         ' is left with zero streams.
         If selectedtrafficstreamobject.ParentArm.TrafficStreams.Count = 1 Then
-            DataModelUtilities.UtilDataModelModification.DeleteItem(Of Arm)(dataFile, objectTrafficstreamChosen.Parent.Parent, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of Arm)(dataFile, objectTrafficstreamChosen.Parent.Parent, False)
         Else
-            DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStream)(dataFile, objectTrafficstreamChosen, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStream)(dataFile, objectTrafficstreamChosen, False)
         End If
 
     End Sub
@@ -179,7 +179,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteLane(sender As Object, e As EventArgs) Handles mnuDeleteLane.Click
         Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
         Dim laneDelete As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
-        DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, laneDelete, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, laneDelete, False)
 
     End Sub
     Private Sub ToggleAutoSetMovements(sender As Object, e As EventArgs) Handles mnuStreamAutoSetUserMovements.Click
@@ -291,10 +291,10 @@ Partial Public Class frmNetcon
         Dim newLanes As New List(Of TrafficStreamLanesLane)(newStream.Lanes.Lanes)
         For index As Integer = newLanes.Count - 1 To 0 Step -1
             If index <> laneIndex Then
-                DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, newLanes(index), False)
+                DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, newLanes(index), False)
             End If
         Next
-        DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, xLane, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, xLane, False)
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
     End Sub
 

@@ -249,7 +249,7 @@ Partial Public Class frmTRANSYT
         Dim graph As CFPGraph = file.TransytData.Options.Reporting.CFPGraphs.CFPGraphs.FirstOrDefault()
         ' If no graph exists yet, one is added to the file, so opening the grid can change the
         ' data.
-        If graph Is Nothing Then graph = DataModelUtilities.UtilDataModelModification.AddNewItem(Of CFPGraph)(file, file.TransytData.Options.Reporting.CFPGraphs, True, False)
+        If graph Is Nothing Then graph = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of CFPGraph)(file, file.TransytData.Options.Reporting.CFPGraphs, True, False)
         UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataGrid, graph, Nothing)
     End Sub
 

@@ -463,9 +463,9 @@ Partial Public Class frmTRANSYT
     Private Sub OnGenerateTemplateImageClick(sender As Object, e As EventArgs) Handles mnuSaveTemplate.Click
         AppState.StatusManager.StatusToBusy(Localisation.Translator.Translate("Generating Template Image..."), True)
         Dim tFile As DataFileTransyt = CType(CurrentFileManager.CurrentFile, DataFileTransyt)
-        ' The event log list is added as a standalone list before the image is generated and the
-        ' file is saved.
-        DataModelUtilities.UtilDataModelModification.AddStandaloneList(tFile, "EventLogs", tFile.TransytData.Network.AuditTrail.EventLogss, tFile.TransytData.Network.AuditTrail.EventLogss.EventLogss.Schema, True, False)
+        ' The event logs are cleared, silently and unlogged, before the image is generated and
+        ' the file is saved.
+        DataModelUtilities.UtilDataModelModification.DeleteAllOfType(tFile, "EventLogs", tFile.TransytData.Network.AuditTrail.EventLogss, tFile.TransytData.Network.AuditTrail.EventLogss.EventLogss.Schema, True, False)
         Dim currentDataFile As DataFile = CurrentFileManager.CurrentFile
         UpdateTemplateImage(currentDataFile)
         AppState.StatusManager.StatusToReady()

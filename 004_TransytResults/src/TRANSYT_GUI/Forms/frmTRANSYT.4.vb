@@ -57,7 +57,7 @@ Partial Public Class frmTRANSYT
 
                     ' Removes the whole EventLogs collection from the clone only. The open file is
                     ' never modified by this handler.
-                    Global.Utilities.DataModelUtilities.UtilDataModelModification.RemoveObject(file, "EventLogs", file.TransytData.Network.AuditTrail.EventLogss, file.TransytData.Network.AuditTrail.EventLogss.EventLogss.Schema, True, False)
+                    Global.Utilities.DataModelUtilities.UtilDataModelModification.DeleteAllOfType(file, "EventLogs", file.TransytData.Network.AuditTrail.EventLogss, file.TransytData.Network.AuditTrail.EventLogss.EventLogss.Schema, True, False)
 
                     ' The name comes from the open file, not the clone. Nothing is taken to mean
                     ' the file has never been saved, which is why the Else branch asks the user to

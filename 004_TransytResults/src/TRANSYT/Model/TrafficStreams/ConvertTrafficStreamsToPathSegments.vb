@@ -25,7 +25,7 @@ Public Class ConvertTrafficStreamsToPathSegments
     ''' </summary>
     Private Shared Sub CreateNewPathSegment(dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt, stream As TRANSYTDataModel.TRANSYTData.TrafficStream, newPathSegments As List(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment), sources As List(Of String), dictPcuFlowIn As Dictionary(Of Integer, FlowRate), vehicleKind As VehicleType)
         Dim StreamPathSegments As PathSegmentsFeeder = stream.PathSegmentsFeeder
-        Dim feederPathSegment = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of Link2)(dataFileTransyt, StreamPathSegments, True, False)
+        Dim feederPathSegment = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of Link2)(dataFileTransyt, StreamPathSegments, True, False)
 
         Dim traffStreamNameSource As New ArmTrafficStreamId(stream)
 
@@ -108,7 +108,7 @@ Public Class ConvertTrafficStreamsToPathSegments
 
         For Each source In sources
 
-            Dim pathSegmentSource = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of SourceItem)(dataFileTransyt, feederPathSegment.Sources, True, False)
+            Dim pathSegmentSource = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem)(dataFileTransyt, feederPathSegment.Sources, True, False)
 
             ' A source name containing the traffic-stream separator is treated as a traffic
             ' stream; any other name is treated as a link.
@@ -145,7 +145,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         For Each p In newPathSegments
 
             Dim sources2 = p.Sources
-            Dim source2 = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource)(dataFileTransyt, sources2, True, False)
+            Dim source2 = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource)(dataFileTransyt, sources2, True, False)
             source2.SourceType.Value = SourceTypeProperty.SourceTypeKind.TrafficStream
             source2.SourceLink.Value = ""
             ' Every no-source segment gets the same flows, which are the sum over all of them, not
@@ -185,7 +185,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         Dim newTrafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = dataFileTransyt.TransytData.Network.FindTrafficStream(closedStreamUniqueId)
         Dim closedNetwork As PathSegmentCollection = newTrafficStream.PathSegments
 
-        Dim mainFeederPathSegment = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment)(dataFileTransyt, closedNetwork, True, False)
+        Dim mainFeederPathSegment = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegment)(dataFileTransyt, closedNetwork, True, False)
 
         ' Conflicts are removed one at a time through RemoveObject, and the loop ends only once
         ' each call has taken the first conflict out of the collection. Emptying the list here
@@ -323,7 +323,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         End If
 
         For Each ts2 In newTrafficStream.Flares.Flares
-            Dim aflare = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of Flare2)(dataFileTransyt, mainFeederPathSegment.Flares, True, False)
+            Dim aflare = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of Flare2)(dataFileTransyt, mainFeederPathSegment.Flares, True, False)
             aflare.Description.Value = ts2.Description.Value
             aflare.EffectiveStorage.Value = ts2.EffectiveStorage.Value
             aflare.SaturationFlow.Value = ts2.SaturationFlow.Value
@@ -382,7 +382,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         If pathItem IsNot Nothing Then
             ' The previous path item becomes this segment's source, with the timing values just
             ' set on Entry and the path's own flows.
-            Dim pathSegmentSource = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource)(dataFileTransyt, mainFeederPathSegment.Sources, True, False)
+            Dim pathSegmentSource = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource)(dataFileTransyt, mainFeederPathSegment.Sources, True, False)
             If ArmTrafficStreamId.HasSeparator(pathItem) Then
                 Dim a = newTrafficStream.Sources(pathItem)
                 pathSegmentSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.TrafficStream
@@ -572,7 +572,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         ' Conflicts are appended, not matched to existing ones; the callers empty the segment's
         ' conflicts first.
         For Each pcuGiveWayDataItem In listOfPcuGiveWayData
-            Dim ControllingConflict = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of ConflictItem)(dataFileTransyt, givewayData, True, False)
+            Dim ControllingConflict = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of ConflictItem)(dataFileTransyt, givewayData, True, False)
 
             ControllingConflict.ConflictDuration.Value = pcuGiveWayDataItem.ConflictDuration.Value
             ControllingConflict.ConflictShift.Value = pcuGiveWayDataItem.ConflictShift.Value
