@@ -323,7 +323,7 @@ Public Class BendLine
         For Each bend As Bend2 In Me.Bends
             If bend.Equals(StartBend) = False And bend.Equals(EndBend) = False Then
                 ' Now remove all innards
-                DataModelUtilities.UtilDataModelGenericModification.method_5(Me.DiagramData.DataFile, bend.XDataNodeItem, True)
+                DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.DiagramData.DataFile, bend.XDataNodeItem, True)
 
             End If
         Next
@@ -351,7 +351,7 @@ Public Class BendLine
             End If
         Next
 
-        Dim n As IBend2 = DataModelUtilities.UtilDataModelGenericModification.method_3(Me.DiagramData.DataFile, Me.XDataNodeItemBends, segment.StartBend.XDataNodeItem.Schema, True, False)
+        Dim n As IBend2 = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.DiagramData.DataFile, Me.XDataNodeItemBends, segment.StartBend.XDataNodeItem.Schema, True, False)
         Dim c As Integer = 0
 
         ' verts is read by index, so the bend list must hold exactly verts.Count entries after the

@@ -1628,7 +1628,7 @@ Namespace FlowOverlay
 
             For Each upstream In destLink.UpstreamLinks
                 If upstream.Link IsNot Nothing AndAlso upstream.Link.link.Equals(origLink.link) Then
-                    DataModelUtilities.UtilDataModelGenericModification.method_5(NetconDataTransyt.DataFileTransyt, upstream.Connection.XDataNodeItem, False)
+                    DataModelUtilities.UtilDataModelGenericModification.RemoveNode(NetconDataTransyt.DataFileTransyt, upstream.Connection.XDataNodeItem, False)
                     connectState = DragState.Idle
                     Exit Sub
                 End If
@@ -1754,7 +1754,7 @@ Namespace FlowOverlay
 
             For Each upstream In destStream.Upstreams.Values
                 If upstream.UpstreamTrafficStream IsNot Nothing AndAlso upstream.UpstreamTrafficStream.Trafficstream.Equals(origStream.Trafficstream) Then
-                    DataModelUtilities.UtilDataModelGenericModification.method_5(NetconDataTransyt.DataFileTransyt, upstream.Connection.XDataNodeItem, False)
+                    DataModelUtilities.UtilDataModelGenericModification.RemoveNode(NetconDataTransyt.DataFileTransyt, upstream.Connection.XDataNodeItem, False)
                     connectState = DragState.Idle
                     Exit Sub
                 End If

@@ -514,11 +514,11 @@ Public MustInherit Class SourceConnector
     Private Shared Sub ResetBends(ByVal geometry As TransytResults.ILinkGeometry, ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal lastBendIndex As Integer)
         Dim bendCollection As TransytResults.IBendCollection = geometry.Bends
         While bendCollection.Bend.Count() > 0
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.method_5(dataFile, bendCollection.Bend.ElementAtOrDefault(0), True)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, bendCollection.Bend.ElementAtOrDefault(0), True)
         End While
         Dim schema As SchemaModel.SchemaElement = bendCollection.Bend.Schema
         For i As Integer = 0 To lastBendIndex
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.method_3(dataFile, bendCollection, schema, True, False)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(dataFile, bendCollection, schema, True, False)
         Next
         For Each bend As TRANSYTDataModel.TRANSYTData.IBend In bendCollection.Bend
             bend.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(0, 0, 0)

@@ -127,7 +127,7 @@ Namespace TransytDiagram
         Public Sub ApplyModification(ByVal bend As DiagramNodes.Bend2)
             ' Goes through DataFile, so the change is applied to the same data file this context
             ' was built from.
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.method_5(DataFile, bend.XDataNodeItem, True)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, bend.XDataNodeItem, True)
         End Sub
 
         Public Sub ApplyLineChange(ByVal segment As DiagramNodes.Segment)

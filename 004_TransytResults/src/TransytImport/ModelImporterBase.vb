@@ -98,7 +98,7 @@ Namespace TransytImport
                 workingSources.Sources.Add(newSource)
 
                 ' The new source is appended at the end and then sorted back into index order.
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes _
                     (workingSources.Sources, 0)
 
                 _dataFile.TransytData.RefreshCache()
@@ -123,7 +123,7 @@ Namespace TransytImport
             Dim newSource As New TRANSYTDataModel.TRANSYTData.LinkSourcesSource(workingSources)
             newSource.SourceType.Value = TransytResults.SourceTypeProperty.SourceTypeKind.Uniform
             workingSources.Sources.Add(newSource)
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingSources.Sources, 0)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingSources.Sources, 0)
 
             _dataFile.TransytData.RefreshCache()
 
@@ -175,7 +175,7 @@ Namespace TransytImport
                 newConflict.Index.Value = index
                 workingConflicts.Conflicts.Add(newConflict)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingConflicts.Conflicts, 0)
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingConflicts.Conflicts, 0)
 
                 _dataFile.TransytData.RefreshCache()
 
@@ -193,7 +193,7 @@ Namespace TransytImport
                 newFlare.Index.Value = index
                 workingFlares.Flares.Add(newFlare)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes _
                     (workingFlares.Flares, 0)
 
                 _dataFile.TransytData.RefreshCache()
@@ -305,7 +305,7 @@ Namespace TransytImport
                 newPeriod.Index.Value = index
                 workingGreenPeriods.GreenPeriods.Add(newPeriod)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes _
                     (workingGreenPeriods.GreenPeriods, 0)
 
                 _dataFile.TransytData.RefreshCache()
@@ -347,7 +347,7 @@ Namespace TransytImport
                 newGraph.Index.Value = index
                 workingGraphs.CFPGraphs.Add(newGraph)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingGraphs.CFPGraphs, 0)
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingGraphs.CFPGraphs, 0)
 
                 _dataFile.TransytData.RefreshCache()
 
@@ -364,7 +364,7 @@ Namespace TransytImport
                 Dim newLabel As New TransytResults.Label15(workingLabels)
                 workingLabels.Labels.Add(newLabel)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingLabels.Labels, 0)
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingLabels.Labels, 0)
 
                 _dataFile.TransytData.RefreshCache()
 

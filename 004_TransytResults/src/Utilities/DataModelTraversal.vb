@@ -98,7 +98,7 @@ Friend Class DataModelTraversal
         Next
 
         If uniqueResults Then
-            results = DataModelUtilities.UtilDataModelGenericModification.RemoveDuplicates(Of IModelObject)(results, Nothing)
+            results = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IModelObject)(results, Nothing)
         End If
 
         Return results

@@ -100,7 +100,7 @@ Partial Class frmLinkData
     Private Sub EditCurrentDataNode(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         If _selectionHolder IsNot Nothing Then
 
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.ModifyOrCreate(dataFile, _selectionHolder.DataNode, False)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, _selectionHolder.DataNode, False)
 
         End If
 

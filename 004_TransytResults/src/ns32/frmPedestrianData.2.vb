@@ -78,7 +78,7 @@ Partial Friend Class frmPedestrianData
     Private Sub EditSelectedCrossing(sender As Object, e As LinkLabelLinkClickedEventArgs)
 
         If Me._currentSelection IsNot Nothing Then
-            DataModelUtilities.UtilDataModelGenericModification.DeleteItemKeepReferences(dataFile, Me._currentSelection.DataNode, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, Me._currentSelection.DataNode, False)
         End If
 
     End Sub
@@ -222,7 +222,7 @@ Partial Friend Class frmPedestrianData
             ' check keeps the delete off it.
             If (selectedCrossingConflict IsNot Nothing) AndAlso (selectedCrossingConflict.Parent.Parent.Equals(Me._currentSelection.DataNode)) Then
 
-                DataModelUtilities.UtilDataModelGenericModification.DeleteItemKeepReferences(dataFile, selectedCrossingConflict, False)
+                DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, selectedCrossingConflict, False)
             End If
 
         End If
@@ -244,7 +244,7 @@ Partial Friend Class frmPedestrianData
         Dim selectedConnector = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of PedestrianCrossingConnector)(Me.dataFile)
 
         If selectedConnector IsNot Nothing Then
-            DataModelUtilities.UtilDataModelGenericModification.DeleteItemKeepReferences(dataFile, selectedConnector, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, selectedConnector, False)
         End If
 
     End Sub

@@ -543,9 +543,9 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
                 If stream.Parent.TrafficStreams.Count = 1 Then
-                    DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, stream.Parent.Parent, False)
+                    DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, stream.Parent.Parent, False)
                 Else
-                    DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, stream, False)
+                    DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, stream, False)
                 End If
             End If
 
@@ -627,11 +627,11 @@ Namespace ns33
                         ' same in both branches, and any other parent type is silently ignored.
                         If TypeOf Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent Is TRANSYTDataModel.TRANSYTData.AllMovementsConflict Then
 
-                            DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
+                            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
 
                         ElseIf TypeOf Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent Is TRANSYTDataModel.TRANSYTData.MovementConflict Then
 
-                            DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
+                            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
 
                         End If
                     End If

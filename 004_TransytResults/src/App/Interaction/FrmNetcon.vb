@@ -497,7 +497,7 @@ Public Class FrmNetcon
     Private Sub LabelDeleteClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuLabelDelete.Click
         Dim label As NetconLabel = TryCast(ctxLabel.Tag, NetconLabel)
         If label IsNot Nothing Then
-            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItem(_netconData.DataFile, label.Label.XDataNodeItem, True)
+            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(_netconData.DataFile, label.Label.XDataNodeItem, True)
             _netconData.DataFile.NotifyModified(True, Me)
         End If
     End Sub

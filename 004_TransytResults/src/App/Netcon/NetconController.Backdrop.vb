@@ -326,7 +326,7 @@ Namespace App.Netcon
                     ' Lock and remove rules are checked again for each object, just before its
                     ' removal and after the visitors have run.
                     If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(Me.NetconData.DataFile, modelObject) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, modelObject) Then
-                        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItem(Me.NetconData.DataFile, modelObject, True)
+                        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.NetconData.DataFile, modelObject, True)
                     End If
                 Next
 
@@ -734,7 +734,7 @@ Namespace App.Netcon
 
 
                 ' All qualifying objects are removed in one call, after the visitors have run.
-                Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveItems(Me.NetconData.DataFile, removeList, False)
+                Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNodes(Me.NetconData.DataFile, removeList, False)
 
                 Me.NetconData.DataFile.NotifyModified(True, Me)
                 ' This runs after NotifyModified, so anything run inside that call still sees the

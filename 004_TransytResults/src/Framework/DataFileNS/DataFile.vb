@@ -757,7 +757,7 @@ Namespace Framework.DataFileNS
 
         Public Sub RefreshAllDemandSets()
 
-            For Each demand As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.FirstOrReplicateMany(Of IFrameworkDemandSet)(Me.Data.DemandSets.DemandSet, Nothing)
+            For Each demand As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(Me.Data.DemandSets.DemandSet, Nothing)
                 ' Each demand set is selected in turn and refreshed softly, so the last one in the
                 ' list stays selected afterwards.
                 Me.DemandSetManager.SelectDemandSet(demand, False, False)

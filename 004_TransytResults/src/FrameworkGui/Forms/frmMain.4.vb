@@ -524,7 +524,7 @@ Namespace FrameworkGui.Forms
     Private Sub AddDemandSetClick(sender As Object, e As EventArgs) Handles mnuAddDemandSet.Click
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.DemandSetManager.CurrentDataSet.Schema
-      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.UserAddsNewDataObjectGeneric(Me.CurrentFile,
+      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.CurrentFile,
                                                                                                                            Me.CurrentFile.Data.DemandSets,
                                                                                                                            requiredSchema,
                                                                                                                            False, True)
@@ -536,7 +536,7 @@ Namespace FrameworkGui.Forms
 
     Private Sub AddAnalysisSetClick(sender As Object, e As EventArgs) Handles mnuAddAnalysisSet.Click
       Dim requiredSchema As SchemaElement = Me.CurrentFile.AnalysisSetManager.CurrentDataSet.Schema
-      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.UserAddsNewDataObjectGeneric(Me.CurrentFile,
+      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.CurrentFile,
                                                                                                                            Me.CurrentFile.Data.AnalysisSets,
                                                                                                                            requiredSchema,
                                                                                                                            False, True)
@@ -547,7 +547,7 @@ Namespace FrameworkGui.Forms
     Private Sub CopyDemandSetClick(sender As Object, e As EventArgs) Handles mnuCopyDemandSet.Click
 
       Dim sourceDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(Me.CurrentFile.DemandSetManager.CurrentDataSet)
-      DataModelUtilities.UtilDataModelGenericModification.UserAddsCopy(Me.CurrentFile, sourceDemandSet, False, True, False, False, Nothing)
+      DataModelUtilities.UtilDataModelGenericModification.AddNode(Me.CurrentFile, sourceDemandSet, False, True, False, False, Nothing)
       Me.CurrentFile.DemandSetManager.ChangeCurrentDataSet(Me.CurrentFile.DemandSetManager.CurrentDataSet, sourceDemandSet)
 
       ShowDataNode(sourceDemandSet)
@@ -556,7 +556,7 @@ Namespace FrameworkGui.Forms
     Private Sub CopyAnalysisSetClick(sender As Object, e As EventArgs) Handles mnuCopyAnalysisSet.Click
 
       Dim sourceAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkAnalysisSet)(Me.CurrentFile.AnalysisSetManager.CurrentDataSet)
-      DataModelUtilities.UtilDataModelGenericModification.UserAddsCopy(Me.CurrentFile, sourceAnalysisSet, False, True, False, False, Nothing)
+      DataModelUtilities.UtilDataModelGenericModification.AddNode(Me.CurrentFile, sourceAnalysisSet, False, True, False, False, Nothing)
       Me.CurrentFile.AnalysisSetManager.ChangeCurrentDataSet(Me.CurrentFile.AnalysisSetManager.CurrentDataSet, sourceAnalysisSet)
 
       ShowDataNode(sourceAnalysisSet)

@@ -70,12 +70,12 @@ Friend Class LinkDataCopier
                 If lnk.GiveWayData.Conflicts.Count <> MajorLink.GiveWayData.Conflicts.Count Then
                     'Need to add the same number of conflicts as the major link.  
                     While lnk.GiveWayData.Conflicts.Count > MajorLink.GiveWayData.Conflicts.Count
-                        DataModelUtilities.UtilDataModelGenericModification.RemoveFromCollection(dataFileTransyt, lnk.GiveWayData.Conflicts(0), True)
+                        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFileTransyt, lnk.GiveWayData.Conflicts(0), True)
                     End While
                     While lnk.GiveWayData.Conflicts.Count < MajorLink.GiveWayData.Conflicts.Count
                         ' New conflicts are created from the major link's first conflict's schema,
                         ' so the added entries have the same kind as the major link's.
-                        DataModelUtilities.UtilDataModelGenericModification.AddNewToCollection(dataFileTransyt, DataModelUtilities.UtilDataModelGenericModification.GetCollectionForSchema(lnk.GiveWayData, MajorLink.GiveWayData.Conflicts(0).Schema), True, False, False, True, Nothing)
+                        DataModelUtilities.UtilDataModelGenericModification.AddNode(dataFileTransyt, DataModelUtilities.UtilDataModelGenericModification.CreateNode(lnk.GiveWayData, MajorLink.GiveWayData.Conflicts(0).Schema), True, False, False, True, Nothing)
                     End While
                 End If
                 ' Conflicts are paired by index and rely on the counts being equal after the

@@ -418,7 +418,7 @@ Namespace TRANSYT.ImportExport
 
                 For setIndex As Integer = 0 To linSigReportReads.Count - 2
                     Dim previousDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(transytFile.DemandSetManager.CurrentDataSet)
-                    DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousDemandSet, False, True, False, False, Nothing)
+                    DataModelUtilities.UtilDataModelGenericModification.AddNode(transytFile, previousDemandSet, False, True, False, False, Nothing)
                     transytFile.DemandSetManager.AddAnalysisSet(transytFile.DemandSetManager.CurrentDataSet, previousDemandSet)
                     transytFile.DemandSetManager.SetCurrentAnalysisSet(previousDemandSet, False, False)
                 Next
@@ -461,7 +461,7 @@ Namespace TRANSYT.ImportExport
 
                     Dim previousAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkAnalysisSet)(transytFile.AnalysisSetManager.CurrentDataSet)
 
-                    DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousAnalysisSet, False, True, False, False, Nothing)
+                    DataModelUtilities.UtilDataModelGenericModification.AddNode(transytFile, previousAnalysisSet, False, True, False, False, Nothing)
 
                     transytFile.AnalysisSetManager.AddAnalysisSet(transytFile.AnalysisSetManager.CurrentDataSet, previousAnalysisSet)
                     transytFile.AnalysisSetManager.SetCurrentAnalysisSet(previousAnalysisSet, False, False)
@@ -1322,7 +1322,7 @@ Namespace TRANSYT.ImportExport
                     ' cells 2 and 3 as hourly PCU flows.
                     For Each eachMovement In trafficStreamGiveWay.GiveWayData.Movements
                         If eachMovement.Conflicts.Count > 0 Then
-                            DataModelUtilities.UtilDataModelGenericModification.Delete(transytFile, eachMovement.Conflicts.First(), False)
+                            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(transytFile, eachMovement.Conflicts.First(), False)
                         End If
                         If eachGiveWay.Item(1).Contains(eachMovement.DestinationTrafficStream.Value) Then
                             eachMovement.MaxFlowAtGiveWay.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(CDbl(eachGiveWay.Item(2)), Cpdm.Units.Kind.Hours)

@@ -360,7 +360,7 @@ Namespace TRANSYT.ImportExport
                     Throw New Exception(String.Format("Unable to find Schema item {0} on {1}", childName, fullPath))
                 End If
 
-                Dim newItem As IModelObject = DataModelUtilities.UtilDataModelGenericModification.AddChild(parentItem, schemaItem)
+                Dim newItem As IModelObject = DataModelUtilities.UtilDataModelGenericModification.CreateNode(parentItem, schemaItem)
                 For Each key As Tuple(Of String, String) In PathParser.ParseArrayReferences(arrayReferences)
 
                     ' now find the key

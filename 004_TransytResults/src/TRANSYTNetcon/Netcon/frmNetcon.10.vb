@@ -198,7 +198,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub DeletePriorityElementClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDeletePriority.Click
 
             Dim iPriorityElement As IModelObject = CType(ctxPriorityElement.Tag, PriorityElementView).PriorityElement.XDataNodeItem
-            DataModelUtilities.UtilDataModelGenericModification.method_5(dataFile, iPriorityElement, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, iPriorityElement, False)
 
         End Sub
 

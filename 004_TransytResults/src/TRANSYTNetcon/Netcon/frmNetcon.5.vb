@@ -70,13 +70,13 @@ Partial Public Class frmNetcon
         If RuleRegistry.AddRemoveRules.AddRemoveRuleTest(DataFile, GetParent, SchemaOfElement) Then
             Dim PasteElementValue As IModelObject
             If copy Then
-                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.InsertCopyElement(element)
+                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.ResolveNodeFromParent(element)
             Else
-                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.InsertNewElement(GetParent, SchemaOfElement)
+                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.CreateNode(GetParent, SchemaOfElement)
             End If
             ' The new element is pasted into the data file, with the source element passed as the
             ' reference.
-            DataModelUtilities.UtilDataModelGenericModification.PasteElementValue(DataFile, PasteElementValue, False, True, True, True, element)
+            DataModelUtilities.UtilDataModelGenericModification.AddNode(DataFile, PasteElementValue, False, True, True, True, element)
             Return PasteElementValue
         End If
         Return Nothing
@@ -168,7 +168,7 @@ Partial Public Class frmNetcon
         ' Removes the bend's data node. The drawing updates from the data file rather than from
         ' this menu.
         Dim xBend As IModelObject = CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend).Bend.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, xBend, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, xBend, False)
     End Sub
 
     ''' <summary>
@@ -444,7 +444,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuDeleteBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteBend.Click
         Dim xBend As IModelObject = CType(ctxLinkNode.Tag, DiagramRendering.NetconBend).Bend.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, xBend, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, xBend, False)
     End Sub
 
     Private Sub mnuAddCopyNode_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuAddCopyNode.Click
@@ -482,7 +482,7 @@ Partial Public Class frmNetcon
     ''' </summary>
     Private Sub DeleteConnection(ByVal viewConnection As ViewDataNS.ViewObjectConnection)
         Dim pedX As IModelObject = viewConnection.Connection.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, pedX, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, pedX, False)
     End Sub
 End Class
 #End Region

@@ -68,7 +68,7 @@ Partial Public Class frmNetcon
     Private Sub RemoveBendItem(sender As Object, e As EventArgs) Handles mnuDeleteSourceBend.Click
 
         Dim lBendItem As IModelObject = DirectCast(DirectCast(sender, ToolStripItem).Owner.Tag, NetconBend).Bend.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteItem(dataFile, lBendItem, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, lBendItem, False)
 
 
     End Sub
@@ -189,7 +189,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub DeleteMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixDelete.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteItem(dataFile, lDataNodeItem, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, lDataNodeItem, False)
     End Sub
 
     Private Sub EditODMatrix(sender As Object,
@@ -222,7 +222,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub DeleteLocation(sender As Object, e As EventArgs) Handles mnuOdLocationDelete.Click
         Dim lNode = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteItem(dataFile, lNode, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, lNode, False)
     End Sub
 
 

@@ -57,7 +57,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteArm(ByVal sender As Object, e As EventArgs) Handles mnuDeleteArm.Click
         Dim viewArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
         Dim armItem As Arm = viewArm.Arm.xDataNodeItemArm
-        DataModelUtilities.UtilDataModelGenericModification.RemoveItem(dataFile, armItem, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, armItem, False)
     End Sub
 
     Private Sub RemoveArmItem(sender As Object, e As EventArgs) Handles mnuAddNewArm.Click

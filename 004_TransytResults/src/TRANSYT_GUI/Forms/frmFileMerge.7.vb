@@ -7,8 +7,8 @@ Partial Public Class frmFileMerge
     Private Sub CopyGenericItems(Of T As Core.IModelObject, U As Core.IModelObject)(targetFile As DataFileTransyt, sourceFile As DataFileTransyt, parentItem As T, items As IEnumerable(Of U))
         For Each item As U In items
 
-            Dim transferred As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.TransferItem(item, parentItem)
-            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.AddToDataModel(targetFile, transferred, True, False, False, True, Nothing)
+            Dim transferred As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.ResolveNode(item, parentItem)
+            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.AddNode(targetFile, transferred, True, False, False, True, Nothing)
 
         Next
 

@@ -173,7 +173,7 @@ Namespace FrameworkGui.Reports.ReportWriters
         AppState.StatusManager.method_2(String.Format(Localisation.Translator.Translate("Writing Analysis Set {0}: {1}"), CStr(dataset.CurrentDataSetID), IIf(caption = "NONE", "", caption)), True)
 
         'Sort data rows
-        Dim sortedAllFieldsToAnalyse As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.method_9(allFieldsToAnalyse, dataSortOrder)
+        Dim sortedAllFieldsToAnalyse As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(allFieldsToAnalyse, dataSortOrder)
 
         'Keep only the rows whose time segment is known to the time segment manager
         Dim sortedAllFieldsToAnalyseFiltered = New List(Of IModelObject)

@@ -32,7 +32,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         ' Old conflicts are removed the same way as on path segments; the loop ends only when
         ' RemoveObject empties the collection.
         While feederPathSegment.GiveWayData.Conflicts.Count > 0
-            DataModelUtilities.UtilDataModelGenericModification.RemoveObject(dataFileTransyt, feederPathSegment.GiveWayData.Conflicts.First, True)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFileTransyt, feederPathSegment.GiveWayData.Conflicts.First, True)
         End While
         feederPathSegment.IsMinorShared.Value = False
         feederPathSegment.MajorLink.Value = ""
@@ -191,7 +191,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         ' each call has taken the first conflict out of the collection. Emptying the list here
         ' keeps the conflicts that UpdateGiveWayData appends later from adding to stale ones.
         While mainFeederPathSegment.GiveWayData.Conflicts.Count > 0
-            DataModelUtilities.UtilDataModelGenericModification.RemoveObject(dataFileTransyt, mainFeederPathSegment.GiveWayData.Conflicts.First, True)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFileTransyt, mainFeederPathSegment.GiveWayData.Conflicts.First, True)
         End While
 
         ' A count of one means the segment just obtained is the only one on this stream. It
