@@ -5,7 +5,7 @@ Namespace Animation2
 Friend Class TimeSegmentAligner
     'set the total number of timesegments
     Public Shared Sub SyncTimeSegmentItems(Of T As {ITimeSegmentItem, IModelObject})(ByVal collectionParent As IModelObject, ByVal NumTimeSegments As Integer, ByVal smallestTimeSegment0Index As Boolean, Optional ByVal setTo1 As Boolean = False)
-        Dim TimeSegList As IList(Of T) = DataModelUtilities.UtilDataModelExploring.GetCollection(Of T)(collectionParent)
+        Dim TimeSegList As IList(Of T) = DataModelUtilities.UtilDataModelExploring.GetFirstCollection(Of T)(collectionParent)
         If TimeSegList Is Nothing Then Throw New Exception("Unable to find collection for Timesegment items!")
         Dim smallestTimeSegPoss As Integer = 0
         Dim largestTimeSegPoss As Integer = NumTimeSegments

@@ -92,7 +92,7 @@ Public Class FilteredGridItems
         Dim items As New List(Of IModelObject)
 
         If Not _dataGridFields Is Nothing Then
-            For Each item In DataModelUtilities.UtilDataModelExploring.method_14(CurrentDataFile.Data, _dataGridFields.xschema.Lookup)
+            For Each item In DataModelUtilities.UtilDataModelExploring.FindByLookupPath(CurrentDataFile.Data, _dataGridFields.xschema.Lookup)
                 ' Only items accepted by TimeSegmentManager.method_2 are kept.
                 If Me.CurrentDataFile.TimeSegmentManager.method_2(item) Then items.Add(item)
             Next

@@ -26,7 +26,7 @@ Namespace DataTypes
                 'The kind of validation that should be appear here would be when the change to one setting would impinge on the validity of the 
                 'same setting in a different dataset (the most common is the number of a certain type of object) , a call for a Global Revalidate
                 'would be called here.
-                Call DirectCast(Utilities.DataModelUtilities.UtilDataModelExploring.FindCollection(Parent.Parent, Parent.Schema.Name), IInterface3Processor).RefreshIndex(Parent)
+                Call DirectCast(Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(Parent.Parent, Parent.Schema.Name), IInterface3Processor).RefreshIndex(Parent)
 
             End Set
         End Property
@@ -172,7 +172,7 @@ Namespace DataTypes
                 'The kind of validation that should be appear here would be when the change to one setting would impinge on the validity of the 
                 'same setting in a different dataset (the most common is the number of a certain type of object) , a call for a Global Revalidate
                 'would be called here.
-                Call DirectCast(Utilities.DataModelUtilities.UtilDataModelExploring.FindCollection(Parent.Parent, Parent.Schema.Name), IInterface3Processor).RefreshIndex(Parent)
+                Call DirectCast(Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(Parent.Parent, Parent.Schema.Name), IInterface3Processor).RefreshIndex(Parent)
 
             End Set
         End Property

@@ -33,7 +33,7 @@ Namespace DemandSets
 
             Dim newFilteredSettingDataItem As New List(Of ISimpleDataSource)
 
-            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetNode(DataFile.Data, GetType(DataTypes.DemandSetNode))
+            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.FindValuesOfType(DataFile.Data, GetType(DataTypes.DemandSetNode))
                 newFilteredSettingDataItem.Add(CType(dataItem, ISimpleDataSource))
             Next
             Return newFilteredSettingDataItem

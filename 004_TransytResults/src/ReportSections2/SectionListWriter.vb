@@ -81,7 +81,7 @@ Friend Class SectionListWriter
         Dim formattedTitleList As New List(Of SectionEntry)
         formattedTitleList.Add(New SectionEntry(runSetItem, section, True))
         If Not first Then
-            For Each xsection2 As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.method_6(section)
+            For Each xsection2 As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(section)
                 formattedTitleList.Add(New SectionEntry(runSetItem, xsection2, True))
             Next
         End If

@@ -103,7 +103,7 @@ Class TransytDataSetManager
         ' re-entering here and bouncing back.
         If item.Schema.Name.Contains("CruiseTime") Then
             IsDirty = True
-            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(item.Parent)
+            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(item.Parent)
                 If node.Schema.Name.Contains("CruiseSpeed") Then
                     AttachToEntryAttributeIfExit(node, toEntry)
                 End If
@@ -112,7 +112,7 @@ Class TransytDataSetManager
 
         If item.Schema.Name.Contains("CruiseSpeed") Then
             IsDirty = True
-            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(item.Parent)
+            For Each node As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(item.Parent)
                 If node.Schema.Name.Contains("CruiseTime") Then
                     AttachToEntryAttributeIfExit(node, toEntry)
                 End If
@@ -137,7 +137,7 @@ Class TransytDataSetManager
                 Dim junction As TJunction = CType(item.Parent, TJunction)
                 ' First throws when SlopeAndIntercepts is empty. Only the first entry's children
                 ' are refreshed.
-                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
+                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
                     ' method_18 is called directly because this block only runs when toEntry is
                     ' True.
                     method_18(interfaceSlope)
@@ -145,7 +145,7 @@ Class TransytDataSetManager
             End If
             If TypeOf item.Parent Is MajorRoad Or TypeOf item.Parent Is MinorRoad Then
                 Dim junction As TJunction = CType(item.Parent.Parent, TJunction)
-                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
+                For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
                     method_18(interfaceSlope)
                 Next
             End If
@@ -155,7 +155,7 @@ Class TransytDataSetManager
         If TypeOf item.Parent.Parent Is CrossRoad And toEntry Then
             IsDirty = True
             Dim cD As CrossRoad = CType(item.Parent.Parent, CrossRoad)
-            For Each interfaceSlope1 As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.method_1(System.Linq.Enumerable.First(Of CrossRoadSlopeAndIntercept)(cD.SlopeAndIntercepts))
+            For Each interfaceSlope1 As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(System.Linq.Enumerable.First(Of CrossRoadSlopeAndIntercept)(cD.SlopeAndIntercepts))
                 method_18(interfaceSlope1)
             Next
         End If

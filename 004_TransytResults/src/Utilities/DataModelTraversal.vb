@@ -88,7 +88,7 @@ Friend Class DataModelTraversal
 
         ' Candidates come from the whole data file by type name and are kept only when their
         ' Lookup equals this object's.
-        Dim candidates As ICollection(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.FindObjectsByTypeName(dataFile.Data, modelObject.Schema.Name)
+        Dim candidates As ICollection(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.FindDescendantsByName(dataFile.Data, modelObject.Schema.Name)
         For Each candidate As IModelObject In candidates
             ' With includeSelf False, only this exact instance is left out, compared by reference.
             ' Other objects with the same lookup stay.
@@ -273,7 +273,7 @@ Friend Class DataModelTraversal
             results.Add(modelObject)
             Return results
         End If
-        For Each child As IModelObject In DataModelUtilities.UtilDataModelExploring.DataModelChildGroups(modelObject)
+        For Each child As IModelObject In DataModelUtilities.UtilDataModelExploring.GetChildObjects(modelObject)
             If (lookupPath.StartsWith(child.Schema.Lookup)) Then
                 results.AddRange(FindByLookupPath(child, lookupPath))
             End If

@@ -44,14 +44,14 @@ Friend Class RangeChecker
     Private Sub _checkMinMaxNode(ByVal currentFile As Framework.DataFileNS.DataFile, ByVal dataItem As Core.IModelObject, ByVal oAlert As App.Serialization.XmlDocumentNormalizer.ChangeLog)
 
         ' Check values of variables
-        For Each dataInterface As Core.IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetDataInterfaces(dataItem)
+        For Each dataInterface As Core.IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetValueProperties(dataItem)
             ' A node's own fields are checked before its children, so the whole subtree below the
             ' data root is visited.
             _checkMinMaxItem(currentFile, dataInterface, oAlert)
         Next
 
         ' Step through child nodes
-        For Each childItem As Core.IModelObject In DataModelUtilities.UtilDataModelExploring.GetChildNodes(dataItem)
+        For Each childItem As Core.IModelObject In DataModelUtilities.UtilDataModelExploring.GetChildObjects(dataItem)
             _checkMinMaxNode(currentFile, childItem, oAlert)
         Next
 

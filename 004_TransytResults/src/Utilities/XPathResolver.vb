@@ -231,7 +231,7 @@ Namespace Utilities
                     Dim child As IHierarchyNode
 
                     Dim item As Object
-                    For Each child In DataModelUtilities.UtilDataModelExploring.GetChildItems(node, stepName)
+                    For Each child In DataModelUtilities.UtilDataModelExploring.GetChildrenByName(node, stepName)
                         item = child
                         If TypeOf item Is IModelObject Then
                             Dim childNode As IModelObject = CType(item, IModelObject)
@@ -450,7 +450,7 @@ Namespace Utilities
 
             If includeKeys = True Then
                 Dim conditions As New List(Of String)
-                For Each value As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetValueItems(node)
+                For Each value As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetValueProperties(node)
                     Dim attribute As IAttributeValue = TryCast(value, IAttributeValue)
                     If attribute Is Nothing = False Then
                         ' Root attributes are not written as conditions, so the root is matched by

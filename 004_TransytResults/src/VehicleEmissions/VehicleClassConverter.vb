@@ -221,7 +221,7 @@ Public Class EmissionsModel
             Dim uCdt = 13090000.0
             Dim lkm = 3.6
             'fill the calibration matrixes.
-            For Each defaultFuelConsumptionParameter As IModelObject In DataModelUtilities.UtilDataModelExploring.method_6(fuelConsumption.FuelParameterss.First)
+            For Each defaultFuelConsumptionParameter As IModelObject In DataModelUtilities.UtilDataModelExploring.GetChildObjects(fuelConsumption.FuelParameterss.First)
                 ' ID, Extrapolated and Description are skipped. Any other name must be an exact
                 ' class name, and a repeated class makes Add throw ArgumentException.
                 If defaultFuelConsumptionParameter.Schema.Name <> "ID" And

@@ -99,7 +99,7 @@ Friend Class ReportBodyAimsun
 
         Dim runSettings As ResultsSection = aimsunData.RunSettings.AResults
 
-        For Each item As IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.method_6(runSettings)
+        For Each item As IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(runSettings)
             ' Only children whose schema element type is exactly this string get a grid; all
             ' others are skipped.
             If item.Schema.ElementType = "b:AIMSUNResultItems" Then

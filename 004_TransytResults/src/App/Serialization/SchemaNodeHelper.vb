@@ -138,7 +138,7 @@ Namespace App.Serialization
                     Return "A"
                 ElseIf xmlSchemaSpec.Parent.MinMaxPresent Then
                     ' If there is a minmaxnode (and it is not the first item), use the next number
-                    Return CStr(DataModelUtilities.UtilDataModelExploring.GetAllNamedProperties(item.Parent.Parent, item.Parent.Schema.Name).Count + 1)
+                    Return CStr(DataModelUtilities.UtilDataModelExploring.GetChildrenByName(item.Parent.Parent, item.Parent.Schema.Name).Count + 1)
                 End If
             End If
             Return GetDefaultValueForSchema(xmlSchemaSpec)

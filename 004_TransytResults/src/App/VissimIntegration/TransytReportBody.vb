@@ -66,7 +66,7 @@ Friend Class TransytReportBody
         Dim options As LinkSourceNode = ltmdatafile.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM
         SectionWriter.WriteSectionHeader(globalLayout, "VISSIM Results")
 
-        For Each locationToRecord As IModelObject In DataModelUtilities.UtilDataModelExploring.method_6(options.RunSettings.VResults)
+        For Each locationToRecord As IModelObject In DataModelUtilities.UtilDataModelExploring.GetChildObjects(options.RunSettings.VResults)
             ' Only result-item nodes are written, and any other child of VResults is skipped. The
             ' cast to IResultsFile below relies on this check.
             If locationToRecord.Schema.ElementType = "b:VISSIMResultItems" Then

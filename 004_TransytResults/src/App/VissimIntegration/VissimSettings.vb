@@ -94,7 +94,7 @@ Friend Class VissimSettings
 
         ' Only children whose element type is "b:VISSIMResultItems" get a tab. Other children of
         ' VResults are ignored.
-        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaChildrenNodes(VResults)
+        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(VResults)
 
             If xmlNode.Schema.ElementType = "b:VISSIMResultItems" Then
                 ' The key is the schema name, which later code uses to find the tab and the result
@@ -117,7 +117,7 @@ Friend Class VissimSettings
     Private Sub populateTrabsysGrid()
         Dim VResults As TransytResults.ErrorResultsContainer = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.VResults
 
-        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaChildrenNodes(VResults)
+        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(VResults)
 
             If xmlNode.Schema.ElementType = "b:VISSIMResultItems" Then
 

@@ -471,7 +471,7 @@ Namespace Framework.DataFileNS
             ' caches are cleared after that.
             Me.Data.Dispose()
             DataModelUtilities.UtilDataModelXPathHelper.DisposeOfAll()
-            DataModelUtilities.UtilDataModelExploring.DisposeOfAll()
+            DataModelUtilities.UtilDataModelExploring.ValidateCaches()
 
             Me._isDisposed = True
 

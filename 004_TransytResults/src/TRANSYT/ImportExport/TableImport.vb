@@ -381,7 +381,7 @@ Namespace TRANSYT.ImportExport
                     keyItem.ReadXml(sourceNode)
                 Next
 
-                DataModelUtilities.UtilDataModelExploring.GetChildContainerList(parentItem, newItem.Schema.Name).Add(newItem)
+                DataModelUtilities.UtilDataModelExploring.GetCollectionByName(parentItem, newItem.Schema.Name).Add(newItem)
 
                 PopulateDataStructure(newItem)
             End If

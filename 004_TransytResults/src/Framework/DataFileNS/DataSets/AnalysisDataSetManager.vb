@@ -35,7 +35,7 @@ Namespace Framework.DataFileNS.DataSets
 
             ' Every SimpleDataItem node in the file is collected. The cast throws if a node found
             ' does not implement ISimpleDataSource.
-            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetNode(Me.DataFile.Data, GetType(SimpleDataItem))
+            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.FindValuesOfType(Me.DataFile.Data, GetType(SimpleDataItem))
                 newFilteredSettingDataItem.Add(CType(dataItem, ISimpleDataSource))
             Next
             Return newFilteredSettingDataItem

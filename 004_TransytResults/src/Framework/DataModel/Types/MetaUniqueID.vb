@@ -39,7 +39,7 @@ Namespace Framework.DataModel.Types
                 ' Re-keying happens only when the parent's schema has MinMaxPresent set. Otherwise
                 ' the parent stays under its old key.
                 If Parent.Schema.MinMaxPresent = True Then
-                    Call DirectCast(Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindCollection(Parent.Parent, Parent.Schema.Name), IInterface3Processor).RefreshIndex(Parent)
+                    Call DirectCast(Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(Parent.Parent, Parent.Schema.Name), IInterface3Processor).RefreshIndex(Parent)
                 End If
             End Set
         End Property

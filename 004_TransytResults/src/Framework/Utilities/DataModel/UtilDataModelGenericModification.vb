@@ -69,7 +69,7 @@ Public Class UtilDataModelGenericModification
         types(0) = parent.GetType
         Dim parameters As Object() = New Object(0) {}
         parameters(0) = parent
-        Dim list As IList = Global.Utilities.DataModelUtilities.UtilDataModelExploring.method_12(parent, schema.Name)
+        Dim list As IList = Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(parent, schema.Name)
         Dim node As Core.IModelObject
         Try
             node = DirectCast(list.GetType.GetGenericArguments(0).GetConstructor(types).Invoke(parameters), Core.IModelObject)
@@ -104,7 +104,7 @@ Public Class UtilDataModelGenericModification
         If notifyInserted Then
             Me.OnNodeInserted(node, sourceNode)
         End If
-        Dim list As IList = Global.Utilities.DataModelUtilities.UtilDataModelExploring.method_12(parent, node.Schema.Name)
+        Dim list As IList = Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(parent, node.Schema.Name)
         list.Add(node)
         Me.SetIndexes(list, tempIndex)
         If Not silent Then
@@ -183,7 +183,7 @@ Public Class UtilDataModelGenericModification
             Throw New Exception("Missing Parent Node")
         End If
         Me.OnBeforeNodeRemoved(dataFile, node)
-        Dim list As IList = Global.Utilities.DataModelUtilities.UtilDataModelExploring.method_12(parent, node.Schema.Name)
+        Dim list As IList = Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(parent, node.Schema.Name)
         list.Remove(node)
         Me.SetIndexes(list, 0)
         Me.OnNodeRemoved(dataFile, node)

@@ -70,7 +70,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       'This is probably the most useful function for writing arbitrary data
       '
       'Collect fields for analysis
-      Dim lDataNodes As IEnumerable(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.method_6(d)
+      Dim lDataNodes As IEnumerable(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.GetChildObjects(d)
       WriteItems(dataset, reportRunSetItem1, lDataNodes)
 
     End Sub
@@ -88,7 +88,7 @@ Namespace FrameworkGui.Reports.ReportWriters
         If PresentationRulesProvider.SectionPresentationStyleRules.method_1(pDataFile, d).bool_0 Then
           ' Only nodes for which method_1 returns more than one item are written; a node with one
           ' or none is skipped.
-          If DataModelUtilities.UtilDataModelExploring.method_1(d).Count > 1 Then
+          If DataModelUtilities.UtilDataModelExploring.GetValueProperties(d).Count > 1 Then
             ' All column lists are Nothing, so the columns are built from the node's schema.
             WriteNode(dataset, reportRunSetItem1, "", d, Nothing, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False)
 
