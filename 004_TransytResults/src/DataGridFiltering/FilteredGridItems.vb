@@ -162,7 +162,7 @@ Public Class FilteredGridItems
             If Not NSBuild Is Nothing Then
                 For Each tvd As ActiveElement In ActiveDataItems
                     For Each filternode In filterList
-                        If DataModelUtilities.UtilDataModel.IsDescendantOf(filternode, DataModelUtilities.UtilDataModelXPathHelper.method_1(tvd.DataNode, "ancestor-or-self::" & NSBuild.Schema.Name)) Then
+                        If DataModelUtilities.UtilDataModel.IsDescendantOf(filternode, DataModelUtilities.UtilDataModelXPathHelper.SelectNode(tvd.DataNode, "ancestor-or-self::" & NSBuild.Schema.Name)) Then
                             returnList.Add(tvd.DataNode)
                         End If
                     Next

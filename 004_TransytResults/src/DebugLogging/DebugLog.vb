@@ -84,7 +84,7 @@ Friend Class DebugLog
 
 	Public Sub LogDataNodeXPath(ByVal message As String, ByVal file As SchemaModel.SchemaLoader, ByVal dataItem As Core.IModelObject, ByVal unknownFalseBool As Boolean)
 
-		Me.WriteEntry(String.Format("{0} Xpath: {1}", message, Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_19(dataItem)), True)
+		Me.WriteEntry(String.Format("{0} Xpath: {1}", message, Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(dataItem)), True)
 	End Sub
 
 	''' <summary>

@@ -10,12 +10,12 @@ Namespace GiveWayConflicts
                 Dim arm As String
                 arm = networkData.Schema.Name.Substring(5, 1)
                 ' Traffic cannot enter the junction from an arm that is one-way exit.
-                If CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(networkData.Parent, "TrafficRestrictionsArm" + arm), TransytResults.ArmADirectionSetting).Value = TransytResults.ArmADirectionSetting.ArmADirection.OneWayExit Then
+                If CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(networkData.Parent, "TrafficRestrictionsArm" + arm), TransytResults.ArmADirectionSetting).Value = TransytResults.ArmADirectionSetting.ArmADirection.OneWayExit Then
                     Return True
                 End If
                 arm = networkData.Schema.Name.Substring(6, 1)
                 ' Traffic cannot leave the junction by an arm that is one-way entry.
-                If CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(networkData.Parent, "TrafficRestrictionsArm" + arm), TransytResults.ArmADirectionSetting).Value = TransytResults.ArmADirectionSetting.ArmADirection.OneWayEntry Then
+                If CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(networkData.Parent, "TrafficRestrictionsArm" + arm), TransytResults.ArmADirectionSetting).Value = TransytResults.ArmADirectionSetting.ArmADirection.OneWayEntry Then
                     Return True
                 End If
             End If
@@ -23,7 +23,7 @@ Namespace GiveWayConflicts
             If networkData.Schema.Name.StartsWith("Exit") Then
                 Dim arm As String
                 arm = networkData.Schema.Name.Substring(4, 1)
-                If CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(networkData.Parent, "TrafficRestrictionsArm" + arm), TransytResults.ArmADirectionSetting).Value = TransytResults.ArmADirectionSetting.ArmADirection.OneWayEntry Then
+                If CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(networkData.Parent, "TrafficRestrictionsArm" + arm), TransytResults.ArmADirectionSetting).Value = TransytResults.ArmADirectionSetting.ArmADirection.OneWayEntry Then
                     Return True
                 End If
             End If

@@ -16,7 +16,7 @@ Friend Class Optimiser
 
       'Take the starting point
       For Each variable As XParameter In variables
-        Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(workingFile.Data, variable.XPath)
+        Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, variable.XPath)
         ' Every variable starts from its Max.
         Utilities.DataModelUtilities.UtilDataModelIO.method_2(element, variable.Max)
       Next
@@ -55,7 +55,7 @@ Friend Class Optimiser
               previousPenalty = penalty
 
 
-              Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(workingFile.Data, variable.XPath)
+              Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, variable.XPath)
               If element Is Nothing Then Throw New Exception(String.Format("Can't find variable {0}", variable.XPath))
 
               Dim min As Double = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
@@ -79,7 +79,7 @@ Friend Class Optimiser
 
                   penalty = 0
                   For Each target As ResultTarget In targets
-                    Dim targetElement As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(workingFile.Data, target.XPath)
+                    Dim targetElement As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, target.XPath)
                     Dim achv As Double = Utilities.DataModelUtilities.UtilDataModelIO.method_0(targetElement)
                     target.Achieved = achv
                     If target.Target <> 0 Then
@@ -131,12 +131,12 @@ Friend Class Optimiser
 
 
       For Each variable As XParameter In variables
-        Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(workingFile.Data, variable.XPath)
+        Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, variable.XPath)
         variable.OptimisedValue = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
       Next
 
       For Each target As ResultTarget In targets
-        Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(workingFile.Data, target.XPath)
+        Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, target.XPath)
         target.Achieved = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
       Next
 

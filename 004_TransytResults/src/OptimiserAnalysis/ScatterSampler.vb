@@ -46,7 +46,7 @@ Friend Class ScatterSampler
 
         Dim s As String = ""
         For Each variable As XParameter In variables
-          Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(workingFile.Data, variable.XPath)
+          Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, variable.XPath)
           Dim value As Double
           Dim extremeChance As Double
           If favourExtremes Then
@@ -80,7 +80,7 @@ Friend Class ScatterSampler
           Dim triedRun As Boolean = workingFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, frm, True)
 
           For Each target As ResultTarget In targets
-            Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(workingFile.Data, target.XPath)
+            Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, target.XPath)
             Dim value As Double = ResultTarget.ReadValue(element)
             target.Low = Math.Min(target.Low, value)
             target.High = Math.Max(target.High, value)

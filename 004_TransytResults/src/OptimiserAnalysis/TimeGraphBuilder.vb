@@ -42,9 +42,9 @@ Friend Class TimeGraphBuilder
     For Each target As ResultTarget In targets
       ' Walks up from the target's parent to the nearest node carrying @TimeSegment. A target with
       ' no such ancestor gets no points, and the table shows "?" for it.
-      Dim segmentNode As Core.IModelObject = FindTimeSegmentNode(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(dataFile.Data, target.XPath).Parent)
+      Dim segmentNode As Core.IModelObject = FindTimeSegmentNode(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(dataFile.Data, target.XPath).Parent)
       If segmentNode IsNot Nothing Then
-        Dim segment As Integer = Utilities.DataModelUtilities.UtilDataModelIO.method_1(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_7(segmentNode, "@TimeSegment"))
+        Dim segment As Integer = Utilities.DataModelUtilities.UtilDataModelIO.method_1(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(segmentNode, "@TimeSegment"))
         Dim points As New Generic.List(Of TimeGraphPoint)
         For i = 1 To ints
           If dataFile.TimeSegmentManager.vmethod_0(i) Then
@@ -54,7 +54,7 @@ Friend Class TimeGraphBuilder
             ' 5. This is plain text replacement, so every occurrence of that predicate in the path
             ' changes.
             Dim segmentXPath As String = Replace(target.XPath, String.Format("[@TimeSegment='{0}']", segment), String.Format("[@TimeSegment='{0}']", i))
-            Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(dataFile.Data, segmentXPath)
+            Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(dataFile.Data, segmentXPath)
             If element IsNot Nothing Then
               Dim fieldData = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.method_1(dataFile, element)
               Dim str As String = fieldData.string_3
@@ -187,7 +187,7 @@ Friend Class TimeGraphBuilder
 
   Private Shared Function FindTimeSegmentNode(ByVal node As Core.IModelObject) As Core.IModelObject
     If node Is Nothing Then Return Nothing
-    If Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_7(node, "@TimeSegment") IsNot Nothing Then Return node
+    If Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(node, "@TimeSegment") IsNot Nothing Then Return node
     Return FindTimeSegmentNode(node.Parent)
   End Function
 

@@ -33,11 +33,11 @@ Public Class FlowLabelFactory
         If variable = "" Or node Is Nothing Then
             Return "N/A"
         Else
-            Dim nodePath As String = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_20(node)
+            Dim nodePath As String = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(node)
             If Not variable.StartsWith("*/") Then
                 variable = nodePath & "/" & variable
             End If
-            Dim dataLeaf As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(sourceFile.Data, variable)
+            Dim dataLeaf As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(sourceFile.Data, variable)
             If dataLeaf Is Nothing Then
                 Return "N/A"
             Else
@@ -65,7 +65,7 @@ Public Class FlowLabelFactory
             If variablePath = "" Then
                 Return New DisplayResult("N/A", "N/A", Nothing, 0)
             Else
-                Dim dataLeaf As Core.IDataItem = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_5(structureNode, variablePath)
+                Dim dataLeaf As Core.IDataItem = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectKey(structureNode, variablePath)
                 If dataLeaf Is Nothing Then
                     Return New DisplayResult("N/A", "N/A", Nothing, 0)
                 Else

@@ -35,7 +35,7 @@ Friend Class GridLayoutWriter
         Dim sName As String = App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode(Location_Walk).DisplayName
         Dim C As List(Of GridWriter.GridColumn) = New List(Of GridWriter.GridColumn)
 
-        Dim LocationsContainer As Core.IModelObject = UtilDataModelXPathHelper.method_1(F.Data, Location_Walk)
+        Dim LocationsContainer As Core.IModelObject = UtilDataModelXPathHelper.SelectNode(F.Data, Location_Walk)
 
         If LocationsContainer IsNot Nothing Then
           'cloned columns
@@ -59,7 +59,7 @@ Friend Class GridLayoutWriter
           End If
 
 
-          GridWriter.WriteGrid(Info, rs, sName, UtilDataModelXPathHelper.method_0(F.Data, Location_Walk), icomparer, L, C, Nothing, False, True, 0, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+          GridWriter.WriteGrid(Info, rs, sName, UtilDataModelXPathHelper.SelectNodes(F.Data, Location_Walk), icomparer, L, C, Nothing, False, True, 0, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
 
 
         End If

@@ -123,7 +123,7 @@ Class DelayCalculator
     ''' </summary>
     Public Shared Function GetStationaryTime(ByVal sourceobject As Core.IModelObject) As Cpdm.Units.Duration
         'this is an ugly but expedient approach.
-        Return New Cpdm.Units.Duration(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(sourceobject, "StationaryTime"), DataTypes.DoubleField).Value, _
+        Return New Cpdm.Units.Duration(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(sourceobject, "StationaryTime"), DataTypes.DoubleField).Value, _
                                        Cpdm.Units.Kind.Seconds)
     End Function
 
@@ -132,7 +132,7 @@ Class DelayCalculator
     ''' </summary>
     Public Shared Function GetFreeRunningSpeed(ByVal sourceobject As Core.IModelObject) As Cpdm.Units.Speed
         'this is an ugly but expedient approach.
-        Return New Cpdm.Units.Speed(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(sourceobject, "FreeRunningSpeed"), DataTypes.DoubleField).Value, _
+        Return New Cpdm.Units.Speed(CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(sourceobject, "FreeRunningSpeed"), DataTypes.DoubleField).Value, _
                                     Cpdm.Units.SpeedUnit.KilometresPerHour)
     End Function
 

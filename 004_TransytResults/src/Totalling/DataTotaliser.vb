@@ -512,7 +512,7 @@ Namespace Totalling
         ''' Overridable, but the weighted average calls it on the TotaliserHolder instance.
         ''' </summary>
         Protected Overridable Function FindNode(parentNode As IModelObject, path As String) As IXmlTextSerializable
-            Return DataModelUtilities.UtilDataModelXPathHelper.method_3(parentNode, path)
+            Return DataModelUtilities.UtilDataModelXPathHelper.SelectValue(parentNode, path)
         End Function
 
         ''' <summary>
@@ -526,14 +526,14 @@ Namespace Totalling
             For Each pair As KeyValuePair(Of String, SchemaElement) In resultSchemas
                 Dim values As New List(Of IXmlTextSerializable)
                 For Each child As IModelObject In children
-                    Dim value As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.method_3(child, pair.Key)
+                    Dim value As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(child, pair.Key)
                     If value IsNot Nothing Then
                         values.Add(value)
                     End If
                 Next
                 ' The node at the parent's path must suit the result type, or SetTargetValue
                 ' throws "Unsupported Set Type".
-                Me.ComputeResult(dataFile, pair.Value, mode, values).SetTargetValue(DataModelUtilities.UtilDataModelXPathHelper.method_3(parentNode, pair.Key))
+                Me.ComputeResult(dataFile, pair.Value, mode, values).SetTargetValue(DataModelUtilities.UtilDataModelXPathHelper.SelectValue(parentNode, pair.Key))
             Next
         End Sub
 

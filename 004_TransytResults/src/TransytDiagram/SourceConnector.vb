@@ -43,11 +43,11 @@ Public MustInherit Class SourceConnector
 
     Public Overridable ReadOnly Property Index As String
         Get
-            Dim indexAttribute As Core.IAttributeValue = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_7(XDataNodeItem, "@Index")
+            Dim indexAttribute As Core.IAttributeValue = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(XDataNodeItem, "@Index")
             If indexAttribute IsNot Nothing Then
                 Return CStr(CType(indexAttribute, DataTypes.IntValueField).Value)
             End If
-            Dim idNode As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_3(XDataNodeItem, "ID")
+            Dim idNode As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(XDataNodeItem, "ID")
             If idNode IsNot Nothing Then
                 Return CType(idNode, Framework.DataModel.Types.MetaString).Value
             End If

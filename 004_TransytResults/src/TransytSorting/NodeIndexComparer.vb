@@ -42,8 +42,8 @@ Namespace TransytSorting
             Dim index2 As Integer
             ' Both indexes are read before the mode is checked, so every Source must carry an
             ' integer Index, whatever the sort mode.
-            index1 = CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_7(EntryExit1, "@Index"), DataTypes.IntValueField).Value
-            index2 = CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_7(EntryExit2, "@Index"), DataTypes.IntValueField).Value
+            index1 = CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(EntryExit1, "@Index"), DataTypes.IntValueField).Value
+            index2 = CType(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(EntryExit2, "@Index"), DataTypes.IntValueField).Value
             If _sortMode = NodeSortMode.ByParentLink Then
                 Dim parentCompareResult As Integer
                 ' This compares the items' own parents, not the parents of their Sources.

@@ -19,7 +19,7 @@ Friend Class NodeDisplayHelper
         If xPath = "" Then
             Return "N/A"
         End If
-        Dim item As Core.IDataItem = DataModelUtilities.UtilDataModelXPathHelper.method_5(node, xPath)
+        Dim item As Core.IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(node, xPath)
         If Not item Is Nothing Then
             Dim editor As ItemEditors.DataItemEditor = ItemEditors.DataItemEditorFactory.Create(dataFile, item)
             Dim text As String = editor.State.method_4(editor.DisplayValue)

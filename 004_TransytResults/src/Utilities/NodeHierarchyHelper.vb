@@ -41,12 +41,12 @@ Friend Class NodeHierarchyHelper
             Return Nothing
         End If
         Dim result As Core.IModelObject = Nothing
-        Dim source As Core.IModelObject = DataModelUtilities.UtilDataModelXPathHelper.method_1(dataFile.Data, DataModelUtilities.UtilDataModelXPathHelper.method_20(sourceNode))
-        Dim candidate As Core.IModelObject = DataModelUtilities.UtilDataModelXPathHelper.method_1(dataFile.Data, DataModelUtilities.UtilDataModelXPathHelper.method_20(targetNode))
+        Dim source As Core.IModelObject = DataModelUtilities.UtilDataModelXPathHelper.SelectNode(dataFile.Data, DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(sourceNode))
+        Dim candidate As Core.IModelObject = DataModelUtilities.UtilDataModelXPathHelper.SelectNode(dataFile.Data, DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(targetNode))
         Do
             If Me.IsDescendantOf(source, candidate) Then
                 Dim schema As SchemaModel.SchemaElement = candidate.Schema
-                If Not requireKey OrElse Not schema.ChildUniqueId Is Nothing OrElse Not DataModelUtilities.UtilDataModelXPathHelper.method_7(candidate, "@Index") Is Nothing Then
+                If Not requireKey OrElse Not schema.ChildUniqueId Is Nothing OrElse Not DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(candidate, "@Index") Is Nothing Then
                     result = candidate
                     Exit Do
                 End If
@@ -113,7 +113,7 @@ Friend Class NodeHierarchyHelper
             ' children with the same schema name. For example, the third such sibling gets 3. If
             ' the parent is not found, the value is the count plus one.
             If TypeOf field Is DataTypes.ResultIntField Then
-                Dim siblings As ICollection(Of Core.IHierarchyNode) = DataModelUtilities.UtilDataModelXPathHelper.method_9(field.Parent.Parent, field.Parent.Schema.Name)
+                Dim siblings As ICollection(Of Core.IHierarchyNode) = DataModelUtilities.UtilDataModelXPathHelper.SelectItems(field.Parent.Parent, field.Parent.Schema.Name)
                 Dim position As Integer = 1
                 For Each sibling As Core.IHierarchyNode In siblings
                     If sibling.Equals(field.Parent) Then

@@ -53,7 +53,7 @@ Namespace App.Serialization
                 Return Nothing
             Else
                 Dim itemPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(item)
-                Dim parentPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetModelObjectXPath(modelObject)
+                Dim parentPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(modelObject)
                 ' Every occurrence of the parent path plus "/" is removed, not just a leading one;
                 ' "X/Y/Z" under "X/Y" gives "Z".
                 Return itemPath.Replace(String.Format("{0}/", parentPath), "")

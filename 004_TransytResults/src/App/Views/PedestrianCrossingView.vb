@@ -1825,7 +1825,7 @@ Public Class PedestrianCrossingView
             Dim upper As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossHigher
             Dim lower As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower
 
-            Dim imobject As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.GetIObject(Crossing.XDataNodeItemPedestrianCrossing, id)
+            Dim imobject As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(Crossing.XDataNodeItemPedestrianCrossing, id)
 
             Dim autAlias As Colour
             Dim valueAlias As Double = 1.0

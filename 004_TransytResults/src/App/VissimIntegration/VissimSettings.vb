@@ -202,10 +202,10 @@ Friend Class VissimSettings
             Dim VResults As TransytResults.ErrorResultsContainer = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.VResults
             ' The tab's Name is the schema name given as its key when it was added, so it resolves
             ' to the matching result group under VResults.
-            Dim groupNode As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetSchemaNodeFromXpath(VResults, groupName)
+            Dim groupNode As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(VResults, groupName)
 
-            Me.xmlResFilename.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetChildNodeFromXpath(groupNode, "ResultsFilename"))
-            Me.xmlResFilePresent.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetChildNodeFromXpath(groupNode, "FilePresent"))
+            Me.xmlResFilename.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectKey(groupNode, "ResultsFilename"))
+            Me.xmlResFilePresent.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectKey(groupNode, "FilePresent"))
 
             Me.xmlResFilename.Visible = True
             Me.xmlResFilePresent.Visible = True

@@ -470,7 +470,7 @@ Namespace Framework.DataFileNS
             ' The data model is disposed after the managers are released, and the shared helper
             ' caches are cleared after that.
             Me.Data.Dispose()
-            DataModelUtilities.UtilDataModelXPathHelper.DisposeOfAll()
+            DataModelUtilities.UtilDataModelXPathHelper.InvalidateCache()
             DataModelUtilities.UtilDataModelExploring.ValidateCaches()
 
             Me._isDisposed = True

@@ -237,7 +237,7 @@ Namespace FrameworkGui.Forms
     Private Sub OpenNodeFromTagClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
       ' The menu item's Tag holds an XPath into the current file's data.
       Dim xPath As String = CType(sender, ToolStripMenuItem).Tag.ToString()
-      Dim ddmi As IModelObject = DataModelUtilities.UtilDataModelXPathHelper.ddmiGetDataModelItemFromrXPath(Me.CurrentFile.Data, xPath)
+      Dim ddmi As IModelObject = DataModelUtilities.UtilDataModelXPathHelper.SelectNode(Me.CurrentFile.Data, xPath)
       ShowDataNode(ddmi)
     End Sub
 

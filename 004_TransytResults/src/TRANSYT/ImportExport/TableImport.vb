@@ -368,7 +368,7 @@ Namespace TRANSYT.ImportExport
                     ' Surrounding quotes are stripped before whitespace, so "'3'" becomes "3".
                     Dim keyValue As String = key.Item2.Trim("'"c).Trim()
 
-                    Dim keyItem As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.GetDescendentValue(newItem, keyName)
+                    Dim keyItem As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(newItem, keyName)
                     If keyItem Is Nothing Then
                         Throw New Exception(String.Format("Unable to find key item {0} on {1}", keyName, fullPath))
                     End If
@@ -605,7 +605,7 @@ Namespace TRANSYT.ImportExport
                     Return node
                 End If
                 If Not remainingPath.Contains("/") Then
-                    Return DataModelUtilities.UtilDataModelXPathHelper.GetDescendent(DirectCast(node, IModelObject), remainingPath)
+                    Return DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(DirectCast(node, IModelObject), remainingPath)
                 End If
                 Dim slash As Integer = remainingPath.IndexOf("/")
                 Dim firstPart As String = remainingPath.Substring(0, slash)
@@ -617,7 +617,7 @@ Namespace TRANSYT.ImportExport
                     restOfPath = restOfPath.Substring(slash + 1)
                     cacheKey = firstPart
                 End If
-                Dim item As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.GetDescendent(DirectCast(node, IModelObject), firstPart & "/")
+                Dim item As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(DirectCast(node, IModelObject), firstPart & "/")
                 ' Every intermediate node on a resolved path is cached under its path prefix, so
                 ' later keys sharing that prefix start from the cached node.
                 itemCache.Add(cacheKey, item)

@@ -489,7 +489,7 @@ Partial Public Class frmNetcon
             Dim owner As IModelObject = DataFileUtilities.UtilItemFinding.FindRequiredItem(Me.dataFile, dataFile.SelectedItems.ActiveDataField.Parent, kinds, False, False)
             If owner IsNot Nothing Then
                 Dim str1 = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(owner)
-                Dim str2 = DataModelUtilities.UtilDataModelXPathHelper.GetFieldXPath(dataFile.SelectedItems.ActiveDataField)
+                Dim str2 = DataModelUtilities.UtilDataModelXPathHelper.GetValueXPath(dataFile.SelectedItems.ActiveDataField)
                 ' Prefers the path for the active time segment. When there is none, the result is
                 ' Nothing and the plain field path is used instead.
                 Dim path1 = dataFile.TimeSegmentManager.GetActiveSegmentPath(str2)

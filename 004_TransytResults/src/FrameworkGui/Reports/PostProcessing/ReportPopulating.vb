@@ -191,7 +191,7 @@ Public Class ReportPopulating
         End If
 
         'Getting an object from the dataset 
-        Dim dataNode As Core.IHierarchyNode = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.method_8(runSetItem.DataFile.Data, newQuery)
+        Dim dataNode As Core.IHierarchyNode = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(runSetItem.DataFile.Data, newQuery)
 
         If dataNode Is Nothing Then
             Return "?"

@@ -240,19 +240,19 @@ Namespace FrameworkGui.Reports.ReportWriters
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, "", "")
-				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = Nothing
 			End Sub
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal extraInfoDelegateIn As Report.TimeSegmentDelegate, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, "", "")
-				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = extraInfoDelegateIn
 			End Sub
 
 			Sub New(ByVal xitemIn As Core.IHierarchyNode, ByVal extraStyleIn As String, ByVal extraInfoDelegateIn As Report.TimeSegmentDelegate, ByVal typeIn As CellItemBase.CellItemType)
 				MyBase.New(typeIn, extraStyleIn, "")
-				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPathWithCorrectIndexing(xitemIn)
+				_xpath = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetXPath(xitemIn)
 				_distributeExtraInfo = extraInfoDelegateIn
 			End Sub
 

@@ -181,9 +181,9 @@ Namespace FrameworkGui.Reports.ReportWriters
         For Each od As IModelObject In sortedAllFieldsToAnalyse
           ' Rows without a parent TimeSegment attribute are always kept; the others only when the
           ' time segment manager accepts their segment.
-          If DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment") IsNot Nothing Then
+          If DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(od, "../@TimeSegment") IsNot Nothing Then
             ' The attribute is cast to IntValueField, so an attribute of another type throws here.
-            If pDataFile.TimeSegmentManager.vmethod_0(CType(DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment"), IntValueField).Value) Then
+            If pDataFile.TimeSegmentManager.vmethod_0(CType(DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(od, "../@TimeSegment"), IntValueField).Value) Then
               sortedAllFieldsToAnalyseFiltered.Add(od)
             End If
           Else
@@ -206,7 +206,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           ' A column is kept as soon as one row yields a cell that qualifies. The scan stops
           ' there, so the header comes from the first such row.
           For Each d2 As IModelObject In sortedAllFieldsToAnalyse
-            Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.method_8(d2, column.FieldXPath)
+            Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(d2, column.FieldXPath)
             If TypeOf d3 Is IModelObject Then
               ' If the XPath reaches a branch rather than a leaf, the column is kept with the
               ' branch's schema display name, whatever the suppression setting.
@@ -299,7 +299,7 @@ Namespace FrameworkGui.Reports.ReportWriters
               ' header row.
               For Each column As GridColumn In gridColumns
                 'Must also deal with the blank case
-                Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.method_8(d, column.FieldXPath)
+                Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(d, column.FieldXPath)
 
                 'PASS IN URL PATH AS WELL
                 Dim displayURL As String = UtilityRegistry.UtilReport.vmethod_7(d, firstInvalidDataRow, column, reportRunSetItem1)
