@@ -182,13 +182,13 @@ Namespace DemandSets
             ' before the change and the refresh after it apply in the same way.
             If DataFile.DemandSetManager.IsItemInCurrentDemandSet(dataItem) Then
                 If MsgBox(Translator.Translate("Click OK if you would like the currently active Demand Set to use the global value for this data item.  (Any independent value for the current Demand Set will be lost)."), vbInformation + vbOKCancel, Translator.Translate("Analysis Sets")) = vbOK Then
-                    EventLogHelper.LogEvent(DataFile, String.Format("Turning off Demand Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetDisplayText(DataFile, dataItem.Parent, True, False), EnumEventType.None)
+                    EventLogHelper.LogEvent(DataFile, String.Format("Turning off Demand Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(DataFile, dataItem.Parent, True, False), EnumEventType.None)
                     DataFile.DemandSetManager.SetDefault(dataItem)
                     DataFile.RaiseRefresh(True, valueIn)
                 End If
             Else
                 If MsgBox(Translator.Translate("Click OK to allow the currently active Demand Set to use values for this data item that are independent of any other Demand Set."), vbInformation + vbOKCancel, Translator.Translate("Analysis Sets")) = vbOK Then
-                    EventLogHelper.LogEvent(DataFile, String.Format("Turning on Demand Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetDisplayText(DataFile, dataItem.Parent, True, False), EnumEventType.None)
+                    EventLogHelper.LogEvent(DataFile, String.Format("Turning on Demand Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(DataFile, dataItem.Parent, True, False), EnumEventType.None)
                     DataFile.DemandSetManager.ActivateIndependence(dataItem)
                     DataFile.RaiseRefresh(True, valueIn)
                 End If

@@ -103,7 +103,7 @@ Namespace PerformanceCalculation
             sw.Dispose()
 
             ' The text from vmethod_2 is used only to name the controller in error messages.
-            If RunOSCADYPROLauncher(DataModelUtilities.UtilDataModelDisplay.vmethod_2(dataFile, signalController, True, True)) = True Then
+            If RunOSCADYPROLauncher(DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, signalController, True, True)) = True Then
 
                 ' Read the XML file and change the signals of the controller
                 ChangeSignalSettings(signalController, xmlFile)

@@ -41,7 +41,7 @@ Public Class FlowLabelFactory
             If dataLeaf Is Nothing Then
                 Return "N/A"
             Else
-                Return Utilities.DataModelUtilities.UtilDataModelDisplay.method_2(sourceFile, dataLeaf, True)
+                Return Utilities.DataModelUtilities.UtilDataModelDisplay.GetFieldPresentationStyle(sourceFile, dataLeaf, True)
             End If
         End If
     End Function
@@ -95,7 +95,7 @@ Public Class FlowLabelFactory
         If leafState.IsHighlighted Then
             foregroundColour = New App.Utilities.Colour(leafState.DisplayColor)
         End If
-        Dim varDisplayName As String = Utilities.DataModelUtilities.UtilDataModelDisplay.method_2(sourceFile, dataLeaf, True)
+        Dim varDisplayName As String = Utilities.DataModelUtilities.UtilDataModelDisplay.GetFieldPresentationStyle(sourceFile, dataLeaf, True)
         ' A hidden value keeps its name, colour and number, but shows empty text.
         If leafState.IsVisible = False Then
             Return New DisplayResult(varDisplayName, "", foregroundColour, numericValue)

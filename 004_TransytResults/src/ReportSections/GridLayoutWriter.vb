@@ -39,7 +39,7 @@ Friend Class GridLayoutWriter
 
         If LocationsContainer IsNot Nothing Then
           'cloned columns
-          For Each e As Core.IModelObject In UtilDataModelDisplay.vmethod_1(LocationsContainer, False)
+          For Each e As Core.IModelObject In UtilDataModelDisplay.GetAncestorChain(LocationsContainer, False)
             Dim col As GridWriter.GridColumn = ProduceCloneColumn(F, e)
             If col IsNot Nothing Then C.Add(col)
           Next

@@ -74,7 +74,7 @@ Friend Class RangeChecker
                     If oMetaNumber.Value > dMaxValue Then
                         ' The change is logged before the assignment, so the log keeps the old
                         ' value next to the limit it was reset to.
-                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Max = {0}"), dMaxValue), dMaxValue)
+                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetAncestorSchemaPath(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Max = {0}"), dMaxValue), dMaxValue)
                         oMetaNumber.Value = dMaxValue
                     End If
                 End If
@@ -82,7 +82,7 @@ Friend Class RangeChecker
                 If dataInterface.Schema.NumberMinPresent Then
                     Dim dMinValue As Double = dataInterface.Schema.NumberMin
                     If oMetaNumber.Value < dMinValue Then
-                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Min = {0}"), dMinValue), dMinValue)
+                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetAncestorSchemaPath(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Min = {0}"), dMinValue), dMinValue)
                         oMetaNumber.Value = dMinValue
                     End If
                 End If
@@ -95,14 +95,14 @@ Friend Class RangeChecker
                     ' limit outside the Integer range throws, and the Catch below rethrows it.
                     Dim dMaxValue As Integer = CInt(dataInterface.Schema.NumberMax)
                     If oMetaNumber.Value > dMaxValue Then
-                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Max = {0}"), dMaxValue), dMaxValue)
+                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetAncestorSchemaPath(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Max = {0}"), dMaxValue), dMaxValue)
                         oMetaNumber.Value = dMaxValue
                     End If
                 End If
                 If dataInterface.Schema.NumberMinPresent Then
                     Dim dMinValue As Integer = CInt(dataInterface.Schema.NumberMin)
                     If oMetaNumber.Value < dMinValue Then
-                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Min = {0}"), dMinValue), dMinValue)
+                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetAncestorSchemaPath(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, oMetaNumber.Value, String.Format(Localisation.Translator.Translate("Min = {0}"), dMinValue), dMinValue)
                         oMetaNumber.Value = dMinValue
                     End If
                 End If
@@ -118,7 +118,7 @@ Friend Class RangeChecker
                     If oMetaString.Value.Length > iMaxLength Then
                         ' For strings the old-value argument is empty and the full original text
                         ' goes in the last argument.
-                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, "", String.Format(Localisation.Translator.Translate("Max Length = {0}"), iMaxLength), oMetaString.Value)
+                        oAlert.AddChange(DataModelUtilities.UtilDataModelDisplay.GetAncestorSchemaPath(dataInterface.Parent, True, False), dataInterface.Schema.Name, dataInterface.Schema.ElementType, "", String.Format(Localisation.Translator.Translate("Max Length = {0}"), iMaxLength), oMetaString.Value)
                         ' Left keeps the first iMaxLength characters. For example, "ABCDEFG" with
                         ' a max length of 4 becomes "ABCD".
                         oMetaString.Value = Left(oMetaString.Value, iMaxLength)

@@ -105,7 +105,7 @@ Friend Class ReportBodyAimsun
             If item.Schema.ElementType = "b:AIMSUNResultItems" Then
 
                 ' Every matched item must implement IResultItemCollection, or this cast throws.
-                FrameworkGui.Reports.ReportWriters.GridWriter.WriteGrid(context, runSetItem, Utilities.DataModelUtilities.UtilDataModelDisplay.method_1(dataFile, item, True), CType(item, IResultItemCollection).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, FrameworkGui.Reports.ReportWriters.BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+                FrameworkGui.Reports.ReportWriters.GridWriter.WriteGrid(context, runSetItem, Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, item, True), CType(item, IResultItemCollection).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, FrameworkGui.Reports.ReportWriters.BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
 
             End If
 

@@ -303,7 +303,7 @@ Namespace App.Netcon
                 '//Event logging
                 Dim listOfnames As New List(Of String)
                 For Each modelObject In removeList
-                    listOfnames.Add(Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(Me.NetconData.DataFile, modelObject, True, False))
+                    listOfnames.Add(Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me.NetconData.DataFile, modelObject, True, False))
                 Next
 
                 ' The names are joined with commas. A delete that only refreshes visitors logs an
@@ -721,7 +721,7 @@ Namespace App.Netcon
                 '//Event logging
                 Dim listOfnames As New List(Of String)
                 For Each modelObject In removeList
-                    listOfnames.Add(Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(Me.NetconData.DataFile, modelObject, True, False))
+                    listOfnames.Add(Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me.NetconData.DataFile, modelObject, True, False))
                 Next
 
                 '//Call methods for refreshing first

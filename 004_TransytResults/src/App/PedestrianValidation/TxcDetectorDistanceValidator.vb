@@ -29,10 +29,10 @@ Friend Class TxcDetectorDistanceValidator
                             errors.AddIssue(dataFile, ViewMode.Info,
                                             String.Format(Translator.Translate("Signals Results")),
                                             String.Format(Translator.Translate("{0}, {1}: TxC could not be calculated as {2} first detector distance is larger than its length."),
-                                                          DataModelUtilities.UtilDataModelDisplay.GetItemName(dataFile, controllerStream, True),
-                                                          DataModelUtilities.UtilDataModelDisplay.GetItemName(dataFile, phase, True),
-                                                          DataModelUtilities.UtilDataModelDisplay.GetItemDescription(dataFile, link, True, True)),
-                                            String.Format(Translator.Translate("{0} Data"), DataModelUtilities.UtilDataModelDisplay.GetTypeName(link, True, False)),
+                                                          DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, controllerStream, True),
+                                                          DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, phase, True),
+                                                          DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, link, True, True)),
+                                            String.Format(Translator.Translate("{0} Data"), DataModelUtilities.UtilDataModelDisplay.GetAncestorSchemaPath(link, True, False)),
                                             link)
                         End If
                     Next
@@ -44,10 +44,10 @@ Friend Class TxcDetectorDistanceValidator
                             errors.AddIssue(dataFile, ViewMode.Info,
                                             String.Format(Translator.Translate("Signals Results")),
                                             String.Format(Translator.Translate("{0}, {1}: TxC could not be calculated as {2} first detector distance is larger than its length."),
-                                                          DataModelUtilities.UtilDataModelDisplay.GetItemName(dataFile, controllerStream, True),
-                                                          DataModelUtilities.UtilDataModelDisplay.GetItemName(dataFile, phase, True),
-                                                          DataModelUtilities.UtilDataModelDisplay.GetItemDescription(dataFile, trafficStream, True, True)),
-                                            String.Format(Translator.Translate("{0} Data"), DataModelUtilities.UtilDataModelDisplay.GetTypeName(trafficStream, True, False)),
+                                                          DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, controllerStream, True),
+                                                          DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, phase, True),
+                                                          DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, trafficStream, True, True)),
+                                            String.Format(Translator.Translate("{0} Data"), DataModelUtilities.UtilDataModelDisplay.GetAncestorSchemaPath(trafficStream, True, False)),
                                             trafficStream)
                         End If
                     Next

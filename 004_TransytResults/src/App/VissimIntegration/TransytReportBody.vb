@@ -71,7 +71,7 @@ Friend Class TransytReportBody
             ' cast to IResultsFile below relies on this check.
             If locationToRecord.Schema.ElementType = "b:VISSIMResultItems" Then
                 ' Each grid is titled with the display name of its result node.
-                GridWriter.WriteGrid(globalLayout, reportRunSetItem_0, DataModelUtilities.UtilDataModelDisplay.method_1(ltmdatafile, locationToRecord, True), CType(locationToRecord, IResultsFile).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
+                GridWriter.WriteGrid(globalLayout, reportRunSetItem_0, DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(ltmdatafile, locationToRecord, True), CType(locationToRecord, IResultsFile).ResultItem, Nothing, Nothing, Nothing, Nothing, False, False, 4, BasicTableWriter.TableSectionMode.Full, "", False, False, False, False, "")
             End If
         Next
     End Sub

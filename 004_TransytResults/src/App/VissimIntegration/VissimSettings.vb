@@ -99,7 +99,7 @@ Friend Class VissimSettings
             If xmlNode.Schema.ElementType = "b:VISSIMResultItems" Then
                 ' The key is the schema name, which later code uses to find the tab and the result
                 ' group again. The text is the display description.
-                Me.tabResults.TabPages.Add(xmlNode.Schema.Name, Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetXMLNodeDescription(Me.dataFile, xmlNode, True))
+                Me.tabResults.TabPages.Add(xmlNode.Schema.Name, Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me.dataFile, xmlNode, True))
             End If
 
         Next
@@ -141,7 +141,7 @@ Friend Class VissimSettings
                 ' Looks up the tab by the schema name used as its key when it was added, so the
                 ' filter here must match the one in setupResultsForFname. Example: 12 items, 5 of
                 ' them present with a non-zero multiplier, gives "Description (5/12)".
-                Me.tabResults.TabPages.Item(xmlNode.Schema.Name).Text = String.Format("{0} ({1}/{2})", Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetXMLNodeDescription(Me.dataFile, xmlNode, True), numberPresent, maxNumber)
+                Me.tabResults.TabPages.Item(xmlNode.Schema.Name).Text = String.Format("{0} ({1}/{2})", Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me.dataFile, xmlNode, True), numberPresent, maxNumber)
 
 
             End If

@@ -99,7 +99,7 @@ Namespace Framework.FileValidation
 			_dataNode = dataItemIn
 			' The item text is computed once here, so it does not follow later changes to the
 			' node.
-			_itemText = Global.Utilities.DataModelUtilities.UtilDataModelDisplay.vmethod_2(dataFileIn, DataNode, True, True)
+			_itemText = Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFileIn, DataNode, True, True)
 		End Sub
 
 		''' <summary>

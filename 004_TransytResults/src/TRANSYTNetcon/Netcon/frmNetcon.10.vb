@@ -338,8 +338,8 @@ Namespace TRANSYTNetcon.Netcon
             ' The names are read and the event is logged before Visit(Nothing), so the entry
             ' describes the connection as it stood.
             Dim sToAppend As String = String.Format(Translator.Translate("Delete Connection from {0} to {1}"),
-                                                    DataModelUtilities.UtilDataModelDisplay.method_1(dataFile, connectionToRemove.AttachedLinkOrTrafficStream.XDataNodeItem, True),
-                                                    DataModelUtilities.UtilDataModelDisplay.method_1(dataFile, connectionToRemove.DiagramObject.Parent.XDataNodeItem, True))
+                                                    DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, connectionToRemove.AttachedLinkOrTrafficStream.XDataNodeItem, True),
+                                                    DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, connectionToRemove.DiagramObject.Parent.XDataNodeItem, True))
 
             EventLogHelper.LogEvent(dataFile, sToAppend, "", EnumEventType.None)
             CType(connectionToRemove, IItemVisitor).Visit(Nothing)

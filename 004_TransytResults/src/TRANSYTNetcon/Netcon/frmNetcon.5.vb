@@ -128,7 +128,7 @@ Partial Public Class frmNetcon
     Private Sub mnuAddNewPedCrossingSegment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddNewPedCrossingSegment.Click
         ' For the segment menus the Tag must be a NetconLineSegment, or the CType throws.
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(NetconData.DataFile, String.Format(Localisation.Translator.Translate("Pedestrian Crossing Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(NetconData.DataFile, String.Format(Localisation.Translator.Translate("Pedestrian Crossing Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
         ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
@@ -140,7 +140,7 @@ Partial Public Class frmNetcon
     Private Sub mnuDeletePedCrossingSegment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingSegment.Click
         Dim xLineSegment As NetconLineSegment = CType(ctxPedCrossing.Tag, NetconLineSegment)
         Dim oline As Segment = xLineSegment.LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
@@ -152,7 +152,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuStraightedPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuStraightedPedCrossing.Click
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
         xLineSegment.ParentLine.StraightenSegments()
 
@@ -379,7 +379,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuAddLinkBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuAddLinkBend.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Link Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Link Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
         ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
@@ -390,7 +390,7 @@ Partial Public Class frmNetcon
     Private Sub mnuDeleteSegment_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteSegment.Click
         Dim xLineSegment As NetconLineSegment = CType(ctxLinkSegment.Tag, NetconLineSegment)
         Dim oline As Segment = xLineSegment.LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
@@ -403,7 +403,7 @@ Partial Public Class frmNetcon
 
     Private Sub mnuStraightenLink_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuStraightenLink.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         xLineSegment.ParentLine.StraightenSegments()
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
     End Sub

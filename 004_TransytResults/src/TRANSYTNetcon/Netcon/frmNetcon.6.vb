@@ -120,7 +120,7 @@ Partial Public Class frmNetcon
 
         ' The description comes from the segment's parent line, since a segment has no model item
         ' of its own here.
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Source Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Source Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
 
 
         ' The event is logged before the split, while the segment's parent line is still described
@@ -143,7 +143,7 @@ Partial Public Class frmNetcon
 
         Dim lSegment As NetconLineSegment = DirectCast(ctxSource.Tag, NetconLineSegment)
         Dim lLineSegment As Segment = lSegment.LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, lLineSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, lLineSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
 
 
         ' A segment with a following segment loses its end bend, and the last segment loses its
@@ -161,7 +161,7 @@ Partial Public Class frmNetcon
 
         Dim lSegment As Segment = DirectCast(ctxSource.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(dataFile,
-                  String.Format(Translator.Translate("Straighten {0}"), DataModelUtilities.UtilDataModelDisplay.GetDescription(dataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
+                  String.Format(Translator.Translate("Straighten {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
 
         lSegment.ParentLine.Straighten()
         NetconDataTransyt.DiagramDataTransyt.RefreshDiagram(True, Me)

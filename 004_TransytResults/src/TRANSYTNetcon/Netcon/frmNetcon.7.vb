@@ -72,7 +72,7 @@ Partial Public Class frmNetcon
     Private Sub AddArmSection(sender As Object, e As EventArgs) Handles mnuAddArmSection.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
         ' The event is logged under the parent line's unique ID before the split changes the line.
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.SplitSegment(modelSegment)
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
         ' Bend handles are switched on so the bend added by the split can be seen and dragged;
@@ -84,7 +84,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteSegment2(sender As Object, e As EventArgs) Handles mnuDeleteArmSection.Click
         Dim selectedViewItem = CType(ctxArmSegment.Tag, NetconLineSegment)
         Dim modelSegment As Segment = selectedViewItem.LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
         ' A following segment after the end bend means this is not the last section, so its end
         ' bend is removed; on the last section the start bend goes instead, keeping the line's end
@@ -99,7 +99,7 @@ Partial Public Class frmNetcon
 
     Private Sub StraightenSegment2(sender As Object, e As EventArgs) Handles mnuStraightenArm.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' This straightens the whole parent line, not just the clicked section.
         modelSegment.ParentLine.Straighten()
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)

@@ -111,14 +111,14 @@ Namespace Framework.DataFileNS.DataSets
                 If MsgBox(Translator.Translate("Click OK if you would like the currently active Analysis Set to use the global value for this data item.  (Any independent value for the current Analysis Set will be lost)."), vbInformation + vbOKCancel, Translator.Translate("Analysis Sets")) = vbOK Then
                     ' The event and its undo entry are recorded before the value changes. Nothing
                     ' is logged or changed when the user cancels.
-                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning off Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetDisplayText(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
+                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning off Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
                     Me.DataFile.AnalysisSetManager.SetDefault(dataItem)
                     ' The refresh comes last so that displays show the new state.
                     Me.DataFile.RaiseRefresh(True, valueIn)
                 End If
             Else
                 If MsgBox(Translator.Translate("Click OK to allow the currently active Analysis Set to use values for this data item that are independent of any other Analysis Set."), vbInformation + vbOKCancel, Translator.Translate("Analysis Sets")) = vbOK Then
-                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning on Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetDisplayText(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
+                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning on Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
                     Me.DataFile.AnalysisSetManager.ActivateIndependence(dataItem)
                     Me.DataFile.RaiseRefresh(True, valueIn)
                 End If

@@ -469,7 +469,7 @@ Public Class DataGrid
         If Me.DisplayBreadcrumb And rowControllers.Count > 0 Then
             Dim breabcrumb As New Dictionary(Of DataNodeRow, List(Of IModelObject))
             For Each brcrmbcnt In rowControllers
-                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetBreadCrumb(brcrmbcnt._node, False))
+                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(brcrmbcnt._node, False))
             Next
             Dim zerocrumbvalues As List(Of IModelObject) = breabcrumb(rowControllers(0))
 
@@ -495,7 +495,7 @@ Public Class DataGrid
                     Dim crumbColumn As New SchemaColumn(Me._dataFile, sectn, "")
                     Dim dl As New Dictionary(Of DataNodeRow, CellFormatter)
                     For Each rws In rowControllers
-                        Dim tw As String = DataModelUtilities.UtilDataModelDisplay.GetDescriptionFromNode(Me._dataFile, breabcrumb(rws)(bdcntr), False)
+                        Dim tw As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, breabcrumb(rws)(bdcntr), False)
                         Dim cell As New HeaderCellFormatter(tw)
                         dl.Add(rws, cell)
                     Next

@@ -141,7 +141,7 @@ Partial Public Class DataGridFileBound
         For Each entry3_Node As IModelObject In nodes
             ' Each node is replaced by the last entry vmethod_1 returns, as in the single-row
             ' menu. Nodes with an empty result, or that method_1 rejects, are left out.
-            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
             If list2.Count > 0 Then
                 Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
                 If RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node2) Then
@@ -184,7 +184,7 @@ Partial Public Class DataGridFileBound
 
     Private Sub ConfigureRowMenuItems(ByVal entry3_Node As IModelObject, ByVal addItem As ToolStripItem, ByVal addNewItem As ToolStripItem, ByVal deleteItem As ToolStripItem)
         'temporary fix until we get multiselect on row headers working
-        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
         If list.Count > 0 Then
             ' An empty result leaves the clicked node unchanged.
             entry3_Node = list.Item(list.Count - 1)
@@ -192,7 +192,7 @@ Partial Public Class DataGridFileBound
 
 
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
-        Dim text As String = DataModelUtilities.UtilDataModelDisplay.method_1(Me._dataFile, entry3_Node, True)
+        Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, entry3_Node, True)
         ' Both add items depend on method_0; only delete uses method_1.
         Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.method_0(Me._dataFile, entry3_Node)
         Dim flag As Boolean = RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node)

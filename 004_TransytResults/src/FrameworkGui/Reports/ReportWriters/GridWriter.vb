@@ -375,7 +375,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       End If
 
       If caption = "BREADCRUMB" Then
-        caption = DataModelUtilities.UtilDataModelDisplay.vmethod_2(pDataFile, allFieldsToAnalyse(0), False, True)
+        caption = DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(pDataFile, allFieldsToAnalyse(0), False, True)
       End If
       If examplDataItem.Parent IsNot Nothing Then
         If examplDataItem.Parent.Schema.Name = "Results" Then

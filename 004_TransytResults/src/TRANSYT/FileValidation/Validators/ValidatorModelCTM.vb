@@ -240,7 +240,7 @@ Public Class ValidatorModelCTM
         'pinch link
         If (length.metre > 200) Then
             ' MSG-22016 Model CTM - Pinch length
-            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), linkItem.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFileTransyt, linkItem, True, True), 200.ToString), "", linkItem)
+            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), linkItem.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFileTransyt, linkItem, True, True), 200.ToString), "", linkItem)
         End If
 
     End Sub
@@ -253,7 +253,7 @@ Public Class ValidatorModelCTM
         'pinch link
         If (length.metre > 200) Then
             ' MSG-22016 Model CTM - Pinch length
-            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), stream.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFileTransyt, stream, True, True), 200.ToString), "", stream)
+            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), stream.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFileTransyt, stream, True, True), 200.ToString), "", stream)
         End If
 
     End Sub
