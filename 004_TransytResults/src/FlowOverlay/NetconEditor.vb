@@ -571,7 +571,7 @@ Namespace FlowOverlay
             ' can be produced. The fourth SaveItem flag is the inverse of this setting.
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(links, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(links, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 newLink.UniqueID.Value = newUniqueID
             End If
@@ -603,7 +603,7 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(controllerStreams, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(controllerStreams, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 signalcontroller.UniqueID.Value = newUniqueID
             End If
@@ -969,7 +969,7 @@ Namespace FlowOverlay
 
                     If GlobalSettings.ShowNodeLabels Then
                         'Generate a unique name
-                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(links, schema)
+                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(links, schema)
                         ' When no ID can be made, the drawing is dropped and the link is left
                         ' unsaved.
                         If newUniqueID Is Nothing Then

@@ -69,7 +69,7 @@ Friend Class NetconTextLayouts
         Return layoutNode.SelectSingleNode("Default").InnerText = "true"
     End Function
     Public Sub AddLayout(ByVal layoutName As String, ByVal model As IModelObject)
-        layoutName = DataModelUtilities.UtilDataModelId.CleanName(layoutName, False)
+        layoutName = DataModelUtilities.UtilDataModelId.SanitiseId(layoutName, False)
         ' The length is checked after cleaning, so a name must keep 1 to 50 characters once
         ' special characters are removed.
         If layoutName.Length <= 0 Or layoutName.Length > 50 Then
@@ -81,7 +81,7 @@ Friend Class NetconTextLayouts
             MessageBox.Show(Translator.Translate("Duplicate name - please try again."), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End If
-        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerialiseToXml(model)
+        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerializeToString(model)
         Dim texts As XmlNode = _layoutsDocument.SelectSingleNode("Layouts")
         texts.InnerXml &= (String.Format("<Layout><Name>{0}</Name><Default>false</Default>{1}</Layout>", layoutName, outerXml))
         Me.SaveSettings()
@@ -93,7 +93,7 @@ Friend Class NetconTextLayouts
         If layoutNode Is Nothing Then
             Throw New Exception(Translator.Translate("Missing netcon texts Layout"))
         End If
-        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerialiseToXml(model)
+        Dim outerXml As String = DataModelUtilities.UtilDataModelSerialisation.SerializeToString(model)
         Dim textsDocument As New XmlDocument
         textsDocument.LoadXml(outerXml)
         ' Only the children of Texts are replaced, so Name and Default stay as they are. The
@@ -112,7 +112,7 @@ Friend Class NetconTextLayouts
         ' the serialiser.
         Dim outerXml As String = layoutNode.SelectSingleNode("Texts").OuterXml
 
-        DataModelUtilities.UtilDataModelSerialisation.DeserialiseFromXml(outerXml, model)
+        DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(outerXml, model)
     End Sub
     Public Sub RemoveLayout(ByVal layoutName As String)
         Dim layoutNode As XmlNode = _layoutsDocument.SelectSingleNode("Layouts/Layout[Name='" & layoutName & "']")
@@ -126,7 +126,7 @@ Friend Class NetconTextLayouts
     End Sub
 
     Public Sub RenameLayout(ByVal oldName As String, ByVal newName As String)
-        newName = DataModelUtilities.UtilDataModelId.CleanName(newName, False)
+        newName = DataModelUtilities.UtilDataModelId.SanitiseId(newName, False)
         If newName.Length <= 0 Or newName.Length > 50 Then
             Throw New Exception(String.Format(Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), newName, 50))
         End If

@@ -239,7 +239,7 @@ Module GraphFactory
             Dim activeElement As Core.IModelObject = GraphFactory.FindTimeSegmentElement(element.Parent)
 
             If activeElement IsNot Nothing Then
-                Dim tsIndex As Integer = DataModelUtilities.UtilDataModelIO.ReadInteger(DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(activeElement, "@TimeSegment"))
+                Dim tsIndex As Integer = DataModelUtilities.UtilDataModelIO.GetInt(DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(activeElement, "@TimeSegment"))
 
                 Dim generatedGraphValues As New List(Of GraphFactory.GroupValue)
                 For i As Integer = 1 To NumberOfTimeSegments
@@ -501,7 +501,7 @@ Module GraphFactory
                 If swTransyt.CancellationPending Then Exit While
                 '---- now only collect the values in the data based on the selection box.
                 Dim modelVariable As Core.IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectNode(dataFileClone.Data, REF_XVariable1)
-                DataModelUtilities.UtilDataModelIO.WriteValue(modelVariable, REF_X)
+                DataModelUtilities.UtilDataModelIO.SetDouble(modelVariable, REF_X)
                 Dim allPointsValid As Boolean = True
                 dataFileClone.RefreshSystem(True, Nothing, False)
 

@@ -18,7 +18,7 @@ Friend Class Optimiser
       For Each variable As XParameter In variables
         Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, variable.XPath)
         ' Every variable starts from its Max.
-        Utilities.DataModelUtilities.UtilDataModelIO.method_2(element, variable.Max)
+        Utilities.DataModelUtilities.UtilDataModelIO.SetDouble(element, variable.Max)
       Next
 
       Dim maxIterations As Integer = 100
@@ -58,8 +58,8 @@ Friend Class Optimiser
               Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, variable.XPath)
               If element Is Nothing Then Throw New Exception(String.Format("Can't find variable {0}", variable.XPath))
 
-              Dim min As Double = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
-              Dim mut As Double = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element) + stepSize
+              Dim min As Double = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
+              Dim mut As Double = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element) + stepSize
 
 
 
@@ -67,10 +67,10 @@ Friend Class Optimiser
               mut = Math.Min(mut, variable.Max)
               mut = Math.Max(mut, variable.Min)
 
-              Dim initString = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
+              Dim initString = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
               DataFileRules.RuleRegistry.OnValueChange.method_0(workingFile, element, initString.ToString, mut.ToString, True)
-              Utilities.DataModelUtilities.UtilDataModelIO.method_2(element, mut)
-              variable.OptimisedValue = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
+              Utilities.DataModelUtilities.UtilDataModelIO.SetDouble(element, mut)
+              variable.OptimisedValue = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
 
               Dim valid As Boolean = False
               workingFile.RefreshSystem(False, Nothing, False)
@@ -80,7 +80,7 @@ Friend Class Optimiser
                   penalty = 0
                   For Each target As ResultTarget In targets
                     Dim targetElement As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, target.XPath)
-                    Dim achv As Double = Utilities.DataModelUtilities.UtilDataModelIO.method_0(targetElement)
+                    Dim achv As Double = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(targetElement)
                     target.Achieved = achv
                     If target.Target <> 0 Then
                       ' Relative error in percent: target 200 with 190 achieved adds 5. A zero
@@ -100,7 +100,7 @@ Friend Class Optimiser
               ' with a positive step fails, the step is reversed and K reset, so the other
               ' direction gets its own 100 moves.
               If Not valid Then
-                Utilities.DataModelUtilities.UtilDataModelIO.method_2(element, min)
+                Utilities.DataModelUtilities.UtilDataModelIO.SetDouble(element, min)
                 penalty = previousPenalty
 
                 If K = 0 And stepSize > 0 Then
@@ -132,12 +132,12 @@ Friend Class Optimiser
 
       For Each variable As XParameter In variables
         Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, variable.XPath)
-        variable.OptimisedValue = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
+        variable.OptimisedValue = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
       Next
 
       For Each target As ResultTarget In targets
         Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, target.XPath)
-        target.Achieved = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
+        target.Achieved = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
       Next
 
       frm.ReportProgress(100, Localisation.Translator.Translate("Optimising..."))

@@ -65,9 +65,9 @@ Friend Class ScatterSampler
             value = variable.Min + Rnd() * (variable.Max - variable.Min)
           End If
 
-          Dim original As Double = Utilities.DataModelUtilities.UtilDataModelIO.method_0(element)
+          Dim original As Double = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
           DataFileRules.RuleRegistry.OnValueChange.method_0(workingFile, element, original.ToString, value.ToString, True)
-          Utilities.DataModelUtilities.UtilDataModelIO.method_2(element, value)
+          Utilities.DataModelUtilities.UtilDataModelIO.SetDouble(element, value)
           s &= ParameterValueReader.smethod_0(dataFile, element, value) & vbTab
         Next
         s &= vbTab & vbTab

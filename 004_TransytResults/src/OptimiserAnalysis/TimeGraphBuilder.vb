@@ -44,7 +44,7 @@ Friend Class TimeGraphBuilder
       ' no such ancestor gets no points, and the table shows "?" for it.
       Dim segmentNode As Core.IModelObject = FindTimeSegmentNode(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(dataFile.Data, target.XPath).Parent)
       If segmentNode IsNot Nothing Then
-        Dim segment As Integer = Utilities.DataModelUtilities.UtilDataModelIO.method_1(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(segmentNode, "@TimeSegment"))
+        Dim segment As Integer = Utilities.DataModelUtilities.UtilDataModelIO.GetInt(Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(segmentNode, "@TimeSegment"))
         Dim points As New Generic.List(Of TimeGraphPoint)
         For i = 1 To ints
           If dataFile.TimeSegmentManager.vmethod_0(i) Then

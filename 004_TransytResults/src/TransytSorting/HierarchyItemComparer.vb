@@ -9,8 +9,8 @@ Namespace TransytSorting
             Dim xIndex As DataTypes.IntValueField
             Dim yIndex As DataTypes.IntValueField
             Dim value As Integer
-            xIndex = Utilities.DataModelUtilities.UtilDataModelId.method_11(o1)
-            yIndex = Utilities.DataModelUtilities.UtilDataModelId.method_11(o2)
+            xIndex = Utilities.DataModelUtilities.UtilDataModelId.FindTimesegment(o1)
+            yIndex = Utilities.DataModelUtilities.UtilDataModelId.FindTimesegment(o2)
             If xIndex IsNot Nothing And yIndex IsNot Nothing Then
                 value = xIndex.Value - yIndex.Value
                 If value <> 0 Then

@@ -88,7 +88,7 @@ Partial Friend Class RouteCreator
             Dim collections As TransytResults.NetworkCollections = dataFileTransyt.TransytData.Network.Collections
 
 
-            Dim modelID As String = Global.Utilities.DataModelUtilities.UtilDataModelId.NewModelId(collections, collections.Collections.Schema)
+            Dim modelID As String = Global.Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(collections, collections.Collections.Schema)
             ' An empty ID means no event is logged, no route is added and no message is shown.
             If Not modelID = "" Then
                 AuditTrail.EventLogHelper.LogEvent(dataFileTransyt, Translator.Translate("Convert Selected Path To Route"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
@@ -114,7 +114,7 @@ Partial Friend Class RouteCreator
             MsgBox(Translator.Translate("Cannot add any more collections to this file."), MsgBoxStyle.Information)
             Exit Sub
         End If
-        Dim modelID As String = Global.Utilities.DataModelUtilities.UtilDataModelId.NewModelId(collections, schema)
+        Dim modelID As String = Global.Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(collections, schema)
         CreateCollection(dataFileTransyt, modelID)
         MsgBox(String.Format(Translator.Translate("Collection {0} has been added to the file."), modelID), MsgBoxStyle.Information, My.Application.Info.Title)
     End Sub

@@ -132,8 +132,8 @@ Namespace App.Serialization
             Dim xmlSchemaSpec As SchemaElement = item.Schema
             If xmlSchemaSpec.Name = "ID" Then
                 ' Later IDs, when the parent schema has a min/max node, are the count returned by
-                ' GetAllNamedProperties plus one: a count of 3 gives "4".
-                If DataModelUtilities.UtilDataModelId.Id(item.Parent) = 0 Then
+                ' GetChildrenByName plus one: a count of 3 gives "4".
+                If DataModelUtilities.UtilDataModelId.GetIdScheme(item.Parent) = 0 Then
                     ' If there is a parent, and it /s the first item, use "A"
                     Return "A"
                 ElseIf xmlSchemaSpec.Parent.MinMaxPresent Then

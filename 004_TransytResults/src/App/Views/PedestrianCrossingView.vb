@@ -1835,7 +1835,7 @@ Public Class PedestrianCrossingView
                 autAlias = FileValidator.GetSeverityStyle(ViewMode.Error2)
             Else
                 autAlias = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxRootColour.Value
-                valueAlias = DataModelUtilities.UtilDataModelIO.GetNumericDataValue(imobject)
+                valueAlias = DataModelUtilities.UtilDataModelIO.GetDouble(imobject)
             End If
 
             ' Maps the value linearly between the lower and upper limits. Lower 0, upper 20 and

@@ -321,7 +321,7 @@ Namespace Framework.DataFileNS
             Dim output As New XmlDocument
 
             ' This serialises the same way as Save but returns the XML uncompressed.
-            output.Load(DataModelUtilities.UtilDataModelSerialisation.GetReadMemoryStream(Me.Data))
+            output.Load(DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(Me.Data))
 
             Return output
 
@@ -694,7 +694,7 @@ Namespace Framework.DataFileNS
             Try
                 Windows.Forms.Application.UseWaitCursor = True
 
-                memstream = DataModelUtilities.UtilDataModelSerialisation.GetReadMemoryStream(Me.Data)
+                memstream = DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(Me.Data)
 
                 WriteFile(Me.FileName.FileName, memstream)
                 ' The dirty flag is cleared only once WriteFile has returned without an exception.

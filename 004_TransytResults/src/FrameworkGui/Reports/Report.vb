@@ -499,7 +499,7 @@ Namespace FrameworkGui.Reports
         End Function
 
         Public Shared Sub GetTimeSegment(ByVal dataFile As DataFile, ByVal item As IXmlTextSerializable, ByRef value As String)
-            Dim segmentId As Integer = DataModelUtilities.UtilDataModelId.method_11(item.Parent).Value
+            Dim segmentId As Integer = DataModelUtilities.UtilDataModelId.FindTimesegment(item.Parent).Value
             value = dataFile.TimeSegmentManager.method_1(segmentId, False)
         End Sub
 

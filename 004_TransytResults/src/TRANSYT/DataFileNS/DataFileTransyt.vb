@@ -141,7 +141,7 @@ Partial Public Class DataFileTransyt
         ' The whole schema tree ("*") is the root for the new data object, both here and in
         ' CreateNewData.
         _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
-        Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.method_3(xmlDocument.DocumentElement, _transytData)
+        Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXmlNode(xmlDocument.DocumentElement, _transytData)
     End Sub
 
     Protected Overrides Sub CreateNewData()
@@ -648,7 +648,7 @@ Partial Public Class DataFileTransyt
             & "OSCADY/TRANSYT SIGNALS DATA" & vbNewLine _
             & App.Common.AppHost2.ElvitroApplication.ApplicationDisplayName & vbNewLine _
             & AnalysisSetManager.GetAnalysisSetKey & vbNewLine _
-            & Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.method_0(controllerstream))
+            & Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(controllerstream))
         ' The custom format name must match the name checked and read in OnClosing.
         Clipboard.SetData("OSCADYSIGNALS", Data_)
         MsgBox(String.Format("Signals data from Controller Stream {0} placed on clipboard.", controllerstream.UniqueID.Value), MsgBoxStyle.Information)
@@ -681,7 +681,7 @@ Partial Public Class DataFileTransyt
                 Dim stg As String = stringReader.ReadToEnd
                 ' The paste is logged before the stream is overwritten.
                 Call AuditTrail.EventLogHelper.LogEvent(Me, Localisation.Translator.Translate("Paste signals data"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-                Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.method_2(stg, controllerstream)
+                Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(stg, controllerstream)
                 ' The selected stream keeps its own ID, not the ID carried in the pasted data.
                 controllerstream.UniqueID.Value = selectedControllerStreamId
                 For Each ls As TRANSYTDataModel.TRANSYTData.LibraryStage In controllerstream.StageLibrary.LibraryStages

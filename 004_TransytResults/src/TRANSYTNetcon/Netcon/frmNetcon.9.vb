@@ -523,7 +523,7 @@ Partial Public Class frmNetcon
                     Try
                         ' Values are rounded to three decimals before they are compared, so
                         ' 7.12345 becomes 7.123.
-                        d1 = Math.Round(DataModelUtilities.UtilDataModelIO.ReadDouble(element), 3)
+                        d1 = Math.Round(DataModelUtilities.UtilDataModelIO.GetDouble(element), 3)
                     Catch ex As Exception
                     End Try
 

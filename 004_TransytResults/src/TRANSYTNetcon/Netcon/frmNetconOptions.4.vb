@@ -96,7 +96,7 @@ Partial Public Class frmNetconOptions
 
 
     Private Sub OnAddTextSet(sender As Object, e As EventArgs) Handles cmdTextSetAdd.Click
-        Dim newName As String = DataModelUtilities.UtilDataModelId.method_7(InputBox(
+        Dim newName As String = DataModelUtilities.UtilDataModelId.SanitiseId(InputBox(
                                                              Localisation.Translator.Translate(
                                                                  "Enter a name for new Text Set.  It will then be saved in your personal user preferences and can be applied to any file."),
                                                              Localisation.Translator.Translate("Add Text Set"),

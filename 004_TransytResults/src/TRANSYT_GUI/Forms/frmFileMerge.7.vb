@@ -23,9 +23,9 @@ Partial Public Class frmFileMerge
 
     Private Function ValidatePrefix(value As String, typeName As String) As Boolean
 
-        ' Lists each character that IdString drops or changes, once only. An empty value gives an
+        ' Lists each character that SanitiseId drops or changes, once only. An empty value gives an
         ' empty list, so it passes.
-        Dim list = value.Except(Global.Utilities.DataModelUtilities.UtilDataModelId.IdString(value, False)).Distinct()
+        Dim list = value.Except(Global.Utilities.DataModelUtilities.UtilDataModelId.SanitiseId(value, False)).Distinct()
         If list.Count > 0 Then
             MsgBox(String.Format(Localisation.Translator.Translate("The specified {0} prefix contains banned characters: {1}"), typeName, New App.Utilities.CommaSeparatedList(list.Select(Function(ch As Char) ch.ToString).ToList, False).ToString))
             Return False
@@ -37,7 +37,7 @@ Partial Public Class frmFileMerge
 
     Private Function ValidateSuffix(value As String, typeName As String) As Boolean
 
-        Dim list = value.Except(Global.Utilities.DataModelUtilities.UtilDataModelId.IdString(value, False)).Distinct()
+        Dim list = value.Except(Global.Utilities.DataModelUtilities.UtilDataModelId.SanitiseId(value, False)).Distinct()
         If list.Count > 0 Then
             MsgBox(String.Format(Localisation.Translator.Translate("The specified {0} suffix contains banned characters: {1}"), typeName, New App.Utilities.CommaSeparatedList(list.Select(Function(ch As Char) ch.ToString).ToList, False).ToString), MsgBoxStyle.Exclamation)
             Return False

@@ -99,7 +99,7 @@ Public Class UtilDataModelGenericModification
         End If
         ' The ID and the insert hook run before the node joins the list.
         If assignId Then
-            Global.Utilities.DataModelUtilities.UtilDataModelId.method_1(parent, node)
+            Global.Utilities.DataModelUtilities.UtilDataModelId.AssignUniqueId(parent, node)
         End If
         If notifyInserted Then
             Me.OnNodeInserted(node, sourceNode)

@@ -1595,7 +1595,7 @@ Partial Public Class CellOverlayRenderer
                     If timeSegmentPath Is Nothing Then timeSegmentPath = StreamIndex
                     Fooxdatamodelbar = UtilDataModelXPathHelper.SelectNode(netconView.DataFile.Data, timeSegmentPath)
                     If Fooxdatamodelbar IsNot Nothing Then
-                        columnColour = GetValueColour(netconView, UtilDataModelIO.GetValue(Fooxdatamodelbar))
+                        columnColour = GetValueColour(netconView, UtilDataModelIO.GetDouble(Fooxdatamodelbar))
                     End If
                 End If
                 ' Returns at once so the colour keeps the alpha from GetValueColour instead of
