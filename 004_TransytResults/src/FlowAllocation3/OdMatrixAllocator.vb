@@ -196,14 +196,14 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
                 Dim tsSource As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource = _
                     DirectCast(pathSource, TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)
 
-                tsSource.method_1(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.method_1(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
-                tsSource.method_1(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.method_1(earliestLinkProfileIndex).NormalFlowVeh.Value = ns179.FlowRate2.Zero
-                tsSource.method_1(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.method_1(earliestLinkProfileIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
-                tsSource.method_1(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                tsSource.method_1(earliestLinkProfileIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).TotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).TotalFlowVeh.Value = ns179.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).NormalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).NormalFlowVeh.Value = ns179.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+                tsSource.GetFlowAt(earliestLinkProfileIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
 
             Else
                 ' An entity type without a branch above throws here rather than keeping stale

@@ -166,7 +166,7 @@ Namespace Cpdm.Timing
             End If
             If TypeOf connector Is TrafficStreamSourcesSource Then
                 Dim streamSource As TrafficStreamSourcesSource = DirectCast(connector, TrafficStreamSourcesSource)
-                Return New FlowRate(streamSource.method_1(hour).TotalFlowPCU.Value, streamSource.method_1(hour).TotalFlowVeh.Value)
+                Return New FlowRate(streamSource.GetFlowAt(hour).TotalFlowPCU.Value, streamSource.GetFlowAt(hour).TotalFlowVeh.Value)
             End If
             Throw New NotImplementedException("link is not a supported implementer of IDiagramObjectSpan")
         End Function

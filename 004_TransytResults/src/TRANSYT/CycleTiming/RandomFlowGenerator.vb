@@ -60,14 +60,14 @@ Friend Class RandomFlowGenerator
           ' Each source draws its own value, so source flows do not add up to the stream total.
           For Each sr In ts.Sources.Sources
             randomFlow = randomNumbers.Next(0, 400)
-            sr.method_1(timeSegmentIndex).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-            sr.method_1(timeSegmentIndex).TotalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
-            sr.method_1(timeSegmentIndex).NormalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
-            sr.method_1(timeSegmentIndex).NormalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
-            sr.method_1(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-            sr.method_1(timeSegmentIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
-            sr.method_1(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-            sr.method_1(timeSegmentIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
+            sr.GetFlowAt(timeSegmentIndex).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
+            sr.GetFlowAt(timeSegmentIndex).TotalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+            sr.GetFlowAt(timeSegmentIndex).NormalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(randomFlow, Cpdm.Units.Kind.Hours)
+            sr.GetFlowAt(timeSegmentIndex).NormalFlowVeh.Value = New ns179.FlowRate2(randomFlow, Cpdm.Units.Kind.Hours)
+            sr.GetFlowAt(timeSegmentIndex).BusFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+            sr.GetFlowAt(timeSegmentIndex).BusFlowVeh.Value = ns179.FlowRate2.Zero
+            sr.GetFlowAt(timeSegmentIndex).TramFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
+            sr.GetFlowAt(timeSegmentIndex).TramFlowVeh.Value = ns179.FlowRate2.Zero
           Next
         Next
       Next

@@ -1,7 +1,7 @@
 Namespace TRANSYTDataModel.TRANSYTData
 ''' <summary>
-''' The entry settings of a traffic stream: the traffic type and the cruise and running speeds of
-''' traffic entering it.
+''' The entry settings of a traffic stream: the traffic type, the normal cruise time and speed,
+''' the bus and tram free running speeds and the TxC flag of traffic entering it.
 ''' </summary>
 Public Class TrafficStreamSourcesEntry
     Implements IDisposable, Core.IModelObject
@@ -24,11 +24,15 @@ Public Class TrafficStreamSourcesEntry
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property SourceTrafficType As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseTime As DataTypes.DoubleField
+    Public ReadOnly Property NormalCruiseTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseSpeed As DataTypes.SpeedNode
+    Public ReadOnly Property NormalCruiseSpeed As DataTypes.SpeedNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FreeRunningSpeed As DataTypes.SpeedNode
+    Public ReadOnly Property BusFreeRunningSpeed As DataTypes.SpeedNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property TramFreeRunningSpeed As DataTypes.SpeedNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property IncludeInTxC As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property StationaryTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
@@ -45,16 +49,20 @@ Public Class TrafficStreamSourcesEntry
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Entry")
         _SourceTrafficType = New TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType(Me, "SourceTrafficType")
-        _CruiseTime = New DataTypes.DoubleField(Me, "CruiseTime")
-        _CruiseSpeed = New DataTypes.SpeedNode(Me, "CruiseSpeed")
-        _FreeRunningSpeed = New DataTypes.SpeedNode(Me, "FreeRunningSpeed")
+        _NormalCruiseTime = New DataTypes.DoubleField(Me, "NormalCruiseTime")
+        _NormalCruiseSpeed = New DataTypes.SpeedNode(Me, "NormalCruiseSpeed")
+        _BusFreeRunningSpeed = New DataTypes.SpeedNode(Me, "BusFreeRunningSpeed")
+        _TramFreeRunningSpeed = New DataTypes.SpeedNode(Me, "TramFreeRunningSpeed")
+        _IncludeInTxC = New DataTypes.BoolDataItem(Me, "IncludeInTxC")
         _StationaryTime = New DataTypes.DoubleField(Me, "StationaryTime")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalCruiseTime)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalCruiseSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFreeRunningSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFreeRunningSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
         End If
         HookChildren()
@@ -67,9 +75,11 @@ Public Class TrafficStreamSourcesEntry
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _SourceTrafficType = New TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType(Me, itemToClone._SourceTrafficType.Schema)
-        _CruiseTime = New DataTypes.DoubleField(Me, itemToClone._CruiseTime.Schema)
-        _CruiseSpeed = New DataTypes.SpeedNode(Me, itemToClone._CruiseSpeed.Schema)
-        _FreeRunningSpeed = New DataTypes.SpeedNode(Me, itemToClone._FreeRunningSpeed.Schema)
+        _NormalCruiseTime = New DataTypes.DoubleField(Me, itemToClone._NormalCruiseTime.Schema)
+        _NormalCruiseSpeed = New DataTypes.SpeedNode(Me, itemToClone._NormalCruiseSpeed.Schema)
+        _BusFreeRunningSpeed = New DataTypes.SpeedNode(Me, itemToClone._BusFreeRunningSpeed.Schema)
+        _TramFreeRunningSpeed = New DataTypes.SpeedNode(Me, itemToClone._TramFreeRunningSpeed.Schema)
+        _IncludeInTxC = New DataTypes.BoolDataItem(Me, itemToClone._IncludeInTxC.Schema)
         _StationaryTime = New DataTypes.DoubleField(Me, itemToClone._StationaryTime.Schema)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
         HookChildren()
@@ -77,9 +87,9 @@ Public Class TrafficStreamSourcesEntry
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_SourceTrafficType, _CruiseTime, _CruiseSpeed, _FreeRunningSpeed, _StationaryTime, _AnalysisSetDataGroup}
+        Return New Core.IXmlTextSerializable() {_SourceTrafficType, _NormalCruiseTime, _NormalCruiseSpeed, _BusFreeRunningSpeed, _TramFreeRunningSpeed, _IncludeInTxC, _StationaryTime, _AnalysisSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"SourceTrafficType", "CruiseTime", "CruiseSpeed", "FreeRunningSpeed", "StationaryTime", "AnalysisSetDataGroup"}
+    Private Shared ReadOnly LeafNames As String() = {"SourceTrafficType", "NormalCruiseTime", "NormalCruiseSpeed", "BusFreeRunningSpeed", "TramFreeRunningSpeed", "IncludeInTxC", "StationaryTime", "AnalysisSetDataGroup"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged

@@ -4,7 +4,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' flows per time segment and drawing.
 ''' </summary>
 Public Class TrafficStreamSourcesSource
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.IConnectable
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TrafficStreamSources
@@ -25,23 +25,31 @@ Public Class TrafficStreamSourcesSource
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Index As DataTypes.ResultIntField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceType As TransytResults.SourceTypeProperty
+    Public ReadOnly Property SourceType As TransytResults.SourceTypeNode
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property SourceLink As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property SourceTrafficStream As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceUniformFlowName As Framework.DataModel.Types.MetaString
-    <Core.CollectionItem(True, False)>
     Public ReadOnly Property SourceTrafficType As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DestinationLink As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property DestinationTrafficStream As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseTime As DataTypes.DoubleField
+    Public ReadOnly Property NormalCruiseTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseSpeed As DataTypes.SpeedNode
+    Public ReadOnly Property NormalCruiseSpeed As DataTypes.SpeedNode
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FreeRunningSpeed As DataTypes.SpeedNode
+    Public ReadOnly Property BusFreeRunningSpeed As DataTypes.SpeedNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property TramFreeRunningSpeed As DataTypes.SpeedNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property TrafficTurnStyle As TransytResults.TrafficTurnStyleType
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property AutoTurningRadius As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property TurningRadius As DataTypes.DistanceNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property IncludeInTxC As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property StationaryTime As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
@@ -71,15 +79,19 @@ Public Class TrafficStreamSourcesSource
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Source")
         _Index = New DataTypes.ResultIntField(Me, "Index")
-        _SourceType = New TransytResults.SourceTypeProperty(Me, "SourceType")
+        _SourceType = New TransytResults.SourceTypeNode(Me, "SourceType")
         _SourceLink = New Framework.DataModel.Types.MetaString(Me, "SourceLink")
         _SourceTrafficStream = New Framework.DataModel.Types.MetaString(Me, "SourceTrafficStream")
-        _SourceUniformFlowName = New Framework.DataModel.Types.MetaString(Me, "SourceUniformFlowName")
         _SourceTrafficType = New TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType(Me, "SourceTrafficType")
-        _DestinationLink = New Framework.DataModel.Types.MetaString(Me, "DestinationLink")
-        _CruiseTime = New DataTypes.DoubleField(Me, "CruiseTime")
-        _CruiseSpeed = New DataTypes.SpeedNode(Me, "CruiseSpeed")
-        _FreeRunningSpeed = New DataTypes.SpeedNode(Me, "FreeRunningSpeed")
+        _DestinationTrafficStream = New Framework.DataModel.Types.MetaString(Me, "DestinationTrafficStream")
+        _NormalCruiseTime = New DataTypes.DoubleField(Me, "NormalCruiseTime")
+        _NormalCruiseSpeed = New DataTypes.SpeedNode(Me, "NormalCruiseSpeed")
+        _BusFreeRunningSpeed = New DataTypes.SpeedNode(Me, "BusFreeRunningSpeed")
+        _TramFreeRunningSpeed = New DataTypes.SpeedNode(Me, "TramFreeRunningSpeed")
+        _TrafficTurnStyle = New TransytResults.TrafficTurnStyleType(Me, "TrafficTurnStyle")
+        _AutoTurningRadius = New DataTypes.BoolDataItem(Me, "AutoTurningRadius")
+        _TurningRadius = New DataTypes.DistanceNode(Me, "TurningRadius")
+        _IncludeInTxC = New DataTypes.BoolDataItem(Me, "IncludeInTxC")
         _StationaryTime = New DataTypes.DoubleField(Me, "StationaryTime")
         _ProfileType = New TransytResults.ProfileTypeSetting(Me, "ProfileType")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
@@ -91,12 +103,16 @@ Public Class TrafficStreamSourcesSource
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficStream)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceUniformFlowName)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceTrafficType)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationLink)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
-            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FreeRunningSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DestinationTrafficStream)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalCruiseTime)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalCruiseSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFreeRunningSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFreeRunningSpeed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficTurnStyle)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoTurningRadius)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TurningRadius)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
         End If
@@ -110,15 +126,19 @@ Public Class TrafficStreamSourcesSource
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
-        _SourceType = New TransytResults.SourceTypeProperty(Me, itemToClone._SourceType.Schema)
+        _SourceType = New TransytResults.SourceTypeNode(Me, itemToClone._SourceType.Schema)
         _SourceLink = New Framework.DataModel.Types.MetaString(Me, itemToClone._SourceLink.Schema)
         _SourceTrafficStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._SourceTrafficStream.Schema)
-        _SourceUniformFlowName = New Framework.DataModel.Types.MetaString(Me, itemToClone._SourceUniformFlowName.Schema)
         _SourceTrafficType = New TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType(Me, itemToClone._SourceTrafficType.Schema)
-        _DestinationLink = New Framework.DataModel.Types.MetaString(Me, itemToClone._DestinationLink.Schema)
-        _CruiseTime = New DataTypes.DoubleField(Me, itemToClone._CruiseTime.Schema)
-        _CruiseSpeed = New DataTypes.SpeedNode(Me, itemToClone._CruiseSpeed.Schema)
-        _FreeRunningSpeed = New DataTypes.SpeedNode(Me, itemToClone._FreeRunningSpeed.Schema)
+        _DestinationTrafficStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._DestinationTrafficStream.Schema)
+        _NormalCruiseTime = New DataTypes.DoubleField(Me, itemToClone._NormalCruiseTime.Schema)
+        _NormalCruiseSpeed = New DataTypes.SpeedNode(Me, itemToClone._NormalCruiseSpeed.Schema)
+        _BusFreeRunningSpeed = New DataTypes.SpeedNode(Me, itemToClone._BusFreeRunningSpeed.Schema)
+        _TramFreeRunningSpeed = New DataTypes.SpeedNode(Me, itemToClone._TramFreeRunningSpeed.Schema)
+        _TrafficTurnStyle = New TransytResults.TrafficTurnStyleType(Me, itemToClone._TrafficTurnStyle.Schema)
+        _AutoTurningRadius = New DataTypes.BoolDataItem(Me, itemToClone._AutoTurningRadius.Schema)
+        _TurningRadius = New DataTypes.DistanceNode(Me, itemToClone._TurningRadius.Schema)
+        _IncludeInTxC = New DataTypes.BoolDataItem(Me, itemToClone._IncludeInTxC.Schema)
         _StationaryTime = New DataTypes.DoubleField(Me, itemToClone._StationaryTime.Schema)
         _ProfileType = New TransytResults.ProfileTypeSetting(Me, itemToClone._ProfileType.Schema)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, itemToClone._AnalysisSetDataGroup.Schema)
@@ -130,9 +150,9 @@ Public Class TrafficStreamSourcesSource
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_Index, _SourceType, _SourceLink, _SourceTrafficStream, _SourceUniformFlowName, _SourceTrafficType, _DestinationLink, _CruiseTime, _CruiseSpeed, _FreeRunningSpeed, _StationaryTime, _ProfileType, _AnalysisSetDataGroup, _DemandSetDataGroup}
+        Return New Core.IXmlTextSerializable() {_Index, _SourceType, _SourceLink, _SourceTrafficStream, _SourceTrafficType, _DestinationTrafficStream, _NormalCruiseTime, _NormalCruiseSpeed, _BusFreeRunningSpeed, _TramFreeRunningSpeed, _TrafficTurnStyle, _AutoTurningRadius, _TurningRadius, _IncludeInTxC, _StationaryTime, _ProfileType, _AnalysisSetDataGroup, _DemandSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"@Index", "SourceType", "SourceLink", "SourceTrafficStream", "SourceUniformFlowName", "SourceTrafficType", "DestinationLink", "CruiseTime", "CruiseSpeed", "FreeRunningSpeed", "StationaryTime", "ProfileType", "AnalysisSetDataGroup", "DemandSetDataGroup"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "SourceType", "SourceLink", "SourceTrafficStream", "SourceTrafficType", "DestinationTrafficStream", "NormalCruiseTime", "NormalCruiseSpeed", "BusFreeRunningSpeed", "TramFreeRunningSpeed", "TrafficTurnStyle", "AutoTurningRadius", "TurningRadius", "IncludeInTxC", "StationaryTime", "ProfileType", "AnalysisSetDataGroup", "DemandSetDataGroup"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Netcon}
@@ -248,6 +268,57 @@ Public Class TrafficStreamSourcesSource
         Next
         writer.WriteLine("</Source>")
     End Sub
+
+    ''' <summary>
+    ''' The flows of time segment i, as TrafficStream.GetFlowAt gives the stream's own.
+    ''' </summary>
+    Public Function GetFlowAt(ByVal i As Integer) As TransytResults.FlowTotalsDetail
+        Return Flowss(i)
+    End Function
+
+    ''' <summary>
+    ''' The ends of this connection come from the network's connection index, which holds this
+    ''' source only while it sits in the full model and the index has been built.
+    ''' </summary>
+    Public ReadOnly Property Downstream As Framework.DataModel.IisConnectableObject Implements Core.IConnectable.Downstream
+        Get
+            Dim connections As TransytResults.ConnectionIndex = DownstreamObj.Parent.Parent.Parent.Parent.Parent.cache
+            If Not connections.DownstreamItem.ContainsKey(Me) Then Return Nothing
+            Return connections.DownstreamItem(Me)
+        End Get
+    End Property
+
+    Public ReadOnly Property Upstream As Framework.DataModel.IisConnectableObject Implements Core.IConnectable.Upstream
+        Get
+            Dim connections As TransytResults.ConnectionIndex = DownstreamObj.Parent.Parent.Parent.Parent.Parent.cache
+            If Not connections.UpstreamItem.ContainsKey(Me) Then Return Nothing
+            Return connections.UpstreamItem(Me)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The traffic stream or link this source names, looked up in the network by its source type.
+    ''' </summary>
+    Public ReadOnly Property UpstreamObj As Core.IModelObject
+        Get
+            Dim owningNetwork As Network = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of Network)(Me)
+            Select Case SourceType.Value
+                Case TransytResults.SourceTypeNode.SourceKind.TrafficStream
+                    Return owningNetwork.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(SourceTrafficStream.Value))
+                Case TransytResults.SourceTypeNode.SourceKind.Link
+                    Return owningNetwork.FindLink(SourceLink.Value)
+                Case Else
+                    Throw New NotImplementedException("Unknown Source Type")
+            End Select
+        End Get
+    End Property
+
+    ''' <summary>The traffic stream that owns this source.</summary>
+    Public ReadOnly Property DownstreamObj As TrafficStream
+        Get
+            Return Parent.Parent
+        End Get
+    End Property
 
     ''' <summary>Passes a child's change on with the child kept as sender.</summary>
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flowss.DataChangedEvent
