@@ -52,7 +52,7 @@ Class TransytFlowRecalculator
          Case FlagState.Flow
             For Each l As Link In dataFileTransyt.TransytData.Network.Links.Links
                For Each iFlow As LinkFlow In l.Flows.Flowss
-                  Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetFlow(dataFile), iFlow.PCUFactor.Value)
+                  Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetVehFlow(dataFile), iFlow.PCUFactor.Value)
 
                   iFlow.TotalFlowPCU.Value = Total.pcu
                   iFlow.TotalFlowVeh.Value = Total.veh
@@ -60,7 +60,7 @@ Class TransytFlowRecalculator
 
                For Each s As LinkSourcesSource In l.Sources.Sources
                   For Each iFlow As FlowsElement In s.Flowss
-                     Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetFlow(dataFile), iFlow.PCUFactor.Value)
+                     Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetVehFlow(dataFile), iFlow.PCUFactor.Value)
 
                      iFlow.TotalFlowPCU.Value = Total.pcu
                      iFlow.TotalFlowVeh.Value = Total.veh
@@ -71,7 +71,7 @@ Class TransytFlowRecalculator
          Case FlagState.Density
             For Each l As Link In dataFileTransyt.TransytData.Network.Links.Links
                For Each iFlow As LinkFlow In l.Flows.Flowss
-                  Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetDensity(dataFile), iFlow.PCUFactor.Value)
+                  Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetPcuFlow(dataFile), iFlow.PCUFactor.Value)
 
                   iFlow.TotalFlowPCU.Value = Total.pcu
                   iFlow.TotalFlowVeh.Value = Total.veh
@@ -79,7 +79,7 @@ Class TransytFlowRecalculator
 
                For Each s As LinkSourcesSource In l.Sources.Sources
                   For Each iFlow As FlowsElement In s.Flowss
-                     Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetDensity(dataFile), iFlow.PCUFactor.Value)
+                     Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetPcuFlow(dataFile), iFlow.PCUFactor.Value)
 
                      iFlow.TotalFlowPCU.Value = Total.pcu
                      iFlow.TotalFlowVeh.Value = Total.veh
@@ -129,14 +129,14 @@ Class TransytFlowRecalculator
                ' first per-type entry, and the flag is set so the move is not repeated.
                ' NormalFlows must hold at least one entry.
                If Not m.NewNormalStorage.Value Then
-                  m.NormalFlows.First.NormalFlow.SetFlow(dataFile, m.NormalFlow.GetFlow(dataFile))
+                  m.NormalFlows.First.NormalFlow.SetVehFlow(dataFile, m.NormalFlow.GetVehFlow(dataFile))
                   m.NewNormalStorage.Value = True
                End If
 
                Dim Total As FlowRate = FlowRate.Zero
 
                For Each f As INormalFlowType In m.NormalFlows
-                  Total = FlowRate.Add(Total, New FlowRate(f.NormalFlow.GetFlow(dataFile), PCUs(f.Type.Value)))
+                  Total = FlowRate.Add(Total, New FlowRate(f.NormalFlow.GetVehFlow(dataFile), PCUs(f.Type.Value)))
                Next
 
                ' The aggregate normal flow is overwritten with the sum of the per-type flows. Once
@@ -145,12 +145,12 @@ Class TransytFlowRecalculator
                m.NormalFlowPCU.Value = Total.pcu
                m.NormalFlowVeh.Value = Total.veh
 
-               Dim bF As FlowRate = New FlowRate(m.BusFlow.GetFlow(dataFile), busPCU)
+               Dim bF As FlowRate = New FlowRate(m.BusFlow.GetVehFlow(dataFile), busPCU)
 
                m.BusFlowPCU.Value = bF.pcu
                m.BusFlowVeh.Value = bF.veh
 
-               Dim tF As FlowRate = New FlowRate(m.TramFlow.GetFlow(dataFile), tramPCU)
+               Dim tF As FlowRate = New FlowRate(m.TramFlow.GetVehFlow(dataFile), tramPCU)
 
                m.TramFlowPCU.Value = tF.pcu
                m.TramFlowVeh.Value = tF.veh
@@ -159,26 +159,26 @@ Class TransytFlowRecalculator
          Case FlagState.Density
             For Each m As IFlowAndResult2 In iMatrices
                If Not m.NewNormalStorage.Value Then
-                  m.NormalFlows.First.NormalFlow.SetDensity(dataFile, m.NormalFlow.GetDensity(dataFile))
+                  m.NormalFlows.First.NormalFlow.SetPcuFlow(dataFile, m.NormalFlow.GetPcuFlow(dataFile))
                   m.NewNormalStorage.Value = True
                End If
 
                Dim Total As FlowRate = FlowRate.Zero
 
                For Each f As INormalFlowType In m.NormalFlows
-                  Total = FlowRate.Add(Total, New FlowRate(f.NormalFlow.GetDensity(dataFile), PCUs(f.Type.Value)))
+                  Total = FlowRate.Add(Total, New FlowRate(f.NormalFlow.GetPcuFlow(dataFile), PCUs(f.Type.Value)))
                Next
 
                m.NormalFlow.SetFlow(dataFile, Total)
                m.NormalFlowPCU.Value = Total.pcu
                m.NormalFlowVeh.Value = Total.veh
 
-               Dim bF As FlowRate = New FlowRate(m.BusFlow.GetDensity(dataFile), busPCU)
+               Dim bF As FlowRate = New FlowRate(m.BusFlow.GetPcuFlow(dataFile), busPCU)
 
                m.BusFlowPCU.Value = bF.pcu
                m.BusFlowVeh.Value = bF.veh
 
-               Dim tF As FlowRate = New FlowRate(m.TramFlow.GetDensity(dataFile), tramPCU)
+               Dim tF As FlowRate = New FlowRate(m.TramFlow.GetPcuFlow(dataFile), tramPCU)
 
                m.TramFlowPCU.Value = tF.pcu
                m.TramFlowVeh.Value = tF.veh
@@ -228,13 +228,13 @@ Class TransytFlowRecalculator
 
                      ' The factor for the path's fixed normal flow comes from the summed normal
                      ' flows of the matching matrix cell, not from a single traffic type.
-                     TNFT = New FlowRate(p.NormalFlows.FixedFlow.GetFlow(dataFile), totallinkflow.PcuFactor)
+                     TNFT = New FlowRate(p.NormalFlows.FixedFlow.GetVehFlow(dataFile), totallinkflow.PcuFactor)
                   End If
                End If
 
-               TBF = New FlowRate(p.BusFlows.FixedFlow.GetFlow(dataFile), busPCU)
+               TBF = New FlowRate(p.BusFlows.FixedFlow.GetVehFlow(dataFile), busPCU)
 
-               TTF = New FlowRate(p.TramFlows.FixedFlow.GetFlow(dataFile), tramPCU)
+               TTF = New FlowRate(p.TramFlows.FixedFlow.GetVehFlow(dataFile), tramPCU)
 
                ' Only Fixed allocations are written; other allocation types keep their stored
                ' values.
@@ -272,13 +272,13 @@ Class TransytFlowRecalculator
                         totallinkflow = FlowRate.Add(totallinkflow, New FlowRate(frl.NormalFlowPCU.Value, frl.NormalFlowVeh.Value))
                      Next
 
-                     TNFT = New FlowRate(p.NormalFlows.FixedFlow.GetDensity(dataFile), totallinkflow.PcuFactor)
+                     TNFT = New FlowRate(p.NormalFlows.FixedFlow.GetPcuFlow(dataFile), totallinkflow.PcuFactor)
                   End If
                End If
 
-               TBF = New FlowRate(p.BusFlows.FixedFlow.GetDensity(dataFile), busPCU)
+               TBF = New FlowRate(p.BusFlows.FixedFlow.GetPcuFlow(dataFile), busPCU)
 
-               TTF = New FlowRate(p.TramFlows.FixedFlow.GetDensity(dataFile), tramPCU)
+               TTF = New FlowRate(p.TramFlows.FixedFlow.GetPcuFlow(dataFile), tramPCU)
 
                If p.NormalFlows.AllocationType.Value = MetaEnumerationAllocationType.MetaEnumAllocationType.Fixed Then
                   p.NormalFlows.FixedFlowPCU.Value = TNFT.pcu
