@@ -103,7 +103,7 @@ Namespace PerformanceCalculation
             sw.Dispose()
 
             ' The text from vmethod_2 is used only to name the controller in error messages.
-            If RunOSCADYPROLauncher(DataModelUtilities.UtilDataModelDisplay.vmethod_2(dataFile, signalController, True, True)) = True Then
+            If RunOSCADYPROLauncher(DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, signalController, True, True)) = True Then
 
                 ' Read the XML file and change the signals of the controller
                 ChangeSignalSettings(signalController, xmlFile)
@@ -398,7 +398,7 @@ Namespace PerformanceCalculation
             signalController.StageLibrary.LibraryStages.Clear()
 
             'Add single default sequence
-            Dim newDefaultStageSequence = DataModelUtilities.UtilDataModelModification.method_2(Of StageSequence)(currentDataFile, signalController.StageSequences, True, False)
+            Dim newDefaultStageSequence = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of StageSequence)(currentDataFile, signalController.StageSequences, True, False)
             ' The new sequence gets ID "1" and becomes the active one, so the controller is left
             ' with exactly one sequence.
             newDefaultStageSequence.UniqueID.Value = "1"

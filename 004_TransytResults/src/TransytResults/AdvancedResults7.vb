@@ -87,7 +87,7 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Clone constructor. It reuses the source's schema elements but copies no values, and
-        ''' ApplyDefaults is not called. Merge follows it with AddChild to bring the values across.
+        ''' InitializeFieldValue is not called. Merge follows it with AddChild to bring the values across.
         ''' </summary>
         Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, ByVal itemToClone As AdvancedResults7)
             parentResults = parentIn

@@ -721,7 +721,7 @@ Namespace TransytResults
 
                 ' An empty string is written as a self-closing element rather than being left out.
                 ' The element is then always present on reload, so this child still gets loaded.
-                strXML = CType(_NormalDispersalType, DataTypes.StringNodeBase).SaveToXml()
+                strXML = _NormalDispersalType.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<NormalDispersalType/>")
                 Else
@@ -748,7 +748,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = CType(_BusDispersalType, DataTypes.StringNodeBase).SaveToXml()
+                strXML = _BusDispersalType.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<BusDispersalType/>")
                 Else
@@ -788,7 +788,7 @@ Namespace TransytResults
                 End If
 
 
-                strXML = CType(_TramDispersalType, DataTypes.StringNodeBase).SaveToXml()
+                strXML = _TramDispersalType.SaveToXml()
                 If strXML = "" Then
                     streamWriter.Write("<TramDispersalType/>")
                 Else

@@ -266,7 +266,7 @@ Public Class AdvancedTransitParameters
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
         ' When SetDefaults is False, the children keep whatever state their own constructors give
-        ' them. ApplyDefaults is never called for AnalysisSetDataGroup or DemandSetDataGroup, even
+        ' them. InitializeFieldValue is never called for AnalysisSetDataGroup or DemandSetDataGroup, even
         ' when SetDefaults is True.
         If SetDefaults
             ' These calls may raise DataChangedEvent, which ChildDataChanged forwards. No outside
@@ -614,7 +614,7 @@ Public Class AdvancedTransitParameters
         ' An empty string becomes a self-closing element, so every field appears in the output
         ' even when it has no value. The text is inserted as returned, with no further escaping
         ' here.
-        strTemp = CType(_NormalDispersalType, DataTypes.StringNodeBase).SaveToXml()
+        strTemp = _NormalDispersalType.SaveToXml()
         If strTemp = "" Then
             writer.Write("<NormalDispersalType/>")
         Else
@@ -632,7 +632,7 @@ Public Class AdvancedTransitParameters
         Else
             writer.Write("<NormalTravelTimeCoefficient>" & strTemp & "</NormalTravelTimeCoefficient>")
         End If
-        strTemp = CType(_BusDispersalType, DataTypes.StringNodeBase).SaveToXml()
+        strTemp = _BusDispersalType.SaveToXml()
         If strTemp = "" Then
             writer.Write("<BusDispersalType/>")
         Else
@@ -662,7 +662,7 @@ Public Class AdvancedTransitParameters
         Else
             writer.Write("<BusTravelTimeCoefficient2>" & strTemp & "</BusTravelTimeCoefficient2>")
         End If
-        strTemp = CType(_TramDispersalType, DataTypes.StringNodeBase).SaveToXml()
+        strTemp = _TramDispersalType.SaveToXml()
         If strTemp = "" Then
             writer.Write("<TramDispersalType/>")
         Else

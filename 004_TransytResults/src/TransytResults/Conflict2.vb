@@ -156,7 +156,7 @@ Namespace TransytResults
         ''' <summary>
         ''' parentIn must not be Nothing, and its schema must have a "Conflict" child. The schema
         ''' has to be set before the fields are built, because each field is created with Me and its
-        ''' own name. Passing SetDefaults False skips the ApplyDefaults calls, for example when
+        ''' own name. Passing SetDefaults False skips the InitializeFieldValue calls, for example when
         ''' values will be loaded straight after.
         ''' </summary>
         Public Sub New(parentIn As ConflictCollection, SetDefaults As Boolean)
@@ -191,7 +191,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Clone constructor: each field is rebuilt with the schema of the matching field in
         ''' itemToClone, but no values are copied. Merge fills them in afterwards through AddChild.
-        ''' Fields built here get no ApplyDefaults.
+        ''' Fields built here get no InitializeFieldValue.
         ''' </summary>
         Public Sub New(parentIn As ConflictCollection, itemToClone As Conflict2)
 
@@ -351,7 +351,7 @@ Namespace TransytResults
                 writer.Write("<Description>" & stringValue & "</Description>")
             End If
 
-            stringValue = CType(_ControllingType, DataTypes.StringNodeBase).SaveToXml()
+            stringValue = _ControllingType.SaveToXml()
             If stringValue = "" Then
                 writer.Write("<ControllingType/>")
             Else
@@ -372,7 +372,7 @@ Namespace TransytResults
                 writer.Write("<ControllingTrafficStream>" & stringValue & "</ControllingTrafficStream>")
             End If
 
-            stringValue = CType(_PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
+            stringValue = _PedestrianTrafficDirection.SaveToXml()
             If stringValue = "" Then
                 writer.Write("<PedestrianTrafficDirection/>")
             Else

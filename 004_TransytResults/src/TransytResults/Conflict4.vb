@@ -390,7 +390,7 @@ Namespace TransytResults
                     streamWriter.Write("<Description>" & Value & "</Description>")
                 End If
 
-                Value = CType(Me._ControllingType, DataTypes.StringNodeBase).SaveToXml()
+                Value = Me._ControllingType.SaveToXml()
                 ' The loader selects each child by name, so it does not depend on the fixed order
                 ' in which these elements are written.
                 If Value = "" Then
@@ -413,7 +413,7 @@ Namespace TransytResults
                     streamWriter.Write("<ControllingTrafficStream>" & Value & "</ControllingTrafficStream>")
                 End If
 
-                Value = CType(Me._PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
+                Value = Me._PedestrianTrafficDirection.SaveToXml()
                 If Value = "" Then
                     streamWriter.Write("<PedestrianTrafficDirection/>")
                 Else

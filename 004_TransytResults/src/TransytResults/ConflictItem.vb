@@ -390,7 +390,7 @@ Public Class ConflictItem
 	        Else
 	            FileHandle.Write("<Description>" & fieldValue & "</Description>")
 	        End If
-	        fieldValue = CType(Me._ControllingType, DataTypes.StringNodeBase).SaveToXml()
+	        fieldValue = Me._ControllingType.SaveToXml()
 	        If fieldValue = "" Then
 	            FileHandle.Write("<ControllingType/>")
 	        Else

@@ -436,7 +436,7 @@ Namespace TransytResults
                 Else
                     writer.Write("<Description>" & text & "</Description>")
                 End If
-                text = CType(_ControllingType, DataTypes.StringNodeBase).SaveToXml()
+                text = _ControllingType.SaveToXml()
                 If (text = "") Then
                     writer.Write("<ControllingType/>")
                 Else

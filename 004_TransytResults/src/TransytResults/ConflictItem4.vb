@@ -305,7 +305,7 @@ Namespace TransytResults
                     streamWriter.Write("<Description>" & myText & "</Description>")
                 End If
 
-                myText = CType(_ControllingType, DataTypes.StringNodeBase).SaveToXml
+                myText = _ControllingType.SaveToXml
                 If myText = "" Then
                     streamWriter.Write("<ControllingType/>")
                 Else
@@ -326,7 +326,7 @@ Namespace TransytResults
                     streamWriter.Write("<ControllingTrafficStream>" & myText & "</ControllingTrafficStream>")
                 End If
 
-                myText = CType(_PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml
+                myText = _PedestrianTrafficDirection.SaveToXml
                 If myText = "" Then
                     streamWriter.Write("<PedestrianTrafficDirection/>")
                 Else

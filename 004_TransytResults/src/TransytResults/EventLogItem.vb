@@ -270,22 +270,22 @@ Public Class EventLogItem
 
         data = node.SelectSingleNode("EventName")
         If Not (data Is Nothing) Then
-            _EventName.CopyFrom(data)
+            _EventName.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("Description")
         If Not (data Is Nothing) Then
-            _Description.CopyFrom(data)
+            _Description.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("UserName")
         If Not (data Is Nothing) Then
-            _UserName.CopyFrom(data)
+            _UserName.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("DataSets")
         If Not (data Is Nothing) Then
-            _DataSets.CopyFrom(data)
+            _DataSets.ReadXml(data)
         End If
 
         data = node.SelectSingleNode("Date")
@@ -296,7 +296,7 @@ Public Class EventLogItem
 
         data = node.SelectSingleNode("EventType")
         If Not (data Is Nothing) Then
-            _EventType.CopyFrom(data)
+            _EventType.ReadXml(data)
         End If
     End Sub
 

@@ -192,7 +192,7 @@ Namespace TransytResults
             If SetDefaults Then
 
 
-                ' AnalysisSetDataGroup is not passed to ApplyDefaults and keeps whatever its
+                ' AnalysisSetDataGroup is not passed to InitializeFieldValue and keeps whatever its
                 ' constructor gives it.
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)

@@ -219,7 +219,7 @@ Namespace TransytResults
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, mySchema) Then
 				writer.WriteLine("<Flows>")
 				Dim strValue As String
-				strValue = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+				strValue = _ProfileType.SaveToXml()
 
 				' An empty value is written as a self-closing tag, so the element is always
 				' present in the output.

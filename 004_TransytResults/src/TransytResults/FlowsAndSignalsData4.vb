@@ -29,7 +29,7 @@ Namespace TransytResults
         End Sub
 
         ''' <summary>
-        ''' When SetDefaults is False, ApplyDefaults is skipped for every child, so each keeps
+        ''' When SetDefaults is False, InitializeFieldValue is skipped for every child, so each keeps
         ''' whatever state its own constructor gives it.
         ''' </summary>
         Public Sub New(ByVal parentIn As TransytResults2, ByVal SetDefaults As Boolean)

@@ -187,12 +187,12 @@ Namespace TransytResults
 			Dim _Element As XmlNode
 			_Element = xmlInNode.SelectSingleNode("Name")
 			If Not _Element Is Nothing Then
-				Me._Name.CopyFrom(_Element)
+				Me._Name.ReadXml(_Element)
 			End If
 
 			_Element = xmlInNode.SelectSingleNode("Points")
 			If Not _Element Is Nothing Then
-				Me._Points.CopyFrom(_Element)
+				Me._Points.ReadXml(_Element)
 			End If
 
 			_Element = xmlInNode.SelectSingleNode("TotalFrames")

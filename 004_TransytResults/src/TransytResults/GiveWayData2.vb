@@ -218,7 +218,7 @@ Namespace TransytResults
             _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
             ' With defaults on, the object starts with exactly one conflict. With defaults off,
             ' the list starts empty. The conflict list and AnalysisSetDataGroup are not passed to
-            ' ApplyDefaults.
+            ' InitializeFieldValue.
             If SetDefaults Then
                 _Conflicts.Add(New ConflictItem(Me, SetDefaults))
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_SameAsMajorLink)

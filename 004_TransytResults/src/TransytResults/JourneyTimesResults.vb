@@ -112,7 +112,7 @@ Public Class JourneyTimesResults
         'Variable RouteJourneyTime---------------------------------- 
         Me._RouteJourneyTime = New DoubleField(Me, "RouteJourneyTime")
 
-        ' With SetDefaults False, ApplyDefaults is skipped and each field keeps the state its
+        ' With SetDefaults False, InitializeFieldValue is skipped and each field keeps the state its
         ' constructor gave it.
         If SetDefaults Then
             'VARIABLES**********************************

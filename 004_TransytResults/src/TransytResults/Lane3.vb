@@ -184,7 +184,7 @@ Public Class Lane3
         _NearsideLane = New BoolDataItem(Me, "NearsideLane")
         _SaturationFlow = New FlowPcuNode(Me, "SaturationFlow")
         ' Netcon5 is given SetDefaults itself, so it applies or skips its own defaults and needs
-        ' no ApplyDefaults call below.
+        ' no InitializeFieldValue call below.
         _Netcon = New Netcon5(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
         ' When SetDefaults is False the value nodes are built but left unset, for callers that

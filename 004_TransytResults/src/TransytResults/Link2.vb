@@ -406,7 +406,7 @@ Public Class Link2
         Me._IncludeInTxC = New BoolDataItem(Me, "IncludeInTxC")
         Me._FirstDetectorLocation = New DistanceNode(Me, "FirstDetectorLocation")
         ' Composite children get SetDefaults passed in, so they handle their own defaults.
-        ' ApplyDefaults below covers only the leaf items.
+        ' InitializeFieldValue below covers only the leaf items.
         Me._Modelling = New ModellingSettings(Me, SetDefaults)
         Me._Flows = New FlowProfile(Me, SetDefaults)
         Me._Signals = New SignalSettings2(Me, SetDefaults)
@@ -926,7 +926,7 @@ Public Class Link2
                 streamWriter.Write("<IsGiveWay>" & xmlToWrite & "</IsGiveWay>")
             End If
 
-            xmlToWrite = CType(Me._TrafficType, DataTypes.StringNodeBase).SaveToXml()
+            xmlToWrite = Me._TrafficType.SaveToXml()
             If xmlToWrite = "" Then
                 streamWriter.Write("<TrafficType/>")
             Else

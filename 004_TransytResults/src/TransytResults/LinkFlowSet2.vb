@@ -238,7 +238,7 @@ Public Class LinkFlowSet2
     End If
       streamWriter.WriteLine("<Flows>")
 
-      Dim _ProfileTypeContent As String = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+      Dim _ProfileTypeContent As String = _ProfileType.SaveToXml()
       ' Empty content is written as a self-closing element, so the element is always present in
       ' the output.
       If _ProfileTypeContent = "" Then

@@ -256,10 +256,10 @@ Public Class ModellingSettings
         _RelativeEndDisplacement = New IntNode(Me, "RelativeEndDisplacement")
 
         ' Advanced is given SetDefaults and handles its own defaults, so it is not in the
-        ' ApplyDefaults list below.
+        ' InitializeFieldValue list below.
         _Advanced = New AdvancedSettings5(Me, SetDefaults)
 
-        ' AnalysisSetDataGroup gets no ApplyDefaults call, so it keeps whatever state its
+        ' AnalysisSetDataGroup gets no InitializeFieldValue call, so it keeps whatever state its
         ' constructor leaves, even when SetDefaults is True.
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 

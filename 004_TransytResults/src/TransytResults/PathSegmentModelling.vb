@@ -235,8 +235,8 @@ Namespace TransytResults
             _ExcessGapAcceptingPenalty = New DataTypes.DoubleField(Me, "ExcessGapAcceptingPenalty")
             _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
-            ' Advanced receives SetDefaults itself and is therefore absent from the ApplyDefaults
-            ' list below. AnalysisSetDataGroup is not passed to ApplyDefaults in either case.
+            ' Advanced receives SetDefaults itself and is therefore absent from the InitializeFieldValue
+            ' list below. AnalysisSetDataGroup is not passed to InitializeFieldValue in either case.
             _Advanced = New AdvancedSettings3(Me, SetDefaults)
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 

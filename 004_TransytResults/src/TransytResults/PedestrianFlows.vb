@@ -33,7 +33,7 @@ Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IOdpathF
     ''' <summary>
     ''' parentIn must not be Nothing, because its schema is read straight away. With SetDefaults
     ''' False the items stay as their constructors left them. DemandSetDataGroup never gets
-    ''' ApplyDefaults, even when SetDefaults is True.
+    ''' InitializeFieldValue, even when SetDefaults is True.
     ''' </summary>
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.AssignmentMatrixPathsPath, ByVal SetDefaults As Boolean)
         _parent = parentIn

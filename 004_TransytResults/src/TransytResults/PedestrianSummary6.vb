@@ -114,7 +114,7 @@ Public Class PedestrianSummary6
     End Sub
     ''' <summary>
     ''' SetDefaults False leaves the nine values as their constructors built them, without
-    ''' ApplyDefaults.
+    ''' InitializeFieldValue.
     ''' </summary>
     Public Sub New(ByVal parentIn As TramResults, ByVal SetDefaults As Boolean)
 

@@ -85,7 +85,7 @@ Namespace TransytResults
 
             ' Passing False leaves every field exactly as constructed, which suits a caller that
             ' fills in the values straight afterwards. Every field must already exist before
-            ' ApplyDefaults runs on it.
+            ' InitializeFieldValue runs on it.
             If SetDefaults Then
                 '------------------------------------------------------------------------
                 ' Set the default values

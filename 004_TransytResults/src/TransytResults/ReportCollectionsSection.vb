@@ -39,7 +39,7 @@ Public Class ReportCollectionsSection
 
     ''' <summary>
     ''' parent_ must be set before schema_, because the schema lookup goes through Parent. Pass
-    ''' False for SetDefaults to skip ApplyDefaults on both items.
+    ''' False for SetDefaults to skip InitializeFieldValue on both items.
     ''' </summary>
     Public Sub New(ByVal parentIn As ReportSections3, ByVal SetDefaults As Boolean)
         parent_ = parentIn

@@ -91,7 +91,7 @@ Public Class ReportSections3
     ''' <summary>
     ''' parent_ must be set first, since the schema lookup goes through Parent. SetDefaults is
     ''' passed on to each sub-section constructor. Here it only decides whether the four
-    ''' BoolDataItems get ApplyDefaults.
+    ''' BoolDataItems get InitializeFieldValue.
     ''' </summary>
     Public Sub New(ByVal parentIn As ReportingOptions, ByVal SetDefaults As Boolean)
         parent_ = parentIn

@@ -231,7 +231,7 @@ Public Class SourceItem
         _Flowss = New TimeSegmentCollection(Of FlowsGroup)(Me, "Flows")
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
-        ' Netcon is given SetDefaults itself rather than having ApplyDefaults called on it below,
+        ' Netcon is given SetDefaults itself rather than having InitializeFieldValue called on it below,
         ' so it decides its own defaults.
         _Netcon = New NetconGroup(Me, SetDefaults)
 
@@ -423,10 +423,10 @@ Public Class SourceItem
 
         ' Index is read from an attribute, matching the way WriteText writes it.
         Dim AttIndex As XmlNode = xmlIn.SelectSingleNode("@Index")
-        If Not (AttIndex Is Nothing) Then _AttIndex.CopyFrom(AttIndex)
+        If Not (AttIndex Is Nothing) Then _AttIndex.LoadFromXml(AttIndex)
 
         Dim ItemSourceType As XmlNode = xmlIn.SelectSingleNode("SourceType")
-        If Not (ItemSourceType Is Nothing) Then _SourceType.CopyFrom(ItemSourceType)
+        If Not (ItemSourceType Is Nothing) Then _SourceType.LoadFromXml(ItemSourceType)
 
         Dim ItemSourceLink As XmlNode = xmlIn.SelectSingleNode("SourceLink")
         If Not (ItemSourceLink Is Nothing) Then _SourceLink.ReadXml(ItemSourceLink)
@@ -438,7 +438,7 @@ Public Class SourceItem
         If Not (ItemSourceUniformFlowName Is Nothing) Then _SourceUniformFlowName.ReadXml(ItemSourceUniformFlowName)
 
         Dim ItemSourceTrafficType As XmlNode = xmlIn.SelectSingleNode("SourceTrafficType")
-        If Not (ItemSourceTrafficType Is Nothing) Then _SourceTrafficType.CopyFrom(ItemSourceTrafficType)
+        If Not (ItemSourceTrafficType Is Nothing) Then _SourceTrafficType.LoadFromXml(ItemSourceTrafficType)
 
         Dim ItemDestinationLink As XmlNode = xmlIn.SelectSingleNode("DestinationLink")
         If Not (ItemDestinationLink Is Nothing) Then _DestinationLink.ReadXml(ItemDestinationLink)
@@ -447,16 +447,16 @@ Public Class SourceItem
         If Not (ItemCruiseTime Is Nothing) Then _CruiseTime.LoadFromXml(ItemCruiseTime)
 
         Dim ItemCruiseSpeed As XmlNode = xmlIn.SelectSingleNode("CruiseSpeed")
-        If Not (ItemCruiseSpeed Is Nothing) Then _CruiseSpeed.CopyFrom(ItemCruiseSpeed)
+        If Not (ItemCruiseSpeed Is Nothing) Then _CruiseSpeed.LoadFromXml(ItemCruiseSpeed)
 
         Dim ItemFreeRunningSpeed As XmlNode = xmlIn.SelectSingleNode("FreeRunningSpeed")
-        If Not (ItemFreeRunningSpeed Is Nothing) Then _FreeRunningSpeed.CopyFrom(ItemFreeRunningSpeed)
+        If Not (ItemFreeRunningSpeed Is Nothing) Then _FreeRunningSpeed.LoadFromXml(ItemFreeRunningSpeed)
 
         Dim ItemStationaryTime As XmlNode = xmlIn.SelectSingleNode("StationaryTime")
         If Not (ItemStationaryTime Is Nothing) Then _StationaryTime.LoadFromXml(ItemStationaryTime)
 
         Dim ItemProfileType As XmlNode = xmlIn.SelectSingleNode("ProfileType")
-        If Not (ItemProfileType Is Nothing) Then _ProfileType.CopyFrom(ItemProfileType)
+        If Not (ItemProfileType Is Nothing) Then _ProfileType.LoadFromXml(ItemProfileType)
 
         ' Flows are always replaced as a whole. Every <Flows> element becomes one new FlowsGroup,
         ' in document order. If there are no <Flows> elements, Flowss ends up empty, even if
@@ -497,7 +497,7 @@ Public Class SourceItem
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
 
-            content = CType(_SourceType, DataTypes.StringNodeBase).SaveToXml()
+            content = _SourceType.SaveToXml()
             ' Empty text becomes a self-closing element, so the element is still present when read
             ' back. The same pattern is used for each simple child below.
             If content = "" Then
@@ -527,7 +527,7 @@ Public Class SourceItem
                 streamWriter.Write("<SourceUniformFlowName>" & content & "</SourceUniformFlowName>")
             End If
 
-            content = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+            content = _SourceTrafficType.SaveToXml()
             If content = "" Then
                 streamWriter.Write("<SourceTrafficType/>")
             Else
@@ -571,7 +571,7 @@ Public Class SourceItem
                 streamWriter.Write("<StationaryTime>" & content & "</StationaryTime>")
             End If
 
-            content = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+            content = _ProfileType.SaveToXml()
             If content = "" Then
                 streamWriter.Write("<ProfileType/>")
             Else

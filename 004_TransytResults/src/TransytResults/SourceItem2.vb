@@ -254,7 +254,7 @@ Public Class SourceItem2
         End If
         Dim xnSourceType As XmlNode = xmlNode.SelectSingleNode("SourceType")
         If xnSourceType IsNot Nothing Then
-            _SourceType.CopyFrom(xnSourceType)
+            _SourceType.LoadFromXml(xnSourceType)
         End If
         Dim xnSourceLink As XmlNode = xmlNode.SelectSingleNode("SourceLink")
         If xnSourceLink IsNot Nothing Then
@@ -270,7 +270,7 @@ Public Class SourceItem2
         End If
         Dim xnSourceTrafficType As XmlNode = xmlNode.SelectSingleNode("SourceTrafficType")
         If xnSourceTrafficType IsNot Nothing Then
-            _SourceTrafficType.CopyFrom(xnSourceTrafficType)
+            _SourceTrafficType.LoadFromXml(xnSourceTrafficType)
         End If
         Dim xnDestinationLink As XmlNode = xmlNode.SelectSingleNode("DestinationLink")
         If xnDestinationLink IsNot Nothing Then
@@ -294,7 +294,7 @@ Public Class SourceItem2
         End If
         Dim xnProfileType As XmlNode = xmlNode.SelectSingleNode("ProfileType")
         If xnProfileType IsNot Nothing Then
-            _ProfileType.CopyFrom(xnProfileType)
+            _ProfileType.LoadFromXml(xnProfileType)
         End If
 
         ' Read ChildItems.
@@ -332,7 +332,7 @@ Public Class SourceItem2
         streamWriter.Write("<Source")
         streamWriter.Write(" Index=""" & _AttIndex.ToXmlValue() & """")
         streamWriter.WriteLine(">")
-        StrValue = CType(_SourceType, DataTypes.StringNodeBase).SaveToXml()
+        StrValue = _SourceType.SaveToXml()
         ' An empty value still writes a self-closing element, so every field's element is always
         ' present in the output.
         If StrValue = "" Then
@@ -358,7 +358,7 @@ Public Class SourceItem2
         Else
             streamWriter.Write("<SourceUniformFlowName>" & StrValue & "</SourceUniformFlowName>")
         End If
-        StrValue = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+        StrValue = _SourceTrafficType.SaveToXml()
         If StrValue = "" Then
             streamWriter.Write("<SourceTrafficType/>")
         Else
@@ -394,7 +394,7 @@ Public Class SourceItem2
         Else
             streamWriter.Write("<StationaryTime>" & StrValue & "</StationaryTime>")
         End If
-        StrValue = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+        StrValue = _ProfileType.SaveToXml()
         If StrValue = "" Then
             streamWriter.Write("<ProfileType/>")
         Else

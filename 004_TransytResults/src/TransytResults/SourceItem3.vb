@@ -47,7 +47,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
         _Flowss = New TimeSegmentCollection(Of FlowSet)(Me, "Flows")
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
-        ' Netcon receives the SetDefaults flag itself rather than going through ApplyDefaults
+        ' Netcon receives the SetDefaults flag itself rather than going through InitializeFieldValue
         ' below.
         _Netcon = New NetconSettings(Me, SetDefaults)
 
@@ -313,7 +313,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
             streamWriter.Write(_AttIndex.ToXmlValue())
             streamWriter.Write("""")
             streamWriter.WriteLine(">")
-            innerText = CType(_SourceType, DataTypes.StringNodeBase).SaveToXml()
+            innerText = _SourceType.SaveToXml()
             If innerText = "" Then
                 streamWriter.Write("<SourceType/>")
             Else
@@ -337,7 +337,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
             Else
                 streamWriter.Write("<SourceUniformFlowName>" & innerText & "</SourceUniformFlowName>")
             End If
-            innerText = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+            innerText = _SourceTrafficType.SaveToXml()
             If innerText = "" Then
                 streamWriter.Write("<SourceTrafficType/>")
             Else
@@ -373,7 +373,7 @@ Public Class SourceItem3 : Implements IModelObject, Framework.DataModel.IHasInde
             Else
                 streamWriter.Write("<StationaryTime>" & innerText & "</StationaryTime>")
             End If
-            innerText = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+            innerText = _ProfileType.SaveToXml()
             If innerText = "" Then
                 streamWriter.Write("<ProfileType/>")
             Else

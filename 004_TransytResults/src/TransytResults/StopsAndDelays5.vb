@@ -212,7 +212,7 @@ Public Class StopsAndDelays5
 
         _WeightedCostOfStops = New DoubleField(Me, "WeightedCostOfStops")
 
-        ' Only the DoubleField, MetaString and VehicleFlowItem fields are passed to ApplyDefaults.
+        ' Only the DoubleField, MetaString and VehicleFlowItem fields are passed to InitializeFieldValue.
         ' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed here.
         If SetDefaults Then
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)

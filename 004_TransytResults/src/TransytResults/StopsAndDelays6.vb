@@ -64,7 +64,7 @@ Namespace TransytResults
             _WeightedCostOfStops = New DoubleField(CType(Me, IModelObject), "WeightedCostOfStops")
 
             ' Only eleven of the fourteen fields get defaults here. The three NestedMeasureNode
-            ' delay fields are never passed to ApplyDefaults, so they keep whatever state their
+            ' delay fields are never passed to InitializeFieldValue, so they keep whatever state their
             ' own constructor gives them, even when SetDefaults is True.
             If SetDefaults Then
                 Call DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)

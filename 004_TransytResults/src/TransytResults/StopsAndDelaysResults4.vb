@@ -227,7 +227,7 @@ Public Class StopsAndDelaysResults4
         Me._UnweightedCostOfStops = New DoubleField(Me, "UnweightedCostOfStops")
         Me._WeightedCostOfStops = New DoubleField(Me, "WeightedCostOfStops")
         ' The three NestedMeasureNode fields (UniformDelay, RandomPlusOversatDelay, TotalDelay)
-        ' get no ApplyDefaults call, so they keep whatever state their own constructors give them.
+        ' get no InitializeFieldValue call, so they keep whatever state their own constructors give them.
         If SetDefaults Then
 
             DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)

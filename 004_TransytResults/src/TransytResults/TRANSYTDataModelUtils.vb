@@ -62,7 +62,7 @@ Public Class CriteriaTypeOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         ' The child element must already exist; this never creates it.
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_criteriaType)
         Return
@@ -155,7 +155,7 @@ Public Class LinkDisplayOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_displayMode)
         Return
     End Sub
@@ -243,7 +243,7 @@ Public Class LaneStoplineTextOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_textMode)
         Return
     End Sub
@@ -337,7 +337,7 @@ Public Class OverlayBoxOption
         Return
     End Sub
 
-    Public Sub SaveToXml(ByVal xmlNode As XmlNode)
+    Public Overloads Sub SaveToXml(ByVal xmlNode As XmlNode)
         xmlNode.SelectSingleNode(_schemaNode.Name).InnerText = ToSettingText(_boxType)
         Return
     End Sub
@@ -409,8 +409,8 @@ Friend Class PermittedTrafficChecker
         If schemaNode.Lookup.Contains("BusResults") Or schemaNode.Lookup.Contains("Buses") Then
             ' A stream takes precedence over a link. If both lookups return Nothing, the bus check
             ' decides nothing and falls through to the tram check.
-            Dim busStream As TrafficStream = DataModelUtilities.UtilDataModel.method_1(Of TrafficStream)(item)
-            Dim busLink As Link = DataModelUtilities.UtilDataModel.method_1(Of Link)(item)
+            Dim busStream As TrafficStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TrafficStream)(item)
+            Dim busLink As Link = DataModelUtilities.UtilDataModel.FindAncestorByType(Of Link)(item)
             If busStream IsNot Nothing Then
                 Return busStream.TrafficType.BusPermitted
             End If
@@ -422,8 +422,8 @@ Friend Class PermittedTrafficChecker
         End If
 
         If schemaNode.Lookup.Contains("TramResults") Or schemaNode.Lookup.Contains("Trams") Then
-            Dim tramStream As TrafficStream = DataModelUtilities.UtilDataModel.method_1(Of TrafficStream)(item)
-            Dim tramLink As Link = DataModelUtilities.UtilDataModel.method_1(Of Link)(item)
+            Dim tramStream As TrafficStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TrafficStream)(item)
+            Dim tramLink As Link = DataModelUtilities.UtilDataModel.FindAncestorByType(Of Link)(item)
             If tramStream IsNot Nothing Then
                 ' Because the bus branch returns first, a schema matching both bus and tram
                 ' keywords is judged on bus rules whenever a stream or link is found.

@@ -188,7 +188,7 @@ Public Class TrafficEntry
             ' are written on one line.
             streamWriter.WriteLine("<" & "Entry" & ">")
             Dim myString As String
-            myString = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+            myString = _SourceTrafficType.SaveToXml()
             ' An empty value is written as a self-closing element rather than an empty pair of
             ' tags.
             If myString = "" Then

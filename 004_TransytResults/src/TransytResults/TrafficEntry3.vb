@@ -208,7 +208,7 @@ Public Class TrafficEntry3
     ' element.
     If True = PermittedTrafficChecker.IsSchemaPermitted(Me, _schema) Then
       writer.WriteLine("<Entry>")
-      Dim str = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+      Dim str = _SourceTrafficType.SaveToXml()
       ' An empty value is written as a self-closing tag, so all six elements always appear, in
       ' this fixed order, inside a written Entry.
       If "" = str Then

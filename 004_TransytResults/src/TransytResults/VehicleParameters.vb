@@ -271,7 +271,7 @@ Public Class TramParameters
             Else
                 writer.Write("<PCUFactor>" & value & "</PCUFactor>")
             End If
-            value = CType(_DispersalType, DataTypes.StringNodeBase).SaveToXml()
+            value = _DispersalType.SaveToXml()
             If value = "" Then
                 writer.Write("<DispersalType/>")
             Else
@@ -488,7 +488,7 @@ Public Class PedestrianParameters
         If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
             writer.WriteLine("<PedestrianParameters>")
             Dim value As String
-            value = CType(_DispersalType, DataTypes.StringNodeBase).SaveToXml()
+            value = _DispersalType.SaveToXml()
             If value = "" Then
                 writer.Write("<DispersalType/>")
             Else

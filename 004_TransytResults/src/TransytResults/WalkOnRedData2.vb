@@ -380,7 +380,7 @@ Public Class WalkOnRedData2
 
 				writer.WriteLine("<WalkOnRedData>")
 
-				Dim Element = CType(_PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
+				Dim Element = _PedestrianTrafficDirection.SaveToXml()
 				' An empty value still writes a self-closing element, so every field appears in
 				' the output.
 				If Element = "" Then
@@ -389,14 +389,14 @@ Public Class WalkOnRedData2
 					writer.Write("<PedestrianTrafficDirection>" + Element + "</PedestrianTrafficDirection>")
 				End If
 
-				Element = CType(_PedestrianLookDirection, DataTypes.StringNodeBase).SaveToXml()
+				Element = _PedestrianLookDirection.SaveToXml()
 				If Element = "" Then
 					writer.Write("<PedestrianLookDirection/>")
 				Else
 					writer.Write("<PedestrianLookDirection>" + Element + "</PedestrianLookDirection>")
 				End If
 
-				Element = CType(_PedestrianCrossingStyle, DataTypes.StringNodeBase).SaveToXml()
+				Element = _PedestrianCrossingStyle.SaveToXml()
 				If Element = "" Then
 					writer.Write("<PedestrianCrossingStyle/>")
 				Else

@@ -335,19 +335,19 @@ Namespace TransytResults
 			' Every field is always written. An empty value gives a self-closing element, for
 			' example <NumberOfLanes/>, rather than being left out.
 			streamWriter.WriteLine("<WalkOnRedData>")
-			xmlString = CType(_PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
+			xmlString = _PedestrianTrafficDirection.SaveToXml()
 			If xmlString = "" Then
 				streamWriter.Write("<PedestrianTrafficDirection/>")
 			Else
 				streamWriter.Write("<PedestrianTrafficDirection>" & xmlString & "</PedestrianTrafficDirection>")
 			End If
-			xmlString = CType(_PedestrianLookDirection, DataTypes.StringNodeBase).SaveToXml()
+			xmlString = _PedestrianLookDirection.SaveToXml()
 			If xmlString = "" Then
 				streamWriter.Write("<PedestrianLookDirection/>")
 			Else
 				streamWriter.Write("<PedestrianLookDirection>" & xmlString & "</PedestrianLookDirection>")
 			End If
-			xmlString = CType(_PedestrianCrossingStyle, DataTypes.StringNodeBase).SaveToXml()
+			xmlString = _PedestrianCrossingStyle.SaveToXml()
 			If xmlString = "" Then
 				streamWriter.Write("<PedestrianCrossingStyle/>")
 			Else

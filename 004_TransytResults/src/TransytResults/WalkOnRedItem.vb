@@ -369,7 +369,7 @@ Namespace TransytResults
             writer.WriteLine("<WalkOnRedData>")
 
             Dim Value As String = Nothing
-            Value = CType(_PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
+            Value = _PedestrianTrafficDirection.SaveToXml()
             ' An empty value is written as a self-closing element, so the element is present in
             ' the output even without a value.
             If Value = "" Then
@@ -377,13 +377,13 @@ Namespace TransytResults
             Else
                 writer.Write("<PedestrianTrafficDirection>" + Value + "</PedestrianTrafficDirection>")
             End If
-            Value = CType(_PedestrianLookDirection, DataTypes.StringNodeBase).SaveToXml()
+            Value = _PedestrianLookDirection.SaveToXml()
             If Value = "" Then
                 writer.Write("<PedestrianLookDirection/>")
             Else
                 writer.Write("<PedestrianLookDirection>" + Value + "</PedestrianLookDirection>")
             End If
-            Value = CType(_PedestrianCrossingStyle, DataTypes.StringNodeBase).SaveToXml()
+            Value = _PedestrianCrossingStyle.SaveToXml()
             If Value = "" Then
                 writer.Write("<PedestrianCrossingStyle/>")
             Else

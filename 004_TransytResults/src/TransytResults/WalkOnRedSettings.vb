@@ -346,19 +346,19 @@ Namespace TransytResults
             ' the output.
             streamWriter.WriteLine("<WalkOnRedData>")
 
-            strXmlElement = CType(Me._PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
+            strXmlElement = Me._PedestrianTrafficDirection.SaveToXml()
             If strXmlElement = "" Then
                 streamWriter.Write("<PedestrianTrafficDirection/>")
             Else
                 streamWriter.Write("<PedestrianTrafficDirection>" & strXmlElement & "</PedestrianTrafficDirection>")
             End If
-            strXmlElement = CType(Me._PedestrianLookDirection, DataTypes.StringNodeBase).SaveToXml()
+            strXmlElement = Me._PedestrianLookDirection.SaveToXml()
             If strXmlElement = "" Then
                 streamWriter.Write("<PedestrianLookDirection/>")
             Else
                 streamWriter.Write("<PedestrianLookDirection>" & strXmlElement & "</PedestrianLookDirection>")
             End If
-            strXmlElement = CType(Me._PedestrianCrossingStyle, DataTypes.StringNodeBase).SaveToXml()
+            strXmlElement = Me._PedestrianCrossingStyle.SaveToXml()
             If strXmlElement = "" Then
                 streamWriter.Write("<PedestrianCrossingStyle/>")
             Else

@@ -140,7 +140,7 @@ Public Class NormalFlowSet
         ' oDemandSetDataGroup
         Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
-        ' DemandSetDataGroup is not passed to ApplyDefaults here, so it keeps whatever its own
+        ' DemandSetDataGroup is not passed to InitializeFieldValue here, so it keeps whatever its own
         ' constructor gives it.
         If SetDefaults Then
             ' oPermittedFlowType

@@ -84,12 +84,12 @@ Partial Friend Class AIMSUN_settings
         tabResults.TabPages.Clear()
 
         'Find out what measures are mentioned in the original network.
-        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaAndValues(list)
+        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(list)
 
             If node.Schema.ElementType = "b:AIMSUNResultItems" Then
 
                 'Create a data page
-                tabResults.TabPages.Add(node.Schema.Name, Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFile, node, True))
+                tabResults.TabPages.Add(node.Schema.Name, Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, node, True))
 
             End If
 
@@ -105,7 +105,7 @@ Partial Friend Class AIMSUN_settings
 
         Dim resultsList As TransytResults.ResultsSection = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN.RunSettings.AResults
 
-        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaAndValues(resultsList)
+        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(resultsList)
 
             If node.Schema.ElementType = "b:AIMSUNResultItems" Then
 
@@ -123,7 +123,7 @@ Partial Friend Class AIMSUN_settings
 
                 Next
 
-                Dim tabText As String = String.Format("{0} ({1}/{2})", Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFile, node, True), includedTabs, totalTabs)
+                Dim tabText As String = String.Format("{0} ({1}/{2})", Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, node, True), includedTabs, totalTabs)
 
                 ' Tabs are created only in the constructor, so every section found here must
                 ' already have a tab keyed by its schema name, or the lookup returns Nothing.
@@ -171,7 +171,7 @@ Partial Friend Class AIMSUN_settings
             Dim resultsList As TransytResults.ResultsSection = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN.RunSettings.AResults
 
             ' The tab Name is the section's schema name, set in InitialiseAimsunResults.
-            Dim resultItems As Core.IModelObject = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetNamedSchemaAndValue(resultsList, selectedTabName)
+            Dim resultItems As Core.IModelObject = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(resultsList, selectedTabName)
             Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(resultItems, "ResultItem")
 
             Dim layout As New DataGridLayouts.FieldLayout(dataFile, resultItemSchema)

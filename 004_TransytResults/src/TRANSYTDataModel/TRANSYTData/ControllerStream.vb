@@ -805,7 +805,7 @@ Public Class ControllerStream
                 streamWriter.Write("<UseSequence>" & SavingValue & "</UseSequence>")
             End If
 
-            SavingValue = CType(Me._CycleTimeSource, DataTypes.StringNodeBase).SaveToXml()
+            SavingValue = Me._CycleTimeSource.SaveToXml()
             If SavingValue = "" Then
                 streamWriter.Write("<CycleTimeSource/>")
             Else

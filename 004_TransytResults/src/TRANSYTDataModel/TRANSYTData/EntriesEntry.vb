@@ -478,7 +478,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             ' With SetDefaults False, each field keeps whatever state its own constructor gave it.
             ' This suits an entry whose values are about to be loaded or copied. Every field
-            ' except AnalysisSetDataGroup goes through ApplyDefaults here.
+            ' except AnalysisSetDataGroup goes through InitializeFieldValue here.
             If SetDefaults = True Then
                 ' --- Default Values ---
                 ' ID

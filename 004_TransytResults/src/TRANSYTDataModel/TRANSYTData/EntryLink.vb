@@ -478,7 +478,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             ' With SetDefaults True, the link starts with one results section and defaulted simple
             ' fields. With False, the results collection is empty and no defaults are applied; the
             ' loader relies on this. Composite members receive the flag through their constructors
-            ' instead of through ApplyDefaults.
+            ' instead of through InitializeFieldValue.
             If SetDefaults Then
                 _Resultss.Add(New ResultsSection3(Me, SetDefaults))
                 DataModelUtilities.UtilDataModel.InitializeFieldValue(_ID)
@@ -927,7 +927,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsGiveWay>" & text & "</IsGiveWay>")
                 End If
-                text = CType(_TrafficType, DataTypes.StringNodeBase).SaveToXml()
+                text = _TrafficType.SaveToXml()
                 If text = "" Then
                     writer.Write("<TrafficType/>")
                 Else

@@ -838,7 +838,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsGiveWay>" & value & "</IsGiveWay>")
                 End If
-                value = CType(_TrafficType, DataTypes.StringNodeBase).SaveToXml()
+                value = _TrafficType.SaveToXml()
                 If value = "" Then
                     writer.Write("<TrafficType/>")
                 Else

@@ -143,7 +143,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 			Me._UnweightedCostOfStops = New DataTypes.DoubleField(Me, "UnweightedCostOfStops")
 			Me._WeightedCostOfStops = New DataTypes.DoubleField(Me, "WeightedCostOfStops")
 
-			' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to ApplyDefaults
+			' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to InitializeFieldValue
 			' here. They keep whatever their constructors set.
 			If SetDefaults = True Then
 				Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._MeanCruiseTimePerPCU)

@@ -442,7 +442,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 ' Enumeration, string and group items return their text through GetXmlText,
                 ' booleans through WriteXml, and offsets through SaveToXml. In each case the
                 ' returned string is only the element's inner text, and the tags are added here.
-                strSave = CType(_OptimisationLevel, DataTypes.StringNodeBase).SaveToXml()
+                strSave = _OptimisationLevel.SaveToXml()
                 If strSave = "" Then
                     writer.Write("<OptimisationLevel/>")
                 Else
@@ -463,7 +463,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                     writer.Write("<EnableStageConstraint>" & strSave & "</EnableStageConstraint>")
                 End If
 
-                strSave = CType(_LockType, DataTypes.StringNodeBase).SaveToXml()
+                strSave = _LockType.SaveToXml()
                 If strSave = "" Then
                     writer.Write("<LockType/>")
                 Else

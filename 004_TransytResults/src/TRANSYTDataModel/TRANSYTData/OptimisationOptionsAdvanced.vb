@@ -499,7 +499,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
                 Dim xmlTemp As String
 
-                xmlTemp = CType(_OptimisationType, DataTypes.StringNodeBase).SaveToXml()
+                xmlTemp = _OptimisationType.SaveToXml()
                 ' An empty value is written as a self-closing element, so every setting always has
                 ' an element. For example, an empty master controller gives <MasterController/>.
                 ' The reader then finds that node and passes it to ReadXml.
@@ -576,7 +576,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     sw.Write("<OffsetsRelativeToMasterController>" & xmlTemp & "</OffsetsRelativeToMasterController>")
                 End If
-                xmlTemp = CType(_MasterControllerOffsetAfterEachRun, DataTypes.StringNodeBase).SaveToXml()
+                xmlTemp = _MasterControllerOffsetAfterEachRun.SaveToXml()
                 If xmlTemp = "" Then
                     sw.Write("<MasterControllerOffsetAfterEachRun/>")
                 Else

@@ -835,7 +835,7 @@ Public Class TrafficStream
             Else
                 writer.Write("<HasRestrictedFlow>" & text & "</HasRestrictedFlow>")
             End If
-            text = CType(_SaturationFlowSource, DataTypes.StringNodeBase).SaveToXml()
+            text = _SaturationFlowSource.SaveToXml()
             If text = "" Then
                 writer.Write("<SaturationFlowSource/>")
             Else

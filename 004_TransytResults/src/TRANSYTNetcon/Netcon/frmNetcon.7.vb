@@ -57,7 +57,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteArm(ByVal sender As Object, e As EventArgs) Handles mnuDeleteArm.Click
         Dim viewArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
         Dim armItem As Arm = viewArm.Arm.xDataNodeItemArm
-        DataModelUtilities.UtilDataModelGenericModification.RemoveItem(dataFile, armItem, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, armItem, False)
     End Sub
 
     Private Sub RemoveArmItem(sender As Object, e As EventArgs) Handles mnuAddNewArm.Click
@@ -72,7 +72,7 @@ Partial Public Class frmNetcon
     Private Sub AddArmSection(sender As Object, e As EventArgs) Handles mnuAddArmSection.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
         ' The event is logged under the parent line's unique ID before the split changes the line.
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.SplitSegment(modelSegment)
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
         ' Bend handles are switched on so the bend added by the split can be seen and dragged;
@@ -84,7 +84,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteSegment2(sender As Object, e As EventArgs) Handles mnuDeleteArmSection.Click
         Dim selectedViewItem = CType(ctxArmSegment.Tag, NetconLineSegment)
         Dim modelSegment As Segment = selectedViewItem.LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
         ' A following segment after the end bend means this is not the last section, so its end
         ' bend is removed; on the last section the start bend goes instead, keeping the line's end
@@ -99,7 +99,7 @@ Partial Public Class frmNetcon
 
     Private Sub StraightenSegment2(sender As Object, e As EventArgs) Handles mnuStraightenArm.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' This straightens the whole parent line, not just the clicked section.
         modelSegment.ParentLine.Straighten()
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
@@ -155,9 +155,9 @@ Partial Public Class frmNetcon
         ' If this is the arm's only stream, the arm two parents up is deleted instead, so no arm
         ' is left with zero streams.
         If selectedtrafficstreamobject.ParentArm.TrafficStreams.Count = 1 Then
-            DataModelUtilities.UtilDataModelModification.DeleteItem(Of Arm)(dataFile, objectTrafficstreamChosen.Parent.Parent, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of Arm)(dataFile, objectTrafficstreamChosen.Parent.Parent, False)
         Else
-            DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStream)(dataFile, objectTrafficstreamChosen, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStream)(dataFile, objectTrafficstreamChosen, False)
         End If
 
     End Sub
@@ -179,7 +179,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteLane(sender As Object, e As EventArgs) Handles mnuDeleteLane.Click
         Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
         Dim laneDelete As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
-        DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, laneDelete, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, laneDelete, False)
 
     End Sub
     Private Sub ToggleAutoSetMovements(sender As Object, e As EventArgs) Handles mnuStreamAutoSetUserMovements.Click
@@ -291,10 +291,10 @@ Partial Public Class frmNetcon
         Dim newLanes As New List(Of TrafficStreamLanesLane)(newStream.Lanes.Lanes)
         For index As Integer = newLanes.Count - 1 To 0 Step -1
             If index <> laneIndex Then
-                DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, newLanes(index), False)
+                DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, newLanes(index), False)
             End If
         Next
-        DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, xLane, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, xLane, False)
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
     End Sub
 

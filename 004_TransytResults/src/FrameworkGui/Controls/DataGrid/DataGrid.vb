@@ -469,7 +469,7 @@ Public Class DataGrid
         If Me.DisplayBreadcrumb And rowControllers.Count > 0 Then
             Dim breabcrumb As New Dictionary(Of DataNodeRow, List(Of IModelObject))
             For Each brcrmbcnt In rowControllers
-                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetBreadCrumb(brcrmbcnt._node, False))
+                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(brcrmbcnt._node, False))
             Next
             Dim zerocrumbvalues As List(Of IModelObject) = breabcrumb(rowControllers(0))
 
@@ -495,7 +495,7 @@ Public Class DataGrid
                     Dim crumbColumn As New SchemaColumn(Me._dataFile, sectn, "")
                     Dim dl As New Dictionary(Of DataNodeRow, CellFormatter)
                     For Each rws In rowControllers
-                        Dim tw As String = DataModelUtilities.UtilDataModelDisplay.GetDescriptionFromNode(Me._dataFile, breabcrumb(rws)(bdcntr), False)
+                        Dim tw As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, breabcrumb(rws)(bdcntr), False)
                         Dim cell As New HeaderCellFormatter(tw)
                         dl.Add(rws, cell)
                     Next
@@ -510,7 +510,7 @@ Public Class DataGrid
 
             Dim ds As New Dictionary(Of DataNodeRow, CellFormatter)
             For Each rwcntr In rowControllers
-                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.FieldNodeFactory(rwcntr._node, colcntr._xPath))
+                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.SelectKey(rwcntr._node, colcntr._xPath))
 
                 Dim owner As New ValidatedCellFormatter(Me._dataFile, schm6)
                 ds.Add(rwcntr, owner)
@@ -699,12 +699,12 @@ Public Class DataGrid
     Private Function HasSchemaDefinitionChanged() As Boolean
         For Each rowCells In PendingValidationState.Values
             For Each rowNode In rowCells.Keys
-                If rowNode._node Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.SchemaNodeFiltered(_dataFile, rowNode._node)) Then
+                If rowNode._node Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.IsDetachedFromRoot(_dataFile, rowNode._node)) Then
                     Return False
                 End If
             Next
             For Each c As CellFormatter In rowCells.Values
-                If TypeOf c Is ValidatedCellFormatter AndAlso (DataModelUtilities.UtilDataModel.XmlNodeFiltered(Me._dataFile, CType(c, ValidatedCellFormatter).validator.DataItem)) Then
+                If TypeOf c Is ValidatedCellFormatter AndAlso (DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, CType(c, ValidatedCellFormatter).validator.DataItem)) Then
                     Return False
                 End If
             Next
@@ -849,7 +849,7 @@ Public Class DataGrid
             Dim dgvCell As DataGridViewCell = Me._datagridview.Item(e.ColumnIndex, e.RowIndex)
             If dgvCell.Tag Is Nothing = False AndAlso TypeOf (dgvCell.Tag) Is ValidatedCellFormatter Then
                 Dim owner As ValidatedCellFormatter = dgvCell.Tag
-                If owner.validator.State.IsEditable AndAlso Not DataModelUtilities.UtilDataModel.XmlNodeFiltered(Me._dataFile, owner.validator.DataItem) Then
+                If owner.validator.State.IsEditable AndAlso Not DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, owner.validator.DataItem) Then
                     Dim icon As Bitmap = ShellHelper.GetIconForKind(owner.validator.GetCurrentInfoIcon, True)
                     If Not icon Is Nothing Then
 
@@ -1627,7 +1627,7 @@ Public Class DataGrid
             If column._xPath <> "" Then
 
 
-                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FieldNodeFactory(firstRow._node, column._xPath)
+                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(firstRow._node, column._xPath)
                 If Not dataItem Is Nothing Then
 
                     Dim validator As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, dataItem)

@@ -141,7 +141,7 @@ Partial Public Class DataGridFileBound
         For Each entry3_Node As IModelObject In nodes
             ' Each node is replaced by the last entry vmethod_1 returns, as in the single-row
             ' menu. Nodes with an empty result, or that method_1 rejects, are left out.
-            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
             If list2.Count > 0 Then
                 Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
                 If RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node2) Then
@@ -184,7 +184,7 @@ Partial Public Class DataGridFileBound
 
     Private Sub ConfigureRowMenuItems(ByVal entry3_Node As IModelObject, ByVal addItem As ToolStripItem, ByVal addNewItem As ToolStripItem, ByVal deleteItem As ToolStripItem)
         'temporary fix until we get multiselect on row headers working
-        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
         If list.Count > 0 Then
             ' An empty result leaves the clicked node unchanged.
             entry3_Node = list.Item(list.Count - 1)
@@ -192,7 +192,7 @@ Partial Public Class DataGridFileBound
 
 
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
-        Dim text As String = DataModelUtilities.UtilDataModelDisplay.method_1(Me._dataFile, entry3_Node, True)
+        Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, entry3_Node, True)
         ' Both add items depend on method_0; only delete uses method_1.
         Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.method_0(Me._dataFile, entry3_Node)
         Dim flag As Boolean = RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node)
@@ -238,13 +238,13 @@ Partial Public Class DataGridFileBound
     End Sub
     Private Sub CtxAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxAdd.Click
         Dim entry3_Node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
-        Dim copy_from As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.method_7(entry3_Node)
-        DataModelUtilities.UtilDataModelGenericModification.method_2(Me._dataFile, copy_from, False, True, True, True, Nothing)
+        Dim copy_from As IModelObject = DataModelUtilities.UtilDataModelGenericModification.ResolveNodeFromParent(entry3_Node)
+        DataModelUtilities.UtilDataModelGenericModification.AddNode(Me._dataFile, copy_from, False, True, True, True, Nothing)
     End Sub
     Private Sub CtxAddNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxAddNew.Click
         Dim entry3_Node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
-        DataModelUtilities.UtilDataModelGenericModification.method_3(Me._dataFile, entry3_Node.Parent, entry3_Schema, False, True)
+        DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me._dataFile, entry3_Node.Parent, entry3_Schema, False, True)
     End Sub
 
     Private Sub CtxDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxDel.Click
@@ -252,11 +252,11 @@ Partial Public Class DataGridFileBound
         ' The Tag is either one node from the single-row menu or a list from the multi-row menu.
         Dim entry3_Node As IModelObject = TryCast(toolStripItem.Tag, IModelObject)
         If entry3_Node IsNot Nothing Then
-            DataModelUtilities.UtilDataModelGenericModification.method_5(Me._dataFile, entry3_Node, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me._dataFile, entry3_Node, False)
         Else
             Dim list As List(Of IModelObject) = TryCast(toolStripItem.Tag, List(Of IModelObject))
             If list IsNot Nothing Then
-                DataModelUtilities.UtilDataModelGenericModification.method_4(Me._dataFile, list, False)
+                DataModelUtilities.UtilDataModelGenericModification.RemoveNodes(Me._dataFile, list, False)
             End If
         End If
     End Sub
@@ -445,7 +445,7 @@ Partial Public Class DataGridFileBound
                 For Each column As SchemaColumn In New List(Of SchemaColumn)(list)
                     Dim flag As Boolean = False
                     For Each row As DataNodeRow In list2
-                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.method_3(row.interface3_0, column._xPath)
+                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row.interface3_0, column._xPath)
                         Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_1(Me._dataFile, eNTRY3_Child)
                         If rule_object.IsVisible Then
                             flag = True
