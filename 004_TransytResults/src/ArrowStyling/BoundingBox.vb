@@ -14,8 +14,8 @@ Namespace ArrowStyling
         Public Sub New(ByVal boxCenterIn As Vector3D, ByVal boxHalfSizeIn As Vector3D)
             BoxCenter = boxCenterIn
             BoxHalfSize = boxHalfSizeIn
-            Min = Vector3D.Subtract(boxCenterIn, boxHalfSizeIn)
-            Max = Vector3D.Add(boxCenterIn, boxHalfSizeIn)
+            Min = boxCenterIn - boxHalfSizeIn
+            Max = boxCenterIn + boxHalfSizeIn
         End Sub
     End Class
 End Namespace

@@ -26,13 +26,13 @@ Namespace ArrowStyling
         ''' </summary>
         Public Overrides ReadOnly Property Min As Vector3D
             Get
-                Return Vector3D.Subtract(sphereCenter, New Vector3D(Radius, Radius, 0))
+                Return sphereCenter - New Vector3D(Radius, Radius, 0)
             End Get
         End Property
 
         Public Overrides ReadOnly Property Max As Vector3D
             Get
-                Return Vector3D.Add(sphereCenter, New Vector3D(Radius, Radius, 0))
+                Return sphereCenter + New Vector3D(Radius, Radius, 0)
             End Get
         End Property
 

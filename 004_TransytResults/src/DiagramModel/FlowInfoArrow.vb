@@ -55,7 +55,7 @@ Namespace DiagramModel
         Protected Overrides Sub OnPreRaise()
             ' Unit vector from the box's location to the destination. Direction stays Nothing
             ' until the first pre-raise.
-            _direction = Vector3D.Subtract(_destinationLocation.Position.Value, ParentFlowInfoBox.DiagramObjectLocalLocation.Position.Value).Normalized()
+            _direction = (_destinationLocation.Position.Value - ParentFlowInfoBox.DiagramObjectLocalLocation.Position.Value).Normalized()
         End Sub
 
         Public Overrides ReadOnly Property DiagramData As DiagramContext

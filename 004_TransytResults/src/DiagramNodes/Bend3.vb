@@ -136,9 +136,9 @@ Public Class Bend3
             ' With no incoming segment, the bend moves along the outgoing segment's perpendicular.
             ' For example, internal position (10,0,0), perpendicular (0,1,0) and offset 2 give
             ' (10,2,0).
-            _position = Framework.GenericClasses.Geometry.Vector3D.Add(_positionInternal.Value, Framework.GenericClasses.Geometry.Vector3D.Scale(EndSegment.VectorPerpendicular.Normalized(), ParentLine.Offset))
+            _position = _positionInternal.Value + EndSegment.VectorPerpendicular.Normalized() * ParentLine.Offset
         ElseIf EndSegment Is Nothing Then
-            _position = Framework.GenericClasses.Geometry.Vector3D.Add(_positionInternal.Value, Framework.GenericClasses.Geometry.Vector3D.Scale(StartSegment.VectorPerpendicular.Normalized(), ParentLine.Offset))
+            _position = _positionInternal.Value + StartSegment.VectorPerpendicular.Normalized() * ParentLine.Offset
         End If
     End Sub
 

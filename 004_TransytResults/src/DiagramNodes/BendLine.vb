@@ -161,7 +161,7 @@ Public Class BendLine
         While ch IsNot Nothing
             If ch.EndSegment IsNot Nothing Then
                 ch.PositionAlongLine = length
-                length += Vector3D.Subtract(ch.EndSegment.EndBend.Position.Value, ch.Position.Value).Length()
+                length += (ch.EndSegment.EndBend.Position.Value - ch.Position.Value).Length()
                 ch = ch.EndSegment.EndBend
             Else
                 ch.PositionAlongLine = length
@@ -215,7 +215,7 @@ Public Class BendLine
             'Simply extract the two bracketing vertexes and run the appropriate vector3d functions.
             Dim pos0 As Vector3D = PolylineGeometry.GetPointAtFraction(LineVertexes, position - 0.01)
             Dim pos As Vector3D = PolylineGeometry.GetPointAtFraction(LineVertexes, position)
-            Dim dir As Vector3D = (Vector3D.Subtract(PolylineGeometry.GetPointAtFraction(LineVertexes, position + 0.01), pos0)).Normalized()
+            Dim dir As Vector3D = (PolylineGeometry.GetPointAtFraction(LineVertexes, position + 0.01) - pos0).Normalized()
             Dim per As Vector3D = dir.Cross(New Vector3D(0, 0, 1))
             Return New LineFrame(pos, dir, per)
         Else
@@ -347,7 +347,7 @@ Public Class BendLine
             verts.Add(bend.Position.Value)
 
             If bend.Index.Value = segment.StartBend.XDataNodeItemBend.Index.Value Then
-                verts.Add(Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(segment.EndBend.Position.RawValue, segment.StartBend.Position.RawValue), 2), segment.StartBend.Position.RawValue))
+                verts.Add((segment.EndBend.Position.RawValue - segment.StartBend.Position.RawValue) / 2 + segment.StartBend.Position.RawValue)
             End If
         Next
 

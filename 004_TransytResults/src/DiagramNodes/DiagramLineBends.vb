@@ -233,10 +233,10 @@ Public Class Segment
     Protected Overrides Sub OnPreRaise()
         Me._vertexEnd = Me.EndBend.Position.Value
         Me._vertexStart = Me.StartBend.Position.Value
-        Me._vectorDirection = (Vector3D.Subtract(VertexEnd, VertexStart)).Normalized()
+        Me._vectorDirection = (VertexEnd - VertexStart).Normalized()
         ' The perpendicular is (dy,-dx,0) normalised. Example: going from (0,0) to (0,5) gives
         ' (1,0,0).
-        Me._vectorPerpendicular = Vector3D.Subtract(VertexEnd, VertexStart).Cross(New Vector3D(0, 0, 1)).Normalized()
+        Me._vectorPerpendicular = (VertexEnd - VertexStart).Cross(New Vector3D(0, 0, 1)).Normalized()
         ' A zero-length segment falls back to the X axis and Y axis, so frames never carry a zero
         ' direction.
         If _vectorDirection.Length() = 0 Then
@@ -313,7 +313,7 @@ Public Class Segment
         ' position 0.3 gives factor 0.25 from VertexStart.
         If positionxml < position And positionend > position Then
             Dim factor As Double = (position - positionxml) / (positionend - positionxml)
-            Return New LineFrame(Vector3D.Add(Vector3D.Scale(Vector3D.Subtract(Me.VertexEnd, Me.VertexStart), factor), Me.VertexStart), Me.VectorDirection, Me.VectorPerpendicular)
+            Return New LineFrame((Me.VertexEnd - Me.VertexStart) * factor + Me.VertexStart, Me.VectorDirection, Me.VectorPerpendicular)
         Else
             ' On or beyond an end, the anchor decides which vertex is returned. The tests for
             ' exact 0 and 1 cover the line ends for any anchor. In every other case the result is
@@ -338,7 +338,7 @@ Public Class Segment
         Dim startPerpendicular As Vector3D = f.PerpendicularVector
         ' A positive cornerRadius moves along VectorPerpendicular, and a negative one moves to the
         ' other side. This needs a frame, and GetPositionAt can return Nothing.
-        Dim offsetPosition As Vector3D = Vector3D.Add(f.Position, Vector3D.Scale(startPerpendicular, cornerRadius))
+        Dim offsetPosition As Vector3D = f.Position + startPerpendicular * cornerRadius
         Return New LineFrame(offsetPosition, f.DirectionVector, f.PerpendicularVector)
     End Function
 

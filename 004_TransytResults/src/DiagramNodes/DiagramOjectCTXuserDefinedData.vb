@@ -387,9 +387,9 @@ Namespace DiagramNodes
             ' Coincident corners are separated before listeners see them, so the picture never
             ' spans a zero-size rectangle. For example, corners both at (5,5,0) move A's raw value
             ' to (6,5,0). The test uses Value while the shift is applied to RawValue.
-            If Vector3D.Subtract(_cornerB.Position.Value, CornerNodeA.Position.Value).Length() = 0 Then
+            If (_cornerB.Position.Value - CornerNodeA.Position.Value).Length() = 0 Then
                 With CornerNodeA.Position
-                    .RawValue = Vector3D.Add(.RawValue, New Vector3D(1, 0, 0))
+                    .RawValue = .RawValue + New Vector3D(1, 0, 0)
                 End With
             End If
         End Sub
@@ -565,14 +565,14 @@ Namespace DiagramNodes
         ''' </summary>
         Protected Overrides Sub OnRecalculated()
 
-            Dim Distance12 As Double = Vector3D.Subtract(Position.Value, _topNode.Position.Value).Length()
+            Dim Distance12 As Double = (Position.Value - _topNode.Position.Value).Length()
 
             'FORCE DISTANCE BETWEEN NODES
             If Distance12 < 10 Then
                 If Distance12 = 0 Then
 
                     ' With no direction to keep, the top is placed 10 units in +y from the centre.
-                    _topNode.Position.RawValue = Vector3D.Add(Position.RawValue, New Vector3D(0, 10, 0))
+                    _topNode.Position.RawValue = Position.RawValue + New Vector3D(0, 10, 0)
 
                 Else
 
@@ -580,7 +580,7 @@ Namespace DiagramNodes
                     ' centre (0,0,0) and top (3,4,0) give distance 5 and unit (0.6,0.8,0), so the
                     ' top moves to (6,8,0).
                     _topNode.Position.RawValue =
-                    Vector3D.Add(Position.RawValue, Vector3D.ScaleByInt(Vector3D.Subtract(CompassTopNode.Position.RawValue, Position.RawValue).Normalized(), 10))
+                    (Position.RawValue + (CompassTopNode.Position.RawValue - Position.RawValue).Normalized() * 10)
                 End If
             End If
             ' Always runs, moved or not, so the top node's listeners see its final position.
@@ -879,9 +879,9 @@ Namespace DiagramNodes
 
             ' Same separation rule as backgrounds: if the corners coincide, A's raw value moves 1
             ' unit in +x before listeners run.
-            If Vector3D.Subtract(_nodeB.Position.Value, NodeA.Position.Value).Length() = 0 Then
+            If (_nodeB.Position.Value - NodeA.Position.Value).Length() = 0 Then
                 With NodeA.Position
-                    .RawValue = Vector3D.Add(.RawValue, New Vector3D(1, 0, 0))
+                    .RawValue = .RawValue + New Vector3D(1, 0, 0)
                 End With
             End If
         End Sub

@@ -126,7 +126,7 @@ Public Class OffsetLine
             If ch.EndSegment IsNot Nothing Then
                 ch.PositionAlongLine = length
                 ' Bend3.Position is used directly as a vector, not through .Value.
-                length += Vector3D.Subtract(ch.EndSegment.EndBend.Position, ch.Position).Length()
+                length += (ch.EndSegment.EndBend.Position - ch.Position).Length()
                 ch = ch.EndSegment.EndBend
             Else
                 ch.PositionAlongLine = length
@@ -165,7 +165,7 @@ Public Class OffsetLine
             'Simply extract the two bracketing vertexes and run the appropriate vector3d functions.
             Dim pos0 As Vector3D = PolylineGeometry.GetPointAtFraction(LineVertexes, position - 0.01)
             Dim pos As Vector3D = PolylineGeometry.GetPointAtFraction(LineVertexes, position)
-            Dim dir As Vector3D = (Vector3D.Subtract(PolylineGeometry.GetPointAtFraction(LineVertexes, position + 0.01), pos0)).Normalized()
+            Dim dir As Vector3D = (PolylineGeometry.GetPointAtFraction(LineVertexes, position + 0.01) - pos0).Normalized()
             Dim per As Vector3D = dir.Cross(New Vector3D(0, 0, 1))
             Return New LineFrame(pos, dir, per)
         Else

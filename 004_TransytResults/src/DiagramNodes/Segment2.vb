@@ -105,10 +105,10 @@ Public Class Segment2
         ' direction does not depend on the line offset.
         Dim v2 As Framework.GenericClasses.Geometry.Vector3D = EndBend.PositionInternal.Value
         Dim v1 As Framework.GenericClasses.Geometry.Vector3D = StartBend.PositionInternal.Value
-        _direction = Vector3D.Subtract(v2, v1).Normalized()
+        _direction = (v2 - v1).Normalized()
         ' Crossing with the Z axis keeps the perpendicular in the XY plane and at right angles to
         ' the segment.
-        _perpendicular = Vector3D.Subtract(v2, v1).Cross(New Vector3D(0, 0, 1)).Normalized()
+        _perpendicular = (v2 - v1).Cross(New Vector3D(0, 0, 1)).Normalized()
         ' When both bends share a point, the difference has zero length. The fallback axes still
         ' give offsets a direction.
         If _direction.Length() = 0 Then
@@ -157,7 +157,7 @@ Public Class Segment2
             ' For example, with start 0.2, end 0.5 and parameter 0.35 the fraction is 0.5, which
             ' is the midpoint between the bends' drawn, offset positions.
             Dim fraction As Double = (parameter - startFraction) / (endFraction - startFraction)
-            Return New LineFrame(Vector3D.Add(Vector3D.Scale(Vector3D.Subtract(EndBend.Position, StartBend.Position), fraction), StartBend.Position), VectorDirection, VectorPerpendicular)
+            Return New LineFrame((EndBend.Position - StartBend.Position) * fraction + StartBend.Position, VectorDirection, VectorPerpendicular)
         ElseIf (offsetMode = PositionMode.ExtendStart Or offsetMode = PositionMode.ExtendBoth) AndAlso startFraction > parameter Then
             Return New LineFrame(StartBend.Position, VectorDirection, VectorPerpendicular)
         ElseIf (offsetMode = PositionMode.ExtendEnd Or offsetMode = PositionMode.ExtendBoth) AndAlso endFraction < parameter Then
@@ -170,7 +170,7 @@ Public Class Segment2
         ' The frame is used without a check, so parameter must lie within the segment or be
         ' covered by offsetMode. The offset moves the point along the frame's perpendicular.
         Dim frame As LineFrame = GetPointAt(parameter, offsetMode)
-        Return New LineFrame(Vector3D.Add(frame.vector3D_0, Vector3D.Scale(frame.vector3D_2, offset)), frame.vector3D_1, frame.vector3D_2)
+        Return New LineFrame(frame.vector3D_0 + frame.vector3D_2 * offset, frame.vector3D_1, frame.vector3D_2)
     End Function
 
 End Class

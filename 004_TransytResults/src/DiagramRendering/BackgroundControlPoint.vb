@@ -86,7 +86,7 @@ Public Class BackgroundControlPoint
 
         If HitSelected Or forceMove Then
 
-            Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
+            Dim offset As Vector3D = endInput.IntersectPoint - startInput.IntersectPoint
             moves.Add(New MoveRequest(BackgroundNode.Position, Me, offset, Grade.Medium))
 
         End If
@@ -97,7 +97,7 @@ Public Class BackgroundControlPoint
     Protected Overrides Sub ComputeLayout()
         ' The handle scales with the distance between corners A and B, at one hundredth of it and
         ' at least 3. Example: corners 1000 apart give a radius of 10, and 200 apart give 3.
-        Dim cornerDistance As Double = Vector3D.Subtract(Parentbackground.CornerNodeA.BackgroundNode.Position.Value, Parentbackground.CornerNodeB.BackgroundNode.Position.Value).Length()
+        Dim cornerDistance As Double = (Parentbackground.CornerNodeA.BackgroundNode.Position.Value - Parentbackground.CornerNodeB.BackgroundNode.Position.Value).Length()
         _radius = Math.Max(3, cornerDistance / 100)
     End Sub
 

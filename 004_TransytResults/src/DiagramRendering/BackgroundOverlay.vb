@@ -139,7 +139,7 @@ Public Class BackgroundOverlay
     Public Overrides Function GetDragItems(ByVal forceMove As Boolean, ByVal startInput As PickInput, ByVal endInput As PickInput) As List(Of MoveRequest)
         Dim moves As New List(Of MoveRequest)
         If HitSelected OrElse forceMove Then
-            Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
+            Dim offset As Vector3D = endInput.IntersectPoint - startInput.IntersectPoint
             moves.Add(New MoveRequest(Background.CornerNodeA.Position, _cornerNodeA, offset, Grade.Medium))
             moves.Add(New MoveRequest(Background.CornerNodeB.Position, _cornerNodeB, offset, Grade.Medium))
         End If

@@ -241,8 +241,8 @@ Public Class BendArrowRenderer
     ''' corner4–corner3 half gets the reversed pattern and the reversed vertex order.
     ''' </summary>
     Public Shared Sub DrawPatternedBand(ByVal corner1 As Framework.GenericClasses.Geometry.Vector3D, ByVal corner2 As Framework.GenericClasses.Geometry.Vector3D, ByVal corner3 As Framework.GenericClasses.Geometry.Vector3D, ByVal corner4 As Framework.GenericClasses.Geometry.Vector3D, ByVal pattern As String, ByVal fillColour As App.Utilities.Colour, ByVal outlineColour As App.Utilities.Colour)
-        Dim midStart As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.DivideByInt(Framework.GenericClasses.Geometry.Vector3D.Subtract(corner4, corner1), 2), corner1)
-        Dim midEnd As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.DivideByInt(Framework.GenericClasses.Geometry.Vector3D.Subtract(corner3, corner2), 2), corner2)
+        Dim midStart As Framework.GenericClasses.Geometry.Vector3D = (corner4 - corner1) / 2 + corner1
+        Dim midEnd As Framework.GenericClasses.Geometry.Vector3D = (corner3 - corner2) / 2 + corner2
         Dim chars As Char() = pattern.ToCharArray()
         ' Reverses characters, not entries, so the entry order is mirrored only while every entry
         ' is one character, e.g. "1,1,0" becomes "0,1,1".
@@ -260,19 +260,19 @@ Public Class BendArrowRenderer
     ''' </summary>
     Public Shared Sub DrawPatternSegments(ByVal innerStart As Framework.GenericClasses.Geometry.Vector3D, ByVal innerEnd As Framework.GenericClasses.Geometry.Vector3D, ByVal outerEnd As Framework.GenericClasses.Geometry.Vector3D, ByVal outerStart As Framework.GenericClasses.Geometry.Vector3D, ByVal pattern As String, ByVal fillColour As App.Utilities.Colour, ByVal outlineColour As App.Utilities.Colour, ByVal reversed As Boolean)
         Dim segmentFlags As String() = Split(pattern, ",", -1, CompareMethod.Text)
-        Dim direction As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(outerStart, innerStart)
-        Dim bandWidth As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(outerStart, innerStart).Length()
+        Dim direction As Framework.GenericClasses.Geometry.Vector3D = outerStart - innerStart
+        Dim bandWidth As Double = (outerStart - innerStart).Length()
         direction = direction.Normalized()
         ' Strip depth in world units along the band direction, independent of the band's width.
         Dim stepLength As Double = 0.5
-        Dim quadStart As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(innerStart, Framework.GenericClasses.Geometry.Vector3D.Scale(direction, stepLength))
-        Dim quadEnd As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(innerEnd, Framework.GenericClasses.Geometry.Vector3D.Scale(direction, stepLength))
+        Dim quadStart As Framework.GenericClasses.Geometry.Vector3D = innerStart - direction * stepLength
+        Dim quadEnd As Framework.GenericClasses.Geometry.Vector3D = innerEnd - direction * stepLength
         Dim currentEnd As Framework.GenericClasses.Geometry.Vector3D = innerEnd
         Dim currentStart As Framework.GenericClasses.Geometry.Vector3D = innerStart
         Dim flagIndex As Integer = 0
         Dim previousFlag As String = "0"
         Dim currentFlag As String = "0"
-        While Framework.GenericClasses.Geometry.Vector3D.Subtract(currentEnd, innerStart).Length() < bandWidth
+        While (currentEnd - innerStart).Length() < bandWidth
             previousFlag = currentFlag
             If flagIndex > segmentFlags.Length - 1 Then
                 flagIndex = 0
@@ -315,8 +315,8 @@ Public Class BendArrowRenderer
                     OpenGL.GL.GLEnd()
                 End If
             End If
-            currentEnd = Framework.GenericClasses.Geometry.Vector3D.Add(currentEnd, Framework.GenericClasses.Geometry.Vector3D.Scale(direction, stepLength))
-            currentStart = Framework.GenericClasses.Geometry.Vector3D.Add(currentStart, Framework.GenericClasses.Geometry.Vector3D.Scale(direction, stepLength))
+            currentEnd = currentEnd + direction * stepLength
+            currentStart = currentStart + direction * stepLength
         End While
         ' A run still open when the band is used up is finished at the outer edge, not at the last
         ' strip.
@@ -488,9 +488,9 @@ Public Class BendArrowRenderer
     ''' meet in mitred joins.
     ''' </summary>
     Private Shared Sub DrawMitredSegment(ByVal previousPoint As Framework.GenericClasses.Geometry.Vector3D, ByVal startPoint As Framework.GenericClasses.Geometry.Vector3D, ByVal endPoint As Framework.GenericClasses.Geometry.Vector3D, ByVal nextPoint As Framework.GenericClasses.Geometry.Vector3D, ByVal innerColour As App.Utilities.Colour, ByVal outerColour As App.Utilities.Colour, ByVal width As Double)
-        Dim dirIn As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(startPoint, previousPoint).Normalized()
-        Dim dirMid As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(endPoint, startPoint).Normalized()
-        Dim dirOut As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(nextPoint, endPoint).Normalized()
+        Dim dirIn As Framework.GenericClasses.Geometry.Vector3D = (startPoint - previousPoint).Normalized()
+        Dim dirMid As Framework.GenericClasses.Geometry.Vector3D = (endPoint - startPoint).Normalized()
+        Dim dirOut As Framework.GenericClasses.Geometry.Vector3D = (nextPoint - endPoint).Normalized()
         ' A zero-length direction comes from a repeated point and is rebuilt from a neighbour.
         ' Where both checks in a block pass, the second assignment wins.
         If dirIn.Length() = 0.0 Then
@@ -522,8 +522,8 @@ Public Class BendArrowRenderer
         Dim normalOut As Framework.GenericClasses.Geometry.Vector3D = dirOut.Cross(New Framework.GenericClasses.Geometry.Vector3D(0.0, 0.0, 1.0))
         ' On a straight run the normals match and the offset is exactly width. At a bend the
         ' perpendicular thickness becomes width × cos(half the turn angle).
-        Dim offsetStart As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(startPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Add(normalIn, normalMid).Normalized(), -width))
-        Dim offsetEnd As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(endPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Add(normalMid, normalOut).Normalized(), -width))
+        Dim offsetStart As Framework.GenericClasses.Geometry.Vector3D = startPoint + (normalIn + normalMid).Normalized() * -width
+        Dim offsetEnd As Framework.GenericClasses.Geometry.Vector3D = endPoint + (normalMid + normalOut).Normalized() * -width
         ' When GetRayLineIntersection returns a point, a triangle to that point is drawn in place
         ' of the quad.
         Dim intersection As Framework.GenericClasses.Geometry.Vector3D = App.Geometry.PolylineGeometry.GetRayLineIntersection(startPoint, offsetStart, endPoint, offsetEnd)

@@ -389,8 +389,8 @@ Public Class BendingLine
         For Each l_segment In Me.Segments
             ' Extends the perpendicular 999999 of its own lengths each way through position, so
             ' the crossing is found on either side of the segment.
-            Dim p1 = Vector3D.Subtract(position, Vector3D.ScaleByInt(l_segment.VectorPerpendicular, 999999))
-            Dim p2 = Vector3D.Add(position, Vector3D.ScaleByInt(l_segment.VectorPerpendicular, 999999))
+            Dim p1 = position - l_segment.VectorPerpendicular * 999999
+            Dim p2 = position + l_segment.VectorPerpendicular * 999999
             Dim p3 = l_segment.StartBend.Bend.Position.Value
             Dim p4 = l_segment.EndBend.Bend.Position.Value
 
@@ -399,7 +399,7 @@ Public Class BendingLine
             ' Segments for which no crossing is returned are left out, not measured by endpoint
             ' distance.
             If result IsNot Nothing Then
-                Dim dis = Vector3D.Subtract(result, position).Length()
+                Dim dis = (result - position).Length()
                 ' Strict comparison: on equal distances the earlier segment in line order is kept.
                 If dis < l_minDistance Then
                     l_minDistance = dis

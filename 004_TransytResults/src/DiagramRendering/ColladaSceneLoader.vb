@@ -371,21 +371,21 @@ Namespace DiagramRendering
                         normal2 = normal2.Normalized()
                         normal3 = normal3.Normalized()
 
-                        Dim edge1 As Vector3D = Vector3D.Subtract(vertex2, vertex1)
-                        Dim edge2 As Vector3D = Vector3D.Subtract(vertex3, vertex1)
+                        Dim edge1 As Vector3D = vertex2 - vertex1
+                        Dim edge2 As Vector3D = vertex3 - vertex1
                         ' Face normal as edge1 × edge2; it points toward the viewer when vertex1,
                         ' vertex2, vertex3 run anticlockwise.
                         Dim crossProduct As Vector3D = New Vector3D(edge1.y * edge2.z - edge1.z * edge2.y, edge1.z * edge2.x - edge1.x * edge2.z, edge1.x * edge2.y - edge1.y * edge2.x)
 
                         crossProduct = crossProduct.Normalized()
 
-                        Dim currentNormal As Vector3D = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(normal1, normal2), normal3), 3)
+                        Dim currentNormal As Vector3D = (normal1 + normal2 + normal3) / 3
 
                         ' The face normal is unit length. With a unit average normal, the sum is
                         ' longer than 1 when the angle between them is under 120 degrees. Example:
                         ' same direction gives 2 and the order is kept; opposite gives 0 and the
                         ' order is flipped.
-                        If Vector3D.Add(currentNormal, crossProduct).Length() > 1 Then 'i.e. the ordering agrees with the normals
+                        If (currentNormal + crossProduct).Length() > 1 Then 'i.e. the ordering agrees with the normals
                             Dim newTriangle As Triangle = New Triangle(vertex1, vertex2, vertex3, normal1, normal2, normal3, texcoord1, texcoord2, texcoord3, material)
                             result.Add(newTriangle)
                         Else 'need to flip the vertices over

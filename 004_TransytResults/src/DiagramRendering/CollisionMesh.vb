@@ -146,11 +146,11 @@ Friend Class CollisionMesh
 
         ' This is the centre of the bounds. For example, min (0,0) and max (10,4) give a centre of
         ' (5,2).
-        Dim center As Vector3D = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(_maxOriginal, _minOriginal), 2), _minOriginal)
+        Dim center As Vector3D = (_maxOriginal - _minOriginal) / 2 + _minOriginal
         Dim width As Double = _maxOriginal.x - _minOriginal.x
-        Dim edgeMid As Vector3D = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(edgeEnd, edgeStart), 2), edgeStart)
-        Dim edgeLength As Double = Vector3D.Subtract(edgeEnd, edgeStart).Length()
-        Dim offset As Vector3D = Vector3D.Subtract(edgeMid, center)
+        Dim edgeMid As Vector3D = (edgeEnd - edgeStart) / 2 + edgeStart
+        Dim edgeLength As Double = (edgeEnd - edgeStart).Length()
+        Dim offset As Vector3D = edgeMid - center
         ' The model's x-width is stretched to the edge length. For example, an edge of 20 and a
         ' width of 10 give a scale of 2. All axes use the same scale so the model keeps its
         ' proportions.
@@ -158,14 +158,14 @@ Friend Class CollisionMesh
         ' A zero width or a zero-length edge gives 0, Infinity or NaN here, and the model is then
         ' left at its own size.
         If scale = 0 Or Double.IsInfinity(scale) Or Double.IsNaN(scale) Then scale = 1
-        Dim angle As Double = -Vector3D.Subtract(edgeEnd, edgeStart).SignedAngle(New Vector3D(1, 0, 0))
+        Dim angle As Double = -(edgeEnd - edgeStart).SignedAngle(New Vector3D(1, 0, 0))
         Dim matrix As New Matrix4()
         ' offset + center equals edgeMid. The final translate by -center makes scaling and
         ' rotation happen about the model's centre.
-        matrix = matrix.Translate(Vector3D.Add(offset, center))
+        matrix = matrix.Translate(offset + center)
         matrix = matrix.RotateAxis(New Vector3D(0, 0, 1), angle)
         matrix = matrix.Scale(New Vector3D(scale, scale, scale))
-        matrix = matrix.Translate(Vector3D.Subtract(New Vector3D(0, 0, 0), center))
+        matrix = matrix.Translate(New Vector3D(0, 0, 0) - center)
         ' These are the footprint corners at z=0, going round the rectangle: (min,min), (min,max),
         ' (max,max), (max,min).
         _vertexA = Matrix4.TransformPoint(New Vector3D(_minOriginal.x, _minOriginal.y, 0), matrix)
@@ -260,8 +260,8 @@ Friend Class CollisionMesh
             ' 10.
             If AppState.DebugMode Then
                 For Each e As MeshTriangle In pair.Value
-                    Dim centre As Vector3D = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(e.Point1, e.Point2), e.Point3), 3)
-                    Dim normal As Vector3D = Vector3D.ScaleByInt(Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(e.Normal1, e.Normal2), e.Normal3), 3), 10)
+                    Dim centre As Vector3D = (e.Point1 + e.Point2 + e.Point3) / 3
+                    Dim normal As Vector3D = (e.Normal1 + e.Normal2 + e.Normal3) / 3 * 10
                     GL.GLColor3d(0, 0, 1)
                     GL.GLBegin(gl_LINES)
                     GL.GLVertex3d(centre.x, centre.y, centre.z)

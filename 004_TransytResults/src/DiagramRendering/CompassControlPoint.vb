@@ -74,7 +74,7 @@ Public Class CompassControlPoint
 
         If HitSelected Or forceMove Then
 
-            Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
+            Dim offset As Vector3D = endInput.IntersectPoint - startInput.IntersectPoint
             moves.Add(New MoveRequest(DoCompassNode.Position, Me, offset, Grade.Medium))
 
         End If
@@ -100,7 +100,7 @@ Public Class CompassControlPoint
     Protected Overrides Sub ComputeLayout()
         ' The disc radius is one twentieth of the distance from the centre to this node, for
         ' example 0.5 for 10 units. It is zero when the two nodes coincide.
-        _radius = Vector3D.Subtract(DoCompassNode.Position.Value, DoCompassNode.ParentCompass.Position.Value).Length() / 20
+        _radius = (DoCompassNode.Position.Value - DoCompassNode.ParentCompass.Position.Value).Length() / 20
     End Sub
 
     Protected Overrides Sub Draw()

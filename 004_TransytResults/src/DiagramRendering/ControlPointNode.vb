@@ -102,7 +102,7 @@ Public Class ControlPointNode
         If HitSelected = True Or SelectAll = True Then
 
             'Label Node Drag
-            Dim vectorSnap As Vector3D = Vector3D.Subtract(mouseMove.IntersectPoint, mousePressed.IntersectPoint)
+            Dim vectorSnap As Vector3D = mouseMove.IntersectPoint - mousePressed.IntersectPoint
             ' The move names the owning label, whereas the label's own drag handles name the node.
             Dim snap1 As New App.Interaction.MoveRequest(LabelNode.Position, Parent, vectorSnap, App.Interaction.Grade.Medium)
             SnapList.Add(snap1)

@@ -339,7 +339,7 @@ Namespace DiagramRendering
             ' (start to end) and beginBendIn reversed (end to start). Example: a 90° turn gives t
             ' = tan(45°) = 1, so with pixelOffset 10 the point sits 10 back from EndBend and 10 to
             ' the side. Needs StartBend and EndBend set on both segments.
-            Dim t As Double = Math.Tan(Vector3D.Subtract(Me.EndBend.Bend.Position.Value, Me.StartBend.Bend.Position.Value).SignedAngle(Vector3D.Subtract(beginBendIn.StartBend.Bend.Position.Value, beginBendIn.EndBend.Bend.Position.Value)) / 2)
+            Dim t As Double = Math.Tan((Me.EndBend.Bend.Position.Value - Me.StartBend.Bend.Position.Value).SignedAngle(beginBendIn.StartBend.Bend.Position.Value - beginBendIn.EndBend.Bend.Position.Value) / 2)
             ' A NaN angle makes Math.Tan return NaN, which would carry into every coordinate of
             ' the result. The value π/2 itself is then used as t, so with pixelOffset 10 the
             ' pull-back is 10 / 1.5708 ≈ 6.37.
@@ -349,7 +349,7 @@ Namespace DiagramRendering
 
             ' Starts at EndBend, steps back along VectorDirection by pixelOffset / t, then steps
             ' sideways along VectorPerpendicular by pixelOffset.
-            Return Vector3D.Add(Vector3D.Subtract(Me.EndBend.Bend.Position.Value, Vector3D.Scale(Me.VectorDirection, pixelOffset / t)), Vector3D.Scale(Me.VectorPerpendicular, pixelOffset))
+            Return Me.EndBend.Bend.Position.Value - Me.VectorDirection * (pixelOffset / t) + Me.VectorPerpendicular * pixelOffset
         End Function
     End Class
 

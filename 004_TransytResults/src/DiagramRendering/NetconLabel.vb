@@ -195,7 +195,7 @@ Public Class NetconLabel
         If HitSelected = True Or SelectAll = True Then
 
             ' Both nodes get the same offset, so the label moves without changing size or angle.
-            Dim vectorMove As Vector3D = Vector3D.Subtract(mouseMove.IntersectPoint, mousePressed.IntersectPoint)
+            Dim vectorMove As Vector3D = mouseMove.IntersectPoint - mousePressed.IntersectPoint
 
             'Node A Drag
             Dim snap1 As New App.Interaction.MoveRequest(Label.NodeA.Position, NodeA, vectorMove, App.Interaction.Grade.Medium)
@@ -228,19 +228,19 @@ Public Class NetconLabel
         vectorLabelNodeB = Label.NodeB.Position.Value
         ' The text is scaled to leave 10 units free between the nodes. With nodes 110 apart and a
         ' text width of 50, the scale is (110 - 10) / 50 = 2.
-        doubleScale = (Vector3D.Subtract(vectorLabelNodeB, vectorLabelNodeA).Length() - 10) / doubleLength
+        doubleScale = ((vectorLabelNodeB - vectorLabelNodeA).Length() - 10) / doubleLength
 
         doubleLength = doubleLength * doubleScale
         doubleHeight = doubleHeight * doubleScale
 
-        vectorLabelNodes = Vector3D.Subtract(vectorLabelNodeB, vectorLabelNodeA)
+        vectorLabelNodes = vectorLabelNodeB - vectorLabelNodeA
         ' Crossing with the Z axis gives the perpendicular within the XY plane, which is the
         ' height direction of the box.
         vectorNormal = vectorLabelNodes.Cross(New Vector3D(0, 0, 1))
 
         ' This uses the vector before it is normalized below. Moving this line after the
         ' normalizing would put the centre about one unit from node A.
-        vectorLabelCentre = Vector3D.Add(Vector3D.DivideByInt(vectorLabelNodes, 2), vectorLabelNodeA)
+        vectorLabelCentre = vectorLabelNodes / 2 + vectorLabelNodeA
 
         vectorLabelNodes = vectorLabelNodes.Normalized()
         vectorNormal = vectorNormal.Normalized()
@@ -249,16 +249,16 @@ Public Class NetconLabel
         ' Each corner is the centre plus or minus half the scaled length along the node direction,
         ' and plus or minus half the scaled height along the normal. With length 100 and height
         ' 20, BL is 50 back and 10 down from the centre.
-        vectorLabelBL = Vector3D.Subtract(Vector3D.Subtract(vectorLabelCentre, Vector3D.Scale(vectorLabelNodes, (doubleLength / 2))), Vector3D.Scale(vectorNormal, (doubleHeight / 2)))
-        vectorLabelBR = Vector3D.Subtract(Vector3D.Add(vectorLabelCentre, Vector3D.Scale(vectorLabelNodes, (doubleLength / 2))), Vector3D.Scale(vectorNormal, (doubleHeight / 2)))
-        vectorLabelTR = Vector3D.Add(Vector3D.Add(vectorLabelCentre, Vector3D.Scale(vectorLabelNodes, (doubleLength / 2))), Vector3D.Scale(vectorNormal, (doubleHeight / 2)))
-        vectorLabelTL = Vector3D.Add(Vector3D.Subtract(vectorLabelCentre, Vector3D.Scale(vectorLabelNodes, (doubleLength / 2))), Vector3D.Scale(vectorNormal, (doubleHeight / 2)))
+        vectorLabelBL = vectorLabelCentre - vectorLabelNodes * (doubleLength / 2) - vectorNormal * (doubleHeight / 2)
+        vectorLabelBR = vectorLabelCentre + vectorLabelNodes * (doubleLength / 2) - vectorNormal * (doubleHeight / 2)
+        vectorLabelTR = vectorLabelCentre + vectorLabelNodes * (doubleLength / 2) + vectorNormal * (doubleHeight / 2)
+        vectorLabelTL = vectorLabelCentre - vectorLabelNodes * (doubleLength / 2) + vectorNormal * (doubleHeight / 2)
 
 
         ' The link points are the midpoints of the right and left edges. The link lines run from
         ' each node to them.
-        vectorLinkB = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(vectorLabelTR, vectorLabelBR), 2), vectorLabelBR)
-        vectorLinkA = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(vectorLabelTL, vectorLabelBL), 2), vectorLabelBL)
+        vectorLinkB = (vectorLabelTR - vectorLabelBR) / 2 + vectorLabelBR
+        vectorLinkA = (vectorLabelTL - vectorLabelBL) / 2 + vectorLabelBL
 
         ' These corners feed the selection quad in UpdateGeometry.
         vectorLabelBLCreation = vectorLabelBL

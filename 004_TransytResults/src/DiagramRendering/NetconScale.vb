@@ -107,7 +107,7 @@ Public Class NetconScale
         If bend.HitSelected = True Then
             ' Offset = end pick minus start pick. For example, (10,5,0) to (13,9,0) gives (3,4,0).
             ' Requests are appended to the shared list, and only for a selected bend.
-            Dim offset As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(pickEnd.IntersectPoint, pickStart.IntersectPoint)
+            Dim offset As Vector3D = pickEnd.IntersectPoint - pickStart.IntersectPoint
             moves.Add(New MoveRequest(bend.Bend.Position, Me, offset, Grade.Medium))
         End If
     End Sub
@@ -123,7 +123,7 @@ Public Class NetconScale
     ''' </summary>
     Public Sub AddSegmentMovingItems(ByVal segment As NetconLineSegment, ByVal pickStart As PickInput, ByVal pickEnd As PickInput, ByVal moves As List(Of MoveRequest)) Handles _scaleLine.SegmentGetItemsMoving
         If segment.HitSelected = True Then
-            Dim offset As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(pickEnd.IntersectPoint, pickStart.IntersectPoint)
+            Dim offset As Vector3D = pickEnd.IntersectPoint - pickStart.IntersectPoint
             moves.Add(New MoveRequest(segment.StartBend.Bend.Position, Me, offset, Grade.Medium))
             moves.Add(New MoveRequest(segment.EndBend.Bend.Position, Me, offset, Grade.Medium))
         End If
@@ -165,10 +165,10 @@ Public Class NetconScale
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal quad As BoundingQuad) Handles _scaleLine.SegmentRecalculateCollisionModel
         ' Corners run start+2p, start-2p, end-2p, end+2p, which goes round the perimeter. For
         ' example, segment (0,0)-(10,0) with p=(0,1) gives (0,2), (0,-2), (10,-2), (10,2).
-        quad.Vertex0 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.Vertex1 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.Vertex2 = Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-        quad.Vertex3 = Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+        quad.Vertex0 = segment.VertexStart + segment.VectorPerpendicular * 2
+        quad.Vertex1 = segment.VertexStart - segment.VectorPerpendicular * 2
+        quad.Vertex2 = segment.VertexEnd - segment.VectorPerpendicular * 2
+        quad.Vertex3 = segment.VertexEnd + segment.VectorPerpendicular * 2
 
         segment.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ScaleSetting.Value
         segment.CollisionObject.IsActive = Not segment.CollisionObject.IsDisabled
@@ -193,7 +193,7 @@ Public Class NetconScale
                 Dim bendPoint As Vector3D = bend.Bend.Position.Value
                 ' The tick runs from the bend two perpendicular units to the negative side of the
                 ' segment.
-                Dim tickEnd As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bendPoint, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+                Dim tickEnd As Vector3D = bendPoint - segment.VectorPerpendicular * 2
                 Me.DrawTick(bendPoint, tickEnd)
 
                 GL.GLPushMatrix()
@@ -204,7 +204,7 @@ Public Class NetconScale
             Else
                 Dim segment As NetconLineSegment = bend.StartSegment
                 Dim bendPoint As Vector3D = bend.Bend.Position.Value
-                Dim tickEnd As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bendPoint, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(bend.StartSegment.VectorPerpendicular, 2))
+                Dim tickEnd As Vector3D = bendPoint - bend.StartSegment.VectorPerpendicular * 2
                 Me.DrawTick(bendPoint, tickEnd)
 
                 NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value.ApplyGlColor()
@@ -225,10 +225,10 @@ Public Class NetconScale
     Private Sub RenderSegment2D(ByVal segment As NetconLineSegment) Handles _scaleLine.SegmentRender2D
         Dim useBlack As Boolean = False
         If NetconData.GraphicsOptions.ScaleSetting.Value Then
-            Dim outerStart As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorDirection, 1)), Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
-            Dim innerStart As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(Framework.GenericClasses.Geometry.Vector3D.Subtract(segment.VertexStart, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorDirection, 1)), Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 3))
-            Dim innerEnd As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorDirection, 1)), Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 3))
-            Dim outerEnd As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(segment.VertexEnd, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorDirection, 1)), Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+            Dim outerStart As Vector3D = segment.VertexStart - segment.VectorDirection * 1 + segment.VectorPerpendicular * 2
+            Dim innerStart As Vector3D = segment.VertexStart - segment.VectorDirection * 1 - segment.VectorPerpendicular * 3
+            Dim innerEnd As Vector3D = segment.VertexEnd + segment.VectorDirection * 1 - segment.VectorPerpendicular * 3
+            Dim outerEnd As Vector3D = segment.VertexEnd + segment.VectorDirection * 1 + segment.VectorPerpendicular * 2
             Dim highlightColour As Colour = New Colour(CDbl(255), CDbl(255), CDbl(255), CDbl(128))
             Dim drawBlack As Boolean = ((useBlack = True) And NetconData.DiagramDataInternal.GraphicsOptionsFile.vmethod_0())
 
@@ -263,7 +263,7 @@ Public Class NetconScale
                 segment = bend.EndSegment
             End If
             Dim bendPoint As Vector3D = bend.Bend.Position.Value
-            Dim tickEnd As Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bendPoint, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(segment.VectorPerpendicular, 2))
+            Dim tickEnd As Vector3D = bendPoint - segment.VectorPerpendicular * 2
             If bend.HoveringFlag Then
                 BendArrowRenderer.DrawThickSegment(Me.SelectionColour, bendPoint, tickEnd, 3, NetconData.Camera)
                 Me.DrawTick(bendPoint, tickEnd)

@@ -182,8 +182,8 @@ Public Class NetconSegment
         ' For example, a right angle gives tan 45° = 1, so offset 2 moves back 2 and out 2. A
         ' straight continuation gives θ = π and a near-zero step back. A fold back onto this
         ' segment gives tan 0, and the step becomes infinite.
-        Dim AMP As Vector3D = Vector3D.Subtract(Me.EndBend.Bend.Position, Vector3D.Scale(Me.VectorDirection, offset / Math.Tan(Vector3D.Subtract(Me.EndBend.Bend.Position, Me.StartBend.Bend.Position).SignedAngle(Vector3D.Subtract(otherSegment.StartBend.Bend.Position, otherSegment.EndBend.Bend.Position)) / 2)))
-        Return Vector3D.Add(AMP, Vector3D.Scale(Me.VectorPerpendicular, offset))
+        Dim AMP As Vector3D = Me.EndBend.Bend.Position - Me.VectorDirection * (offset / Math.Tan((Me.EndBend.Bend.Position - Me.StartBend.Bend.Position).SignedAngle(otherSegment.StartBend.Bend.Position - otherSegment.EndBend.Bend.Position) / 2))
+        Return AMP + Me.VectorPerpendicular * offset
     End Function
 End Class
 End Namespace

@@ -127,7 +127,7 @@ Public Class NorthIndicator
             ' Both nodes move by the same offset, so dragging the body moves the indicator without
             ' changing its direction or size. Moving only the centre would turn it and stretch it
             ' towards the top node.
-            Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
+            Dim offset As Vector3D = endInput.IntersectPoint - startInput.IntersectPoint
             moves.Add(New MoveRequest(DoCompass.Position, Me, offset, Grade.Medium))
             moves.Add(New MoveRequest(DoCompass.CompassTopNode.Position, CompassNode, offset, Grade.Medium))
 
@@ -196,22 +196,22 @@ Public Class NorthIndicator
         ' The north arm reaches the top node, but halfAxis is half that vector, so the east, south
         ' and west arms are half as long. Example: centre (0,0,0) and top node (0,10,0) give
         ' halfAxis (0,5,0) and a south point of (0,-5,0).
-        _halfAxis = Vector3D.Divide(Vector3D.Subtract(_northPoint, _centre), divisor)
+        _halfAxis = (_northPoint - _centre) / divisor
         ' Crossing with the z axis gives a ground-plane vector at right angles to halfAxis and of
         ' the same length, as long as halfAxis lies in that plane. East and west sit that far on
         ' either side of the centre, which is 5 units in the example above.
         _crossAxis = _halfAxis.Cross(New Vector3D(0, 0, 1))
 
-        _eastPoint = Vector3D.Add(_centre, _crossAxis)
-        _southPoint = Vector3D.Subtract(_centre, _halfAxis)
-        _westPoint = Vector3D.Subtract(_centre, _crossAxis)
+        _eastPoint = _centre + _crossAxis
+        _southPoint = _centre - _halfAxis
+        _westPoint = _centre - _crossAxis
 
         ' Each inner corner lies one fifth of halfAxis and one fifth of crossAxis from the centre.
         ' That is 1 unit along each in the example, and it sets the width of the arms.
-        _innerNorthEast = Vector3D.Add(Vector3D.Add(_centre, Vector3D.DivideByInt(_halfAxis, 5)), Vector3D.DivideByInt(_crossAxis, 5))
-        _innerSouthEast = Vector3D.Add(Vector3D.Subtract(_centre, Vector3D.DivideByInt(_halfAxis, 5)), Vector3D.DivideByInt(_crossAxis, 5))
-        _innerSouthWest = Vector3D.Subtract(Vector3D.Subtract(_centre, Vector3D.DivideByInt(_halfAxis, 5)), Vector3D.DivideByInt(_crossAxis, 5))
-        _innerNorthWest = Vector3D.Subtract(Vector3D.Add(_centre, Vector3D.DivideByInt(_halfAxis, 5)), Vector3D.DivideByInt(_crossAxis, 5))
+        _innerNorthEast = _centre + _halfAxis / 5 + _crossAxis / 5
+        _innerSouthEast = _centre - _halfAxis / 5 + _crossAxis / 5
+        _innerSouthWest = _centre - _halfAxis / 5 - _crossAxis / 5
+        _innerNorthWest = _centre + _halfAxis / 5 - _crossAxis / 5
 
     End Sub
 

@@ -284,17 +284,17 @@ Partial Friend Class ctrGraphSpecialised
             If i = 0 Then
                 ' Half a column is subtracted so the left axis line falls on the left edge of the
                 ' first column, not its centre.
-                gfx.DrawLine(Pens.Black, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+                gfx.DrawLine(Pens.Black, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
             End If
             If minX + stepValue * i = maxX Then
-                gfx.DrawLine(Pens.Silver, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(tickPoint), vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+                gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(tickPoint) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
             End If
         Next
 
         ' Adding and then subtracting vector3D_5 puts the closing line exactly on the plot's right
         ' edge.
         rightEdge = New PointF(CSng(GraphRectangle.Left + GraphRectangle.Width + vector3D_5.x), CSng(GraphRectangle.Top + GraphRectangle.Height))
-        gfx.DrawLine(Pens.Silver, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(rightEdge), vector3D_5).getPoint, Framework.GenericClasses.Geometry.Vector3D.Subtract(New Framework.GenericClasses.Geometry.Vector3D(rightEdge), vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
+        gfx.DrawLine(Pens.Silver, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - vector3D_5).getPoint, (New Framework.GenericClasses.Geometry.Vector3D(rightEdge) - vector3D_5).getPoint + New Size(0, -GraphRectangle.Height))
 
         If DrawSourceLinks Then
             DrawStoplineBar(gfx, pixelsPerUnit, UseEffectiveGreens)

@@ -521,9 +521,9 @@ Namespace FlowOverlay
             ' gives 5, which is raised to 10.
             Dim offset = NetconData.Camera.Position.z / 10
             offset = Math.Max(offset, 10)
-            xA.RawValue = Vector3D.Subtract(pLoc, New Vector3D(offset, 0, 0))
+            xA.RawValue = pLoc - New Vector3D(offset, 0, 0)
             xA.SnapAndCommit()
-            xB.RawValue = Vector3D.Add(pLoc, New Vector3D(offset, 0, 0))
+            xB.RawValue = pLoc + New Vector3D(offset, 0, 0)
             xB.SnapAndCommit()
             Dim result = InputBox(Translator.Translate("Enter Label Text:"), Translator.Translate("New Label Text"), Translator.Translate("Label"))
             ' An empty answer leaves the label unsaved. InputBox also returns an empty string on
@@ -558,9 +558,9 @@ Namespace FlowOverlay
 
             Dim xA = New PositionVector(bend1.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             Dim xB = New PositionVector(bend2.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
-            xA.RawValue = Vector3D.Subtract(pLoc, New Vector3D(10, 0, 0))
+            xA.RawValue = pLoc - New Vector3D(10, 0, 0)
             xA.SnapAndCommit()
-            xB.RawValue = Vector3D.Add(pLoc, New Vector3D(10, 0, 0))
+            xB.RawValue = pLoc + New Vector3D(10, 0, 0)
             xB.SnapAndCommit()
 
             newLink.IsSignalControlled.Value = isSignalControlled
@@ -1279,10 +1279,10 @@ Namespace FlowOverlay
                 connectState = DragState.Idle
                 Return
             End If
-            Dim len_start1_start2 = Vector3D.Subtract(crossing1.Crossing.Line.StartBend.Position.Value, crossing2.Crossing.Line.StartBend.Position.Value).Length()
-            Dim len_end1_start2 = Vector3D.Subtract(crossing1.Crossing.Line.EndBend.Position.Value, crossing2.Crossing.Line.StartBend.Position.Value).Length()
-            Dim len_start1_end2 = Vector3D.Subtract(crossing1.Crossing.Line.StartBend.Position.Value, crossing2.Crossing.Line.EndBend.Position.Value).Length()
-            Dim len_end1_end2 = Vector3D.Subtract(crossing1.Crossing.Line.EndBend.Position.Value, crossing2.Crossing.Line.EndBend.Position.Value).Length()
+            Dim len_start1_start2 = (crossing1.Crossing.Line.StartBend.Position.Value - crossing2.Crossing.Line.StartBend.Position.Value).Length()
+            Dim len_end1_start2 = (crossing1.Crossing.Line.EndBend.Position.Value - crossing2.Crossing.Line.StartBend.Position.Value).Length()
+            Dim len_start1_end2 = (crossing1.Crossing.Line.StartBend.Position.Value - crossing2.Crossing.Line.EndBend.Position.Value).Length()
+            Dim len_end1_end2 = (crossing1.Crossing.Line.EndBend.Position.Value - crossing2.Crossing.Line.EndBend.Position.Value).Length()
             Dim end1 = "1"
             Dim end2 = "1"
             If len_start1_start2 < len_end1_start2 And len_start1_start2 < len_start1_end2 And len_start1_start2 < len_end1_end2 Then
@@ -1862,8 +1862,8 @@ Namespace FlowOverlay
 
         Private Sub connect_entry(ByVal crossing As App.Views.PedestrianCrossingView, ByVal localLocation As ViewObjectLocalLocation)
             Dim action As String = String.Format(Translator.Translate("Netcon - Connect Pedestrian Crossing {0} to Entry Location {1}-{2}"), crossing.Crossing.ID, localLocation.ParentLocalMatrix.Matrix.ID, localLocation.Location.ID)
-            Dim len_start = Vector3D.Subtract(crossing.Crossing.Line.StartBend.Position.Value, localLocation.Location.Position.Value).Length()
-            Dim len_end = Vector3D.Subtract(crossing.Crossing.Line.EndBend.Position.Value, localLocation.Location.Position.Value).Length()
+            Dim len_start = (crossing.Crossing.Line.StartBend.Position.Value - localLocation.Location.Position.Value).Length()
+            Dim len_end = (crossing.Crossing.Line.EndBend.Position.Value - localLocation.Location.Position.Value).Length()
             Dim crossingEnd = "1"
 
             ' The location's position picks the crossing end. It is "2" when the EndBend is
@@ -1940,8 +1940,8 @@ Namespace FlowOverlay
         Private Sub connect_exit(ByVal localLocation As ViewObjectLocalLocation, ByVal crossing As App.Views.PedestrianCrossingView)
             Dim str_action As String = String.Format(Translator.Translate("Netcon - Connect Pedestrian Crossing {0} to Exit Location {1}-{2}"), crossing.Crossing.ID, localLocation.Location.ParentLocalMatrix.ID, localLocation.Location.ID)
 
-            Dim len_start = Vector3D.Subtract(crossing.Crossing.Line.StartBend.Position.Value, localLocation.Location.Position.Value).Length()
-            Dim len_end = Vector3D.Subtract(crossing.Crossing.Line.EndBend.Position.Value, localLocation.Location.Position.Value).Length()
+            Dim len_start = (crossing.Crossing.Line.StartBend.Position.Value - localLocation.Location.Position.Value).Length()
+            Dim len_end = (crossing.Crossing.Line.EndBend.Position.Value - localLocation.Location.Position.Value).Length()
             Dim crossingEnd = "1"
 
             If len_end < len_start Then
@@ -2224,12 +2224,12 @@ Namespace FlowOverlay
         Private Sub drawarrow(ByVal fromPoint As Vector3D, ByVal toPoint As Vector3D, ByVal colour As Colour)
             Const Segments As Integer = 20
             Dim shape As Vector3D
-            shape = Vector3D.DivideByInt(Vector3D.Subtract(toPoint, fromPoint), Segments)
+            shape = (toPoint - fromPoint) / Segments
             GL.GLBegin(GL.gl_LINE_STRIP)
             Dim increment As Integer = 0
             Do
-                Dim dashStart As Vector3D = Vector3D.Add(fromPoint, Vector3D.ScaleByInt(shape, increment + 0))
-                Dim dashEnd As Vector3D = Vector3D.Add(fromPoint, Vector3D.ScaleByInt(shape, increment + 1))
+                Dim dashStart As Vector3D = fromPoint + shape * (increment + 0)
+                Dim dashEnd As Vector3D = fromPoint + shape * (increment + 1)
                 colour.ApplyGlColorWithAlpha(1)
                 GL.GLVertex3d(dashStart.x, dashStart.y, dashStart.z)
                 colour.ApplyGlColorWithAlpha(0.05)

@@ -34,7 +34,7 @@ Public MustInherit Class CameraControllerBase
     Public ReadOnly Property AngleFromVertical As Double
         Get
             ' Gives the heading on the xy plane only, because z is dropped before normalising.
-            Dim vector As Vector3D = Vector3D.Add(Me.LookAt, Me.upVector)
+            Dim vector As Vector3D = Me.LookAt + Me.upVector
             vector.z = 0
             Return vector.Normalized().SignedAngleX(New Vector3D(0, 1, 0))
         End Get
@@ -77,7 +77,7 @@ Public MustInherit Class CameraControllerBase
         ' Raised before GLULookAt so handlers can still change the camera for this frame.
         OnFlythroughTick()
         ' LookAt is a direction, not a point: the target passed is Position plus LookAt.
-        OpenGL.GLU.GLULookAt(Position.x, Position.y, Position.z, Vector3D.Add(Position, LookAt).x, Vector3D.Add(Position, LookAt).y, Vector3D.Add(Position, LookAt).z, upVector.x, upVector.y, upVector.z)
+        OpenGL.GLU.GLULookAt(Position.x, Position.y, Position.z, (Position + LookAt).x, (Position + LookAt).y, (Position + LookAt).z, upVector.x, upVector.y, upVector.z)
 
     End Sub
 

@@ -82,18 +82,18 @@ Friend Class FlythroughCamera
         ' The screen corners, projected onto the z plane, give the area visible now.
         Dim screenCorner1 As Vector3D = IntersectionTests.ProjectToZPlane(IntersectionTests.GetPickRay(New Vector3D(0, 0, 0)))
         Dim screenCorner2 As Vector3D = IntersectionTests.ProjectToZPlane(IntersectionTests.GetPickRay(New Vector3D(glWidth, glHeight, 0)))
-        Dim viewCentre As Vector3D = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(screenCorner2, screenCorner1), 2), screenCorner1)
-        Dim boundsCentre As Vector3D = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(corner2, corner1), 2), corner1)
+        Dim viewCentre As Vector3D = (screenCorner2 - screenCorner1) / 2 + screenCorner1
+        Dim boundsCentre As Vector3D = (corner2 - corner1) / 2 + corner1
         ' Zeroing z keeps the recentring move horizontal, so height changes only through the
         ' scaling below.
         boundsCentre.z = 0
         viewCentre.z = 0
-        Position = Vector3D.Add(Position, Vector3D.Subtract(boundsCentre, viewCentre))
+        Position = Position + (boundsCentre - viewCentre)
         Dim boundsMin As New Vector3D(Math.Min(corner1.x, corner2.x), Math.Min(corner1.y, corner2.y), 0)
         Dim boundsMax As New Vector3D(Math.Max(corner1.x, corner2.x), Math.Max(corner1.y, corner2.y), 0)
         Dim viewMin As New Vector3D(Math.Min(screenCorner1.x, screenCorner2.x), Math.Min(screenCorner1.y, screenCorner2.y), 0)
         Dim viewMax As New Vector3D(Math.Max(screenCorner1.x, screenCorner2.x), Math.Max(screenCorner1.y, screenCorner2.y), 0)
-        Dim ratio As Vector3D = Vector3D.DivideComponents(Vector3D.Subtract(boundsMax, boundsMin), Vector3D.Subtract(viewMax, viewMin))
+        Dim ratio As Vector3D = (boundsMax - boundsMin) / (viewMax - viewMin)
         ' Taking the larger ratio makes both axes fit. Bounds of 200x50 in a view of 100x80 give
         ' ratios 2 and 0.625, so a height of 100 becomes 100*2*1.2 = 240 with factor 1.
         Dim num As Double = Math.Max(ratio.x, ratio.y)
@@ -111,16 +111,16 @@ Friend Class FlythroughCamera
     Public Overrides Sub OnPreviewKeyDown(e As PreviewKeyDownEventArgs)
         If Me.KeyboardEnabled Then
             If e.KeyCode = Keys.Up Then
-                Me.Position = Vector3D.Add(Me.Position, Me.upVector)
+                Me.Position = Me.Position + Me.upVector
             End If
             If e.KeyCode = Keys.Down Then
-                Me.Position = Vector3D.Subtract(Me.Position, Me.upVector)
+                Me.Position = Me.Position - Me.upVector
             End If
             If e.KeyCode = Keys.Left Then
-                Me.Position = Vector3D.Add(Me.Position, Me.upVector.Cross(Me.LookAt))
+                Me.Position = Me.Position + Me.upVector.Cross(Me.LookAt)
             End If
             If e.KeyCode = Keys.Right Then
-                Me.Position = Vector3D.Subtract(Me.Position, Me.upVector.Cross(Me.LookAt))
+                Me.Position = Me.Position - Me.upVector.Cross(Me.LookAt)
             End If
         End If
         If e.KeyCode = Keys.Home Then
@@ -129,13 +129,13 @@ Friend Class FlythroughCamera
         ' PageUp lowers the camera one unit to zoom in and PageDown raises it. Both clamp to the
         ' minimum height of 5.
         If e.KeyCode = Keys.PageUp Then
-            Me.Position = Vector3D.Add(Me.Position, Vector3D.ScaleByInt(New Vector3D(0.0, 0.0, 1.0), -1))
+            Me.Position = Me.Position + New Vector3D(0.0, 0.0, 1.0) * -1
             If Me.Position.z < 5.0 Then
                 Me.Position.z = 5.0
             End If
         End If
         If e.KeyCode = Keys.PageDown Then
-            Me.Position = Vector3D.Add(Me.Position, Vector3D.ScaleByInt(New Vector3D(0.0, 0.0, 1.0), 1))
+            Me.Position = Me.Position + New Vector3D(0.0, 0.0, 1.0) * 1
             If Me.Position.z < 5.0 Then
                 Me.Position.z = 5.0
             End If
@@ -157,24 +157,24 @@ Friend Class FlythroughCamera
         If currentInput.Button = System.Windows.Forms.MouseButtons.Left And NetconData.NetconModes.CurrentMode.EnumName = panMode.EnumName Then
             ' Adding the previous minus the current intersection keeps the diagram point under the
             ' pointer moving with the pointer.
-            Me.Position = Vector3D.Add(Me.Position, Vector3D.Subtract(previousInput.IntersectPoint, currentInput.IntersectPoint))
+            Me.Position = Me.Position + (previousInput.IntersectPoint - currentInput.IntersectPoint)
         End If
         If currentInput.Button = System.Windows.Forms.MouseButtons.Left And NetconData.NetconModes.CurrentMode.EnumName = zoomMode.EnumName Then
             ' Height changes by one unit per unit of vertical pointer movement.
-            Me.Position = Vector3D.Add(Me.Position, Vector3D.Scale(New Vector3D(0.0, 0.0, 1.0), currentInput.ScreenPosition.y - previousInput.ScreenPosition.y))
+            Me.Position = Me.Position + New Vector3D(0.0, 0.0, 1.0) * (currentInput.ScreenPosition.y - previousInput.ScreenPosition.y)
             If Me.Position.z < 5.0 Then
                 Me.Position.z = 5.0
             End If
         End If
         If currentInput.Button = MouseButtons.Middle Then
-            Me.Position = Vector3D.Add(Me.Position, Vector3D.Subtract(previousInput.IntersectPoint, currentInput.IntersectPoint))
+            Me.Position = Me.Position + (previousInput.IntersectPoint - currentInput.IntersectPoint)
         End If
     End Sub
 
     Public Overrides Sub OnDragOver(previousInput As PickInput, currentInput As PickInput)
         ' The step scales with height, so zoom speed feels constant. A delta of 120 lowers z by
         ' 120 at height 1500 but by only 12 at height 150.
-        Me.Position = Vector3D.Add(Me.Position, Vector3D.Scale(New Vector3D(0.0, 0.0, 1.0), -currentInput.Delta * (Me.Position.z / 1500.0)))
+        Me.Position = Me.Position + New Vector3D(0.0, 0.0, 1.0) * (-currentInput.Delta * (Me.Position.z / 1500.0))
         If Me.Position.z < 5.0 Then
             Me.Position.z = 5.0
         End If

@@ -15,7 +15,7 @@ Friend MustInherit Class PointRenderer
     ''' short of the tip and is width/4 thick, so width 12 gives an 8-wide head and a 3-unit shaft.
     ''' </summary>
     Protected Sub DrawArrow(ByVal graphics As Graphics, ByVal position As Vector3D, ByVal width As Double, ByVal direction As ArrowDirection)
-        Dim start As Vector3D = Vector3D.Add(position, New Vector3D(width / 2, 0))
+        Dim start As Vector3D = position + New Vector3D(width / 2, 0)
         Dim topMiddle As Vector3D = Nothing
         Dim backLeft As Vector3D = Nothing
         Dim backRight As Vector3D = Nothing
@@ -25,17 +25,17 @@ Friend MustInherit Class PointRenderer
         Select Case direction
             Case ArrowDirection.Down
                 ' Screen y grows downward, so +11 puts the tip below start.
-                topMiddle = Vector3D.Add(start, New Vector3D(0, 11))
-                backLeft = Vector3D.Add(New Vector3D(topMiddle), New Vector3D(-(width / 3), -6))
-                backRight = Vector3D.Add(New Vector3D(topMiddle), New Vector3D((width / 3), -6))
-                shaftEnd = Vector3D.Add(New Vector3D(topMiddle), New Vector3D(0, -5))
+                topMiddle = start + New Vector3D(0, 11)
+                backLeft = New Vector3D(topMiddle) + New Vector3D(-(width / 3), -6)
+                backRight = New Vector3D(topMiddle) + New Vector3D((width / 3), -6)
+                shaftEnd = New Vector3D(topMiddle) + New Vector3D(0, -5)
 
             Case ArrowDirection.Up ' up arrow
                 ' Mirror of Down: the tip is above start and the back corners are below it.
-                topMiddle = Vector3D.Add(start, New Vector3D(0, -11))
-                backLeft = Vector3D.Add(New Vector3D(topMiddle), New Vector3D((width / 3), 6))
-                backRight = Vector3D.Add(New Vector3D(topMiddle), New Vector3D(-(width / 3), 6))
-                shaftEnd = Vector3D.Add(New Vector3D(topMiddle), New Vector3D(0, 5))
+                topMiddle = start + New Vector3D(0, -11)
+                backLeft = New Vector3D(topMiddle) + New Vector3D((width / 3), 6)
+                backRight = New Vector3D(topMiddle) + New Vector3D(-(width / 3), 6)
+                shaftEnd = New Vector3D(topMiddle) + New Vector3D(0, 5)
             Case Else
                 Throw New Exception("This option is not supported")
         End Select

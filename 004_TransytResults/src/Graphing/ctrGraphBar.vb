@@ -157,7 +157,7 @@ Friend Class ctrGraphBar
         Next
 
         Dim rightEdge As New Vector3D(GraphRectangle.Left + GraphRectangle.Width, GraphRectangle.Top)
-        gfx.DrawLine(Pens.Silver, rightEdge.getPoint, Vector3D.Add(rightEdge, New Vector3D(0, GraphRectangle.Height)).getPoint)
+        gfx.DrawLine(Pens.Silver, rightEdge.getPoint, (rightEdge + New Vector3D(0, GraphRectangle.Height)).getPoint)
     End Sub
 
     Protected Overrides Sub DrawBars(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D)

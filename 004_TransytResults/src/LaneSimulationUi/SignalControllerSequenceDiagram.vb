@@ -375,21 +375,21 @@ Namespace LaneSimulationUi
             Dim pointInBoundaries As Framework.GenericClasses.Geometry.Vector3D = Nothing
             For Each bend As TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend In crossing.Netcon.Bends.Bends
                 If pointInBoundaries Is Nothing Then
-                    Dim oldDirection As Vector3D = Vector3D.Subtract(bend.Position.Value, crossing.Netcon.Bends.Bends(1).Position.Value)
+                    Dim oldDirection As Vector3D = bend.Position.Value - crossing.Netcon.Bends.Bends(1).Position.Value
                     oldDirection = oldDirection.Normalized()
-                    pointInBoundaries = Vector3D.Subtract(bend.Position.Value, Vector3D.ScaleByInt(oldDirection, 10))
+                    pointInBoundaries = bend.Position.Value - oldDirection * 10
 
 
                 Else
-                    Dim unitVector As Vector3D = Vector3D.Subtract(bend.Position.Value, pointInBoundaries).Normalized()
+                    Dim unitVector As Vector3D = (bend.Position.Value - pointInBoundaries).Normalized()
                     Dim bendBoundaryPoint As New Vector3D(bend.Position.Value)
-                    If bend Is crossing.Netcon.Bends.Bends.Last() Then bendBoundaryPoint = Vector3D.Subtract(bendBoundaryPoint, Vector3D.ScaleByInt(unitVector, 10))
+                    If bend Is crossing.Netcon.Bends.Bends.Last() Then bendBoundaryPoint = bendBoundaryPoint - unitVector * 10
 
                     ' The control point is the segment midpoint pushed sideways by the unit
                     ' direction crossed with (0,0,7), which is 7 units for a direction in the
                     ' drawing plane. For the example above, (1,0,0) x (0,0,7) = (0,-7,0), so the
                     ' control point is (50,-7,0).
-                    Dim controlPoint As Vector3D = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Add(bendBoundaryPoint, pointInBoundaries), 2), unitVector.Cross(New Vector3D(0, 0, 7)))
+                    Dim controlPoint As Vector3D = (bendBoundaryPoint + pointInBoundaries) / 2 + unitVector.Cross(New Vector3D(0, 0, 7))
 
                     retval.Add(New SegmentBounds(pointInBoundaries, bendBoundaryPoint, controlPoint, bendBoundaryPoint, ptTopLeft, ptBottomRight))
 
@@ -414,12 +414,12 @@ Namespace LaneSimulationUi
             ' set how far back each of the other three points lie.
             Dim endPointInBoundaries As Framework.GenericClasses.Geometry.Vector3D = link.Netcon.Bends.Bends(link.Netcon.Bends.Bends.Count - 1).Position.Value
 
-            Dim oldDirection As Vector3D = Vector3D.Subtract(link.Netcon.Bends.Bends(link.Netcon.Bends.Bends.Count - 2).Position.Value, endPointInBoundaries)
+            Dim oldDirection As Vector3D = link.Netcon.Bends.Bends(link.Netcon.Bends.Bends.Count - 2).Position.Value - endPointInBoundaries
             oldDirection = oldDirection.Normalized()
-            Dim pointInBoundaries = Vector3D.Add(endPointInBoundaries, Vector3D.Scale(oldDirection, Me.DoubleMovementBarLength))
+            Dim pointInBoundaries = endPointInBoundaries + oldDirection * Me.DoubleMovementBarLength
 
-            Dim controlPoint As Vector3D = Vector3D.Add(endPointInBoundaries, Vector3D.Scale(oldDirection, Me.DoubleLaneOffset))
-            Dim barrierPoint As Vector3D = Vector3D.Add(endPointInBoundaries, Vector3D.Scale(oldDirection, Me.DoubleLanetypeMinSize))
+            Dim controlPoint As Vector3D = endPointInBoundaries + oldDirection * Me.DoubleLaneOffset
+            Dim barrierPoint As Vector3D = endPointInBoundaries + oldDirection * Me.DoubleLanetypeMinSize
 
             Dim linkLastBendBounds As SegmentBounds = New SegmentBounds(endPointInBoundaries, pointInBoundaries, controlPoint, barrierPoint, ptTopLeft, ptBottomRight)
             Return linkLastBendBounds
@@ -432,7 +432,7 @@ Namespace LaneSimulationUi
             ' streams.
             Dim point2 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(stream.Parent.Parent.Netcon.Bends.Bends.Count - 1).Position.Value
             Dim point1 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(stream.Parent.Parent.Netcon.Bends.Bends.Count - 2).Position.Value
-            Dim direction As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(point2, point1)
+            Dim direction As Framework.GenericClasses.Geometry.Vector3D = point2 - point1
             Dim unitVector As Framework.GenericClasses.Geometry.Vector3D = direction.Normalized()
             Dim c As Framework.GenericClasses.Geometry.Vector3D = unitVector.Cross(New Vector3D(0, 0, 1))
 
@@ -440,15 +440,15 @@ Namespace LaneSimulationUi
             ' This shifts the end sideways by w along the perpendicular c, then moves it 10 units
             ' back towards the previous bend. With point1 (0,0,0), point2 (100,0,0) and w = 5, c
             ' is (0,-1,0), the shifted end is (100,-5,0) and the moved point is (90,-5,0).
-            Dim pointAlongCentreLine As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(point2, Vector3D.Scale(c, w))
+            Dim pointAlongCentreLine As Framework.GenericClasses.Geometry.Vector3D = point2 + c * w
             ' Both ends get the same sideways shift, so this is the unit vector pointing back up
             ' the stream, opposite to unitVector.
-            Dim unitBoundaryAcross As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(Vector3D.Add(point1, Vector3D.Scale(c, w)), pointAlongCentreLine).Normalized()
-            pointAlongCentreLine = Vector3D.Add(pointAlongCentreLine, Vector3D.ScaleByInt(unitBoundaryAcross, 10))
+            Dim unitBoundaryAcross As Framework.GenericClasses.Geometry.Vector3D = (point1 + c * w - pointAlongCentreLine).Normalized()
+            pointAlongCentreLine = pointAlongCentreLine + unitBoundaryAcross * 10
 
-            Dim controlPoint As Vector3D = Vector3D.Add(pointAlongCentreLine, Vector3D.Scale(unitBoundaryAcross, Me.DoubleMovementBarLength))
-            Dim oldDirection As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(pointAlongCentreLine, Vector3D.Scale(unitBoundaryAcross, Me.DoubleLaneOffset))
-            Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(pointAlongCentreLine, Vector3D.Scale(unitBoundaryAcross, Me.DoubleLanetypeMinSize))
+            Dim controlPoint As Vector3D = pointAlongCentreLine + unitBoundaryAcross * Me.DoubleMovementBarLength
+            Dim oldDirection As Framework.GenericClasses.Geometry.Vector3D = pointAlongCentreLine + unitBoundaryAcross * Me.DoubleLaneOffset
+            Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = pointAlongCentreLine + unitBoundaryAcross * Me.DoubleLanetypeMinSize
             Dim trafficStreamFirstBendBounds As SegmentBounds = New SegmentBounds(pointAlongCentreLine, controlPoint, oldDirection, startBoundaryCentre, ptTopLeft, ptBottomRight)
             Return trafficStreamFirstBendBounds
         End Function
@@ -458,10 +458,10 @@ Namespace LaneSimulationUi
             Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = link.Netcon.Bends.Bends(0).Position.Value
             ' The first two bends fix the direction. The same three lengths as at the link's end
             ' are used, each scaled to a quarter.
-            Dim oldDirection As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(link.Netcon.Bends.Bends(1).Position.Value, startBoundaryCentre).Normalized()
-            Dim controlPoint = Vector3D.Add(startBoundaryCentre, Vector3D.Scale(Vector3D.Scale(oldDirection, Me.DoubleMovementBarLength), 0.25))
-            Dim oldDirection2 = Vector3D.Add(startBoundaryCentre, Vector3D.Scale(Vector3D.Scale(oldDirection, Me.DoubleLaneOffset), 0.25))
-            Dim pointAlongCentreLine = Vector3D.Add(startBoundaryCentre, Vector3D.Scale(Vector3D.Scale(oldDirection, Me.DoubleLanetypeMinSize), 0.25))
+            Dim oldDirection As Framework.GenericClasses.Geometry.Vector3D = (link.Netcon.Bends.Bends(1).Position.Value - startBoundaryCentre).Normalized()
+            Dim controlPoint = startBoundaryCentre + oldDirection * Me.DoubleMovementBarLength * 0.25
+            Dim oldDirection2 = startBoundaryCentre + oldDirection * Me.DoubleLaneOffset * 0.25
+            Dim pointAlongCentreLine = startBoundaryCentre + oldDirection * Me.DoubleLanetypeMinSize * 0.25
             Dim linkFirstBendBounds As SegmentBounds = New SegmentBounds(startBoundaryCentre, controlPoint, oldDirection2, pointAlongCentreLine, ptTopLeft, ptBottomRight)
             Return linkFirstBendBounds
         End Function
@@ -469,14 +469,14 @@ Namespace LaneSimulationUi
         Private Function GetTrafficStreamFirstBendBoundaries(ByVal stream As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal ptTopLeft As Framework.GenericClasses.Geometry.Vector3D, ByVal ptBottomRight As Framework.GenericClasses.Geometry.Vector3D) As SegmentBounds
             Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(0).Position.Value
             Dim direction1 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(1).Position.Value
-            Dim direction As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(direction1, startBoundaryCentre).Normalized()
+            Dim direction As Framework.GenericClasses.Geometry.Vector3D = (direction1 - startBoundaryCentre).Normalized()
             Dim c As Framework.GenericClasses.Geometry.Vector3D = direction.Cross(New Vector3D(0, 0, 1))
 
             ' This uses the same half-width offset as GetTrafficStreamBoundaries, so the start and
             ' end outlines sit on the same side line.
             Dim w As Double = TRANSYTDataModel.Utilities.TrafficstreamGeometry.ComputeOffsetWidth(Me.dataFileTransyt.TransytData, stream, 0.5)
-            Dim pointAlongCentreLine As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(startBoundaryCentre, Vector3D.Scale(c, w))
-            Dim pointOfStartOfBarrier As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(pointAlongCentreLine, Vector3D.Scale(Vector3D.Scale(direction, Me.DoubleLanetypeMinSize), 0.25))
+            Dim pointAlongCentreLine As Framework.GenericClasses.Geometry.Vector3D = startBoundaryCentre + c * w
+            Dim pointOfStartOfBarrier As Framework.GenericClasses.Geometry.Vector3D = pointAlongCentreLine + direction * Me.DoubleLanetypeMinSize * 0.25
 
             ' Start-of-stream outlines collapse the last three points onto one, the point a
             ' quarter of the minimum lane-type size along the stream.
@@ -542,10 +542,10 @@ Namespace LaneSimulationUi
 
                     Dim pointOnInsideOfBoundaries As Framework.GenericClasses.Geometry.Vector3D = pointOnOutsideOfBoundaries
                     Dim pointOnOutsideOfBoundaries2 As Framework.GenericClasses.Geometry.Vector3D = bend.Position.Value
-                    Dim unitBoundaryAcross As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(pointOnOutsideOfBoundaries2, pointOnInsideOfBoundaries).Normalized().Cross(New Vector3D(0, 0, 1))
+                    Dim unitBoundaryAcross As Framework.GenericClasses.Geometry.Vector3D = (pointOnOutsideOfBoundaries2 - pointOnInsideOfBoundaries).Normalized().Cross(New Vector3D(0, 0, 1))
 
-                    Dim nextPointInsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(pointOnInsideOfBoundaries, unitBoundaryAcross)
-                    Dim nextPointOutsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(pointOnOutsideOfBoundaries2, unitBoundaryAcross)
+                    Dim nextPointInsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = pointOnInsideOfBoundaries + unitBoundaryAcross
+                    Dim nextPointOutsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = pointOnOutsideOfBoundaries2 + unitBoundaryAcross
                     If linkSource.UpstreamObj.GetType() <> linkSource.DownstreamObj.GetType() Then
                         retval.Add(New SegmentBounds(nextPointInsideBoundaries, bend.Position.Value, bend.Position.Value, bend.Position.Value, ptTopLeft, ptBottomRight))
                     Else
@@ -575,16 +575,16 @@ Namespace LaneSimulationUi
 
                     Dim pointOnInsideOfBoundaries As Framework.GenericClasses.Geometry.Vector3D = pointOnOutsideOfBoundaries
                     Dim pointOnOutsideOfBoundaries2 As Framework.GenericClasses.Geometry.Vector3D = bend.Position.Value
-                    Dim lineUnitAcrossDirection As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(pointOnOutsideOfBoundaries2, pointOnInsideOfBoundaries).Normalized().Cross(New Vector3D(0, 0, 0))
+                    Dim lineUnitAcrossDirection As Framework.GenericClasses.Geometry.Vector3D = (pointOnOutsideOfBoundaries2 - pointOnInsideOfBoundaries).Normalized().Cross(New Vector3D(0, 0, 0))
 
-                    Dim nextPointInsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(pointOnInsideOfBoundaries, lineUnitAcrossDirection)
-                    Dim nextPointOutsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(pointOnOutsideOfBoundaries2, lineUnitAcrossDirection)
+                    Dim nextPointInsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = pointOnInsideOfBoundaries + lineUnitAcrossDirection
+                    Dim nextPointOutsideBoundaries As Framework.GenericClasses.Geometry.Vector3D = pointOnOutsideOfBoundaries2 + lineUnitAcrossDirection
 
                     If streamSource.UpstreamObj.GetType() = streamSource.DownstreamObj.GetType() Then
                         retval.Add(New SegmentBounds(nextPointInsideBoundaries, bend.Position.Value, bend.Position.Value, nextPointOutsideBoundaries, ptTopLeft, ptBottomRight))
 
                     Else
-                        retval.Add(New SegmentBounds(pointOnOutsideOfBoundaries, bend.Position.Value, bend.Position.Value, Vector3D.Add(bend.Position.Value, lineUnitAcrossDirection), ptTopLeft, ptBottomRight))
+                        retval.Add(New SegmentBounds(pointOnOutsideOfBoundaries, bend.Position.Value, bend.Position.Value, bend.Position.Value + lineUnitAcrossDirection, ptTopLeft, ptBottomRight))
                     End If
 
                 End If

@@ -19,19 +19,19 @@ Public Class RouteSegment
     Public Corner4 As Vector3D
     Public Sub ComputeCorners(ByVal width As Double)
         ' Width 4, Normal (0,-1,0) and start (0,0,0) give Corner1 (0,2,0) and Corner2 (0,-2,0).
-        Me.Corner1 = Vector3D.Subtract(Me.StartNode.Position, Vector3D.DivideByInt(Vector3D.Scale(Me.Normal, width), 2))
-        Me.Corner2 = Vector3D.Add(Me.StartNode.Position, Vector3D.DivideByInt(Vector3D.Scale(Me.Normal, width), 2))
-        Me.Corner3 = Vector3D.Add(Me.EndNode.Position, Vector3D.DivideByInt(Vector3D.Scale(Me.Normal, width), 2))
-        Me.Corner4 = Vector3D.Subtract(Me.EndNode.Position, Vector3D.DivideByInt(Vector3D.Scale(Me.Normal, width), 2))
+        Me.Corner1 = Me.StartNode.Position - Me.Normal * width / 2
+        Me.Corner2 = Me.StartNode.Position + Me.Normal * width / 2
+        Me.Corner3 = Me.EndNode.Position + Me.Normal * width / 2
+        Me.Corner4 = Me.EndNode.Position - Me.Normal * width / 2
         ' At a bend, the start corners slide along this segment's edge lines to where they meet
         ' the previous segment's matching edges, so neighbouring quads join without a gap. When no
         ' intersection is returned, the square corner stays.
         If Me.StartNode.IncomingSegment IsNot Nothing Then
             Dim previousSegment As RouteSegment = Me.StartNode.IncomingSegment
-            Dim previousPlus As Vector3D = Vector3D.Add(previousSegment.EndNode.Position, Vector3D.DivideByInt(Vector3D.Scale(previousSegment.Normal, width), 2))
-            Dim previousMinus As Vector3D = Vector3D.Subtract(previousSegment.EndNode.Position, Vector3D.DivideByInt(Vector3D.Scale(previousSegment.Normal, width), 2))
-            Dim corner1Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner1, Vector3D.Add(Me.Corner1, Me.Direction), previousMinus, Vector3D.Subtract(previousMinus, previousSegment.Direction))
-            Dim corner2Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner2, Vector3D.Add(Me.Corner2, Me.Direction), previousPlus, Vector3D.Subtract(previousPlus, previousSegment.Direction))
+            Dim previousPlus As Vector3D = previousSegment.EndNode.Position + previousSegment.Normal * width / 2
+            Dim previousMinus As Vector3D = previousSegment.EndNode.Position - previousSegment.Normal * width / 2
+            Dim corner1Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner1, Me.Corner1 + Me.Direction, previousMinus, previousMinus - previousSegment.Direction)
+            Dim corner2Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner2, Me.Corner2 + Me.Direction, previousPlus, previousPlus - previousSegment.Direction)
             If corner1Intersection IsNot Nothing Then
                 Me.Corner1 = corner1Intersection
             End If
@@ -42,10 +42,10 @@ Public Class RouteSegment
         ' Same as above at the end node, mitring against the next segment's edges.
         If Me.EndNode.OutgoingSegment IsNot Nothing Then
             Dim nextSegment As RouteSegment = Me.EndNode.OutgoingSegment
-            Dim nextMinus As Vector3D = Vector3D.Subtract(nextSegment.StartNode.Position, Vector3D.DivideByInt(Vector3D.Scale(nextSegment.Normal, width), 2))
-            Dim nextPlus As Vector3D = Vector3D.Add(nextSegment.StartNode.Position, Vector3D.DivideByInt(Vector3D.Scale(nextSegment.Normal, width), 2))
-            Dim corner3Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner3, Vector3D.Add(Me.Corner3, Me.Direction), nextPlus, Vector3D.Add(nextPlus, nextSegment.Direction))
-            Dim corner4Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner4, Vector3D.Add(Me.Corner4, Me.Direction), nextMinus, Vector3D.Add(nextMinus, nextSegment.Direction))
+            Dim nextMinus As Vector3D = nextSegment.StartNode.Position - nextSegment.Normal * width / 2
+            Dim nextPlus As Vector3D = nextSegment.StartNode.Position + nextSegment.Normal * width / 2
+            Dim corner3Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner3, Me.Corner3 + Me.Direction, nextPlus, nextPlus + nextSegment.Direction)
+            Dim corner4Intersection As Vector3D = PolylineGeometry.GetRayLineIntersectionOrOrigin(Me.Corner4, Me.Corner4 + Me.Direction, nextMinus, nextMinus + nextSegment.Direction)
             If corner3Intersection IsNot Nothing Then
                 Me.Corner3 = corner3Intersection
             End If

@@ -43,7 +43,7 @@ Public Class RouteStrip
         ' Every segment direction must be set before node directions are averaged and before any
         ' corners are computed.
         For Each segment As RouteSegment In Me._segments
-            segment.Direction = Vector3D.Subtract(segment.EndNode.Position, segment.StartNode.Position).Normalized()
+            segment.Direction = (segment.EndNode.Position - segment.StartNode.Position).Normalized()
             ' Direction crossed with +Z gives a normal in the XY plane, to the right of travel:
             ' (1,0,0) gives (0,-1,0).
             segment.Normal = segment.Direction.Cross(New Vector3D(0, 0, 1))
@@ -58,7 +58,7 @@ Public Class RouteStrip
             If node.OutgoingSegment IsNot Nothing And node.IncomingSegment IsNot Nothing Then
                 ' The average is not re-normalised: (1,0,0) and (0,1,0) give (0.5,0.5,0), length
                 ' about 0.71.
-                node.Direction = Vector3D.DivideByInt(Vector3D.Add(node.IncomingSegment.Direction, node.OutgoingSegment.Direction), 2)
+                node.Direction = (node.IncomingSegment.Direction + node.OutgoingSegment.Direction) / 2
             End If
             node.Normal = node.Direction.Cross(New Vector3D(0, 0, 1))
         Next

@@ -71,15 +71,15 @@ Friend Class OctreeNode
     ' The corners are middle ± size/2, sorted per axis so lower never exceeds upper, even for a
     ' negative size component. Middle (10,0,0) with size (4,-2,6) gives lower (8,-1,-3) and upper
     ' (12,1,3).
-    Dim p1 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(_middle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(_size, 2))
-    Dim p2 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(_middle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(_size, 2))
+    Dim p1 As Framework.GenericClasses.Geometry.Vector3D = _middle - _size / 2
+    Dim p2 As Framework.GenericClasses.Geometry.Vector3D = _middle + _size / 2
     Me._lowerCorner = New Framework.GenericClasses.Geometry.Vector3D(Math.Min(p1.x, p2.x), Math.Min(p1.y, p2.y), Math.Min(p1.z, p2.z))
     Me._upperCorner = New Framework.GenericClasses.Geometry.Vector3D(Math.Max(p1.x, p2.x), Math.Max(p1.y, p2.y), Math.Max(p1.z, p2.z))
   End Sub
 
   Private Function RayCircleIntersect(ByVal rayOrigin As Framework.GenericClasses.Geometry.Vector3D, ByVal rayDirection As Framework.GenericClasses.Geometry.Vector3D, ByVal circleCenter As Framework.GenericClasses.Geometry.Vector3D, ByVal radius As Double) As Boolean
     rayDirection.Normalized()
-    Dim d As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(rayOrigin, circleCenter)
+    Dim d As Framework.GenericClasses.Geometry.Vector3D = rayOrigin - circleCenter
     Dim qa As Double = rayDirection.Dot(rayDirection)
     Dim qb As Double = 2 * rayDirection.Dot(d)
     Dim qc As Double = d.Dot(d) - radius
@@ -123,33 +123,33 @@ Friend Class OctreeNode
   ''' </summary>
   Private Function CoinQuadRay(ByVal rayLine As App.Graphics.Ray) As Boolean
     Dim t As Double = (Me._upperCorner.x - rayLine.vector3D_0.x) / (rayLine.vector3D_1.x)
-    Dim intersectLength As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(rayLine.vector3D_0, Framework.GenericClasses.Geometry.Vector3D.Scale(rayLine.vector3D_1, t))
+    Dim intersectLength As Framework.GenericClasses.Geometry.Vector3D = rayLine.vector3D_0 + rayLine.vector3D_1 * t
     ' All we want to note at this point is if we hit or not.
     If ContainsPoint2D(intersectLength.y, intersectLength.z, Me._lowerCorner.y, Me._lowerCorner.z, Me._upperCorner.y, Me._upperCorner.z) Then
       Return True
     End If
     t = (Me._lowerCorner.x - rayLine.vector3D_0.x) / (rayLine.vector3D_1.x)
-    intersectLength = Framework.GenericClasses.Geometry.Vector3D.Add(rayLine.vector3D_0, Framework.GenericClasses.Geometry.Vector3D.Scale(rayLine.vector3D_1, t))
+    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
     If ContainsPoint2D(intersectLength.y, intersectLength.z, Me._lowerCorner.y, Me._lowerCorner.z, Me._upperCorner.y, Me._upperCorner.z) Then
       Return True
     End If
     t = (Me._upperCorner.y - rayLine.vector3D_0.y) / (rayLine.vector3D_1.y)
-    intersectLength = Framework.GenericClasses.Geometry.Vector3D.Add(rayLine.vector3D_0, Framework.GenericClasses.Geometry.Vector3D.Scale(rayLine.vector3D_1, t))
+    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
     If ContainsPoint2D(intersectLength.x, intersectLength.z, Me._lowerCorner.x, Me._lowerCorner.z, Me._upperCorner.x, Me._upperCorner.z) Then
       Return True
     End If
     t = (Me._lowerCorner.y - rayLine.vector3D_0.y) / (rayLine.vector3D_1.y)
-    intersectLength = Framework.GenericClasses.Geometry.Vector3D.Add(rayLine.vector3D_0, Framework.GenericClasses.Geometry.Vector3D.Scale(rayLine.vector3D_1, t))
+    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
     If ContainsPoint2D(intersectLength.x, intersectLength.z, Me._lowerCorner.x, Me._lowerCorner.z, Me._upperCorner.x, Me._upperCorner.z) Then
       Return True
     End If
     t = (Me._upperCorner.z - rayLine.vector3D_0.z) / (rayLine.vector3D_1.z)
-    intersectLength = Framework.GenericClasses.Geometry.Vector3D.Add(rayLine.vector3D_0, Framework.GenericClasses.Geometry.Vector3D.Scale(rayLine.vector3D_1, t))
+    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
     If ContainsPoint2D(intersectLength.x, intersectLength.y, Me._lowerCorner.x, Me._lowerCorner.y, Me._upperCorner.x, Me._upperCorner.y) Then
       Return True
     End If
     t = (Me._lowerCorner.z - rayLine.vector3D_0.z) / (rayLine.vector3D_1.z)
-    intersectLength = Framework.GenericClasses.Geometry.Vector3D.Add(rayLine.vector3D_0, Framework.GenericClasses.Geometry.Vector3D.Scale(rayLine.vector3D_1, t))
+    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
     If ContainsPoint2D(intersectLength.x, intersectLength.y, Me._lowerCorner.x, Me._lowerCorner.y, Me._upperCorner.x, Me._upperCorner.y) Then
       Return True
     End If
@@ -398,19 +398,19 @@ Friend Class OctreeNode
         ' This is the cell's lower corner. Each child centre is this corner plus newSize/2, plus
         ' either 0 or newSize on each axis. For middle (0,0,0) and size (8,8,8), the corner is
         ' (-4,-4,-4), Child0's centre is (-2,-2,-2) and Child7's centre is (2,2,2).
-        Dim newMiddle As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(Me._middle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(Me._size, 2))
+        Dim newMiddle As Framework.GenericClasses.Geometry.Vector3D = Me._middle - Me._size / 2
 
 
-        Dim newSize As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(Me._size, 2)
+        Dim newSize As Framework.GenericClasses.Geometry.Vector3D = Me._size / 2
 
-        Dim newCenter1 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(0, 0, 0))
-        Dim newCenter2 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(newSize.x, 0, 0))
-        Dim newCenter3 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(0, newSize.y, 0))
-        Dim newCenter4 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(newSize.x, newSize.y, 0))
-        Dim newCenter5 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(0, 0, newSize.z))
-        Dim newCenter6 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(newSize.x, 0, newSize.z))
-        Dim newCenter7 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(0, newSize.y, newSize.z))
-        Dim newCenter8 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Add(newMiddle, Framework.GenericClasses.Geometry.Vector3D.DivideByInt(newSize, 2)), New Framework.GenericClasses.Geometry.Vector3D(newSize.x, newSize.y, newSize.z))
+        Dim newCenter1 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(0, 0, 0)
+        Dim newCenter2 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(newSize.x, 0, 0)
+        Dim newCenter3 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(0, newSize.y, 0)
+        Dim newCenter4 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(newSize.x, newSize.y, 0)
+        Dim newCenter5 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(0, 0, newSize.z)
+        Dim newCenter6 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(newSize.x, 0, newSize.z)
+        Dim newCenter7 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(0, newSize.y, newSize.z)
+        Dim newCenter8 As Framework.GenericClasses.Geometry.Vector3D = newMiddle + newSize / 2 + New Framework.GenericClasses.Geometry.Vector3D(newSize.x, newSize.y, newSize.z)
         Me.Child0 = New OctreeNode(newCenter1, newSize, Me.Depth + 1)
         Me.Child1 = New OctreeNode(newCenter2, newSize, Me.Depth + 1)
         Me.Child2 = New OctreeNode(newCenter3, newSize, Me.Depth + 1)

@@ -362,8 +362,8 @@ Friend Class PlotBuilder
                     ' Both ends are offset by the cruise time to this item, so x is the time the
                     ' band reaches it. Utilisation rates how much of that arrival falls inside
                     ' this item's green.
-                    Dim startPoint As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.StartTime, time)), New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
-                    Dim endPoint As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.EndTime, time)), New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
+                    Dim startPoint As Framework.GenericClasses.Geometry.Vector3D = New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.StartTime, time)) + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))
+                    Dim endPoint As Framework.GenericClasses.Geometry.Vector3D = New Framework.GenericClasses.Geometry.Vector3D(New Framework.GenericClasses.Geometry.Vector3D(period.EndTime, time)) + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))
                     Dim windowLength As Double = CircularRangeMath.GetWrappedLength(CInt(period.StartTime), CInt(period.EndTime), _tddControl.NetworkCycleTime)
                     weightedTotal += CalculateUtilisation(item, startPoint.x, endPoint.x, _tddControl.NetworkCycleTime, includeInterGreen) * windowLength
                     totalLength += windowLength
@@ -383,9 +383,9 @@ Friend Class PlotBuilder
                         period.EndTime += _tddControl.NetworkCycleTime
                     End If
                     Dim c4 As New Framework.GenericClasses.Geometry.Vector3D(period.StartTime, time)
-                    Dim c5 As New Framework.GenericClasses.Geometry.Vector3D(Framework.GenericClasses.Geometry.Vector3D.Add(c4, New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))))
+                    Dim c5 As New Framework.GenericClasses.Geometry.Vector3D(c4 + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
                     Dim c6 As New Framework.GenericClasses.Geometry.Vector3D(period.EndTime, time)
-                    Dim c7 As New Framework.GenericClasses.Geometry.Vector3D(Framework.GenericClasses.Geometry.Vector3D.Add(c6, New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile))))
+                    Dim c7 As New Framework.GenericClasses.Geometry.Vector3D(c6 + New Framework.GenericClasses.Geometry.Vector3D(travelOffset, item(_dataFile)))
 
                     tddMainRect.Add(New ColouredQuad(c4, c5, c7, c6, True, True))
                     tddMainRect.PointColour = Color.FromArgb(125, 165, 200)

@@ -18,8 +18,8 @@ Class TddListRenderer
         Dim brush As SolidBrush = Nothing
         ' origStart.x is the right-hand edge of the plotted cycle and offStart.x is where the
         ' offset graph starts. DrawItem uses their difference as the step for each repeat.
-        Dim origStart As New Vector3D(Vector3D.Add(Origin, Vector3D.MultiplyComponents(Vector3D.MultiplyComponents(MaxScale, New Vector3D(1.0, 1.0)), Scale)))
-        Dim offStart As New Vector3D(Vector3D.Add(Origin, Vector3D.MultiplyComponents(Vector3D.MultiplyComponents(graphOffset, New Vector3D(1.0, -1.0)), Scale)))
+        Dim origStart As New Vector3D(Origin + MaxScale * New Vector3D(1.0, 1.0) * Scale)
+        Dim offStart As New Vector3D(Origin + graphOffset * New Vector3D(1.0, -1.0) * Scale)
 
         For Each item As ColouredQuad In tddList.Items
             Dim xp1orig As Vector3D 'The start link times for the offset part of the link
@@ -32,13 +32,13 @@ Class TddListRenderer
                 item.ComputeScreen1(Origin, Scale, Offset)
                 item.ComputeScreen2(Origin, Scale, Offset)
                 'Calculate the orig start and ends for the offset graph in this point item
-                xp1orig = Vector3D.Add(Vector3D.Add(Origin, Vector3D.MultiplyComponents(Offset, New Vector3D(1.0, -1.0))), Vector3D.MultiplyComponents(item.Point1, Scale))
-                xp2orig = Vector3D.Add(Vector3D.Add(Origin, Vector3D.MultiplyComponents(Offset, New Vector3D(1.0, -1.0))), Vector3D.MultiplyComponents(item.Point2, Scale))
+                xp1orig = Origin + Offset * New Vector3D(1.0, -1.0) + item.Point1 * Scale
+                xp2orig = Origin + Offset * New Vector3D(1.0, -1.0) + item.Point2 * Scale
                 ' Point3 and Point4 are optional. If either is missing, xp1dso and xp2dso stay
                 ' Nothing and DrawItem draws a line instead of a quad.
                 If item.Point3 IsNot Nothing AndAlso item.Point4 IsNot Nothing Then
-                    xp1dso = Vector3D.Add(Vector3D.Add(Origin, Vector3D.MultiplyComponents(Offset, New Vector3D(1.0, -1.0))), Vector3D.MultiplyComponents(item.Point3, Scale))
-                    xp2dso = Vector3D.Add(Vector3D.Add(Origin, Vector3D.MultiplyComponents(Offset, New Vector3D(1.0, -1.0))), Vector3D.MultiplyComponents(item.Point4, Scale))
+                    xp1dso = Origin + Offset * New Vector3D(1.0, -1.0) + item.Point3 * Scale
+                    xp2dso = Origin + Offset * New Vector3D(1.0, -1.0) + item.Point4 * Scale
                 End If
                 ' A new brush is made for each item. The item's own colour wins over the series
                 ' PointColour.
@@ -73,20 +73,20 @@ Class TddListRenderer
             ' loop tests the edge.
             Me.FillShape(canvas, brush, New Vector3D() {point1, point2, point3, point4}) 'First bit to draw...
 
-            vector3D1Temp = Vector3D.Subtract(point1, New Vector3D(originStart.x - offsetStart.x, 0))
-            vector3D2Temp = Vector3D.Subtract(point2, New Vector3D(originStart.x - offsetStart.x, 0))
-            vector3D3Temp = Vector3D.Subtract(point3, New Vector3D(originStart.x - offsetStart.x, 0))
-            vector3D4Temp = Vector3D.Subtract(point4, New Vector3D(originStart.x - offsetStart.x, 0))
+            vector3D1Temp = point1 - New Vector3D(originStart.x - offsetStart.x, 0)
+            vector3D2Temp = point2 - New Vector3D(originStart.x - offsetStart.x, 0)
+            vector3D3Temp = point3 - New Vector3D(originStart.x - offsetStart.x, 0)
+            vector3D4Temp = point4 - New Vector3D(originStart.x - offsetStart.x, 0)
 
             Me.FillShape(canvas, brush, New Vector3D() {vector3D1Temp, vector3D2Temp, vector3D3Temp, vector3D4Temp})
 
             'Next until all points are on the left of the edge.
             Do While vector3D1Temp.x > originStart.x OrElse vector3D2Temp.x > originStart.x OrElse vector3D3Temp.x > originStart.x OrElse vector3D4Temp.x > originStart.x
                 ' Every corner moves by the same step, so the quad keeps its shape in each repeat.
-                vector3D1Temp = Vector3D.Subtract(vector3D1Temp, New Vector3D(originStart.x - offsetStart.x, 0))
-                vector3D2Temp = Vector3D.Subtract(vector3D2Temp, New Vector3D(originStart.x - offsetStart.x, 0))
-                vector3D3Temp = Vector3D.Subtract(vector3D3Temp, New Vector3D(originStart.x - offsetStart.x, 0))
-                vector3D4Temp = Vector3D.Subtract(vector3D4Temp, New Vector3D(originStart.x - offsetStart.x, 0))
+                vector3D1Temp = vector3D1Temp - New Vector3D(originStart.x - offsetStart.x, 0)
+                vector3D2Temp = vector3D2Temp - New Vector3D(originStart.x - offsetStart.x, 0)
+                vector3D3Temp = vector3D3Temp - New Vector3D(originStart.x - offsetStart.x, 0)
+                vector3D4Temp = vector3D4Temp - New Vector3D(originStart.x - offsetStart.x, 0)
 
                 Me.FillShape(canvas, brush, New Vector3D() {vector3D1Temp, vector3D2Temp, vector3D3Temp, vector3D4Temp})
             Loop
@@ -109,8 +109,8 @@ Class TddListRenderer
 
                 'Next until left edge
                 Do While vector3D1Temp.x > originStart.x OrElse vector3D2Temp.x > originStart.x
-                    vector3D1Temp = Vector3D.Subtract(vector3D1Temp, New Vector3D(originStart.x - offsetStart.x, 0))
-                    vector3D2Temp = Vector3D.Subtract(vector3D2Temp, New Vector3D(originStart.x - offsetStart.x, 0))
+                    vector3D1Temp = vector3D1Temp - New Vector3D(originStart.x - offsetStart.x, 0)
+                    vector3D2Temp = vector3D2Temp - New Vector3D(originStart.x - offsetStart.x, 0)
                     canvas.DrawLine(New Pen(brush.Color), vector3D1Temp.getPoint, vector3D2Temp.getPoint)
                 Loop
             End If

@@ -187,18 +187,18 @@ Public Class ArmDiagramItem
             If Not (bend_c.EndSegment.EndBend.EndSegment Is Nothing) Then
                 vec2 = GeometryRenderer.InterpolateBendPosition(bend_c.EndSegment, bend_c.EndSegment.EndBend.EndSegment, num1)
             Else
-                vec2 = Vector3D.Add(bend_c.EndSegment.EndBend.Position.Value, Vector3D.Scale(bend_c.EndSegment.VectorPerpendicular, num1))
+                vec2 = bend_c.EndSegment.EndBend.Position.Value + bend_c.EndSegment.VectorPerpendicular * num1
             End If
 
             If Not (bend_c.StartSegment Is Nothing) Then
                 vec1 = GeometryRenderer.InterpolateBendPosition(bend_c.StartSegment, bend_c.EndSegment, num1)
             Else
 
-                vec1 = Vector3D.Add(bend_c.Position.Value, Vector3D.Scale(bend_c.EndSegment.VectorPerpendicular, num1))
+                vec1 = bend_c.Position.Value + bend_c.EndSegment.VectorPerpendicular * num1
 
             End If
 
-            totLength = totLength + Vector3D.Subtract(vec2, vec1).Length()
+            totLength = totLength + (vec2 - vec1).Length()
 
             bend_c = bend_c.EndSegment.EndBend
 

@@ -31,13 +31,13 @@ Friend Class GeometryScaler
             ' The bend is placed at node + (bend - node) * factor. For example, node (10,0), bend
             ' (12,0) and factor 2 give (14,0). The leg keeps its direction and its length is
             ' multiplied by the factor.
-            Dim position As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(link.line.EndBend.Position.Value, _end), scaleFactor), _end)
+            Dim position As Framework.GenericClasses.Geometry.Vector3D = (link.line.EndBend.Position.Value - _end) * scaleFactor + _end
             link.line.EndBend.Position.RawValue = position
         End If
 
         If link.StartTrafficNode IsNot Nothing Then
             Dim start As Framework.GenericClasses.Geometry.Vector3D = link.StartTrafficNode.Position.Value
-            Dim position As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(link.line.StartBend.Position.Value, start), scaleFactor), start)
+            Dim position As Framework.GenericClasses.Geometry.Vector3D = (link.line.StartBend.Position.Value - start) * scaleFactor + start
             link.line.StartBend.Position.RawValue = position
         End If
     End Sub
@@ -48,13 +48,13 @@ Friend Class GeometryScaler
     Private Shared Sub ScaleArmEndBends(ByVal arm As ArmDiagramItem, ByVal scaleFactor As Double)
         If arm.EndTrafficNode IsNot Nothing Then
             Dim _end As Framework.GenericClasses.Geometry.Vector3D = arm.EndTrafficNode.Position.Value
-            Dim position As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(arm.Line.EndBend.Position.Value, _end), scaleFactor), _end)
+            Dim position As Framework.GenericClasses.Geometry.Vector3D = (arm.Line.EndBend.Position.Value - _end) * scaleFactor + _end
             arm.Line.EndBend.Position.RawValue = position
         End If
 
         If arm.StartTrafficNode IsNot Nothing Then
             Dim start As Framework.GenericClasses.Geometry.Vector3D = arm.StartTrafficNode.Position.Value
-            Dim position As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(arm.Line.StartBend.Position.Value, start), scaleFactor), start)
+            Dim position As Framework.GenericClasses.Geometry.Vector3D = (arm.Line.StartBend.Position.Value - start) * scaleFactor + start
             arm.Line.StartBend.Position.RawValue = position
         End If
     End Sub
@@ -72,8 +72,8 @@ Friend Class GeometryScaler
         ' everything else is scaled.
         If scaleBackgrounds Then
             For Each _model As LineNode In diagramData.WorldTransyt.models
-                _model.CornerNodeA.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(_model.CornerNodeA.Position.Value, scaleFactor)
-                _model.CornerNodeB.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(_model.CornerNodeB.Position.Value, scaleFactor)
+                _model.CornerNodeA.Position.RawValue = _model.CornerNodeA.Position.Value * scaleFactor
+                _model.CornerNodeB.Position.RawValue = _model.CornerNodeB.Position.Value * scaleFactor
             Next
         End If
 
@@ -82,7 +82,7 @@ Friend Class GeometryScaler
             ' Follows StartBend, then each segment's EndBend, and stops when a bend has no
             ' outgoing segment. Each bend reached this way is scaled once.
             While bend IsNot Nothing
-                bend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(bend.Position.Value, scaleFactor)
+                bend.Position.RawValue = bend.Position.Value * scaleFactor
                 If bend.EndSegment IsNot Nothing Then
                     bend = bend.EndSegment.EndBend
                 Else
@@ -106,7 +106,7 @@ Friend Class GeometryScaler
         For Each _arm As ArmDiagramItem In diagramData.WorldTransyt.Arms
             Dim bend As Bend2 = _arm.Line.StartBend
             While bend IsNot Nothing
-                bend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(bend.Position.Value, scaleFactor)
+                bend.Position.RawValue = bend.Position.Value * scaleFactor
                 If bend.EndSegment IsNot Nothing Then
                     bend = bend.EndSegment.EndBend
                 Else
@@ -131,7 +131,7 @@ Friend Class GeometryScaler
         For Each _pedcrossing As PedestrianCrossingView In diagramData.WorldTransyt.pedestrians.PedestrianCrossings
             Dim bend As Bend2 = _pedcrossing.Line.StartBend
             While bend IsNot Nothing
-                bend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(bend.Position.Value, scaleFactor)
+                bend.Position.RawValue = bend.Position.Value * scaleFactor
                 If bend.EndSegment IsNot Nothing Then
                     bend = bend.EndSegment.EndBend
                 Else
@@ -141,31 +141,31 @@ Friend Class GeometryScaler
         Next
 
         For Each _trafficnode As TrafficNodeDiagram In diagramData.WorldTransyt.TrafficNodes
-            _trafficnode.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(_trafficnode.Position.Value, scaleFactor)
+            _trafficnode.Position.RawValue = _trafficnode.Position.Value * scaleFactor
         Next
 
         For Each _signalcontroller As SignalControllerNode In diagramData.WorldTransyt.ControllerStreams
-            _signalcontroller.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(_signalcontroller.Position.Value, scaleFactor)
-            _signalcontroller.TimingWheel.position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(_signalcontroller.TimingWheel.position.Value, scaleFactor)
+            _signalcontroller.Position.RawValue = _signalcontroller.Position.Value * scaleFactor
+            _signalcontroller.TimingWheel.position.RawValue = _signalcontroller.TimingWheel.position.Value * scaleFactor
         Next
 
         For Each label As OdMatrixNode In diagramData.WorldTransyt.LocalMatrices
-            label.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(label.Position.Value, scaleFactor)
+            label.Position.RawValue = label.Position.Value * scaleFactor
             For Each location As LocalLocation In label.Locations.Values
-                location.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(location.Position.Value, scaleFactor)
+                location.Position.RawValue = location.Position.Value * scaleFactor
             Next
         Next
 
         For Each label As AssignmentMatrixNode In diagramData.WorldTransyt.WideAreaMatrices
-            label.position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(label.position.Value, scaleFactor)
+            label.position.RawValue = label.position.Value * scaleFactor
             For Each location As AssignmentLocation In label.locations
-                location.position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(location.position.Value, scaleFactor)
+                location.position.RawValue = location.position.Value * scaleFactor
             Next
         Next
 
         For Each label As LabelNode In diagramData.WorldTransyt.Labels
-            label.NodeA.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(label.NodeA.Position.Value, scaleFactor)
-            label.NodeB.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(label.NodeB.Position.Value, scaleFactor)
+            label.NodeA.Position.RawValue = label.NodeA.Position.Value * scaleFactor
+            label.NodeB.Position.RawValue = label.NodeB.Position.Value * scaleFactor
         Next
 
         ' Routing runs last because it reads the node and bend positions moved above.
@@ -177,8 +177,8 @@ Friend Class GeometryScaler
             ' Background corners are read through RawValue, whereas every other item above is read
             ' through Value.
             For Each background As BackgroundNode In diagramData.WorldTransyt.Backgrounds
-                background.CornerNodeA.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(background.CornerNodeA.Position.RawValue, scaleFactor)
-                background.CornerNodeB.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Scale(background.CornerNodeB.Position.RawValue, scaleFactor)
+                background.CornerNodeA.Position.RawValue = background.CornerNodeA.Position.RawValue * scaleFactor
+                background.CornerNodeB.Position.RawValue = background.CornerNodeB.Position.RawValue * scaleFactor
             Next
         End If
     End Sub

@@ -170,7 +170,7 @@ Namespace TransytDiagram
 
                 Dim vert As Vector3D = link.line.EndBend.Position.Value
 
-                _vectorDirection = Vector3D.Subtract(link.line.EndBend.Position.Value, link.line.EndBend.StartSegment.StartBend.Position.Value).Normalized()
+                _vectorDirection = (link.line.EndBend.Position.Value - link.line.EndBend.StartSegment.StartBend.Position.Value).Normalized()
                 ' The perpendicular is the direction crossed with +Z, so it lies in the XY plane.
                 _vectorPerpendicular = _vectorDirection.Cross(New Vector3D(0, 0, 1))
                 _vertexStart = vert
@@ -188,7 +188,7 @@ Namespace TransytDiagram
                 For Each linka In links
                     'Find the maximum distance
                     For Each linkb In links
-                        Dim temp_dist = Vector3D.Subtract(linka.line.EndBend.Position.RawValue, linkb.line.EndBend.Position.RawValue).Length()
+                        Dim temp_dist = (linka.line.EndBend.Position.RawValue - linkb.line.EndBend.Position.RawValue).Length()
                         If temp_dist > dist Then
                             dist = temp_dist
                             linka_max = linka
@@ -200,14 +200,14 @@ Namespace TransytDiagram
                 _vertexStart = linka_max.line.EndBend.Position.RawValue
                 _vertexEnd = linkb_max.line.EndBend.Position.RawValue
 
-                _vectorPerpendicular = Vector3D.Subtract(_vertexEnd, _vertexStart).Normalized()
+                _vectorPerpendicular = (_vertexEnd - _vertexStart).Normalized()
                 ' This first pass exists only to get a direction to test orientation against.
                 _vectorDirection = _vectorPerpendicular.Cross(New Vector3D(0, 0, 1)).Normalized()
 
                 ' After the loop, linka holds the last link visited. If its final segment points
                 ' more than 90 degrees away from the trial direction, the ends are swapped, so the
                 ' recomputed direction follows the traffic.
-                If Vector3D.Subtract(linka.line.EndBend.Position.RawValue, linka.line.EndBend.StartSegment.StartBend.Position.RawValue).AngleTo(_vectorDirection) > Math.PI / 2 Then
+                If (linka.line.EndBend.Position.RawValue - linka.line.EndBend.StartSegment.StartBend.Position.RawValue).AngleTo(_vectorDirection) > Math.PI / 2 Then
                     Dim swap As DiagramLink
                     swap = linka_max : linka_max = linkb_max : linkb_max = swap
                 End If
@@ -215,11 +215,11 @@ Namespace TransytDiagram
                 _vertexStart = linka_max.line.EndBend.Position.RawValue
                 _vertexEnd = linkb_max.line.EndBend.Position.RawValue
 
-                _vectorPerpendicular = Vector3D.Subtract(_vertexEnd, _vertexStart).Normalized()
+                _vectorPerpendicular = (_vertexEnd - _vertexStart).Normalized()
                 _vectorDirection = _vectorPerpendicular.Cross(New Vector3D(0, 0, 1)).Normalized()
                 ' The perpendicular is negated after the direction is taken from it. The
                 ' projection below is written for this sign.
-                _vectorPerpendicular = Vector3D.ScaleByInt(_vectorPerpendicular, -1)
+                _vectorPerpendicular = _vectorPerpendicular * -1
 
                 Dim pca As Vector3D
                 Dim DistanceAlongPC As Double
@@ -232,7 +232,7 @@ Namespace TransytDiagram
                     DistanceAlongPC = ((_vertexStart.x - pca.x) * _vectorDirection.y + (pca.y - _vertexStart.y) * _vectorDirection.x) / (_vectorPerpendicular.y * _vectorDirection.x - _vectorPerpendicular.x * _vectorDirection.y)
                     ' A NaN distance is treated as 0, so the offset added to _vertexStart is zero.
                     If Double.IsNaN(DistanceAlongPC) Then DistanceAlongPC = 0
-                    Dim newPos As Vector3D = Vector3D.Add(_vertexStart, Vector3D.Scale(_vectorPerpendicular, DistanceAlongPC))
+                    Dim newPos As Vector3D = _vertexStart + _vectorPerpendicular * DistanceAlongPC
 
                     ' The two extreme links define the line, so they are never moved.
                     If Not link Is linkb_max And Not link Is linka_max Then
@@ -256,9 +256,9 @@ Namespace TransytDiagram
                 ' moved.
                 _vertexStart = linka_max.line.EndBend.Position.Value
                 _vertexEnd = linkb_max.line.EndBend.Position.Value
-                _vectorPerpendicular = Vector3D.Subtract(_vertexEnd, _vertexStart).Normalized()
+                _vectorPerpendicular = (_vertexEnd - _vertexStart).Normalized()
                 _vectorDirection = _vectorPerpendicular.Cross(New Vector3D(0, 0, 1)).Normalized()
-                _vectorPerpendicular = Vector3D.ScaleByInt(_vectorPerpendicular, -1)
+                _vectorPerpendicular = _vectorPerpendicular * -1
 
             End If
 

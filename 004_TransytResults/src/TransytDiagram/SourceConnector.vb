@@ -299,7 +299,7 @@ Public MustInherit Class SourceConnector
             Dim linkNextPosition As Framework.GenericClasses.Geometry.Vector3D = CType(Me.Parent, DiagramLink).line.StartBend.EndSegment.EndBend.Position.Value
 
             downstreamPosition = New Framework.GenericClasses.Geometry.Vector3D(linkStartPosition)
-            downstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(linkNextPosition, linkStartPosition)).Normalized()
+            downstreamDirection = (linkNextPosition - linkStartPosition).Normalized()
         End If
 
         If TypeOf (Me.Parent) Is TrafficstreamDiagramItem Then
@@ -311,12 +311,12 @@ Public MustInherit Class SourceConnector
 
 
             downstreamPosition = armStartPosition
-            downstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(armNextPosition, armStartPosition)).Normalized()
+            downstreamDirection = (armNextPosition - armStartPosition).Normalized()
             ' Crossing with (0, 0, 1) gives a direction perpendicular to the arm in the x-y plane.
             ' The anchor is shifted along it by lateralOffset.
             Dim lateralDirection As Framework.GenericClasses.Geometry.Vector3D = downstreamDirection.Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1))
 
-            downstreamPosition = Framework.GenericClasses.Geometry.Vector3D.Add(downstreamPosition, Framework.GenericClasses.Geometry.Vector3D.Scale(lateralDirection, lateralOffset))
+            downstreamPosition = downstreamPosition + lateralDirection * lateralOffset
         End If
 
         If (Me.UpstreamLink IsNot Nothing) Then
@@ -325,7 +325,7 @@ Public MustInherit Class SourceConnector
             Dim upstreamPreviousPosition As Framework.GenericClasses.Geometry.Vector3D = UpstreamLink.line.EndBend.StartSegment.StartBend.Position.Value
 
             upstreamPosition = New Framework.GenericClasses.Geometry.Vector3D(upstreamEndPosition)
-            upstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(upstreamEndPosition, upstreamPreviousPosition)).Normalized()
+            upstreamDirection = (upstreamEndPosition - upstreamPreviousPosition).Normalized()
         End If
 
         If (Me.UpstreamTrafficstream IsNot Nothing) Then
@@ -336,10 +336,10 @@ Public MustInherit Class SourceConnector
             Dim upstreamPreviousPosition As Framework.GenericClasses.Geometry.Vector3D = Me.UpstreamTrafficstream.ParentArm.Line.EndBend.StartSegment.StartBend.Position.Value
 
             upstreamPosition = upstreamEndPosition
-            upstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(upstreamEndPosition, upstreamPreviousPosition)).Normalized()
+            upstreamDirection = (upstreamEndPosition - upstreamPreviousPosition).Normalized()
             Dim upstreamLateralDirection As Framework.GenericClasses.Geometry.Vector3D = upstreamDirection.Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1))
 
-            upstreamPosition = Framework.GenericClasses.Geometry.Vector3D.Add(upstreamPosition, Framework.GenericClasses.Geometry.Vector3D.Scale(upstreamLateralDirection, upstreamLateralOffset))
+            upstreamPosition = upstreamPosition + upstreamLateralDirection * upstreamLateralOffset
 
         End If
 
@@ -347,13 +347,13 @@ Public MustInherit Class SourceConnector
         ' unchanged.
         If (upstreamPosition IsNot Nothing) AndAlso (upstreamDirection IsNot Nothing) Then
             vectorBezierStartPosition.RawValue = upstreamPosition
-            vectorBezierStartProjection.RawValue = Framework.GenericClasses.Geometry.Vector3D.Add(upstreamPosition, upstreamDirection)
+            vectorBezierStartProjection.RawValue = upstreamPosition + upstreamDirection
         End If
 
         If (downstreamPosition IsNot Nothing) AndAlso (downstreamDirection IsNot Nothing) Then
 
             vectorBezierEndPosition.RawValue = downstreamPosition
-            vectorBezierEndProjection.RawValue = Framework.GenericClasses.Geometry.Vector3D.Add(downstreamPosition, downstreamDirection)
+            vectorBezierEndProjection.RawValue = downstreamPosition + downstreamDirection
 
         End If
 
@@ -385,9 +385,9 @@ Public MustInherit Class SourceConnector
             ' Captured before UpdateBezierEnds overwrites the stored vectors. It is the reference
             ' against which MoveBends measures each bend's shift.
             Dim bezierOld As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue,
-                                                    Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierStartProjection.RawValue, vectorBezierStartPosition.RawValue),
+                                                    (vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue),
                                                     vectorBezierEndPosition.RawValue,
-                                                    Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue),
+                                                    (vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue),
                                                     App.Graphics.BezierCurve.BezierControlType.Automatic)
 
             ' Reposition new ends of the connector to be ended with 
@@ -395,12 +395,12 @@ Public MustInherit Class SourceConnector
 
             UpdateBezierEnds()
 
-            Dim bezierOrientedNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierStartProjection.RawValue, vectorBezierStartPosition.RawValue), vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), App.Graphics.BezierCurve.BezierControlType.Automatic)
+            Dim bezierOrientedNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue, vectorBezierEndPosition.RawValue, vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue, App.Graphics.BezierCurve.BezierControlType.Automatic)
 
-            Dim strPositionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_0, bezierOld.vector3D_0)
-            Dim projectionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_1, bezierOld.vector3D_1)
-            Dim endPositionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_2, bezierOld.vector3D_2)
-            Dim endProjectionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_3, bezierOld.vector3D_3)
+            Dim strPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_0 - bezierOld.vector3D_0
+            Dim projectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_1 - bezierOld.vector3D_1
+            Dim endPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_2 - bezierOld.vector3D_2
+            Dim endProjectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_3 - bezierOld.vector3D_3
 
             ' An unaltered Bézier needs no change to the shape of the line
             If Not ((strPositionDifference.Length() = 0) And (projectionDifference.Length() = 0) And (endPositionDifference.Length() = 0) And (endProjectionDifference.Length() = 0)) Then
@@ -424,7 +424,7 @@ Public MustInherit Class SourceConnector
 
         Dim iBendCount As Integer = Me.Line.Bends.Count
         Me.UpdateBezierEnds()
-        Dim bezierNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierStartProjection.RawValue, vectorBezierStartPosition.RawValue), vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), App.Graphics.BezierCurve.BezierControlType.Automatic)
+        Dim bezierNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue, vectorBezierEndPosition.RawValue, vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue, App.Graphics.BezierCurve.BezierControlType.Automatic)
         Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.vector3D_3
         Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.vector3D_0
         If iBendCount > 2 Then
@@ -454,12 +454,12 @@ Public MustInherit Class SourceConnector
 
 
         Me.Line.EndBend.Position.RawValue = vectorBezierEndPosition.RawValue
-        Me.Line.StartBend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), 25))
+        Me.Line.StartBend.Position.RawValue = vectorBezierEndPosition.RawValue - (vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue) * 25
         Me.Line.Recalculate()
 
 
         Me.SecondaryLine.EndBend.Position.RawValue = vectorBezierEndPosition.RawValue
-        Me.SecondaryLine.StartBend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), 25))
+        Me.SecondaryLine.StartBend.Position.RawValue = vectorBezierEndPosition.RawValue - (vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue) * 25
         Me.SecondaryLine.Recalculate()
 
     End Sub
@@ -483,8 +483,8 @@ Public MustInherit Class SourceConnector
                 Dim vectorOnOldBezier As Framework.GenericClasses.Geometry.Vector3D = bezierOld.PointAt(CType(iBendCount, Double) / (iBendTotal - 1))
                 Dim vectorOnNewBezier As Framework.GenericClasses.Geometry.Vector3D = bezierNew.PointAt(CType(iBendCount, Double) / (iBendTotal - 1))
 
-                Dim vectorOnBezierDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorOnNewBezier, vectorOnOldBezier)
-                bend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Add(bend.Position.RawValue, vectorOnBezierDifference)
+                Dim vectorOnBezierDifference As Framework.GenericClasses.Geometry.Vector3D = vectorOnNewBezier - vectorOnOldBezier
+                bend.Position.RawValue = bend.Position.RawValue + vectorOnBezierDifference
                 iBendCount = iBendCount + 1
             Next
 

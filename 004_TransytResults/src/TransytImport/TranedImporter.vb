@@ -788,18 +788,18 @@ Namespace TransytImport
             Dim pointA As New Vector3D(_importSettings.GetIntField(16, 5) * _coordinateScale, _importSettings.GetIntField(26, 5) * -_coordinateScale)
             Dim pointB As New Vector3D(_importSettings.GetIntField(36, 5) * _coordinateScale, _importSettings.GetIntField(46, 5) * -_coordinateScale)
 
-            Dim direction As Vector3D = Vector3D.Subtract(pointB, pointA)
-            Dim centre As Vector3D = Vector3D.Add(pointA, Vector3D.DivideByInt(direction, 2))
+            Dim direction As Vector3D = pointB - pointA
+            Dim centre As Vector3D = pointA + direction / 2
 
             direction.Length()
             direction = direction.Normalized()
             ' The label keeps the midpoint of the two file points but gets a fixed length. Each
             ' end sits 100/6 units from the centre along the original direction, whatever the
             ' distance in the file.
-            direction = Vector3D.DivideByInt(Vector3D.ScaleByInt(direction, 100), 6)
+            direction = direction * 100 / 6
 
-            pointA = Vector3D.Subtract(centre, direction)
-            pointB = Vector3D.Add(centre, direction)
+            pointA = centre - direction
+            pointB = centre + direction
 
 
             label.A.Value = pointA
@@ -901,7 +901,7 @@ Namespace TransytImport
                     trafficSignalStream.Netcon.Position.Value = trafficNode.Netcon.Position.Value
                     ' The controller takes the node's position and the node then moves by (20,
                     ' 20), so the two do not share one point.
-                    trafficNode.Netcon.Position.Value = Vector3D.Add(trafficNode.Netcon.Position.Value, New Vector3D(20.0, 20.0, 0.0))
+                    trafficNode.Netcon.Position.Value = trafficNode.Netcon.Position.Value + New Vector3D(20.0, 20.0, 0.0)
                 End If
             Next
             ' This is a second pass, so every stream above is fully built before a

@@ -125,17 +125,17 @@ Namespace TransytImport
                     Dim values As Integer = 0
                     For Each diagramWorldLink As TransytDiagram.DiagramLink In diagramWorldNode.UpstreamLinks
                         If diagramWorldLink.StartTrafficNode IsNot Nothing Then
-                            average = Vector3D.Add(average, diagramWorldLink.StartTrafficNode.Position.RawValue)
+                            average = average + diagramWorldLink.StartTrafficNode.Position.RawValue
                             values += 1
                         End If
                     Next
                     For Each diagramWorldLink As TransytDiagram.DiagramLink In diagramWorldNode.DownstreamLinks
                         If diagramWorldLink.EndTrafficNode IsNot Nothing Then
-                            average = Vector3D.Add(average, diagramWorldLink.EndTrafficNode.Position.RawValue)
+                            average = average + diagramWorldLink.EndTrafficNode.Position.RawValue
                             values += 1
                         End If
                     Next
-                    diagramWorldNode.Position.RawValue = Vector3D.DivideByInt(average, values)
+                    diagramWorldNode.Position.RawValue = average / values
                     diagramWorldNode.Position.method_0()
                 End If
             Next

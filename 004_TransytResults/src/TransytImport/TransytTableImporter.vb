@@ -9,7 +9,7 @@ Friend Class TransytTableImporter
         For Each view As TRANSYTDataModel.TRANSYTData.View In DirectCast(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Netcon.Views.Items
             ' Looking along negative Z points every saved view straight down onto the network.
             view.LookAt.Value = New Framework.GenericClasses.Geometry.Vector3D(0, 0, -1)
-            view.Position.Value = Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(view.Position.Value, 10000)
+            view.Position.Value = view.Position.Value * 10000
         Next
 
         Return dataFile

@@ -117,9 +117,9 @@ Namespace Utilities
             End If
 
             If (origin Is Nothing) Then
-                vector.Value = Vector3D.Add(vector.Value, offset)
+                vector.Value = vector.Value + offset
             Else
-                vector.Value = Vector3D.Add(origin.Value, offset)
+                vector.Value = origin.Value + offset
             End If
 
         End Sub
@@ -159,8 +159,8 @@ Namespace Utilities
                 ' moves by (0, 30, 0).
                 Dim mv_start As MetaVector = positions.Item(0)
                 Dim mv_end As MetaVector = positions.Item(positions.Count - 1)
-                mv_start.Value = Vector3D.Add(mv_start.Value, New Vector3D(25, 15, 0))
-                mv_end.Value = Vector3D.Add(mv_end.Value, New Vector3D(-25, 15, 0))
+                mv_start.Value = mv_start.Value + New Vector3D(25, 15, 0)
+                mv_end.Value = mv_end.Value + New Vector3D(-25, 15, 0)
 
             Else
                 For Each stuff In positions

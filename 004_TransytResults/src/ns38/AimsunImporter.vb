@@ -224,7 +224,7 @@ Friend Class AimsunImporter
 
         ' Midpoint of the bounding box. For x from 100 to 300 the centre is 100 + (300 - 100) / 2
         ' = 200, so a road point at x = 300 is drawn at 100.
-        ms_vector = Vector3D.Add(overlayOrigin, Vector3D.DivideByInt(Vector3D.Subtract(overlayOppositeCorner, overlayOrigin), 2))
+        ms_vector = overlayOrigin + (overlayOppositeCorner - overlayOrigin) / 2
 
         dataFileTransyt.DiagramData.ShapesManager.Clear()
 
@@ -247,15 +247,15 @@ Friend Class AimsunImporter
             Dim position As New Vector3D(0.0, 0.0, 0.0)
 
             For Each conlink As DiagramLink In crs.SignalControlledLinks
-                position = Vector3D.Add(position, conlink.line.EndBend.Position.Value)
+                position = position + conlink.line.EndBend.Position.Value
             Next
 
             ' Places the controller at the average end point of its signal controlled links. Ends
             ' at (0, 0) and (20, 10) give (10, 5), and the timing wheel is drawn 10 units to the
             ' right at (20, 5).
-            position = Vector3D.DivideByInt(position, crs.SignalControlledLinks.Count)
+            position = position / crs.SignalControlledLinks.Count
             crs.Position.RawValue = position
-            crs.TimingWheel.position.RawValue = Vector3D.Add(position, New Vector3D(10, 0, 0))
+            crs.TimingWheel.position.RawValue = position + New Vector3D(10, 0, 0)
         Next
     End Sub
 

@@ -54,17 +54,17 @@ Friend Class DxfWriter
     Public Sub DrawLabel(ByVal pos1 As Framework.GenericClasses.Geometry.Vector3D, ByVal pos2 As Framework.GenericClasses.Geometry.Vector3D, ByVal col1 As Colour, ByVal fonttext As String, ByVal font As Font, ByVal textIndex As Integer) Implements IGeometryDrawer.DrawLabel
 
         ' Text height is 0.6 of the pos1 to pos2 distance, so a distance of 10 gives height 6.
-        Dim length = Framework.GenericClasses.Geometry.Vector3D.Subtract(pos2, pos1).Length()
+        Dim length = (pos2 - pos1).Length()
         Dim textsize = App.FileLoading.ColorPalette.smethod_9(fonttext, font)
         Dim vNorth = New Framework.GenericClasses.Geometry.Vector3D(1, 0, 0)
 
-        Dim dAngle = -Framework.GenericClasses.Geometry.Vector3D.Subtract(pos2, pos1).AngleTo(vNorth) * 180.0 / Math.PI
+        Dim dAngle = -(pos2 - pos1).AngleTo(vNorth) * 180.0 / Math.PI
 
 
 
         ' A positive y component maps the angle to 360 minus its value before the 90 degree offset
         ' below.
-        If Framework.GenericClasses.Geometry.Vector3D.Subtract(pos2, pos1).y > 0 Then
+        If (pos2 - pos1).y > 0 Then
             dAngle = 360.0 - dAngle
         End If
         ' textIndex is passed ByVal, so the increment goes to code 72 but never reaches the

@@ -71,7 +71,7 @@ Friend Class GdiRenderer
 
 				Dim gradientBrush As New PathGradientBrush(CurrentShape)
 				' The centre is the centroid, e.g. (0,0), (3,0), (0,3) gives (1,1).
-				gradientBrush.CenterPoint = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(v1, v2), v3), 3).getPoint
+				gradientBrush.CenterPoint = ((v1 + v2 + v3) / 3).getPoint
 
 				' The centre colour is the sum of each colour divided by 3, which mainly averages
 				' the alphas, since RGB already matches.
@@ -135,9 +135,9 @@ Friend Class GdiRenderer
 		Dim points(2) As PointF
 
 		' Moves the vertices into bitmap-local coordinates, relative to the box minimum.
-		points(0) = Vector3D.Subtract(vertices(0), triangle.GetMin()).getPoint
-		points(1) = Vector3D.Subtract(vertices(1), triangle.GetMin()).getPoint
-		points(2) = Vector3D.Subtract(vertices(2), triangle.GetMin()).getPoint
+		points(0) = (vertices(0) - triangle.GetMin()).getPoint
+		points(1) = (vertices(1) - triangle.GetMin()).getPoint
+		points(2) = (vertices(2) - triangle.GetMin()).getPoint
 
 
 		Dim trianglePath As New GraphicsPath
@@ -171,14 +171,14 @@ Friend Class GdiRenderer
 		Dim xAxis As New Vector3D(1, 0, 0)
 
 
-		Dim angle As Double = -Vector3D.Subtract(v2, v1).AngleTo(xAxis) * 180 / Math.PI
+		Dim angle As Double = -(v2 - v1).AngleTo(xAxis) * 180 / Math.PI
 
 
 		' Vectors with positive y are mirrored into the other half-turn, so the angle covers the
 		' full 0–360.
-		If Vector3D.Subtract(v2, v1).y > 0 Then angle = 360 - angle
+		If (v2 - v1).y > 0 Then angle = 360 - angle
 
-		Dim length As Double = Vector3D.Subtract(v2, v1).Length()
+		Dim length As Double = (v2 - v1).Length()
 		Dim Height As Double = targetGraphics.MeasureString(txt, textFont, 9999999, StringFormat.GenericTypographic).Height
 		Dim scale As Double = (length / Height)
 
@@ -254,9 +254,9 @@ Friend Class GdiRenderer
 			Dim bitmapSize As Size = Me._bitmap.Size
 			Dim result As Color
 
-			Dim offset1 As Vector3D = Vector3D.Scale(_edge1.UV, position.x)
-			Dim offset2 As Vector3D = Vector3D.Scale(_edge2.UV, position.y)
-			Dim Vec2D As Vector3D = Vector3D.Add(Vector3D.Add(_vertices(0).UV, offset1), offset2)
+			Dim offset1 As Vector3D = _edge1.UV * position.x
+			Dim offset2 As Vector3D = _edge2.UV * position.y
+			Dim Vec2D As Vector3D = _vertices(0).UV + offset1 + offset2
 			Dim Vec2DInv As New Vector3D(Vec2D.x, (1 - Vec2D.y))
 			Dim PointOnBitmap As New Point(CInt(Vec2DInv.x * _bitmap.Width), CInt(Vec2DInv.y * _bitmap.Height))
 			' Out-of-range UVs are not wrapped. CInt can also round up to the width itself, e.g.
@@ -368,7 +368,7 @@ Friend Class GdiRenderer
 			Dim bounds As New Rectangle
 
 			bounds.Location = Me.GetMin().getIPoint
-			bounds.Size = New Size(Vector3D.Subtract(Me.GetMax(), Me.GetMin()).getIPoint)
+			bounds.Size = New Size((Me.GetMax() - Me.GetMin()).getIPoint)
 			Return bounds
 		End Function
 

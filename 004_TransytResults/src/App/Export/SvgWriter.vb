@@ -65,12 +65,12 @@ Friend Class SvgWriter
     ''' </summary>
     Sub DrawLabel(ByVal v1 As Vector3D, ByVal v2 As Vector3D, ByVal c1 As Colour, ByVal txt As String, ByVal textFont As System.Drawing.Font, ByVal justification As Integer) Implements IGeometryDrawer.DrawLabel
         Dim xAxis As New Vector3D(1, 0, 0)
-        Dim angle As Double = -Vector3D.Subtract(v2, v1).AngleTo(xAxis) * 180 / Math.PI
-        If Vector3D.Subtract(v2, v1).y > 0 Then
+        Dim angle As Double = -(v2 - v1).AngleTo(xAxis) * 180 / Math.PI
+        If (v2 - v1).y > 0 Then
             angle = 360 - angle
         End If
         angle += 90
-        Dim length As Double = Vector3D.Subtract(v2, v1).Length()
+        Dim length As Double = (v2 - v1).Length()
         Dim scale As Double = (length / 1.2)
 
         If scale <> 0 Then

@@ -16,7 +16,7 @@ Friend Class IntersectionTests
     Public Shared Function GetZPlaneHitDistance(ByVal point As Vector3D, ByVal radius As Double, ByVal pickRay As Ray) As Double
         Dim distance As Double = (point.z - pickRay.Origin.z) / pickRay.Direction.z
         Dim result As Double
-        If Vector3D.Subtract(Vector3D.Add(pickRay.Origin, Vector3D.Scale(pickRay.Direction, distance)), point).Length() < radius Then
+        If (pickRay.Origin + pickRay.Direction * distance - point).Length() < radius Then
             result = distance
         Else
             result = -1.0
@@ -53,8 +53,8 @@ Friend Class IntersectionTests
     ''' Möller–Trumbore ray/triangle test.
     ''' </summary>
     Private Shared Function GetRayTriangleDistance(ByVal origin As Vector3D, ByVal direction As Vector3D, ByVal vertex0 As Vector3D, ByVal vertex1 As Vector3D, ByVal vertex2 As Vector3D) As Double
-        Dim edge1 As Vector3D = Vector3D.Subtract(vertex1, vertex0)
-        Dim edge2 As Vector3D = Vector3D.Subtract(vertex2, vertex0)
+        Dim edge1 As Vector3D = vertex1 - vertex0
+        Dim edge2 As Vector3D = vertex2 - vertex0
         Dim pVector As Vector3D = direction.Cross(edge2)
         Dim determinant As Double = edge1.Dot(pVector)
         Dim result As Double
@@ -65,7 +65,7 @@ Friend Class IntersectionTests
             result = -1.0
         Else
             Dim inverseDeterminant As Double = 1.0 / determinant
-            Dim tVector As Vector3D = Vector3D.Subtract(origin, vertex0)
+            Dim tVector As Vector3D = origin - vertex0
             Dim u As Double = inverseDeterminant * tVector.Dot(pVector)
             ' u and v are barycentric coordinates. The hit lies inside only when u ≥ 0, v ≥ 0 and
             ' u + v ≤ 1.
@@ -80,8 +80,8 @@ Friend Class IntersectionTests
                     ' The distance comes from the plane equation, which gives the same parameter
                     ' as the qVector form. Its sign is not checked, so a triangle behind the
                     ' origin returns a negative value that reads as a miss.
-                    Dim normal As Vector3D = Vector3D.Subtract(vertex2, vertex0).Cross(Vector3D.Subtract(vertex1, vertex0))
-                    result = -(Vector3D.Subtract(origin, vertex0).Dot(normal) / direction.Dot(normal))
+                    Dim normal As Vector3D = (vertex2 - vertex0).Cross(vertex1 - vertex0)
+                    result = -((origin - vertex0).Dot(normal) / direction.Dot(normal))
                 End If
             End If
         End If
@@ -98,7 +98,7 @@ Friend Class IntersectionTests
             distance = pickRay.Origin.z / -pickRay.Direction.z
         End If
 
-        Return Vector3D.Add(pickRay.Origin, Vector3D.Scale(pickRay.Direction, distance))
+        Return pickRay.Origin + pickRay.Direction * distance
     End Function
 
     ''' <summary>
@@ -225,12 +225,12 @@ Friend Class IntersectionTests
         Dim boxCenter As Vector3D = box.BoxCenter
         Dim boxHalfSize As Vector3D = box.BoxHalfSize
         ' Shifting to box-centred coordinates makes the box span ±halfSize on each axis.
-        Dim v0 As Vector3D = Vector3D.Subtract(triVertex0, boxCenter)
-        Dim v1 As Vector3D = Vector3D.Subtract(triVertex1, boxCenter)
-        Dim v2 As Vector3D = Vector3D.Subtract(triVertex2, boxCenter)
-        Dim edge0 As Vector3D = Vector3D.Subtract(v1, v0)
-        Dim edge1 As Vector3D = Vector3D.Subtract(v2, v1)
-        Dim edge2 As Vector3D = Vector3D.Subtract(v0, v2)
+        Dim v0 As Vector3D = triVertex0 - boxCenter
+        Dim v1 As Vector3D = triVertex1 - boxCenter
+        Dim v2 As Vector3D = triVertex2 - boxCenter
+        Dim edge0 As Vector3D = v1 - v0
+        Dim edge1 As Vector3D = v2 - v1
+        Dim edge2 As Vector3D = v0 - v2
         Dim fex As Double = Math.Abs(edge0.x)
         Dim fey As Double = Math.Abs(edge0.y)
         Dim fez As Double = Math.Abs(edge0.z)

@@ -17,12 +17,12 @@ Friend Class PathBuilder
             ' The default reflects points(1) through points(0), so the path carries straight on
             ' before its start: p0 (0,0,0) and p1 (10,0,0) give (-10,0,0).
             If previousPoint Is Nothing Then
-                previousPoint = Vector3D.Subtract(points(0), Vector3D.Subtract(points(1), points(0)))
+                previousPoint = points(0) - (points(1) - points(0))
             End If
 
             ' Likewise, this extends the path past its last point along the final segment.
             If nextPoint Is Nothing Then
-                nextPoint = Vector3D.Subtract(points(points.Count - 1), Vector3D.Subtract(points(points.Count - 2), points(points.Count - 1)))
+                nextPoint = points(points.Count - 1) - (points(points.Count - 2) - points(points.Count - 1))
             End If
 
             Dim offsetPoints As List(Of Vector3D) = New List(Of Vector3D)()
@@ -46,13 +46,13 @@ Friend Class PathBuilder
                 ' At the ends the path is treated as straight, so the first offset is
                 ' perpendicular to previousPoint→points(0). points(1) plays no part in it.
                 If i = 0 Then
-                    after = Vector3D.Add(current, Vector3D.Subtract(current, before).Normalized())
+                    after = current + (current - before).Normalized()
                 End If
 
                 ' Mirror case: the last offset is perpendicular to last→nextPoint, and the
                 ' second-to-last point is not used.
                 If i = points.Count - 1 Then
-                    before = Vector3D.Subtract(current, Vector3D.Subtract(after, current).Normalized())
+                    before = current - (after - current).Normalized()
                 End If
 
                 offsetPoints.Add(ComputeCornerPoint(before, current, after, offset))
@@ -75,11 +75,11 @@ Friend Class PathBuilder
         Dim result As List(Of RibbonSegment)
         If points.Count >= 2 Then
             If previousPoint Is Nothing Then
-                previousPoint = Vector3D.Subtract(points(0), Vector3D.Subtract(points(1), points(0)))
+                previousPoint = points(0) - (points(1) - points(0))
             End If
 
             If nextPoint Is Nothing Then
-                nextPoint = Vector3D.Subtract(points(points.Count - 1), Vector3D.Subtract(points(points.Count - 2), points(points.Count - 1)))
+                nextPoint = points(points.Count - 1) - (points(points.Count - 2) - points(points.Count - 1))
             End If
 
             Dim outerPoints As List(Of Vector3D) = New List(Of Vector3D)()
@@ -102,11 +102,11 @@ Friend Class PathBuilder
                 End If
 
                 If i = 0 Then
-                    after = Vector3D.Add(current, Vector3D.Subtract(current, before).Normalized())
+                    after = current + (current - before).Normalized()
                 End If
 
                 If i = points.Count - 1 Then
-                    before = Vector3D.Subtract(current, Vector3D.Subtract(after, current).Normalized())
+                    before = current - (after - current).Normalized()
                 End If
 
                 outerPoints.Add(ComputeCornerPoint(before, current, after, offset + width / 2.0))
@@ -139,18 +139,18 @@ Friend Class PathBuilder
     ''' so the offset lines of both adjacent segments meet.
     ''' </summary>
     Public Shared Function ComputeCornerPoint(ByVal previousPoint As Vector3D, ByVal cornerPoint As Vector3D, ByVal nextPoint As Vector3D, ByVal offset As Double) As Vector3D
-        Dim direction As Vector3D = Vector3D.Subtract(cornerPoint, previousPoint).Normalized()
+        Dim direction As Vector3D = (cornerPoint - previousPoint).Normalized()
         Dim side As Vector3D = direction.Cross(New Vector3D(0.0, 0.0, 1.0))
         ' On a straight run the angle is ±π and tan(π/2) is huge, so only the sideways shift
         ' remains. For a right-angle turn with offset 1, the point moves 1 along the segment and 1
         ' sideways, √2 from the corner.
-        Dim corner As Vector3D = Vector3D.Add(Vector3D.Subtract(cornerPoint, Vector3D.Scale(direction, offset / Math.Tan(Vector3D.Subtract(cornerPoint, previousPoint).SignedAngle(Vector3D.Subtract(cornerPoint, nextPoint)) / 2.0))), Vector3D.Scale(side, offset))
+        Dim corner As Vector3D = cornerPoint - direction * (offset / Math.Tan((cornerPoint - previousPoint).SignedAngle(cornerPoint - nextPoint) / 2.0)) + side * offset
         Dim result As Vector3D
         ' Sharp turns push tan toward 0 and the mitre toward infinity, so the result is capped at
         ' 200 units from the corner. A NaN length fails this comparison and falls through to the
         ' NaN branch.
-        If Vector3D.Subtract(corner, cornerPoint).Length() > 200.0 Then
-            result = Vector3D.Add(cornerPoint, Vector3D.ScaleByInt(Vector3D.Subtract(corner, cornerPoint).Normalized(), 200))
+        If (corner - cornerPoint).Length() > 200.0 Then
+            result = cornerPoint + (corner - cornerPoint).Normalized() * 200
         ElseIf Double.IsNaN(corner.x) Or Double.IsNaN(corner.y) Or Double.IsNaN(corner.z) Then
             result = cornerPoint
         Else

@@ -11,16 +11,16 @@ Friend Class PolylineGeometry
         Do While (i <= lastIndex)
             Dim direction As Framework.GenericClasses.Geometry.Vector3D = Nothing
             If (i = 0) Then
-                direction = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)).Normalized()
+                direction = (points.Item((i + 1)) - points.Item(i)).Normalized()
             ElseIf (i = (points.Count - 1)) Then
-                direction = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item(i), points.Item((i - 1))).Normalized()
+                direction = (points.Item(i) - points.Item((i - 1))).Normalized()
             Else
                 ' Interior points use the chord between their neighbours, so at a corner the shift
                 ' is perpendicular to that chord rather than to either adjoining segment.
-                direction = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item((i - 1))).Normalized()
+                direction = (points.Item((i + 1)) - points.Item((i - 1))).Normalized()
             End If
             Dim normal As Framework.GenericClasses.Geometry.Vector3D = direction.Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1))
-            Dim offsetPoint As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item(i), Framework.GenericClasses.Geometry.Vector3D.Scale(normal, offset))
+            Dim offsetPoint As Framework.GenericClasses.Geometry.Vector3D = points.Item(i) - normal * offset
             list.Add(offsetPoint)
             i += 1
         Loop
@@ -32,9 +32,9 @@ Friend Class PolylineGeometry
     ''' (15,3), the fraction is 1.5 and the result is (15,0).
     ''' </summary>
     Public Shared Function ProjectPointOntoLine(ByVal point As Framework.GenericClasses.Geometry.Vector3D, ByVal lineStart As Framework.GenericClasses.Geometry.Vector3D, ByVal lineEnd As Framework.GenericClasses.Geometry.Vector3D) As Framework.GenericClasses.Geometry.Vector3D
-        Dim lineLength As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(lineEnd, lineStart).Length()
+        Dim lineLength As Double = (lineEnd - lineStart).Length()
         Dim fraction As Double = (((((point.x - lineStart.x) * (lineEnd.x - lineStart.x)) + ((point.y - lineStart.y) * (lineEnd.y - lineStart.y))) + ((point.z - lineStart.z) * (lineEnd.z - lineStart.z))) / (lineLength * lineLength))
-        Return Framework.GenericClasses.Geometry.Vector3D.Add(lineStart, Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(lineEnd, lineStart), fraction))
+        Return lineStart + (lineEnd - lineStart) * fraction
     End Function
 
     ''' <summary>
@@ -51,9 +51,9 @@ Friend Class PolylineGeometry
         Do While (i <= lastIndex)
             Dim projected As Framework.GenericClasses.Geometry.Vector3D = PolylineGeometry.ProjectPointOntoLine(point, points.Item(i), points.Item((i + 1)))
             If (Not projected Is Nothing) Then
-                Dim segmentLength As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)).Length()
-                Dim distanceToEnd As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), projected).Length()
-                Dim distanceToStart As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item(i), projected).Length()
+                Dim segmentLength As Double = (points.Item((i + 1)) - points.Item(i)).Length()
+                Dim distanceToEnd As Double = (points.Item((i + 1)) - projected).Length()
+                Dim distanceToStart As Double = (points.Item(i) - projected).Length()
                 Dim excess As Double = Math.Max((distanceToEnd - segmentLength), (distanceToStart - segmentLength))
                 If (excess < bestExcess) Then
                     bestExcess = excess
@@ -85,7 +85,7 @@ Friend Class PolylineGeometry
         Dim lastIndex As Integer = (points.Count - 2)
         Dim i As Integer = 0
         Do While (i <= lastIndex)
-            total += Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)).Length()
+            total += (points.Item((i + 1)) - points.Item(i)).Length()
             i += 1
         Loop
         Return total
@@ -103,7 +103,7 @@ Friend Class PolylineGeometry
         Dim lastIndex As Integer = (points.Count - 2)
         Dim i As Integer = 0
         Do While (i <= lastIndex)
-            Dim segmentLength As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)).Length()
+            Dim segmentLength As Double = (points.Item((i + 1)) - points.Item(i)).Length()
             ' For fractions of 0 or more, zero-length segments always pass this test, so the
             ' division below never sees a zero length. A target exactly on a vertex is taken from
             ' the start of the next segment.
@@ -113,7 +113,7 @@ Friend Class PolylineGeometry
                 Continue Do
             End If
             Dim segmentFraction As Double = ((targetDistance - travelled) / segmentLength)
-            result = Framework.GenericClasses.Geometry.Vector3D.Add(points.Item(i), Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)), segmentFraction))
+            result = points.Item(i) + (points.Item((i + 1)) - points.Item(i)) * segmentFraction
             Return result
         Loop
         Return points.Item((points.Count - 1))
@@ -142,13 +142,13 @@ Friend Class PolylineGeometry
         Dim lastIndex As Integer = (points.Count - 2)
         Dim i As Integer = 0
         Do While (i <= lastIndex)
-            Dim segmentLength As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)).Length()
+            Dim segmentLength As Double = (points.Item((i + 1)) - points.Item(i)).Length()
             If (Not started And ((travelled + segmentLength) > startDistance)) Then
                 Dim startRatio As Double = ((startDistance - travelled) / segmentLength)
                 ' Clamping puts a negative start fraction at the first vertex instead of
                 ' extrapolating.
                 startRatio = Math.Max(CDbl(0), Math.Min(CDbl(1), startRatio))
-                Dim startPoint As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(points.Item(i), Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)), startRatio))
+                Dim startPoint As Framework.GenericClasses.Geometry.Vector3D = points.Item(i) + (points.Item((i + 1)) - points.Item(i)) * startRatio
                 list.Add(startPoint)
                 started = True
             End If
@@ -160,7 +160,7 @@ Friend Class PolylineGeometry
                 Else
                     Dim endRatio As Double = ((endDistance - travelled) / segmentLength)
                     endRatio = Math.Max(CDbl(0), Math.Min(CDbl(1), endRatio))
-                    Dim endPoint As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(points.Item(i), Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(points.Item((i + 1)), points.Item(i)), endRatio))
+                    Dim endPoint As Framework.GenericClasses.Geometry.Vector3D = points.Item(i) + (points.Item((i + 1)) - points.Item(i)) * endRatio
                     list.Add(endPoint)
                     Return list
                 End If
@@ -233,10 +233,10 @@ Friend Class PolylineGeometry
                 j += 1
             Loop
             If (list.Count > 0) Then
-                Dim nearestDistance As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(list.Item(0), points.Item(i)).Length()
+                Dim nearestDistance As Double = (list.Item(0) - points.Item(i)).Length()
                 Dim nearest As Framework.GenericClasses.Geometry.Vector3D = list.Item(0)
                 For Each candidate As Framework.GenericClasses.Geometry.Vector3D In list
-                    Dim distance As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(candidate, points.Item(i)).Length()
+                    Dim distance As Double = (candidate - points.Item(i)).Length()
                     If (distance < nearestDistance) Then
                         nearestDistance = distance
                         nearest = candidate
@@ -258,15 +258,15 @@ Friend Class PolylineGeometry
         If (intersection Is Nothing) Then
             Return Nothing
         End If
-        Dim length1 As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(end1, start1).Length()
-        Dim distanceToEnd1 As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(intersection, end1).Length()
-        Dim distanceToStart1 As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(intersection, start1).Length()
+        Dim length1 As Double = (end1 - start1).Length()
+        Dim distanceToEnd1 As Double = (intersection - end1).Length()
+        Dim distanceToStart1 As Double = (intersection - start1).Length()
         If (distanceToEnd1 > length1) Or (distanceToStart1 > length1) Then
             Return Nothing
         End If
-        Dim length2 As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(end2, start2).Length()
-        Dim distanceToEnd2 As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(intersection, end2).Length()
-        Dim distanceToStart2 As Double = Framework.GenericClasses.Geometry.Vector3D.Subtract(intersection, start2).Length()
+        Dim length2 As Double = (end2 - start2).Length()
+        Dim distanceToEnd2 As Double = (intersection - end2).Length()
+        Dim distanceToStart2 As Double = (intersection - start2).Length()
         If (distanceToEnd2 > length2) Or (distanceToStart2 > length2) Then
             Return Nothing
         End If
@@ -278,8 +278,8 @@ Friend Class PolylineGeometry
     ''' Nothing, because their cross product is exactly 0.
     ''' </summary>
     Public Shared Function GetLineIntersection(ByVal start1 As Framework.GenericClasses.Geometry.Vector3D, ByVal end1 As Framework.GenericClasses.Geometry.Vector3D, ByVal start2 As Framework.GenericClasses.Geometry.Vector3D, ByVal end2 As Framework.GenericClasses.Geometry.Vector3D) As Framework.GenericClasses.Geometry.Vector3D
-        Dim direction1 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(end1, start1)
-        Dim direction2 As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(end2, start2)
+        Dim direction1 As Framework.GenericClasses.Geometry.Vector3D = end1 - start1
+        Dim direction2 As Framework.GenericClasses.Geometry.Vector3D = end2 - start2
         If (direction1.y * direction2.x) = (direction2.y * direction1.x) Then
             Return Nothing
         End If
@@ -331,8 +331,8 @@ Friend Class PolylineGeometry
         If (Double.IsInfinity(d) Or Double.IsNaN(d)) Then
             Return Nothing
         End If
-        Dim vector As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Add(lineStart, New Framework.GenericClasses.Geometry.Vector3D((d * lineDx), (d * lineDy), 0))
-        If (Framework.GenericClasses.Geometry.Vector3D.Subtract(lineStart, vector).Length() > Framework.GenericClasses.Geometry.Vector3D.Subtract(lineEnd, lineStart).Length()) Or (Framework.GenericClasses.Geometry.Vector3D.Subtract(lineStart, vector).Length() < 0.00001) Then
+        Dim vector As Framework.GenericClasses.Geometry.Vector3D = lineStart + New Framework.GenericClasses.Geometry.Vector3D((d * lineDx), (d * lineDy), 0)
+        If ((lineStart - vector).Length() > (lineEnd - lineStart).Length()) Or ((lineStart - vector).Length() < 0.00001) Then
             Return Nothing
         End If
         Return vector
@@ -346,14 +346,14 @@ Friend Class PolylineGeometry
         Dim lineDy As Double = (lineEnd.y - lineStart.y)
         ' Returns rayStart when it is within 0.0001 of lineStart or the lines are parallel.
         ' Otherwise it returns where the two infinite lines meet, with no range check.
-        If (Framework.GenericClasses.Geometry.Vector3D.Subtract(rayStart, lineStart).Length() < 0.0001) Then
+        If ((rayStart - lineStart).Length() < 0.0001) Then
             Return rayStart
         End If
         Dim factor As Double = (((((rayStart.x * rayDy) + (lineStart.y * rayDx)) - (rayStart.y * rayDx)) - (lineStart.x * rayDy)) / ((lineDx * rayDy) - (lineDy * rayDx)))
         If (Double.IsInfinity(factor) Or Double.IsNaN(factor)) Then
             Return rayStart
         End If
-        Return Framework.GenericClasses.Geometry.Vector3D.Add(lineStart, New Framework.GenericClasses.Geometry.Vector3D((factor * lineDx), (factor * lineDy), 0))
+        Return lineStart + New Framework.GenericClasses.Geometry.Vector3D((factor * lineDx), (factor * lineDy), 0)
     End Function
 
     ''' <summary>

@@ -9,10 +9,10 @@ Friend Class SplineTangents
         ' With no previous point, the result sits one unit past following, along the
         ' current-to-following direction.
         If (previous Is Nothing) Then
-            controlPoint = Framework.GenericClasses.Geometry.Vector3D.Add(following, Framework.GenericClasses.Geometry.Vector3D.Subtract(following, current).Normalized())
+            controlPoint = following + (following - current).Normalized()
         Else
-            Dim incoming As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(current, previous)
-            Dim outgoing As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(following, current)
+            Dim incoming As Framework.GenericClasses.Geometry.Vector3D = current - previous
+            Dim outgoing As Framework.GenericClasses.Geometry.Vector3D = following - current
             Dim incomingLength As Double = incoming.Length()
             Dim outgoingLength As Double = outgoing.Length()
             Dim outgoingDirection As Framework.GenericClasses.Geometry.Vector3D = outgoing.Normalized()
@@ -20,7 +20,7 @@ Friend Class SplineTangents
             ' The result is following + 10*(outgoing direction - incoming direction *
             ' outgoing/(incoming+outgoing length)). For three evenly spaced collinear points the
             ' ratio is 0.5, so the result lands 5 units past following.
-            controlPoint = Framework.GenericClasses.Geometry.Vector3D.Add(following, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(Framework.GenericClasses.Geometry.Vector3D.Subtract(Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(outgoingDirection, 1), Framework.GenericClasses.Geometry.Vector3D.Scale(incomingDirection, (outgoingLength / (incomingLength + outgoingLength)))), 10))
+            controlPoint = following + (outgoingDirection * 1 - incomingDirection * (outgoingLength / (incomingLength + outgoingLength))) * 10
         End If
         Return controlPoint
     End Function

@@ -33,12 +33,12 @@ Namespace App.Graphics
             Select Case controlType
                 Case BezierControlType.Automatic
                     'Calculate control points based on 1/2 distance between end points
-                    Dim distance = Vector3D.Subtract(UpstreamPoint, DownstreamPoint).Length()
+                    Dim distance = (UpstreamPoint - DownstreamPoint).Length()
                     ' With unit directions and end points 100 apart, each control point sits 50
                     ' from its end. The downstream control is behind the downstream point, so the
                     ' curve arrives travelling along downstreamDirectionIn.
-                    UpstreamControl = Vector3D.Add(UpstreamPoint, Vector3D.Scale(upstreamDirectionIn, 0.5 * distance))
-                    DownstreamControl = Vector3D.Subtract(DownstreamPoint, Vector3D.Scale(downstreamDirectionIn, 0.5 * distance))
+                    UpstreamControl = UpstreamPoint + upstreamDirectionIn * (0.5 * distance)
+                    DownstreamControl = DownstreamPoint - downstreamDirectionIn * (0.5 * distance)
                 Case BezierControlType.Explicit
                     UpstreamControl = upstreamDirectionIn
                     DownstreamControl = downstreamDirectionIn
@@ -49,20 +49,20 @@ Namespace App.Graphics
                     downstreamDirectionIn = SplineTangents.ComputeControlPoint(upstreamDirectionIn, upstreamPointIn,
                                                                                 downstreamPointIn)
                     '2. midpoint between upstream point and downstream point
-                    Dim upstreamToDownstreamMidpoint As Vector3D = Vector3D.Add(upstreamPointIn, Vector3D.DivideByInt(Vector3D.Subtract(downstreamPointIn, upstreamPointIn), 2))
+                    Dim upstreamToDownstreamMidpoint As Vector3D = upstreamPointIn + (downstreamPointIn - upstreamPointIn) / 2
                     '2. midpoint between downstream point and projected point
-                    Dim downstreamToDownstreamMidpoint As Vector3D = Vector3D.Add(downstreamPointIn, Vector3D.DivideByInt(Vector3D.Subtract(downstreamDirectionIn, downstreamPointIn), 2))
+                    Dim downstreamToDownstreamMidpoint As Vector3D = downstreamPointIn + (downstreamDirectionIn - downstreamPointIn) / 2
                     '3. Distance between upstream point and downstream point
-                    Dim distUp As Double = Vector3D.Subtract(downstreamPointIn, upstreamPointIn).Length()
+                    Dim distUp As Double = (downstreamPointIn - upstreamPointIn).Length()
                     'Distance between downstream point and projected point
-                    Dim distDown As Double = Vector3D.Subtract(downstreamDirectionIn, downstreamPointIn).Length()
+                    Dim distDown As Double = (downstreamDirectionIn - downstreamPointIn).Length()
                     'now calculate the offset towards the centre
-                    Dim normalLineToCircleCentre = Vector3D.Scale(Vector3D.Subtract(downstreamToDownstreamMidpoint, upstreamToDownstreamMidpoint),
-                                                                  distUp / (distUp + distDown))
+                    Dim normalLineToCircleCentre = (downstreamToDownstreamMidpoint - upstreamToDownstreamMidpoint) *
+                                                                  (distUp / (distUp + distDown))
                     ' The offset is the gap between the two midpoints, weighted by distUp /
                     ' (distUp + distDown). For example, with distUp 100 and distDown 50 it is two
                     ' thirds of that gap.
-                    DownstreamControl = Vector3D.Subtract(downstreamPointIn, normalLineToCircleCentre)
+                    DownstreamControl = downstreamPointIn - normalLineToCircleCentre
 
                     'Repeat for upstream
                     '1. find a point on the upstream side from the projection onto the direction of the downstream
@@ -70,17 +70,17 @@ Namespace App.Graphics
                                                                               upstreamPointIn)
 
                     '2. midpoint between projected point and upstream point
-                    Dim upstreamToUpstreamMidpoint As Vector3D = Vector3D.Add(upstreamDirectionIn, Vector3D.DivideByInt(Vector3D.Subtract(upstreamPointIn, upstreamDirectionIn), 2))
+                    Dim upstreamToUpstreamMidpoint As Vector3D = upstreamDirectionIn + (upstreamPointIn - upstreamDirectionIn) / 2
                     '2. midpoint between upstream point and downstream point
-                    Dim downstreamToUpstreamMidpoint As Vector3D = Vector3D.Add(upstreamPointIn, Vector3D.DivideByInt(Vector3D.Subtract(downstreamPointIn, upstreamPointIn), 2))
+                    Dim downstreamToUpstreamMidpoint As Vector3D = upstreamPointIn + (downstreamPointIn - upstreamPointIn) / 2
                     '3. Distance between upstream point and projected point
-                    Dim distDownstream As Double = Vector3D.Subtract(upstreamPointIn, upstreamDirectionIn).Length()
+                    Dim distDownstream As Double = (upstreamPointIn - upstreamDirectionIn).Length()
                     'Distance between upstream point and downstream point
-                    Dim distUpstream As Double = Vector3D.Subtract(downstreamPointIn, upstreamPointIn).Length()
+                    Dim distUpstream As Double = (downstreamPointIn - upstreamPointIn).Length()
                     'now calculate the offset towards the centre
-                    Dim normalLineToCircleCentreUp = Vector3D.Scale(Vector3D.Subtract(downstreamToUpstreamMidpoint, upstreamToUpstreamMidpoint),
-                                                                    distUpstream / (distDownstream + distUpstream))
-                    UpstreamControl = Vector3D.Add(upstreamPointIn, normalLineToCircleCentreUp)
+                    Dim normalLineToCircleCentreUp = (downstreamToUpstreamMidpoint - upstreamToUpstreamMidpoint) *
+                                                                    (distUpstream / (distDownstream + distUpstream))
+                    UpstreamControl = upstreamPointIn + normalLineToCircleCentreUp
 
                 Case Else
                     ' Reached only if an integer outside the defined enum values is cast to
@@ -117,7 +117,7 @@ Namespace App.Graphics
             Dim prevP As Vector3D = PointAt(0)
             For u = 0.01 To 1 Step 0.01
                 Dim p As Vector3D = PointAt(u)
-                Dim magnitude As Double = Vector3D.Subtract(p, prevP).Length()
+                Dim magnitude As Double = (p - prevP).Length()
                 prevP = p
                 sum += magnitude
                 If sum > distance Then

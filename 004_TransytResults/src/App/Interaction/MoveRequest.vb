@@ -70,7 +70,7 @@ Namespace App.Interaction
             ' listed twice gets both deltas, so run Merge first.
             For Each request As MoveRequest In requests
                 With request._vector
-                    .RawValue = Vector3D.Add(.RawValue, request._delta)
+                    .RawValue = .RawValue + request._delta
                 End With
             Next
 

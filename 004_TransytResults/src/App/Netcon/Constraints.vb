@@ -93,8 +93,8 @@ Namespace App.Netcon
                 ' Example: start (10,20), end (4,30) gives delta (-6,10), centre (7,25) and half
                 ' size (3,5,10). Abs makes the box the same whichever way the drag went. The depth
                 ' half size is fixed at 10 around the midpoint of the two z values.
-                Dim delta = Vector3D.Subtract(_endPoint, _startPoint)
-                Dim center = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(_endPoint, _startPoint), 2), _startPoint)
+                Dim delta = _endPoint - _startPoint
+                Dim center = (_endPoint - _startPoint) / 2 + _startPoint
                 Dim halfSize = New Vector3D(Math.Abs(delta.x / 2), Math.Abs(delta.y / 2), 10)
                 Dim box = New BoundingBox(center, halfSize)
                 Dim hits As ICollection(Of IPickable) = SpatialQueries.QueryBox(NetconData.Octree, box)
@@ -140,9 +140,9 @@ Namespace App.Netcon
 
             If _state = SelectionState.Dragging Then
 
-                Dim delta = Vector3D.Subtract(_endPoint, _startPoint)
-                Dim cornerA = Vector3D.Add(_startPoint, New Vector3D(delta.x, 0, 0))
-                Dim cornerB = Vector3D.Subtract(_endPoint, New Vector3D(delta.x, 0, 0))
+                Dim delta = _endPoint - _startPoint
+                Dim cornerA = _startPoint + New Vector3D(delta.x, 0, 0)
+                Dim cornerB = _endPoint - New Vector3D(delta.x, 0, 0)
                 ' The fill (alpha 0.1) comes first and the red outline second, so the border is
                 ' drawn over the fill. Both vertex orders go around the rectangle, so neither
                 ' shape crosses itself.
@@ -271,9 +271,9 @@ Namespace App.Netcon
 
             If _state = ZoomState.Dragging Then
 
-                Dim delta = Vector3D.Subtract(_endPoint, _startPoint)
-                Dim cornerA = Vector3D.Add(_startPoint, New Vector3D(delta.x, 0, 0))
-                Dim cornerB = Vector3D.Subtract(_endPoint, New Vector3D(delta.x, 0, 0))
+                Dim delta = _endPoint - _startPoint
+                Dim cornerA = _startPoint + New Vector3D(delta.x, 0, 0)
+                Dim cornerB = _endPoint - New Vector3D(delta.x, 0, 0)
                 OpenGL.GL.GLColor4f(0, 0, 0, 0.1F)
                 OpenGL.GL.GLBegin(OpenGL.GL.gl_QUADS)
                 OpenGL.GL.GLVertex3d(_startPoint.x, _startPoint.y, _startPoint.z)
@@ -397,7 +397,7 @@ Namespace App.Netcon
             ' The hit test uses the previous input and runs only when the pointer has actually
             ' moved. The tooltip survives only while the pointer stays over the same element.
             If _lastInput IsNot Nothing And _hoverTooltip IsNot Nothing Then
-                If Vector3D.Subtract(_lastInput.IntersectPoint, current.IntersectPoint).Length() > 0 Then
+                If (_lastInput.IntersectPoint - current.IntersectPoint).Length() > 0 Then
 
                     Dim hit = SpatialQueries.FindNearestHit(NetconData.Octree, _lastInput)
                     Dim element As DiagramElement = Nothing

@@ -176,7 +176,7 @@ Namespace App.Netcon
                 ' does not drag. The flag check lets a drag that already started keep going after
                 ' _isMouseDown was cleared.
                 If currentPick.Button = MouseButtons.Left And (Me._isMouseDown = True Or Me._isDragging = True) Then
-                    If Vector3D.Subtract(currentPick.IntersectPoint, previousPick.IntersectPoint).Length() > 0 Then
+                    If (currentPick.IntersectPoint - previousPick.IntersectPoint).Length() > 0 Then
                         If Me._isDragging = False Then
 
                             If NetconData.SelectionManager.SelectedRenderableItems.Count > 1 Then
@@ -599,7 +599,7 @@ Namespace App.Netcon
 
 
                 If currentPick.Button = MouseButtons.Left And (Me._isMouseDown = True Or Me._isDragging = True) Then
-                    If Vector3D.Subtract(currentPick.IntersectPoint, previousPick.IntersectPoint).Length() > 0 Then
+                    If (currentPick.IntersectPoint - previousPick.IntersectPoint).Length() > 0 Then
 
                         If Me._isDragging = False Then
 

@@ -82,14 +82,14 @@ Friend MustInherit Class ConnectionViewBase
         ' This vector points from the end back to the start. The hit quad is pulled in 6 units
         ' from the start end and 3 units from the end end. For example, a 20-unit connection is
         ' hit-tested over only 11 units, at width 2*offset.
-        Dim entryToExit As Vector3D = Vector3D.Subtract(entryCentre, exitCentre)
+        Dim entryToExit As Vector3D = entryCentre - exitCentre
         Dim down As Vector3D = entryToExit.Cross(New Vector3D(0, 0, 1)).Normalized()
         Dim offset As Double = NetconDataTransyt.GraphicsOptionsTransyt.double_8
 
-        _boundingQuad.Vertex0 = Vector3D.Subtract(Vector3D.Add(entryCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.Vertex1 = Vector3D.Subtract((Vector3D.Subtract(entryCentre, Vector3D.Scale(down, offset))), Vector3D.ScaleByInt(entryToExit.Normalized(), 6))
-        _boundingQuad.Vertex2 = Vector3D.Add(Vector3D.Subtract(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
-        _boundingQuad.Vertex3 = Vector3D.Add(Vector3D.Add(exitCentre, Vector3D.Scale(down, offset)), Vector3D.ScaleByInt(entryToExit.Normalized(), 3))
+        _boundingQuad.Vertex0 = entryCentre + down * offset - entryToExit.Normalized() * 6
+        _boundingQuad.Vertex1 = (entryCentre - down * offset) - entryToExit.Normalized() * 6
+        _boundingQuad.Vertex2 = exitCentre - down * offset + entryToExit.Normalized() * 3
+        _boundingQuad.Vertex3 = exitCentre + down * offset + entryToExit.Normalized() * 3
         CollisionObject.RecalculateBounds()
     End Sub
 
@@ -107,7 +107,7 @@ Friend MustInherit Class ConnectionViewBase
             End If
             ' The hit quad is rebuilt whenever a drawn end differs from the value cached at the
             ' last UpdateGeometry.
-            If (Not Vector3D.IsEqual(startPos, Me.cachedStartPosition)) Then Me.UpdateGeometry()
+            If (Not (startPos = Me.cachedStartPosition)) Then Me.UpdateGeometry()
 
             Dim endPos As Vector3D
             If Me.IsEntry Then
@@ -115,7 +115,7 @@ Friend MustInherit Class ConnectionViewBase
             Else
                 endPos = Me.GetStartPosition()
             End If
-            If (Not Vector3D.IsEqual(endPos, Me.cachedEndPosition)) Then Me.UpdateGeometry()
+            If (Not (endPos = Me.cachedEndPosition)) Then Me.UpdateGeometry()
 
             Dim bendWidth1 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_8.Value
             Dim colour1 As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_3.Value
@@ -124,12 +124,12 @@ Friend MustInherit Class ConnectionViewBase
             End If
             colour1.ApplyGlColorWithAlpha(1)
 
-            Dim down As Vector3D = Vector3D.Subtract(endPos, startPos).Cross(New Vector3D(0, 0, 1)).Normalized()
+            Dim down As Vector3D = (endPos - startPos).Cross(New Vector3D(0, 0, 1)).Normalized()
             ' The band is bendWidth1 wide, centred on the line with half the width on each side.
-            Dim corner1 As Vector3D = Vector3D.Subtract(endPos, (Vector3D.DivideByInt(Vector3D.Scale(down, bendWidth1), 2)))
-            Dim corner2 As Vector3D = Vector3D.Subtract(startPos, (Vector3D.DivideByInt(Vector3D.Scale(down, bendWidth1), 2)))
-            Dim corner3 As Vector3D = Vector3D.Add(startPos, (Vector3D.DivideByInt(Vector3D.Scale(down, bendWidth1), 2)))
-            Dim corner4 As Vector3D = Vector3D.Add(endPos, (Vector3D.DivideByInt(Vector3D.Scale(down, bendWidth1), 2)))
+            Dim corner1 As Vector3D = endPos - (down * bendWidth1 / 2)
+            Dim corner2 As Vector3D = startPos - (down * bendWidth1 / 2)
+            Dim corner3 As Vector3D = startPos + (down * bendWidth1 / 2)
+            Dim corner4 As Vector3D = endPos + (down * bendWidth1 / 2)
             GeometryRenderer.DrawQuad(corner1, corner2, corner3, corner4)
             GeometryRenderer.DrawLineLoop(corner1, corner2, corner3, corner4)
 
@@ -143,11 +143,11 @@ Friend MustInherit Class ConnectionViewBase
 
 
                 Dim bendWidth2 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_5.Value
-                Dim along As Vector3D = Vector3D.Subtract(endPos, startPos).Normalized()
+                Dim along As Vector3D = (endPos - startPos).Normalized()
 
                 If num = 2 Then
-                    along = Vector3D.ScaleByInt(along, -1)
-                    down = Vector3D.ScaleByInt(down, -1)
+                    along = along * -1
+                    down = down * -1
                 End If
 
                 Dim tipBase As Vector3D
@@ -158,19 +158,19 @@ Friend MustInherit Class ConnectionViewBase
                 If (TypeOf Me.AttachedLinkOrTrafficStream Is TransytDiagram.PedestrianCrossingView) Then
                     bendWidth2 *= 0.75
                     ' this one is a sort of rounded shape
-                    tipBase = Vector3D.Add((Vector3D.DivideByInt(Vector3D.Add(endPos, startPos), 2)), (Vector3D.DivideByInt(Vector3D.Scale(along, bendWidth2), 2)))
+                    tipBase = ((endPos + startPos) / 2) + (along * bendWidth2 / 2)
                 ElseIf TypeOf Me Is WideAreaConnectionView Then
                     bendWidth2 *= 1.5
-                    tipBase = Vector3D.Add((Vector3D.DivideByInt(Vector3D.Add(endPos, startPos), 2)), (Vector3D.DivideByInt(Vector3D.Scale(along, bendWidth2), 2)))
+                    tipBase = ((endPos + startPos) / 2) + (along * bendWidth2 / 2)
                 Else
                     ' this one is a triangular point shape
-                    tipBase = Vector3D.Subtract((Vector3D.DivideByInt((Vector3D.Add(endPos, startPos)), 2)), (Vector3D.DivideByInt(Vector3D.ScaleByInt(Vector3D.Scale(along, bendWidth2), 3), 2)))
+                    tipBase = ((endPos + startPos) / 2) - (along * bendWidth2 * 3 / 2)
                 End If
 
 
-                Dim wingA As Vector3D = Vector3D.Add(tipBase, Vector3D.Scale(down, bendWidth2))
-                Dim wingB As Vector3D = Vector3D.Subtract(tipBase, Vector3D.Scale(down, bendWidth2))
-                GeometryRenderer.DrawTriangle(Vector3D.Add(tipBase, Vector3D.ScaleByInt(Vector3D.Scale(along, bendWidth2), 3)), wingB, wingA)
+                Dim wingA As Vector3D = tipBase + down * bendWidth2
+                Dim wingB As Vector3D = tipBase - down * bendWidth2
+                GeometryRenderer.DrawTriangle(tipBase + along * bendWidth2 * 3, wingB, wingA)
             Next
 
             If Me.HasState(0) Then

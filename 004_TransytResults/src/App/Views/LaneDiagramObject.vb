@@ -148,26 +148,26 @@ Partial Public Class LaneDiagramObject
             Dim lateralOffset As Integer = 0
             If bendInternal.EndSegment IsNot Nothing And bendInternal.StartSegment IsNot Nothing Then
                 ' existing segment
-                Dim P1 As Vector3D = Vector3D.Add(bendInternal.StartSegment.VertexEnd, Vector3D.Scale(bendInternal.StartSegment.VectorPerpendicular, distanceStart))
-                Dim P2 As Vector3D = Vector3D.Add(bendInternal.EndSegment.VertexEnd, Vector3D.Scale(bendInternal.EndSegment.VectorPerpendicular, distanceStart))
-                Dim P3 As Vector3D = Vector3D.Add(bendInternal.StartSegment.VertexEnd, Vector3D.Scale(bendInternal.StartSegment.VectorPerpendicular, distEnd))
-                Dim P4 As Vector3D = Vector3D.Add(bendInternal.EndSegment.VertexEnd, Vector3D.Scale(bendInternal.EndSegment.VectorPerpendicular, distEnd))
-                Dim P5 As Vector3D = Vector3D.Add(bendInternal.StartSegment.VertexStart, Vector3D.Scale(bendInternal.StartSegment.VectorPerpendicular, distEnd))
-                Dim P6 As Vector3D = Vector3D.Add(bendInternal.EndSegment.VertexStart, Vector3D.Scale(bendInternal.EndSegment.VectorPerpendicular, distEnd))
-                Dim P7 As Vector3D = Vector3D.Add(bendInternal.StartSegment.VertexStart, Vector3D.Scale(bendInternal.StartSegment.VectorPerpendicular, distanceStart))
-                Dim P8 As Vector3D = Vector3D.Add(bendInternal.EndSegment.VertexStart, Vector3D.Scale(bendInternal.EndSegment.VectorPerpendicular, distanceStart))
+                Dim P1 As Vector3D = bendInternal.StartSegment.VertexEnd + bendInternal.StartSegment.VectorPerpendicular * distanceStart
+                Dim P2 As Vector3D = bendInternal.EndSegment.VertexEnd + bendInternal.EndSegment.VectorPerpendicular * distanceStart
+                Dim P3 As Vector3D = bendInternal.StartSegment.VertexEnd + bendInternal.StartSegment.VectorPerpendicular * distEnd
+                Dim P4 As Vector3D = bendInternal.EndSegment.VertexEnd + bendInternal.EndSegment.VectorPerpendicular * distEnd
+                Dim P5 As Vector3D = bendInternal.StartSegment.VertexStart + bendInternal.StartSegment.VectorPerpendicular * distEnd
+                Dim P6 As Vector3D = bendInternal.EndSegment.VertexStart + bendInternal.EndSegment.VectorPerpendicular * distEnd
+                Dim P7 As Vector3D = bendInternal.StartSegment.VertexStart + bendInternal.StartSegment.VectorPerpendicular * distanceStart
+                Dim P8 As Vector3D = bendInternal.EndSegment.VertexStart + bendInternal.EndSegment.VectorPerpendicular * distanceStart
                 ' P1 is the incoming segment's offset end and P8 the outgoing segment's offset
                 ' start. When they coincide that point is used; otherwise ComputeCornerPoint of
                 ' the two segments at that offset is used. P3 and P6 play the same role for the
                 ' distEnd edge.
-                If Vector3D.IsEqual(P1, P8) Then
+                If P1 = P8 Then
                     ' Using vertex
                     viewData.PositionStart = P1
                 Else
                     ' Using corner point
                     viewData.PositionStart = bendInternal.StartSegment.ComputeCornerPoint(bendInternal.EndSegment, distanceStart)
                 End If
-                If Vector3D.IsEqual(P3, P6) Then
+                If P3 = P6 Then
                     ' Using vertex
                     viewData.PositionEnd = P3
                 Else
@@ -177,13 +177,13 @@ Partial Public Class LaneDiagramObject
                 _cornersByBend.Add(bendInternal, viewData)
             ElseIf bendInternal.EndSegment Is Nothing Then
                 ' Last segment
-                viewData.PositionStart = Vector3D.Subtract(Vector3D.Add(bendInternal.Bend.Position.Value, Vector3D.Scale(bendInternal.StartSegment.VectorPerpendicular, distanceStart)), Vector3D.ScaleByInt(bendInternal.StartSegment.VectorDirection, lateralOffset))
-                viewData.PositionEnd = Vector3D.Subtract(Vector3D.Add(bendInternal.Bend.Position.Value, Vector3D.Scale(bendInternal.StartSegment.VectorPerpendicular, distEnd)), Vector3D.ScaleByInt(bendInternal.StartSegment.VectorDirection, lateralOffset))
+                viewData.PositionStart = bendInternal.Bend.Position.Value + bendInternal.StartSegment.VectorPerpendicular * distanceStart - bendInternal.StartSegment.VectorDirection * lateralOffset
+                viewData.PositionEnd = bendInternal.Bend.Position.Value + bendInternal.StartSegment.VectorPerpendicular * distEnd - bendInternal.StartSegment.VectorDirection * lateralOffset
                 _cornersByBend.Add(bendInternal, viewData)
             ElseIf bendInternal.StartSegment Is Nothing Then
                 ' First segment
-                viewData.PositionStart = Vector3D.Subtract(Vector3D.Add(bendInternal.Bend.Position.Value, Vector3D.Scale(bendInternal.EndSegment.VectorPerpendicular, distanceStart)), Vector3D.ScaleByInt(bendInternal.EndSegment.VectorDirection, lateralOffset))
-                viewData.PositionEnd = Vector3D.Subtract(Vector3D.Add(bendInternal.Bend.Position.Value, Vector3D.Scale(bendInternal.EndSegment.VectorPerpendicular, distEnd)), Vector3D.ScaleByInt(bendInternal.EndSegment.VectorDirection, lateralOffset))
+                viewData.PositionStart = bendInternal.Bend.Position.Value + bendInternal.EndSegment.VectorPerpendicular * distanceStart - bendInternal.EndSegment.VectorDirection * lateralOffset
+                viewData.PositionEnd = bendInternal.Bend.Position.Value + bendInternal.EndSegment.VectorPerpendicular * distEnd - bendInternal.EndSegment.VectorDirection * lateralOffset
                 _cornersByBend.Add(bendInternal, viewData)
             End If
         Next
@@ -778,7 +778,7 @@ Partial Public Class LaneDiagramObject
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
         perpendicular = perpendicular.Normalized()
         ' Arrows start in the middle of the lane, a little back from the stop line
-        Dim arrowStart As Vector3D = Vector3D.Subtract(Vector3D.Add(cornerStart, Vector3D.DivideByInt(Vector3D.Subtract(cornerEnd, cornerStart), 2)), Vector3D.ScaleByInt(ParentTrafficstream.line.EndBend.StartSegment.VectorDirection, 5))
+        Dim arrowStart As Vector3D = cornerStart + (cornerEnd - cornerStart) / 2 - ParentTrafficstream.line.EndBend.StartSegment.VectorDirection * 5
         If HasState(1, Nothing) Then
             colourArrow = colourArrow.BlendWithWhite()
         End If
@@ -787,7 +787,7 @@ Partial Public Class LaneDiagramObject
         If lane.LeftMovementArrow Or lane.AheadMovementArrow Or lane.RightMovementArrow Then
             ' A shared stem runs a further 3 units back. It is drawn once if any movement arrow is
             ' set.
-            Dim stemEnd As Vector3D = Vector3D.Subtract(arrowStart, Vector3D.ScaleByInt(direction, 3))
+            Dim stemEnd As Vector3D = arrowStart - direction * 3
             GL.GLBegin(GL.gl_LINES)
             GL.GLVertex3d(arrowStart.x, arrowStart.y, arrowStart.z)
             GL.GLVertex3d(stemEnd.x, stemEnd.y, stemEnd.z)
@@ -797,10 +797,10 @@ Partial Public Class LaneDiagramObject
         If lane.AheadMovementArrow Then
             ' The ahead arrow's tip is 3.1 ahead of arrowStart (0.5 plus 2.6). Its head base is
             ' 1.5 ahead and 1.0 to either side.
-            Dim aheadBase As Vector3D = Vector3D.Add(arrowStart, Vector3D.Scale(direction, 0.5))
-            Dim tip As Vector3D = Vector3D.Add(aheadBase, Vector3D.Scale(direction, arrowLength))
-            Dim headSide1 As Vector3D = Vector3D.Subtract(Vector3D.Add(aheadBase, Vector3D.Scale(direction, headLength)), Vector3D.Scale(perpendicular, headWidth))
-            Dim headSide2 As Vector3D = Vector3D.Add(Vector3D.Add(aheadBase, Vector3D.Scale(direction, headLength)), Vector3D.Scale(perpendicular, headWidth))
+            Dim aheadBase As Vector3D = arrowStart + direction * 0.5
+            Dim tip As Vector3D = aheadBase + direction * arrowLength
+            Dim headSide1 As Vector3D = aheadBase + direction * headLength - perpendicular * headWidth
+            Dim headSide2 As Vector3D = aheadBase + direction * headLength + perpendicular * headWidth
             GL.GLBegin(GL.gl_LINES)
             GL.GLVertex3d(arrowStart.x, arrowStart.y, arrowStart.z)
             GL.GLVertex3d(tip.x, tip.y, tip.z)
@@ -815,9 +815,9 @@ Partial Public Class LaneDiagramObject
         If lane.LeftMovementArrow Then
             ' Side arrows have their tip 2.6 sideways and their head base 1.0 sideways, spread 1.0
             ' forward and back.
-            Dim tip As Vector3D = Vector3D.Subtract(arrowStart, Vector3D.Scale(perpendicular, arrowLength))
-            Dim headSide1 As Vector3D = Vector3D.Subtract(Vector3D.Subtract(arrowStart, Vector3D.Scale(perpendicular, headLength)), Vector3D.Scale(direction, headWidth))
-            Dim headSide2 As Vector3D = Vector3D.Add(Vector3D.Subtract(arrowStart, Vector3D.Scale(perpendicular, headLength)), Vector3D.Scale(direction, headWidth))
+            Dim tip As Vector3D = arrowStart - perpendicular * arrowLength
+            Dim headSide1 As Vector3D = arrowStart - perpendicular * headLength - direction * headWidth
+            Dim headSide2 As Vector3D = arrowStart - perpendicular * headLength + direction * headWidth
             GL.GLBegin(GL.gl_LINES)
             GL.GLVertex3d(arrowStart.x, arrowStart.y, arrowStart.z)
             GL.GLVertex3d(tip.x, tip.y, tip.z)
@@ -830,9 +830,9 @@ Partial Public Class LaneDiagramObject
         End If
 
         If lane.RightMovementArrow Then
-            Dim tip As Vector3D = Vector3D.Add(arrowStart, Vector3D.Scale(perpendicular, arrowLength))
-            Dim headSide1 As Vector3D = Vector3D.Add(Vector3D.Add(arrowStart, Vector3D.Scale(perpendicular, headLength)), Vector3D.Scale(direction, headWidth))
-            Dim headSide2 As Vector3D = Vector3D.Subtract(Vector3D.Add(arrowStart, Vector3D.Scale(perpendicular, headLength)), Vector3D.Scale(direction, headWidth))
+            Dim tip As Vector3D = arrowStart + perpendicular * arrowLength
+            Dim headSide1 As Vector3D = arrowStart + perpendicular * headLength + direction * headWidth
+            Dim headSide2 As Vector3D = arrowStart + perpendicular * headLength - direction * headWidth
             GL.GLBegin(GL.gl_LINES)
             GL.GLVertex3d(arrowStart.x, arrowStart.y, arrowStart.z)
             GL.GLVertex3d(tip.x, tip.y, tip.z)
@@ -857,25 +857,25 @@ Partial Public Class LaneDiagramObject
 
         If FrameworkModelMapping.EndBend.EndSegment Is Nothing And FrameworkModelMapping.StartBend.StartSegment Is Nothing Then
             'First and last bend
-            P(0) = Vector3D.Add(FrameworkModelMapping.VertexEnd, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtStartOfBendFromCentreOfBend))  'Nearside
-            P(1) = Vector3D.Add(FrameworkModelMapping.VertexEnd, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtEndOfBendFromCentreOfBend))           'Offside
-            P(2) = Vector3D.Add(FrameworkModelMapping.VertexStart, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtEndOfBendFromCentreOfBend))
-            P(3) = Vector3D.Add(FrameworkModelMapping.VertexStart, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtStartOfBendFromCentreOfBend))
+            P(0) = FrameworkModelMapping.VertexEnd + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtStartOfBendFromCentreOfBend  'Nearside
+            P(1) = FrameworkModelMapping.VertexEnd + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtEndOfBendFromCentreOfBend           'Offside
+            P(2) = FrameworkModelMapping.VertexStart + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtEndOfBendFromCentreOfBend
+            P(3) = FrameworkModelMapping.VertexStart + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtStartOfBendFromCentreOfBend
             Return P
         Else
             'Other bends
             If FrameworkModelMapping.EndBend.EndSegment Is Nothing Then
 
-                P(0) = Vector3D.Add(FrameworkModelMapping.VertexEnd, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtStartOfBendFromCentreOfBend))  'Nearside
-                P(1) = Vector3D.Add(FrameworkModelMapping.VertexEnd, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtEndOfBendFromCentreOfBend))   'Offside
+                P(0) = FrameworkModelMapping.VertexEnd + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtStartOfBendFromCentreOfBend  'Nearside
+                P(1) = FrameworkModelMapping.VertexEnd + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtEndOfBendFromCentreOfBend   'Offside
 
                 P(3) = FrameworkModelMapping.StartBend.StartSegment.ComputeCornerPoint(FrameworkModelMapping, PerpSideOfLaneAtStartOfBendFromCentreOfBend) 'Nearside
                 P(2) = FrameworkModelMapping.StartBend.StartSegment.ComputeCornerPoint(FrameworkModelMapping, PerpSideOfLaneAtEndOfBendFromCentreOfBend)   'Offside
 
 
             ElseIf FrameworkModelMapping.StartBend.StartSegment Is Nothing Then
-                P(2) = Vector3D.Add(FrameworkModelMapping.VertexStart, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtEndOfBendFromCentreOfBend))  'Offside
-                P(3) = Vector3D.Add(FrameworkModelMapping.VertexStart, Vector3D.Scale(FrameworkModelMapping.VectorPerpendicular, PerpSideOfLaneAtStartOfBendFromCentreOfBend))   'Nearside
+                P(2) = FrameworkModelMapping.VertexStart + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtEndOfBendFromCentreOfBend  'Offside
+                P(3) = FrameworkModelMapping.VertexStart + FrameworkModelMapping.VectorPerpendicular * PerpSideOfLaneAtStartOfBendFromCentreOfBend   'Nearside
 
                 P(0) = FrameworkModelMapping.ComputeCornerPoint(FrameworkModelMapping.EndBend.EndSegment, PerpSideOfLaneAtStartOfBendFromCentreOfBend) 'Nearside
                 P(1) = FrameworkModelMapping.ComputeCornerPoint(FrameworkModelMapping.EndBend.EndSegment, PerpSideOfLaneAtEndOfBendFromCentreOfBend)   'Offside
@@ -918,7 +918,7 @@ Partial Public Class LaneDiagramObject
     Public Sub AddDragItems(FrameworkModelMapping As NetconLineSegment, mouse1 As PickInput, mouse2 As PickInput, list As List(Of App.Interaction.MoveRequest)) Handles _line.SegmentGetItemsMoving
 
         If FrameworkModelMapping.HitSelected Then
-            Dim vector As Vector3D = Vector3D.Subtract(mouse2.IntersectPoint, mouse1.IntersectPoint)
+            Dim vector As Vector3D = mouse2.IntersectPoint - mouse1.IntersectPoint
 
             list.Add(TransytNetconView.CreateMovableItem(FrameworkModelMapping.EndBend, vector, App.Interaction.Grade.Medium))
             list.Add(TransytNetconView.CreateMovableItem(FrameworkModelMapping.StartBend, vector, App.Interaction.Grade.Medium))

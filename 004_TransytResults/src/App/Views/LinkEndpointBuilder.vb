@@ -11,8 +11,8 @@ Friend Class LinkEndpointBuilder
         ' On a loop, where both ends share one node, the start and end bends move by the full drag
         ' offset. BuildLinkEndSegments returns nothing for that case.
         If link.StartTrafficNode IsNot Nothing AndAlso link.StartTrafficNode.Equals(link.EndTrafficNode) Then
-            objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
-            objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
+            objectList.Add(TransytNetconView.CreateMovableItem(startBend, newPosition - oldPosition, Grade.Medium))
+            objectList.Add(TransytNetconView.CreateMovableItem(endBend, newPosition - oldPosition, Grade.Medium))
             Return objectList
         End If
         ' True when the line has a single segment, meaning the bend after the start bend is the
@@ -29,16 +29,16 @@ Friend Class LinkEndpointBuilder
                 Dim rotatedEndPosition As Vector3D = RotateAboutPivot(link.EndTrafficNode.TrafficNode.Position.RawValue, link.EndTrafficNode.TrafficNode.Position.RawValue, link.line.EndBend.Bend.Position.RawValue, newPosition, oldPosition)
                 ' Each MoveRequest carries an offset from the bend's current position, not an
                 ' absolute position.
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(rotatedStartPosition, startPosition), Grade.High))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(rotatedEndPosition, endPosition), Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, rotatedStartPosition - startPosition, Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, rotatedEndPosition - endPosition, Grade.High))
             Else
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, newPosition - oldPosition, Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, newPosition - oldPosition, Grade.Medium))
             End If
         Else
             Dim bendPosition As Vector3D = link.line.StartBend.Bend.Position.RawValue
             Dim rotatedBendPosition As Vector3D = RotateAboutPivot(newPosition, oldPosition, link.line.StartBend.Bend.Position.RawValue, link.line.StartBend.EndSegment.EndBend.Bend.Position.RawValue, link.line.StartBend.EndSegment.EndBend.Bend.Position.RawValue)
-            objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(rotatedBendPosition, bendPosition), Grade.High))
+            objectList.Add(TransytNetconView.CreateMovableItem(startBend, rotatedBendPosition - bendPosition, Grade.High))
         End If
         Return objectList
     End Function
@@ -62,18 +62,18 @@ Friend Class LinkEndpointBuilder
                 Dim rotatedEndPosition As Vector3D = RotateAboutPivot(newPosition, oldPosition, endBend.Bend.Position.RawValue, link.StartTrafficNode.TrafficNode.Position.RawValue, link.StartTrafficNode.TrafficNode.Position.RawValue)
                 Dim startPosition As Vector3D = startBend.Bend.Position.RawValue
                 Dim rotatedStartPosition As Vector3D = RotateAboutPivot(link.StartTrafficNode.TrafficNode.Position.RawValue, link.StartTrafficNode.TrafficNode.Position.RawValue, startBend.Bend.Position.RawValue, newPosition, oldPosition)
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(rotatedStartPosition, startPosition), Grade.High))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(rotatedEndPosition, endPosition), Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, rotatedStartPosition - startPosition, Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, rotatedEndPosition - endPosition, Grade.High))
             Else
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, newPosition - oldPosition, Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, newPosition - oldPosition, Grade.Medium))
             End If
         Else
             ' With more than one segment, only the end bend moves, turned about the bend before
             ' it.
             Dim bendPosition As Vector3D = link.line.EndBend.Bend.Position.RawValue
             Dim rotatedBendPosition As Vector3D = RotateAboutPivot(newPosition, oldPosition, link.line.EndBend.Bend.Position.RawValue, link.line.EndBend.StartSegment.StartBend.Bend.Position.RawValue, link.line.EndBend.StartSegment.StartBend.Bend.Position.RawValue)
-            objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(rotatedBendPosition, bendPosition), Grade.High))
+            objectList.Add(TransytNetconView.CreateMovableItem(endBend, rotatedBendPosition - bendPosition, Grade.High))
         End If
         Return objectList
     End Function
@@ -87,8 +87,8 @@ Friend Class LinkEndpointBuilder
         Dim startBend As NetconBend = arm.line.StartBend
         Dim endBend As NetconBend = arm.line.EndBend
         If arm.Arm.StartTrafficNode IsNot Nothing AndAlso arm.Arm.StartTrafficNode.Equals(arm.Arm.EndTrafficNode) Then
-            objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
-            objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
+            objectList.Add(TransytNetconView.CreateMovableItem(startBend, newPosition - oldPosition, Grade.Medium))
+            objectList.Add(TransytNetconView.CreateMovableItem(endBend, newPosition - oldPosition, Grade.Medium))
             Return objectList
         End If
         ' True when the arm's line has a single segment.
@@ -98,16 +98,16 @@ Friend Class LinkEndpointBuilder
                 Dim rotatedStartPosition As Vector3D = RotateAboutPivot(newPosition, oldPosition, arm.line.StartBend.Bend.Position.RawValue, arm.Arm.EndTrafficNode.Position.RawValue, arm.Arm.EndTrafficNode.Position.RawValue)
                 Dim endPosition As Vector3D = arm.line.EndBend.Bend.Position.RawValue
                 Dim rotatedEndPosition As Vector3D = RotateAboutPivot(arm.Arm.EndTrafficNode.Position.RawValue, arm.Arm.EndTrafficNode.Position.RawValue, arm.line.EndBend.Bend.Position.RawValue, newPosition, oldPosition)
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(rotatedStartPosition, startPosition), Grade.High))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(rotatedEndPosition, endPosition), Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, rotatedStartPosition - startPosition, Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, rotatedEndPosition - endPosition, Grade.High))
             Else
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, newPosition - oldPosition, Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, newPosition - oldPosition, Grade.Medium))
             End If
         Else
             Dim bendPosition As Vector3D = arm.line.StartBend.Bend.Position.RawValue
             Dim rotatedBendPosition As Vector3D = RotateAboutPivot(newPosition, oldPosition, arm.line.StartBend.Bend.Position.RawValue, arm.line.StartBend.EndSegment.EndBend.Bend.Position.RawValue, arm.line.StartBend.EndSegment.EndBend.Bend.Position.RawValue)
-            objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(rotatedBendPosition, bendPosition), Grade.High))
+            objectList.Add(TransytNetconView.CreateMovableItem(startBend, rotatedBendPosition - bendPosition, Grade.High))
         End If
         Return objectList
     End Function
@@ -128,18 +128,18 @@ Friend Class LinkEndpointBuilder
                 Dim rotatedEndPosition As Vector3D = RotateAboutPivot(newPosition, oldPosition, arm.line.EndBend.Bend.Position.RawValue, arm.Arm.StartTrafficNode.Position.RawValue, arm.Arm.StartTrafficNode.Position.RawValue)
                 Dim startPosition As Vector3D = arm.line.StartBend.Bend.Position.RawValue
                 Dim rotatedStartPosition As Vector3D = RotateAboutPivot(arm.Arm.StartTrafficNode.Position.RawValue, arm.Arm.StartTrafficNode.Position.RawValue, arm.line.StartBend.Bend.Position.RawValue, newPosition, oldPosition)
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(rotatedStartPosition, startPosition), Grade.High))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(rotatedEndPosition, endPosition), Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, rotatedStartPosition - startPosition, Grade.High))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, rotatedEndPosition - endPosition, Grade.High))
             Else
-                objectList.Add(TransytNetconView.CreateMovableItem(startBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
-                objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(newPosition, oldPosition), Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(startBend, newPosition - oldPosition, Grade.Medium))
+                objectList.Add(TransytNetconView.CreateMovableItem(endBend, newPosition - oldPosition, Grade.Medium))
             End If
         Else
             ' With more than one segment, only the end bend moves, turned about the bend before
             ' it.
             Dim bendPosition As Vector3D = arm.line.EndBend.Bend.Position.RawValue
             Dim rotatedBendPosition As Vector3D = RotateAboutPivot(newPosition, oldPosition, arm.line.EndBend.Bend.Position.RawValue, arm.line.EndBend.StartSegment.StartBend.Bend.Position.RawValue, arm.line.EndBend.StartSegment.StartBend.Bend.Position.RawValue)
-            objectList.Add(TransytNetconView.CreateMovableItem(endBend, Vector3D.Subtract(rotatedBendPosition, bendPosition), Grade.High))
+            objectList.Add(TransytNetconView.CreateMovableItem(endBend, rotatedBendPosition - bendPosition, Grade.High))
         End If
         Return objectList
     End Function
@@ -157,12 +157,12 @@ Friend Class LinkEndpointBuilder
         newReference.z = 0.0
         ' When the pivot and the reference coincide there is no angle, so the point comes back
         ' without being turned or shifted.
-        Dim oldDirection As Vector3D = Vector3D.Subtract(oldReference, oldPivot)
+        Dim oldDirection As Vector3D = oldReference - oldPivot
         If oldDirection.Length() = 0 Then
             Return point
         End If
         Dim oldAngle As Double = oldDirection.SignedAngleX(New Vector3D(0, 1, 0))
-        Dim newDirection As Vector3D = Vector3D.Subtract(newReference, newPivot)
+        Dim newDirection As Vector3D = newReference - newPivot
         If newDirection.Length() = 0 Then
             Return point
         End If
@@ -175,7 +175,7 @@ Friend Class LinkEndpointBuilder
         Dim matrix As New Matrix4
         matrix.SetIdentity()
         matrix = matrix.RotateAxis(New Vector3D(0, 0, 1), -angleDifference)
-        Return Vector3D.Add(Matrix4.TransformPoint(Vector3D.Subtract(pointToRotate, oldPivot), matrix), newPivot)
+        Return Matrix4.TransformPoint(pointToRotate - oldPivot, matrix) + newPivot
     End Function
 End Class
 End Namespace

@@ -322,29 +322,29 @@ Public Class NetconDisplayLists
         ' untouched. For example, with radius 2, (-6, -7) becomes (-12/7, -2), or about (-1.714,
         ' -2.0).
         Dim vector1 As New Framework.GenericClasses.Geometry.Vector3D(-6, -7, 0)
-        vector1 = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(vector1, 7)
-        vector1 = Framework.GenericClasses.Geometry.Vector3D.MultiplyComponents(vector1, scalingFactor)
+        vector1 = vector1 / 7
+        vector1 = vector1 * scalingFactor
         Dim vector2 As New Framework.GenericClasses.Geometry.Vector3D(-6, 7, 0)
-        vector2 = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(vector2, 7)
-        vector2 = Framework.GenericClasses.Geometry.Vector3D.MultiplyComponents(vector2, scalingFactor)
+        vector2 = vector2 / 7
+        vector2 = vector2 * scalingFactor
         Dim vector3 As New Framework.GenericClasses.Geometry.Vector3D(-1, 9, 0)
-        vector3 = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(vector3, 7)
-        vector3 = Framework.GenericClasses.Geometry.Vector3D.MultiplyComponents(vector3, scalingFactor)
+        vector3 = vector3 / 7
+        vector3 = vector3 * scalingFactor
         Dim vector4 As New Framework.GenericClasses.Geometry.Vector3D(10, 9, 0)
-        vector4 = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(vector4, 7)
-        vector4 = Framework.GenericClasses.Geometry.Vector3D.MultiplyComponents(vector4, scalingFactor)
+        vector4 = vector4 / 7
+        vector4 = vector4 * scalingFactor
         Dim vector5 As New Framework.GenericClasses.Geometry.Vector3D(10, -4, 0)
-        vector5 = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(vector5, 7)
-        vector5 = Framework.GenericClasses.Geometry.Vector3D.MultiplyComponents(vector5, scalingFactor)
+        vector5 = vector5 / 7
+        vector5 = vector5 * scalingFactor
 
         ' These mirror vector1 and vector2 across the y axis. They bound the right side of the
         ' lower box and are shared by all three outlines.
         Dim vector1Proper As New Framework.GenericClasses.Geometry.Vector3D(6, -7, 0)
-        vector1Proper = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(vector1Proper, 7)
-        vector1Proper = Framework.GenericClasses.Geometry.Vector3D.MultiplyComponents(vector1Proper, scalingFactor)
+        vector1Proper = vector1Proper / 7
+        vector1Proper = vector1Proper * scalingFactor
         Dim vector2Proper As New Framework.GenericClasses.Geometry.Vector3D(6, 7, 0)
-        vector2Proper = Framework.GenericClasses.Geometry.Vector3D.DivideByInt(vector2Proper, 7)
-        vector2Proper = Framework.GenericClasses.Geometry.Vector3D.MultiplyComponents(vector2Proper, scalingFactor)
+        vector2Proper = vector2Proper / 7
+        vector2Proper = vector2Proper * scalingFactor
 
         pen.ApplyGlColorWithAlpha(1)
 

@@ -52,7 +52,7 @@ Namespace App.Views
         Public Shared Function GetPointMove(ByVal item As DiagramElement, ByVal position As Positioning.PositionVector, ByVal forceMove As Boolean, ByVal startInput As ArrowStyling.PickInput, ByVal endInput As ArrowStyling.PickInput) As List(Of App.Interaction.MoveRequest)
             Dim moves As New List(Of App.Interaction.MoveRequest)
             If item.HitSelected OrElse forceMove Then
-                Dim offset As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
+                Dim offset As Vector3D = endInput.IntersectPoint - startInput.IntersectPoint
                 moves.Add(New App.Interaction.MoveRequest(position, item, offset, App.Interaction.Grade.Medium))
             End If
             Return moves

@@ -123,16 +123,16 @@ Public Class PedestrianCrossingConnector2
         Dim start As Vector3D = ls.Item1
         Dim [end] As Vector3D = ls.Item2
 
-        Dim up As Vector3D = Vector3D.Subtract([end], start).Normalized().Cross(New Vector3D(0, 0, 1))
+        Dim up As Vector3D = ([end] - start).Normalized().Cross(New Vector3D(0, 0, 1))
         Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
 
         ' The pick quad extends four line separations to each side, wider than the drawn strip's
         ' half separation. For example, a separation of 0.5 gives a band 4 units wide around a
         ' 0.5-wide strip.
-        _boundingQuad.Vertex0 = Vector3D.Subtract([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.Vertex1 = Vector3D.Add([end], Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.Vertex2 = Vector3D.Add(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
-        _boundingQuad.Vertex3 = Vector3D.Subtract(start, Vector3D.ScaleByInt(Vector3D.Scale(up, dbWidth), 4))
+        _boundingQuad.Vertex0 = [end] - up * dbWidth * 4
+        _boundingQuad.Vertex1 = [end] + up * dbWidth * 4
+        _boundingQuad.Vertex2 = start + up * dbWidth * 4
+        _boundingQuad.Vertex3 = start - up * dbWidth * 4
 
         CollisionObject.RecalculateBounds()
     End Sub
@@ -157,12 +157,12 @@ Public Class PedestrianCrossingConnector2
             Select Case Connection.IDA.int_0
                 Case 1
                     StartAAlt = Me.CrossingA.Crossing.Line.StartBend.Position.Value
-                    StartAAlt = Vector3D.Subtract(StartAAlt, Vector3D.Scale(Me.CrossingA.Crossing.Line.StartBend.EndSegment.VectorDirection, dbYOffset))
-                    EndA = Vector3D.Subtract(StartAAlt, Vector3D.ScaleByInt(Me.CrossingA.Crossing.Line.StartBend.EndSegment.VectorDirection, 15))
+                    StartAAlt = StartAAlt - Me.CrossingA.Crossing.Line.StartBend.EndSegment.VectorDirection * dbYOffset
+                    EndA = StartAAlt - Me.CrossingA.Crossing.Line.StartBend.EndSegment.VectorDirection * 15
                 Case Else
                     StartAAlt = Me.CrossingA.Crossing.Line.EndBend.Position.Value
-                    StartAAlt = Vector3D.Add(StartAAlt, Vector3D.Scale(Me.CrossingA.Crossing.Line.EndBend.StartSegment.VectorDirection, dbYOffset))
-                    EndA = Vector3D.Add(StartAAlt, Vector3D.ScaleByInt(Me.CrossingA.Crossing.Line.EndBend.StartSegment.VectorDirection, 15))
+                    StartAAlt = StartAAlt + Me.CrossingA.Crossing.Line.EndBend.StartSegment.VectorDirection * dbYOffset
+                    EndA = StartAAlt + Me.CrossingA.Crossing.Line.EndBend.StartSegment.VectorDirection * 15
             End Select
         End If
 
@@ -170,12 +170,12 @@ Public Class PedestrianCrossingConnector2
             Select Case Connection.IDB.int_0
                 Case 1
                     StartB = Me.CrossingB.Crossing.Line.StartBend.Position.Value
-                    StartB = Vector3D.Subtract(StartB, Vector3D.Scale(Me.CrossingB.Crossing.Line.StartBend.EndSegment.VectorDirection, dbYOffset))
-                    EndBAlt = Vector3D.Subtract(StartB, Vector3D.ScaleByInt(Me.CrossingB.Crossing.Line.StartBend.EndSegment.VectorDirection, 15))
+                    StartB = StartB - Me.CrossingB.Crossing.Line.StartBend.EndSegment.VectorDirection * dbYOffset
+                    EndBAlt = StartB - Me.CrossingB.Crossing.Line.StartBend.EndSegment.VectorDirection * 15
                 Case Else
                     StartB = Me.CrossingB.Crossing.Line.EndBend.Position.Value
-                    StartB = Vector3D.Add(StartB, Vector3D.Scale(Me.CrossingB.Crossing.Line.EndBend.StartSegment.VectorDirection, dbYOffset))
-                    EndBAlt = Vector3D.Add(StartB, Vector3D.ScaleByInt(Me.CrossingB.Crossing.Line.EndBend.StartSegment.VectorDirection, 15))
+                    StartB = StartB + Me.CrossingB.Crossing.Line.EndBend.StartSegment.VectorDirection * dbYOffset
+                    EndBAlt = StartB + Me.CrossingB.Crossing.Line.EndBend.StartSegment.VectorDirection * 15
             End Select
         End If
 
@@ -228,7 +228,7 @@ Public Class PedestrianCrossingConnector2
         Dim start As Vector3D = ls.Item1
         Dim [end] As Vector3D = ls.Item2
 
-        Dim up As Vector3D = Vector3D.Subtract([end], start).Normalized().Cross(New Vector3D(0, 0, 1))
+        Dim up As Vector3D = ([end] - start).Normalized().Cross(New Vector3D(0, 0, 1))
         Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
 
         ' The marked strip is skipped when the background style is BackgroundAndNumbersOnly.
@@ -243,10 +243,10 @@ Public Class PedestrianCrossingConnector2
 
                 ' The strip is half a separation each side of the line. For example, a separation
                 ' of 3 gives a strip 3 wide.
-                Dim p1 As Vector3D = Vector3D.Subtract([end], Vector3D.DivideByInt(Vector3D.Scale(up, dbWidth), 2))
-                Dim p2 As Vector3D = Vector3D.Add([end], Vector3D.DivideByInt(Vector3D.Scale(up, dbWidth), 2))
-                Dim p3 As Vector3D = Vector3D.Add(start, Vector3D.DivideByInt(Vector3D.Scale(up, dbWidth), 2))
-                Dim p4 As Vector3D = Vector3D.Subtract(start, Vector3D.DivideByInt(Vector3D.Scale(up, dbWidth), 2))
+                Dim p1 As Vector3D = [end] - up * dbWidth / 2
+                Dim p2 As Vector3D = [end] + up * dbWidth / 2
+                Dim p3 As Vector3D = start + up * dbWidth / 2
+                Dim p4 As Vector3D = start - up * dbWidth / 2
                 DrawQuad(p4, p3, p2, p1)
                 DrawQuadOutline(p1, p2, p3, p4)
             End If
@@ -302,10 +302,10 @@ Public Class PedestrianCrossingConnector2
             End If
             markedOverlayFillColour.ApplyGlColorWithAlpha(1)
 
-            Dim p1 As Vector3D = Vector3D.Subtract(segment.VertexEnd, Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, dbWidth), 2))
-            Dim p2 As Vector3D = Vector3D.Add(segment.VertexEnd, Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, dbWidth), 2))
-            Dim p3 As Vector3D = Vector3D.Add(segment.VertexStart, Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, dbWidth), 2))
-            Dim p4 As Vector3D = Vector3D.Subtract(segment.VertexStart, Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, dbWidth), 2))
+            Dim p1 As Vector3D = segment.VertexEnd - segment.VectorPerpendicular * dbWidth / 2
+            Dim p2 As Vector3D = segment.VertexEnd + segment.VectorPerpendicular * dbWidth / 2
+            Dim p3 As Vector3D = segment.VertexStart + segment.VectorPerpendicular * dbWidth / 2
+            Dim p4 As Vector3D = segment.VertexStart - segment.VectorPerpendicular * dbWidth / 2
             DrawQuad(p1, p2, p3, p4)
             DrawQuadOutline(p1, p2, p3, p4)
         End If
@@ -316,7 +316,7 @@ Public Class PedestrianCrossingConnector2
             Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
             Dim dbLength As Double = 2.8
 
-            Dim vStart As Vector3D = Vector3D.Add(segment.VertexStart, Vector3D.Scale(segment.VectorDirection, dbLength))
+            Dim vStart As Vector3D = segment.VertexStart + segment.VectorDirection * dbLength
             DrawStub(dbLength, dbWidth, segment)
         End If
     End Sub
@@ -339,25 +339,25 @@ Public Class PedestrianCrossingConnector2
     Private Sub DrawStub(dbLength As Double, dbWidth As Double, segment As NetconLineSegment)
         Dim vStart As Vector3D = Nothing
 
-        Dim vUp As Vector3D = Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, dbWidth), 2)
+        Dim vUp As Vector3D = segment.VectorPerpendicular * dbWidth / 2
         Dim pMid4 As Vector3D = Nothing
         Dim pMid3 As Vector3D = Nothing
 
         If segment.EndBend.EndSegment Is Nothing Then
-            vStart = Vector3D.Subtract(segment.VertexEnd, Vector3D.Scale(segment.VectorDirection, dbLength))
-            pMid4 = Vector3D.Add(segment.VertexEnd, vUp)
-            pMid3 = Vector3D.Subtract(segment.VertexEnd, vUp)
+            vStart = segment.VertexEnd - segment.VectorDirection * dbLength
+            pMid4 = segment.VertexEnd + vUp
+            pMid3 = segment.VertexEnd - vUp
 
             ' When the stub is longer than the segment it is cut back to the far vertex. For
             ' example, a 2.8 stub on a 2-unit segment covers the whole segment.
-            If Vector3D.Subtract(segment.VertexEnd, vStart).Length() > Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Length() Then vStart = segment.VertexStart
+            If (segment.VertexEnd - vStart).Length() > (segment.VertexEnd - segment.VertexStart).Length() Then vStart = segment.VertexStart
 
         ElseIf segment.StartBend.StartSegment Is Nothing Then
-            vStart = Vector3D.Add(segment.VertexStart, Vector3D.Scale(segment.VectorDirection, dbLength))
-            pMid4 = Vector3D.Add(segment.VertexStart, vUp)
-            pMid3 = Vector3D.Subtract(segment.VertexStart, vUp)
+            vStart = segment.VertexStart + segment.VectorDirection * dbLength
+            pMid4 = segment.VertexStart + vUp
+            pMid3 = segment.VertexStart - vUp
 
-            If Vector3D.Subtract(vStart, segment.VertexStart).Length() > Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Length() Then vStart = segment.VertexEnd
+            If (vStart - segment.VertexStart).Length() > (segment.VertexEnd - segment.VertexStart).Length() Then vStart = segment.VertexEnd
         Else
             Throw New NotImplementedException("Connector stubs cannot be drawn on non-start or end segments")
         End If
@@ -366,8 +366,8 @@ Public Class PedestrianCrossingConnector2
         If pMid4 Is Nothing Then Throw New Exception("Broken")
         If pMid3 Is Nothing Then Throw New Exception("Broken")
 
-        Dim vUpRight As Vector3D = Vector3D.Subtract(vStart, vUp)
-        Dim vUpLeft As Vector3D = Vector3D.Add(vStart, vUp)
+        Dim vUpRight As Vector3D = vStart - vUp
+        Dim vUpLeft As Vector3D = vStart + vUp
 
         Dim outlineStyle As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.PreviewTurnLineStyle.Value
         If Me.HasState(1, Nothing) Then
@@ -405,10 +405,10 @@ Public Class PedestrianCrossingConnector2
         ' that value.
         Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
 
-        Dim vQ As Vector3D = Vector3D.Add(vEnd, Vector3D.Scale(vUp, dbWidth))
-        Dim vR As Vector3D = Vector3D.Subtract(vEnd, Vector3D.Scale(vUp, dbWidth))
-        Dim vS As Vector3D = Vector3D.Subtract(vStart, Vector3D.Scale(vUp, dbWidth))
-        Dim vP As Vector3D = Vector3D.Add(vStart, Vector3D.Scale(vUp, dbWidth))
+        Dim vQ As Vector3D = vEnd + vUp * dbWidth
+        Dim vR As Vector3D = vEnd - vUp * dbWidth
+        Dim vS As Vector3D = vStart - vUp * dbWidth
+        Dim vP As Vector3D = vStart + vUp * dbWidth
 
         GeometryRenderer.DrawQuad(vQ, vR, vS, vP)
     End Sub
@@ -531,7 +531,7 @@ Public Class PedestrianCrossingConnector2
             ' then expressed as a multiple of it. For example, 12 m over a drawn length of 8 gives
             ' 1.5. A zero drawn length gives an infinite Double rather than an exception, and both
             ' bands then clamp to the whole line.
-            Dim dbLengthOfSpaceOnName As Double = Vector3D.Subtract(ls.Item2, ls.Item1).Length() / NetconDataTransyt.ViewWorldTransyt.Scale.Scale.Scale
+            Dim dbLengthOfSpaceOnName As Double = (ls.Item2 - ls.Item1).Length() / NetconDataTransyt.ViewWorldTransyt.Scale.Scale.Scale
             Dim dbLengthOfSpaceAvailable As Double = Connection.XDataNodeItemConnectedCrossing.Length.Value.metre
             Dim dbAssumedArrowWidth As Double = 1
             Dim dbPercentOfSpaceOccupiedByArrows As Double = dbLengthOfSpaceAvailable / (dbLengthOfSpaceOnName * dbAssumedArrowWidth)
@@ -563,7 +563,7 @@ Public Class PedestrianCrossingConnector2
 
         Dim ls = GetEndPoints()
 
-        Dim upDirection As Vector3D = Vector3D.Subtract(ls.Item2, ls.Item1).Normalized().Cross(New Vector3D(0, 0, 1))
+        Dim upDirection As Vector3D = (ls.Item2 - ls.Item1).Normalized().Cross(New Vector3D(0, 0, 1))
 
         Dim outlineColour As New Colour(0.0, 0.0, 0.0, 1.0, Colour.ColourSpace.OpenGl)
         If Me.HasState(1, Nothing) Then
@@ -588,10 +588,10 @@ Public Class PedestrianCrossingConnector2
 
             ' Offsets and widths are scaled by 0.1. With an arrow side of 5, the first band spans
             ' ±0.5 and the second ±1.0.
-            Dim p1 As Vector3D = Vector3D.Add(vectorStart, Vector3D.Scale(upDirection, startOffset * 0.1))
-            Dim p2 As Vector3D = Vector3D.Add(p1, Vector3D.Scale(upDirection, startWidth * 0.1))
-            Dim p4 As Vector3D = Vector3D.Add(vectorEnd, Vector3D.Scale(upDirection, endOffset * 0.1))
-            Dim p3 As Vector3D = Vector3D.Add(p4, Vector3D.Scale(upDirection, endWidth * 0.1))
+            Dim p1 As Vector3D = vectorStart + upDirection * (startOffset * 0.1)
+            Dim p2 As Vector3D = p1 + upDirection * (startWidth * 0.1)
+            Dim p4 As Vector3D = vectorEnd + upDirection * (endOffset * 0.1)
+            Dim p3 As Vector3D = p4 + upDirection * (endWidth * 0.1)
 
             fillColour.ApplyGlColor()
             GL.GLBegin(GL.gl_QUADS)
@@ -624,7 +624,7 @@ Public Class PedestrianCrossingConnector2
             Return start_end.Item2
         End If
 
-        Return Vector3D.Add(start_end.Item1, Vector3D.Scale(Vector3D.Subtract(start_end.Item2, start_end.Item1), fraction))
+        Return start_end.Item1 + (start_end.Item2 - start_end.Item1) * fraction
 
     End Function
 

@@ -246,9 +246,9 @@ Public Class PedestrianCrossingView
 
         ' The triangle's base is perpendicular to the line from the icon to the crossing's
         ' midpoint, 2 × size wide, and its apex is at the midpoint.
-        Dim vectorPerpendicular As Vector3D = Vector3D.Subtract(centre, vertex).Normalized().Cross(New Vector3D(0, 0, 1)).Normalized()
-        Dim point1 As Vector3D = Vector3D.Subtract(vertex, Vector3D.Scale(vectorPerpendicular, size))
-        Dim point2 As Vector3D = Vector3D.Add(vertex, Vector3D.Scale(vectorPerpendicular, size))
+        Dim vectorPerpendicular As Vector3D = (centre - vertex).Normalized().Cross(New Vector3D(0, 0, 1)).Normalized()
+        Dim point1 As Vector3D = vertex - vectorPerpendicular * size
+        Dim point2 As Vector3D = vertex + vectorPerpendicular * size
         Dim point3 As Vector3D = centre
 
         color.ApplyGlColorWithAlpha(0.1)
@@ -591,7 +591,7 @@ Public Class PedestrianCrossingView
         If (elem.HitSelected) Then
             ' Offset from the mouse-down to the mouse-up point. It is applied only when the bend
             ' is selected.
-            Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
+            Dim diff As Vector3D = mouseUp.IntersectPoint - mouseDown.IntersectPoint
             moving.Add(TransytNetconView.CreateMovableItem(elem, diff, Grade.Medium))
         End If
     End Sub
@@ -746,10 +746,10 @@ Public Class PedestrianCrossingView
 
         ' The pick rectangle runs the segment's length, and its half width is taken from
         ' LowQueueThreshold.
-        rect.Vertex1 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Vertex2 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Vertex3 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Vertex0 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.Vertex1 = seg.VertexEnd - seg.VectorPerpendicular * lineOffset
+        rect.Vertex2 = seg.VertexEnd + seg.VectorPerpendicular * lineOffset
+        rect.Vertex3 = seg.VertexStart + seg.VectorPerpendicular * lineOffset
+        rect.Vertex0 = seg.VertexStart - seg.VectorPerpendicular * lineOffset
     End Sub
 
     Private Sub _line_SegmentRender2D(seg As NetconLineSegment) Handles _line.SegmentRender2D
@@ -837,18 +837,18 @@ Public Class PedestrianCrossingView
                 ' The side 1 arrow is centred 7 units back from the segment midpoint towards the
                 ' start and runs 5 units either side across the crossing. The look-direction sign
                 ' picks which way it points.
-                Dim centre1 As Vector3D = Vector3D.Subtract(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 7))
-                Dim from1 As Vector3D = Vector3D.Add(centre1, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign1))
-                Dim to1 As Vector3D = Vector3D.Subtract(centre1, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign1))
+                Dim centre1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point - seg.VectorDirection * 7
+                Dim from1 As Vector3D = centre1 + seg.VectorPerpendicular * 5 * sign1
+                Dim to1 As Vector3D = centre1 - seg.VectorPerpendicular * 5 * sign1
                 DrawTrafficArrow(from1, to1, Translator.Translate("Traffic"))
 
                 ''traffic direction at side 2
                 Dim sign2 As Integer = GetLookDirectionSign(pedCrossing.Sides(1))
                 ' Side 2 sits 7 units towards the end, with from and to swapped relative to side
                 ' 1. The same sign therefore points the opposite way, as seen from the other end.
-                Dim centre2 As Vector3D = Vector3D.Add(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 7))
-                Dim from2 As Vector3D = Vector3D.Subtract(centre2, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign2))
-                Dim to2 As Vector3D = Vector3D.Add(centre2, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign2))
+                Dim centre2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point + seg.VectorDirection * 7
+                Dim from2 As Vector3D = centre2 - seg.VectorPerpendicular * 5 * sign2
+                Dim to2 As Vector3D = centre2 + seg.VectorPerpendicular * 5 * sign2
                 DrawTrafficArrow(from2, to2, Translator.Translate("Traffic"))
 
                 ' Only side 1's first-vehicle setting is tested, and it gates the junction arrows
@@ -857,13 +857,13 @@ Public Class PedestrianCrossingView
                     Dim junctionSign1 As Integer = GetVehicleDirectionSign(pedCrossing.Sides(0))
                     ' Junction arrows start 4 units either side of the midpoint, nearer than the
                     ' traffic arrows at 7, and run 5 units across the crossing.
-                    Dim junctionFrom1 As Vector3D = Vector3D.Subtract(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 4))
-                    Dim junctionTo1 As Vector3D = Vector3D.Add(junctionFrom1, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), junctionSign1))
+                    Dim junctionFrom1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point - seg.VectorDirection * 4
+                    Dim junctionTo1 As Vector3D = junctionFrom1 + seg.VectorPerpendicular * 5 * junctionSign1
                     DrawJunctionArrow(junctionFrom1, junctionTo1, Translator.Translate("Junction"))
 
                     Dim junctionSign2 As Integer = GetVehicleDirectionSign(pedCrossing.Sides(1))
-                    Dim junctionFrom2 As Vector3D = Vector3D.Add(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 4))
-                    Dim junctionTo2 As Vector3D = Vector3D.Subtract(junctionFrom2, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), junctionSign2))
+                    Dim junctionFrom2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point + seg.VectorDirection * 4
+                    Dim junctionTo2 As Vector3D = junctionFrom2 - seg.VectorPerpendicular * 5 * junctionSign2
                     DrawJunctionArrow(junctionFrom2, junctionTo2, Translator.Translate("Junction"))
                 End If
             End If
@@ -895,11 +895,11 @@ Public Class PedestrianCrossingView
         Dim v3 As Vector3D
         Dim v4 As Vector3D
 
-        v1 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, cw))
-        v2 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, cw))
+        v1 = seg.VertexEnd - seg.VectorPerpendicular * cw
+        v2 = seg.VertexEnd + seg.VectorPerpendicular * cw
 
-        v3 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, cw))
-        v4 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, cw))
+        v3 = seg.VertexStart + seg.VectorPerpendicular * cw
+        v4 = seg.VertexStart - seg.VectorPerpendicular * cw
 
         ' A crossing colour of pure black stands for "no colour set" and falls back to the
         ' foreground colour.
@@ -1040,7 +1040,7 @@ Public Class PedestrianCrossingView
                 Dim position As Vector3D = Line.EndBend.Bend.Position.Value
                 ' Negating the direction makes the end side's blocks stack outwards past the end
                 ' bend.
-                Dim direction As Vector3D = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+                Dim direction As Vector3D = New Vector3D(0, 0, 0) - seg.VectorDirection
                 DrawQueueBlocks(position, direction, queue, queueColour)
             End If
         End If
@@ -1091,7 +1091,7 @@ Public Class PedestrianCrossingView
         Dim signWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignWidth.Value
         ' Steps back 3 units against the direction. Callers pass the direction pointing into the
         ' crossing, so the blocks are drawn outside the crossing's end.
-        position = Vector3D.Subtract(position, Vector3D.Scale(direction, 3))
+        position = position - direction * 3
 
         Dim firstRow As Double = queue
         Dim secondRow As Double = 0
@@ -1114,7 +1114,7 @@ Public Class PedestrianCrossingView
         ' -2.5 to 2.5. A whole-number row ends with a zero-width block.
         For i As Integer = 0 To firstCount
             Dim offset As Double = i * blockSize - firstRow / 2 * blockSize
-            Dim blockPosition As Vector3D = Vector3D.Add(position, Vector3D.Scale(perpendicular, offset))
+            Dim blockPosition As Vector3D = position + perpendicular * offset
             ' The last block's width is the fractional part of the row times the block size. A row
             ' of 6 therefore ends with a zero-width block.
             If i = firstCount Then
@@ -1133,7 +1133,7 @@ Public Class PedestrianCrossingView
                 Dim offset As Double = i * blockSize - secondRow / 2 * blockSize
                 ' ScaleByInt by 1 or 2 moves the second and third rows one and two block depths
                 ' further from the crossing.
-                Dim blockPosition As Vector3D = Vector3D.Subtract(Vector3D.Add(position, Vector3D.Scale(perpendicular, offset)), Vector3D.ScaleByInt(Vector3D.Scale(direction, blockSize), 1))
+                Dim blockPosition As Vector3D = position + perpendicular * offset - direction * blockSize * 1
                 If i = secondCount Then
                     Dim partWidth As Double = (secondRow - secondCount) * blockSize
                     DrawQueueBlock(colour, blockPosition, direction, perpendicular, partWidth, blockSize)
@@ -1147,7 +1147,7 @@ Public Class PedestrianCrossingView
         If thirdRow > 0 Then
             For i As Integer = 0 To thirdCount
                 Dim offset As Double = i * blockSize - thirdRow / 2 * blockSize
-                Dim blockPosition As Vector3D = Vector3D.Subtract(Vector3D.Add(position, Vector3D.Scale(perpendicular, offset)), Vector3D.ScaleByInt(Vector3D.Scale(direction, blockSize), 2))
+                Dim blockPosition As Vector3D = position + perpendicular * offset - direction * blockSize * 2
                 If i = thirdCount Then
                     Dim partWidth As Double = (thirdRow - thirdCount) * blockSize
                     DrawQueueBlock(colour, blockPosition, direction, perpendicular, partWidth, blockSize)
@@ -1164,9 +1164,9 @@ Public Class PedestrianCrossingView
     ''' </summary>
     Private Sub DrawQueueBlock(colour As Colour, position As Vector3D, direction As Vector3D, perpendicular As Vector3D, width As Double, depth As Double)
         Dim corner1 As Vector3D = position
-        Dim corner2 As Vector3D = Vector3D.Add(position, Vector3D.Scale(perpendicular, width))
-        Dim corner3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(direction, depth)), Vector3D.Scale(perpendicular, width))
-        Dim corner4 As Vector3D = Vector3D.Add(position, Vector3D.Scale(direction, depth))
+        Dim corner2 As Vector3D = position + perpendicular * width
+        Dim corner3 As Vector3D = position + direction * depth + perpendicular * width
+        Dim corner4 As Vector3D = position + direction * depth
         Dim borderColour As New Colour(0, 0, 0, 1, Colour.ColourSpace.OpenGl)
 
         If HasState(1, Nothing) Then
@@ -1217,7 +1217,7 @@ Public Class PedestrianCrossingView
                     Dim queue As Double = range.Item2 - range.Item1
                     Dim queueColour As New Colour(255, 0, 0)
                     Dim position As Vector3D = Line.EndBend.Bend.Position.Value
-                    Dim direction As Vector3D = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+                    Dim direction As Vector3D = New Vector3D(0, 0, 0) - seg.VectorDirection
                     DrawQueueBlocks(position, direction, queue, queueColour)
                 End If
             End If
@@ -1346,10 +1346,10 @@ Public Class PedestrianCrossingView
 
         If startFrame IsNot Nothing AndAlso endFrame IsNot Nothing Then
             ' Offsets and widths are given in tenths of a drawing unit.
-            Dim corner1 As Vector3D = Vector3D.Add(startFrame.Point, Vector3D.Scale(seg.VectorPerpendicular, startOffset * 0.1))
-            Dim corner2 As Vector3D = Vector3D.Add(corner1, Vector3D.Scale(seg.VectorPerpendicular, startWidth * 0.1))
-            Dim corner4 As Vector3D = Vector3D.Add(endFrame.Point, Vector3D.Scale(seg.VectorPerpendicular, endOffset * 0.1))
-            Dim corner3 As Vector3D = Vector3D.Add(corner4, Vector3D.Scale(seg.VectorPerpendicular, endWidth * 0.1))
+            Dim corner1 As Vector3D = startFrame.Point + seg.VectorPerpendicular * (startOffset * 0.1)
+            Dim corner2 As Vector3D = corner1 + seg.VectorPerpendicular * (startWidth * 0.1)
+            Dim corner4 As Vector3D = endFrame.Point + seg.VectorPerpendicular * (endOffset * 0.1)
+            Dim corner3 As Vector3D = corner4 + seg.VectorPerpendicular * (endWidth * 0.1)
 
             colour.ApplyGlColor()
             OpenGL.GL.GLBegin(OpenGL.GL.gl_QUADS)
@@ -1407,9 +1407,9 @@ Public Class PedestrianCrossingView
     ''' </summary>
     ''' <param name="seg">the segment to render on</param>
     Private Sub DrawCrossingLabels(seg As NetconLineSegment)
-        Dim linelength As Double = Vector3D.Subtract(seg.VertexEnd, seg.VertexStart).Length()
+        Dim linelength As Double = (seg.VertexEnd - seg.VertexStart).Length()
 
-        Dim posit As Vector3D = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorDirection, linelength / 2))
+        Dim posit As Vector3D = seg.VertexStart + seg.VectorDirection * (linelength / 2)
 
         OpenGL.GL.GLPushMatrix()
         OpenGL.GL.GLTranslated(posit.x, posit.y, posit.z)
@@ -1511,15 +1511,15 @@ Public Class PedestrianCrossingView
     ''' Draws a line of arrow heads showing the direction of traffic, with a label at its start
     ''' </summary>
     Private Sub DrawTrafficArrow(fromPoint As Vector3D, toPoint As Vector3D, textLabel As String)
-        Dim direction As Vector3D = Vector3D.Subtract(toPoint, fromPoint).Normalized()
+        Dim direction As Vector3D = (toPoint - fromPoint).Normalized()
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
         ' The label goes one unit before the tail. The four arrow heads sit at 10, 40, 70 and 100
         ' percent of the line.
-        Dim labelPosition As Vector3D = Vector3D.Subtract(fromPoint, Vector3D.ScaleByInt(direction, 1))
+        Dim labelPosition As Vector3D = fromPoint - direction * 1
         Dim arrowPoints As New List(Of Vector3D)
-        arrowPoints.Add(Vector3D.Add(fromPoint, Vector3D.Scale(Vector3D.Subtract(toPoint, fromPoint), 0.1)))
-        arrowPoints.Add(Vector3D.Add(fromPoint, Vector3D.Scale(Vector3D.Subtract(toPoint, fromPoint), 0.4)))
-        arrowPoints.Add(Vector3D.Add(fromPoint, Vector3D.Scale(Vector3D.Subtract(toPoint, fromPoint), 0.7)))
+        arrowPoints.Add(fromPoint + (toPoint - fromPoint) * 0.1)
+        arrowPoints.Add(fromPoint + (toPoint - fromPoint) * 0.4)
+        arrowPoints.Add(fromPoint + (toPoint - fromPoint) * 0.7)
         arrowPoints.Add(toPoint)
 
         OpenGL.GL.GLBegin(OpenGL.GL.gl_LINES)
@@ -1532,8 +1532,8 @@ Public Class PedestrianCrossingView
         Dim alignment As Integer
         For Each arrowPoint As Vector3D In arrowPoints
             ' Each head is 1.5 units long and 1.4 wide, drawn back from its point.
-            Dim left As Vector3D = Vector3D.Add(Vector3D.Subtract(arrowPoint, Vector3D.Scale(direction, 1.5)), Vector3D.Scale(perpendicular, 0.7))
-            Dim right As Vector3D = Vector3D.Subtract(Vector3D.Subtract(arrowPoint, Vector3D.Scale(direction, 1.5)), Vector3D.Scale(perpendicular, 0.7))
+            Dim left As Vector3D = arrowPoint - direction * 1.5 + perpendicular * 0.7
+            Dim right As Vector3D = arrowPoint - direction * 1.5 - perpendicular * 0.7
             OpenGL.GL.GLVertex3d(arrowPoint.x, arrowPoint.y, arrowPoint.z)
             OpenGL.GL.GLVertex3d(right.x, right.y, right.z)
             OpenGL.GL.GLVertex3d(left.x, left.y, left.z)
@@ -1561,11 +1561,11 @@ Public Class PedestrianCrossingView
     ''' Draws an arrow showing the direction of the junction, with a label at its head
     ''' </summary>
     Private Sub DrawJunctionArrow(fromPoint As Vector3D, toPoint As Vector3D, textLabel As String)
-        Dim direction As Vector3D = Vector3D.Subtract(toPoint, fromPoint).Normalized()
+        Dim direction As Vector3D = (toPoint - fromPoint).Normalized()
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
-        Dim headLeft As Vector3D = Vector3D.Add(Vector3D.Subtract(toPoint, direction), perpendicular)
-        Dim headRight As Vector3D = Vector3D.Subtract(Vector3D.Subtract(toPoint, direction), perpendicular)
-        Dim labelPosition As Vector3D = Vector3D.Add(toPoint, Vector3D.ScaleByInt(direction, 1))
+        Dim headLeft As Vector3D = toPoint - direction + perpendicular
+        Dim headRight As Vector3D = toPoint - direction - perpendicular
+        Dim labelPosition As Vector3D = toPoint + direction * 1
 
         OpenGL.GL.GLBegin(OpenGL.GL.gl_LINES)
         OpenGL.GL.GLVertex3d(fromPoint.x, fromPoint.y, fromPoint.z)
@@ -1620,10 +1620,10 @@ Public Class PedestrianCrossingView
             boxColour.ApplyGlColor()
 
             Dim width As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
-            Dim v1 As Vector3D = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, width))
-            Dim v2 As Vector3D = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, width))
-            Dim v3 As Vector3D = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, width))
-            Dim v4 As Vector3D = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, width))
+            Dim v1 As Vector3D = seg.VertexEnd - seg.VectorPerpendicular * width
+            Dim v2 As Vector3D = seg.VertexEnd + seg.VectorPerpendicular * width
+            Dim v3 As Vector3D = seg.VertexStart + seg.VectorPerpendicular * width
+            Dim v4 As Vector3D = seg.VertexStart - seg.VectorPerpendicular * width
 
             OpenGL.GL.GLBegin(OpenGL.GL.gl_QUADS)
             OpenGL.GL.GLVertex3d(v1.x, v1.y, v1.z)
@@ -1645,12 +1645,12 @@ Public Class PedestrianCrossingView
             direction = seg.VectorDirection
         Else
             position = seg.EndBend.Bend.Position.Value
-            direction = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+            direction = New Vector3D(0, 0, 0) - seg.VectorDirection
         End If
 
         ' The marker is moved 1.5 units outside the crossing's end. At the end bend the direction
         ' is reversed so it still points into the crossing.
-        position = Vector3D.Subtract(position, Vector3D.Scale(direction, 1.5))
+        position = position - direction * 1.5
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
         ' The marker size is three times the sign width, and the island and pavement shapes scale
         ' from it.
@@ -1697,7 +1697,7 @@ Public Class PedestrianCrossingView
             If lookText <> "" Then
                 ' Text sits 4 units into the crossing from the marker. That is 2.5 units inside
                 ' the end, since the marker was moved 1.5 outwards.
-                Dim textPosition As Vector3D = Vector3D.Add(position, Vector3D.ScaleByInt(direction, 4))
+                Dim textPosition As Vector3D = position + direction * 4
                 Dim textAngle As Double = seg.TextAngle
                 ' Turning by π on a flipped segment and again at the start end orients each end's
                 ' text to its own side. The two turns cancel when both apply.
@@ -1722,8 +1722,8 @@ Public Class PedestrianCrossingView
     Private Sub DrawIslandMarker(position As Vector3D, direction As Vector3D, perpendicular As Vector3D, size As Double, colour As Colour, borderColour As Colour)
         Dim tip As Vector3D = position
         ' The tip is at the position and the base lies size units further out, 2 × size wide.
-        Dim corner1 As Vector3D = Vector3D.Add(Vector3D.Subtract(position, Vector3D.Scale(direction, size)), Vector3D.Scale(perpendicular, size))
-        Dim corner2 As Vector3D = Vector3D.Subtract(Vector3D.Subtract(position, Vector3D.Scale(direction, size)), Vector3D.Scale(perpendicular, size))
+        Dim corner1 As Vector3D = position - direction * size + perpendicular * size
+        Dim corner2 As Vector3D = position - direction * size - perpendicular * size
         DrawOutlinedTriangle(corner2, corner1, tip, colour, borderColour)
     End Sub
 
@@ -1749,17 +1749,17 @@ Public Class PedestrianCrossingView
         ' The pairs angle1/angle9, angle2/angle8, angle3/angle7 and angle4/angle6 each sum to
         ' about −π. The x and z triangles mirror each other across the crossing axis, and y's
         ' inner point sits on that axis.
-        Dim x1 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle1)), outerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle1)), outerOffset))
-        Dim x2 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle2)), innerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle2)), innerOffset))
-        Dim x3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle3)), farOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle3)), farOffset))
+        Dim x1 As Vector3D = position + direction * Math.Sin(angle1) * outerOffset + perpendicular * Math.Cos(angle1) * outerOffset
+        Dim x2 As Vector3D = position + direction * Math.Sin(angle2) * innerOffset + perpendicular * Math.Cos(angle2) * innerOffset
+        Dim x3 As Vector3D = position + direction * Math.Sin(angle3) * farOffset + perpendicular * Math.Cos(angle3) * farOffset
 
-        Dim y1 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle4)), outerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle4)), outerOffset))
-        Dim y2 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle5)), innerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle5)), innerOffset))
-        Dim y3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle6)), farOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle6)), farOffset))
+        Dim y1 As Vector3D = position + direction * Math.Sin(angle4) * outerOffset + perpendicular * Math.Cos(angle4) * outerOffset
+        Dim y2 As Vector3D = position + direction * Math.Sin(angle5) * innerOffset + perpendicular * Math.Cos(angle5) * innerOffset
+        Dim y3 As Vector3D = position + direction * Math.Sin(angle6) * farOffset + perpendicular * Math.Cos(angle6) * farOffset
 
-        Dim z1 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle7)), outerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle7)), outerOffset))
-        Dim z2 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle8)), innerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle8)), innerOffset))
-        Dim z3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle9)), farOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle9)), farOffset))
+        Dim z1 As Vector3D = position + direction * Math.Sin(angle7) * outerOffset + perpendicular * Math.Cos(angle7) * outerOffset
+        Dim z2 As Vector3D = position + direction * Math.Sin(angle8) * innerOffset + perpendicular * Math.Cos(angle8) * innerOffset
+        Dim z3 As Vector3D = position + direction * Math.Sin(angle9) * farOffset + perpendicular * Math.Cos(angle9) * farOffset
 
         DrawOutlinedTriangle(x1, x2, x3, colour, borderColour)
 
@@ -1780,15 +1780,15 @@ Public Class PedestrianCrossingView
                 direction = seg.VectorDirection
             Else
                 position = seg.EndBend.Bend.Position.Value
-                direction = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+                direction = New Vector3D(0, 0, 0) - seg.VectorDirection
             End If
 
             Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
             Dim halfWidth As Double = 4
-            Dim corner1 As Vector3D = Vector3D.Add(Vector3D.Subtract(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
-            Dim corner2 As Vector3D = Vector3D.Subtract(Vector3D.Subtract(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
-            Dim corner3 As Vector3D = Vector3D.Subtract(Vector3D.Add(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
-            Dim corner4 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
+            Dim corner1 As Vector3D = position - direction * 0.5 + perpendicular * halfWidth
+            Dim corner2 As Vector3D = position - direction * 0.5 - perpendicular * halfWidth
+            Dim corner3 As Vector3D = position + direction * 0.5 - perpendicular * halfWidth
+            Dim corner4 As Vector3D = position + direction * 0.5 + perpendicular * halfWidth
 
             Dim signalColour As Colour = Nothing
             ' Both ends show the start status. The box is 1 unit deep along the direction and 8
@@ -1849,15 +1849,15 @@ Public Class PedestrianCrossingView
 
             ' The footprint extends one unit either side of the end vertex along the direction and
             ' the perpendicular. The direction vectors are used unscaled for this.
-            Dim one As Vector3D = Vector3D.Add(Vector3D.Add(seg.VertexEnd, length), perpendicular)
-            Dim two As Vector3D = Vector3D.Subtract(Vector3D.Add(seg.VertexEnd, length), perpendicular)
-            Dim three As Vector3D = Vector3D.Subtract(Vector3D.Subtract(seg.VertexEnd, length), perpendicular)
-            Dim four As Vector3D = Vector3D.Add(Vector3D.Subtract(seg.VertexEnd, length), perpendicular)
+            Dim one As Vector3D = seg.VertexEnd + length + perpendicular
+            Dim two As Vector3D = seg.VertexEnd + length - perpendicular
+            Dim three As Vector3D = seg.VertexEnd - length - perpendicular
+            Dim four As Vector3D = seg.VertexEnd - length + perpendicular
 
-            Dim five As Vector3D = Vector3D.Add(Vector3D.Add(Vector3D.Add(seg.VertexEnd, length), perpendicular), widen)
-            Dim six As Vector3D = Vector3D.Add(Vector3D.Subtract(Vector3D.Add(seg.VertexEnd, length), perpendicular), widen)
-            Dim seven As Vector3D = Vector3D.Add(Vector3D.Subtract(Vector3D.Subtract(seg.VertexEnd, length), perpendicular), widen)
-            Dim eight As Vector3D = Vector3D.Add(Vector3D.Add(Vector3D.Subtract(seg.VertexEnd, length), perpendicular), widen)
+            Dim five As Vector3D = seg.VertexEnd + length + perpendicular + widen
+            Dim six As Vector3D = seg.VertexEnd + length - perpendicular + widen
+            Dim seven As Vector3D = seg.VertexEnd - length - perpendicular + widen
+            Dim eight As Vector3D = seg.VertexEnd - length + perpendicular + widen
 
             ' Only the four vertical faces are emitted, each with an outward normal. The box has
             ' no top or bottom face.
@@ -1911,7 +1911,7 @@ Public Class PedestrianCrossingView
 
     Public Sub AddSegmentDragItems(seg As NetconLineSegment, mouseDown As PickInput, mouseUp As PickInput, moving As List(Of MoveRequest)) Handles _line.SegmentGetItemsMoving
         If (seg.HitSelected) Then
-            Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
+            Dim diff As Vector3D = mouseUp.IntersectPoint - mouseDown.IntersectPoint
             ' Both bends move by the same offset, so the segment keeps its shape and the
             ' neighbouring segments stretch.
             moving.Add(TransytNetconView.CreateMovableItem(seg.EndBend, diff, Grade.Medium))

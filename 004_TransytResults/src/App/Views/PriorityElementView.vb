@@ -82,12 +82,12 @@ Public MustInherit Class PriorityElementView
 
     Private Shared Function MarkingCorners(ByVal ending As Tuple(Of Vector3D, Vector3D, Double)) As List(Of Vector3D)
         Dim across As Vector3D = ending.Item2.Cross(New Vector3D(0, 0, 1)).Normalized()
-        Dim back As Vector3D = Vector3D.Subtract(ending.Item1, ending.Item2.Normalized())
+        Dim back As Vector3D = ending.Item1 - ending.Item2.Normalized()
         Return New List(Of Vector3D) From {
-            Vector3D.Subtract(ending.Item1, Vector3D.Scale(across, ending.Item3)),
-            Vector3D.Add(ending.Item1, Vector3D.Scale(across, ending.Item3)),
-            Vector3D.Add(back, Vector3D.Scale(across, ending.Item3)),
-            Vector3D.Subtract(back, Vector3D.Scale(across, ending.Item3))}
+            (ending.Item1 - across * ending.Item3),
+            (ending.Item1 + across * ending.Item3),
+            (back + across * ending.Item3),
+            (back - across * ending.Item3)}
     End Function
 
     Protected Overrides Sub UpdateCollisionBounds()
@@ -124,10 +124,10 @@ Public MustInherit Class PriorityElementView
                 Dim from As Double = i / dashes
                 Dim [to] As Double = (i + 1) / dashes
                 Rendering.GeometryRenderer.DrawQuad(
-                    Vector3D.Add(corners(0), Vector3D.Scale(Vector3D.Subtract(corners(1), corners(0)), from)),
-                    Vector3D.Add(corners(0), Vector3D.Scale(Vector3D.Subtract(corners(1), corners(0)), [to])),
-                    Vector3D.Add(corners(3), Vector3D.Scale(Vector3D.Subtract(corners(2), corners(3)), [to])),
-                    Vector3D.Add(corners(3), Vector3D.Scale(Vector3D.Subtract(corners(2), corners(3)), from)))
+                    (corners(0) + (corners(1) - corners(0)) * from),
+                    (corners(0) + (corners(1) - corners(0)) * [to]),
+                    (corners(3) + (corners(2) - corners(3)) * [to]),
+                    (corners(3) + (corners(2) - corners(3)) * from))
             Next
         Next
     End Sub

@@ -410,7 +410,7 @@ Namespace App.Views
             ' is empty. Every link's end bend gets the same delta, so the stopline and the link
             ' ends move together.
             If HitSelected Or ctrl Then
-                Dim deltaMovement As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDownLocationIn.IntersectPoint)
+                Dim deltaMovement As Vector3D = mouseUp.IntersectPoint - mouseDownLocationIn.IntersectPoint
 
                 For Each viewObjectLink As ViewObjectLink In Me.links
                     changeObjectCommands.Add(TransytNetconView.CreateMovableItem(viewObjectLink.line.EndBend, deltaMovement, Grade.Medium))
@@ -463,34 +463,34 @@ Namespace App.Views
             ' VectorDirection and stoplineDepth deep. With offset 0.5, setback 1 and depth 0.3,
             ' _linePoint0 is VertexStart + 0.5·perp + 1·dir and _linePoint1 is VertexStart +
             ' 0.5·perp + 1.3·dir.
-            _linePoint0 = Vector3D.Add(Vector3D.Add(stopline.VertexStart, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineSetback))
-            _linePoint1 = Vector3D.Add(Vector3D.Add(stopline.VertexStart, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineDepth + stoplineSetback))
-            _linePoint2 = Vector3D.Add(Vector3D.Subtract(stopline.VertexEnd, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineDepth + stoplineSetback))
-            _linePoint3 = Vector3D.Add(Vector3D.Subtract(stopline.VertexEnd, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineSetback))
+            _linePoint0 = stopline.VertexStart + stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * stoplineSetback
+            _linePoint1 = stopline.VertexStart + stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * (stoplineDepth + stoplineSetback)
+            _linePoint2 = stopline.VertexEnd - stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * (stoplineDepth + stoplineSetback)
+            _linePoint3 = stopline.VertexEnd - stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * stoplineSetback
 
             Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
             ' The box points are pushed half the thickness out on each side. A thickness of 0.4
             ' gives 0.2 along both direction and perpendicular.
             stopLineSize /= 2
 
-            _boxPoint0 = Vector3D.Add(Vector3D.Subtract(_linePoint0, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint1 = Vector3D.Add(Vector3D.Subtract(_linePoint1, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint0 = _linePoint0 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
+            _boxPoint1 = _linePoint1 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint2 = Vector3D.Add(Vector3D.Add(_linePoint1, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint3 = Vector3D.Subtract(Vector3D.Add(_linePoint2, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint2 = _linePoint1 + stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
+            _boxPoint3 = _linePoint2 + stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint4 = Vector3D.Subtract(Vector3D.Subtract(_linePoint2, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint5 = Vector3D.Subtract(Vector3D.Subtract(_linePoint3, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint4 = _linePoint2 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
+            _boxPoint5 = _linePoint3 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint6 = Vector3D.Add(Vector3D.Subtract(_linePoint3, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint7 = Vector3D.Add(Vector3D.Subtract(_linePoint2, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint6 = _linePoint3 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
+            _boxPoint7 = _linePoint2 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint8 = Vector3D.Subtract(Vector3D.Subtract(_linePoint1, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint8 = _linePoint1 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint9 = Vector3D.Subtract(Vector3D.Subtract(_linePoint0, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint9 = _linePoint0 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
             ' The label sits at the midpoint of the edge from _boxPoint2 to _boxPoint3, moved 0.2
             ' further along VectorDirection.
-            _labelPosition = Vector3D.Add(Vector3D.Add(_boxPoint2, Vector3D.DivideByInt(Vector3D.Subtract(_boxPoint3, _boxPoint2), 2)), Vector3D.Scale(stopline.VectorDirection, 0.2))
+            _labelPosition = _boxPoint2 + (_boxPoint3 - _boxPoint2) / 2 + stopline.VectorDirection * 0.2
 
             ' The order traces _linePoint0 → 1 → 2 → 3 and back to 1, with both end points
             ' repeated. DrawThickPolyline takes the points in this order.

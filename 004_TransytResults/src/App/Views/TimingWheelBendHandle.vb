@@ -57,7 +57,7 @@ Friend Class TimingWheelBendHandle
 
         ' The knob is offset only along +y, by the outer radius plus 0.8. The 0.8 disc therefore
         ' touches the outer circle.
-        Me.TimingWheelBend.position = Framework.GenericClasses.Geometry.Vector3D.Add(Me.ParentTimingWheel.timingwheel.position.Value, Framework.GenericClasses.Geometry.Vector3D.Scale(New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0), ParentTimingWheel.OuterCircleRadius + 0.8))
+        Me.TimingWheelBend.position = Me.ParentTimingWheel.timingwheel.position.Value + New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0) * (ParentTimingWheel.OuterCircleRadius + 0.8)
     End Sub
     Protected Overrides Sub Draw()
         OpenGL.GL.GLPushMatrix()
@@ -84,15 +84,15 @@ Friend Class TimingWheelBendHandle
 
         ' This is measured from the drag's start point, not the previous event. Each call changes
         ' the scale by the whole distance dragged so far.
-        Dim dragDelta As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(currentInput.IntersectPoint, startInput.IntersectPoint)
-        Dim currentOffset As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.TimingWheelBend.position, Me.ParentTimingWheel.timingwheel.position.RawValue)
-        Dim mouseOffset As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(currentInput.IntersectPoint, Me.ParentTimingWheel.timingwheel.position.RawValue)
+        Dim dragDelta As Framework.GenericClasses.Geometry.Vector3D = currentInput.IntersectPoint - startInput.IntersectPoint
+        Dim currentOffset As Framework.GenericClasses.Geometry.Vector3D = Me.TimingWheelBend.position - Me.ParentTimingWheel.timingwheel.position.RawValue
+        Dim mouseOffset As Framework.GenericClasses.Geometry.Vector3D = currentInput.IntersectPoint - Me.ParentTimingWheel.timingwheel.position.RawValue
 
 
         ' A pointer less than 14 units above the centre resets the scale to 1.0. The knob goes
         ' back to the default outer radius plus 0.8. CInt rounds, so 13.6 counts as 14.
         If CInt(mouseOffset.y) < 14 Then
-            Me.TimingWheelBend.position = Framework.GenericClasses.Geometry.Vector3D.Add(Me.ParentTimingWheel.timingwheel.position.RawValue, Framework.GenericClasses.Geometry.Vector3D.Scale(New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0), ParentTimingWheel.TimingWheelDefaultOuterRadiusSize + 0.8))
+            Me.TimingWheelBend.position = Me.ParentTimingWheel.timingwheel.position.RawValue + New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0) * (ParentTimingWheel.TimingWheelDefaultOuterRadiusSize + 0.8)
             Me.ParentTimingWheel.TimingWheelScale = 1.0
         Else
             ' The wheel shrinks when the pointer is nearer the centre than the knob, and grows
@@ -103,7 +103,7 @@ Friend Class TimingWheelBendHandle
                 Me.ParentTimingWheel.TimingWheelScale += dragDelta.Length()
             End If
             ' The knob is repositioned from OuterCircleRadius after the scale has changed.
-            Me.TimingWheelBend.position = Framework.GenericClasses.Geometry.Vector3D.Add(Me.ParentTimingWheel.timingwheel.position.RawValue, Framework.GenericClasses.Geometry.Vector3D.Scale(New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0), ParentTimingWheel.OuterCircleRadius + 0.8))
+            Me.TimingWheelBend.position = Me.ParentTimingWheel.timingwheel.position.RawValue + New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0) * (ParentTimingWheel.OuterCircleRadius + 0.8)
 
         End If
 

@@ -71,13 +71,13 @@ Friend Class TimingWheelLineHandle
 
         ' Crossing with the unit z vector gives a perpendicular in the drawing plane. Its length
         ' equals the line's length, because it is not normalised.
-        Dim normal As Framework.GenericClasses.Geometry.Vector3D = (Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.TimingWheelLine.Position, Me.innerPoint).Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1)))
+        Dim normal As Framework.GenericClasses.Geometry.Vector3D = ((Me.TimingWheelLine.Position - Me.innerPoint).Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1)))
         Dim halfWidth = 0.1
 
-        hitQuad.Vertex0 = Framework.GenericClasses.Geometry.Vector3D.Subtract(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.Vertex1 = Framework.GenericClasses.Geometry.Vector3D.Add(Me.innerPoint, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.Vertex2 = Framework.GenericClasses.Geometry.Vector3D.Add(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
-        hitQuad.Vertex3 = Framework.GenericClasses.Geometry.Vector3D.Subtract(TimingWheelLine.Position, Framework.GenericClasses.Geometry.Vector3D.Scale(normal, halfWidth))
+        hitQuad.Vertex0 = Me.innerPoint - normal * halfWidth
+        hitQuad.Vertex1 = Me.innerPoint + normal * halfWidth
+        hitQuad.Vertex2 = TimingWheelLine.Position + normal * halfWidth
+        hitQuad.Vertex3 = TimingWheelLine.Position - normal * halfWidth
         CollisionObject.RecalculateBounds()
     End Sub
     Public Overrides Sub OnDrag(ByVal startInput As ArrowStyling.PickInput, ByVal currentInput As ArrowStyling.PickInput)
@@ -89,8 +89,8 @@ Friend Class TimingWheelLineHandle
 
         ' Keeps the outer end on the TimingWheelRadius circle, whatever the pointer's distance
         ' from the centre.
-        Dim position As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(currentInput.IntersectPoint, Me.ParentTimingWheel.timingwheel.position.Value).Normalized(), Me.ParentTimingWheel.TimingWheelRadius)
-        Dim newPositionVector = Framework.GenericClasses.Geometry.Vector3D.Add(Me.ParentTimingWheel.timingwheel.position.Value, position)
+        Dim position As Framework.GenericClasses.Geometry.Vector3D = (currentInput.IntersectPoint - Me.ParentTimingWheel.timingwheel.position.Value).Normalized() * Me.ParentTimingWheel.TimingWheelRadius
+        Dim newPositionVector = Me.ParentTimingWheel.timingwheel.position.Value + position
         Me.TimingWheelLine.Position = newPositionVector
 
         ''''calcultions

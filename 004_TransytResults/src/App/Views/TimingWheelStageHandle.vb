@@ -105,8 +105,8 @@ Friend Class TimingWheelStageHandle
 
         ' Projects the pointer onto the outer circle, so the marker stays on the rim however far
         ' from the centre the pointer is.
-        Dim position As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(currentInput.IntersectPoint, Me.ParentTimingWheel.timingwheel.position.Value).Normalized(), Me.ParentTimingWheel.OuterCircleRadius)
-        Dim newPositionVector = Framework.GenericClasses.Geometry.Vector3D.Add(Me.ParentTimingWheel.timingwheel.position.Value, position)
+        Dim position As Framework.GenericClasses.Geometry.Vector3D = (currentInput.IntersectPoint - Me.ParentTimingWheel.timingwheel.position.Value).Normalized() * Me.ParentTimingWheel.OuterCircleRadius
+        Dim newPositionVector = Me.ParentTimingWheel.timingwheel.position.Value + position
         Me.TimingWheelStage.position = newPositionVector
 
         ''''calcultions

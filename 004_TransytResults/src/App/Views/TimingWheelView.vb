@@ -244,18 +244,18 @@ Public Class TimingWheelView
         ' The animation dial is left alone because UpdateAnimationDial recomputes it from the
         ' wheel position.
         If (Me.HitSelected Or continuousMove) Then
-            Dim moveVector As Vector3D = Vector3D.Subtract(mousePosition.IntersectPoint, startMousePosition.IntersectPoint)
+            Dim moveVector As Vector3D = mousePosition.IntersectPoint - startMousePosition.IntersectPoint
             timingWheelMoveList.Add(New MoveRequest(Me.timingwheel.position, Me, moveVector, Grade.Medium))
             For Each TimingWheelLine As TimingWheelStageLine In Me.timingwheel.TimingWheelEndStageLines
-                TimingWheelLine.Position = Vector3D.Add(TimingWheelLine.Position, moveVector)
+                TimingWheelLine.Position = TimingWheelLine.Position + moveVector
             Next
             For Each TimingWheelLine As TimingWheelStageLine In Me.timingwheel.TimingWheelStartStageLines
-                TimingWheelLine.Position = Vector3D.Add(TimingWheelLine.Position, moveVector)
+                TimingWheelLine.Position = TimingWheelLine.Position + moveVector
             Next
             If timingWheelStage IsNot Nothing Then
-                timingWheelStage.TimingWheelStage.position = Vector3D.Add(timingWheelStage.TimingWheelStage.position, moveVector)
+                timingWheelStage.TimingWheelStage.position = timingWheelStage.TimingWheelStage.position + moveVector
             End If
-            Me.timingWheelResizeBend.TimingWheelBend.position = Vector3D.Add(Me.timingWheelResizeBend.TimingWheelBend.position, moveVector)
+            Me.timingWheelResizeBend.TimingWheelBend.position = Me.timingWheelResizeBend.TimingWheelBend.position + moveVector
         End If
         ' Runs even when nothing was moved, in which case the returned list is empty.
         Me.timingwheel.ControllerStream.Recalculate()
@@ -429,13 +429,13 @@ Public Class TimingWheelView
         ' of (1, 17, 0) and a tip at (99, -17, 0).
         Dim offsetPoint As Vector3D = Me.timingwheel.position.Value.Normalized()
         offsetPoint.y += Me.OuterCircleRadius - 1
-        Dim animatorCycleTimeDiagramCoordinates As Vector3D = Vector3D.Subtract(Me.timingwheel.position.Value, offsetPoint)
+        Dim animatorCycleTimeDiagramCoordinates As Vector3D = Me.timingwheel.position.Value - offsetPoint
         Dim lineEnd As Vector3D = animatorCycleTimeDiagramCoordinates
         ' Crossing with the z axis gives the in-plane perpendicular to the stream-to-tip
         ' direction. The base then spans lineWidth either side of the stream position.
-        Dim sideDirection As Vector3D = Vector3D.Subtract(lineEnd, streamPosition).Normalized().Cross(New Vector3D(0.0, 0.0, 1.0)).Normalized()
-        Dim baseLeft As Vector3D = Vector3D.Subtract(streamPosition, Vector3D.Scale(sideDirection, lineWidth))
-        Dim baseRight As Vector3D = Vector3D.Add(streamPosition, Vector3D.Scale(sideDirection, lineWidth))
+        Dim sideDirection As Vector3D = (lineEnd - streamPosition).Normalized().Cross(New Vector3D(0.0, 0.0, 1.0)).Normalized()
+        Dim baseLeft As Vector3D = streamPosition - sideDirection * lineWidth
+        Dim baseRight As Vector3D = streamPosition + sideDirection * lineWidth
         Dim tipPoint As Vector3D = lineEnd
         ' Alpha goes from 0 at the base to 0.4 at the tip, so the triangle fades out towards the
         ' stream. The blend function set above is what makes the alpha take effect.

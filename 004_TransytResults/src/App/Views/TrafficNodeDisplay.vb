@@ -186,13 +186,13 @@ Namespace App.Views
 
             For Each linkdata As ViewObjectLink In dictUpstreamLinkData.Values
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildLinkEndSegments(linkdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildLinkEndSegments(linkdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             For Each linkdata As ViewObjectLink In dictDownstreamLinkData.Values
 
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildLinkStartSegments(linkdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildLinkStartSegments(linkdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             Return quad
@@ -207,13 +207,13 @@ Namespace App.Views
 
             For Each armdata As ViewObjectArm In dictUpstreamArmData.Values
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildArmEndSegments(armdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildArmEndSegments(armdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             For Each armdata As ViewObjectArm In dictDownstreamArmData.Values
 
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildArmStartSegments(armdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildArmStartSegments(armdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             Return quad
@@ -314,7 +314,7 @@ Namespace App.Views
 
                 ' The drag delta is the new pick point minus the old one, e.g. old (100,50,0) and
                 ' new (103,48,0) give (3,-2,0), and every request below applies this same delta.
-                Dim change3D As Vector3D = Vector3D.Subtract(mouseNewPoint3D.IntersectPoint, mouseOldPoint3D.IntersectPoint)
+                Dim change3D As Vector3D = mouseNewPoint3D.IntersectPoint - mouseOldPoint3D.IntersectPoint
                 quad.Add(TransytNetconView.CreateMovableItem(Me, change3D, Grade.Medium))
 
                 If Not DemoMode.IsKeyDown(160) Then
@@ -415,12 +415,12 @@ Namespace App.Views
                 ' Crossing the direction with the z axis gives a horizontal perpendicular, e.g.
                 ' offset (0,10,0) and node (0,0,0) give (1,0,0), so with half width 5 the base
                 ' runs from (-5,0,0) to (5,0,0).
-                Dim unitP As Vector3D = Vector3D.Subtract(offsetIn, perpendicularIn).Normalized()
+                Dim unitP As Vector3D = (offsetIn - perpendicularIn).Normalized()
                 unitP = unitP.Cross(New Vector3D(0, 0, 1))
                 unitP = unitP.Normalized()
 
-                Dim d_ As Vector3D = Vector3D.Subtract(perpendicularIn, Vector3D.Scale(unitP, halfRedBlueWidth))
-                Dim d_2 As Vector3D = Vector3D.Add(perpendicularIn, Vector3D.Scale(unitP, halfRedBlueWidth))
+                Dim d_ As Vector3D = perpendicularIn - unitP * halfRedBlueWidth
+                Dim d_2 As Vector3D = perpendicularIn + unitP * halfRedBlueWidth
                 colourIn.ApplyGlColorWithAlpha(0.1)
 
                 GL.GLBegin(GL.gl_TRIANGLES)

@@ -103,17 +103,17 @@ Public Class TrafficStreamFlareView
         Dim perpendicular As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.StartSegment.VectorPerpendicular
 
         Dim armOffset As Double = Me.ParentTrafficStream.ParentArm.Arm.method_9(ParentTrafficStream.Trafficstream.XDataNodeItem, 0.0)
-        Dim origin As Vector3D = Vector3D.Add(ParentTrafficStream.ParentArm.line.EndBend.Bend.Position.Value, Vector3D.Scale(perpendicular, armOffset))
+        Dim origin As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.Bend.Position.Value + perpendicular * armOffset
 
         Dim halfThickness As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_22.Value / 2.0
         ' Index is 1-based and is turned into a 0-based slot. Example: class375_22 = 4 gives a
         ' half-thickness of 2, so flare 1 spans 0 to 2 from the origin and flare 3 spans 4 to 6.
         Dim flareIndex As Integer = Me.QuickFlare.xDataFlare.Index.Value - 1
 
-        Me._boundingQuad.Vertex0 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
-        Me._boundingQuad.Vertex1 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex))
-        Me._boundingQuad.Vertex2 = Vector3D.Add(Vector3D.Add(origin, Vector3D.ScaleByInt(direction, 1)), Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
-        Me._boundingQuad.Vertex3 = Vector3D.Add(origin, Vector3D.ScaleByInt(Vector3D.Scale(perpendicular, halfThickness), flareIndex + 1))
+        Me._boundingQuad.Vertex0 = origin + perpendicular * halfThickness * flareIndex
+        Me._boundingQuad.Vertex1 = origin + direction * 1 + perpendicular * halfThickness * flareIndex
+        Me._boundingQuad.Vertex2 = origin + direction * 1 + perpendicular * halfThickness * (flareIndex + 1)
+        Me._boundingQuad.Vertex3 = origin + perpendicular * halfThickness * (flareIndex + 1)
 
     End Sub
 

@@ -91,10 +91,10 @@ Public Class UniformFlowSourceView
             If Me._segment IsNot Nothing Then
                 Dim bendStartPosition = Me._segment.StartBend.Position.Value
                 Dim bendEndPosition = Me._segment.EndBend.Position.Value
-                Dim intersectPositionRelative = Framework.GenericClasses.Geometry.Vector3D.Subtract(App.Geometry.PolylineGeometry.ProjectPointOntoLine(currentPick.IntersectPoint, bendStartPosition, bendEndPosition), bendStartPosition)
+                Dim intersectPositionRelative = App.Geometry.PolylineGeometry.ProjectPointOntoLine(currentPick.IntersectPoint, bendStartPosition, bendEndPosition) - bendStartPosition
 
                 Dim proportionOfLineLength As Double = 0
-                Dim vectorAlongLine = Framework.GenericClasses.Geometry.Vector3D.Subtract(bendEndPosition, bendStartPosition)
+                Dim vectorAlongLine = bendEndPosition - bendStartPosition
                 ' The proportion is divided by the larger component of the segment vector, so a
                 ' near-vertical or near-horizontal segment never divides by its tiny component.
                 ' For example, a segment of (0.1, 10) uses y.
@@ -137,14 +137,14 @@ Public Class UniformFlowSourceView
             Me._perpendicular = Me._segment.VectorPerpendicular
             ' The disc sits _arrowLength (5) units out along the perpendicular from the point on
             ' the link.
-            Me._circleCentre = Framework.GenericClasses.Geometry.Vector3D.Add(_basePosition, Framework.GenericClasses.Geometry.Vector3D.Scale(Me._perpendicular, Me._arrowLength))
+            Me._circleCentre = _basePosition + Me._perpendicular * Me._arrowLength
             Dim sideScale As Double = 1.5
             Dim alongScale As Double = 0.5
             ' Both wing points lie 1.5 units toward the disc and 0.5 units either way along the
             ' link. Lines to them from the base point form an arrowhead whose tip touches the
             ' link.
-            Me._arrowHeadLeft = Framework.GenericClasses.Geometry.Vector3D.Add(Me._basePosition, Framework.GenericClasses.Geometry.Vector3D.Add(Framework.GenericClasses.Geometry.Vector3D.Scale(Me._perpendicular, sideScale), Framework.GenericClasses.Geometry.Vector3D.Scale(Me._direction, alongScale)))
-            Me._arrowHeadRight = Framework.GenericClasses.Geometry.Vector3D.Add(Me._basePosition, Framework.GenericClasses.Geometry.Vector3D.Subtract(Framework.GenericClasses.Geometry.Vector3D.Scale(Me._perpendicular, sideScale), Framework.GenericClasses.Geometry.Vector3D.Scale(Me._direction, alongScale)))
+            Me._arrowHeadLeft = Me._basePosition + (Me._perpendicular * sideScale + Me._direction * alongScale)
+            Me._arrowHeadRight = Me._basePosition + (Me._perpendicular * sideScale - Me._direction * alongScale)
 
             Me._labelAngle = Me._direction.SignedAngleX(New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0))
             ' When Camera.method_3 is true for the direction, the label is turned half a turn and

@@ -284,11 +284,11 @@ Friend Class VissimImporter
 
             'Sum all positions of signalised link bends
             For Each link In conStream.SignalControlledLinks
-                newPos = Vector3D.Add(newPos, link.line.EndBend.Position.Value)
+                newPos = newPos + link.line.EndBend.Position.Value
             Next
 
             'Then divide by the number of links
-            newPos = Vector3D.DivideByInt(newPos, conStream.SignalControlledLinks.Count)
+            newPos = newPos / conStream.SignalControlledLinks.Count
             conStream.Position.RawValue = newPos
 
         Next
@@ -318,7 +318,7 @@ Friend Class VissimImporter
 
         ' The origin is the centre of the bounding box of all link bends; bends spanning x 100 to
         ' 300 and y 50 to 150 give an origin of (200, 100).
-        origin = Vector3D.Add(topLeftCorner, Vector3D.DivideByInt(Vector3D.Subtract(bottomRightCorner, topLeftCorner), 2))
+        origin = topLeftCorner + (bottomRightCorner - topLeftCorner) / 2
 
         ' Existing background shapes are removed, so a reconnect replaces the geometry instead of
         ' adding to it.

@@ -36,7 +36,7 @@ Namespace Framework.Netcon
                 ' manager is built.
                 If view.LookAt.Value.Length() = 0 Then
                     view.LookAt.Value = New Vector3D(0, 0, -1)
-                    view.Position.Value = Vector3D.ScaleByInt(view.Position.Value, 10000)
+                    view.Position.Value = view.Position.Value * 10000
                 End If
             Next
 

@@ -95,7 +95,7 @@ Public Class RotateSelectionMode
             Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
             ' The pivot is the drag start. The angle is that of the vector from the pointer back
             ' to the start, measured against the +Y axis.
-            Dim direction = Geometry.Vector3D.Subtract(dragStart, dragCurrent).Normalized
+            Dim direction = (dragStart - dragCurrent).Normalized
 
             ' With the pointer back on the start point the vector has zero length. Falling back to
             ' the reference axis keeps the angle defined.
@@ -111,7 +111,7 @@ Public Class RotateSelectionMode
 
             ' Recomputed from dragCurrent as stored by the last OnMove, so the drop uses the same
             ' angle the live preview reached.
-            Dim direction = Geometry.Vector3D.Subtract(dragStart, dragCurrent).Normalized
+            Dim direction = (dragStart - dragCurrent).Normalized
             If direction.Length = 0 Then direction = New Geometry.Vector3D(0, 1, 0)
 
             Dim angle = direction.SignedAngleX(New Geometry.Vector3D(0, 1, 0))
@@ -122,7 +122,7 @@ Public Class RotateSelectionMode
             ' the centre and not the world origin.
             transform = transform.Translate(center)
             transform = transform.RotateAxis(New Geometry.Vector3D(0, 0, 1), -angle)
-            transform = transform.Translate(Geometry.Vector3D.Subtract(New Geometry.Vector3D(0, 0, 0), center))
+            transform = transform.Translate(New Geometry.Vector3D(0, 0, 0) - center)
             If currentRotateScope = RotateScope.WholeDiagram Then
 
                 For Each trafficNode In NetconDataTransyt.DiagramDataTransyt.WorldTransyt.TrafficNodes
@@ -159,7 +159,7 @@ Public Class RotateSelectionMode
     Protected Overrides Sub OnActivated()
         If NetconData.NetconModes.CurrentMode.EnumName = rotationButtonMode.EnumName AndAlso currentDragPhase = DragPhase.Dragging Then
             Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
-            Dim direction = Geometry.Vector3D.Subtract(dragStart, dragCurrent).Normalized
+            Dim direction = (dragStart - dragCurrent).Normalized
 
             If direction.Length = 0 Then direction = New Geometry.Vector3D(0, 1, 0)
 
@@ -180,7 +180,7 @@ Public Class RotateSelectionMode
         ' Negated so the items turn in the direction of the angle that DrawRotationIndicator
         ' shows.
         transform = transform.RotateAxis(New Geometry.Vector3D(0, 0, 1), -(angle - lastAngle))
-        transform = transform.Translate(Geometry.Vector3D.Subtract(New Geometry.Vector3D(0, 0, 0), center))
+        transform = transform.Translate(New Geometry.Vector3D(0, 0, 0) - center)
         RotateSelection(transform)
         lastAngle = angle
     End Sub

@@ -77,7 +77,7 @@ Partial Public Class AutomaticNamer
                     If Not ClockingLink.ContainsKey(linkID) Then
                         ' Uses the last bend of each link, so bend order must run in the traffic
                         ' direction. The signed angle from the +y axis is converted to degrees.
-                        Dim angle As Double = Vector3D.Subtract(circulatorLink.Netcon.Bends.Bends.Last.Position.Value, roundaboutCentrePoint).Normalized().SignedAngle(New Vector3D(0, 1)) * 180 / Math.PI
+                        Dim angle As Double = (circulatorLink.Netcon.Bends.Bends.Last.Position.Value - roundaboutCentrePoint).Normalized().SignedAngle(New Vector3D(0, 1)) * 180 / Math.PI
                         ' Maps the range to 0–360, e.g. -90 becomes 270, so sorting gives one
                         ' continuous sweep.
                         If angle < 0 Then angle = angle + 360
@@ -284,7 +284,7 @@ Partial Public Class AutomaticNamer
                 If linkItem.IsMatchingItem(nodeItem) Then
                     ' Same clocking as the roundabout: the link's last position relative to the
                     ' node position, in degrees.
-                    linkItem.Angle = Vector3D.Subtract(linkItem.Positions.Last.Value, nodeItem.Position.Value).Normalized().SignedAngle(New Vector3D(0, 1)) * 180 / Math.PI
+                    linkItem.Angle = (linkItem.Positions.Last.Value - nodeItem.Position.Value).Normalized().SignedAngle(New Vector3D(0, 1)) * 180 / Math.PI
                     If linkItem.Angle < 0 Then linkItem.Angle += 360
                     LinkRenamings.Add(linkItem)
                     unusedLinks.Remove(linkItem)
@@ -455,7 +455,7 @@ Partial Public Class AutomaticNamer
     Private Function GetCompassDirection(ByVal item As RenamingItem) As String
         Dim direction As String = ""
         ' Direction runs from the item's first position to its last, not relative to the node.
-        Dim metaAngle As Double = Vector3D.Subtract(item.Positions.Last.Value, item.Positions.First.Value).Normalized().SignedAngle(New Vector3D(0, 1)) * 180 / Math.PI
+        Dim metaAngle As Double = (item.Positions.Last.Value - item.Positions.First.Value).Normalized().SignedAngle(New Vector3D(0, 1)) * 180 / Math.PI
         If metaAngle < 0 Then metaAngle += 360
 
         ' Eight 45° sectors centred on each compass point, e.g. 30° gives NE and 350° gives N. An

@@ -279,11 +279,11 @@ Partial Public Class frmNetcon
                 ' Example: start (0,0), end (100,0), LinkArrowSize 2. Then p0 = (1,0), p5 =
                 ' (50,0), p3 = (40,0) and p4 = (60,0). The copy runs 0 to 40 and the original runs
                 ' 60 to 100, leaving a gap of ten arrow sizes at the midpoint.
-                Dim p0 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(p2, p1).Normalized()
+                Dim p0 As Framework.GenericClasses.Geometry.Vector3D = (p2 - p1).Normalized()
 
-                Dim p5 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.DivideByInt(Vector3D.Add(p2, p1), 2)
-                Dim p3 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(p5, Vector3D.ScaleByInt(Vector3D.Scale(p0, DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value), 5))
-                Dim p4 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(p5, Vector3D.ScaleByInt(Vector3D.Scale(p0, DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value), 5))
+                Dim p5 As Framework.GenericClasses.Geometry.Vector3D = (p2 + p1) / 2
+                Dim p3 As Framework.GenericClasses.Geometry.Vector3D = p5 - p0 * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
+                Dim p4 As Framework.GenericClasses.Geometry.Vector3D = p5 + p0 * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
 
                 ' The original keeps its old end point (pt3) and moves its start forward to p4.
                 ' The copy starts at the old start point (pt2) and stops at p3, so the copy lies

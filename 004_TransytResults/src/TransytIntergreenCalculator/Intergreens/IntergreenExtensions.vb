@@ -22,7 +22,7 @@ Namespace TransytIntergreenCalculator.Intergreens
 		''' Straight-line length between the pair's two points.
 		''' </summary>
 		Public Function SegmentLength(ByVal ConsecutivePair As Tuple(Of Vector3D, Vector3D)) As Double
-			Return Vector3D.Subtract(ConsecutivePair.Item1, ConsecutivePair.Item2).Length()
+			Return (ConsecutivePair.Item1 - ConsecutivePair.Item2).Length()
 		End Function
 
 	End Module

@@ -261,7 +261,7 @@ Public Class VissimConnector
                         If loGeometry IsNot Nothing Then
                             ' The marker runs from one Direction length upstream of the stop point
                             ' to the stop point itself.
-                            Dim loStart As Vector3D = Vector3D.Subtract(loGeometry.Position, loGeometry.Direction)
+                            Dim loStart As Vector3D = loGeometry.Position - loGeometry.Direction
                             Dim loEnd As Vector3D = loGeometry.Position
                             loStopBars.Add(New Tuple(Of Integer, Integer, Vector3D, Vector3D)(liControllerNo, liGroupNo, loStart, loEnd))
                         End If
@@ -290,7 +290,7 @@ Public Class VissimConnector
             Dim loVector As New Vector3D(CDbl(loPoint.AttValue("X") * 5), CDbl(loPoint.AttValue("Y") * 5), 0)
             Dim ldPreviousDistance As Double = ldDistance
             If loLastPoint IsNot Nothing Then
-                ldDistance += Vector3D.Subtract(loVector, loLastPoint).Length()
+                ldDistance += (loVector - loLastPoint).Length()
             End If
             If ldDistance > position Then
                 ' This is the fraction of the current segment at which the stop line lies.
@@ -298,8 +298,8 @@ Public Class VissimConnector
                 ' 0.4. Because the test above uses a strict >, a position exactly on a vertex
                 ' lands at the start of the following segment.
                 Dim ldFraction As Double = (position - ldPreviousDistance) / (ldDistance - ldPreviousDistance)
-                Dim loSegment As Vector3D = Vector3D.Subtract(loVector, loLastPoint)
-                Dim loStopPoint As Vector3D = Vector3D.Add(loLastPoint, Vector3D.Scale(loSegment, ldFraction))
+                Dim loSegment As Vector3D = loVector - loLastPoint
+                Dim loStopPoint As Vector3D = loLastPoint + loSegment * ldFraction
                 ' Crossing the segment (x, y, 0) with the unit Z vector gives (y, -x, 0), a
                 ' horizontal perpendicular to the direction of travel.
                 Dim loNormal As Vector3D = loSegment.Cross(New Vector3D(0, 0, 1))
@@ -309,16 +309,16 @@ Public Class VissimConnector
                 ' lanes, lane 1, width 17.5 gives (0 - 1.5 + 1 - 0.5) * 17.5 = -17.5.
                 Dim ldOffset As Double = (0 - liNumLanes / 2 + laneNo - 0.5) * ldLaneWidth
                 Dim loGeometry As New StopBarGeometry
-                loGeometry.Position = Vector3D.Add(loStopPoint, Vector3D.Scale(loNormal, ldOffset))
-                loGeometry.Direction = Vector3D.Subtract(loStopPoint, loLastPoint)
+                loGeometry.Position = loStopPoint + loNormal * ldOffset
+                loGeometry.Direction = loStopPoint - loLastPoint
                 ' Direction runs from the previous vertex to the stop point. Its length is clamped
                 ' to between 10 and 50, so very short or very long approach segments still give a
                 ' marker of bounded size.
                 If loGeometry.Direction.Length() < 10 Then
-                    loGeometry.Direction = Vector3D.ScaleByInt(loGeometry.Direction.Normalized(), 10)
+                    loGeometry.Direction = loGeometry.Direction.Normalized() * 10
                 End If
                 If loGeometry.Direction.Length() > 50 Then
-                    loGeometry.Direction = Vector3D.ScaleByInt(loGeometry.Direction.Normalized(), 50)
+                    loGeometry.Direction = loGeometry.Direction.Normalized() * 50
                 End If
                 Return loGeometry
             End If

@@ -671,7 +671,7 @@ Public Class ViewGL
     ''' </summary>
     Public Sub OnScrollBarChange(ByVal scrollHorizontal As Integer, ByVal scrollVertical As Integer) Handles _openGLSurface.ScrollBarChange
         If Not TypeOf _netconData.Camera Is PerspectiveCamera Then
-            _netconData.Camera.Position = Vector3D.Add(_netconData.Camera.Position, New Vector3D(scrollHorizontal * 1.0R, scrollVertical * 1.0R))
+            _netconData.Camera.Position = _netconData.Camera.Position + New Vector3D(scrollHorizontal * 1.0R, scrollVertical * 1.0R)
         End If
     End Sub
 

@@ -103,8 +103,8 @@ Public Class DiagramObjectTimingWheel
         ' A zero position counts as unplaced. The wheel is then set 30 units along y from its
         ' controller stream, and that value is written back into the model data, not only into the
         ' view.
-        If Framework.GenericClasses.Geometry.Vector3D.IsEqual(xtimingWheelIn.Netcon.Position.Value, New Framework.GenericClasses.Geometry.Vector3D()) Then
-            xtimingWheelIn.Netcon.Position.Value = Framework.GenericClasses.Geometry.Vector3D.Add(parentIn.XDataNodeItemControllerStream.Netcon.Position.Value, New Framework.GenericClasses.Geometry.Vector3D(0.0, 30.0, 0.0))
+        If xtimingWheelIn.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D() Then
+            xtimingWheelIn.Netcon.Position.Value = parentIn.XDataNodeItemControllerStream.Netcon.Position.Value + New Framework.GenericClasses.Geometry.Vector3D(0.0, 30.0, 0.0)
         End If
 
         Me.m_position = New PositionVector(xtimingWheelIn.Netcon.Position, parentIn.ParentWorld.Grid)

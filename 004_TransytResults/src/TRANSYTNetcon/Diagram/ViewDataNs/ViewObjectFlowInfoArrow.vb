@@ -90,19 +90,19 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 
             ' The stem starts VerticalOffset along the box's Y axis. It then runs BoxWidth along
             ' the box direction and ArrowLength along the arrow direction.
-            Dim arrowPt1 As Vector3D = Vector3D.Add(vectorBox, Vector3D.Scale(flowBoxYVector, VerticalOffset))
-            Dim arrowPt2 As Vector3D = Vector3D.Add(Vector3D.Add(vectorBox, Vector3D.Scale(flowBoxYVector, VerticalOffset)), Vector3D.Scale(flowBoxDirection, box_borderheight))
+            Dim arrowPt1 As Vector3D = vectorBox + flowBoxYVector * VerticalOffset
+            Dim arrowPt2 As Vector3D = vectorBox + flowBoxYVector * VerticalOffset + flowBoxDirection * box_borderheight
             Dim arrowPt3 As Vector3D = arrowPt2
-            Dim arrowPt4 As Vector3D = Vector3D.Add(arrowPt2, Vector3D.Scale(flowInfoArrow_0.Direction, box_borderWidth))
+            Dim arrowPt4 As Vector3D = arrowPt2 + flowInfoArrow_0.Direction * box_borderWidth
 
             Dim arrowHead1 As Vector3D = Nothing
             Dim arrowHead2 As Vector3D = Nothing
             Dim arrowHead3 As Vector3D = Nothing
             ' The head's base corners sit one head size either side of the stem end, and its tip
             ' one head size beyond. For example, 1.45 gives a head 2.9 wide and 1.45 deep.
-            arrowHead1 = Vector3D.Subtract(arrowPt4, Vector3D.Scale(flowArrowDirection, box_textHeight))
-            arrowHead2 = Vector3D.Add(arrowPt4, Vector3D.Scale(flowArrowDirection, box_textHeight))
-            arrowHead3 = Vector3D.Add(arrowPt4, Vector3D.Scale(flowInfoArrow_0.Direction, box_textHeight))
+            arrowHead1 = arrowPt4 - flowArrowDirection * box_textHeight
+            arrowHead2 = arrowPt4 + flowArrowDirection * box_textHeight
+            arrowHead3 = arrowPt4 + flowInfoArrow_0.Direction * box_textHeight
 
             OpenGL.GL.GLBegin(OpenGL.GL.gl_TRIANGLES)
             OpenGL.GL.GLVertex2d(arrowHead1.x, arrowHead1.y)
@@ -137,7 +137,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             Dim arrowText_boxSpace As Double = 1.8
             Dim arrowText_rotationFlip As Integer = 1
 
-            Dim textBox As Vector3D = Vector3D.Add(arrowPt1, Vector3D.Scale(flowBoxDirectionInvert, 0.5))
+            Dim textBox As Vector3D = arrowPt1 + flowBoxDirectionInvert * 0.5
             ' When method_3 returns True, the label turns a further 180 degrees and prints with
             ' flip -1.
             If NetconData.Camera.IsFacing(flowBoxDirectionInvert) = True Then

@@ -102,11 +102,11 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             Dim vectorBoxCentreOffset As Vector3D = Nothing
             Dim zoomScale As Double = 5.0 + _netconData.DiagramDataTransyt.GraphicsOptionsFileTransyt.LocationSize.Value
 
-            vectorBoxCentreOffset = Vector3D.Scale(directionVector, -thisArrowOffset - zoomScale)
+            vectorBoxCentreOffset = directionVector * (-thisArrowOffset - zoomScale)
             ' The box is also shifted half a LocationSize against the box direction.
-            vectorBoxCentreOffset = Vector3D.Add(vectorBoxCentreOffset, Vector3D.Scale(Vector3D.Scale(baseFrame.vector3D_1, -0.5), _netconData.DiagramDataTransyt.GraphicsOptionsFileTransyt.LocationSize.Value))
+            vectorBoxCentreOffset = vectorBoxCentreOffset + baseFrame.vector3D_1 * -0.5 * _netconData.DiagramDataTransyt.GraphicsOptionsFileTransyt.LocationSize.Value
 
-            _arrowFrame = New DiagramNodes.LineFrame(Vector3D.Add(baseFrame.vector3D_0, vectorBoxCentreOffset), baseFrame.vector3D_1, directionVector)
+            _arrowFrame = New DiagramNodes.LineFrame(baseFrame.vector3D_0 + vectorBoxCentreOffset, baseFrame.vector3D_1, directionVector)
 
 
             Dim cumulativeOffset As Double = 0

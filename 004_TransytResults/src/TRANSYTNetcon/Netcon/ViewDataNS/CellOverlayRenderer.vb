@@ -696,12 +696,12 @@ Partial Public Class CellOverlayRenderer
 
             ' For a segment in the XY plane, crossing the unit direction with +Z gives a unit
             ' vector across the segment, and all offsets are taken along it.
-            Dim VectorDirectionSegment As Vector3D = Vector3D.Subtract(p2, p1).Normalized().Cross(New Vector3D(0, 0, 1))
-            Dim point4 As Vector3D = Vector3D.Add(p1, Vector3D.Scale(VectorDirectionSegment, SmallBoxOppositeSideCornerOffsetposition * 0.1))
-            Dim point3 As Vector3D = Vector3D.Add(point4, Vector3D.Scale(VectorDirectionSegment, SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+            Dim VectorDirectionSegment As Vector3D = (p2 - p1).Normalized().Cross(New Vector3D(0, 0, 1))
+            Dim point4 As Vector3D = p1 + VectorDirectionSegment * (SmallBoxOppositeSideCornerOffsetposition * 0.1)
+            Dim point3 As Vector3D = point4 + VectorDirectionSegment * (SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             Dim point2 As Vector3D
-            Dim point1 As Vector3D = Vector3D.Add(p2, Vector3D.Scale(VectorDirectionSegment, SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-            point2 = Vector3D.Add(point1, Vector3D.Scale(VectorDirectionSegment, SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            Dim point1 As Vector3D = p2 + VectorDirectionSegment * (SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+            point2 = point1 + VectorDirectionSegment * (SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             columnBoxPoly = New BoundingQuad With {.Normal = VectorZero, .Vertex0 = point4, .Vertex1 = point3, .Vertex2 = point2, .Vertex3 = point1, .Source = CellOverlayColur}
         Else
             columnBoxPoly = Nothing
@@ -721,7 +721,7 @@ Partial Public Class CellOverlayRenderer
         ElseIf fraction >= 1 Then
             point = segmentEnds.Item2
         Else
-            point = Vector3D.Add(segmentEnds.Item1, Vector3D.Scale(Vector3D.Subtract(segmentEnds.Item2, segmentEnds.Item1), fraction))
+            point = segmentEnds.Item1 + (segmentEnds.Item2 - segmentEnds.Item1) * fraction
         End If
         Return point
     End Function
@@ -778,31 +778,31 @@ Partial Public Class CellOverlayRenderer
                 ' The outer edge sits at BoundaryOffset minus the first offset × 0.1 along the
                 ' perpendicular, and the inner edge a further thickness × 0.1 inwards. E.g. an
                 ' offset of -10 with thickness 10 gives edges at +1 and 0.
-                StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-                StartInner = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+                StartOuter = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+                StartInner = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             Else
                 StartOuter = GeometryRenderer.InterpolateBendPosition(linknet.StartBend.StartSegment.LineSegment, linknet.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
                 StartInner = GeometryRenderer.InterpolateBendPosition(linknet.StartBend.StartSegment.LineSegment, linknet.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
             Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
-            StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-            StartInner = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+            StartOuter = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+            StartInner = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
         End If
 
         If linknet.EndBend.EndSegment IsNot Nothing Then
             If linknet.LineSegment.IsOnStraightPart(EndLateralPosition) Then
                 Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-                EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-                EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+                EndOuter = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+                EndInner = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             Else
                 EndOuter = GeometryRenderer.InterpolateBendPosition(linknet.LineSegment, linknet.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
                 EndInner = GeometryRenderer.InterpolateBendPosition(linknet.LineSegment, linknet.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
             Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-            EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-            EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            EndOuter = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+            EndInner = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
         End If
 
         Dim VectorZero As New Vector3D(0, 0, 1)
@@ -823,14 +823,14 @@ Partial Public Class CellOverlayRenderer
         Else
             ' The base is lifted by zOffset and the top by tNoramlOffset along +Z; no bottom face
             ' is built.
-            Dim BottomStartOuter As Vector3D = Vector3D.Add(StartOuter, Vector3D.Scale(VectorZero, zOffset))
-            Dim BottomEndOuter As Vector3D = Vector3D.Add(EndOuter, Vector3D.Scale(VectorZero, zOffset))
-            Dim BottomEndInner As Vector3D = Vector3D.Add(EndInner, Vector3D.Scale(VectorZero, zOffset))
-            Dim BottomStartInner As Vector3D = Vector3D.Add(StartInner, Vector3D.Scale(VectorZero, zOffset))
-            Dim TopStartOuter As Vector3D = Vector3D.Add(StartOuter, Vector3D.Scale(VectorZero, tNoramlOffset))
-            Dim TopEndOuter As Vector3D = Vector3D.Add(EndOuter, Vector3D.Scale(VectorZero, tNoramlOffset))
-            Dim TopEndInner As Vector3D = Vector3D.Add(EndInner, Vector3D.Scale(VectorZero, tNoramlOffset))
-            Dim TopStartInner As Vector3D = Vector3D.Add(StartInner, Vector3D.Scale(VectorZero, tNoramlOffset))
+            Dim BottomStartOuter As Vector3D = StartOuter + VectorZero * zOffset
+            Dim BottomEndOuter As Vector3D = EndOuter + VectorZero * zOffset
+            Dim BottomEndInner As Vector3D = EndInner + VectorZero * zOffset
+            Dim BottomStartInner As Vector3D = StartInner + VectorZero * zOffset
+            Dim TopStartOuter As Vector3D = StartOuter + VectorZero * tNoramlOffset
+            Dim TopEndOuter As Vector3D = EndOuter + VectorZero * tNoramlOffset
+            Dim TopEndInner As Vector3D = EndInner + VectorZero * tNoramlOffset
+            Dim TopStartInner As Vector3D = StartInner + VectorZero * tNoramlOffset
 
             Dim TopFace As BoundingQuad = New BoundingQuad
             TopFace.Vertex0 = TopStartOuter
@@ -863,7 +863,7 @@ Partial Public Class CellOverlayRenderer
             InnerFace.Vertex3 = TopEndInner
             ' Side normals point outwards: the inner and start faces use the negated perpendicular
             ' and the negated direction.
-            InnerFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorPerpendicular)
+            InnerFace.Normal = New Vector3D(0, 0, 0) - linknet.VectorPerpendicular
             InnerFace.Source = CellOverlayColur
 
             Dim StartFace As BoundingQuad = New BoundingQuad
@@ -871,7 +871,7 @@ Partial Public Class CellOverlayRenderer
             StartFace.Vertex1 = BottomStartOuter
             StartFace.Vertex2 = TopStartOuter
             StartFace.Vertex3 = TopStartInner
-            StartFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorDirection)
+            StartFace.Normal = New Vector3D(0, 0, 0) - linknet.VectorDirection
             StartFace.Source = CellOverlayColur
 
             columnbuildercell.Add(TopFace)
@@ -924,31 +924,31 @@ Partial Public Class CellOverlayRenderer
         If smallBoxGaps.StartBend.StartSegment IsNot Nothing Then
             If smallBoxGaps.LineSegment.IsOnStraightPart(StartLateralPosition) Then
                 Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
-                StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-                StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+                StartOuter = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+                StartInner = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             Else
                 StartOuter = GeometryRenderer.InterpolatePosition(smallBoxGaps.StartBend.StartSegment.LineSegment, smallBoxGaps.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
                 StartInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.StartBend.StartSegment.LineSegment, smallBoxGaps.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
             Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
-            StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-            StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+            StartOuter = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+            StartInner = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
         End If
 
         If smallBoxGaps.EndBend.EndSegment IsNot Nothing Then
             If smallBoxGaps.LineSegment.IsOnStraightPart(EndLateralPosition) Then
                 Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-                EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-                EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+                EndOuter = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+                EndInner = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             Else
                 EndOuter = GeometryRenderer.InterpolatePosition(smallBoxGaps.LineSegment, smallBoxGaps.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
                 EndInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.LineSegment, smallBoxGaps.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
             Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-            EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-            EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            EndOuter = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+            EndInner = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
         End If
 
         Dim VectorZero As New Vector3D(0, 0, 1)
@@ -964,16 +964,16 @@ Partial Public Class CellOverlayRenderer
             ReturnColumn.Add(rectColInnerbound)
             rectColInnerbound.Label = ColourBandOverlayString
         Else
-            Dim BaseOffset As Vector3D = Vector3D.Scale(VectorZero, zOffset)
-            Dim TopOffset As Vector3D = Vector3D.Scale(VectorZero, tNoramlOffset)
-            Dim BottomStartOuter As Vector3D = Vector3D.Add(StartOuter, BaseOffset)
-            Dim BottomEndOuter As Vector3D = Vector3D.Add(EndOuter, BaseOffset)
-            Dim BottomEndInner As Vector3D = Vector3D.Add(EndInner, BaseOffset)
-            Dim BottomStartInner As Vector3D = Vector3D.Add(StartInner, BaseOffset)
-            Dim TopStartOuter As Vector3D = Vector3D.Add(StartOuter, TopOffset)
-            Dim TopEndOuter As Vector3D = Vector3D.Add(EndOuter, TopOffset)
-            Dim TopEndInner As Vector3D = Vector3D.Add(EndInner, TopOffset)
-            Dim TopStartInner As Vector3D = Vector3D.Add(StartInner, TopOffset)
+            Dim BaseOffset As Vector3D = VectorZero * zOffset
+            Dim TopOffset As Vector3D = VectorZero * tNoramlOffset
+            Dim BottomStartOuter As Vector3D = StartOuter + BaseOffset
+            Dim BottomEndOuter As Vector3D = EndOuter + BaseOffset
+            Dim BottomEndInner As Vector3D = EndInner + BaseOffset
+            Dim BottomStartInner As Vector3D = StartInner + BaseOffset
+            Dim TopStartOuter As Vector3D = StartOuter + TopOffset
+            Dim TopEndOuter As Vector3D = EndOuter + TopOffset
+            Dim TopEndInner As Vector3D = EndInner + TopOffset
+            Dim TopStartInner As Vector3D = StartInner + TopOffset
 
             Dim TopFace As BoundingQuad = New BoundingQuad
             TopFace.Vertex0 = TopStartOuter
@@ -1004,7 +1004,7 @@ Partial Public Class CellOverlayRenderer
             InnerFace.Vertex1 = BottomStartInner
             InnerFace.Vertex2 = TopStartInner
             InnerFace.Vertex3 = TopEndInner
-            InnerFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), smallBoxGaps.VectorPerpendicular)
+            InnerFace.Normal = New Vector3D(0, 0, 0) - smallBoxGaps.VectorPerpendicular
             InnerFace.Source = CellOverlayColur
 
             Dim StartFace As BoundingQuad = New BoundingQuad
@@ -1012,7 +1012,7 @@ Partial Public Class CellOverlayRenderer
             StartFace.Vertex1 = BottomStartOuter
             StartFace.Vertex2 = TopStartOuter
             StartFace.Vertex3 = TopStartInner
-            StartFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), smallBoxGaps.VectorDirection)
+            StartFace.Normal = New Vector3D(0, 0, 0) - smallBoxGaps.VectorDirection
             StartFace.Source = CellOverlayColur
 
             ReturnColumn.Add(TopFace)
@@ -1100,8 +1100,8 @@ Partial Public Class CellOverlayRenderer
             If filterlEFTHANDLinks = True Then
                 ' Negating both the direction and the perpendicular turns the triangle round about
                 ' the same base point.
-                VectorOPlinksDirection = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorDirection)
-                VectorOPlinksPerpendicular = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorPerpendicular)
+                VectorOPlinksDirection = New Vector3D(0, 0, 0) - linknet.VectorDirection
+                VectorOPlinksPerpendicular = New Vector3D(0, 0, 0) - linknet.VectorPerpendicular
             Else
                 VectorOPlinksDirection = linknet.VectorDirection
                 VectorOPlinksPerpendicular = linknet.VectorPerpendicular
@@ -1354,9 +1354,9 @@ Partial Public Class CellOverlayRenderer
         Dim MarginZero As Double = GetStyleScale(netconView, LinkDisplayMode.Flow, False)
         StandardOverLaysDeemed *= MarginZero
         Dim pointAsBase As Vector3D = p
-        Dim VectorOP As Vector3D = Vector3D.Add(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(linknet.VectorDirection, StandardOverLaysDeemed), 2))
-        Dim VectorOPLatSkeweI As Vector3D = Vector3D.Subtract(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(linknet.VectorDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(linknet.VectorPerpendicular, StandardOverLaysDeemed))
-        Dim VectorOPLatSkewEr As Vector3D = Vector3D.Add(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(linknet.VectorDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(linknet.VectorPerpendicular, StandardOverLaysDeemed))
+        Dim VectorOP As Vector3D = pointAsBase + linknet.VectorDirection * StandardOverLaysDeemed / 2
+        Dim VectorOPLatSkeweI As Vector3D = pointAsBase - linknet.VectorDirection * StandardOverLaysDeemed / 2 - linknet.VectorPerpendicular * StandardOverLaysDeemed
+        Dim VectorOPLatSkewEr As Vector3D = pointAsBase - linknet.VectorDirection * StandardOverLaysDeemed / 2 + linknet.VectorPerpendicular * StandardOverLaysDeemed
         Dim NewPolyfeature2 As New BoundingTriangle With {
             .Vertex0 = VectorOP,
             .Vertex1 = VectorOPLatSkeweI,
@@ -1382,9 +1382,9 @@ Partial Public Class CellOverlayRenderer
         Dim MarginZero As Double = GetStyleScale(netconView, LinkDisplayMode.Flow, filterlEFTHANDLinks)
         StandardOverLaysDeemed *= MarginZero
         Dim pointAsBase As Vector3D = p
-        Dim VectorOP As Vector3D = Vector3D.Add(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(VectorOPlinksDirection, StandardOverLaysDeemed), 2))
-        Dim VectorOPLatSkeweI As Vector3D = Vector3D.Subtract(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(VectorOPlinksDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(VectorOPlinksPerpendicular, StandardOverLaysDeemed))
-        Dim VectorOPLatSkewEr As Vector3D = Vector3D.Add(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(VectorOPlinksDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(VectorOPlinksPerpendicular, StandardOverLaysDeemed))
+        Dim VectorOP As Vector3D = pointAsBase + VectorOPlinksDirection * StandardOverLaysDeemed / 2
+        Dim VectorOPLatSkeweI As Vector3D = pointAsBase - VectorOPlinksDirection * StandardOverLaysDeemed / 2 - VectorOPlinksPerpendicular * StandardOverLaysDeemed
+        Dim VectorOPLatSkewEr As Vector3D = pointAsBase - VectorOPlinksDirection * StandardOverLaysDeemed / 2 + VectorOPlinksPerpendicular * StandardOverLaysDeemed
         Dim NewPolyfeature2 As New BoundingTriangle With {
             .Vertex0 = VectorOP,
             .Vertex1 = VectorOPLatSkeweI,
@@ -1842,9 +1842,9 @@ Partial Public Class CellOverlayRenderer
                     ' The text is centred on the quad and turned to its edge direction. It is
                     ' rotated a further half turn when the camera reports that direction as not
                     ' facing the viewer.
-                    Dim centerPercentageOfBand As Vector3D = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(Vector3D.Add(labelQuad.Vertex0, labelQuad.Vertex1), labelQuad.Vertex2), labelQuad.Vertex3), 4)
+                    Dim centerPercentageOfBand As Vector3D = (labelQuad.Vertex0 + labelQuad.Vertex1 + labelQuad.Vertex2 + labelQuad.Vertex3) / 4
                     OpenGL.GL.GLTranslated(centerPercentageOfBand.x, centerPercentageOfBand.y, 0)
-                    Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
+                    Dim labelDirection As Vector3D = (labelQuad.Vertex1 - labelQuad.Vertex0).Normalized()
 
                     Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
                     If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI
@@ -1918,10 +1918,10 @@ Partial Public Class CellOverlayRenderer
 
                 OpenGL.GL.GLPushMatrix()
 
-                Dim centerPercentageOfBand As Vector3D = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(Vector3D.Add(labelQuad.Vertex0, labelQuad.Vertex1), labelQuad.Vertex2), labelQuad.Vertex3), 4)
+                Dim centerPercentageOfBand As Vector3D = (labelQuad.Vertex0 + labelQuad.Vertex1 + labelQuad.Vertex2 + labelQuad.Vertex3) / 4
                 OpenGL.GL.GLTranslated(centerPercentageOfBand.x, centerPercentageOfBand.y, 0)
 
-                Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
+                Dim labelDirection As Vector3D = (labelQuad.Vertex1 - labelQuad.Vertex0).Normalized()
 
                 Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
                 If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI

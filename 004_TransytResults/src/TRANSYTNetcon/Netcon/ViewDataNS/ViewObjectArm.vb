@@ -192,8 +192,8 @@ Public Class ViewObjectArm
 
     Private Sub RenderSegmentOverlay2D(ByVal segment As NetconLineSegment) Handles _line.SegmentRenderOverlay2D
         If segment.HasState(0, Nothing) Then
-            Dim offset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, HalfWidth)
-            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {segment.VertexStart, segment.VertexEnd, Vector3D.Add(segment.VertexEnd, Vector3D.Scale(offset, 2)), Vector3D.Add(segment.VertexStart, Vector3D.Scale(offset, 2))}, segment.SelectionColour, 2, NetconData.Camera)
+            Dim offset As Vector3D = segment.VectorPerpendicular * HalfWidth
+            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {segment.VertexStart, segment.VertexEnd, segment.VertexEnd + offset * 2, segment.VertexStart + offset * 2}, segment.SelectionColour, 2, NetconData.Camera)
         End If
     End Sub
 
@@ -216,11 +216,11 @@ Public Class ViewObjectArm
     ''' A segment is picked over the arm's frontage, which lies on the left of the arm line.
     ''' </summary>
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal bounds As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
-        Dim offset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, HalfWidth * 2)
+        Dim offset As Vector3D = segment.VectorPerpendicular * (HalfWidth * 2)
         bounds.Vertex0 = segment.VertexStart
         bounds.Vertex1 = segment.VertexEnd
-        bounds.Vertex2 = Vector3D.Add(segment.VertexEnd, offset)
-        bounds.Vertex3 = Vector3D.Add(segment.VertexStart, offset)
+        bounds.Vertex2 = segment.VertexEnd + offset
+        bounds.Vertex3 = segment.VertexStart + offset
     End Sub
 
     Private Sub RecalculateBendCollision(ByVal bend As NetconBend, ByVal bounds As BoundingCircle) Handles _line.BendRecalculateCollisionModel
@@ -231,14 +231,14 @@ Public Class ViewObjectArm
 
     Private Sub GetBendMovingItems(ByVal bend As NetconBend, ByVal lastMouse As PickInput, ByVal currentMouse As PickInput, ByVal itemsMoving As List(Of MoveRequest)) Handles _line.BendGetItemsMoving
         If bend.HitSelected Then
-            Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+            Dim translation As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
             itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation, Grade.Medium))
         End If
     End Sub
 
     Private Sub GetSegmentMovingItems(ByVal segment As NetconLineSegment, ByVal lastMouse As PickInput, ByVal currentMouse As PickInput, ByVal itemsMoving As List(Of MoveRequest)) Handles _line.SegmentGetItemsMoving
         If segment.HitSelected Then
-            Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+            Dim translation As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
             itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.StartBend, translation, Grade.Medium))
             itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend, translation, Grade.Medium))
         End If

@@ -141,13 +141,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             If (NetconDataTransyt.GraphicsOptionsTransyt.bool_8) Then
                 If (Me.Link IsNot Nothing Or Me.UpstreamTrafficStream IsNot Nothing) Then
-                    Dim vecDirection As Vector3D = Vector3D.ScaleByInt(ptStart.VectorDirection, 1)
-                    Dim vecPerpendicular As Vector3D = Vector3D.ScaleByInt(ptStart.VectorPerpendicular, 1)
+                    Dim vecDirection As Vector3D = ptStart.VectorDirection * 1
+                    Dim vecPerpendicular As Vector3D = ptStart.VectorPerpendicular * 1
                     If (GlobalSettings.LinkArrowStyle = GlobalSettings.enumLinkConnectorArrowType.enumLinkConnectorArrowType_1_EndProjection_ShowArrowHead_1EndProjectHeadLengthNarrower) Then
                         Dim vecAfterArrowPos As Vector3D = Me.Connection.BezierEndPosition.Value
                         Dim vecArrowPos As Vector3D = Me.Connection.BezierEndProjection.Value
                         ' This points from the Bezier end position toward its projection.
-                        Dim vecLine As Vector3D = Vector3D.Subtract(vecArrowPos, vecAfterArrowPos)
+                        Dim vecLine As Vector3D = vecArrowPos - vecAfterArrowPos
                         ' Crossing with (0,0,-1) turns (x,y,z) into (y,-x,0), a perpendicular
                         ' lying in the diagram plane.
                         Dim vecLinePerpendicular As Vector3D = New Vector3D(0, 0, -1).Cross(vecLine)
@@ -157,9 +157,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' Distances are multiples of the direction vector. The tip is 2.8 + 1.4*3 =
                     ' 7.0 from the start vertex, and the two base corners are 2.8 along and ±1.4
                     ' across.
-                    Dim vecArrowEndPos As Vector3D = Vector3D.Add(ptStart.VertexStart, Vector3D.Scale(vecDirection, doutBendRadius + doutArrowHeadLength * 3))
-                    Dim vecArrowCornerRight As Vector3D = Vector3D.Add(Vector3D.Add(ptStart.VertexStart, Vector3D.Scale(vecDirection, doutBendRadius)), Vector3D.Scale(vecPerpendicular, doutArrowHeadLength))
-                    Dim vecArrowCornerLeft As Vector3D = Vector3D.Subtract(Vector3D.Add(ptStart.VertexStart, Vector3D.Scale(vecDirection, doutBendRadius)), Vector3D.Scale(vecPerpendicular, doutArrowHeadLength))
+                    Dim vecArrowEndPos As Vector3D = ptStart.VertexStart + vecDirection * (doutBendRadius + doutArrowHeadLength * 3)
+                    Dim vecArrowCornerRight As Vector3D = ptStart.VertexStart + vecDirection * doutBendRadius + vecPerpendicular * doutArrowHeadLength
+                    Dim vecArrowCornerLeft As Vector3D = ptStart.VertexStart + vecDirection * doutBendRadius - vecPerpendicular * doutArrowHeadLength
                     ' The shaft is drawn first, then the head as a filled triangle ending at the
                     ' tip.
                     GeometryRenderer.DrawLines(New Vector3D() {ptStart.VertexStart, vecArrowEndPos})

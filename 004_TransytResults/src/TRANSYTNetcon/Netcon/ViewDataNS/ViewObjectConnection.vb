@@ -387,15 +387,15 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' The vector is perpendicular to the chord from the start bend to the end bend,
                 ' taken in the XY plane and scaled by ArrowScale2.
                 Dim halfWidth As Vector3D =
-                    Vector3D.Scale(Vector3D.Subtract(_line.EndBend.Bend.Position.Value,
+                    ((_line.EndBend.Bend.Position.Value -
                                                      _line.StartBend.Bend.Position.Value).Cross(
-                                       New Vector3D(0, 0, 1)).Normalized(),
+                                       New Vector3D(0, 0, 1)).Normalized() *
                                    NetconDataTransyt.GraphicsOptionsTransyt.ArrowScale2)
 
                 Dim xPos1 As Vector3D =
-                    Vector3D.Add(_line.EndBend.Bend.Position.Value, halfWidth)
+                    (_line.EndBend.Bend.Position.Value + halfWidth)
                 Dim xPos2 As Vector3D =
-                    Vector3D.Subtract(_line.EndBend.Bend.Position.Value, halfWidth)
+                    (_line.EndBend.Bend.Position.Value - halfWidth)
 
                 ' The cone's base is at the end bend and its tip at the start bend, so it narrows
                 ' toward the start.
@@ -443,17 +443,17 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' Corners are offset by half the connector width on either side. The order A, B,
                 ' C, D walks the perimeter: end−, start−, start+, end+.
                 Dim pointA As Vector3D =
-                    Vector3D.Subtract(segment.VertexEnd,
-                                      Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexEnd -
+                                      (segment.VectorPerpendicular * connectorWidth / 2))
                 Dim pointB As Vector3D =
-                    Vector3D.Subtract(segment.VertexStart,
-                                      Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexStart -
+                                      (segment.VectorPerpendicular * connectorWidth / 2))
                 Dim pointC As Vector3D =
-                    Vector3D.Add(segment.VertexStart,
-                                 Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexStart +
+                                 (segment.VectorPerpendicular * connectorWidth / 2))
                 Dim pointD As Vector3D =
-                    Vector3D.Add(segment.VertexEnd,
-                                 Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexEnd +
+                                 (segment.VectorPerpendicular * connectorWidth / 2))
 
                 ' Without give-way conflicts, the body is filled unless hidden items are shown,
                 ' and it is always outlined. With conflicts, a patterned band replaces both.
@@ -474,10 +474,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 If line.Segments.Count < 3 OrElse segment Is line.Segments(2) Then
 
                     Dim arrowAxis As Vector3D =
-                        Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Normalized()
+                        (segment.VertexEnd - segment.VertexStart).Normalized()
 
                     Dim arrowPerpendicular As Vector3D =
-                        Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Cross(
+                        (segment.VertexEnd - segment.VertexStart).Cross(
                             New Vector3D(0, 0, 1)).Normalized()
 
                     Dim length As Double =
@@ -489,16 +489,16 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                         ' 2 × length wide and the tip is 3 × length ahead along the segment. For
                         ' example, a length of 1 gives a base 2 wide with its tip 3 ahead.
                         Dim arrowBase As Vector3D =
-                            Vector3D.Add(segment.VertexStart,
-                                         Vector3D.Scale(Vector3D.Subtract(segment.VertexEnd, segment.VertexStart), 0.3))
+                            (segment.VertexStart +
+                                         ((segment.VertexEnd - segment.VertexStart) * 0.3))
 
                         Dim arrowStart As Vector3D =
-                            Vector3D.Add(arrowBase, Vector3D.Scale(arrowPerpendicular, length))
+                            (arrowBase + arrowPerpendicular * length)
                         Dim arrowEnd As Vector3D =
-                            Vector3D.Subtract(arrowBase, Vector3D.Scale(arrowPerpendicular, length))
+                            (arrowBase - arrowPerpendicular * length)
 
                         GeometryRenderer.DrawTriangle(
-                            Vector3D.Add(arrowBase, Vector3D.ScaleByInt(Vector3D.Scale(arrowAxis, length), 3)),
+                            (arrowBase + arrowAxis * length * 3),
                             arrowEnd, arrowStart)
                     End If
                 End If
@@ -557,20 +557,20 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' segment is shorter than that, the stub is clamped to the segment's other vertex.
                 ' For example, a segment 2 long with radius 2.8 gets a stub covering the whole
                 ' segment.
-                back = Vector3D.Subtract(segment.VertexEnd, Vector3D.Scale(segment.VectorDirection, radius))
+                back = segment.VertexEnd - segment.VectorDirection * radius
                 ctrlPos = segment.VertexEnd
 
-                If Vector3D.Subtract(segment.VertexEnd, back).Length() >
-                    Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Length() Then
+                If (segment.VertexEnd - back).Length() >
+                    (segment.VertexEnd - segment.VertexStart).Length() Then
                     back = segment.VertexStart
                 End If
             ElseIf segment.StartBend.StartSegment Is Nothing Then
 
-                back = Vector3D.Add(segment.VertexStart, Vector3D.Scale(segment.VectorDirection, radius))
+                back = segment.VertexStart + segment.VectorDirection * radius
                 ctrlPos = segment.VertexStart
 
-                If Vector3D.Subtract(back, segment.VertexStart).Length() >
-                    Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Length() Then
+                If (back - segment.VertexStart).Length() >
+                    (segment.VertexEnd - segment.VertexStart).Length() Then
                     back = segment.VertexEnd
                 End If
             Else
@@ -586,14 +586,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             End If
 
             ' Half the width on each side of the centre line makes the stub exactly width wide.
-            Dim offset As Vector3D = Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, width), 2)
+            Dim offset As Vector3D = segment.VectorPerpendicular * width / 2
 
             ' The four corners are listed in perimeter order (+, −, −, +), so both the quad and
             ' the line loop trace the outline without crossing.
-            Dim offsetFrontRight As Vector3D = Vector3D.Add(ctrlPos, offset)
-            Dim offsetFrontLeft As Vector3D = Vector3D.Subtract(ctrlPos, offset)
-            Dim offsetBackRight As Vector3D = Vector3D.Subtract(back, offset)
-            Dim offsetBackLeft As Vector3D = Vector3D.Add(back, offset)
+            Dim offsetFrontRight As Vector3D = ctrlPos + offset
+            Dim offsetFrontLeft As Vector3D = ctrlPos - offset
+            Dim offsetBackRight As Vector3D = back - offset
+            Dim offsetBackLeft As Vector3D = back + offset
             Dim stubColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorStubColour.Value
 
             If HasState(1, Nothing) Then
@@ -660,13 +660,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             'Create corners for quadrilateral
 
             Dim pointA As Vector3D =
-                Vector3D.Add(segment.VertexEnd, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexEnd + segment.VectorPerpendicular * boxBorder)
             Dim pointB As Vector3D =
-                Vector3D.Subtract(segment.VertexEnd, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexEnd - segment.VectorPerpendicular * boxBorder)
             Dim pointC As Vector3D =
-                Vector3D.Subtract(segment.VertexStart, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexStart - segment.VectorPerpendicular * boxBorder)
             Dim pointD As Vector3D =
-                Vector3D.Add(segment.VertexStart, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexStart + segment.VectorPerpendicular * boxBorder)
 
             GeometryRenderer.DrawQuad(pointA, pointB, pointC, pointD)
 
@@ -936,7 +936,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' their streams fixed while the segment is dragged. The translation is the mouse
             ' movement since the last event.
             If AreBendHandlesShown() AndAlso segment.HitSelected Then
-                Dim translate As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+                Dim translate As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
 
                 If segment.LineSegment.EndBend.EndSegment IsNot Nothing Then
                     itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend,
@@ -964,12 +964,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim arrowHalfWidth As Double = NetconDataTransyt.GraphicsOptionsTransyt.LowQueueThreshold
             ' The hit area extends arrowHalfWidth on each side of the segment, making it twice
             ' that wide.
-            Dim boundsOffset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, arrowHalfWidth)
+            Dim boundsOffset As Vector3D = segment.VectorPerpendicular * arrowHalfWidth
 
-            bounds.Vertex0 = Vector3D.Subtract(segment.VertexEnd, boundsOffset)
-            bounds.Vertex1 = Vector3D.Add(segment.VertexEnd, boundsOffset)
-            bounds.Vertex2 = Vector3D.Add(segment.VertexStart, boundsOffset)
-            bounds.Vertex3 = Vector3D.Subtract(segment.VertexStart, boundsOffset)
+            bounds.Vertex0 = segment.VertexEnd - boundsOffset
+            bounds.Vertex1 = segment.VertexEnd + boundsOffset
+            bounds.Vertex2 = segment.VertexStart + boundsOffset
+            bounds.Vertex3 = segment.VertexStart - boundsOffset
         End Sub
 
         ''' <summary>
@@ -1065,7 +1065,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Handles _line.BendGetItemsMoving
 
             If bend.HitSelected Then
-                Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+                Dim translation As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
 
                 itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation,
                                                                     Grade.Medium))

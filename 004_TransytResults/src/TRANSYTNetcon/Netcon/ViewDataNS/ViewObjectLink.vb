@@ -315,8 +315,8 @@ Public Class ViewObjectLink
         If String.IsNullOrEmpty(text) Then
             Return
         End If
-        Dim position As Vector3D = Vector3D.Add(segment.VertexStart, Vector3D.Scale(Vector3D.Subtract(segment.VertexEnd, segment.VertexStart), fraction))
-        position = Vector3D.Add(position, Vector3D.Scale(segment.VectorPerpendicular, HalfWidth * 2))
+        Dim position As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) * fraction
+        position = position + segment.VectorPerpendicular * (HalfWidth * 2)
         Dim angle As Double = segment.TextAngle
         Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.TextSize.Value
 
@@ -329,22 +329,22 @@ Public Class ViewObjectLink
     End Sub
 
     Private Sub RenderSegment2D(ByVal segment As NetconLineSegment) Handles _line.SegmentRender2D
-        Dim offset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, HalfWidth)
+        Dim offset As Vector3D = segment.VectorPerpendicular * HalfWidth
         GetLinkColour().ApplyGlColorWithAlpha(1)
-        GeometryRenderer.DrawQuad(Vector3D.Subtract(segment.VertexStart, offset), Vector3D.Subtract(segment.VertexEnd, offset), Vector3D.Add(segment.VertexEnd, offset), Vector3D.Add(segment.VertexStart, offset))
+        GeometryRenderer.DrawQuad(segment.VertexStart - offset, segment.VertexEnd - offset, segment.VertexEnd + offset, segment.VertexStart + offset)
 
         ' The last segment ends in an arrow head pointing down the link.
         If segment.EndBend.EndSegment Is Nothing Then
             Dim tip As Vector3D = segment.VertexEnd
-            Dim back As Vector3D = Vector3D.Subtract(tip, Vector3D.Scale(segment.VectorDirection, HalfWidth * 4))
-            GeometryRenderer.DrawTriangle(tip, Vector3D.Add(back, Vector3D.Scale(offset, 2)), Vector3D.Subtract(back, Vector3D.Scale(offset, 2)))
+            Dim back As Vector3D = tip - segment.VectorDirection * (HalfWidth * 4)
+            GeometryRenderer.DrawTriangle(tip, back + offset * 2, back - offset * 2)
         End If
     End Sub
 
     Private Sub RenderSegmentOverlay2D(ByVal segment As NetconLineSegment) Handles _line.SegmentRenderOverlay2D
         If segment.HasState(0, Nothing) Then
-            Dim offset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, HalfWidth)
-            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {Vector3D.Subtract(segment.VertexStart, offset), Vector3D.Subtract(segment.VertexEnd, offset), Vector3D.Add(segment.VertexEnd, offset), Vector3D.Add(segment.VertexStart, offset)}, segment.SelectionColour, 2, NetconData.Camera)
+            Dim offset As Vector3D = segment.VectorPerpendicular * HalfWidth
+            BendArrowRenderer.DrawThickPolyline(New List(Of Vector3D) From {segment.VertexStart - offset, segment.VertexEnd - offset, segment.VertexEnd + offset, segment.VertexStart + offset}, segment.SelectionColour, 2, NetconData.Camera)
         End If
     End Sub
 
@@ -373,11 +373,11 @@ Public Class ViewObjectLink
 #Region "Picking and moving"
 
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal bounds As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
-        Dim offset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, HalfWidth * 1.5)
-        bounds.Vertex0 = Vector3D.Subtract(segment.VertexStart, offset)
-        bounds.Vertex1 = Vector3D.Subtract(segment.VertexEnd, offset)
-        bounds.Vertex2 = Vector3D.Add(segment.VertexEnd, offset)
-        bounds.Vertex3 = Vector3D.Add(segment.VertexStart, offset)
+        Dim offset As Vector3D = segment.VectorPerpendicular * (HalfWidth * 1.5)
+        bounds.Vertex0 = segment.VertexStart - offset
+        bounds.Vertex1 = segment.VertexEnd - offset
+        bounds.Vertex2 = segment.VertexEnd + offset
+        bounds.Vertex3 = segment.VertexStart + offset
     End Sub
 
     Private Sub RecalculateBendCollision(ByVal bend As NetconBend, ByVal bounds As BoundingCircle) Handles _line.BendRecalculateCollisionModel
@@ -390,14 +390,14 @@ Public Class ViewObjectLink
 
     Private Sub GetBendMovingItems(ByVal bend As NetconBend, ByVal lastMouse As PickInput, ByVal currentMouse As PickInput, ByVal itemsMoving As List(Of MoveRequest)) Handles _line.BendGetItemsMoving
         If bend.HitSelected Then
-            Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+            Dim translation As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
             itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation, Grade.Medium))
         End If
     End Sub
 
     Private Sub GetSegmentMovingItems(ByVal segment As NetconLineSegment, ByVal lastMouse As PickInput, ByVal currentMouse As PickInput, ByVal itemsMoving As List(Of MoveRequest)) Handles _line.SegmentGetItemsMoving
         If segment.HitSelected Then
-            Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+            Dim translation As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
             itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.StartBend, translation, Grade.Medium))
             itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend, translation, Grade.Medium))
         End If

@@ -318,7 +318,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' Or evaluates both operands. A drag moves the parent arm's end bend by the full pick
             ' offset between start and end.
             If Me.HitSelected Or hitSelectedIn Then
-                Dim differenceVector As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
+                Dim differenceVector As Vector3D = endInput.IntersectPoint - startInput.IntersectPoint
                 toReturn.Add(TransytNetconView.CreateMovableItem(Me.ParentArm.line.EndBend, differenceVector, Grade.Medium))
             End If
 
@@ -352,7 +352,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' The flare middle is offset across the arm at the 0.5 position, plus one
             ' line-direction vector along it. The signal disc and the stopline cuboid are both
             ' placed relative to this point.
-            Me.flareMiddlePosition = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posFlareMiddle)), parentArmLineDirection)
+            Me.flareMiddlePosition = parentArmVertex + parentArmCrossDirection * posFlareMiddle + parentArmLineDirection
 
             ' This is the depth of the stopline strip along the arm. A width option of 0.5 gives 5
             ' × 0.75 = 3.75 units.
@@ -360,10 +360,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' Corners 1 and 2 sit FlareDistanceFromCentre along the arm from its end vertex, at
             ' the inner and outer lane offsets. Corners 3 and 4 sit a further lengthToStart along.
             ' Taken in order 1-2-3-4, they go round the quad without crossing.
-            stoplineCorner1 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posInnerLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre()))
-            stoplineCorner2 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posOuterLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre()))
-            stoplineCorner3 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posOuterLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre() + lengthToStart))
-            stoplineCorner4 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posInnerLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre() + lengthToStart))
+            stoplineCorner1 = parentArmVertex + parentArmCrossDirection * posInnerLane + parentArmLineDirection * FlareDistanceFromCentre()
+            stoplineCorner2 = parentArmVertex + parentArmCrossDirection * posOuterLane + parentArmLineDirection * FlareDistanceFromCentre()
+            stoplineCorner3 = parentArmVertex + parentArmCrossDirection * posOuterLane + parentArmLineDirection * (FlareDistanceFromCentre() + lengthToStart)
+            stoplineCorner4 = parentArmVertex + parentArmCrossDirection * posInnerLane + parentArmLineDirection * (FlareDistanceFromCentre() + lengthToStart)
 
         End Sub
 
@@ -412,12 +412,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                 ' The cross product with +Z gives a unit vector in the XY plane, perpendicular to
                 ' the direction from pointIn to the stream end.
-                Dim vectorDirection As Vector3D = Vector3D.Subtract(PointA, pointIn).Normalized().Cross(New Vector3D(0.0, 0.0, 1.0)).Normalized()
+                Dim vectorDirection As Vector3D = (PointA - pointIn).Normalized().Cross(New Vector3D(0.0, 0.0, 1.0)).Normalized()
 
                 ' The base is centred on pointIn and is 2 × sizeOfCircle wide. The apex is at the
                 ' stream end point returned for offset 1.0.
-                Dim PointB As Vector3D = Vector3D.Subtract(pointIn, Vector3D.Scale(vectorDirection, sizeOfCircle))
-                Dim Pointc As Vector3D = Vector3D.Add(pointIn, Vector3D.Scale(vectorDirection, sizeOfCircle))
+                Dim PointB As Vector3D = pointIn - vectorDirection * sizeOfCircle
+                Dim Pointc As Vector3D = pointIn + vectorDirection * sizeOfCircle
 
                 colourStart.ApplyGlColorWithAlpha(0.1)
 
@@ -634,10 +634,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             GL.GLPushMatrix()
 
-            Dim pointOnLine As Vector3D = Vector3D.Add(Me.Trafficstream.GetPointAtOffset(1.0), Vector3D.ScaleByInt(lineSegment.VectorDirection, 6))
+            Dim pointOnLine As Vector3D = Me.Trafficstream.GetPointAtOffset(1.0) + lineSegment.VectorDirection * 6
 
             ' Calculate position of the end of the animation line
-            GL.GLTranslated(Me.flareMiddlePosition.x + Vector3D.ScaleByInt(lineSegment.VectorDirection, 3).x, Me.flareMiddlePosition.y + Vector3D.ScaleByInt(lineSegment.VectorDirection, 3).y, 0.1)
+            GL.GLTranslated(Me.flareMiddlePosition.x + (lineSegment.VectorDirection * 3).x, Me.flareMiddlePosition.y + (lineSegment.VectorDirection * 3).y, 0.1)
 
             ' Enumerable.First throws on an empty collection, so this stream must have at least
             ' one lane. Only the first lane's animator decides the colour.
@@ -775,7 +775,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' The quad collapses to one point at the segment end, shifted sideways by the
             ' threshold, so the segment itself has no pick area.
             Dim offset As Double = Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQueueThreshold
-            Dim CP1 As Vector3D = Vector3D.Subtract(sender.VertexEnd, Vector3D.Scale(sender.VectorPerpendicular, offset))
+            Dim CP1 As Vector3D = sender.VertexEnd - sender.VectorPerpendicular * offset
 
             p1.Vertex0 = CP1
             p1.Vertex1 = CP1
@@ -951,7 +951,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     GL.GLPushMatrix()
                     ' The label is placed at the midpoint of corners 1 and 3, the centre of the
                     ' stopline quad.
-                    Dim textPosition As Vector3D = Vector3D.DivideByInt(Vector3D.Add(stoplineCorner1, stoplineCorner3), 2)
+                    Dim textPosition As Vector3D = (stoplineCorner1 + stoplineCorner3) / 2
                     GL.GLTranslated(textPosition.x, textPosition.y, 0.0)
                     GL.GLRotated(Vector3D.RadiansToDegrees(angle) + 90.0, 0.0, 0.0, 1.0)
                     GL.GLScaled(textScale, textScale, 0.0)
@@ -983,7 +983,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                 Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
                 GL.GLPushMatrix()
-                GL.GLTranslated(Me.flareMiddlePosition.x + Vector3D.Scale(segment.VectorDirection, FlareDistanceFromCentre()).x, Me.flareMiddlePosition.y + Vector3D.Scale(segment.VectorDirection, FlareDistanceFromCentre()).y, 0.0)
+                GL.GLTranslated(Me.flareMiddlePosition.x + (segment.VectorDirection * FlareDistanceFromCentre()).x, Me.flareMiddlePosition.y + (segment.VectorDirection * FlareDistanceFromCentre()).y, 0.0)
                 GL.GLRotated(Vector3D.RadiansToDegrees(angle) + 90.0, 0.0, 0.0, 1.0)
                 ' The offset starts at 1 unit and adds the label height when the label is shown,
                 ' then half the cuboid width. This keeps the cuboid clear of the stopline text.
@@ -1025,7 +1025,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_28.Value Then
                 Dim textPosition As Vector3D = segment.VertexEnd
                 ' The end label sits nine direction units back from the segment end.
-                textPosition = Vector3D.Subtract(textPosition, Vector3D.ScaleByInt(segment.VectorDirection, 9))
+                textPosition = textPosition - segment.VectorDirection * 9
                 Me.DrawText(textPosition, segment.TextAngle, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_27.Value, Me.Trafficstream.TextC.string_1, -1 * segment.TextFlip, 0, Nothing)
             End If
         End Sub
@@ -1037,7 +1037,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.5)
 
             If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_27.Value Then
-                Dim textPosition As Vector3D = Vector3D.Add(segment.VertexStart, Vector3D.DivideByInt(Vector3D.Subtract(segment.VertexEnd, segment.VertexStart), 2))
+                Dim textPosition As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) / 2
                 Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_26.Value
                 Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextB.string_1, 0, 0, Nothing)
             End If
@@ -1068,28 +1068,28 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 If startFrame IsNot Nothing And endFrame IsNot Nothing Then
                     If segment.StartBend.StartSegment IsNot Nothing Then
                         If segment.LineSegment.method_7(0.0, PositionMode.Exact) IsNot Nothing Then
-                            corner1 = Vector3D.Subtract(startFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                            corner2 = Vector3D.Add(corner1, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                            corner1 = startFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                            corner2 = corner1 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
                             corner1 = segment.StartBend.StartSegment.GetOffsetVertex(segment, -halfWidth)
                             corner2 = segment.StartBend.StartSegment.GetOffsetVertex(segment, halfWidth)
                         End If
                     Else
-                        corner1 = Vector3D.Subtract(startFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                        corner2 = Vector3D.Add(corner1, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                        corner1 = startFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                        corner2 = corner1 + segment.VectorPerpendicular * (2.0 * halfWidth)
                     End If
 
                     If segment.EndBend.EndSegment IsNot Nothing Then
                         If segment.LineSegment.method_7(1.0, PositionMode.Exact) IsNot Nothing Then
-                            corner4 = Vector3D.Subtract(endFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                            corner3 = Vector3D.Add(corner4, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                            corner4 = endFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                            corner3 = corner4 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
                             corner4 = segment.GetOffsetVertex(segment.EndBend.EndSegment, -halfWidth)
                             corner3 = segment.GetOffsetVertex(segment.EndBend.EndSegment, halfWidth)
                         End If
                     Else
-                        corner4 = Vector3D.Subtract(endFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                        corner3 = Vector3D.Add(corner4, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                        corner4 = endFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                        corner3 = corner4 + segment.VectorPerpendicular * (2.0 * halfWidth)
                     End If
                 End If
 
@@ -1108,7 +1108,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_26.Value Then
                 Dim textPosition As Vector3D = segment.VertexStart
                 ' The start label sits one direction unit past the segment start.
-                textPosition = Vector3D.Add(textPosition, Vector3D.ScaleByInt(segment.VectorDirection, 1))
+                textPosition = textPosition + segment.VectorDirection * 1
                 Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_25.Value
                 Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextA.string_1, 1 * segment.TextFlip, 0, Nothing)
             End If
@@ -1416,7 +1416,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.5)
 
                 If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_32.Value Then
-                    Dim position As Vector3D = Vector3D.Add(segment.VertexStart, Vector3D.DivideByInt(Vector3D.Subtract(segment.VertexEnd, segment.VertexStart), 2))
+                    Dim position As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) / 2
                     Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
                     GL.GLPushMatrix()
                     GL.GLTranslated(position.x, position.y, position.z)

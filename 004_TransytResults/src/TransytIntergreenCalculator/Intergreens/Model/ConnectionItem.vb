@@ -49,7 +49,7 @@ Namespace TransytIntergreenCalculator.Intergreens.Model
 					Dim crossPoint = BendCrossings(my_segment, their_segment)
 
 					If Not crossPoint Is Nothing Then
-						Dim x = Vector3D.Subtract(crossPoint, my_segment.Item1).Length() / lengthPerSecond
+						Dim x = (crossPoint - my_segment.Item1).Length() / lengthPerSecond
 						total_distance += New UnitDistance(x, Cpdm.Units.Phase.Metre)
 						d = total_distance
 
@@ -62,7 +62,7 @@ Namespace TransytIntergreenCalculator.Intergreens.Model
 
 			' A shared end point counts as a conflict even without a crossing. It then sets the
 			' result to this path's full scaled length, replacing any crossing distance.
-			If Vector3D.IsEqual(Bends.Last(), targetConnection.Bends.Last()) Then
+			If Bends.Last() = targetConnection.Bends.Last() Then
 				d = total_distance
 			End If
 
