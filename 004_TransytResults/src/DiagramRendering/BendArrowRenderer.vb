@@ -90,10 +90,10 @@ Public Class BendArrowRenderer
     Private Sub RecordBendHandle(ByVal displayList As App.DisplayLists.DisplayList)
         displayList.BeginRecording()
         OpenGL.GL.GLPushMatrix()
-        Dim radius As Double = NetconData.GraphicsOptions.double_3
+        Dim radius As Double = NetconData.GraphicsOptions.ControlPointRadius
         Dim segments As Integer
 
-        If NetconData.GraphicsOptions.bool_1 Then
+        If NetconData.GraphicsOptions.LowQuality = False Then
             segments = 15
         Else
             segments = 5

@@ -157,7 +157,7 @@ Public Class NetconScale
         circle.sphereCenter = bend.Bend.Position.Value
 
         ' The pick circle's radius is twice double_2.
-        circle.Radius = NetconData.GraphicsOptions.double_2 * 2
+        circle.Radius = NetconData.GraphicsOptions.ControlPointRadius * 2
 
         bend.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ScaleSetting.Value
         bend.CollisionObject.IsActive = Not bend.CollisionObject.IsDisabled

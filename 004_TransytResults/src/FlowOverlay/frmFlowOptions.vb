@@ -89,7 +89,7 @@ Partial Friend Class frmFlowOptions
             Me._graphicsSettings = Me.NetconDataTransyt.GraphicsOptionsTransyt
 
             ' Initialize radiobuttons and checboxes according to _graphicSettings
-            Select Case Me._graphicsSettings.enum219_0
+            Select Case Me._graphicsSettings.ArrowStyle
                 ' A value not listed here leaves the flow type buttons as they were.
                 Case ViewSettings.ArrowStyleKind.Option0 : Me.optNone.Checked = True
                 Case ViewSettings.ArrowStyleKind.Option1 : Me.optDemand.Checked = True
@@ -99,13 +99,13 @@ Partial Friend Class frmFlowOptions
             End Select
             Me.chkUseFilters.Checked = Me._graphicsSettings.Options.IsVisible
             ' Each pair or triple shares a panel, so at most one button per group ends up checked.
-            Me.optLocal.Checked = Me._graphicsSettings.Options.enum220_0 = DisplayOptions.ViewModeKind.Option0
-            Me.optWide.Checked = Me._graphicsSettings.Options.enum220_0 = DisplayOptions.ViewModeKind.Option1
-            Me.optColourOrigin.Checked = Me._graphicsSettings.Options.enum221_0 = DisplayOptions.ColorSchemeKind.Option0
-            Me.optColourDest.Checked = Me._graphicsSettings.Options.enum221_0 = DisplayOptions.ColorSchemeKind.Option1
-            Me.optColourNone.Checked = Me._graphicsSettings.Options.enum221_0 = DisplayOptions.ColorSchemeKind.Option2
-            Me.optBoxes.Checked = Me._graphicsSettings.Options.enum222_0 = DisplayOptions.LabelModeKind.Option0
-            Me.optBandwidth.Checked = Me._graphicsSettings.Options.enum222_0 = DisplayOptions.LabelModeKind.Option1
+            Me.optLocal.Checked = Me._graphicsSettings.Options.ViewMode = DisplayOptions.ViewModeKind.Option0
+            Me.optWide.Checked = Me._graphicsSettings.Options.ViewMode = DisplayOptions.ViewModeKind.Option1
+            Me.optColourOrigin.Checked = Me._graphicsSettings.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option0
+            Me.optColourDest.Checked = Me._graphicsSettings.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option1
+            Me.optColourNone.Checked = Me._graphicsSettings.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option2
+            Me.optBoxes.Checked = Me._graphicsSettings.Options.LabelMode = DisplayOptions.LabelModeKind.Option0
+            Me.optBandwidth.Checked = Me._graphicsSettings.Options.LabelMode = DisplayOptions.LabelModeKind.Option1
 
             ' The slider is read before the enable states are updated. Its ValueChanged is ignored
             ' while suspended.
@@ -195,8 +195,8 @@ Partial Friend Class frmFlowOptions
 
         ' Achieved (Option3) and lost (Option4) flows with any colour coding other than None
         ' (Option2) need path segment results, so the user is offered to switch them on.
-        If ((Me._graphicsSettings.enum219_0 = ViewSettings.ArrowStyleKind.Option3) Or (Me._graphicsSettings.enum219_0 = ViewSettings.ArrowStyleKind.Option4)) Then
-            If Me._graphicsSettings.Options.enum221_0 <> DisplayOptions.ColorSchemeKind.Option2 Then
+        If ((Me._graphicsSettings.ArrowStyle = ViewSettings.ArrowStyleKind.Option3) Or (Me._graphicsSettings.ArrowStyle = ViewSettings.ArrowStyleKind.Option4)) Then
+            If Me._graphicsSettings.Options.ColorScheme <> DisplayOptions.ColorSchemeKind.Option2 Then
                 'Checks that the CalculatePathResults option is on for the demand_by_path options.
                 If (Not DataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.CalculatePathSegmentResults.Value) Then
                     'CalculatePathSegmentResults is switched off but required.
@@ -223,7 +223,7 @@ Partial Friend Class frmFlowOptions
     Private Sub optNone_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optNone.CheckedChanged
         If Not Me.suspendedCheckBox_ Then
             ' Update graphics settings
-            Me._graphicsSettings.enum219_0 = ViewSettings.ArrowStyleKind.Option0
+            Me._graphicsSettings.ArrowStyle = ViewSettings.ArrowStyleKind.Option0
             UpdateOverlay()
         End If
     End Sub
@@ -231,7 +231,7 @@ Partial Friend Class frmFlowOptions
     Private Sub optDemand_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optDemand.CheckedChanged
         If Not Me.suspendedCheckBox_ Then
             ' Update graphics settings
-            Me._graphicsSettings.enum219_0 = ViewSettings.ArrowStyleKind.Option1
+            Me._graphicsSettings.ArrowStyle = ViewSettings.ArrowStyleKind.Option1
             UpdateOverlay()
         End If
     End Sub
@@ -239,7 +239,7 @@ Partial Friend Class frmFlowOptions
     Private Sub optDemandScaled_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optDemandScaled.CheckedChanged
         If Not Me.suspendedCheckBox_ Then
             ' Update graphics settings
-            Me._graphicsSettings.enum219_0 = ViewSettings.ArrowStyleKind.Option2
+            Me._graphicsSettings.ArrowStyle = ViewSettings.ArrowStyleKind.Option2
             UpdateOverlay()
         End If
     End Sub
@@ -247,7 +247,7 @@ Partial Friend Class frmFlowOptions
     Private Sub optActual_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optActual.CheckedChanged
         If Not Me.suspendedCheckBox_ Then
             ' Update graphics settings
-            Me._graphicsSettings.enum219_0 = ViewSettings.ArrowStyleKind.Option3
+            Me._graphicsSettings.ArrowStyle = ViewSettings.ArrowStyleKind.Option3
             UpdateOverlay()
         End If
     End Sub
@@ -255,7 +255,7 @@ Partial Friend Class frmFlowOptions
     Private Sub optLost_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optLost.CheckedChanged
         If Not Me.suspendedCheckBox_ Then
             ' Update graphics settings
-            Me._graphicsSettings.enum219_0 = ViewSettings.ArrowStyleKind.Option4
+            Me._graphicsSettings.ArrowStyle = ViewSettings.ArrowStyleKind.Option4
             UpdateOverlay()
         End If
     End Sub
@@ -265,9 +265,9 @@ Partial Friend Class frmFlowOptions
         If Not Me.suspendedCheckBox_ Then
             ' Update graphics settings
             If sender Is Me.optLocal Then
-                Me._graphicsSettings.Options.enum220_0 = DisplayOptions.ViewModeKind.Option0
+                Me._graphicsSettings.Options.ViewMode = DisplayOptions.ViewModeKind.Option0
             Else
-                Me._graphicsSettings.Options.enum220_0 = DisplayOptions.ViewModeKind.Option1
+                Me._graphicsSettings.Options.ViewMode = DisplayOptions.ViewModeKind.Option1
             End If
             UpdateOverlay()
         End If
@@ -278,13 +278,13 @@ Partial Friend Class frmFlowOptions
         If Not Me.suspendedCheckBox_ Then
             If sender Is Me.optColourOrigin Then
                 ' Update graphics settings
-                Me._graphicsSettings.Options.enum221_0 = DisplayOptions.ColorSchemeKind.Option0
+                Me._graphicsSettings.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option0
             ElseIf sender Is Me.optColourDest Then
                 ' Update graphics settings
-                Me._graphicsSettings.Options.enum221_0 = DisplayOptions.ColorSchemeKind.Option1
+                Me._graphicsSettings.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option1
             ElseIf sender Is Me.optColourNone Then
                 ' Update graphics settings
-                Me._graphicsSettings.Options.enum221_0 = DisplayOptions.ColorSchemeKind.Option2
+                Me._graphicsSettings.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option2
             End If
 
             UpdateOverlay()
@@ -295,9 +295,9 @@ Partial Friend Class frmFlowOptions
         If Not Me.suspendedCheckBox_ Then
             ' Update graphics settings
             If sender Is Me.optBoxes Then
-                Me._graphicsSettings.Options.enum222_0 = DisplayOptions.LabelModeKind.Option0
+                Me._graphicsSettings.Options.LabelMode = DisplayOptions.LabelModeKind.Option0
             Else
-                Me._graphicsSettings.Options.enum222_0 = DisplayOptions.LabelModeKind.Option1
+                Me._graphicsSettings.Options.LabelMode = DisplayOptions.LabelModeKind.Option1
             End If
             UpdateOverlay()
         End If

@@ -264,6 +264,16 @@ Public Class DrawingStyleSettings
     Public ReadOnly LabelOffset As Double = 6.7
 
     ''' <summary>
+    ''' Stopline box on a link end: inset from each side, distance back from the segment start and
+    ''' depth along the link.
+    ''' </summary>
+    Public ReadOnly StoplineOffset As Double = 0.5
+
+    Public ReadOnly StoplineSetback As Double = 1
+
+    Public ReadOnly StoplineDepth As Double = 0.3
+
+    ''' <summary>
     ''' Fixed RGB colours, created as new instances for every settings object.
     ''' </summary>
     Public ReadOnly ColourBlack As New Colour(0, 0, 0)

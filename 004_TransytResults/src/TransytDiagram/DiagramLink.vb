@@ -181,20 +181,20 @@ Public Class DiagramLink
             If Me.xDataNodeItemLink.HasRestrictedFlow.Value Then
                 If Me.xDataNodeItemLink.IsGiveWay.Value Then
                     If Me.xDataNodeItemLink.IsSignalControlled.Value Then
-                        Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class574_1
+                        Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ColourBlue
                     End If
-                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class574_2
+                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ColourNavy
                 ElseIf Me.xDataNodeItemLink.IsSignalControlled.Value Then
-                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class574_0
+                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ColourBlack
                 Else
-                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class574_3
+                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ColourGreen
                 End If
             Else
                 If Me.xDataNodeItemLink.IsGiveWay.Value Then
                     If Me.xDataNodeItemLink.IsSignalControlled.Value Then
                         Return New Colour(200.0, 200.0, 0.0)
                     End If
-                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class574_4
+                    Return Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ColourMagenta
                 End If
             End If
             Return New Colour(200.0, 200.0, 0.0)
@@ -423,28 +423,28 @@ Public Class DiagramLink
         ' Each label is built when either of its two option flags is set. When both flags are off,
         ' the label becomes Nothing rather than the "N/A" result the fields start with, so readers
         ' must handle Nothing after the first call.
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_4.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_10.Value = True Then
-            Me._textA = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_0.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_15.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAShow.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextA3D.Value = True Then
+            Me._textA = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
         Else
             Me._textA = Nothing
         End If
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_5.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_11.Value = True Then
-            Me._textB = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_1.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_16.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBShow.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextB3D.Value = True Then
+            Me._textB = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
         Else
             Me._textB = Nothing
         End If
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_6.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_12.Value = True Then
-            Me._textC = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_2.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_17.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCShow.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextC3D.Value = True Then
+            Me._textC = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
         Else
             Me._textC = Nothing
         End If
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_7.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_13.Value = True Then
-            Me._textD = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_3.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_18.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDShow.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextD3D.Value = True Then
+            Me._textD = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
         Else
             Me._textD = Nothing
         End If
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_8.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_14.Value = True Then
-            Me._textE = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_4.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_19.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEShow.Value = True Or Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextE3D.Value = True Then
+            Me._textE = FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
             Return
         End If
         Me._textE = Nothing

@@ -180,9 +180,9 @@ Public Class LinkSourceConnector
     ''' </summary>
     Public Sub UpdateConnectorText()
 
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_9.Value Then
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorShow.Value Then
 
-            _connectorText = Rendering.FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_5.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_20.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+            _connectorText = Rendering.FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
 
 
         Else

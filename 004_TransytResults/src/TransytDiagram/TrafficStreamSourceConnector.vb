@@ -55,9 +55,9 @@ Public Class TrafficStreamSourceConnector
     ''' </summary>
     Public Sub UpdateConnectorText()
 
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_30.Value Then
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorShow.Value Then
 
-            Me._connectorText = Rendering.FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_10.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_40.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+            Me._connectorText = Rendering.FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
 
 
         Else

@@ -210,7 +210,7 @@ Namespace TransytNetconInput
 
             ' Both comparisons are evaluated, because Or does not short-circuit. A drag does
             ' something only in these two modes and only with the right button.
-            If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Or Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
+            If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Or Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
                 If currentInput.Button = System.Windows.Forms.MouseButtons.Right Then
 
                     Me.NetconData.NetconModes.ApplyDefaultMode()
@@ -224,7 +224,7 @@ Namespace TransytNetconInput
 
             ' Hover highlighting runs only in Option0 and Option1. In any other mode, earlier
             ' highlights are left as they are.
-            If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Or Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
+            If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Or Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
 
                 ' Clears before the hit test, so moving onto empty space or an unhandled element
                 ' leaves nothing highlighted.
@@ -270,23 +270,23 @@ Namespace TransytNetconInput
                     If link IsNot Nothing Then
                         ' Option0 follows connections upstream (downstream = False). Option1
                         ' follows them downstream.
-                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
+                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
                             HighlightConnected(link.link, Me.NetconDataTransyt.ViewWorldTransyt, False, 0)
 
                         End If
 
-                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Then
+                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Then
                             HighlightConnected(link.link, Me.NetconDataTransyt.ViewWorldTransyt, True, 0)
 
                         End If
                     ElseIf trafficStream IsNot Nothing Then
 
-                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
+                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
                             HighlightConnected(trafficStream.Trafficstream, Me.NetconDataTransyt.ViewWorldTransyt, False, 0)
 
                         End If
 
-                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Then
+                        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Then
                             HighlightConnected(trafficStream.Trafficstream, Me.NetconDataTransyt.ViewWorldTransyt, True, 0)
 
                         End If

@@ -84,7 +84,7 @@ Friend MustInherit Class ConnectionViewBase
         ' hit-tested over only 11 units, at width 2*offset.
         Dim entryToExit As Vector3D = entryCentre - exitCentre
         Dim down As Vector3D = entryToExit.Cross(New Vector3D(0, 0, 1)).Normalized()
-        Dim offset As Double = NetconDataTransyt.GraphicsOptionsTransyt.double_8
+        Dim offset As Double = NetconDataTransyt.GraphicsOptionsTransyt.LineThickness
 
         _boundingQuad.Vertex0 = entryCentre + down * offset - entryToExit.Normalized() * 6
         _boundingQuad.Vertex1 = (entryCentre - down * offset) - entryToExit.Normalized() * 6
@@ -117,8 +117,8 @@ Friend MustInherit Class ConnectionViewBase
             End If
             If (Not (endPos = Me.cachedEndPosition)) Then Me.UpdateGeometry()
 
-            Dim bendWidth1 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_8.Value
-            Dim colour1 As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_3.Value
+            Dim bendWidth1 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorWidth.Value
+            Dim colour1 As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorColour.Value
             If (Me.HasState(1)) Then
                 colour1 = colour1.BlendWithWhite()
             End If
@@ -142,7 +142,7 @@ Friend MustInherit Class ConnectionViewBase
             For num As Integer = 1 To passCount
 
 
-                Dim bendWidth2 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_5.Value
+                Dim bendWidth2 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorArrowSize.Value
                 Dim along As Vector3D = (endPos - startPos).Normalized()
 
                 If num = 2 Then

@@ -215,7 +215,7 @@ Partial Public Class LaneDiagramObject
         Dim sTempLabel As String
 
 
-        If NetconDataTransyt.GraphicsOptionsTransyt.class2098_0.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
+        If NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
             sTempLabel = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.method_1(lane.XDataNodeItem))
             If sTempLabel = "" Then
                 ' do nothing, no name
@@ -338,7 +338,7 @@ Partial Public Class LaneDiagramObject
 
         ' Transyt Data Cell Overlays
 
-        If NetconDataTransyt.GraphicsOptionsTransyt.enum219_0 <> 0 AndAlso NetconDataTransyt.GraphicsOptionsTransyt.class2118_0.enum222_0 = 0 Then
+        If NetconDataTransyt.GraphicsOptionsTransyt.ArrowStyle <> 0 AndAlso NetconDataTransyt.GraphicsOptionsTransyt.Options.LabelMode = 0 Then
             CellOverlayRenderer.DrawFlowLabels(NetconDataTransyt, Me, FrameworkModelMapping, NetconData)
         End If
 
@@ -418,7 +418,7 @@ Partial Public Class LaneDiagramObject
         ' that option is on, and either overlay setting below then forces white. Only if nothing
         ' has set a colour is the default used: white from the option, or the stream colour
         ' blended 50 towards white.
-        If NetconDataTransyt.GraphicsOptionsTransyt.class1001_22.Value Then
+        If NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value Then
             If _animator.InQSIMMode Then
                 If _animator.SignalsActualGreen = True Then
                     col = GlobalSettings.DefaultColorOne
@@ -430,16 +430,16 @@ Partial Public Class LaneDiagramObject
             End If
         End If
 
-        If NetconDataTransyt.GraphicsOptionsTransyt.class2098_0.Value <> OverlayBoxOption.OverlayBoxType.None Then
+        If NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value <> OverlayBoxOption.OverlayBoxType.None Then
             col = New Colour(255.0, 255.0, 255.0)
         End If
 
-        If NetconDataTransyt.GraphicsOptionsTransyt.enum219_0 <> 0 Then
+        If NetconDataTransyt.GraphicsOptionsTransyt.ArrowStyle <> 0 Then
             col = New Colour(255.0, 255.0, 255.0)
         End If
 
         If col Is Nothing Then
-            If NetconDataTransyt.GraphicsOptionsFileTransyt.class398_42.Value = True Then
+            If NetconDataTransyt.GraphicsOptionsFileTransyt.ArmLaneColourWhite.Value = True Then
                 col = New Colour(255.0, 255.0, 255.0)
             Else
                 col = lane.ParentTrafficstream.Colour.BlendWithWhite(50.0)
@@ -450,7 +450,7 @@ Partial Public Class LaneDiagramObject
             End If
         End If
 
-        Dim fill As Boolean = NetconDataTransyt.GraphicsOptionsFileTransyt.class398_41.Value
+        Dim fill As Boolean = NetconDataTransyt.GraphicsOptionsFileTransyt.ArmLaneOpaque.Value
 
         col.ApplyGlColorWithAlpha(1.0)
 

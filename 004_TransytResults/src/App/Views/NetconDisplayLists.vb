@@ -230,11 +230,11 @@ Public Class NetconDisplayLists
 
         ' The radius is baked into the recorded disc, so a change to class375_0 only shows after
         ' the list is rebuilt.
-        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
+        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 
-        ' 30 segments when bool_7 is set, 15 otherwise. ShowHiddenItems overrides both with 12.
+        ' 30 segments unless drawing at low quality, 15 otherwise. ShowHiddenItems overrides both with 12.
         Dim iEndsCount As Integer
-        If Me.NetconDataTransyt.GraphicsOptionsTransyt.bool_7 = True Then
+        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQuality = False Then
             iEndsCount = 30
         Else
             iEndsCount = 15
@@ -252,10 +252,10 @@ Public Class NetconDisplayLists
         displayList.BeginRecording()
         GL.GLPushMatrix()
 
-        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
+        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 
         Dim iEndsCount As Integer
-        If Me.NetconDataTransyt.GraphicsOptionsTransyt.bool_7 = True Then
+        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQuality = False Then
             iEndsCount = 30
         Else
             iEndsCount = 16
@@ -274,10 +274,10 @@ Public Class NetconDisplayLists
 
         GL.GLPushMatrix()
 
-        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
+        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 
         Dim iEndsCount As Integer
-        If Me.NetconDataTransyt.GraphicsOptionsTransyt.bool_7 = True Then
+        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQuality = False Then
             iEndsCount = 22
         Else
             iEndsCount = 12
@@ -313,8 +313,8 @@ Public Class NetconDisplayLists
         ' effect.
         Dim pen As App.Utilities.Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
 
-        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
-        Dim dHalfWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value * Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_1.Value / 2
+        Dim dRadius As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
+        Dim dHalfWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value * Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeIdSize.Value / 2
 
         Dim scalingFactor As New Framework.GenericClasses.Geometry.Vector3D(dRadius, dRadius, 1)
 

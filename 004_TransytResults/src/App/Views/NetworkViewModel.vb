@@ -385,7 +385,7 @@ Namespace App.Views
             ' Option1, Option2 and Option3 select the bus, pedestrian and tram highlighters, and
             ' the zero value selects the normal highlighter. Any other value applies no
             ' highlighter here.
-            Select Case CType(NetconData, TransytNetconView).GraphicsOptionsTransyt.enum217_0
+            Select Case CType(NetconData, TransytNetconView).GraphicsOptionsTransyt.DisplayMode
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option1
                     CType(NetconData, TransytNetconView).FadeManager.method_3(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.BusHighlighter)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option2
@@ -396,7 +396,7 @@ Namespace App.Views
                     CType(NetconData, TransytNetconView).FadeManager.method_3(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.NormalHighlighter)
             End Select
             ' Option4 is not matched by the Select above and is handled on its own here.
-            If CType(NetconData, TransytNetconView).GraphicsOptionsTransyt.enum217_0 = FlowOverlay.ViewSettings.DisplayModeKind.Option4 Then
+            If CType(NetconData, TransytNetconView).GraphicsOptionsTransyt.DisplayMode = FlowOverlay.ViewSettings.DisplayModeKind.Option4 Then
                 CType(NetconData, TransytNetconView).FadeManager.method_1(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour)
             End If
         End Sub

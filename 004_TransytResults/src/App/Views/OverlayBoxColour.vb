@@ -133,7 +133,7 @@ Namespace App.Views
 
                 ' With smoothing on, a fraction of 0.25 moving from 400 to 800 gives 400 + 0.25 *
                 ' 400 = 500. With smoothing off, the current timestep is shown unchanged.
-                If (view.GraphicsOptionsFileTransyt.SmoothAnimation.Value) Then
+                If (view.GraphicsOptionsFileTransyt.InterpolateValues.Value) Then
 
                     flow += fraction * (nextFlow - flow)
                     occupancy += fraction * (nextOccupancy - occupancy)
@@ -258,7 +258,7 @@ Namespace App.Views
 
                 ' Blending happens after summing. The result therefore equals the sum of the
                 ' blended values of each link.
-                If (view.GraphicsOptionsFileTransyt.SmoothAnimation.Value) Then
+                If (view.GraphicsOptionsFileTransyt.InterpolateValues.Value) Then
 
                     flow = Interpolate(fraction, flow, nextFlow)
                     occupancy = Interpolate(fraction, occupancy, nextOccupancy)

@@ -124,7 +124,7 @@ Public Class PedestrianCrossingConnector2
         Dim [end] As Vector3D = ls.Item2
 
         Dim up As Vector3D = ([end] - start).Normalized().Cross(New Vector3D(0, 0, 1))
-        Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
+        Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
         ' The pick quad extends four line separations to each side, wider than the drawn strip's
         ' half separation. For example, a separation of 0.5 gives a band 4 units wide around a
@@ -229,13 +229,13 @@ Public Class PedestrianCrossingConnector2
         Dim [end] As Vector3D = ls.Item2
 
         Dim up As Vector3D = ([end] - start).Normalized().Cross(New Vector3D(0, 0, 1))
-        Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
+        Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
         ' The marked strip is skipped when the background style is BackgroundAndNumbersOnly.
         ' Everything drawn after it paints on top in call order.
         If Not MyBase.NetconData.GraphicsOptions.OptShowBackground = BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
-            If NetconDataTransyt.GraphicsOptionsTransyt.ShowMarkedOverlay.Value Then
-                Dim markedOverlayFillColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.MarkedOverlayFillColour.Value
+            If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
+                Dim markedOverlayFillColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
                 If HasState(1, Nothing) Then
                     markedOverlayFillColour = markedOverlayFillColour.BlendWithWhite()
                 End If
@@ -257,10 +257,10 @@ Public Class PedestrianCrossingConnector2
         End If
 
         If Me._flowSampleA IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingAFillColoursOverlayProperty.Value, ls, Me._flowSampleA, 1.0, False, True, Me.HasState(1, Nothing), False)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value, ls, Me._flowSampleA, 1.0, False, True, Me.HasState(1, Nothing), False)
         End If
         If Me._flowSampleB IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingAFillColoursOverlayProperty.Value, ls, Me._flowSampleB, 1.0, False, False, Me.HasState(1, Nothing), False)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value, ls, Me._flowSampleB, 1.0, False, False, Me.HasState(1, Nothing), False)
         End If
 
         DrawClearanceMarkings()
@@ -277,11 +277,11 @@ Public Class PedestrianCrossingConnector2
         ' Reuses the samples stored by DrawConnector, so DrawOverlay shows whatever that method
         ' last sampled.
         If Me._flowSampleA IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingBFillColoursOverlayProperty.Value, ls, Me._flowSampleA, 1.0, False, True, Me.HasState(1, Nothing), True)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value, ls, Me._flowSampleA, 1.0, False, True, Me.HasState(1, Nothing), True)
         End If
 
         If Me._flowSampleB IsNot Nothing Then
-            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CrossingBFillColoursOverlayProperty.Value, ls, Me._flowSampleB, 1.0, False, False, Me.HasState(1, Nothing), True)
+            CellOverlayRenderer.DrawOverlayCellsOnCurve(NetconDataTransyt, NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value, ls, Me._flowSampleB, 1.0, False, False, Me.HasState(1, Nothing), True)
         End If
 
     End Sub
@@ -293,10 +293,10 @@ Public Class PedestrianCrossingConnector2
     End Sub
 
     Private Sub RenderSegmentMarkedOverlay(segment As NetconLineSegment)
-        Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
+        Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
-        If NetconDataTransyt.GraphicsOptionsTransyt.ShowMarkedOverlay.Value Then
-            Dim markedOverlayFillColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.MarkedOverlayFillColour.Value
+        If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
+            Dim markedOverlayFillColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
             If HasState(1, Nothing) Then
                 markedOverlayFillColour = markedOverlayFillColour.BlendWithWhite()
             End If
@@ -312,8 +312,8 @@ Public Class PedestrianCrossingConnector2
     End Sub
 
     Private Sub RenderStartStub(segment As NetconLineSegment)
-        If NetconDataTransyt.GraphicsOptionsTransyt.ShowMarkedOverlay.Value Then
-            Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
+        If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
+            Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
             Dim dbLength As Double = 2.8
 
             Dim vStart As Vector3D = segment.VertexStart + segment.VectorDirection * dbLength
@@ -325,9 +325,9 @@ Public Class PedestrianCrossingConnector2
     End Sub
 
     Private Sub RenderConnectorStub(segment As NetconLineSegment)
-        If NetconDataTransyt.GraphicsOptionsTransyt.ShowMarkedOverlay.Value Then
-            Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingLineSeparationMetres.Value
-            Dim dbLength As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianCrossingConnectorDimensionsMetres.Value
+        If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
+            Dim dbWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
+            Dim dbLength As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorTailSize.Value
             DrawStub(dbLength, dbWidth, segment)
         End If
     End Sub
@@ -369,7 +369,7 @@ Public Class PedestrianCrossingConnector2
         Dim vUpRight As Vector3D = vStart - vUp
         Dim vUpLeft As Vector3D = vStart + vUp
 
-        Dim outlineStyle As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.PreviewTurnLineStyle.Value
+        Dim outlineStyle As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorStubColour.Value
         If Me.HasState(1, Nothing) Then
             outlineStyle = outlineStyle.BlendWithWhite()
         End If
@@ -383,7 +383,7 @@ Public Class PedestrianCrossingConnector2
         Dim dbHeight As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxAlpha.Value
         ' Only ErrorOverlay applies a colour here. FlowConsistency sets none, so its box takes the
         ' GL colour applied last, and every other option draws no box.
-        Select Case NetconDataTransyt.GraphicsOptionsTransyt.ShowOverlayBoxes.Value
+        Select Case NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value
             Case OverlayBoxOption.OverlayBoxType.ErrorOverlay
                 Dim issue As FileValidatorIssue = NetconData.DataFile.Validator.GetIssue(Connection.XDataNodeItem)
                 ' With no validator issue for this item, severity stays at const_4.
@@ -523,7 +523,7 @@ Public Class PedestrianCrossingConnector2
     End Sub
 
     Private Sub DrawClearanceMarkings()
-        If NetconDataTransyt.GraphicsOptionsTransyt.ShowPedestrianClearanceMarkings.Value Then
+        If NetconDataTransyt.GraphicsOptionsTransyt.LinkLengthLabels.Value Then
 
             Dim ls = GetEndPoints()
 
@@ -537,9 +537,9 @@ Public Class PedestrianCrossingConnector2
             Dim dbPercentOfSpaceOccupiedByArrows As Double = dbLengthOfSpaceAvailable / (dbLengthOfSpaceOnName * dbAssumedArrowWidth)
 
             Dim outlineColour As New Colour(255.0, 255.0, 0.0)
-            Dim dbArrowWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianArrowSideLength.Value
+            Dim dbArrowWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorArrowSize.Value
             ' Only the fill becomes partly transparent; the black outline stays opaque.
-            If NetconDataTransyt.GraphicsOptionsTransyt.ShowPedestrianClearanceMarkingsTransparent.Value Then
+            If NetconDataTransyt.GraphicsOptionsTransyt.TransparentQueues.Value Then
                 outlineColour.AlphaOpenGL = 0.7
 
             End If

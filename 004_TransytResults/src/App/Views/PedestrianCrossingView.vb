@@ -271,7 +271,7 @@ Public Class PedestrianCrossingView
             ' And binds tighter than Or here. The flash is drawn when cones are on, or when the
             ' stream is selected while signal boxes are off.
             If NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsCones.Value Or ControllerStream.HitSelected And (Not NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsBoxes.Value) Then
-                Me.RenderStageWarningFlash(Crossing.ControllerStream.Position.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.SignHeight.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.SignCylinderColour.Value)
+                Me.RenderStageWarningFlash(Crossing.ControllerStream.Position.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSignalsConeColour.Value)
             End If
         End If
 
@@ -287,7 +287,7 @@ Public Class PedestrianCrossingView
         ' Flag 4 is driven from the end status only in this selection mode. In any other mode it
         ' keeps whatever state it already had, and it alone decides whether the moving arrows
         ' below are drawn.
-        If (NetconDataTransyt.GraphicsOptionsTransyt.NodeSelectionMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
+        If (NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
             If Crossing.GetEndStatus() = Status.Red Then
                 Me.ClearState(4)
             Else
@@ -421,7 +421,7 @@ Public Class PedestrianCrossingView
 
                 Dim bend As DiagramRendering.NetconBend = Line.EndBend
                 Dim seg As NetconLineSegment = Line.EndBend.StartSegment
-                Dim iconScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignalIconScale
+                Dim iconScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 
                 ' The disc radius is 4 units, drawn with 15 segments for both the fill and the
                 ' outline.
@@ -598,7 +598,7 @@ Public Class PedestrianCrossingView
 
     Private Sub _line_BendRecalculateCollisionModel(elem As DiagramRendering.NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
         sphere.sphereCenter = elem.Bend.Position.Value
-        sphere.Radius = NetconData.GraphicsOptions.DefaultCollisionRadius
+        sphere.Radius = NetconData.GraphicsOptions.ControlPointRadius
         ' Bend picking is turned off while bend handles are shown and on while they are hidden.
         elem.CollisionObject.IsDisabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
     End Sub
@@ -886,9 +886,9 @@ Public Class PedestrianCrossingView
         ''get a reference to the Netcon form
         Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
-        ' The doubled half width is used as the offset on each side, so the quad is twice this
-        ' value wide. A half width of 1.5 gives 3 each side, 6 in all.
-        Dim cw As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.HalfPedCrossingWidth.Value * 2.0
+        ' The link width is used as the offset on each side, so the quad is twice this value
+        ' wide. A width of 3 gives 3 each side, 6 in all.
+        Dim cw As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value
 
         Dim v1 As Vector3D
         Dim v2 As Vector3D
@@ -939,7 +939,7 @@ Public Class PedestrianCrossingView
         ' Overlay lanes are each twice the island width. The pattern is centred on the crossing:
         ' with island width 2 and both overlays on, the start is −4, the centroid is at −4, and
         ' the crossing and pavement are at 0.
-        Dim CrossingIslandWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value
+        Dim CrossingIslandWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value
 
         ''count the overlays that are shown
         Dim numberOfExtras As Integer = 0
@@ -971,11 +971,11 @@ Public Class PedestrianCrossingView
         islandRight = positiveOffset
 
         If (NetconDataTransyt.GraphicsOptionsTransyt.LinkLengthLabels.Value) Then
-            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value * 2)
+            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value * 2)
         End If
 
         If (NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value <> LinkDisplayOption.LinkDisplayMode.None) Then
-            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value * 2)
+            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value * 2)
         End If
 
         ' The label offset is a tenth of the right edge, e.g. 4 gives 0.4, so more overlays push
@@ -1061,7 +1061,7 @@ Public Class PedestrianCrossingView
             ' to 1, which reversal maps to 0 to 0.5.
             Dim ratio As Double = modelledLength / (drawnLength * factor)
             Dim barColour As New Colour(255, 255, 0)
-            Dim width As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value
+            Dim width As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value
 
             If NetconDataTransyt.GraphicsOptionsTransyt.TransparentQueues.Value Then
                 barColour.AlphaOpenGL = 0.7
@@ -1088,7 +1088,7 @@ Public Class PedestrianCrossingView
         ' times, so nothing is drawn.
         Dim blockSize As Double = 2
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
-        Dim signWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignWidth.Value
+        Dim signWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkArrowSize.Value
         ' Steps back 3 units against the direction. Callers pass the direction pointing into the
         ' crossing, so the blocks are drawn outside the crossing's end.
         position = position - direction * 3
@@ -1273,7 +1273,7 @@ Public Class PedestrianCrossingView
                     Dim queueEnd As Double = currentWindow.QueueEnd.value
                     ' Linear interpolation towards the next step, e.g. start 2, end 10, next start
                     ' 4, next end 12, fraction 0.25 gives 2.5 and 10.5.
-                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateAnimation.Value Then
+                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateValues.Value Then
                         Dim nextStart As Double = nextWindow.QueueStart.value
                         Dim nextEnd As Double = nextWindow.QueueEnd.value
                         ' Interpolation is skipped when the next window's end is zero, so a queue
@@ -1293,7 +1293,7 @@ Public Class PedestrianCrossingView
                     Dim nextOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(nextStep).QueueBack
                     Dim queueStart As Double = 0
                     Dim queueEnd As Double = currentOccupancy.value
-                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateAnimation.Value Then
+                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateValues.Value Then
                         Dim nextEnd As Double = nextOccupancy.value
                         ' queueStart is already 0 here, so only the end is interpolated, and only
                         ' when the next occupancy is non-zero.
@@ -1421,9 +1421,9 @@ Public Class PedestrianCrossingView
 
         Dim col As Colour
 
-        If NetconDataTransyt.GraphicsOptionsFileTransyt.ShowCrossingId.Value Then
-            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
-            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.IdTextSize.Value
+        If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdShow.Value Then
+            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdColour.Value
+            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdSize.Value
 
             If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
@@ -1433,16 +1433,16 @@ Public Class PedestrianCrossingView
             OpenGL.GL.GLPushMatrix()
             ' The ID sits just past the pavement half width plus OffsetShadow, so it clears any
             ' overlay lanes.
-            OpenGL.GL.GLTranslated(0, -seg.TextFlip * (NetconDataTransyt.GraphicsOptionsFileTransyt.HalfPedCrossingWidth.Value + 0.5 + OffsetShadow), 0)
+            OpenGL.GL.GLTranslated(0, -seg.TextFlip * (NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value / 2 + 0.5 + OffsetShadow), 0)
             OpenGL.GL.GLScaled(scale, scale, 1)
             NetconData.OpenGLView.FontBold.Print(Crossing.ID, 0, seg.TextFlip)
             OpenGL.GL.GLPopMatrix()
         End If
 
-        If NetconDataTransyt.GraphicsOptionsFileTransyt.ShowCrossingName.Value Then
+        If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextNameShow.Value Then
             Dim crossingName As String = Crossing.XDataNodeItemPedestrianCrossing.Name.Value
-            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
-            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NameTextSize.Value
+            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdColour.Value
+            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextNameSize.Value
 
             If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
@@ -1451,7 +1451,7 @@ Public Class PedestrianCrossingView
             col.ApplyGlColorWithAlpha(1)
             OpenGL.GL.GLPushMatrix()
             ' The name's offset does not use TextFlip; only its print alignment follows the flip.
-            OpenGL.GL.GLTranslated(0, -(NetconDataTransyt.GraphicsOptionsFileTransyt.HalfPedCrossingWidth.Value + 0.5 + OffsetShadow), 0)
+            OpenGL.GL.GLTranslated(0, -(NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value / 2 + 0.5 + OffsetShadow), 0)
             OpenGL.GL.GLScaled(scale, scale, 0)
             NetconData.OpenGLView.FontNormal.Print(Crossing.XDataNodeItemPedestrianCrossing.Name.Value, 0, -seg.TextFlip)
             OpenGL.GL.GLPopMatrix()
@@ -1654,8 +1654,8 @@ Public Class PedestrianCrossingView
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
         ' The marker size is three times the sign width, and the island and pavement shapes scale
         ' from it.
-        Dim size As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignWidth.Value * 3
-        Dim markerColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianMarkingColour.Value
+        Dim size As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkArrowSize.Value * 3
+        Dim markerColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkPedArrowsColour.Value
         If seg.HasState(1, Nothing) Then
             markerColour = markerColour.BlendWithWhite()
         End If
@@ -1821,9 +1821,9 @@ Public Class PedestrianCrossingView
         ''show the overlay block at the end of the link
         If seg.EndBend.EndSegment Is Nothing AndAlso NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ValueComparison Then
             ''get the name of the attribute we want to select for this display node
-            Dim id As String = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossNode
-            Dim upper As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossHigher
-            Dim lower As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower
+            Dim id As String = NetconDataTransyt.GraphicsOptionsTransyt.FlowVariable
+            Dim upper As Double = NetconDataTransyt.GraphicsOptionsTransyt.MaxFlow
+            Dim lower As Double = NetconDataTransyt.GraphicsOptionsTransyt.MinFlow
 
             Dim imobject As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.GetIObject(Crossing.XDataNodeItemPedestrianCrossing, id)
 
@@ -1841,7 +1841,7 @@ Public Class PedestrianCrossingView
             ' Maps the value linearly between the lower and upper limits. Lower 0, upper 20 and
             ' value 5 give 0.25, a box 2.5 units high. The fraction is not clamped, so values
             ' outside the limits give heights outside 0 to 10.
-            Dim fraction As Double = (valueAlias - NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower) / (NetconDataTransyt.GraphicsOptionsTransyt.TimeLossHigher - NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower)
+            Dim fraction As Double = (valueAlias - NetconDataTransyt.GraphicsOptionsTransyt.MinFlow) / (NetconDataTransyt.GraphicsOptionsTransyt.MaxFlow - NetconDataTransyt.GraphicsOptionsTransyt.MinFlow)
 
             Dim length As Vector3D = seg.VectorDirection
             Dim perpendicular As Vector3D = seg.VectorPerpendicular

@@ -63,10 +63,10 @@ Namespace App.Views
 
         Protected Overrides Sub DrawDisplayList3D()
             If _visible Then
-                NetconDataTransyt.GraphicsOptionsFileTransyt.LabelBarColour.Value.ApplyGlColor()
+                NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
 
-                If NetconDataTransyt.GraphicsOptionsFileTransyt.ShowLabelBars.Value Then
-                    Dim foregroundSize As Single = CSng(NetconDataTransyt.GraphicsOptionsFileTransyt.TextSize.Value)
+                If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextE3D.Value Then
+                    Dim foregroundSize As Single = CSng(NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineTextSize.Value)
 
                     ' This uses the same translate and rotate as the label text in DrawStopline.
                     ' Keep the two in step, or the bar drifts off the text.
@@ -77,8 +77,8 @@ Namespace App.Views
                     Dim extentX As Double = CDbl(NetconData.OpenGLView.FontNormal.ExtentX(_displayResult.DisplayValue) * foregroundSize)
                     Dim labelHeight As Double = NetconData.OpenGLView.FontNormal.ExtentY(_displayResult.DisplayValue) * foregroundSize
 
-                    Dim barWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelBarWidth.Value
-                    Dim barHeightScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelBarHeightScale.Value
+                    Dim barWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim barHeightScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
 
                     ' The bar is moved past the text by the label height, a 0.5 gap and half the
                     ' bar width, on the label's side. For labelHeight 1.2 and barWidth 0.4 that is
@@ -106,7 +106,7 @@ Namespace App.Views
             CollisionObject.IsDisabled = Not _visible
 
             If _visible Then
-                Dim foregroundSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.TextSize.Value
+                Dim foregroundSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineTextSize.Value
                 Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
 
                 Dim stoplineColour As Colour = _colour
@@ -159,7 +159,7 @@ Namespace App.Views
                 End If
 
                 ' Labels are not drawn in state 1, even when ShowStoplineLabels is on.
-                If Not HasState(1) AndAlso NetconDataTransyt.GraphicsOptionsFileTransyt.ShowStoplineLabels.Value Then
+                If Not HasState(1) AndAlso NetconDataTransyt.GraphicsOptionsFileTransyt.LinkStoplineTextShow.Value Then
                     foregroundColour.ApplyGlColorWithAlpha(1)
 
                     GL.GLPushMatrix()
@@ -176,7 +176,7 @@ Namespace App.Views
         End Sub
 
         Protected Overrides Sub DrawOverlay()
-            If NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplines.Value Then
+            If NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value Then
                 ' The stream outline is drawn first, so the selection outline lands on top of it.
                 DrawStreamOutline()
 
@@ -193,7 +193,7 @@ Namespace App.Views
         End Sub
 
         Private Sub DrawStreamOutline()
-            If NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplineStreamColours.Value Then
+            If NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Then
                 Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
                 Dim streamColour As Colour = ControllerStreamView.GetStatusColour(stopline.FirstLink.GetStartPhaseState(), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
 
@@ -437,7 +437,7 @@ Namespace App.Views
 
 
         Protected Overrides Sub ComputeLayout()
-            Me._visible = NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplines.Value
+            Me._visible = NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value
 
             ' The stopline is hidden only when every link is a pedestrian link that shows the
             ' pedestrian double head. With no links at all, allPedestrian stays True, so the
@@ -521,7 +521,7 @@ Namespace App.Views
             ' stopline.FirstLink. Give-way links show "{give-way max flow}g", and with restricted
             ' flow "{give-way max flow}g/{saturation flow}". Their NumericalValue is 0, so the
             ' label bar has zero height.
-            If NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineLabelPath.Value.EndsWith("SaturationFlow") Then
+            If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value.EndsWith("SaturationFlow") Then
                 If ParentLink.link.xDataNodeItemLink.IsGiveWay.Value Then
                     If Not ParentLink.link.xDataNodeItemLink.HasRestrictedFlow.Value Then
                         _displayResult = New FlowLabelFactory.DisplayResult(Translator.Translate("Saturation Flow"), String.Format("{0}g", FlowLabelFactory.BuildDisplayResult(ParentLink.link.xDataNodeItemLink.GiveWayData.MaxFlowAtGiveWay, False, NetconData.DataFile, Nothing).DisplayValue), Nothing, 0)
@@ -530,15 +530,15 @@ Namespace App.Views
                     End If
 
                 Else
-                    _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineLabelPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.ShowLabelUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
+                    _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
                 End If
 
             Else
-                _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineLabelPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.ShowLabelUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
+                _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
             End If
 
             ' If the chosen colour is black, it is swapped for the foreground colour at draw time.
-            If NetconDataTransyt.GraphicsOptionsFileTransyt.UseStoplineColour.Value Then
+            If NetconDataTransyt.GraphicsOptionsFileTransyt.OverrideStoplineColour.Value Then
                 _colour = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineColour.Value
             Else
                 _colour = ParentLink.link.colour

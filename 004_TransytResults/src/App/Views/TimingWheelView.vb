@@ -220,8 +220,8 @@ Public Class TimingWheelView
         Me.DisplayCycleTime()
         GL.GLPopMatrix()
 
-        If Me.NetconDataTransyt.GraphicsOptionsTransyt.class1001_16.Value Or (Me.HitSelected And Not Me.NetconDataTransyt.GraphicsOptionsTransyt.class1001_17.Value) Then
-            Me.DisplayAnimatorCycleTimeLine(Me.timingwheel.ControllerStream.Position.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_1.Value)
+        If Me.NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsCones.Value Or (Me.HitSelected And Not Me.NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsBoxes.Value) Then
+            Me.DisplayAnimatorCycleTimeLine(Me.timingwheel.ControllerStream.Position.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSignalsConeColour.Value)
         End If
         ' The handles are drawn last so they appear above the wheel.
         If Not timingWheelStage Is Nothing Then
@@ -538,7 +538,7 @@ Public Class TimingWheelView
 
     Private Sub DisplayTimingWheelBend()
         Dim resultantBoundaryStagestylePenWidth As Integer
-        If Me.NetconDataTransyt.GraphicsOptionsTransyt.bool_7 Then
+        If Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQuality = False Then
             resultantBoundaryStagestylePenWidth = 30
         Else
             resultantBoundaryStagestylePenWidth = 15

@@ -382,7 +382,7 @@ Namespace App.Views
         ''' </summary>
         Protected Overrides Sub UpdateCollisionBounds()
             Dim_object.sphereCenter = TrafficNode.Position.Value
-            Dim_object.Radius = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
+            Dim_object.Radius = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
             CollisionObject.RecalculateBounds()
         End Sub
 
@@ -444,14 +444,14 @@ Namespace App.Views
         Protected Overrides Sub DrawDisplayList2D()
 
             If NetconData.GraphicsOptions.OptShowBackground <> BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
-                Dim drawWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
+                Dim drawWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 
                 For Each arm As ViewObjectArm In _netconDataTransyt.ViewWorldTransyt.Arms
                     For Each tstream As ViewObjectTrafficStream In arm.TrafficStreams
                         If tstream.EndTrafficNode Is Me Then
-                            If NetconDataTransyt.GraphicsOptionsTransyt.class1001_15.Value Or tstream.HitSelected Then
+                            If NetconDataTransyt.GraphicsOptionsTransyt.NodeTrafficCones.Value Or tstream.HitSelected Then
 
-                                DrawBackgroundShadow(tstream.Trafficstream.GetPointAtOffset(1.0), TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.class399_0.Value)
+                                DrawBackgroundShadow(tstream.Trafficstream.GetPointAtOffset(1.0), TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeTrafficConeColour.Value)
                             End If
                         End If
                     Next
@@ -459,9 +459,9 @@ Namespace App.Views
 
                 For Each ped As PedestrianCrossingView In _netconDataTransyt.ViewWorldTransyt.Pedestrians.PedestrianCrossings
                     If ped.TrafficNode Is Me Then
-                        If NetconDataTransyt.GraphicsOptionsTransyt.class1001_15.Value Or ped.HitSelected Then
+                        If NetconDataTransyt.GraphicsOptionsTransyt.NodeTrafficCones.Value Or ped.HitSelected Then
                             Dim mp As Vector3D = ped.Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.ExtendBoth).vector3D_0
-                            DrawBackgroundShadow(mp, TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.class399_0.Value)
+                            DrawBackgroundShadow(mp, TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeTrafficConeColour.Value)
                         End If
                     End If
                 Next
@@ -479,9 +479,9 @@ Namespace App.Views
 
                 'draw shapefile
                 NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value.ApplyGlColorWithAlpha(1.0)
-                ' Circle segment count is 30 when bool_7 is set, otherwise 15, and ShowHiddenItems
+                ' Circle segment count is 30 unless drawing at low quality, otherwise 15, and ShowHiddenItems
                 ' overrides both with 12.
-                Dim val As Integer = If(NetconDataTransyt.GraphicsOptionsTransyt.bool_7, 30, 15)
+                Dim val As Integer = If(NetconDataTransyt.GraphicsOptionsTransyt.LowQuality = False, 30, 15)
                 If AppState.ShowHiddenItems Then
                     val = 12
                 End If
@@ -497,7 +497,7 @@ Namespace App.Views
                 'add text
                 If Not HasState(1, Nothing) Then
 
-                    If NetconDataTransyt.GraphicsOptionsTransyt.bool_6 Then
+                    If NetconDataTransyt.GraphicsOptionsTransyt.ShowNodes Then
 
                         ' Rotating by the camera angle about z turns the label with the view; the
                         ' small z offset lifts it just off the disc plane.
@@ -510,7 +510,7 @@ Namespace App.Views
                         GL.GLPushMatrix()
                         ' Label scale is half of radius times class375_1, e.g. 4 * 0.5 / 2 = 1.0,
                         ' applied on top of the fixed 4x scale.
-                        Dim scaler As Double = (NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value * NetconDataTransyt.GraphicsOptionsFileTransyt.class375_1.Value) / 2.0
+                        Dim scaler As Double = (NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value * NetconDataTransyt.GraphicsOptionsFileTransyt.NodeIdSize.Value) / 2.0
                         GL.GLScaled(scaler, scaler, 1.0)
 
                         NetconData.OpenGLView.FontBold.Print(TrafficNode.ID, 0, 0) 'NOTE GLPrint has a blend
@@ -534,7 +534,7 @@ Namespace App.Views
 
             If HasState(0, Nothing) Then
                 ' A ring from the node radius out to 5 units beyond it, in the selection colour.
-                BendArrowRenderer.DrawRingStrip(TrafficNode.Position.Value, SelectionColour, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value + 5.0, 0.0, NetconData.Camera)
+                BendArrowRenderer.DrawRingStrip(TrafficNode.Position.Value, SelectionColour, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value + 5.0, 0.0, NetconData.Camera)
             End If
 
         End Sub
@@ -547,7 +547,7 @@ Namespace App.Views
         Private Sub DrawValidationOverlay()
 
             Dim actualAlpha As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxAlpha.Value
-            Select Case NetconDataTransyt.GraphicsOptionsTransyt.class2098_0.Value
+            Select Case NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value
 
                 Case OverlayBoxOption.OverlayBoxType.ErrorOverlay
 
@@ -561,7 +561,7 @@ Namespace App.Views
                     postColour.ApplyGlColorWithAlpha(actualAlpha)
 
                     Dim boxwidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
-                    Dim halfredbluewidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value + boxwidth
+                    Dim halfredbluewidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value + boxwidth
                     BendArrowRenderer.DrawDiscWithOutline(TrafficNode.Position.Value, halfredbluewidth, 10)
 
 
@@ -615,7 +615,7 @@ Namespace App.Views
             ret &= String.Format(Translator.Translate("Type: {0}"), junctionType)
 
             'add validation here
-            If NetconDataTransyt.GraphicsOptionsTransyt.class2098_0.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
+            If NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
                 Dim validator As String = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.GetIssuesForNode(TrafficNode.XDataNodeItem))
                 ' When error overlay is on and the node has issues, the issue text replaces the
                 ' node title and type rather than being appended.

@@ -855,26 +855,26 @@ Public Class TransytNetconView
 
             ' Option2 is the pedestrian network and Option3 is tram, so these checks are not in
             ' enum order.
-            If Me.GraphicsOptionsTransyt.enum217_0 = FlowOverlay.ViewSettings.DisplayModeKind.Option0 Then
+            If Me.GraphicsOptionsTransyt.DisplayMode = FlowOverlay.ViewSettings.DisplayModeKind.Option0 Then
 
                 m_KeyItems.Add(New KeyItem(Localisation.Translator.Translate("Normal Network Highlighted"), sizes))
 
             End If
 
 
-            If Me.GraphicsOptionsTransyt.enum217_0 = FlowOverlay.ViewSettings.DisplayModeKind.Option1 Then
+            If Me.GraphicsOptionsTransyt.DisplayMode = FlowOverlay.ViewSettings.DisplayModeKind.Option1 Then
 
                 m_KeyItems.Add(New KeyItem(Localisation.Translator.Translate("Bus Network Highlighted"), sizes))
 
             End If
 
-            If Me.GraphicsOptionsTransyt.enum217_0 = FlowOverlay.ViewSettings.DisplayModeKind.Option3 Then
+            If Me.GraphicsOptionsTransyt.DisplayMode = FlowOverlay.ViewSettings.DisplayModeKind.Option3 Then
 
                 m_KeyItems.Add(New KeyItem(Localisation.Translator.Translate("Tram Network Highlighted"), sizes))
 
             End If
 
-            If Me.GraphicsOptionsTransyt.enum217_0 = FlowOverlay.ViewSettings.DisplayModeKind.Option2 Then
+            If Me.GraphicsOptionsTransyt.DisplayMode = FlowOverlay.ViewSettings.DisplayModeKind.Option2 Then
 
                 m_KeyItems.Add(New KeyItem(Localisation.Translator.Translate("Pedestrian Network Highlighted"), sizes))
 

@@ -335,7 +335,7 @@ Public Class ExplodeViewHandler
             ' it. For example, 100 pixels up with no sideways move gives exp(1) ≈ 2.72, and no
             ' movement gives 1. The result is always positive.
             Dim sliderval As Double = Math.Exp(CType(((preview.ScreenPosition.y - current.ScreenPosition.y) - (preview.ScreenPosition.x - current.ScreenPosition.x)) / 100.0, Double))
-            Dim setintensities As Boolean = Me.NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_46.Value
+            Dim setintensities As Boolean = Me.NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ScaleBackgroundWithDrawing2.Value
             ' Applied on every move while dragging, so the diagram updates live rather than only
             ' on drop.
             GeometryScaler.ScaleWorldPositions(Me.NetconDataTransyt.DiagramDataTransyt, sliderval, setintensities)

@@ -131,9 +131,9 @@ Partial Public Class frmNetcon
         EventLogHelper.LogEvent(NetconData.DataFile, String.Format(Localisation.Translator.Translate("Pedestrian Crossing Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
-        ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
+        ' Adding a bend also switches the link bend handles on. RefreshCheckedStates then brings the
         ' menu check marks in line with that option.
-        NetconDataTransyt.GraphicsOptionsTransyt.GraphicsOptionLinkAutoStraighten.Value = True
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
         RefreshCheckedStates()
 
     End Sub
@@ -382,9 +382,9 @@ Partial Public Class frmNetcon
         EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Link Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
-        ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
+        ' Adding a bend also switches the link bend handles on. RefreshCheckedStates then brings the
         ' menu check marks in line with that option.
-        NetconDataTransyt.GraphicsOptionsTransyt.GraphicsOptionLinkAutoStraighten.Value = True
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
         RefreshCheckedStates()
     End Sub
     Private Sub mnuDeleteSegment_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteSegment.Click

@@ -132,7 +132,7 @@ Partial Public Class frmNetcon
 
         ' Set before RefreshCheckedStates so the refreshed menu states include the midpoints
         ' option.
-        NetconDataTransyt.GraphicsOptionsTransyt.ShowConnectorMidpoints.Value = True
+        NetconDataTransyt.GraphicsOptionsTransyt.ConnectorBendHandles.Value = True
 
 
         RefreshCheckedStates()
@@ -260,7 +260,7 @@ Partial Public Class frmNetcon
 
         ' Read at the time of the click, so the current graphics option decides whether node sizes
         ' scale with positions.
-        Dim lKeepNodeSizes As Boolean = NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.KeepNodeSizes.Value
+        Dim lKeepNodeSizes As Boolean = NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ScaleBackgroundWithDrawing2.Value
 
         GeometryScaler.ScaleWorldPositions(NetconDataTransyt.DiagramDataTransyt, lAdjustFactor, lKeepNodeSizes)
 

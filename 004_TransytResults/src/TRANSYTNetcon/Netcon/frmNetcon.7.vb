@@ -328,7 +328,7 @@ Partial Public Class frmNetcon
     Public Overrides Sub RefreshOpenGLView()
         ' Re-layout runs only when a signal-linking or direction-editing display option is on;
         ' otherwise the view is left as is.
-        If NetconData IsNot Nothing AndAlso (NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.DrawAndEditDirection = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
+        If NetconData IsNot Nothing AndAlso (NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
             NetconDataTransyt.ViewWorldTransyt.UpdateNetworkLayout()
             NetconData.OpenGLView.RefreshSurface(True)
         End If

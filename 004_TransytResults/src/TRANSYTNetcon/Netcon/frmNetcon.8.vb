@@ -115,15 +115,15 @@ Partial Public Class frmNetcon
             ' no arrows (Option3) here. This runs before cmdEffectiveGreens is ticked, so in that
             ' case the tick always comes out False. Note that refreshing the ticks also changes
             ' the setting itself.
-            If DataFileTransyt.UsesRestrictedArrowModes() AndAlso NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option2 Then
-                NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option3
+            If DataFileTransyt.UsesRestrictedArrowModes() AndAlso NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option2 Then
+                NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option3
             End If
-            cmdEffectiveGreens.Checked = NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option2
-            cmdHighBus.Checked = NetconDataTransyt.GraphicsOptionsTransyt.enumHighlight = ViewSettings.DisplayModeKind.Option1
-            cmdHighTram.Checked = NetconDataTransyt.GraphicsOptionsTransyt.enumHighlight = ViewSettings.DisplayModeKind.Option3
-            cmdHighNone.Checked = NetconDataTransyt.GraphicsOptionsTransyt.enumHighlight = ViewSettings.DisplayModeKind.Option4
-            cmdHighCars.Checked = NetconDataTransyt.GraphicsOptionsTransyt.enumHighlight = ViewSettings.DisplayModeKind.Option0
-            cmdHighPed.Checked = NetconDataTransyt.GraphicsOptionsTransyt.enumHighlight = ViewSettings.DisplayModeKind.Option2
+            cmdEffectiveGreens.Checked = NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option2
+            cmdHighBus.Checked = NetconDataTransyt.GraphicsOptionsTransyt.DisplayMode = ViewSettings.DisplayModeKind.Option1
+            cmdHighTram.Checked = NetconDataTransyt.GraphicsOptionsTransyt.DisplayMode = ViewSettings.DisplayModeKind.Option3
+            cmdHighNone.Checked = NetconDataTransyt.GraphicsOptionsTransyt.DisplayMode = ViewSettings.DisplayModeKind.Option4
+            cmdHighCars.Checked = NetconDataTransyt.GraphicsOptionsTransyt.DisplayMode = ViewSettings.DisplayModeKind.Option0
+            cmdHighPed.Checked = NetconDataTransyt.GraphicsOptionsTransyt.DisplayMode = ViewSettings.DisplayModeKind.Option2
             cmdLinkLengthToggle.Checked = NetconDataTransyt.GraphicsOptionsTransyt.LinkLengthLabels.Value
             cmdLocalMatrixDemand.Checked = NetconDataTransyt.GraphicsOptionsTransyt.DemandArrows.Value
             cmdMMQQueuesToggle.Checked = NetconDataTransyt.GraphicsOptionsTransyt.LinkMmq2D.Value
@@ -231,7 +231,7 @@ Partial Public Class frmNetcon
 
         ' Only no-arrows mode (Option3) sets a fade, at level 4. Other arrow modes leave whatever
         ' fade level is already in place.
-        If NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option3 Then
+        If NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option3 Then
             NetconDataTransyt.FadeManager.SetFadeLevel(4)
         End If
 
@@ -476,7 +476,7 @@ Partial Public Class frmNetcon
     ''' </summary>
     Private Sub SelectNoArrows(ByVal modeButton As ModeButton)
 
-        NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option3
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option3
 
         ApplyFadeIfNeeded()
         RefreshCheckedStates()
@@ -492,9 +492,9 @@ Partial Public Class frmNetcon
     Private Sub SelectEffectiveGreens(ByVal modeButton As ModeButton)
 
         If modeButton.Checked Then
-            NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option2
+            NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option2
         Else
-            NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option3
+            NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option3
         End If
 
         cmdNoArrows.Checked = True
@@ -508,7 +508,7 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub SelectHighlightDownstreams(ByVal modeButton As ModeButton)
-        NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option1
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option1
 
         Me.ApplyFadeIfNeeded()
         RefreshCheckedStates()
@@ -516,7 +516,7 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub SelectHighlightUpstreams(ByVal modeButton As ModeButton)
-        NetconDataTransyt.GraphicsOptionsTransyt.enumArrows = ViewSettings.LinkDisplayModeKind.Option0
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option0
 
         Me.ApplyFadeIfNeeded()
         RefreshCheckedStates()

@@ -589,95 +589,95 @@ Partial Public Class frmNetcon
         Dim path As String = ""
         ' Each of the eleven text paths is swapped for its active time segment path when one
         ' exists. A Nothing result keeps the stored path.
-        path = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath0.Value)
+        path = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value)
 
         If (path IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath0.Value = path
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value = path
         End If
 
         Dim str1 As String = ""
-        str1 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath1.Value)
+        str1 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value)
 
         If (str1 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath1.Value = str1
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value = str1
         End If
 
         Dim str2 As String = ""
-        str2 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath2.Value)
+        str2 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value)
 
         If (str2 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath2.Value = str2
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value = str2
         End If
 
         Dim str3 As String = ""
-        str3 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath3.Value)
+        str3 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value)
 
         If (str3 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath3.Value = str3
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value = str3
         End If
 
         Dim str4 As String = ""
-        str4 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath4.Value)
+        str4 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value)
 
         If (str4 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath4.Value = str4
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value = str4
         End If
 
         Dim str5 As String = ""
-        str5 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath5.Value)
+        str5 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value)
 
         If (str5 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath5.Value = str5
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value = str5
         End If
 
         Dim str6 As String = ""
-        str6 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath6.Value)
+        str6 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value)
 
         If (str6 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath6.Value = str6
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value = str6
         End If
 
         Dim str7 As String = ""
-        str7 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath7.Value)
+        str7 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value)
 
         If (str7 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath7.Value = str7
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value = str7
         End If
 
         Dim str8 As String = ""
-        str8 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath8.Value)
+        str8 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value)
 
         If (str8 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath8.Value = str8
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value = str8
         End If
 
         Dim str9 As String = ""
-        str9 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath9.Value)
+        str9 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value)
 
         If (str9 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath9.Value = str9
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value = str9
         End If
 
         Dim str10 As String = ""
-        str10 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath10.Value)
+        str10 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value)
 
         If (str10 IsNot Nothing) Then
-            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath10.Value = str10
+            NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value = str10
         End If
 
         ' Conversion to the active flow unit runs after the segment mapping, so it acts on the
         ' mapped paths.
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath0.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath0.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath1.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath1.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath2.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath2.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath3.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath3.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath4.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath4.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath5.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath5.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath6.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath6.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath7.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath7.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath8.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath8.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath9.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath9.Value)
-        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath10.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.TextPath10.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value)
+        NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value = Me.ToActiveFlowUnitPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value)
         Me.RedrawWorld()
         Me.ApplyFadeIfNeeded()
         ' Every context menu is hidden and its Tag cleared, so none keeps a reference to an item

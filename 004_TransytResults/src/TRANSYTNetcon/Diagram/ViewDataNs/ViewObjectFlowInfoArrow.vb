@@ -158,7 +158,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             ' Option2, or any mode not listed, leaves the label empty, so only the trailing space
             ' is printed.
             Dim flowInfoArrowInfoString As String = ""
-            Select Case netconData_0.GraphicsOptionsTransyt.enum217_0
+            Select Case netconData_0.GraphicsOptionsTransyt.DisplayMode
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option0
                     flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_0)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option1

@@ -37,19 +37,19 @@ Partial Public Class CellOverlayRenderer
         Dim scale As Double = 1.0#
         Select Case displayMode
             Case LinkDisplayMode.Flow
-                scale = netconView.GraphicsOptionsFileTransyt.FlowBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmFlowScaler.Value / 100
                 If compact Then
                     scale /= 5
                 End If
             Case LinkDisplayMode.Queues
-                scale = netconView.GraphicsOptionsFileTransyt.CellBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmOccupancyScaler.Value / 100
             Case LinkDisplayMode.Occupancy
-                scale = netconView.GraphicsOptionsFileTransyt.CellBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmOccupancyScaler.Value / 100
                 If compact Then
                     scale /= 20
                 End If
             Case LinkDisplayMode.Traffic
-                scale = netconView.GraphicsOptionsFileTransyt.CellBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmOccupancyScaler.Value / 100
                 If compact Then
                     scale /= 20
                 End If
@@ -163,7 +163,7 @@ Partial Public Class CellOverlayRenderer
                 ' line, e.g. a scaled value of 50 spans ±5 units.
                 If ShowCellSplitInOutFlows = True Then
                     CellHeight = CellValue
-                    Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                    Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                     CellYOffest = -(BandwidthOfBand / 2)
                     CELLthickness = BandwidthOfBand
                 Else
@@ -312,7 +312,7 @@ Partial Public Class CellOverlayRenderer
 
                     If ShowCellSplitInOutFlows = True Then
                         CellHeight = CellValue
-                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                         CellYOffest = -(BandwidthOfBand / 2)
                         CELLthickness = BandwidthOfBand
                     Else
@@ -458,7 +458,7 @@ Partial Public Class CellOverlayRenderer
 
                     If ShowCellSplitInOutFlows = True Then
                         CellHeight = CellValue
-                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                         CellYOffest = -(BandwidthOfBand / 2)
                         CELLthickness = BandwidthOfBand
                     Else
@@ -616,7 +616,7 @@ Partial Public Class CellOverlayRenderer
 
                     If ShowCellSplitInOutFlows = True Then
                         CellHeight = CellValue
-                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                         CellYOffest = -(BandwidthOfBand / 2)
                         CELLthickness = BandwidthOfBand
                     Else
@@ -1708,7 +1708,7 @@ Partial Public Class CellOverlayRenderer
     Public Shared Function GetFlowEntries(netconView As TransytNetconView, trafficstreamItem As TrafficstreamDiagramItem) As SortedDictionary(Of String, FlowEntry)
 
         Dim FlowFromUpstream As Boolean = False
-        If netconView.DataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.CalculatePathSegmentResults.Value = False AndAlso netconView.GraphicsOptionsTransyt.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option2 AndAlso netconView.GraphicsOptionsTransyt.Options.IsVisible = False AndAlso netconView.GraphicsOptionsTransyt.Options.LabelSource = DisplayOptions.LabelSourceKind.Default Then
+        If netconView.DataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.CalculatePathSegmentResults.Value = False AndAlso netconView.GraphicsOptionsTransyt.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option2 AndAlso netconView.GraphicsOptionsTransyt.Options.IsVisible = False AndAlso netconView.GraphicsOptionsTransyt.Options.LabelMode = DisplayOptions.LabelModeKind.Option0 Then
             FlowFromUpstream = True
         End If
 

@@ -308,10 +308,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 foreColour.ApplyGlColorWithAlpha(1)
 
                 Dim scale As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.TextScale.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorTextSize.Value
 
                 Dim offsetY As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
                 If Connection.ConnectorText IsNot Nothing Then
 
@@ -378,7 +378,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorFlowCones.Value Then
 
                 Dim highlight As Colour =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorHighlightColour.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorFlowConeColour.Value
 
                 If HasState(1, Nothing) Then
                     highlight = highlight.BlendWithWhite()
@@ -424,7 +424,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawSegmentEnd(segment As NetconLineSegment)
 
             Dim connectorWidth As Double =
-                NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
             ' The BackgroundAndNumbersOnly style and hidden connectors both suppress the connector
             ' body and its arrow.
@@ -432,7 +432,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
 
                 Dim connectorColour As Colour =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorColour.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
 
                 If HasState(1, Nothing) Then
                     connectorColour = connectorColour.BlendWithWhite()
@@ -481,7 +481,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                             New Vector3D(0, 0, 1)).Normalized()
 
                     Dim length As Double =
-                        NetconDataTransyt.GraphicsOptionsFileTransyt.EndOfStreamArrowLength.Value
+                        NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorArrowSize.Value
 
                     ' A zero or negative arrow length turns the arrow off.
                     If length > 0 Then
@@ -515,7 +515,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
 
                 Dim width As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
                 Dim radius As Double = 2.8
 
                 DrawOrnateConnectorStubEnd(radius, width, segment)
@@ -534,9 +534,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If NetconData.GraphicsOptions.OptShowBackground <> BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly AndAlso
                 NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
                 Dim width As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
                 Dim length As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorEndLength.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorTailSize.Value
 
                 DrawOrnateConnectorStubEnd(length, width, segment)
             End If
@@ -594,7 +594,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim offsetFrontLeft As Vector3D = ctrlPos - offset
             Dim offsetBackRight As Vector3D = back - offset
             Dim offsetBackLeft As Vector3D = back + offset
-            Dim stubColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorStubColour.Value
+            Dim stubColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorStubColour.Value
 
             If HasState(1, Nothing) Then
                 stubColour = stubColour.BlendWithWhite()
@@ -689,7 +689,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' In this display mode, state 4 is set for green, amber and red-amber, and cleared for
             ' red. Unknown leaves it as it was. State 4 decides below whether the moving arrows
             ' are drawn.
-            If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorDisplayMode =
+            If NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode =
                 FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2 Then
 
                 Select Case GetCurrentFlowState()
@@ -819,7 +819,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     End If
 
                     Dim width As Double =
-                        NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                        NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
                     ' The width is clamped to at least 0.2, so the highlight is never thinner than
                     ' 0.8.
@@ -1109,7 +1109,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 OpenGL.GL.GLPushMatrix()
 
                 Dim highlightColor As Colour =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorColour.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
 
                 OpenGL.GL.GLTranslated(bend.Bend.Position.Value.x, bend.Bend.Position.Value.y, bend.Bend.Position.Value.z)
 
@@ -1235,7 +1235,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' extra. On a connector 20 long that gives a ratio of 2.
                 Dim ratio As Double = extraLength / (graphicalLength * scaleFactor)
                 Dim gaugeColour As Colour = New Colour(255.0, 255.0, 0.0)
-                Dim gaugeSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkLengthGaugeSize.Value
+                Dim gaugeSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
                 If NetconDataTransyt.GraphicsOptionsTransyt.TransparentQueues.Value Then
                     gaugeColour.AlphaOpenGL = 0.7
@@ -1282,7 +1282,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ElseIf UpstreamTrafficStream IsNot Nothing Then
                 result = UpstreamTrafficStream.Trafficstream.Colour
             Else
-                result = NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorColour.Value
+                result = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
             End If
 
             Return result

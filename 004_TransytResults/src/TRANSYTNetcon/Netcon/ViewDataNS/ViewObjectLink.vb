@@ -318,7 +318,7 @@ Public Class ViewObjectLink
         Dim position As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) * fraction
         position = position + segment.VectorPerpendicular * (HalfWidth * 2)
         Dim angle As Double = segment.TextAngle
-        Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.TextSize.Value
+        Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextASize.Value
 
         GL.GLPushMatrix()
         GL.GLTranslated(position.x, position.y, position.z)

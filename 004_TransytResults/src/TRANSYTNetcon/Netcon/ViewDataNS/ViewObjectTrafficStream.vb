@@ -356,7 +356,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             ' This is the depth of the stopline strip along the arm. A width option of 0.5 gives 5
             ' × 0.75 = 3.75 units.
-            Dim lengthToStart As Double = 5.0 * (Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_30.Value + 0.25)
+            Dim lengthToStart As Double = 5.0 * (Me.NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value + 0.25)
             ' Corners 1 and 2 sit FlareDistanceFromCentre along the arm from its end vertex, at
             ' the inner and outer lane offsets. Corners 3 and 4 sit a further lengthToStart along.
             ' Taken in order 1-2-3-4, they go round the quad without crossing.
@@ -447,7 +447,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' Nothing.
             If Me.Trafficstream.xDataNodeItemTrafficstream.IsSignalControlled.Value AndAlso Me.SignalController IsNot Nothing AndAlso
                         (Me.NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsCones.Value Or (Me.SignalController.HitSelected And Not Me.NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsBoxes.Value)) Then
-                drawTriangle(Me.Trafficstream.ControllerStream.Position.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_1.Value)
+                drawTriangle(Me.Trafficstream.ControllerStream.Position.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSignalsConeColour.Value)
             End If
 
             ' In low-quality mode cachedFlowSample is not refreshed. Cell overlays then reuse the
@@ -465,7 +465,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     brokenStream.Render()
                 Next
 
-                If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2 Then
+                If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2 Then
 
                     If CInt(Me.Trafficstream.GetEndPhaseState()) = 0 Then
                         Me.ClearState(4)
@@ -874,7 +874,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             ' A stopline colour that matches this option colour by ARGB is drawn as dark green
             ' instead.
-            If stoplineColour.GetColor.ToArgb() = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class574_3.GetColor.ToArgb() Then
+            If stoplineColour.GetColor.ToArgb() = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ColourGreen.GetColor.ToArgb() Then
                 stoplineColour = New Colour(0.0, 150.0, 0.0)
             End If
 
@@ -887,7 +887,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             CollisionObject.IsDisabled = Not Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value
 
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value Then
-                Dim lineWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_30.Value
+                Dim lineWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
                 Dim foregroundColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
 
                 ' The signal colour replaces the stopline colour only when the stream is signal
@@ -940,8 +940,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                 stoplineColour.ApplyGlColorWithAlpha(1.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_29.Value Then
-                    Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_28.Value * 0.7
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextEShow.Value Then
+                    Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextESize.Value * 0.7
                     Dim angle As Double = segment.VectorPerpendicular.SignedAngleX(New Vector3D(0.0, 1.0, 0.0))
 
                     If Not Me.NetconData.Camera.IsFacing(segment.VectorPerpendicular) Then
@@ -968,7 +968,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawStoplineCuboid()
             Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(1.0)
 
-            If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_35.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_35.Value Then
+            If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextE3D.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextE3D.Value Then
                 ' When Camera.method_3 is false, the cuboid is turned a half turn and shifted to
                 ' the opposite side, so it stays on the same screen side of the stopline.
                 Dim angle As Double = segment.VectorPerpendicular.SignedAngleX(New Vector3D(0.0, 1.0, 0.0))
@@ -981,7 +981,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     direction = 1
                 End If
 
-                Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                 GL.GLPushMatrix()
                 GL.GLTranslated(Me.flareMiddlePosition.x + (segment.VectorDirection * FlareDistanceFromCentre()).x, Me.flareMiddlePosition.y + (segment.VectorDirection * FlareDistanceFromCentre()).y, 0.0)
                 GL.GLRotated(Vector3D.RadiansToDegrees(angle) + 90.0, 0.0, 0.0, 1.0)
@@ -989,13 +989,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' then half the cuboid width. This keeps the cuboid clear of the stopline text.
                 GL.GLTranslated(0.0, 1 * direction, 0.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_29.Value Then
-                    Dim textHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_28.Value * Me.NetconData.OpenGLView.FontNormal.ExtentY(Me.Trafficstream.TextE.string_1)
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextEShow.Value Then
+                    Dim textHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextESize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentY(Me.Trafficstream.TextE.string_1)
                     GL.GLTranslated(0.0, textHeight * direction, 0.0)
                 End If
 
-                Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                 GL.GLTranslated(0.0, cuboidWidth / 2.0 * direction, 0.0)
                 ' The cuboid height is TextE.double_0 times the height option. Its footprint is a
                 ' square of cuboidWidth.
@@ -1022,11 +1022,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             textColour.ApplyGlColorWithAlpha(1.0)
 
-            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_28.Value Then
+            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCShow.Value Then
                 Dim textPosition As Vector3D = segment.VertexEnd
                 ' The end label sits nine direction units back from the segment end.
                 textPosition = textPosition - segment.VectorDirection * 9
-                Me.DrawText(textPosition, segment.TextAngle, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_27.Value, Me.Trafficstream.TextC.string_1, -1 * segment.TextFlip, 0, Nothing)
+                Me.DrawText(textPosition, segment.TextAngle, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value, Me.Trafficstream.TextC.string_1, -1 * segment.TextFlip, 0, Nothing)
             End If
         End Sub
 
@@ -1036,9 +1036,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawMiddleText()
             Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.5)
 
-            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_27.Value Then
+            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBShow.Value Then
                 Dim textPosition As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) / 2
-                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_26.Value
+                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBSize.Value
                 Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextB.string_1, 0, 0, Nothing)
             End If
         End Sub
@@ -1105,11 +1105,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawStartText()
             Dim segment As NetconSegment = Me._line.StartBend.EndSegment
 
-            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_26.Value Then
+            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextAShow.Value Then
                 Dim textPosition As Vector3D = segment.VertexStart
                 ' The start label sits one direction unit past the segment start.
                 textPosition = textPosition + segment.VectorDirection * 1
-                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_25.Value
+                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextASize.Value
                 Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextA.string_1, 1 * segment.TextFlip, 0, Nothing)
             End If
         End Sub
@@ -1161,7 +1161,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 GL.GLScaled(textScale, textScale, textScale)
 
                 Dim textColour As Colour = Nothing
-                textColour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_9.Value
+                textColour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmIdColour.Value
                 ' A passed colour overrides the option colour, and is still blended with white
                 ' when method_4(1, Nothing) is true.
                 If colourIn IsNot Nothing Then
@@ -1253,7 +1253,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                                 proportionQueue = currentQueue.QueueStart.value / maxQueueStorage.value
                                 proportionTotal = currentQueue.QueueEnd.value / maxQueueStorage.value
 
-                                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_45.Value Then
+                                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateValues.Value Then
                                     Dim nextProportionQueue As Double = nextQueue.QueueStart.value / maxQueueStorage.value
                                     Dim nextProportionTotal As Double = nextQueue.QueueEnd.value / maxQueueStorage.value
 
@@ -1298,12 +1298,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
         Private Sub DrawFlowBands(segment As NetconSegment)
-            If CInt(Me.NetconDataTransyt.GraphicsOptionsTransyt.enum219_0) <> 0 Then
+            If CInt(Me.NetconDataTransyt.GraphicsOptionsTransyt.ArrowStyle) <> 0 Then
                 ' Flow widths scale linearly with OverlayBoxWidth. A width of 3 gives 0.1 units
                 ' per unit of Flow.hour.
                 Dim flowScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value / 30.0
 
-                If Me.NetconDataTransyt.GraphicsOptionsTransyt.Options.enum222_0 = FlowOverlay.DisplayOptions.LabelModeKind.Option1 Then
+                If Me.NetconDataTransyt.GraphicsOptionsTransyt.Options.LabelMode = FlowOverlay.DisplayOptions.LabelModeKind.Option1 Then
                     Dim heightScale As Double = 1.0
                     Dim flowEntries As SortedDictionary(Of String, CellOverlayRenderer.FlowEntry) = CellOverlayRenderer.GetFlowEntriesByMode(Me.NetconDataTransyt, Me.Trafficstream)
 
@@ -1337,7 +1337,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' ratio of 25 gives a proportion of 1.2.
                 Dim proportion As Double = graphicalLength / (turningRatio * factor)
                 Dim barColour As New Colour(255.0, 255.0, 0.0)
-                Dim barWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_19.Value
+                Dim barWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkQueueWidth.Value
 
                 If Me.NetconDataTransyt.GraphicsOptionsTransyt.TransparentQueues.Value Then
                     barColour.AlphaOpenGL = 0.7
@@ -1358,9 +1358,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_31.Value Then
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextA3D.Value Then
                     Dim position As Vector3D = segment.VertexStart
-                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                     GL.GLPushMatrix()
                     GL.GLTranslated(position.x, position.y, position.z)
                     GL.GLRotated(Vector3D.RadiansToDegrees(segment.TextAngle) - 90.0, 0.0, 0.0, 1.0)
@@ -1369,12 +1369,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' beyond the text.
                     GL.GLTranslated(1 * -segment.TextFlip, 0.0, 0.0)
 
-                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_26.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_25.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextA.string_1) * -segment.TextFlip, 0.0, 0.0)
+                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextAShow.Value Then
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextASize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextA.string_1) * -segment.TextFlip, 0.0, 0.0)
                     End If
 
-                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * -segment.TextFlip, 0.0, 0.0)
                     GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextA.double_0 * cuboidHeight)
                     Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
@@ -1387,9 +1387,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(1.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_33.Value Then
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextC3D.Value Then
                     Dim position As Vector3D = segment.VertexEnd
-                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                     GL.GLPushMatrix()
                     GL.GLTranslated(position.x, position.y, position.z)
                     GL.GLRotated(Vector3D.RadiansToDegrees(segment.TextAngle) - 90.0, 0.0, 0.0, 1.0)
@@ -1397,12 +1397,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' the end label.
                     GL.GLTranslated(1 * segment.TextFlip, 0.0, 0.0)
 
-                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_28.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_27.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextC.string_1) * segment.TextFlip, 0.0, 0.0)
+                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCShow.Value Then
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextC.string_1) * segment.TextFlip, 0.0, 0.0)
                     End If
 
-                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * segment.TextFlip, 0.0, 0.0)
                     GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextC.double_0 * cuboidHeight)
                     Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
@@ -1415,9 +1415,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.5)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_32.Value Then
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextB3D.Value Then
                     Dim position As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) / 2
-                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                     GL.GLPushMatrix()
                     GL.GLTranslated(position.x, position.y, position.z)
                     GL.GLRotated(Vector3D.RadiansToDegrees(segment.TextAngle) - 90.0, 0.0, 0.0, 1.0)
@@ -1425,12 +1425,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' label's width.
                     GL.GLTranslated(1 * -segment.TextFlip, 0.0, 0.0)
 
-                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_27.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_26.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextB.string_1) * -segment.TextFlip, 0.0, 0.0)
+                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBShow.Value Then
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextB.string_1) * -segment.TextFlip, 0.0, 0.0)
                     End If
 
-                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * -segment.TextFlip, 0.0, 0.0)
                     GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextB.double_0 * cuboidHeight)
                     Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
