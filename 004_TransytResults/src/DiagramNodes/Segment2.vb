@@ -170,7 +170,7 @@ Public Class Segment2
         ' The frame is used without a check, so parameter must lie within the segment or be
         ' covered by offsetMode. The offset moves the point along the frame's perpendicular.
         Dim frame As LineFrame = GetPointAt(parameter, offsetMode)
-        Return New LineFrame(frame.vector3D_0 + frame.vector3D_2 * offset, frame.vector3D_1, frame.vector3D_2)
+        Return New LineFrame(frame.Position + frame.PerpendicularVector * offset, frame.DirectionVector, frame.PerpendicularVector)
     End Function
 
 End Class

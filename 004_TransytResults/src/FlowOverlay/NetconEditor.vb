@@ -920,7 +920,7 @@ Namespace FlowOverlay
             ' creating anything. segmentState is not changed here; OnDragLeave resets it on the
             ' same right click.
             If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems AndAlso currentPick.Button = MouseButtons.Right Then
-                NetconDataTransyt.DiagramDataTransyt.method_1(True, Me)
+                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
                 Exit Sub
             End If
 
@@ -980,7 +980,7 @@ Namespace FlowOverlay
                     End If
 
                     DataModelUtilities.UtilDataModelModification.SaveItem(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
-                    NetconDataTransyt.DiagramDataTransyt.method_1(True, Me)
+                    NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
                     segmentState = DragState.Idle
                 End If

@@ -664,7 +664,7 @@ Public Class TrafficstreamDiagramItem
     ''' </summary>
     Public Function GetPointAtOffset(ByVal distance As Double) As Vector3D
         Dim armSegment As Segment = Me.ParentArm.Line.GetSegmentAt(distance)
-        Dim simplePointOnArm As Vector3D = armSegment.GetPositionAt(distance, PositionMode.ExtendBoth).vector3D_0 + armSegment.VectorPerpendicular * Me.ParentArm.GetCachedDistance(Me.XDataNodeItem, 0.5)
+        Dim simplePointOnArm As Vector3D = armSegment.GetPositionAt(distance, PositionMode.ExtendBoth).Position + armSegment.VectorPerpendicular * Me.ParentArm.GetCachedDistance(Me.XDataNodeItem, 0.5)
         Return simplePointOnArm
     End Function
 

@@ -131,7 +131,7 @@ Namespace TransytDiagram
         End Sub
 
         Public Sub ApplyLineChange(ByVal segment As DiagramNodes.Segment)
-            segment.ParentLine.method_11(segment)
+            segment.ParentLine.InsertBendInSegment(segment)
         End Sub
 
 

@@ -32,7 +32,7 @@ Friend Class ArrowRenderer
             outlineColor = outlineColor.BlendWithWhite()
          End If
 
-         Dim pos As Vector3D = position.GetOffsetPoint(distance, PositionMode.Exact, poc).vector3D_0
+         Dim pos As Vector3D = position.GetOffsetPoint(distance, PositionMode.Exact, poc).Position
 
          Dim dir As Vector3D = position.VectorDirection()
          Dim perp As Vector3D = position.VectorPerpendicular()
@@ -78,9 +78,9 @@ Friend Class ArrowRenderer
 
          Dim positionAndUpVector As LineFrame = position.PointAtOffset(distance, PositionMode.Exact, poc)
 
-         Dim pos As Vector3D = positionAndUpVector.vector3D_0
-         Dim dir As Vector3D = positionAndUpVector.vector3D_1
-         Dim perp As Vector3D = positionAndUpVector.vector3D_2
+         Dim pos As Vector3D = positionAndUpVector.Position
+         Dim dir As Vector3D = positionAndUpVector.DirectionVector
+         Dim perp As Vector3D = positionAndUpVector.PerpendicularVector
          Dim angle As Double = dir.SignedAngleX(New Vector3D(0, 1, 0))
 
          GL.GLPushMatrix()

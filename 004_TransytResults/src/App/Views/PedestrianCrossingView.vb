@@ -242,7 +242,7 @@ Public Class PedestrianCrossingView
 
         Dim point As Vector3D = Line.EndBend.Bend.Position.Value
 
-        Dim centre As Vector3D = Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.Exact).Point
+        Dim centre As Vector3D = Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.Exact).Position
 
         ' The triangle's base is perpendicular to the line from the icon to the crossing's
         ' midpoint, 2 × size wide, and its apex is at the midpoint.
@@ -837,7 +837,7 @@ Public Class PedestrianCrossingView
                 ' The side 1 arrow is centred 7 units back from the segment midpoint towards the
                 ' start and runs 5 units either side across the crossing. The look-direction sign
                 ' picks which way it points.
-                Dim centre1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point - seg.VectorDirection * 7
+                Dim centre1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position - seg.VectorDirection * 7
                 Dim from1 As Vector3D = centre1 + seg.VectorPerpendicular * 5 * sign1
                 Dim to1 As Vector3D = centre1 - seg.VectorPerpendicular * 5 * sign1
                 DrawTrafficArrow(from1, to1, Translator.Translate("Traffic"))
@@ -846,7 +846,7 @@ Public Class PedestrianCrossingView
                 Dim sign2 As Integer = GetLookDirectionSign(pedCrossing.Sides(1))
                 ' Side 2 sits 7 units towards the end, with from and to swapped relative to side
                 ' 1. The same sign therefore points the opposite way, as seen from the other end.
-                Dim centre2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point + seg.VectorDirection * 7
+                Dim centre2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position + seg.VectorDirection * 7
                 Dim from2 As Vector3D = centre2 - seg.VectorPerpendicular * 5 * sign2
                 Dim to2 As Vector3D = centre2 + seg.VectorPerpendicular * 5 * sign2
                 DrawTrafficArrow(from2, to2, Translator.Translate("Traffic"))
@@ -857,12 +857,12 @@ Public Class PedestrianCrossingView
                     Dim junctionSign1 As Integer = GetVehicleDirectionSign(pedCrossing.Sides(0))
                     ' Junction arrows start 4 units either side of the midpoint, nearer than the
                     ' traffic arrows at 7, and run 5 units across the crossing.
-                    Dim junctionFrom1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point - seg.VectorDirection * 4
+                    Dim junctionFrom1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position - seg.VectorDirection * 4
                     Dim junctionTo1 As Vector3D = junctionFrom1 + seg.VectorPerpendicular * 5 * junctionSign1
                     DrawJunctionArrow(junctionFrom1, junctionTo1, Translator.Translate("Junction"))
 
                     Dim junctionSign2 As Integer = GetVehicleDirectionSign(pedCrossing.Sides(1))
-                    Dim junctionFrom2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Point + seg.VectorDirection * 4
+                    Dim junctionFrom2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position + seg.VectorDirection * 4
                     Dim junctionTo2 As Vector3D = junctionFrom2 - seg.VectorPerpendicular * 5 * junctionSign2
                     DrawJunctionArrow(junctionFrom2, junctionTo2, Translator.Translate("Junction"))
                 End If
@@ -1346,9 +1346,9 @@ Public Class PedestrianCrossingView
 
         If startFrame IsNot Nothing AndAlso endFrame IsNot Nothing Then
             ' Offsets and widths are given in tenths of a drawing unit.
-            Dim corner1 As Vector3D = startFrame.Point + seg.VectorPerpendicular * (startOffset * 0.1)
+            Dim corner1 As Vector3D = startFrame.Position + seg.VectorPerpendicular * (startOffset * 0.1)
             Dim corner2 As Vector3D = corner1 + seg.VectorPerpendicular * (startWidth * 0.1)
-            Dim corner4 As Vector3D = endFrame.Point + seg.VectorPerpendicular * (endOffset * 0.1)
+            Dim corner4 As Vector3D = endFrame.Position + seg.VectorPerpendicular * (endOffset * 0.1)
             Dim corner3 As Vector3D = corner4 + seg.VectorPerpendicular * (endWidth * 0.1)
 
             colour.ApplyGlColor()

@@ -460,7 +460,7 @@ Namespace App.Views
                 For Each ped As PedestrianCrossingView In _netconDataTransyt.ViewWorldTransyt.Pedestrians.PedestrianCrossings
                     If ped.TrafficNode Is Me Then
                         If NetconDataTransyt.GraphicsOptionsTransyt.NodeTrafficCones.Value Or ped.HitSelected Then
-                            Dim mp As Vector3D = ped.Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.ExtendBoth).vector3D_0
+                            Dim mp As Vector3D = ped.Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.ExtendBoth).Position
                             DrawBackgroundShadow(mp, TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeTrafficConeColour.Value)
                         End If
                     End If

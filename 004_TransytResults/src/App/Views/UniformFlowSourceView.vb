@@ -130,9 +130,9 @@ Public Class UniformFlowSourceView
     Protected Overrides Sub ComputeLayout()
         ' If no segment is found, every position field keeps its last value, so the source is
         ' drawn where it was before.
-        Me._segment = Me.ParentLink.link.line.method_4(Me.UniformFlowSource.Position)
+        Me._segment = Me.ParentLink.link.line.GetSegmentAt(Me.UniformFlowSource.Position)
         If (Me._segment IsNot Nothing) Then
-            Me._basePosition = Me._segment.GetPositionAt(Me.UniformFlowSource.Position, DiagramNodes.PositionMode.ExtendBoth).vector3D_0
+            Me._basePosition = Me._segment.GetPositionAt(Me.UniformFlowSource.Position, DiagramNodes.PositionMode.ExtendBoth).Position
             Me._direction = Me._segment.VectorDirection
             Me._perpendicular = Me._segment.VectorPerpendicular
             ' The disc sits _arrowLength (5) units out along the perpendicular from the point on

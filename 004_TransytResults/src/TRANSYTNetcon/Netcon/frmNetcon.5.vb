@@ -129,8 +129,8 @@ Partial Public Class frmNetcon
         ' For the segment menus the Tag must be a NetconLineSegment, or the CType throws.
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(NetconData.DataFile, String.Format(Localisation.Translator.Translate("Pedestrian Crossing Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-        NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.ApplyLineChange(xLineSegment)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
         ' Adding a bend also switches the link bend handles on. RefreshCheckedStates then brings the
         ' menu check marks in line with that option.
         NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
@@ -144,19 +144,19 @@ Partial Public Class frmNetcon
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.EndBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.EndBend.Bend)
         Else
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.StartBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.StartBend.Bend)
         End If
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
     Private Sub mnuStraightedPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuStraightedPedCrossing.Click
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
-        xLineSegment.ParentLine.StraightenSegments()
+        xLineSegment.ParentLine.RemoveInnerBends()
 
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
     Private Sub mnuPedCrossingProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingProperties.Click
         ' This acts on the current selection, not on the context menu Tag, so it shows whatever
@@ -256,7 +256,7 @@ Partial Public Class frmNetcon
             For Each lG As DiagramLink In NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Links
                 If lG.xDataNodeItemLink Is xlinktoSplit Then
                     LinkId = lG.ID
-                    lG.line.StraightenSegments()
+                    lG.line.RemoveInnerBends()
                     pt2 = lG.line.StartBend.Position.Value
                     pt3 = lG.line.EndBend.Position.Value
 
@@ -380,8 +380,8 @@ Partial Public Class frmNetcon
     Private Sub mnuAddLinkBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuAddLinkBend.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Link Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-        NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.ApplyLineChange(xLineSegment)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
         ' Adding a bend also switches the link bend handles on. RefreshCheckedStates then brings the
         ' menu check marks in line with that option.
         NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
@@ -394,18 +394,18 @@ Partial Public Class frmNetcon
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.EndBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.EndBend.Bend)
         Else
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.StartBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.StartBend.Bend)
         End If
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub mnuStraightenLink_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuStraightenLink.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-        xLineSegment.ParentLine.StraightenSegments()
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        xLineSegment.ParentLine.RemoveInnerBends()
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub mnuLeftMovement_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuLeftMovement.Click
@@ -413,17 +413,17 @@ Partial Public Class frmNetcon
         ' Each click flips the flag, so clicking twice restores the first state. The bends are
         ' rebuilt so the movement arrows follow the new value.
         xLink.link.xDataNodeItemLink.Netcon.LeftUserMovement.Value = Not xLink.link.xDataNodeItemLink.Netcon.LeftUserMovement.Value
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(False, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(False, Me)
     End Sub
     Private Sub mnuStraightMovement_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuStraightMovement.Click
         Dim xLink As netcon.ViewDataNS.ViewObjectLink = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag)
         xLink.link.xDataNodeItemLink.Netcon.AheadUserMovement.Value = Not xLink.link.xDataNodeItemLink.Netcon.AheadUserMovement.Value
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(False, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(False, Me)
     End Sub
     Private Sub mnuRightMovement_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuRightMovement.Click
         Dim xLink As netcon.ViewDataNS.ViewObjectLink = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag)
         xLink.link.xDataNodeItemLink.Netcon.RightUserMovement.Value = Not xLink.link.xDataNodeItemLink.Netcon.RightUserMovement.Value
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(False, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(False, Me)
     End Sub
     Private Sub mnuPedDoubleHeaded_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuPedDoubleHeaded.Click
         Dim xLink As netcon.ViewDataNS.ViewObjectLink = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag)

@@ -125,10 +125,10 @@ Partial Public Class frmNetcon
 
         ' The event is logged before the split, while the segment's parent line is still described
         ' as it was clicked.
-        NetconDataTransyt.DiagramDataTransyt.SplitSegment(lSegment)
+        NetconDataTransyt.DiagramDataTransyt.ApplyLineChange(lSegment)
 
 
-        NetconDataTransyt.DiagramDataTransyt.RefreshDiagram(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
         ' Set before RefreshCheckedStates so the refreshed menu states include the midpoints
         ' option.
@@ -149,11 +149,11 @@ Partial Public Class frmNetcon
         ' A segment with a following segment loses its end bend, and the last segment loses its
         ' start bend instead. Either way the segment merges into a neighbour.
         If lSegment.EndBend.EndSegment IsNot Nothing Then
-            NetconDataTransyt.DiagramDataTransyt.RemoveBend(lSegment.EndBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(lSegment.EndBend.Bend)
         Else
-            NetconDataTransyt.DiagramDataTransyt.RemoveBend(lSegment.StartBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(lSegment.StartBend.Bend)
         End If
-        NetconDataTransyt.DiagramDataTransyt.RefreshDiagram(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
 
     End Sub
@@ -163,8 +163,8 @@ Partial Public Class frmNetcon
         EventLogHelper.LogEvent(dataFile,
                   String.Format(Translator.Translate("Straighten {0}"), DataModelUtilities.UtilDataModelDisplay.GetDescription(dataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
 
-        lSegment.ParentLine.Straighten()
-        NetconDataTransyt.DiagramDataTransyt.RefreshDiagram(True, Me)
+        lSegment.ParentLine.RemoveInnerBends()
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub EditSourceConnector(sender As Object, e As EventArgs) Handles mnuSegmentDeleteUpstream.Click
@@ -243,7 +243,7 @@ Partial Public Class frmNetcon
 
         GeometryScaler.ScaleLinkAndArmBends(NetconDataTransyt.DiagramDataTransyt, lAdjustFactor)
 
-        NetconDataTransyt.DiagramDataTransyt.RefreshDiagram(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
     End Sub
     Private Sub AdjustNetworkSpacing(sender As Object, e As EventArgs) Handles mnuAdjustNetworkSpacing.Click
@@ -264,7 +264,7 @@ Partial Public Class frmNetcon
 
         GeometryScaler.ScaleWorldPositions(NetconDataTransyt.DiagramDataTransyt, lAdjustFactor, lKeepNodeSizes)
 
-        NetconDataTransyt.DiagramDataTransyt.RefreshDiagram(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub EditNodeSettings(sender As Object, e As EventArgs) Handles mnuNode.Click

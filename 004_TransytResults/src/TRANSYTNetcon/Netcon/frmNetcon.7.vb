@@ -73,8 +73,8 @@ Partial Public Class frmNetcon
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
         ' The event is logged under the parent line's unique ID before the split changes the line.
         EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-        NetconDataTransyt.DiagramDataTransyt.SplitSegment(modelSegment)
-        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.ApplyLineChange(modelSegment)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
         ' Bend handles are switched on so the bend added by the split can be seen and dragged;
         ' RefreshCheckedStates keeps checked menu states in step with that option.
         NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
@@ -90,19 +90,19 @@ Partial Public Class frmNetcon
         ' bend is removed; on the last section the start bend goes instead, keeping the line's end
         ' point.
         If selectedViewItem.EndBend.EndSegment IsNot Nothing Then
-            NetconDataTransyt.DiagramDataTransyt.DeleteBend(selectedViewItem.EndBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(selectedViewItem.EndBend.Bend)
         Else
-            NetconDataTransyt.DiagramDataTransyt.DeleteBend(selectedViewItem.StartBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(selectedViewItem.StartBend.Bend)
         End If
-        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub StraightenSegment2(sender As Object, e As EventArgs) Handles mnuStraightenArm.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' This straightens the whole parent line, not just the clicked section.
-        modelSegment.ParentLine.Straighten()
-        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
+        modelSegment.ParentLine.RemoveInnerBends()
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub EditArm(sender As Object, e As EventArgs) Handles mnuArmProperties.Click
@@ -295,7 +295,7 @@ Partial Public Class frmNetcon
             End If
         Next
         DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, xLane, False)
-        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub HideTimingWheel(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHideTimingWheel.Click

@@ -91,7 +91,7 @@ Partial Public Class frmNetcon
         End If
 
         NetconDataTransyt.DiagramDataInternal.Refresh(True, Me)
-        NetconDataTransyt.DiagramDataTransyt.Refresh(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
         RefreshMetaStringsOnLoad(False, Me)
 

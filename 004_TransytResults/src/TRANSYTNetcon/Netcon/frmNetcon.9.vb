@@ -270,7 +270,7 @@ Partial Public Class frmNetcon
         Next
 
         NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Recalculate()
-        NetconDataTransyt.DiagramDataTransyt.RefreshAll(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub ToggleConnectorBendsOption(ByVal sender As Object, ByVal e As EventArgs) Handles cmdToggleConnectorBends.Click

@@ -173,7 +173,7 @@ Partial Public Class frmNetconOptions
         folderDialog.Dispose()
         method_10()
 
-        Me.DataFileTransyt.DiagramDataTransyt.method_1(True, Me)
+        Me.DataFileTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     ''' <summary>

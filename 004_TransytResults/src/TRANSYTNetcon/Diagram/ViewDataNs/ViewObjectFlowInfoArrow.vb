@@ -67,9 +67,9 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
         ''' </summary>
         Protected Overrides Sub Draw()
             ClearHighlight()
-            Dim vectorBox As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_0
-            Dim flowBoxDirection As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_1
-            Dim flowBoxYVector As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_2
+            Dim vectorBox As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.Position
+            Dim flowBoxDirection As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.DirectionVector
+            Dim flowBoxYVector As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.PerpendicularVector
             ' These locals take the box's head size, arrow length and box width. After
             ' LayoutArrows these are 1.45, 2.9 and 11.6.
             Dim box_textHeight As Double = viewObjectFlowInfoBox_0.ArrowHeadSize
@@ -131,7 +131,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 
             OpenGL.GL.GLPushMatrix()
             Dim flowBoxDirectionInvert As Vector3D = Nothing
-            flowBoxDirectionInvert = viewObjectFlowInfoBox_0._arrowFrame.vector3D_1
+            flowBoxDirectionInvert = viewObjectFlowInfoBox_0._arrowFrame.DirectionVector
 
             Dim box_textDirectionAngle As Double = flowBoxDirectionInvert.SignedAngleX(New Vector3D(0, 1, 0))
             Dim arrowText_boxSpace As Double = 1.8

@@ -81,7 +81,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             Dim listVOFlowInfoArrows As List(Of ViewObjectFlowInfoArrow) = _arrows
             Dim flowArrowSpace As Double = 2.9
 
-            Dim directionVector As Vector3D = baseFrame.vector3D_2
+            Dim directionVector As Vector3D = baseFrame.PerpendicularVector
 
 
             ArrowLength = flowArrowSpace
@@ -104,9 +104,9 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 
             vectorBoxCentreOffset = directionVector * (-thisArrowOffset - zoomScale)
             ' The box is also shifted half a LocationSize against the box direction.
-            vectorBoxCentreOffset = vectorBoxCentreOffset + baseFrame.vector3D_1 * -0.5 * _netconData.DiagramDataTransyt.GraphicsOptionsFileTransyt.LocationSize.Value
+            vectorBoxCentreOffset = vectorBoxCentreOffset + baseFrame.DirectionVector * -0.5 * _netconData.DiagramDataTransyt.GraphicsOptionsFileTransyt.LocationSize.Value
 
-            _arrowFrame = New DiagramNodes.LineFrame(baseFrame.vector3D_0 + vectorBoxCentreOffset, baseFrame.vector3D_1, directionVector)
+            _arrowFrame = New DiagramNodes.LineFrame(baseFrame.Position + vectorBoxCentreOffset, baseFrame.DirectionVector, directionVector)
 
 
             Dim cumulativeOffset As Double = 0
@@ -114,7 +114,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             ' ArgumentException.
             Dim flowInfoArrowDict As New Dictionary(Of Double, ViewObjectFlowInfoArrow)
             For Each flowInfoArrow As ViewObjectFlowInfoArrow In listVOFlowInfoArrows
-                Dim relativeAngle As Double = flowInfoArrow.FlowInfoArrow.Direction.SignedAngle(baseFrame.vector3D_1)
+                Dim relativeAngle As Double = flowInfoArrow.FlowInfoArrow.Direction.SignedAngle(baseFrame.DirectionVector)
                 flowInfoArrowDict.Add(relativeAngle, flowInfoArrow)
             Next
 

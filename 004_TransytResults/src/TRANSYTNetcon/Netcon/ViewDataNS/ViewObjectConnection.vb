@@ -876,7 +876,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Handles _line.SegmentOnMouseDragEnd
 
             ' Dragging moves bends, so the vertices are rebuilt from them once the drag ends.
-            segment.LineSegment.ParentLine.SetVerticesFromBends()
+            segment.LineSegment.ParentLine.RefreshBendPositions()
 
         End Sub
 

@@ -1068,27 +1068,27 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 If startFrame IsNot Nothing And endFrame IsNot Nothing Then
                     If segment.StartBend.StartSegment IsNot Nothing Then
                         If segment.LineSegment.method_7(0.0, PositionMode.Exact) IsNot Nothing Then
-                            corner1 = startFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                            corner1 = startFrame.Position - segment.VectorPerpendicular * halfWidth
                             corner2 = corner1 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
                             corner1 = segment.StartBend.StartSegment.GetOffsetVertex(segment, -halfWidth)
                             corner2 = segment.StartBend.StartSegment.GetOffsetVertex(segment, halfWidth)
                         End If
                     Else
-                        corner1 = startFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                        corner1 = startFrame.Position - segment.VectorPerpendicular * halfWidth
                         corner2 = corner1 + segment.VectorPerpendicular * (2.0 * halfWidth)
                     End If
 
                     If segment.EndBend.EndSegment IsNot Nothing Then
                         If segment.LineSegment.method_7(1.0, PositionMode.Exact) IsNot Nothing Then
-                            corner4 = endFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                            corner4 = endFrame.Position - segment.VectorPerpendicular * halfWidth
                             corner3 = corner4 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
                             corner4 = segment.GetOffsetVertex(segment.EndBend.EndSegment, -halfWidth)
                             corner3 = segment.GetOffsetVertex(segment.EndBend.EndSegment, halfWidth)
                         End If
                     Else
-                        corner4 = endFrame.vector3D_0 - segment.VectorPerpendicular * halfWidth
+                        corner4 = endFrame.Position - segment.VectorPerpendicular * halfWidth
                         corner3 = corner4 + segment.VectorPerpendicular * (2.0 * halfWidth)
                     End If
                 End If
