@@ -174,7 +174,7 @@ Namespace DiagramRendering
                                                 )
                 ' Inherited transform first, node's matrix second. Swapping the arguments changes
                 ' the result whenever the matrices do not commute.
-                currentTransform = Matrix4.Multiply(currentTransform, matrix)
+                currentTransform = currentTransform * matrix
 
             End If
 
@@ -338,7 +338,7 @@ Namespace DiagramRendering
 
                         Dim offsetInElement As Integer = 0
 
-                        vertex1 = Matrix4.TransformPoint(vertexCoords.Item(CInt(vertexNumbers(k + 0 + vertCoordsOffset))), currentTransform)
+                        vertex1 = vertexCoords.Item(CInt(vertexNumbers(k + 0 + vertCoordsOffset))) * currentTransform
                         If hasNormals = True Then
                             normal1 = Matrix4.TransformDirection(normalCoords.Item(CInt(vertexNumbers(k + offsetInElement + normCoordsOffset))), currentTransform)
                         End If
@@ -347,7 +347,7 @@ Namespace DiagramRendering
                         End If
 
                         offsetInElement += numberOfVerticesBetweenVertexIndices
-                        vertex2 = Matrix4.TransformPoint(vertexCoords.Item(CInt(vertexNumbers(k + offsetInElement + vertCoordsOffset))), currentTransform)
+                        vertex2 = vertexCoords.Item(CInt(vertexNumbers(k + offsetInElement + vertCoordsOffset))) * currentTransform
                         If hasNormals = True Then
                             normal2 = Matrix4.TransformDirection(normalCoords.Item(CInt(vertexNumbers(k + offsetInElement + normCoordsOffset))), currentTransform)
                         End If
@@ -356,7 +356,7 @@ Namespace DiagramRendering
                         End If
 
                         offsetInElement += numberOfVerticesBetweenVertexIndices
-                        vertex3 = Matrix4.TransformPoint(vertexCoords.Item(CInt(vertexNumbers(k + offsetInElement + vertCoordsOffset))), currentTransform)
+                        vertex3 = vertexCoords.Item(CInt(vertexNumbers(k + offsetInElement + vertCoordsOffset))) * currentTransform
                         If hasNormals = True Then
                             normal3 = Matrix4.TransformDirection(normalCoords.Item(CInt(vertexNumbers(k + offsetInElement + normCoordsOffset))), currentTransform)
                         End If

@@ -109,9 +109,9 @@ Friend Class CollisionMesh
         _maxOriginal = Nothing
         For Each r As List(Of MeshTriangle) In _materialTriangles.Values
             For Each t As MeshTriangle In r
-                ExpandBounds(t._source.vector3D_0)
-                ExpandBounds(t._source.vector3D_1)
-                ExpandBounds(t._source.vector3D_2)
+                ExpandBounds(t._source.Vertex1)
+                ExpandBounds(t._source.Vertex2)
+                ExpandBounds(t._source.Vertex3)
             Next
         Next
 
@@ -168,21 +168,21 @@ Friend Class CollisionMesh
         matrix = matrix.Translate(New Vector3D(0, 0, 0) - center)
         ' These are the footprint corners at z=0, going round the rectangle: (min,min), (min,max),
         ' (max,max), (max,min).
-        _vertexA = Matrix4.TransformPoint(New Vector3D(_minOriginal.x, _minOriginal.y, 0), matrix)
-        _vertexB = Matrix4.TransformPoint(New Vector3D(_minOriginal.x, _maxOriginal.y, 0), matrix)
-        _vertexC = Matrix4.TransformPoint(New Vector3D(_maxOriginal.x, _maxOriginal.y, 0), matrix)
-        _vertexD = Matrix4.TransformPoint(New Vector3D(_maxOriginal.x, _minOriginal.y, 0), matrix)
+        _vertexA = New Vector3D(_minOriginal.x, _minOriginal.y, 0) * matrix
+        _vertexB = New Vector3D(_minOriginal.x, _maxOriginal.y, 0) * matrix
+        _vertexC = New Vector3D(_maxOriginal.x, _maxOriginal.y, 0) * matrix
+        _vertexD = New Vector3D(_maxOriginal.x, _minOriginal.y, 0) * matrix
 
         ' Placed points are always rebuilt from the untouched _source, so repeated calls never
         ' compound.
         For Each r As List(Of MeshTriangle) In _materialTriangles.Values
             For Each t As MeshTriangle In r
-                t.Point1 = Matrix4.TransformPoint(t._source.vector3D_0, matrix)
-                t.Point2 = Matrix4.TransformPoint(t._source.vector3D_1, matrix)
-                t.Point3 = Matrix4.TransformPoint(t._source.vector3D_2, matrix)
-                t.Normal1 = Matrix4.TransformDirection(t._source.vector3D_3, matrix)
-                t.Normal2 = Matrix4.TransformDirection(t._source.vector3D_4, matrix)
-                t.Normal3 = Matrix4.TransformDirection(t._source.vector3D_5, matrix)
+                t.Point1 = t._source.Vertex1 * matrix
+                t.Point2 = t._source.Vertex2 * matrix
+                t.Point3 = t._source.Vertex3 * matrix
+                t.Normal1 = Matrix4.TransformDirection(t._source.Normal1, matrix)
+                t.Normal2 = Matrix4.TransformDirection(t._source.Normal2, matrix)
+                t.Normal3 = Matrix4.TransformDirection(t._source.Normal3, matrix)
             Next
         Next
 
@@ -197,9 +197,9 @@ Friend Class CollisionMesh
         For Each r As List(Of MeshTriangle) In _materialTriangles.Values
             For Each e As MeshTriangle In r
                 Dim boundingTriangle As BoundingTriangle = _collisionTriangles(num)
-                boundingTriangle.vector3D_0 = e.Point1
-                boundingTriangle.vector3D_1 = e.Point2
-                boundingTriangle.vector3D_2 = e.Point3
+                boundingTriangle.point0 = e.Point1
+                boundingTriangle.point1 = e.Point2
+                boundingTriangle.point2 = e.Point3
                 num = num + 1
             Next
         Next
@@ -233,20 +233,20 @@ Friend Class CollisionMesh
                 ' In immediate mode each vertex takes the current normal and texture coordinate. A
                 ' triangle without coordinates reuses the last ones set.
                 GL.GLNormal3d(e.Normal1.x, e.Normal1.y, e.Normal1.z)
-                If e._source.vector3D_6 IsNot Nothing Then
-                    GL.GLTexCoord2d(e._source.vector3D_6.x, e._source.vector3D_6.y)
+                If e._source.TexCoord1 IsNot Nothing Then
+                    GL.GLTexCoord2d(e._source.TexCoord1.x, e._source.TexCoord1.y)
                 End If
                 GL.GLVertex3d(e.Point1.x, e.Point1.y, e.Point1.z)
 
                 GL.GLNormal3d(e.Normal2.x, e.Normal2.y, e.Normal2.z)
-                If e._source.vector3D_7 IsNot Nothing Then
-                    GL.GLTexCoord2d(e._source.vector3D_7.x, e._source.vector3D_7.y)
+                If e._source.TexCoord2 IsNot Nothing Then
+                    GL.GLTexCoord2d(e._source.TexCoord2.x, e._source.TexCoord2.y)
                 End If
                 GL.GLVertex3d(e.Point2.x, e.Point2.y, e.Point2.z)
 
                 GL.GLNormal3d(e.Normal3.x, e.Normal3.y, e.Normal3.z)
-                If e._source.vector3D_8 IsNot Nothing Then
-                    GL.GLTexCoord2d(e._source.vector3D_8.x, e._source.vector3D_8.y)
+                If e._source.TexCoord3 IsNot Nothing Then
+                    GL.GLTexCoord2d(e._source.TexCoord3.x, e._source.TexCoord3.y)
                 End If
                 GL.GLVertex3d(e.Point3.x, e.Point3.y, e.Point3.z)
             Next

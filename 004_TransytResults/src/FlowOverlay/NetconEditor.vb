@@ -2185,7 +2185,7 @@ Namespace FlowOverlay
                 GL.GLPushMatrix()
 
                 GL.GLTranslated(cursorPoint.x, cursorPoint.y, cursorPoint.z)
-                NetconDataTransyt.TemplatesTransyt.NodeSignalledDisplayList.method_4()
+                NetconDataTransyt.TemplatesTransyt.NodeSignalledDisplayList.Call()
                 GL.GLPopMatrix()
             End If
             If NetconData.NetconModes.CurrentMode.EnumName.StartsWith("ADD_FLOAT_SIGNAL_CONTROLLER") Then
@@ -2193,7 +2193,7 @@ Namespace FlowOverlay
                 GL.GLPushMatrix()
 
                 GL.GLTranslated(cursorPoint.x, cursorPoint.y, cursorPoint.z)
-                NetconDataTransyt.TemplatesTransyt.ControllerStreamDisplayList.method_4()
+                NetconDataTransyt.TemplatesTransyt.ControllerStreamDisplayList.Call()
                 GL.GLPopMatrix()
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_CONNECT_ITEMS.EnumName Then

@@ -43,6 +43,15 @@ Public Class PositionVector
         _metaVector.Value = _metaVector.Value
     End Sub
 
+    ''' <summary>
+    ''' Puts the stored vector on the ground plane (z = 0), keeping x and y; Value follows as for any
+    ''' RawValue write.
+    ''' </summary>
+    Public Sub ConstrainToXYAtZero()
+        Dim stored As Framework.GenericClasses.Geometry.Vector3D = RawValue
+        RawValue = New Framework.GenericClasses.Geometry.Vector3D(stored.x, stored.y, 0)
+    End Sub
+
     Public Sub LoadFromMetaVector()
         _value = _metaVector.Value
     End Sub

@@ -122,34 +122,34 @@ Friend Class OctreeNode
   ''' the y-z face.
   ''' </summary>
   Private Function CoinQuadRay(ByVal rayLine As App.Graphics.Ray) As Boolean
-    Dim t As Double = (Me._upperCorner.x - rayLine.vector3D_0.x) / (rayLine.vector3D_1.x)
-    Dim intersectLength As Framework.GenericClasses.Geometry.Vector3D = rayLine.vector3D_0 + rayLine.vector3D_1 * t
+    Dim t As Double = (Me._upperCorner.x - rayLine.Origin.x) / (rayLine.Direction.x)
+    Dim intersectLength As Framework.GenericClasses.Geometry.Vector3D = rayLine.Origin + rayLine.Direction * t
     ' All we want to note at this point is if we hit or not.
     If ContainsPoint2D(intersectLength.y, intersectLength.z, Me._lowerCorner.y, Me._lowerCorner.z, Me._upperCorner.y, Me._upperCorner.z) Then
       Return True
     End If
-    t = (Me._lowerCorner.x - rayLine.vector3D_0.x) / (rayLine.vector3D_1.x)
-    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
+    t = (Me._lowerCorner.x - rayLine.Origin.x) / (rayLine.Direction.x)
+    intersectLength = rayLine.Origin + rayLine.Direction * t
     If ContainsPoint2D(intersectLength.y, intersectLength.z, Me._lowerCorner.y, Me._lowerCorner.z, Me._upperCorner.y, Me._upperCorner.z) Then
       Return True
     End If
-    t = (Me._upperCorner.y - rayLine.vector3D_0.y) / (rayLine.vector3D_1.y)
-    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
+    t = (Me._upperCorner.y - rayLine.Origin.y) / (rayLine.Direction.y)
+    intersectLength = rayLine.Origin + rayLine.Direction * t
     If ContainsPoint2D(intersectLength.x, intersectLength.z, Me._lowerCorner.x, Me._lowerCorner.z, Me._upperCorner.x, Me._upperCorner.z) Then
       Return True
     End If
-    t = (Me._lowerCorner.y - rayLine.vector3D_0.y) / (rayLine.vector3D_1.y)
-    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
+    t = (Me._lowerCorner.y - rayLine.Origin.y) / (rayLine.Direction.y)
+    intersectLength = rayLine.Origin + rayLine.Direction * t
     If ContainsPoint2D(intersectLength.x, intersectLength.z, Me._lowerCorner.x, Me._lowerCorner.z, Me._upperCorner.x, Me._upperCorner.z) Then
       Return True
     End If
-    t = (Me._upperCorner.z - rayLine.vector3D_0.z) / (rayLine.vector3D_1.z)
-    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
+    t = (Me._upperCorner.z - rayLine.Origin.z) / (rayLine.Direction.z)
+    intersectLength = rayLine.Origin + rayLine.Direction * t
     If ContainsPoint2D(intersectLength.x, intersectLength.y, Me._lowerCorner.x, Me._lowerCorner.y, Me._upperCorner.x, Me._upperCorner.y) Then
       Return True
     End If
-    t = (Me._lowerCorner.z - rayLine.vector3D_0.z) / (rayLine.vector3D_1.z)
-    intersectLength = rayLine.vector3D_0 + rayLine.vector3D_1 * t
+    t = (Me._lowerCorner.z - rayLine.Origin.z) / (rayLine.Direction.z)
+    intersectLength = rayLine.Origin + rayLine.Direction * t
     If ContainsPoint2D(intersectLength.x, intersectLength.y, Me._lowerCorner.x, Me._lowerCorner.y, Me._upperCorner.x, Me._upperCorner.y) Then
       Return True
     End If

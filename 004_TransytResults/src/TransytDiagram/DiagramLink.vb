@@ -591,7 +591,7 @@ Public Class DiagramLink
                     connector.UpstreamLink.AddDownstreamConnection(connector)
                 ElseIf connector.UpstreamTrafficstream IsNot Nothing Then
                     connector.ParentLink.AddUpstreamConnection(connector)
-                    connector.UpstreamTrafficstream.method_7(connector)
+                    connector.UpstreamTrafficstream.AddDownstreamConnection(connector)
                 ElseIf connector.UpstreamTrafficstream IsNot Nothing And connector.UpstreamLink IsNot Nothing Then
                     Throw New Exception("Something has gone wrong; a connection cannot have an upstream link AND an upstream trafficstream")
                 Else

@@ -304,7 +304,7 @@ Public MustInherit Class SourceConnector
 
         If TypeOf (Me.Parent) Is TrafficstreamDiagramItem Then
 
-            Dim lateralOffset As Double = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.method_9(Me.Parent.XDataNodeItem, 0.5)
+            Dim lateralOffset As Double = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.GetCachedDistance(Me.Parent.XDataNodeItem, 0.5)
 
             Dim armStartPosition As Framework.GenericClasses.Geometry.Vector3D = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.Line.StartBend.Position.Value
             Dim armNextPosition As Framework.GenericClasses.Geometry.Vector3D = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.Line.StartBend.EndSegment.EndBend.Position.Value
@@ -330,7 +330,7 @@ Public MustInherit Class SourceConnector
 
         If (Me.UpstreamTrafficstream IsNot Nothing) Then
 
-            Dim upstreamLateralOffset As Double = Me.UpstreamTrafficstream.ParentArm.method_9(UpstreamTrafficstream.XDataNodeItem, 0.5)
+            Dim upstreamLateralOffset As Double = Me.UpstreamTrafficstream.ParentArm.GetCachedDistance(UpstreamTrafficstream.XDataNodeItem, 0.5)
 
             Dim upstreamEndPosition As Framework.GenericClasses.Geometry.Vector3D = Me.UpstreamTrafficstream.ParentArm.Line.EndBend.Position.Value
             Dim upstreamPreviousPosition As Framework.GenericClasses.Geometry.Vector3D = Me.UpstreamTrafficstream.ParentArm.Line.EndBend.StartSegment.StartBend.Position.Value
@@ -397,10 +397,10 @@ Public MustInherit Class SourceConnector
 
             Dim bezierOrientedNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue, vectorBezierEndPosition.RawValue, vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue, App.Graphics.BezierCurve.BezierControlType.Automatic)
 
-            Dim strPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_0 - bezierOld.vector3D_0
-            Dim projectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_1 - bezierOld.vector3D_1
-            Dim endPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_2 - bezierOld.vector3D_2
-            Dim endProjectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.vector3D_3 - bezierOld.vector3D_3
+            Dim strPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.UpstreamPoint - bezierOld.UpstreamPoint
+            Dim projectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.UpstreamControl - bezierOld.UpstreamControl
+            Dim endPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.DownstreamControl - bezierOld.DownstreamControl
+            Dim endProjectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.DownstreamPoint - bezierOld.DownstreamPoint
 
             ' An unaltered Bézier needs no change to the shape of the line
             If Not ((strPositionDifference.Length() = 0) And (projectionDifference.Length() = 0) And (endPositionDifference.Length() = 0) And (endProjectionDifference.Length() = 0)) Then
@@ -425,8 +425,8 @@ Public MustInherit Class SourceConnector
         Dim iBendCount As Integer = Me.Line.Bends.Count
         Me.UpdateBezierEnds()
         Dim bezierNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue, vectorBezierEndPosition.RawValue, vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue, App.Graphics.BezierCurve.BezierControlType.Automatic)
-        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.UpstreamPoint
         If iBendCount > 2 Then
             Dim i As Integer = 0
             For Each diagramNodeLine As DiagramNodes.Bend2 In Me.Line.Bends
@@ -438,8 +438,8 @@ Public MustInherit Class SourceConnector
             Next
         End If
         ' For those not on Bézier.
-        Me.Line.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.Line.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Me.Line.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.Line.StartBend.Position.RawValue = bezierNew.UpstreamPoint
     End Sub
 
     ''' <summary>
@@ -475,8 +475,8 @@ Public MustInherit Class SourceConnector
         Dim iBendCount As Integer = 0
 
         Dim iBendTotal As Integer = Me.Line.Bends.Count
-        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.UpstreamPoint
         If (Not Me._isInitialLayout) AndAlso (iBendTotal > 2) Then
             For Each bend As DiagramNodes.Bend2 In Me.Line.Bends
 
@@ -490,8 +490,8 @@ Public MustInherit Class SourceConnector
 
         End If
         _isInitialLayout = False
-        Me.Line.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.Line.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Me.Line.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.Line.StartBend.Position.RawValue = bezierNew.UpstreamPoint
 
     End Sub
     ''' <summary>

@@ -15,7 +15,7 @@ Friend Class TrafficStreamRenamer
     ''' </summary>
     Public Shared Sub RenameStreamReferences(ByVal diagramData As TransytDiagramData, ByVal trafficStreamItem As TrafficstreamDiagramItem)
         Dim displayid As String = trafficStreamItem.DisplayIDString
-        Dim transytMvtFrom As TrafficStream = trafficStreamItem.ParentArm.GetTransytStreamForInfrastructureStream(trafficStreamItem)
+        Dim transytMvtFrom As TrafficStream = trafficStreamItem.xDataNodeItemTrafficstream
         ' The new name is the ArmTrafficStreamId text of the stream, so it must use the same
         ' format the references are stored in.
         Dim newname As String = New ArmTrafficStreamId(transytMvtFrom).ToString()

@@ -570,7 +570,7 @@ Public Class TrafficstreamDiagramItem
                 ' streams. Unresolved connectors go to the broken list instead.
                 If Not connector_c.UpstreamLink Is Nothing Then
                     connector_c.ParentTrafficstream.AddUpstreamConnection(connector_c)
-                    connector_c.UpstreamLink.method_7(connector_c)
+                    connector_c.UpstreamLink.AddDownstreamConnection(connector_c)
 
                 ElseIf Not connector_c.UpstreamTrafficstream Is Nothing Then
                     connector_c.ParentTrafficstream.AddUpstreamConnection(connector_c)

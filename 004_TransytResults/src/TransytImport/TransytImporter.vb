@@ -136,7 +136,7 @@ Namespace TransytImport
                         End If
                     Next
                     diagramWorldNode.Position.RawValue = average / values
-                    diagramWorldNode.Position.method_0()
+                    diagramWorldNode.Position.SnapAndCommit()
                 End If
             Next
         End Sub

@@ -50,11 +50,11 @@ Friend Class ArrowRenderer
          GL.GLScaled(8, 4, 1)
 
          bodyColor.ApplyGlColor()
-         data.ArrowBodyDisplayList.method_4()
+         data.ArrowBodyDisplayList.Call()
 
          ' The outline is drawn after the body so that it lies on top.
          outlineColor.ApplyGlColor()
-         data.ArrowOutlineDisplayList.method_4()
+         data.ArrowOutlineDisplayList.Call()
 
          GL.GLPopMatrix()
       End If
@@ -89,10 +89,10 @@ Friend Class ArrowRenderer
          GL.GLScaled(8, 4, 1)
 
          bodyColor.ApplyGlColor()
-         data.ArrowBodyDisplayList.method_4()
+         data.ArrowBodyDisplayList.Call()
 
          outlineColor.ApplyGlColor()
-         data.ArrowOutlineDisplayList.method_4()
+         data.ArrowOutlineDisplayList.Call()
 
          GL.GLPopMatrix()
       End If

@@ -143,8 +143,8 @@ Partial Public Class LaneDiagramObject
             Dim viewData As New BendCorners
             ' The two edge offsets are applied along each segment's perpendicular. PositionStart
             ' always lies on the distanceStart edge and PositionEnd on the distEnd edge.
-            Dim distanceStart As Double = ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 0)
-            Dim distEnd As Double = ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 1)
+            Dim distanceStart As Double = ParentTrafficstream.Trafficstream.ParentArm.GetCachedDistance(lane.XDataNodeItem, 0)
+            Dim distEnd As Double = ParentTrafficstream.Trafficstream.ParentArm.GetCachedDistance(lane.XDataNodeItem, 1)
             Dim lateralOffset As Integer = 0
             If bendInternal.EndSegment IsNot Nothing And bendInternal.StartSegment IsNot Nothing Then
                 ' existing segment
@@ -273,7 +273,7 @@ Partial Public Class LaneDiagramObject
     ''' shown.
     ''' </summary>
     Private Sub Line_SegmentRecalculateCollisionModel(FrameworkModelMapping As NetconLineSegment, segment As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
-        Dim pnt As Vector3D() = GetSegmentCorners(FrameworkModelMapping, ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 0), ParentTrafficstream.Trafficstream.ParentArm.method_9(lane.XDataNodeItem, 1))
+        Dim pnt As Vector3D() = GetSegmentCorners(FrameworkModelMapping, ParentTrafficstream.Trafficstream.ParentArm.GetCachedDistance(lane.XDataNodeItem, 0), ParentTrafficstream.Trafficstream.ParentArm.GetCachedDistance(lane.XDataNodeItem, 1))
         segment.Vertex0 = pnt(0)
         segment.Vertex1 = pnt(1)
         segment.Vertex2 = pnt(2)
@@ -426,7 +426,7 @@ Partial Public Class LaneDiagramObject
                     col = GlobalSettings.DefaultColorThree
                 End If
             Else
-                col = ControllerStreamView.GetStatusColour(New Nullable(Of App.SignalDefaults.Status)(ParentTrafficstream.Trafficstream.method_4()), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
+                col = ControllerStreamView.GetStatusColour(New Nullable(Of App.SignalDefaults.Status)(ParentTrafficstream.Trafficstream.GetStartPhaseState()), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
             End If
         End If
 

@@ -175,7 +175,7 @@ Friend Class LinkEndpointBuilder
         Dim matrix As New Matrix4
         matrix.SetIdentity()
         matrix = matrix.RotateAxis(New Vector3D(0, 0, 1), -angleDifference)
-        Return Matrix4.TransformPoint(pointToRotate - oldPivot, matrix) + newPivot
+        Return ((pointToRotate - oldPivot) * matrix) + newPivot
     End Function
 End Class
 End Namespace

@@ -695,7 +695,7 @@ Public Class PedestrianCrossingView
 
             handleColor.ApplyGlColorWithAlpha(1)
 
-            NetconDataTransyt.Templates.BendHandleDisplayList.Execute()
+            NetconDataTransyt.Templates.BendHandleDisplayList.Call()
 
             If (elem.StartSegment Is Nothing) Then
                 OpenGL.GL.GLPushMatrix()
@@ -1341,8 +1341,8 @@ Public Class PedestrianCrossingView
         End If
 
         ' Nothing is drawn when either frame cannot be found for the fraction.
-        startFrame = seg.LineSegment.GetFrameAtFraction(startFraction, PositionMode.ExtendStart)
-        endFrame = seg.LineSegment.GetFrameAtFraction(endFraction, PositionMode.ExtendEnd)
+        startFrame = seg.LineSegment.GetPositionAt(startFraction, PositionMode.ExtendStart)
+        endFrame = seg.LineSegment.GetPositionAt(endFraction, PositionMode.ExtendEnd)
 
         If startFrame IsNot Nothing AndAlso endFrame IsNot Nothing Then
             ' Offsets and widths are given in tenths of a drawing unit.

@@ -89,7 +89,7 @@ Namespace App.Views
                     ' "N/A" result, gives a flat bar.
                     GL.GLScaled(barWidth, barWidth, _displayResult.NumericalValue * barHeightScale)
 
-                    NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.CallList()
+                    NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
 
                     GL.GLPopMatrix()
                 End If

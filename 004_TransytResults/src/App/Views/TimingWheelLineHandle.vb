@@ -32,8 +32,8 @@ Friend Class TimingWheelLineHandle
 
         ' The outer end sits at TimingWheelRadius and the inner end at CycleTimeRadius, both at
         ' CurrentStageTime.
-        Me.TimingWheelLine.Position = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, timingwheelLineIn.CurrentStageTime, ParentTimingWheel.TimingWheelRadius)
-        Me.innerPoint = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
+        Me.TimingWheelLine.Position = Me.ParentTimingWheel.timingwheel.GetPointOnCircle(ParentTimingWheel.timingwheel.position.Value, timingwheelLineIn.CurrentStageTime, ParentTimingWheel.TimingWheelRadius)
+        Me.innerPoint = Me.ParentTimingWheel.timingwheel.GetPointOnCircle(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
     End Sub
     Protected Overrides ReadOnly Property NetconData As DiagramRendering.NetconDataBase
         Get
@@ -144,7 +144,7 @@ Friend Class TimingWheelLineHandle
         Me.NetconData.OpenGLView.OpenGLSurface.Cursor = Windows.Forms.Cursors.Hand
     End Sub
     Protected Overrides Sub ComputeLayout()
-        Me.innerPoint = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
+        Me.innerPoint = Me.ParentTimingWheel.timingwheel.GetPointOnCircle(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
 
     End Sub
     Protected Overrides Sub Draw()
@@ -158,7 +158,7 @@ Friend Class TimingWheelLineHandle
             ElseIf Me.HasState(0, Nothing) Then
                 OpenGL.GL.GLColor3f(1, 0, 0)
 
-                DiagramRendering.BendArrowRenderer.DrawDiscWithOutline(Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.TimingWheelRadius - 0.5), ParentTimingWheel.TimingWheelBendSize, 10)
+                DiagramRendering.BendArrowRenderer.DrawDiscWithOutline(Me.ParentTimingWheel.timingwheel.GetPointOnCircle(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.TimingWheelRadius - 0.5), ParentTimingWheel.TimingWheelBendSize, 10)
                 If isDragging And TimingWheelLine.StageId IsNot Nothing Then
                     DrawTimeChange()
 
@@ -181,7 +181,7 @@ Friend Class TimingWheelLineHandle
 
         ' The inner point is recomputed on every draw, so it follows CurrentStageTime after a drag
         ' or a model change.
-        Me.innerPoint = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
+        Me.innerPoint = Me.ParentTimingWheel.timingwheel.GetPointOnCircle(ParentTimingWheel.timingwheel.position.Value, TimingWheelLine.CurrentStageTime, ParentTimingWheel.CycleTimeRadius)
         DiagramRendering.BendArrowRenderer.DrawLine(Me.innerPoint, Me.TimingWheelLine.Position, Me.HasState(0, Nothing), Me.NetconData.Camera)
 
 
@@ -256,7 +256,7 @@ Friend Class TimingWheelLineHandle
 
 
         ' The raw difference is wrapped into the cycle before display.
-        stateChangeTime = Me.ParentTimingWheel.timingwheel.WrapSeconds(errorSeconds, signalData.Cycletime)
+        stateChangeTime = Me.ParentTimingWheel.timingwheel.GetDistanceToNearestMultiple(errorSeconds, signalData.Cycletime)
         Dim text As String = ""
         ' The sign comes from comparing the angles, not from errorSeconds, which has already been
         ' wrapped.

@@ -21,7 +21,7 @@ Friend Class TimingWheelStageHandle
         CollisionObject.AddShape(hitCircle)
         ' Places the marker on the outer circle at the stage's start time, so it matches the model
         ' before the first draw.
-        Me.TimingWheelStage.position = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelStage.StageStartTime, ParentTimingWheel.OuterCircleRadius)
+        Me.TimingWheelStage.position = Me.ParentTimingWheel.timingwheel.GetPointOnCircle(ParentTimingWheel.timingwheel.position.Value, TimingWheelStage.StageStartTime, ParentTimingWheel.OuterCircleRadius)
     End Sub
     Protected Overrides ReadOnly Property NetconData As DiagramRendering.NetconDataBase
         Get

@@ -475,7 +475,7 @@ Namespace App.Views
                 Dim shapefilecolour As Colour = New Colour(Color.White)
                 shapefilecolour.ApplyGlColorWithAlpha(1)
 
-                NetconDataTransyt.TemplatesTransyt.NodeSignalledDisplayList.method_4()
+                NetconDataTransyt.TemplatesTransyt.NodeSignalledDisplayList.Call()
 
                 'draw shapefile
                 NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value.ApplyGlColorWithAlpha(1.0)

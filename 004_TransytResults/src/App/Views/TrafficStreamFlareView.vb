@@ -102,7 +102,7 @@ Public Class TrafficStreamFlareView
         Dim direction As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.StartSegment.VectorDirection
         Dim perpendicular As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.StartSegment.VectorPerpendicular
 
-        Dim armOffset As Double = Me.ParentTrafficStream.ParentArm.Arm.method_9(ParentTrafficStream.Trafficstream.XDataNodeItem, 0.0)
+        Dim armOffset As Double = Me.ParentTrafficStream.ParentArm.Arm.GetCachedDistance(ParentTrafficStream.Trafficstream.XDataNodeItem, 0.0)
         Dim origin As Vector3D = ParentTrafficStream.ParentArm.line.EndBend.Bend.Position.Value + perpendicular * armOffset
 
         Dim halfThickness As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmWidth.Value / 2.0

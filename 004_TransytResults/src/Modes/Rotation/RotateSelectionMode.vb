@@ -126,7 +126,7 @@ Public Class RotateSelectionMode
             If currentRotateScope = RotateScope.WholeDiagram Then
 
                 For Each trafficNode In NetconDataTransyt.DiagramDataTransyt.WorldTransyt.TrafficNodes
-                    trafficNode.Position.RawValue = Matrix4.TransformPointRow(transform, trafficNode.Position.RawValue)
+                    trafficNode.Position.RawValue = transform * trafficNode.Position.RawValue
                     trafficNode.Position.Commit()
                     trafficNode.RaiseRebuildEvent()
                 Next
@@ -135,12 +135,12 @@ Public Class RotateSelectionMode
                 ' that bend's EndSegment.
                 For Each link In NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Links
                     Dim bend = link.line.StartBend
-                    bend.Position.RawValue = Matrix4.TransformPointRow(transform, bend.Position.RawValue)
+                    bend.Position.RawValue = transform * bend.Position.RawValue
                     bend.Position.Commit()
                     If bend.EndSegment IsNot Nothing Then
                         bend.EndSegment.RaiseRebuildEvent()
                         bend = bend.EndSegment.EndBend
-                        bend.Position.RawValue = Matrix4.TransformPointRow(transform, bend.Position.RawValue)
+                        bend.Position.RawValue = transform * bend.Position.RawValue
                         bend.Position.Commit()
                         bend.RaiseRebuildEvent()
                     End If
@@ -395,7 +395,7 @@ Public Class RotateSelectionMode
                 Next
             Next
             For Each item3 In list
-                item3.RawValue = Matrix4.TransformPoint(item3.RawValue, transform)
+                item3.RawValue = item3.RawValue * transform
                 item3.Commit()
             Next
             For Each item4 In list2

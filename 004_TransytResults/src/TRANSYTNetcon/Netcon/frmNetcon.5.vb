@@ -273,8 +273,8 @@ Partial Public Class frmNetcon
             Dim i_link As IModelObject = InsertElement(xlinktoSplit, True)
             If Not i_link Is Nothing Then
                 Dim xcopylink As Link = CType(i_link, Link)
-                Dim p1 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.BendStart().Position.Value
-                Dim p2 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.BendEnd().Position.Value
+                Dim p1 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.FirstBend().Position.Value
+                Dim p2 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.LastBend().Position.Value
 
                 ' Example: start (0,0), end (100,0), LinkArrowSize 2. Then p0 = (1,0), p5 =
                 ' (50,0), p3 = (40,0) and p4 = (60,0). The copy runs 0 to 40 and the original runs
@@ -288,10 +288,10 @@ Partial Public Class frmNetcon
                 ' The original keeps its old end point (pt3) and moves its start forward to p4.
                 ' The copy starts at the old start point (pt2) and stops at p3, so the copy lies
                 ' upstream of the original.
-                xlinktoSplit.Netcon.Bends.BendStart().Position.Value = p4
-                xlinktoSplit.Netcon.Bends.BendEnd().Position.Value = pt3
-                xcopylink.Netcon.Bends.BendStart().Position.Value = pt2
-                xcopylink.Netcon.Bends.BendEnd().Position.Value = p3
+                xlinktoSplit.Netcon.Bends.FirstBend().Position.Value = p4
+                xlinktoSplit.Netcon.Bends.LastBend().Position.Value = pt3
+                xcopylink.Netcon.Bends.FirstBend().Position.Value = pt2
+                xcopylink.Netcon.Bends.LastBend().Position.Value = p3
 
 
                 xlinktoSplit.Length.Value = New UnitDistance(slength / 2, Phase.Metre)

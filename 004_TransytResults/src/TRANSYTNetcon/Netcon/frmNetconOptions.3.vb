@@ -141,7 +141,7 @@ Partial Public Class frmNetconOptions
     _diagramData.DiagramDataInternal.World.Recalculate()
     ' Templates are reset as well as the world, since sizes and text settings feed the drawing
     ' templates.
-    _diagramData.Templates.Reset()
+    _diagramData.Templates.MarkDirty()
   End Sub
 
   ''' <summary>
@@ -234,7 +234,7 @@ Partial Public Class frmNetconOptions
         ' Refresh World:
         NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Recalculate()
         _diagramData.DiagramDataInternal.World.Recalculate()
-        _diagramData.Templates.Reset()
+        _diagramData.Templates.MarkDirty()
       End With
 
     End If
@@ -417,7 +417,7 @@ Partial Public Class frmNetconOptions
 
     ' Update world data / templates:
     NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Recalculate()
-    _diagramData.Templates.Reset()
+    _diagramData.Templates.MarkDirty()
     _diagramData.DiagramDataInternal.World.Recalculate()
 
     ' The controls are refreshed last, after the settings are restored, so they show the restored

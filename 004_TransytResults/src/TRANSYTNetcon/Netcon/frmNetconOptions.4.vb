@@ -33,7 +33,7 @@ Partial Public Class frmNetconOptions
         ReloadNumericOption(graphics.ConnectorTextSize)
         ' Applies the restored values to the templates and the world before the controls are
         ' refreshed.
-        _diagramData.Templates.method_0()
+        _diagramData.Templates.MarkDirty()
         _diagramData.DiagramDataInternal.World.Recalculate()
         PopulateControls()
     End Sub
@@ -52,7 +52,7 @@ Partial Public Class frmNetconOptions
         ReloadNumericOption(graphics.QuantityScalingHeight3D)
         ReloadNumericOption(graphics.QuantityScalingBaseSize3D)
         ReloadDefaultValue(graphics.QuantityBarColour3D)
-        _diagramData.Templates.method_0()
+        _diagramData.Templates.MarkDirty()
         _diagramData.DiagramDataInternal.World.Recalculate()
         PopulateControls()
     End Sub
@@ -67,7 +67,7 @@ Partial Public Class frmNetconOptions
         ReloadDefaultValue(graphics.LocationConnectorColour)
         ReloadNumericOption(graphics.LocationConnectorWidth)
         ReloadNumericOption(graphics.LocationConnectorArrowSize)
-        _diagramData.Templates.method_0()
+        _diagramData.Templates.MarkDirty()
         _diagramData.DiagramDataInternal.World.Recalculate()
         PopulateControls()
     End Sub

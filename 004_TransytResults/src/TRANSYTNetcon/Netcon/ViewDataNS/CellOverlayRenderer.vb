@@ -758,9 +758,9 @@ Partial Public Class CellOverlayRenderer
         Dim BoundaryOffset As Double = 0.0#
         BoundaryOffset = ColourBandLeftoffset
 
-        If Not linknet.LineSegment.IsValidRange(StartLateralPosition, EndLateralPosition) Then
+        If Not linknet.LineSegment.OverlapsRange(StartLateralPosition, EndLateralPosition) Then
             Return columnbuildercell
-        ElseIf singlecolour AndAlso Not linknet.LineSegment.IsRangeOnSegment(StartLateralPosition, EndLateralPosition) Then
+        ElseIf singlecolour AndAlso Not linknet.LineSegment.IsNearRange(StartLateralPosition, EndLateralPosition) Then
             Return columnbuildercell
         End If
 
@@ -773,8 +773,8 @@ Partial Public Class CellOverlayRenderer
         ' corners come from the bend between the two. The cell then follows the joint instead of
         ' overshooting it.
         If linknet.StartBend.StartSegment IsNot Nothing Then
-            If linknet.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+            If linknet.LineSegment.ContainsFraction(StartLateralPosition) Then
+                Dim startPoint As Vector3D = linknet.LineSegment.GetPositionAt(StartLateralPosition, PositionMode.ExtendBoth).Position
                 ' The outer edge sits at BoundaryOffset minus the first offset × 0.1 along the
                 ' perpendicular, and the inner edge a further thickness × 0.1 inwards. E.g. an
                 ' offset of -10 with thickness 10 gives edges at +1 and 0.
@@ -785,14 +785,14 @@ Partial Public Class CellOverlayRenderer
                 StartInner = GeometryRenderer.InterpolateBendPosition(linknet.StartBend.StartSegment.LineSegment, linknet.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+            Dim startPoint As Vector3D = linknet.LineSegment.GetPositionAt(StartLateralPosition, PositionMode.ExtendBoth).Position
             StartOuter = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
             StartInner = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
         End If
 
         If linknet.EndBend.EndSegment IsNot Nothing Then
-            If linknet.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+            If linknet.LineSegment.ContainsFraction(EndLateralPosition) Then
+                Dim endPoint As Vector3D = linknet.LineSegment.GetPositionAt(EndLateralPosition, PositionMode.ExtendBoth).Position
                 EndOuter = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
                 EndInner = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             Else
@@ -800,7 +800,7 @@ Partial Public Class CellOverlayRenderer
                 EndInner = GeometryRenderer.InterpolateBendPosition(linknet.LineSegment, linknet.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+            Dim endPoint As Vector3D = linknet.LineSegment.GetPositionAt(EndLateralPosition, PositionMode.ExtendBoth).Position
             EndOuter = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
             EndInner = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
         End If
@@ -912,7 +912,7 @@ Partial Public Class CellOverlayRenderer
         ' Always 0 here, so the corners are measured from the offset point itself.
         Dim BoundaryOffset As Double = 0.0#
 
-        If Not smallBoxGaps.LineSegment.IsValidRange(StartLateralPosition, EndLateralPosition) Then
+        If Not smallBoxGaps.LineSegment.OverlapsRange(StartLateralPosition, EndLateralPosition) Then
             Return ReturnColumn
         End If
 
@@ -922,8 +922,8 @@ Partial Public Class CellOverlayRenderer
         Dim EndOuter As Vector3D
 
         If smallBoxGaps.StartBend.StartSegment IsNot Nothing Then
-            If smallBoxGaps.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+            If smallBoxGaps.LineSegment.IsWithinRange(StartLateralPosition) Then
+                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(StartLateralPosition, PositionMode.ExtendBoth).Position
                 StartOuter = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
                 StartInner = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             Else
@@ -931,14 +931,14 @@ Partial Public Class CellOverlayRenderer
                 StartInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.StartBend.StartSegment.LineSegment, smallBoxGaps.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(StartLateralPosition, PositionMode.ExtendBoth).Position
             StartOuter = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
             StartInner = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
         End If
 
         If smallBoxGaps.EndBend.EndSegment IsNot Nothing Then
-            If smallBoxGaps.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+            If smallBoxGaps.LineSegment.IsWithinRange(EndLateralPosition) Then
+                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(EndLateralPosition, PositionMode.ExtendBoth).Position
                 EndOuter = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
                 EndInner = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             Else
@@ -946,7 +946,7 @@ Partial Public Class CellOverlayRenderer
                 EndInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.LineSegment, smallBoxGaps.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(EndLateralPosition, PositionMode.ExtendBoth).Position
             EndOuter = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
             EndInner = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
         End If
@@ -1163,10 +1163,10 @@ Partial Public Class CellOverlayRenderer
                         CellValue = TheCellAccumulators.Values(cellat)
                         ' E.g. a slot 0.25 wide starting at 0.5 puts the arrow at 0.6875, or at
                         ' 0.5625 when reversed.
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.ExtendBoth)
+                        sampleZ = linknet.LineSegment.GetPositionAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.ExtendBoth)
                     Else
                         CellValue = TheCellAccumulators.Values(EndCellInputIndex - cellat)
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.ExtendBoth)
+                        sampleZ = linknet.LineSegment.GetPositionAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.ExtendBoth)
                     End If
 
                     If sampleZ Is Nothing = False Then
@@ -1249,8 +1249,8 @@ Partial Public Class CellOverlayRenderer
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
                     Dim pLocation As Vector3D = Nothing
-                    If linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth) Is Nothing = False Then
-                        pLocation = linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth).Position
+                    If linknet.LineSegment.GetPositionAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth) Is Nothing = False Then
+                        pLocation = linknet.LineSegment.GetPositionAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth).Position
                     End If
 
                     If pLocation Is Nothing = False Then
@@ -1329,7 +1329,7 @@ Partial Public Class CellOverlayRenderer
 
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
-                    Dim sample As LineFrame = linknet.LineSegment.GetFrameAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.ExtendBoth)
+                    Dim sample As LineFrame = linknet.LineSegment.GetPointAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.ExtendBoth)
                     If sample Is Nothing = False Then
                         Dim pLocation As Vector3D = sample.Position
                         Lanepolys.Add(BuildLaneArrow(netconView, linknet, CellValue, pLocation))
@@ -1358,9 +1358,9 @@ Partial Public Class CellOverlayRenderer
         Dim VectorOPLatSkeweI As Vector3D = pointAsBase - linknet.VectorDirection * StandardOverLaysDeemed / 2 - linknet.VectorPerpendicular * StandardOverLaysDeemed
         Dim VectorOPLatSkewEr As Vector3D = pointAsBase - linknet.VectorDirection * StandardOverLaysDeemed / 2 + linknet.VectorPerpendicular * StandardOverLaysDeemed
         Dim NewPolyfeature2 As New BoundingTriangle With {
-            .Vertex0 = VectorOP,
-            .Vertex1 = VectorOPLatSkeweI,
-            .Vertex2 = VectorOPLatSkewEr}
+            .point0 = VectorOP,
+            .point1 = VectorOPLatSkeweI,
+            .point2 = VectorOPLatSkewEr}
 
         Return NewPolyfeature2
     End Function
@@ -1386,9 +1386,9 @@ Partial Public Class CellOverlayRenderer
         Dim VectorOPLatSkeweI As Vector3D = pointAsBase - VectorOPlinksDirection * StandardOverLaysDeemed / 2 - VectorOPlinksPerpendicular * StandardOverLaysDeemed
         Dim VectorOPLatSkewEr As Vector3D = pointAsBase - VectorOPlinksDirection * StandardOverLaysDeemed / 2 + VectorOPlinksPerpendicular * StandardOverLaysDeemed
         Dim NewPolyfeature2 As New BoundingTriangle With {
-            .Vertex0 = VectorOP,
-            .Vertex1 = VectorOPLatSkeweI,
-            .Vertex2 = VectorOPLatSkewEr
+            .point0 = VectorOP,
+            .point1 = VectorOPLatSkeweI,
+            .point2 = VectorOPLatSkewEr
         }
 
         Return NewPolyfeature2
@@ -1404,9 +1404,9 @@ Partial Public Class CellOverlayRenderer
         Colour0.ApplyGlColorWithAlpha(0.8)
         OpenGL.GL.GLBegin(OpenGL.GL.gl_TRIANGLES)
         For Each arrowhead As BoundingTriangle In list_0
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex0.x, arrowhead.Vertex0.y, arrowhead.Vertex0.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex1.x, arrowhead.Vertex1.y, arrowhead.Vertex1.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex2.x, arrowhead.Vertex2.y, arrowhead.Vertex2.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point0.x, arrowhead.point0.y, arrowhead.point0.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point1.x, arrowhead.point1.y, arrowhead.point1.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point2.x, arrowhead.point2.y, arrowhead.point2.z)
         Next
         OpenGL.GL.GLEnd()
 
@@ -1417,9 +1417,9 @@ Partial Public Class CellOverlayRenderer
 
         For Each arrowhead As BoundingTriangle In list_0
             OpenGL.GL.GLBegin(OpenGL.GL.gl_LINE_LOOP)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex0.x, arrowhead.Vertex0.y, arrowhead.Vertex0.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex1.x, arrowhead.Vertex1.y, arrowhead.Vertex1.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex2.x, arrowhead.Vertex2.y, arrowhead.Vertex2.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point0.x, arrowhead.point0.y, arrowhead.point0.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point1.x, arrowhead.point1.y, arrowhead.point1.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point2.x, arrowhead.point2.y, arrowhead.point2.z)
             OpenGL.GL.GLEnd()
         Next
 
@@ -1621,34 +1621,34 @@ Partial Public Class CellOverlayRenderer
 
 
             Case OverlayBoxType.Dos
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.Dos, Cellproperty00)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.Dos, Cellproperty00)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.Prc
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.Prc, Cellproperty11)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.Prc, Cellproperty11)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.MeanDelay
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.MeanDelay, Cellproperty22)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.MeanDelay, Cellproperty22)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.MeanStops
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.MeanStops, Cellproperty33)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.MeanStops, Cellproperty33)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.JourneySpeed
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.JourneySpeed, Cellproperty44)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.JourneySpeed, Cellproperty44)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.UtilisedStorage
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.UtilisedStorage, Cellproperty55)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.UtilisedStorage, Cellproperty55)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.OptimisationLevel
                 ' An optimisation level of 0 shows white, and streams that are not signal
                 ' controlled are white whatever their level.
                 If Cellproperty66 <> 0 Then
-                    Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.OptimisationLevel, Cellproperty66)
+                    Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.OptimisationLevel, Cellproperty66)
                     colorvalue = x.Colour
                     boxAlpha = x.Alpha
                 Else
@@ -1667,7 +1667,7 @@ Partial Public Class CellOverlayRenderer
 
                     ' The style is looked up by the character code of the first LoS character,
                     ' e.g. "A" gives 65.
-                    Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.LevelOfService, Asc(CellPropertyLoS))
+                    Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.LevelOfService, Asc(CellPropertyLoS))
                     colorvalue = x.Colour
                     boxAlpha = x.Alpha
                 End If
@@ -1819,7 +1819,7 @@ Partial Public Class CellOverlayRenderer
                 ' After the 0.1 scaling, an offset of -ArmWidth × 10 with the same thickness spans
                 ' from the lane offset out to ArmWidth beyond it.
                 Dim CellTextOffset As Double = netconView.DataFileTransyt.TransytData.Netcon.Settings.Arms.ArmWidth.Value * 10
-                Dim tUniqueLinkId As Double = streamItem.ParentArm.GetLaneOffset(laneDisplay.DiagramObject.XDataNodeItem, IDX_LINK)
+                Dim tUniqueLinkId As Double = streamItem.ParentArm.GetCachedDistance(laneDisplay.DiagramObject.XDataNodeItem, IDX_LINK)
                 Dim CommentText As Double = CellDriver.Flow.hour
 
                 Dim Lanepolys As New List(Of BoundingQuad)
@@ -1889,7 +1889,7 @@ Partial Public Class CellOverlayRenderer
         ' 100/200 = 0.025.
         Dim fractionEquivalentHeightOfCellMeasurement As Double = 1 / NumberOfcells * (LengthOfCell / LinkNetLengthGraphicGraphicUnitsForHeightOfCellGap)
         Dim IDX_LINK As Integer = IIf(netconView.DataFileTransyt.TransytData.FileDescription.DrivingSide.Value = DrivingSideSetting.DrivingSide.Left, 0, 1)
-        Dim tUniqueLinkId As Double = trafficstreamItem.ParentArm.GetLaneOffset(Cell.DiagramObject.XDataNodeItem, IDX_LINK)
+        Dim tUniqueLinkId As Double = trafficstreamItem.ParentArm.GetCachedDistance(Cell.DiagramObject.XDataNodeItem, IDX_LINK)
 
         ' FractionCellIfollow 1 gives the last slot, from 1 - f to 1, and each further unit moves
         ' the box back one slot. The first tenth of every slot is left empty as a gap.
@@ -2002,7 +2002,7 @@ Partial Public Class CellOverlayRenderer
         Dim LinkNetLengthGraphicGraphicUnitsForHeightOfCellGap As Double = linknet.ParentLine.Line.GraphicalLength / netconView.ViewWorld.Scale.Scale.Scale
 
         Dim IDX_LINK As Integer = IIf(netconView.DataFileTransyt.TransytData.FileDescription.DrivingSide.Value = DrivingSideSetting.DrivingSide.Left, 0, 1)
-        Dim tUniqueLinkId As Double = laneDisplay.lane.ParentTrafficstream.ParentArm.GetLaneOffset(laneDisplay.lane.xDataNodeItemLane, IDX_LINK)
+        Dim tUniqueLinkId As Double = laneDisplay.lane.ParentTrafficstream.ParentArm.GetCachedDistance(laneDisplay.lane.xDataNodeItemLane, IDX_LINK)
 
         Dim singleSemi As Double = netconView.DataFileTransyt.TransytData.Netcon.Settings.Arms.ArmWidth.Value * 10
         ' E.g. a 100 m stream with a PCU length of 5 gives 20 cells. On a link scaled to 200, PCUs

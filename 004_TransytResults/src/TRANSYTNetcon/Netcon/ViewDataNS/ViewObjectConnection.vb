@@ -350,7 +350,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(angle) - 90, 0, 0, 1)
 
                     ' Missing text prints as an empty string.
-                    Dim text As String = If(Connection.ConnectorText.Text, "")
+                    Dim text As String = If(Connection.ConnectorText.DisplayValue, "")
 
                     Dim posX As Double = 0
 
@@ -756,9 +756,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' A link takes precedence over an upstream traffic stream. With neither, the status is
             ' Unknown.
             If Link IsNot Nothing Then
-                state = Link.link.GetCurrentStatus()
+                state = Link.link.GetStartPhaseState()
             ElseIf UpstreamTrafficStream IsNot Nothing Then
-                state = UpstreamTrafficStream.Trafficstream.GetCurrentStatus()
+                state = UpstreamTrafficStream.Trafficstream.GetStartPhaseState()
             End If
 
             Return state
@@ -768,9 +768,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim state As Status = Status.Unknown
 
             If Link IsNot Nothing Then
-                state = Link.link.GetPreviousStatus()
+                state = Link.link.GetEndPhaseState()
             ElseIf UpstreamTrafficStream IsNot Nothing Then
-                state = UpstreamTrafficStream.Trafficstream.GetPreviousStatus()
+                state = UpstreamTrafficStream.Trafficstream.GetEndPhaseState()
             End If
 
             Return state
@@ -1225,7 +1225,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     Dim parentStream As ViewObjectTrafficStream = CType(Parent, ViewObjectTrafficStream)
                     extraLength = parentStream.Trafficstream.xDataNodeItemTrafficstream.Length.Value.metre *
                                   NetconDataTransyt.ViewWorldTransyt.Scale.Scale.Scale -
-                                  parentStream.Trafficstream.GetGraphicalLength()
+                                  parentStream.Trafficstream.Line.GraphicalLength
                 End If
 
                 Dim graphicalLength As Double = line.Line.GraphicalLength

@@ -343,9 +343,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim parentArmLineDirection As Vector3D = Me.ParentArm.line.EndBend.StartSegment.VectorDirection
             Dim parentArmCrossDirection As Vector3D = Me.ParentArm.line.EndBend.StartSegment.VectorPerpendicular
 
-            Dim posInnerLane As Double = Me.ParentArm.Arm.method_9(Me.Trafficstream.XDataNodeItem, 0.0)
-            Dim posOuterLane As Double = Me.ParentArm.Arm.method_9(Me.Trafficstream.XDataNodeItem, 1.0)
-            Dim posFlareMiddle As Double = Me.ParentArm.Arm.method_9(Me.Trafficstream.XDataNodeItem, 0.5)
+            Dim posInnerLane As Double = Me.ParentArm.Arm.GetCachedDistance(Me.Trafficstream.XDataNodeItem, 0.0)
+            Dim posOuterLane As Double = Me.ParentArm.Arm.GetCachedDistance(Me.Trafficstream.XDataNodeItem, 1.0)
+            Dim posFlareMiddle As Double = Me.ParentArm.Arm.GetCachedDistance(Me.Trafficstream.XDataNodeItem, 0.5)
 
             Dim parentArmVertex As Vector3D = Me.ParentArm.line.EndBend.Bend.Position.Value
 
@@ -531,7 +531,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' The arm is only updated when the state differs and link segment signals are
                 ' shown.
                 If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value And Not (newState = Me.currentStopState) Then
-                    Me.Trafficstream.ParentArm.method_1()
+                    Me.Trafficstream.ParentArm.RefreshGeometry()
                     currentStopState = newState
                     ' Update the arm on signal change
                     ParentArm.Render()
@@ -812,7 +812,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub CalculateGaugeOffsets(segment As NetconSegment)
             ' All enabled gauges share this total width, so their combined span stays the same
             ' whichever gauges are shown.
-            Dim totalWidth As Double = Me.Trafficstream.ParentArm.method_10(Me.Trafficstream, 1.0) * 10.0
+            Dim totalWidth As Double = Me.Trafficstream.ParentArm.CalculateLanesOffset(Me.Trafficstream, 1.0) * 10.0
             Dim gaugeCount As Integer = 0
 
             If Me.Trafficstream.xDataNodeItemTrafficstream.Modelling.TrafficModelActive.Value <> TRANSYTDataModel.TRANSYTData.MetaEnumerationLinkTrafficModelActive.MetaEnumLinkTrafficModelActive.CTM AndAlso
@@ -955,7 +955,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     GL.GLTranslated(textPosition.x, textPosition.y, 0.0)
                     GL.GLRotated(Vector3D.RadiansToDegrees(angle) + 90.0, 0.0, 0.0, 1.0)
                     GL.GLScaled(textScale, textScale, 0.0)
-                    Me.NetconData.OpenGLView.FontBold.Print(Me.Trafficstream.TextE.string_1, 0, 0)
+                    Me.NetconData.OpenGLView.FontBold.Print(Me.Trafficstream.TextE.DisplayValue, 0, 0)
                     GL.GLPopMatrix()
                 End If
 
@@ -990,7 +990,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 GL.GLTranslated(0.0, 1 * direction, 0.0)
 
                 If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextEShow.Value Then
-                    Dim textHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextESize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentY(Me.Trafficstream.TextE.string_1)
+                    Dim textHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextESize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentY(Me.Trafficstream.TextE.DisplayValue)
                     GL.GLTranslated(0.0, textHeight * direction, 0.0)
                 End If
 
@@ -999,8 +999,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 GL.GLTranslated(0.0, cuboidWidth / 2.0 * direction, 0.0)
                 ' The cuboid height is TextE.double_0 times the height option. Its footprint is a
                 ' square of cuboidWidth.
-                GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextE.double_0 * cuboidHeight)
-                Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextE.NumericalValue * cuboidHeight)
+                Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                 GL.GLPopMatrix()
             End If
         End Sub
@@ -1026,7 +1026,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Dim textPosition As Vector3D = segment.VertexEnd
                 ' The end label sits nine direction units back from the segment end.
                 textPosition = textPosition - segment.VectorDirection * 9
-                Me.DrawText(textPosition, segment.TextAngle, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value, Me.Trafficstream.TextC.string_1, -1 * segment.TextFlip, 0, Nothing)
+                Me.DrawText(textPosition, segment.TextAngle, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value, Me.Trafficstream.TextC.DisplayValue, -1 * segment.TextFlip, 0, Nothing)
             End If
         End Sub
 
@@ -1039,7 +1039,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBShow.Value Then
                 Dim textPosition As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) / 2
                 Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBSize.Value
-                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextB.string_1, 0, 0, Nothing)
+                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextB.DisplayValue, 0, 0, Nothing)
             End If
         End Sub
 
@@ -1054,9 +1054,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 overlayColour.ApplyGlColor()
 
                 ' The band spans the stream width, centred on the line.
-                Dim halfWidth As Double = Me.ParentArm.Arm.method_10(Me.Trafficstream, 1.0) / 2.0
-                Dim startFrame As LineFrame = segment.LineSegment.method_7(0.0, PositionMode.ExtendBoth)
-                Dim endFrame As LineFrame = segment.LineSegment.method_7(1.0, PositionMode.ExtendBoth)
+                Dim halfWidth As Double = Me.ParentArm.Arm.CalculateLanesOffset(Me.Trafficstream, 1.0) / 2.0
+                Dim startFrame As LineFrame = segment.LineSegment.GetPointAt(0.0, PositionMode.ExtendBoth)
+                Dim endFrame As LineFrame = segment.LineSegment.GetPointAt(1.0, PositionMode.ExtendBoth)
                 Dim corner1 As Vector3D = Nothing
                 Dim corner2 As Vector3D = Nothing
                 Dim corner3 As Vector3D = Nothing
@@ -1067,7 +1067,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' GetOffsetVertex with the neighbouring segment, so the band meets it at the bend.
                 If startFrame IsNot Nothing And endFrame IsNot Nothing Then
                     If segment.StartBend.StartSegment IsNot Nothing Then
-                        If segment.LineSegment.method_7(0.0, PositionMode.Exact) IsNot Nothing Then
+                        If segment.LineSegment.GetPointAt(0.0, PositionMode.Exact) IsNot Nothing Then
                             corner1 = startFrame.Position - segment.VectorPerpendicular * halfWidth
                             corner2 = corner1 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
@@ -1080,7 +1080,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     End If
 
                     If segment.EndBend.EndSegment IsNot Nothing Then
-                        If segment.LineSegment.method_7(1.0, PositionMode.Exact) IsNot Nothing Then
+                        If segment.LineSegment.GetPointAt(1.0, PositionMode.Exact) IsNot Nothing Then
                             corner4 = endFrame.Position - segment.VectorPerpendicular * halfWidth
                             corner3 = corner4 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
@@ -1110,7 +1110,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' The start label sits one direction unit past the segment start.
                 textPosition = textPosition + segment.VectorDirection * 1
                 Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextASize.Value
-                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextA.string_1, 1 * segment.TextFlip, 0, Nothing)
+                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextA.DisplayValue, 1 * segment.TextFlip, 0, Nothing)
             End If
         End Sub
 
@@ -1370,14 +1370,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     GL.GLTranslated(1 * -segment.TextFlip, 0.0, 0.0)
 
                     If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextAShow.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextASize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextA.string_1) * -segment.TextFlip, 0.0, 0.0)
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextASize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextA.DisplayValue) * -segment.TextFlip, 0.0, 0.0)
                     End If
 
                     Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
                     Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * -segment.TextFlip, 0.0, 0.0)
-                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextA.double_0 * cuboidHeight)
-                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextA.NumericalValue * cuboidHeight)
+                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                     GL.GLPopMatrix()
                 End If
             End If
@@ -1398,14 +1398,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     GL.GLTranslated(1 * segment.TextFlip, 0.0, 0.0)
 
                     If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCShow.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextC.string_1) * segment.TextFlip, 0.0, 0.0)
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextC.DisplayValue) * segment.TextFlip, 0.0, 0.0)
                     End If
 
                     Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
                     Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * segment.TextFlip, 0.0, 0.0)
-                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextC.double_0 * cuboidHeight)
-                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextC.NumericalValue * cuboidHeight)
+                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                     GL.GLPopMatrix()
                 End If
             End If
@@ -1426,14 +1426,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     GL.GLTranslated(1 * -segment.TextFlip, 0.0, 0.0)
 
                     If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBShow.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextB.string_1) * -segment.TextFlip, 0.0, 0.0)
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextB.DisplayValue) * -segment.TextFlip, 0.0, 0.0)
                     End If
 
                     Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
                     Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * -segment.TextFlip, 0.0, 0.0)
-                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextB.double_0 * cuboidHeight)
-                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextB.NumericalValue * cuboidHeight)
+                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                     GL.GLPopMatrix()
                 End If
             End If
