@@ -83,18 +83,18 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
         Public Overrides Function GetDescription(Optional unitPositionIn As DiagramElement = Nothing) As String
-            BuildDisplayText = ""
+            GetDescription = ""
             ' A link takes precedence over a stream. With neither, only the Source line is
             ' produced.
             If Link IsNot Nothing Then
-                BuildDisplayText += String.Format(Localisation.Translator.Translate("Link {0} to Traffic Stream {1}"), Link.link.ID, ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream.DisplayID)
+                GetDescription += String.Format(Localisation.Translator.Translate("Link {0} to Traffic Stream {1}"), Link.link.ID, ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream.DisplayID)
             Else
                 If UpstreamTrafficStream IsNot Nothing Then
-                    BuildDisplayText += String.Format(Localisation.Translator.Translate("Traffic Stream {0} to Traffic Stream {1}"), UpstreamTrafficStream.Trafficstream.xDataNodeItemTrafficstream.DisplayID, ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream.DisplayID)
+                    GetDescription += String.Format(Localisation.Translator.Translate("Traffic Stream {0} to Traffic Stream {1}"), UpstreamTrafficStream.Trafficstream.xDataNodeItemTrafficstream.DisplayID, ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream.DisplayID)
                 End If
             End If
-            BuildDisplayText += vbNewLine
-            BuildDisplayText += String.Format(Localisation.Translator.Translate("Source: {0}"), ConnectedTrafficstream.Index)
+            GetDescription += vbNewLine
+            GetDescription += String.Format(Localisation.Translator.Translate("Source: {0}"), ConnectedTrafficstream.Index)
             Return BuildDisplayText
         End Function
 

@@ -857,12 +857,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' proportion of 1.2.
                 If Not (meanMaxQueue = 0.0 Or maxQueueStorage = 0.0) Then
                     proportion = meanMaxQueue / maxQueueStorage
-                    GaugeRenderer.smethod_0(segment, mmqColour, mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportion, True, 1.0)
+                    GaugeRenderer.DrawGauge(segment, mmqColour, mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportion, True)
 
                     ' A proportion above 1 adds a black cap from 0.95 to 1.0 to mark that the mean
                     ' max queue exceeds storage.
                     If proportion > 1.0 Then
-                        GaugeRenderer.smethod_0(segment, New Colour(0.0, 0.0, 0.0), mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True, 1.0)
+                        GaugeRenderer.DrawGauge(segment, New Colour(0.0, 0.0, 0.0), mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True)
                     End If
                 End If
             End If
@@ -1271,13 +1271,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                                 ' The green band runs from 0 to the queued proportion. The red
                                 ' band runs from there to the total proportion, so the red part
                                 ' shows the remainder above the queue.
-                                GaugeRenderer.smethod_0(segment, greenColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportionQueue, True, 1.0)
-                                GaugeRenderer.smethod_0(segment, redColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, proportionQueue, proportionTotal, True, 1.0)
+                                GaugeRenderer.DrawGauge(segment, greenColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportionQueue, True)
+                                GaugeRenderer.DrawGauge(segment, redColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, proportionQueue, proportionTotal, True)
 
                                 ' A total over storage capacity adds a black cap from 0.95 to 1.0
                                 ' to mark the overflow.
                                 If proportionTotal > 1.0 Then
-                                    GaugeRenderer.smethod_0(segment, New Colour(0.0, 0.0, 0.0), queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True, 1.0)
+                                    GaugeRenderer.DrawGauge(segment, New Colour(0.0, 0.0, 0.0), queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True)
                                 End If
                             End If
                         End If
@@ -1320,7 +1320,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                         Dim offset As Double = -totalWidth
                         For Each entry As CellOverlayRenderer.FlowEntry In flowEntries.Values
                             Dim bandWidth As Double = entry.Flow.hour * flowScale
-                            GaugeRenderer.smethod_0(segment, entry.Colour, offset, offset, bandWidth * 2.0, bandWidth * 2.0, 0.0, 100.0, True, heightScale)
+                            GaugeRenderer.DrawGauge(segment, entry.Colour, offset, offset, bandWidth * 2.0, bandWidth * 2.0, 0.0, 100.0, True)
                             offset += bandWidth * 2.0
                         Next
                     End If
@@ -1343,13 +1343,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     barColour.AlphaOpenGL = 0.7
                 End If
 
-                GaugeRenderer.smethod_0(segment, barColour, -barWidth, -barWidth, barWidth * 2.0, barWidth * 2.0, 0.0, proportion, True, 1.0)
+                GaugeRenderer.DrawGauge(segment, barColour, -barWidth, -barWidth, barWidth * 2.0, barWidth * 2.0, 0.0, proportion, True)
 
                 ' Only a stream with no upstreams gets the wider second band, and only when the
                 ' proportion exceeds 1. It runs from 2 - proportion to 1, so a proportion of 1.3
                 ' draws from 0.7 to 1.0 at twice the bar width.
                 If Me.Upstreams.Count = 0 AndAlso proportion > 1.0 Then
-                    GaugeRenderer.smethod_0(segment, barColour, -barWidth * 2.0, -barWidth * 2.0, barWidth * 4.0, barWidth * 4.0, 2.0 - proportion, 1.0, True, 1.0)
+                    GaugeRenderer.DrawGauge(segment, barColour, -barWidth * 2.0, -barWidth * 2.0, barWidth * 4.0, barWidth * 4.0, 2.0 - proportion, 1.0, True)
                 End If
             End If
         End Sub
