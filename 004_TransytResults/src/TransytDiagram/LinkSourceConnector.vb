@@ -129,14 +129,14 @@ Public Class LinkSourceConnector
         Select Case (_linkSource.SourceType.Value)
             Case TransytResults.SourceTypeProperty.SourceTypeKind.Link
                 Dim strValueULnk As String = _linkSource.SourceLink.Value
-                _upstreamLink = ParentLink.ParentWorld.method_5(strValueULnk)
+                _upstreamLink = ParentLink.ParentWorld.FindLink(strValueULnk)
 
             Case TransytResults.SourceTypeProperty.SourceTypeKind.TrafficStream
 
                 Dim strValueUArm As String = _linkSource.SourceTrafficStream.Value
                 Dim sourceId As App.TransytHelpers.ArmTrafficStreamId = New App.TransytHelpers.ArmTrafficStreamId(strValueUArm)
 
-                _upstreamTrafficStream = ParentLink.ParentWorld.method_7(sourceId.Arm, sourceId.TrafficStream)
+                _upstreamTrafficStream = ParentLink.ParentWorld.FindTrafficStream(sourceId.Arm, sourceId.TrafficStream)
 
             ' A uniform source leaves both upstream fields Nothing. OnPreRaise and UpdateRouting
             ' then draw a straight stub instead of a curve.

@@ -92,14 +92,14 @@ Public Class TrafficStreamSourceConnector
         Select Case (Me.xDataNodeItemSource.SourceType.Value)
             Case TransytResults.SourceTypeNode.SourceKind.Link
                 Dim strValueULnk As String = xDataNodeItemSource.SourceLink.Value
-                _upstreamLink = ParentTrafficstream.ParentArm.ParentWorld.method_5(strValueULnk)
+                _upstreamLink = ParentTrafficstream.ParentArm.ParentWorld.FindLink(strValueULnk)
 
             Case TransytResults.SourceTypeNode.SourceKind.TrafficStream
 
                 Dim strValueUArm As String = xDataNodeItemSource.SourceTrafficStream.Value
                 Dim sourceId As App.TransytHelpers.ArmTrafficStreamId = New App.TransytHelpers.ArmTrafficStreamId(strValueUArm)
 
-                _upstreamTrafficStream = ParentTrafficstream.ParentArm.ParentWorld.method_7(sourceId.Arm, sourceId.TrafficStream)
+                _upstreamTrafficStream = ParentTrafficstream.ParentArm.ParentWorld.FindTrafficStream(sourceId.Arm, sourceId.TrafficStream)
 
             Case Else
                 Throw New NotImplementedException("Invalid Source Type")

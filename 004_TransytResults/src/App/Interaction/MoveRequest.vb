@@ -75,7 +75,7 @@ Namespace App.Interaction
             Next
 
             For Each request As MoveRequest In requests
-                request._item.DiagramObject.method_0()
+                request._item.DiagramObject.Rebuild()
             Next
 
         End Sub
@@ -92,7 +92,7 @@ Namespace App.Interaction
             Next
 
             For Each request As MoveRequest In requests
-                request._item.DiagramObject.method_0()
+                request._item.DiagramObject.Rebuild()
             Next
 
         End Sub

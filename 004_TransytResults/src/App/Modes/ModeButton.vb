@@ -9,7 +9,7 @@ Namespace App.Modes
 Public Class ModeButton
     Public Delegate Sub ButtonClickHandler(ByVal sender As ModeButton, ByVal mode As ButtonMode)
     Public Event ButtonClicked As ButtonClickHandler
-    Private WithEvents _control As Control = Nothing
+    Private WithEvents _control As System.Windows.Forms.Control = Nothing
     Private WithEvents _tspitem As ToolStripItem = Nothing
     Private WithEvents _mnuitem As MenuItem = Nothing
     ''' <summary>
@@ -129,8 +129,8 @@ Public Class ModeButton
     Public Sub New(ByVal netconDataIn As NetconDataBase, ByVal ctlIn As Object)
         _netconData = netconDataIn
         _instanceCount += 1
-        If TypeOf (ctlIn) Is Control Then
-            _control = DirectCast(ctlIn, Control)
+        If TypeOf (ctlIn) Is System.Windows.Forms.Control Then
+            _control = DirectCast(ctlIn, System.Windows.Forms.Control)
         ElseIf TypeOf (ctlIn) Is ToolStripItem Then
             _tspitem = DirectCast(ctlIn, ToolStripItem)
         ElseIf TypeOf (ctlIn) Is MenuItem Then

@@ -552,7 +552,7 @@ Public Class PedestrianCrossingView
             menu.Tag = Me
             ' The handlers behind the menu find this crossing through the Tag, so the Tag must be
             ' set before the menu is attached.
-            Me.NetconData.ContextMenu.AttachContextMenu(menu)
+            Me.NetconData.ContextMenu.SetPendingContextMenu(menu)
         End If
     End Sub
 
@@ -572,10 +572,10 @@ Public Class PedestrianCrossingView
         ' Every priority T-junction and roundabout in the world is refreshed after a bend move,
         ' not only those near this crossing.
         For Each pt As PriorityTJunction In Me.ParentPedestrians.ParentWorld.PriorityTJunctions
-            pt.PriorityElement.MoveUpdate()
+            pt.PriorityElement.Rebuild()
         Next
         For Each pt As PriorityRoundabout In Me.ParentPedestrians.ParentWorld.PriorityRoundabouts
-            pt.PriorityElement.MoveUpdate()
+            pt.PriorityElement.Rebuild()
         Next
         ' Signal groups are updated last, once all positions are final.
         Crossing.SignalGroupUpdate()
@@ -672,7 +672,7 @@ Public Class PedestrianCrossingView
         ''we are setting the tag of the context to be a reference to this element.
         Dim menu As System.Windows.Forms.ContextMenuStrip = menuForm.ctxPedCrossingNode
         menu.Tag = element
-        Me.NetconData.ContextMenu.AttachContextMenu(menu)
+        Me.NetconData.ContextMenu.SetPendingContextMenu(menu)
 
     End Sub
 
@@ -1900,7 +1900,7 @@ Public Class PedestrianCrossingView
         ' positions.
         seg.LineSegment.EndBend.Position.ConstrainToXYAtZero()
         seg.LineSegment.StartBend.Position.ConstrainToXYAtZero()
-        seg.LineSegment.Parent.SignalGroupUpdate()
+        seg.LineSegment.Parent.Rebuild()
     End Sub
 
     Private Sub _line_SegmentOnMouseUpInternal(seg As NetconLineSegment, mouseDown As PickInput, mouseUp As PickInput) Handles _line.SegmentOnMouseUpInternal
@@ -1927,7 +1927,7 @@ Public Class PedestrianCrossingView
         ''we are setting the tag of the context to be a reference to this element.
         Dim menu As System.Windows.Forms.ContextMenuStrip = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossing
         menu.Tag = seg
-        Me.NetconData.ContextMenu.AttachContextMenu(menu)
+        Me.NetconData.ContextMenu.SetPendingContextMenu(menu)
     End Sub
 
     Private Sub UpdateControlValues(seg As NetconLineSegment)

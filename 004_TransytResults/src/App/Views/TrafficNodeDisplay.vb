@@ -159,15 +159,15 @@ Namespace App.Views
         Private Sub UpdatePriorityNodeRules()
 
             For Each tjunt As PriorityTJunction In ParentWorld.PriorityTJunctions
-                tjunt.PriorityElement.method_0()
+                tjunt.PriorityElement.Rebuild()
             Next
 
             For Each roundaboutt As PriorityRoundabout In ParentWorld.PriorityRoundabouts
-                roundaboutt.PriorityElement.method_0()
+                roundaboutt.PriorityElement.Rebuild()
             Next
 
             For Each crossroadst As PriorityCrossroad In ParentWorld.PriorityCrossroads
-                crossroadst.PriorityElement.method_0()
+                crossroadst.PriorityElement.Rebuild()
             Next
 
         End Sub

@@ -1031,7 +1031,7 @@ Public Class TransytNetconView
     ''' object is out of date after a reload.
     ''' </summary>
     Public Overrides Sub OnDataReloaded(ByVal CreateSystem As [Boolean], ByVal objData As Object)
-        Me.ViewWorldTransyt.WorldTransyt.method_11()
+        Me.ViewWorldTransyt.WorldTransyt.ResolveUpstreamConnections()
         Me._cellOverlayColours = New OverlayColourScheme(Me)
     End Sub
 

@@ -92,7 +92,7 @@ Public Class RotateSelectionMode
     Public Overrides Sub OnMove(ByVal objectInfoOld As PickInput, ByVal objectInfoNew As PickInput)
         If NetconData.NetconModes.CurrentMode.EnumName = rotationButtonMode.EnumName AndAlso currentDragPhase = DragPhase.Dragging Then
             dragCurrent = objectInfoNew.ScreenPosition
-            Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
+            Dim center = NetconData.OpenGLView.OpenGLSurface.ToGlCoordinates(dragStart)
             ' The pivot is the drag start. The angle is that of the vector from the pointer back
             ' to the start, measured against the +Y axis.
             Dim direction = (dragStart - dragCurrent).Normalized
@@ -115,7 +115,7 @@ Public Class RotateSelectionMode
             If direction.Length = 0 Then direction = New Geometry.Vector3D(0, 1, 0)
 
             Dim angle = direction.SignedAngleX(New Geometry.Vector3D(0, 1, 0))
-            Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
+            Dim center = NetconData.OpenGLView.OpenGLSurface.ToGlCoordinates(dragStart)
             Dim transform As Matrix4 = New Matrix4()
 
             ' Translate to the centre, rotate about Z, translate back: together this rotates about
@@ -158,7 +158,7 @@ Public Class RotateSelectionMode
 
     Protected Overrides Sub OnActivated()
         If NetconData.NetconModes.CurrentMode.EnumName = rotationButtonMode.EnumName AndAlso currentDragPhase = DragPhase.Dragging Then
-            Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
+            Dim center = NetconData.OpenGLView.OpenGLSurface.ToGlCoordinates(dragStart)
             Dim direction = (dragStart - dragCurrent).Normalized
 
             If direction.Length = 0 Then direction = New Geometry.Vector3D(0, 1, 0)

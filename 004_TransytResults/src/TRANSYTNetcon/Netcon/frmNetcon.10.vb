@@ -147,7 +147,7 @@ Namespace TRANSYTNetcon.Netcon
         ''' </summary>
         Private Sub LoadTextSetClick(ByVal sender As Object, ByVal e As EventArgs)
 
-            NetconTextsRegistry.NetconTextsManager.method_3(CType(sender, System.Windows.Forms.ToolStripItem).Text, DataFileTransyt.TransytData.Netcon.Settings.Texts)
+            NetconTextsRegistry.NetconTextsManager.ReadLayoutTexts(CType(sender, System.Windows.Forms.ToolStripItem).Text, DataFileTransyt.TransytData.Netcon.Settings.Texts)
             Me.dataFile.method_5(True, Me)
 
         End Sub

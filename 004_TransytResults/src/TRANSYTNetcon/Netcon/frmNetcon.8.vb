@@ -82,8 +82,8 @@ Partial Public Class frmNetcon
 
             ' Every layout flagged as default loads into the same Texts settings.
             For Each layout In NetconTextsRegistry.NetconTextsManager.AllLayouts
-                If NetconTextsRegistry.NetconTextsManager.IsDefault(layout) Then
-                    NetconTextsRegistry.NetconTextsManager.LoadSettings(layout, DataFileTransyt.TransytData.Netcon.Settings.Texts)
+                If NetconTextsRegistry.NetconTextsManager.IsDefaultLayout(layout) Then
+                    NetconTextsRegistry.NetconTextsManager.ReadLayoutTexts(layout, DataFileTransyt.TransytData.Netcon.Settings.Texts)
                 End If
 
             Next
@@ -319,22 +319,22 @@ Partial Public Class frmNetcon
         ' modes below share the Arrows category instead. Each mode finds its button through the
         ' control's Name, so renaming a button breaks the link.
         Dim effectiveGreenMode As New ButtonMode("EFFECTIVE_GREEN", New List(Of String)(New String() {cmdEffectiveGreens.Name}), Level.Toggle)
-        effectiveGreenMode.ActivatedHandler = AddressOf SelectEffectiveGreens
+        effectiveGreenMode.ModeActivatedCallback = AddressOf SelectEffectiveGreens
         NetconData.NetconModes.RegisterMode(effectiveGreenMode)
 
         Dim noArrowsMode As New ButtonMode("NO_ARROWS", New List(Of String)(New String() {cmdNoArrows.Name}), Level.Segment)
         noArrowsMode.Category = Category2.Arrows
-        noArrowsMode.ActivatedHandler = AddressOf SelectNoArrows
+        noArrowsMode.ModeActivatedCallback = AddressOf SelectNoArrows
         NetconData.NetconModes.RegisterMode(noArrowsMode)
 
         Dim downstreamsMode As New ButtonMode("HIGHLIGHT_DOWNSTREAMS", New List(Of String)(New String() {cmdDownstreams.Name}), Level.Segment, Cursors.Arrow)
         downstreamsMode.Category = Category2.Arrows
-        downstreamsMode.ActivatedHandler = AddressOf SelectHighlightDownstreams
+        downstreamsMode.ModeActivatedCallback = AddressOf SelectHighlightDownstreams
         NetconData.NetconModes.RegisterMode(downstreamsMode)
 
         Dim upstreamsMode As New ButtonMode("HIGHLIGHT_UPSTREAMS", New List(Of String)(New String() {cmdUpstreams.Name}), Level.Segment, Cursors.Arrow)
         upstreamsMode.Category = Category2.Arrows
-        upstreamsMode.ActivatedHandler = AddressOf SelectHighlightUpstreams
+        upstreamsMode.ModeActivatedCallback = AddressOf SelectHighlightUpstreams
         NetconData.NetconModes.RegisterMode(upstreamsMode)
 
         ' Transparent queues stays in the traffic-model list below although it is hidden here.

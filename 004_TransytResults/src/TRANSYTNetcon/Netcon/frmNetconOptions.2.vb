@@ -16,6 +16,12 @@ Partial Public Class frmNetconOptions
 
     Dim _isDirty As Boolean = False
 
+    ''' <summary>
+    ''' Raised after a display option is changed here, so the diagram window can bring its menu
+    ''' check marks in line.
+    ''' </summary>
+    Public Event RefreshNetconMenus As ApplyHandler
+
 
     ''' <summary>
     ''' The base form is given the view's data file, and the view is stored before the designer

@@ -236,6 +236,7 @@ Partial Public Class frmNetconOptions
         _diagramData.DiagramDataInternal.World.Recalculate()
         _diagramData.Templates.MarkDirty()
       End With
+      RaiseEvent RefreshNetconMenus()
 
     End If
 

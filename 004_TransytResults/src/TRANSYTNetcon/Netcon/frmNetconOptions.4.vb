@@ -104,7 +104,7 @@ Partial Public Class frmNetconOptions
         ' The name goes through UtilDataModelId.method_7 before this check, and the new set is
         ' built from the current file's texts.
         If newName IsNot String.Empty Then
-            NetconTextsRegistry.NetconTextsManager.method_1(newName, DataFileTransyt.TransytData.Netcon.Settings.Texts)
+            NetconTextsRegistry.NetconTextsManager.AddLayout(newName, DataFileTransyt.TransytData.Netcon.Settings.Texts)
             dataFile.RaiseRefresh(True, Me)
         End If
     End Sub
@@ -130,7 +130,7 @@ Partial Public Class frmNetconOptions
     Private Sub OnTextSetChanged(sender As Object, e As EventArgs) Handles cmbTextSet.SelectedValueChanged
         If _isDirty AndAlso
            Not cmbTextSet.SelectedIndex = 0 Then
-            NetconTextsRegistry.NetconTextsManager.method_3(cmbTextSet.SelectedItem.ToString(),
+            NetconTextsRegistry.NetconTextsManager.ReadLayoutTexts(cmbTextSet.SelectedItem.ToString(),
                             DataFileTransyt.TransytData.Netcon.Settings.Texts)
             dataFile.RaiseRefresh(True, Me)
             ' Return to the prompt so the same set can be picked again. The event this raises is

@@ -160,15 +160,15 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             Dim flowInfoArrowInfoString As String = ""
             Select Case netconData_0.GraphicsOptionsTransyt.DisplayMode
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option0
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_0)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Normal)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option1
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_1)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Bus)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option2
                     flowInfoArrowInfoString = ""
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option3
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_2)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Tram)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option4
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_3)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Total)
             End Select
 
 

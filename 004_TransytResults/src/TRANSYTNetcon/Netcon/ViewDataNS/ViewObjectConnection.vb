@@ -1145,7 +1145,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             form.mnuDeleteSourceBend.Enabled = Not (bend.EndSegment Is Nothing Or
                                                     bend.StartSegment Is Nothing)
 
-            NetconData.ContextMenu.Show(contextm)
+            NetconData.ContextMenu.SetPendingContextMenu(contextm)
         End Sub
 
 
@@ -1165,7 +1165,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' least two segments.
             form.mnuDeleteSourceSection.Enabled = segment.LineSegment.ParentLine.Bends.Count > 2
 
-            NetconData.ContextMenu.Show(contextm)
+            NetconData.ContextMenu.SetPendingContextMenu(contextm)
         End Sub
 
 #End Region ' Connection bends and segments look and feel
