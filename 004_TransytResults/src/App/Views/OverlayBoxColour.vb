@@ -32,7 +32,7 @@ Namespace App.Views
             Dim segment As Integer = view.DataFile.TimeSegmentManager.CurrentTimeSegment
             Dim currentStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimestep(cycleTime)
             Dim nextStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.NextTimestep(cycleTime)
-            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.FractionOfTimestep(cycleTime)
+            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimeStepPercentage(cycleTime)
 
             ' Segment 0 is treated as having no results to sample.
             If (segment = 0) Then
@@ -43,7 +43,7 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim approach As Approach = view.DataFileTransyt(segment).InputData.FindLink(viewLink.link.xDataNodeItemLink)
+            Dim approach As NetworkModel.Approach = view.DataFileTransyt(segment).InputData.FindLink(viewLink.link.xDataNodeItemLink)
 
             If (approach Is Nothing) Then
                 Return Nothing
@@ -161,7 +161,7 @@ Namespace App.Views
             Dim segment As Integer = view.DataFile.TimeSegmentManager.CurrentTimeSegment
             Dim currentStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimestep(cycleTime)
             Dim nextStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.NextTimestep(cycleTime)
-            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.FractionOfTimestep(cycleTime)
+            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimeStepPercentage(cycleTime)
 
             If (segment = 0) Then
                 Return Nothing
@@ -171,7 +171,7 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim stream As CtmLink = view.DataFileTransyt(segment).InputData.FindCtmLink(viewStream.Trafficstream.xDataNodeItemTrafficstream)
+            Dim stream As CtmLink = view.DataFileTransyt(segment).InputData.FindStoplineByStream(viewStream.Trafficstream.xDataNodeItemTrafficstream)
 
             If (stream Is Nothing) Then
                 Return Nothing
@@ -187,7 +187,7 @@ Namespace App.Views
 
             Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean))
 
-            For Each current As Approach In stream.Links
+            For Each current As NetworkModel.Approach In stream.Links
 
                 Dim upstreamSourceOnRouteOfInterest As Boolean = False
 
@@ -323,7 +323,7 @@ Namespace App.Views
             Dim segment As Integer = view.DataFile.TimeSegmentManager.CurrentTimeSegment
             Dim currentStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimestep(cycleTime)
             Dim nextStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.NextTimestep(cycleTime)
-            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.FractionOfTimestep(cycleTime)
+            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimeStepPercentage(cycleTime)
 
             If (segment = 0) Then
 
@@ -335,7 +335,7 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim link As Approach = view.DataFileTransyt(segment).InputData.FindLink(dataLink)
+            Dim link As NetworkModel.Approach = view.DataFileTransyt(segment).InputData.FindLink(dataLink)
 
             If (link Is Nothing) Then
 
@@ -376,7 +376,7 @@ Namespace App.Views
             Dim segment As Integer = view.DataFile.TimeSegmentManager.CurrentTimeSegment
             Dim currentStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimestep(cycleTime)
             Dim nextStep As Integer = view.DataFileTransyt.AnimatorTRANSYT.NextTimestep(cycleTime)
-            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.FractionOfTimestep(cycleTime)
+            Dim fraction As Double = view.DataFileTransyt.AnimatorTRANSYT.CurrentTimeStepPercentage(cycleTime)
 
             If (segment = 0) Then
                 Return Nothing
@@ -386,7 +386,7 @@ Namespace App.Views
                 Return Nothing
             End If
 
-            Dim stream As CtmLink = view.DataFileTransyt(segment).InputData.FindCtmLink(viewStream.Trafficstream.xDataNodeItemTrafficstream)
+            Dim stream As CtmLink = view.DataFileTransyt(segment).InputData.FindStoplineByStream(viewStream.Trafficstream.xDataNodeItemTrafficstream)
 
             If (stream Is Nothing) Then
                 Return Nothing
@@ -403,7 +403,7 @@ Namespace App.Views
             Dim timestepPairs As New List(Of Tuple(Of App.Stopline.Timesteps.Link2, App.Stopline.Timesteps.Link2, Boolean))
 
             ' Each approach's results are looked up in the current segment only.
-            For Each current As Approach In stream.Links
+            For Each current As NetworkModel.Approach In stream.Links
 
                 Dim stoplineSet As IStoplineSet = view.DataFileTransyt(segment)(current)
                 Dim timestep0 As App.Stopline.Timesteps.Link2 = stoplineSet.Results.timesteps(currentStep)

@@ -154,7 +154,7 @@ Public Class PedestrianCrossingConnector2
         Dim dbYOffset As Double = 2.0
 
         If Me.CrossingA IsNot Nothing Then
-            Select Case Connection.IDA.int_0
+            Select Case Connection.IDA.Side
                 Case 1
                     StartAAlt = Me.CrossingA.Crossing.Line.StartBend.Position.Value
                     StartAAlt = StartAAlt - Me.CrossingA.Crossing.Line.StartBend.EndSegment.VectorDirection * dbYOffset
@@ -167,7 +167,7 @@ Public Class PedestrianCrossingConnector2
         End If
 
         If Me.CrossingB IsNot Nothing Then
-            Select Case Connection.IDB.int_0
+            Select Case Connection.IDB.Side
                 Case 1
                     StartB = Me.CrossingB.Crossing.Line.StartBend.Position.Value
                     StartB = StartB - Me.CrossingB.Crossing.Line.StartBend.EndSegment.VectorDirection * dbYOffset
@@ -202,7 +202,7 @@ Public Class PedestrianCrossingConnector2
         ' Samples follow the data connector's crossings, not the views passed to SetCrossings. A
         ' sample can therefore exist while GetEndPoints is still using its fallback points.
         If Me.Connection.CrossingA IsNot Nothing Then
-            Select Case Me.Connection.IDA.int_0
+            Select Case Me.Connection.IDA.Side
                 Case 1
                     ' The side index follows the same end choice as GetEndPoints: an end value of
                     ' 1 reads side 0, and any other value reads side 1.
@@ -214,7 +214,7 @@ Public Class PedestrianCrossingConnector2
             Me._flowSampleA = Nothing
         End If
         If Me.Connection.CrossingB IsNot Nothing Then
-            Select Case Me.Connection.IDB.int_0
+            Select Case Me.Connection.IDB.Side
                 Case 1
                     Me._flowSampleB = LinkFlowSampler.SampleLinkFromDataLink(NetconDataTransyt, Me.Connection.CrossingB.XDataNodeItemPedestrianCrossing.Sides.Item(0).EntryLink)
                 Case Else
@@ -233,7 +233,7 @@ Public Class PedestrianCrossingConnector2
 
         ' The marked strip is skipped when the background style is BackgroundAndNumbersOnly.
         ' Everything drawn after it paints on top in call order.
-        If Not MyBase.NetconData.GraphicsOptions.OptShowBackground = BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
+        If Not Me.NetconData.GraphicsOptions.OptShowBackground = BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
             If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
                 Dim markedOverlayFillColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
                 If HasState(1, Nothing) Then
@@ -253,7 +253,7 @@ Public Class PedestrianCrossingConnector2
         End If
 
         If Me.HasState(0, Nothing) Then
-            BendArrowRenderer.DrawThickSegment(MyBase.SelectionColour, start, [end], 2, MyBase.NetconData.Camera)
+            BendArrowRenderer.DrawThickSegment(MyBase.SelectionColour, start, [end], 2, Me.NetconData.Camera)
         End If
 
         If Me._flowSampleA IsNot Nothing Then
@@ -415,7 +415,7 @@ Public Class PedestrianCrossingConnector2
 
     Protected Overridable Sub DrawSelectedSegment(segment As NetconLineSegment)
         If segment.HasState(0, Nothing) Then
-            BendArrowRenderer.DrawThickSegment(MyBase.SelectionColour, segment.VertexStart, segment.VertexEnd, 2, MyBase.NetconData.Camera)
+            BendArrowRenderer.DrawThickSegment(MyBase.SelectionColour, segment.VertexStart, segment.VertexEnd, 2, Me.NetconData.Camera)
         End If
     End Sub
 
@@ -468,7 +468,7 @@ Public Class PedestrianCrossingConnector2
         ' mouse-down event.
         If EventArgsMouseDown.Button = MouseButtons.Right And Me.HitSelected Then
             ' CType throws InvalidCastException if the owner form is not frmNetcon.
-            Dim m_oPedestrianCrossingConnectorContextMenuStrip As ContextMenuStrip = CType(MyBase.NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossingConnector
+            Dim m_oPedestrianCrossingConnectorContextMenuStrip As ContextMenuStrip = CType(Me.NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossingConnector
             ' The menu's Tag is set before the menu is shown, so its handlers act on this
             ' connector.
             m_oPedestrianCrossingConnectorContextMenuStrip.Tag = Me

@@ -81,7 +81,7 @@ Partial Public Class frmNetcon
         If DataFileTransyt.TransytData.Netcon.Settings.Texts.LinkText.LinkTextAXPath.Value = "" Then
 
             ' Every layout flagged as default loads into the same Texts settings.
-            For Each layout In NetconTextsRegistry.NetconTextsManager.AllLayouts
+            For Each layout As String In NetconTextsRegistry.NetconTextsManager.AllLayouts
                 If NetconTextsRegistry.NetconTextsManager.IsDefaultLayout(layout) Then
                     NetconTextsRegistry.NetconTextsManager.ReadLayoutTexts(layout, DataFileTransyt.TransytData.Netcon.Settings.Texts)
                 End If

@@ -84,15 +84,15 @@ Partial Public Class frmNetconOptions
     ''' their direct children so that hovering over an inner part shows it. These controls are not
     ''' searched further, and every other control is recursed into.
     ''' </summary>
-    Private Sub ApplyTooltipsRecursive(ctrl As Control)
+    Private Sub ApplyTooltipsRecursive(ctrl As System.Windows.Forms.Control)
         If TypeOf (ctrl) Is CheckBox Or TypeOf (ctrl) Is ns134.AdvancedSlider Or TypeOf (ctrl) Is ns134.AdvancedColour Then
 
-            For Each subcontrol As Control In ctrl.Controls
+            For Each subcontrol As System.Windows.Forms.Control In ctrl.Controls
                 Me.ToolTip1.SetToolTip(subcontrol, Me.ToolTip1.GetToolTip(ctrl))
             Next
 
         Else
-            For Each subcontrol As Control In ctrl.Controls
+            For Each subcontrol As System.Windows.Forms.Control In ctrl.Controls
                 ApplyTooltipsRecursive(subcontrol)
             Next
         End If
@@ -103,9 +103,9 @@ Partial Public Class frmNetconOptions
     ''' A matched control is not recursed into, so only its own ValueChanged or CheckedChanged is
     ''' hooked, not its inner parts. Other controls are treated as containers.
     ''' </summary>
-    Private Sub AttachValueHandlers(controlIn As Control)
+    Private Sub AttachValueHandlers(controlIn As System.Windows.Forms.Control)
 
-        For Each childControl As Control In controlIn.Controls
+        For Each childControl As System.Windows.Forms.Control In controlIn.Controls
             If TypeOf (childControl) Is ns134.AdvancedSlider Then
                 AddHandler CType(childControl, ns134.AdvancedSlider).ValueChanged, AddressOf OnSliderOptionChanged
             ElseIf TypeOf (childControl) Is ns134.AdvancedColour Then
@@ -119,9 +119,9 @@ Partial Public Class frmNetconOptions
 
     End Sub
 
-    Private Sub DetachValueHandlers(controlIn As Control)
+    Private Sub DetachValueHandlers(controlIn As System.Windows.Forms.Control)
 
-        For Each childControl As Control In controlIn.Controls
+        For Each childControl As System.Windows.Forms.Control In controlIn.Controls
             If TypeOf (childControl) Is ns134.AdvancedSlider Then
                 RemoveHandler CType(childControl, ns134.AdvancedSlider).ValueChanged, AddressOf OnSliderOptionChanged
             ElseIf TypeOf (childControl) Is ns134.AdvancedColour Then

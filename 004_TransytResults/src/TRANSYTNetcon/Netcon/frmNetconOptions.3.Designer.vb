@@ -11,7 +11,7 @@ Partial Class frmNetconOptions
     Friend WithEvents txt3DModelsFolder As System.Windows.Forms.TextBox
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents FieldSelectContextMenu1 As Diagram.Menus.FieldSelectionMenu
+    Friend WithEvents FieldSelectContextMenu1 As Global.Diagram.Menus.FieldSelectionMenu
     Friend WithEvents tabControlAppearance As System.Windows.Forms.TabControl
     Friend WithEvents tabLinkGeneral As System.Windows.Forms.TabPage
     Friend WithEvents clrForeground As ns134.AdvancedColour

@@ -249,23 +249,23 @@ Partial Public Class frmNetconOptions
   ''' </summary>
   Private Sub SaveLinkTextA(sender As Object, e As EventArgs) Handles cmdLinkTextAXpath.Click
     ' Applies the slot's current field selection without opening the menu.
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level0, DisplayMode.Off))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level0, DisplayMode.Off))
   End Sub
   Private Sub SaveLinkTextB(sender As Object, e As EventArgs) Handles cmdLinkTextBXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level1, DisplayMode.Off))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level1, DisplayMode.Off))
   End Sub
   Private Sub SaveLinkTextC(sender As Object, e As EventArgs) Handles cmdLinkTextCXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level2, DisplayMode.Off))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level2, DisplayMode.Off))
   End Sub
   Private Sub SaveLinkTextD(sender As Object, e As EventArgs) Handles cmdLinkTextDXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level3, DisplayMode.Off))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level3, DisplayMode.Off))
   End Sub
   Private Sub SaveLinkTextE(sender As Object, e As EventArgs) Handles cmdLinkTextEXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level4, DisplayMode.Off))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level4, DisplayMode.Off))
   End Sub
   Private Sub SaveLinkConnectorText(sender As Object, e As EventArgs) Handles cmdLinkTextConnectorXpath.Click
     ' With Medium and High the level is ignored, so Level5 here is not checked.
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level5, DisplayMode.Medium))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level5, DisplayMode.Medium))
   End Sub
 
   Private Sub ShowLinkTextAMenu(sender As Object, e As EventArgs) Handles cmdDropLinkTextAXpath.Click
@@ -289,20 +289,20 @@ Partial Public Class frmNetconOptions
   End Sub
 
   Private Sub SaveArmTextA(sender As Object, e As EventArgs) Handles cmdArmTextAXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level0, DisplayMode.Low))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level0, DisplayMode.Low))
   End Sub
   Private Sub SaveArmTextB(sender As Object, e As EventArgs) Handles cmdArmTextBXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level1, DisplayMode.Low))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level1, DisplayMode.Low))
   End Sub
   Private Sub SaveArmTextC(sender As Object, e As EventArgs) Handles cmdArmTextCXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level2, DisplayMode.Low))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level2, DisplayMode.Low))
   End Sub
   Private Sub SaveArmTextE(sender As Object, e As EventArgs) Handles cmdArmTextEXpath.Click
     ' Arm text has no D slot, so E uses Level4; Level3 with Low throws.
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level4, DisplayMode.Low))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level4, DisplayMode.Low))
   End Sub
   Private Sub SaveArmConnectorText(sender As Object, e As EventArgs) Handles cmdArmTextConnectorXpath.Click
-    Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level5, DisplayMode.High))
+    Global.Diagram.Menus.FieldSelectionMenu.ApplyDisplayTextSelection(dataFile, GetTextLabel(LayerMode.Level5, DisplayMode.High))
   End Sub
 
   Private Sub ShowArmTextAMenu(sender As Object, e As EventArgs) Handles cmdDropArmTextAXpath.Click

@@ -234,7 +234,7 @@ Partial Class frmNetconOptions
         Me.clrArmFlowConeColour = New ns134.AdvancedColour()
         ' FieldSelectContextMenu1 is constructed without the _components argument, unlike
         ' ctxFieldSelector, so the container does not track it.
-        Me.FieldSelectContextMenu1 = New Diagram.Menus.FieldSelectionMenu()
+        Me.FieldSelectContextMenu1 = New Global.Diagram.Menus.FieldSelectionMenu()
         ' Each SuspendLayout here holds back layout on one container while its children are added,
         ' moved and sized further down. Every container suspended in this list has a matching
         ' ResumeLayout in the block at the end of the method. A container left suspended without
