@@ -976,7 +976,7 @@ Namespace DiagramNodes
         MustOverride ReadOnly Property GraphicsOptionsFile As OverlaySettings
         MustOverride ReadOnly Property World As DiagramSheet
         MustOverride ReadOnly Property ViewManager As Framework.Netcon.ViewsManager
-        MustOverride ReadOnly Property ShapesManager As RouteRenderer
+        MustOverride ReadOnly Property ShapesManager As RouteDrawing.RouteRenderer
         MustOverride Sub ResetWorld()
 
         Public Event DiagramDataChanged As DiagramDataChangedHandler

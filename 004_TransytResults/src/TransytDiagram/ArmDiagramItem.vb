@@ -97,6 +97,25 @@ Public Class ArmDiagramItem
     End Property
 
     ''' <summary>
+    ''' Builds the arm's bend line and one item per traffic stream, kept in the arm's stream order.
+    ''' The end nodes are found later, in ProcessUpdate.
+    ''' </summary>
+    Public Sub New(ByVal diagramDataIn As TransytDiagramData, ByVal parentIn As TransytNetwork, ByVal xarmIn As Arm)
+        Me._diagramData = diagramDataIn
+        Me._parentWorld = parentIn
+        Me._arm = xarmIn
+        Me._offsetCache = New Dictionary(Of IModelObject, Dictionary(Of Double, Double))
+        Me._line = New BendLine(diagramDataIn, Me, xarmIn.Netcon.Bends, parentIn.Grid, False)
+        Me._trafficStreams = New Dictionary(Of String, TrafficstreamDiagramItem)
+        Me._trafficStreamIds = New List(Of String)
+        For Each xtrafficStream As TrafficStream In xarmIn.TrafficStreams.TrafficStreams
+            Dim trafficstream As New TrafficstreamDiagramItem(diagramDataIn, Me, xtrafficStream)
+            Me._trafficStreams.Add(trafficstream.ID, trafficstream)
+            Me._trafficStreamIds.Add(trafficstream.ID)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Returns Nothing for an unknown id rather than throwing.
     ''' </summary>
     Public Function FindTrafficstream(ByVal id As String) As TrafficstreamDiagramItem

@@ -176,6 +176,39 @@ Public Class TrafficstreamDiagramItem
         End Get
     End Property
 
+    ''' <summary>
+    ''' Builds the stream's lanes, flares and source connectors, and its line, which follows the
+    ''' arm's line at the stream's offset. Every source becomes a connector; they are resolved in
+    ''' UpdateTrafficNodes stage 1.
+    ''' </summary>
+    Public Sub New(ByVal diagramDataIn As TransytDiagramData, ByVal parentIn As ArmDiagramItem, ByVal xtrafficStreamIn As TDM.TrafficStream)
+        Me._diagramData = diagramDataIn
+        Me._parentArm = parentIn
+        Me._trafficStream = xtrafficStreamIn
+        Me._lanes = New Dictionary(Of String, LaneDiagramItem)
+        For Each xlane As TDM.TrafficStreamLanesLane In xtrafficStreamIn.Lanes.Lanes
+            Dim lane As New LaneDiagramItem(diagramDataIn, Me, xlane)
+            Me._lanes.Add(lane.ID, lane)
+        Next
+        Me._quickFlares = New Dictionary(Of String, TrafficStreamFlareNode)
+        For Each xflare As TDM.TrafficStreamFlaresFlare In xtrafficStreamIn.Flares.Flares
+            Dim flare As New TrafficStreamFlareNode(diagramDataIn, Me, xflare)
+            Me._quickFlares.Add(flare.ID, flare)
+        Next
+        Me._upstreamConnections = New Dictionary(Of String, SourceConnector)
+        Me._downstreamConnections = New Dictionary(Of String, SourceConnector)
+        Me._brokenUpstreams = New List(Of TrafficStreamSourceConnector)
+        Me._sourceConnectors = New ArrayList()
+        For Each xsource As TDM.TrafficStreamSourcesSource In xtrafficStreamIn.Sources.Sources
+            Me._sourceConnectors.Add(New TrafficStreamSourceConnector(diagramDataIn, Me, xsource))
+        Next
+        Me._phaseIds = New List(Of String)
+        ' The phases are listed in the order OnPreRaise fills them: the first phase, then the
+        ' second when enabled.
+        Me._phaseOrder = Me._phaseIds
+        Me._line = New OffsetLine(diagramDataIn, Me, parentIn.xDataNodeItemArm.Netcon.Bends, parentIn.Line, parentIn.ParentWorld.Grid)
+    End Sub
+
     Public Function IndexOfPhase(ByVal id As String) As Integer
         Return Me._phaseOrder.IndexOf(id)
     End Function

@@ -150,6 +150,83 @@ Public Class TransytNetwork
 #Region "Methods"
 
     ''' <summary>
+    ''' Builds one diagram item per network item. Items that find each other by id are joined
+    ''' afterwards in two stages: stage 0 gives every link and stream its controller and end
+    ''' node, stage 1 resolves the connectors and start nodes, which read the upstream items' end
+    ''' nodes. The arms follow the streams in each stage, since an arm's start node comes from its
+    ''' streams' connectors. OnLoaded then lays the geometry out.
+    ''' </summary>
+    Public Sub New(ByVal diagramDataIn As TransytDiagramData, ByVal transytDataIn As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
+        MyBase.New(diagramDataIn, transytDataIn)
+        Me._diagramData = diagramDataIn
+        Me._transytData = transytDataIn
+        Dim network As TRANSYTDataModel.TRANSYTData.Network = transytDataIn.Network
+
+        Me._trafficNodes = New Dictionary(Of String, TrafficNodeDiagram)
+        For Each xtrafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode In network.TrafficNodes.TrafficNodes
+            Dim trafficNode As New TrafficNodeDiagram(diagramDataIn, Me, xtrafficNode)
+            Me._trafficNodes.Add(trafficNode.ID, trafficNode)
+        Next
+        Me._controllerStreams = New Dictionary(Of String, SignalControllerNode)
+        For Each xcontrollerStream As TRANSYTDataModel.TRANSYTData.ControllerStream In network.ControllerStreams.ControllerStreams
+            Dim controllerStream As New SignalControllerNode(diagramDataIn, Me, xcontrollerStream)
+            Me._controllerStreams.Add(controllerStream.ID, controllerStream)
+        Next
+        Me._links = New Dictionary(Of String, DiagramLink)
+        For Each xlink As TRANSYTDataModel.TRANSYTData.Link In network.Links.Links
+            Dim link As New DiagramLink(diagramDataIn, Me, xlink)
+            Me._links.Add(link.ID, link)
+        Next
+        Me._arms = New Dictionary(Of String, ArmDiagramItem)
+        For Each xarm As TRANSYTDataModel.TRANSYTData.Arm In network.Arms.Arms
+            Dim arm As New ArmDiagramItem(diagramDataIn, Me, xarm)
+            Me._arms.Add(arm.ID, arm)
+        Next
+        Me._localMatrices = New List(Of OdMatrixNode)
+        For Each xodMatrix As TRANSYTDataModel.TRANSYTData.ODMatrix In network.ODMatrices.ODMatrixs
+            Me._localMatrices.Add(New OdMatrixNode(diagramDataIn, Me, xodMatrix))
+        Next
+        Me._wideAreaMatrices = New List(Of AssignmentMatrixNode)
+        For Each xassignmentMatrix As TRANSYTDataModel.TRANSYTData.AssignmentMatrix In network.AssignmentMatrices.AssignmentMatrixs
+            Me._wideAreaMatrices.Add(New AssignmentMatrixNode(diagramDataIn, Me, xassignmentMatrix))
+        Next
+        Me._priorityJunctions = New Dictionary(Of String, JunctionNodeBase)
+        For Each xtJunction As TRANSYTDataModel.TRANSYTData.TJunction In network.Priority.TJunctions.TJunctions
+            Dim junction As New TJunctionNode(diagramDataIn, Me, xtJunction)
+            Me._priorityJunctions.Add(junction.ID, junction)
+        Next
+        Me._priorityRoundabouts = New Dictionary(Of String, JunctionNodeBase)
+        For Each xroundabout As TRANSYTDataModel.TRANSYTData.Roundabout In network.Priority.Roundabouts.Roundabouts
+            Dim roundabout As New RoundaboutNode(diagramDataIn, Me, xroundabout)
+            Me._priorityRoundabouts.Add(roundabout.ID, roundabout)
+        Next
+        Me._priorityCrossroads = New Dictionary(Of String, JunctionNodeBase)
+        For Each xcrossroad As TRANSYTDataModel.TRANSYTData.CrossRoad In network.Priority.CrossRoads.CrossRoads
+            Dim crossroad As New CrossRoadNode(diagramDataIn, Me, xcrossroad)
+            Me._priorityCrossroads.Add(crossroad.ID, crossroad)
+        Next
+        Me._pedestrians = New PedestrianCrossingWorld(diagramDataIn, Me, network)
+        Me._models = New List(Of LineNode)
+        For Each xmodel As NetconModel In transytDataIn.Netcon.Models.Models
+            Me._models.Add(New LineNode(diagramDataIn, Me, xmodel))
+        Next
+
+        For stage As Integer = 0 To 1
+            For Each link As DiagramLink In Me._links.Values
+                link.RunStage(stage)
+            Next
+            For Each arm As ArmDiagramItem In Me._arms.Values
+                For Each trafficstream As TrafficstreamDiagramItem In arm.TrafficStreams
+                    trafficstream.UpdateTrafficNodes(stage)
+                Next
+                arm.ProcessUpdate(stage)
+            Next
+        Next
+
+        Me.OnLoaded()
+    End Sub
+
+    ''' <summary>
     ''' Disposes the owned children and clears the fields. The null checks let disposal run when a
     ''' collection was never filled. Afterwards the Find methods and the dictionary-backed
     ''' collection properties throw NullReferenceException, and the list-backed ones return Nothing.
@@ -350,7 +427,7 @@ Public Class TransytNetwork
             current9.Recalculate()
         Next
 
-        For Each model In Me.models
+        For Each model As LineNode In Me.models
             model.Recalculate()
         Next
 
