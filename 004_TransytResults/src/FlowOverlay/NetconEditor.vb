@@ -358,7 +358,7 @@ Namespace FlowOverlay
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_LINK_SIGNAL_PED.EnumName Then
-                create_link_ped(startPick, currentPick)
+                create_link(startPick, currentPick, True, True, False, True)
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_LINK_UNRESTRICTED.EnumName Then
@@ -368,27 +368,27 @@ Namespace FlowOverlay
 
             ' tell the network structure to add a new arm with params
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_ARM_SIGNAL.EnumName Then
-                create_Arm(startPick, currentPick, True, True, False, False)
+                create_Arm(startPick, currentPick, True, True, False)
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_ARM_BOTTLENECK.EnumName Then
-                create_Arm(startPick, currentPick, False, True, False, False)
+                create_Arm(startPick, currentPick, False, True, False)
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_ARM_SIGNAL_GIVEWAY.EnumName Then
-                create_Arm(startPick, currentPick, True, True, True, False)
+                create_Arm(startPick, currentPick, True, True, True)
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_ARM_BOTTLENECK_GIVEWAY.EnumName Then
-                create_Arm(startPick, currentPick, False, True, True, False)
+                create_Arm(startPick, currentPick, False, True, True)
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_ARM_GIVEWAY.EnumName Then
-                create_Arm(startPick, currentPick, False, False, True, False)
+                create_Arm(startPick, currentPick, False, False, True)
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_ARM_UNRESTRICTED.EnumName Then
-                create_Arm(startPick, currentPick, False, False, False, False)
+                create_Arm(startPick, currentPick, False, False, False)
                 linkClicked = True
             End If
 
@@ -462,15 +462,15 @@ Namespace FlowOverlay
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_SIGNAL_GIVEWAY.EnumName Then create_link(currentPick.IntersectPoint, True, True, True)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_BOTTLENECK_GIVEWAY.EnumName Then create_link(currentPick.IntersectPoint, False, True, True)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_GIVEWAY.EnumName Then create_link(currentPick.IntersectPoint, False, False, True)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_SIGNAL_PED.EnumName Then create_link_ped(currentPick.IntersectPoint)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_SIGNAL_PED.EnumName Then create_link(currentPick.IntersectPoint, True, True, False, True)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_UNRESTRICTED.EnumName Then create_link(currentPick.IntersectPoint, False, False, False)
 
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_SIGNAL.EnumName Then create_Arm(currentPick.IntersectPoint, True, True, False, False)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_BOTTLENECK.EnumName Then create_Arm(currentPick.IntersectPoint, False, True, False, False)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_BOTTLENECK_GIVEWAY.EnumName Then create_Arm(currentPick.IntersectPoint, False, True, True, False)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_SIGNAL_GIVEWAY.EnumName Then create_Arm(currentPick.IntersectPoint, True, True, True, False)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_GIVEWAY.EnumName Then create_Arm(currentPick.IntersectPoint, False, False, True, False)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_UNRESTRICTED.EnumName Then create_Arm(currentPick.IntersectPoint, False, False, False, False)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_SIGNAL.EnumName Then create_Arm(currentPick.IntersectPoint, True, True, False)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_BOTTLENECK.EnumName Then create_Arm(currentPick.IntersectPoint, False, True, False)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_BOTTLENECK_GIVEWAY.EnumName Then create_Arm(currentPick.IntersectPoint, False, True, True)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_SIGNAL_GIVEWAY.EnumName Then create_Arm(currentPick.IntersectPoint, True, True, True)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_GIVEWAY.EnumName Then create_Arm(currentPick.IntersectPoint, False, False, True)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_UNRESTRICTED.EnumName Then create_Arm(currentPick.IntersectPoint, False, False, False)
 
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_SIGNAL_CONTROLLER.EnumName Then create_signalcontroller(currentPick.IntersectPoint)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_NODE_BOTTLENECK.EnumName Then create_bottleneck(currentPick.IntersectPoint, NodeKind.Signalised)
@@ -539,7 +539,7 @@ Namespace FlowOverlay
         ''' both ends snapped to the grid. It relies on the new link already having at least two
         ''' bends, since ElementAtOrDefault gives Nothing otherwise.
         ''' </summary>
-        Private Sub create_link(ByVal pLoc As Vector3D, ByVal isSignalControlled As Boolean, ByVal hasRestrictedFlow As Boolean, ByVal isGiveWay As Boolean)
+        Private Sub create_link(ByVal pLoc As Vector3D, ByVal isSignalControlled As Boolean, ByVal hasRestrictedFlow As Boolean, ByVal isGiveWay As Boolean, Optional ByVal isPedestrian As Boolean = False)
             Dim dataFile = NetconDataTransyt.DataFileTransyt
             Dim links = NetconDataTransyt.DataFileTransyt.TransytData.Network.Links
             Dim schema = links.Links.Schema
@@ -565,6 +565,7 @@ Namespace FlowOverlay
 
             newLink.IsSignalControlled.Value = isSignalControlled
             newLink.HasRestrictedFlow.Value = hasRestrictedFlow
+            If isPedestrian Then newLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
             newLink.IsGiveWay.Value = isGiveWay
 
             ' With node labels on, an ID is generated here, and the link is left unsaved when none
@@ -609,6 +610,318 @@ Namespace FlowOverlay
             End If
 
             DataModelUtilities.UtilDataModelModification.SaveItem(Of ControllerStream)(NetconData.DataFile, signalcontroller, False, Not GlobalSettings.ShowNodeLabels, False, True)
+        End Sub
+
+        ''' <summary>
+        ''' Creates a dropped arm as a fixed 20-unit line along x, centred on the drop point, with
+        ''' both ends snapped to the grid. A new arm comes with one traffic stream, which takes the
+        ''' control settings of the mode.
+        ''' </summary>
+        Private Sub create_Arm(ByVal pLoc As Vector3D, ByVal isSignalControlled As Boolean, ByVal hasRestrictedFlow As Boolean, ByVal isGiveWay As Boolean)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim arms = NetconDataTransyt.DataFileTransyt.TransytData.Network.Arms
+            Dim schema = arms.Arms.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, arms, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of arms has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Arm"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim newArm = DataModelUtilities.UtilDataModelModification.CreateItem(Of Arm)(arms)
+            Dim armBends = newArm.Netcon.Bends
+            Dim bend1 As IBend = DirectCast(armBends, IBendCollection).Bend.ElementAtOrDefault(0)
+            Dim bend2 As IBend = DirectCast(armBends, IBendCollection).Bend.ElementAtOrDefault(1)
+
+            Dim xA = New PositionVector(bend1.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            Dim xB = New PositionVector(bend2.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            xA.RawValue = pLoc - New Vector3D(10, 0, 0)
+            xA.SnapAndCommit()
+            xB.RawValue = pLoc + New Vector3D(10, 0, 0)
+            xB.SnapAndCommit()
+
+            SetArmStreamControl(newArm, isSignalControlled, hasRestrictedFlow, isGiveWay)
+
+            If GlobalSettings.ShowNodeLabels Then
+                'Generate a unique name
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(arms, schema)
+                If newUniqueID Is Nothing Then Exit Sub
+                DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
+            End If
+
+            DataModelUtilities.UtilDataModelModification.SaveItem(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
+        End Sub
+
+        ''' <summary>
+        ''' Runs on each click while an arm segment mode is active, collecting points as create_link
+        ''' does, and creates the arm with one bend per picked point once the drawing is finished.
+        ''' </summary>
+        Private Sub create_Arm(ByVal startPick As PickInput,
+                               ByVal currentPick As PickInput,
+                               ByVal isSignalControlled As Boolean,
+                               ByVal hasRestrictedFlow As Boolean,
+                               ByVal isGiveWay As Boolean)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim arms = NetconDataTransyt.DataFileTransyt.TransytData.Network.Arms
+            Dim schema = arms.Arms.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, arms, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of arms has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Arm"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems AndAlso currentPick.Button = MouseButtons.Right Then
+                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+                Exit Sub
+            End If
+
+            If currentPick.Button = MouseButtons.Left Or currentPick.Button = MouseButtons.Middle And Not isMoving And GlobalSettings.settings.NoBendPointsForNewlyCreatedItems Then
+                If segmentState = DragState.Idle Then
+                    segmentPoints.Clear()
+                    segmentPoints.Add(currentPick.IntersectPoint)
+                    segmentState = DragState.Dragging
+                ElseIf segmentState = DragState.Dragging Then
+                    segmentPoints.Add(currentPick.IntersectPoint)
+                End If
+            End If
+
+            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
+                If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
+                    Dim newArm = DataModelUtilities.UtilDataModelModification.CreateItem(Of Arm)(arms)
+                    Dim armBends = newArm.Netcon.Bends
+                    armBends.Bends.Clear()
+
+                    Dim i = 0
+                    For Each vBend In segmentPoints
+                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateItem(Of ArmNetconBendsBend)(armBends)
+                        bend.Index.Value = i
+                        armBends.Bends.Add(bend)
+                        Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+                        xPos.RawValue = vBend
+                        xPos.SnapAndCommit()
+                        i += 1
+                    Next
+
+                    SetArmStreamControl(newArm, isSignalControlled, hasRestrictedFlow, isGiveWay)
+
+                    If GlobalSettings.ShowNodeLabels Then
+                        'Generate a unique name
+                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(arms, schema)
+                        If newUniqueID Is Nothing Then
+                            segmentState = DragState.Idle
+                            Exit Sub
+                        End If
+                        DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
+                    End If
+
+                    DataModelUtilities.UtilDataModelModification.SaveItem(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                    NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+
+                    segmentState = DragState.Idle
+                End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The control settings of an arm mode apply to the arm's traffic streams.
+        ''' </summary>
+        Private Shared Sub SetArmStreamControl(ByVal newArm As Arm, ByVal isSignalControlled As Boolean, ByVal hasRestrictedFlow As Boolean, ByVal isGiveWay As Boolean)
+            For Each stream As TrafficStream In newArm.TrafficStreams.TrafficStreams
+                stream.IsSignalControlled.Value = isSignalControlled
+                stream.HasRestrictedFlow.Value = hasRestrictedFlow
+                stream.IsGiveWay.Value = isGiveWay
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Adds a traffic node at the drop point. How a node is controlled is not stored: it is
+        ''' judged from the links and streams that enter it, so the kind asked for needs no setting.
+        ''' </summary>
+        Private Sub create_bottleneck(ByVal pLoc As Vector3D, ByVal kind As NodeKind)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim trafficNodes = NetconDataTransyt.DataFileTransyt.TransytData.Network.TrafficNodes
+            Dim schema = trafficNodes.TrafficNodes.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, trafficNodes, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of traffic nodes has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Traffic Node"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim trafficNode = DataModelUtilities.UtilDataModelModification.CreateItem(Of TrafficNode)(trafficNodes)
+
+            Dim xTrafficNode As New PositionVector(trafficNode.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            xTrafficNode.RawValue = pLoc
+            xTrafficNode.SnapAndCommit()
+
+            If GlobalSettings.ShowNodeLabels Then
+                'Generate a unique name
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(trafficNodes, schema)
+                If newUniqueID Is Nothing Then Exit Sub
+                trafficNode.UniqueID.Value = newUniqueID
+            End If
+
+            DataModelUtilities.UtilDataModelModification.SaveItem(Of TrafficNode)(NetconData.DataFile, trafficNode, False, Not GlobalSettings.ShowNodeLabels, False, True)
+        End Sub
+
+        ''' <summary>
+        ''' Adds a local OD matrix shown at the drop point.
+        ''' </summary>
+        Private Sub create_odmatrix(ByVal pLoc As Vector3D)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim odMatrices = NetconDataTransyt.DataFileTransyt.TransytData.Network.ODMatrices
+            Dim schema = odMatrices.ODMatrixs.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, odMatrices, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of OD matrices has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create OD Matrix"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim odMatrix = DataModelUtilities.UtilDataModelModification.CreateItem(Of ODMatrix)(odMatrices)
+
+            Dim xOdMatrix As New PositionVector(odMatrix.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            xOdMatrix.RawValue = pLoc
+            xOdMatrix.SnapAndCommit()
+
+            If GlobalSettings.ShowNodeLabels Then
+                'Generate a unique name
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(odMatrices, schema)
+                If newUniqueID Is Nothing Then Exit Sub
+                DirectCast(odMatrix, IUniquelyIdentified).UniqueID.Value = newUniqueID
+            End If
+
+            DataModelUtilities.UtilDataModelModification.SaveItem(Of ODMatrix)(NetconData.DataFile, odMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
+        End Sub
+
+        ''' <summary>
+        ''' Adds a wide-area (assignment) matrix shown at the drop point.
+        ''' </summary>
+        Private Sub create_wideareamatrix(ByVal pLoc As Vector3D)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim assignmentMatrices = NetconDataTransyt.DataFileTransyt.TransytData.Network.AssignmentMatrices
+            Dim schema = assignmentMatrices.AssignmentMatrixs.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, assignmentMatrices, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of wide-area matrices has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Wide-Area Matrix"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim assignmentMatrix = DataModelUtilities.UtilDataModelModification.CreateItem(Of AssignmentMatrix)(assignmentMatrices)
+
+            Dim xAssignmentMatrix As New PositionVector(assignmentMatrix.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            xAssignmentMatrix.RawValue = pLoc
+            xAssignmentMatrix.SnapAndCommit()
+
+            If GlobalSettings.ShowNodeLabels Then
+                'Generate a unique name
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(assignmentMatrices, schema)
+                If newUniqueID Is Nothing Then Exit Sub
+                assignmentMatrix.UniqueID.Value = newUniqueID
+            End If
+
+            DataModelUtilities.UtilDataModelModification.SaveItem(Of AssignmentMatrix)(NetconData.DataFile, assignmentMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
+        End Sub
+
+        ''' <summary>
+        ''' Adds a location at the drop point to the local OD matrix drawn nearest to it. With no
+        ''' local matrix in the file the user is told and nothing is created.
+        ''' </summary>
+        Private Sub create_odlocation(ByVal pLoc As Vector3D)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim nearestMatrix As ODMatrix = Nothing
+            Dim nearestDistance As Double = Double.MaxValue
+            For Each odMatrix As ODMatrix In dataFile.TransytData.Network.ODMatrices.ODMatrixs
+                Dim distance As Double = (odMatrix.Netcon.Position.Value - pLoc).Length()
+                If distance < nearestDistance Then
+                    nearestDistance = distance
+                    nearestMatrix = odMatrix
+                End If
+            Next
+            If nearestMatrix Is Nothing Then
+                MsgBox(Translator.Translate("Please add a local OD matrix first"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim locations = nearestMatrix.Locations
+            Dim schema = locations.Locations.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, locations, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of locations has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim location = DataModelUtilities.UtilDataModelModification.CreateItem(Of ODMatrixLocationsLocation)(locations)
+
+            Dim xLocation As New PositionVector(location.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            xLocation.RawValue = pLoc
+            xLocation.SnapAndCommit()
+
+            If GlobalSettings.ShowNodeLabels Then
+                'Generate a unique name
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(locations, schema)
+                If newUniqueID Is Nothing Then Exit Sub
+                location.UniqueID.Value = newUniqueID
+            End If
+
+            DataModelUtilities.UtilDataModelModification.SaveItem(Of ODMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
+        End Sub
+
+        ''' <summary>
+        ''' Adds a location at the drop point to the wide-area matrix drawn nearest to it. With no
+        ''' wide-area matrix in the file the user is told and nothing is created.
+        ''' </summary>
+        Private Sub create_widearealocation(ByVal pLoc As Vector3D)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim nearestMatrix As AssignmentMatrix = Nothing
+            Dim nearestDistance As Double = Double.MaxValue
+            For Each assignmentMatrix As AssignmentMatrix In dataFile.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
+                Dim distance As Double = (assignmentMatrix.Netcon.Position.Value - pLoc).Length()
+                If distance < nearestDistance Then
+                    nearestDistance = distance
+                    nearestMatrix = assignmentMatrix
+                End If
+            Next
+            If nearestMatrix Is Nothing Then
+                MsgBox(Translator.Translate("Please add a wide-area matrix first"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim locations = nearestMatrix.Locations
+            Dim schema = locations.Locations.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, locations, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of locations has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim location = DataModelUtilities.UtilDataModelModification.CreateItem(Of AssignmentMatrixLocationsLocation)(locations)
+
+            Dim xLocation As New PositionVector(location.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            xLocation.RawValue = pLoc
+            xLocation.SnapAndCommit()
+
+            If GlobalSettings.ShowNodeLabels Then
+                'Generate a unique name
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(locations, schema)
+                If newUniqueID Is Nothing Then Exit Sub
+                location.UniqueID.Value = newUniqueID
+            End If
+
+            DataModelUtilities.UtilDataModelModification.SaveItem(Of AssignmentMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
