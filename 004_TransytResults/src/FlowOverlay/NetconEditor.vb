@@ -1057,11 +1057,11 @@ Namespace FlowOverlay
                     If TypeOf selectedItem Is LaneDiagramObject Then
                         If TypeOf target Is LaneDiagramObject Then
                             Dim targetStream = ViewObjectTrafficStream.FindFromObject(target)
-                            ' If the target stream already holds the selected lane,
-                            ' combine_trafficstreams is called. Otherwise the lane is passed to
-                            ' move_lane_within_stream with the target's stream.
+                            ' If the target stream already holds the selected lane, the lane is
+                            ' moved to the target lane's place in that stream. Otherwise the lane
+                            ' is passed to move_lane_within_stream with the target's stream.
                             If targetStream.Trafficstream.lanes.Contains(DirectCast(selectedItem, LaneDiagramObject).lane) Then
-                                combine_trafficstreams(DirectCast(selectedItem, LaneDiagramObject), DirectCast(target, LaneDiagramObject))
+                                targetStream.Trafficstream.MoveLane(DirectCast(selectedItem, LaneDiagramObject).lane, DirectCast(target, LaneDiagramObject).lane)
                             Else
                                 move_lane_within_stream(DirectCast(selectedItem, LaneDiagramObject), targetStream)
                             End If
