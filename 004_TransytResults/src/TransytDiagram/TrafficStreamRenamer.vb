@@ -18,7 +18,7 @@ Friend Class TrafficStreamRenamer
         Dim transytMvtFrom As TrafficStream = trafficStreamItem.xDataNodeItemTrafficstream
         ' The new name is the ArmTrafficStreamId text of the stream, so it must use the same
         ' format the references are stored in.
-        Dim newname As String = New ArmTrafficStreamId(transytMvtFrom).ToString()
+        Dim newname As String = transytMvtFrom.DisplayID.ToString()
         ' OD matrix entries and exits are lists of identifiers, so single items inside each list
         ' are replaced.
         For Each _matrix As ODMatrix In diagramData.WorldTransyt.XDataNodeItemTransytData.Network.ODMatrices.ODMatrixs

@@ -143,7 +143,7 @@ Public Class TramHighlighter
             ' always dimmed.
             Dim isInHighlightedMatrix = True
 
-            For Each loc In viewObjectLocalMatrix.locations
+            For Each loc As KeyValuePair(Of String, ViewObjectLocalLocation) In viewObjectLocalMatrix.locations
                 Dim location = loc
                 If Not highlit.Contains(location.Value) Then
                     notHighlit.Add(location.Value)
