@@ -109,9 +109,9 @@ Friend Class CollisionMesh
         _maxOriginal = Nothing
         For Each r As List(Of MeshTriangle) In _materialTriangles.Values
             For Each t As MeshTriangle In r
-                ExpandBounds(t._source.vector3D_0)
-                ExpandBounds(t._source.vector3D_1)
-                ExpandBounds(t._source.vector3D_2)
+                ExpandBounds(t._source.Vertex1)
+                ExpandBounds(t._source.Vertex2)
+                ExpandBounds(t._source.Vertex3)
             Next
         Next
 
@@ -146,11 +146,11 @@ Friend Class CollisionMesh
 
         ' This is the centre of the bounds. For example, min (0,0) and max (10,4) give a centre of
         ' (5,2).
-        Dim center As Vector3D = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(_maxOriginal, _minOriginal), 2), _minOriginal)
+        Dim center As Vector3D = (_maxOriginal - _minOriginal) / 2 + _minOriginal
         Dim width As Double = _maxOriginal.x - _minOriginal.x
-        Dim edgeMid As Vector3D = Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(edgeEnd, edgeStart), 2), edgeStart)
-        Dim edgeLength As Double = Vector3D.Subtract(edgeEnd, edgeStart).Length()
-        Dim offset As Vector3D = Vector3D.Subtract(edgeMid, center)
+        Dim edgeMid As Vector3D = (edgeEnd - edgeStart) / 2 + edgeStart
+        Dim edgeLength As Double = (edgeEnd - edgeStart).Length()
+        Dim offset As Vector3D = edgeMid - center
         ' The model's x-width is stretched to the edge length. For example, an edge of 20 and a
         ' width of 10 give a scale of 2. All axes use the same scale so the model keeps its
         ' proportions.
@@ -158,31 +158,31 @@ Friend Class CollisionMesh
         ' A zero width or a zero-length edge gives 0, Infinity or NaN here, and the model is then
         ' left at its own size.
         If scale = 0 Or Double.IsInfinity(scale) Or Double.IsNaN(scale) Then scale = 1
-        Dim angle As Double = -Vector3D.Subtract(edgeEnd, edgeStart).SignedAngle(New Vector3D(1, 0, 0))
+        Dim angle As Double = -(edgeEnd - edgeStart).SignedAngle(New Vector3D(1, 0, 0))
         Dim matrix As New Matrix4()
         ' offset + center equals edgeMid. The final translate by -center makes scaling and
         ' rotation happen about the model's centre.
-        matrix = matrix.Translate(Vector3D.Add(offset, center))
+        matrix = matrix.Translate(offset + center)
         matrix = matrix.RotateAxis(New Vector3D(0, 0, 1), angle)
         matrix = matrix.Scale(New Vector3D(scale, scale, scale))
-        matrix = matrix.Translate(Vector3D.Subtract(New Vector3D(0, 0, 0), center))
+        matrix = matrix.Translate(New Vector3D(0, 0, 0) - center)
         ' These are the footprint corners at z=0, going round the rectangle: (min,min), (min,max),
         ' (max,max), (max,min).
-        _vertexA = Matrix4.TransformPoint(New Vector3D(_minOriginal.x, _minOriginal.y, 0), matrix)
-        _vertexB = Matrix4.TransformPoint(New Vector3D(_minOriginal.x, _maxOriginal.y, 0), matrix)
-        _vertexC = Matrix4.TransformPoint(New Vector3D(_maxOriginal.x, _maxOriginal.y, 0), matrix)
-        _vertexD = Matrix4.TransformPoint(New Vector3D(_maxOriginal.x, _minOriginal.y, 0), matrix)
+        _vertexA = New Vector3D(_minOriginal.x, _minOriginal.y, 0) * matrix
+        _vertexB = New Vector3D(_minOriginal.x, _maxOriginal.y, 0) * matrix
+        _vertexC = New Vector3D(_maxOriginal.x, _maxOriginal.y, 0) * matrix
+        _vertexD = New Vector3D(_maxOriginal.x, _minOriginal.y, 0) * matrix
 
         ' Placed points are always rebuilt from the untouched _source, so repeated calls never
         ' compound.
         For Each r As List(Of MeshTriangle) In _materialTriangles.Values
             For Each t As MeshTriangle In r
-                t.Point1 = Matrix4.TransformPoint(t._source.vector3D_0, matrix)
-                t.Point2 = Matrix4.TransformPoint(t._source.vector3D_1, matrix)
-                t.Point3 = Matrix4.TransformPoint(t._source.vector3D_2, matrix)
-                t.Normal1 = Matrix4.TransformDirection(t._source.vector3D_3, matrix)
-                t.Normal2 = Matrix4.TransformDirection(t._source.vector3D_4, matrix)
-                t.Normal3 = Matrix4.TransformDirection(t._source.vector3D_5, matrix)
+                t.Point1 = t._source.Vertex1 * matrix
+                t.Point2 = t._source.Vertex2 * matrix
+                t.Point3 = t._source.Vertex3 * matrix
+                t.Normal1 = Matrix4.TransformDirection(t._source.Normal1, matrix)
+                t.Normal2 = Matrix4.TransformDirection(t._source.Normal2, matrix)
+                t.Normal3 = Matrix4.TransformDirection(t._source.Normal3, matrix)
             Next
         Next
 
@@ -197,9 +197,9 @@ Friend Class CollisionMesh
         For Each r As List(Of MeshTriangle) In _materialTriangles.Values
             For Each e As MeshTriangle In r
                 Dim boundingTriangle As BoundingTriangle = _collisionTriangles(num)
-                boundingTriangle.vector3D_0 = e.Point1
-                boundingTriangle.vector3D_1 = e.Point2
-                boundingTriangle.vector3D_2 = e.Point3
+                boundingTriangle.point0 = e.Point1
+                boundingTriangle.point1 = e.Point2
+                boundingTriangle.point2 = e.Point3
                 num = num + 1
             Next
         Next
@@ -233,20 +233,20 @@ Friend Class CollisionMesh
                 ' In immediate mode each vertex takes the current normal and texture coordinate. A
                 ' triangle without coordinates reuses the last ones set.
                 GL.GLNormal3d(e.Normal1.x, e.Normal1.y, e.Normal1.z)
-                If e._source.vector3D_6 IsNot Nothing Then
-                    GL.GLTexCoord2d(e._source.vector3D_6.x, e._source.vector3D_6.y)
+                If e._source.TexCoord1 IsNot Nothing Then
+                    GL.GLTexCoord2d(e._source.TexCoord1.x, e._source.TexCoord1.y)
                 End If
                 GL.GLVertex3d(e.Point1.x, e.Point1.y, e.Point1.z)
 
                 GL.GLNormal3d(e.Normal2.x, e.Normal2.y, e.Normal2.z)
-                If e._source.vector3D_7 IsNot Nothing Then
-                    GL.GLTexCoord2d(e._source.vector3D_7.x, e._source.vector3D_7.y)
+                If e._source.TexCoord2 IsNot Nothing Then
+                    GL.GLTexCoord2d(e._source.TexCoord2.x, e._source.TexCoord2.y)
                 End If
                 GL.GLVertex3d(e.Point2.x, e.Point2.y, e.Point2.z)
 
                 GL.GLNormal3d(e.Normal3.x, e.Normal3.y, e.Normal3.z)
-                If e._source.vector3D_8 IsNot Nothing Then
-                    GL.GLTexCoord2d(e._source.vector3D_8.x, e._source.vector3D_8.y)
+                If e._source.TexCoord3 IsNot Nothing Then
+                    GL.GLTexCoord2d(e._source.TexCoord3.x, e._source.TexCoord3.y)
                 End If
                 GL.GLVertex3d(e.Point3.x, e.Point3.y, e.Point3.z)
             Next
@@ -260,8 +260,8 @@ Friend Class CollisionMesh
             ' 10.
             If AppState.DebugMode Then
                 For Each e As MeshTriangle In pair.Value
-                    Dim centre As Vector3D = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(e.Point1, e.Point2), e.Point3), 3)
-                    Dim normal As Vector3D = Vector3D.ScaleByInt(Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(e.Normal1, e.Normal2), e.Normal3), 3), 10)
+                    Dim centre As Vector3D = (e.Point1 + e.Point2 + e.Point3) / 3
+                    Dim normal As Vector3D = (e.Normal1 + e.Normal2 + e.Normal3) / 3 * 10
                     GL.GLColor3d(0, 0, 1)
                     GL.GLBegin(gl_LINES)
                     GL.GLVertex3d(centre.x, centre.y, centre.z)

@@ -299,24 +299,24 @@ Public MustInherit Class SourceConnector
             Dim linkNextPosition As Framework.GenericClasses.Geometry.Vector3D = CType(Me.Parent, DiagramLink).line.StartBend.EndSegment.EndBend.Position.Value
 
             downstreamPosition = New Framework.GenericClasses.Geometry.Vector3D(linkStartPosition)
-            downstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(linkNextPosition, linkStartPosition)).Normalized()
+            downstreamDirection = (linkNextPosition - linkStartPosition).Normalized()
         End If
 
         If TypeOf (Me.Parent) Is TrafficstreamDiagramItem Then
 
-            Dim lateralOffset As Double = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.method_9(Me.Parent.XDataNodeItem, 0.5)
+            Dim lateralOffset As Double = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.GetCachedDistance(Me.Parent.XDataNodeItem, 0.5)
 
             Dim armStartPosition As Framework.GenericClasses.Geometry.Vector3D = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.Line.StartBend.Position.Value
             Dim armNextPosition As Framework.GenericClasses.Geometry.Vector3D = CType(Me.Parent, TrafficstreamDiagramItem).ParentArm.Line.StartBend.EndSegment.EndBend.Position.Value
 
 
             downstreamPosition = armStartPosition
-            downstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(armNextPosition, armStartPosition)).Normalized()
+            downstreamDirection = (armNextPosition - armStartPosition).Normalized()
             ' Crossing with (0, 0, 1) gives a direction perpendicular to the arm in the x-y plane.
             ' The anchor is shifted along it by lateralOffset.
             Dim lateralDirection As Framework.GenericClasses.Geometry.Vector3D = downstreamDirection.Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1))
 
-            downstreamPosition = Framework.GenericClasses.Geometry.Vector3D.Add(downstreamPosition, Framework.GenericClasses.Geometry.Vector3D.Scale(lateralDirection, lateralOffset))
+            downstreamPosition = downstreamPosition + lateralDirection * lateralOffset
         End If
 
         If (Me.UpstreamLink IsNot Nothing) Then
@@ -325,21 +325,21 @@ Public MustInherit Class SourceConnector
             Dim upstreamPreviousPosition As Framework.GenericClasses.Geometry.Vector3D = UpstreamLink.line.EndBend.StartSegment.StartBend.Position.Value
 
             upstreamPosition = New Framework.GenericClasses.Geometry.Vector3D(upstreamEndPosition)
-            upstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(upstreamEndPosition, upstreamPreviousPosition)).Normalized()
+            upstreamDirection = (upstreamEndPosition - upstreamPreviousPosition).Normalized()
         End If
 
         If (Me.UpstreamTrafficstream IsNot Nothing) Then
 
-            Dim upstreamLateralOffset As Double = Me.UpstreamTrafficstream.ParentArm.method_9(UpstreamTrafficstream.XDataNodeItem, 0.5)
+            Dim upstreamLateralOffset As Double = Me.UpstreamTrafficstream.ParentArm.GetCachedDistance(UpstreamTrafficstream.XDataNodeItem, 0.5)
 
             Dim upstreamEndPosition As Framework.GenericClasses.Geometry.Vector3D = Me.UpstreamTrafficstream.ParentArm.Line.EndBend.Position.Value
             Dim upstreamPreviousPosition As Framework.GenericClasses.Geometry.Vector3D = Me.UpstreamTrafficstream.ParentArm.Line.EndBend.StartSegment.StartBend.Position.Value
 
             upstreamPosition = upstreamEndPosition
-            upstreamDirection = (Framework.GenericClasses.Geometry.Vector3D.Subtract(upstreamEndPosition, upstreamPreviousPosition)).Normalized()
+            upstreamDirection = (upstreamEndPosition - upstreamPreviousPosition).Normalized()
             Dim upstreamLateralDirection As Framework.GenericClasses.Geometry.Vector3D = upstreamDirection.Cross(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 1))
 
-            upstreamPosition = Framework.GenericClasses.Geometry.Vector3D.Add(upstreamPosition, Framework.GenericClasses.Geometry.Vector3D.Scale(upstreamLateralDirection, upstreamLateralOffset))
+            upstreamPosition = upstreamPosition + upstreamLateralDirection * upstreamLateralOffset
 
         End If
 
@@ -347,13 +347,13 @@ Public MustInherit Class SourceConnector
         ' unchanged.
         If (upstreamPosition IsNot Nothing) AndAlso (upstreamDirection IsNot Nothing) Then
             vectorBezierStartPosition.RawValue = upstreamPosition
-            vectorBezierStartProjection.RawValue = Framework.GenericClasses.Geometry.Vector3D.Add(upstreamPosition, upstreamDirection)
+            vectorBezierStartProjection.RawValue = upstreamPosition + upstreamDirection
         End If
 
         If (downstreamPosition IsNot Nothing) AndAlso (downstreamDirection IsNot Nothing) Then
 
             vectorBezierEndPosition.RawValue = downstreamPosition
-            vectorBezierEndProjection.RawValue = Framework.GenericClasses.Geometry.Vector3D.Add(downstreamPosition, downstreamDirection)
+            vectorBezierEndProjection.RawValue = downstreamPosition + downstreamDirection
 
         End If
 
@@ -385,9 +385,9 @@ Public MustInherit Class SourceConnector
             ' Captured before UpdateBezierEnds overwrites the stored vectors. It is the reference
             ' against which MoveBends measures each bend's shift.
             Dim bezierOld As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue,
-                                                    Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierStartProjection.RawValue, vectorBezierStartPosition.RawValue),
+                                                    (vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue),
                                                     vectorBezierEndPosition.RawValue,
-                                                    Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue),
+                                                    (vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue),
                                                     App.Graphics.BezierCurve.BezierControlType.Automatic)
 
             ' Reposition new ends of the connector to be ended with 
@@ -395,12 +395,12 @@ Public MustInherit Class SourceConnector
 
             UpdateBezierEnds()
 
-            Dim bezierOrientedNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierStartProjection.RawValue, vectorBezierStartPosition.RawValue), vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), App.Graphics.BezierCurve.BezierControlType.Automatic)
+            Dim bezierOrientedNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue, vectorBezierEndPosition.RawValue, vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue, App.Graphics.BezierCurve.BezierControlType.Automatic)
 
-            Dim strPositionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_0, bezierOld.vector3D_0)
-            Dim projectionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_1, bezierOld.vector3D_1)
-            Dim endPositionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_2, bezierOld.vector3D_2)
-            Dim endProjectionDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(bezierOrientedNew.vector3D_3, bezierOld.vector3D_3)
+            Dim strPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.UpstreamPoint - bezierOld.UpstreamPoint
+            Dim projectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.UpstreamControl - bezierOld.UpstreamControl
+            Dim endPositionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.DownstreamControl - bezierOld.DownstreamControl
+            Dim endProjectionDifference As Framework.GenericClasses.Geometry.Vector3D = bezierOrientedNew.DownstreamPoint - bezierOld.DownstreamPoint
 
             ' An unaltered Bézier needs no change to the shape of the line
             If Not ((strPositionDifference.Length() = 0) And (projectionDifference.Length() = 0) And (endPositionDifference.Length() = 0) And (endProjectionDifference.Length() = 0)) Then
@@ -424,9 +424,9 @@ Public MustInherit Class SourceConnector
 
         Dim iBendCount As Integer = Me.Line.Bends.Count
         Me.UpdateBezierEnds()
-        Dim bezierNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierStartProjection.RawValue, vectorBezierStartPosition.RawValue), vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), App.Graphics.BezierCurve.BezierControlType.Automatic)
-        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Dim bezierNew As New App.Graphics.BezierCurve(vectorBezierStartPosition.RawValue, vectorBezierStartProjection.RawValue - vectorBezierStartPosition.RawValue, vectorBezierEndPosition.RawValue, vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue, App.Graphics.BezierCurve.BezierControlType.Automatic)
+        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.UpstreamPoint
         If iBendCount > 2 Then
             Dim i As Integer = 0
             For Each diagramNodeLine As DiagramNodes.Bend2 In Me.Line.Bends
@@ -438,8 +438,8 @@ Public MustInherit Class SourceConnector
             Next
         End If
         ' For those not on Bézier.
-        Me.Line.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.Line.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Me.Line.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.Line.StartBend.Position.RawValue = bezierNew.UpstreamPoint
     End Sub
 
     ''' <summary>
@@ -454,12 +454,12 @@ Public MustInherit Class SourceConnector
 
 
         Me.Line.EndBend.Position.RawValue = vectorBezierEndPosition.RawValue
-        Me.Line.StartBend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), 25))
+        Me.Line.StartBend.Position.RawValue = vectorBezierEndPosition.RawValue - (vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue) * 25
         Me.Line.Recalculate()
 
 
         Me.SecondaryLine.EndBend.Position.RawValue = vectorBezierEndPosition.RawValue
-        Me.SecondaryLine.StartBend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndPosition.RawValue, Framework.GenericClasses.Geometry.Vector3D.ScaleByInt(Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorBezierEndProjection.RawValue, vectorBezierEndPosition.RawValue), 25))
+        Me.SecondaryLine.StartBend.Position.RawValue = vectorBezierEndPosition.RawValue - (vectorBezierEndProjection.RawValue - vectorBezierEndPosition.RawValue) * 25
         Me.SecondaryLine.Recalculate()
 
     End Sub
@@ -475,23 +475,23 @@ Public MustInherit Class SourceConnector
         Dim iBendCount As Integer = 0
 
         Dim iBendTotal As Integer = Me.Line.Bends.Count
-        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Me.SecondaryLine.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.SecondaryLine.StartBend.Position.RawValue = bezierNew.UpstreamPoint
         If (Not Me._isInitialLayout) AndAlso (iBendTotal > 2) Then
             For Each bend As DiagramNodes.Bend2 In Me.Line.Bends
 
                 Dim vectorOnOldBezier As Framework.GenericClasses.Geometry.Vector3D = bezierOld.PointAt(CType(iBendCount, Double) / (iBendTotal - 1))
                 Dim vectorOnNewBezier As Framework.GenericClasses.Geometry.Vector3D = bezierNew.PointAt(CType(iBendCount, Double) / (iBendTotal - 1))
 
-                Dim vectorOnBezierDifference As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Subtract(vectorOnNewBezier, vectorOnOldBezier)
-                bend.Position.RawValue = Framework.GenericClasses.Geometry.Vector3D.Add(bend.Position.RawValue, vectorOnBezierDifference)
+                Dim vectorOnBezierDifference As Framework.GenericClasses.Geometry.Vector3D = vectorOnNewBezier - vectorOnOldBezier
+                bend.Position.RawValue = bend.Position.RawValue + vectorOnBezierDifference
                 iBendCount = iBendCount + 1
             Next
 
         End If
         _isInitialLayout = False
-        Me.Line.EndBend.Position.RawValue = bezierNew.vector3D_3
-        Me.Line.StartBend.Position.RawValue = bezierNew.vector3D_0
+        Me.Line.EndBend.Position.RawValue = bezierNew.DownstreamPoint
+        Me.Line.StartBend.Position.RawValue = bezierNew.UpstreamPoint
 
     End Sub
     ''' <summary>

@@ -32,7 +32,7 @@ Friend Class ArrowRenderer
             outlineColor = outlineColor.BlendWithWhite()
          End If
 
-         Dim pos As Vector3D = position.GetOffsetPoint(distance, PositionMode.Exact, poc).vector3D_0
+         Dim pos As Vector3D = position.GetOffsetPoint(distance, PositionMode.Exact, poc).Position
 
          Dim dir As Vector3D = position.VectorDirection()
          Dim perp As Vector3D = position.VectorPerpendicular()
@@ -50,11 +50,11 @@ Friend Class ArrowRenderer
          GL.GLScaled(8, 4, 1)
 
          bodyColor.ApplyGlColor()
-         data.ArrowBodyDisplayList.method_4()
+         data.ArrowBodyDisplayList.Call()
 
          ' The outline is drawn after the body so that it lies on top.
          outlineColor.ApplyGlColor()
-         data.ArrowOutlineDisplayList.method_4()
+         data.ArrowOutlineDisplayList.Call()
 
          GL.GLPopMatrix()
       End If
@@ -78,9 +78,9 @@ Friend Class ArrowRenderer
 
          Dim positionAndUpVector As LineFrame = position.PointAtOffset(distance, PositionMode.Exact, poc)
 
-         Dim pos As Vector3D = positionAndUpVector.vector3D_0
-         Dim dir As Vector3D = positionAndUpVector.vector3D_1
-         Dim perp As Vector3D = positionAndUpVector.vector3D_2
+         Dim pos As Vector3D = positionAndUpVector.Position
+         Dim dir As Vector3D = positionAndUpVector.DirectionVector
+         Dim perp As Vector3D = positionAndUpVector.PerpendicularVector
          Dim angle As Double = dir.SignedAngleX(New Vector3D(0, 1, 0))
 
          GL.GLPushMatrix()
@@ -89,10 +89,10 @@ Friend Class ArrowRenderer
          GL.GLScaled(8, 4, 1)
 
          bodyColor.ApplyGlColor()
-         data.ArrowBodyDisplayList.method_4()
+         data.ArrowBodyDisplayList.Call()
 
          outlineColor.ApplyGlColor()
-         data.ArrowOutlineDisplayList.method_4()
+         data.ArrowOutlineDisplayList.Call()
 
          GL.GLPopMatrix()
       End If

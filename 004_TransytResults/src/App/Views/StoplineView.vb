@@ -63,10 +63,10 @@ Namespace App.Views
 
         Protected Overrides Sub DrawDisplayList3D()
             If _visible Then
-                NetconDataTransyt.GraphicsOptionsFileTransyt.LabelBarColour.Value.ApplyGlColor()
+                NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
 
-                If NetconDataTransyt.GraphicsOptionsFileTransyt.ShowLabelBars.Value Then
-                    Dim foregroundSize As Single = CSng(NetconDataTransyt.GraphicsOptionsFileTransyt.TextSize.Value)
+                If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextE3D.Value Then
+                    Dim foregroundSize As Single = CSng(NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineTextSize.Value)
 
                     ' This uses the same translate and rotate as the label text in DrawStopline.
                     ' Keep the two in step, or the bar drifts off the text.
@@ -77,8 +77,8 @@ Namespace App.Views
                     Dim extentX As Double = CDbl(NetconData.OpenGLView.FontNormal.ExtentX(_displayResult.DisplayValue) * foregroundSize)
                     Dim labelHeight As Double = NetconData.OpenGLView.FontNormal.ExtentY(_displayResult.DisplayValue) * foregroundSize
 
-                    Dim barWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelBarWidth.Value
-                    Dim barHeightScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelBarHeightScale.Value
+                    Dim barWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim barHeightScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
 
                     ' The bar is moved past the text by the label height, a 0.5 gap and half the
                     ' bar width, on the label's side. For labelHeight 1.2 and barWidth 0.4 that is
@@ -89,7 +89,7 @@ Namespace App.Views
                     ' "N/A" result, gives a flat bar.
                     GL.GLScaled(barWidth, barWidth, _displayResult.NumericalValue * barHeightScale)
 
-                    NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.CallList()
+                    NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
 
                     GL.GLPopMatrix()
                 End If
@@ -106,7 +106,7 @@ Namespace App.Views
             CollisionObject.IsDisabled = Not _visible
 
             If _visible Then
-                Dim foregroundSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.TextSize.Value
+                Dim foregroundSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineTextSize.Value
                 Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
 
                 Dim stoplineColour As Colour = _colour
@@ -159,7 +159,7 @@ Namespace App.Views
                 End If
 
                 ' Labels are not drawn in state 1, even when ShowStoplineLabels is on.
-                If Not HasState(1) AndAlso NetconDataTransyt.GraphicsOptionsFileTransyt.ShowStoplineLabels.Value Then
+                If Not HasState(1) AndAlso NetconDataTransyt.GraphicsOptionsFileTransyt.LinkStoplineTextShow.Value Then
                     foregroundColour.ApplyGlColorWithAlpha(1)
 
                     GL.GLPushMatrix()
@@ -176,7 +176,7 @@ Namespace App.Views
         End Sub
 
         Protected Overrides Sub DrawOverlay()
-            If NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplines.Value Then
+            If NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value Then
                 ' The stream outline is drawn first, so the selection outline lands on top of it.
                 DrawStreamOutline()
 
@@ -193,7 +193,7 @@ Namespace App.Views
         End Sub
 
         Private Sub DrawStreamOutline()
-            If NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplineStreamColours.Value Then
+            If NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Then
                 Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
                 Dim streamColour As Colour = ControllerStreamView.GetStatusColour(stopline.FirstLink.GetStartPhaseState(), NetconDataTransyt.DataFileTransyt.TransytData.Options.ModelAndResults)
 
@@ -410,7 +410,7 @@ Namespace App.Views
             ' is empty. Every link's end bend gets the same delta, so the stopline and the link
             ' ends move together.
             If HitSelected Or ctrl Then
-                Dim deltaMovement As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDownLocationIn.IntersectPoint)
+                Dim deltaMovement As Vector3D = mouseUp.IntersectPoint - mouseDownLocationIn.IntersectPoint
 
                 For Each viewObjectLink As ViewObjectLink In Me.links
                     changeObjectCommands.Add(TransytNetconView.CreateMovableItem(viewObjectLink.line.EndBend, deltaMovement, Grade.Medium))
@@ -437,7 +437,7 @@ Namespace App.Views
 
 
         Protected Overrides Sub ComputeLayout()
-            Me._visible = NetconDataTransyt.GraphicsOptionsTransyt.ShowStoplines.Value
+            Me._visible = NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value
 
             ' The stopline is hidden only when every link is a pedestrian link that shows the
             ' pedestrian double head. With no links at all, allPedestrian stays True, so the
@@ -463,34 +463,34 @@ Namespace App.Views
             ' VectorDirection and stoplineDepth deep. With offset 0.5, setback 1 and depth 0.3,
             ' _linePoint0 is VertexStart + 0.5·perp + 1·dir and _linePoint1 is VertexStart +
             ' 0.5·perp + 1.3·dir.
-            _linePoint0 = Vector3D.Add(Vector3D.Add(stopline.VertexStart, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineSetback))
-            _linePoint1 = Vector3D.Add(Vector3D.Add(stopline.VertexStart, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineDepth + stoplineSetback))
-            _linePoint2 = Vector3D.Add(Vector3D.Subtract(stopline.VertexEnd, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineDepth + stoplineSetback))
-            _linePoint3 = Vector3D.Add(Vector3D.Subtract(stopline.VertexEnd, Vector3D.Scale(stopline.VectorPerpendicular, perpendicularOffset)), Vector3D.Scale(stopline.VectorDirection, stoplineSetback))
+            _linePoint0 = stopline.VertexStart + stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * stoplineSetback
+            _linePoint1 = stopline.VertexStart + stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * (stoplineDepth + stoplineSetback)
+            _linePoint2 = stopline.VertexEnd - stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * (stoplineDepth + stoplineSetback)
+            _linePoint3 = stopline.VertexEnd - stopline.VectorPerpendicular * perpendicularOffset + stopline.VectorDirection * stoplineSetback
 
             Dim stopLineSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
             ' The box points are pushed half the thickness out on each side. A thickness of 0.4
             ' gives 0.2 along both direction and perpendicular.
             stopLineSize /= 2
 
-            _boxPoint0 = Vector3D.Add(Vector3D.Subtract(_linePoint0, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint1 = Vector3D.Add(Vector3D.Subtract(_linePoint1, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint0 = _linePoint0 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
+            _boxPoint1 = _linePoint1 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint2 = Vector3D.Add(Vector3D.Add(_linePoint1, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint3 = Vector3D.Subtract(Vector3D.Add(_linePoint2, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint2 = _linePoint1 + stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
+            _boxPoint3 = _linePoint2 + stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint4 = Vector3D.Subtract(Vector3D.Subtract(_linePoint2, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint5 = Vector3D.Subtract(Vector3D.Subtract(_linePoint3, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint4 = _linePoint2 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
+            _boxPoint5 = _linePoint3 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint6 = Vector3D.Add(Vector3D.Subtract(_linePoint3, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
-            _boxPoint7 = Vector3D.Add(Vector3D.Subtract(_linePoint2, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint6 = _linePoint3 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
+            _boxPoint7 = _linePoint2 - stopline.VectorDirection * stopLineSize + stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint8 = Vector3D.Subtract(Vector3D.Subtract(_linePoint1, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint8 = _linePoint1 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
 
-            _boxPoint9 = Vector3D.Subtract(Vector3D.Subtract(_linePoint0, Vector3D.Scale(stopline.VectorDirection, stopLineSize)), Vector3D.Scale(stopline.VectorPerpendicular, stopLineSize))
+            _boxPoint9 = _linePoint0 - stopline.VectorDirection * stopLineSize - stopline.VectorPerpendicular * stopLineSize
             ' The label sits at the midpoint of the edge from _boxPoint2 to _boxPoint3, moved 0.2
             ' further along VectorDirection.
-            _labelPosition = Vector3D.Add(Vector3D.Add(_boxPoint2, Vector3D.DivideByInt(Vector3D.Subtract(_boxPoint3, _boxPoint2), 2)), Vector3D.Scale(stopline.VectorDirection, 0.2))
+            _labelPosition = _boxPoint2 + (_boxPoint3 - _boxPoint2) / 2 + stopline.VectorDirection * 0.2
 
             ' The order traces _linePoint0 → 1 → 2 → 3 and back to 1, with both end points
             ' repeated. DrawThickPolyline takes the points in this order.
@@ -521,7 +521,7 @@ Namespace App.Views
             ' stopline.FirstLink. Give-way links show "{give-way max flow}g", and with restricted
             ' flow "{give-way max flow}g/{saturation flow}". Their NumericalValue is 0, so the
             ' label bar has zero height.
-            If NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineLabelPath.Value.EndsWith("SaturationFlow") Then
+            If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value.EndsWith("SaturationFlow") Then
                 If ParentLink.link.xDataNodeItemLink.IsGiveWay.Value Then
                     If Not ParentLink.link.xDataNodeItemLink.HasRestrictedFlow.Value Then
                         _displayResult = New FlowLabelFactory.DisplayResult(Translator.Translate("Saturation Flow"), String.Format("{0}g", FlowLabelFactory.BuildDisplayResult(ParentLink.link.xDataNodeItemLink.GiveWayData.MaxFlowAtGiveWay, False, NetconData.DataFile, Nothing).DisplayValue), Nothing, 0)
@@ -530,15 +530,15 @@ Namespace App.Views
                     End If
 
                 Else
-                    _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineLabelPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.ShowLabelUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
+                    _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
                 End If
 
             Else
-                _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineLabelPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.ShowLabelUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
+                _displayResult = FlowLabelFactory.GetDisplayResult(ParentLink.link.XDataNodeItem, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextEUnits.Value, NetconData.DataFile.TimeSegmentManager.CurrentTimeSegment, NetconData.DataFile, Nothing)
             End If
 
             ' If the chosen colour is black, it is swapped for the foreground colour at draw time.
-            If NetconDataTransyt.GraphicsOptionsFileTransyt.UseStoplineColour.Value Then
+            If NetconDataTransyt.GraphicsOptionsFileTransyt.OverrideStoplineColour.Value Then
                 _colour = NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineColour.Value
             Else
                 _colour = ParentLink.link.colour

@@ -21,7 +21,7 @@ Friend Class TimingWheelStageHandle
         CollisionObject.AddShape(hitCircle)
         ' Places the marker on the outer circle at the stage's start time, so it matches the model
         ' before the first draw.
-        Me.TimingWheelStage.position = Me.ParentTimingWheel.timingwheel.PositionAtTime(ParentTimingWheel.timingwheel.position.Value, TimingWheelStage.StageStartTime, ParentTimingWheel.OuterCircleRadius)
+        Me.TimingWheelStage.position = Me.ParentTimingWheel.timingwheel.GetPointOnCircle(ParentTimingWheel.timingwheel.position.Value, TimingWheelStage.StageStartTime, ParentTimingWheel.OuterCircleRadius)
     End Sub
     Protected Overrides ReadOnly Property NetconData As DiagramRendering.NetconDataBase
         Get
@@ -105,8 +105,8 @@ Friend Class TimingWheelStageHandle
 
         ' Projects the pointer onto the outer circle, so the marker stays on the rim however far
         ' from the centre the pointer is.
-        Dim position As Framework.GenericClasses.Geometry.Vector3D = Framework.GenericClasses.Geometry.Vector3D.Scale(Framework.GenericClasses.Geometry.Vector3D.Subtract(currentInput.IntersectPoint, Me.ParentTimingWheel.timingwheel.position.Value).Normalized(), Me.ParentTimingWheel.OuterCircleRadius)
-        Dim newPositionVector = Framework.GenericClasses.Geometry.Vector3D.Add(Me.ParentTimingWheel.timingwheel.position.Value, position)
+        Dim position As Framework.GenericClasses.Geometry.Vector3D = (currentInput.IntersectPoint - Me.ParentTimingWheel.timingwheel.position.Value).Normalized() * Me.ParentTimingWheel.OuterCircleRadius
+        Dim newPositionVector = Me.ParentTimingWheel.timingwheel.position.Value + position
         Me.TimingWheelStage.position = newPositionVector
 
         ''''calcultions

@@ -159,15 +159,15 @@ Namespace App.Views
         Private Sub UpdatePriorityNodeRules()
 
             For Each tjunt As PriorityTJunction In ParentWorld.PriorityTJunctions
-                tjunt.PriorityElement.method_0()
+                tjunt.PriorityElement.Rebuild()
             Next
 
             For Each roundaboutt As PriorityRoundabout In ParentWorld.PriorityRoundabouts
-                roundaboutt.PriorityElement.method_0()
+                roundaboutt.PriorityElement.Rebuild()
             Next
 
             For Each crossroadst As PriorityCrossroad In ParentWorld.PriorityCrossroads
-                crossroadst.PriorityElement.method_0()
+                crossroadst.PriorityElement.Rebuild()
             Next
 
         End Sub
@@ -186,13 +186,13 @@ Namespace App.Views
 
             For Each linkdata As ViewObjectLink In dictUpstreamLinkData.Values
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildLinkEndSegments(linkdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildLinkEndSegments(linkdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             For Each linkdata As ViewObjectLink In dictDownstreamLinkData.Values
 
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildLinkStartSegments(linkdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildLinkStartSegments(linkdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             Return quad
@@ -207,13 +207,13 @@ Namespace App.Views
 
             For Each armdata As ViewObjectArm In dictUpstreamArmData.Values
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildArmEndSegments(armdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildArmEndSegments(armdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             For Each armdata As ViewObjectArm In dictDownstreamArmData.Values
 
                 'remember dragging (changing) is done using change vector, so start point of line is constantly moving
-                quad.AddRange(LinkEndpointBuilder.BuildArmStartSegments(armdata, TrafficNode.Position.RawValue, Vector3D.Add(TrafficNode.Position.RawValue, change3D)))
+                quad.AddRange(LinkEndpointBuilder.BuildArmStartSegments(armdata, TrafficNode.Position.RawValue, TrafficNode.Position.RawValue + change3D))
             Next
 
             Return quad
@@ -314,7 +314,7 @@ Namespace App.Views
 
                 ' The drag delta is the new pick point minus the old one, e.g. old (100,50,0) and
                 ' new (103,48,0) give (3,-2,0), and every request below applies this same delta.
-                Dim change3D As Vector3D = Vector3D.Subtract(mouseNewPoint3D.IntersectPoint, mouseOldPoint3D.IntersectPoint)
+                Dim change3D As Vector3D = mouseNewPoint3D.IntersectPoint - mouseOldPoint3D.IntersectPoint
                 quad.Add(TransytNetconView.CreateMovableItem(Me, change3D, Grade.Medium))
 
                 If Not DemoMode.IsKeyDown(160) Then
@@ -382,7 +382,7 @@ Namespace App.Views
         ''' </summary>
         Protected Overrides Sub UpdateCollisionBounds()
             Dim_object.sphereCenter = TrafficNode.Position.Value
-            Dim_object.Radius = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
+            Dim_object.Radius = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
             CollisionObject.RecalculateBounds()
         End Sub
 
@@ -415,12 +415,12 @@ Namespace App.Views
                 ' Crossing the direction with the z axis gives a horizontal perpendicular, e.g.
                 ' offset (0,10,0) and node (0,0,0) give (1,0,0), so with half width 5 the base
                 ' runs from (-5,0,0) to (5,0,0).
-                Dim unitP As Vector3D = Vector3D.Subtract(offsetIn, perpendicularIn).Normalized()
+                Dim unitP As Vector3D = (offsetIn - perpendicularIn).Normalized()
                 unitP = unitP.Cross(New Vector3D(0, 0, 1))
                 unitP = unitP.Normalized()
 
-                Dim d_ As Vector3D = Vector3D.Subtract(perpendicularIn, Vector3D.Scale(unitP, halfRedBlueWidth))
-                Dim d_2 As Vector3D = Vector3D.Add(perpendicularIn, Vector3D.Scale(unitP, halfRedBlueWidth))
+                Dim d_ As Vector3D = perpendicularIn - unitP * halfRedBlueWidth
+                Dim d_2 As Vector3D = perpendicularIn + unitP * halfRedBlueWidth
                 colourIn.ApplyGlColorWithAlpha(0.1)
 
                 GL.GLBegin(GL.gl_TRIANGLES)
@@ -444,14 +444,14 @@ Namespace App.Views
         Protected Overrides Sub DrawDisplayList2D()
 
             If NetconData.GraphicsOptions.OptShowBackground <> BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
-                Dim drawWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value
+                Dim drawWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 
                 For Each arm As ViewObjectArm In _netconDataTransyt.ViewWorldTransyt.Arms
                     For Each tstream As ViewObjectTrafficStream In arm.TrafficStreams
                         If tstream.EndTrafficNode Is Me Then
-                            If NetconDataTransyt.GraphicsOptionsTransyt.class1001_15.Value Or tstream.HitSelected Then
+                            If NetconDataTransyt.GraphicsOptionsTransyt.NodeTrafficCones.Value Or tstream.HitSelected Then
 
-                                DrawBackgroundShadow(tstream.Trafficstream.GetPointAtOffset(1.0), TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.class399_0.Value)
+                                DrawBackgroundShadow(tstream.Trafficstream.GetPointAtOffset(1.0), TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeTrafficConeColour.Value)
                             End If
                         End If
                     Next
@@ -459,9 +459,9 @@ Namespace App.Views
 
                 For Each ped As PedestrianCrossingView In _netconDataTransyt.ViewWorldTransyt.Pedestrians.PedestrianCrossings
                     If ped.TrafficNode Is Me Then
-                        If NetconDataTransyt.GraphicsOptionsTransyt.class1001_15.Value Or ped.HitSelected Then
-                            Dim mp As Vector3D = ped.Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.ExtendBoth).vector3D_0
-                            DrawBackgroundShadow(mp, TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.class399_0.Value)
+                        If NetconDataTransyt.GraphicsOptionsTransyt.NodeTrafficCones.Value Or ped.HitSelected Then
+                            Dim mp As Vector3D = ped.Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.ExtendBoth).Position
+                            DrawBackgroundShadow(mp, TrafficNode.Position.Value, drawWidth, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeTrafficConeColour.Value)
                         End If
                     End If
                 Next
@@ -475,13 +475,13 @@ Namespace App.Views
                 Dim shapefilecolour As Colour = New Colour(Color.White)
                 shapefilecolour.ApplyGlColorWithAlpha(1)
 
-                NetconDataTransyt.TemplatesTransyt.NodeSignalledDisplayList.method_4()
+                NetconDataTransyt.TemplatesTransyt.NodeSignalledDisplayList.Call()
 
                 'draw shapefile
                 NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value.ApplyGlColorWithAlpha(1.0)
-                ' Circle segment count is 30 when bool_7 is set, otherwise 15, and ShowHiddenItems
+                ' Circle segment count is 30 unless drawing at low quality, otherwise 15, and ShowHiddenItems
                 ' overrides both with 12.
-                Dim val As Integer = If(NetconDataTransyt.GraphicsOptionsTransyt.bool_7, 30, 15)
+                Dim val As Integer = If(NetconDataTransyt.GraphicsOptionsTransyt.LowQuality = False, 30, 15)
                 If AppState.ShowHiddenItems Then
                     val = 12
                 End If
@@ -497,7 +497,7 @@ Namespace App.Views
                 'add text
                 If Not HasState(1, Nothing) Then
 
-                    If NetconDataTransyt.GraphicsOptionsTransyt.bool_6 Then
+                    If NetconDataTransyt.GraphicsOptionsTransyt.ShowNodes Then
 
                         ' Rotating by the camera angle about z turns the label with the view; the
                         ' small z offset lifts it just off the disc plane.
@@ -510,7 +510,7 @@ Namespace App.Views
                         GL.GLPushMatrix()
                         ' Label scale is half of radius times class375_1, e.g. 4 * 0.5 / 2 = 1.0,
                         ' applied on top of the fixed 4x scale.
-                        Dim scaler As Double = (NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value * NetconDataTransyt.GraphicsOptionsFileTransyt.class375_1.Value) / 2.0
+                        Dim scaler As Double = (NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value * NetconDataTransyt.GraphicsOptionsFileTransyt.NodeIdSize.Value) / 2.0
                         GL.GLScaled(scaler, scaler, 1.0)
 
                         NetconData.OpenGLView.FontBold.Print(TrafficNode.ID, 0, 0) 'NOTE GLPrint has a blend
@@ -534,7 +534,7 @@ Namespace App.Views
 
             If HasState(0, Nothing) Then
                 ' A ring from the node radius out to 5 units beyond it, in the selection colour.
-                BendArrowRenderer.DrawRingStrip(TrafficNode.Position.Value, SelectionColour, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value + 5.0, 0.0, NetconData.Camera)
+                BendArrowRenderer.DrawRingStrip(TrafficNode.Position.Value, SelectionColour, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value + 5.0, 0.0, NetconData.Camera)
             End If
 
         End Sub
@@ -547,7 +547,7 @@ Namespace App.Views
         Private Sub DrawValidationOverlay()
 
             Dim actualAlpha As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxAlpha.Value
-            Select Case NetconDataTransyt.GraphicsOptionsTransyt.class2098_0.Value
+            Select Case NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value
 
                 Case OverlayBoxOption.OverlayBoxType.ErrorOverlay
 
@@ -561,7 +561,7 @@ Namespace App.Views
                     postColour.ApplyGlColorWithAlpha(actualAlpha)
 
                     Dim boxwidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
-                    Dim halfredbluewidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value + boxwidth
+                    Dim halfredbluewidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value + boxwidth
                     BendArrowRenderer.DrawDiscWithOutline(TrafficNode.Position.Value, halfredbluewidth, 10)
 
 
@@ -615,7 +615,7 @@ Namespace App.Views
             ret &= String.Format(Translator.Translate("Type: {0}"), junctionType)
 
             'add validation here
-            If NetconDataTransyt.GraphicsOptionsTransyt.class2098_0.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
+            If NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
                 Dim validator As String = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.GetIssuesForNode(TrafficNode.XDataNodeItem))
                 ' When error overlay is on and the node has issues, the issue text replaces the
                 ' node title and type rather than being appended.

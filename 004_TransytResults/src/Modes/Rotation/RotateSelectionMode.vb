@@ -92,10 +92,10 @@ Public Class RotateSelectionMode
     Public Overrides Sub OnMove(ByVal objectInfoOld As PickInput, ByVal objectInfoNew As PickInput)
         If NetconData.NetconModes.CurrentMode.EnumName = rotationButtonMode.EnumName AndAlso currentDragPhase = DragPhase.Dragging Then
             dragCurrent = objectInfoNew.ScreenPosition
-            Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
+            Dim center = NetconData.OpenGLView.OpenGLSurface.ToGlCoordinates(dragStart)
             ' The pivot is the drag start. The angle is that of the vector from the pointer back
             ' to the start, measured against the +Y axis.
-            Dim direction = Geometry.Vector3D.Subtract(dragStart, dragCurrent).Normalized
+            Dim direction = (dragStart - dragCurrent).Normalized
 
             ' With the pointer back on the start point the vector has zero length. Falling back to
             ' the reference axis keeps the angle defined.
@@ -111,22 +111,22 @@ Public Class RotateSelectionMode
 
             ' Recomputed from dragCurrent as stored by the last OnMove, so the drop uses the same
             ' angle the live preview reached.
-            Dim direction = Geometry.Vector3D.Subtract(dragStart, dragCurrent).Normalized
+            Dim direction = (dragStart - dragCurrent).Normalized
             If direction.Length = 0 Then direction = New Geometry.Vector3D(0, 1, 0)
 
             Dim angle = direction.SignedAngleX(New Geometry.Vector3D(0, 1, 0))
-            Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
+            Dim center = NetconData.OpenGLView.OpenGLSurface.ToGlCoordinates(dragStart)
             Dim transform As Matrix4 = New Matrix4()
 
             ' Translate to the centre, rotate about Z, translate back: together this rotates about
             ' the centre and not the world origin.
             transform = transform.Translate(center)
             transform = transform.RotateAxis(New Geometry.Vector3D(0, 0, 1), -angle)
-            transform = transform.Translate(Geometry.Vector3D.Subtract(New Geometry.Vector3D(0, 0, 0), center))
+            transform = transform.Translate(New Geometry.Vector3D(0, 0, 0) - center)
             If currentRotateScope = RotateScope.WholeDiagram Then
 
                 For Each trafficNode In NetconDataTransyt.DiagramDataTransyt.WorldTransyt.TrafficNodes
-                    trafficNode.Position.RawValue = Matrix4.TransformPointRow(transform, trafficNode.Position.RawValue)
+                    trafficNode.Position.RawValue = transform * trafficNode.Position.RawValue
                     trafficNode.Position.Commit()
                     trafficNode.RaiseRebuildEvent()
                 Next
@@ -135,12 +135,12 @@ Public Class RotateSelectionMode
                 ' that bend's EndSegment.
                 For Each link In NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Links
                     Dim bend = link.line.StartBend
-                    bend.Position.RawValue = Matrix4.TransformPointRow(transform, bend.Position.RawValue)
+                    bend.Position.RawValue = transform * bend.Position.RawValue
                     bend.Position.Commit()
                     If bend.EndSegment IsNot Nothing Then
                         bend.EndSegment.RaiseRebuildEvent()
                         bend = bend.EndSegment.EndBend
-                        bend.Position.RawValue = Matrix4.TransformPointRow(transform, bend.Position.RawValue)
+                        bend.Position.RawValue = transform * bend.Position.RawValue
                         bend.Position.Commit()
                         bend.RaiseRebuildEvent()
                     End If
@@ -158,8 +158,8 @@ Public Class RotateSelectionMode
 
     Protected Overrides Sub OnActivated()
         If NetconData.NetconModes.CurrentMode.EnumName = rotationButtonMode.EnumName AndAlso currentDragPhase = DragPhase.Dragging Then
-            Dim center = NetconData.OpenGLView.OpenGLSurface.method_19(dragStart)
-            Dim direction = Geometry.Vector3D.Subtract(dragStart, dragCurrent).Normalized
+            Dim center = NetconData.OpenGLView.OpenGLSurface.ToGlCoordinates(dragStart)
+            Dim direction = (dragStart - dragCurrent).Normalized
 
             If direction.Length = 0 Then direction = New Geometry.Vector3D(0, 1, 0)
 
@@ -180,7 +180,7 @@ Public Class RotateSelectionMode
         ' Negated so the items turn in the direction of the angle that DrawRotationIndicator
         ' shows.
         transform = transform.RotateAxis(New Geometry.Vector3D(0, 0, 1), -(angle - lastAngle))
-        transform = transform.Translate(Geometry.Vector3D.Subtract(New Geometry.Vector3D(0, 0, 0), center))
+        transform = transform.Translate(New Geometry.Vector3D(0, 0, 0) - center)
         RotateSelection(transform)
         lastAngle = angle
     End Sub
@@ -395,7 +395,7 @@ Public Class RotateSelectionMode
                 Next
             Next
             For Each item3 In list
-                item3.RawValue = Matrix4.TransformPoint(item3.RawValue, transform)
+                item3.RawValue = item3.RawValue * transform
                 item3.Commit()
             Next
             For Each item4 In list2

@@ -129,11 +129,11 @@ Partial Public Class frmNetcon
         ' For the segment menus the Tag must be a NetconLineSegment, or the CType throws.
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(NetconData.DataFile, String.Format(Localisation.Translator.Translate("Pedestrian Crossing Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-        NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
-        ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
+        NetconDataTransyt.DiagramDataTransyt.ApplyLineChange(xLineSegment)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        ' Adding a bend also switches the link bend handles on. RefreshCheckedStates then brings the
         ' menu check marks in line with that option.
-        NetconDataTransyt.GraphicsOptionsTransyt.GraphicsOptionLinkAutoStraighten.Value = True
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
         RefreshCheckedStates()
 
     End Sub
@@ -144,19 +144,19 @@ Partial Public Class frmNetcon
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.EndBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.EndBend.Bend)
         Else
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.StartBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.StartBend.Bend)
         End If
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
     Private Sub mnuStraightedPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuStraightedPedCrossing.Click
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
-        xLineSegment.ParentLine.StraightenSegments()
+        xLineSegment.ParentLine.RemoveInnerBends()
 
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
     Private Sub mnuPedCrossingProperties_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingProperties.Click
         ' This acts on the current selection, not on the context menu Tag, so it shows whatever
@@ -256,7 +256,7 @@ Partial Public Class frmNetcon
             For Each lG As DiagramLink In NetconDataTransyt.DiagramDataTransyt.WorldTransyt.Links
                 If lG.xDataNodeItemLink Is xlinktoSplit Then
                     LinkId = lG.ID
-                    lG.line.StraightenSegments()
+                    lG.line.RemoveInnerBends()
                     pt2 = lG.line.StartBend.Position.Value
                     pt3 = lG.line.EndBend.Position.Value
 
@@ -273,25 +273,25 @@ Partial Public Class frmNetcon
             Dim i_link As IModelObject = InsertElement(xlinktoSplit, True)
             If Not i_link Is Nothing Then
                 Dim xcopylink As Link = CType(i_link, Link)
-                Dim p1 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.BendStart().Position.Value
-                Dim p2 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.BendEnd().Position.Value
+                Dim p1 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.FirstBend().Position.Value
+                Dim p2 As Framework.GenericClasses.Geometry.Vector3D = xlinktoSplit.Netcon.Bends.LastBend().Position.Value
 
                 ' Example: start (0,0), end (100,0), LinkArrowSize 2. Then p0 = (1,0), p5 =
                 ' (50,0), p3 = (40,0) and p4 = (60,0). The copy runs 0 to 40 and the original runs
                 ' 60 to 100, leaving a gap of ten arrow sizes at the midpoint.
-                Dim p0 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(p2, p1).Normalized()
+                Dim p0 As Framework.GenericClasses.Geometry.Vector3D = (p2 - p1).Normalized()
 
-                Dim p5 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.DivideByInt(Vector3D.Add(p2, p1), 2)
-                Dim p3 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Subtract(p5, Vector3D.ScaleByInt(Vector3D.Scale(p0, DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value), 5))
-                Dim p4 As Framework.GenericClasses.Geometry.Vector3D = Vector3D.Add(p5, Vector3D.ScaleByInt(Vector3D.Scale(p0, DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value), 5))
+                Dim p5 As Framework.GenericClasses.Geometry.Vector3D = (p2 + p1) / 2
+                Dim p3 As Framework.GenericClasses.Geometry.Vector3D = p5 - p0 * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
+                Dim p4 As Framework.GenericClasses.Geometry.Vector3D = p5 + p0 * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
 
                 ' The original keeps its old end point (pt3) and moves its start forward to p4.
                 ' The copy starts at the old start point (pt2) and stops at p3, so the copy lies
                 ' upstream of the original.
-                xlinktoSplit.Netcon.Bends.BendStart().Position.Value = p4
-                xlinktoSplit.Netcon.Bends.BendEnd().Position.Value = pt3
-                xcopylink.Netcon.Bends.BendStart().Position.Value = pt2
-                xcopylink.Netcon.Bends.BendEnd().Position.Value = p3
+                xlinktoSplit.Netcon.Bends.FirstBend().Position.Value = p4
+                xlinktoSplit.Netcon.Bends.LastBend().Position.Value = pt3
+                xcopylink.Netcon.Bends.FirstBend().Position.Value = pt2
+                xcopylink.Netcon.Bends.LastBend().Position.Value = p3
 
 
                 xlinktoSplit.Length.Value = New UnitDistance(slength / 2, Phase.Metre)
@@ -380,11 +380,11 @@ Partial Public Class frmNetcon
     Private Sub mnuAddLinkBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuAddLinkBend.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Link Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-        NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
-        ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
+        NetconDataTransyt.DiagramDataTransyt.ApplyLineChange(xLineSegment)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        ' Adding a bend also switches the link bend handles on. RefreshCheckedStates then brings the
         ' menu check marks in line with that option.
-        NetconDataTransyt.GraphicsOptionsTransyt.GraphicsOptionLinkAutoStraighten.Value = True
+        NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value = True
         RefreshCheckedStates()
     End Sub
     Private Sub mnuDeleteSegment_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteSegment.Click
@@ -394,18 +394,18 @@ Partial Public Class frmNetcon
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.EndBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.EndBend.Bend)
         Else
-            NetconDataTransyt.DiagramDataTransyt.RemoveIntermediateBends(xLineSegment.StartBend.Bend)
+            NetconDataTransyt.DiagramDataTransyt.ApplyModification(xLineSegment.StartBend.Bend)
         End If
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub mnuStraightenLink_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuStraightenLink.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
-        xLineSegment.ParentLine.StraightenSegments()
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
+        xLineSegment.ParentLine.RemoveInnerBends()
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
     Private Sub mnuLeftMovement_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuLeftMovement.Click
@@ -413,17 +413,17 @@ Partial Public Class frmNetcon
         ' Each click flips the flag, so clicking twice restores the first state. The bends are
         ' rebuilt so the movement arrows follow the new value.
         xLink.link.xDataNodeItemLink.Netcon.LeftUserMovement.Value = Not xLink.link.xDataNodeItemLink.Netcon.LeftUserMovement.Value
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(False, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(False, Me)
     End Sub
     Private Sub mnuStraightMovement_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuStraightMovement.Click
         Dim xLink As netcon.ViewDataNS.ViewObjectLink = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag)
         xLink.link.xDataNodeItemLink.Netcon.AheadUserMovement.Value = Not xLink.link.xDataNodeItemLink.Netcon.AheadUserMovement.Value
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(False, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(False, Me)
     End Sub
     Private Sub mnuRightMovement_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuRightMovement.Click
         Dim xLink As netcon.ViewDataNS.ViewObjectLink = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag)
         xLink.link.xDataNodeItemLink.Netcon.RightUserMovement.Value = Not xLink.link.xDataNodeItemLink.Netcon.RightUserMovement.Value
-        NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(False, Me)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(False, Me)
     End Sub
     Private Sub mnuPedDoubleHeaded_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuPedDoubleHeaded.Click
         Dim xLink As netcon.ViewDataNS.ViewObjectLink = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag)

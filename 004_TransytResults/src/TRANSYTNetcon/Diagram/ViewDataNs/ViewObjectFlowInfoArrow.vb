@@ -67,9 +67,9 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
         ''' </summary>
         Protected Overrides Sub Draw()
             ClearHighlight()
-            Dim vectorBox As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_0
-            Dim flowBoxDirection As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_1
-            Dim flowBoxYVector As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.vector3D_2
+            Dim vectorBox As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.Position
+            Dim flowBoxDirection As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.DirectionVector
+            Dim flowBoxYVector As Vector3D = viewObjectFlowInfoBox_0._arrowFrame.PerpendicularVector
             ' These locals take the box's head size, arrow length and box width. After
             ' LayoutArrows these are 1.45, 2.9 and 11.6.
             Dim box_textHeight As Double = viewObjectFlowInfoBox_0.ArrowHeadSize
@@ -90,19 +90,19 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 
             ' The stem starts VerticalOffset along the box's Y axis. It then runs BoxWidth along
             ' the box direction and ArrowLength along the arrow direction.
-            Dim arrowPt1 As Vector3D = Vector3D.Add(vectorBox, Vector3D.Scale(flowBoxYVector, VerticalOffset))
-            Dim arrowPt2 As Vector3D = Vector3D.Add(Vector3D.Add(vectorBox, Vector3D.Scale(flowBoxYVector, VerticalOffset)), Vector3D.Scale(flowBoxDirection, box_borderheight))
+            Dim arrowPt1 As Vector3D = vectorBox + flowBoxYVector * VerticalOffset
+            Dim arrowPt2 As Vector3D = vectorBox + flowBoxYVector * VerticalOffset + flowBoxDirection * box_borderheight
             Dim arrowPt3 As Vector3D = arrowPt2
-            Dim arrowPt4 As Vector3D = Vector3D.Add(arrowPt2, Vector3D.Scale(flowInfoArrow_0.Direction, box_borderWidth))
+            Dim arrowPt4 As Vector3D = arrowPt2 + flowInfoArrow_0.Direction * box_borderWidth
 
             Dim arrowHead1 As Vector3D = Nothing
             Dim arrowHead2 As Vector3D = Nothing
             Dim arrowHead3 As Vector3D = Nothing
             ' The head's base corners sit one head size either side of the stem end, and its tip
             ' one head size beyond. For example, 1.45 gives a head 2.9 wide and 1.45 deep.
-            arrowHead1 = Vector3D.Subtract(arrowPt4, Vector3D.Scale(flowArrowDirection, box_textHeight))
-            arrowHead2 = Vector3D.Add(arrowPt4, Vector3D.Scale(flowArrowDirection, box_textHeight))
-            arrowHead3 = Vector3D.Add(arrowPt4, Vector3D.Scale(flowInfoArrow_0.Direction, box_textHeight))
+            arrowHead1 = arrowPt4 - flowArrowDirection * box_textHeight
+            arrowHead2 = arrowPt4 + flowArrowDirection * box_textHeight
+            arrowHead3 = arrowPt4 + flowInfoArrow_0.Direction * box_textHeight
 
             OpenGL.GL.GLBegin(OpenGL.GL.gl_TRIANGLES)
             OpenGL.GL.GLVertex2d(arrowHead1.x, arrowHead1.y)
@@ -131,13 +131,13 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
 
             OpenGL.GL.GLPushMatrix()
             Dim flowBoxDirectionInvert As Vector3D = Nothing
-            flowBoxDirectionInvert = viewObjectFlowInfoBox_0._arrowFrame.vector3D_1
+            flowBoxDirectionInvert = viewObjectFlowInfoBox_0._arrowFrame.DirectionVector
 
             Dim box_textDirectionAngle As Double = flowBoxDirectionInvert.SignedAngleX(New Vector3D(0, 1, 0))
             Dim arrowText_boxSpace As Double = 1.8
             Dim arrowText_rotationFlip As Integer = 1
 
-            Dim textBox As Vector3D = Vector3D.Add(arrowPt1, Vector3D.Scale(flowBoxDirectionInvert, 0.5))
+            Dim textBox As Vector3D = arrowPt1 + flowBoxDirectionInvert * 0.5
             ' When method_3 returns True, the label turns a further 180 degrees and prints with
             ' flip -1.
             If NetconData.Camera.IsFacing(flowBoxDirectionInvert) = True Then
@@ -158,17 +158,17 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             ' Option2, or any mode not listed, leaves the label empty, so only the trailing space
             ' is printed.
             Dim flowInfoArrowInfoString As String = ""
-            Select Case netconData_0.GraphicsOptionsTransyt.enum217_0
+            Select Case netconData_0.GraphicsOptionsTransyt.DisplayMode
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option0
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_0)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Normal)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option1
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_1)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Bus)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option2
                     flowInfoArrowInfoString = ""
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option3
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_2)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Tram)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option4
-                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.const_3)
+                    flowInfoArrowInfoString = flowInfoArrow_0(DiagramModel.FlowInfoArrow.ValidatorKind.Total)
             End Select
 
 

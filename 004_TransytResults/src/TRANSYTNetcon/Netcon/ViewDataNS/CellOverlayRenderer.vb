@@ -37,19 +37,19 @@ Partial Public Class CellOverlayRenderer
         Dim scale As Double = 1.0#
         Select Case displayMode
             Case LinkDisplayMode.Flow
-                scale = netconView.GraphicsOptionsFileTransyt.FlowBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmFlowScaler.Value / 100
                 If compact Then
                     scale /= 5
                 End If
             Case LinkDisplayMode.Queues
-                scale = netconView.GraphicsOptionsFileTransyt.CellBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmOccupancyScaler.Value / 100
             Case LinkDisplayMode.Occupancy
-                scale = netconView.GraphicsOptionsFileTransyt.CellBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmOccupancyScaler.Value / 100
                 If compact Then
                     scale /= 20
                 End If
             Case LinkDisplayMode.Traffic
-                scale = netconView.GraphicsOptionsFileTransyt.CellBoxScale.Value / 100
+                scale = netconView.GraphicsOptionsFileTransyt.LinkCtmOccupancyScaler.Value / 100
                 If compact Then
                     scale /= 20
                 End If
@@ -163,7 +163,7 @@ Partial Public Class CellOverlayRenderer
                 ' line, e.g. a scaled value of 50 spans ±5 units.
                 If ShowCellSplitInOutFlows = True Then
                     CellHeight = CellValue
-                    Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                    Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                     CellYOffest = -(BandwidthOfBand / 2)
                     CELLthickness = BandwidthOfBand
                 Else
@@ -312,7 +312,7 @@ Partial Public Class CellOverlayRenderer
 
                     If ShowCellSplitInOutFlows = True Then
                         CellHeight = CellValue
-                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                         CellYOffest = -(BandwidthOfBand / 2)
                         CELLthickness = BandwidthOfBand
                     Else
@@ -458,7 +458,7 @@ Partial Public Class CellOverlayRenderer
 
                     If ShowCellSplitInOutFlows = True Then
                         CellHeight = CellValue
-                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                         CellYOffest = -(BandwidthOfBand / 2)
                         CELLthickness = BandwidthOfBand
                     Else
@@ -616,7 +616,7 @@ Partial Public Class CellOverlayRenderer
 
                     If ShowCellSplitInOutFlows = True Then
                         CellHeight = CellValue
-                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxBandwidth.Value
+                        Dim BandwidthOfBand As Double = 20 * netconView.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
                         CellYOffest = -(BandwidthOfBand / 2)
                         CELLthickness = BandwidthOfBand
                     Else
@@ -696,12 +696,12 @@ Partial Public Class CellOverlayRenderer
 
             ' For a segment in the XY plane, crossing the unit direction with +Z gives a unit
             ' vector across the segment, and all offsets are taken along it.
-            Dim VectorDirectionSegment As Vector3D = Vector3D.Subtract(p2, p1).Normalized().Cross(New Vector3D(0, 0, 1))
-            Dim point4 As Vector3D = Vector3D.Add(p1, Vector3D.Scale(VectorDirectionSegment, SmallBoxOppositeSideCornerOffsetposition * 0.1))
-            Dim point3 As Vector3D = Vector3D.Add(point4, Vector3D.Scale(VectorDirectionSegment, SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+            Dim VectorDirectionSegment As Vector3D = (p2 - p1).Normalized().Cross(New Vector3D(0, 0, 1))
+            Dim point4 As Vector3D = p1 + VectorDirectionSegment * (SmallBoxOppositeSideCornerOffsetposition * 0.1)
+            Dim point3 As Vector3D = point4 + VectorDirectionSegment * (SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             Dim point2 As Vector3D
-            Dim point1 As Vector3D = Vector3D.Add(p2, Vector3D.Scale(VectorDirectionSegment, SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-            point2 = Vector3D.Add(point1, Vector3D.Scale(VectorDirectionSegment, SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            Dim point1 As Vector3D = p2 + VectorDirectionSegment * (SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+            point2 = point1 + VectorDirectionSegment * (SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             columnBoxPoly = New BoundingQuad With {.Normal = VectorZero, .Vertex0 = point4, .Vertex1 = point3, .Vertex2 = point2, .Vertex3 = point1, .Source = CellOverlayColur}
         Else
             columnBoxPoly = Nothing
@@ -721,7 +721,7 @@ Partial Public Class CellOverlayRenderer
         ElseIf fraction >= 1 Then
             point = segmentEnds.Item2
         Else
-            point = Vector3D.Add(segmentEnds.Item1, Vector3D.Scale(Vector3D.Subtract(segmentEnds.Item2, segmentEnds.Item1), fraction))
+            point = segmentEnds.Item1 + (segmentEnds.Item2 - segmentEnds.Item1) * fraction
         End If
         Return point
     End Function
@@ -758,9 +758,9 @@ Partial Public Class CellOverlayRenderer
         Dim BoundaryOffset As Double = 0.0#
         BoundaryOffset = ColourBandLeftoffset
 
-        If Not linknet.LineSegment.IsValidRange(StartLateralPosition, EndLateralPosition) Then
+        If Not linknet.LineSegment.OverlapsRange(StartLateralPosition, EndLateralPosition) Then
             Return columnbuildercell
-        ElseIf singlecolour AndAlso Not linknet.LineSegment.IsRangeOnSegment(StartLateralPosition, EndLateralPosition) Then
+        ElseIf singlecolour AndAlso Not linknet.LineSegment.IsNearRange(StartLateralPosition, EndLateralPosition) Then
             Return columnbuildercell
         End If
 
@@ -773,36 +773,36 @@ Partial Public Class CellOverlayRenderer
         ' corners come from the bend between the two. The cell then follows the joint instead of
         ' overshooting it.
         If linknet.StartBend.StartSegment IsNot Nothing Then
-            If linknet.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+            If linknet.LineSegment.ContainsFraction(StartLateralPosition) Then
+                Dim startPoint As Vector3D = linknet.LineSegment.GetPositionAt(StartLateralPosition, PositionMode.ExtendBoth).Position
                 ' The outer edge sits at BoundaryOffset minus the first offset × 0.1 along the
                 ' perpendicular, and the inner edge a further thickness × 0.1 inwards. E.g. an
                 ' offset of -10 with thickness 10 gives edges at +1 and 0.
-                StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-                StartInner = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+                StartOuter = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+                StartInner = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             Else
                 StartOuter = GeometryRenderer.InterpolateBendPosition(linknet.StartBend.StartSegment.LineSegment, linknet.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
                 StartInner = GeometryRenderer.InterpolateBendPosition(linknet.StartBend.StartSegment.LineSegment, linknet.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = linknet.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
-            StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-            StartInner = Vector3D.Add(startPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+            Dim startPoint As Vector3D = linknet.LineSegment.GetPositionAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+            StartOuter = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+            StartInner = startPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
         End If
 
         If linknet.EndBend.EndSegment IsNot Nothing Then
-            If linknet.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-                EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-                EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            If linknet.LineSegment.ContainsFraction(EndLateralPosition) Then
+                Dim endPoint As Vector3D = linknet.LineSegment.GetPositionAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+                EndOuter = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+                EndInner = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             Else
                 EndOuter = GeometryRenderer.InterpolateBendPosition(linknet.LineSegment, linknet.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
                 EndInner = GeometryRenderer.InterpolateBendPosition(linknet.LineSegment, linknet.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = linknet.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-            EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-            EndInner = Vector3D.Add(endPoint, Vector3D.Scale(linknet.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            Dim endPoint As Vector3D = linknet.LineSegment.GetPositionAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+            EndOuter = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+            EndInner = endPoint + linknet.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
         End If
 
         Dim VectorZero As New Vector3D(0, 0, 1)
@@ -823,14 +823,14 @@ Partial Public Class CellOverlayRenderer
         Else
             ' The base is lifted by zOffset and the top by tNoramlOffset along +Z; no bottom face
             ' is built.
-            Dim BottomStartOuter As Vector3D = Vector3D.Add(StartOuter, Vector3D.Scale(VectorZero, zOffset))
-            Dim BottomEndOuter As Vector3D = Vector3D.Add(EndOuter, Vector3D.Scale(VectorZero, zOffset))
-            Dim BottomEndInner As Vector3D = Vector3D.Add(EndInner, Vector3D.Scale(VectorZero, zOffset))
-            Dim BottomStartInner As Vector3D = Vector3D.Add(StartInner, Vector3D.Scale(VectorZero, zOffset))
-            Dim TopStartOuter As Vector3D = Vector3D.Add(StartOuter, Vector3D.Scale(VectorZero, tNoramlOffset))
-            Dim TopEndOuter As Vector3D = Vector3D.Add(EndOuter, Vector3D.Scale(VectorZero, tNoramlOffset))
-            Dim TopEndInner As Vector3D = Vector3D.Add(EndInner, Vector3D.Scale(VectorZero, tNoramlOffset))
-            Dim TopStartInner As Vector3D = Vector3D.Add(StartInner, Vector3D.Scale(VectorZero, tNoramlOffset))
+            Dim BottomStartOuter As Vector3D = StartOuter + VectorZero * zOffset
+            Dim BottomEndOuter As Vector3D = EndOuter + VectorZero * zOffset
+            Dim BottomEndInner As Vector3D = EndInner + VectorZero * zOffset
+            Dim BottomStartInner As Vector3D = StartInner + VectorZero * zOffset
+            Dim TopStartOuter As Vector3D = StartOuter + VectorZero * tNoramlOffset
+            Dim TopEndOuter As Vector3D = EndOuter + VectorZero * tNoramlOffset
+            Dim TopEndInner As Vector3D = EndInner + VectorZero * tNoramlOffset
+            Dim TopStartInner As Vector3D = StartInner + VectorZero * tNoramlOffset
 
             Dim TopFace As BoundingQuad = New BoundingQuad
             TopFace.Vertex0 = TopStartOuter
@@ -863,7 +863,7 @@ Partial Public Class CellOverlayRenderer
             InnerFace.Vertex3 = TopEndInner
             ' Side normals point outwards: the inner and start faces use the negated perpendicular
             ' and the negated direction.
-            InnerFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorPerpendicular)
+            InnerFace.Normal = New Vector3D(0, 0, 0) - linknet.VectorPerpendicular
             InnerFace.Source = CellOverlayColur
 
             Dim StartFace As BoundingQuad = New BoundingQuad
@@ -871,7 +871,7 @@ Partial Public Class CellOverlayRenderer
             StartFace.Vertex1 = BottomStartOuter
             StartFace.Vertex2 = TopStartOuter
             StartFace.Vertex3 = TopStartInner
-            StartFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorDirection)
+            StartFace.Normal = New Vector3D(0, 0, 0) - linknet.VectorDirection
             StartFace.Source = CellOverlayColur
 
             columnbuildercell.Add(TopFace)
@@ -912,7 +912,7 @@ Partial Public Class CellOverlayRenderer
         ' Always 0 here, so the corners are measured from the offset point itself.
         Dim BoundaryOffset As Double = 0.0#
 
-        If Not smallBoxGaps.LineSegment.IsValidRange(StartLateralPosition, EndLateralPosition) Then
+        If Not smallBoxGaps.LineSegment.OverlapsRange(StartLateralPosition, EndLateralPosition) Then
             Return ReturnColumn
         End If
 
@@ -922,33 +922,33 @@ Partial Public Class CellOverlayRenderer
         Dim EndOuter As Vector3D
 
         If smallBoxGaps.StartBend.StartSegment IsNot Nothing Then
-            If smallBoxGaps.LineSegment.IsOnStraightPart(StartLateralPosition) Then
-                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
-                StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-                StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+            If smallBoxGaps.LineSegment.IsWithinRange(StartLateralPosition) Then
+                Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+                StartOuter = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+                StartInner = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             Else
                 StartOuter = GeometryRenderer.InterpolatePosition(smallBoxGaps.StartBend.StartSegment.LineSegment, smallBoxGaps.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
                 StartInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.StartBend.StartSegment.LineSegment, smallBoxGaps.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
             End If
         Else
-            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(StartLateralPosition, PositionMode.ExtendBoth).Position
-            StartOuter = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1))
-            StartInner = Vector3D.Add(startPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1))
+            Dim startPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(StartLateralPosition, PositionMode.ExtendBoth).Position
+            StartOuter = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1)
+            StartInner = startPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition * 0.1 - SmallBoxTowardsArrowCornerOffsetposition * 0.1)
         End If
 
         If smallBoxGaps.EndBend.EndSegment IsNot Nothing Then
-            If smallBoxGaps.LineSegment.IsOnStraightPart(EndLateralPosition) Then
-                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-                EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-                EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            If smallBoxGaps.LineSegment.IsWithinRange(EndLateralPosition) Then
+                Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+                EndOuter = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+                EndInner = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             Else
                 EndOuter = GeometryRenderer.InterpolatePosition(smallBoxGaps.LineSegment, smallBoxGaps.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
                 EndInner = GeometryRenderer.InterpolatePosition(smallBoxGaps.LineSegment, smallBoxGaps.EndBend.EndSegment.LineSegment, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
             End If
         Else
-            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetFrameAt(EndLateralPosition, PositionMode.ExtendBoth).Position
-            EndOuter = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1))
-            EndInner = Vector3D.Add(endPoint, Vector3D.Scale(smallBoxGaps.VectorPerpendicular, BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1))
+            Dim endPoint As Vector3D = smallBoxGaps.LineSegment.GetPointAt(EndLateralPosition, PositionMode.ExtendBoth).Position
+            EndOuter = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1)
+            EndInner = endPoint + smallBoxGaps.VectorPerpendicular * (BoundaryOffset - SmallBoxOppositeSideCornerOffsetposition2 * 0.1 - SmallBoxTowardsArrowCornerOffsetposition2 * 0.1)
         End If
 
         Dim VectorZero As New Vector3D(0, 0, 1)
@@ -964,16 +964,16 @@ Partial Public Class CellOverlayRenderer
             ReturnColumn.Add(rectColInnerbound)
             rectColInnerbound.Label = ColourBandOverlayString
         Else
-            Dim BaseOffset As Vector3D = Vector3D.Scale(VectorZero, zOffset)
-            Dim TopOffset As Vector3D = Vector3D.Scale(VectorZero, tNoramlOffset)
-            Dim BottomStartOuter As Vector3D = Vector3D.Add(StartOuter, BaseOffset)
-            Dim BottomEndOuter As Vector3D = Vector3D.Add(EndOuter, BaseOffset)
-            Dim BottomEndInner As Vector3D = Vector3D.Add(EndInner, BaseOffset)
-            Dim BottomStartInner As Vector3D = Vector3D.Add(StartInner, BaseOffset)
-            Dim TopStartOuter As Vector3D = Vector3D.Add(StartOuter, TopOffset)
-            Dim TopEndOuter As Vector3D = Vector3D.Add(EndOuter, TopOffset)
-            Dim TopEndInner As Vector3D = Vector3D.Add(EndInner, TopOffset)
-            Dim TopStartInner As Vector3D = Vector3D.Add(StartInner, TopOffset)
+            Dim BaseOffset As Vector3D = VectorZero * zOffset
+            Dim TopOffset As Vector3D = VectorZero * tNoramlOffset
+            Dim BottomStartOuter As Vector3D = StartOuter + BaseOffset
+            Dim BottomEndOuter As Vector3D = EndOuter + BaseOffset
+            Dim BottomEndInner As Vector3D = EndInner + BaseOffset
+            Dim BottomStartInner As Vector3D = StartInner + BaseOffset
+            Dim TopStartOuter As Vector3D = StartOuter + TopOffset
+            Dim TopEndOuter As Vector3D = EndOuter + TopOffset
+            Dim TopEndInner As Vector3D = EndInner + TopOffset
+            Dim TopStartInner As Vector3D = StartInner + TopOffset
 
             Dim TopFace As BoundingQuad = New BoundingQuad
             TopFace.Vertex0 = TopStartOuter
@@ -1004,7 +1004,7 @@ Partial Public Class CellOverlayRenderer
             InnerFace.Vertex1 = BottomStartInner
             InnerFace.Vertex2 = TopStartInner
             InnerFace.Vertex3 = TopEndInner
-            InnerFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), smallBoxGaps.VectorPerpendicular)
+            InnerFace.Normal = New Vector3D(0, 0, 0) - smallBoxGaps.VectorPerpendicular
             InnerFace.Source = CellOverlayColur
 
             Dim StartFace As BoundingQuad = New BoundingQuad
@@ -1012,7 +1012,7 @@ Partial Public Class CellOverlayRenderer
             StartFace.Vertex1 = BottomStartOuter
             StartFace.Vertex2 = TopStartOuter
             StartFace.Vertex3 = TopStartInner
-            StartFace.Normal = Vector3D.Subtract(New Vector3D(0, 0, 0), smallBoxGaps.VectorDirection)
+            StartFace.Normal = New Vector3D(0, 0, 0) - smallBoxGaps.VectorDirection
             StartFace.Source = CellOverlayColur
 
             ReturnColumn.Add(TopFace)
@@ -1100,8 +1100,8 @@ Partial Public Class CellOverlayRenderer
             If filterlEFTHANDLinks = True Then
                 ' Negating both the direction and the perpendicular turns the triangle round about
                 ' the same base point.
-                VectorOPlinksDirection = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorDirection)
-                VectorOPlinksPerpendicular = Vector3D.Subtract(New Vector3D(0, 0, 0), linknet.VectorPerpendicular)
+                VectorOPlinksDirection = New Vector3D(0, 0, 0) - linknet.VectorDirection
+                VectorOPlinksPerpendicular = New Vector3D(0, 0, 0) - linknet.VectorPerpendicular
             Else
                 VectorOPlinksDirection = linknet.VectorDirection
                 VectorOPlinksPerpendicular = linknet.VectorPerpendicular
@@ -1163,10 +1163,10 @@ Partial Public Class CellOverlayRenderer
                         CellValue = TheCellAccumulators.Values(cellat)
                         ' E.g. a slot 0.25 wide starting at 0.5 puts the arrow at 0.6875, or at
                         ' 0.5625 when reversed.
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.ExtendBoth)
+                        sampleZ = linknet.LineSegment.GetPositionAt(StartPositionFraction + BoxToBoxGap * 0.75, PositionMode.ExtendBoth)
                     Else
                         CellValue = TheCellAccumulators.Values(EndCellInputIndex - cellat)
-                        sampleZ = linknet.LineSegment.GetFrameAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.ExtendBoth)
+                        sampleZ = linknet.LineSegment.GetPositionAt(StartPositionFraction + BoxToBoxGap * 0.25, PositionMode.ExtendBoth)
                     End If
 
                     If sampleZ Is Nothing = False Then
@@ -1249,8 +1249,8 @@ Partial Public Class CellOverlayRenderer
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
                     Dim pLocation As Vector3D = Nothing
-                    If linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth) Is Nothing = False Then
-                        pLocation = linknet.LineSegment.GetFrameAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth).Position
+                    If linknet.LineSegment.GetPositionAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth) Is Nothing = False Then
+                        pLocation = linknet.LineSegment.GetPositionAt((StartPositionFraction + BoxToBoxGap / 2), PositionMode.ExtendBoth).Position
                     End If
 
                     If pLocation Is Nothing = False Then
@@ -1329,7 +1329,7 @@ Partial Public Class CellOverlayRenderer
 
                     Dim CellValue As Double = TheCellAccumulators.Values(cellat)
                     ' evaluate horizontal position of fraction between start and stop points.
-                    Dim sample As LineFrame = linknet.LineSegment.GetFrameAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.ExtendBoth)
+                    Dim sample As LineFrame = linknet.LineSegment.GetPointAt(StartPositionFraction + (BoxToBoxGap / 2), PositionMode.ExtendBoth)
                     If sample Is Nothing = False Then
                         Dim pLocation As Vector3D = sample.Position
                         Lanepolys.Add(BuildLaneArrow(netconView, linknet, CellValue, pLocation))
@@ -1354,13 +1354,13 @@ Partial Public Class CellOverlayRenderer
         Dim MarginZero As Double = GetStyleScale(netconView, LinkDisplayMode.Flow, False)
         StandardOverLaysDeemed *= MarginZero
         Dim pointAsBase As Vector3D = p
-        Dim VectorOP As Vector3D = Vector3D.Add(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(linknet.VectorDirection, StandardOverLaysDeemed), 2))
-        Dim VectorOPLatSkeweI As Vector3D = Vector3D.Subtract(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(linknet.VectorDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(linknet.VectorPerpendicular, StandardOverLaysDeemed))
-        Dim VectorOPLatSkewEr As Vector3D = Vector3D.Add(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(linknet.VectorDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(linknet.VectorPerpendicular, StandardOverLaysDeemed))
+        Dim VectorOP As Vector3D = pointAsBase + linknet.VectorDirection * StandardOverLaysDeemed / 2
+        Dim VectorOPLatSkeweI As Vector3D = pointAsBase - linknet.VectorDirection * StandardOverLaysDeemed / 2 - linknet.VectorPerpendicular * StandardOverLaysDeemed
+        Dim VectorOPLatSkewEr As Vector3D = pointAsBase - linknet.VectorDirection * StandardOverLaysDeemed / 2 + linknet.VectorPerpendicular * StandardOverLaysDeemed
         Dim NewPolyfeature2 As New BoundingTriangle With {
-            .Vertex0 = VectorOP,
-            .Vertex1 = VectorOPLatSkeweI,
-            .Vertex2 = VectorOPLatSkewEr}
+            .point0 = VectorOP,
+            .point1 = VectorOPLatSkeweI,
+            .point2 = VectorOPLatSkewEr}
 
         Return NewPolyfeature2
     End Function
@@ -1382,13 +1382,13 @@ Partial Public Class CellOverlayRenderer
         Dim MarginZero As Double = GetStyleScale(netconView, LinkDisplayMode.Flow, filterlEFTHANDLinks)
         StandardOverLaysDeemed *= MarginZero
         Dim pointAsBase As Vector3D = p
-        Dim VectorOP As Vector3D = Vector3D.Add(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(VectorOPlinksDirection, StandardOverLaysDeemed), 2))
-        Dim VectorOPLatSkeweI As Vector3D = Vector3D.Subtract(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(VectorOPlinksDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(VectorOPlinksPerpendicular, StandardOverLaysDeemed))
-        Dim VectorOPLatSkewEr As Vector3D = Vector3D.Add(Vector3D.Subtract(pointAsBase, Vector3D.DivideByInt(Vector3D.Scale(VectorOPlinksDirection, StandardOverLaysDeemed), 2)), Vector3D.Scale(VectorOPlinksPerpendicular, StandardOverLaysDeemed))
+        Dim VectorOP As Vector3D = pointAsBase + VectorOPlinksDirection * StandardOverLaysDeemed / 2
+        Dim VectorOPLatSkeweI As Vector3D = pointAsBase - VectorOPlinksDirection * StandardOverLaysDeemed / 2 - VectorOPlinksPerpendicular * StandardOverLaysDeemed
+        Dim VectorOPLatSkewEr As Vector3D = pointAsBase - VectorOPlinksDirection * StandardOverLaysDeemed / 2 + VectorOPlinksPerpendicular * StandardOverLaysDeemed
         Dim NewPolyfeature2 As New BoundingTriangle With {
-            .Vertex0 = VectorOP,
-            .Vertex1 = VectorOPLatSkeweI,
-            .Vertex2 = VectorOPLatSkewEr
+            .point0 = VectorOP,
+            .point1 = VectorOPLatSkeweI,
+            .point2 = VectorOPLatSkewEr
         }
 
         Return NewPolyfeature2
@@ -1404,9 +1404,9 @@ Partial Public Class CellOverlayRenderer
         Colour0.ApplyGlColorWithAlpha(0.8)
         OpenGL.GL.GLBegin(OpenGL.GL.gl_TRIANGLES)
         For Each arrowhead As BoundingTriangle In list_0
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex0.x, arrowhead.Vertex0.y, arrowhead.Vertex0.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex1.x, arrowhead.Vertex1.y, arrowhead.Vertex1.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex2.x, arrowhead.Vertex2.y, arrowhead.Vertex2.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point0.x, arrowhead.point0.y, arrowhead.point0.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point1.x, arrowhead.point1.y, arrowhead.point1.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point2.x, arrowhead.point2.y, arrowhead.point2.z)
         Next
         OpenGL.GL.GLEnd()
 
@@ -1417,9 +1417,9 @@ Partial Public Class CellOverlayRenderer
 
         For Each arrowhead As BoundingTriangle In list_0
             OpenGL.GL.GLBegin(OpenGL.GL.gl_LINE_LOOP)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex0.x, arrowhead.Vertex0.y, arrowhead.Vertex0.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex1.x, arrowhead.Vertex1.y, arrowhead.Vertex1.z)
-            OpenGL.GL.GLVertex3d(arrowhead.Vertex2.x, arrowhead.Vertex2.y, arrowhead.Vertex2.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point0.x, arrowhead.point0.y, arrowhead.point0.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point1.x, arrowhead.point1.y, arrowhead.point1.z)
+            OpenGL.GL.GLVertex3d(arrowhead.point2.x, arrowhead.point2.y, arrowhead.point2.z)
             OpenGL.GL.GLEnd()
         Next
 
@@ -1621,34 +1621,34 @@ Partial Public Class CellOverlayRenderer
 
 
             Case OverlayBoxType.Dos
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.Dos, Cellproperty00)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.Dos, Cellproperty00)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.Prc
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.Prc, Cellproperty11)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.Prc, Cellproperty11)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.MeanDelay
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.MeanDelay, Cellproperty22)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.MeanDelay, Cellproperty22)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.MeanStops
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.MeanStops, Cellproperty33)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.MeanStops, Cellproperty33)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.JourneySpeed
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.JourneySpeed, Cellproperty44)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.JourneySpeed, Cellproperty44)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.UtilisedStorage
-                Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.UtilisedStorage, Cellproperty55)
+                Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.UtilisedStorage, Cellproperty55)
                 colorvalue = x.Colour
                 boxAlpha = x.Alpha
             Case OverlayBoxType.OptimisationLevel
                 ' An optimisation level of 0 shows white, and streams that are not signal
                 ' controlled are white whatever their level.
                 If Cellproperty66 <> 0 Then
-                    Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.OptimisationLevel, Cellproperty66)
+                    Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.OptimisationLevel, Cellproperty66)
                     colorvalue = x.Colour
                     boxAlpha = x.Alpha
                 Else
@@ -1667,7 +1667,7 @@ Partial Public Class CellOverlayRenderer
 
                     ' The style is looked up by the character code of the first LoS character,
                     ' e.g. "A" gives 65.
-                    Dim x As IStyledLabel = netconView.CellOverlayColours.GetStyle(OverlayBoxType.LevelOfService, Asc(CellPropertyLoS))
+                    Dim x As IStyledLabel = netconView.CellOverlayColours.FindBand(OverlayBoxType.LevelOfService, Asc(CellPropertyLoS))
                     colorvalue = x.Colour
                     boxAlpha = x.Alpha
                 End If
@@ -1708,7 +1708,7 @@ Partial Public Class CellOverlayRenderer
     Public Shared Function GetFlowEntries(netconView As TransytNetconView, trafficstreamItem As TrafficstreamDiagramItem) As SortedDictionary(Of String, FlowEntry)
 
         Dim FlowFromUpstream As Boolean = False
-        If netconView.DataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.CalculatePathSegmentResults.Value = False AndAlso netconView.GraphicsOptionsTransyt.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option2 AndAlso netconView.GraphicsOptionsTransyt.Options.IsVisible = False AndAlso netconView.GraphicsOptionsTransyt.Options.LabelSource = DisplayOptions.LabelSourceKind.Default Then
+        If netconView.DataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.CalculatePathSegmentResults.Value = False AndAlso netconView.GraphicsOptionsTransyt.Options.ColorScheme = DisplayOptions.ColorSchemeKind.Option2 AndAlso netconView.GraphicsOptionsTransyt.Options.IsVisible = False AndAlso netconView.GraphicsOptionsTransyt.Options.LabelMode = DisplayOptions.LabelModeKind.Option0 Then
             FlowFromUpstream = True
         End If
 
@@ -1819,7 +1819,7 @@ Partial Public Class CellOverlayRenderer
                 ' After the 0.1 scaling, an offset of -ArmWidth × 10 with the same thickness spans
                 ' from the lane offset out to ArmWidth beyond it.
                 Dim CellTextOffset As Double = netconView.DataFileTransyt.TransytData.Netcon.Settings.Arms.ArmWidth.Value * 10
-                Dim tUniqueLinkId As Double = streamItem.ParentArm.GetLaneOffset(laneDisplay.DiagramObject.XDataNodeItem, IDX_LINK)
+                Dim tUniqueLinkId As Double = streamItem.ParentArm.GetCachedDistance(laneDisplay.DiagramObject.XDataNodeItem, IDX_LINK)
                 Dim CommentText As Double = CellDriver.Flow.hour
 
                 Dim Lanepolys As New List(Of BoundingQuad)
@@ -1842,9 +1842,9 @@ Partial Public Class CellOverlayRenderer
                     ' The text is centred on the quad and turned to its edge direction. It is
                     ' rotated a further half turn when the camera reports that direction as not
                     ' facing the viewer.
-                    Dim centerPercentageOfBand As Vector3D = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(Vector3D.Add(labelQuad.Vertex0, labelQuad.Vertex1), labelQuad.Vertex2), labelQuad.Vertex3), 4)
+                    Dim centerPercentageOfBand As Vector3D = (labelQuad.Vertex0 + labelQuad.Vertex1 + labelQuad.Vertex2 + labelQuad.Vertex3) / 4
                     OpenGL.GL.GLTranslated(centerPercentageOfBand.x, centerPercentageOfBand.y, 0)
-                    Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
+                    Dim labelDirection As Vector3D = (labelQuad.Vertex1 - labelQuad.Vertex0).Normalized()
 
                     Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
                     If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI
@@ -1889,7 +1889,7 @@ Partial Public Class CellOverlayRenderer
         ' 100/200 = 0.025.
         Dim fractionEquivalentHeightOfCellMeasurement As Double = 1 / NumberOfcells * (LengthOfCell / LinkNetLengthGraphicGraphicUnitsForHeightOfCellGap)
         Dim IDX_LINK As Integer = IIf(netconView.DataFileTransyt.TransytData.FileDescription.DrivingSide.Value = DrivingSideSetting.DrivingSide.Left, 0, 1)
-        Dim tUniqueLinkId As Double = trafficstreamItem.ParentArm.GetLaneOffset(Cell.DiagramObject.XDataNodeItem, IDX_LINK)
+        Dim tUniqueLinkId As Double = trafficstreamItem.ParentArm.GetCachedDistance(Cell.DiagramObject.XDataNodeItem, IDX_LINK)
 
         ' FractionCellIfollow 1 gives the last slot, from 1 - f to 1, and each further unit moves
         ' the box back one slot. The first tenth of every slot is left empty as a gap.
@@ -1918,10 +1918,10 @@ Partial Public Class CellOverlayRenderer
 
                 OpenGL.GL.GLPushMatrix()
 
-                Dim centerPercentageOfBand As Vector3D = Vector3D.DivideByInt(Vector3D.Add(Vector3D.Add(Vector3D.Add(labelQuad.Vertex0, labelQuad.Vertex1), labelQuad.Vertex2), labelQuad.Vertex3), 4)
+                Dim centerPercentageOfBand As Vector3D = (labelQuad.Vertex0 + labelQuad.Vertex1 + labelQuad.Vertex2 + labelQuad.Vertex3) / 4
                 OpenGL.GL.GLTranslated(centerPercentageOfBand.x, centerPercentageOfBand.y, 0)
 
-                Dim labelDirection As Vector3D = Vector3D.Subtract(labelQuad.Vertex1, labelQuad.Vertex0).Normalized()
+                Dim labelDirection As Vector3D = (labelQuad.Vertex1 - labelQuad.Vertex0).Normalized()
 
                 Dim labelAngle As Double = labelDirection.SignedAngleX(New Vector3D(0, 1, 0))
                 If viewWorld.Camera.IsFacing(labelDirection) = False Then labelAngle += Math.PI
@@ -2002,7 +2002,7 @@ Partial Public Class CellOverlayRenderer
         Dim LinkNetLengthGraphicGraphicUnitsForHeightOfCellGap As Double = linknet.ParentLine.Line.GraphicalLength / netconView.ViewWorld.Scale.Scale.Scale
 
         Dim IDX_LINK As Integer = IIf(netconView.DataFileTransyt.TransytData.FileDescription.DrivingSide.Value = DrivingSideSetting.DrivingSide.Left, 0, 1)
-        Dim tUniqueLinkId As Double = laneDisplay.lane.ParentTrafficstream.ParentArm.GetLaneOffset(laneDisplay.lane.xDataNodeItemLane, IDX_LINK)
+        Dim tUniqueLinkId As Double = laneDisplay.lane.ParentTrafficstream.ParentArm.GetCachedDistance(laneDisplay.lane.xDataNodeItemLane, IDX_LINK)
 
         Dim singleSemi As Double = netconView.DataFileTransyt.TransytData.Netcon.Settings.Arms.ArmWidth.Value * 10
         ' E.g. a 100 m stream with a PCU length of 5 gives 20 cells. On a link scaled to 200, PCUs

@@ -308,10 +308,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 foreColour.ApplyGlColorWithAlpha(1)
 
                 Dim scale As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.TextScale.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorTextSize.Value
 
                 Dim offsetY As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
                 If Connection.ConnectorText IsNot Nothing Then
 
@@ -350,7 +350,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(angle) - 90, 0, 0, 1)
 
                     ' Missing text prints as an empty string.
-                    Dim text As String = If(Connection.ConnectorText.Text, "")
+                    Dim text As String = If(Connection.ConnectorText.DisplayValue, "")
 
                     Dim posX As Double = 0
 
@@ -378,7 +378,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorFlowCones.Value Then
 
                 Dim highlight As Colour =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorHighlightColour.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorFlowConeColour.Value
 
                 If HasState(1, Nothing) Then
                     highlight = highlight.BlendWithWhite()
@@ -387,15 +387,15 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' The vector is perpendicular to the chord from the start bend to the end bend,
                 ' taken in the XY plane and scaled by ArrowScale2.
                 Dim halfWidth As Vector3D =
-                    Vector3D.Scale(Vector3D.Subtract(_line.EndBend.Bend.Position.Value,
+                    ((_line.EndBend.Bend.Position.Value -
                                                      _line.StartBend.Bend.Position.Value).Cross(
-                                       New Vector3D(0, 0, 1)).Normalized(),
+                                       New Vector3D(0, 0, 1)).Normalized() *
                                    NetconDataTransyt.GraphicsOptionsTransyt.ArrowScale2)
 
                 Dim xPos1 As Vector3D =
-                    Vector3D.Add(_line.EndBend.Bend.Position.Value, halfWidth)
+                    (_line.EndBend.Bend.Position.Value + halfWidth)
                 Dim xPos2 As Vector3D =
-                    Vector3D.Subtract(_line.EndBend.Bend.Position.Value, halfWidth)
+                    (_line.EndBend.Bend.Position.Value - halfWidth)
 
                 ' The cone's base is at the end bend and its tip at the start bend, so it narrows
                 ' toward the start.
@@ -424,7 +424,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawSegmentEnd(segment As NetconLineSegment)
 
             Dim connectorWidth As Double =
-                NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
             ' The BackgroundAndNumbersOnly style and hidden connectors both suppress the connector
             ' body and its arrow.
@@ -432,7 +432,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
 
                 Dim connectorColour As Colour =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorColour.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
 
                 If HasState(1, Nothing) Then
                     connectorColour = connectorColour.BlendWithWhite()
@@ -443,17 +443,17 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' Corners are offset by half the connector width on either side. The order A, B,
                 ' C, D walks the perimeter: end−, start−, start+, end+.
                 Dim pointA As Vector3D =
-                    Vector3D.Subtract(segment.VertexEnd,
-                                      Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexEnd -
+                                      (segment.VectorPerpendicular * connectorWidth / 2))
                 Dim pointB As Vector3D =
-                    Vector3D.Subtract(segment.VertexStart,
-                                      Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexStart -
+                                      (segment.VectorPerpendicular * connectorWidth / 2))
                 Dim pointC As Vector3D =
-                    Vector3D.Add(segment.VertexStart,
-                                 Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexStart +
+                                 (segment.VectorPerpendicular * connectorWidth / 2))
                 Dim pointD As Vector3D =
-                    Vector3D.Add(segment.VertexEnd,
-                                 Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, connectorWidth), 2))
+                    (segment.VertexEnd +
+                                 (segment.VectorPerpendicular * connectorWidth / 2))
 
                 ' Without give-way conflicts, the body is filled unless hidden items are shown,
                 ' and it is always outlined. With conflicts, a patterned band replaces both.
@@ -474,14 +474,14 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 If line.Segments.Count < 3 OrElse segment Is line.Segments(2) Then
 
                     Dim arrowAxis As Vector3D =
-                        Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Normalized()
+                        (segment.VertexEnd - segment.VertexStart).Normalized()
 
                     Dim arrowPerpendicular As Vector3D =
-                        Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Cross(
+                        (segment.VertexEnd - segment.VertexStart).Cross(
                             New Vector3D(0, 0, 1)).Normalized()
 
                     Dim length As Double =
-                        NetconDataTransyt.GraphicsOptionsFileTransyt.EndOfStreamArrowLength.Value
+                        NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorArrowSize.Value
 
                     ' A zero or negative arrow length turns the arrow off.
                     If length > 0 Then
@@ -489,16 +489,16 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                         ' 2 × length wide and the tip is 3 × length ahead along the segment. For
                         ' example, a length of 1 gives a base 2 wide with its tip 3 ahead.
                         Dim arrowBase As Vector3D =
-                            Vector3D.Add(segment.VertexStart,
-                                         Vector3D.Scale(Vector3D.Subtract(segment.VertexEnd, segment.VertexStart), 0.3))
+                            (segment.VertexStart +
+                                         ((segment.VertexEnd - segment.VertexStart) * 0.3))
 
                         Dim arrowStart As Vector3D =
-                            Vector3D.Add(arrowBase, Vector3D.Scale(arrowPerpendicular, length))
+                            (arrowBase + arrowPerpendicular * length)
                         Dim arrowEnd As Vector3D =
-                            Vector3D.Subtract(arrowBase, Vector3D.Scale(arrowPerpendicular, length))
+                            (arrowBase - arrowPerpendicular * length)
 
                         GeometryRenderer.DrawTriangle(
-                            Vector3D.Add(arrowBase, Vector3D.ScaleByInt(Vector3D.Scale(arrowAxis, length), 3)),
+                            (arrowBase + arrowAxis * length * 3),
                             arrowEnd, arrowStart)
                     End If
                 End If
@@ -515,7 +515,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
 
                 Dim width As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
                 Dim radius As Double = 2.8
 
                 DrawOrnateConnectorStubEnd(radius, width, segment)
@@ -534,9 +534,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If NetconData.GraphicsOptions.OptShowBackground <> BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly AndAlso
                 NetconDataTransyt.GraphicsOptionsTransyt.ConnectorVisibility.Value Then
                 Dim width As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
                 Dim length As Double =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorEndLength.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorTailSize.Value
 
                 DrawOrnateConnectorStubEnd(length, width, segment)
             End If
@@ -557,20 +557,20 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' segment is shorter than that, the stub is clamped to the segment's other vertex.
                 ' For example, a segment 2 long with radius 2.8 gets a stub covering the whole
                 ' segment.
-                back = Vector3D.Subtract(segment.VertexEnd, Vector3D.Scale(segment.VectorDirection, radius))
+                back = segment.VertexEnd - segment.VectorDirection * radius
                 ctrlPos = segment.VertexEnd
 
-                If Vector3D.Subtract(segment.VertexEnd, back).Length() >
-                    Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Length() Then
+                If (segment.VertexEnd - back).Length() >
+                    (segment.VertexEnd - segment.VertexStart).Length() Then
                     back = segment.VertexStart
                 End If
             ElseIf segment.StartBend.StartSegment Is Nothing Then
 
-                back = Vector3D.Add(segment.VertexStart, Vector3D.Scale(segment.VectorDirection, radius))
+                back = segment.VertexStart + segment.VectorDirection * radius
                 ctrlPos = segment.VertexStart
 
-                If Vector3D.Subtract(back, segment.VertexStart).Length() >
-                    Vector3D.Subtract(segment.VertexEnd, segment.VertexStart).Length() Then
+                If (back - segment.VertexStart).Length() >
+                    (segment.VertexEnd - segment.VertexStart).Length() Then
                     back = segment.VertexEnd
                 End If
             Else
@@ -586,15 +586,15 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             End If
 
             ' Half the width on each side of the centre line makes the stub exactly width wide.
-            Dim offset As Vector3D = Vector3D.DivideByInt(Vector3D.Scale(segment.VectorPerpendicular, width), 2)
+            Dim offset As Vector3D = segment.VectorPerpendicular * width / 2
 
             ' The four corners are listed in perimeter order (+, −, −, +), so both the quad and
             ' the line loop trace the outline without crossing.
-            Dim offsetFrontRight As Vector3D = Vector3D.Add(ctrlPos, offset)
-            Dim offsetFrontLeft As Vector3D = Vector3D.Subtract(ctrlPos, offset)
-            Dim offsetBackRight As Vector3D = Vector3D.Subtract(back, offset)
-            Dim offsetBackLeft As Vector3D = Vector3D.Add(back, offset)
-            Dim stubColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorStubColour.Value
+            Dim offsetFrontRight As Vector3D = ctrlPos + offset
+            Dim offsetFrontLeft As Vector3D = ctrlPos - offset
+            Dim offsetBackRight As Vector3D = back - offset
+            Dim offsetBackLeft As Vector3D = back + offset
+            Dim stubColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorStubColour.Value
 
             If HasState(1, Nothing) Then
                 stubColour = stubColour.BlendWithWhite()
@@ -660,13 +660,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             'Create corners for quadrilateral
 
             Dim pointA As Vector3D =
-                Vector3D.Add(segment.VertexEnd, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexEnd + segment.VectorPerpendicular * boxBorder)
             Dim pointB As Vector3D =
-                Vector3D.Subtract(segment.VertexEnd, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexEnd - segment.VectorPerpendicular * boxBorder)
             Dim pointC As Vector3D =
-                Vector3D.Subtract(segment.VertexStart, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexStart - segment.VectorPerpendicular * boxBorder)
             Dim pointD As Vector3D =
-                Vector3D.Add(segment.VertexStart, Vector3D.Scale(segment.VectorPerpendicular, boxBorder))
+                (segment.VertexStart + segment.VectorPerpendicular * boxBorder)
 
             GeometryRenderer.DrawQuad(pointA, pointB, pointC, pointD)
 
@@ -689,7 +689,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' In this display mode, state 4 is set for green, amber and red-amber, and cleared for
             ' red. Unknown leaves it as it was. State 4 decides below whether the moving arrows
             ' are drawn.
-            If NetconDataTransyt.GraphicsOptionsTransyt.ConnectorDisplayMode =
+            If NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode =
                 FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2 Then
 
                 Select Case GetCurrentFlowState()
@@ -756,9 +756,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' A link takes precedence over an upstream traffic stream. With neither, the status is
             ' Unknown.
             If Link IsNot Nothing Then
-                state = Link.link.GetCurrentStatus()
+                state = Link.link.GetStartPhaseState()
             ElseIf UpstreamTrafficStream IsNot Nothing Then
-                state = UpstreamTrafficStream.Trafficstream.GetCurrentStatus()
+                state = UpstreamTrafficStream.Trafficstream.GetStartPhaseState()
             End If
 
             Return state
@@ -768,9 +768,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim state As Status = Status.Unknown
 
             If Link IsNot Nothing Then
-                state = Link.link.GetPreviousStatus()
+                state = Link.link.GetEndPhaseState()
             ElseIf UpstreamTrafficStream IsNot Nothing Then
-                state = UpstreamTrafficStream.Trafficstream.GetPreviousStatus()
+                state = UpstreamTrafficStream.Trafficstream.GetEndPhaseState()
             End If
 
             Return state
@@ -819,7 +819,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     End If
 
                     Dim width As Double =
-                        NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorWidth.Value
+                        NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
                     ' The width is clamped to at least 0.2, so the highlight is never thinner than
                     ' 0.8.
@@ -876,7 +876,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Handles _line.SegmentOnMouseDragEnd
 
             ' Dragging moves bends, so the vertices are rebuilt from them once the drag ends.
-            segment.LineSegment.ParentLine.SetVerticesFromBends()
+            segment.LineSegment.ParentLine.RefreshBendPositions()
 
         End Sub
 
@@ -936,7 +936,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' their streams fixed while the segment is dragged. The translation is the mouse
             ' movement since the last event.
             If AreBendHandlesShown() AndAlso segment.HitSelected Then
-                Dim translate As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+                Dim translate As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
 
                 If segment.LineSegment.EndBend.EndSegment IsNot Nothing Then
                     itemsMoving.Add(TransytNetconView.CreateMovableItem(segment.EndBend,
@@ -964,12 +964,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim arrowHalfWidth As Double = NetconDataTransyt.GraphicsOptionsTransyt.LowQueueThreshold
             ' The hit area extends arrowHalfWidth on each side of the segment, making it twice
             ' that wide.
-            Dim boundsOffset As Vector3D = Vector3D.Scale(segment.VectorPerpendicular, arrowHalfWidth)
+            Dim boundsOffset As Vector3D = segment.VectorPerpendicular * arrowHalfWidth
 
-            bounds.Vertex0 = Vector3D.Subtract(segment.VertexEnd, boundsOffset)
-            bounds.Vertex1 = Vector3D.Add(segment.VertexEnd, boundsOffset)
-            bounds.Vertex2 = Vector3D.Add(segment.VertexStart, boundsOffset)
-            bounds.Vertex3 = Vector3D.Subtract(segment.VertexStart, boundsOffset)
+            bounds.Vertex0 = segment.VertexEnd - boundsOffset
+            bounds.Vertex1 = segment.VertexEnd + boundsOffset
+            bounds.Vertex2 = segment.VertexStart + boundsOffset
+            bounds.Vertex3 = segment.VertexStart - boundsOffset
         End Sub
 
         ''' <summary>
@@ -1065,7 +1065,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Handles _line.BendGetItemsMoving
 
             If bend.HitSelected Then
-                Dim translation As Vector3D = Vector3D.Subtract(currentMouse.IntersectPoint, lastMouse.IntersectPoint)
+                Dim translation As Vector3D = currentMouse.IntersectPoint - lastMouse.IntersectPoint
 
                 itemsMoving.Add(TransytNetconView.CreateMovableItem(bend, translation,
                                                                     Grade.Medium))
@@ -1109,7 +1109,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 OpenGL.GL.GLPushMatrix()
 
                 Dim highlightColor As Colour =
-                    NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorColour.Value
+                    NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
 
                 OpenGL.GL.GLTranslated(bend.Bend.Position.Value.x, bend.Bend.Position.Value.y, bend.Bend.Position.Value.z)
 
@@ -1145,7 +1145,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             form.mnuDeleteSourceBend.Enabled = Not (bend.EndSegment Is Nothing Or
                                                     bend.StartSegment Is Nothing)
 
-            NetconData.ContextMenu.Show(contextm)
+            NetconData.ContextMenu.SetPendingContextMenu(contextm)
         End Sub
 
 
@@ -1165,7 +1165,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' least two segments.
             form.mnuDeleteSourceSection.Enabled = segment.LineSegment.ParentLine.Bends.Count > 2
 
-            NetconData.ContextMenu.Show(contextm)
+            NetconData.ContextMenu.SetPendingContextMenu(contextm)
         End Sub
 
 #End Region ' Connection bends and segments look and feel
@@ -1225,7 +1225,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     Dim parentStream As ViewObjectTrafficStream = CType(Parent, ViewObjectTrafficStream)
                     extraLength = parentStream.Trafficstream.xDataNodeItemTrafficstream.Length.Value.metre *
                                   NetconDataTransyt.ViewWorldTransyt.Scale.Scale.Scale -
-                                  parentStream.Trafficstream.GetGraphicalLength()
+                                  parentStream.Trafficstream.Line.GraphicalLength
                 End If
 
                 Dim graphicalLength As Double = line.Line.GraphicalLength
@@ -1235,7 +1235,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' extra. On a connector 20 long that gives a ratio of 2.
                 Dim ratio As Double = extraLength / (graphicalLength * scaleFactor)
                 Dim gaugeColour As Colour = New Colour(255.0, 255.0, 0.0)
-                Dim gaugeSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkLengthGaugeSize.Value
+                Dim gaugeSize As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
 
                 If NetconDataTransyt.GraphicsOptionsTransyt.TransparentQueues.Value Then
                     gaugeColour.AlphaOpenGL = 0.7
@@ -1282,7 +1282,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ElseIf UpstreamTrafficStream IsNot Nothing Then
                 result = UpstreamTrafficStream.Trafficstream.Colour
             Else
-                result = NetconDataTransyt.GraphicsOptionsFileTransyt.ConnectorColour.Value
+                result = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorColour.Value
             End If
 
             Return result

@@ -318,7 +318,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' Or evaluates both operands. A drag moves the parent arm's end bend by the full pick
             ' offset between start and end.
             If Me.HitSelected Or hitSelectedIn Then
-                Dim differenceVector As Vector3D = Vector3D.Subtract(endInput.IntersectPoint, startInput.IntersectPoint)
+                Dim differenceVector As Vector3D = endInput.IntersectPoint - startInput.IntersectPoint
                 toReturn.Add(TransytNetconView.CreateMovableItem(Me.ParentArm.line.EndBend, differenceVector, Grade.Medium))
             End If
 
@@ -343,27 +343,27 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim parentArmLineDirection As Vector3D = Me.ParentArm.line.EndBend.StartSegment.VectorDirection
             Dim parentArmCrossDirection As Vector3D = Me.ParentArm.line.EndBend.StartSegment.VectorPerpendicular
 
-            Dim posInnerLane As Double = Me.ParentArm.Arm.method_9(Me.Trafficstream.XDataNodeItem, 0.0)
-            Dim posOuterLane As Double = Me.ParentArm.Arm.method_9(Me.Trafficstream.XDataNodeItem, 1.0)
-            Dim posFlareMiddle As Double = Me.ParentArm.Arm.method_9(Me.Trafficstream.XDataNodeItem, 0.5)
+            Dim posInnerLane As Double = Me.ParentArm.Arm.GetCachedDistance(Me.Trafficstream.XDataNodeItem, 0.0)
+            Dim posOuterLane As Double = Me.ParentArm.Arm.GetCachedDistance(Me.Trafficstream.XDataNodeItem, 1.0)
+            Dim posFlareMiddle As Double = Me.ParentArm.Arm.GetCachedDistance(Me.Trafficstream.XDataNodeItem, 0.5)
 
             Dim parentArmVertex As Vector3D = Me.ParentArm.line.EndBend.Bend.Position.Value
 
             ' The flare middle is offset across the arm at the 0.5 position, plus one
             ' line-direction vector along it. The signal disc and the stopline cuboid are both
             ' placed relative to this point.
-            Me.flareMiddlePosition = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posFlareMiddle)), parentArmLineDirection)
+            Me.flareMiddlePosition = parentArmVertex + parentArmCrossDirection * posFlareMiddle + parentArmLineDirection
 
             ' This is the depth of the stopline strip along the arm. A width option of 0.5 gives 5
             ' × 0.75 = 3.75 units.
-            Dim lengthToStart As Double = 5.0 * (Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_30.Value + 0.25)
+            Dim lengthToStart As Double = 5.0 * (Me.NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value + 0.25)
             ' Corners 1 and 2 sit FlareDistanceFromCentre along the arm from its end vertex, at
             ' the inner and outer lane offsets. Corners 3 and 4 sit a further lengthToStart along.
             ' Taken in order 1-2-3-4, they go round the quad without crossing.
-            stoplineCorner1 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posInnerLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre()))
-            stoplineCorner2 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posOuterLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre()))
-            stoplineCorner3 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posOuterLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre() + lengthToStart))
-            stoplineCorner4 = Vector3D.Add(Vector3D.Add(parentArmVertex, Vector3D.Scale(parentArmCrossDirection, posInnerLane)), Vector3D.Scale(parentArmLineDirection, FlareDistanceFromCentre() + lengthToStart))
+            stoplineCorner1 = parentArmVertex + parentArmCrossDirection * posInnerLane + parentArmLineDirection * FlareDistanceFromCentre()
+            stoplineCorner2 = parentArmVertex + parentArmCrossDirection * posOuterLane + parentArmLineDirection * FlareDistanceFromCentre()
+            stoplineCorner3 = parentArmVertex + parentArmCrossDirection * posOuterLane + parentArmLineDirection * (FlareDistanceFromCentre() + lengthToStart)
+            stoplineCorner4 = parentArmVertex + parentArmCrossDirection * posInnerLane + parentArmLineDirection * (FlareDistanceFromCentre() + lengthToStart)
 
         End Sub
 
@@ -412,12 +412,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                 ' The cross product with +Z gives a unit vector in the XY plane, perpendicular to
                 ' the direction from pointIn to the stream end.
-                Dim vectorDirection As Vector3D = Vector3D.Subtract(PointA, pointIn).Normalized().Cross(New Vector3D(0.0, 0.0, 1.0)).Normalized()
+                Dim vectorDirection As Vector3D = (PointA - pointIn).Normalized().Cross(New Vector3D(0.0, 0.0, 1.0)).Normalized()
 
                 ' The base is centred on pointIn and is 2 × sizeOfCircle wide. The apex is at the
                 ' stream end point returned for offset 1.0.
-                Dim PointB As Vector3D = Vector3D.Subtract(pointIn, Vector3D.Scale(vectorDirection, sizeOfCircle))
-                Dim Pointc As Vector3D = Vector3D.Add(pointIn, Vector3D.Scale(vectorDirection, sizeOfCircle))
+                Dim PointB As Vector3D = pointIn - vectorDirection * sizeOfCircle
+                Dim Pointc As Vector3D = pointIn + vectorDirection * sizeOfCircle
 
                 colourStart.ApplyGlColorWithAlpha(0.1)
 
@@ -447,7 +447,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' Nothing.
             If Me.Trafficstream.xDataNodeItemTrafficstream.IsSignalControlled.Value AndAlso Me.SignalController IsNot Nothing AndAlso
                         (Me.NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsCones.Value Or (Me.SignalController.HitSelected And Not Me.NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsBoxes.Value)) Then
-                drawTriangle(Me.Trafficstream.ControllerStream.Position.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_0.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_1.Value)
+                drawTriangle(Me.Trafficstream.ControllerStream.Position.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSignalsConeColour.Value)
             End If
 
             ' In low-quality mode cachedFlowSample is not refreshed. Cell overlays then reuse the
@@ -465,7 +465,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     brokenStream.Render()
                 Next
 
-                If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2 Then
+                If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2 Then
 
                     If CInt(Me.Trafficstream.GetEndPhaseState()) = 0 Then
                         Me.ClearState(4)
@@ -531,7 +531,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' The arm is only updated when the state differs and link segment signals are
                 ' shown.
                 If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value And Not (newState = Me.currentStopState) Then
-                    Me.Trafficstream.ParentArm.method_1()
+                    Me.Trafficstream.ParentArm.RefreshGeometry()
                     currentStopState = newState
                     ' Update the arm on signal change
                     ParentArm.Render()
@@ -634,10 +634,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             GL.GLPushMatrix()
 
-            Dim pointOnLine As Vector3D = Vector3D.Add(Me.Trafficstream.GetPointAtOffset(1.0), Vector3D.ScaleByInt(lineSegment.VectorDirection, 6))
+            Dim pointOnLine As Vector3D = Me.Trafficstream.GetPointAtOffset(1.0) + lineSegment.VectorDirection * 6
 
             ' Calculate position of the end of the animation line
-            GL.GLTranslated(Me.flareMiddlePosition.x + Vector3D.ScaleByInt(lineSegment.VectorDirection, 3).x, Me.flareMiddlePosition.y + Vector3D.ScaleByInt(lineSegment.VectorDirection, 3).y, 0.1)
+            GL.GLTranslated(Me.flareMiddlePosition.x + (lineSegment.VectorDirection * 3).x, Me.flareMiddlePosition.y + (lineSegment.VectorDirection * 3).y, 0.1)
 
             ' Enumerable.First throws on an empty collection, so this stream must have at least
             ' one lane. Only the first lane's animator decides the colour.
@@ -775,7 +775,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' The quad collapses to one point at the segment end, shifted sideways by the
             ' threshold, so the segment itself has no pick area.
             Dim offset As Double = Me.NetconDataTransyt.GraphicsOptionsTransyt.LowQueueThreshold
-            Dim CP1 As Vector3D = Vector3D.Subtract(sender.VertexEnd, Vector3D.Scale(sender.VectorPerpendicular, offset))
+            Dim CP1 As Vector3D = sender.VertexEnd - sender.VectorPerpendicular * offset
 
             p1.Vertex0 = CP1
             p1.Vertex1 = CP1
@@ -812,7 +812,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub CalculateGaugeOffsets(segment As NetconSegment)
             ' All enabled gauges share this total width, so their combined span stays the same
             ' whichever gauges are shown.
-            Dim totalWidth As Double = Me.Trafficstream.ParentArm.method_10(Me.Trafficstream, 1.0) * 10.0
+            Dim totalWidth As Double = Me.Trafficstream.ParentArm.CalculateLanesOffset(Me.Trafficstream, 1.0) * 10.0
             Dim gaugeCount As Integer = 0
 
             If Me.Trafficstream.xDataNodeItemTrafficstream.Modelling.TrafficModelActive.Value <> TRANSYTDataModel.TRANSYTData.MetaEnumerationLinkTrafficModelActive.MetaEnumLinkTrafficModelActive.CTM AndAlso
@@ -857,12 +857,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' proportion of 1.2.
                 If Not (meanMaxQueue = 0.0 Or maxQueueStorage = 0.0) Then
                     proportion = meanMaxQueue / maxQueueStorage
-                    GaugeRenderer.smethod_0(segment, mmqColour, mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportion, True, 1.0)
+                    GaugeRenderer.DrawGauge(segment, mmqColour, mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportion, True)
 
                     ' A proportion above 1 adds a black cap from 0.95 to 1.0 to mark that the mean
                     ' max queue exceeds storage.
                     If proportion > 1.0 Then
-                        GaugeRenderer.smethod_0(segment, New Colour(0.0, 0.0, 0.0), mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True, 1.0)
+                        GaugeRenderer.DrawGauge(segment, New Colour(0.0, 0.0, 0.0), mmqGaugeOffset, mmqGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True)
                     End If
                 End If
             End If
@@ -874,7 +874,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             ' A stopline colour that matches this option colour by ARGB is drawn as dark green
             ' instead.
-            If stoplineColour.GetColor.ToArgb() = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class574_3.GetColor.ToArgb() Then
+            If stoplineColour.GetColor.ToArgb() = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ColourGreen.GetColor.ToArgb() Then
                 stoplineColour = New Colour(0.0, 150.0, 0.0)
             End If
 
@@ -887,7 +887,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             CollisionObject.IsDisabled = Not Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value
 
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value Then
-                Dim lineWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_30.Value
+                Dim lineWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.StoplineThickness.Value
                 Dim foregroundColour As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
 
                 ' The signal colour replaces the stopline colour only when the stream is signal
@@ -940,8 +940,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                 stoplineColour.ApplyGlColorWithAlpha(1.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_29.Value Then
-                    Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_28.Value * 0.7
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextEShow.Value Then
+                    Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextESize.Value * 0.7
                     Dim angle As Double = segment.VectorPerpendicular.SignedAngleX(New Vector3D(0.0, 1.0, 0.0))
 
                     If Not Me.NetconData.Camera.IsFacing(segment.VectorPerpendicular) Then
@@ -951,11 +951,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     GL.GLPushMatrix()
                     ' The label is placed at the midpoint of corners 1 and 3, the centre of the
                     ' stopline quad.
-                    Dim textPosition As Vector3D = Vector3D.DivideByInt(Vector3D.Add(stoplineCorner1, stoplineCorner3), 2)
+                    Dim textPosition As Vector3D = (stoplineCorner1 + stoplineCorner3) / 2
                     GL.GLTranslated(textPosition.x, textPosition.y, 0.0)
                     GL.GLRotated(Vector3D.RadiansToDegrees(angle) + 90.0, 0.0, 0.0, 1.0)
                     GL.GLScaled(textScale, textScale, 0.0)
-                    Me.NetconData.OpenGLView.FontBold.Print(Me.Trafficstream.TextE.string_1, 0, 0)
+                    Me.NetconData.OpenGLView.FontBold.Print(Me.Trafficstream.TextE.DisplayValue, 0, 0)
                     GL.GLPopMatrix()
                 End If
 
@@ -968,7 +968,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawStoplineCuboid()
             Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(1.0)
 
-            If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_35.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_35.Value Then
+            If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextE3D.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextE3D.Value Then
                 ' When Camera.method_3 is false, the cuboid is turned a half turn and shifted to
                 ' the opposite side, so it stays on the same screen side of the stopline.
                 Dim angle As Double = segment.VectorPerpendicular.SignedAngleX(New Vector3D(0.0, 1.0, 0.0))
@@ -981,26 +981,26 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     direction = 1
                 End If
 
-                Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                 GL.GLPushMatrix()
-                GL.GLTranslated(Me.flareMiddlePosition.x + Vector3D.Scale(segment.VectorDirection, FlareDistanceFromCentre()).x, Me.flareMiddlePosition.y + Vector3D.Scale(segment.VectorDirection, FlareDistanceFromCentre()).y, 0.0)
+                GL.GLTranslated(Me.flareMiddlePosition.x + (segment.VectorDirection * FlareDistanceFromCentre()).x, Me.flareMiddlePosition.y + (segment.VectorDirection * FlareDistanceFromCentre()).y, 0.0)
                 GL.GLRotated(Vector3D.RadiansToDegrees(angle) + 90.0, 0.0, 0.0, 1.0)
                 ' The offset starts at 1 unit and adds the label height when the label is shown,
                 ' then half the cuboid width. This keeps the cuboid clear of the stopline text.
                 GL.GLTranslated(0.0, 1 * direction, 0.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_29.Value Then
-                    Dim textHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_28.Value * Me.NetconData.OpenGLView.FontNormal.ExtentY(Me.Trafficstream.TextE.string_1)
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextEShow.Value Then
+                    Dim textHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextESize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentY(Me.Trafficstream.TextE.DisplayValue)
                     GL.GLTranslated(0.0, textHeight * direction, 0.0)
                 End If
 
-                Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                 GL.GLTranslated(0.0, cuboidWidth / 2.0 * direction, 0.0)
                 ' The cuboid height is TextE.double_0 times the height option. Its footprint is a
                 ' square of cuboidWidth.
-                GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextE.double_0 * cuboidHeight)
-                Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextE.NumericalValue * cuboidHeight)
+                Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                 GL.GLPopMatrix()
             End If
         End Sub
@@ -1022,11 +1022,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             textColour.ApplyGlColorWithAlpha(1.0)
 
-            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_28.Value Then
+            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCShow.Value Then
                 Dim textPosition As Vector3D = segment.VertexEnd
                 ' The end label sits nine direction units back from the segment end.
-                textPosition = Vector3D.Subtract(textPosition, Vector3D.ScaleByInt(segment.VectorDirection, 9))
-                Me.DrawText(textPosition, segment.TextAngle, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_27.Value, Me.Trafficstream.TextC.string_1, -1 * segment.TextFlip, 0, Nothing)
+                textPosition = textPosition - segment.VectorDirection * 9
+                Me.DrawText(textPosition, segment.TextAngle, Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value, Me.Trafficstream.TextC.DisplayValue, -1 * segment.TextFlip, 0, Nothing)
             End If
         End Sub
 
@@ -1036,10 +1036,10 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawMiddleText()
             Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.5)
 
-            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_27.Value Then
-                Dim textPosition As Vector3D = Vector3D.Add(segment.VertexStart, Vector3D.DivideByInt(Vector3D.Subtract(segment.VertexEnd, segment.VertexStart), 2))
-                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_26.Value
-                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextB.string_1, 0, 0, Nothing)
+            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBShow.Value Then
+                Dim textPosition As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) / 2
+                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBSize.Value
+                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextB.DisplayValue, 0, 0, Nothing)
             End If
         End Sub
 
@@ -1054,9 +1054,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 overlayColour.ApplyGlColor()
 
                 ' The band spans the stream width, centred on the line.
-                Dim halfWidth As Double = Me.ParentArm.Arm.method_10(Me.Trafficstream, 1.0) / 2.0
-                Dim startFrame As LineFrame = segment.LineSegment.method_7(0.0, PositionMode.ExtendBoth)
-                Dim endFrame As LineFrame = segment.LineSegment.method_7(1.0, PositionMode.ExtendBoth)
+                Dim halfWidth As Double = Me.ParentArm.Arm.CalculateLanesOffset(Me.Trafficstream, 1.0) / 2.0
+                Dim startFrame As LineFrame = segment.LineSegment.GetPointAt(0.0, PositionMode.ExtendBoth)
+                Dim endFrame As LineFrame = segment.LineSegment.GetPointAt(1.0, PositionMode.ExtendBoth)
                 Dim corner1 As Vector3D = Nothing
                 Dim corner2 As Vector3D = Nothing
                 Dim corner3 As Vector3D = Nothing
@@ -1067,29 +1067,29 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' GetOffsetVertex with the neighbouring segment, so the band meets it at the bend.
                 If startFrame IsNot Nothing And endFrame IsNot Nothing Then
                     If segment.StartBend.StartSegment IsNot Nothing Then
-                        If segment.LineSegment.method_7(0.0, PositionMode.Exact) IsNot Nothing Then
-                            corner1 = Vector3D.Subtract(startFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                            corner2 = Vector3D.Add(corner1, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                        If segment.LineSegment.GetPointAt(0.0, PositionMode.Exact) IsNot Nothing Then
+                            corner1 = startFrame.Position - segment.VectorPerpendicular * halfWidth
+                            corner2 = corner1 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
                             corner1 = segment.StartBend.StartSegment.GetOffsetVertex(segment, -halfWidth)
                             corner2 = segment.StartBend.StartSegment.GetOffsetVertex(segment, halfWidth)
                         End If
                     Else
-                        corner1 = Vector3D.Subtract(startFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                        corner2 = Vector3D.Add(corner1, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                        corner1 = startFrame.Position - segment.VectorPerpendicular * halfWidth
+                        corner2 = corner1 + segment.VectorPerpendicular * (2.0 * halfWidth)
                     End If
 
                     If segment.EndBend.EndSegment IsNot Nothing Then
-                        If segment.LineSegment.method_7(1.0, PositionMode.Exact) IsNot Nothing Then
-                            corner4 = Vector3D.Subtract(endFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                            corner3 = Vector3D.Add(corner4, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                        If segment.LineSegment.GetPointAt(1.0, PositionMode.Exact) IsNot Nothing Then
+                            corner4 = endFrame.Position - segment.VectorPerpendicular * halfWidth
+                            corner3 = corner4 + segment.VectorPerpendicular * (2.0 * halfWidth)
                         Else
                             corner4 = segment.GetOffsetVertex(segment.EndBend.EndSegment, -halfWidth)
                             corner3 = segment.GetOffsetVertex(segment.EndBend.EndSegment, halfWidth)
                         End If
                     Else
-                        corner4 = Vector3D.Subtract(endFrame.vector3D_0, Vector3D.Scale(segment.VectorPerpendicular, halfWidth))
-                        corner3 = Vector3D.Add(corner4, Vector3D.Scale(segment.VectorPerpendicular, 2.0 * halfWidth))
+                        corner4 = endFrame.Position - segment.VectorPerpendicular * halfWidth
+                        corner3 = corner4 + segment.VectorPerpendicular * (2.0 * halfWidth)
                     End If
                 End If
 
@@ -1105,12 +1105,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawStartText()
             Dim segment As NetconSegment = Me._line.StartBend.EndSegment
 
-            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_26.Value Then
+            If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextAShow.Value Then
                 Dim textPosition As Vector3D = segment.VertexStart
                 ' The start label sits one direction unit past the segment start.
-                textPosition = Vector3D.Add(textPosition, Vector3D.ScaleByInt(segment.VectorDirection, 1))
-                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_25.Value
-                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextA.string_1, 1 * segment.TextFlip, 0, Nothing)
+                textPosition = textPosition + segment.VectorDirection * 1
+                Dim textScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextASize.Value
+                Me.DrawText(textPosition, segment.TextAngle, textScale, Me.Trafficstream.TextA.DisplayValue, 1 * segment.TextFlip, 0, Nothing)
             End If
         End Sub
 
@@ -1161,7 +1161,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 GL.GLScaled(textScale, textScale, textScale)
 
                 Dim textColour As Colour = Nothing
-                textColour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_9.Value
+                textColour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmIdColour.Value
                 ' A passed colour overrides the option colour, and is still blended with white
                 ' when method_4(1, Nothing) is true.
                 If colourIn IsNot Nothing Then
@@ -1253,7 +1253,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                                 proportionQueue = currentQueue.QueueStart.value / maxQueueStorage.value
                                 proportionTotal = currentQueue.QueueEnd.value / maxQueueStorage.value
 
-                                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_45.Value Then
+                                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateValues.Value Then
                                     Dim nextProportionQueue As Double = nextQueue.QueueStart.value / maxQueueStorage.value
                                     Dim nextProportionTotal As Double = nextQueue.QueueEnd.value / maxQueueStorage.value
 
@@ -1271,13 +1271,13 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                                 ' The green band runs from 0 to the queued proportion. The red
                                 ' band runs from there to the total proportion, so the red part
                                 ' shows the remainder above the queue.
-                                GaugeRenderer.smethod_0(segment, greenColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportionQueue, True, 1.0)
-                                GaugeRenderer.smethod_0(segment, redColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, proportionQueue, proportionTotal, True, 1.0)
+                                GaugeRenderer.DrawGauge(segment, greenColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.0, proportionQueue, True)
+                                GaugeRenderer.DrawGauge(segment, redColour, queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, proportionQueue, proportionTotal, True)
 
                                 ' A total over storage capacity adds a black cap from 0.95 to 1.0
                                 ' to mark the overflow.
                                 If proportionTotal > 1.0 Then
-                                    GaugeRenderer.smethod_0(segment, New Colour(0.0, 0.0, 0.0), queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True, 1.0)
+                                    GaugeRenderer.DrawGauge(segment, New Colour(0.0, 0.0, 0.0), queueGaugeOffset, queueGaugeOffset, gaugeWidth, gaugeWidth, 0.95, 1.0, True)
                                 End If
                             End If
                         End If
@@ -1298,12 +1298,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         End Sub
 
         Private Sub DrawFlowBands(segment As NetconSegment)
-            If CInt(Me.NetconDataTransyt.GraphicsOptionsTransyt.enum219_0) <> 0 Then
+            If CInt(Me.NetconDataTransyt.GraphicsOptionsTransyt.ArrowStyle) <> 0 Then
                 ' Flow widths scale linearly with OverlayBoxWidth. A width of 3 gives 0.1 units
                 ' per unit of Flow.hour.
                 Dim flowScale As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value / 30.0
 
-                If Me.NetconDataTransyt.GraphicsOptionsTransyt.Options.enum222_0 = FlowOverlay.DisplayOptions.LabelModeKind.Option1 Then
+                If Me.NetconDataTransyt.GraphicsOptionsTransyt.Options.LabelMode = FlowOverlay.DisplayOptions.LabelModeKind.Option1 Then
                     Dim heightScale As Double = 1.0
                     Dim flowEntries As SortedDictionary(Of String, CellOverlayRenderer.FlowEntry) = CellOverlayRenderer.GetFlowEntriesByMode(Me.NetconDataTransyt, Me.Trafficstream)
 
@@ -1320,7 +1320,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                         Dim offset As Double = -totalWidth
                         For Each entry As CellOverlayRenderer.FlowEntry In flowEntries.Values
                             Dim bandWidth As Double = entry.Flow.hour * flowScale
-                            GaugeRenderer.smethod_0(segment, entry.Colour, offset, offset, bandWidth * 2.0, bandWidth * 2.0, 0.0, 100.0, True, heightScale)
+                            GaugeRenderer.DrawGauge(segment, entry.Colour, offset, offset, bandWidth * 2.0, bandWidth * 2.0, 0.0, 100.0, True)
                             offset += bandWidth * 2.0
                         Next
                     End If
@@ -1337,19 +1337,19 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' ratio of 25 gives a proportion of 1.2.
                 Dim proportion As Double = graphicalLength / (turningRatio * factor)
                 Dim barColour As New Colour(255.0, 255.0, 0.0)
-                Dim barWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_19.Value
+                Dim barWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkQueueWidth.Value
 
                 If Me.NetconDataTransyt.GraphicsOptionsTransyt.TransparentQueues.Value Then
                     barColour.AlphaOpenGL = 0.7
                 End If
 
-                GaugeRenderer.smethod_0(segment, barColour, -barWidth, -barWidth, barWidth * 2.0, barWidth * 2.0, 0.0, proportion, True, 1.0)
+                GaugeRenderer.DrawGauge(segment, barColour, -barWidth, -barWidth, barWidth * 2.0, barWidth * 2.0, 0.0, proportion, True)
 
                 ' Only a stream with no upstreams gets the wider second band, and only when the
                 ' proportion exceeds 1. It runs from 2 - proportion to 1, so a proportion of 1.3
                 ' draws from 0.7 to 1.0 at twice the bar width.
                 If Me.Upstreams.Count = 0 AndAlso proportion > 1.0 Then
-                    GaugeRenderer.smethod_0(segment, barColour, -barWidth * 2.0, -barWidth * 2.0, barWidth * 4.0, barWidth * 4.0, 2.0 - proportion, 1.0, True, 1.0)
+                    GaugeRenderer.DrawGauge(segment, barColour, -barWidth * 2.0, -barWidth * 2.0, barWidth * 4.0, barWidth * 4.0, 2.0 - proportion, 1.0, True)
                 End If
             End If
         End Sub
@@ -1358,9 +1358,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_31.Value Then
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextA3D.Value Then
                     Dim position As Vector3D = segment.VertexStart
-                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                     GL.GLPushMatrix()
                     GL.GLTranslated(position.x, position.y, position.z)
                     GL.GLRotated(Vector3D.RadiansToDegrees(segment.TextAngle) - 90.0, 0.0, 0.0, 1.0)
@@ -1369,15 +1369,15 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' beyond the text.
                     GL.GLTranslated(1 * -segment.TextFlip, 0.0, 0.0)
 
-                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_26.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_25.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextA.string_1) * -segment.TextFlip, 0.0, 0.0)
+                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextAShow.Value Then
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextASize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextA.DisplayValue) * -segment.TextFlip, 0.0, 0.0)
                     End If
 
-                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * -segment.TextFlip, 0.0, 0.0)
-                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextA.double_0 * cuboidHeight)
-                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextA.NumericalValue * cuboidHeight)
+                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                     GL.GLPopMatrix()
                 End If
             End If
@@ -1387,9 +1387,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(1.0)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_33.Value Then
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextC3D.Value Then
                     Dim position As Vector3D = segment.VertexEnd
-                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                     GL.GLPushMatrix()
                     GL.GLTranslated(position.x, position.y, position.z)
                     GL.GLRotated(Vector3D.RadiansToDegrees(segment.TextAngle) - 90.0, 0.0, 0.0, 1.0)
@@ -1397,15 +1397,15 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' the end label.
                     GL.GLTranslated(1 * segment.TextFlip, 0.0, 0.0)
 
-                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_28.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_27.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextC.string_1) * segment.TextFlip, 0.0, 0.0)
+                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCShow.Value Then
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextCSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextC.DisplayValue) * segment.TextFlip, 0.0, 0.0)
                     End If
 
-                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * segment.TextFlip, 0.0, 0.0)
-                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextC.double_0 * cuboidHeight)
-                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextC.NumericalValue * cuboidHeight)
+                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                     GL.GLPopMatrix()
                 End If
             End If
@@ -1415,9 +1415,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Not Me.HasState(1, Nothing) Then
                 Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(0.5)
 
-                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_32.Value Then
-                    Dim position As Vector3D = Vector3D.Add(segment.VertexStart, Vector3D.DivideByInt(Vector3D.Subtract(segment.VertexEnd, segment.VertexStart), 2))
-                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class399_13.Value.ApplyGlColor()
+                If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextB3D.Value Then
+                    Dim position As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) / 2
+                    Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityBarColour3D.Value.ApplyGlColor()
                     GL.GLPushMatrix()
                     GL.GLTranslated(position.x, position.y, position.z)
                     GL.GLRotated(Vector3D.RadiansToDegrees(segment.TextAngle) - 90.0, 0.0, 0.0, 1.0)
@@ -1425,15 +1425,15 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' label's width.
                     GL.GLTranslated(1 * -segment.TextFlip, 0.0, 0.0)
 
-                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class398_27.Value Then
-                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_26.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextB.string_1) * -segment.TextFlip, 0.0, 0.0)
+                    If Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBShow.Value Then
+                        GL.GLTranslated(Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextBSize.Value * Me.NetconData.OpenGLView.FontNormal.ExtentX(Me.Trafficstream.TextB.DisplayValue) * -segment.TextFlip, 0.0, 0.0)
                     End If
 
-                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_33.Value
-                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.class375_32.Value
+                    Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
+                    Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                     GL.GLTranslated(cuboidWidth / 2.0 * -segment.TextFlip, 0.0, 0.0)
-                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextB.double_0 * cuboidHeight)
-                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.method_4()
+                    GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextB.NumericalValue * cuboidHeight)
+                    Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()
                     GL.GLPopMatrix()
                 End If
             End If
