@@ -2,7 +2,7 @@ Imports Cpdm.Units
 
 Namespace FrameworkModelUnits
 ''' <summary>
-''' A distance, held in metres. Kilometres and miles are worked out on each read.
+''' A distance, held in metres. Kilometres are worked out on each read.
 ''' </summary>
 Public Structure UnitDistance
     ''' <summary>
@@ -31,14 +31,6 @@ Public Structure UnitDistance
     Public ReadOnly Property kilometre() As Double
         Get
             kilometre = mvarMetres / 1000
-        End Get
-    End Property
-    ''' <summary>
-    ''' (Read Only) Distance in miles.
-    ''' </summary>
-    Public ReadOnly Property mile() As Double
-        Get
-            mile = mvarMetres / MetresPerMile
         End Get
     End Property
 
@@ -96,10 +88,6 @@ Public Structure UnitDistance
     <DebuggerStepThrough()>
     Public Shared Operator +(l As UnitDistance, r As UnitDistance) As UnitDistance
         Return New UnitDistance(l.mvarMetres + r.mvarMetres)
-    End Operator
-    <DebuggerStepThrough()>
-    Public Shared Operator -(l As UnitDistance, r As UnitDistance) As UnitDistance
-        Return Subtract(l, r)
     End Operator
     <DebuggerStepThrough()>
     Public Shared Operator >(l As UnitDistance, r As UnitDistance) As Boolean

@@ -71,10 +71,6 @@ Public Structure Occupancy
         Return Multiply(l, r)
     End Operator
     <DebuggerStepThrough()>
-    Public Shared Operator /(l As Occupancy, r As Double) As Occupancy
-        Return Divide(l, r)
-    End Operator
-    <DebuggerStepThrough()>
     Public Shared Operator /(l As Occupancy, r As Occupancy) As Double
         Return Divide(l, r)
     End Operator

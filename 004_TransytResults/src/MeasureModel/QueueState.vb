@@ -76,7 +76,7 @@ Public Structure QueueState
         Return New QueueState(l.mPcu - r.mPcu, l.mVeh - r.mVeh)
     End Function
     Public Shared Function Divide(l As QueueState, r As Double) As QueueState
-        Return New QueueState(l.mPcu / r, l.mVeh * (1 / r))
+        Return New QueueState(Occupancy.Divide(l.mPcu, r), l.mVeh * (1 / r))
     End Function
     ''' <summary>
     ''' The flow that moves this queue in timeIn: 5 vehicles (7.5 PCU) in 10 s is 1800 vehicles/hr

@@ -73,11 +73,8 @@ Public Structure FlowRate
     Public Shared Function Subtract(l As FlowRate, r As FlowRate) As FlowRate
         Return New FlowRate(l.mPcu - r.mPcu, l.mVeh - r.mVeh)
     End Function
-    Public Shared Function Multiply(l As FlowRate, r As Double) As FlowRate
-        Return New FlowRate(l.mPcu * r, l.mVeh * r)
-    End Function
     Public Shared Function Divide(l As FlowRate, r As Double) As FlowRate
-        Return New FlowRate(l.mPcu / r, l.mVeh * (1 / r))
+        Return New FlowRate(UnitFlowPCU.Divide(l.mPcu, r), l.mVeh * (1 / r))
     End Function
 
     <DebuggerStepThrough()>
@@ -90,11 +87,11 @@ Public Structure FlowRate
     End Operator
     <DebuggerStepThrough()>
     Public Shared Operator *(l As FlowRate, r As Double) As FlowRate
-        Return Multiply(l, r)
+        Return New FlowRate(l.mPcu * r, l.mVeh * r)
     End Operator
     <DebuggerStepThrough()>
     Public Shared Operator *(l As Double, r As FlowRate) As FlowRate
-        Return Multiply(r, l)
+        Return r * l
     End Operator
     <DebuggerStepThrough()>
     Public Shared Operator /(l As FlowRate, r As Double) As FlowRate

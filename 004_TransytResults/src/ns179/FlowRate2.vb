@@ -65,9 +65,6 @@ Public Structure FlowRate2
     Public Shared Function Add(l As FlowRate2, r As FlowRate2) As FlowRate2
         Return New FlowRate2(l.mvarPerHour + r.mvarPerHour)
     End Function
-    Public Shared Function Subtract(l As FlowRate2, r As FlowRate2) As FlowRate2
-        Return New FlowRate2(l.mvarPerHour - r.mvarPerHour)
-    End Function
     Public Shared Function Multiply(l As FlowRate2, r As Double) As FlowRate2
         Return New FlowRate2(l.mvarPerHour * r)
     End Function
@@ -78,7 +75,7 @@ Public Structure FlowRate2
     End Operator
     <DebuggerStepThrough()>
     Public Shared Operator -(l As FlowRate2, r As FlowRate2) As FlowRate2
-        Return Subtract(l, r)
+        Return New FlowRate2(l.mvarPerHour - r.mvarPerHour)
     End Operator
     <DebuggerStepThrough()>
     Public Shared Operator *(l As FlowRate2, r As Double) As FlowRate2

@@ -22,14 +22,6 @@ Public Structure FlowValue
         End Get
     End Property
     ''' <summary>
-    ''' (Read Only) Rate per minute.
-    ''' </summary>
-    Public ReadOnly Property minute() As Double
-        Get
-            minute = mvarPerHour / 60
-        End Get
-    End Property
-    ''' <summary>
     ''' (Read Only) Rate per second.
     ''' </summary>
     Public ReadOnly Property second() As Double
@@ -55,7 +47,7 @@ Public Structure FlowValue
         mvarPerHour = value
     End Sub
     ''' <summary>
-    ''' Takes a value already per hour. Zero and the operators use it to skip conversion.
+    ''' Takes a value already per hour. Zero uses it to skip conversion.
     ''' </summary>
     <DebuggerStepThrough()>
     Private Sub New(ByVal value_h_in As Double)

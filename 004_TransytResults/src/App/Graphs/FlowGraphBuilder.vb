@@ -146,7 +146,7 @@ Namespace App.Graphs
                     If TypeOf stoplineResults Is StoplineTimestepWithQueue Then
                         Dim queueStep As StoplineTimestepWithQueue = CType(stoplineResults, StoplineTimestepWithQueue)
                         pcuRWResults = queueStep.GoFlowWithoutBlocking.hour
-                        capResults = queueStep.Occupancy.value
+                        capResults = queueStep.ResultOccupancy.value
                         rwResults = queueStep.GoFlowWithBlocking.hour
                     End If
                 End If
@@ -197,7 +197,7 @@ Namespace App.Graphs
                     If TypeOf stepResults Is StoplineTimestepWithQueue Then
                         Dim queueStep As StoplineTimestepWithQueue = CType(stepResults, StoplineTimestepWithQueue)
                         pcuRWResults = queueStep.GoFlowWithoutBlocking.hour
-                        capResults = queueStep.Occupancy.value
+                        capResults = queueStep.ResultOccupancy.value
                         rwResults = queueStep.GoFlowWithBlocking.hour
                     End If
                 End If

@@ -1,7 +1,6 @@
 Namespace Cpdm.Units
 ''' <summary>
-''' A count of stops per unit of time, held per hour. Minutes and seconds are worked out on each
-''' read.
+''' A count of stops per unit of time, held per hour. Seconds are worked out on each read.
 ''' </summary>
 Public Structure DelayResult
     ''' <summary>
@@ -9,22 +8,12 @@ Public Structure DelayResult
     ''' </summary>
     Private mvarPerHour As Double
 
-    Public Shared ReadOnly Zero As DelayResult = New DelayResult(0.0)
-
     ''' <summary>
     ''' (Read Only) Rate per hour.
     ''' </summary>
     Public ReadOnly Property hour() As Double
         Get
             hour = mvarPerHour
-        End Get
-    End Property
-    ''' <summary>
-    ''' (Read Only) Rate per minute.
-    ''' </summary>
-    Public ReadOnly Property minute() As Double
-        Get
-            minute = mvarPerHour / 60
         End Get
     End Property
     ''' <summary>
@@ -53,7 +42,7 @@ Public Structure DelayResult
         mvarPerHour = value
     End Sub
     ''' <summary>
-    ''' Takes a value already per hour. Zero and the operators use it to skip conversion.
+    ''' Takes a value already per hour. Add uses it to skip conversion.
     ''' </summary>
     <DebuggerStepThrough()>
     Private Sub New(ByVal value_h_in As Double)

@@ -123,10 +123,6 @@ Public Structure Duration
         Return Divide(l, r)
     End Operator
     <DebuggerStepThrough()>
-    Public Shared Operator /(l As Duration, r As Duration) As Double
-        Return Divide(l, r)
-    End Operator
-    <DebuggerStepThrough()>
     Public Shared Operator =(l As Duration, r As Duration) As Boolean
         Return AreEqual(l, r)
     End Operator
@@ -141,14 +137,6 @@ Public Structure Duration
     <DebuggerStepThrough()>
     Public Shared Operator <(l As Duration, r As Duration) As Boolean
         Return IsBefore(l, r)
-    End Operator
-    <DebuggerStepThrough()>
-    Public Shared Operator >=(l As Duration, r As Duration) As Boolean
-        Return IsAtLeast(l, r)
-    End Operator
-    <DebuggerStepThrough()>
-    Public Shared Operator <=(l As Duration, r As Duration) As Boolean
-        Return IsAtMost(l, r)
     End Operator
 
     <DebuggerStepThrough()>

@@ -23,14 +23,6 @@ Public Structure Speed
             kph = mvarKph
         End Get
     End Property
-    ''' <summary>
-    ''' (Read Only) Speed in miles per hour.
-    ''' </summary>
-    Public ReadOnly Property mph() As Double
-        Get
-            mph = mvarKph / KilometresPerMile
-        End Get
-    End Property
 
     ''' <summary>
     ''' (Read Only) Speed in metres per second.
@@ -70,6 +62,14 @@ Public Structure Speed
         Return New Speed(l.mvarKph / r)
     End Function
 
+    <DebuggerStepThrough()>
+    Public Shared Operator +(l As Speed, r As Speed) As Speed
+        Return Add(l, r)
+    End Operator
+    <DebuggerStepThrough()>
+    Public Shared Operator *(l As Speed, r As Double) As Speed
+        Return Multiply(l, r)
+    End Operator
     <DebuggerStepThrough()>
     Public Shared Operator /(l As Speed, r As Double) As Speed
         Return Divide(l, r)

@@ -126,14 +126,6 @@ Public Structure UnitFlowPCU
         Return Multiply(l, r)
     End Operator
     <DebuggerStepThrough()>
-    Public Shared Operator *(l As UnitFlowPCU, r As Duration) As Occupancy
-        Return Multiply(l, r)
-    End Operator
-    <DebuggerStepThrough()>
-    Public Shared Operator /(l As UnitFlowPCU, r As Double) As UnitFlowPCU
-        Return Divide(l, r)
-    End Operator
-    <DebuggerStepThrough()>
     Public Shared Operator /(l As UnitFlowPCU, r As UnitFlowPCU) As Double
         Return Divide(l, r)
     End Operator
