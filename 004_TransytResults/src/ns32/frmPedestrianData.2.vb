@@ -138,6 +138,74 @@ Partial Friend Class frmPedestrianData
 
     End Sub
 
+    ''' <summary>
+    ''' Shows the tabs for the crossing, with the conflicts grid on its conflicts and the connectors
+    ''' grid on the network's connectors.
+    ''' </summary>
+    Private Sub ShowCrossing(ByVal selectedCrossing As PedestrianCrossing, ByVal selectedConflict As ConflictsConflict)
+
+        Me.lblNoLinks.Visible = False
+        Me.tabControlMain.Visible = True
+
+        If Me.padlockCrossing.Locked Then
+            Me.Text = String.Format(Translator.Translate("Crossings - Locked to Crossing {0}"), selectedCrossing.Name.Value)
+        Else
+            Me.Text = String.Format(Translator.Translate("Crossings - Crossing {0}"), selectedCrossing.Name.Value)
+        End If
+
+        Dim conflictSchema As SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode("*/TRANSYTNetwork/PedestrianCrossings/PedestrianCrossing/Conflicts/Conflict")
+        Dim conflictLayout As FieldLayout = New FieldLayout(dataFile, conflictSchema)
+        conflictLayout.LoadDefaultFields()
+        Me.dgvConflicts.SetDatagridFields(conflictLayout)
+        Me.dgvConflicts.CurrentItemSet.FilterItemsNodeList = selectedCrossing.Conflicts.Conflicts
+
+        Me.dgvConnectors.CurrentItemSet.FilterItemsNodeList = dataFileTransyt.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
+
+        Me.dgvConflicts.RefreshGrid()
+        Me.dgvConnectors.RefreshGrid()
+
+    End Sub
+
+    ''' <summary>
+    ''' Shows the crossing's tabs, or the no-crossing label for Nothing.
+    ''' </summary>
+    Private Sub DisplayControlByNode(ByVal crossing As PedestrianCrossing)
+
+        If crossing IsNot Nothing Then
+            ShowCrossing(crossing, Nothing)
+        Else
+            ShowNoCrossingState()
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Brings up the tab that shows the item: signals, conflicts, connectors, or the side (or its
+    ''' results) the item is under; anything else shows the General tab.
+    ''' </summary>
+    Public Sub SelectPedestrianItem(ByVal item As IModelObject, ByVal node As IXmlTextSerializable)
+
+        Dim side As TRANSYTDataModel.TRANSYTData.Side = DataModelUtilities.UtilDataModel.FindAncestorOrSelfByType(Of TRANSYTDataModel.TRANSYTData.Side)(item)
+
+        If TypeOf item Is TRANSYTDataModel.TRANSYTData.PedestrianCrossingSignals Then
+            tabControlMain.SelectedTab = tabSignals
+        ElseIf TypeOf item Is TransytResults.PedestrianCrossingConflicts OrElse TypeOf item Is ConflictsConflict Then
+            tabControlMain.SelectedTab = tabConflicts
+        ElseIf TypeOf item Is PedestrianCrossingConnector Then
+            tabControlMain.SelectedTab = tabConnectors
+        ElseIf side IsNot Nothing Then
+            Dim isFirstSide As Boolean = side.Parent.Sides.Count > 0 AndAlso side Is side.Parent.Sides(0)
+            If DataModelUtilities.UtilDataModel.FindAncestorOrSelfByType(Of TRANSYTDataModel.TRANSYTData.SideResults)(item) IsNot Nothing Then
+                tabControlMain.SelectedTab = If(isFirstSide, tabResults1, tabResults2)
+            Else
+                tabControlMain.SelectedTab = If(isFirstSide, tabSide1, tabSide2)
+            End If
+        Else
+            tabControlMain.SelectedTab = tabGeneral
+        End If
+
+    End Sub
+
     Private Sub ShowNoCrossingState()
 
         ' The label replaces the tabs, so no tab shows data for a crossing that isn't there.

@@ -533,6 +533,20 @@ Namespace ns33
 
         End Sub
 
+        ''' <summary>
+        ''' Opens the flows and signals results of the stream (the selected stream when Nothing) for
+        ''' the current time segment in the default editor.
+        ''' </summary>
+        Private Sub ShowFlowsAndSignalsDialog(ByVal stream As TrafficStream)
+            If stream Is Nothing AndAlso Me._primaryStreamData IsNot Nothing Then
+                stream = CType(Me._primaryStreamData.DataNode, TrafficStream)
+            End If
+            If stream Is Nothing Then Return
+
+            Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        End Sub
+
 
         ''' <summary>
         ''' When this is the only stream under its parent, Parent.Parent is deleted instead of the
