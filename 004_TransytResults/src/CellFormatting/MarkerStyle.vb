@@ -1,12 +1,13 @@
 Namespace CellFormatting
     Public Enum MarkerStyle
-        EveryTwoMinutes
-        EveryThreeMinutes
+        Average
+        Sum
         HideTotals
         ShowTotals
         ''' <summary>
-        ''' EveryTenMinutes is 4 and comes after the totals members, not beside the other intervals.
+        ''' Custom is 4 and comes after the totals members; its total text comes from the formatter
+        ''' the total cell is given.
         ''' </summary>
-        EveryTenMinutes
+        Custom
     End Enum
 End Namespace

@@ -83,7 +83,7 @@ Partial Public Class frmODMatrixData
 
          Me.RebuildFlowTabs()
 
-         Dim indices As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+         Dim indices As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
          ' Rows and columns both come from this single sorted list, so the grid stays square and
          ' in the same order on both axes.
          indices.Sort(AppState.Comparer)
@@ -96,23 +96,23 @@ Partial Public Class frmODMatrixData
          Select Case tabControlJourneyTime.SelectedTab.Name
             Case tabJourneyTimeAll.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestination)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestination)
             Case tabJourneyTimeCars.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationCar)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationCar)
                ' Pedestrians pass False here, while the vehicle modes pass True.
                RemoveUnusedZones(matrix, indices, True)
             Case tabJourneyTimeBuses.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationBus)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationBus)
                RemoveUnusedZones(matrix, indices, True)
             Case tabJourneyTimeTrams.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationTram)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationTram)
                RemoveUnusedZones(matrix, indices, True)
             Case tabJourneyTimePeds.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationPed)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationPed)
                RemoveUnusedZones(matrix, indices, False)
             Case Else
                Throw New NotImplementedException("Unknown Journey Time Type")
@@ -134,10 +134,10 @@ Partial Public Class frmODMatrixData
             flows.Add(currentRow)
          Next
 
-         dmJourneyTime.UseDerivedDimensions = False
-         dmJourneyTime.DecimalPlaces = TrackBar1.Value
-         dmJourneyTime.ScaleFactor = 1.0
-         dmJourneyTime.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
+         dmJourneyTime._useDefaultFont = False
+         dmJourneyTime._defaultFontSize = TrackBar1.Value
+         dmJourneyTime._rowHeightFactor = 1.0
+         dmJourneyTime.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Average, MarkerStyle.Average, False)
       Else
          ' The grid is only rebuilt while its tab is selected. Otherwise it is just disabled.
          dmJourneyTime.Enabled = False
@@ -152,7 +152,7 @@ Partial Public Class frmODMatrixData
 
          Me.RebuildFlowTabs()
 
-         Dim indices As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+         Dim indices As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
          indices.Sort(AppState.Comparer)
 
          ' Get Flows
@@ -163,22 +163,22 @@ Partial Public Class frmODMatrixData
          Select Case Me.tabControlJourneyDist.SelectedTab.Name
             Case tabJourneyDistAll.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationDist)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationDist)
             Case tabJourneyDistCars.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationCarDist)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationCarDist)
                RemoveUnusedZones(matrix, indices, True)
             Case tabJourneyDistBuses.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationBusDist)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationBusDist)
                RemoveUnusedZones(matrix, indices, True)
             Case tabJourneyDistTrams.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationTramDist)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationTramDist)
                RemoveUnusedZones(matrix, indices, True)
             Case tabJourneyDistPeds.Name
                flowsDict = af.BuildNestedDictionary(matrix.FlowMatrix.Flowelements, _
-                                          AddressOf _resultantFlowsHelper.GetNormalizedSource, AddressOf _resultantFlowsHelper.GetNormalizedDestinationPedDist)
+                                          AddressOf _resultantFlowsHelper.GetFromToLocations, AddressOf _resultantFlowsHelper.GetNormalizedDestinationPedDist)
                RemoveUnusedZones(matrix, indices, False)
             Case Else
                Throw New NotImplementedException("Unknown Journey Distance Type")
@@ -198,11 +198,11 @@ Partial Public Class frmODMatrixData
             flows.Add(currentRow)
          Next
 
-         dmJourneyDist.UseDerivedDimensions = False
-         dmJourneyDist.DecimalPlaces = TrackBar1.Value
-         dmJourneyDist.ScaleFactor = 1.0
+         dmJourneyDist._useDefaultFont = False
+         dmJourneyDist._defaultFontSize = TrackBar1.Value
+         dmJourneyDist._rowHeightFactor = 1.0
          ' The grid takes its decimal places from TrackBar1, the same as the journey time grid.
-         dmJourneyDist.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
+         dmJourneyDist.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Average, MarkerStyle.Average, False)
       Else
          dmJourneyDist.Enabled = False
       End If
@@ -277,7 +277,7 @@ Partial Public Class frmODMatrixData
         Me.dataFile.RaiseRefresh(True, Me)
 
         ' usage tracking
-        UtilityRegistry.UtilUsageTracking.TrackFeatureUsage("Local flow allocation", Nothing, Nothing)
+        UtilityRegistry.UtilUsageTracking.TrackEvent("Local flow allocation", Nothing, Nothing)
     End Sub
 
     Private Sub CalculatePathsClick(sender As Object, e As EventArgs) Handles cmdCalculatePaths.Click
@@ -363,7 +363,7 @@ Partial Public Class frmODMatrixData
               If validator IsNot Nothing Then
                  Dim dataItem As IDataItem = validator.DataItem
 
-                 Dim flowResults As FlowsAndResults2 = DataModelUtilities.UtilDataModel.GetParent(Of FlowsAndResults2)(dataItem.Parent)
+                 Dim flowResults As FlowsAndResults2 = DataModelUtilities.UtilDataModel.FindAncestorByType(Of FlowsAndResults2)(dataItem.Parent)
 
                  ' Exactly one of these four tests has to hold before the path loop runs. That
                  ' guarantees one of the branches below assigns flows.
@@ -417,14 +417,14 @@ Partial Public Class frmODMatrixData
     End Sub
 
     Private Sub PopulateZoneDropDowns(ByVal matrix As ODMatrix)
-        Dim destinations As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+        Dim destinations As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
         destinations.Sort(AppState.Comparer)
         ' "All" is inserted after sorting so it always stays at index 0.
         destinations.Insert(0, Translator.Translate("All"))
         ' Each dropdown gets its own list. Two controls bound to the same list object share one
         ' CurrencyManager, so selecting in one would move the other.
         drpDestination.DataSource = destinations
-        Dim sources As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+        Dim sources As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
         sources.Sort(AppState.Comparer)
         sources.Insert(0, Translator.Translate("All"))
         drpSource.DataSource = sources
@@ -438,6 +438,32 @@ Partial Public Class frmODMatrixData
 
     Private Sub OnDestinationSelectionChanged(sender As Object, e As EventArgs) Handles drpSource.SelectedIndexChanged
         ApplyZoneFilter()
+    End Sub
+
+    ''' <summary>
+    ''' Redraws the paths grid of the selected matrix with the zones now chosen.
+    ''' </summary>
+    Private Sub ApplyZoneFilter()
+        If _originSet IsNot Nothing Then
+            LoadPathsGrid(CType(_originSet.DataNode, ODMatrix))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Keeps in the paths grid only the paths from the zone chosen in the From list and to the
+    ''' zone chosen in the To list ("All", the first entry, keeps every zone), and redraws it.
+    ''' </summary>
+    Private Sub DisplayStageLines()
+        Dim shownPaths As New List(Of IModelObject)
+        For Each item As IModelObject In dgvPaths.CurrentItemSet.FilterItems
+            Dim path As IAssignmentPath = DirectCast(item, IAssignmentPath)
+            If (drpSource.SelectedIndex <= 0 OrElse path.FromLocation.Value = CStr(drpSource.SelectedItem)) AndAlso
+               (drpDestination.SelectedIndex <= 0 OrElse path.ToLocation.Value = CStr(drpDestination.SelectedItem)) Then
+                shownPaths.Add(item)
+            End If
+        Next
+        dgvPaths.CurrentItemSet.FilterItems = shownPaths
+        dgvPaths.RefreshGrid()
     End Sub
 
     Public Sub ShowInputTab(ByVal item As IModelObject, ByVal node As IXmlTextSerializable)
@@ -456,6 +482,84 @@ Partial Public Class frmODMatrixData
             Return padlockODMatrix.Locked
         End Get
     End Property
+
+    ''' <summary>
+    ''' Assigns the flows of the selected matrix over its paths ("Assign flows from Local
+    ''' Matrix"): builds the allocation network for the current time segment, keys its matrices
+    ''' and path items, builds the route assignment of the matrix's locations, flows and paths,
+    ''' and runs it behind a progress window.
+    ''' </summary>
+    Private Sub AssignFromLocalMatrixClick(sender As Object, e As EventArgs) Handles UECalculate.Click
+        If Me._originSet Is Nothing Then
+            MessageBox.Show(Translator.Translate("No Matrix Selected"))
+            Exit Sub
+        End If
+
+        Dim matrix As ODMatrix = CType(_originSet.DataNode, ODMatrix)
+
+        Try
+            Dim timeSegment As Integer = Me.dataFile.TimeSegmentManager.CurrentTimeSegment
+            Dim network As FlowAllocation2.OdMatrixSet = NetworkFactory.BuildAllocationWithSides(dataFileTransyt.TransytData, timeSegment)
+            _matricesByKey = network.ODMatrices.ToDictionary(Function(allocationMatrix) allocationMatrix.Id)
+            _pathItemsByKey = network.PathItems.ToDictionary(Function(pathItem) pathItem.Id)
+
+            Dim assignment As RouteAssignment = BuildRouteAssignment(matrix, timeSegment)
+
+            Dim progressForm As New ns35.frmCalcProgress(Of RouteAssignment, Object, Object)(assignment)
+            progressForm.StopEnabled = True
+            AddHandler progressForm.RunCalculate, AddressOf RunAssignmentWithProgress
+            progressForm.StartPosition = FormStartPosition.CenterParent
+            progressForm.ShowDialog()
+            RemoveHandler progressForm.RunCalculate, AddressOf RunAssignmentWithProgress
+            progressForm.Dispose()
+        Catch ex As Exception
+            MessageBox.Show(String.Format(Translator.Translate("Error, Flow Assignment Failed.{0}{1}"), ChrW(13) & ChrW(10) & ChrW(13) & ChrW(10), ex.Message), Translator.Translate("Flow Allocation Tool Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+
+        Me.dataFile.RaiseRefresh(True, Me)
+    End Sub
+
+    ''' <summary>
+    ''' The route assignment of a matrix: one wide-area location per matrix location, tied to its
+    ''' location in the allocation network; the matrix's entry flows for the time segment between
+    ''' them; and one assigned path per matrix path whose ends are matrix locations, carrying its
+    ''' allocation path items and the OD flows along it. The allocation matrix is the associated
+    ''' local matrix. _matricesByKey and _pathItemsByKey must be filled first.
+    ''' </summary>
+    Private Function BuildRouteAssignment(ByVal matrix As ODMatrix, ByVal timeSegment As Integer) As RouteAssignment
+        Dim matrixId As String = CType(matrix, IUniquelyIdentified).UniqueID.Value
+        Dim localMatrix As AllocationNetwork.ODMatrix = _matricesByKey(matrixId)
+
+        Dim locations As New Dictionary(Of String, WideAreaLocation)
+        For Each matrixLocation As ODMatrixLocationsLocation In matrix.Locations.Locations
+            Dim location As New WideAreaLocation(matrixLocation.UniqueID.Value)
+            location.AssociatedLocalLocation = FindLocation(matrixId, location.Id)
+            locations.Add(location.Id, location)
+        Next
+
+        Dim flows As New OdFlowSet()
+        For Each element As ODMatrixFlowMatrixFlowelement In matrix.FlowMatrix.Flowelements
+            Dim elementFlows As FlowsAndResults2 = element.FlowsAndResultss(timeSegment)
+            Dim flowSet As New FlowAllocation2.FlowSet(elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind0), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind1), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind2), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind3))
+            flows.AddFlow(New OdFlowEntry(locations(element.FromLocation.Value), locations(element.ToLocation.Value), flowSet))
+        Next
+
+        Dim paths As New List(Of AssignedPath)
+        For Each path As ODMatrixPathsPath In matrix.Paths.Paths
+            Dim origin As WideAreaLocation = GetFromLocationEntry(path, locations)
+            Dim destination As WideAreaLocation = GetToLocationEntry(path, locations)
+            If origin Is Nothing OrElse destination Is Nothing Then Continue For
+
+            Dim permittedVehicleTypes As New List(Of TRANSYTDataModel.Utilities.VehicleType)
+            For Each vehicleType As TRANSYTDataModel.Utilities.VehicleType In [Enum].GetValues(GetType(TRANSYTDataModel.Utilities.VehicleType))
+                If path.GetFlows(vehicleType).PermittedFlowType.Value Then permittedVehicleTypes.Add(vehicleType)
+            Next
+
+            paths.Add(New AssignedPath(path, CollectPathItems(path, localMatrix), FindFlowMatrixResults(path, origin.Id, destination.Id), permittedVehicleTypes, origin, destination))
+        Next
+
+        Return New RouteAssignment(paths, locations.Values.ToList(), flows, localMatrix)
+    End Function
 
     Private Sub RunAssignmentWithProgress(ByVal worker As IWorker(Of RouteAssignment, Object, Object), ByVal payload As WorkPayload(Of RouteAssignment, Object))
         ' The time segment is read when the work starts, not when it was queued.

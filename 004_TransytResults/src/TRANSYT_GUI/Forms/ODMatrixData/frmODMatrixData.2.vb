@@ -15,6 +15,8 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
 
         Private _isDirty As Boolean = False
 
+        Private _zoneListMatrix As ODMatrix = Nothing
+
         Public ReadOnly Property dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt
             Get
                 ' Throws InvalidCastException if the data file is not a DataFileTransyt.
@@ -435,6 +437,49 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             Me.dgvPaths.Enabled = False
             Me.dmFlowEntry.Enabled = False
             Me.dmFlowResultant.Enabled = False
+
+        End Sub
+
+        ''' <summary>
+        ''' Shows the tabs for the matrix and fills the view of the selected tab. The calculate
+        ''' actions are off while the matrix calculates itself; the local-matrix assignment is
+        ''' offered for user-equilibrium allocation.
+        ''' </summary>
+        Protected Sub SetInputs(ByVal matrix As ODMatrix)
+
+            Me.lblNoODMatrix.Visible = False
+            Me.TabFlows.Visible = True
+
+            If padlockODMatrix.Locked Then
+                Me.Text = String.Format(Localisation.Translator.Translate("OD Matrix Data - Locked to Matrix {0}"), matrix.Name.Value)
+            Else
+                Me.Text = String.Format(Localisation.Translator.Translate("OD Matrix Data - Matrix {0}"), matrix.Name.Value)
+            End If
+
+            Dim autoCalculate As Boolean = matrix.AutoCalculate.Value
+            Me.lblAutoGenerate.Visible = autoCalculate
+            Me.lblNotAutoGenerate.Visible = Not autoCalculate
+            Me.cmdCalculatePaths.Enabled = Not autoCalculate
+            Me.cmdAllocateFlows.Enabled = Not autoCalculate
+            Me.cmdResetFlows.Enabled = Not autoCalculate
+            Me.cmdClearPaths.Enabled = Not autoCalculate
+
+            Dim isUserEquilibrium As Boolean = (matrix.AllocationMode.Value = MetaEnumerationODMatrixallocationmode.MetaEnumODMatrixallocationmode.UserEquilibrium)
+            Me.UECalculate.Visible = isUserEquilibrium
+            Me.lblWarningForUE.Visible = isUserEquilibrium
+
+            ' The zone lists are filled once per matrix, so a refresh keeps the zones chosen.
+            If matrix IsNot _zoneListMatrix Then
+                _zoneListMatrix = matrix
+                PopulateZoneDropDowns(matrix)
+            End If
+
+            LoadFlowEntries(matrix)
+            LoadFlowResultants(matrix)
+            RefreshJourneyTime(matrix)
+            RefreshJourneyDistance(matrix)
+            UpdateLocationsGrid(matrix)
+            LoadPathsGrid(matrix)
 
         End Sub
 

@@ -541,10 +541,10 @@ Partial Public Class frmODMatrixData
                 flowContainersData.Add(newList)
             Next
 
-            dmFlowEntry.AutoResize = False
-            dmFlowEntry.ZoomPercent = TrackBar1.Value
-            dmFlowEntry.ColumnWidthFactor = 1
-            dmFlowEntry.ApplyMatrixData(streams, flowContainersData, 8, "22222", MarkerStyle.Input, MarkerStyle.Input, True)
+            dmFlowEntry._useDefaultFont = False
+            dmFlowEntry._defaultFontSize = TrackBar1.Value
+            dmFlowEntry._rowHeightFactor = 1
+            dmFlowEntry.ApplyMatrixData(streams, flowContainersData, 8, "22222", MarkerStyle.ShowTotals, MarkerStyle.ShowTotals, True)
         Else
             dmFlowEntry.Enabled = False
         End If
@@ -568,16 +568,16 @@ Partial Public Class frmODMatrixData
             ' LoadResultMatrix expects.
             Dim flowResults As List(Of List(Of CellValue)) = BuildFlowRows(allFlowContainers)
 
-            dmFlowResultant.AutoResize = False
-            dmFlowResultant.ZoomPercent = TrackBar1.Value
-            dmFlowResultant.ColumnWidthFactor = 2
+            dmFlowResultant._useDefaultFont = False
+            dmFlowResultant._defaultFontSize = TrackBar1.Value
+            dmFlowResultant._rowHeightFactor = 2
             dmFlowResultant.ApplyStyledMatrix(
                 nodes,
                 flowResults,
                 8,
                 "22222",
-                MarkerStyle.Result,
-                MarkerStyle.Result,
+                MarkerStyle.Custom,
+                MarkerStyle.Custom,
                 True,
                 AddressOf FormatFlowTotal)
         Else

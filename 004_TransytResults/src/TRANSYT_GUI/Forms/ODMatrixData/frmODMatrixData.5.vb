@@ -51,7 +51,7 @@ Partial Public Class frmODMatrixData
 
             ' The first matrix, in dictionary order, that has a flow for the pair wins.
             For Each eODMatrix In Me._matricesByKey.Values
-                flowMatrixData = eODMatrix.FlowMatrix.method_0(pair.Item1, pair.Item2)
+                flowMatrixData = eODMatrix.FlowMatrix.FindFlow(pair.Item1, pair.Item2)
 
                 If flowMatrixData IsNot Nothing Then
                     list.Add(flowMatrixData)
