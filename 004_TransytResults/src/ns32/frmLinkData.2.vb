@@ -72,7 +72,7 @@ Partial Class frmLinkData
         dgvConflicts.SetDatagridFields(conflictsLayout)
         dgvConflicts.Enabled = True
         dgvConflicts.TableMode = True
-        dgvConflicts.Rows = 100
+        dgvConflicts._otherColumnWidth = 100
         dgvConflicts.DisplayBreadcrumbDepth = 1
 
         ' Both source grids start hidden. ShowLinkDetails makes one of them visible once a link is
@@ -348,7 +348,7 @@ Partial Class frmLinkData
             dgvConflicts.TableMode = True
             ' Keep these grid settings matched to the constructor's dgvConflicts setup, since this
             ' block replaces that layout.
-            dgvConflicts.Rows = 100
+            dgvConflicts._otherColumnWidth = 100
             dgvConflicts.DisplayBreadcrumbDepth = 1
             ' Clear before re-adding, otherwise each refresh would append the filtered items again
             ' and the active set would hold duplicates.
