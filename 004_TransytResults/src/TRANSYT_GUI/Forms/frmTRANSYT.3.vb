@@ -456,7 +456,7 @@ Partial Public Class frmTRANSYT
         Next
     End Sub
 
-    Private Sub OnNoOpClick(sender As Object, e As EventArgs)
+    Private Sub OnNoOpClick(sender As Object, e As EventArgs) Handles mnuStreamsToLinks.Click
 
     End Sub
 
