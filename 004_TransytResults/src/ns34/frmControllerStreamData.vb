@@ -553,7 +553,7 @@ Partial Friend Class frmControllerStreamData
     Private Sub btnShowInterstageMatrix_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowInterstageMatrix.Click
         ' Opens the same intergreen matrix form as btnViewIGMatrix, then calls method_16 on it.
         ' The cast assumes LoadForm returns that form type.
-        DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(ns28.frmIntergreenMatrix), True, True, True), ns28.frmIntergreenMatrix).method_16()
+        DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(ns28.frmIntergreenMatrix), True, True, True), ns28.frmIntergreenMatrix).ShowInterstageMatrix()
     End Sub
 
     ''' <summary>
