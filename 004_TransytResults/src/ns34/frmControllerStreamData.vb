@@ -758,7 +758,7 @@ Partial Friend Class frmControllerStreamData
         frmRunAllStageSequences.ActiveControllerStream = controllerStream
 
         frmRunAllStageSequences.Show()
-        frmRunAllStageSequences.method_10(runType)
+        frmRunAllStageSequences.RunAllSequences(runType)
 
 
     End Sub
