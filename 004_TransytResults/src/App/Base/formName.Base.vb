@@ -37,7 +37,7 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_OptimiserResults"
                 Case GetType(ns42.frmReportViewer)
                     Return "FRAMEWORK_FORM_ReportViewer"
-                Case GetType(ns43.frmTaskList)
+                Case GetType(Tasks2.frmTaskList)
                     Return "FRAMEWORK_FORM_TaskList"
                 Case GetType(ns35.frmSummaryResults)
                     Return "FRAMEWORK_FORM_SummaryResults"

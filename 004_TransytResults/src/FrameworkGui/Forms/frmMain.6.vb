@@ -396,7 +396,7 @@ Partial Public Class frmMain
                 If Me.CurrentFile.SelectedItems.ActiveDataItems.First.DataNode.GetType Is ds.DataNode.GetType Then
                     ds = Me.CurrentFile.SelectedItems.ActiveDataItems.First
                 End If
-                frmEditor.method_13(ds)
+                frmEditor.SetCurrentItem(ds)
             End If
 
             ' The grid is closed last, after its location, padlock and selection have been read.
@@ -424,7 +424,7 @@ Partial Public Class frmMain
 
             'Attempt to match actual currently selected items
             If Not frmDataEditor.Padlock.State = PadlockMultiStateControl.LockState.Unlocked Then
-                frmDataGrid.method_17(frmDataEditor.CurrentSelectedItem.DataNode.Schema.Lookup, PadlockMultiStateControl.LockState.OnType)
+                frmDataGrid.ShowItemsOfType(frmDataEditor.CurrentSelectedItem.DataNode.Schema.Lookup, PadlockMultiStateControl.LockState.OnType)
             End If
 
             ' The editor is closed last, after its location, padlock and item have been read.
@@ -450,7 +450,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub OpenDataFieldFinder(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHelpDataFieldFinder.Click
-        Dim frmDFF As frmDataFieldFinder = CType(AppManagers.WindowManagerManager.method_0(Me._currentFile).method_2(GetType(frmDataFieldFinder)), frmDataFieldFinder)
+        Dim frmDFF As frmDataFieldFinder = CType(AppManagers.WindowManagerManager.GetWindowManager(Me._currentFile).FindWindow(GetType(frmDataFieldFinder)), frmDataFieldFinder)
         ' An open finder for this file is reused. A new one is made only when none is found.
         If frmDFF Is Nothing Then
             frmDFF = New frmDataFieldFinder(Me._currentFile)
