@@ -68,7 +68,7 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
 
         For Each trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream In _
             TRANSYTDataModel.ReportPartialHelpers.GetTrafficStreams(network)
-            Dim tsId As String = App.TransytHelpers.ArmTrafficStreamId.smethod_1(trafficStream, False)
+            Dim tsId As String = App.TransytHelpers.ArmTrafficStreamId.GetOldStyleMetaENumName(trafficStream, False)
             sourceEnts.Add(tsId, trafficStream)
         Next
 

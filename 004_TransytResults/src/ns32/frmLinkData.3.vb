@@ -50,12 +50,12 @@ Partial Class frmLinkData
     Private Sub OpenConflictItem(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelConflict.Click
         If Not _selectionHolder Is Nothing Then
             Dim objLinkGiveWayDataConflict As LinkGiveWayDataConflict
-            objLinkGiveWayDataConflict = DataModelUtilities.UtilDataModelModification.SelectedObject(Of LinkGiveWayDataConflict)(dataFile)
+            objLinkGiveWayDataConflict = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of LinkGiveWayDataConflict)(dataFile)
             ' The selection belongs to the whole data file, so the selected conflict may sit under
             ' a different link. It is deleted only when its grandparent is the link this form
             ' edits.
             If Not objLinkGiveWayDataConflict Is Nothing AndAlso objLinkGiveWayDataConflict.Parent.Parent.Equals(_selectionHolder.DataNode) Then
-                DataModelUtilities.UtilDataModelModification.DeleteObject(dataFile, Localisation.Translator.Translate("Conflict"), objLinkGiveWayDataConflict, False, True)
+                DataModelUtilities.UtilDataModelModification.DeleteNode(dataFile, Localisation.Translator.Translate("Conflict"), objLinkGiveWayDataConflict, False, True)
             End If
         End If
     End Sub
@@ -65,18 +65,18 @@ Partial Class frmLinkData
             Dim objLink As Link = _selectionHolder.DataNode
             ' The new lane goes into the link's lanes container, built from the schema of the
             ' inner lanes collection.
-            DataModelUtilities.UtilDataModelModification.NewObjectInCollection(dataFile, Localisation.Translator.Translate("Lanes"), objLink.Lanes, objLink.Lanes.Lanes.Schema)
+            DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(dataFile, Localisation.Translator.Translate("Lanes"), objLink.Lanes, objLink.Lanes.Lanes.Schema)
         End If
     End Sub
 
     Private Sub OpenLaneItem(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelLanes.Click
         If Not _selectionHolder Is Nothing Then
             Dim objLane As Lane4
-            objLane = DataModelUtilities.UtilDataModelModification.SelectedObject(Of Lane4)(dataFile)
+            objLane = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of Lane4)(dataFile)
             ' This is the same ownership test as for conflicts: a lane selected under another link
             ' is left alone.
             If Not objLane Is Nothing AndAlso objLane.Parent.Parent.Equals(_selectionHolder.DataNode) Then
-                DataModelUtilities.UtilDataModelModification.DeleteObject(dataFile, Localisation.Translator.Translate("Lane"), objLane, False, True)
+                DataModelUtilities.UtilDataModelModification.DeleteNode(dataFile, Localisation.Translator.Translate("Lane"), objLane, False, True)
             End If
         End If
 
@@ -87,18 +87,18 @@ Partial Class frmLinkData
             Dim objLink As Link = _selectionHolder.DataNode
             ' This adds a flare to the link's flares container, using the schema of the inner
             ' flares collection.
-            DataModelUtilities.UtilDataModelModification.NewObjectInCollection(dataFile, Localisation.Translator.Translate("Flares"), objLink.Flares, objLink.Flares.Flares.Schema)
+            DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(dataFile, Localisation.Translator.Translate("Flares"), objLink.Flares, objLink.Flares.Flares.Schema)
         End If
     End Sub
 
     Private Sub OpenFlareItem(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelFlare.Click
         If Not _selectionHolder Is Nothing Then
             Dim objFlare As LinkFlaresFlare
-            objFlare = DataModelUtilities.UtilDataModelModification.SelectedObject(Of LinkFlaresFlare)(dataFile)
+            objFlare = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of LinkFlaresFlare)(dataFile)
             ' A flare is deleted only when it sits two levels below this form's link. Otherwise
             ' the click does nothing.
             If Not objFlare Is Nothing AndAlso objFlare.Parent.Parent.Equals(_selectionHolder.DataNode) Then
-                DataModelUtilities.UtilDataModelModification.DeleteObject(dataFile, Localisation.Translator.Translate("Flare"), objFlare, False, True)
+                DataModelUtilities.UtilDataModelModification.DeleteNode(dataFile, Localisation.Translator.Translate("Flare"), objFlare, False, True)
             End If
         End If
 

@@ -78,7 +78,7 @@ Partial Friend Class frmPedestrianData
     Private Sub EditSelectedCrossing(sender As Object, e As LinkLabelLinkClickedEventArgs)
 
         If Me._currentSelection IsNot Nothing Then
-            DataModelUtilities.UtilDataModelGenericModification.DeleteItemKeepReferences(dataFile, Me._currentSelection.DataNode, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, Me._currentSelection.DataNode, False)
         End If
 
     End Sub
@@ -273,7 +273,7 @@ Partial Friend Class frmPedestrianData
         If (Me._currentSelection IsNot Nothing) AndAlso (TypeOf Me._currentSelection.DataNode Is TRANSYTDataModel.TRANSYTData.PedestrianCrossing) Then
             Dim selectedCrossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = Me._currentSelection.DataNode
 
-            DataModelUtilities.UtilDataModelModification.InsertNewItemForEditedObject(dataFile, Translator.Translate("Conflict"), selectedCrossing.Conflicts, selectedCrossing.Conflicts.Conflicts.Schema)
+            DataModelUtilities.UtilDataModelModification.CreateSingleNode(dataFile, Translator.Translate("Conflict"), selectedCrossing.Conflicts, selectedCrossing.Conflicts.Conflicts.Schema)
 
         End If
 
@@ -283,14 +283,14 @@ Partial Friend Class frmPedestrianData
 
         If (Me._currentSelection IsNot Nothing) Then
             ' Takes whichever conflict is current in the data file, not a row of this form's grid.
-            Dim selectedCrossingConflict = DataModelUtilities.UtilDataModelModification.GetCurrentItem(Of TRANSYTDataModel.TRANSYTData.ConflictsConflict)(Me.dataFile)
+            Dim selectedCrossingConflict = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.ConflictsConflict)(Me.dataFile)
 
             ' Deletes only when the current conflict sits two levels below the crossing shown
             ' here; the data file's current conflict may belong to another crossing, and this
             ' check keeps the delete off it.
             If (selectedCrossingConflict IsNot Nothing) AndAlso (selectedCrossingConflict.Parent.Parent.Equals(Me._currentSelection.DataNode)) Then
 
-                DataModelUtilities.UtilDataModelGenericModification.DeleteItemKeepReferences(dataFile, selectedCrossingConflict, False)
+                DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, selectedCrossingConflict, False)
             End If
 
         End If
@@ -301,7 +301,7 @@ Partial Friend Class frmPedestrianData
 
         ' Connectors belong to the network, not to a crossing, so adding one needs no selected
         ' crossing.
-        DataModelUtilities.UtilDataModelModification.InsertNewItemForEditedObject(dataFile, Translator.Translate("Connector"), dataFileTransyt.TransytData.Network.PedestrianCrossingConnectors, dataFileTransyt.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors.Schema)
+        DataModelUtilities.UtilDataModelModification.CreateSingleNode(dataFile, Translator.Translate("Connector"), dataFileTransyt.TransytData.Network.PedestrianCrossingConnectors, dataFileTransyt.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors.Schema)
 
     End Sub
 
@@ -309,10 +309,10 @@ Partial Friend Class frmPedestrianData
 
         ' No crossing check here, since connectors are network-wide; the current connector in the
         ' data file is deleted.
-        Dim selectedConnector = DataModelUtilities.UtilDataModelModification.GetCurrentItem(Of PedestrianCrossingConnector)(Me.dataFile)
+        Dim selectedConnector = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of PedestrianCrossingConnector)(Me.dataFile)
 
         If selectedConnector IsNot Nothing Then
-            DataModelUtilities.UtilDataModelGenericModification.DeleteItemKeepReferences(dataFile, selectedConnector, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, selectedConnector, False)
         End If
 
     End Sub

@@ -225,7 +225,7 @@ Namespace ns33
                 ' current stream. Without this check, switching streams would leave lstMovements
                 ' and the conflict grid pointing at another stream's movement.
                 If Me._secondaryStreamData IsNot Nothing Then
-                    If Not DataModelUtilities.UtilDataModel.CheckDescendancy(Me._secondaryStreamData.DataNode, Me._primaryStreamData.DataNode) Then
+                    If Not DataModelUtilities.UtilDataModel.IsDescendantOf(Me._secondaryStreamData.DataNode, Me._primaryStreamData.DataNode) Then
                         Me._secondaryStreamData = Nothing
                     End If
                 End If
@@ -380,17 +380,17 @@ Namespace ns33
 
             ' Each tab's visibility follows the presentation rules for its section of the selected
             ' stream, so a tab can disappear when the stream changes.
-            Me.tabControlMain(Me.tabSignals) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Signals).VisibleInReport
+            Me.tabControlMain(Me.tabSignals) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Signals).VisibleInReport
 
-            Me.tabControlMain(Me.tabGiveway) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GiveWayData).VisibleInReport
+            Me.tabControlMain(Me.tabGiveway) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GiveWayData).VisibleInReport
 
-            Me.tabControlMain(Me.tabQuickFlares) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Flares).VisibleInReport
+            Me.tabControlMain(Me.tabQuickFlares) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Flares).VisibleInReport
 
-            Me.tabControlMain(Me.tabNormal) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Normal).VisibleInReport
+            Me.tabControlMain(Me.tabNormal) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Normal).VisibleInReport
 
-            Me.tabControlMain(Me.tabBus) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Buses).VisibleInReport
+            Me.tabControlMain(Me.tabBus) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Buses).VisibleInReport
 
-            Me.tabControlMain(Me.tabTram) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Trams).VisibleInReport
+            Me.tabControlMain(Me.tabTram) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Trams).VisibleInReport
 
             Dim busesName As String = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
             Dim tramsName As String = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
@@ -402,20 +402,20 @@ Namespace ns33
 
             ' Result headings and links refer to the current time segment at the moment of
             ' refresh; changing the segment needs another refresh to update them.
-            grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.Eval(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
-            grpResults2.Text = PresentationRulesProvider.SectionPresentationStyleRules.Eval(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
+            grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
+            grpResults2.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
 
-            Me.lnkFlowsAndSignals.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
+            Me.lnkFlowsAndSignals.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
 
-            Me.lnkStopsAndDelays.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
+            Me.lnkStopsAndDelays.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
 
-            Me.lnkQueuesAndBlocking.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
+            Me.lnkQueuesAndBlocking.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
 
-            Me.lnkJourneyTimes.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
+            Me.lnkJourneyTimes.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
 
-            Me.lnkFlare.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
+            Me.lnkFlare.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
 
-            Me.lnkAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
+            Me.lnkAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
 
             ' dgvConflicts gets no layout in the constructor. Its layout depends on whether a
             ' Movement or AllMovements is selected, so it is added here on each refresh.
@@ -557,9 +557,9 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
                 If stream.Parent.TrafficStreams.Count = 1 Then
-                    DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, stream.Parent.Parent, False)
+                    DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, stream.Parent.Parent, False)
                 Else
-                    DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, stream, False)
+                    DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, stream, False)
                 End If
             End If
 
@@ -591,7 +591,7 @@ Namespace ns33
                     Else
                         ' The controller stream is selected before its form is loaded, so the form
                         ' opens on that stream.
-                        Me.dataFile.SelectedItems.ShowItem(Me, stream.ControllerStreamObj)
+                        Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.ControllerStreamObj)
 
                         Dim csf As ns34.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(ns34.frmControllerStreamData), False, True, True), ns34.frmControllerStreamData)
                     End If
@@ -610,11 +610,11 @@ Namespace ns33
                 If TypeOf Me._secondaryStreamData.DataNode Is TRANSYTDataModel.TRANSYTData.Movement Then
                     Dim move As TRANSYTDataModel.TRANSYTData.Movement = DirectCast(Me._secondaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.Movement)
 
-                    DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
+                    DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
                 ElseIf TypeOf Me._secondaryStreamData.DataNode Is TransytResults.AllMovements Then
                     Dim move As TransytResults.AllMovements = DirectCast(Me._secondaryStreamData.DataNode, TransytResults.AllMovements)
 
-                    DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
+                    DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Conflict"), move, move.Conflicts.Schema)
                 Else
                     ' Any movement node type other than the two handled here is an error.
                     Throw New NotImplementedException("Unknown type of movement")
@@ -641,11 +641,11 @@ Namespace ns33
                         ' same in both branches, and any other parent type is silently ignored.
                         If TypeOf Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent Is TRANSYTDataModel.TRANSYTData.AllMovementsConflict Then
 
-                            DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
+                            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
 
                         ElseIf TypeOf Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent Is TRANSYTDataModel.TRANSYTData.MovementConflict Then
 
-                            DataModelUtilities.UtilDataModelGenericModification.CheckConnectDelete(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
+                            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.dataFile, Me.dataFileTransyt.SelectedItems.ActiveDataField.Parent, False)
 
                         End If
                     End If
@@ -669,7 +669,7 @@ Namespace ns33
 
                 ' Lanes are added through the time-segment multi-occurrence helper on the Lanes
                 ' container, not as a plain occurrence.
-                DataModelUtilities.UtilDataModelModification.OccurenceNewLength_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Lanes"), stream.Lanes, stream.Lanes.Lanes.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Translator.Translate("Lanes"), stream.Lanes, stream.Lanes.Lanes.Schema)
 
             End If
 
@@ -677,7 +677,7 @@ Namespace ns33
 
         Private Sub btnDellane_Click(sender As Object, e As EventArgs) Handles btnDellane.Click
             If Me._primaryStreamData IsNot Nothing Then
-                Dim checkLane As TrafficStreamLanesLane = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of TrafficStreamLanesLane)(Me.dataFile)
+                Dim checkLane As TrafficStreamLanesLane = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TrafficStreamLanesLane)(Me.dataFile)
 
                 If checkLane IsNot Nothing Then
                     ' A lane's Parent is the Lanes container and Parent.Parent is the
@@ -685,7 +685,7 @@ Namespace ns33
                     ' here.
                     If checkLane.Parent.Parent.Equals(Me._primaryStreamData.DataNode) Then
 
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Lane"), checkLane, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Lane"), checkLane, False, True)
 
                     End If
                 End If
@@ -698,21 +698,21 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.OccurenceNewLength_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Quick flares"), stream.Flares, stream.Flares.Flares.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Translator.Translate("Quick flares"), stream.Flares, stream.Flares.Flares.Schema)
             End If
 
         End Sub
 
         Private Sub btnDelQuickFlare_Click(sender As Object, e As EventArgs) Handles btnDelQuickFlare.Click
             If Me._primaryStreamData IsNot Nothing Then
-                Dim checkItem As TrafficStreamFlaresFlare = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of TrafficStreamFlaresFlare)(Me.dataFile)
+                Dim checkItem As TrafficStreamFlaresFlare = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TrafficStreamFlaresFlare)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Same two-level ownership check as for lanes: Flare, then Flares, then
                     ' TrafficStream.
                     If checkItem.Parent.Parent.Equals(Me._primaryStreamData.DataNode) Then
 
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Quick flare"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Quick flare"), checkItem, False, True)
 
                     End If
                 End If
@@ -731,7 +731,7 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Per Path"), stream.Normal, stream.Normal.PerPaths.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Per Path"), stream.Normal, stream.Normal.PerPaths.Schema)
 
             End If
 
@@ -741,13 +741,13 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                Dim checkItem As NormalPerPath = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of NormalPerPath)(Me.dataFile)
+                Dim checkItem As NormalPerPath = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of NormalPerPath)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Per-path items sit directly under Normal, so one Parent step reaches the
                     ' owner, unlike lanes and flares which need two.
                     If checkItem.Parent.Equals(stream.Normal) Then
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
 
                     End If
 
@@ -763,7 +763,7 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Per Path"), stream.Buses, stream.Buses.PerPaths.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Per Path"), stream.Buses, stream.Buses.PerPaths.Schema)
 
             End If
 
@@ -773,13 +773,13 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                Dim checkItem As BusesPerPath = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of BusesPerPath)(Me.dataFile)
+                Dim checkItem As BusesPerPath = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of BusesPerPath)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Ownership check against this stream's Buses container; a per-path item
                     ' selected under another stream or mode is left alone.
                     If checkItem.Parent.Equals(stream.Buses) Then
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
 
                     End If
 
@@ -795,7 +795,7 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                DataModelUtilities.UtilDataModelModification.CreateOccurrence(Me.dataFile, Translator.Translate("Per Path"), stream.Trams, stream.Trams.PerPaths.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateSingleNode(Me.dataFile, Translator.Translate("Per Path"), stream.Trams, stream.Trams.PerPaths.Schema)
 
             End If
 
@@ -805,12 +805,12 @@ Namespace ns33
             If Me._primaryStreamData IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
 
-                Dim checkItem As TramsPerPath = DataModelUtilities.UtilDataModelModification.CheckTimeSegment(Of TramsPerPath)(Me.dataFile)
+                Dim checkItem As TramsPerPath = DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TramsPerPath)(Me.dataFile)
 
                 If checkItem IsNot Nothing Then
                     ' Ownership check against this stream's Trams container.
                     If checkItem.Parent.Equals(stream.Trams) Then
-                        DataModelUtilities.UtilDataModelModification.DeleteOccurrence_TimeSegmentMultiOccurance(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
+                        DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Translator.Translate("Per Path"), checkItem, False, True)
 
                     End If
 
@@ -825,7 +825,7 @@ Namespace ns33
         Private Sub lnkFlowsAndSignals_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkFlowsAndSignals.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' ShowEditor opens on the first selected element, so ShowItem must run first to
                 ' make this result section that element.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
@@ -835,7 +835,7 @@ Namespace ns33
         Private Sub lnkStopsAndDelays_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkStopsAndDelays.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
                 ' Same order as above: select the section first, then open the editor on it.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
@@ -844,7 +844,7 @@ Namespace ns33
         Private Sub lnkQueuesAndBlocking_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkQueuesAndBlocking.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
                 ' Same order as above: select the section first, then open the editor on it.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If

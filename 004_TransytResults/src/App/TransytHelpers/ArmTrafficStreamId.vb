@@ -49,6 +49,13 @@ Public Class ArmTrafficStreamId
         Return arm & "/" & trafficStream & "/FeederMajor"
     End Function
 
+    ''' <summary>
+    ''' The arm/stream id of a traffic stream, as BuildFeederId writes it.
+    ''' </summary>
+    Public Shared Function GetOldStyleMetaENumName(stream As TRANSYTDataModel.TRANSYTData.TrafficStream, isFeederMajor As Boolean) As String
+        Return BuildFeederId(CType(stream.Parent.Parent, Core.IUniquelyIdentified).UniqueID.Value, CType(stream, Core.IUniquelyIdentified).UniqueID.Value, isFeederMajor)
+    End Function
+
     Public Shared Function BuildThreePartId(arm As String, trafficStream As String, feederMajor As String) As String
 
         Return arm & "/" & trafficStream & "/" & feederMajor
