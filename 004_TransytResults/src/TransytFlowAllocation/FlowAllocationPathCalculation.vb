@@ -1,0 +1,117 @@
+Imports Core
+Imports Framework.DataModel
+Imports TRANSYTDataModel.TRANSYTData
+
+Namespace TransytFlowAllocation
+''' <summary>
+''' Finds the paths of the local OD matrices through the network, and allocates their flows to
+''' those paths.
+''' </summary>
+Friend Class FlowAllocationPathCalculation
+
+    ''' <summary>
+    ''' Replaces the matrix's paths with every route from an entry of one of its locations, along
+    ''' the network's downstream connections, to an exit of another location. A route passes each
+    ''' link, traffic stream or crossing side once; unless paths past exits are allowed it ends at
+    ''' the first exit of the destination it reaches. With the number of paths limited, each origin
+    ''' and destination keeps the first routes found up to the limit.
+    ''' </summary>
+    Public Shared Sub CalculatePaths(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal transytData As TRANSYTDATA, ByVal matrix As ODMatrix)
+        Dim items As Dictionary(Of String, IisConnectableObject) = ConnectableItems(transytData.Network)
+        Dim limit As Integer = If(matrix.LimitPathsByNumber.Value, matrix.PathNumberLimit.Value, Integer.MaxValue)
+
+        matrix.Paths.Paths.Clear()
+        Dim pathNumber As Integer = 1
+        For Each origin As ODMatrixLocationsLocation In matrix.Locations.Locations
+            For Each destination As ODMatrixLocationsLocation In matrix.Locations.Locations
+                If origin Is destination Then Continue For
+
+                Dim exits As New HashSet(Of String)(destination.Exits.ValueCsv)
+                Dim routes As New List(Of List(Of String))
+                For Each entryId As String In origin.Entries.ValueCsv
+                    If items.ContainsKey(entryId) Then
+                        FindRoutes(items(entryId), exits, New List(Of String), routes, matrix.AllowPathsPastExitLocations.Value, limit)
+                    End If
+                Next
+
+                For Each route As List(Of String) In routes
+                    Dim path As New ODMatrixPathsPath(matrix.Paths, True)
+                    CType(path, IUniquelyIdentified).UniqueID.Value = pathNumber.ToString()
+                    path.FromLocation.Value = origin.UniqueID.Value
+                    path.ToLocation.Value = destination.UniqueID.Value
+                    path.PathItems.ValueCsv = route
+                    matrix.Paths.Paths.Add(path)
+                    pathNumber += 1
+                Next
+            Next
+        Next
+    End Sub
+
+    Private Shared Sub FindRoutes(ByVal item As IisConnectableObject, ByVal exits As HashSet(Of String), ByVal route As List(Of String), ByVal routes As List(Of List(Of String)), ByVal allowPastExits As Boolean, ByVal limit As Integer)
+        If routes.Count >= limit OrElse route.Contains(item.ID) Then Return
+
+        route.Add(item.ID)
+        Dim carryOn As Boolean = True
+        If exits.Contains(item.ID) Then
+            routes.Add(New List(Of String)(route))
+            carryOn = allowPastExits
+        End If
+        If carryOn Then
+            For Each connection As IConnectable In item.Downstreams
+                If connection.Downstream IsNot Nothing Then
+                    FindRoutes(connection.Downstream, exits, route, routes, allowPastExits, limit)
+                End If
+            Next
+        End If
+        route.RemoveAt(route.Count - 1)
+    End Sub
+
+    ''' <summary>
+    ''' The links, traffic streams and crossing sides of the network, by the ID that paths name
+    ''' them by.
+    ''' </summary>
+    Private Shared Function ConnectableItems(ByVal network As Network) As Dictionary(Of String, IisConnectableObject)
+        Dim candidates As New List(Of Object)
+        candidates.AddRange(network.Links.Links)
+        candidates.AddRange(network.GetAllTrafficStreams())
+        For Each crossing As PedestrianCrossing In network.PedestrianCrossings.PedestrianCrossings
+            For Each side As Side In crossing.Sides
+                candidates.Add(side.EntryLink)
+                candidates.Add(side.ExitLink)
+            Next
+        Next
+
+        Dim items As New Dictionary(Of String, IisConnectableObject)
+        For Each candidate As Object In candidates
+            Dim item As IisConnectableObject = TryCast(candidate, IisConnectableObject)
+            If item IsNot Nothing AndAlso Not items.ContainsKey(item.ID) Then items.Add(item.ID, item)
+        Next
+        Return items
+    End Function
+
+    ''' <summary>
+    ''' Recalculates the paths of every matrix that calculates itself.
+    ''' </summary>
+    Public Shared Sub UpdatePathStructure(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal transytData As TRANSYTDATA)
+        For Each matrix As ODMatrix In transytData.Network.ODMatrices.ODMatrixs
+            If matrix.AutoCalculate.Value Then CalculatePaths(dataFile, transytData, matrix)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Allocates the flows of every matrix that calculates itself to its paths, in each time
+    ''' segment, by the matrix's allocation mode.
+    ''' </summary>
+    Public Shared Sub CalculateODFlows(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal transytData As TRANSYTDATA)
+        For Each matrix As ODMatrix In transytData.Network.ODMatrices.ODMatrixs
+            If Not matrix.AutoCalculate.Value Then Continue For
+            Dim matrixId As String = CType(matrix, IUniquelyIdentified).UniqueID.Value
+            For timeSegment As Integer = 1 To dataFile.TimeSegmentManager.NumberOfTimeSegments
+                Dim network As FlowAllocation2.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
+                FlowAllocation3.OdMatrixAllocator.DispatchAllocation(network.ODMatrices.Single(Function(allocationMatrix) allocationMatrix.Id = matrixId), timeSegment)
+            Next
+        Next
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,16 @@
+Namespace ns228
+''' <summary>
+''' The timings a flow allocation runs over: the modelled period and the network cycle time.
+''' </summary>
+Public Class AllocationSettings
+
+    Public ReadOnly Property ModelledPeriod As Cpdm.Units.Duration
+    Public ReadOnly Property CycleTime As Cpdm.Units.Duration
+
+    Public Sub New(ByVal modelledPeriodIn As Cpdm.Units.Duration, ByVal cycleTimeIn As Cpdm.Units.Duration)
+        ModelledPeriod = modelledPeriodIn
+        CycleTime = cycleTimeIn
+    End Sub
+
+End Class
+End Namespace
