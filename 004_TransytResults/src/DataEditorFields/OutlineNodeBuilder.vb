@@ -47,8 +47,8 @@ Friend Class OutlineNodeBuilder
 			If analysisSet.Locked.Value Then
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If
-			If dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value = analysisSet.AttIndex.Value Then
-				section.Heading &= " " & dataFile.AnalysisSetManager.string_0
+			If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value = analysisSet.Index.Value Then
+				section.Heading &= " " & dataFile.AnalysisSetManager.CurrentSetMarker
 			End If
 		End If
 		If TypeOf modelObject Is IFrameworkDemandSet Then
@@ -58,8 +58,8 @@ Friend Class OutlineNodeBuilder
 			If demandSet.Locked.Value Then
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If
-			If dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value = demandSet.AttIndex.Value Then
-				section.Heading &= " " & dataFile.DemandSetManager.string_0
+			If dataFile.DemandSetManager.CurrentDataSet.Index.Value = demandSet.Index.Value Then
+				section.Heading &= " " & dataFile.DemandSetManager.CurrentSetMarker
 			End If
 		End If
 		If schemaElement.Advanced AndAlso Not dataFile.Data.Mode.AdvancedMode.Value Then

@@ -221,7 +221,7 @@ Public Class BendLine
         Else
             ' Passes the whole-line fraction, not a segment-local one, because
             ' Segment.GetPositionAt compares it with the segment's own start and end fractions.
-            Return Me.GetSegmentAt(position).GetPositionAt(position, PositionMode.anchorCentre)
+            Return Me.GetSegmentAt(position).GetPositionAt(position, PositionMode.ExtendBoth)
         End If
     End Function
 
@@ -245,7 +245,7 @@ Public Class BendLine
         Dim fromSegment As Segment = GetSegmentAt(fromPos)
         Dim toSegment As Segment = GetSegmentAt(toPos)
         Dim seg As Segment = fromSegment
-        Dim segfram As LineFrame = seg.GetPositionAt(fromPos, PositionMode.anchorCentre)
+        Dim segfram As LineFrame = seg.GetPositionAt(fromPos, PositionMode.ExtendBoth)
         Dim v As New List(Of Vector3D)
         v.Add(segfram.Position)
         ' Walks forward only, so fromSegment must come at or before toSegment; the swap above
@@ -254,7 +254,7 @@ Public Class BendLine
             v.Add(seg.EndBend.Position.Value)
             seg = seg.EndBend.EndSegment
         End While
-        segfram = seg.GetPositionAt(toPos, PositionMode.anchorCentre)
+        segfram = seg.GetPositionAt(toPos, PositionMode.ExtendBoth)
         v.Add(segfram.Position)
         Return v
     End Function
@@ -323,7 +323,7 @@ Public Class BendLine
         For Each bend As Bend2 In Me.Bends
             If bend.Equals(StartBend) = False And bend.Equals(EndBend) = False Then
                 ' Now remove all innards
-                DataModelUtilities.UtilDataModelGenericModification.method_5(Me.DiagramData.DataFile, bend.XDataNodeItem, True)
+                DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me.DiagramData.DataFile, bend.XDataNodeItem, True)
 
             End If
         Next
@@ -346,12 +346,12 @@ Public Class BendLine
         For Each bend As IBend2 In Me.XDataNodeItemBends.Bend
             verts.Add(bend.Position.Value)
 
-            If bend.AttIndex.Value = segment.StartBend.XDataNodeItemBend.AttIndex.Value Then
+            If bend.Index.Value = segment.StartBend.XDataNodeItemBend.Index.Value Then
                 verts.Add(Vector3D.Add(Vector3D.DivideByInt(Vector3D.Subtract(segment.EndBend.Position.RawValue, segment.StartBend.Position.RawValue), 2), segment.StartBend.Position.RawValue))
             End If
         Next
 
-        Dim n As IBend2 = DataModelUtilities.UtilDataModelGenericModification.method_3(Me.DiagramData.DataFile, Me.XDataNodeItemBends, segment.StartBend.XDataNodeItem.Schema, True, False)
+        Dim n As IBend2 = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.DiagramData.DataFile, Me.XDataNodeItemBends, segment.StartBend.XDataNodeItem.Schema, True, False)
         Dim c As Integer = 0
 
         ' verts is read by index, so the bend list must hold exactly verts.Count entries after the

@@ -29,13 +29,28 @@ Public MustInherit Class WorldOverlay
         For Each labelNode In World.Labels
             _labels.Add(New NetconLabel(netconDataIn, Me, labelNode))
         Next
+        AddHandler worldIn.RebuildAndRecalcEvent, AddressOf OnWorldRecalculated
+    End Sub
+
+    ''' <summary>
+    ''' Every item is drawn from its diagram node on each frame, so a recalculated sheet (after an
+    ''' option change, a reset or a move) only needs a new frame. The repaint is queued rather
+    ''' than drawn at once, because the sheet raises this before its children are recalculated.
+    ''' </summary>
+    Private Sub OnWorldRecalculated()
+        If NetconData.OpenGLView IsNot Nothing AndAlso NetconData.OpenGLView.OpenGLSurface IsNot Nothing Then
+            NetconData.OpenGLView.OpenGLSurface.Invalidate()
+        End If
     End Sub
 
     ''' <summary>
     ''' Disposes every child and clears the fields, so Labels, Backgrounds, Grid, Compass and Scale
     ''' return Nothing afterwards.
     ''' </summary>
-    Protected Overrides Sub ReleaseResources()
+    Protected Overrides Sub ClearReferences()
+        If World IsNot Nothing Then
+            RemoveHandler World.RebuildAndRecalcEvent, AddressOf OnWorldRecalculated
+        End If
         For Each mLabel In Labels
             mLabel.Dispose()
         Next
@@ -126,19 +141,19 @@ Public MustInherit Class WorldOverlay
             ' Backgrounds are drawn after the base diagram and before the grid, compass and
             ' labels.
             For Each mBackground In Backgrounds
-                mBackground.vmethod_0()
+                mBackground.Render()
             Next
         End If
 
         If NetconData.GraphicsOptions.OptShowBackground <> BendContracts.BackgroundStyle.BackgroundStyleValue.BackgroundOnly Then
             ' The grid is hidden only for a perspective camera with at least one background.
             If ((TypeOf NetconData.Camera Is Flythrough.PerspectiveCamera) = False) Or (Me.Backgrounds.Count = 0) Then
-                Grid.vmethod_0()
+                Grid.Render()
             End If
             If NetconData.DiagramDataInternal.ShapesManager IsNot Nothing Then NetconData.DiagramDataInternal.ShapesManager.method_2()
-            Compass.vmethod_0()
+            Compass.Render()
             For Each mLabel In Labels
-                mLabel.vmethod_0()
+                mLabel.Render()
             Next
             DrawOverlay()
         End If
@@ -147,7 +162,7 @@ Public MustInherit Class WorldOverlay
 
     Protected NotOverridable Overrides Sub Update()
         ' The grid updates even in BackgroundOnly mode, unlike the rest.
-        Grid.vmethod_1()
+        Grid.ReconstructGraphics()
         If NetconData.GraphicsOptions.OptShowBackground <> BendContracts.BackgroundStyle.BackgroundStyleValue.BackgroundOnly Then
             MyBase.Update()
         End If

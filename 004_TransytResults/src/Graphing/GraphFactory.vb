@@ -66,7 +66,7 @@ Module GraphFactory
                                       YParameterListIn,
                                       graphListInIN)
         Dim GraphTag As String = Localisation.Translator.Translate("Running graph")
-        AppState.StatusManager.StartStatusBar(GraphTag, True)
+        AppState.StatusManager.ShowStatus(GraphTag, True)
         AppState.StatusManager.DisableStatusBar = True
         GraphFactory.GenerateGraphPoints(swTransytIn, SetupInfo)
 
@@ -239,12 +239,12 @@ Module GraphFactory
             Dim activeElement As Core.IModelObject = GraphFactory.FindTimeSegmentElement(element.Parent)
 
             If activeElement IsNot Nothing Then
-                Dim tsIndex As Integer = DataModelUtilities.UtilDataModelIO.ReadInteger(DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(activeElement, "@TimeSegment"))
+                Dim tsIndex As Integer = DataModelUtilities.UtilDataModelIO.GetInt(DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(activeElement, "@TimeSegment"))
 
                 Dim generatedGraphValues As New List(Of GraphFactory.GroupValue)
                 For i As Integer = 1 To NumberOfTimeSegments
-                    If (DataFileIn.TimeSegmentManager.IsEnabled(i)) Then
-                        LegendDescriptions(i) = DataFileIn.TimeSegmentManager.GetDescription(i, False)
+                    If (DataFileIn.TimeSegmentManager.ShouldShowSegment(i)) Then
+                        LegendDescriptions(i) = DataFileIn.TimeSegmentManager.FormatTimeSegment(i, False)
                         Dim newGraphGroup As New GraphGroup(objParameter.DisplayName, i)
                         ' Plain text replacement of the segment predicate. For tsIndex 2 and i 3,
                         ' "[@TimeSegment='2']" becomes "[@TimeSegment='3']", so the XPath must
@@ -254,7 +254,7 @@ Module GraphFactory
                         ' Segments where the rewritten path finds nothing get no value and so no
                         ' point.
                         If item IsNot Nothing Then
-                            Dim presentationStyle As String = PresentationRulesProvider.FieldPresentationStyleRules.GetDisplayState(DataFileIn, item).OverrideText
+                            Dim presentationStyle As String = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(DataFileIn, item).OverrideText
                             ' Override text that is not a number means the field shows a label
                             ' instead of a value; such segments are plotted as 0.
                             If presentationStyle = "" Or IsNumeric(presentationStyle) Then
@@ -501,7 +501,7 @@ Module GraphFactory
                 If swTransyt.CancellationPending Then Exit While
                 '---- now only collect the values in the data based on the selection box.
                 Dim modelVariable As Core.IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectNode(dataFileClone.Data, REF_XVariable1)
-                DataModelUtilities.UtilDataModelIO.WriteValue(modelVariable, REF_X)
+                DataModelUtilities.UtilDataModelIO.SetDouble(modelVariable, REF_X)
                 Dim allPointsValid As Boolean = True
                 dataFileClone.RefreshSystem(True, Nothing, False)
 

@@ -107,9 +107,9 @@ Public MustInherit Class DataItemEditor
 
                     If Me.DataItem.Schema.InAnalysisSetLockedOn Then
                         Return InfoIconState.AnalysisLockedIndependent
-                    ElseIf Me._dataFile.AnalysisSetManager.method_24(Me.DataItem) Then
+                    ElseIf Me._dataFile.AnalysisSetManager.IsItemInCurrentAnalysisSet(Me.DataItem) Then
                         Return InfoIconState.AnalysisIndependent
-                    ElseIf Me._dataFile.AnalysisSetManager.method_12(Me.DataItem) Then
+                    ElseIf Me._dataFile.AnalysisSetManager.IsItemInAnySet(Me.DataItem) Then
                         Return InfoIconState.AnalysisInherited
                     Else
                         Return InfoIconState.AnalysisUniform
@@ -121,9 +121,9 @@ Public MustInherit Class DataItemEditor
 
                     If Me.DataItem.Schema.InDemandSetLockedOn Then
                         Return InfoIconState.DemandLockedIndependent
-                    ElseIf Me._dataFile.DemandSetManager.method_25(Me.DataItem) Then
+                    ElseIf Me._dataFile.DemandSetManager.IsItemInCurrentDemandSet(Me.DataItem) Then
                         Return InfoIconState.DemandIndependent
-                    ElseIf Me._dataFile.DemandSetManager.method_12(Me.DataItem) Then
+                    ElseIf Me._dataFile.DemandSetManager.IsItemInAnySet(Me.DataItem) Then
                         Return InfoIconState.DemandInherited
                     Else
                         Return InfoIconState.DemandUniform
@@ -194,10 +194,10 @@ Public MustInherit Class DataItemEditor
         End Get
     End Property
     Public Sub AddToAnalysisSet()
-        Me.DataFile.AnalysisSetManager.vmethod_14(Me.DataItem, Me)
+        Me.DataFile.AnalysisSetManager.ToggleAnalysisSetOverride(Me.DataItem, Me)
     End Sub
     Public Sub AddToDemandSet()
-        Me.DataFile.DemandSetManager.vmethod_16(Me.DataItem, Me)
+        Me.DataFile.DemandSetManager.ToggleDemandSetOverride(Me.DataItem, Me)
     End Sub
     Public ReadOnly Property GetCurrentInfoIconClickable() As Boolean
         Get
@@ -281,11 +281,11 @@ Public MustInherit Class DataItemEditor
 
                     ' LogOnly passes both the narrative and the generic text. LogAndDisplay passes
                     ' only the generic text with event type None.
-                    AuditTrail.EventLogHelper.LogEventWithoutLineBreaks(Me._dataFile, eventData_Narrative, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.vmethod_2(Me._dataFile, Me.DataItem.Parent, True, False))
+                    AuditTrail.EventLogHelper.LogEventWithoutLineBreaks(Me._dataFile, eventData_Narrative, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me._dataFile, Me.DataItem.Parent, True, False))
 
                 Case ChangeLogMode.LogAndDisplay
 
-                    AuditTrail.EventLogHelper.LogEventOnly(Me._dataFile, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.vmethod_2(Me._dataFile, Me.DataItem.Parent, True, False), Framework.DataFileNS.EventLogging.EnumEventType.None)
+                    AuditTrail.EventLogHelper.LogEventOnly(Me._dataFile, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me._dataFile, Me.DataItem.Parent, True, False), Framework.DataFileNS.EventLogging.EnumEventType.None)
 
                 ' Silent and any other mode write no event.
                 Case ChangeLogMode.Silent
@@ -296,7 +296,7 @@ Public MustInherit Class DataItemEditor
         ' Trigger communication
         ' ---------------------
 
-        DataFileRules.RuleRegistry.OnValueChange.method_0(Me._dataFile, Me.DataItem, strOld, strNew, False)
+        DataFileRules.RuleRegistry.OnValueChange.OnBeforeChange(Me._dataFile, Me.DataItem, strOld, strNew, False)
 
     End Sub
     ''' <summary>
@@ -308,7 +308,7 @@ Public MustInherit Class DataItemEditor
         ' Trigger on value change - for recalculations and updates to sister items.
         ' -------------------------------------------------------------------------
 
-        DataFileRules.RuleRegistry.OnValueChange.method_1(Me._dataFile, Me.DataItem, strOld, strNew, bUpdateSisterItem)
+        DataFileRules.RuleRegistry.OnValueChange.OnAfterChange(Me._dataFile, Me.DataItem, strOld, strNew, bUpdateSisterItem)
 
         ' Notify parent of tree selection we have been updated.
         ' -------------------------------------------------------

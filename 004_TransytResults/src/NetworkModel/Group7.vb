@@ -15,7 +15,7 @@ Namespace NetworkModel
     Public Class CtmLink
         Public ReadOnly _network As SignalizedNetwork
         Public ReadOnly _id As String
-        Public ReadOnly _modelType As SideKind = SideKind.Standard
+        Public ReadOnly _modelType As SideKind = SideKind.Signal
         Public ReadOnly _isFlareComponent As Boolean = False
         Public ReadOnly _hasRestrictedFlow As Boolean = False
         Public ReadOnly _isSignalControlled As Boolean = False
@@ -34,6 +34,10 @@ Namespace NetworkModel
         Public ReadOnly _lr909IncludeVehicleInService As Boolean = False
         Public ReadOnly _lr909RandomParameterC As Double = -1.0
         Public ReadOnly _flares As IList(Of StorageFlow)
+        ''' <summary>
+        ''' The data file gives no side for a stopline's links, so this stays None.
+        ''' </summary>
+        Public ReadOnly Arrangement As LinkArrangement = LinkArrangement.None
 
         Public Property Timesteps As ResettableFlowState()
             Get
@@ -166,9 +170,9 @@ Namespace NetworkModel
             _lr909RandomParameterC = lr909RandomParameterCIn
             _modelType = modelTypeIn
             _isFlareComponent = flareComponentIn
-            ' NCHRP_657 links keep a whole-number capacity. Math.Round rounds to even here, so 2.5
+            ' Cell transmission links keep a whole-number capacity. Math.Round rounds to even here, so 2.5
             ' becomes 2.
-            If _modelType = SideKind.NCHRP_657 Then
+            If _modelType = SideKind.Mixed Then
                 _linkCapacity = New Occupancy(Math.Round(_linkCapacity.value, 0))
             End If
 
@@ -419,7 +423,7 @@ Namespace NetworkModel
             _cruiseTime = ComputeCruiseTime()
             ' Cruise speed is link length over cruise time: 0.5 km in 0.01 h gives 50 km/h. A zero
             ' cruise time gives an infinite or NaN speed.
-            _cruiseSpeed = New Speed(_downstreamLink.Length.kilometre / _cruiseTime.hour, Mode2.KPH)
+            _cruiseSpeed = New Speed(_downstreamLink.Length.kilometre / _cruiseTime.hour, SpeedUnit.KilometresPerHour)
             ' Must follow the cruise speed line above, because PDM types return _cruiseSpeed.
             _effectiveSpeed = ComputeEffectiveSpeed()
             _dispersionStart = ComputeDispersionStart(1.0)
@@ -507,39 +511,39 @@ Namespace NetworkModel
         ''' </summary>
         Public Function ComputeDispersionStart(factor As Double) As Duration
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim start = Duration.Add(Duration.Multiply(Duration.Multiply(_stationaryTime, factor), _busParams.TravelTimeCoefficient1), Duration.Multiply(Duration.Multiply(stoppedTime, factor), _busParams.TravelTimeCoefficient2))
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
                     End If
                     Return start
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim start = Duration.Add(Duration.Multiply(Duration.Multiply(_stationaryTime, factor), _tramParams.TravelTimeCoefficient1), Duration.Multiply(Duration.Multiply(stoppedTime, factor), _tramParams.TravelTimeCoefficient2))
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(stoppedTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
                     End If
                     Return start
-                Case FlowType2.PDM_BUS
+                Case FlowType2.Normal
                     Dim start = Duration.Multiply(Duration.Multiply(_cruiseTime, _pdmTravelTimeCoefficient), factor)
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
                     End If
                     Return start
-                Case FlowType2.PDM_TRAM
+                Case FlowType2.Pedestrian
                     Dim start = Duration.Multiply(Duration.Multiply(_cruiseTime, _pdmTravelTimeCoefficient), factor)
                     If _network.UseChileanPdm Then
-                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.StepDuration.second, Kind.Seconds)
+                        Dim limit As New Duration(_cruiseTime.second + 1.0 - _network.TimestepLength.second, Kind.Seconds)
                         If start.second > 0.0 And Duration.IsGreaterThan(start, limit) Then
                             start = limit
                         End If
@@ -558,27 +562,27 @@ Namespace NetworkModel
         ''' </summary>
         Public Function ComputeDispersionFactor(factor As Double) As Double
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim dispersion As Double = _stationaryTime.hour * _network.StepsPerHour * factor * _busParams.DispersionCoefficient1 + stoppedTime.hour * _network.StepsPerHour * factor * _busParams.DispersionCoefficient2
                     If _network.UseChileanPdm Then
-                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.StepDuration.hour * _network.StepsPerHour * factor
+                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.TimestepLength.hour * _network.StepsPerHour * factor
                         If dispersion > 0.0 And dispersion < limit Then
                             dispersion = limit
                         End If
                     End If
                     Return 1.0 / (1.0 + dispersion)
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim dispersion As Double = _stationaryTime.hour * _network.StepsPerHour * factor * _tramParams.DispersionCoefficient1 + stoppedTime.hour * _network.StepsPerHour * factor * _tramParams.DispersionCoefficient2
                     If _network.UseChileanPdm Then
-                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.StepDuration.hour * _network.StepsPerHour * factor
+                        Dim limit = stoppedTime.hour * _network.StepsPerHour * factor + 1.0 - _network.TimestepLength.hour * _network.StepsPerHour * factor
                         If dispersion > 0.0 And dispersion < limit Then
                             dispersion = limit
                         End If
                     End If
                     Return 1.0 / (1.0 + dispersion)
-                Case FlowType2.PDM_BUS, FlowType2.PDM_TRAM
+                Case FlowType2.Normal, FlowType2.Pedestrian
                     Dim start As Duration = ComputeDispersionStart(factor)
                     ' Example: a 10 s start at 7200 steps/h is 20 steps. With a coefficient of
                     ' 0.35 this gives 1/(1 + 7) = 0.125.
@@ -590,15 +594,15 @@ Namespace NetworkModel
 
         Private Function ComputeCruiseTime() As Duration
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
                     Dim cruiseTime = Duration.Add(_stationaryTime, stoppedTime)
                     Return cruiseTime
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Dim stoppedTime As Duration = ComputeStoppedTime(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
                     Dim cruiseTime = Duration.Add(_stationaryTime, stoppedTime)
                     Return cruiseTime
-                Case FlowType2.PDM_BUS, FlowType2.PDM_TRAM
+                Case FlowType2.Normal, FlowType2.Pedestrian
                     Return _cruiseTime
                 Case Else
                     Throw New NotImplementedException("Unknown Source Type")
@@ -607,11 +611,11 @@ Namespace NetworkModel
 
         Private Function ComputeEffectiveSpeed() As Speed
             Select Case _trafficType
-                Case FlowType2.ARCADY_BUS
+                Case FlowType2.Bus
                     Return ComputeAccelerationSpeed(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _busParams.Acceleration)
-                Case FlowType2.ARCADY_TRAM
+                Case FlowType2.Tram
                     Return ComputeAccelerationSpeed(_downstreamLink.Length, _freeRunningSpeed, _stationaryTime, _tramParams.Acceleration)
-                Case FlowType2.PDM_BUS, FlowType2.PDM_TRAM
+                Case FlowType2.Normal, FlowType2.Pedestrian
                     Return _cruiseSpeed
                 Case Else
                     Throw New NotImplementedException("Unknown Source Type")
@@ -647,7 +651,7 @@ Namespace NetworkModel
             Dim result = freeSpeed
             If stationaryTime.second > 0 AndAlso distance.metre < accelerationDistance.metre Then
                 Dim second = ComputeBrakingTime(distance, acceleration).second
-                result = New Speed(acceleration * second, Mode2.KPH)
+                result = New Speed(acceleration * second, SpeedUnit.KilometresPerHour)
             End If
 
             Return result
@@ -684,7 +688,7 @@ Namespace NetworkModel
         Public ReadOnly _effectiveSpeed As Speed
         Public ReadOnly _cruiseTime As Duration
         Public ReadOnly _cruiseSpeed As Speed
-        Public ReadOnly _trafficType As FlowType2 = FlowType2.PDM_BUS
+        Public ReadOnly _trafficType As FlowType2 = FlowType2.Normal
         Public ReadOnly _pdmDispersalCoefficient As Double = -1.0
         Public ReadOnly _pdmTravelTimeCoefficient As Double = -1.0
         Public ReadOnly _dispersionFactor As Double = -1.0
@@ -736,7 +740,7 @@ Namespace ModelNetworks
             If TypeOf _modelNetworks(index) Is INetwork Then
                 Dim network As INetwork = DirectCast(_modelNetworks(index), INetwork)
                 If index = 1 Then
-                    For Each stopline In network.InputData.IE_stoplines
+                    For Each stopline In network.InputData.stoplines
                         Dim modelStopline As IStopline = network.Stoplines(stopline)
                         If TypeOf modelStopline Is Cpdm.Stoplines.Approach Then
                             Dim approach As Cpdm.Stoplines.Approach = DirectCast(modelStopline, Cpdm.Stoplines.Approach)
@@ -746,7 +750,7 @@ Namespace ModelNetworks
                 Else
                     If TypeOf _modelNetworks(index - 1) Is INetwork Then
                         Dim previousNetwork As INetwork = DirectCast(_modelNetworks(index - 1), INetwork)
-                        For Each stopline In network.InputData.IE_stoplines
+                        For Each stopline In network.InputData.stoplines
                             Dim previousStopline As CtmLink = previousNetwork.InputData.stoplinesByID(stopline._id)
                             Dim modelStopline As IStopline = network.Stoplines(stopline)
                             Dim previousModelStopline As IStopline = previousNetwork.Stoplines(previousStopline)

@@ -460,7 +460,7 @@ Namespace SignalModel
                 Dim libraryStageID As String = stageIds(intStageId - 1)
                 Dim originalEnd As Integer = 0
                 If intStageId <= stageEnds.Count Then
-                    originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.method_3(stageEnds(intStageId - 1))
+                    originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(intStageId - 1))
                 End If
                 originalEnd = Me.WrapToCycle(originalEnd)
                 Dim resultantStageObj As TRANSYTDataModel.TRANSYTData.ResultantStage = XSignalController.getResultantStageObjByIndex(intStageId)
@@ -488,7 +488,7 @@ Namespace SignalModel
                     Dim libraryStageID As String = stageIds(intStageId - 1)
                     Dim originalEnd As Integer = 0
                     If intStageId <= stageEnds.Count Then
-                        originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.method_3(stageEnds(intStageId - 1))
+                        originalEnd = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(intStageId - 1))
                     End If
                     originalEnd = Me.WrapToCycle(originalEnd)
                     ' Cycling stages' stored objects follow the base ones: with 3 base stages, the
@@ -616,10 +616,10 @@ Namespace SignalModel
 
             For Each htmlgDTLibraryStage As PlanLibraryStage In list
                 If htmlgDTLibraryStage.XLibraryStage Is Nothing Then
-                    htmlgDTLibraryStage.AttachLibraryStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary))
+                    htmlgDTLibraryStage.AttachLibraryStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(stageLibrary))
 
                     htmlgDTLibraryStage.XLibraryStage.UniqueID.Value = htmlgDTLibraryStage.Id
-                    Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.DataFile, htmlgDTLibraryStage.XLibraryStage, True, False, False, True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.DataFile, htmlgDTLibraryStage.XLibraryStage, True, False, False, True)
                 Else
                     list2.Remove(htmlgDTLibraryStage.XLibraryStage)
                 End If
@@ -638,10 +638,10 @@ Namespace SignalModel
             For Each resultantStage As TransytSignals.Model.GuiResultantStage In ResultantStages
                 If resultantStage.IsBaseStage = True Then
                     stageIds.Add(resultantStage.LibraryStageID)
-                    stageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.method_8(resultantStage.EndTime))
+                    stageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(resultantStage.EndTime))
                 Else
                     cyclingStageIds.Add(resultantStage.LibraryStageID)
-                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.method_8(resultantStage.EndTime))
+                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(resultantStage.EndTime))
                 End If
             Next
         End Sub
@@ -673,8 +673,8 @@ Namespace SignalModel
                         delay.AttachDelay(delayX)
                         phaseDelayList.Remove(delayX)
                     Else
-                        delay.AttachDelay(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(delaysStream))
-                        Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(Me.DataFile, delay.XDelay, True, False, False, True)
+                        delay.AttachDelay(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(delaysStream))
+                        Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(Me.DataFile, delay.XDelay, True, False, False, True)
                     End If
                 End If
 
@@ -722,9 +722,9 @@ Namespace SignalModel
                         resultantStage.SetResultantStage(resultantStageA)
                         resultantStageList.Remove(resultantStageA)
                     Else
-                        resultantStage.SetResultantStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(stagesStream))
+                        resultantStage.SetResultantStage(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(stagesStream))
 
-                        Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(Me.DataFile, resultantStage.XResultantStage, True, False, False, True)
+                        Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.ResultantStage)(Me.DataFile, resultantStage.XResultantStage, True, False, False, True)
                     End If
                 End If
 
@@ -774,9 +774,9 @@ Namespace SignalModel
                             greenPeriod.AttachGreenPeriod(greenPeriodA)
                             list.Remove(greenPeriodA)
                         Else
-                            greenPeriod.AttachGreenPeriod(Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream))
+                            greenPeriod.AttachGreenPeriod(Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(greenPeriodsStream))
 
-                            Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(Me.DataFile, greenPeriod.XGreenPeriod, True, False, False, True)
+                            Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.GreenPeriod)(Me.DataFile, greenPeriod.XGreenPeriod, True, False, False, True)
                         End If
                     End If
 
@@ -857,13 +857,13 @@ Namespace SignalModel
 
                 Dim num3 As Integer = 0
                 If stageEnds.Count > 0 Then
-                    num3 = App.Serialization.XmlHelpers.UtilXmlIO.method_3(stageEnds(stageEnds.Count - 1))
+                    num3 = App.Serialization.XmlHelpers.UtilXmlIO.ParseInteger(stageEnds(stageEnds.Count - 1))
                 End If
 
                 For num4 As Integer = 1 To list.Count
                     num3 += 1
                     Dim endTime As Integer = Me.WrapToCycle(num3)
-                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.method_8(endTime))
+                    cyclingStageEnds.Add(App.Serialization.XmlHelpers.UtilXmlIO.WriteInteger(endTime))
                 Next
             End If
 

@@ -41,7 +41,7 @@ Namespace SummaryResultsTables
             Dim totalDelayValue As DataItemEditor = DataItemEditorFactory.Create(sourceDataFile, totalDelay)
 
             If transytdataFile.TransytData.Options.SummaryResults.SummaryResultsShowAnalysisDemandSetID.Value _
-                AndAlso (sourceDataFile.AnalysisSetManager.vmethod_3().Count > 1 Or sourceDataFile.DemandSetManager.vmethod_3().Count > 1) Then
+                AndAlso (sourceDataFile.AnalysisSetManager.GetDataSets().Count > 1 Or sourceDataFile.DemandSetManager.GetDataSets().Count > 1) Then
                 listResults.Add(New ColumnDefinition(String.Format(Localisation.Translator.Translate(("{0}Set ID{1}")), "<TD><B>", "</B></TD>"), _
                                              ResultKind.Header, _
                                              SignalPhase2.SetId, True))
@@ -136,7 +136,7 @@ Namespace SummaryResultsTables
         ''' <param name="list"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Protected Overrides Function GetRowDefinitions(ByVal list As List(Of ModelResults), ByVal identifier As String, ByVal selectedAnalysisSet As AnalysisSet, ByVal demandSetKey As String) As List(Of NetworkElementDefinition)
+        Protected Overrides Function GetRowDefinitions(ByVal list As List(Of ModelResults), ByVal identifier As String, ByVal selectedAnalysisSet As Framework.SummaryResults.AnalysisSet, ByVal demandSetKey As String) As List(Of NetworkElementDefinition)
             Dim dictRows As New Dictionary(Of String, NetworkElementDefinition)
             For Each analysisSetDemandSetModelResults In list
 

@@ -71,6 +71,15 @@ Public Class TrafficstreamDiagramItem
         End Get
     End Property
 
+    ''' <summary>
+    ''' The model item's unique ID; links, connectors and matrices refer to this node by it.
+    ''' </summary>
+    Public ReadOnly Property ID As String
+        Get
+            Return DirectCast(Me.xDataNodeItemTrafficstream, Core.IUniquelyIdentified).UniqueID.Value
+        End Get
+    End Property
+
     Public Overrides ReadOnly Property XDataNodeItem() As IModelObject
         Get
             Return Me._trafficStream
@@ -629,10 +638,10 @@ Public Class TrafficstreamDiagramItem
             Exit Sub
         End If
         Dim xTrafficStreamLanes As LaneCollection = Me.xDataNodeItemTrafficstream.Lanes
-        If xTrafficStreamLanes.method_1(laneToMove.ID) Is Nothing Then
+        If xTrafficStreamLanes.Lanes(laneToMove.ID) Is Nothing Then
             Throw New Exception(String.Format("The XmlNode backing Lane {0} is not a child of the XmlNode backing Traffic Stream {1}", laneToMove.ID, Me.DisplayIDString))
         End If
-        If xTrafficStreamLanes.method_1(targetLane.ID) Is Nothing Then
+        If xTrafficStreamLanes.Lanes(targetLane.ID) Is Nothing Then
             Throw New Exception(String.Format("The XmlNode backing Lane {0} is not a child of the XmlNode backing Traffic Stream {1}", targetLane.ID, Me.DisplayIDString))
         End If
         Dim list As New List(Of TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)(xTrafficStreamLanes.Lanes)
@@ -655,7 +664,7 @@ Public Class TrafficstreamDiagramItem
     ''' </summary>
     Public Function GetPointAtOffset(ByVal distance As Double) As Vector3D
         Dim armSegment As Segment = Me.ParentArm.Line.GetSegmentAt(distance)
-        Dim simplePointOnArm As Vector3D = Vector3D.Add(armSegment.GetPositionAt(distance, PositionMode.const_2).vector3D_0, Vector3D.Scale(armSegment.VectorPerpendicular, Me.ParentArm.GetCachedDistance(Me.XDataNodeItem, 0.5)))
+        Dim simplePointOnArm As Vector3D = Vector3D.Add(armSegment.GetPositionAt(distance, PositionMode.ExtendBoth).vector3D_0, Vector3D.Scale(armSegment.VectorPerpendicular, Me.ParentArm.GetCachedDistance(Me.XDataNodeItem, 0.5)))
         Return simplePointOnArm
     End Function
 

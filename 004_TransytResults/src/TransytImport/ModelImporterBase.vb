@@ -25,7 +25,7 @@ Namespace TransytImport
             _dataFile.TransytData.Network.Arms.Arms.Clear()
             _dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Clear()
             _dataFile.TransytData.Network.TrafficNodes.TrafficNodes.Clear()
-            _dataFile.TransytData.RefreshLookups()
+            _dataFile.TransytData.RefreshCache()
         End Sub
 
         Friend Function GetOrAddLink(linkId As String) As TRANSYTDataModel.TRANSYTData.Link
@@ -49,9 +49,41 @@ Namespace TransytImport
 
                 ' Refreshed so that the next FindLink with this ID finds the new link instead of
                 ' adding a second one.
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newLink
+            End If
+        End Function
+
+        Friend Function GetOrAddCollection(collectionId As String) As TRANSYTDataModel.TRANSYTData.Collection
+            Dim collection As TRANSYTDataModel.TRANSYTData.Collection = _dataFile.TransytData.Network.Collections.Collections(collectionId)
+            If collection IsNot Nothing Then
+                Return collection
+            Else
+                Dim workingCollections As TransytResults.NetworkCollections = _dataFile.TransytData.Network.Collections
+                Dim newCollection As New TRANSYTDataModel.TRANSYTData.Collection(workingCollections)
+                newCollection.UniqueID.Value = collectionId
+                workingCollections.Collections.Add(newCollection)
+
+                _dataFile.TransytData.RefreshCache()
+
+                Return newCollection
+            End If
+        End Function
+
+        Friend Function GetOrAddTrafficNode(trafficNodeId As String) As TRANSYTDataModel.TRANSYTData.TrafficNode
+            Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = _dataFile.TransytData.Network.GetTrafficNode(trafficNodeId)
+            If trafficNode IsNot Nothing Then
+                Return trafficNode
+            Else
+                Dim workingNodes As TransytResults.TrafficNodeCopier = _dataFile.TransytData.Network.TrafficNodes
+                Dim newNode As New TRANSYTDataModel.TRANSYTData.TrafficNode(workingNodes)
+                newNode.UniqueID.Value = trafficNodeId
+                workingNodes.TrafficNodes.Add(newNode)
+
+                _dataFile.TransytData.RefreshCache()
+
+                Return newNode
             End If
         End Function
 
@@ -66,10 +98,10 @@ Namespace TransytImport
                 workingSources.Sources.Add(newSource)
 
                 ' The new source is appended at the end and then sorted back into index order.
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes _
                     (workingSources.Sources, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newSource
             End If
@@ -91,9 +123,9 @@ Namespace TransytImport
             Dim newSource As New TRANSYTDataModel.TRANSYTData.LinkSourcesSource(workingSources)
             newSource.SourceType.Value = TransytResults.SourceTypeProperty.SourceTypeKind.Uniform
             workingSources.Sources.Add(newSource)
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingSources.Sources, 0)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingSources.Sources, 0)
 
-            _dataFile.TransytData.RefreshLookups()
+            _dataFile.TransytData.RefreshCache()
 
             Return newSource
         End Function
@@ -143,9 +175,9 @@ Namespace TransytImport
                 newConflict.Index.Value = index
                 workingConflicts.Conflicts.Add(newConflict)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingConflicts.Conflicts, 0)
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingConflicts.Conflicts, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newConflict
             End If
@@ -161,10 +193,10 @@ Namespace TransytImport
                 newFlare.Index.Value = index
                 workingFlares.Flares.Add(newFlare)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes _
                     (workingFlares.Flares, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newFlare
             End If
@@ -180,7 +212,7 @@ Namespace TransytImport
                 newStream.UniqueID.Value = streamId
                 workingStreams.ControllerStreams.Add(newStream)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newStream
             End If
@@ -201,7 +233,7 @@ Namespace TransytImport
                 newPhase.UniqueID.Value = phaseId
                 workingPhases.Phases.Add(newPhase)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newPhase
             End If
@@ -219,7 +251,7 @@ Namespace TransytImport
                 newStage.UniqueID.Value = stageId
                 workingStageLibrary.LibraryStages.Add(newStage)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newStage
             End If
@@ -237,7 +269,7 @@ Namespace TransytImport
                 newSequence.UniqueID.Value = sequenceId
                 workingStageSequences.StageSequences.Add(newSequence)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newSequence
             End If
@@ -255,7 +287,7 @@ Namespace TransytImport
                 newDelay.Index.Value = index
                 workingDelays.Delays.Add(newDelay)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newDelay
             End If
@@ -273,10 +305,10 @@ Namespace TransytImport
                 newPeriod.Index.Value = index
                 workingGreenPeriods.GreenPeriods.Add(newPeriod)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex _
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes _
                     (workingGreenPeriods.GreenPeriods, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newPeriod
             End If
@@ -299,7 +331,7 @@ Namespace TransytImport
                 newElement.ToPhase.Value = toPhase
                 workingIGelements.IGelements.Add(newElement)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newElement
             End If
@@ -315,9 +347,9 @@ Namespace TransytImport
                 newGraph.Index.Value = index
                 workingGraphs.CFPGraphs.Add(newGraph)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingGraphs.CFPGraphs, 0)
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingGraphs.CFPGraphs, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newGraph
             End If
@@ -332,9 +364,9 @@ Namespace TransytImport
                 Dim newLabel As New TransytResults.Label15(workingLabels)
                 workingLabels.Labels.Add(newLabel)
 
-                Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingLabels.Labels, 0)
+                Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingLabels.Labels, 0)
 
-                _dataFile.TransytData.RefreshLookups()
+                _dataFile.TransytData.RefreshCache()
 
                 Return newLabel
             End If
@@ -461,7 +493,7 @@ Namespace TransytImport
             Else
                 If silent = False Then
                     Dim message As String = String.Format(messageFormat, (itemName), value, baseValue)
-                    Dim results As Boolean = ImportUtilityHolder.UtilImport.AskQuestion(settingKey, Localisation.Translator.Translate("TRANSYT 12 Import"), message)
+                    Dim results As Boolean = ImportUtilityHolder.UtilImport.ConfirmSuppressable(settingKey, Localisation.Translator.Translate("TRANSYT 12 Import"), message)
 
                     If results Then
                         value = Math.Round(value / baseValue * 100)

@@ -112,7 +112,7 @@ Namespace TransytImport
         End Sub
 
         Public Overrides Function LoadDataFile(ByVal fileName As String, ByVal interactive As Boolean) As Framework.DataFileNS.DataFile
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANED 2 File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANED 2 File..."), True)
 
             Try
                 _dataFile = New DataFileTransyt(False)
@@ -127,14 +127,14 @@ Namespace TransytImport
             Catch ex As Exception
                 Throw New Exception("Template file could not be created")
             End Try
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANED 2 File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANED 2 File..."), True)
             ClearImportedNetwork()
             ImportFile(fileName)
 
             _dataFile.RaiseRefresh(True, Nothing)
             ' Range-check errors are only reported, and the file is still returned.
             Try
-                DataModelUtilities.UtilDataModelValidation.method_0(_dataFile, True)
+                DataModelUtilities.UtilDataModelValidation.CheckMinMax(_dataFile, True)
             Catch ex As Exception
                 MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.Exclamation)
             End Try
@@ -161,7 +161,7 @@ Namespace TransytImport
             ' filtering.
             Dim names As List(Of String) = ReadFlowgroupNames()
             Dim flowgroupIndex As Integer = 0
-            If names.Count > 0 Then flowgroupIndex = ImportUtilityHolder.UtilImport.vmethod_4(names)
+            If names.Count > 0 Then flowgroupIndex = ImportUtilityHolder.UtilImport.SelectFlowGroup(names)
 
             _importSettings = New CardFileReader(fileName)
             ' The choice is 0-based and flowgroups are counted from 1. With no FLOWG cards the
@@ -264,7 +264,7 @@ Namespace TransytImport
 
             ' This runs after the refresh and walks the diagram's links, not the data-model links.
             ClearSelfLoopTrafficNodes()
-            If Not _importSettings.CardErrors.Count = 0 Then ImportUtilityHolder.UtilImport.vmethod_1(Translator.Translate("TRANED 2 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANED 2 File."), _importSettings.CardErrors)
+            If Not _importSettings.CardErrors.Count = 0 Then ImportUtilityHolder.UtilImport.ShowMessageList(Translator.Translate("TRANED 2 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANED 2 File."), _importSettings.CardErrors)
         End Sub
 
         Private Sub ReadNetworkCard()
@@ -402,7 +402,7 @@ Namespace TransytImport
         Private Sub ReadNodeCards()
             'Skips the LOOP card. Finds in POINT if it is a node or just a point on a link
             Dim nodeId As Integer = _importSettings.GetIntField(6, 5)
-            Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = method_9(nodeId.ToString)
+            Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = GetOrAddTrafficNode(nodeId.ToString)
 
             Do
                 Dim nextCode As String = _importSettings.GetNextRecordCode()
@@ -430,10 +430,10 @@ Namespace TransytImport
             Dim trafficNodeId As Integer = _importSettings.GetIntField(11, 5) 'Corresponding Tnode
 
             Dim link As TRANSYTDataModel.TRANSYTData.Link = GetOrAddLink(linkId.ToString)
-            link.TrafficNode.Value = XmlHelpers.UtilXmlIO.method_8(trafficNodeId)
-            link.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.method_8(trafficNodeId)
+            link.TrafficNode.Value = XmlHelpers.UtilXmlIO.WriteInteger(trafficNodeId)
+            link.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.WriteInteger(trafficNodeId)
             ' Each link is its own signal phase, named by the link id.
-            link.Signals.Phase.Value = XmlHelpers.UtilXmlIO.method_8(linkId)
+            link.Signals.Phase.Value = XmlHelpers.UtilXmlIO.WriteInteger(linkId)
             link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource
 
             Do
@@ -508,14 +508,14 @@ Namespace TransytImport
                         Dim maxFlow As Integer = _importSettings.GetIntField(31, 5)
                         Dim conflict1 As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(link, 1)
                         conflict1.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                        conflict1.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(controllingLink1)
+                        conflict1.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllingLink1)
                         conflict1.SlopeCoefficient.Value = slope1 / 100
                         ' A second conflict is created only when the second controlling link id is
                         ' not 0. Slopes are in hundredths, so 45 becomes 0.45.
                         If controllingLink2 <> 0 Then
                             Dim conflict2 As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(link, 2)
                             conflict2.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                            conflict2.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(controllingLink2)
+                            conflict2.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllingLink2)
                             conflict2.SlopeCoefficient.Value = slope2 / 100
                         End If
                         link.GiveWayData.PercentageOpposed.Value = 100
@@ -532,20 +532,20 @@ Namespace TransytImport
                         End If
                     Case "CLINK"
                         '2CX,
-                        link.MajorLink.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(6, 5))
+                        link.MajorLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(6, 5))
                         link.IsMinorShared.Value = True
                     Case "LFG" 'Link flowgroup. Must be last card.
                         '3DX,
                         link.Flows.getFlowsObj(1).TotalFlow.Value = New ns179.FlowValue(CDbl(_importSettings.GetIntField(6, 5)), Cpdm.Units.Kind.Hours)
                         If _importSettings.GetIntField(16, 5) = 1 Then
                             link.Sources.Entry.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            link.Sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(26, 5)), Cpdm.Units.Mode2.const_0)
+                            link.Sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(26, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             link.Sources.Entry.StationaryTime.Value = _importSettings.GetIntField(31, 5)
                         Else
                             ' _useCruiseSpeeds comes from the TNET2 card, so that card must come
                             ' before the LINK cards for this choice to take effect.
                             If _useCruiseSpeeds Then
-                                link.Sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(21, 5)), Cpdm.Units.Mode2.const_0)
+                                link.Sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(21, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             Else
                                 link.Sources.Entry.CruiseTime.Value = _importSettings.GetIntField(21, 5)
                             End If
@@ -578,7 +578,7 @@ Namespace TransytImport
                             flares = link.Flares
 
                             'Object containing data defining flare.
-                            Dim flare As LinkFlaresFlare = DataModelUtilities.UtilDataModelModification.method_2(Of LinkFlaresFlare)(_dataFile, flares, True, False)
+                            Dim flare As LinkFlaresFlare = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of LinkFlaresFlare)(_dataFile, flares, True, False)
                             'saturation flow is negative change from current saturation flow
                             flare.SaturationFlow.Value = New UnitFlowPCU(CDbl(_importSettings.GetIntField(6 + ((flareIndex - 1) * 5), 5)), Cpdm.Units.Kind.Hours)
                             'effective storage is positive change from it's centre.
@@ -613,11 +613,11 @@ Namespace TransytImport
                     Case "LCFG" 'Link flowgroup. Must be last card.
                         If _importSettings.GetIntField(6, 5) = 1 Then
                             source.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(16, 5)), Cpdm.Units.Mode2.const_0)
+                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(16, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             source.StationaryTime.Value = _importSettings.GetIntField(21, 5)
                         Else
                             If _useCruiseSpeeds Then
-                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(11, 5)), Cpdm.Units.Mode2.const_0)
+                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(11, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
                             Else
                                 source.CruiseTime.Value = _importSettings.GetIntField(11, 5)
                             End If
@@ -757,9 +757,9 @@ Namespace TransytImport
             Dim delayIndex As Integer = trafficSignalStream.Delays.Delays.Count
             Dim phaseDelay As PhaseDelay = GetOrAddPhaseDelay(trafficSignalStream, delayIndex)
             phaseDelay.Type.Value = LaneGainLoss.LaneGainLossValue.Losing
-            phaseDelay.FromStage.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(11, 5))
-            phaseDelay.ToStage.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(16, 5))
-            phaseDelay.Phase.Value = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(21, 5))
+            phaseDelay.FromStage.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(11, 5))
+            phaseDelay.ToStage.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(16, 5))
+            phaseDelay.Phase.Value = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(21, 5))
             phaseDelay.RelativeDelay.Value = _importSettings.GetIntField(26, 5)
             ' The same field fills both the relative and the absolute delay. BuildControllers sets
             ' the controller to Absolute.
@@ -767,7 +767,7 @@ Namespace TransytImport
         End Sub
         Private Sub ReadPhaseEndDisplacementCard()
             Dim controller As Integer = _importSettings.GetIntField(6, 5)
-            Dim phaseId As String = XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(21, 5))
+            Dim phaseId As String = XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(21, 5))
             Dim displacement As Integer = _importSettings.GetIntField(26, 5)
 
             If Not _phaseEndDisplacements.ContainsKey(controller) Then
@@ -860,7 +860,7 @@ Namespace TransytImport
                 Dim num As Integer = Math.Max(Me._sequenceStageIds.Item(item).Count, Me._sequenceStageEnds.Item(item).Count)
                 For index As Integer = 0 To num - 1
                     stageIds.Add(Me._sequenceStageIds.Item(item).Item(index))
-                    stageEnds.Add(XmlHelpers.UtilXmlIO.method_8(Me._sequenceStageEnds.Item(item).Item(index)))
+                    stageEnds.Add(XmlHelpers.UtilXmlIO.WriteInteger(Me._sequenceStageEnds.Item(item).Item(index)))
                 Next
                 stageSequence.StageIDs.ValueCsv = stageIds
                 stageSequence.StageEnds.ValueCsv = stageEnds
@@ -873,7 +873,7 @@ Namespace TransytImport
                         ' With cycle 75, CInt(37.5) rounds to even, giving 38. A cycle time of 0
                         ' makes Mod throw, so this needs the NETFG card.
                         Dim shiftedEnd As Integer = (Me._sequenceStageEnds.Item(item).Item(k) + CInt((cycleTime / 2.0))) Mod (cycleTime)
-                        doubleCycleEnds.Add(XmlHelpers.UtilXmlIO.method_8(shiftedEnd))
+                        doubleCycleEnds.Add(XmlHelpers.UtilXmlIO.WriteInteger(shiftedEnd))
                     Next
                     stageSequence.MultipleCyclingStageIDs.ValueCsv = stageIds
                     stageSequence.MultipleCyclingStageEnds.ValueCsv = doubleCycleEnds

@@ -143,7 +143,7 @@ Namespace TransytImport
         Public Overrides Function LoadDataFile(ByVal filePath As String, ByVal silent As Boolean) As DataFile
             _silent = silent
 
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 12 File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 12 File..."), True)
 
             Try
                 CheckImportFile(filePath)
@@ -197,7 +197,7 @@ Namespace TransytImport
             ApplyOptimisationOrder()
 
 
-            ImportUtilityHolder.UtilImport.method_0(_dataFile)
+            ImportUtilityHolder.UtilImport.ConvertLinkTrafficTypes(_dataFile)
 
             ConvertSignalsData()
 
@@ -206,18 +206,18 @@ Namespace TransytImport
             'Check that imported values are within range.
             Try
                 ' Range errors are reported but do not stop the import.
-                DataModelUtilities.UtilDataModelValidation.method_0(_dataFile, Not silent)
+                DataModelUtilities.UtilDataModelValidation.CheckMinMax(_dataFile, Not silent)
             Catch ex As Exception
                 MsgBox(String.Format(Translator.Translate("Error while range checking data: {0}"), ex.Message), MsgBoxStyle.Exclamation)
             End Try
 
 
             'Calculate and set priority node locations
-            AppState.StatusManager.method_2(Translator.Translate("Calculating Priority Node Locations"), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Calculating Priority Node Locations"), True)
 
-            LinkTraversalHelper.smethod_0(_dataFile)
+            LinkTraversalHelper.AssignPlaceholderTrafficNodes(_dataFile)
 
-            LinkTraversalHelper.smethod_2(_dataFile)
+            LinkTraversalHelper.SeparateSelfFedTrafficNodes(_dataFile)
 
             LinkTraversalHelper.ClearPlaceholderTrafficNodes(_dataFile)
 
@@ -226,7 +226,7 @@ Namespace TransytImport
             _dataFile.TransytData.Network.NetworkOptions.Economics.PedestrianMonetaryValueOfDelay.Value = _dataFile.TransytData.Network.NetworkOptions.Economics.VehicleMonetaryValueOfDelay.Value
 
             'Read the .nce file
-            AppState.StatusManager.method_2(Translator.Translate("Importing TRANSYT 12 Network File..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Importing TRANSYT 12 Network File..."), True)
 
             Dim netconImported As Boolean = False
             ' Network files are read only in interactive imports, and CheckImportFile turns this
@@ -235,7 +235,7 @@ Namespace TransytImport
                 Try
                     ' The last three characters of the path are replaced, so "net.dat" becomes
                     ' "net.nce".
-                    If method_56(Left(filePath, Len(filePath) - 3) & "nce") = True Then netconImported = True
+                    If ImportNetconFile(Left(filePath, Len(filePath) - 3) & "nce") = True Then netconImported = True
                 Catch ex As Exception
                     MsgBox(String.Format(Translator.Translate("T12 .nce Netcon file import failed: {0}"), ex.Message), MsgBoxStyle.Exclamation)
                 End Try
@@ -245,7 +245,7 @@ Namespace TransytImport
 
             ' This also runs when the .nce read threw or was skipped.
             If netconImported = False Then
-                DiagramStateHelper.smethod_1(_dataFile.DiagramDataTransyt)
+                DiagramStateHelper.SetWaitingForUserInteractionToConvertOLDFilesToNewFormat(_dataFile.DiagramDataTransyt)
             End If
 
             Return _dataFile
@@ -298,7 +298,7 @@ Namespace TransytImport
 
             _importSettings.AdvanceLine()
             Do
-                AppState.StatusManager.method_2(String.Format(Translator.Translate("Importing TRANSYT 12 file: CT{0}"), CStr(_importSettings.GetFirstIntField())), True)
+                AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing TRANSYT 12 file: CT{0}"), CStr(_importSettings.GetFirstIntField())), True)
 
                 Try
                     If _isOlderFormat = True Then
@@ -387,13 +387,13 @@ Namespace TransytImport
 
             If _silent = False Then
                 If hasExtraSets Then
-                    ImportUtilityHolder.UtilImport.vmethod_0(Translator.Translate("TRANSYT 12 Import"), Translator.Translate("This file contains extra sets of signals data (ORIGINAL or STORAGE1 data on CT13/16/14/17/15/18).  This data will be ignored and only the WORKING set of data will be imported."))
+                    ImportUtilityHolder.UtilImport.ShowMessage(Translator.Translate("TRANSYT 12 Import"), Translator.Translate("This file contains extra sets of signals data (ORIGINAL or STORAGE1 data on CT13/16/14/17/15/18).  This data will be ignored and only the WORKING set of data will be imported."))
                 End If
             End If
 
             If _silent = False Then
                 If _importSettings.CardErrors.Count <> 0 Then
-                    ImportUtilityHolder.UtilImport.vmethod_1(Translator.Translate("TRANSYT 12 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 12 File."), _importSettings.CardErrors)
+                    ImportUtilityHolder.UtilImport.ShowMessageList(Translator.Translate("TRANSYT 12 - Import Warnings"), Translator.Translate("The above items were discovered during importing the TRANSYT 12 File."), _importSettings.CardErrors)
                 End If
             End If
 
@@ -401,11 +401,11 @@ Namespace TransytImport
 
         Private Sub ConvertSignalsData()
 
-            AppState.StatusManager.method_2(Translator.Translate("Converting Signals Data to TRANSYT 14 Format..."), True)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Converting Signals Data to TRANSYT 14 Format..."), True)
 
             For Each stream As ControllerStream In _dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                 Dim uniqueID As String = stream.UniqueID.Value
-                method_9(uniqueID)
+                GetOrAddTrafficNode(uniqueID)
             Next
 
             'Create a phase for each link.
@@ -681,7 +681,7 @@ Namespace TransytImport
             ' Fields are 5 columns wide from column 6: a 20-column line gives fields at 6, 11 and
             ' 16. Values are appended, so repeated cards extend the list.
             For i As Integer = 6 To _importSettings.GetLineLength() - 1 Step 5
-                values.Add(XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(i, 5)))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(i, 5)))
             Next
 
             metCSV.ValueCsv = values
@@ -706,7 +706,7 @@ Namespace TransytImport
                 If increment > 50 Then increment = 50
                 If increment < -1 Then increment = -1
 
-                values.Add(XmlHelpers.UtilXmlIO.method_8(increment))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(increment))
             Next
 
             metCSV.ValueCsv = values
@@ -730,7 +730,7 @@ Namespace TransytImport
             values = _dataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OUTProfileAccuracy.ValueCsv
 
             For i As Integer = 6 To _importSettings.GetLineLength() - 1 Step 5
-                values.Add(XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(i, 5)))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(i, 5)))
             Next
             _dataFile.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OUTProfileAccuracy.ValueCsv = values
 
@@ -752,7 +752,7 @@ Namespace TransytImport
                         ' Continue For moves on to the next minor link in the same group.
                         If sharedLink Is Nothing Then Continue For
                         sharedLink.IsMinorShared.Value = True
-                        sharedLink.MajorLink.Value = XmlHelpers.UtilXmlIO.method_8(shortRank)
+                        sharedLink.MajorLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(shortRank)
                     End If
                 Next
             Next
@@ -761,7 +761,7 @@ Namespace TransytImport
 
         Private Sub ReadOlderStageData(ByVal stageCount As Integer, ByVal isSign As Boolean)
             Dim controllerId As Integer = _importSettings.GetIntField(6, 5)
-            Dim uniqueID As String = XmlHelpers.UtilXmlIO.method_8(controllerId)
+            Dim uniqueID As String = XmlHelpers.UtilXmlIO.WriteInteger(controllerId)
 
             Dim stream As ControllerStream = GetOrAddControllerStream(uniqueID)
             'Set the SIGN
@@ -881,7 +881,7 @@ Namespace TransytImport
             Dim controllerId As Integer = _importSettings.GetIntField(6, 5)
             _importSettings.GetIntField(16, 5)
 
-            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.method_8(controllerId))
+            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.WriteInteger(controllerId))
 
             ' The stage values start at column 16, five columns each: a 40-column line gives 5
             ' stages. A line shorter than 20 columns only creates the stream.
@@ -903,7 +903,7 @@ Namespace TransytImport
         Private Sub ReadOriginalStageSet()
             Dim controllerId As Integer = _importSettings.GetIntField(6, 5)
 
-            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.method_8(controllerId))
+            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.WriteInteger(controllerId))
 
             Dim count As Integer = (_importSettings.GetLineLength() - 15) \ 5
             If count > 0 Then
@@ -926,7 +926,7 @@ Namespace TransytImport
             _importSettings.GetIntField(16, 5)
 
             ' A cycling code of 1 means double cycling, and any other value means single.
-            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.method_8(controllerId)).UseSequenceObj.MultipleCycling.Value = If(cycling = 1, CyclingMultiplicity.CyclingMultiplicityValue.Double, CyclingMultiplicity.CyclingMultiplicityValue.Single)
+            GetOrAddControllerStream(XmlHelpers.UtilXmlIO.WriteInteger(controllerId)).UseSequenceObj.MultipleCycling.Value = If(cycling = 1, CyclingMultiplicity.CyclingMultiplicityValue.Double, CyclingMultiplicity.CyclingMultiplicityValue.Single)
 
             Dim count As Integer = (_importSettings.GetLineLength() - 15) \ 5
             If count > 0 Then
@@ -974,7 +974,7 @@ Namespace TransytImport
             Dim dispersal As Integer = _importSettings.GetIntField(76, 5)
 
 
-            Dim giveWayLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim giveWayLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
 
             giveWayLink.IsGiveWay.Value = True
 
@@ -987,14 +987,14 @@ Namespace TransytImport
                 ' second is created only when a second controlling link is given.
                 Dim firstConflict As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(giveWayLink, 1)
                 firstConflict.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                firstConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(firstControllingLink)
+                firstConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(firstControllingLink)
                 ' Slopes are stored in hundredths, so 45 becomes 0.45.
                 firstConflict.SlopeCoefficient.Value = firstSlope / 100
 
                 If secondControllingLink <> 0 Then
                     Dim secondConflict As LinkGiveWayDataConflict = GetOrAddGiveWayConflict(giveWayLink, 2)
                     secondConflict.ControllingType.Value = ControllingTypeNode.ControllingKind.LinkShare
-                    secondConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.method_8(secondControllingLink)
+                    secondConflict.ControllingLink.Value = XmlHelpers.UtilXmlIO.WriteInteger(secondControllingLink)
                     secondConflict.SlopeCoefficient.Value = secondSlope / 100
                 End If
 
@@ -1022,7 +1022,7 @@ Namespace TransytImport
 
         Private Sub ReadLinkData()
             Dim linkId As Integer = _importSettings.GetIntField(6, 5)
-            Dim dataLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim dataLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
 
             Dim restrictedFlow As Boolean = False
             Dim signalControlled As Boolean = False
@@ -1083,9 +1083,9 @@ Namespace TransytImport
             dataLink.IsSignalControlled.Value = signalControlled
             If controllerType <> 0 Then
 
-                dataLink.TrafficNode.Value = XmlHelpers.UtilXmlIO.method_8(controllerType)
+                dataLink.TrafficNode.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllerType)
 
-                dataLink.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.method_8(controllerType)
+                dataLink.Signals.ControllerStream.Value = XmlHelpers.UtilXmlIO.WriteInteger(controllerType)
 
             End If
 
@@ -1111,7 +1111,7 @@ Namespace TransytImport
 
             Dim sinkFlow As New FrameworkModelUnits.Flow.UnitFlowPCU(_importSettings.GetIntField(16, 5), Cpdm.Units.Kind.Hours)
 
-            Dim sourceLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim sourceLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
             'Set source type
             sourceLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource
             GetOrAddFlow(sourceLink, 1).TotalFlow.Value = New ns179.FlowValue(totalFlow, Cpdm.Units.Kind.Hours)
@@ -1150,11 +1150,11 @@ Namespace TransytImport
                     If _dataFile.TransytData.Network.NetworkOptions.TrafficOptions.CruiseTimesOrSpeeds.Value = CruiseModeSetting.CruiseMode.Times Then
                         sources.Entry.CruiseTime.Value = cruiseValues(0)
                     Else
-                        sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(0), Cpdm.Units.Mode2.MilesPerHour)
+                        sources.Entry.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(0), Cpdm.Units.SpeedUnit.MilesPerHour)
                     End If
                 Else
                     sources.Entry.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                    sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(0), Cpdm.Units.Mode2.MilesPerHour)
+                    sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(0), Cpdm.Units.SpeedUnit.MilesPerHour)
                     sources.Entry.StationaryTime.Value = stationaryTimes(0)
                 End If
             Else
@@ -1169,11 +1169,11 @@ Namespace TransytImport
                             If _dataFile.TransytData.Network.NetworkOptions.TrafficOptions.CruiseTimesOrSpeeds.Value = CruiseModeSetting.CruiseMode.Times Then
                                 source.CruiseTime.Value = cruiseValues(j - 1)
                             Else
-                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(j - 1), Cpdm.Units.Mode2.MilesPerHour)
+                                source.CruiseSpeed.Value = New Cpdm.Units.Speed(cruiseValues(j - 1), Cpdm.Units.SpeedUnit.MilesPerHour)
                             End If
                         Else
                             source.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(j - 1), Cpdm.Units.Mode2.MilesPerHour)
+                            source.FreeRunningSpeed.Value = New Cpdm.Units.Speed(freeSpeeds(j - 1), Cpdm.Units.SpeedUnit.MilesPerHour)
                             source.StationaryTime.Value = stationaryTimes(j - 1)
                         End If
 
@@ -1202,7 +1202,7 @@ Namespace TransytImport
                 flareStorages(j) = _importSettings.GetIntField(16 + 10 * j, 5)
             Next
 
-            Dim flareLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+            Dim flareLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
 
             'Extract flares
             For j As Integer = 0 To count
@@ -1268,7 +1268,7 @@ Namespace TransytImport
                 Dim queueLimit As Integer = _importSettings.GetIntField(j + 5, 5)
                 Dim penalty As Integer = _importSettings.GetIntField(j + 10, 5)
 
-                Dim queueLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.method_8(linkId))
+                Dim queueLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
                 queueLink.Modelling.HasQueueLimit.Value = True
                 queueLink.Modelling.QueueLimit.Value = New Occupancy(queueLimit)
                 queueLink.Modelling.ExcessQueuePenalty.Value = penalty / 100
@@ -1284,16 +1284,16 @@ Namespace TransytImport
             Dim collectionId As Integer = _importSettings.GetIntField(6, 5)
             ' The description takes the 70 columns that follow the collection ID.
             Dim description As String = _importSettings.GetStringField(11, 70)
-            method_8(XmlHelpers.UtilXmlIO.method_8(collectionId)).Description.Value = description
+            GetOrAddCollection(XmlHelpers.UtilXmlIO.WriteInteger(collectionId)).Description.Value = description
         End Sub
 
         Private Sub ReadCollectionItems()
             Dim collectionId As Integer = _importSettings.GetIntField(6, 5)
-            Dim itemCollection As TRANSYTDataModel.TRANSYTData.Collection = method_8(XmlHelpers.UtilXmlIO.method_8(collectionId))
+            Dim itemCollection As TRANSYTDataModel.TRANSYTData.Collection = GetOrAddCollection(XmlHelpers.UtilXmlIO.WriteInteger(collectionId))
             Dim values As List(Of String) = itemCollection.CollectionItems.ValueCsv
             ' Item IDs are appended to any items the collection already has.
             For j As Integer = 11 To _importSettings.GetLineLength() - 1 Step 5
-                values.Add(XmlHelpers.UtilXmlIO.method_8(_importSettings.GetIntField(j, 5)))
+                values.Add(XmlHelpers.UtilXmlIO.WriteInteger(_importSettings.GetIntField(j, 5)))
             Next
             itemCollection.CollectionItems.ValueCsv = values
         End Sub
@@ -1382,6 +1382,121 @@ Namespace TransytImport
             End If
 
         End Sub
+
+        ''' <summary>
+        ''' Reads the Netcon layout file (.nce) that may stand beside the card file; when it is
+        ''' missing the user may pick one, and an empty choice means none. The file is binary: a
+        ''' header, then one record per link until the end, each record's points (FloatsA as x,
+        ''' FloatsB as y, drawn downwards) running from the start of the link to its stop line. The
+        ''' stop line's point places the link's traffic node. True when a node was placed.
+        ''' </summary>
+        Private Function ImportNetconFile(ByVal filePath As String) As Boolean
+            If Not File.Exists(filePath) Then
+                filePath = ImportUtilityHolder.UtilImport.BrowseNetconFile(filePath)
+                If filePath = "" Then Return False
+            End If
+
+            Dim nodePlaced As Boolean = False
+            Using reader As New BinaryArrayReader(File.OpenRead(filePath))
+                Dim fileState As ImportFileState = ReadNetconFileState(reader)
+                While reader.BaseStream.Position < reader.BaseStream.Length
+                    Dim record As TransytFileRecord = ReadNetconRecord(reader)
+                    Dim recordLink As Link = _dataFile.TransytData.Network.FindLink(CStr(record.RecordId))
+                    If recordLink Is Nothing OrElse record.RecordFloatsA Is Nothing OrElse record.RecordFloatsB Is Nothing _
+                        OrElse record.RecordFloatsA.Length = 0 OrElse record.RecordFloatsB.Length <> record.RecordFloatsA.Length Then
+                        Continue While
+                    End If
+                    Dim trafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode = recordLink.DownstreamTrafficNodeObj
+                    If trafficNode IsNot Nothing Then
+                        Dim lastPoint As Integer = record.RecordFloatsA.Length - 1
+                        trafficNode.Netcon.Position.Value = New Framework.GenericClasses.Geometry.Vector3D(record.RecordFloatsA(lastPoint), -record.RecordFloatsB(lastPoint), 0.0)
+                        nodePlaced = True
+                    End If
+                End While
+            End Using
+
+            Return nodePlaced
+        End Function
+
+        Private Function ReadNetconFileState(ByVal reader As BinaryArrayReader) As ImportFileState
+            Dim fileState As New ImportFileState
+            With fileState
+                .Title = reader.ReadPrefixedString()
+                .FlagOne = reader.ReadFlag()
+                .FlagTwo = reader.ReadFlag()
+                .FlagThree = reader.ReadFlag()
+                .FlagFour = reader.ReadFlag()
+                .FlagFive = reader.ReadFlag()
+                .ShortValues = reader.ReadPrefixedInt16Array()
+                .FirstTimestamp = reader.ReadInt64()
+                .SecondTimestamp = reader.ReadInt64()
+            End With
+            Return fileState
+        End Function
+
+        ''' <summary>
+        ''' Fields come in declaration order: numbers as Int32, flags as Int16, strings and arrays
+        ''' with their prefixes, except IndexesA and IndexesB, whose lengths are CountA and CountB.
+        ''' </summary>
+        Private Function ReadNetconRecord(ByVal reader As BinaryArrayReader) As TransytFileRecord
+            Dim record As New TransytFileRecord
+            With record
+                .RecordId = reader.ReadInt32()
+                .RecordName = reader.ReadPrefixedString()
+                .RecordDescription = reader.ReadPrefixedString()
+                .RecordFlagOne = reader.ReadFlag()
+                .RecordFlagTwo = reader.ReadFlag()
+                .RecordFlagThree = reader.ReadFlag()
+                .RecordCountA = reader.ReadInt32()
+                .RecordCountB = reader.ReadInt32()
+                .RecordIndexesA = reader.ReadInt32Array(.RecordCountA)
+                .RecordIndexesB = reader.ReadInt32Array(.RecordCountB)
+                .RecordModeA = reader.ReadInt32()
+                .RecordValuesA = reader.ReadPrefixedInt32Array()
+                .RecordLimitA = reader.ReadInt32()
+                .RecordLimitB = reader.ReadInt32()
+                .RecordLimitC = reader.ReadInt32()
+                .RecordCodeA = reader.ReadPrefixedString()
+                .RecordOffsetA = reader.ReadInt32()
+                .RecordCodeB = reader.ReadPrefixedString()
+                .RecordOffsetB = reader.ReadInt32()
+                .RecordOffsetC = reader.ReadInt32()
+                .RecordFlagFour = reader.ReadFlag()
+                .RecordFlagFive = reader.ReadFlag()
+                .RecordTimingA = reader.ReadInt32()
+                .RecordTimingB = reader.ReadInt32()
+                .RecordTimingC = reader.ReadInt32()
+                .RecordTimingD = reader.ReadInt32()
+                .RecordTimingE = reader.ReadInt32()
+                .RecordTimingF = reader.ReadInt32()
+                .RecordTimingG = reader.ReadInt32()
+                .RecordTimingH = reader.ReadInt32()
+                .RecordTimingI = reader.ReadInt32()
+                .RecordTimingJ = reader.ReadInt32()
+                .RecordTimingK = reader.ReadInt32()
+                .RecordTimingL = reader.ReadInt32()
+                .RecordFlagSix = reader.ReadFlag()
+                .RecordFloatsA = reader.ReadPrefixedSingleArray()
+                .RecordFloatsB = reader.ReadPrefixedSingleArray()
+                .RecordCountC = reader.ReadInt32()
+                .RecordCountD = reader.ReadInt32()
+                .RecordCountE = reader.ReadInt32()
+                .RecordShortsA = reader.ReadPrefixedInt16Array()
+                .RecordShortsB = reader.ReadPrefixedInt16Array()
+                .RecordShortsC = reader.ReadPrefixedInt16Array()
+                .RecordShortsD = reader.ReadPrefixedInt16Array()
+                .RecordFlagSeven = reader.ReadFlag()
+                .RecordFlagEight = reader.ReadFlag()
+                .RecordFlagNine = reader.ReadFlag()
+                .RecordFlagTen = reader.ReadFlag()
+                .RecordFlagEleven = reader.ReadFlag()
+                .RecordFlagTwelve = reader.ReadFlag()
+                .RecordFlagThirteen = reader.ReadFlag()
+                .RecordFlagFourteen = reader.ReadFlag()
+                .RecordFlagFifteen = reader.ReadFlag()
+            End With
+            Return record
+        End Function
 
         Friend Class ImportSettings
 

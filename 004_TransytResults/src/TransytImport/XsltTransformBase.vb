@@ -26,8 +26,8 @@ Friend MustInherit Class XsltTransformBase
             ' The writer must be disposed before the stream is read back, because disposing
             ' flushes its buffered output into the stream.
             Using xmlWriter As XmlWriter = XmlWriter.Create(memoryStream, transform.OutputSettings)
-                DataFile.AnalysisSetManager.vmethod_11()
-                DataFile.DemandSetManager.vmethod_11()
+                DataFile.AnalysisSetManager.StoreCurrentValues()
+                DataFile.DemandSetManager.StoreCurrentValues()
 
                 transform.Transform(
                     CType(DataFile.SerialiseToXml(), IXPathNavigable),
@@ -51,9 +51,9 @@ Friend MustInherit Class XsltTransformBase
 
 
     Protected Sub CopyResourceToFile(resourceName As String, fileName As String)
-        Using stream As Stream = App.FileLoading.FileIo.smethod_9(resourceName)
-            Using innerStream As Stream = App.FileLoading.FileIo.smethod_12(stream)
-                App.FileLoading.FileIo.smethod_20(innerStream, fileName)
+        Using stream As Stream = App.FileLoading.FileIo.GetResourceStream(resourceName)
+            Using innerStream As Stream = App.FileLoading.FileIo.UncompressStream(stream)
+                App.FileLoading.FileIo.StreamToFile(innerStream, fileName)
             End Using
         End Using
     End Sub
@@ -85,11 +85,11 @@ Friend MustInherit Class XsltTransformBase
 
 
     Protected Sub BeginStatus(statusText As String)
-        App.Common.AppState.StatusManager.method_2(statusText, True)
+        App.Common.AppState.StatusManager.ShowStatus(statusText, True)
     End Sub
 
     Protected Sub EndStatus()
-        App.Common.AppState.StatusManager.method_1()
+        App.Common.AppState.StatusManager.ResetStatus()
     End Sub
 
     Protected Overridable Sub OnBeforeValidate()

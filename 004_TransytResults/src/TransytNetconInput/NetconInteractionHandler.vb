@@ -47,9 +47,9 @@ Namespace TransytNetconInput
             Dim link As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink
 
             For Each link In viewModel.Links
-                link.method_6(4)
+                link.ClearState(4)
                 For Each UpstreamLink In link.UpstreamLinks
-                    UpstreamLink.method_6(4)
+                    UpstreamLink.ClearState(4)
                 Next
             Next
 
@@ -57,9 +57,9 @@ Namespace TransytNetconInput
             For Each arm In viewModel.Arms
                 Dim trafficStream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream
                 For Each trafficStream In arm.TrafficStreams
-                    trafficStream.method_6(4)
+                    trafficStream.ClearState(4)
                     For Each upstream In trafficStream.Upstreams.Values
-                        upstream.method_6(4)
+                        upstream.ClearState(4)
                     Next
                 Next
 
@@ -82,8 +82,8 @@ Namespace TransytNetconInput
                 Dim link1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink = viewModel.FindLink(link.ID)
                 ' And does not short-circuit, so both calls run every time. The node and its
                 ' neighbours are skipped only when both parts hold.
-                If Not (link1.method_4(4, Nothing) And link1.method_3(4) <= depth) Then
-                    link1.method_5(4, False, depth)
+                If Not (link1.HasState(4, Nothing) And link1.GetStateLevel(4) <= depth) Then
+                    link1.SetState(4, False, depth)
                     If downstream Then
                         Dim connector As TransytDiagram.SourceConnector
                         For Each connector In link1.link.DownstreamConnections
@@ -94,7 +94,7 @@ Namespace TransytNetconInput
                                 ' link, at this node's depth, not depth + 1.
                                 For Each upstreamLink As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectConnectedLink In link2.UpstreamLinks
                                     If upstreamLink.ConnectedLink.UpstreamLink IsNot Nothing AndAlso upstreamLink.ConnectedLink.UpstreamLink.ID = link.ID Then
-                                        upstreamLink.method_5(4, False, depth)
+                                        upstreamLink.SetState(4, False, depth)
                                     End If
                                 Next
                                 HighlightConnected(linkConnector.ParentLink, viewModel, downstream, depth + 1)
@@ -113,7 +113,7 @@ Namespace TransytNetconInput
                                     ' Going upstream, the match is on the entry's parent link, not
                                     ' on its connected upstream link as in the downstream branch.
                                     If upstreamLink.ParentLink.link.ID = link.ID Then
-                                        upstreamLink.method_5(4, False, depth)
+                                        upstreamLink.SetState(4, False, depth)
                                     End If
                                 Next
                                 ' A connector carries an upstream link or an upstream traffic
@@ -142,8 +142,8 @@ Namespace TransytNetconInput
                 ' Traffic streams are found through their parent arm, so the arm lookup and
                 ' method_8 both need IDs from the diagram item.
                 Dim trafficStream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(arm.ParentArm.ID).method_8(arm.ID)
-                If Not (trafficStream.method_4(4, Nothing) And trafficStream.method_3(4) <= depth) Then
-                    trafficStream.method_5(4, False, depth)
+                If Not (trafficStream.HasState(4, Nothing) And trafficStream.GetStateLevel(4) <= depth) Then
+                    trafficStream.SetState(4, False, depth)
                     If downstream Then
                         For Each item In trafficStream.Trafficstream.DownstreamConnections
                             If TypeOf item Is TransytDiagram.LinkSourceConnector Then
@@ -156,7 +156,7 @@ Namespace TransytNetconInput
                                     ' Stream IDs are compared together with the parent arm ID, so
                                     ' an equal stream ID on another arm does not match.
                                     If (upstream.ConnectedTrafficstream.UpstreamTrafficstream IsNot Nothing AndAlso upstream.ConnectedTrafficstream.UpstreamTrafficstream.ParentArm.ID = arm.ParentArm.ID) AndAlso upstream.ConnectedTrafficstream.UpstreamTrafficstream.ID = arm.ID Then
-                                        upstream.method_5(4, False, depth)
+                                        upstream.SetState(4, False, depth)
                                     End If
                                 Next
                                 HighlightConnected(traffic.ParentTrafficstream, viewModel, downstream, depth + 1)
@@ -172,7 +172,7 @@ Namespace TransytNetconInput
                                     ' Marks only the link entry whose upstream traffic stream is
                                     ' this one, checked by arm ID and stream ID.
                                     If (upstreamLink.ConnectedLink.UpstreamTrafficstream IsNot Nothing AndAlso upstreamLink.ConnectedLink.UpstreamTrafficstream.ParentArm.ID = arm.ParentArm.ID) AndAlso upstreamLink.ConnectedLink.UpstreamTrafficstream.ID = arm.ID Then
-                                        upstreamLink.method_5(4, False, depth)
+                                        upstreamLink.SetState(4, False, depth)
                                     End If
                                 Next
                                 If traffic.UpstreamLink IsNot Nothing Then
@@ -188,7 +188,7 @@ Namespace TransytNetconInput
                                 Dim trafficStream1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(streamConnector.ParentTrafficstream.ParentArm.ID).method_8(streamConnector.ParentTrafficstream.ID)
                                 For Each upstream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectConnectedStream In trafficStream1.Upstreams.Values
                                     If (upstream.ParentTrafficstream.Trafficstream IsNot Nothing AndAlso upstream.ParentTrafficstream.Trafficstream.ParentArm.ID = arm.ParentArm.ID) AndAlso upstream.ParentTrafficstream.Trafficstream.ID = arm.ID Then
-                                        upstream.method_5(4, False, depth)
+                                        upstream.SetState(4, False, depth)
                                     End If
                                 Next
                                 ' Here the upstream traffic stream is checked before the upstream
@@ -213,7 +213,7 @@ Namespace TransytNetconInput
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option1 Or Me.NetconDataTransyt.GraphicsOptionsTransyt.enum218_0 = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option0 Then
                 If currentInput.Button = System.Windows.Forms.MouseButtons.Right Then
 
-                    Me.NetconData.NetconModes.method_4()
+                    Me.NetconData.NetconModes.ApplyDefaultMode()
 
                 End If
             End If
@@ -248,7 +248,7 @@ Namespace TransytNetconInput
                     End If
 
                     If TypeOf element Is DiagramRendering.NetconBend Then
-                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.smethod_0(element)
+                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(element)
                         ' FindLaneObject may return Nothing. In that case the traffic stream stays
                         ' Nothing and only the link can be used.
                         arm = App.Views.LaneDiagramObject.FindLaneObject(element)
@@ -258,7 +258,7 @@ Namespace TransytNetconInput
                     End If
 
                     If TypeOf element Is DiagramRendering.NetconLineSegment Then
-                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.smethod_0(element)
+                        link = TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(element)
                         arm = App.Views.LaneDiagramObject.FindLaneObject(element)
                         If arm IsNot Nothing Then
                             trafficStream = arm.ParentTrafficstream

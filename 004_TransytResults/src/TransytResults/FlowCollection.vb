@@ -48,7 +48,7 @@ Namespace TransytResults
         Private WithEvents _TotalFlowPCU As FlowPcuNode
         Private WithEvents _TotalFlowVeh As FlowNode
         Private WithEvents _PCUFactor As DoubleField
-        Private WithEvents _DemandSetDataGroup As DemandSetNode
+        Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 
         ''' <summary>
         ''' Creates the item with schema defaults applied, the same as passing SetDefaults = True.
@@ -88,15 +88,15 @@ Namespace TransytResults
             _PCUFactor = New DoubleField(Me, "PCUFactor")
 
             'add DemandSetDataGroup attribute to the item
-            _DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             ' Passing False leaves every field as its constructor made it.
             If SetDefaults Then
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlow)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowPCU)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowVeh)
-                DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlow)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowPCU)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowVeh)
+                DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
 
             End If
 
@@ -130,7 +130,7 @@ Namespace TransytResults
             _PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
 
             'add DemandSetDataGroup attribute to the item
-            _DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+            _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         End Sub
 
 
@@ -158,8 +158,8 @@ Namespace TransytResults
             Dim FromObject As FlowCollection = itemToCloneFrom
             Me._AttTimeSegment.CopyFrom(FromObject._AttTimeSegment)
             Me._TotalFlow.CopyFrom(FromObject._TotalFlow)
-            Me._TotalFlowPCU.AddChild(FromObject._TotalFlowPCU)
-            Me._TotalFlowVeh.AddChild(FromObject._TotalFlowVeh)
+            Me._TotalFlowPCU.CopyFrom(FromObject._TotalFlowPCU)
+            Me._TotalFlowVeh.CopyFrom(FromObject._TotalFlowVeh)
             Me._PCUFactor.CopyFrom(FromObject._PCUFactor)
             Me._DemandSetDataGroup.AddChild(FromObject._DemandSetDataGroup)
 
@@ -190,13 +190,13 @@ Namespace TransytResults
             XMLAttr = xmlNode.SelectSingleNode("TotalFlowPCU")
 
             If XMLAttr IsNot Nothing Then
-                Me._TotalFlowPCU.ReadXml(XMLAttr)
+                Me._TotalFlowPCU.LoadFromXml(XMLAttr)
             End If
 
             XMLAttr = xmlNode.SelectSingleNode("TotalFlowVeh")
 
             If XMLAttr IsNot Nothing Then
-                Me._TotalFlowVeh.ReadXml(XMLAttr)
+                Me._TotalFlowVeh.LoadFromXml(XMLAttr)
             End If
 
             XMLAttr = xmlNode.SelectSingleNode("PCUFactor")
@@ -236,14 +236,14 @@ Namespace TransytResults
                     streamWriter.Write("<TotalFlow>" & Output & "</TotalFlow>")
                 End If
 
-                Output = Me._TotalFlowPCU.GetXmlText()
+                Output = Me._TotalFlowPCU.ToXmlValue()
                 If Output = "" Then
                     streamWriter.Write("<TotalFlowPCU/>")
                 Else
                     streamWriter.Write("<TotalFlowPCU>" & Output & "</TotalFlowPCU>")
                 End If
 
-                Output = Me._TotalFlowVeh.GetXmlText()
+                Output = Me._TotalFlowVeh.ToXmlValue()
                 If Output = "" Then
                     streamWriter.Write("<TotalFlowVeh/>")
                 Else
@@ -359,7 +359,7 @@ Namespace TransytResults
 
         'demand set name and the time segment for each origin and destination 
         <CollectionItem(True, False)>
-        Public ReadOnly Property DemandSetDataGroup As DemandSetNode
+        Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
             Get
                 Return _DemandSetDataGroup
             End Get

@@ -73,9 +73,9 @@ Namespace TransytResults
 			End Get
 		End Property
 
-		Private WithEvents _DemandSetDataGroup As DemandSetNode
+		Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+		Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
 			Get
 				Return (Me._DemandSetDataGroup)
 			End Get
@@ -96,12 +96,12 @@ Namespace TransytResults
 			Me._ProfileType = New ProfileTypeSetting(Me, "ProfileType")
 			Me._Flowss = New TimeSegmentCollection(Of TimeSegmentFlow)(Me, "Flows")
 			Me._Advanced = New AdvancedSettings6(Me, SetDefaults)
-			Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 			' With SetDefaults False the flow list starts empty and no defaults are applied, so a
 			' caller loading from XML does not get an extra default segment.
 			If SetDefaults Then
 				Me._Flowss.Add(New TimeSegmentFlow(Me, SetDefaults))
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ProfileType)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ProfileType)
 			End If
 		End Sub
 
@@ -116,7 +116,7 @@ Namespace TransytResults
 			Me._Advanced = New AdvancedSettings6(Me, itemToClone._Advanced)
 			' These copies get only schemas here; values come from AddChild, which Merge calls
 			' next.
-			Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 		End Sub
 
 		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
@@ -166,7 +166,7 @@ Namespace TransytResults
 
 		Public Overloads Sub AddChild(ByVal mimicSource As IHierarchyNode) Implements IHierarchyNode.AddChild
 			Dim mimicItem As FlowProfile = DirectCast(mimicSource, FlowProfile)
-			Me._ProfileType.AddChild(mimicItem._ProfileType)
+			Me._ProfileType.CopyFrom(mimicItem._ProfileType)
 			' Clearing first makes the copy replace the existing segments instead of adding to
 			' them. Each segment is merged with Me as its parent, so it does not stay attached to
 			' the source profile.
@@ -187,7 +187,7 @@ Namespace TransytResults
 
 			Dim nodeProfileType As XmlNode = sourceNode.SelectSingleNode("ProfileType")
 			If nodeProfileType IsNot Nothing Then
-				Me._ProfileType.ReadXml(nodeProfileType)
+				Me._ProfileType.LoadFromXml(nodeProfileType)
 			End If
 
 			Me._Flowss.Clear()
@@ -219,7 +219,7 @@ Namespace TransytResults
 			If PermittedTrafficChecker.IsSchemaPermitted(Me, mySchema) Then
 				writer.WriteLine("<Flows>")
 				Dim strValue As String
-				strValue = _ProfileType.GetXmlText()
+				strValue = _ProfileType.SaveToXml()
 
 				' An empty value is written as a self-closing tag, so the element is always
 				' present in the output.
@@ -332,9 +332,9 @@ Namespace TransytResults
 				Return (Me._PCUFactor)
 			End Get
 		End Property
-		Private WithEvents _DemandSetDataGroup As DemandSetNode
+		Private WithEvents _DemandSetDataGroup As DataTypes.DemandSetNode
 		<CollectionItem((True), (False))> _
-		Public ReadOnly Property DemandSetDataGroup() As DemandSetNode
+		Public ReadOnly Property DemandSetDataGroup() As DataTypes.DemandSetNode
 			Get
 				Return (Me._DemandSetDataGroup)
 			End Get
@@ -357,15 +357,15 @@ Namespace TransytResults
 			Me._TotalFlowPCU = New FlowPcuNode(Me, "TotalFlowPCU")
 			Me._TotalFlowVeh = New FlowNode(Me, "TotalFlowVeh")
 			Me._PCUFactor = New DoubleField(Me, "PCUFactor")
-			Me._DemandSetDataGroup = New DemandSetNode(Me, "DemandSetDataGroup")
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
 			' The demand set gets no defaults here, whatever the value of SetDefaults.
 			If SetDefaults Then
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttTimeSegment)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlow)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowPCU)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._TotalFlowVeh)
-				DataModelUtilities.UtilDataModel.ApplyDefaults(Me._PCUFactor)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlow)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowPCU)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._TotalFlowVeh)
+				DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._PCUFactor)
 			End If
 
 		End Sub
@@ -379,7 +379,7 @@ Namespace TransytResults
 			Me._TotalFlowPCU = New FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
 			Me._TotalFlowVeh = New FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
 			Me._PCUFactor = New DoubleField(Me, itemToClone._PCUFactor.Schema)
-			Me._DemandSetDataGroup = New DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
+			Me._DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
 		End Sub
 
 		Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed

@@ -42,14 +42,14 @@ Namespace TransytResults
             End Get
         End Property
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property ResultsFilename As Framework.DataModel.Types.MetaString Implements IResultsFile.ResultsFilename
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property ResultsFilename As Framework.DataModel.Types.MetaString Implements IResultsFile.ResultsFilename
             Get
                 Return Me._ResultsFilename
             End Get
         End Property
         Private WithEvents _ResultsFilename As Framework.DataModel.Types.MetaString
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property FilePresent As DataTypes.BoolDataItem Implements IResultsFile.FilePresent
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property FilePresent As DataTypes.BoolDataItem Implements IResultsFile.FilePresent
             Get
                 Return Me._FilePresent
             End Get
@@ -100,8 +100,8 @@ Namespace TransytResults
             Me._ResultItems = New Core.DataCollection(Of ErrorResultItem)(Me, "ResultItem")
 
             If SetDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._ResultsFilename)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._FilePresent)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ResultsFilename)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._FilePresent)
             End If
         End Sub
 
@@ -235,7 +235,7 @@ Namespace TransytResults
             writer.WriteLine("<VErrorResults>")
             Dim tempString As String
 
-            tempString = Me._ResultsFilename.WriteXml
+            tempString = Me._ResultsFilename.GetXmlText
             ' An empty value is written as a self-closing element. For example, an empty file name
             ' gives "<ResultsFilename/>" rather than an open and close pair.
             If tempString = "" Then
@@ -324,35 +324,35 @@ Namespace TransytResults
             End Set
         End Property
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
             Get
                 Return Me._AttIndex
             End Get
         End Property
         Private WithEvents _AttIndex As DataTypes.ResultIntField
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements IResultItem.Name, Core.INamedItem.Name
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements IResultItem.Name, Core.INamedItem.Name
             Get
                 Return Me._Name
             End Get
         End Property
         Private WithEvents _Name As Framework.DataModel.Types.MetaString
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Multiplier As DataTypes.DoubleField Implements IResultItem.Multiplier
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Multiplier As DataTypes.DoubleField Implements IResultItem.Multiplier
             Get
                 Return Me._Multiplier
             End Get
         End Property
         Private WithEvents _Multiplier As DataTypes.DoubleField
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Present As DataTypes.BoolDataItem Implements IResultItem.Present
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Present As DataTypes.BoolDataItem Implements IResultItem.Present
             Get
                 Return Me._Present
             End Get
         End Property
         Private WithEvents _Present As DataTypes.BoolDataItem
 
-        <Core.CollectionItemAttribute(True)> Public ReadOnly Property Result As Framework.DataModel.Types.MetaCSV Implements IResultItem.Result
+        <Core.CollectionItemAttribute(True, False)> Public ReadOnly Property Result As Framework.DataModel.Types.MetaCSV Implements IResultItem.Result
             Get
                 Return Me._Result
             End Get
@@ -380,11 +380,11 @@ Namespace TransytResults
             Me._Result = New Framework.DataModel.Types.MetaCSV(Me, "Result")
 
             If setDefaults Then
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._AttIndex)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Name)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Multiplier)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Present)
-                Utilities.DataModelUtilities.UtilDataModel.ApplyDefaults(Me._Result)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttIndex)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Name)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Multiplier)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Present)
+                Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._Result)
             End If
         End Sub
 
@@ -512,7 +512,7 @@ Namespace TransytResults
             writer.WriteLine(">")
             Dim tempString As String
 
-            tempString = Me._Name.WriteXml
+            tempString = Me._Name.GetXmlText
             If tempString = "" Then
                 writer.Write("<Name/>")
             Else

@@ -24,19 +24,19 @@ Friend Class TransytAnalysisRunner
         If preventDoubleAnalysisSetRun Then
             ' Re-selecting the current analysis set brings its demand up to date; if that changes
             ' either current index, the data is refreshed and re-validated before running.
-            dataFile.AnalysisSetManager.setCurrent(analyisSetSelected, True, False)
+            dataFile.AnalysisSetManager.SelectAnalysisSet(analyisSetSelected, True, False)
             If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> analyisSetSelected.Index.Value Or _
                 dataFile.DemandSetManager.CurrentDataSet.Index.Value <> demandSetSelected.Index.Value Then
                 dataFile.RaiseRefresh(True, Me)
-                dataFile.Validator.Verify(True, Me)
+                dataFile.Validator.Revalidate(True, Me)
                 ' A failed validation stops here without touching any results.
-                If Not dataFile.Validator.canRunTransyt(silentIn) Then
+                If Not dataFile.Validator.Run(silentIn) Then
                     Return False
                 End If
             End If
         End If
 
-        App.Common.AppState.StatusManager.Update(Translator.Translate("Running Analysis"), True)
+        App.Common.AppState.StatusManager.ShowStatus(Translator.Translate("Running Analysis"), True)
         ' Throws InvalidCastException for any data file that is not a DataFileTransyt.
         Dim transytDataFile As DataFileTransyt = DirectCast(dataFile, DataFileTransyt)
         Dim result As Boolean = Calculate(transytDataFile, silentIn, calculationMode, reportProgress)
@@ -44,7 +44,7 @@ Friend Class TransytAnalysisRunner
         'Restore AS/DS incase it was changed before running
         If preventDoubleAnalysisSetRun Then
             ' Runs whether or not the calculation succeeded; only the analysis set is re-selected.
-            dataFile.AnalysisSetManager.setCurrent(analyisSetSelected, True, False)
+            dataFile.AnalysisSetManager.SelectAnalysisSet(analyisSetSelected, True, False)
         End If
         Return result
 
@@ -78,12 +78,12 @@ Friend Class TransytAnalysisRunner
             progressForm.StopEnabled = True
             ' The progress window raises this event to do the work; it is detached again before
             ' the form is disposed.
-            AddHandler progressForm.RunCalculateEvent, AddressOf RunCalculate
+            AddHandler progressForm.RunCalculate, AddressOf RunCalculate
             progressForm.StartPosition = FormStartPosition.CenterParent
 
             progressForm.ShowDialog()
 
-            RemoveHandler progressForm.RunCalculateEvent, AddressOf RunCalculate
+            RemoveHandler progressForm.RunCalculate, AddressOf RunCalculate
             ' Read before Dispose.
             Dim resultIn As Boolean = progressForm.Result
             progressForm.Dispose()
@@ -211,7 +211,7 @@ Friend Class TransytAnalysisRunner
     End Sub
 
     Private Sub PerformOffsets(transytDataFile As DataFileTransyt)
-        App.Common.AppState.StatusManager.Update(Translator.Translate("Calculating Totals.."), True)
+        App.Common.AppState.StatusManager.ShowStatus(Translator.Translate("Calculating Totals.."), True)
         ' Totals are calculated and the system refreshed before any offset, and refreshed again
         ' after one.
         App.Results.ResultsCalculator.Calculate(transytDataFile)

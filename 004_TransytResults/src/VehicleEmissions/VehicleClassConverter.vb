@@ -99,7 +99,7 @@ Class VehicleClassConverter
     ''' <param name="timestepLength"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function ComputeEmissions(vehicleClass As EmissionsModel, vehicleSpeed As Speed, intersectionScale As FrameworkModelUnits.UnitDistance, flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU, fuelConsumptionPerTimestep As PcuDelayRate, emissionFlow As PcuDelayRate, plannedSplit As DelayResult, timestepLength As Duration) As FuelResults
+    Public Shared Function ComputeEmissions(vehicleClass As EmissionsModel, vehicleSpeed As Speed, intersectionScale As FrameworkModelUnits.UnitDistance, flowUnit As FrameworkModelUnits.Flow.UnitFlowPCU, fuelConsumptionPerTimestep As PcuDelayRate, emissionFlow As PcuDelayRate, plannedSplit As DelayResult, timestepLength As Duration) As App.Stopline.Timesteps.FuelResults
 
         Dim vehicleSpeedKph = vehicleSpeed.kph
         Dim intersectionScaleKm = intersectionScale.kilometre
@@ -147,7 +147,7 @@ Class VehicleClassConverter
             totalEconomy = 0
         End If
 
-        Return New FuelResults((totalFuelFlow), totalEmissionFlow, totalEnergyRate, totalFlow, fuelEconomy, energyEconomy, emissionEconomy, totalEconomy)
+        Return New App.Stopline.Timesteps.FuelResults((totalFuelFlow), totalEmissionFlow, totalEnergyRate, totalFlow, fuelEconomy, emissionEconomy, energyEconomy, totalEconomy)
     End Function
 
 End Class
@@ -221,7 +221,7 @@ Public Class EmissionsModel
             Dim uCdt = 13090000.0
             Dim lkm = 3.6
             'fill the calibration matrixes.
-            For Each defaultFuelConsumptionParameter As IModelObject In DataModelUtilities.UtilDataModelExploring.method_6(fuelConsumption.FuelParameterss.First)
+            For Each defaultFuelConsumptionParameter As IModelObject In DataModelUtilities.UtilDataModelExploring.GetChildObjects(fuelConsumption.FuelParameterss.First)
                 ' ID, Extrapolated and Description are skipped. Any other name must be an exact
                 ' class name, and a repeated class makes Add throw ArgumentException.
                 If defaultFuelConsumptionParameter.Schema.Name <> "ID" And

@@ -31,7 +31,7 @@ Partial Friend Class frmBatchRunner
 
         ' The status bar is disabled for the batch and re-enabled at the end, even when no files
         ' are selected.
-        AppState.StatusManager.SetSingleOp(Translator.Translate("Running selected files..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Running selected files..."), True)
         AppState.StatusManager.DisableStatusBar = True
 
         If SelectedFiles IsNot Nothing Then
@@ -74,7 +74,7 @@ Partial Friend Class frmBatchRunner
 
         'Deactivate usage of Status code:
         AppState.StatusManager.DisableStatusBar = False
-        AppState.StatusManager.ClearAllOps()
+        AppState.StatusManager.ResetStatus()
 
     End Sub
 
@@ -82,7 +82,7 @@ Partial Friend Class frmBatchRunner
 
         If SelectedFiles IsNot Nothing Then
 
-            UtilityRegistry.UtilUsageTracking.WriteLogString("Batch run started", Nothing, Nothing)
+            UtilityRegistry.UtilUsageTracking.TrackEvent("Batch run started", Nothing, Nothing)
             Dim savingfileslocation As String
 
             ' Establish a "savedRunResults" path before running the file.
@@ -213,16 +213,16 @@ Partial Friend Class frmBatchRunner
         For Each analysisSet In analysisSets
 
             'change to this analysis set
-            dataFileTransyt.AnalysisSetManager.ChangeDataSet(analysisSet, False, False)
+            dataFileTransyt.AnalysisSetManager.SelectAnalysisSet(analysisSet, False, False)
 
             'loop through for all the demand sets
             For Each demandSet In demandSets
 
                 ' change to this demand set
-                dataFileTransyt.DemandSetManager.ChangeDataSet(demandSet, False, False)
+                dataFileTransyt.DemandSetManager.SelectDemandSet(demandSet, False, False)
 
                 ' for datasets with results generated
-                If UtilityRegistry.UtilReport.ShouldAssessmentBeDone(analysisSet, demandSet) Then
+                If UtilityRegistry.UtilReport.ShouldIncludeSet(analysisSet, demandSet) Then
 
                     ' Add details here if valid.
                     Try
@@ -263,10 +263,10 @@ Partial Friend Class frmBatchRunner
         dgvOutput.FirstDisplayedScrollingRowIndex = dgvOutput.Rows.Count - 1
 
         ' return to the initial data sets
-        If Not dataFileTransyt.AnalysisSetManager.CurrentDataSet.AttIndex.Value = initialAnalysisSet.AttIndex.Value Then _
-            dataFileTransyt.AnalysisSetManager.ChangeDataSet(initialAnalysisSet, True, False)
-        If Not dataFileTransyt.DemandSetManager.CurrentDataSet.AttIndex.Value = initialDemandSet.AttIndex.Value Then _
-            dataFileTransyt.DemandSetManager.ChangeDataSet(initialDemandSet, True, False)
+        If Not dataFileTransyt.AnalysisSetManager.CurrentDataSet.Index.Value = initialAnalysisSet.Index.Value Then _
+            dataFileTransyt.AnalysisSetManager.SelectAnalysisSet(initialAnalysisSet, True, False)
+        If Not dataFileTransyt.DemandSetManager.CurrentDataSet.Index.Value = initialDemandSet.Index.Value Then _
+            dataFileTransyt.DemandSetManager.SelectDemandSet(initialDemandSet, True, False)
 
     End Sub
 

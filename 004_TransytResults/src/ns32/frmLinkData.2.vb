@@ -100,7 +100,7 @@ Partial Class frmLinkData
     Private Sub EditCurrentDataNode(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         If _selectionHolder IsNot Nothing Then
 
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.ModifyOrCreate(dataFile, _selectionHolder.DataNode, False)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, _selectionHolder.DataNode, False)
 
         End If
 
@@ -119,20 +119,20 @@ Partial Class frmLinkData
         Dim links As TransytResults.LinkCollection = dataFileTransyt.TransytData.Network.Links
         Dim linksSchema As SchemaModel.SchemaElement = links.Links.Schema
 
-        Dim newID As String = Utilities.DataModelUtilities.UtilDataModelId.GetNewID(links, linksSchema)
+        Dim newID As String = Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(links, linksSchema)
 
         If newID IsNot Nothing Then
 
             Dim nextCable As TRANSYTDataModel.TRANSYTData.Link = Nothing
 
             If link Is Nothing Then
-                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.Link)(links)
+                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.Link)(links)
             Else
-                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CreateCopy(Of TRANSYTDataModel.TRANSYTData.Link)(link)
+                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CopyNode(Of TRANSYTDataModel.TRANSYTData.Link)(link)
             End If
             ' The new ID is set after copying so the copy does not keep the source link's ID.
             nextCable.UniqueID.Value = newID
-            Utilities.DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, nextCable, False, False, True, True)
+            Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, nextCable, False, False, True, True)
 
         End If
 
@@ -283,7 +283,7 @@ Partial Class frmLinkData
         lnkAdvanced.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
 
         ListView1.Clear()
-        ListView1.View = View.List
+        ListView1.View = System.Windows.Forms.View.List
 
         ListView1.Enabled = False
 

@@ -42,7 +42,7 @@ Partial Class frmLinkData
             ' link's give-way data using the conflicts schema.
             If TypeOf _selectionHolder.DataNode Is TRANSYTDataModel.TRANSYTData.Link Then
                 objLink = _selectionHolder.DataNode
-                DataModelUtilities.UtilDataModelModification.NewObject(dataFile, Localisation.Translator.Translate("Conflict"), objLink.GiveWayData, objLink.GiveWayData.Conflicts.Schema)
+                DataModelUtilities.UtilDataModelModification.CreateSingleNode(dataFile, Localisation.Translator.Translate("Conflict"), objLink.GiveWayData, objLink.GiveWayData.Conflicts.Schema)
             End If
         End If
     End Sub

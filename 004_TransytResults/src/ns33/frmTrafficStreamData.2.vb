@@ -360,7 +360,7 @@ Namespace ns33
         End Function
 
         Private Function XNodeList1_Text(ByVal abstractDataModel As IModelObject, ByVal dgv_column As ReportSection) As String
-            Return ArmTrafficStreamId.GetOldStyleMetaENumName(DirectCast(abstractDataModel, TrafficStream), False)
+            Return ArmTrafficStreamId.BuildTrafficStreamId(DirectCast(abstractDataModel, TrafficStream), False)
 
         End Function
 
@@ -370,7 +370,7 @@ Namespace ns33
 
             Me.tabControlMain.Visible = True
 
-            Dim currentTrafficStreamName As String = ArmTrafficStreamId.GetOldStyleMetaENumName(selectedStream, False)
+            Dim currentTrafficStreamName As String = ArmTrafficStreamId.BuildTrafficStreamId(selectedStream, False)
 
             If Me.padlockTrafficStream.Locked Then
                 Me.Text = String.Format(Translator.Translate("Traffic Streams - Locked to Traffic Stream {0}"), currentTrafficStreamName)

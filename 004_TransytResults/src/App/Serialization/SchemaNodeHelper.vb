@@ -53,7 +53,7 @@ Namespace App.Serialization
                 Return Nothing
             Else
                 Dim itemPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(item)
-                Dim parentPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetModelObjectXPath(modelObject)
+                Dim parentPath As String = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(modelObject)
                 ' Every occurrence of the parent path plus "/" is removed, not just a leading one;
                 ' "X/Y/Z" under "X/Y" gives "Z".
                 Return itemPath.Replace(String.Format("{0}/", parentPath), "")
@@ -85,7 +85,7 @@ Namespace App.Serialization
                     Case "xs:integer", "xs:decimal", "dt:distance", "dt:speed", "dt:flow_inp", "dt:flow_res", "dt:flow_ped", "dt:flow_pcu", "dt:flow_veh",
                          Left("dt:trafficunit", 13), Left("dt:rateofdelay", 13), Left("dt:averagedelay", 13), Left("dt:totaldelay", 13)
                         ' Result attributes get "0"; others fall back from default to min to "1".
-                        If UtilXmlIO.GetBooleanFromString(navigator.GetAttribute("result", schema.XmlNamespace)) Then
+                        If UtilXmlIO.ParseBoolean(navigator.GetAttribute("result", schema.XmlNamespace)) Then
                             value = "0"
                         Else
                             value = navigator.GetAttribute("default", schema.XmlNamespace)
@@ -132,13 +132,13 @@ Namespace App.Serialization
             Dim xmlSchemaSpec As SchemaElement = item.Schema
             If xmlSchemaSpec.Name = "ID" Then
                 ' Later IDs, when the parent schema has a min/max node, are the count returned by
-                ' GetAllNamedProperties plus one: a count of 3 gives "4".
-                If DataModelUtilities.UtilDataModelId.Id(item.Parent) = 0 Then
+                ' GetChildrenByName plus one: a count of 3 gives "4".
+                If DataModelUtilities.UtilDataModelId.GetIdScheme(item.Parent) = 0 Then
                     ' If there is a parent, and it /s the first item, use "A"
                     Return "A"
                 ElseIf xmlSchemaSpec.Parent.MinMaxPresent Then
                     ' If there is a minmaxnode (and it is not the first item), use the next number
-                    Return CStr(DataModelUtilities.UtilDataModelExploring.GetAllNamedProperties(item.Parent.Parent, item.Parent.Schema.Name).Count + 1)
+                    Return CStr(DataModelUtilities.UtilDataModelExploring.GetChildrenByName(item.Parent.Parent, item.Parent.Schema.Name).Count + 1)
                 End If
             End If
             Return GetDefaultValueForSchema(xmlSchemaSpec)
@@ -172,13 +172,13 @@ Namespace App.Serialization
                 ' Numeric types fall back from the schema default to the minimum to "1"; integer
                 ' minimums are rounded with CInt, so a minimum of 2.5 gives "2".
                 Select Case xmlSchemaSpec.GetInternalType
-                    Case ReportKind.flt
+                    Case ReportKind.DecimalNumber
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Dim minValue As String = ""
                             If xmlSchemaSpec.NumberMinPresent Then
-                                minValue = UtilXmlIO.Write(xmlSchemaSpec.NumberMin)
+                                minValue = UtilXmlIO.WriteDouble(xmlSchemaSpec.NumberMin)
                             End If
                             If minValue <> "" Then
                                 Return minValue
@@ -186,13 +186,13 @@ Namespace App.Serialization
                                 Return "1"
                             End If
                         End If
-                    Case ReportKind.int, ReportKind.wthrcl
+                    Case ReportKind.IntegerNumber, ReportKind.TimeRelative
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Dim minValue As String = ""
                             If xmlSchemaSpec.NumberMinPresent Then
-                                minValue = UtilXmlIO.Write(CInt(xmlSchemaSpec.NumberMin))
+                                minValue = UtilXmlIO.WriteInteger(CInt(xmlSchemaSpec.NumberMin))
                             End If
                             If minValue <> "" Then
                                 Return minValue
@@ -200,43 +200,43 @@ Namespace App.Serialization
                                 Return "1"
                             End If
                         End If
-                    Case ReportKind.bool
+                    Case ReportKind.TrueFalse
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return "false"
                         End If
-                    Case ReportKind.dte
+                    Case ReportKind.DateValue
                         ' Dates ignore any schema default and use today.
                         Return Format(Now(), "yyyy-MM-dd")
-                    Case ReportKind.tme
+                    Case ReportKind.Time
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return "08:00:00"
                         End If
-                    Case ReportKind.cse
+                    Case ReportKind.Csv
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return "0"
                         End If
-                    Case ReportKind.strg,
-                         ReportKind.hype,
+                    Case ReportKind.Text,
+                         ReportKind.Hyperlink,
                          ReportKind.Combo
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return ""
                         End If
-                    Case ReportKind.dtunt
+                    Case ReportKind.NullableInteger
                         If defaultString <> "" Then
                             Return defaultString
                         Else
                             Return ""
                         End If
-                    Case ReportKind.clr
-                        Return UtilXmlIO.Write(UtilXml.GetDefaultPoint(xmlSchemaSpec))
+                    Case ReportKind.Colour
+                        Return UtilXmlIO.ConvertColourToString(UtilXml.GetDefaultPoint(xmlSchemaSpec))
                     Case Else
                         ' Every ReportKind without a case here throws.
                         Throw New Exception("Unknown Type")

@@ -174,7 +174,7 @@ Namespace App.Serialization
             ' over, not the original exception.
             Try
                 Select Case xmlSchemaSpec.GetInternalType
-                    Case ReportKind.strg
+                    Case ReportKind.Text
 
                         Dim value As String = xmlNode.InnerText
 
@@ -189,7 +189,7 @@ Namespace App.Serialization
                             End If
                         End If
 
-                    Case ReportKind.bool
+                    Case ReportKind.TrueFalse
 
                         ' The lowercased text is written back before the check, so "True" becomes
                         ' "true" without a logged change; anything other than "true" or "false"
@@ -202,22 +202,22 @@ Namespace App.Serialization
                             xmlNode.InnerText = value
                         End If
 
-                    Case ReportKind.int,
-                         ReportKind.wthrcl,
-                         ReportKind.flt,
-                         ReportKind.cse
+                    Case ReportKind.IntegerNumber,
+                         ReportKind.TimeRelative,
+                         ReportKind.DecimalNumber,
+                         ReportKind.Csv
 
                         Dim value As String = xmlNode.InnerText
 
                         ' Integer types are rounded with CInt, which rounds halves to even: 2.5
                         ' gives 2, 3.5 gives 4. The range checks below still read the original
                         ' text held in value.
-                        If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
-                            Dim valueDouble As Double = UtilXmlIO.GetDoubleFromString(value)
+                        If (xmlSchemaSpec.GetInternalType = ReportKind.IntegerNumber) Or (xmlSchemaSpec.GetInternalType = ReportKind.TimeRelative) Then
+                            Dim valueDouble As Double = UtilXmlIO.ParseDouble(value)
                             If valueDouble <> CInt(valueDouble) Then
                                 Dim valueInt As Integer = CInt(valueDouble)
                                 validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, Translator.Translate("Forced to Int"), CInt(valueInt) & "")
-                                xmlNode.InnerText = UtilXmlIO.Write(valueInt)
+                                xmlNode.InnerText = UtilXmlIO.WriteInteger(valueInt)
                             End If
                         End If
 
@@ -226,13 +226,13 @@ Namespace App.Serialization
 
                             If xmlSchemaSpec.NumberMaxPresent Then
                                 Dim maxValue As Double = xmlSchemaSpec.NumberMax
-                                If UtilXmlIO.GetDoubleFromString(value) > maxValue Then
+                                If UtilXmlIO.ParseDouble(value) > maxValue Then
                                     validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, String.Format(Translator.Translate("Max = {0}"), maxValue), CStr(maxValue))
-                                    If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
+                                    If (xmlSchemaSpec.GetInternalType = ReportKind.IntegerNumber) Or (xmlSchemaSpec.GetInternalType = ReportKind.TimeRelative) Then
                                         ' CInt rounds a fractional limit for integer types.
-                                        xmlNode.InnerText = UtilXmlIO.Write(CInt(maxValue))
+                                        xmlNode.InnerText = UtilXmlIO.WriteInteger(CInt(maxValue))
                                     Else
-                                        xmlNode.InnerText = UtilXmlIO.Write(maxValue)
+                                        xmlNode.InnerText = UtilXmlIO.WriteDouble(maxValue)
                                     End If
                                     ' Leaving the Select after clamping to the maximum skips the
                                     ' minimum check, so a value is clamped at most once; with max
@@ -243,12 +243,12 @@ Namespace App.Serialization
 
                             If xmlSchemaSpec.NumberMinPresent Then
                                 Dim minValue As Double = xmlSchemaSpec.NumberMin
-                                If UtilXmlIO.GetDoubleFromString(value) < minValue Then
+                                If UtilXmlIO.ParseDouble(value) < minValue Then
                                     validationCheck.AddChange(UtilXmlDisplay.XmlDisplayName(xmlNode, True, False), xmlNode.Name, xmlElementName, value, String.Format(Translator.Translate("Min = {0}"), minValue), CStr(minValue))
-                                    If (xmlSchemaSpec.GetInternalType = ReportKind.int) Or (xmlSchemaSpec.GetInternalType = ReportKind.wthrcl) Then
-                                        xmlNode.InnerText = UtilXmlIO.Write(CInt(minValue))
+                                    If (xmlSchemaSpec.GetInternalType = ReportKind.IntegerNumber) Or (xmlSchemaSpec.GetInternalType = ReportKind.TimeRelative) Then
+                                        xmlNode.InnerText = UtilXmlIO.WriteInteger(CInt(minValue))
                                     Else
-                                        xmlNode.InnerText = UtilXmlIO.Write(minValue)
+                                        xmlNode.InnerText = UtilXmlIO.WriteDouble(minValue)
                                     End If
                                 End If
                             End If

@@ -143,7 +143,7 @@ Namespace App.Stoplines
         ''' Assumes _stoplineStates holds int_0 entries, as the subclass constructor allocates.
         ''' </summary>
         Public Sub ResetAllStates()
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
                 Me._stoplineStates(timestep).ResetState()
@@ -165,7 +165,7 @@ Namespace App.Stoplines
         Public Function CanGiveWay() As Boolean
             Dim noActiveConflicts As Boolean = True
             For Each conflict As Conflict2 In Me.GivewayData.Conflicts
-                If conflict.GivewayLink.StoplineVbmixed.CurrentFlow.class2007_0.bool_0 Then
+                If conflict.GivewayLink.StoplineVbmixed.CurrentFlow.Input._isEnabled Then
                     noActiveConflicts = False
                 End If
             Next
@@ -174,7 +174,7 @@ Namespace App.Stoplines
             End If
             Dim anyOffset As Boolean = False
             For Each conflict As Conflict2 In Me.GivewayData.Conflicts
-                If conflict.Offsets.bool_0 Then
+                If conflict.Offsets.UpstreamSignalsVisible Then
                     anyOffset = True
                 End If
             Next
@@ -182,11 +182,11 @@ Namespace App.Stoplines
                 Dim upstreamsInactive As Boolean = True
                 Dim conflictsClear As Boolean = True
                 For Each conflict As Conflict2 In Me.GivewayData.Conflicts
-                    If conflict.Offsets.bool_0 Then
+                    If conflict.Offsets.UpstreamSignalsVisible Then
                         ' Any upstream of the conflicting link with the flag set blocks the
                         ' movement.
                         For Each source As LinkSourceBase In conflict.GivewayLink.UpstreamSources
-                            If source.UpstreamLink.StoplineVbmixed.CurrentFlow.class2007_0.bool_0 Then
+                            If source.UpstreamLink.StoplineVbmixed.CurrentFlow.Input._isEnabled Then
                                 upstreamsInactive = False
                             End If
                         Next
@@ -212,24 +212,24 @@ Namespace App.Stoplines
         ''' <summary>
         ''' Sums occupancy over the conflicting stopline's cells. The branches read different
         ''' timesteps. The flagged branch uses each link's current state. The unflagged CTM branch
-        ''' uses the link's PreviousState. The non-CTM branch uses the previous step's double_6.
+        ''' uses the link's PreviousState. The non-CTM branch uses the previous step's AccumulatedQueue.
         ''' </summary>
         Private Function GetConflictOccupancy(ByVal conflict As Conflict2) As Occupancy
             Dim total As Double = 0.0#
             Dim conflictStopline As Approach = conflict.GivewayLink.StoplineVbmixed
-            If (CInt(conflictStopline.InputData.enum204_0) = ns189.Enum204.const_0) Then
+            If (conflictStopline.InputData._modelType = NetworkModel.SideKind.Mixed) Then
                 If FeatureFlags.EnableFeature1 Then
                     For Each link As StoplineBase In conflictStopline.links
                         ' Every link of a const_0 stopline must be a CtmStoplineState, or this
                         ' cast throws.
                         Dim cellState As CtmStoplineState = CType(link, CtmStoplineState)
-                        Dim travelDistance As Double = ((conflictStopline.InputData.AverageCruiseSpeed.mps * Me._network.InputData.struct24_2.second) * CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters.int_0)
+                        Dim travelDistance As Double = ((conflictStopline.InputData.AverageCruiseSpeed.mps * Me._network.InputData.TimestepLength.second) * CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters._travelSegments)
                         ' The weight scales each cell's occupancy by link length over the distance
                         ' covered in CtmParameters.int_0 steps, per second of step. Example: 10
                         ' m/s, a 2 s step and 5 cells give 100 m. A 100 m link then weights each
                         ' cell by 100 / 100 / 2 = 0.5.
-                        Dim weight As Double = ((conflictStopline.InputData.unitDistance_0.metre / travelDistance) / Me._network.InputData.struct24_2.second)
-                        Dim lastCell As Integer = (CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters.int_0 - 1)
+                        Dim weight As Double = ((conflictStopline.InputData._length.metre / travelDistance) / Me._network.InputData.TimestepLength.second)
+                        Dim lastCell As Integer = (CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters._travelSegments - 1)
                         Dim cell As Integer = 0
                         Do While (cell <= lastCell)
                             total = (total + (cellState._currentState2._cells(cell).ResultOccupancy * weight))
@@ -238,15 +238,15 @@ Namespace App.Stoplines
                     Next
                 Else
                     Dim ctmLink As GivewayCtmLink = CType(conflictStopline, GivewayCtmLink)
-                    Dim lastCell As Integer = (ctmLink.InputData.CtmParameters.int_0 - 1)
+                    Dim lastCell As Integer = (ctmLink.InputData.CtmParameters._travelSegments - 1)
                     Dim cell As Integer = 0
                     Do While (cell <= lastCell)
-                        total += ctmLink.PreviousState.class1981_0(cell).ResultOccupancy
+                        total += ctmLink.PreviousState.Nodes(cell).ResultOccupancy
                         cell += 1
                     Loop
                 End If
             Else
-                Dim previousOccupancy As Double = CType(conflictStopline, GivewayLinkModel).PreviousStep.double_6
+                Dim previousOccupancy As Double = CType(conflictStopline, GivewayLinkModel).PreviousStep.AccumulatedQueue
                 total += previousOccupancy
             End If
             Return New Occupancy(total)
@@ -272,12 +272,12 @@ Namespace App.Stoplines
         ''' stoplines with upstreams report.
         ''' </summary>
         Public Sub UpdateUpstreamFlows(ByVal timestep As Integer)
-            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow - Me._stoplineStates(timestep)._previousOutFlow), Kind.const_2)
+            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow - Me._stoplineStates(timestep)._previousOutFlow), Kind.Seconds)
             If (pcu.second < 0.0#) Then
-                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, pcu)
+                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, pcu)
             End If
             If Me._stopline.InputData.HasUpstreams Then
-                Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow + Me._stoplineStates(timestep)._previousOutFlow), Kind.const_2)).hour
+                Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._outFlow + Me._stoplineStates(timestep)._previousOutFlow), Kind.Seconds)).hour
                 ' Change squared over the mean of the two flows. Example: 900 and 700 per hour
                 ' give a change of 200 and a mean of 800, so 40000 / 800 = 50.
                 Dim errorSq As Double = ((pcu.hour * pcu.hour) / (denominator / 2.0#))
@@ -286,7 +286,7 @@ Namespace App.Stoplines
                 If (denominator = 0.0#) Then
                     errorSq = 0.0#
                 End If
-                Me._stopline.AddSupply(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._outFlow, Kind.const_2)).hour, pcu.hour)
+                Me._stopline.AddSupply(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._outFlow, Kind.Seconds)).hour, pcu.hour)
             End If
         End Sub
 
@@ -296,16 +296,16 @@ Namespace App.Stoplines
         ''' one.
         ''' </summary>
         Public Sub UpdateDownstreamFlows(ByVal timestep As Integer)
-            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow - Me._stoplineStates(timestep)._inFlow), Kind.const_2)
+            Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow - Me._stoplineStates(timestep)._inFlow), Kind.Seconds)
             If (pcu.second < 0.0#) Then
-                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.smethod_0(FrameworkModelUnits.Flow.UnitFlowPCU.unitFlowPCU_0, pcu)
+                pcu = FrameworkModelUnits.Flow.UnitFlowPCU.Subtract(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, pcu)
             End If
-            Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow + Me._stoplineStates(timestep)._inFlow), Kind.const_2)).hour
+            Dim denominator As Double = (New FrameworkModelUnits.Flow.UnitFlowPCU((Me._stoplineStates(timestep)._previousInFlow + Me._stoplineStates(timestep)._inFlow), Kind.Seconds)).hour
             Dim errorSq As Double = ((pcu.hour * pcu.hour) / (denominator / 2.0#))
             If (denominator = 0.0#) Then
                 errorSq = 0.0#
             End If
-            Me._stopline.AddDemand(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._previousInFlow, Kind.const_2)).hour, pcu.hour)
+            Me._stopline.AddDemand(errorSq, (New FrameworkModelUnits.Flow.UnitFlowPCU(Me._stoplineStates(timestep)._previousInFlow, Kind.Seconds)).hour, pcu.hour)
         End Sub
 
         Public MustOverride Sub BuildResults(ByVal finalRun As Boolean)
@@ -397,9 +397,9 @@ Namespace App.CellTransmission
             ' _cellStates and _stoplineStates hold the same objects, so writes through
             ' _currentState and _currentState2 land on one TimestepState. Cells stay Nothing until
             ' Initialize runs.
-            Me._cellStates = New TimestepState(Me._network.InputData.int_0 - 1) {}
-            Me._stoplineStates = New StoplineFlowBase(Me._network.InputData.int_0 - 1) {}
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Me._cellStates = New TimestepState(Me._network.InputData.TimeSteps - 1) {}
+            Me._stoplineStates = New StoplineFlowBase(Me._network.InputData.TimeSteps - 1) {}
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
                 Me._cellStates(timestep) = New TimestepState
@@ -433,18 +433,18 @@ Namespace App.CellTransmission
         ''' </summary>
         Public Overrides Sub Initialize()
             MyBase.Initialize()
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
-                Me._cellStates(timestep)._cells = New CellResults(Me.StoplineCtm.InputData.CtmParameters.int_0 - 1) {}
-                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+                Me._cellStates(timestep)._cells = New CellResults(Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1) {}
+                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
                 Dim cell As Integer = 0
                 Do While (cell <= lastCell)
                     Me._cellStates(timestep)._cells(cell) = New CellResults
                     cell += 1
                 Loop
                 Me._cellStates(timestep)._firstCell = Me._cellStates(timestep)._cells(0)
-                Me._cellStates(timestep)._lastCell = Me._cellStates(timestep)._cells((Me.StoplineCtm.InputData.CtmParameters.int_0 - 1))
+                Me._cellStates(timestep)._lastCell = Me._cellStates(timestep)._cells((Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1))
                 timestep += 1
             Loop
         End Sub
@@ -475,7 +475,7 @@ Namespace App.CellTransmission
         Public Overrides Sub UpdateFlows(ByVal queueFlow As Double, ByVal passingFlow As Double)
             Me._currentState.SetOutFlow((queueFlow + passingFlow))
             If (queueFlow > 0.0#) Then
-                Dim packet As New TimedTraffic(Me._stopline.Clock.CurrentTime, (queueFlow * Me._network.InputData.struct24_2.second))
+                Dim packet As New TimedTraffic(Me._stopline.Clock.CurrentTime, (queueFlow * Me._network.InputData.TimestepLength.second))
                 Me._currentState2._firstCell._inflowPackets.Add(packet)
                 Me._currentState2._firstCell._demandInFlow = queueFlow
             End If
@@ -483,7 +483,7 @@ Namespace App.CellTransmission
             ' flow. Queued flow is not counted in it.
             Me._currentState2._cumulativeFlow = Me._previousState._cumulativeFlow
             Dim cumulativeFlow As Double = Me._currentState2._cumulativeFlow
-            cumulativeFlow += (passingFlow * Me._network.InputData.struct24_2.second)
+            cumulativeFlow += (passingFlow * Me._network.InputData.TimestepLength.second)
             Me._currentState2._cumulativeFlow = cumulativeFlow
         End Sub
 
@@ -493,9 +493,9 @@ Namespace App.CellTransmission
         ''' step give occupancy 3 + 1 = 4 and queue 3 - 1 = 2. Both are clamped at zero.
         ''' </summary>
         Public Sub ComputeCellFlows()
-            Dim second As Double = Me._network.InputData.struct24_2.second
+            Dim second As Double = Me._network.InputData.TimestepLength.second
             Me._currentState2._totalQueue = 0.0#
-            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
             Dim cell As Integer = 0
             Do While (cell <= lastCell)
                 Dim item As CellResults = Me._currentState2._cells(cell)
@@ -520,7 +520,7 @@ Namespace App.CellTransmission
         ''' list.
         ''' </summary>
         Public Overrides Sub PrepareTimestep()
-            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+            Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
             Dim cell As Integer = 0
             Do While (cell <= lastCell)
                 Dim previousCell As CellResults = Me._previousState._cells(cell)
@@ -543,13 +543,13 @@ Namespace App.CellTransmission
         End Sub
 
         ''' <summary>
-        ''' Timestep 0 yields Occupancy.struct26_0 only while NumberOfCyclesSimulated is 0. Later
+        ''' Timestep 0 yields Occupancy.Zero only while NumberOfCyclesSimulated is 0. Later
         ''' cycles read the stored cell queue.
         ''' </summary>
         Public Function GetCellQueue(ByVal timestep As Integer, ByVal cell As Integer) As Occupancy
-            ModuloWrapper.WrapIntoRange((timestep - 1), Me._network.InputData.int_0)
+            ModuloWrapper.WrapIntoRange((timestep - 1), Me._network.InputData.TimeSteps)
             If ((timestep = CInt(0)) And (Me._network.NumberOfCyclesSimulated = 0)) Then
-                Return Occupancy.struct26_0
+                Return Occupancy.Zero
             End If
             Return New Occupancy(Me._cellStates(timestep)._cells(cell).ResultQueue)
         End Function
@@ -560,24 +560,24 @@ Namespace App.CellTransmission
         ''' </summary>
         Public Overrides Sub BuildResults(ByVal finalRun As Boolean)
             Dim sourceResults As New ArrayList
-            Dim lastTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim timestep As Integer = 0
             Do While (timestep <= lastTimestep)
                 Dim laneResults As New ArrayList
-                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters.int_0 - 1)
+                Dim lastCell As Integer = (Me.StoplineCtm.InputData.CtmParameters._travelSegments - 1)
                 Dim cell As Integer = 0
                 Do While (cell <= lastCell)
                     ' Max occupancy comes from the link's current state, so each cell gets the
                     ' same value in every timestep.
-                    Dim maxOccupancy As New Occupancy(Me.StoplineCtm.CurrentState.class1981_0(cell).MaxOccupancy)
+                    Dim maxOccupancy As New Occupancy(Me.StoplineCtm.CurrentState.Nodes(cell).MaxOccupancy)
                     Dim cellOccupancy As New Occupancy(Me._cellStates(timestep)._cells(cell).ResultOccupancy)
-                    Dim flowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._cells(cell).ResultOutFlow, Kind.const_2)
+                    Dim flowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._cells(cell).ResultOutFlow, Kind.Seconds)
                     Dim queueFor100PcUnits As Occupancy = Me.GetCellQueue(timestep, cell)
-                    laneResults.Add(New LaneOccupancyMonitor(flowwoo, Occupancy.smethod_4(Occupancy.smethod_6(cellOccupancy, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), Occupancy.smethod_4(Occupancy.smethod_6(queueFor100PcUnits, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), maxOccupancy, finalRun))
+                    laneResults.Add(New LaneOccupancyMonitor(flowwoo, Occupancy.Divide(Occupancy.Multiply(cellOccupancy, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), Occupancy.Divide(Occupancy.Multiply(queueFor100PcUnits, Me._currentState2._cells.Length), Me.InputData.Length.kilometre), maxOccupancy, finalRun))
                     cell += 1
                 Loop
-                Dim inFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._firstCell.ResultInFlow, Kind.const_2)
-                Dim outFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._lastCell.ResultOutFlow, Kind.const_2)
+                Dim inFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._firstCell.ResultInFlow, Kind.Seconds)
+                Dim outFlowwoo As New FrameworkModelUnits.Flow.UnitFlowPCU(Me._cellStates(timestep)._lastCell.ResultOutFlow, Kind.Seconds)
                 ' The back of queue is reported from the cumulative passing flow.
                 Dim backOfQueue As New Occupancy(Me._cellStates(timestep)._cumulativeFlow)
                 Dim item As New SourceLink(backOfQueue, laneResults, inFlowwoo, outFlowwoo, finalRun)
@@ -587,10 +587,10 @@ Namespace App.CellTransmission
             ' Delay sums each timestep's total queue times step length, e.g. a queue of 2 over a 4
             ' s step adds 8.
             Dim totalQueueDelay As New PcuTotalDelay(0.0#, Kind.Hours)
-            Dim lastDelayTimestep As Integer = (Me._network.InputData.int_0 - 1)
+            Dim lastDelayTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
             Dim delayTimestep As Integer = 0
             Do While (delayTimestep <= lastDelayTimestep)
-                totalQueueDelay = PcuTotalDelay.Add(totalQueueDelay, New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.struct24_2.second), Kind.const_2))
+                totalQueueDelay = totalQueueDelay + New PcuTotalDelay((Me._cellStates(delayTimestep)._totalQueue * Me._network.InputData.TimestepLength.second), Kind.Seconds)
                 delayTimestep += 1
             Loop
             Me._results = New CtmResults(Me, totalQueueDelay, sourceResults, finalRun)

@@ -18,14 +18,14 @@ Friend Class LinkRuleEvaluator
     ''' ancestors, and the first matching group below that returns ends evaluation, so later
     ''' link-level rules never see fields inside that group.
     ''' </summary>
-    Public Shared Function EvaluateLinkRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Public Shared Function EvaluateLinkRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' The schema can mark a field with showForMinorLink. Only an explicit false hides its
         ' value and makes it read-only on a minor shared link; a missing attribute leaves the
         ' field alone.
         If link.IsMinorShared.Value Then
             Dim Attribute As System.Xml.XmlNode = field.Schema.SchemaNode.Attributes("b:showForMinorLink")
             If Attribute IsNot Nothing Then
-                If Not XmlHelpers.UtilXmlIO.GetValueBoolean(Attribute) Then
+                If Not XmlHelpers.UtilXmlIO.ReadBoolean(Attribute) Then
                     state.ShowValue = False
                     state.MakeReadOnly()
                 End If
@@ -37,7 +37,7 @@ Friend Class LinkRuleEvaluator
         End If
 
         'Link Demand Output
-        Dim Demand As LinkFlow = DataModelUtilities.UtilDataModel.FindAncestor(Of LinkFlow)(field.Parent)
+        Dim Demand As LinkFlow = DataModelUtilities.UtilDataModel.FindAncestorByType(Of LinkFlow)(field.Parent)
         ' Total flow and PCU factor for one time segment. The display name gets the segment's name
         ' appended, so each segment's row is labelled separately.
         If Demand IsNot Nothing Then
@@ -69,7 +69,7 @@ Friend Class LinkRuleEvaluator
         End If
 
         'Link Demand Sources Output
-        Dim DemandSource As FlowsElement = DataModelUtilities.UtilDataModel.FindAncestor(Of FlowsElement)(field.Parent)
+        Dim DemandSource As FlowsElement = DataModelUtilities.UtilDataModel.FindAncestorByType(Of FlowsElement)(field.Parent)
         ' Same rules as the link demand block, but the profile type comes from the flows element's
         ' own parent rather than from the link, so a source can follow a different profile.
         If DemandSource IsNot Nothing Then
@@ -97,17 +97,17 @@ Friend Class LinkRuleEvaluator
         End If
 
         'Link Lane Output
-        Dim Lane As ILinkTraffic = DataModelUtilities.UtilDataModel.FindAncestor(Of ILinkTraffic)(field.Parent)
+        Dim Lane As ILinkTraffic = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ILinkTraffic)(field.Parent)
         ' Lane, give-way, flare results, signal and source groups are checked in this order, and
         ' each returns at once. A field inside one of these groups skips every rule below.
         If Lane IsNot Nothing Then
             Return EvaluateLaneRules(dataFile, link, Lane, field, state)
         End If
-        Dim MinorLane As IConflictHolder = DataModelUtilities.UtilDataModel.FindAncestor(Of IConflictHolder)(field.Parent)
+        Dim MinorLane As IConflictHolder = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IConflictHolder)(field.Parent)
         If MinorLane IsNot Nothing Then
             Return EvaluateGiveWayRules(link, MinorLane, field, state)
         End If
-        Dim LinkResults As TRANSYTDataModel.TRANSYTData.IResultsFlare = DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.IResultsFlare)(field.Parent)
+        Dim LinkResults As TRANSYTDataModel.TRANSYTData.IResultsFlare = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.IResultsFlare)(field.Parent)
         If LinkResults IsNot Nothing Then
             ' In flare results, every field except FlarePresent itself is not available when no
             ' flare is present.
@@ -118,11 +118,11 @@ Friend Class LinkRuleEvaluator
             End If
             Return state
         End If
-        Dim LinkStream As ISignalSettings = DataModelUtilities.UtilDataModel.FindAncestor(Of ISignalSettings)(field.Parent)
+        Dim LinkStream As ISignalSettings = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ISignalSettings)(field.Parent)
         If LinkStream IsNot Nothing Then
             Return EvaluateSignalRules(dataFile, link, LinkStream, field, state)
         End If
-        Dim LinkSource As ILinkSources = DataModelUtilities.UtilDataModel.FindAncestor(Of ILinkSources)(field.Parent)
+        Dim LinkSource As ILinkSources = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ILinkSources)(field.Parent)
         If LinkSource IsNot Nothing Then
             Return EvaluateSourceRules(dataFile, link, LinkSource, field, state)
         End If
@@ -169,7 +169,7 @@ Friend Class LinkRuleEvaluator
             state.HideAndWarn()
         End If
 
-        Dim LTSResults As TRANSYTDataModel.TRANSYTData.ILTSResults = DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.ILTSResults)(field.Parent)
+        Dim LTSResults As TRANSYTDataModel.TRANSYTData.ILTSResults = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ILTSResults)(field.Parent)
         If LTSResults IsNot Nothing Then
             ' End-of-green and end-of-red queue results are not available unless the link is
             ' signal controlled.
@@ -206,7 +206,7 @@ Friend Class LinkRuleEvaluator
             End If
         End If
 
-        Dim ControLink As IFlare = DataModelUtilities.UtilDataModel.FindAncestor(Of IFlare)(field.Parent)
+        Dim ControLink As IFlare = DataModelUtilities.UtilDataModel.FindAncestorByType(Of IFlare)(field.Parent)
         ' Flare fields return here, so the UseRR67 rule below never reaches them. The LTS results
         ' block above does not return, so its fields continue on to these checks.
         If ControLink IsNot Nothing Then
@@ -221,7 +221,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSourceRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal sources As ILinkSources, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSourceRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal sources As ILinkSources, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' A source field's parent is either a source item or a single entry. Both casts are tried
         ' and each matching set of rules is applied.
         Dim LinkSourceSource As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = TryCast(field.Parent, TRANSYTDataModel.TRANSYTData.LinkSourcesSource)
@@ -235,7 +235,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSourceItemRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal source As TRANSYTDataModel.TRANSYTData.LinkSourcesSource, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSourceItemRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal source As TRANSYTDataModel.TRANSYTData.LinkSourcesSource, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' The per-source traffic type is only shown when the link takes its traffic type from its
         ' sources.
         If field.Equals(source.SourceTrafficType) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource Then
@@ -281,7 +281,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSourceEntryRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal entry As TRANSYTDataModel.TRANSYTData.LinkSourcesEntry, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSourceEntryRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal entry As TRANSYTDataModel.TRANSYTData.LinkSourcesEntry, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         If field.Equals(entry.SourceTrafficType) AndAlso Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource Then
             state.HideAndWarn()
         End If
@@ -308,7 +308,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateSignalRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal signals As ISignalSettings, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateSignalRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal signals As ISignalSettings, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' On a minor shared link, controller stream and phase fields are read-only with the value
         ' hidden. HideAndWarn is then applied as well when the link is not signal controlled.
         If field.Equals(link.Signals.ControllerStream) Or field.Equals(link.Signals.Phase) Or field.Equals(link.Signals.Phase2Enabled) Or field.Equals(link.Signals.Phase2) Then
@@ -327,7 +327,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateLaneRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal Lane As ILinkTraffic, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateLaneRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal Lane As ILinkTraffic, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' When the network forces or fixes the traffic model, the lane field shows the network's
         ' choice as read-only text. The "ForceTo" prefix is removed from the model's text, so a
         ' text of ForceToMinor would read "[Forced to Minor]". Other network settings leave the
@@ -610,7 +610,7 @@ Friend Class LinkRuleEvaluator
         Return state
     End Function
 
-    Private Shared Function EvaluateFlareRules(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal flare As IFlare, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
+    Private Shared Function EvaluateFlareRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal flare As IFlare, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' Maximum vehicles and percentage of traffic only apply with the queue-probability option.
         ' With that option on, effective storage is intermediate instead.
         If (field.Equals(flare.MaximumVehicles) Or field.Equals(flare.PercentageOfTraffic)) AndAlso Not flare.UseQueProb.Value Then

@@ -50,9 +50,9 @@ Public Class ArmTrafficStreamId
     End Function
 
     ''' <summary>
-    ''' The arm/stream id of a traffic stream, as BuildFeederId writes it.
+    ''' The id of a traffic stream from its arm's ID and its own, as BuildFeederId gives it.
     ''' </summary>
-    Public Shared Function GetOldStyleMetaENumName(stream As TRANSYTDataModel.TRANSYTData.TrafficStream, isFeederMajor As Boolean) As String
+    Public Shared Function BuildTrafficStreamId(stream As TRANSYTDataModel.TRANSYTData.TrafficStream, isFeederMajor As Boolean) As String
         Return BuildFeederId(CType(stream.Parent.Parent, Core.IUniquelyIdentified).UniqueID.Value, CType(stream, Core.IUniquelyIdentified).UniqueID.Value, isFeederMajor)
     End Function
 

@@ -155,7 +155,7 @@ Public Class TransytNetconView
         End Get
     End Property
 
-    Public ReadOnly Property DataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt
+    Public ReadOnly Property DataFileTransyt As Global.TRANSYT.DataFileNS.DataFileTransyt
         Get
             Return Me.DataFile
         End Get
@@ -168,11 +168,11 @@ Public Class TransytNetconView
     End Property
 
 
-    Public Sub New(ByVal frmNetconIn As frmNetcon, ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt, ByVal OpenGLControlIn As OpenGLControl)
+    Public Sub New(ByVal frmNetconIn As TRANSYTNetcon.Netcon.frmNetcon, ByVal dataFileIn As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal OpenGLControlIn As OpenGLControl)
         ' The explicit bound 0 To 12 must equal the number of types in the initializer, which is
         ' thirteen. Adding or removing a type means changing the bound too, or the array will not
         ' compile.
-        MyBase.New(dataFileIn, dataFileIn.DiagramData, frmNetconIn, OpenGLControlIn, New List(Of System.Type)(New System.Type(0 To 12) {GetType(BackgroundControlPoint), GetType(BackgroundOverlay), GetType(ControllerStream2), GetType(LocationViewObject), GetType(ViewObjectLocalLocation), GetType(ViewObjectTrafficStream), GetType(StoplineView), GetType(ViewObjectConnectedStream), GetType(ViewObjectConnectedLink), GetType(NetconBend), GetType(NetconLineSegment), GetType(TrafficNodeDisplay), GetType(TimingWheelView)}))
+        MyBase.New(dataFileIn, dataFileIn.DiagramData, frmNetconIn, OpenGLControlIn, New List(Of System.Type)(New System.Type(0 To 12) {GetType(BackgroundControlPoint), GetType(BackgroundOverlay), GetType(ControllerStreamView), GetType(LocationViewObject), GetType(ViewObjectLocalLocation), GetType(ViewObjectTrafficStream), GetType(StoplineView), GetType(ViewObjectConnectedStream), GetType(ViewObjectConnectedLink), GetType(DiagramRendering.NetconBend), GetType(NetconLineSegment), GetType(TrafficNodeDisplay), GetType(TimingWheelView)}))
 
         Me._selectedPaths = New List(Of String)
 
@@ -227,7 +227,7 @@ Public Class TransytNetconView
         Dim Lists As New List(Of DiagramElement)
         Dim MessageColour As New Colour(250, 50, 50, 255, Colour.ColourSpace.Gdi)
 
-        Lists.AddRange(Me.vmethod_4(InterfaceIn.Parent))
+        Lists.AddRange(Me.FindViewElements(InterfaceIn.Parent))
 
         Select Case selectedObject
             Case ControllingTypeSetting.ControllingType.TrafficStream
@@ -235,7 +235,7 @@ Public Class TransytNetconView
                 ' up toString.
                 Dim startTrafficStream As ViewObjectTrafficStream = Me.ViewWorldTransyt.FindTrafficStream(fromString)
                 If startTrafficStream Is Nothing Then Exit Select
-                startTrafficStream.method_1(MessageColour)
+                startTrafficStream.SetSelectionColour(MessageColour)
 
                 Lists.Add(startTrafficStream)
 
@@ -244,12 +244,12 @@ Public Class TransytNetconView
                 Select Case DirectionType
                     Case FirstVehicleDirectionSetting.FirstVehicleDirection.OutOfJunction
                         For Each Item As DiagramElement In startTrafficStream.Upstreams.Values
-                            Item.method_1(MessageColour)
+                            Item.SetSelectionColour(MessageColour)
                             Lists.Add(Item)
                         Next
                     Case FirstVehicleDirectionSetting.FirstVehicleDirection.IntoJunction, FirstVehicleDirectionSetting.FirstVehicleDirection.IsolatedCrossing
                         For Each Item As DiagramElement In Me.GetTrafficStreamDownstreamItems(startTrafficStream)
-                            Item.method_1(MessageColour)
+                            Item.SetSelectionColour(MessageColour)
                             Lists.Add(Item)
                         Next
                     Case Else
@@ -266,18 +266,18 @@ Public Class TransytNetconView
                 ' Every link on the same stopline is included, not only the one that was looked
                 ' up.
                 For Each stoplinelink As ViewObjectLink In startLink.stopline.links
-                    stoplinelink.method_1(MessageColour)
+                    stoplinelink.SetSelectionColour(MessageColour)
                     Lists.Add(stoplinelink)
 
                     Select Case DirectionType
                         Case FirstVehicleDirectionSetting.FirstVehicleDirection.OutOfJunction
                             For Each Item As DiagramElement In stoplinelink.UpstreamLinks
-                                Item.method_1(MessageColour)
+                                Item.SetSelectionColour(MessageColour)
                                 Lists.Add(Item)
                             Next
                         Case FirstVehicleDirectionSetting.FirstVehicleDirection.IntoJunction, FirstVehicleDirectionSetting.FirstVehicleDirection.IsolatedCrossing
                             For Each Item As DiagramElement In Me.GetLinkDownstreamItems(stoplinelink)
-                                Item.method_1(MessageColour)
+                                Item.SetSelectionColour(MessageColour)
                                 Lists.Add(Item)
                             Next
                         Case Else
@@ -304,7 +304,7 @@ Public Class TransytNetconView
         Dim Lists As New List(Of DiagramElement)
         Dim MessageColour As New Colour(250, 50, 50, 255, Colour.ColourSpace.Gdi)
 
-        Lists.AddRange(Me.vmethod_4(InterfaceIn.Parent))
+        Lists.AddRange(Me.FindViewElements(InterfaceIn.Parent))
 
 
         Dim NewColor3 As New Colour(0, 160, 0, 255, Colour.ColourSpace.Gdi)
@@ -314,11 +314,11 @@ Public Class TransytNetconView
                 ' Link and LinkShare both look up the ControlLink argument.
                 Dim firstLink As ViewObjectLink = Me.ViewWorldTransyt.FindLink(ControlLink)
                 If firstLink Is Nothing = False Then
-                    firstLink.method_1(MessageColour)
+                    firstLink.SetSelectionColour(MessageColour)
                     Lists.Add(firstLink)
 
                     For Each Item As DiagramElement In Me.GetLinkDownstreamItems(firstLink)
-                        Item.method_1(MessageColour)
+                        Item.SetSelectionColour(MessageColour)
                         Lists.Add(Item)
                     Next
                 End If
@@ -330,11 +330,11 @@ Public Class TransytNetconView
                     If firstLink.stopline Is Nothing = False Then
 
                         For Each stoplinelink As ViewObjectLink In firstLink.stopline.links
-                            stoplinelink.method_1(MessageColour)
+                            stoplinelink.SetSelectionColour(MessageColour)
                             Lists.Add(stoplinelink)
 
                             For Each Item As DiagramElement In Me.GetLinkDownstreamItems(stoplinelink)
-                                Item.method_1(MessageColour)
+                                Item.SetSelectionColour(MessageColour)
                                 Lists.Add(Item)
                             Next
 
@@ -349,12 +349,12 @@ Public Class TransytNetconView
                 ' fromString.
                 Dim startTrafficStream As ViewObjectTrafficStream = Me.ViewWorldTransyt.FindTrafficStream(PedestrianCrossing)
                 If startTrafficStream Is Nothing = False Then
-                    startTrafficStream.method_1(MessageColour)
+                    startTrafficStream.SetSelectionColour(MessageColour)
 
                     Lists.Add(startTrafficStream)
 
                     For Each Item As DiagramElement In Me.GetTrafficStreamDownstreamItems(startTrafficStream)
-                        Item.method_1(MessageColour)
+                        Item.SetSelectionColour(MessageColour)
                         Lists.Add(Item)
                     Next
 
@@ -367,12 +367,12 @@ Public Class TransytNetconView
                 ' Both ends must resolve. Only the start stream and the end stream's upstream
                 ' connectors coming from the start are added; the end stream itself is not added.
                 If startTrafficStream Is Nothing = False And EndTrafficStream Is Nothing = False Then
-                    startTrafficStream.method_1(MessageColour)
+                    startTrafficStream.SetSelectionColour(MessageColour)
                     Lists.Add(startTrafficStream)
 
                     For Each Item As ViewObjectConnectedStream In EndTrafficStream.Upstreams.Values
                         If startTrafficStream.Equals(Item.UpstreamTrafficStream) Then
-                            Item.method_1(MessageColour)
+                            Item.SetSelectionColour(MessageColour)
                             Lists.Add(Item)
                         End If
                     Next
@@ -598,18 +598,18 @@ Public Class TransytNetconView
         ' This case must come before the general NetconBend case. For a crossing drawn as a
         ' bending line, a bend with no StartSegment selects side 0 and any other bend selects side
         ' 1.
-        If TypeOf (Item) Is NetconBend AndAlso TypeOf (Item.Parent) Is BendingLine AndAlso TypeOf (Item.Parent.Parent) Is PedestrianCrossingView Then
+        If TypeOf (Item) Is DiagramRendering.NetconBend AndAlso TypeOf (Item.Parent) Is BendingLine AndAlso TypeOf (Item.Parent.Parent) Is PedestrianCrossingView Then
 
             Dim crossing As PedestrianCrossing = DirectCast(Item.Parent.Parent, PedestrianCrossingView).Crossing.XDataNodeItemPedestrianCrossing
 
-            If DirectCast(Item, NetconBend).StartSegment Is Nothing Then
+            If DirectCast(Item, DiagramRendering.NetconBend).StartSegment Is Nothing Then
                 Return crossing.Sides(0)
             Else
                 Return crossing.Sides(1)
             End If
 
-        ElseIf TypeOf (Item) Is NetconBend Then
-            Return Me.FindXDataNodeItem(DirectCast(Item, NetconBend).Parent)
+        ElseIf TypeOf (Item) Is DiagramRendering.NetconBend Then
+            Return Me.FindXDataNodeItem(DirectCast(Item, DiagramRendering.NetconBend).Parent)
         ElseIf TypeOf (Item) Is NetconLineSegment Then
             Return FindXDataNodeItem(DirectCast(Item, NetconLineSegment).Parent)
         ElseIf TypeOf (Item) Is BendingLine Then
@@ -642,8 +642,8 @@ Public Class TransytNetconView
             Return DirectCast(Item, LocationViewObject).location.XDataNodeItem
         ElseIf TypeOf (Item) Is ViewObjectArm Then
             Return DirectCast(Item, ViewObjectArm).Arm.XDataNodeItem
-        ElseIf TypeOf (Item) Is ControllerStream2 Then
-            Return DirectCast(Item, ControllerStream2).SignalController.XDataNodeItem
+        ElseIf TypeOf (Item) Is ControllerStreamView Then
+            Return DirectCast(Item, ControllerStreamView).SignalController.XDataNodeItem
         ElseIf TypeOf (Item) Is ViewObjectTrafficStream Then
             Return DirectCast(Item, ViewObjectTrafficStream).Trafficstream.XDataNodeItem
         ElseIf TypeOf (Item) Is LaneDiagramObject Then
@@ -923,11 +923,11 @@ Public Class TransytNetconView
                 ' With more than one analysis set and more than one demand set, both names share
                 ' one line as "analysis, demand". Otherwise a set name is shown only when there is
                 ' more than one set of that kind.
-                If Me.DataFile.DemandSetManager.vmethod_3().Count() > 1 And Me.DataFile.AnalysisSetManager.vmethod_3().Count() > 1 Then
+                If Me.DataFile.DemandSetManager.GetDataSets().Count() > 1 And Me.DataFile.AnalysisSetManager.GetDataSets().Count() > 1 Then
                     m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("{0}, {1}"), PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet), PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet))))
                 Else
-                    If Me.DataFile.AnalysisSetManager.vmethod_3().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet)))
-                    If Me.DataFile.DemandSetManager.vmethod_3().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet)))
+                    If Me.DataFile.AnalysisSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet)))
+                    If Me.DataFile.DemandSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet)))
                 End If
 
 
@@ -997,17 +997,17 @@ Public Class TransytNetconView
     Public Shared Function CreateMovableItem(ByVal viewObject As DiagramElement, ByVal BasePosition As Vector3D, ByVal positions As Grade) As MoveRequest
 
 
-        If TypeOf (viewObject) Is NetconBend Then
+        If TypeOf (viewObject) Is DiagramRendering.NetconBend Then
 
-            Return New MoveRequest(DirectCast(viewObject, NetconBend).Bend.Position, viewObject, BasePosition, positions)
+            Return New MoveRequest(DirectCast(viewObject, DiagramRendering.NetconBend).Bend.Position, viewObject, BasePosition, positions)
 
         ElseIf TypeOf (viewObject) Is TrafficNodeDisplay Then
 
             Return New MoveRequest(DirectCast(viewObject, TrafficNodeDisplay).TrafficNode.Position, viewObject, BasePosition, positions)
 
-        ElseIf TypeOf (viewObject) Is ControllerStream2 Then
+        ElseIf TypeOf (viewObject) Is ControllerStreamView Then
 
-            Return New MoveRequest(DirectCast(viewObject, ControllerStream2).SignalController.Position, viewObject, BasePosition, positions)
+            Return New MoveRequest(DirectCast(viewObject, ControllerStreamView).SignalController.Position, viewObject, BasePosition, positions)
         ElseIf TypeOf (viewObject) Is ViewObjectLocalLocation Then
 
             Return New MoveRequest(DirectCast(viewObject, ViewObjectLocalLocation).Location.Position, viewObject, BasePosition, positions)

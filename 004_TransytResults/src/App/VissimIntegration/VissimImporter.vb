@@ -355,7 +355,7 @@ Friend Class VissimImporter
         Dim dictControllerStreams As Dictionary(Of Integer, SignalController) = connector.GetSelectedSignalPlans()
         'Import every controller stream
         For Each ctlr In dictControllerStreams.Values
-            Dim csId As String = XmlHelpers.UtilXmlIO.Encode(ctlr.Id)
+            Dim csId As String = XmlHelpers.UtilXmlIO.WriteInteger(ctlr.Id)
 
             ' The limit applies to the encoded ID, so characters expanded by encoding count
             ' towards the 10.
@@ -373,7 +373,7 @@ Friend Class VissimImporter
                 cs = controllerStreamsExisting(csId)
 
             Else
-                cs = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(controllerStreamsData)
+                cs = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(controllerStreamsData)
                 ' A newly created stream starts with no phases; only VISSIM signal groups become
                 ' phases.
                 cs.Phases.Phases.Clear()
@@ -382,7 +382,7 @@ Friend Class VissimImporter
 
             cs.CycleTimeSource.Value = CycleTimeSetting.CycleTimeSource.Manual
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(dataFile, cs, True, False, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(dataFile, cs, True, False, False, True)
 
             cs.UniqueID.Value = csId
             'Set cycle time
@@ -401,7 +401,7 @@ Friend Class VissimImporter
             cs.Phases.Phases.Clear()
 
             For Each sigGroup In ctlr.SignalGroups.Values
-                Dim spId As String = XmlHelpers.UtilXmlIO.Encode(sigGroup.Id)
+                Dim spId As String = XmlHelpers.UtilXmlIO.WriteInteger(sigGroup.Id)
                 If spId.Length > maxLengthUniqueID Then
                     Throw New Exception(String.Format("Generated Phase ID {0} is longer than maximum length of {1} characters.", spId, maxLengthUniqueID))
                 End If
@@ -413,14 +413,14 @@ Friend Class VissimImporter
                     sp = phasesExisting(spId)
                 Else
 
-                    sp = DataModelUtilities.UtilDataModelModification.CreateItem(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(cs.Phases)
+                    sp = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(cs.Phases)
                     ' Creating any new phase switches timing import on for this controller and for
                     ' every controller after it in this loop, because the flag is never reset; a
                     ' new phase would otherwise be left with no green periods.
                     importSignalTimings = True
                 End If
 
-                DataModelUtilities.UtilDataModelModification.SaveItem(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(dataFile, sp, True, False, False, True)
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(dataFile, sp, True, False, False, True)
 
                 sp.UniqueID.Value = spId
 
@@ -437,7 +437,7 @@ Friend Class VissimImporter
                 scm.ApplyFirstStageSequence()
 
                 For Each sigGroup In ctlr.SignalGroups.Values
-                    Dim spId As String = XmlHelpers.UtilXmlIO.Encode(sigGroup.Id)
+                    Dim spId As String = XmlHelpers.UtilXmlIO.WriteInteger(sigGroup.Id)
                     Dim phase As PlanPhase = scm.Phases(spId)
 
                     phase.XPhase.MinimumGreen.Value = 1
@@ -483,12 +483,12 @@ Friend Class VissimImporter
                 countLinksImported += 1
 
                 'Create Transyt Link
-                Dim newLink As TRANSYTDataModel.TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateAndAddItem(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, linksData, True, False)
+                Dim newLink As TRANSYTDataModel.TRANSYTData.Link = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, linksData, True, False)
 
                 ' Link IDs run 1, 2, 3 and so on, in stop-bar order, with no gaps.
                 newLink.UniqueID.Value = CStr(countLinksImported)
 
-                newLink.Name.Value = String.Format("{0}-{1}", XmlHelpers.UtilXmlIO.Encode(controllerStreamId), XmlHelpers.UtilXmlIO.Encode(phaseId))
+                newLink.Name.Value = String.Format("{0}-{1}", XmlHelpers.UtilXmlIO.WriteInteger(controllerStreamId), XmlHelpers.UtilXmlIO.WriteInteger(phaseId))
                 newLink.IsSignalControlled.Value = True
                 newLink.Signals.ControllerStream.Value = CStr(controllerStreamId)
                 newLink.Signals.Phase.Value = CStr(phaseId)

@@ -65,8 +65,8 @@ Namespace Cpdm.Stoplines
 			parent = parentIn
 			getReceivingCapacityAtTimestep = getReceivingCapacityAtTimestepIn
 			' An upper bound of int_0 gives int_0 + 1 slots, indexed by the current timestep.
-			ReDim _timestepCapacities(parentIn.InputData.class2015_0.int_0)
-			For t = 0 To parentIn.InputData.class2015_0.int_0 - 1
+			ReDim _timestepCapacities(parentIn.InputData._network.TimeSteps)
+			For t = 0 To parentIn.InputData._network.TimeSteps - 1
 				_timestepCapacities(t) = 0
 			Next
 		End Sub
@@ -83,7 +83,7 @@ Namespace Cpdm.Stoplines
 			If Not parent.InputData.HasUpstreams Then Return 0
 
 			Dim BL As Double = _timestepCapacities(parent.Clock.CurrentTimestep)
-			Dim dts As Double = BL / network.InputData.struct24_2.second
+			Dim dts As Double = BL / network.InputData.TimestepLength.second
 
 			' get priority capacity (vehs per h per m)
 			Dim Pcap As Double = 0
@@ -110,7 +110,7 @@ Namespace Cpdm.Stoplines
 
 		Public Sub DistributeCapacity(ByVal currentTime As Integer)
 			If parent.InputData.HasUpstreams Then
-				Dim numberOfTimeSteps As Integer = parent.InputData.class2015_0.int_0
+				Dim numberOfTimeSteps As Integer = parent.InputData._network.TimeSteps
 				' Every conflicting approach starts at zero blocking, so the indexer answers for
 				' each of them.
 				_blockingUpstreams.Clear()
@@ -156,7 +156,7 @@ Namespace Cpdm.Stoplines
 
 				' introduce blocking vehicles from downstream
 				Dim BL As Double = _timestepCapacities(parent.Clock.CurrentTimestep)
-				Dim ticksToShare As Double = BL / network.InputData.struct24_2.second
+				Dim ticksToShare As Double = BL / network.InputData.TimestepLength.second
 
 				Dim previousPCap As Double = 0
 				Dim currentPCap As Double = 0

@@ -321,7 +321,7 @@ Namespace Framework.DataFileNS
             Dim output As New XmlDocument
 
             ' This serialises the same way as Save but returns the XML uncompressed.
-            output.Load(DataModelUtilities.UtilDataModelSerialisation.GetReadMemoryStream(Me.Data))
+            output.Load(DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(Me.Data))
 
             Return output
 
@@ -376,7 +376,7 @@ Namespace Framework.DataFileNS
                     End If
 
                     ' Home grown validation
-                    XmlHelpers.UtilXmlValidation.Validate(True, silent, xmlDocument)
+                    XmlHelpers.UtilXmlValidation.ValidateDocument(True, silent, xmlDocument)
 
                     ' Create a hierarchy from the XML
                     If Not silent Then
@@ -470,8 +470,8 @@ Namespace Framework.DataFileNS
             ' The data model is disposed after the managers are released, and the shared helper
             ' caches are cleared after that.
             Me.Data.Dispose()
-            DataModelUtilities.UtilDataModelXPathHelper.DisposeOfAll()
-            DataModelUtilities.UtilDataModelExploring.DisposeOfAll()
+            DataModelUtilities.UtilDataModelXPathHelper.InvalidateCache()
+            DataModelUtilities.UtilDataModelExploring.ValidateCaches()
 
             Me._isDisposed = True
 
@@ -652,7 +652,7 @@ Namespace Framework.DataFileNS
 
             ' With exactly one analysis set and one demand set, nothing is deleted. Otherwise
             ' results are trimmed before the analysis and demand sets they refer to.
-            If Me.AnalysisSetManager.GetAnalysisSets().Count() = 1 And Me.DemandSetManager.GetDemandSets().Count() = 1 Then
+            If Me.AnalysisSetManager.GetDataSets().Count() = 1 And Me.DemandSetManager.GetDataSets().Count() = 1 Then
                 ' If there is only one demand set / analysis set pair then dont trim anything!
                 Exit Sub
             End If
@@ -694,7 +694,7 @@ Namespace Framework.DataFileNS
             Try
                 Windows.Forms.Application.UseWaitCursor = True
 
-                memstream = DataModelUtilities.UtilDataModelSerialisation.GetReadMemoryStream(Me.Data)
+                memstream = DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(Me.Data)
 
                 WriteFile(Me.FileName.FileName, memstream)
                 ' The dirty flag is cleared only once WriteFile has returned without an exception.
@@ -757,7 +757,7 @@ Namespace Framework.DataFileNS
 
         Public Sub RefreshAllDemandSets()
 
-            For Each demand As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.FirstOrReplicateMany(Of IFrameworkDemandSet)(Me.Data.DemandSets.DemandSet, Nothing)
+            For Each demand As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(Me.Data.DemandSets.DemandSet, Nothing)
                 ' Each demand set is selected in turn and refreshed softly, so the last one in the
                 ' list stays selected afterwards.
                 Me.DemandSetManager.SelectDemandSet(demand, False, False)
@@ -811,8 +811,8 @@ Namespace Framework.DataFileNS
                 ' A missing result set still throws.
                 If Me.AnalysisSetManager.CurrentDataSet Is Nothing Then Return False
                 If Me.DemandSetManager.CurrentDataSet Is Nothing Then Return False
-                Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
-                Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value
+                Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.Index.Value
+                Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value
                 Dim resultSet As IFrameworkResultSet = Me.Data.ResultSets.ResultSet.Where(Function(x) (x.AnalysisSetIndex.Value = analysisSetIndex And x.DemandSetIndex.Value = demandSetIndex)).Select(Function(x) x).FirstOrDefault
                 If resultSet Is Nothing Then Throw New Exception("Missing Result Set")
                 Return Not resultSet.DataChanged.Value
@@ -826,8 +826,8 @@ Namespace Framework.DataFileNS
         Public Overridable Sub ClearResultsDirtyFlag()
 
             ' Both current sets must be non-null here.
-            Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.AttIndex.Value
-            Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.AttIndex.Value
+            Dim analysisSetIndex As Integer = Me.AnalysisSetManager.CurrentDataSet.Index.Value
+            Dim demandSetIndex As Integer = Me.DemandSetManager.CurrentDataSet.Index.Value
             Dim resultSet As IFrameworkResultSet = Me.Data.ResultSets.ResultSet.Where(Function(x) (x.AnalysisSetIndex.Value = analysisSetIndex And x.DemandSetIndex.Value = demandSetIndex)).Select(Function(x) x).FirstOrDefault
             If resultSet Is Nothing Then Throw New Exception("Missing Result Set")
             resultSet.DataChanged.Value = False
@@ -841,7 +841,7 @@ Namespace Framework.DataFileNS
         Public Shared Sub WriteFile(ByVal filename As String, ByVal memoryStream As IO.MemoryStream)
 
             ' Output is always compressed; OpenFileStream accepts both compressed and plain files.
-            FileIo.StreamToFile(FileIo.CompressStream(FileIo.GetMemoryStreamFromStream(memoryStream)), filename)
+            FileIo.StreamToFile(FileIo.CompressStream(FileIo.CopyToMemoryStream(memoryStream)), filename)
 
         End Sub
 

@@ -74,13 +74,13 @@ Namespace Framework.SummaryResults
             For Each frameworkDemandSet In dataFile.Data.DemandSets.DemandSet
                 Dim demandSetTemp As New DemandSet With {
                     ._name = frameworkDemandSet.ID.Value,
-                    ._priority = frameworkDemandSet.AttIndex.Value,
+                    ._priority = frameworkDemandSet.Index.Value,
                     ._origin = frameworkDemandSet.ScenarioName.Value,
                     ._destination = frameworkDemandSet.TimePeriodName.Value,
                     ._isActive = frameworkDemandSet.RunAutomatically.Value
                 }
                 ' Add throws on a duplicate AttIndex, so demand set indexes must be unique.
-                demandSetsByIndex.Add(frameworkDemandSet.AttIndex.Value, demandSetTemp)
+                demandSetsByIndex.Add(frameworkDemandSet.Index.Value, demandSetTemp)
             Next
 
             ' The first group collects every set that uses the shared demand sets and is always
@@ -94,14 +94,14 @@ Namespace Framework.SummaryResults
             For Each frameworkAnalysisSet As Framework.FrameworkData.IFrameworkAnalysisSet In dataFile.Data.AnalysisSets.AnalysisSet
 
                 ' When only the current run is shown, every other analysis set is skipped.
-                If showAllSets = False AndAlso frameworkAnalysisSet.AttIndex.Value <> dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value Then Continue For
+                If showAllSets = False AndAlso frameworkAnalysisSet.Index.Value <> dataFile.AnalysisSetManager.CurrentDataSet.Index.Value Then Continue For
 
                 ' When all sets are shown, sets marked as excluded from the report are skipped.
                 If showAllSets AndAlso frameworkAnalysisSet.IncludeInReport.IsFalse Then Continue For
 
                 Dim analysisSetExtra2 As New AnalysisSet With {
                     ._name = frameworkAnalysisSet.ID.Value,
-                    ._runCount = frameworkAnalysisSet.AttIndex.Value,
+                    ._runCount = frameworkAnalysisSet.Index.Value,
                     ._description = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, frameworkAnalysisSet).Heading
                 }
 
@@ -124,11 +124,11 @@ Namespace Framework.SummaryResults
                         Dim demandSetNames As New App.Utilities.CommaSeparatedList(frameworkAnalysisSet.DemandSet.Value, False)
                         For Each demandSetName In demandSetNames.ListItems
 
-                            Dim matchedDemandSet As Framework.FrameworkData.IFrameworkDemandSet = dataFile.DemandSetManager.method_27(demandSetName.Trim(), True)
+                            Dim matchedDemandSet As Framework.FrameworkData.IFrameworkDemandSet = dataFile.DemandSetManager.FindDemandSet(demandSetName.Trim(), True)
                             ' Names that match no demand set are skipped. A matched set's index is
                             ' looked up in the dictionary built above, so it must be one of those
                             ' collected there.
-                            If matchedDemandSet IsNot Nothing Then analysisSetExtra2._demands.Add(demandSetsByIndex(matchedDemandSet.AttIndex.Value))
+                            If matchedDemandSet IsNot Nothing Then analysisSetExtra2._demands.Add(demandSetsByIndex(matchedDemandSet.Index.Value))
                         Next
                         Dim specificSets As New List(Of AnalysisSet)
                         specificSets.Add(analysisSetExtra2)
@@ -144,7 +144,7 @@ Namespace Framework.SummaryResults
 
                     ' When only the current run is shown, each table has just the current demand
                     ' set.
-                    analysisSetExtra2._demands.Add(demandSetsByIndex(dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value))
+                    analysisSetExtra2._demands.Add(demandSetsByIndex(dataFile.DemandSetManager.CurrentDataSet.Index.Value))
 
                     analysisSetModels.Add(analysisSetExtra2)
                 End If
@@ -402,11 +402,11 @@ Namespace Framework.SummaryResults
                                     ' The rowspan is worked out before the skip checks below,
                                     ' because the last-column flags must be set even in rows where
                                     ' the spanning cell is not written.
-                                    Select Case column.enum49_0
+                                    Select Case column._resultKind
                                         Case ResultKind.Standard
                                             cellRowSpan = 1
-                                        Case ResultKind.const_1
-                                            ' A const_1 cell spans only the rows of the current
+                                        Case ResultKind.Detail
+                                            ' A Detail cell spans only the rows of the current
                                             ' row key.
                                             cellRowSpan = rowDefinitions.Count
                                             If column Is columns.Last() Then lastColumnSpansGroup = True
@@ -420,14 +420,14 @@ Namespace Framework.SummaryResults
                                     ' Spanning cells are emitted once, in the first row they
                                     ' cover. The rows below are already filled by the rowspan and
                                     ' must not receive another cell.
-                                    If column.enum49_0 = ResultKind.Header AndAlso Not top_row Then Continue For
-                                    If column.enum49_0 = ResultKind.const_1 AndAlso Not firstInGroup Then Continue For
+                                    If column._resultKind = ResultKind.Header AndAlso Not top_row Then Continue For
+                                    If column._resultKind = ResultKind.Detail AndAlso Not firstInGroup Then Continue For
 
                                     Dim cellHtml = "?"
                                     If cell._useForeColour Then
-                                        cellHtml = $"<SPAN style='color:{ColorTranslator.ToHtml(cell._foreColour)}'>{cell.string_0}</SPAN>"
+                                        cellHtml = $"<SPAN style='color:{ColorTranslator.ToHtml(cell._foreColour)}'>{cell._value}</SPAN>"
                                     Else
-                                        cellHtml = cell.string_0
+                                        cellHtml = cell._value
                                     End If
 
                                     Dim highlightCell = False
@@ -437,7 +437,7 @@ Namespace Framework.SummaryResults
 
                                     ' A cell is highlighted only if it belongs to the current
                                     ' analysis set, scenario and time period.
-                                    highlightCell = currentAnalysisSet._runCount = activeAnalysisSet.AttIndex.Value And scenarioName = activeDemandSet.ScenarioName.Value And timePeriodName = activeDemandSet.TimePeriodName.Value
+                                    highlightCell = currentAnalysisSet._runCount = activeAnalysisSet.Index.Value And scenarioName = activeDemandSet.ScenarioName.Value And timePeriodName = activeDemandSet.TimePeriodName.Value
 
                                     If cell._useBackColour Then
 

@@ -53,7 +53,7 @@ Public Class frmCopyPasteAll
             Try
                 ' Blocks are matched to demand sets by position, not by the "DEMAND SET:" name, so
                 ' the sets must come in the same order as when copied.
-                For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                     Dim text1 As String = ""
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
@@ -70,7 +70,7 @@ Public Class frmCopyPasteAll
                     Else
                         ' Select this set and refresh before pasting, since PasteData works on the
                         ' active screen.
-                        dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                        dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         dataFile_0.RaiseRefresh(True, Me)
                         Clipboard.SetText(text1)
                         Me.frmTemplateMDIChild_0.PasteData(True)
@@ -101,11 +101,11 @@ Public Class frmCopyPasteAll
 
         If Not Me.frmTemplateMDIChild_0 Is Nothing Then
             Dim str As String = ""
-            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                 str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0)
                 str = str & vbCrLf & vbCrLf
                 ' Select each set and refresh before CopyData so the copy comes from that set.
-                dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                 dataFile_0.RaiseRefresh(True, Me)
                 str = str & Me.frmTemplateMDIChild_0.CopyData(True)
                 str = str & vbCrLf & vbCrLf & vbCrLf
@@ -220,9 +220,9 @@ Public Class frmCopyPasteAll
         Dim num1 As Integer = 0
         Dim num2 As Integer = 0
         Dim collection_0 As List(Of List(Of String)) = New List(Of List(Of String))()
-        For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+        For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
             Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0), vbCrLf & vbCrLf & vbCrLf)
-            dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+            dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
             dataFile_0.RaiseRefresh(False, Me)
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
             ' blocks from method_2. It is split into lines so the sets can be laid out in parallel
@@ -328,7 +328,7 @@ Public Class frmCopyPasteAll
 
                             Dim collection_0_ As List(Of String) = str1.Split(New [Char]() {Chr(9)}).ToList()
                             Dim num3 As Integer = 0
-                            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                                 Dim str2 As String = ""
                                 Dim num4 As Integer = collection_0(i)
                                 For num5 As Integer = 1 To num4
@@ -344,19 +344,19 @@ Public Class frmCopyPasteAll
 
                                 num3 = num3 + (index_ - collection_0(i) + 1)
 
-                                If Not dictionary_.ContainsKey(iFrameworkDemandSet.AttIndex.Value) Then
-                                    dictionary_.Add(iFrameworkDemandSet.AttIndex.Value, "")
+                                If Not dictionary_.ContainsKey(iFrameworkDemandSet.Index.Value) Then
+                                    dictionary_.Add(iFrameworkDemandSet.Index.Value, "")
                                 End If
                                 ' Rows are gathered per demand set, keyed by AttIndex, as
                                 ' tab-separated lines with a trailing tab.
-                                dictionary_(iFrameworkDemandSet.AttIndex.Value) = dictionary_(iFrameworkDemandSet.AttIndex.Value) & str2 & vbCrLf
+                                dictionary_(iFrameworkDemandSet.Index.Value) = dictionary_(iFrameworkDemandSet.Index.Value) & str2 & vbCrLf
                             Next
                         Next
                     Next
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
-                    For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                    For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                         dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
                         dataFile_0.RaiseRefresh(False, Me)
                         AppState.StatusManager.method_2("Pasting.", True)
@@ -365,7 +365,7 @@ Public Class frmCopyPasteAll
                             dataFile_0.TimeSegmentManager.method_0(collection_)
                             dataFile_0.RaiseRefresh(False, Me)
                             AppState.StatusManager.method_2("Pasting...", True)
-                            Clipboard.SetText(dictionary_(iFrameworkDemandSet.AttIndex.Value))
+                            Clipboard.SetText(dictionary_(iFrameworkDemandSet.Index.Value))
                             Me.frmTemplateMDIChild_0.PasteData(True)
                         End If
 

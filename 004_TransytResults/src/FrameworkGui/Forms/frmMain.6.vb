@@ -73,8 +73,8 @@ Partial Public Class frmMain
             Dim ds As IFrameworkAnalysisSet = CType(tsi.Tag, IFrameworkAnalysisSet)
             ' Compared by AttIndex rather than by reference. Picking the entry that is already
             ' current changes nothing and raises no refresh.
-            If Not ds.AttIndex.Value = Me._currentFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value Then
-                Me._currentFile.AnalysisSetManager.method_23(ds, False, False)
+            If Not ds.Index.Value = Me._currentFile.AnalysisSetManager.CurrentDataSet.Index.Value Then
+                Me._currentFile.AnalysisSetManager.SelectAnalysisSet(ds, False, False)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If
         End If
@@ -98,7 +98,7 @@ Partial Public Class frmMain
         Dim current As Object = Nothing
         If Me._currentFile IsNot Nothing Then
 
-            Dim analysissets = DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkAnalysisSet)(Me._currentFile.Data.AnalysisSets.AnalysisSet, Nothing)
+            Dim analysissets = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkAnalysisSet)(Me._currentFile.Data.AnalysisSets.AnalysisSet, Nothing)
             For Each ds As IFrameworkAnalysisSet In analysissets
                 Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._currentFile, ds).string_0
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))
@@ -121,7 +121,7 @@ Partial Public Class frmMain
         Dim current As Object = Nothing
         If Me._currentFile IsNot Nothing Then
 
-            Dim demandSets = DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(Me._currentFile.Data.DemandSets.DemandSet, Nothing)
+            Dim demandSets = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(Me._currentFile.Data.DemandSets.DemandSet, Nothing)
             For Each ds As IFrameworkDemandSet In demandSets
                 Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._currentFile, ds).string_0
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))
@@ -152,8 +152,8 @@ Partial Public Class frmMain
         Dim tsi As ToolStripMenuItem = CType(Me.ctlDemandSets.SelectedItem, ToolStripMenuItem)
         If tsi IsNot Nothing AndAlso tsi.Tag IsNot Nothing Then
             Dim ds As IFrameworkDemandSet = CType(tsi.Tag, IFrameworkDemandSet)
-            If Not ds.AttIndex.Value = Me._currentFile.DemandSetManager.CurrentDataSet.AttIndex.Value Then
-                Me._currentFile.DemandSetManager.method_23(ds, False, False)
+            If Not ds.Index.Value = Me._currentFile.DemandSetManager.CurrentDataSet.Index.Value Then
+                Me._currentFile.DemandSetManager.SelectDemandSet(ds, False, False)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If
         End If

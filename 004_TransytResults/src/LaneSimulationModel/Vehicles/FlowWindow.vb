@@ -1,7 +1,7 @@
 Imports Control
 Imports Cpdm.Units
 Imports Events
-Imports FlowModel
+Imports ns179
 Imports LaneSimulation.Context
 Imports MeasureModel
 
@@ -24,7 +24,7 @@ Namespace LaneSimulationModel.Vehicles
         ''' movement not given to the constructor throws, because the dictionary indexer does not
         ''' add keys.
         ''' </summary>
-        Default Public ReadOnly Property Flow(ByVal movement As TrafficStreamPair, Optional ByVal currentTime As SimulationStep = Nothing) As FlowRate
+        Default Public ReadOnly Property Flow(ByVal movement As TrafficStreamPair, Optional ByVal currentTime As SimulationStep = Nothing) As FlowRate Implements IFlowSource.Flow
             Get
                 Return _flows.Item(movement)
             End Get

@@ -100,8 +100,8 @@ Namespace Model.PedestrianCrossing
                 FrameworkModelUnits.UnitDistance.Divide(FrameworkModelUnits.UnitDistance.Multiply(pcuLength, probNoOpposingTraffic), nextOpposingTraffic.AverageSpeed)
                 ' Elapsed time at the start of this step and at its end. With 2 s timesteps and an
                 ' index of 3, these are 6 s and 8 s.
-                Dim stopPedestrianSafetyMargin As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepDuration, timestepIndex)
-                Dim PedTimestepIntergreen As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepDuration, timestepIndex + 1)
+                Dim stopPedestrianSafetyMargin As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepLength, timestepIndex)
+                Dim PedTimestepIntergreen As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepLength, timestepIndex + 1)
 
                 'The First has the value of 1 as both the Arrivals and the QueueDepartures are 100% likely
                 Dim bunchedProbability As Double = OpposingFlowCapacity.GapAcceptanceCalculator.BunchedArrivalProbability(linkTimestep_Pedestrians, linkTimestep24hr, PedTimestepIntergreen, nextOpposingTraffic.OpposingFlowFree)
@@ -176,12 +176,12 @@ Namespace Model.PedestrianCrossing
             ' then sums them across links.
             For Each configurationLink As Cpdm.Approaches.GivewayController In pedestrianStopline.links
 
-                queuedPCUs = MeasureModel.Occupancy.Add(queuedPCUs, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink.States(timestep).QueuePcu, Kind.Seconds), configurationLink.InputData._network.TimestepDuration))
+                queuedPCUs = MeasureModel.Occupancy.Add(queuedPCUs, FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink.States(timestep).Backlog, Kind.Seconds), configurationLink.InputData.Network.TimestepLength))
             Next
 
             ' (queue - queued) × PedsToDepart + queued × waitingPedestrians, divided by the
             ' timestep duration. For example, 6 × 0.2 + 4 × 0.5 = 3.2 pcu per timestep.
-            Dim PedDeparturePCUUnfilered As FrameworkModelUnits.Flow.UnitFlowPCU = MeasureModel.Occupancy.Divide(MeasureModel.Occupancy.Add(MeasureModel.Occupancy.Multiply(MeasureModel.Occupancy.Subtract(queueDelay.Queue, queuedPCUs), PedsToDepart), MeasureModel.Occupancy.Multiply(queuedPCUs, waitingPedestrians)), pedestrianStopline.InputData._network.TimestepDuration)
+            Dim PedDeparturePCUUnfilered As FrameworkModelUnits.Flow.UnitFlowPCU = MeasureModel.Occupancy.Divide(MeasureModel.Occupancy.Add(MeasureModel.Occupancy.Multiply(MeasureModel.Occupancy.Subtract(queueDelay.Queue, queuedPCUs), PedsToDepart), MeasureModel.Occupancy.Multiply(queuedPCUs, waitingPedestrians)), pedestrianStopline.InputData._network.TimestepLength)
             Dim PedPCUFilteredMinuimExitCapacityPossible As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(waitingPedestrians, potentialOutFlow)
 
 
@@ -203,7 +203,7 @@ Namespace Model.PedestrianCrossing
             End If
 
             ' Returns the smaller of the two. When they are equal, the capacity value is returned.
-            If FrameworkModelUnits.Flow.UnitFlowPCU.LessThan(PedDeparturePCUUnfilered, PedPCUFilteredMinuimExitCapacityPossible) Then
+            If FrameworkModelUnits.Flow.UnitFlowPCU.IsLessThan(PedDeparturePCUUnfilered, PedPCUFilteredMinuimExitCapacityPossible) Then
                 Return PedDeparturePCUUnfilered
             Else
                 Return PedPCUFilteredMinuimExitCapacityPossible
@@ -292,15 +292,15 @@ Namespace Model.PedestrianCrossing
             If pedestrianStopline.WalkOnRedData.Conflicts.Count = 0 Then 'No demand
                 ' With no conflicts, the flow is a fixed zero arrivals, 30 km/h and a saturation
                 ' of 1800 per hour.
-                Return New ApproachFlow(New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New ns179.FlowRate2(0, Kind.Hours)), New Speed(30, Mode2.Kph), New ns179.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New ns179.FlowRate2(1800, Kind.Hours)))
+                Return New ApproachFlow(New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New ns179.FlowRate2(0, Kind.Hours)), New Speed(30, SpeedUnit.KilometresPerHour), New ns179.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New ns179.FlowRate2(1800, Kind.Hours)))
             End If
 
             Dim Arrivals_Tot As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
             Dim Saturation_Tot As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
 
             'Speed
-            Dim linkTotalSpeed As Speed = New Speed(0, Mode2.Kph)
-            Dim CruiseSpeedTotal As Speed = New Speed(0, Mode2.Kph)
+            Dim linkTotalSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
+            Dim CruiseSpeedTotal As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
             Dim linksCount As Integer = 0                                 'Cruise Speed of each Link added together as an average
             Dim offsetTimestep As Integer
 
@@ -309,7 +309,7 @@ Namespace Model.PedestrianCrossing
                 ' The conflict's offset shifts the timestep read from its links. CInt rounds a
                 ' fractional offset ratio to the nearest whole timestep, with halves going to the
                 ' even number.
-                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Ratio(obj.ApproachInput._offset, intergreenPeriodDataIn.TimestepDuration)), timeSteps)
+                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._offset, intergreenPeriodDataIn.TimestepLength)), timeSteps)
 
                 Dim arrivals_Part As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
 
@@ -384,7 +384,7 @@ Namespace Model.PedestrianCrossing
 
             index = timestep
             Do Until pedestrianStopline.Timesteps(index).Input._isEnabled
-                If FrameworkModelUnits.Flow.UnitFlowPCU.GreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
+                If FrameworkModelUnits.Flow.UnitFlowPCU.IsGreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
                     Return False
                 End If
 
@@ -408,7 +408,7 @@ Namespace Model.PedestrianCrossing
 
             index = timestep
             Do Until pedestrianStopline.Timesteps(index).Input._isEnabled
-                If FrameworkModelUnits.Flow.UnitFlowPCU.GreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
+                If FrameworkModelUnits.Flow.UnitFlowPCU.IsGreaterThan(m_PedestrianOpposingTrafficParallel.GetApproach(index).Arrivals.pcu, threshold) Then
                     Return False
                 End If
 
@@ -459,7 +459,7 @@ Namespace Model.PedestrianCrossing
             Dim periodCount As Integer = 0
             For i As Integer = 0 To timeSteps - 1
                 If stopline.Timesteps(i).Input._isEnabled Then
-                    m_0 = Duration.Add(m_0, stopline.InputData._network.TimestepDuration)
+                    m_0 = Duration.Add(m_0, stopline.InputData._network.TimestepLength)
                     Dim nextIndex As Integer = Cpdm.Timing.ModuloWrapper.WrapIntoRange(i + 1, timeSteps)
                     If Not stopline.Timesteps(nextIndex).Input._isEnabled Then
                         periodCount += 1

@@ -53,7 +53,7 @@ Public Class RotateSelectionMode
 
         netconView = netconDataIn
         rotationButtonMode = New ButtonMode("ROTATION_VIEW", New List(Of String)(New String() {netconView.OwnerForm.cmdRotateView.Name}), Level.Segment, New Cursor(ResourceAssets.ico_rotation.Handle))
-        netconDataIn.NetconModes.method_1(rotationButtonMode)
+        netconDataIn.NetconModes.RegisterMode(rotationButtonMode)
     End Sub
 
 
@@ -151,7 +151,7 @@ Public Class RotateSelectionMode
             End If
             ' Returning to Idle before method_4 lets the next OnDragStart begin a new drag.
             currentDragPhase = DragPhase.Idle
-            NetconData.NetconModes.method_4()
+            NetconData.NetconModes.ApplyDefaultMode()
 
         End If
     End Sub
@@ -276,8 +276,8 @@ Public Class RotateSelectionMode
             Return {locationView.location.position}
         End If
 
-        If TypeOf element Is ControllerStream2 Then
-            Dim controllerStream = DirectCast(element, ControllerStream2)
+        If TypeOf element Is ControllerStreamView Then
+            Dim controllerStream = DirectCast(element, ControllerStreamView)
             Return {controllerStream.SignalController.Position}
         End If
 
@@ -356,8 +356,8 @@ Public Class RotateSelectionMode
             Return {locationView.location}
         End If
 
-        If TypeOf element Is ControllerStream2 Then
-            Dim controllerStream = DirectCast(element, ControllerStream2)
+        If TypeOf element Is ControllerStreamView Then
+            Dim controllerStream = DirectCast(element, ControllerStreamView)
             Return {controllerStream.SignalController}
         End If
 

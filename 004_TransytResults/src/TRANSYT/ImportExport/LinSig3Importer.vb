@@ -154,7 +154,7 @@ Namespace TRANSYT.ImportExport
         ''' Starts from an empty network so the model holds only what the report defines.
         ''' </summary>
         Public Sub New()
-            UtilityRegistry.UtilUsageTracking.LogEvent("LinSig import", Nothing, Nothing)
+            UtilityRegistry.UtilUsageTracking.TrackEvent("LinSig import", Nothing, Nothing)
             transytFile = New DataFileTransyt(False)
             clearTRANSYTFile(transytFile.TransytData)
         End Sub
@@ -315,8 +315,8 @@ Namespace TRANSYT.ImportExport
                     ' each read.
                     If eachReportRead._analysisSetId IsNot Nothing AndAlso eachReportRead._analysisSetName IsNot Nothing AndAlso eachReportRead.UsedDemandSet IsNot Nothing Then
                         Dim selectedAnalysisSet As IFrameworkAnalysisSet
-                        selectedAnalysisSet = transytFile.AnalysisSetManager.GetAnalysisSetByNumber(CInt(eachReportRead._analysisSetId))
-                        transytFile.AnalysisSetManager.SetCurrentAnalysisSet(selectedAnalysisSet, False, False)
+                        selectedAnalysisSet = transytFile.AnalysisSetManager.GetDataSetByIndex(CInt(eachReportRead._analysisSetId))
+                        transytFile.AnalysisSetManager.SelectAnalysisSet(selectedAnalysisSet, False, False)
                     End If
 
                     Dim stageData As List(Of List(Of String))
@@ -387,11 +387,11 @@ Namespace TRANSYT.ImportExport
 
                     ' Validation and refresh run after each read while its analysis set is still
                     ' current.
-                    DataModelUtilities.UtilDataModelValidation.Validate(transytFile, False)
+                    DataModelUtilities.UtilDataModelValidation.CheckMinMax(transytFile, False)
 
                     transytFile.RaiseRefresh(True, Nothing)
 
-                    transytFile.AnalysisSetManager.SetCurrentAnalysisSet(oldAnalysisSet, False, False)
+                    transytFile.AnalysisSetManager.SelectAnalysisSet(oldAnalysisSet, False, False)
                 Next
             Next
 
@@ -417,8 +417,8 @@ Namespace TRANSYT.ImportExport
                 Dim demandSetSchema = transytFile.DemandSetManager.CurrentDataSet.Schema
 
                 For setIndex As Integer = 0 To linSigReportReads.Count - 2
-                    Dim previousDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.NewIdentifiable(Of IFrameworkDemandSet)(transytFile.DemandSetManager.CurrentDataSet)
-                    DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousDemandSet, False, True, False, False, Nothing)
+                    Dim previousDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(transytFile.DemandSetManager.CurrentDataSet)
+                    DataModelUtilities.UtilDataModelGenericModification.AddNode(transytFile, previousDemandSet, False, True, False, False, Nothing)
                     transytFile.DemandSetManager.AddAnalysisSet(transytFile.DemandSetManager.CurrentDataSet, previousDemandSet)
                     transytFile.DemandSetManager.SetCurrentAnalysisSet(previousDemandSet, False, False)
                 Next
@@ -429,7 +429,7 @@ Namespace TRANSYT.ImportExport
             ' document order. With a single read only set 1 is renamed.
             For reportReadIndex As Integer = 1 To linSigReportReads.Count
 
-                Dim currentDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.GetAnalysisSetByNumber(reportReadIndex)
+                Dim currentDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.GetDataSetByIndex(reportReadIndex)
                 Dim currentLinSigReportRead As SectionImportRow = linSigReportReads(reportReadIndex - 1)
 
                 currentDemandSet.ID.Value = currentLinSigReportRead._demandSetId
@@ -459,12 +459,12 @@ Namespace TRANSYT.ImportExport
 
                 For setIndex As Integer = 0 To linSigReportReads.Count - 2
 
-                    Dim previousAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.NewIdentifiable(Of IFrameworkAnalysisSet)(transytFile.AnalysisSetManager.CurrentDataSet)
+                    Dim previousAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkAnalysisSet)(transytFile.AnalysisSetManager.CurrentDataSet)
 
-                    DataModelUtilities.UtilDataModelGenericModification.Copy(transytFile, previousAnalysisSet, False, True, False, False, Nothing)
+                    DataModelUtilities.UtilDataModelGenericModification.AddNode(transytFile, previousAnalysisSet, False, True, False, False, Nothing)
 
-                    transytFile.AnalysisSetManager.AddAnalysisSet(transytFile.AnalysisSetManager.CurrentDataSet, previousAnalysisSet)
-                    transytFile.AnalysisSetManager.SetCurrentAnalysisSet(previousAnalysisSet, False, False)
+                    transytFile.AnalysisSetManager.CopySetData(transytFile.AnalysisSetManager.CurrentDataSet, previousAnalysisSet)
+                    transytFile.AnalysisSetManager.SelectAnalysisSet(previousAnalysisSet, False, False)
 
                     transytFile.RaiseRefresh(True, Nothing)
 
@@ -476,7 +476,7 @@ Namespace TRANSYT.ImportExport
             ' Each set is also pinned to the demand set named in its Scenario heading.
             For reportReadIndex As Integer = 1 To linSigReportReads.Count
 
-                Dim currentAnalysisSet As IFrameworkAnalysisSet = transytFile.AnalysisSetManager.GetAnalysisSetByNumber(reportReadIndex)
+                Dim currentAnalysisSet As IFrameworkAnalysisSet = transytFile.AnalysisSetManager.GetDataSetByIndex(reportReadIndex)
                 Dim currentLinSigReportRead As SectionImportRow = linSigReportReads(reportReadIndex - 1)
 
                 currentAnalysisSet.ID.Value = currentLinSigReportRead._analysisSetId
@@ -1007,7 +1007,7 @@ Namespace TRANSYT.ImportExport
                         Continue For
                     End If
 
-                    Dim currentController As ControllerStream = DataModelUtilities.UtilDataModelModification.Add(Of ControllerStream)(transytFile, transytFile.TransytData.Network.ControllerStreams, True, True)
+                    Dim currentController As ControllerStream = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of ControllerStream)(transytFile, transytFile.TransytData.Network.ControllerStreams, True, True)
                     currentController.UniqueID.Value = controllerID
                     ' Cleared so the stream holds only what the report supplies.
                     currentController.Phases.Phases.Clear()
@@ -1093,11 +1093,11 @@ Namespace TRANSYT.ImportExport
                     Next
 
                     If Not sourceExists Then
-                        Dim newSource As TrafficStreamSourcesSource = DataModelUtilities.UtilDataModelModification.CreateItem(Of TrafficStreamSourcesSource)(destination.Sources)
+                        Dim newSource As TrafficStreamSourcesSource = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TrafficStreamSourcesSource)(destination.Sources)
                         newSource.SourceType.Value = SourceTypeNode.SourceKind.TrafficStream
                         newSource.SourceLink.Value = ""
                         newSource.SourceTrafficStream.Value = sourceStreamID
-                        DataModelUtilities.UtilDataModelModification.SaveItem(Of TrafficStreamSourcesSource)(transytFile, newSource, True, True, False, True)
+                        DataModelUtilities.UtilDataModelModification.AttachNode(Of TrafficStreamSourcesSource)(transytFile, newSource, True, True, False, True)
                     End If
                 End If
 
@@ -1136,8 +1136,8 @@ Namespace TRANSYT.ImportExport
 
             If eachReportRead._demandSetId IsNot Nothing AndAlso eachReportRead._demandSetName IsNot Nothing Then
                 ' Finds the set by the ID processAddRemoveDemandSets gave it.
-                Dim selectedDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.GetDemandSetByID(eachReportRead._demandSetId, False)
-                transytFile.DemandSetManager.SetCurrentAnalysisSet(selectedDemandSet, False, False)
+                Dim selectedDemandSet As IFrameworkDemandSet = transytFile.DemandSetManager.FindDemandSet(eachReportRead._demandSetId, False)
+                transytFile.DemandSetManager.SelectDemandSet(selectedDemandSet, False, False)
             End If
 
             Select Case templateTypeAnalysisSets
@@ -1210,11 +1210,11 @@ Namespace TRANSYT.ImportExport
                 End Select
             Next
 
-            DataModelUtilities.UtilDataModelValidation.Validate(transytFile, False)
+            DataModelUtilities.UtilDataModelValidation.CheckMinMax(transytFile, False)
 
             transytFile.RaiseRefresh(True, Nothing)
 
-            transytFile.DemandSetManager.SetCurrentAnalysisSet(oldDemandSet, False, False)
+            transytFile.DemandSetManager.SelectDemandSet(oldDemandSet, False, False)
         End Sub
 
         ''' <summary>
@@ -1322,7 +1322,7 @@ Namespace TRANSYT.ImportExport
                     ' cells 2 and 3 as hourly PCU flows.
                     For Each eachMovement In trafficStreamGiveWay.GiveWayData.Movements
                         If eachMovement.Conflicts.Count > 0 Then
-                            DataModelUtilities.UtilDataModelGenericModification.Delete(transytFile, eachMovement.Conflicts.First(), False)
+                            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(transytFile, eachMovement.Conflicts.First(), False)
                         End If
                         If eachGiveWay.Item(1).Contains(eachMovement.DestinationTrafficStream.Value) Then
                             eachMovement.MaxFlowAtGiveWay.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(CDbl(eachGiveWay.Item(2)), Cpdm.Units.Kind.Hours)
@@ -1354,7 +1354,7 @@ Namespace TRANSYT.ImportExport
                 For Each eachMovement In giveWayStream.GiveWayData.Movements
                     If rowGiveWayContent(1).Contains(eachMovement.DestinationTrafficStream.Value) Then
                         If rowGiveWayContent(6).Contains("All") Then
-                            DataModelUtilities.UtilDataModelModification.AddChild(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
+                            DataModelUtilities.UtilDataModelModification.CreateSingleNode(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
                             ' The conflict just added is taken as the last entry.
                             Dim conflict As MovementConflict = eachMovement.Conflicts.Last
                             conflict.ControllingType.Value = ControllingTypeNode.ControllingKind.TrafficStream
@@ -1363,7 +1363,7 @@ Namespace TRANSYT.ImportExport
                         Else
                             Dim controllingMovements As List(Of String) = Regex.Matches(rowGiveWayContent(6).Replace(":", ""), strToIgnoreMovement).Cast(Of Match)().Select(Function(m) m.Value).ToList()
                             For Each controllingMovement As String In controllingMovements
-                                DataModelUtilities.UtilDataModelModification.AddChild(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
+                                DataModelUtilities.UtilDataModelModification.CreateSingleNode(transytFile, Translator.Translate("Conflict"), eachMovement, eachMovement.Conflicts.Schema)
                                 Dim conflict As MovementConflict = eachMovement.Conflicts.Last
                                 conflict.ControllingType.Value = ControllingTypeNode.ControllingKind.TrafficStreamMovement
                                 conflict.ControllingToTrafficStream.Value = controllingMovement
@@ -1411,7 +1411,7 @@ Namespace TRANSYT.ImportExport
                 ' the lane type in an earlier pass.
                 If trafficStreamToChange.HasRestrictedFlow.IsTrue Then
                     ' Cloned first so the value becomes specific to the current analysis set.
-                    transytFile.AnalysisSetManager.CloneAndReplaceWhereUsed(trafficStreamToChange.SaturationFlow)
+                    transytFile.AnalysisSetManager.ActivateIndependence(trafficStreamToChange.SaturationFlow)
                     ' Saturation flow is the second-to-last cell.
                     trafficStreamToChange.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(CInt(rowData(rowData.Count - 2)), Cpdm.Units.Kind.Hours)
                 End If
@@ -1517,7 +1517,7 @@ Namespace TRANSYT.ImportExport
                 Dim delays As PhaseDelayCollection = controller.Delays
 
                 Dim transytPhaseDelay As PhaseDelay =
-                    DataModelUtilities.UtilDataModelModification.Add(Of PhaseDelay)(transytFile, delays, True, False)
+                    DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of PhaseDelay)(transytFile, delays, True, False)
 
                 transytPhaseDelay.FromStage.Value = rowData(0)
                 transytPhaseDelay.ToStage.Value = rowData(1)
@@ -1545,7 +1545,7 @@ Namespace TRANSYT.ImportExport
         Private Sub processPhaseInputData(ByVal controller As ControllerStream, ByVal rowData As List(Of String))
 
             Dim phases As ControllerPhases = controller.Phases
-            Dim transytSignalPhase As SignalPhase = DataModelUtilities.UtilDataModelModification.Add(Of SignalPhase)(transytFile, phases, True, False)
+            Dim transytSignalPhase As SignalPhase = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SignalPhase)(transytFile, phases, True, False)
 
             transytSignalPhase.UniqueID.Value = rowData(0)
             transytSignalPhase.MinimumGreen.Value = CInt(rowData(3))
@@ -1600,7 +1600,7 @@ Namespace TRANSYT.ImportExport
             Dim stageLibrary As StageLibraryCollection = controller.StageLibrary
 
             Dim stage As LibraryStage =
-                DataModelUtilities.UtilDataModelModification.Add(Of LibraryStage)(transytFile, stageLibrary, True, False)
+                DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of LibraryStage)(transytFile, stageLibrary, True, False)
 
             stage.UniqueID.Value = rowData(0)
             ' Space-separated phases become a comma list; "A B C" gives "A,B,C".
@@ -1630,7 +1630,7 @@ Namespace TRANSYT.ImportExport
             If sequences.StageSequences.Count = 1 Then
                 sequence = sequences.StageSequences.Last
             Else
-                sequence = DataModelUtilities.UtilDataModelModification.Add(Of StageSequence)(transytFile, sequences, True, False)
+                sequence = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of StageSequence)(transytFile, sequences, True, False)
             End If
 
             sequence.StageIDs.Value = rowData(1)
@@ -1656,7 +1656,7 @@ Namespace TRANSYT.ImportExport
                 transytFile.TransytData.Network.ControllerStreams.ControllerStreams(controllerKey)
 
             ' Cloned first so the cycle time is specific to the current analysis set.
-            transytFile.AnalysisSetManager.CloneAndReplaceWhereUsed(cycleTimes.CycleTime)
+            transytFile.AnalysisSetManager.ActivateIndependence(cycleTimes.CycleTime)
 
             cycleTimes.CycleTimeSource.Value = CycleTimeSetting.CycleTimeSource.Manual
 
@@ -1720,7 +1720,7 @@ Namespace TRANSYT.ImportExport
             If sequences.StageSequences.Count = 1 Then
                 sequence = sequences.StageSequences.Last
             Else
-                sequence = DataModelUtilities.UtilDataModelModification.Add(Of StageSequence)(transytFile, sequences, True, False)
+                sequence = DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of StageSequence)(transytFile, sequences, True, False)
             End If
 
             sequence.StageIDs.Value = rowData(1).Replace("-", ",")

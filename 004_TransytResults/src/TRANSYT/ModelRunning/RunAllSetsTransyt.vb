@@ -104,7 +104,7 @@ Public Class RunAllSetsTransyt
                 Continue For
             Else
                 For Each eachDemandSet In dataFile.Data.DemandSets.DemandSet
-                    If UtilityRegistry.UtilReport.IsDemandSetToBeRun(eachSet, eachDemandSet) Then
+                    If UtilityRegistry.UtilReport.ShouldIncludeSet(eachSet, eachDemandSet) Then
                         SimSets = SimSets + 1
                     End If
                 Next
@@ -156,12 +156,12 @@ Public Class RunAllSetsTransyt
                         ' analysis set loop then stops the outer loop.
                         Exit For
                     End If
-                    If UtilityRegistry.UtilReport.IsDemandSetToBeRun(eachAnalysisSet, eachDemandSet) Then
+                    If UtilityRegistry.UtilReport.ShouldIncludeSet(eachAnalysisSet, eachDemandSet) Then
 
                         ' The runner works on the current sets, so both must be selected and the
                         ' system refreshed before Execute.
-                        dataFile.AnalysisSetManager.SetCurrentDataSet(eachAnalysisSet, True, False)
-                        dataFile.DemandSetManager.SetCurrentDataSet(eachDemandSet, True, False)
+                        dataFile.AnalysisSetManager.SelectAnalysisSet(eachAnalysisSet, True, False)
+                        dataFile.DemandSetManager.SelectDemandSet(eachDemandSet, True, False)
 
                         dataFile.RefreshSystem(True, Nothing, False)
 
@@ -190,13 +190,13 @@ Public Class RunAllSetsTransyt
         End If
 
         ' re-set the current run to what it was
-        If dataFile.AnalysisSetManager.CurrentDataSet.AttIndex.Value <> AnalysisSet.AttIndex.Value Then
+        If dataFile.AnalysisSetManager.CurrentDataSet.Index.Value <> AnalysisSet.Index.Value Then
             ' The sets are compared by AttIndex so an unchanged selection is not set again.
-            dataFile.AnalysisSetManager.SetCurrentDataSet(AnalysisSet, True, False)
+            dataFile.AnalysisSetManager.SelectAnalysisSet(AnalysisSet, True, False)
         End If
 
-        If dataFile.DemandSetManager.CurrentDataSet.AttIndex.Value <> DemandSet.AttIndex.Value Then
-            dataFile.DemandSetManager.SetCurrentDataSet(DemandSet, True, False)
+        If dataFile.DemandSetManager.CurrentDataSet.Index.Value <> DemandSet.Index.Value Then
+            dataFile.DemandSetManager.SelectDemandSet(DemandSet, True, False)
         End If
 
     End Sub

@@ -45,8 +45,8 @@ Partial Public Class frmNetcon
     ''' added to the default menu only once. The base result is discarded, and the TRANSYT default
     ''' menu is returned instead.
     ''' </summary>
-    Public Overrides Function vmethod_21() As ContextMenuStrip
-        MyBase.vmethod_21()
+    Public Overrides Function GetDefaultContextMenu() As ContextMenuStrip
+        MyBase.GetDefaultContextMenu()
         If Not ctxDefaultTransyt.Items.Contains(tssStoreCollection) Then
             ctxDefaultTransyt.Items.Add(tssStoreCollection)
         End If
@@ -70,13 +70,13 @@ Partial Public Class frmNetcon
         If RuleRegistry.AddRemoveRules.AddRemoveRuleTest(DataFile, GetParent, SchemaOfElement) Then
             Dim PasteElementValue As IModelObject
             If copy Then
-                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.InsertCopyElement(element)
+                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.ResolveNodeFromParent(element)
             Else
-                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.InsertNewElement(GetParent, SchemaOfElement)
+                PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.CreateNode(GetParent, SchemaOfElement)
             End If
             ' The new element is pasted into the data file, with the source element passed as the
             ' reference.
-            DataModelUtilities.UtilDataModelGenericModification.PasteElementValue(DataFile, PasteElementValue, False, True, True, True, element)
+            DataModelUtilities.UtilDataModelGenericModification.AddNode(DataFile, PasteElementValue, False, True, True, True, element)
             Return PasteElementValue
         End If
         Return Nothing
@@ -113,22 +113,22 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub mnuCopyPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyPedCrossing.Click
-        Dim ViewObjectCrossing As IModelObject = PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
+        Dim ViewObjectCrossing As IModelObject = App.Views.PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
         InsertElement(ViewObjectCrossing, True)
     End Sub
     Private Sub mnuAddnewPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddnewPedCrossing.Click
-        Dim ViewObjectCrossing As IModelObject = PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
+        Dim ViewObjectCrossing As IModelObject = App.Views.PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItem
         InsertElement(ViewObjectCrossing, False)
 
     End Sub
     Private Sub mnuDeletePedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossing.Click
-        Dim xpedcross As PedestrianCrossing = PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItemPedestrianCrossing
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, xpedcross, False)
+        Dim xpedcross As PedestrianCrossing = App.Views.PedestrianCrossingView.FromLineObject(ctxPedCrossing.Tag).Crossing.XDataNodeItemPedestrianCrossing
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, xpedcross, False)
     End Sub
     Private Sub mnuAddNewPedCrossingSegment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddNewPedCrossingSegment.Click
         ' For the segment menus the Tag must be a NetconLineSegment, or the CType throws.
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(NetconData.DataFile, String.Format(Localisation.Translator.Translate("Pedestrian Crossing Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(NetconData.DataFile, String.Format(Localisation.Translator.Translate("Pedestrian Crossing Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
         ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
@@ -140,7 +140,7 @@ Partial Public Class frmNetcon
     Private Sub mnuDeletePedCrossingSegment_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingSegment.Click
         Dim xLineSegment As NetconLineSegment = CType(ctxPedCrossing.Tag, NetconLineSegment)
         Dim oline As Segment = xLineSegment.LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
@@ -152,7 +152,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuStraightedPedCrossing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuStraightedPedCrossing.Click
         Dim xLineSegment As Segment = CType(ctxPedCrossing.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.Parent.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
         xLineSegment.ParentLine.StraightenSegments()
 
@@ -167,8 +167,8 @@ Partial Public Class frmNetcon
     Private Sub mnuDeletePedCrossingBendHandle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDeletePedCrossingBendHandle.Click
         ' Removes the bend's data node. The drawing updates from the data file rather than from
         ' this menu.
-        Dim xBend As IModelObject = CType(ctxPedCrossingNode.Tag, NetconBend).Bend.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, xBend, False)
+        Dim xBend As IModelObject = CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend).Bend.XDataNodeItem
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, xBend, False)
     End Sub
 
     ''' <summary>
@@ -176,8 +176,8 @@ Partial Public Class frmNetcon
     ''' (Sides(0)), and one with no outgoing segment is the end (Sides(1)). Intermediate bends throw
     ''' ArgumentException, so callers must only pass end bends.
     ''' </summary>
-    Private Function GetSide(ByVal bend As NetconBend) As Side
-        Dim xPedestrianCrossing As PedestrianCrossing = PedestrianCrossingView.FromLineObject(bend).Crossing.XDataNodeItemPedestrianCrossing
+    Private Function GetSide(ByVal bend As DiagramRendering.NetconBend) As Side
+        Dim xPedestrianCrossing As PedestrianCrossing = App.Views.PedestrianCrossingView.FromLineObject(bend).Crossing.XDataNodeItemPedestrianCrossing
         If bend.StartSegment Is Nothing Then
             Return xPedestrianCrossing.Sides(0)
         ElseIf bend.EndSegment Is Nothing Then
@@ -187,24 +187,24 @@ Partial Public Class frmNetcon
         End If
     End Function
     Private Sub mnuPedCrossingIsland_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingIsland.Click
-        GetSide(CType(ctxPedCrossingNode.Tag, NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island
         DataFile.RaiseRefresh(False, Me)
     End Sub
 
     Private Sub mnuPedCrossingPavement_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingPavement.Click
-        GetSide(CType(ctxPedCrossingNode.Tag, NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Pavement
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Pavement
         DataFile.RaiseRefresh(False, Me)
     End Sub
 
     Private Sub mnuPedCrossingLookLeftAndRight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingLookLeftAndRight.Click
         ' The look direction is always written to the first side of the crossing, whichever end
         ' was clicked.
-        GetSide(CType(ctxPedCrossingNode.Tag, NetconBend)).Parent.Sides(0).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookLeftAndRight
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).Parent.Sides(0).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookLeftAndRight
         DataFile.RaiseRefresh(False, Me)
     End Sub
 
     Private Sub mnuPedCrossingViewCFP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingViewCFP.Click
-        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, NetconBend))
+        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend))
         ' The side's entry link is selected before the event fires, so anything reading the
         ' selection at that point sees that link.
         DataFile.SelectedItems.SelectItem(Me, xSide.EntryLink)
@@ -212,7 +212,7 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub mnuPedCrossingViewQueue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingViewQueue.Click
-        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, NetconBend))
+        Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend))
         ' The side's entry link is selected before the event fires, so anything reading the
         ' selection at that point sees that link.
         DataFile.SelectedItems.SelectItem(Me, xSide.EntryLink)
@@ -227,7 +227,7 @@ Partial Public Class frmNetcon
         ' The connector is looked up from the Tag, and its connected-crossing data node is
         ' removed. The refresh is raised with the same flag as the split's final refresh.
         Dim linkToDelete As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector = PedestrianCrossingConnector2.FindConnector(ctxPedCrossingConnector.Tag).Connection.XDataNodeItemConnectedCrossing
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, linkToDelete, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, linkToDelete, False)
         DataFile.RaiseRefresh(True, Me)
     End Sub
 
@@ -375,11 +375,11 @@ Partial Public Class frmNetcon
 
     Private Sub mnuDeleteLink_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteLink.Click
         Dim linkToDelete As Link = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, linkToDelete, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, linkToDelete, False)
     End Sub
     Private Sub mnuAddLinkBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuAddLinkBend.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Link Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Link Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.CreateNewBendAndSegment(xLineSegment)
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
         ' Adding a bend also switches auto-straighten on. RefreshCheckedStates then brings the
@@ -390,7 +390,7 @@ Partial Public Class frmNetcon
     Private Sub mnuDeleteSegment_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteSegment.Click
         Dim xLineSegment As NetconLineSegment = CType(ctxLinkSegment.Tag, NetconLineSegment)
         Dim oline As Segment = xLineSegment.LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, oline.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' When the clicked segment has a following segment, its end bend is removed. For the last
         ' segment the end bend is the line's end point, so the start bend is removed instead.
         If Not xLineSegment.EndBend.EndSegment Is Nothing Then
@@ -403,7 +403,7 @@ Partial Public Class frmNetcon
 
     Private Sub mnuStraightenLink_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuStraightenLink.Click
         Dim xLineSegment As Segment = CType(ctxLinkSegment.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetBriefDescription(DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(DataFile, String.Format(Localisation.Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(DataFile, xLineSegment.ParentLine.XDataNodeItem, True)), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         xLineSegment.ParentLine.StraightenSegments()
         NetconDataTransyt.DiagramDataTransyt.CreateSegmentBends(True, Me)
     End Sub
@@ -443,8 +443,8 @@ Partial Public Class frmNetcon
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, DataFile.SelectedItems.FirstElement.DataNode, Nothing)
     End Sub
     Private Sub mnuDeleteBend_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteBend.Click
-        Dim xBend As IModelObject = CType(ctxLinkNode.Tag, NetconBend).Bend.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, xBend, False)
+        Dim xBend As IModelObject = CType(ctxLinkNode.Tag, DiagramRendering.NetconBend).Bend.XDataNodeItem
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, xBend, False)
     End Sub
 
     Private Sub mnuAddCopyNode_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuAddCopyNode.Click
@@ -457,7 +457,7 @@ Partial Public Class frmNetcon
     End Sub
     Private Sub mnuDeleteNode_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles mnuDeleteNode.Click
         Dim xDeleteNode As TRANSYTDataModel.TRANSYTData.TrafficNode = CType(ctxNode.Tag, TrafficNodeDisplay).TrafficNode.XDataNodeItemTrafficNode
-        DataModelUtilities.UtilDataModelModification.AddDeleteElement(DataFile, xDeleteNode, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(DataFile, xDeleteNode, False)
     End Sub
 
     Private Sub mnuShowIntergreen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuShowIntergreen.Click
@@ -482,7 +482,7 @@ Partial Public Class frmNetcon
     ''' </summary>
     Private Sub DeleteConnection(ByVal viewConnection As ViewDataNS.ViewObjectConnection)
         Dim pedX As IModelObject = viewConnection.Connection.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteElementValue(DataFile, pedX, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFile, pedX, False)
     End Sub
 End Class
 #End Region

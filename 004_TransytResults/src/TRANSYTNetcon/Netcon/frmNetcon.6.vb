@@ -22,9 +22,9 @@ Partial Public Class frmNetcon
 
         ' Connectors hang off both links and arm traffic streams, so both collections are walked.
         ' Straightening uses sparse bends where recurving uses dense ones.
-        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.ConnectedLinks Select lConnectedLinkI.ViewConnection
+        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.UpstreamLinks Select lConnectedLinkI
 
-        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.ConnectedStreams Select lConnectedStreamI.ViewConnection
+        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.Upstreams.Values Select lConnectedStreamI
 
         For Each lEndSegDetectorI In lLinkConnections
 
@@ -47,9 +47,9 @@ Partial Public Class frmNetcon
 
         EventLogHelper.LogEvent(dataFile, Translator.Translate("Recurve all connectors"), "", EnumEventType.None)
 
-        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.ConnectedLinks Select lConnectedLinkI.ViewConnection
+        Dim lLinkConnections = From lLinkI In NetconDataTransyt.ViewWorldTransyt.Links, lConnectedLinkI In lLinkI.UpstreamLinks Select lConnectedLinkI
 
-        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.ConnectedStreams Select lConnectedStreamI.ViewConnection
+        Dim lArmConnections = From lArmI In NetconDataTransyt.ViewWorldTransyt.Arms, lStreamI In lArmI.TrafficStreams, lConnectedStreamI In lStreamI.Upstreams.Values Select lConnectedStreamI
 
         For Each lEndSegDetectorI In lLinkConnections
 
@@ -68,7 +68,7 @@ Partial Public Class frmNetcon
     Private Sub RemoveBendItem(sender As Object, e As EventArgs) Handles mnuDeleteSourceBend.Click
 
         Dim lBendItem As IModelObject = DirectCast(DirectCast(sender, ToolStripItem).Owner.Tag, NetconBend).Bend.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteItem(dataFile, lBendItem, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, lBendItem, False)
 
 
     End Sub
@@ -88,7 +88,7 @@ Partial Public Class frmNetcon
 
         Dim objLink = ViewObjectConnection.FindConnection(DirectCast(sender, ToolStripItem).Owner.Tag)
 
-        DeleteUpstream(objLink)
+        DeleteConnection(objLink)
 
     End Sub
 
@@ -120,7 +120,7 @@ Partial Public Class frmNetcon
 
         ' The description comes from the segment's parent line, since a segment has no model item
         ' of its own here.
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Source Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Source Section Added on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
 
 
         ' The event is logged before the split, while the segment's parent line is still described
@@ -143,7 +143,7 @@ Partial Public Class frmNetcon
 
         Dim lSegment As NetconLineSegment = DirectCast(ctxSource.Tag, NetconLineSegment)
         Dim lLineSegment As Segment = lSegment.LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetDescription(NetconDataTransyt.DiagramDataTransyt.DataFile, lLineSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, lLineSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
 
 
         ' A segment with a following segment loses its end bend, and the last segment loses its
@@ -161,7 +161,7 @@ Partial Public Class frmNetcon
 
         Dim lSegment As Segment = DirectCast(ctxSource.Tag, NetconLineSegment).LineSegment
         EventLogHelper.LogEvent(dataFile,
-                  String.Format(Translator.Translate("Straighten {0}"), DataModelUtilities.UtilDataModelDisplay.GetDescription(dataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
+                  String.Format(Translator.Translate("Straighten {0}"), DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, lSegment.ParentLine.XDataNodeItem, True)), "", EnumEventType.None)
 
         lSegment.ParentLine.Straighten()
         NetconDataTransyt.DiagramDataTransyt.RefreshDiagram(True, Me)
@@ -171,7 +171,7 @@ Partial Public Class frmNetcon
 
         Dim objLink = ViewObjectConnection.FindConnection(ctxSource.Tag)
 
-        DeleteUpstream(objLink)
+        DeleteConnection(objLink)
 
     End Sub
 
@@ -179,17 +179,17 @@ Partial Public Class frmNetcon
     Private Sub EnableMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixAddCopyOf.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
         ' True asks AddNewItem for a copy of the target. The add-new handlers pass False.
-        AddNewItem(lDataNodeItem, True)
+        InsertElement(lDataNodeItem, True)
 
     End Sub
 
     Private Sub DisableMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixAddNew.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        AddNewItem(lDataNodeItem, False)
+        InsertElement(lDataNodeItem, False)
     End Sub
     Private Sub DeleteMenuTarget(sender As Object, e As EventArgs) Handles mnuOdMatrixDelete.Click
         Dim lDataNodeItem = DirectCast(DirectCast(sender, ToolStripMenuItem).Owner.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteItem(dataFile, lDataNodeItem, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, lDataNodeItem, False)
     End Sub
 
     Private Sub EditODMatrix(sender As Object,
@@ -210,19 +210,19 @@ Partial Public Class frmNetcon
         Dim lDataNodeItem = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
         ' Same copy flag as the matrix copy handler, applied to the location under the context
         ' menu.
-        AddNewItem(lDataNodeItem, True)
+        InsertElement(lDataNodeItem, True)
     End Sub
 
     Private Sub DisableLocationTarget(sender As Object, e As EventArgs) Handles mnuOdLocationAddNew.Click
 
 
         Dim lDataNodeItem = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        AddNewItem(lDataNodeItem, False)
+        InsertElement(lDataNodeItem, False)
 
     End Sub
     Private Sub DeleteLocation(sender As Object, e As EventArgs) Handles mnuOdLocationDelete.Click
         Dim lNode = DirectCast(ctxODLocation.Tag, DiagramElement).DiagramObject.XDataNodeItem
-        DataModelUtilities.UtilDataModelGenericModification.DeleteItem(dataFile, lNode, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, lNode, False)
     End Sub
 
 
@@ -317,10 +317,10 @@ Partial Public Class frmNetcon
 
         ' The model takes the menu item's Checked value, so Checked must already hold the new
         ' state when Click is raised.
-        DirectCast(ctxSignalController.Tag, ControllerStream2).SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value = mnuShowTimingWheel.Checked
+        DirectCast(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value = mnuShowTimingWheel.Checked
 
         ' The timing wheel is a display setting, so redrawing the world is enough.
-        NetconDataTransyt.ViewWorldTransyt.World.Redraw()
+        NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
     End Sub
 
 

@@ -33,7 +33,7 @@ Partial Public Class frmNetcon
     Private Sub ResetArmConnections(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAddCopyArm.Click
         Dim viewArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
         Dim armItem As IModelObject = viewArm.Arm.XDataNodeItem
-        Dim armnew As IModelObject = AddItemCopy(armItem, True)
+        Dim armnew As IModelObject = InsertElement(armItem, True)
         If armnew IsNot Nothing Then
             ' This implicit conversion throws if AddItemCopy returns something other than an Arm.
             Dim armOutput As Arm = armnew
@@ -43,7 +43,7 @@ Partial Public Class frmNetcon
             Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
                              Where item.Arm.xDataNodeItemSourceNetcon.Id = armOutput.xDataNodeItemSourceNetcon.Id _
                              From item2 In item.TrafficStreams _
-                             From item3 In item2.ToConnectedStreams _
+                             From item3 In item2.Upstreams.Values _
                              Select item3.Connection
             For Each connection In ConStreams
 
@@ -57,7 +57,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteArm(ByVal sender As Object, e As EventArgs) Handles mnuDeleteArm.Click
         Dim viewArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
         Dim armItem As Arm = viewArm.Arm.xDataNodeItemArm
-        DataModelUtilities.UtilDataModelGenericModification.RemoveItem(dataFile, armItem, False)
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, armItem, False)
     End Sub
 
     Private Sub RemoveArmItem(sender As Object, e As EventArgs) Handles mnuAddNewArm.Click
@@ -65,14 +65,14 @@ Partial Public Class frmNetcon
         Dim armItem As IModelObject = viewarm.Arm.XDataNodeItem
         ' This calls the same copy helper as the copy handler but passes False, and no connection
         ' bends are reset afterwards.
-        Dim armOutput As IModelObject = AddItemCopy(armItem, False)
+        Dim armOutput As IModelObject = InsertElement(armItem, False)
 
     End Sub
 
     Private Sub AddArmSection(sender As Object, e As EventArgs) Handles mnuAddArmSection.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
         ' The event is logged under the parent line's unique ID before the split changes the line.
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Arm Section Added on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         NetconDataTransyt.DiagramDataTransyt.SplitSegment(modelSegment)
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
         ' Bend handles are switched on so the bend added by the split can be seen and dragged;
@@ -84,7 +84,7 @@ Partial Public Class frmNetcon
     Private Sub DeleteSegment2(sender As Object, e As EventArgs) Handles mnuDeleteArmSection.Click
         Dim selectedViewItem = CType(ctxArmSegment.Tag, NetconLineSegment)
         Dim modelSegment As Segment = selectedViewItem.LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Delete Segment on {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(NetconDataTransyt.DiagramDataTransyt.DataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
         ' A following segment after the end bend means this is not the last section, so its end
         ' bend is removed; on the last section the start bend goes instead, keeping the line's end
@@ -99,7 +99,7 @@ Partial Public Class frmNetcon
 
     Private Sub StraightenSegment2(sender As Object, e As EventArgs) Handles mnuStraightenArm.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
-        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.DataItemGetUniqueID(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        EventLogHelper.LogEvent(dataFile, String.Format(Translator.Translate("Straighten {0}"), CObj(DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, modelSegment.ParentLine.XDataNodeItem, True))), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         ' This straightens the whole parent line, not just the clicked section.
         modelSegment.ParentLine.Straighten()
         NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
@@ -117,19 +117,19 @@ Partial Public Class frmNetcon
     Private Sub AddLane(sender As Object, e As EventArgs) Handles mnuAddCopyLane.Click
         Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
         Dim itemtocopy As IModelObject = laneObject.lane.XDataNodeItem
-        AddItemCopy(itemtocopy, True)
+        InsertElement(itemtocopy, True)
     End Sub
     Private Sub RemoveTrafficStreamItem(sender As Object, e As EventArgs) Handles mnuAddNewTrafficStream.Click
         Dim streamobject = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
         Dim stream As IModelObject = streamobject.Trafficstream.XDataNodeItem
-        AddItemCopy(stream, False)
+        InsertElement(stream, False)
 
     End Sub
 
     Private Sub ResetTrafficStreamConnections(sender As Object, e As EventArgs) Handles mnuAddCopyTrafficStream.Click
         Dim objecttrafficstream = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
         Dim streamtocopy As IModelObject = objecttrafficstream.Trafficstream.XDataNodeItem
-        Dim newtrafficstream As IModelObject = AddItemCopy(streamtocopy, True)
+        Dim newtrafficstream As IModelObject = InsertElement(streamtocopy, True)
         If newtrafficstream IsNot Nothing Then
             ' This implicit conversion throws if the copy is not a TrafficStream.
             Dim streamOutput As TrafficStream = newtrafficstream
@@ -138,7 +138,7 @@ Partial Public Class frmNetcon
             Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
                              From item2 In item.TrafficStreams _
                              Where item2.TrafficStream.xDataNodeItemSourceNetcon.Id = streamOutput.xDataNodeItemSourceNetcon.Id _
-                             From item3 In item2.ToConnectedStreams _
+                             From item3 In item2.Upstreams.Values _
                              Select item3.Connection
             For Each connection In ConStreams
 
@@ -155,9 +155,9 @@ Partial Public Class frmNetcon
         ' If this is the arm's only stream, the arm two parents up is deleted instead, so no arm
         ' is left with zero streams.
         If selectedtrafficstreamobject.ParentArm.TrafficStreams.Count = 1 Then
-            DataModelUtilities.UtilDataModelModification.DeleteItem(Of Arm)(dataFile, objectTrafficstreamChosen.Parent.Parent, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of Arm)(dataFile, objectTrafficstreamChosen.Parent.Parent, False)
         Else
-            DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStream)(dataFile, objectTrafficstreamChosen, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStream)(dataFile, objectTrafficstreamChosen, False)
         End If
 
     End Sub
@@ -173,13 +173,13 @@ Partial Public Class frmNetcon
     Private Sub RemoveLaneItem(sender As Object, e As EventArgs) Handles mnuAddNewLane.Click
         Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
         Dim itemtocopy As IModelObject = laneObject.lane.XDataNodeItem
-        AddItemCopy(itemtocopy, False)
+        InsertElement(itemtocopy, False)
 
     End Sub
     Private Sub DeleteLane(sender As Object, e As EventArgs) Handles mnuDeleteLane.Click
         Dim laneObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
         Dim laneDelete As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
-        DataModelUtilities.UtilDataModelModification.DeleteItem(Of TrafficStreamLanesLane)(dataFile, laneDelete, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, laneDelete, False)
 
     End Sub
     Private Sub ToggleAutoSetMovements(sender As Object, e As EventArgs) Handles mnuStreamAutoSetUserMovements.Click
@@ -260,11 +260,42 @@ Partial Public Class frmNetcon
     End Sub
 
     ''' <summary>
-    ''' Separates a lane from a streanm
+    ''' Separates the clicked lane from its stream.
     ''' </summary>
     Friend Sub OnLaneMenuOpening(ByVal sender As Object, ByVal e As EventArgs) Handles mnuSeparateLane.Click
         Dim viewItemSelected As LaneDiagramObject = LaneDiagramObject.FindLaneObject(ctxArmSegment.Tag)
-        mnuSeparateLaneHandler(viewItemSelected)
+        SeparateLane(viewItemSelected)
+    End Sub
+
+    ''' <summary>
+    ''' Moves one lane out of its traffic stream into a new stream of its own. The new stream is a
+    ''' copy of the old one (same arm, signals and connections); the copy keeps only the lane at
+    ''' the separated lane's position and the old stream loses that lane. Streams with a single
+    ''' lane are left alone.
+    ''' </summary>
+    Friend Sub SeparateLane(ByVal laneObject As LaneDiagramObject)
+        If laneObject Is Nothing Then
+            Return
+        End If
+        Dim oldStream As TrafficStream = laneObject.ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream
+        Dim xLane As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
+        Dim oldLanes As New List(Of TrafficStreamLanesLane)(oldStream.Lanes.Lanes)
+        Dim laneIndex As Integer = oldLanes.IndexOf(xLane)
+        If oldLanes.Count < 2 OrElse laneIndex < 0 Then
+            Return
+        End If
+        Dim newStream As TrafficStream = TryCast(InsertElement(oldStream, True), TrafficStream)
+        If newStream Is Nothing Then
+            Return
+        End If
+        Dim newLanes As New List(Of TrafficStreamLanesLane)(newStream.Lanes.Lanes)
+        For index As Integer = newLanes.Count - 1 To 0 Step -1
+            If index <> laneIndex Then
+                DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, newLanes(index), False)
+            End If
+        Next
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, xLane, False)
+        NetconDataTransyt.DiagramDataTransyt.UpdateDataAndUndoList(True, Me)
     End Sub
 
     Private Sub HideTimingWheel(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHideTimingWheel.Click
@@ -299,7 +330,7 @@ Partial Public Class frmNetcon
         ' otherwise the view is left as is.
         If NetconData IsNot Nothing AndAlso (NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.DrawAndEditDirection = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
             NetconDataTransyt.ViewWorldTransyt.UpdateNetworkLayout()
-            NetconData.OpenGLView.InvalidateRendering(True)
+            NetconData.OpenGLView.RefreshSurface(True)
         End If
     End Sub
 
@@ -308,7 +339,7 @@ Partial Public Class frmNetcon
         ' recalculates automatically.
         MyBase.RefreshOpenGLOnActivate()
         If NetconData IsNot Nothing AndAlso Me.dataFile.AutoRecalculate Then
-            NetconData.OpenGLView.InvalidateRendering(True)
+            NetconData.OpenGLView.RefreshSurface(True)
         End If
     End Sub
 

@@ -133,7 +133,7 @@ Partial Public Class frmTRANSYT
         ' The status bar is reset whether the import succeeded or not.
         If AppHost2.ElvitroApplication.Licences.IsLicensed("TRANSYT-AIMSUN 2") AndAlso DataFileUtilities.UtilDataFile.CanOpenMoreFiles(False) Then
             ImportAimsunFile()
-            AppState.StatusManager.StatusToReady()
+            AppState.StatusManager.ResetStatus()
         End If
     End Sub
 
@@ -151,7 +151,7 @@ Partial Public Class frmTRANSYT
             Catch ex As Exception
                 MsgBox(String.Format(Localisation.Translator.Translate("Aimsun Reconnect failed:{0}{1}"), Environment.NewLine, ex.Message), vbExclamation)
             End Try
-            AppState.StatusManager.StatusToReady()
+            AppState.StatusManager.ResetStatus()
         End If
     End Sub
 
@@ -463,9 +463,9 @@ Partial Public Class frmTRANSYT
     Private Sub OnGenerateTemplateImageClick(sender As Object, e As EventArgs) Handles mnuSaveTemplate.Click
         AppState.StatusManager.StatusToBusy(Localisation.Translator.Translate("Generating Template Image..."), True)
         Dim tFile As DataFileTransyt = CType(CurrentFileManager.CurrentFile, DataFileTransyt)
-        ' The event log list is added as a standalone list before the image is generated and the
-        ' file is saved.
-        DataModelUtilities.UtilDataModelModification.AddStandaloneList(tFile, "EventLogs", tFile.TransytData.Network.AuditTrail.EventLogss, tFile.TransytData.Network.AuditTrail.EventLogss.EventLogss.Schema, True, False)
+        ' The event logs are cleared, silently and unlogged, before the image is generated and
+        ' the file is saved.
+        DataModelUtilities.UtilDataModelModification.DeleteAllOfType(tFile, "EventLogs", tFile.TransytData.Network.AuditTrail.EventLogss, tFile.TransytData.Network.AuditTrail.EventLogss.EventLogss.Schema, True, False)
         Dim currentDataFile As DataFile = CurrentFileManager.CurrentFile
         UpdateTemplateImage(currentDataFile)
         AppState.StatusManager.StatusToReady()
@@ -522,7 +522,7 @@ Partial Public Class frmTRANSYT
     ''' default, with change logging set to automatic.
     ''' </summary>
     Private Sub ApplyDefaultValues(targetFile As DataFile, baseObject As IModelObject)
-        For Each ar As IDataItem In DataModelUtilities.UtilDataModelExploring.GetAHODescendantsOfType(baseObject)
+        For Each ar As IDataItem In DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of IDataItem)(baseObject)
             ' Items whose schema is flagged UniqueId are skipped, so identifiers keep their
             ' values.
             If ar.Schema.UniqueId = False Then

@@ -28,7 +28,7 @@ Namespace TRANSYT_GUI.Reports
 		Public Shared Sub WriteInputReport(context As ReportContext, runSetItem As ReportRunSetItem)
 			' The master file must be a DataFileTransyt; DirectCast throws InvalidCastException
 			' otherwise.
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 			' Traffic node rows are keyed by the ID of the node itself or of its nearest
@@ -54,7 +54,7 @@ Namespace TRANSYT_GUI.Reports
 				SectionWriter.WriteSectionHeader(context, Translate("Traffic Nodes"))
 				gridCols.Clear()
 				gridCols.Add(col1)
-				context._pageBreaks.AddPageBreak()
+				context._pageBreaks.BeginSection()
 				GridWriter.WriteGrid(context, runSetItem, Translate("Traffic Nodes"), transytDataFile.TransytData.Network.TrafficNodes.TrafficNodes, AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 			End If
 
@@ -90,7 +90,7 @@ Namespace TRANSYT_GUI.Reports
 		''' report option asks for this section.
 		''' </summary>
 		Private Shared Sub WriteInputFuelConsumption(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			If transytDataFile.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value Then
 				Dim tableValues = New List(Of List(Of CellItemBase))()
@@ -148,7 +148,7 @@ Namespace TRANSYT_GUI.Reports
 
 					tableRowCells.Add(New BasicTableCellItemText(proportionAndWeights.Key, CellItemBase.CellItemType.Emphasis))
 					For Each item In proportionAndWeights.Value
-						tableRowCells.Add(New BasicTableCellItemSingleUnit(DirectCast(item, IHierarchyNode), CellItemBase.CellItemType.Standard))
+						tableRowCells.Add(New XPathCellItem(DirectCast(item, IHierarchyNode), CellItemBase.CellItemType.Standard))
 					Next
 
 					tableValues.Add(tableRowCells)
@@ -175,7 +175,7 @@ Namespace TRANSYT_GUI.Reports
 
 		End Sub
 		Private Shared Sub WriteInputFuelParameter(context As ReportContext, runSetItem As ReportRunSetItem, fuelParameter As FuelParameters)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim tableValues = New List(Of List(Of CellItemBase))()
 			Dim tableValuesWithHeaders = New List(Of List(Of CellItemBase))()
@@ -217,7 +217,7 @@ Namespace TRANSYT_GUI.Reports
 			BasicTableWriter.WriteTable(context, runSetItem, tableValuesWithHeaders, tableValues, TableSectionMode.Full, "", False)
 		End Sub
 		Private Shared Sub WriteInputLinksAndSignals(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 			' col2, col3 and col4 share the same index path. They key the source, give-way
@@ -266,10 +266,10 @@ Namespace TRANSYT_GUI.Reports
 
 					' One Flows grid is written per time segment, each starting on a new page. A
 					' segment title appears only when there is more than one segment.
-					For Each timeSegmentIndex As Integer In context._timeSegments.SegmentIndices
-						context._pageBreaks.AddPageBreak()
-						If context._timeSegments.SegmentIndices.Count > 1 Then
-							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.GetDisplayName(timeSegmentIndex, False)))
+					For Each timeSegmentIndex As Integer In context._timeSegments.TimeSegments
+						context._pageBreaks.BeginSection()
+						If context._timeSegments.TimeSegments.Count > 1 Then
+							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.FormatTimeSegment(timeSegmentIndex, False)))
 						End If
 						Dim columns = New List(Of GridColumn)()
 						' TotalFlow and PCUFactor are added as extra columns on top of the link
@@ -302,7 +302,7 @@ Namespace TRANSYT_GUI.Reports
 				' One TotalFlow column is added per time segment. Segments 0 and 1, for example,
 				' give Flows[@TimeSegment='0']/TotalFlow and Flows[@TimeSegment='1']/TotalFlow.
 				Dim sourceColumns = New List(Of GridColumn)()
-				For Each timeSegment As Integer In context._timeSegments.SegmentIndices
+				For Each timeSegment As Integer In context._timeSegments.TimeSegments
 					sourceColumns.Add(New GridColumn("Flows[@TimeSegment='" & timeSegment & "']/TotalFlow", "", False, Nothing, ""))
 				Next
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSSourceData.Value) Then
@@ -336,7 +336,7 @@ Namespace TRANSYT_GUI.Reports
 		End Sub
 
 		Private Shared Sub WriteInputArmsAndTrafficStreams(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 
@@ -349,7 +349,7 @@ Namespace TRANSYT_GUI.Reports
 
 			' The whole arms and streams section is skipped when the network has no arms.
 			If transytDataFile.TransytData.Network.GetAllArms().Count <> 0 Then
-				context._pageBreaks.AddPageBreak()
+				context._pageBreaks.BeginSection()
 				' stuff for arms and traffic streams
 				SectionWriter.WriteSectionHeader(context, Translate("Arms and Traffic Streams"))
 				gridCols.Clear()
@@ -429,10 +429,10 @@ Namespace TRANSYT_GUI.Reports
 				' The flow summaries and the signals grid below use whichever set is present.
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSFlowData.Value) Then
 
-					For Each timeSegmentIndex As Integer In context._timeSegments.SegmentIndices
-						context._pageBreaks.AddPageBreak()
-						If context._timeSegments.SegmentIndices.Count > 1 Then
-							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.GetDisplayName(timeSegmentIndex, False)))
+					For Each timeSegmentIndex As Integer In context._timeSegments.TimeSegments
+						context._pageBreaks.BeginSection()
+						If context._timeSegments.TimeSegments.Count > 1 Then
+							SectionWriter.WriteTitle(context, String.Format(Translate("Time segment: {0}"), transytDataFile.TimeSegmentManager.FormatTimeSegment(timeSegmentIndex, False)))
 						End If
 						GridWriter.WriteGrid(context, runSetItem, "", GetTrafficStreamSummaries(transytDataFile.TransytData.Network, timeSegmentIndex), AppHost2.ElvitroApplication.ComparerUniversal, gridCols, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False, False, False, "")
 
@@ -493,7 +493,7 @@ Namespace TRANSYT_GUI.Reports
 		End Sub
 
 		Private Shared Sub WriteInputPedestrianCrossings(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 
@@ -543,7 +543,7 @@ Namespace TRANSYT_GUI.Reports
 		End Sub
 
 		Private Shared Sub WriteInputGenPrioritySection(context As ReportContext, runSetItem As ReportRunSetItem)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 
 			Dim gridCols As New List(Of GridColumn)()
 
@@ -621,7 +621,7 @@ Namespace TRANSYT_GUI.Reports
 		''' traffic type.
 		''' </summary>
 		Private Shared Sub WriteInputInputFlows(context As ReportContext, runSetItem As ReportRunSetItem, timeSegmentIndex As Integer, flows As IFlowMatrix, titleName As String, flowVehicleType As VehicleType, trafficType As Integer)
-			Dim transytDataFile = DirectCast(runSetItem.MasterFile.ElvitroDataFile, DataFileTransyt)
+			Dim transytDataFile = DirectCast(runSetItem.MasterFile.DataFile, DataFileTransyt)
 			Dim flowsList As Dictionary(Of String, Dictionary(Of String, IXmlTextSerializable)) = Nothing
 
 			Dim bulkFlowValues = New GroupedDictionaryBuilder(Of IFlowElement, IXmlTextSerializable)()
@@ -670,7 +670,7 @@ Namespace TRANSYT_GUI.Reports
 				Dim message = String.Format(Translate("{0} Input Flows not shown as they are blank."), titleName)
 				' The notice goes straight into the output as HTML, with a line break before and
 				' after it.
-				context._writer.WriteRaw(String.Format("<br/>{0}<br/>", message))
+				context._writer.Write(String.Format("<br/>{0}<br/>", message))
 			Else
 				Dim Headerscols As List(Of String)
 
@@ -682,7 +682,7 @@ Namespace TRANSYT_GUI.Reports
 					Headerscols = ReservedPlaceholder.GetFlowHeaders(DirectCast(flows, FlowMatrix2).Parent)
 				End If
 
-				CrossTableWriter.WriteCrossTable(context, runSetItem, String.Format(Translate("{0} Input Flows ({1})"), titleName, transytDataFile.UnitManager.FlowInput.GetUnitSymbol()), Headerscols, flowsList, 1)
+				CrossTableWriter.WriteCrossTable(context, runSetItem, String.Format(Translate("{0} Input Flows ({1})"), titleName, transytDataFile.UnitManager.FlowInput.GetUnitsLabel()), Headerscols, flowsList, 1)
 			End If
 		End Sub
 		''' <summary>

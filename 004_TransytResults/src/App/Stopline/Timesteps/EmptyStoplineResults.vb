@@ -23,7 +23,7 @@ Namespace App.Stopline.Timesteps
         Private _zeroQueue As Occupancy = Occupancy.Zero
         Private _zeroDelayRate As PcuDelayRate = New PcuDelayRate(New PcuTotalDelay(0, Kind.Hours), Kind.Hours)
         Private _zeroStops As DelayResult = New DelayResult(0, Kind.Hours)
-        Private _zeroSpeed As Speed = New Speed(0, Mode2.KilometresPerHour)
+        Private _zeroSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
 
         ''' <summary>
         ''' Returns Nothing, so callers must check before reading link data.
@@ -281,6 +281,12 @@ Namespace App.Stopline.Timesteps
         ''' Results do not depend on the time segment, so nothing is stored.
         ''' </summary>
         Public Sub SetTimesegment(ByVal timeSegment As Integer) Implements IStoplineDetailedResults.SetTimesegment
+        End Sub
+
+        ''' <summary>
+        ''' Holds no timesteps, so there is nothing to rotate.
+        ''' </summary>
+        Public Sub offset(ByVal amount As Integer) Implements IStoplineDetailedResults.offset
         End Sub
 
     End Class

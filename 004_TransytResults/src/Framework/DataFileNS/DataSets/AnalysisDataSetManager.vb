@@ -35,7 +35,7 @@ Namespace Framework.DataFileNS.DataSets
 
             ' Every SimpleDataItem node in the file is collected. The cast throws if a node found
             ' does not implement ISimpleDataSource.
-            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetNode(Me.DataFile.Data, GetType(SimpleDataItem))
+            For Each dataItem As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.FindValuesOfType(Me.DataFile.Data, GetType(SimpleDataItem))
                 newFilteredSettingDataItem.Add(CType(dataItem, ISimpleDataSource))
             Next
             Return newFilteredSettingDataItem
@@ -111,14 +111,14 @@ Namespace Framework.DataFileNS.DataSets
                 If MsgBox(Translator.Translate("Click OK if you would like the currently active Analysis Set to use the global value for this data item.  (Any independent value for the current Analysis Set will be lost)."), vbInformation + vbOKCancel, Translator.Translate("Analysis Sets")) = vbOK Then
                     ' The event and its undo entry are recorded before the value changes. Nothing
                     ' is logged or changed when the user cancels.
-                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning off Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetDisplayText(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
+                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning off Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
                     Me.DataFile.AnalysisSetManager.SetDefault(dataItem)
                     ' The refresh comes last so that displays show the new state.
                     Me.DataFile.RaiseRefresh(True, valueIn)
                 End If
             Else
                 If MsgBox(Translator.Translate("Click OK to allow the currently active Analysis Set to use values for this data item that are independent of any other Analysis Set."), vbInformation + vbOKCancel, Translator.Translate("Analysis Sets")) = vbOK Then
-                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning on Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetDisplayText(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
+                    EventLogHelper.LogEvent(Me.DataFile, String.Format("Turning on Analysis Set for '{0}'.", fieldState.DisplayName), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me.DataFile, dataItem.Parent, True, False), EnumEventType.None)
                     Me.DataFile.AnalysisSetManager.ActivateIndependence(dataItem)
                     Me.DataFile.RaiseRefresh(True, valueIn)
                 End If
@@ -132,7 +132,7 @@ Namespace Framework.DataFileNS.DataSets
 
             ' Each entry is "AttIndex:ID", and the current set gets a trailing "*" (matched by
             ' reference). For example, sets 1 "AM" and 2 "PM" with PM active give "1:AM,2:PM*".
-            namesList = GetDataSets.ToList.ConvertAll(New Converter(Of IFrameworkAnalysisSet, String)(Function(analysisSet) CStr(analysisSet.AttIndex.Value) & ":" & analysisSet.ID.Value & If(analysisSet Is CurrentDataSet, "*", "")))
+            namesList = GetDataSets.ToList.ConvertAll(New Converter(Of IFrameworkAnalysisSet, String)(Function(analysisSet) CStr(analysisSet.Index.Value) & ":" & analysisSet.ID.Value & If(analysisSet Is CurrentDataSet, "*", "")))
 
             ' Aggregate has no seed here, so it throws InvalidOperationException when there are no
             ' analysis sets.

@@ -70,7 +70,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       'This is probably the most useful function for writing arbitrary data
       '
       'Collect fields for analysis
-      Dim lDataNodes As IEnumerable(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.method_6(d)
+      Dim lDataNodes As IEnumerable(Of IModelObject) = DataModelUtilities.UtilDataModelExploring.GetChildObjects(d)
       WriteItems(dataset, reportRunSetItem1, lDataNodes)
 
     End Sub
@@ -81,14 +81,14 @@ Namespace FrameworkGui.Reports.ReportWriters
       'This is probably the most useful function for writing arbitrary data
       '
       'Collect fields for analysis
-      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.dataFile_0
+      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.DataFile
 
       For Each d As IModelObject In lDataNodes
 
-        If PresentationRulesProvider.SectionPresentationStyleRules.method_1(pDataFile, d).bool_0 Then
+        If PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(pDataFile, d).VisibleInReport Then
           ' Only nodes for which method_1 returns more than one item are written; a node with one
           ' or none is skipped.
-          If DataModelUtilities.UtilDataModelExploring.method_1(d).Count > 1 Then
+          If DataModelUtilities.UtilDataModelExploring.GetValueProperties(d).Count > 1 Then
             ' All column lists are Nothing, so the columns are built from the node's schema.
             WriteNode(dataset, reportRunSetItem1, "", d, Nothing, Nothing, Nothing, Nothing, False, False, 0, TableSectionMode.Full, "", False, False)
 
@@ -116,7 +116,7 @@ Namespace FrameworkGui.Reports.ReportWriters
     Public Shared Sub WriteGrid(ByVal dataset As ReportContext, ByVal reportRunSetItem1 As ReportRunSetItem, ByVal caption As String, ByVal allFieldsToAnalyse As IEnumerable(Of IModelObject), ByVal dataSortOrder As IComparer(Of IModelObject), ByVal dataColumnsA As List(Of GridColumn), ByVal dataColumnsB As List(Of GridColumn), ByVal dataColumnsC As List(Of GridColumn), ByVal includeEverything As Boolean, ByVal useComplexConstantSuppression As Boolean, Optional ByVal columnSplitLength As Integer = 0, Optional ByVal visibleHeaders As TableSectionMode = TableSectionMode.Full, Optional ByVal captionIn As String = "", Optional ByVal suppressEmptyColumns As Boolean = False, Optional ByVal SameAsAbove As Boolean = False, Optional ByVal BlankFirstCell As Boolean = False, Optional ByVal useNarrowColumns As Boolean = False, Optional captionPrefix As String = "")
       '-----------------------------------------------------------------------------------------------------------------------
 
-      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.dataFile_0
+      Dim pDataFile As Framework.DataFileNS.DataFile = reportRunSetItem1.MasterFile.DataFile
 
       ' In comparison mode empty columns are always kept, whatever the caller passed.
       If dataset._comparisonMode Then
@@ -170,10 +170,10 @@ Namespace FrameworkGui.Reports.ReportWriters
         'Print latest category description
         caption = captionPrefix & BuildSectionTitle(dataset, caption, pDataFile, allFieldsToAnalyse)
         ' A caption exactly equal to "NONE" shows as blank in the status text.
-        AppState.StatusManager.method_2(String.Format(Localisation.Translator.Translate("Writing Analysis Set {0}: {1}"), CStr(dataset.CurrentDataSetID), IIf(caption = "NONE", "", caption)), True)
+        AppState.StatusManager.ShowStatus(String.Format(Localisation.Translator.Translate("Writing Analysis Set {0}: {1}"), CStr(dataset.CurrentDataSetID), IIf(caption = "NONE", "", caption)), True)
 
         'Sort data rows
-        Dim sortedAllFieldsToAnalyse As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.method_9(allFieldsToAnalyse, dataSortOrder)
+        Dim sortedAllFieldsToAnalyse As List(Of IModelObject) = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(allFieldsToAnalyse, dataSortOrder)
 
         'Keep only the rows whose time segment is known to the time segment manager
         Dim sortedAllFieldsToAnalyseFiltered = New List(Of IModelObject)
@@ -181,9 +181,9 @@ Namespace FrameworkGui.Reports.ReportWriters
         For Each od As IModelObject In sortedAllFieldsToAnalyse
           ' Rows without a parent TimeSegment attribute are always kept; the others only when the
           ' time segment manager accepts their segment.
-          If DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment") IsNot Nothing Then
+          If DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(od, "../@TimeSegment") IsNot Nothing Then
             ' The attribute is cast to IntValueField, so an attribute of another type throws here.
-            If pDataFile.TimeSegmentManager.vmethod_0(CType(DataModelUtilities.UtilDataModelXPathHelper.method_7(od, "../@TimeSegment"), IntValueField).Value) Then
+            If pDataFile.TimeSegmentManager.ShouldShowSegment(CType(DataModelUtilities.UtilDataModelXPathHelper.SelectAttribute(od, "../@TimeSegment"), IntValueField).Value) Then
               sortedAllFieldsToAnalyseFiltered.Add(od)
             End If
           Else
@@ -206,7 +206,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           ' A column is kept as soon as one row yields a cell that qualifies. The scan stops
           ' there, so the header comes from the first such row.
           For Each d2 As IModelObject In sortedAllFieldsToAnalyse
-            Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.method_8(d2, column.FieldXPath)
+            Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(d2, column.FieldXPath)
             If TypeOf d3 Is IModelObject Then
               ' If the XPath reaches a branch rather than a leaf, the column is kept with the
               ' branch's schema display name, whatever the suppression setting.
@@ -290,7 +290,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           For Each d As IModelObject In sortedAllFieldsToAnalyse
 
             ' includeEverything skips the visibility rules, so every filtered row is written.
-            If includeEverything OrElse PresentationRulesProvider.SectionPresentationStyleRules.method_2(pDataFile, d, visibilityModes).VisibleInReportBool Then
+            If includeEverything OrElse PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNodeWithOptions(pDataFile, d, visibilityModes).VisibleInReportBool Then
 
               'And OK have data to print, print it according to the caption and types
               Dim templistOfRowsOfDataToRender As New List(Of BasicTableWriter.CellItemBase)
@@ -299,10 +299,10 @@ Namespace FrameworkGui.Reports.ReportWriters
               ' header row.
               For Each column As GridColumn In gridColumns
                 'Must also deal with the blank case
-                Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.method_8(d, column.FieldXPath)
+                Dim d3 As IHierarchyNode = DataModelUtilities.UtilDataModelXPathHelper.SelectFirstItem(d, column.FieldXPath)
 
                 'PASS IN URL PATH AS WELL
-                Dim displayURL As String = UtilityRegistry.UtilReport.vmethod_7(d, firstInvalidDataRow, column, reportRunSetItem1)
+                Dim displayURL As String = UtilityRegistry.UtilReport.GetColumnStyle(d, firstInvalidDataRow, column, reportRunSetItem1)
 
                 If d3 Is Nothing Then
                   ' A path that finds nothing in this row shows "-".
@@ -312,12 +312,12 @@ Namespace FrameworkGui.Reports.ReportWriters
                   If column.IsKeyColumn Then
 
                     'The column is a key column and this can just be added. It is always valid to print it
-                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.GClass6(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Emphasis))
+                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.XPathCellItem(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Emphasis))
 
                   Else
 
                     'Regular option, just add the information to the data
-                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.GClass6(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Standard))
+                    templistOfRowsOfDataToRender.Add(New BasicTableWriter.XPathCellItem(d3, displayURL, column.ExtraInfoDelegate, BasicTableWriter.CellItemBase.CellItemType.Standard))
 
                   End If
                 End If
@@ -336,7 +336,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           'Write out grid if there is anything in it
           If listOfRowsOfDataToRender.Count <> 0 Then
             ' method_0 and method_1 bracket the written output and must stay paired.
-            dataset._pageBreaks.method_0()
+            dataset._pageBreaks.BeginSection()
 
             ' Contains rather than equality is used, so a prefixed caption such as "Section: NONE"
             ' also skips the header.
@@ -353,7 +353,7 @@ Namespace FrameworkGui.Reports.ReportWriters
               BasicTableWriter.WriteTable(dataset, reportRunSetItem1, listOfRowsOfHeaders, listOfRowsOfDataToRender, visibleHeaders, captionIn, BlankFirstCell)
             End If
 
-            dataset._pageBreaks.method_1()
+            dataset._pageBreaks.EndSection()
           End If
         End If
       End If
@@ -371,11 +371,11 @@ Namespace FrameworkGui.Reports.ReportWriters
       '
       Dim examplDataItem As IModelObject = allFieldsToAnalyse.First
       If caption = "" AndAlso caption <> "NONE" Then
-        caption = PresentationRulesProvider.SectionPresentationStyleRules.method_0(pDataFile, examplDataItem.Schema).string_1
+        caption = PresentationRulesProvider.SectionPresentationStyleRules.BuildOutlineNode(pDataFile, examplDataItem.Schema).Subheading
       End If
 
       If caption = "BREADCRUMB" Then
-        caption = DataModelUtilities.UtilDataModelDisplay.vmethod_2(pDataFile, allFieldsToAnalyse(0), False, True)
+        caption = DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(pDataFile, allFieldsToAnalyse(0), False, True)
       End If
       If examplDataItem.Parent IsNot Nothing Then
         If examplDataItem.Parent.Schema.Name = "Results" Then
@@ -383,10 +383,10 @@ Namespace FrameworkGui.Reports.ReportWriters
           If examplDataItem.Parent.Parent.Schema.Name = "Side" Then
             caption = String.Format("{0}: {1}", Localisation.Translator.Translate("Pedestrian Crossings"), caption)
           Else
-            caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.method_1(dataset.CurrentSectionName), caption)
+            caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.XmlEscape(dataset.CurrentSectionName), caption)
           End If
         ElseIf examplDataItem.Parent.Schema.Name = "NetworkResults" Then
-          caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.method_1(dataset.CurrentSectionName), caption)
+          caption = String.Format("{0}: {1}", UtilityRegistry.UtilReport.XmlEscape(dataset.CurrentSectionName), caption)
         End If
       End If
 
@@ -402,7 +402,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       'Collects those dataLeafs that can be analysed and groups them into appropriate categories
       '
       'Is only used if DataColumnsB Is Nothing so no need to consider contained classes
-      Dim sortedColumnsB As List(Of SchemaElement) = UtilityRegistry.UtilReport.vmethod_5(pDataFile, d.Schema, includeEverything)
+      Dim sortedColumnsB As List(Of SchemaElement) = UtilityRegistry.UtilReport.GetIncludedChildren(pDataFile, d.Schema, includeEverything)
       Dim outColumns As List(Of GridColumn) = New List(Of GridColumn)
       For Each co As SchemaElement In sortedColumnsB
         Dim columnFieldXPath As String = getRelativeXPath(d, co)
@@ -472,14 +472,14 @@ Namespace ReportSections2
   Friend Class TimeSegmentColumnFactory
     ''' <summary>
     ''' With one time segment the rows are filtered to segment 1. With several, they are filtered to
-    ''' segment 0 unless _timeSegments.bool_0 is set or BlankFirstCell is True, in which case there
+    ''' segment 0 unless _timeSegments.IncludeTimeSegments is set or BlankFirstCell is True, in which case there
     ''' is no filter.
     ''' </summary>
     Public Shared Function CreateTimeSegmentColumn(ByVal SWTR1 As ReportContext, ByVal currentReportRunSetItem As ReportRunSetItem, Optional ByVal BlankFirstCell As Boolean = False) As TimeSegmentSelection
       '-----------------------------------------------------------------------------------------------------------------------
       'Creates the time segment key column and the XPath filter for the time segments to show
       '
-      Dim df As Framework.DataFileNS.DataFile = currentReportRunSetItem.MasterFile.dataFile_0
+      Dim df As Framework.DataFileNS.DataFile = currentReportRunSetItem.MasterFile.DataFile
 
 
       Dim TimeSegmentColumn As GridWriter.GridColumn = Nothing
@@ -487,12 +487,12 @@ Namespace ReportSections2
       Dim includeTimeSegmentXPathSelect As String = ""
       If df.TimeSegmentManager.NumberOfTimeSegments = 1 Then
         includeTimeSegmentXPathSelect = "[@TimeSegment='1']"
-      ElseIf SWTR1._timeSegments.bool_0 = False And BlankFirstCell = False Then 'Always sum up if just a vertical column
+      ElseIf SWTR1._timeSegments.IncludeTimeSegments = False And BlankFirstCell = False Then 'Always sum up if just a vertical column
         includeTimeSegmentXPathSelect = "[@TimeSegment='0']"
       End If
       ' The key column is always returned, even when the filter leaves one segment. It uses width
       ' "65" and GetTimeSegment for extra info.
-      TimeSegmentColumn = New GridWriter.GridColumn(UtilityRegistry.UtilReport.vmethod_14(), Localisation.Translator.Translate("Time Segment"), True, AddressOf Report.GetTimeSegment, "65")
+      TimeSegmentColumn = New GridWriter.GridColumn(UtilityRegistry.UtilReport.GetTimeSegmentXPath(), Localisation.Translator.Translate("Time Segment"), True, AddressOf Report.GetTimeSegment, "65")
       Return New TimeSegmentSelection(TimeSegmentColumn, includeTimeSegmentXPathSelect)
       '-----------------------------------------------------------------------------------------------------------------------
     End Function

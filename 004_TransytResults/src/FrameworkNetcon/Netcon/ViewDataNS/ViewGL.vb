@@ -140,6 +140,23 @@ Public Class ViewGL
         End If
     End Sub
 
+    ''' <summary>
+    ''' Sets up the viewport and projection and draws one frame, so every item is laid out and its
+    ''' pick shapes are in the octree (fitting the camera reads them). swapBuffers False leaves the
+    ''' frame off screen.
+    ''' </summary>
+    Public Sub InitializeView(ByVal swapBuffers As Boolean)
+        OpenGLSurface.ResetPerspective()
+        OpenGLSurface.RenderFrame(swapBuffers)
+    End Sub
+
+    ''' <summary>
+    ''' False drops the OpenGL context, so nothing is drawn; True creates it again.
+    ''' </summary>
+    Public Sub SetRenderingEnabled(ByVal enabled As Boolean)
+        OpenGLSurface.AllowContextCreation = enabled
+    End Sub
+
 
     ''' <summary>
     ''' Tiles the whole surface with two strings. The second string sits half a block (100, 50) from
@@ -383,7 +400,7 @@ Public Class ViewGL
             If item.ForeColour IsNot Nothing Then
                 item.ForeColour.ApplyGlColor()
             Else
-                _netconData.GraphicsOptions.ColourOptions.ForegroundColour.Value.ApplyGlColor()
+                _netconData.GraphicsOptions.ViewerSettings.ForegroundColour.Value.ApplyGlColor()
             End If
 
             GL.GLScaled(item.FontSize, item.FontSize, item.FontSize)
@@ -406,7 +423,7 @@ Public Class ViewGL
             If item.ForeColour IsNot Nothing Then
                 item.ForeColour.ApplyGlColor()
             Else
-                _netconData.GraphicsOptions.ColourOptions.ForegroundColour.Value.ApplyGlColor()
+                _netconData.GraphicsOptions.ViewerSettings.ForegroundColour.Value.ApplyGlColor()
             End If
 
             GL.GLScaled(item.FontSize, item.FontSize, item.FontSize)
@@ -515,15 +532,15 @@ Public Class ViewGL
 
         GL.GLEnable(GL.gl_COLOR_MATERIAL)
 
-        ' The page frame appears only on screen with ShowScaleLine set. The edition watermarks
+        ' The page frame appears only on screen with ShowPrintZone set. The edition watermarks
         ' below are drawn in print mode too.
         If Not _openGLSurface.PrintMode Then
-            If _netconData.GraphicsOptions.ShowScaleLine Then
+            If _netconData.GraphicsOptions.ShowPrintZone Then
                 DrawPrint()
             End If
         End If
 
-        DrawGLSurface(_netconData.GetKeyItems)
+        DrawGLSurface(_netconData.BuildKeyItems)
 
         ' Dessine les textes de l'app
         ' non / enterprise / démo
@@ -551,17 +568,17 @@ Public Class ViewGL
     End Sub
 
     ''' <summary>
-    ''' With SpeedRender set, the normal and bold fonts drop to low quality during a drag. The key
+    ''' With QualityRequested set, the normal and bold fonts drop to low quality during a drag. The key
     ''' font keeps full quality.
     ''' </summary>
     Private Sub GlsurfaceGLMouseDown(ByVal sender As Object, ByVal e As MouseMoveEventArgs) Handles _openGLSurface.GLMouseDown
 
-        If _netconData.GraphicsOptions.SpeedRender Then
+        If _netconData.GraphicsOptions.QualityRequested Then
 
-            _netconData.GraphicsOptions.ManualSpeedRender = True
+            _netconData.GraphicsOptions.QualityReduced = True
             FontNormal.LowQuality = True
             FontBold.LowQuality = True
-            _netconData.ViewWorld.World.RecalculeNormalAndAffineTexture()
+            _netconData.ViewWorld.World.Recalculate()
         End If
 
         For Each arc As InteractionBase In _netconData.GetRenderSpecial
@@ -571,11 +588,11 @@ Public Class ViewGL
 
     Private Sub GlsurfaceGLMouseUp(ByVal sender As Object, ByVal e As MouseMoveEventArgs) Handles _openGLSurface.GLMouseUp
 
-        ' This is cleared on every mouse up, even when SpeedRender was off at mouse down.
-        _netconData.GraphicsOptions.ManualSpeedRender = False
+        ' This is cleared on every mouse up, even when QualityRequested was off at mouse down.
+        _netconData.GraphicsOptions.QualityReduced = False
 
-        If _netconData.GraphicsOptions.SpeedRender Then
-            _netconData.ViewWorld.World.RecalculeNormalAndAffineTexture()
+        If _netconData.GraphicsOptions.QualityRequested Then
+            _netconData.ViewWorld.World.Recalculate()
             FontNormal.LowQuality = False
             FontBold.LowQuality = False
         End If

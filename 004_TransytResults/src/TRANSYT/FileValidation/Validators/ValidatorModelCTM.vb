@@ -49,7 +49,7 @@ Public Class ValidatorModelCTM
         Else
             ' Starting at zero means that once any source exists, the entry source does not count
             ' toward the maximum.
-            maxSpeed = New Speed(0.0, Mode2.Kph)
+            maxSpeed = New Speed(0.0, SpeedUnit.KilometresPerHour)
         End If
 
         For Each Source As LinkSourcesSource In linkItem.Sources.Sources
@@ -83,7 +83,7 @@ Public Class ValidatorModelCTM
             'Check entry source
             maxSpeed = stream.Sources.Entry.NormalCruiseSpeed.Value
         Else
-            maxSpeed = New Speed(0.0, Mode2.Kph)
+            maxSpeed = New Speed(0.0, SpeedUnit.KilometresPerHour)
         End If
 
         For Each Source As TrafficStreamSourcesSource In stream.Sources.Sources
@@ -160,7 +160,7 @@ Public Class ValidatorModelCTM
 
         Dim vehicularXnodeMaxSpeed As Speed
         If linkItem.Sources.Sources.Count > 0 Then
-            vehicularXnodeMaxSpeed = New Speed((From source In linkItem.Sources.Sources Select source.CruiseSpeed.Value.kph).Max, Mode2.Kph)
+            vehicularXnodeMaxSpeed = New Speed((From source In linkItem.Sources.Sources Select source.CruiseSpeed.Value.kph).Max, SpeedUnit.KilometresPerHour)
         Else
             vehicularXnodeMaxSpeed = linkItem.Sources.Entry.CruiseSpeed.Value
         End If
@@ -240,7 +240,7 @@ Public Class ValidatorModelCTM
         'pinch link
         If (length.metre > 200) Then
             ' MSG-22016 Model CTM - Pinch length
-            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), linkItem.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFileTransyt, linkItem, True, True), 200.ToString), "", linkItem)
+            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), linkItem.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFileTransyt, linkItem, True, True), 200.ToString), "", linkItem)
         End If
 
     End Sub
@@ -253,7 +253,7 @@ Public Class ValidatorModelCTM
         'pinch link
         If (length.metre > 200) Then
             ' MSG-22016 Model CTM - Pinch length
-            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), stream.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFileTransyt, stream, True, True), 200.ToString), "", stream)
+            listOfFailures.AddIssue(dataFileTransyt, ViewMode.Warning, String.Format(Localisation.Translator.Translate("{0} Data"), stream.Schema.DisplayName), String.Format(Localisation.Translator.Translate("{0} is over {1}m. Recommend the use of PDM to model platooning effects."), DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFileTransyt, stream, True, True), 200.ToString), "", stream)
         End If
 
     End Sub

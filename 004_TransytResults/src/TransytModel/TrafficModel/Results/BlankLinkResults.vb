@@ -26,7 +26,7 @@ Namespace TransytModel.TrafficModel.Results
         Private _zeroQueue As Occupancy = Occupancy.Zero
         Private _zeroDelayRate As PcuDelayRate = New PcuDelayRate(New PcuTotalDelay(0, Kind.Hours), Kind.Hours)
         Private _zeroStops As DelayResult = New DelayResult(0, Kind.Hours)
-        Private _zeroSpeed As Speed = New Speed(0, Mode2.KilometresPerHour)
+        Private _zeroSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
         ''' <summary>
         ''' The only constructor overwrites this, so -1 is never returned.
         ''' </summary>
@@ -250,7 +250,7 @@ Namespace TransytModel.TrafficModel.Results
         ''' Enumerable.Range throw.
         ''' </summary>
         Public Function GetFlowsByTimestep(ByVal network As NetworkSimulator, ByVal value As Double) As UnitFlowPCU() Implements IStoplineResults.GetFlowsByTimestep
-            Return Enumerable.Range(0, network.InputData.NumberOfTimesteps).Select(Function(timestep) UnitFlowPCU.Zero).ToArray()
+            Return Enumerable.Range(0, network.InputData.TimeSteps).Select(Function(timestep) UnitFlowPCU.Zero).ToArray()
         End Function
 
         Public ReadOnly Property PedGapAcceptingPenalty As Double Implements IStoplineResults.PedGapAcceptingPenalty
@@ -287,6 +287,12 @@ Namespace TransytModel.TrafficModel.Results
         ''' Values do not vary by timestep, so there is nothing to select.
         ''' </summary>
         Public Sub SetTimestep(ByVal timestep As Integer) Implements IStoplineResults.SetTimestep
+        End Sub
+
+        ''' <summary>
+        ''' Holds no timesteps, so there is nothing to rotate.
+        ''' </summary>
+        Public Sub offset(ByVal amount As Integer) Implements IStoplineResults.offset
         End Sub
 
     End Class
