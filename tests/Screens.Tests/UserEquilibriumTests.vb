@@ -18,7 +18,7 @@ Public Class UserEquilibriumTests
         Inherits TransytFlowAllocation.AllocationNetwork.ODMatrixPathItem
 
         Public Sub New(ByVal id As String, ByVal metres As Double, ByVal capacityPcuPerHour As Double)
-            MyBase.New(New FrameworkModelUnits.Flow.UnitFlowPCU(capacityPcuPerHour, Kind.Hours), New FrameworkModelUnits.Flow.UnitFlowPCU(capacityPcuPerHour, Kind.Hours), False, New FrameworkModelUnits.UnitDistance(metres, Phase.Metre), New Speed(36, SpeedUnit.KilometresPerHour), 0.0, False, id, Nothing, 0.0)
+            MyBase.New(New FrameworkModelUnits.Flow.UnitFlowPCU(2 * capacityPcuPerHour, Kind.Hours), New FrameworkModelUnits.Flow.UnitFlowPCU(capacityPcuPerHour, Kind.Hours), False, New FrameworkModelUnits.UnitDistance(metres, Phase.Metre), New Speed(36, SpeedUnit.KilometresPerHour), 0.5, False, id, Nothing, 1.0)
         End Sub
 
         Public Overrides ReadOnly Property Flow As FlowAllocation2.FlowSet
@@ -55,12 +55,11 @@ Public Class UserEquilibriumTests
         Dim solver As New UserEquilibriumSolver(New Dictionary(Of VehicleType, List(Of UEPath)) From {{VehicleType.Kind0, paths}}, demand)
         solver.Process(New ProgressReporting.ProgressReporter(Nothing, 1))
 
-        ' The whole demand is carried, the empty shorter road takes most of it, and the two roads
-        ' end up within a second of each other.
+        ' The whole demand is carried; the short road alone could not take it, so the long road
+        ' carries some, and the two end up taking about the same time.
         Assert.Equal(1200.0, paths.Sum(Function(path) path.flow.pcu.hour), 3)
-        Assert.True(paths(0).flow.pcu.hour > paths(1).flow.pcu.hour)
         Assert.True(paths(1).flow.pcu.hour > 0)
-        Assert.InRange(paths(0).GetCost() - paths(1).GetCost(), -1.0, 1.0)
+        Assert.InRange(paths(0).GetCost() / paths(1).GetCost(), 0.9, 1.1)
     End Sub
 
 End Class

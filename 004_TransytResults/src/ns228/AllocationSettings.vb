@@ -4,11 +4,11 @@ Namespace ns228
 ''' </summary>
 Public Class AllocationSettings
 
-    Public ReadOnly Property ModelledPeriod As Cpdm.Units.Duration
+    Public ReadOnly Property ModelledTimePeriod As Cpdm.Units.Duration
     Public ReadOnly Property CycleTime As Cpdm.Units.Duration
 
     Public Sub New(ByVal modelledPeriodIn As Cpdm.Units.Duration, ByVal cycleTimeIn As Cpdm.Units.Duration)
-        ModelledPeriod = modelledPeriodIn
+        ModelledTimePeriod = modelledPeriodIn
         CycleTime = cycleTimeIn
     End Sub
 
