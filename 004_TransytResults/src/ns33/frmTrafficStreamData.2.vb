@@ -360,7 +360,7 @@ Namespace ns33
         End Function
 
         Private Function XNodeList1_Text(ByVal abstractDataModel As IModelObject, ByVal dgv_column As ReportSection) As String
-            Return ArmTrafficStreamId.GetOldStyleMetaENumName(DirectCast(abstractDataModel, TrafficStream), False)
+            Return ArmTrafficStreamId.BuildTrafficStreamId(DirectCast(abstractDataModel, TrafficStream), False)
 
         End Function
 
@@ -370,7 +370,7 @@ Namespace ns33
 
             Me.tabControlMain.Visible = True
 
-            Dim currentTrafficStreamName As String = ArmTrafficStreamId.GetOldStyleMetaENumName(selectedStream, False)
+            Dim currentTrafficStreamName As String = ArmTrafficStreamId.BuildTrafficStreamId(selectedStream, False)
 
             If Me.padlockTrafficStream.Locked Then
                 Me.Text = String.Format(Translator.Translate("Traffic Streams - Locked to Traffic Stream {0}"), currentTrafficStreamName)
@@ -380,17 +380,17 @@ Namespace ns33
 
             ' Each tab's visibility follows the presentation rules for its section of the selected
             ' stream, so a tab can disappear when the stream changes.
-            Me.tabControlMain(Me.tabSignals) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Signals).VisibleInReport
+            Me.tabControlMain(Me.tabSignals) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Signals).VisibleInReport
 
-            Me.tabControlMain(Me.tabGiveway) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GiveWayData).VisibleInReport
+            Me.tabControlMain(Me.tabGiveway) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GiveWayData).VisibleInReport
 
-            Me.tabControlMain(Me.tabQuickFlares) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Flares).VisibleInReport
+            Me.tabControlMain(Me.tabQuickFlares) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Flares).VisibleInReport
 
-            Me.tabControlMain(Me.tabNormal) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Normal).VisibleInReport
+            Me.tabControlMain(Me.tabNormal) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Normal).VisibleInReport
 
-            Me.tabControlMain(Me.tabBus) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Buses).VisibleInReport
+            Me.tabControlMain(Me.tabBus) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Buses).VisibleInReport
 
-            Me.tabControlMain(Me.tabTram) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Trams).VisibleInReport
+            Me.tabControlMain(Me.tabTram) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Trams).VisibleInReport
 
             Dim busesName As String = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
             Dim tramsName As String = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
@@ -402,20 +402,20 @@ Namespace ns33
 
             ' Result headings and links refer to the current time segment at the moment of
             ' refresh; changing the segment needs another refresh to update them.
-            grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.Eval(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
-            grpResults2.Text = PresentationRulesProvider.SectionPresentationStyleRules.Eval(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
+            grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
+            grpResults2.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
 
-            Me.lnkFlowsAndSignals.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
+            Me.lnkFlowsAndSignals.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
 
-            Me.lnkStopsAndDelays.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
+            Me.lnkStopsAndDelays.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
 
-            Me.lnkQueuesAndBlocking.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
+            Me.lnkQueuesAndBlocking.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
 
-            Me.lnkJourneyTimes.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
+            Me.lnkJourneyTimes.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
 
-            Me.lnkFlare.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
+            Me.lnkFlare.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
 
-            Me.lnkAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
+            Me.lnkAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
 
             ' dgvConflicts gets no layout in the constructor. Its layout depends on whether a
             ' Movement or AllMovements is selected, so it is added here on each refresh.
@@ -533,6 +533,20 @@ Namespace ns33
 
         End Sub
 
+        ''' <summary>
+        ''' Opens the flows and signals results of the stream (the selected stream when Nothing) for
+        ''' the current time segment in the default editor.
+        ''' </summary>
+        Private Sub ShowFlowsAndSignalsDialog(ByVal stream As TrafficStream)
+            If stream Is Nothing AndAlso Me._primaryStreamData IsNot Nothing Then
+                stream = CType(Me._primaryStreamData.DataNode, TrafficStream)
+            End If
+            If stream Is Nothing Then Return
+
+            Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+            UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
+        End Sub
+
 
         ''' <summary>
         ''' When this is the only stream under its parent, Parent.Parent is deleted instead of the
@@ -577,7 +591,7 @@ Namespace ns33
                     Else
                         ' The controller stream is selected before its form is loaded, so the form
                         ' opens on that stream.
-                        Me.dataFile.SelectedItems.ShowItem(Me, stream.ControllerStreamObj)
+                        Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.ControllerStreamObj)
 
                         Dim csf As ns34.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(ns34.frmControllerStreamData), False, True, True), ns34.frmControllerStreamData)
                     End If
@@ -811,7 +825,7 @@ Namespace ns33
         Private Sub lnkFlowsAndSignals_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkFlowsAndSignals.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' ShowEditor opens on the first selected element, so ShowItem must run first to
                 ' make this result section that element.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
@@ -821,7 +835,7 @@ Namespace ns33
         Private Sub lnkStopsAndDelays_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkStopsAndDelays.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
                 ' Same order as above: select the section first, then open the editor on it.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
@@ -830,7 +844,7 @@ Namespace ns33
         Private Sub lnkQueuesAndBlocking_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkQueuesAndBlocking.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
                 ' Same order as above: select the section first, then open the editor on it.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If

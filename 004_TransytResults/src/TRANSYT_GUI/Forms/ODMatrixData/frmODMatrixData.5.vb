@@ -51,7 +51,7 @@ Partial Public Class frmODMatrixData
 
             ' The first matrix, in dictionary order, that has a flow for the pair wins.
             For Each eODMatrix In Me._matricesByKey.Values
-                flowMatrixData = eODMatrix.FlowMatrix.method_0(pair.Item1, pair.Item2)
+                flowMatrixData = eODMatrix.FlowMatrix.FindFlow(pair.Item1, pair.Item2)
 
                 If flowMatrixData IsNot Nothing Then
                     list.Add(flowMatrixData)
@@ -131,7 +131,7 @@ Partial Public Class frmODMatrixData
             'update marker in event log
             EventLogHelper.LogEvent(dataFile, Localisation.Translator.Translate("Estimate OD Matrix"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
-            AppState.StatusManager.method_2(Localisation.Translator.Translate("Running ODMU estimation ..."), True)
+            AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Running ODMU estimation ..."), True)
 
             ' The check below reads the observed flows and LinkFlows only after this run has
             ' finished.
