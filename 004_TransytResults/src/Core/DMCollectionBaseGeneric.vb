@@ -204,7 +204,7 @@ Namespace Core
             Return True
         End Function
 
-        Private Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
+        Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
             Return _items.GetEnumerator()
         End Function
 

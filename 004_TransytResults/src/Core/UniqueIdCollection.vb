@@ -77,7 +77,7 @@ Namespace Core
         ''' Every item is disposed, not only detached.
         ''' </summary>
         Public Sub Clear() Implements ICollection(Of T).Clear
-            For Each item In New List(Of T)(_list)
+            For Each item As T In New List(Of T)(_list)
                 RemoveAndDispose(item)
             Next
         End Sub

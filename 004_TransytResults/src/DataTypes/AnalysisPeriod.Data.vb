@@ -51,7 +51,7 @@ Public Class PcuFlowItem
 	Public Function GetPcuFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As FrameworkModelUnits.Flow.UnitFlowPCU
 		' The caller must pass the data file whose flow type is PCU. Any other type throws rather
 		' than returning the number in the wrong unit.
-		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.PCU) Then
+		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits) Then
 			Throw New Exception("This value is not in PCU so this function should NOT be called.")
 		End If
 		Return New FrameworkModelUnits.Flow.UnitFlowPCU(MyBase.Value, Kind.Hours)
@@ -64,7 +64,7 @@ Public Class PcuFlowItem
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Function GetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As ns179.FlowRate2
-		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Veh) Then
+		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If
 		Return New ns179.FlowRate2(MyBase.Value, Kind.Hours)
@@ -80,7 +80,7 @@ Public Class PcuFlowItem
 	''' <param name="flowPcu"></param>
 	''' <remarks></remarks>
 	Public Sub SetPcuFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flowPcu As FrameworkModelUnits.Flow.UnitFlowPCU)
-		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.PCU) Then
+		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits) Then
 			Throw New Exception("This value is not in PCU so this function should NOT be called.")
 		End If
 		MyBase.Value = flowPcu.hour
@@ -93,7 +93,7 @@ Public Class PcuFlowItem
 	''' <param name="flowVeh"></param>
 	''' <remarks></remarks>
 	Public Sub SetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flowVeh As ns179.FlowRate2)
-		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Veh) Then
+		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If
 		MyBase.Value = flowVeh.hour
@@ -110,9 +110,9 @@ Public Class PcuFlowItem
 		' numbers under Veh and PCU. Any other flow type throws and leaves the stored value
 		' unchanged.
 		Select Case dataFile.UnitManager.TrafficInput.FlowType
-			Case FlagState.Veh
+			Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
 				MyBase.Value = flow.veh.hour
-			Case FlagState.PCU
+			Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
 				MyBase.Value = flow.pcu.hour
 			Case Else
 				Throw New Exception("Unknown Traffic Type")

@@ -30,7 +30,7 @@ Namespace DataTypes
         Public Function ToPcuFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As Occupancy
             ' FlowType is read from the data file passed in, not from anything this field holds.
             ' Throws unless the flow type is Pcu, and the stored number is wrapped unchanged.
-            If dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Pcu Then Throw New Exception("This value is not in PCU so this function should NOT be called.")
+            If dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then Throw New Exception("This value is not in PCU so this function should NOT be called.")
             Return New Occupancy(Value)
         End Function
 
@@ -41,7 +41,7 @@ Namespace DataTypes
         Public Function ToVehicleFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As Fraction
             ' Throws unless the data file's flow type is Vehicles. The number is wrapped without
             ' conversion.
-            If dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Vehicles Then Throw New Exception("This value is not in Veh so this function should NOT be called.")
+            If dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then Throw New Exception("This value is not in Veh so this function should NOT be called.")
             Return New Fraction(Value)
         End Function
 #End Region

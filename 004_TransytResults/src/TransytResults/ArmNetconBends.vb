@@ -106,7 +106,7 @@ Public Class ArmNetconBends
         Dim itemToCopy As ArmNetconBends = DirectCast(source, ArmNetconBends)
 
         ' Child Collection(s). 
-        _Bends.RemoveAll()
+        _Bends.Clear()
         For Each item As TRANSYTDataModel.TRANSYTData.ArmNetconBendsBend In itemToCopy._Bends
             _Bends.Add(DirectCast(item.Merge(Me), TRANSYTDataModel.TRANSYTData.ArmNetconBendsBend))
         Next
@@ -118,7 +118,7 @@ Public Class ArmNetconBends
     ''' </summary>
     Public Sub WriteXml(ByVal node As XmlNode) Implements IModelObject.WriteXml
         ' Child Collection(s). 
-        _Bends.RemoveAll()
+        _Bends.Clear()
         For Each ChildNode As XmlNode In node.SelectNodes("Bend")
             ' Built without defaults, so only the values found in the XML are applied.
             Dim itemToRead As New TRANSYTDataModel.TRANSYTData.ArmNetconBendsBend(Me, False)

@@ -129,7 +129,7 @@ Public Class BendCollection4
                 For Each item In _Bends
                     item.Dispose()
                 Next
-                _Bends.DisableDataChangedEvent()
+                _Bends.Clear()
                 _Bends = Nothing
                 _Parent = Nothing
             End If
@@ -159,9 +159,8 @@ Public Class BendCollection4
 
         Dim itemToCopyFrom As BendCollection4 = itemToCopy
 
-        ' Change notices are switched off before the copies are added, so the copying raises no
-        ' data changed event.
-        _Bends.DisableDataChangedEvent()
+        ' The bends held are cleared first, so the copy replaces them.
+        _Bends.Clear()
         For Each item In itemToCopyFrom._Bends
             ' Each bend is merged with this collection as its parent, so the copies point here
             ' rather than at the source.
@@ -172,10 +171,9 @@ Public Class BendCollection4
 
     Public Sub WriteXml(ByVal xmlFragmentIn As System.Xml.XmlNode) Implements IModelObject.WriteXml
 
-        _Bends.DisableDataChangedEvent()
-        ' Loads from the node: each Bend child becomes a Bend10 built without defaults. Items are
-        ' appended and existing bends are kept, so a collection built with defaults keeps its two
-        ' default bends ahead of the loaded ones.
+        _Bends.Clear()
+        ' Loads from the node: each Bend child becomes a Bend10 built without defaults. The bends
+        ' held before (the defaults included) are cleared first.
         For Each currentXMLNode As System.Xml.XmlNode In xmlFragmentIn.SelectNodes("Bend")
 
             Dim newClass As New Bend10(Me, False)

@@ -452,7 +452,7 @@ Namespace TransytResults
                         ' drop the references without disposing them.
                         ListItem.Dispose()
                     Next
-                    _Bends.ClearListItems()
+                    _Bends.Clear()
                     _Bends = Nothing
                     _Parent = Nothing
                 End If
@@ -491,7 +491,7 @@ Namespace TransytResults
         Public Sub AddChild(ByVal newObject As IHierarchyNode) Implements IHierarchyNode.AddChild
             Dim source As BendCollection3 = DirectCast(newObject, BendCollection3)
             'Clear List
-            _Bends.ClearListItems()
+            _Bends.Clear()
             'add cloned
             For Each clonedBend As Bend9 In source._Bends
                 ' Merge gives each bend a fresh copy whose Parent is Me. Adding the source bend
@@ -507,7 +507,7 @@ Namespace TransytResults
         ''' </summary>
         Public Sub WriteXml(ByVal outerXMLNode As System.Xml.XmlNode) Implements IModelObject.WriteXml
             'clear list
-            _Bends.ClearListItems()
+            _Bends.Clear()
             For Each innerNode As System.Xml.XmlNode In outerXMLNode.SelectNodes("Bend")
                 Dim NewObject As Bend9
                 ' Each bend is built without defaults, so a Bend element lacking the Index

@@ -108,12 +108,12 @@ Namespace TransytResults
 					_FilePresent.Dispose()
 					_FilePresent = Nothing
 
-					' Each item is disposed before the collection's handlers are removed and the
+					' Each item is disposed before the collection is cleared and the
 					' collection is released.
 					For Each item In _ResultItems
 						item.Dispose()
 					Next
-					_ResultItems.removeDataHandlers()
+					_ResultItems.Clear()
 					_ResultItems = Nothing
 
 					m_Parent = Nothing
@@ -144,7 +144,7 @@ Namespace TransytResults
 			_ResultsFilename.CopyFrom(itemToCopyFrom._ResultsFilename)
 			_FilePresent.CopyFrom(itemToCopyFrom._FilePresent)
 
-			_ResultItems.removeDataHandlers()
+			_ResultItems.Clear()
 			For Each item In itemToCopyFrom._ResultItems
 				' Each added item is a fresh copy whose parent is this object, not the source.
 				_ResultItems.Add(item.Merge(Me))
@@ -165,7 +165,7 @@ Namespace TransytResults
 				_FilePresent.ReadXml(FilePresentNode)
 			End If
 
-			_ResultItems.removeDataHandlers()
+			_ResultItems.Clear()
 			For Each itemNode As XmlNode In VDelayResultsNode.SelectNodes("ResultItem")
 				Dim newItem As New DelayResultItem(Me, False)
 				newItem.WriteXml(itemNode)

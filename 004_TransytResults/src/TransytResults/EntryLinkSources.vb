@@ -65,7 +65,7 @@ Namespace TransytResults
                     For Each Item As SourceItem2 In _Sources
                         Item.Dispose()
                     Next Item
-                    _Sources.__Clear()
+                    _Sources.Clear()
                     _Sources = Nothing
 
                     _Parent = Nothing
@@ -177,7 +177,7 @@ Namespace TransytResults
 
             ' Existing items are dropped before copying, and each added item is the result of
             ' Merge with this object as its parent.
-            Me._Sources.__Clear()
+            Me._Sources.Clear()
             For Each Item As SourceItem2 In CopyFrom._Sources
                 Me._Sources.Add(CType(Item.Merge(Me), SourceItem2))
             Next Item
@@ -201,7 +201,7 @@ Namespace TransytResults
 
             ' Try to get the information of each of my items from the file (if present).
             Dim ItemSources As SourceItem2
-            Me._Sources.__Clear()
+            Me._Sources.Clear()
             nodeMembers = Node.SelectNodes("Source")
             For Each nodeMember In nodeMembers
                 ' Items are created without defaults, so any value absent from a Source element

@@ -97,7 +97,7 @@ Public Class FlareCollection2
     End Property
 
     ''' <summary>
-    ''' Flares are disposed first, then notices are switched off and references dropped. _Disposed
+    ''' Flares are disposed first, then the list is cleared and references dropped. _Disposed
     ''' is set on every path, so a second call does nothing.
     ''' </summary>
     Protected Overridable Sub Dispose(ByVal disposeManagedResources As Boolean)
@@ -106,7 +106,7 @@ Public Class FlareCollection2
                 For Each item In _Flares
                     item.Dispose()
                 Next
-                _Flares.DisableDataChangedEvent()
+                _Flares.Clear()
                 _Flares = Nothing
                 _Parent = Nothing
             End If
@@ -135,9 +135,8 @@ Public Class FlareCollection2
 
         Dim itemToCopyFrom As FlareCollection2 = itemToCopy
 
-        ' Notices are switched off before copying, so adding the copies raises no data changed
-        ' event.
-        _Flares.DisableDataChangedEvent()
+        ' The flares held are cleared first, so the copy replaces them.
+        _Flares.Clear()
         For Each item In itemToCopyFrom._Flares
             ' Each flare is merged with this collection as its parent.
             _Flares.Add(CType(item.Merge(Me), Flare5))
@@ -147,9 +146,10 @@ Public Class FlareCollection2
 
     Public Sub WriteXml(ByVal xmlFragmentIn As System.Xml.XmlNode) Implements IModelObject.WriteXml
 
-        _Flares.DisableDataChangedEvent()
-        ' Loads from the node: each Flare child becomes a Flare5 built without defaults and is
-        ' appended after any flares already held.
+        _Flares.Clear()
+        ' Loads from the node: each Flare child becomes a Flare5 built without defaults; the
+        ' flares held before are cleared first.
+
         For Each currentXMLNode As System.Xml.XmlNode In xmlFragmentIn.SelectNodes("Flare")
 
             Dim newClass As New Flare5(Me, False)

@@ -569,7 +569,7 @@ Public Class Link2
                 For Each resultsItem As ResultsNode In Me._Resultss
                     resultsItem.Dispose()
                 Next
-                Me._Resultss.RemoveAll()
+                Me._Resultss.Clear()
                 Me._Resultss = Nothing
                 Me._AnalysisSetDataGroup.Dispose()
                 Me._AnalysisSetDataGroup = Nothing
@@ -648,7 +648,7 @@ Public Class Link2
         ' Results are replaced rather than merged entry by entry. Afterwards this list holds one
         ' copy per source result, in source order. A source with no results leaves this list
         ' empty.
-        Me._Resultss.RemoveAll()
+        Me._Resultss.Clear()
         For Each resultsItem As ResultsNode In copyFromObject._Resultss
             ' Merge(Me) makes each copy belong to this segment rather than to the source.
             Me._Resultss.Add(CType(resultsItem.Merge(Me), ResultsNode))
@@ -811,7 +811,7 @@ Public Class Link2
 
         ' Unlike the other fields, results are always cleared, even when the node has no Results
         ' elements. Loading a segment without results therefore leaves the list empty.
-        Me._Resultss.RemoveAll()
+        Me._Resultss.Clear()
         For Each resultNode As XmlNode In loadDataXmlNode.SelectNodes("Results")
             ' Created without defaults so the node holds only what is loaded from the element.
             ' Nodes are added in document order.

@@ -72,7 +72,7 @@ Namespace TransytResults
                 If disposing Then
                     ' Children are disposed before the collection is cleared and released. After
                     ' this, the collection is Nothing and members that use it will throw.
-                    For Each childItem In _PedestrianCrossings.Values
+                    For Each childItem In _PedestrianCrossings 
                         childItem.Dispose()
                     Next
                     _PedestrianCrossings.Clear()
@@ -116,7 +116,7 @@ Namespace TransytResults
             Dim otherItem As NetworkPedestrianCrossings = item
             ' Clearing first makes this a replacement rather than an append.
             _PedestrianCrossings.Clear()
-            For Each childItem In otherItem._PedestrianCrossings.Values
+            For Each childItem In otherItem._PedestrianCrossings 
                 ' Each crossing is merged with Me as parent, so the copies hold no reference back
                 ' to the source.
                 _PedestrianCrossings.Add(childItem.Merge(Me))
@@ -140,7 +140,7 @@ Namespace TransytResults
             ' element.
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
                 streamWriter.WriteLine("<PedestrianCrossings>")
-                For Each attributeItem In _PedestrianCrossings.Values
+                For Each attributeItem In _PedestrianCrossings 
                     attributeItem.WriteText(streamWriter)
                 Next
                 streamWriter.WriteLine("</PedestrianCrossings>")

@@ -121,7 +121,7 @@ Public Class StageGroup
         ' Despite the name, this loads from XML. Loading replaces the current stages, and a node
         ' with no matching children leaves the list empty.
         Me._Stages.Clear()
-        For Each xn As XmlNode In xNodeIn.SelectNodes(Me._Stages.ChildName)
+        For Each xn As XmlNode In xNodeIn.SelectNodes(Me._Stages.Schema.Name)
             ' False so no default stage is created before the XML fills it.
             Dim newStage As New ResultantStage(Me, False)
             newStage.WriteXml(xn)

@@ -327,7 +327,7 @@ Dim itemToDispose As Bend11
 For Each itemToDispose In Me._Bends
 itemToDispose.Dispose()
 Next
-Me._Bends._Clear()
+Me._Bends.Clear()
 Me._Bends = Nothing
 m_Parent = Nothing
 End If
@@ -351,7 +351,7 @@ Dim typedItem As BendList5 = DirectCast(ItemToCopy, BendList5)
 
 ' Clearing first means copying onto a list that already has bends replaces them instead of
 ' appending.
-Me._Bends._Clear()
+Me._Bends.Clear()
 Dim itemToLoad As Bend11
 For Each itemToLoad In typedItem._Bends
 ' Each bend is merged with this list as its parent, so the copies belong here and not to the
@@ -368,7 +368,7 @@ End Sub
 Public Sub WriteXml(ByVal xmlNode_0 As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
 Dim xmlNode As System.Xml.XmlNode
 
-Me._Bends._Clear()
+Me._Bends.Clear()
 Dim xmlNodeList As Xml.XmlNodeList = xmlNode_0.SelectNodes("Bend")
 Dim count As Integer = xmlNodeList.Count
 Dim num As Integer = 0

@@ -228,10 +228,10 @@ Namespace App.TrafficStreamValidation
                 ' Only the unit matching the results flow type is shown; debug mode shows both PCU
                 ' and vehicle columns.
                 If field.Equals(pathResults.NormalCalculatedFlowPCU) Or field.Equals(pathResults.BusCalculatedFlowPCU) Or field.Equals(pathResults.TramCalculatedFlowPCU) Or field.Equals(pathResults.CalculatedTotalFlowPCU) Then
-                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.PCU AndAlso Not AppState.DebugMode Then display.HideAndWarn()
+                    If dataFile.UnitManager.TrafficResults.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits AndAlso Not AppState.DebugMode Then display.HideAndWarn()
                 End If
                 If field.Equals(pathResults.NormalCalculatedFlowVeh) Or field.Equals(pathResults.BusCalculatedFlowVeh) Or field.Equals(pathResults.TramCalculatedFlowVeh) Or field.Equals(pathResults.CalculatedTotalFlowVeh) Then
-                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.VEH AndAlso Not AppState.DebugMode Then display.HideAndWarn()
+                    If dataFile.UnitManager.TrafficResults.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles AndAlso Not AppState.DebugMode Then display.HideAndWarn()
                 End If
 
             End If
@@ -294,7 +294,7 @@ Namespace App.TrafficStreamValidation
                     field.Equals(flowResults.BusFlowOutPCU) Or
                     field.Equals(flowResults.TramFlowOutPCU) Or
                     field.Equals(flowResults.TotalFlowOutPCU) Then
-                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.PCU AndAlso Not AppState.DebugMode Then display.HideAndWarn()
+                    If dataFile.UnitManager.TrafficResults.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits AndAlso Not AppState.DebugMode Then display.HideAndWarn()
                 End If
 
                 If field.Equals(flowResults.NormalFlowInVeh) Or
@@ -305,7 +305,7 @@ Namespace App.TrafficStreamValidation
                     field.Equals(flowResults.BusFlowOutVeh) Or
                     field.Equals(flowResults.TramFlowOutVeh) Or
                     field.Equals(flowResults.TotalFlowOutVeh) Then
-                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.VEH AndAlso Not AppState.DebugMode Then display.HideAndWarn()
+                    If dataFile.UnitManager.TrafficResults.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles AndAlso Not AppState.DebugMode Then display.HideAndWarn()
                 End If
 
             End If

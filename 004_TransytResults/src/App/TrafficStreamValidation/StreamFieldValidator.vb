@@ -68,11 +68,11 @@ Friend Class StreamFieldValidator
             ' Only the unit chosen for traffic results is shown. With the flow type set to
             ' vehicles, the four PCU fields are hidden unless debug mode is on, which shows both
             ' sets.
-            If (field.Equals(networkData.TotalFlowPCU) Or field.Equals(networkData.NormalFlowPCU) Or field.Equals(networkData.BusFlowPCU) Or field.Equals(networkData.TramFlowPCU)) AndAlso Not dataFileTransyt.UnitManager.TrafficResults.FlowType = App.Traffic.FlagState.PCU AndAlso Not App.Common.AppState.DebugMode Then
+            If (field.Equals(networkData.TotalFlowPCU) Or field.Equals(networkData.NormalFlowPCU) Or field.Equals(networkData.BusFlowPCU) Or field.Equals(networkData.TramFlowPCU)) AndAlso Not dataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits AndAlso Not App.Common.AppState.DebugMode Then
                 state.HideAndWarn()
             End If
 
-            If (field.Equals(networkData.TotalFlowVeh) Or field.Equals(networkData.NormalFlowVeh) Or field.Equals(networkData.BusFlowVeh) Or field.Equals(networkData.TramFlowVeh)) AndAlso Not dataFileTransyt.UnitManager.TrafficResults.FlowType = App.Traffic.FlagState.Vehicle AndAlso Not App.Common.AppState.DebugMode Then
+            If (field.Equals(networkData.TotalFlowVeh) Or field.Equals(networkData.NormalFlowVeh) Or field.Equals(networkData.BusFlowVeh) Or field.Equals(networkData.TramFlowVeh)) AndAlso Not dataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles AndAlso Not App.Common.AppState.DebugMode Then
                 state.HideAndWarn()
             End If
         End If

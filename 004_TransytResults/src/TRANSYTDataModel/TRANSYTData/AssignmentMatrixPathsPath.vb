@@ -54,7 +54,7 @@ Public Class AssignmentMatrixPathsPath
 
         _PedestrianFlows.AddChild(itemToCopy._PedestrianFlows)
 
-        _FlowsAndResultss.CreateNewCollection()
+        _FlowsAndResultss.Clear()
         For Each item In itemToCopy._FlowsAndResultss
             ' Each time segment is merged with this path as its parent, so the copies are owned
             ' here and not by the source path. The collection is cleared first, so copying twice
@@ -107,7 +107,7 @@ Public Class AssignmentMatrixPathsPath
         If node IsNot Nothing Then _PedestrianFlows.WriteXml(node)
 
         ' Create new collection and load their members (array)
-        _FlowsAndResultss.CreateNewCollection()
+        _FlowsAndResultss.Clear()
         ' The time-segment collection is always cleared, so a node with no FlowsAndResults
         ' elements leaves this path with no segments.
         For Each itemNode As Xml.XmlNode In xmlNode.SelectNodes("FlowsAndResults")
@@ -464,7 +464,7 @@ Public Class AssignmentMatrixPathsPath
                 For Each item In _FlowsAndResultss
                     item.Dispose()
                 Next
-                _FlowsAndResultss.CreateNewCollection()
+                _FlowsAndResultss.Clear()
                 _FlowsAndResultss = Nothing
                 _ResultSetDataGroup.Dispose()
                 _ResultSetDataGroup = Nothing

@@ -555,35 +555,35 @@ Public Class CrossRoad
                     item.Dispose()
                 Next
 
-                _MajorRoadAs.ClearAndDispose()
+                _MajorRoadAs.Clear()
                 _MajorRoadAs = Nothing
 
                 For Each item As MajorRoadC In _MajorRoadCs
                     item.Dispose()
                 Next
 
-                _MajorRoadCs.ClearAndDispose()
+                _MajorRoadCs.Clear()
                 _MajorRoadCs = Nothing
 
                 For Each item As MinorRoadB In _MinorRoadBs
                     item.Dispose()
                 Next
 
-                _MinorRoadBs.ClearAndDispose()
+                _MinorRoadBs.Clear()
                 _MinorRoadBs = Nothing
 
                 For Each item As MinorRoadD In _MinorRoadDs
                     item.Dispose()
                 Next
 
-                _MinorRoadDs.ClearAndDispose()
+                _MinorRoadDs.Clear()
                 _MinorRoadDs = Nothing
 
                 For Each item As CrossRoadSlopeAndIntercept In _SlopeAndIntercepts
                     item.Dispose()
                 Next
 
-                _SlopeAndIntercepts.ClearAndDispose()
+                _SlopeAndIntercepts.Clear()
                 _SlopeAndIntercepts = Nothing
 
                 ' Parent returns Nothing after disposal.
@@ -649,25 +649,25 @@ Public Class CrossRoad
         ' Because the list is cleared before the loop, the result holds exactly as many items as
         ' source. Three MinorRoadB items in source give three here, however many there were
         ' before.
-        _MajorRoadAs.ClearAndDispose()
+        _MajorRoadAs.Clear()
         For Each i As MajorRoadA In source2._MajorRoadAs
             ' Each item is merged with Me as the parent, so the copies belong to this crossroad
             ' and not to source.
             _MajorRoadAs.Add(CType(i.Merge(Me), MajorRoadA))
         Next
-        _MajorRoadCs.ClearAndDispose()
+        _MajorRoadCs.Clear()
         For Each i As MajorRoadC In source2._MajorRoadCs
             _MajorRoadCs.Add(CType(i.Merge(Me), MajorRoadC))
         Next
-        _MinorRoadBs.ClearAndDispose()
+        _MinorRoadBs.Clear()
         For Each i As MinorRoadB In source2._MinorRoadBs
             _MinorRoadBs.Add(CType(i.Merge(Me), MinorRoadB))
         Next
-        _MinorRoadDs.ClearAndDispose()
+        _MinorRoadDs.Clear()
         For Each i As MinorRoadD In source2._MinorRoadDs
             _MinorRoadDs.Add(CType(i.Merge(Me), MinorRoadD))
         Next
-        _SlopeAndIntercepts.ClearAndDispose()
+        _SlopeAndIntercepts.Clear()
         For Each i As CrossRoadSlopeAndIntercept In source2._SlopeAndIntercepts
             _SlopeAndIntercepts.Add(CType(i.Merge(Me), CrossRoadSlopeAndIntercept))
         Next
@@ -815,7 +815,7 @@ Public Class CrossRoad
         ' appending to them. If sourceNode has no MajorRoadA elements, the list ends up empty,
         ' even when the constructor had put a default item there. Items are added in document
         ' order.
-        _MajorRoadAs.ClearAndDispose()
+        _MajorRoadAs.Clear()
         For Each childNode2 As XmlNode In sourceNode.SelectNodes("MajorRoadA")
             ' Built with SetDefaults False so the new item starts from the XML alone, not from
             ' defaults the XML might not override.
@@ -824,28 +824,28 @@ Public Class CrossRoad
             _MajorRoadAs.Add(newItem)
         Next
 
-        _MajorRoadCs.ClearAndDispose()
+        _MajorRoadCs.Clear()
         For Each childNode2 As XmlNode In sourceNode.SelectNodes("MajorRoadC")
             Dim newItem As New MajorRoadC(Me, False)
             newItem.WriteXml(childNode2)
             _MajorRoadCs.Add(newItem)
         Next
 
-        _MinorRoadBs.ClearAndDispose()
+        _MinorRoadBs.Clear()
         For Each childNode2 As XmlNode In sourceNode.SelectNodes("MinorRoadB")
             Dim newItem As New MinorRoadB(Me, False)
             newItem.WriteXml(childNode2)
             _MinorRoadBs.Add(newItem)
         Next
 
-        _MinorRoadDs.ClearAndDispose()
+        _MinorRoadDs.Clear()
         For Each childNode2 As XmlNode In sourceNode.SelectNodes("MinorRoadD")
             Dim newItem As New MinorRoadD(Me, False)
             newItem.WriteXml(childNode2)
             _MinorRoadDs.Add(newItem)
         Next
 
-        _SlopeAndIntercepts.ClearAndDispose()
+        _SlopeAndIntercepts.Clear()
         For Each xmlAttCol As XmlNode In sourceNode.SelectNodes("SlopeAndIntercept")
             Dim newAttCol As CrossRoadSlopeAndIntercept = New CrossRoadSlopeAndIntercept(Me, False)
             newAttCol.WriteXml(xmlAttCol)

@@ -348,7 +348,7 @@ Public Class LinkGiveWayData
 
         ' The target's conflicts are replaced, not appended to. Each copied conflict is merged
         ' with this object as its parent, so it does not stay attached to the source.
-        Me._Conflicts.ClearDirect()
+        Me._Conflicts.Clear()
         For Each Conflict In itemToCopy._Conflicts
             Me._Conflicts.Add(DirectCast(Conflict.Merge(Me), LinkGiveWayDataConflict))
         Next
@@ -402,7 +402,7 @@ Public Class LinkGiveWayData
             For Each Conflict In Me._Conflicts
                 Conflict.Dispose()
             Next
-            Me._Conflicts.ClearDirect()
+            Me._Conflicts.Clear()
             Me._Conflicts = Nothing
             Me._AnalysisSetDataGroup.Dispose()
             Me._AnalysisSetDataGroup = Nothing
@@ -465,7 +465,7 @@ Public Class LinkGiveWayData
         ' Existing conflicts are cleared first, so loading twice does not leave duplicate
         ' conflicts. A node with no Conflict elements ends up with no conflicts, not the default
         ' one.
-        Me._Conflicts.ClearDirect()
+        Me._Conflicts.Clear()
         For Each xmlNodeConflicts As System.Xml.XmlNode In xmlNode.SelectNodes("Conflict")
             ' SetDefaults is False so each conflict gets only what its XML supplies. Its defaults
             ' are not applied first.

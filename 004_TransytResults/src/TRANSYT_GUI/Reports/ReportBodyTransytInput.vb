@@ -630,13 +630,13 @@ Namespace TRANSYT_GUI.Reports
 				If (trafficType = -1) Then
 					' Only the Vehicles and Pcu flow types assign flowsList in this Select Case.
 					Select Case (transytDataFile.UnitManager.TrafficInput.FlowType)
-						Case FlagState.Vehicles
+						Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
 							' Each flow element must hold exactly one FlowsAndResults entry for
 							' timeSegmentIndex, because Single throws when it finds none or more
 							' than one. The flow is read in vehicles or PCU to match the unit the
 							' user chose for traffic input.
 							flowsList = bulkFlowValues.BuildNestedDictionary(flows.Flowelement.ToList(), AddressOf getkeysFlow, Function(f) f.FlowsAndResults.Where(Function(y) y.AttTimesegment.Value = timeSegmentIndex).Single().NormalFlowVeh)
-						Case FlagState.Pcu
+						Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
 							flowsList = bulkFlowValues.BuildNestedDictionary(flows.Flowelement.ToList(), AddressOf getkeysFlow, Function(f) f.FlowsAndResults.Where(Function(y) y.AttTimesegment.Value = timeSegmentIndex).Single().NormalFlowPCU)
 					End Select
 				Else

@@ -909,7 +909,7 @@ Public MustInherit Class TrafficInputUnitsBase
     ''' <summary>
     ''' This family supplies only a label and a FlowType. Its numeric conversions always throw.
     ''' </summary>
-    Public MustOverride ReadOnly Property FlowType() As FlagState
+    Public MustOverride ReadOnly Property FlowType() As TransytResults.TrafficUnitsSetting.TrafficUnit
 
     Protected Sub New()
         MyBase.New()
@@ -936,9 +936,9 @@ Friend Class PcuTrafficInputUnits
         Return Localisation.Translator.Translate("PCU")
     End Function
 
-    Public Overrides ReadOnly Property FlowType() As FlagState
+    Public Overrides ReadOnly Property FlowType() As TransytResults.TrafficUnitsSetting.TrafficUnit
         Get
-            Return FlagState.Pcu
+            Return TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
         End Get
     End Property
 
@@ -953,9 +953,9 @@ Friend Class VehicleTrafficInputUnits
         Return Localisation.Translator.Translate("Veh")
     End Function
 
-    Public Overrides ReadOnly Property FlowType() As FlagState
+    Public Overrides ReadOnly Property FlowType() As TransytResults.TrafficUnitsSetting.TrafficUnit
         Get
-            Return FlagState.Vehicle
+            Return TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
         End Get
     End Property
 End Class
@@ -1001,7 +1001,7 @@ Public MustInherit Class TrafficResultsUnitsBase
     ''' <summary>
     ''' Tells callers whether the result values are PCU or vehicles.
     ''' </summary>
-    Public MustOverride ReadOnly Property FlowType() As FlagState
+    Public MustOverride ReadOnly Property FlowType() As TransytResults.TrafficUnitsSetting.TrafficUnit
 
     Protected Sub New()
         MyBase.New()
@@ -1048,9 +1048,9 @@ Friend Class PcuTrafficResultsUnits
         Return Localisation.Translator.Translate("PCU")
     End Function
 
-    Public Overrides ReadOnly Property FlowType() As FlagState
+    Public Overrides ReadOnly Property FlowType() As TransytResults.TrafficUnitsSetting.TrafficUnit
         Get
-            Return FlagState.Pcu
+            Return TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
         End Get
     End Property
 End Class
@@ -1095,9 +1095,9 @@ Friend Class VehicleTrafficResultsUnits
         Return Localisation.Translator.Translate("Veh")
     End Function
 
-    Public Overrides ReadOnly Property FlowType() As FlagState
+    Public Overrides ReadOnly Property FlowType() As TransytResults.TrafficUnitsSetting.TrafficUnit
         Get
-            Return FlagState.Vehicle
+            Return TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
         End Get
     End Property
 End Class

@@ -44,12 +44,12 @@ Class TransytFlowRecalculator
 
       DisplaySettingsApplier.ApplyUserSettings(dataFileTransyt)
 
-      ' The unit setting decides whether stored values are read as flows or densities. Both
+      ' The input unit setting decides whether the stored totals are read as vehicles or PCU. Both
       ' branches write the same PCU and vehicle fields.
-      Dim fta As FlagState = dataFileTransyt.UnitManager.TrafficInput.FlowType
+      Dim fta As TransytResults.TrafficUnitsSetting.TrafficUnit = dataFileTransyt.UnitManager.TrafficInput.FlowType
 
       Select Case fta
-         Case FlagState.Flow
+         Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
             For Each l As Link In dataFileTransyt.TransytData.Network.Links.Links
                For Each iFlow As LinkFlow In l.Flows.Flowss
                   Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetVehFlow(dataFile), iFlow.PCUFactor.Value)
@@ -68,7 +68,7 @@ Class TransytFlowRecalculator
                Next
             Next
 
-         Case FlagState.Density
+         Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
             For Each l As Link In dataFileTransyt.TransytData.Network.Links.Links
                For Each iFlow As LinkFlow In l.Flows.Flowss
                   Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetPcuFlow(dataFile), iFlow.PCUFactor.Value)
@@ -123,7 +123,7 @@ Class TransytFlowRecalculator
       fta = dataFileTransyt.UnitManager.TrafficInput.FlowType
 
       Select Case fta
-         Case FlagState.Flow
+         Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
             For Each m As IFlowAndResult2 In iMatrices
                ' This runs once per flow result. The old single normal flow is moved into the
                ' first per-type entry, and the flag is set so the move is not repeated.
@@ -156,7 +156,7 @@ Class TransytFlowRecalculator
                m.TramFlowVeh.Value = tF.veh
             Next
 
-         Case FlagState.Density
+         Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
             For Each m As IFlowAndResult2 In iMatrices
                If Not m.NewNormalStorage.Value Then
                   m.NormalFlows.First.NormalFlow.SetPcuFlow(dataFile, m.NormalFlow.GetPcuFlow(dataFile))
@@ -204,7 +204,7 @@ Class TransytFlowRecalculator
       fta = dataFileTransyt.UnitManager.TrafficInput.FlowType
 
       Select Case fta
-         Case FlagState.Flow
+         Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
             For Each t As Tuple(Of IAssignmentPath, IFlowMatrix) In pMatrices
                Dim p As IAssignmentPath = t.Item1, m As IFlowMatrix = t.Item2
 
@@ -254,7 +254,7 @@ Class TransytFlowRecalculator
                End If
             Next
 
-         Case FlagState.Density
+         Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
             For Each t As Tuple(Of IAssignmentPath, IFlowMatrix) In pMatrices
                Dim p As IAssignmentPath = t.Item1, m As IFlowMatrix = t.Item2
 

@@ -468,12 +468,12 @@ Partial Public Class frmODMatrixData
             Select Case tabControlFlows.SelectedTab.Name 'which flow/journey time are we on
                 Case tabFlowsCars.Name
                     Select Case dataFileTransyt.UnitManager.TrafficInput.FlowType
-                        Case FlagState.PCU
+                        Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
                             tabResultantFlows = builder.BuildNestedDictionary(
                                 matrix.FlowMatrix.Flowelements,
                                 AddressOf _resultantFlowsHelper.GetFromToLocations,
                                 AddressOf _resultantFlowsHelper.GetFixedPcuFlow)
-                        Case FlagState.Vehicles
+                        Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
                             tabResultantFlows = builder.BuildNestedDictionary(
                                 matrix.FlowMatrix.Flowelements,
                                 AddressOf _resultantFlowsHelper.GetFromToLocations,
