@@ -6,7 +6,7 @@ Namespace TRANSYTDataModel
     ''' </summary>
     Public Function SelectSignalPhases(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.SignalPhase)
       ' Phases of all controller streams are joined in controller stream order.
-      Return network.ControllerStreams.ControllerStreams.SelectMany(Function(x) x.Phases).ToArray
+      Return network.ControllerStreams.ControllerStreams.SelectMany(Function(x) x.Phases.Phases).ToArray
     End Function
 
     Public Function SelectProperties(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.Properties)
@@ -18,7 +18,7 @@ Namespace TRANSYTDataModel
       ' Each result is paired with its controller stream only while filtering, and the pairing is
       ' then dropped, so callers get bare results. A controller stream can add any number of
       ' results, or none.
-      Return network.ControllerStreams.ControllerStreams.SelectMany(Function(xCtrlrs) xCtrlrs.Results, Function(xCtrlrs, xCtrlrsResult) New ControllerResultGrouping(Of TRANSYTData.ControllerStream, TRANSYTData.ControllerStreamResults)(xCtrlrs, xCtrlrsResult)).Where(Function(x) _cFilter(x.second)).Select(Function(x) x.second).ToArray
+      Return network.ControllerStreams.ControllerStreams.SelectMany(Function(xCtrlrs) xCtrlrs.Resultss, Function(xCtrlrs, xCtrlrsResult) Tuple.Create(xCtrlrs, xCtrlrsResult)).Where(Function(x) _cFilter(x.Item2)).Select(Function(x) x.Item2).ToArray
     End Function
 
     Public Function SelectOptimisations(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.Optimisation)
@@ -26,34 +26,34 @@ Namespace TRANSYTDataModel
     End Function
 
     Public Function SelectAllMovementsConflicts(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.AllMovementsConflict)
-      ' Traffic streams whose AllMovementsConflicts is Nothing are skipped.
-      Return GetTrafficStreams(network).Where(Function(x) x.AllMovementsConflicts Is Nothing = False).SelectMany(Function(xStream) xStream.AllMovementsConflicts, Function(xStream, xConf) xConf).ToArray
+      ' Traffic streams whose give-way data is Nothing are skipped.
+      Return GetTrafficStreams(network).Where(Function(x) x.GiveWayData Is Nothing = False).SelectMany(Function(xStream) xStream.GiveWayData.AllMovements.Conflicts, Function(xStream, xConf) xConf).ToArray
     End Function
 
     Public Function SelectMovements(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.Movement)
-      ' Traffic streams whose Movements is Nothing are skipped, not counted as empty.
-      Return GetTrafficStreams(network).Where(Function(x) x.Movements Is Nothing = False).SelectMany(Function(xStream) xStream.Movements, Function(xStream, xMov) xMov).ToArray
+      ' Traffic streams whose give-way data is Nothing are skipped, not counted as empty.
+      Return GetTrafficStreams(network).Where(Function(x) x.GiveWayData Is Nothing = False).SelectMany(Function(xStream) xStream.GiveWayData.Movements, Function(xStream, xMov) xMov).ToArray
     End Function
 
     Public Function SelectMovementConflicts(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.MovementConflict)
       ' Conflicts come out grouped by movement, in traffic stream order, then movement order.
-      Return GetTrafficStreams(network).Where(Function(x) x.Movements Is Nothing = False).SelectMany(Function(xTrStr) xTrStr.Movements, Function(xTrStr, xMov) New MovementGrouping(Of TRANSYTData.TrafficStream, TRANSYTData.Movement)(xTrStr, xMov)).SelectMany(Function(xMov) xMov.second.MovementConflicts, Function(xMov, xMovC) xMovC).ToArray
+      Return GetTrafficStreams(network).Where(Function(x) x.GiveWayData Is Nothing = False).SelectMany(Function(xTrStr) xTrStr.GiveWayData.Movements, Function(xTrStr, xMov) Tuple.Create(xTrStr, xMov)).SelectMany(Function(xMov) xMov.Item2.Conflicts, Function(xMov, xMovC) xMovC).ToArray
     End Function
 
     Public Function SelectPedestrianConflicts(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.ConflictsConflict)
-      Return network.PedestrianCrossings.PedestrianCrossings.SelectMany(Function(xPedCross) xPedCross.Conflicts, Function(xPedCross, xConf) xConf).ToArray
+      Return network.PedestrianCrossings.PedestrianCrossings.SelectMany(Function(xPedCross) xPedCross.Conflicts.Conflicts, Function(xPedCross, xConf) xConf).ToArray
     End Function
 
     Public Function SelectBusesPerPath(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.BusesPerPath)
-      Return GetTrafficStreams(network).SelectMany(Function(xTrStream) xTrStream.BusesPerPaths, Function(xTrStream, xBusesPerPath) xBusesPerPath).ToArray
+      Return GetTrafficStreams(network).SelectMany(Function(xTrStream) xTrStream.Buses.PerPaths, Function(xTrStream, xBusesPerPath) xBusesPerPath).ToArray
     End Function
 
     Public Function SelectTramsPerPath(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.TramsPerPath)
-      Return GetTrafficStreams(network).SelectMany(Function(xTrStream) xTrStream.TramsPerPaths, Function(xTrStream, xTramsPerPath) xTramsPerPath).ToArray
+      Return GetTrafficStreams(network).SelectMany(Function(xTrStream) xTrStream.Trams.PerPaths, Function(xTrStream, xTramsPerPath) xTramsPerPath).ToArray
     End Function
 
     Public Function SelectNormalPerPath(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.NormalPerPath)
-      Return GetTrafficStreams(network).SelectMany(Function(xTrStream) xTrStream.NormalPerPaths, Function(xTrStream, xNormalPerPath) xNormalPerPath).ToArray
+      Return GetTrafficStreams(network).SelectMany(Function(xTrStream) xTrStream.Normal.PerPaths, Function(xTrStream, xNormalPerPath) xNormalPerPath).ToArray
     End Function
 
     Public Function SelectNormals(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.Normal)
@@ -63,7 +63,7 @@ Namespace TRANSYTDataModel
     End Function
 
     Public Function SelectNormalAdvanced(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.NormalAdvanced)
-      Return GetTrafficStreams(network).Select(Of TRANSYTData.NormalAdvanced)(Function(xTrStream) xTrStream.NormalAdvanced).ToArray
+      Return GetTrafficStreams(network).Select(Of TRANSYTData.NormalAdvanced)(Function(xTrStream) xTrStream.Normal.Advanced).ToArray
     End Function
 
     Public Function SelectBuses(network As TRANSYTData.Network) As ICollection(Of TRANSYTData.Buses)

@@ -13,7 +13,7 @@ Partial Public Module ReportPartialHelpers
         Dim instance = GetTrafficStreams(network)
         ' One element per stream, in the same order; no Where, so a stream whose property is
         ' Nothing gives a Nothing element.
-        Return (From x In instance Select x.BusesAdvanced).ToArray()
+        Return (From x In instance Select x.Buses.Advanced).ToArray()
     End Function
 
     Public Function GetTrams(network As Network) As ICollection(Of Trams)
@@ -23,37 +23,37 @@ Partial Public Module ReportPartialHelpers
 
     Public Function GetTramsAdvanced(network As Network) As ICollection(Of TramsAdvanced)
         Dim instance = GetTrafficStreams(network)
-        Return (From x In instance Select x.TramsAdvanced).ToArray()
+        Return (From x In instance Select x.Trams.Advanced).ToArray()
     End Function
 
     Public Function GetTrafficStreamModellingsAdvanced(network As Network) As ICollection(Of TrafficStreamModellingAdvanced)
         Dim instance = GetTrafficStreams(network)
-        Return (From x In instance Select x.TrafficStreamModellingAdvanced).ToArray()
+        Return (From x In instance Select x.Modelling.Advanced).ToArray()
     End Function
 
     Public Function GetTrafficStreamSources2(network As Network) As ICollection(Of TrafficStreamSourcesSource)
         Dim instance = GetTrafficStreams(network)
         ' Flattens every stream's sources into one list; a stream with no sources adds nothing.
-        Return (From x In instance From y In x.TrafficStreamSources Select y).ToArray()
+        Return (From x In instance From y In x.Sources.Sources Select y).ToArray()
     End Function
 
     Public Function GetTrafficStreamSourceEntries(network As Network) As ICollection(Of TrafficStreamSourcesEntry)
         Dim instance = GetTrafficStreams(network)
         ' Unlike GetTrafficStreamSources2, this does not flatten: it yields one sources entry per
         ' traffic stream, in stream order, not the individual sources.
-        Return (From x In instance Select x.TrafficStreamSources).ToArray()
+        Return (From x In instance Select x.Sources.Entry).ToArray()
     End Function
 
     Public Function GetTrafficStreamGiveWayData(network As Network) As ICollection(Of TrafficStreamGiveWayData)
         Dim instance = GetTrafficStreams(network)
-        ' Only streams whose Intergreen flag is True contribute, so this array can be shorter than
+        ' Only streams that hold give-way data contribute, so this array can be shorter than
         ' GetTrafficStreams and indexes need not line up.
-        Return (From x In instance Where x.Intergreen Select x.TrafficStreamGiveWayData).ToArray()
+        Return (From x In instance Where x.GiveWayData IsNot Nothing Select x.GiveWayData).ToArray()
     End Function
 
     Public Function GetTrafficStreamModellings(network As Network) As ICollection(Of TrafficStreamModelling)
         Dim instance = GetTrafficStreams(network)
-        Return (From x In instance Select x.TrafficStreamModelling).ToArray()
+        Return (From x In instance Select x.Modelling).ToArray()
     End Function
 
     ''' <summary>
@@ -62,12 +62,12 @@ Partial Public Module ReportPartialHelpers
     ''' are not seen.
     ''' </summary>
     Public Function GetTrafficStreams(network As Network) As ICollection(Of TrafficStream)
-        Return (From x In network.Arms.Arms From y In x.TrafficStreams Select y).ToArray()
+        Return (From x In network.Arms.Arms From y In x.TrafficStreams.TrafficStreams Select y).ToArray()
     End Function
 
     Public Function GetTrafficStreamSignals(network As Network) As ICollection(Of TrafficStreamSignals)
         Dim instance = network.Arms.Arms
-        Return (From x In instance From y In x.TrafficStreams Select y.TrafficStreamSignals).ToArray()
+        Return (From x In instance From y In x.TrafficStreams.TrafficStreams Select y.Signals).ToArray()
     End Function
 
     Public Function GetPedestrianCrossings(network As Network) As ICollection(Of PedestrianCrossing)
@@ -82,36 +82,36 @@ Partial Public Module ReportPartialHelpers
 
     Public Function GetPedestrianCrossingSignals(network As Network) As ICollection(Of PedestrianCrossingSignals)
         Dim instance = network.PedestrianCrossings.PedestrianCrossings
-        Return (From x In instance Select x.PedestrianCrossingSignals).ToArray()
+        Return (From x In instance Select x.Signals).ToArray()
     End Function
 
     Public Function GetSideModellings(network As Network) As ICollection(Of SideModelling)
         Dim instance = network.PedestrianCrossings.PedestrianCrossings
-        Return (From x In instance From y In x.Sides Select y.SideModelling).ToArray()
+        Return (From x In instance From y In x.Sides Select y.Modelling).ToArray()
     End Function
 
     Public Function GetLinkFlares(network As Network) As ICollection(Of LinkFlaresFlare)
         Dim instance = network.Links.Links
-        Return (From x In instance From y In x.FlareData Select y).ToArray()
+        Return (From x In instance From y In x.Flares.Flares Select y).ToArray()
     End Function
 
     Public Function GetLinkGiveWayDataConflicts(network As Network) As ICollection(Of LinkGiveWayDataConflict)
         Dim instance = network.Links.Links
-        ' Links whose IntergreenMatrix flag is False contribute no conflicts; the others add all
-        ' of theirs, in link order.
-        Return (From x In instance Where x.IntergreenMatrix From y In x.GiveWayData.Conflicts Select y).ToArray()
+        ' Links without give-way data contribute no conflicts; the others add all of theirs, in
+        ' link order.
+        Return (From x In instance Where x.GiveWayData IsNot Nothing From y In x.GiveWayData.Conflicts Select y).ToArray()
     End Function
 
     Public Function GetTrafficStreamFlares(network As Network) As ICollection(Of TrafficStreamFlaresFlare)
         Dim instance = GetTrafficStreams(network)
-        Return (From x In instance From y In x.TrafficStreamFlares Select y).ToArray()
+        Return (From x In instance From y In x.Flares.Flares Select y).ToArray()
     End Function
 
     Public Function GetLinkModellingsAdvanced(network As Network) As ICollection(Of LinkModellingAdvanced)
         Dim instance = network.Links.Links
         ' Only links with Modelling set are included, so positions do not match
         ' network.Links.Links.
-        Return (From x In instance Where x.Modelling Select x.ModellingAdvanced).ToArray()
+        Return (From x In instance Where x.Modelling IsNot Nothing Select x.Modelling.Advanced).ToArray()
     End Function
 
 #End Region

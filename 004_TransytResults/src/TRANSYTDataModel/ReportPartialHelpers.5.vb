@@ -5,24 +5,23 @@ Imports TRANSYTDataModel.TRANSYTData
 Namespace TRANSYTDataModel
     Partial Public Module ReportPartialHelpers
         Public Function GetLinkModellingsOfLinks(ByVal network As TRANSYTData.Network) As ICollection(Of LinkModellingAdvanced)
-            ' Links with a detector are split by UseGeometryLinkFlows between this list and
-            ' GetLinkModellingsOfOtherLinks.
+            ' Bus links here, tram links in GetLinkModellingsOfOtherLinks.
             Return (From link In network.Links.Links
-                Where link.DetectorNotNull() And link.UseGeometryLinkFlows.Value
-                Select New LinkModellingAdvanced(link)).ToArray()
+                Where link.Modelling IsNot Nothing And link.IsBusLink
+                Select link.Modelling.Advanced).ToArray()
         End Function
 
         Public Function GetLinkModellingsOfOtherLinks(ByVal network As TRANSYTData.Network) As ICollection(Of LinkModellingAdvanced)
             Return (From link In network.Links.Links
-                Where link.DetectorNotNull() AndAlso Not link.UseGeometryLinkFlows.Value
-                Select New LinkModellingAdvanced(link)).ToArray()
+                Where link.Modelling IsNot Nothing AndAlso link.IsTramLink
+                Select link.Modelling.Advanced).ToArray()
         End Function
 
         Public Function GetFilteredTrafficStreamResults(ByVal network As TRANSYTData.Network, ByVal predicate As Func(Of TrafficStreamResults, Boolean)) As ICollection(Of TrafficStreamResults)
             ' Yields one entry per stream per demand set, so a stream can appear several times or
             ' not at all.
             Return (From stream In GetTrafficStreams(network)
-                From streamResults In stream.TrafficStreamResults.ByDemandSet
+                From streamResults In stream.Resultss
                 Where predicate(streamResults)
                 Select streamResults).ToArray()
         End Function
@@ -31,19 +30,19 @@ Namespace TRANSYTDataModel
             ' Results are flattened from crossing to side to demand set and keep that order.
             Return (From pc In GetPedestrianCrossings(network)
                 From side In pc.Sides
-                From sideResults In side.SideResults.ByDemandSet
+                From sideResults In side.Resultss
                 Where predicate(sideResults)
                 Select sideResults).ToArray()
         End Function
 
         Public Function GetTrafficStreams2(ByVal network As TRANSYTData.Network) As ICollection(Of TrafficStream)
             Return (From stream In GetTrafficStreams(network)
-                Where stream.Allow
+                Where stream IsNot Nothing
                 Select stream).ToArray()
         End Function
 
         Public Function GetTrafficStreamSummaries(ByVal network As TRANSYTData.Network, ByVal timePeriodNumber As Integer) As ICollection(Of FlowSummary)
-            ' Unlike GetTrafficStreams2, this does not check Allow, so every stream gets a summary
+            ' Unlike GetTrafficStreams2, this does not skip Nothing, so every stream gets a summary
             ' for the given time period.
             Return (From stream In GetTrafficStreams(network)
                 Select New FlowSummary(stream, timePeriodNumber)).ToArray()
@@ -63,8 +62,8 @@ Namespace TRANSYTDataModel
 
         Public Function GetPathSegments(ByVal network As TRANSYTData.Network) As ICollection(Of TRANSYTData.PathSegmentsPathSegment)
             Return (From arm In network.Arms.Arms
-                From stream In arm.GetTrafficStreamsArmNotNull()
-                From pathSegment In stream.PathSegments.PathSegment
+                From stream In arm.TrafficStreams.TrafficStreams
+                From pathSegment In stream.PathSegments.PathSegments
                 Select pathSegment).ToArray()
         End Function
 
@@ -75,16 +74,15 @@ Namespace TRANSYTDataModel
         End Function
 
         Public Function GetPriorityTJunctions(ByVal network As TRANSYTData.Network) As ICollection(Of TJunction)
-            ' Only junctions whose approach road is major are listed here. Minor ones go to
-            ' GetTJunctionsOfPriorityCopy.
+            ' Every T-junction of the network, as GetTJunctionsOfPriorityCopy.
             Return (From tJuction In network.Priority.TJunctions.TJunctions
-                Where tJuction.ApproachRoad.IsMajor()
+                Where tJuction IsNot Nothing
                 Select tJuction).ToArray()
         End Function
 
         Public Function GetTJunctionsOfPriorityCopy(ByVal network As TRANSYTData.Network) As ICollection(Of TJunction)
             Return (From tJuction In network.Priority.TJunctions.TJunctions
-                Where tJuction.ApproachRoad.IsMinor()
+                Where tJuction IsNot Nothing
                 Select tJuction).ToArray()
         End Function
     End Module

@@ -8,40 +8,39 @@ Partial Public Module ReportPartialHelpers
 
 #Region "Priority"
     ''' <summary>
-    ''' Flattens every roundabout's approaches into one array in roundabout order, skipping null
-    ''' approaches.
+    ''' Flattens every roundabout's entries into one array in roundabout order, skipping null
+    ''' entries.
     ''' </summary>
     Public Function GetRoundaboutEntries2(network As Network) As ICollection(Of EntriesEntry)
-        Return (From rb In network.Priority.Roundabouts.Roundabouts, approach In rb.GetApproaches()
+        Return (From rb In network.Priority.Roundabouts.Roundabouts, approach In rb.Entries.Entrys
                 Where approach IsNot Nothing
                 Select approach).ToArray()
 
     End Function
 
     ''' <summary>
-    ''' Lists the exits, not the approaches, of every roundabout, skipping null exits.
+    ''' The same entries as GetRoundaboutEntries2, skipping null entries.
     ''' </summary>
     Public Function GetRoundaboutEntriesSecondary(network As Network) As ICollection(Of EntriesEntry)
-        Return (From rb In network.Priority.Roundabouts.Roundabouts, [exit] In rb.GetExits()
+        Return (From rb In network.Priority.Roundabouts.Roundabouts, [exit] In rb.Entries.Entrys
                 Where [exit] IsNot Nothing
                 Select [exit]).ToArray()
 
     End Function
 
     ''' <summary>
-    ''' With the secondary list, every crossroad lands in exactly one list: at least one
-    ''' intersection item here, none there.
+    ''' Every crossroad of the network, as the secondary list.
     ''' </summary>
     Public Function GetFilteredCrossRoads(network As Network) As IList(Of CrossRoad)
         Return (From intersecion In network.Priority.CrossRoads.CrossRoads
-                Where intersecion.IntersectionItems.Count >= 1
+                Where intersecion IsNot Nothing
                 Select intersecion).ToList()
 
     End Function
 
     Public Function GetFilteredCrossRoadsSecondary(network As Network) As IList(Of CrossRoad)
         Return (From intersecion In network.Priority.CrossRoads.CrossRoads
-                Where intersecion.IntersectionItems.Count = 0
+                Where intersecion IsNot Nothing
                 Select intersecion).ToList()
 
     End Function
@@ -52,13 +51,13 @@ Partial Public Module ReportPartialHelpers
     ''' </summary>
     Public Function GetAssignmentMatrixLocations(pNetwork As Network) As ICollection(Of AssignmentMatrixLocationsLocation)
         Return (From matrix In pNetwork.AssignmentMatrices.AssignmentMatrixs,
-            location In matrix.Locations.Location
+            location In matrix.Locations.Locations
              Select location).ToArray()
     End Function
 
     Public Function GetODMatrixLocations(pNetwork As Network) As ICollection(Of ODMatrixLocationsLocation)
         Return (From matrix In pNetwork.ODMatrices.ODMatrixs,
-            location In matrix.Locations.Location
+            location In matrix.Locations.Locations
              Select location).ToArray()
     End Function
 

@@ -15,7 +15,7 @@ Partial Public Module ReportPartialHelpers
         If TypeOf vehicleFuelResult Is AssignmentFlowResult Then
             ' Assignment results have their own per-vehicle-type lookup, so this type is checked
             ' first.
-            odourResult = DirectCast(vehicleFuelResult, AssignmentFlowResult).AddChild(vehicleType)
+            odourResult = DirectCast(vehicleFuelResult, AssignmentFlowResult).GetFlow(vehicleType)
         Else
             odourResult = DirectCast(vehicleFuelResult, FlowsAndResults2).GetFlow(vehicleType)
         End If

@@ -24,49 +24,49 @@ Public Class AssignmentFlowResult
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property AttTimesegment As DataTypes.ReportedIntField Implements Core.ITimeSegmentItem.AttTimesegment
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NewNormalStorage As DataTypes.BoolDataItem
+    Public ReadOnly Property NewNormalStorage As DataTypes.BoolDataItem Implements IFlowAndResult2.NewNormalStorage
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalFlow As DataTypes.PcuFlowItem
+    Public ReadOnly Property NormalFlow As DataTypes.PcuFlowItem Implements IFlowAndResult2.NormalFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalFlowPCU As DataTypes.FlowPcuNode
+    Public ReadOnly Property NormalFlowPCU As DataTypes.FlowPcuNode Implements IFlowAndResult2.NormalFlowPCU
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalFlowVeh As DataTypes.FlowNode
+    Public ReadOnly Property NormalFlowVeh As DataTypes.FlowNode Implements IFlowAndResult2.NormalFlowVeh
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ExcelRef As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusFlow As DataTypes.PcuFlowItem
+    Public ReadOnly Property BusFlow As DataTypes.PcuFlowItem Implements IFlowAndResult2.BusFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusFlowPCU As DataTypes.FlowPcuNode
+    Public ReadOnly Property BusFlowPCU As DataTypes.FlowPcuNode Implements IFlowAndResult2.BusFlowPCU
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusFlowVeh As DataTypes.FlowNode
+    Public ReadOnly Property BusFlowVeh As DataTypes.FlowNode Implements IFlowAndResult2.BusFlowVeh
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramFlow As DataTypes.PcuFlowItem
+    Public ReadOnly Property TramFlow As DataTypes.PcuFlowItem Implements IFlowAndResult2.TramFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramFlowPCU As DataTypes.FlowPcuNode
+    Public ReadOnly Property TramFlowPCU As DataTypes.FlowPcuNode Implements IFlowAndResult2.TramFlowPCU
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramFlowVeh As DataTypes.FlowNode
+    Public ReadOnly Property TramFlowVeh As DataTypes.FlowNode Implements IFlowAndResult2.TramFlowVeh
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianFlow As DataTypes.FlowPcuNode
+    Public ReadOnly Property PedestrianFlow As DataTypes.FlowPcuNode Implements IFlowAndResult2.PedestrianFlow
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AvgJourneyTime As DataTypes.SecondMetricItemB
+    Public ReadOnly Property AvgJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.AvgJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalJourneyTime As DataTypes.SecondMetricItemB
+    Public ReadOnly Property NormalJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.NormalJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusJourneyTime As DataTypes.SecondMetricItemB
+    Public ReadOnly Property BusJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.BusJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramJourneyTime As DataTypes.SecondMetricItemB
+    Public ReadOnly Property TramJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.TramJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianJourneyTime As DataTypes.SecondMetricItemB
+    Public ReadOnly Property PedestrianJourneyTime As DataTypes.SecondMetricItemB Implements IFlowAndResult2.PedestrianJourneyTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AvgJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property AvgJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.AvgJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property NormalJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.NormalJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property BusJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.BusJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property TramJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.TramJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property PedestrianJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.PedestrianJourneyDist
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
     Private WithEvents _NormalFlowss As Core.CollectionNode(Of TRANSYTDataModel.TRANSYTData.AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)
@@ -274,6 +274,23 @@ Public Class AssignmentFlowResult
         Next
         writer.WriteLine("</FlowsAndResults>")
     End Sub
+
+    ''' <summary>
+    ''' The flow item of one vehicle type: buses, trams or pedestrians. General traffic (Kind0) has
+    ''' no single item here and throws, as on FlowsAndResults2.
+    ''' </summary>
+    Public Function GetFlow(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As DataTypes.DoubleField
+        Select Case vehicleType
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind1
+                Return Me.BusFlow
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind2
+                Return Me.TramFlow
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind3
+                Return Me.PedestrianFlow
+            Case Else
+                Throw New NotImplementedException("Unsupported vehicle type.")
+        End Select
+    End Function
 
     ''' <summary>Passes a child's change on with the child kept as sender.</summary>
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _NormalFlowss.DataChangedEvent

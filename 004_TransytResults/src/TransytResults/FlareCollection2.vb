@@ -149,7 +149,6 @@ Public Class FlareCollection2
         _Flares.Clear()
         ' Loads from the node: each Flare child becomes a Flare5 built without defaults; the
         ' flares held before are cleared first.
-
         For Each currentXMLNode As System.Xml.XmlNode In xmlFragmentIn.SelectNodes("Flare")
 
             Dim newClass As New Flare5(Me, False)

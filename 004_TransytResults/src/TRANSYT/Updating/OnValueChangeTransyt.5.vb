@@ -127,9 +127,9 @@ Partial Public Class OnValueChangeTransyt
 
             Dim resultantStagesDataModels As New SignalControllerModel(dataFileTransyt, updatedGreenPeriod.Parent.Parent.Parent.Parent)
             resultantStagesDataModels.ApplyFirstStageSequence()
-            ' With no manipulation mode, the edit stays as entered. Nothing dependent is
+            ' In stage-based mode (Off), the edit stays as entered. Nothing dependent is
             ' recalculated and nothing is saved.
-            If resultantStagesDataModels.SignalsManipulationMode = SignalControllerModel.enumSignalsManipulationMode.noMode Then
+            If resultantStagesDataModels.SignalsManipulationMode = App.SignalDefaults.StreamSettingsConverter.ManipulationMode.Off Then
                 Return
             End If
 
@@ -155,7 +155,7 @@ Partial Public Class OnValueChangeTransyt
 
             Dim resultantStagesDataModels As New SignalControllerModel(dataFileTransyt, updatedGreenPeriod.Parent.Parent.Parent.Parent)
             resultantStagesDataModels.ApplyFirstStageSequence()
-            If resultantStagesDataModels.SignalsManipulationMode = SignalControllerModel.enumSignalsManipulationMode.noMode Then
+            If resultantStagesDataModels.SignalsManipulationMode = App.SignalDefaults.StreamSettingsConverter.ManipulationMode.Off Then
                 Return
             End If
 
