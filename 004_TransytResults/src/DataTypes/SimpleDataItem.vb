@@ -71,7 +71,7 @@ Public Class SimpleDataItem
         'loop thru the entries in the Set
         For Each xmlNodeS As Xml.XmlNode In xmlNode.SelectNodes("AnalysisSetData")
             'Get the index of the set
-            Dim num As Integer = XmlHelpers.UtilXmlIO.ReadInteger(xmlNodeS.Attributes("Index").InnerText)
+            Dim num As Integer = XmlHelpers.UtilXmlIO.ParseInteger(xmlNodeS.Attributes("Index").InnerText)
             'get the string from within the InnerXml node.
             Dim strInnerXml As String = xmlNodeS.SelectSingleNode("InnerXML").InnerText
             ' A set with empty InnerXML gets no entry, so it is dropped on the next write.

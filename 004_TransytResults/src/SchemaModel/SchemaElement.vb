@@ -786,7 +786,7 @@ Public Class SchemaElement
         Get
             ' Presentation rules and translation run on every read, over the name fixed in the
             ' constructor.
-            Return Translator.Translate(PresentationRulesProvider.SchemaPresentationRules.GetDisplayName(Me, Me.value_DisplayName))
+            Return Translator.Translate(PresentationRulesProvider.SchemaPresentationRules.FormatSchemaValue(Me, Me.value_DisplayName))
         End Get
     End Property
 

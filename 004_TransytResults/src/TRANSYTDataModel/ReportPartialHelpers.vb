@@ -29,7 +29,7 @@ Partial Public Module ReportPartialHelpers
     ''' </summary>
     Public Function GetRoundaboutEntries(net As TRANSYTData.Network) As ICollection(Of TRANSYTData.EntriesEntry)
         Return (From rb In net.Priority.Roundabouts.Roundabouts
-                From rblnk In rb.Entries
+                From rblnk In rb.Entries.Entrys
                 Select rblnk) _
             .ToArray
     End Function
@@ -61,25 +61,25 @@ Partial Public Module ReportPartialHelpers
     ''' </summary>
     Public Function GetCrossRoadMajorRoadsA(ByVal net As TRANSYTData.Network) As IList(Of TRANSYTData.MajorRoadA)
         Return (From junc In net.Priority.CrossRoads.CrossRoads
-                From mrl In junc.MajorRoadsA
+                From mrl In junc.MajorRoadAs
                 Select mrl).ToList
     End Function
 
     Public Function GetCrossRoadMajorRoadsC(ByVal net As TRANSYTData.Network) As IList(Of TRANSYTData.MajorRoadC)
         Return (From junc In net.Priority.CrossRoads.CrossRoads
-                From mrl In junc.MajorRoadsC
+                From mrl In junc.MajorRoadCs
                 Select mrl).ToList
     End Function
 
     Public Function GetCrossRoadMinorRoadsB(ByVal net As TRANSYTData.Network) As IList(Of TRANSYTData.MinorRoadB)
         Return (From junc In net.Priority.CrossRoads.CrossRoads
-                From mrl In junc.MinorRoadsB
+                From mrl In junc.MinorRoadBs
                 Select mrl).ToList
     End Function
 
     Public Function GetCrossRoadMinorRoadsD(ByVal net As TRANSYTData.Network) As IList(Of TRANSYTData.MinorRoadD)
         Return (From junc In net.Priority.CrossRoads.CrossRoads
-                From mrl In junc.MinorRoadsD
+                From mrl In junc.MinorRoadDs
                 Select mrl).ToList
     End Function
 
@@ -90,30 +90,31 @@ Partial Public Module ReportPartialHelpers
     End Function
 
     ''' <summary>
-    ''' Only paths classified as normal flow are kept, so the result can be shorter than the path
-    ''' list. The bus, tram and pedestrian versions below follow the same rule for their own class.
+    ''' Only paths whose normal flow type is permitted are kept, so the result can be shorter than
+    ''' the path list. The bus, tram and pedestrian versions below follow the same rule for their
+    ''' own flow type.
     ''' </summary>
     Public Function GetNormalFlowPaths(matrix As TRANSYTData.ODMatrix) As ICollection(Of TRANSYTData.ODMatrixPathsPathNormalFlows)
         Return (From path In matrix.Paths.Paths
-                Where path.Classification = TRANSYTData.ODMatrixPathsPathClassification.NORMAL_FLOW
+                Where path.NormalFlows.PermittedFlowType.Value
                 Select path.NormalFlows).ToArray()
     End Function
 
     Public Function GetBusFlowPaths(matrix As TRANSYTData.ODMatrix) As ICollection(Of TRANSYTData.ODMatrixPathsPathBusFlows)
         Return (From path In matrix.Paths.Paths
-                Where path.Classification = TRANSYTData.ODMatrixPathsPathClassification.BUS_FLOW
+                Where path.BusFlows.PermittedFlowType.Value
                 Select path.BusFlows).ToArray()
     End Function
 
     Public Function GetTramFlowPaths(matrix As TRANSYTData.ODMatrix) As ICollection(Of TRANSYTData.ODMatrixPathsPathTramFlows)
         Return (From path In matrix.Paths.Paths
-                Where path.Classification = TRANSYTData.ODMatrixPathsPathClassification.TRAM_FLOW
+                Where path.TramFlows.PermittedFlowType.Value
                 Select path.TramFlows).ToArray()
     End Function
 
     Public Function GetPedestrianFlowPaths(matrix As TRANSYTData.ODMatrix) As ICollection(Of TRANSYTData.ODMatrixPathsPathPedestrianFlows)
         Return (From path In matrix.Paths.Paths
-                Where path.Classification = TRANSYTData.ODMatrixPathsPathClassification.PEDESTRIAN_FLOW
+                Where path.PedestrianFlows.PermittedFlowType.Value
                 Select path.PedestrianFlows).ToArray()
     End Function
 
@@ -130,7 +131,7 @@ Partial Public Module ReportPartialHelpers
     ''' </summary>
     Public Function GetPhaseDelays(ByVal netwk As TRANSYTData.Network) As ICollection(Of TRANSYTData.PhaseDelay)
         Return (From ctrlr In netwk.ControllerStreams.ControllerStreams
-                From phs In ctrlr.PhaseDelays
+                From phs In ctrlr.Delays.Delays
                 Select phs).ToArray
 
     End Function

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' Where the assignment matrix is drawn on the network diagram.
 ''' </summary>
 Public Class AssignmentMatrixNetcon
-    Implements IDisposable, Core.IModelObject, INetconType
+    Implements IDisposable, Core.IModelObject, INetconItem
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.AssignmentMatrix
@@ -21,7 +21,7 @@ Public Class AssignmentMatrixNetcon
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements INetconType.Position
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements INetconItem.Position
 
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.AssignmentMatrix)
         Me.New(parentIn, True)

@@ -233,7 +233,7 @@ Namespace Utilities
                 ' Only the last created node is selected, after a single refresh for the whole
                 ' batch.
                 If lastCreated IsNot Nothing Then
-                    dataFile.SelectedItems.SelectItem(Nothing, lastCreated)
+                    dataFile.SelectedItems.SetActiveDataNode(Nothing, lastCreated)
                 End If
 
             End If
@@ -266,7 +266,7 @@ Namespace Utilities
             Next
             dataFile.RaiseRefresh(True, Nothing)
             If lastCreated IsNot Nothing Then
-                dataFile.SelectedItems.SelectItem(Nothing, lastCreated)
+                dataFile.SelectedItems.SetActiveDataNode(Nothing, lastCreated)
             End If
 
         End Sub

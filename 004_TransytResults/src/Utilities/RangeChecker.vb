@@ -15,7 +15,7 @@ Friend Class RangeChecker
     Public Sub CheckMinMax(ByVal currentFile As Framework.DataFileNS.DataFile, ByVal bFix As Boolean)
 
         ' Status bar
-        App.Common.AppState.StatusManager.SetStatus(Localisation.Translator.Translate("Checking min/max values..."), True)
+        App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Checking min/max values..."), True)
 
         ' Create new Alert
         Dim oAlert As New App.Serialization.XmlDocumentNormalizer.ChangeLog
@@ -24,7 +24,7 @@ Friend Class RangeChecker
         Call _checkMinMaxNode(currentFile, currentFile.Data, oAlert)
 
         ' Reset the status
-        App.Common.AppState.StatusManager.ClearStatus()
+        App.Common.AppState.StatusManager.ResetStatus()
 
         ' Display the alerts
         App.Serialization.UpgradeMessages2.ShowChanges(currentFile.Data.AttVersionLastSavedFrom.Value, Not bFix, oAlert)

@@ -380,11 +380,11 @@ Namespace Framework.DataFileNS
 
                     ' Create a hierarchy from the XML
                     If Not silent Then
-                        AppState.StatusManager.DoingSomethingStart(Translator.Translate("Initialising data..."), True)
+                        AppState.StatusManager.ShowStatus(Translator.Translate("Initialising data..."), True)
                     End If
                     Me.LoadFromXml(xmlDocument)
                     If Not silent Then
-                        AppState.StatusManager.DoingSomethingEnd()
+                        AppState.StatusManager.ResetStatus()
                     End If
 
                     ' Check the product edition
@@ -398,11 +398,11 @@ Namespace Framework.DataFileNS
                     ' We have a Datamodel Object
 
                     If Not silent Then
-                        AppState.StatusManager.DoingSomethingStart(Translator.Translate("Initialising data..."), True)
+                        AppState.StatusManager.ShowStatus(Translator.Translate("Initialising data..."), True)
                     End If
                     Me.LoadFromDataModel(data)
                     If Not silent Then
-                        AppState.StatusManager.DoingSomethingEnd()
+                        AppState.StatusManager.ResetStatus()
                     End If
                 End If
 
@@ -582,16 +582,16 @@ Namespace Framework.DataFileNS
             Me.AnalysisSetManager.InitialiseSets(hard)
             Me.DemandSetManager.InitialiseSets(hard)
 
-            ' The time segment manager is updated both before and after InitialiseDataFile, so
-            ' UpdateDataFile sees segment state that reflects the initialised file.
+            ' The time segment manager is updated both before and after PreUpdate, so Update sees
+            ' segment state that reflects the pre-updated file.
             Me._timeSegmentController.OnStateChanged(hard)
 
-            RuleRegistry.DataFileUpdater.InitialiseDataFile(Me, hard)
+            RuleRegistry.DataFileUpdater.PreUpdate(Me, hard)
 
             Me.SelectedItems.PruneDeadItems(hard)
 
             Me._timeSegmentController.OnStateChanged(hard)
-            RuleRegistry.DataFileUpdater.UpdateDataFile(Me, hard)
+            RuleRegistry.DataFileUpdater.Update(Me, hard)
 
             Me.SelectedItems.RemoveDetachedItems(hard)
 
@@ -628,7 +628,7 @@ Namespace Framework.DataFileNS
 
             ' The status activity is ended after every handler has run. This method never starts
             ' one itself.
-            AppState.StatusManager.DoingSomethingEnd()
+            AppState.StatusManager.ResetStatus()
 
         End Sub
 

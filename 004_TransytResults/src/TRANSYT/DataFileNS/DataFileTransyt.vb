@@ -78,7 +78,7 @@ Partial Public Class DataFileTransyt
     Public Sub New(ByVal generateHelloWorld As Boolean)
         MyBase.New(generateHelloWorld)
         If generateHelloWorld Then
-            App.Base.UtilityRegistry.UtilUsageTracking.vmethod_1("New file created", Nothing, Nothing)
+            App.Base.UtilityRegistry.UtilUsageTracking.TrackEvent("New file created", Nothing, Nothing)
         End If
     End Sub
 
@@ -98,7 +98,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Function RunEvaluationIfValid() As Boolean
         If AllowsHardRefresh(False) Then Return False
-        Call App.Common.AppState.StatusManager.method_2(Localisation.Translator.Translate("Running Evaluation Run..."), True)
+        Call App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Running Evaluation Run..."), True)
         Dim result = Runner.Execute(False, Animation2.ModelRunner.RunMode.Background, True, Nothing, True)
         Return result
     End Function
@@ -108,7 +108,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Public Overrides Function AllowsHardRefresh(suppressMessages As Boolean) As Boolean
         If Validator.AllIssues.Where(Function(ByVal x As Framework.FileValidation.FileValidatorIssue)
-                                         Return x.SeverityValue = ValidationResults.ViewMode.Error AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
+                                         Return x.SeverityValue = ValidationResults.ViewMode.Error2 AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
                                      End Function).Count > 0 Then
             Return False
         End If
@@ -178,7 +178,7 @@ Partial Public Class DataFileTransyt
         '
         DiagramData.World.Scale.ScaleLine.StartBend.Position.RawValue = New Framework.GenericClasses.Geometry.Vector3D(0, -30, 0)
         DiagramData.World.Scale.ScaleLine.EndBend.Position.RawValue = New Framework.GenericClasses.Geometry.Vector3D(20, -30, 0)
-        DiagramData.World.Scale.method_1()
+        DiagramData.World.Scale.Recalculate()
         ' The compass sits at y = 30, and its top point 10 units above the centre sets its
         ' direction.
         TransytData.Netcon.Compass.Center.Value = New Framework.GenericClasses.Geometry.Vector3D(0, 30, 0)
@@ -296,11 +296,11 @@ Partial Public Class DataFileTransyt
         ' scale, and the scale is then recalculated.
         TransytData.Netcon.Scale.BendsScale.Bends(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(0, -30, 0)
         TransytData.Netcon.Scale.BendsScale.Bends(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(20, -30, 0)
-        DiagramData.World.Scale.method_1()
+        DiagramData.World.Scale.Recalculate()
         Call RaiseRefresh(True, Nothing)
 
-        ' The selection is updated after the refreshes, once every default item exists.
-        SelectedItems.method_3(Me)
+        ' The selection is cleared after the refreshes, once every default item exists.
+        SelectedItems.ClearItems(Me)
 
         ' The undo history is cleared so that building the defaults cannot be undone.
         UndoManager.Reset()
@@ -449,7 +449,7 @@ Partial Public Class DataFileTransyt
     Public Overrides Sub OnNodeChanged(ByVal sender As Core.IHierarchyNode, ByVal value As Object)
         ' The selection is recalculated when a collection's membership settings change.
         If sender.Parent IsNot Nothing AndAlso sender.Parent.Schema.Name = "Collection" AndAlso (sender.Schema.Name = "IncludeAssociatedControllerStreams" Or sender.Schema.Name = "IncludeAssociatedLinks" Or sender.Schema.Name = "ControllerStreams" Or sender.Schema.Name = "TrafficNodes") Then
-            Call SelectedItems.method_6(Me)
+            Call SelectedItems.RaiseActiveDataItemsChanged(Me)
         End If
     End Sub
 

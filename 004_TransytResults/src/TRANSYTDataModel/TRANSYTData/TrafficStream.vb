@@ -1013,7 +1013,7 @@ Public Class TrafficStream
         Get
             ' A new id object is built on every read, so two reads are never the same reference.
             ' Compare them by value or by ToString().
-            Return New App.TransytHelpers.ArmTrafficStreamId(Me)
+            Return New App.TransytHelpers.ArmTrafficStreamId(App.TransytHelpers.ArmTrafficStreamId.BuildTrafficStreamId(Me, False))
         End Get
     End Property
 

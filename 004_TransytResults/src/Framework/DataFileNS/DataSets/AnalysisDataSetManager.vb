@@ -103,7 +103,7 @@ Namespace Framework.DataFileNS.DataSets
         Public Overridable Sub ToggleAnalysisSetOverride(dataItem As IXmlTextSerializable, valueIn As Object)
             ' The display name comes from the presentation rule, so it is fetched before the
             ' prompt that logs it.
-            Dim fieldState As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.GetRule(Me.DataFile, dataItem)
+            Dim fieldState As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me.DataFile, dataItem)
 
             ' An item already independent in the current set is offered a return to the global
             ' value. Any other item is offered independence.
