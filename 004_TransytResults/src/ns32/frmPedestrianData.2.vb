@@ -318,8 +318,8 @@ Partial Friend Class frmPedestrianData
     End Sub
 
     ''' <summary>
-    ''' The side 1 and side 2 handlers for each kind of data differ only in the CrossingInOutType
-    ''' they pass.
+    ''' The side 1 and side 2 handlers for each kind of data differ only in the side they read
+    ''' (the crossing's first or second side).
     ''' </summary>
     Private Sub ShowFlowsAndSignalsFirst(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkSide1FlowsAndSignals.LinkClicked
 
@@ -329,9 +329,9 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                ' Side 1 maps to Coming_In; the data is for the time segment current at the click,
-                ' not when the crossing was selected.
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+                ' Side 1 is the crossing's first side; the data is for the time segment current at
+                ' the click, not when the crossing was selected.
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' FocusItem reads the node back from SelectedItems.FirstElement, so
                 ' SetActiveDataNode must run first or the editor opens on the old selection.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
@@ -343,7 +343,7 @@ Partial Friend Class frmPedestrianData
     End Sub
 
     ''' <summary>
-    ''' Same as the side 1 handler except that side 2 maps to Coming_Out.
+    ''' Same as the side 1 handler except that side 2 is the crossing's second side.
     ''' </summary>
     Private Sub ShowFlowsAndSignalsSecond(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkSide2FlowsAndSignals.LinkClicked
 
@@ -353,7 +353,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
@@ -370,7 +370,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
@@ -387,7 +387,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
@@ -404,7 +404,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
 
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
@@ -422,7 +422,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
@@ -439,7 +439,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
@@ -456,7 +456,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
@@ -473,7 +473,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_In).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(0).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If
@@ -490,7 +490,7 @@ Partial Friend Class frmPedestrianData
 
                 Dim selectedCrossing As PedestrianCrossing = Me._currentSelection.DataNode
 
-                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.DataCollectionsPedestrianCrossings(CrossingInOutType.Coming_Out).DataCollectionPedestrianCrossing(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
+                dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.Sides(1).Resultss(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
                 UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
 
             End If

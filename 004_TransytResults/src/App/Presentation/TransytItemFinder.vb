@@ -17,13 +17,13 @@ Namespace App.Presentation
                     Dim linkControllerStream = parentLink.Signals.ControllerStream.Value
                     ' These parent depths (two above a link, four above a traffic stream) must
                     ' match the data model's nesting to reach the item that holds
-                    ' FindControllerStream.
-                    Return parentLink.Parent.Parent.FindControllerStream(linkControllerStream)
+                    ' GetControllerStream.
+                    Return parentLink.Parent.Parent.GetControllerStream(linkControllerStream)
                 End If
                 Dim parentStream = DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.TrafficStream)(item)
                 If parentStream IsNot Nothing AndAlso parentStream.IsSignalControlled.Value Then
                     Dim streamControllerStream = parentStream.Signals.ControllerStream.Value
-                    Return parentStream.Parent.Parent.Parent.Parent.FindControllerStream(streamControllerStream)
+                    Return parentStream.Parent.Parent.Parent.Parent.GetControllerStream(streamControllerStream)
                 End If
             End If
 

@@ -43,9 +43,9 @@ Public Class PedestrianCrossing
     Public ReadOnly Property Conflicts As TransytResults.PedestrianCrossingConflicts
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TransytResults.CrossingNetcon
-    Private WithEvents _Sides As Core.DataCollection(Of Side)
+    Private WithEvents _Sides As Core.CollectionNode(Of Side)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Sides As Core.ISortableList(Of Side)
+    Public ReadOnly Property Sides As Core.ISchemaList(Of Side)
         Get
             Return _Sides
         End Get
@@ -72,7 +72,7 @@ Public Class PedestrianCrossing
         _Signals = New PedestrianCrossingSignals(Me, SetDefaults)
         _Conflicts = New TransytResults.PedestrianCrossingConflicts(Me, SetDefaults)
         _Netcon = New TransytResults.CrossingNetcon(Me, SetDefaults)
-        _Sides = New Core.DataCollection(Of Side)(Me, "Side")
+        _Sides = New Core.CollectionNode(Of Side)(Me, "Side")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
@@ -103,7 +103,7 @@ Public Class PedestrianCrossing
         _Signals = New PedestrianCrossingSignals(Me, itemToClone._Signals)
         _Conflicts = New TransytResults.PedestrianCrossingConflicts(Me, itemToClone._Conflicts)
         _Netcon = New TransytResults.CrossingNetcon(Me, itemToClone._Netcon)
-        _Sides = New Core.DataCollection(Of Side)(Me, itemToClone._Sides.Schema)
+        _Sides = New Core.CollectionNode(Of Side)(Me, itemToClone._Sides.Schema)
         HookChildren()
     End Sub
 

@@ -228,7 +228,7 @@ Namespace TRANSYTNetcon.Netcon
             ' found.
             If answers <> "" Then
 
-                If NetconDataTransyt.DataFileTransyt.TransytData.Network.method_5(answers) Is Nothing Then
+                If NetconDataTransyt.DataFileTransyt.TransytData.Network.FindLink(answers) Is Nothing Then
                     MsgBox(Translator.Translate("Link does not exist."), MsgBoxStyle.Exclamation)
                     Exit Sub
 
@@ -254,7 +254,7 @@ Namespace TRANSYTNetcon.Netcon
                 ' the existence check, and the raw text is used for the view lookup.
                 Dim id As ArmTrafficStreamId = New ArmTrafficStreamId(answers)
 
-                If NetconDataTransyt.DataFileTransyt.TransytData.Network.method_15(id) Is Nothing Then
+                If NetconDataTransyt.DataFileTransyt.TransytData.Network.FindTrafficStream(id) Is Nothing Then
                     MsgBox(Translator.Translate("Traffic Stream does not exist."), MsgBoxStyle.Exclamation)
                     Exit Sub
 
@@ -274,7 +274,7 @@ Namespace TRANSYTNetcon.Netcon
 
             If answers <> "" Then
 
-                If NetconDataTransyt.DataFileTransyt.TransytData.Network.method_25(New PedestrianSideId(answers)) Is Nothing Then
+                If NetconDataTransyt.DataFileTransyt.TransytData.Network.FindPedestrianCrossing(New PedestrianSideId(answers)) Is Nothing Then
                     MsgBox(Translator.Translate("Crossing does not exist."), MsgBoxStyle.Exclamation)
                     Exit Sub
 
