@@ -31,7 +31,7 @@ Friend Class PathAverages
         Dim PathPcuHour As Double
         Dim JourneyTime As Double
         For Each VehicleType As TRANSYTDataModel.Utilities.VehicleType In VehicleTypeHelper.AllVehicleTypes()
-            PathPcuHour = AimsunPath.GetFlowsAndResultsItem(timeSegmentIndex).NumericMatrixCell(VehicleType).pcu.hour
+            PathPcuHour = AimsunPath.GetFlowsAndResultsItem(timeSegmentIndex).GetCalculatedFlow(VehicleType).pcu.hour
             JourneyTime = SumJourneyTime(timeSegmentIndex, network, AimsunPath, VehicleType)
             SEGsum += JourneyTime * PathPcuHour
             PCUHoursum += PathPcuHour
@@ -107,7 +107,7 @@ Friend Class PathAverages
         Dim PathPcuHour As Double
         Dim Distance As Double
         For Each VehicleType As TRANSYTDataModel.Utilities.VehicleType In VehicleTypeHelper.AllVehicleTypes()
-            PathPcuHour = AimsunPath.GetFlowsAndResultsItem(timeSegmentIndex).NumericMatrixCell(VehicleType).pcu.hour
+            PathPcuHour = AimsunPath.GetFlowsAndResultsItem(timeSegmentIndex).GetCalculatedFlow(VehicleType).pcu.hour
             Distance = SumDistance(timeSegmentIndex, network, AimsunPath, VehicleType)
             SEGsum += Distance * PathPcuHour
             sum += Distance

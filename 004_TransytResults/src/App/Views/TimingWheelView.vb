@@ -455,7 +455,7 @@ Public Class TimingWheelView
     End Sub
 
     Public Sub UpdateAnimationDial()
-        If Not Me.NetconDataTransyt.DataFileTransyt.method_25() Then
+        If Not Me.NetconDataTransyt.DataFileTransyt.UseEntryLaneSimulation() Then
             ' Line width is set to 3 for the dial and restored to the camera's normal width
             ' afterwards, so later lines are not drawn thick.
             GL.GLPushMatrix()

@@ -548,7 +548,7 @@ Namespace FrameworkGui.Forms
 
       Dim sourceDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(Me.CurrentFile.DemandSetManager.CurrentDataSet)
       DataModelUtilities.UtilDataModelGenericModification.AddNode(Me.CurrentFile, sourceDemandSet, False, True, False, False, Nothing)
-      Me.CurrentFile.DemandSetManager.ChangeCurrentDataSet(Me.CurrentFile.DemandSetManager.CurrentDataSet, sourceDemandSet)
+      Me.CurrentFile.DemandSetManager.CopySetData(Me.CurrentFile.DemandSetManager.CurrentDataSet, sourceDemandSet)
 
       ShowDataNode(sourceDemandSet)
 
@@ -557,7 +557,7 @@ Namespace FrameworkGui.Forms
 
       Dim sourceAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkAnalysisSet)(Me.CurrentFile.AnalysisSetManager.CurrentDataSet)
       DataModelUtilities.UtilDataModelGenericModification.AddNode(Me.CurrentFile, sourceAnalysisSet, False, True, False, False, Nothing)
-      Me.CurrentFile.AnalysisSetManager.ChangeCurrentDataSet(Me.CurrentFile.AnalysisSetManager.CurrentDataSet, sourceAnalysisSet)
+      Me.CurrentFile.AnalysisSetManager.CopySetData(Me.CurrentFile.AnalysisSetManager.CurrentDataSet, sourceAnalysisSet)
 
       ShowDataNode(sourceAnalysisSet)
     End Sub

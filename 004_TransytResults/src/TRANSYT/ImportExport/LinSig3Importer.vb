@@ -419,8 +419,8 @@ Namespace TRANSYT.ImportExport
                 For setIndex As Integer = 0 To linSigReportReads.Count - 2
                     Dim previousDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(transytFile.DemandSetManager.CurrentDataSet)
                     DataModelUtilities.UtilDataModelGenericModification.AddNode(transytFile, previousDemandSet, False, True, False, False, Nothing)
-                    transytFile.DemandSetManager.AddAnalysisSet(transytFile.DemandSetManager.CurrentDataSet, previousDemandSet)
-                    transytFile.DemandSetManager.SetCurrentAnalysisSet(previousDemandSet, False, False)
+                    transytFile.DemandSetManager.CopySetData(transytFile.DemandSetManager.CurrentDataSet, previousDemandSet)
+                    transytFile.DemandSetManager.SelectDemandSet(previousDemandSet, False, False)
                 Next
 
             End If

@@ -26,9 +26,17 @@ Public Class AssignmentMatrixLocationsLocation
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements Core.INamedItem.Name
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ODMatrixID As Framework.DataModel.Types.MetaString
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ODLocationID As Framework.DataModel.Types.MetaString
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property Entries As Framework.DataModel.Types.MetaCSV
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Exits As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Colour As DataTypes.ColourDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ColourChosen As DataTypes.BoolDataItem
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TransytResults.NetconPositionItem
 
@@ -44,14 +52,22 @@ Public Class AssignmentMatrixLocationsLocation
         _Schema = parentIn.Schema.Children("Location")
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, "ID")
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
+        _ODMatrixID = New Framework.DataModel.Types.MetaString(Me, "ODMatrixID")
+        _ODLocationID = New Framework.DataModel.Types.MetaString(Me, "ODLocationID")
         _Entries = New Framework.DataModel.Types.MetaCSV(Me, "Entries")
         _Exits = New Framework.DataModel.Types.MetaCSV(Me, "Exits")
+        _Colour = New DataTypes.ColourDataItem(Me, "Colour")
+        _ColourChosen = New DataTypes.BoolDataItem(Me, "ColourChosen")
         _Netcon = New TransytResults.NetconPositionItem(Me, SetDefaults)
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ODMatrixID)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ODLocationID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Entries)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Exits)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Colour)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ColourChosen)
         End If
         HookChildren()
     End Sub
@@ -64,17 +80,21 @@ Public Class AssignmentMatrixLocationsLocation
         _Schema = itemToClone.Schema
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._UniqueID.Schema)
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
+        _ODMatrixID = New Framework.DataModel.Types.MetaString(Me, itemToClone._ODMatrixID.Schema)
+        _ODLocationID = New Framework.DataModel.Types.MetaString(Me, itemToClone._ODLocationID.Schema)
         _Entries = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._Entries.Schema)
         _Exits = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._Exits.Schema)
+        _Colour = New DataTypes.ColourDataItem(Me, itemToClone._Colour.Schema)
+        _ColourChosen = New DataTypes.BoolDataItem(Me, itemToClone._ColourChosen.Schema)
         _Netcon = New TransytResults.NetconPositionItem(Me, itemToClone._Netcon)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Entries, _Exits}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _ODMatrixID, _ODLocationID, _Entries, _Exits, _Colour, _ColourChosen}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Entries", "Exits"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "ODMatrixID", "ODLocationID", "Entries", "Exits", "Colour", "ColourChosen"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Netcon}

@@ -28,7 +28,27 @@ Public Class Collection
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property CollectionItems As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultantPedCrossings As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultantControllerStreams As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property IncludeInReport As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Links As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property TrafficNodes As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ControllerStreams As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property IncludeAssociatedLinks As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property IncludeAssociatedControllerStreams As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultantTrafficNodes As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property IsRoute As DataTypes.BoolDataItem
     Private WithEvents _Resultss As Core.TimeSegmentCollection(Of CollectionResults)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Resultss As Core.ITimeSegmentList(Of CollectionResults)
@@ -50,13 +70,33 @@ Public Class Collection
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, "ID")
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _Description = New Framework.DataModel.Types.MetaString(Me, "Description")
+        _CollectionItems = New Framework.DataModel.Types.MetaCSV(Me, "CollectionItems")
+        _ResultantPedCrossings = New Framework.DataModel.Types.MetaCSV(Me, "ResultantPedCrossings")
+        _ResultantControllerStreams = New Framework.DataModel.Types.MetaCSV(Me, "ResultantControllerStreams")
         _IncludeInReport = New DataTypes.BoolDataItem(Me, "IncludeInReport")
+        _Links = New Framework.DataModel.Types.MetaCSV(Me, "Links")
+        _TrafficNodes = New Framework.DataModel.Types.MetaCSV(Me, "TrafficNodes")
+        _ControllerStreams = New Framework.DataModel.Types.MetaCSV(Me, "ControllerStreams")
+        _IncludeAssociatedLinks = New DataTypes.BoolDataItem(Me, "IncludeAssociatedLinks")
+        _IncludeAssociatedControllerStreams = New DataTypes.BoolDataItem(Me, "IncludeAssociatedControllerStreams")
+        _ResultantTrafficNodes = New Framework.DataModel.Types.MetaCSV(Me, "ResultantTrafficNodes")
+        _IsRoute = New DataTypes.BoolDataItem(Me, "IsRoute")
         _Resultss = New Core.TimeSegmentCollection(Of CollectionResults)(Me, "Results")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CollectionItems)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultantPedCrossings)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultantControllerStreams)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInReport)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Links)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficNodes)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllerStreams)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeAssociatedLinks)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeAssociatedControllerStreams)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultantTrafficNodes)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IsRoute)
         End If
         HookChildren()
     End Sub
@@ -70,16 +110,26 @@ Public Class Collection
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._UniqueID.Schema)
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _Description = New Framework.DataModel.Types.MetaString(Me, itemToClone._Description.Schema)
+        _CollectionItems = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._CollectionItems.Schema)
+        _ResultantPedCrossings = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ResultantPedCrossings.Schema)
+        _ResultantControllerStreams = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ResultantControllerStreams.Schema)
         _IncludeInReport = New DataTypes.BoolDataItem(Me, itemToClone._IncludeInReport.Schema)
+        _Links = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._Links.Schema)
+        _TrafficNodes = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._TrafficNodes.Schema)
+        _ControllerStreams = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ControllerStreams.Schema)
+        _IncludeAssociatedLinks = New DataTypes.BoolDataItem(Me, itemToClone._IncludeAssociatedLinks.Schema)
+        _IncludeAssociatedControllerStreams = New DataTypes.BoolDataItem(Me, itemToClone._IncludeAssociatedControllerStreams.Schema)
+        _ResultantTrafficNodes = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ResultantTrafficNodes.Schema)
+        _IsRoute = New DataTypes.BoolDataItem(Me, itemToClone._IsRoute.Schema)
         _Resultss = New Core.TimeSegmentCollection(Of CollectionResults)(Me, itemToClone._Resultss.Schema)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _IncludeInReport}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _CollectionItems, _ResultantPedCrossings, _ResultantControllerStreams, _IncludeInReport, _Links, _TrafficNodes, _ControllerStreams, _IncludeAssociatedLinks, _IncludeAssociatedControllerStreams, _ResultantTrafficNodes, _IsRoute}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "IncludeInReport"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "CollectionItems", "ResultantPedCrossings", "ResultantControllerStreams", "IncludeInReport", "Links", "TrafficNodes", "ControllerStreams", "IncludeAssociatedLinks", "IncludeAssociatedControllerStreams", "ResultantTrafficNodes", "IsRoute"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged

@@ -192,5 +192,23 @@ Public Class MovementConflict
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs)
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
+
+    ''' <summary>
+    ''' The link (the major link for a link or link share) or traffic stream that controls this
+    ''' conflict, as AllMovementsConflict gives it; the network is seven parents up.
+    ''' </summary>
+    Public Function GetControllingObject() As Object
+        Dim network As Network = Me.Parent.Parent.Parent.Parent.Parent.Parent.Parent
+        Select Case ControllingType.Value
+            Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
+                Return network.FindLink(ControllingLink.Value).MajorLinkObj
+            Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
+                Return network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(ControllingTrafficStream.Value))
+            Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
+                Return network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(ControllingFromTrafficStream.Value))
+            Case Else
+                Throw New System.NotImplementedException("Unknown Control Item")
+        End Select
+    End Function
 End Class
 End Namespace

@@ -111,11 +111,11 @@ Partial Public Class frmNetcon
             cmdPhaseSignalStates.Checked = NetconDataTransyt.GraphicsOptionsTransyt.PhaseSignals.Value
             cmdConnectorSignalStates.Checked = NetconDataTransyt.GraphicsOptionsTransyt.ConnectorSignals.Value
             cmdControllerSignalStates.Checked = NetconDataTransyt.GraphicsOptionsTransyt.NodeCurrentStages.Value
-            ' With restricted arrow modes, an effective-greens arrow mode (Option2) is replaced by
+            ' With entry lane simulation, an effective-greens arrow mode (Option2) is replaced by
             ' no arrows (Option3) here. This runs before cmdEffectiveGreens is ticked, so in that
             ' case the tick always comes out False. Note that refreshing the ticks also changes
             ' the setting itself.
-            If DataFileTransyt.UsesRestrictedArrowModes() AndAlso NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option2 Then
+            If DataFileTransyt.UseEntryLaneSimulation() AndAlso NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option2 Then
                 NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option3
             End If
             cmdEffectiveGreens.Checked = NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = ViewSettings.LinkDisplayModeKind.Option2
