@@ -10,9 +10,10 @@ Namespace App.Labels
 
         Protected Overrides Function BuildNodeXPath(ByVal modelObject As Core.IModelObject, ByVal fullPath As Boolean) As String
             Dim result As String
-            ' True gives the full path of the object; False gives only its element path.
+            ' True gives the full path of the object, keys included, as the generic resolver
+            ' builds it; False gives only its element path.
             If fullPath Then
-                result = TransytResults.PathResolver.GetFullPath(modelObject)
+                result = MyBase.BuildNodeXPath(modelObject, True)
             Else
                 result = TransytResults.PathResolver.GetElementPath(modelObject)
             End If
