@@ -242,7 +242,7 @@ Partial Public Class frmFileMerge
         ' Each connector refers to two crossings by ID, and both ends get the crossing affixes so
         ' they still match the renamed crossings.
         Me.ProcessEachItem(Of PedestrianCrossingConnector, MetaString)(_transytDataFile.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors, AddressOf DelegateCache.Instance.GetPedestrianCrossing1, AddressOf context.ApplyGroup11StringAffix)
-        Me.ProcessEachItem(Of PedestrianCrossingConnector, MetaString)(_transytDataFile.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors, AddressOf DelegateCache.Instance.GetPedestrianCrossing2, AddressOf context.ApplyGroup11StringFormat)
+        Me.ProcessEachItem(Of PedestrianCrossingConnector, MetaString)(_transytDataFile.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors, AddressOf DelegateCache.Instance.GetPedestrianCrossing2, AddressOf context.ApplyGroup11StringAffix)
 
         WriteNetworkDetails(context.Group1Prefix, context.Group1Suffix)
         WriteConflictDetails(context.Group3Prefix, context.Group3Suffix)
@@ -270,9 +270,9 @@ Partial Public Class frmFileMerge
         Me.ProcessEachItem(Of TRANSYTDataModel.TRANSYTData.Collection, MetaCSV)(_transytDataFile.TransytData.Network.Collections.Collections, AddressOf DelegateCache.Instance.GetCollectionLinks, AddressOf context.ApplyGroup4To7CsvAffixes)
         Me.ProcessEachItem(Of TRANSYTDataModel.TRANSYTData.Collection, MetaCSV)(_transytDataFile.TransytData.Network.Collections.Collections, AddressOf DelegateCache.Instance.GetCollectionTrafficNodes, AddressOf context.PrefixGroup2CsvItems)
         Me.ProcessEachItem(Of TRANSYTDataModel.TRANSYTData.Collection, MetaCSV)(_transytDataFile.TransytData.Network.Collections.Collections, AddressOf DelegateCache.Instance.GetCollectionControllerStreams, AddressOf context.PrefixGroup1CsvItems)
-        Me.ProcessEachItem(Of TRANSYTDataModel.TRANSYTData.Collection, MetaCSV)(_transytDataFile.TransytData.Network.Collections.Collections, AddressOf DelegateCache.Instance.GetCollectionItems, AddressOf context.ApplyGroup4To7CsvPass2)
-        Me.ProcessEachItem(Of ODMatrixLocationsLocation, MetaCSV)(TRANSYTDataModel.ReportPartialHelpers.GetODMatrixLocations(_transytDataFile.TransytData.Network), AddressOf DelegateCache.Instance.GetODMatrixLocationsEntries, AddressOf context.ApplyGroup4To7CsvPass3)
-        Me.ProcessEachItem(Of ODMatrixLocationsLocation, MetaCSV)(TRANSYTDataModel.ReportPartialHelpers.GetODMatrixLocations(_transytDataFile.TransytData.Network), AddressOf DelegateCache.Instance.ODMatrixLocationExits, AddressOf context.ApplyGroup4To7CsvPass4)
+        Me.ProcessEachItem(Of TRANSYTDataModel.TRANSYTData.Collection, MetaCSV)(_transytDataFile.TransytData.Network.Collections.Collections, AddressOf DelegateCache.Instance.GetCollectionItems, AddressOf context.ApplyGroup4To7CsvAffixes)
+        Me.ProcessEachItem(Of ODMatrixLocationsLocation, MetaCSV)(TRANSYTDataModel.ReportPartialHelpers.GetODMatrixLocations(_transytDataFile.TransytData.Network), AddressOf DelegateCache.Instance.GetODMatrixLocationsEntries, AddressOf context.ApplyGroup4To7CsvAffixes)
+        Me.ProcessEachItem(Of ODMatrixLocationsLocation, MetaCSV)(TRANSYTDataModel.ReportPartialHelpers.GetODMatrixLocations(_transytDataFile.TransytData.Network), AddressOf DelegateCache.Instance.ODMatrixLocationExits, AddressOf context.ApplyGroup4To7CsvAffixes)
 
         ' Offsets are applied after renaming and before copying, so copied items land at the merge
         ' position.

@@ -146,27 +146,27 @@ Namespace TRANSYT_GUI.Forms
             ' IDs are gathered for every type whether or not its copy box is ticked. The tick only
             ' decides, in the return expression, whether the gathered list is checked. Each call
             ' receives that type's prefix and suffix as read from the text boxes above.
-            MergeStringsFromData(Function(fileData) fileData.Network.ControllerStreams.ControllerStreams.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.ControllerStreams.ControllerStreams.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstControllerIDs1, lstControllerIDs2, lstControllerIDs3, controllerPrefix, controllerSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.TrafficNodes.TrafficNodes.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.TrafficNodes.TrafficNodes.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstTrafficnodeIDs1, lstTrafficnodeIDs2, lstTrafficnodeIDs3, trafficnodePrefix, trafficnodeSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.Links.Links.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.Links.Links.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstLinkIDs1, lstLinkIDs2, lstLinkIDs3, linkPrefix, linkSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.Collections.Collections.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.Collections.Collections.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstRouteIDs1, lstRouteIDs2, lstRouteIDs3, routePrefix, routeSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.Arms.Arms.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.Arms.Arms.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstArmIDs1, lstArmIDs2, lstArmIDs3, armPrefix, armSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.Priority.TJunctions.TJunctions.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.Priority.TJunctions.TJunctions.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstTjunctionIDs1, lstTjunctionIDs2, lstTjunctionIDs3, tjunctionPrefix, tjunctionSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.Priority.Roundabouts.Roundabouts.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.Priority.Roundabouts.Roundabouts.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstRoundaboutIDs1, lstRoundaboutIDs2, lstRoundaboutIDs3, roundaboutPrefix, roundaboutSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.Priority.CrossRoads.CrossRoads.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.Priority.CrossRoads.CrossRoads.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstCrossroadIDs1, lstCrossroadIDs2, lstCrossroadIDs3, crossroadPrefix, crossroadSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.ODMatrices.ODMatrixs.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.ODMatrices.ODMatrixs.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstOdmatrixIDs1, lstOdmatrixIDs2, lstOdmatrixIDs3, odmatrixPrefix, odmatrixSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.AssignmentMatrices.AssignmentMatrixs.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.AssignmentMatrices.AssignmentMatrixs.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstWamatrixIDs1, lstWamatrixIDs2, lstWamatrixIDs3, wamatrixPrefix, wamatrixSuffix)
-            MergeStringsFromData(Function(fileData) fileData.Network.PedestrianCrossings.PedestrianCrossings.Select(Function(item) item.ID),
+            MergeStringsFromData(Function(fileData) fileData.Network.PedestrianCrossings.PedestrianCrossings.Select(Function(item) CType(item, IUniquelyIdentified).UniqueID),
                 lstCrossingIDs1, lstCrossingIDs2, lstCrossingIDs3, crossingPrefix, crossingSuffix)
 
             ' Every check below runs in one pass because And does not short-circuit, so one
@@ -327,34 +327,34 @@ Namespace TRANSYT_GUI.Forms
         ''' does not bring back earlier per-type text; the copied values remain.
         ''' </summary>
         Private Sub UpdatePrefixSuffixState()
-            txtLinkPrefix.ReadOnly = bApplyToAll
-            txtLinkSuffix.ReadOnly = bApplyToAll
-            txtControllerPrefix.ReadOnly = bApplyToAll
-            txtControllerSuffix.ReadOnly = bApplyToAll
-            txtRoutePrefix.ReadOnly = bApplyToAll
-            txtRouteSuffix.ReadOnly = bApplyToAll
-            txtArmPrefix.ReadOnly = bApplyToAll
-            txtArmSuffix.ReadOnly = bApplyToAll
-            txtOdmatrixPrefix.ReadOnly = bApplyToAll
-            txtOdmatrixSuffix.ReadOnly = bApplyToAll
-            txtWamatrixPrefix.ReadOnly = bApplyToAll
-            txtWamatrixSuffix.ReadOnly = bApplyToAll
-            txtTrafficnodePrefix.ReadOnly = bApplyToAll
-            txtTrafficnodeSuffix.ReadOnly = bApplyToAll
-            txtTjunctionPrefix.ReadOnly = bApplyToAll
-            txtTjunctionSuffix.ReadOnly = bApplyToAll
-            txtRoundaboutPrefix.ReadOnly = bApplyToAll
-            txtRoundaboutSuffix.ReadOnly = bApplyToAll
-            txtCrossroadPrefix.ReadOnly = bApplyToAll
-            txtCrossroadSuffix.ReadOnly = bApplyToAll
-            txtCrossingPrefix.ReadOnly = bApplyToAll
-            txtCrossingSuffix.ReadOnly = bApplyToAll
-            txtPrefixAll.ReadOnly = Not bApplyToAll
-            txtSuffixAll.ReadOnly = Not bApplyToAll
+            txtLinkPrefix.ReadOnly = bSameForAllTypes
+            txtLinkSuffix.ReadOnly = bSameForAllTypes
+            txtControllerPrefix.ReadOnly = bSameForAllTypes
+            txtControllerSuffix.ReadOnly = bSameForAllTypes
+            txtRoutePrefix.ReadOnly = bSameForAllTypes
+            txtRouteSuffix.ReadOnly = bSameForAllTypes
+            txtArmPrefix.ReadOnly = bSameForAllTypes
+            txtArmSuffix.ReadOnly = bSameForAllTypes
+            txtOdmatrixPrefix.ReadOnly = bSameForAllTypes
+            txtOdmatrixSuffix.ReadOnly = bSameForAllTypes
+            txtWamatrixPrefix.ReadOnly = bSameForAllTypes
+            txtWamatrixSuffix.ReadOnly = bSameForAllTypes
+            txtTrafficnodePrefix.ReadOnly = bSameForAllTypes
+            txtTrafficnodeSuffix.ReadOnly = bSameForAllTypes
+            txtTjunctionPrefix.ReadOnly = bSameForAllTypes
+            txtTjunctionSuffix.ReadOnly = bSameForAllTypes
+            txtRoundaboutPrefix.ReadOnly = bSameForAllTypes
+            txtRoundaboutSuffix.ReadOnly = bSameForAllTypes
+            txtCrossroadPrefix.ReadOnly = bSameForAllTypes
+            txtCrossroadSuffix.ReadOnly = bSameForAllTypes
+            txtCrossingPrefix.ReadOnly = bSameForAllTypes
+            txtCrossingSuffix.ReadOnly = bSameForAllTypes
+            txtPrefixAll.ReadOnly = Not bSameForAllTypes
+            txtSuffixAll.ReadOnly = Not bSameForAllTypes
 
             ' This runs before validation reads the per-type boxes, so with apply-to-all on, every
             ' type is validated and renamed with the shared prefix and suffix.
-            If bApplyToAll Then
+            If bSameForAllTypes Then
                 txtLinkPrefix.Text = txtPrefixAll.Text
                 txtControllerPrefix.Text = txtPrefixAll.Text
                 txtRoutePrefix.Text = txtPrefixAll.Text
@@ -427,9 +427,9 @@ Namespace TRANSYT_GUI.Forms
                 label.A.Value.x = FlipX(label.A.Value.x)
                 label.B.Value.x = FlipX(label.B.Value.x)
             Next
-            For Each model In transytFile.TransytData.Netcon.Models.Models
-                model.B.Value.x = FlipX(model.B.Value.x)
-                model.A.Value.x = FlipX(model.A.Value.x)
+            For Each netconModel In transytFile.TransytData.Netcon.Models.Models
+                netconModel.End.Value.x = FlipX(netconModel.End.Value.x)
+                netconModel.Start.Value.x = FlipX(netconModel.Start.Value.x)
             Next
 
             ' Coordinates are already mirrored by this point. If the driving side is neither Left

@@ -7,8 +7,8 @@ Partial Public Class frmFileMerge
     Private Sub CopyGenericItems(Of T As Core.IModelObject, U As Core.IModelObject)(targetFile As DataFileTransyt, sourceFile As DataFileTransyt, parentItem As T, items As IEnumerable(Of U))
         For Each item As U In items
 
-            Dim transferred As Core.IModelObject = Utilities.DataModelUtilities.UtilDataModelGenericModification.TransferItem(item, parentItem)
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.AddToDataModel(targetFile, transferred, True, False, False, True, Nothing)
+            Dim transferred As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.ResolveNode(item, parentItem)
+            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.AddNode(targetFile, transferred, True, False, False, True, Nothing)
 
         Next
 
@@ -25,7 +25,7 @@ Partial Public Class frmFileMerge
 
         ' Lists each character that IdString drops or changes, once only. An empty value gives an
         ' empty list, so it passes.
-        Dim list = value.Except(Utilities.DataModelUtilities.UtilDataModelId.IdString(value, False)).Distinct()
+        Dim list = value.Except(Global.Utilities.DataModelUtilities.UtilDataModelId.SanitiseId(value, False)).Distinct()
         If list.Count > 0 Then
             MsgBox(String.Format(Localisation.Translator.Translate("The specified {0} prefix contains banned characters: {1}"), typeName, New App.Utilities.CommaSeparatedList(list.Select(Function(ch As Char) ch.ToString).ToList, False).ToString))
             Return False
@@ -37,7 +37,7 @@ Partial Public Class frmFileMerge
 
     Private Function ValidateSuffix(value As String, typeName As String) As Boolean
 
-        Dim list = value.Except(Utilities.DataModelUtilities.UtilDataModelId.IdString(value, False)).Distinct()
+        Dim list = value.Except(Global.Utilities.DataModelUtilities.UtilDataModelId.SanitiseId(value, False)).Distinct()
         If list.Count > 0 Then
             MsgBox(String.Format(Localisation.Translator.Translate("The specified {0} suffix contains banned characters: {1}"), typeName, New App.Utilities.CommaSeparatedList(list.Select(Function(ch As Char) ch.ToString).ToList, False).ToString), MsgBoxStyle.Exclamation)
             Return False
