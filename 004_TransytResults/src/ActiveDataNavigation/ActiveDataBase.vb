@@ -182,7 +182,7 @@ Namespace ActiveDataNavigation
                 Logger.smethod_1("XML_ActiveElement - Setting Active Element")
                 UpdateActiveItems(sender)
 
-                AppState.StatusManager.method_1()
+                AppState.StatusManager.ResetStatus()
             End If
         End Sub
 

@@ -195,7 +195,7 @@ Namespace ActiveDataNavigation
             Public Sub RestoreItems(ByVal dataFile As DataFile, ByVal dataItems As ActiveDataFieldNavigator)
                 Dim itemList As New List(Of IModelObject)
                 For Each Item In f_DataItemList
-                    Dim newItem = DataModelUtilities.UtilDataModelXPathHelper.method_22(dataFile, Item)
+                    Dim newItem = DataModelUtilities.UtilDataModelXPathHelper.FindNode(dataFile, Item)
                     If newItem IsNot Nothing Then itemList.Add(newItem)
                 Next
                 dataItems.AddDataNodes(Me, itemList, True)

@@ -64,7 +64,7 @@ Namespace ActiveDataNavigation
             f_DataNode = dataItemIn
             ' dataItemIn must not be Nothing because its Schema is read immediately.
             _schema = f_DataNode.Schema
-            _xPath = DataModelUtilities.UtilDataModelXPathHelper.method_19(DataNode)
+            _xPath = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(DataNode)
 
             ''Locktype is useful where selections follow a structural patterns
             _lockType = lockTypeIn
@@ -121,7 +121,7 @@ Namespace ActiveDataNavigation
             End If
 
             If f_DataNode Is Nothing Then
-                f_DataNode = DataModelUtilities.UtilDataModelXPathHelper.method_22(DataFile, _xPath)
+                f_DataNode = DataModelUtilities.UtilDataModelXPathHelper.FindNode(DataFile, _xPath)
                 If (f_DataNode IsNot Nothing) AndAlso ((_lockType) And (f_DataNode.Schema.Name <> _schema.Name)) Then
                     f_DataNode = Nothing
                 End If
@@ -131,7 +131,7 @@ Namespace ActiveDataNavigation
             End If
 
             If f_DataNode IsNot Nothing Then
-                _xPath = DataModelUtilities.UtilDataModelXPathHelper.method_19(DataNode)
+                _xPath = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(DataNode)
             End If
 
             'Handle time segments selections 
@@ -140,7 +140,7 @@ Namespace ActiveDataNavigation
             ' the file root.
             If newXPath IsNot Nothing Then
                 _xPath = newXPath
-                f_DataNode = (DataModelUtilities.UtilDataModelXPathHelper.method_1(DataFile.Data, _xPath))
+                f_DataNode = (DataModelUtilities.UtilDataModelXPathHelper.SelectNode(DataFile.Data, _xPath))
                 wasCleared = True
             End If
 

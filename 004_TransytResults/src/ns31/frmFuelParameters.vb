@@ -93,7 +93,7 @@ Friend Class frmFuelParameters
         ' AllVehicleClasses would make Add throw.
         Dim pClassesInDataModel As Dictionary(Of Axis, DataNodeRow) = New Dictionary(Of Axis, DataNodeRow)
         For Each pClassEnum As Axis In VehicleClassConverter.AllVehicleClasses()
-            pClassesInDataModel.Add(pClassEnum, New DataNodeRow(DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNode(pFuelParam, VehicleClassConverter.FormatVehicleClass(pClassEnum))))
+            pClassesInDataModel.Add(pClassEnum, New DataNodeRow(DataModelUtilities.UtilDataModelXPathHelper.SelectNode(pFuelParam, VehicleClassConverter.FormatVehicleClass(pClassEnum))))
         Next
 
         Dim pDataArray As New Dictionary(Of SchemaColumn, Dictionary(Of DataNodeRow, CellFormatter))
@@ -125,17 +125,17 @@ Friend Class frmFuelParameters
         For Each pClassEnumPair As KeyValuePair(Of Axis, DataNodeRow) In pClassesInDataModel
             ' Searches for a node whose path contains "<class>/<column xPath>", so each class gets
             ' its own A to E coefficient cells.
-            Dim pFuelParameter As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNodeContaining(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamA._xPath))
+            Dim pFuelParameter As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamA._xPath))
             pDataArray(pParamA).Add(pClassEnumPair.Value, New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pFuelParameter)))
-            Dim pFuelParameterB As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNodeContaining(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamB._xPath))
+            Dim pFuelParameterB As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamB._xPath))
             pDataArray(pParamB).Add(pClassEnumPair.Value, New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pFuelParameterB)))
-            Dim pFuelParameterC As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNodeContaining(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamC._xPath))
+            Dim pFuelParameterC As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamC._xPath))
             pDataArray(pParamC).Add(pClassEnumPair.Value, New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pFuelParameterC)))
-            Dim pFuelParameterD As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNodeContaining(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamD._xPath))
+            Dim pFuelParameterD As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamD._xPath))
             pDataArray(pParamD).Add(pClassEnumPair.Value, New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pFuelParameterD)))
-            Dim pFuelParameter_eCoeffMode As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNodeContaining(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParam_eCoeffMode._xPath))
+            Dim pFuelParameter_eCoeffMode As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParam_eCoeffMode._xPath))
             pDataArray(pParam_eCoeffMode).Add(pClassEnumPair.Value, New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pFuelParameter_eCoeffMode)))
-            Dim pFuelParameterE As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNodeContaining(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamE._xPath))
+            Dim pFuelParameterE As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(pFuelParam, String.Format("{0}/{1}", VehicleClassConverter.FormatVehicleClass(pClassEnumPair.Key), pParamE._xPath))
             pDataArray(pParamE).Add(pClassEnumPair.Value, New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pFuelParameterE)))
         Next
 
@@ -176,7 +176,7 @@ Friend Class frmFuelParameters
         pFuelParam.Description.Value = String.Format(Localisation.Translator.Translate("Year {0} extrapolated from {1} base figures (WebTAG, October 2013)"), pResult, "2010")
 
         For Each pFuelParamRow As VehicleClassCoefficients In pFuelParamTable.CoefficientsByClass.Values
-            Dim pFuelParamNode As IEquationCoefficients = CType(DataModelUtilities.UtilDataModelXPathHelper.FindFirstMatchingNode(pFuelParam, VehicleClassConverter.FormatVehicleClass(pFuelParamRow.VehicleType)), IEquationCoefficients)
+            Dim pFuelParamNode As IEquationCoefficients = CType(DataModelUtilities.UtilDataModelXPathHelper.SelectNode(pFuelParam, VehicleClassConverter.FormatVehicleClass(pFuelParamRow.VehicleType)), IEquationCoefficients)
             ' Each coefficient has its own power-of-ten exponent (-2, -4, -7, -8, -8). Each
             ' exponent must stay paired with its coefficient.
             pFuelParamNode.CoefficientA.Value = VehicleClassConverter.ScaleByPowerOfTen(pFuelParamRow.CoefficientA, -2)

@@ -577,7 +577,7 @@ Namespace ns33
                     Else
                         ' The controller stream is selected before its form is loaded, so the form
                         ' opens on that stream.
-                        Me.dataFile.SelectedItems.ShowItem(Me, stream.ControllerStreamObj)
+                        Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.ControllerStreamObj)
 
                         Dim csf As ns34.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(ns34.frmControllerStreamData), False, True, True), ns34.frmControllerStreamData)
                     End If
@@ -811,7 +811,7 @@ Namespace ns33
         Private Sub lnkFlowsAndSignals_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkFlowsAndSignals.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
                 ' ShowEditor opens on the first selected element, so ShowItem must run first to
                 ' make this result section that element.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
@@ -821,7 +821,7 @@ Namespace ns33
         Private Sub lnkStopsAndDelays_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkStopsAndDelays.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays)
                 ' Same order as above: select the section first, then open the editor on it.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
@@ -830,7 +830,7 @@ Namespace ns33
         Private Sub lnkQueuesAndBlocking_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkQueuesAndBlocking.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)
-                Me.dataFile.SelectedItems.ShowItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking)
                 ' Same order as above: select the section first, then open the editor on it.
                 UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If

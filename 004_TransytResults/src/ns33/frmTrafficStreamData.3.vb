@@ -12,7 +12,7 @@ Partial Friend Class frmTrafficStreamData
                 Dim stream As TRANSYTDataModel.TRANSYTData.TrafficStream = CType(_primaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream)
                 ' The sub-editor opens on the result for the current time segment, so changing the
                 ' segment changes which record is edited.
-                dataFile.SelectedItems.AddItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
+                dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).JourneyTimes)
                 ' Edit takes the first selected element, not the item just added. This relies on
                 ' AddItem leaving that item first in the selection.
                 App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
@@ -25,7 +25,7 @@ Partial Friend Class frmTrafficStreamData
         If Not _primaryStreamData Is Nothing Then
             If Not _primaryStreamData.DataNode Is Nothing Then
                 Dim stream As TRANSYTDataModel.TRANSYTData.TrafficStream = CType(_primaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream)
-                dataFile.SelectedItems.AddItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
+                dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Flare)
                 App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
@@ -35,7 +35,7 @@ Partial Friend Class frmTrafficStreamData
         If Not _primaryStreamData Is Nothing Then
             If Not _primaryStreamData.DataNode Is Nothing Then
                 Dim stream As TRANSYTDataModel.TRANSYTData.TrafficStream = CType(_primaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream)
-                dataFile.SelectedItems.AddItem(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
+                dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).Advanced)
                 App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
@@ -104,7 +104,7 @@ Partial Friend Class frmTrafficStreamData
                 ' The matrix is added to the selection only when one is found. The editor below
                 ' opens either way.
                 If Not odmatrix Is Nothing Then
-                    dataFile.SelectedItems.AddItem(Me, odmatrix)
+                    dataFile.SelectedItems.SetActiveDataNode(Me, odmatrix)
                 End If
 
                 Dim _trafficStreamFlows As TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData = _
@@ -158,7 +158,7 @@ Partial Friend Class frmTrafficStreamData
     Private Sub OpenArmEditor(sender As System.Object, e As System.EventArgs) Handles btnArm.Click
         ' The arm is taken as the stream's grandparent in the data tree.
         Dim arm As TRANSYTDataModel.TRANSYTData.Arm = CType(_primaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream).Parent.Parent
-        Me.dataFile.SelectedItems.AddItem(Me, arm)
+        Me.dataFile.SelectedItems.SetActiveDataNode(Me, arm)
         ' Unlike the link handlers, this always asks for the data editor rather than the default
         ' editor setting.
         App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)

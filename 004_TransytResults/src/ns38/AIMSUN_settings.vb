@@ -171,7 +171,7 @@ Partial Friend Class AIMSUN_settings
             Dim resultsList As TransytResults.ResultsSection = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN.RunSettings.AResults
 
             ' The tab Name is the section's schema name, set in InitialiseAimsunResults.
-            Dim resultItems As Core.IModelObject = Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetNamedSchemaAndValue(resultsList, selectedTabName)
+            Dim resultItems As Core.IModelObject = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(resultsList, selectedTabName)
             Dim resultItemSchema As SchemaModel.SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.GetChildSchemaNodeByProvider(resultItems, "ResultItem")
 
             Dim layout As New DataGridLayouts.FieldLayout(dataFile, resultItemSchema)

@@ -15,7 +15,7 @@ Friend Class DataEditorDispatcherBase
         Dim bSelectDataGridNode As Boolean = (editorOrGridMode = Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataGrid)
         Dim bSelectDataEditorNode As Boolean = (editorOrGridMode = Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditorAndDataGrid)
 
-        currentFile.SelectedItems.SetSelection(Me, dataItem)
+        currentFile.SelectedItems.SetActiveDataNode(Me, dataItem)
         If Not bSelectDataGridNode Then App.Managers.AppManagers.WindowManagerManager.GetWindowManager(currentFile).GetDataEditor(False)
         If bSelectDataGridNode Or bSelectDataEditorNode Then App.Managers.AppManagers.WindowManagerManager.GetWindowManager(currentFile).FocusOrCreateDataGrid()
     End Sub

@@ -33,7 +33,7 @@ Friend Class FileCommands
             DataFileUtilities.UtilDataFile.OpenFileByName(filename, False, False)
         Catch ex As Exception
             MsgBox(String.Format(Translator.Translate("Unable to open file - {0}"), ex.Message), MsgBoxStyle.Critical, String.Format("{0} File Load", My.Application.Info.Title))
-            AppState.StatusManager.Instance(Translator.Translate("Unable to open file."), False)
+            AppState.StatusManager.ShowStatus(Translator.Translate("Unable to open file."), False)
         End Try
 
     End Sub

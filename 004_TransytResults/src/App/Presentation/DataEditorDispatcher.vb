@@ -43,7 +43,7 @@ Friend Class DataEditorDispatcher
         Else
             ' Set here for every mode. In non-Special modes the base call below sets the same
             ' selection again.
-            currentFile.SelectedItems.SetSelection(Me, dataItem)
+            currentFile.SelectedItems.SetActiveDataNode(Me, dataItem)
 
             'Only do special version of this methos if called from the data editor events
             If (editorOrGridMode = Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.Special) Then

@@ -77,7 +77,7 @@ Friend Class WindowLayoutStore
 		RaiseEvent LayoutsChanged()
 	End Sub
 	Public Function ApplyDefaultLayout(ByVal dataFile As Framework.DataFileNS.DataFile) As Boolean
-		dataFile.SelectedItems.method_5(Me, dataFile.Data)
+		dataFile.SelectedItems.SetActiveDataNode(Me, dataFile.Data)
 		Dim windowManager As WindowManager = AppManagers.WindowManagerManager.GetWindowManager(dataFile)
 		' The loop returns on the first match, so only one default layout is applied. It returns
 		' False when no layout is marked as default.

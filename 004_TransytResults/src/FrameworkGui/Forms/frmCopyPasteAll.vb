@@ -359,12 +359,12 @@ Public Class frmCopyPasteAll
                     For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                         dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         dataFile_0.RaiseRefresh(False, Me)
-                        AppState.StatusManager.method_2("Pasting.", True)
+                        AppState.StatusManager.ShowStatus("Pasting.", True)
                         ' Blocks for segments beyond NumberOfTimeSegments are read but not pasted.
                         If (collection_ <= dataFile_0.TimeSegmentManager.NumberOfTimeSegments) Then
                             dataFile_0.TimeSegmentManager.method_0(collection_)
                             dataFile_0.RaiseRefresh(False, Me)
-                            AppState.StatusManager.method_2("Pasting...", True)
+                            AppState.StatusManager.ShowStatus("Pasting...", True)
                             Clipboard.SetText(dictionary_(iFrameworkDemandSet.Index.Value))
                             Me.frmTemplateMDIChild_0.PasteData(True)
                         End If
@@ -383,7 +383,7 @@ Public Class frmCopyPasteAll
             dataFile_0.RaiseRefresh(True, Me)
         End If
 
-        AppState.StatusManager.method_1()
+        AppState.StatusManager.ResetStatus()
     End Sub
 
     Private Sub method_7(sender As Object, e As EventArgs) Handles btnCancel.Click

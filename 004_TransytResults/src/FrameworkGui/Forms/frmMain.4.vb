@@ -40,10 +40,10 @@ Namespace FrameworkGui.Forms
     End Sub
 
     Private Sub SelectAllItemsClick(sender As Object, e As System.EventArgs) Handles cmdPrev.Click
-      Me._currentFile.SelectedItems.SelectPrevSibling()
+      Me._currentFile.SelectedItems.GoToPrevious()
     End Sub
     Private Sub ClearSelectedItemsClick(sender As Object, e As System.EventArgs) Handles cmdNext.Click
-      Me._currentFile.SelectedItems.SelectNextSibling()
+      Me._currentFile.SelectedItems.GoToNext()
     End Sub
     Private Sub ExpandDataOutlineClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdDown.Click
       ' Does nothing when no file is open or no outline window is open.
@@ -237,7 +237,7 @@ Namespace FrameworkGui.Forms
     Private Sub OpenNodeFromTagClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
       ' The menu item's Tag holds an XPath into the current file's data.
       Dim xPath As String = CType(sender, ToolStripMenuItem).Tag.ToString()
-      Dim ddmi As IModelObject = DataModelUtilities.UtilDataModelXPathHelper.ddmiGetDataModelItemFromrXPath(Me.CurrentFile.Data, xPath)
+      Dim ddmi As IModelObject = DataModelUtilities.UtilDataModelXPathHelper.SelectNode(Me.CurrentFile.Data, xPath)
       ShowDataNode(ddmi)
     End Sub
 
@@ -248,7 +248,7 @@ Namespace FrameworkGui.Forms
       ' ThirdChoice only changes the selection. It returns before the null check, so the selection
       ' call receives ddmi as given, Nothing included.
       If (selectionType = DisplayChoice.ThirdChoice) Then
-        _currentFile.SelectedItems.SelectRegularItem(Me, ddmi)
+        _currentFile.SelectedItems.SetActiveDataNode(Me, ddmi)
         Return
       End If
       ' From here on a Nothing node does nothing at all: no outline is opened and no editor is

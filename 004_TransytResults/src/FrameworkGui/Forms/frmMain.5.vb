@@ -397,7 +397,7 @@ Partial Public Class frmMain
         ' A clone is registered as an open file, not the instance passed in. The status bar is
         ' cleared afterwards.
         DataFileUtilities.UtilDataFile.AddExistingFile(dataFile.Clone(), openClone)
-        AppState.StatusManager.ClearStatus()
+        AppState.StatusManager.ResetStatus()
 
     End Sub
 

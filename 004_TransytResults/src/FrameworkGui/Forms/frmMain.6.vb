@@ -84,7 +84,7 @@ Partial Public Class frmMain
         ' selection is then set again to the new current set.
         If wasFocused AndAlso (Me._currentFile.SelectedItems.FirstElement IsNot Nothing) AndAlso Me._currentFile.SelectedItems.FirstElement.DataNode.Schema.Name = "AnalysisSet" Then
             'This is very inefficient, but we don';t have a better way to force the selected items to be reset
-            Me._currentFile.SelectedItems.method_5(Me, Me._currentFile.AnalysisSetManager.CurrentDataSet)
+            Me._currentFile.SelectedItems.SetActiveDataNode(Me, Me._currentFile.AnalysisSetManager.CurrentDataSet)
         End If
     End Sub
 
@@ -163,7 +163,7 @@ Partial Public Class frmMain
         ' selection is then set again to the new current set.
         If wasFocused AndAlso (Me._currentFile.SelectedItems.FirstElement IsNot Nothing) AndAlso Me._currentFile.SelectedItems.FirstElement.DataNode.Schema.Name = "DemandSet" Then
             'This is very inefficient, but we don';t have a better way to force the selected items to be reset
-            Me._currentFile.SelectedItems.method_5(Me, Me._currentFile.DemandSetManager.CurrentDataSet)
+            Me._currentFile.SelectedItems.SetActiveDataNode(Me, Me._currentFile.DemandSetManager.CurrentDataSet)
         End If
     End Sub
 
@@ -465,7 +465,7 @@ Partial Public Class frmMain
 
     Private Sub ResetStatus(ByVal sender As Object, ByVal e As EventArgs) Handles _dockingHost.MdiChildActivate
         Me.RefreshAllState()
-        AppState.StatusManager.method_1()
+        AppState.StatusManager.ResetStatus()
     End Sub
 
     Private Sub RunPendingUpdate(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAuditTrail.Click

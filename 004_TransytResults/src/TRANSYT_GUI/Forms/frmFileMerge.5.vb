@@ -60,7 +60,7 @@ Partial Public Class frmFileMerge
                                  transform As Vector3D)
 
         For Each pt In coords
-            pt.Value = Vector3D.Add(pt.Value, transform)
+            pt.Value = pt.Value + transform
         Next
 
     End Sub

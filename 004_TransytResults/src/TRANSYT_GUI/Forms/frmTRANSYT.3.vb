@@ -54,7 +54,7 @@ Partial Public Class frmTRANSYT
                 Catch ex As Exception
                     MsgBox(String.Format(Localisation.Translator.Translate("VISSIM Import failed:{0}{1}"), Environment.NewLine, ex.Message), vbExclamation, "TRANSYT-VISSIM")
                 End Try
-                AppState.StatusManager.StatusToReady()
+                AppState.StatusManager.ResetStatus()
             End If
         End If
     End Sub
@@ -78,7 +78,7 @@ Partial Public Class frmTRANSYT
             Catch ex As Exception
                 MsgBox(String.Format(Localisation.Translator.Translate("VISSIM Reconnect failed:{0}{1}"), Environment.NewLine, ex.Message), vbExclamation)
             End Try
-            AppState.StatusManager.StatusToReady()
+            AppState.StatusManager.ResetStatus()
         End If
     End Sub
 
@@ -461,14 +461,14 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OnGenerateTemplateImageClick(sender As Object, e As EventArgs) Handles mnuSaveTemplate.Click
-        AppState.StatusManager.StatusToBusy(Localisation.Translator.Translate("Generating Template Image..."), True)
+        AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Generating Template Image..."), True)
         Dim tFile As DataFileTransyt = CType(CurrentFileManager.CurrentFile, DataFileTransyt)
         ' The event log list is added as a standalone list before the image is generated and the
         ' file is saved.
         DataModelUtilities.UtilDataModelModification.AddStandaloneList(tFile, "EventLogs", tFile.TransytData.Network.AuditTrail.EventLogss, tFile.TransytData.Network.AuditTrail.EventLogss.EventLogss.Schema, True, False)
         Dim currentDataFile As DataFile = CurrentFileManager.CurrentFile
         UpdateTemplateImage(currentDataFile)
-        AppState.StatusManager.StatusToReady()
+        AppState.StatusManager.ResetStatus()
         ' The template goes into the library folder under the current file's name, or "NewFile"
         ' when the file has never been saved. The status is returned to ready before the save
         ' starts.
@@ -499,7 +499,7 @@ Partial Public Class frmTRANSYT
         For Each fileName In filePaths
             If fileName.ToLower.EndsWith(AppHost2.ElvitroApplication.FileExtension.ToLower) Then
                 Console.WriteLine("Updating: " & fileName)
-                AppState.StatusManager.StatusToBusy(String.Format(Localisation.Translator.Translate("Updating File {0}..."), fileName), True)
+                AppState.StatusManager.ShowStatus(String.Format(Localisation.Translator.Translate("Updating File {0}..."), fileName), True)
                 Dim loadedFile As DataFile = DataFileUtilities.UtilDataFile.LoadFile(fileName, True)
                 ' The fuel parameter list is emptied before defaults are applied, so no rows from
                 ' the loaded file survive into the saved result.
@@ -541,7 +541,7 @@ Partial Public Class frmTRANSYT
         ' Makes the target file current before rendering, and it stays current afterwards. In the
         ' batch update this means each loaded file briefly becomes the current file before it is
         ' closed.
-        templateFile.SelectedItems.SetSelection(Me)
+        templateFile.SelectedItems.ClearItems(Me)
         Dim canvasSize = New System.Drawing.Size(700, 600)
         Dim netconWindow As New TRANSYTNetcon.Netcon.frmNetcon(templateFile)
         Dim bMap As System.Drawing.Bitmap = netconWindow.GetImageForCanvas(canvasSize)
@@ -570,7 +570,7 @@ Partial Public Class frmTRANSYT
             If tFile.RunEvaluationIfValid() Then
                 OnRunCompleted(True)
             End If
-            AppState.StatusManager.StatusToReady()
+            AppState.StatusManager.ResetStatus()
         End If
     End Sub
 

@@ -131,7 +131,7 @@ Partial Public Class frmTRANSYT
 
                     ' The status bar is refreshed after a failed load so it does not show stale
                     ' progress.
-                    Global.App.Common.AppState.StatusManager.UpdateStatus()
+                    Global.App.Common.AppState.StatusManager.ResetStatus()
                 End Try
 
             End If
@@ -362,7 +362,7 @@ Partial Public Class frmTRANSYT
 
         ' The options node must be selected first, because the editor opens on the first selected
         ' element.
-        file.SelectedItems.Select(Me, file.TransytData.Options.Units)
+        file.SelectedItems.SetActiveDataNode(Me, file.TransytData.Options.Units)
 
         Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
@@ -372,7 +372,7 @@ Partial Public Class frmTRANSYT
         Dim file As TRANSYT.DataFileNS.DataFileTransyt = CurrentFileManager.CurrentFile
 
 
-        file.SelectedItems.Select(Me, file.TransytData.Options.Sorting)
+        file.SelectedItems.SetActiveDataNode(Me, file.TransytData.Options.Sorting)
 
         Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
@@ -382,7 +382,7 @@ Partial Public Class frmTRANSYT
         Dim file As TRANSYT.DataFileNS.DataFileTransyt = CurrentFileManager.CurrentFile
 
 
-        file.SelectedItems.Select(Me, file.TransytData.Options.ModelAndResults)
+        file.SelectedItems.SetActiveDataNode(Me, file.TransytData.Options.ModelAndResults)
 
         Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
@@ -392,7 +392,7 @@ Partial Public Class frmTRANSYT
         Dim file As TRANSYT.DataFileNS.DataFileTransyt = CurrentFileManager.CurrentFile
 
 
-        file.SelectedItems.Select(Me, file.TransytData.Network.NetworkOptions.Economics)
+        file.SelectedItems.SetActiveDataNode(Me, file.TransytData.Network.NetworkOptions.Economics)
 
         Global.App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, Framework.Utilities.App_Options.EnumShowDataEditorOrGrid.DataEditor, file.SelectedItems.FirstElement.DataNode, Nothing)
 
@@ -462,7 +462,7 @@ Partial Public Class frmTRANSYT
                     ' already selected and the outline can show it. ActiveDataItems.First needs at
                     ' least one active item.
                     If file.SelectedItems.ActiveDataItems.First.DataNode IsNot df.Parent AndAlso df.Parent.Schema.VisibleInDataOutline Then
-                        file.SelectedItems.Select(Me, df.Parent)
+                        file.SelectedItems.SetActiveDataNode(Me, df.Parent)
                     End If
 
                 End If

@@ -510,7 +510,7 @@ Public Class DataGrid
 
             Dim ds As New Dictionary(Of DataNodeRow, CellFormatter)
             For Each rwcntr In rowControllers
-                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.FieldNodeFactory(rwcntr._node, colcntr._xPath))
+                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.SelectKey(rwcntr._node, colcntr._xPath))
 
                 Dim owner As New ValidatedCellFormatter(Me._dataFile, schm6)
                 ds.Add(rwcntr, owner)
@@ -1627,7 +1627,7 @@ Public Class DataGrid
             If column._xPath <> "" Then
 
 
-                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.FieldNodeFactory(firstRow._node, column._xPath)
+                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(firstRow._node, column._xPath)
                 If Not dataItem Is Nothing Then
 
                     Dim validator As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, dataItem)

@@ -445,7 +445,7 @@ Partial Public Class DataGridFileBound
                 For Each column As SchemaColumn In New List(Of SchemaColumn)(list)
                     Dim flag As Boolean = False
                     For Each row As DataNodeRow In list2
-                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.method_3(row.interface3_0, column._xPath)
+                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row.interface3_0, column._xPath)
                         Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_1(Me._dataFile, eNTRY3_Child)
                         If rule_object.IsVisible Then
                             flag = True

@@ -131,7 +131,7 @@ Partial Public Class frmODMatrixData
             'update marker in event log
             EventLogHelper.LogEvent(dataFile, Localisation.Translator.Translate("Estimate OD Matrix"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
-            AppState.StatusManager.method_2(Localisation.Translator.Translate("Running ODMU estimation ..."), True)
+            AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Running ODMU estimation ..."), True)
 
             ' The check below reads the observed flows and LinkFlows only after this run has
             ' finished.
