@@ -28,7 +28,7 @@ Namespace GridControls
             Me._schema = xschemaIn
             Me._xPath = xpathIn
             Me._title = titleIn
-            Dim state As DataEditorFields.FieldDisplayState = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.GetFieldState(dataFileIn, xschemaIn)
+            Dim state As DataEditorFields.FieldDisplayState = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFileIn, xschemaIn)
             ' The three-argument constructor passes Nothing, which VB treats as equal to "", so
             ' the title comes from the field state. For example, name "Flow" with value "veh/h"
             ' gives "Flow (veh/h)".

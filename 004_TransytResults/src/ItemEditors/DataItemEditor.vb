@@ -8,7 +8,7 @@ Public MustInherit Class DataItemEditor
     Protected _dataFile As Framework.DataFileNS.DataFile = Nothing
     Public ReadOnly Property State() As DataEditorFields.FieldDisplayState
         Get
-            Return DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.method_1(Me._dataFile, Me.DataItem)
+            Return DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, Me.DataItem)
         End Get
     End Property
     Public ReadOnly Property [DataFile]() As Framework.DataFileNS.DataFile
@@ -152,8 +152,8 @@ Public MustInherit Class DataItemEditor
         Get
             ' Both set names are looked up before the Select, so both CurrentDataSet lookups run
             ' for every icon state, including NoIcon.
-            Dim str_AnalysisSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet).DisplayName
-            Dim str_DemandSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet).DisplayName
+            Dim str_AnalysisSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet).Heading
+            Dim str_DemandSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet).Heading
 
             Select Case Me.GetCurrentInfoIcon
 

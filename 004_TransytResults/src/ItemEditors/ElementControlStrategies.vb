@@ -179,13 +179,13 @@ Namespace ItemEditors
 
                 If _hasMinimum = True And _hasMaximum = True Then
                     ' The same suffix follows every number in the range text.
-                    string_return = String.Format(Localisation.Translator.Translate("CSV; Range: {0} {1} - {2} {3}; Default: {4} {5}"), DisplayMinValue, State.string_2, DisplayMaxValue, State.string_2, DisplayDefaultValue, State.string_2)
+                    string_return = String.Format(Localisation.Translator.Translate("CSV; Range: {0} {1} - {2} {3}; Default: {4} {5}"), DisplayMinValue, State.Value, DisplayMaxValue, State.Value, DisplayDefaultValue, State.Value)
                 ElseIf _hasMinimum = True Then
-                    string_return = String.Format(Localisation.Translator.Translate("CSV; Range: {0} {1} - Infinity; Default: {2} {3}"), DisplayMinValue, State.string_2, DisplayDefaultValue, State.string_2)
+                    string_return = String.Format(Localisation.Translator.Translate("CSV; Range: {0} {1} - Infinity; Default: {2} {3}"), DisplayMinValue, State.Value, DisplayDefaultValue, State.Value)
                 ElseIf _hasMaximum = True Then
-                    string_return = String.Format(Localisation.Translator.Translate("CSV; Range: Infinity - {0} {1}; Default: {2} {3}"), DisplayMaxValue, State.string_2, DisplayDefaultValue, State.string_2)
+                    string_return = String.Format(Localisation.Translator.Translate("CSV; Range: Infinity - {0} {1}; Default: {2} {3}"), DisplayMaxValue, State.Value, DisplayDefaultValue, State.Value)
                 Else
-                    string_return = String.Format(Localisation.Translator.Translate("CSV; Default: {0} {1}"), DisplayDefaultValue, State.string_2)
+                    string_return = String.Format(Localisation.Translator.Translate("CSV; Default: {0} {1}"), DisplayDefaultValue, State.Value)
                 End If
 
                 Return string_return
@@ -447,7 +447,7 @@ Namespace ItemEditors
         Private Function UnitsSuffix() As String
             ' The suffix is left out when it is 10 or more characters long. The integer editor
             ' uses 8.
-            Return If(Len(State.string_2) < 10, State.string_2, "")
+            Return If(Len(State.Value) < 10, State.Value, "")
         End Function
 #End Region
 #Region " Constructor "
@@ -543,12 +543,12 @@ Namespace ItemEditors
 
                 ' perform validation on min and max values (with error checking
                 If Me._hasMinimum = True And newNumber < Me._minNumber - double_FloatingError Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0} {1}."), Me.DisplayMinValue, State.string_2), MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too low.  Please enter a value greater than or equal to {0} {1}."), Me.DisplayMinValue, State.Value), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Return False
                 End If
 
                 If Me._hasMaximum = True And newNumber > Me._maxNumber + double_FloatingError Then
-                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0} {1}."), Me.DisplayMaxValue, State.string_2), MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                    MsgBox(String.Format(Localisation.Translator.Translate("The value you entered is too high.  Please enter a value less than or equal to {0} {1}."), Me.DisplayMaxValue, State.Value), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Return False
                 End If
             End If
@@ -594,7 +594,7 @@ Namespace ItemEditors
             ' Text in stored form is converted to display units and formatted with _numberFormat,
             ' not DisplayFormat. The suffix follows with no space. With format "0.00", a display
             ' number of 3.14159 gives "3.14" followed by the suffix.
-            Return String.Format("{0}{1}", Me.ToDisplayNumber(App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(text)).ToString(_numberFormat), State.string_2)
+            Return String.Format("{0}{1}", Me.ToDisplayNumber(App.Serialization.XmlHelpers.UtilXmlIO.ParseDouble(text)).ToString(_numberFormat), State.Value)
         End Function
 #End Region
     End Class
@@ -706,13 +706,13 @@ Namespace ItemEditors
         Protected Overridable Function ToStoredText(ByVal displayName As String) As String
             ' The first item whose DisplayName matches wins. With duplicate display names, the
             ' order of the Values collection decides which one that is.
-            Dim matchingItem As SchemaModel.EnumerationItem = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.vmethod_2(DataFile, DataItem).Items.Values.Where(Function(item As SchemaModel.EnumerationItem) item.DisplayName = displayName).FirstOrDefault()
+            Dim matchingItem As SchemaModel.EnumerationItem = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.GetEnumerationList(DataFile, DataItem).Items.Values.Where(Function(item As SchemaModel.EnumerationItem) item.DisplayName = displayName).FirstOrDefault()
             If matchingItem Is Nothing Then Return ""
             Return matchingItem.Item
         End Function
         Protected Overridable Function LookupDisplayName(ByVal storedText As String) As String
             ' The enumeration is fetched again on every call, not cached.
-            Dim presentationStyleRules As SchemaModel.Enumeration = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.vmethod_2(DataFile, DataItem)
+            Dim presentationStyleRules As SchemaModel.Enumeration = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.GetEnumerationList(DataFile, DataItem)
             ' A stored key that is not in the enumeration displays as "" instead of throwing.
             If presentationStyleRules.Items.ContainsKey(storedText) = False Then Return ""
             Return presentationStyleRules.Items.Item(storedText).DisplayName
@@ -792,7 +792,7 @@ Namespace ItemEditors
         Private Function UnitsSuffix() As String
             ' The suffix is left out when it is 8 or more characters long. The decimal editor uses
             ' 10.
-            Return If(Len(State.string_2) < 8, State.string_2, "")
+            Return If(Len(State.Value) < 8, State.Value, "")
         End Function
 #End Region
 #Region " Constructor "

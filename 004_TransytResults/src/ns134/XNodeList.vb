@@ -40,7 +40,7 @@ Friend Class XNodeList
         If Not nodes Is Nothing Then
             nodes = DataModelUtilities.UtilDataModelGenericModification.method_9(nodes, Nothing)
             For Each dn In nodes
-                Dim style As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._dataFile, dn)
+                Dim style As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, dn)
                 ' Items whose report style is not visible are left out, so the list can be shorter
                 ' than nodes.
                 If style.VisibleInReport Then

@@ -82,7 +82,7 @@ Friend Class XMLDropdown
 
                 ' The list is rebuilt from the presentation rules on every refresh. SpaceAfter
                 ' adds a " " entry that can itself be selected.
-                For Each listItem As EnumerationItem In PresentationRulesProvider.FieldPresentationStyleRules.GetRule(v.DataFile, v.DataItem).Items.Values
+                For Each listItem As EnumerationItem In PresentationRulesProvider.FieldPresentationStyleRules.GetEnumerationList(v.DataFile, v.DataItem).Items.Values
                     _combo.Items.Add(listItem.DisplayName)
                     If listItem.SpaceAfter Then _combo.Items.Add(" ")
                 Next

@@ -444,11 +444,11 @@ Partial Friend Class frmBatchRunner
 
             ' Save PI units.
             Dim piValueObj = DataItemEditorFactory.Create(TRANSYTFileIn, TRANSYTFileIn.TransytData.Network.NetworkResultss.First.Advanced.PerformanceIndex)
-            Me.PIUnits = piValueObj.State.UnitText
+            Me.PIUnits = piValueObj.State.Value
 
             ' Save total network delay units.
             Dim networkDelayValueObj = DataItemEditorFactory.Create(TRANSYTFileIn, TRANSYTFileIn.TransytData.Network.NetworkResultss.First.TotalNetworkDelay)
-            Me.TotalDelayUnits = networkDelayValueObj.State.UnitText
+            Me.TotalDelayUnits = networkDelayValueObj.State.Value
 
         End Sub
 

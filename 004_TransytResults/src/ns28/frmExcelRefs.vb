@@ -125,8 +125,8 @@ Partial Friend Class frmExcelRefs
         If (TypeOf (cell.Tag) Is ValidatedCellFormatter) Then
 
             Dim Cl0 As Color = Color.LightGray
-            ' When validator.State.bool_2 is false, the cell is greyed and read-only.
-            If Not DirectCast(cell.Tag, ValidatedCellFormatter).validator.State.bool_2 Then
+            ' When validator.State.IsEditable is false, the cell is greyed and read-only.
+            If Not DirectCast(cell.Tag, ValidatedCellFormatter).validator.State.IsEditable Then
                 cell.ReadOnly = True : cell.Style.BackColor = Cl0
             End If
 
@@ -763,7 +763,7 @@ Partial Friend Class frmExcelRefs
     End Sub
 
     Private Sub picHelpDemandSheets_Click(sender As System.Object, e As System.EventArgs) Handles picHelpDemandSheets.Click
-        Dim strDsetName As String = PresentationRulesProvider.SectionPresentationStyleRules.method_1(datafiletransyt, datafiletransyt.DemandSetManager.CurrentDataSet).string_0
+        Dim strDsetName As String = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(datafiletransyt, datafiletransyt.DemandSetManager.CurrentDataSet).Heading
         MsgBox(String.Format(Translator.Translate("Enter the name of the Excel worksheet that contains data for the currently selected Demand Set ({0}). {1}{1}Leave blank to use whichever worksheet is selected in Excel."), strDsetName, vbCrLf), MsgBoxStyle.Information)
     End Sub
 

@@ -99,18 +99,18 @@ Partial Friend Class frmMainData
             Me.Height = stdHeight * ScaleY
         End If
 
-        lnkAdvancedOptimisation.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced).VisibleFlag
+        lnkAdvancedOptimisation.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced).VisibleInReport
 
-        lnkSignalsAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced).VisibleFlag
+        lnkSignalsAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced).VisibleInReport
 
-        lnkTrafficAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced).VisibleFlag
+        lnkTrafficAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced).VisibleInReport
 
-        lnkDispersion.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters).VisibleFlag
+        lnkDispersion.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters).VisibleInReport
 
         ' Tab visibility follows the presentation rules for each collection, re-evaluated on every
         ' refresh.
-        tabControlMain(tabAnalysisSets) = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets).VisibleFlag
-        tabControlMain(tabDemandSets) = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.DemandSets).VisibleFlag
+        tabControlMain(tabAnalysisSets) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets).VisibleInReport
+        tabControlMain(tabDemandSets) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.DemandSets).VisibleInReport
 
         ' Table mode and column width are reapplied on every refresh.
         dgvAnalysisSets.TableMode = True
@@ -133,7 +133,7 @@ Partial Friend Class frmMainData
 
         ' All five result group boxes show the flows label for the current time segment, so they
         ' follow whichever segment is active at refresh time.
-        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkResultss(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Label
+        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkResultss(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
         grpVehicleSummaryResults1.Text = grpResults1.Text
         grpVehicleSummaryResults2.Text = grpResults1.Text
         grpPedestrianSummaryResults1.Text = grpResults1.Text

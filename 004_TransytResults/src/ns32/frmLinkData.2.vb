@@ -263,24 +263,24 @@ Partial Class frmLinkData
 
         ' Tab visibility follows the presentation rules for each section, so a section hidden from
         ' reports is also hidden here.
-        tabControlMain(tabLanes) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.Lanes).VisibleInReport
-        tabControlMain(tabSignals) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.Signals).VisibleInReport
-        tabControlMain(tabGiveway) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GiveWayData).VisibleInReport
-        tabControlMain(tabFlares) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.Flares).VisibleInReport
+        tabControlMain(tabLanes) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.Lanes).VisibleInReport
+        tabControlMain(tabSignals) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.Signals).VisibleInReport
+        tabControlMain(tabGiveway) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GiveWayData).VisibleInReport
+        tabControlMain(tabFlares) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.Flares).VisibleInReport
 
-        tabControlFlows(tabFlowsAdvanced) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.Flows.Advanced).VisibleInReport
+        tabControlFlows(tabFlowsAdvanced) = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.Flows.Advanced).VisibleInReport
 
-        grpResults1.Text = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
+        grpResults1.Text = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
 
         ' Both group boxes show halves of the same vehicle summary, so they share one heading.
         grpResults2.Text = grpResults1.Text
 
-        lnkFlowsAndSignals.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
-        lnkStopsAndDelays.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
-        lnkQueuesAndBlocking.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
-        lnkJourneyTimes.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
-        lnkFlare.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
-        lnkAdvanced.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetDataItemPresentationStyle(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
+        lnkFlowsAndSignals.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
+        lnkStopsAndDelays.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
+        lnkQueuesAndBlocking.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
+        lnkJourneyTimes.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
+        lnkFlare.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
+        lnkAdvanced.Visible = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, newSelectedLink.GetResult(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
 
         ListView1.Clear()
         ListView1.View = System.Windows.Forms.View.List

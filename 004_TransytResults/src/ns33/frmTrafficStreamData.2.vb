@@ -380,17 +380,17 @@ Namespace ns33
 
             ' Each tab's visibility follows the presentation rules for its section of the selected
             ' stream, so a tab can disappear when the stream changes.
-            Me.tabControlMain(Me.tabSignals) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Signals).VisibleInReport
+            Me.tabControlMain(Me.tabSignals) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Signals).VisibleInReport
 
-            Me.tabControlMain(Me.tabGiveway) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GiveWayData).VisibleInReport
+            Me.tabControlMain(Me.tabGiveway) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GiveWayData).VisibleInReport
 
-            Me.tabControlMain(Me.tabQuickFlares) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Flares).VisibleInReport
+            Me.tabControlMain(Me.tabQuickFlares) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Flares).VisibleInReport
 
-            Me.tabControlMain(Me.tabNormal) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Normal).VisibleInReport
+            Me.tabControlMain(Me.tabNormal) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Normal).VisibleInReport
 
-            Me.tabControlMain(Me.tabBus) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Buses).VisibleInReport
+            Me.tabControlMain(Me.tabBus) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Buses).VisibleInReport
 
-            Me.tabControlMain(Me.tabTram) = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.Trams).VisibleInReport
+            Me.tabControlMain(Me.tabTram) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.Trams).VisibleInReport
 
             Dim busesName As String = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
             Dim tramsName As String = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
@@ -402,20 +402,20 @@ Namespace ns33
 
             ' Result headings and links refer to the current time segment at the moment of
             ' refresh; changing the segment needs another refresh to update them.
-            grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.Eval(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
-            grpResults2.Text = PresentationRulesProvider.SectionPresentationStyleRules.Eval(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
+            grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
+            grpResults2.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
 
-            Me.lnkFlowsAndSignals.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
+            Me.lnkFlowsAndSignals.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals).VisibleInReport
 
-            Me.lnkStopsAndDelays.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
+            Me.lnkStopsAndDelays.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).StopsAndDelays).VisibleInReport
 
-            Me.lnkQueuesAndBlocking.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
+            Me.lnkQueuesAndBlocking.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).QueuesAndBlocking).VisibleInReport
 
-            Me.lnkJourneyTimes.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
+            Me.lnkJourneyTimes.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).JourneyTimes).VisibleInReport
 
-            Me.lnkFlare.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
+            Me.lnkFlare.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Flare).VisibleInReport
 
-            Me.lnkAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.Eval(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
+            Me.lnkAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, selectedStream.GetResultAt(dataFile.TimeSegmentManager.CurrentTimeSegment).Advanced).VisibleInReport
 
             ' dgvConflicts gets no layout in the constructor. Its layout depends on whether a
             ' Movement or AllMovements is selected, so it is added here on each refresh.

@@ -257,7 +257,7 @@ Partial Friend Class frmControllerStreamData
 
 
         ' The link is shown only when the Properties section is visible in the report.
-        Me.lnkControllerProperties.Visible = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.dataFile, controllerStream.Properties)).VisibleInReport
+        Me.lnkControllerProperties.Visible = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, controllerStream.Properties)).VisibleInReport
 
         ' The offset and cycle time groups appear only in advanced mode.
         Me.grpOffsets.Visible = Me.dataFileTransyt.TransytData.Mode.AdvancedMode.Value
@@ -282,7 +282,7 @@ Partial Friend Class frmControllerStreamData
 
         ' Shows or hides the offsets tab according to whether the Offsets section is visible in
         ' the report.
-        Me.tabControlResultant(Me.tabResultantOffsets) = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.dataFile, controllerStream.Offsets)).VisibleInReport
+        Me.tabControlResultant(Me.tabResultantOffsets) = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, controllerStream.Offsets)).VisibleInReport
 
 
         'update sequence optimisation items.

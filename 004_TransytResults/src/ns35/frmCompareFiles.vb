@@ -427,7 +427,7 @@ Friend Class frmCompareFiles
             If analysisSet Is Nothing Then
                 result = Translator.Translate("[Entire file]")
             Else
-                result = PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile, analysisSet).string_0
+                result = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, analysisSet).Heading
             End If
             Return result
         End Function
@@ -439,7 +439,7 @@ Friend Class frmCompareFiles
             If demandSet Is Nothing Then
                 result = Translator.Translate("[Entire file]")
             Else
-                result = PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile, demandSet).string_0
+                result = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, demandSet).Heading
             End If
             Return result
         End Function

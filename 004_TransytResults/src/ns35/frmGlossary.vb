@@ -413,11 +413,11 @@ Friend Class frmGlossary
         End If
 
 
-        Dim input_e As String = idt.State.Units
+        Dim input_e As String = idt.State.Value
         ' Empty units are shown as "(none)" rather than left blank.
         If input_e = "" Then input_e = Translator.Translate("(none)")
         Dim q_r As String = idt.DisplayRange
-        Dim q_b As String = idt.State.Description
+        Dim q_b As String = idt.State.Tooltip
 
         'additional information about nodeitem
         Dim q_ml As String = ""

@@ -60,9 +60,9 @@ Partial Friend Class Matrix_Control
         For Each e In elementsSorted
             Dim name1 As String = ""
             If preferAliases Then
-                name1 = PresentationRulesProvider.SectionPresentationStyleRules.method_1(_dataFile, e).string_1
+                name1 = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, e).Subheading
             Else
-                name1 = PresentationRulesProvider.SectionPresentationStyleRules.method_1(_dataFile, e).string_0
+                name1 = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, e).Heading
             End If
             names.Add(name1)
         Next
@@ -111,9 +111,9 @@ Partial Friend Class Matrix_Control
         For Each e In names1
             Dim name1 As String = ""
             If preferAliases Then
-                name1 = PresentationRulesProvider.SectionPresentationStyleRules.method_1(_dataFile, e).string_1
+                name1 = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, e).Subheading
             Else
-                name1 = PresentationRulesProvider.SectionPresentationStyleRules.method_1(_dataFile, e).string_0
+                name1 = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(_dataFile, e).Heading
             End If
             names.Add(name1)
         Next
@@ -155,7 +155,7 @@ Partial Friend Class Matrix_Control
         For Each cell As DataGridViewCell In _datagridview.SelectedCells
             If Not TypeOf cell.Tag Is ValidatedCellFormatter Then Return False
             Dim cellFormatter = DirectCast(cell.Tag, ValidatedCellFormatter)
-            If Not cellFormatter.validator.State.bool_2 Or cellFormatter.validator.State.bool_5 Or cellFormatter.validator.DataItem.Schema.UniqueId Then Return False
+            If Not cellFormatter.validator.State.IsEditable Or cellFormatter.validator.State.IsResult Or cellFormatter.validator.DataItem.Schema.UniqueId Then Return False
         Next
 
         Return True

@@ -102,7 +102,7 @@ Public Class frmCopyPasteAll
         If Not Me.frmTemplateMDIChild_0 Is Nothing Then
             Dim str As String = ""
             For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-                str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0)
+                str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading)
                 str = str & vbCrLf & vbCrLf
                 ' Select each set and refresh before CopyData so the copy comes from that set.
                 dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
@@ -221,7 +221,7 @@ Public Class frmCopyPasteAll
         Dim num2 As Integer = 0
         Dim collection_0 As List(Of List(Of String)) = New List(Of List(Of String))()
         For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0), vbCrLf & vbCrLf & vbCrLf)
+            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
             dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
             dataFile_0.RaiseRefresh(False, Me)
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment

@@ -492,8 +492,8 @@ Namespace FrameworkGui.Forms
     End Sub
 
     Protected Sub ShowDemandSetMenu()
-      Me.mnuCopyDemandSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).DataSetName)
-      Me.mnuDeleteDemandSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).DataSetName)
+      Me.mnuCopyDemandSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).Heading)
+      Me.mnuDeleteDemandSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).Heading)
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.DemandSetManager.CurrentDataSet.Schema
       Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.AddPermitted(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
@@ -508,8 +508,8 @@ Namespace FrameworkGui.Forms
       Me.ctxDemandSet.Show(System.Windows.Forms.Control.MousePosition)
     End Sub
     Protected Sub ShowAnalysisSetMenu()
-      Me.mnuCopyAnalysisSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).DataSetName)
-      Me.mnuDeleteAnalysisSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).DataSetName)
+      Me.mnuCopyAnalysisSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).Heading)
+      Me.mnuDeleteAnalysisSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).Heading)
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.AnalysisSetManager.CurrentDataSet.Schema
       Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.AddPermitted(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)

@@ -100,7 +100,7 @@ Partial Public Class frmMain
 
             Dim analysissets = DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkAnalysisSet)(Me._currentFile.Data.AnalysisSets.AnalysisSet, Nothing)
             For Each ds As IFrameworkAnalysisSet In analysissets
-                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._currentFile, ds).string_0
+                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._currentFile, ds).Heading
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))
             Next
 
@@ -123,7 +123,7 @@ Partial Public Class frmMain
 
             Dim demandSets = DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(Me._currentFile.Data.DemandSets.DemandSet, Nothing)
             For Each ds As IFrameworkDemandSet In demandSets
-                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._currentFile, ds).string_0
+                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._currentFile, ds).Heading
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))
             Next
 

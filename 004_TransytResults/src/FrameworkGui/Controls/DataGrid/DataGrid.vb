@@ -1100,7 +1100,7 @@ Public Class DataGrid
     ''' from the selection.
     ''' </summary>
     Private Function GetDesignNode(ByVal nde6 As IModelObject) As IModelObject
-        If PresentationRulesProvider.SectionPresentationStyleRules.Create(Me._dataFile, nde6).AllowCustomDisplay Then
+        If PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, nde6).AllowCustomDisplay Then
             Return nde6
         End If
         Return Nothing
@@ -1498,7 +1498,7 @@ Public Class DataGrid
                         ' items. SpaceAfter adds a blank " " entry after an item.
                         Dim comobox As New DataGridViewComboBoxCell
                         comobox.FlatStyle = FlatStyle.Flat
-                        For Each item In PresentationRulesProvider.FieldPresentationStyleRules.Create(Me._dataFile, owner.validator.DataItem).Items.Values
+                        For Each item In PresentationRulesProvider.FieldPresentationStyleRules.GetEnumerationList(Me._dataFile, owner.validator.DataItem).Items.Values
                             comobox.Items.Add(item.DisplayName)
                             If item.SpaceAfter Then
                                 comobox.Items.Add(" ")
@@ -1804,7 +1804,7 @@ Public Class DataGrid
 
                 End If
             Next
-            Value = Me.ComboBoxdialog("Choose value for selected items", "Items", PresentationRulesProvider.FieldPresentationStyleRules.Create(comcel.DataFile, comcel.DataItem), translation)
+            Value = Me.ComboBoxdialog("Choose value for selected items", "Items", PresentationRulesProvider.FieldPresentationStyleRules.GetEnumerationList(comcel.DataFile, comcel.DataItem), translation)
 
         Else
             Value = InputBox(bdc.validator.DisplayRange, bdc.validator.State.DisplayName, "")

@@ -314,7 +314,7 @@ Partial Public Class DataGridFileBound
             ' Elements with MinMaxPresent are never offered as columns.
             If (Not child.MinMaxPresent AndAlso (Not child.Equals(excludedChild))) Then
                 If child.Children.Count > 0 Then
-                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.method_0(Me._dataFile, child)
+                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildOutlineNode(Me._dataFile, child)
                     If rule_object.VisibleInReport Then
                         Dim toolStripMenuItem2 As ToolStripMenuItem = New ToolStripMenuItem()
                         toolStripMenuItem2.Text = rule_object.Heading
@@ -324,7 +324,7 @@ Partial Public Class DataGridFileBound
                         Me.BuildAddFieldMenu(child, False, Nothing, toolStripMenuItem2)
                     End If
                 Else
-                    Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_0(Me._dataFile, child)
+                    Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildField(Me._dataFile, child)
                     If rule_object.IsVisible Then
                         Dim toolStripMenuItem3 As ToolStripMenuItem = New ToolStripMenuItem()
                         toolStripMenuItem3.Text = String.Format(Translator.Translate("Add '{0}'"), rule_object.DisplayName)
@@ -435,7 +435,7 @@ Partial Public Class DataGridFileBound
                 ' hidden rows cannot keep a column alive. Looping over a copy lets items be
                 ' removed during the loop.
                 For Each item As DataNodeRow In New List(Of DataNodeRow)(list2)
-                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._dataFile, item.interface3_0)
+                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, item.interface3_0)
                     If Not rule_object.VisibleInReport Then
                         list2.Remove(item)
                     End If
@@ -446,7 +446,7 @@ Partial Public Class DataGridFileBound
                     Dim flag As Boolean = False
                     For Each row As DataNodeRow In list2
                         Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row.interface3_0, column._xPath)
-                        Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_1(Me._dataFile, eNTRY3_Child)
+                        Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, eNTRY3_Child)
                         If rule_object.IsVisible Then
                             flag = True
                         End If
