@@ -135,7 +135,7 @@ Namespace ActiveDataNavigation
             End If
 
             'Handle time segments selections 
-            Dim newXPath As String = DataFile.TimeSegmentManager.method_4(_xPath)
+            Dim newXPath As String = DataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(_xPath)
             ' A non-Nothing result replaces the stored path, and the node is resolved again from
             ' the file root.
             If newXPath IsNot Nothing Then

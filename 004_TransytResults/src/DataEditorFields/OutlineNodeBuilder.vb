@@ -86,7 +86,7 @@ Friend Class OutlineNodeBuilder
 		End If
 		If TypeOf modelObject Is ITimeSegmentItem Then
 			Dim attTimesegment As Integer = CType(modelObject, ITimeSegmentItem).AttTimesegment.Value
-			Return "(" & dataFile.TimeSegmentManager.method_1(attTimesegment, False) & ")"
+			Return "(" & dataFile.TimeSegmentManager.FormatTimeSegment(attTimesegment, False) & ")"
 		End If
 		Return Nothing
 	End Function

@@ -178,7 +178,7 @@ Public MustInherit Class DataItemEditor
                     Return String.Format(Localisation.Translator.Translate("{0}The value of this data item for the currently active Demand Set (""{1}"") is independent of the value for any other Demand Set."), vbCrLf, str_DemandSetName)
 
                 Case InfoIconState.TimeSegmentAvailable
-                    Dim str_TimeSegmentName As String = Me.DataFile.TimeSegmentManager.method_1(Me.DataFile.TimeSegmentManager.CurrentTimeSegment, False)
+                    Dim str_TimeSegmentName As String = Me.DataFile.TimeSegmentManager.FormatTimeSegment(Me.DataFile.TimeSegmentManager.CurrentTimeSegment, False)
 
                     ' {0} is two line breaks and {1} one, so the tooltip is the sentence, a blank
                     ' line, the label, then the segment name on its own line.

@@ -524,7 +524,7 @@ Partial Friend Class frmExcelRefs
                 For intTimeSeg As Integer = StartTimeSeg To EndTimeSeg
 
                     Dim strTimeSegRef As String
-                    strTimeSegRef = dataFile.TimeSegmentManager.method_1(intTimeSeg, False)
+                    strTimeSegRef = dataFile.TimeSegmentManager.FormatTimeSegment(intTimeSeg, False)
 
                     For Each locFrom As String In listLocTo
                         For Each locTo As String In listLocTo

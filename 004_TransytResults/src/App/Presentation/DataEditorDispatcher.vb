@@ -50,39 +50,39 @@ Friend Class DataEditorDispatcher
                 ' Order matters. The first matching ancestor test decides the form, so an item
                 ' under several listed containers opens the earliest one. Or evaluates all six
                 ' FindAncestor calls even after one matches.
-                If (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.FileDescription)(dataItem) IsNot Nothing) Or
-                   (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkOptions2)(dataItem) IsNot Nothing) Or
-                   (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.AnalysisSetNode)(dataItem) IsNot Nothing) Or
-                   (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.DemandSetNode)(dataItem) IsNot Nothing) Or
-                   (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.UnitSettings)(dataItem) IsNot Nothing) Or
-                   (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.NetworkResults)(dataItem) IsNot Nothing) Then
+                If (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.FileDescription)(dataItem) IsNot Nothing) Or
+                   (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkOptions2)(dataItem) IsNot Nothing) Or
+                   (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.AnalysisSetNode)(dataItem) IsNot Nothing) Or
+                   (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.DemandSetNode)(dataItem) IsNot Nothing) Or
+                   (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.UnitSettings)(dataItem) IsNot Nothing) Or
+                   (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TRANSYTDataModel.TRANSYTData.NetworkResults)(dataItem) IsNot Nothing) Then
                     ' DirectCast requires LoadForm to return an instance of the requested form
                     ' type, or an InvalidCastException is thrown.
                     Dim childForm As ns31.frmMainData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns31.frmMainData), False, True, True), ns31.frmMainData)
                     childForm.SyncSelection(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
-                ElseIf (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkOdMatrices)(dataItem) IsNot Nothing) Then
+                ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkOdMatrices)(dataItem) IsNot Nothing) Then
                     'OD MATRIX DATA
                     Dim childForm As TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData), False, True, True), TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)
                     childForm.ShowInputTab(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
-                ElseIf (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkAssignmentMatrices)(dataItem) IsNot Nothing) Then
+                ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkAssignmentMatrices)(dataItem) IsNot Nothing) Then
                     Dim childForm As TRANSYT_GUI.Forms.AssignmentTool.frmAssignmentTool = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(TRANSYT_GUI.Forms.AssignmentTool.frmAssignmentTool), False, True, True), TRANSYT_GUI.Forms.AssignmentTool.frmAssignmentTool)
                     childForm.SelectNode(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
-                ElseIf (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.ControllerStreamContainer)(dataItem) IsNot Nothing) Then
+                ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.ControllerStreamContainer)(dataItem) IsNot Nothing) Then
                     Dim childForm As ns34.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns34.frmControllerStreamData), False, True, True), ns34.frmControllerStreamData)
                     childForm.NavigateToDataNode(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
-                ElseIf (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.LinkCollection)(dataItem) IsNot Nothing) Then
+                ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.LinkCollection)(dataItem) IsNot Nothing) Then
                     Dim childForm As ns32.frmLinkData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns32.frmLinkData), False, True, True), ns32.frmLinkData)
                     childForm.SelectTabForItem(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
-                ElseIf (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.Approach)(dataItem) IsNot Nothing) Then
+                ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.Approach)(dataItem) IsNot Nothing) Then
                     Dim childForm As ns33.frmTrafficStreamData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns33.frmTrafficStreamData), False, True, True), ns33.frmTrafficStreamData)
                     childForm.SelectTabForObject(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
-                ElseIf (Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkPedestrianCrossings)(dataItem) IsNot Nothing) Then
+                ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestor(Of TransytResults.NetworkPedestrianCrossings)(dataItem) IsNot Nothing) Then
                     Dim childForm As ns32.frmPedestrianData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns32.frmPedestrianData), False, True, True), ns32.frmPedestrianData)
                     childForm.SelectPedestrianItem(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 

@@ -119,12 +119,12 @@ Friend Class NetworkFilterProvider
                 If Not ((i = 0) And (dataFile.TimeSegmentManager.NumberOfTimeSegments = 1)) Then
                     Dim newDisplayName As String
 
-                    newDisplayName = String.Format("{0} {1}", totalFlowBase.DisplayName, dataFile.TimeSegmentManager.GetTimeSegmentName(i, False))
+                    newDisplayName = String.Format("{0} {1}", totalFlowBase.DisplayName, dataFile.TimeSegmentManager.FormatTimeSegment(i, False))
                     ' The path picks the Flows element whose TimeSegment attribute equals the
                     ' index, e.g. Flows[@TimeSegment='2']/TotalFlow.
                     dataGridFieldPropertyList.Add(New DataGridXmlField(String.Format("Flows[@TimeSegment='{0}']/TotalFlow", i), newDisplayName))
 
-                    newDisplayName = String.Format("{0} {1}", pcuFactorBase.DisplayName, dataFile.TimeSegmentManager.GetTimeSegmentName(i, False))
+                    newDisplayName = String.Format("{0} {1}", pcuFactorBase.DisplayName, dataFile.TimeSegmentManager.FormatTimeSegment(i, False))
                     dataGridFieldPropertyList.Add(New DataGridXmlField(String.Format("Flows[@TimeSegment='{0}']/PCUFactor", i), newDisplayName))
                 End If
             Next
@@ -142,10 +142,10 @@ Friend Class NetworkFilterProvider
                 If Not ((i = 0) And (dataFile.TimeSegmentManager.NumberOfTimeSegments = 1)) Then
                     Dim newDisplayName As String
 
-                    newDisplayName = String.Format("{0} {1}", totalFlowBase.DisplayName, dataFile.TimeSegmentManager.GetTimeSegmentName(i, False))
+                    newDisplayName = String.Format("{0} {1}", totalFlowBase.DisplayName, dataFile.TimeSegmentManager.FormatTimeSegment(i, False))
                     dataGridFieldPropertyList.Add(New DataGridXmlField(String.Format("Flows[@TimeSegment='{0}']/TotalFlow", i), newDisplayName))
 
-                    newDisplayName = String.Format("{0} {1}", pcuFactorBase.DisplayName, dataFile.TimeSegmentManager.GetTimeSegmentName(i, False))
+                    newDisplayName = String.Format("{0} {1}", pcuFactorBase.DisplayName, dataFile.TimeSegmentManager.FormatTimeSegment(i, False))
                     dataGridFieldPropertyList.Add(New DataGridXmlField(String.Format("Flows[@TimeSegment='{0}']/PCUFactor", i), newDisplayName))
                 End If
             Next

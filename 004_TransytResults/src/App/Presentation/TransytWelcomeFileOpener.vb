@@ -23,7 +23,7 @@ Namespace App.Presentation
                 If dr = Windows.Forms.DialogResult.OK Then
                     ' The template goes through the normal load path. The VerifyData upgrades run
                     ' on it, and LastFileFolder is set to the template's folder.
-                    Dim newFile As TRANSYT.DataFileNS.DataFileTransyt = LoadFile(welcomeDialog.SelectedTemplate.FileName, automatedTest)
+                    Dim newFile As Global.TRANSYT.DataFileNS.DataFileTransyt = LoadFile(welcomeDialog.SelectedTemplate.FileName, automatedTest)
                     ' Only library files are adapted to the user's defaults. Other templates are
                     ' returned as loaded.
                     If welcomeDialog.LibraryFile Then
@@ -109,7 +109,7 @@ Namespace App.Presentation
                 ElseIf dr = Windows.Forms.DialogResult.Cancel And welcomeDialog.NewFileSelected Then
                     ' Cancel together with NewFileSelected gives a blank file, the same as
                     ' creating one without the welcome screen.
-                    Return New TRANSYT.DataFileNS.DataFileTransyt(True)
+                    Return New Global.TRANSYT.DataFileNS.DataFileTransyt(True)
                 Else
                     ' Nothing means no file. OpenNewFile then opens nothing.
                     Return Nothing

@@ -8,7 +8,7 @@ Friend Class OffsetCalculator
         ' The target centre is the existing set's max corner plus the placed set's half-extent and
         ' a 10-unit margin. Example: existing max x 100 and a placed set spanning 0 to 40 give 100
         ' + 20 + 10 = 130.
-        Dim target As Vector3D = Vector3D.Add(Vector3D.Add(Vector3D.Add(Vector3DBounds.BoundsCenter(existingPoints), Vector3D.Subtract(Vector3DBounds.MaxCorner(existingPoints), Vector3DBounds.BoundsCenter(existingPoints))), Vector3D.Subtract(Vector3DBounds.BoundsCenter(pointsToPlace), Vector3DBounds.MinCorner(pointsToPlace))), New Vector3D(10, 10, 0))
+        Dim target As Vector3D = Vector3DBounds.BoundsCenter(existingPoints) + (Vector3DBounds.MaxCorner(existingPoints) - Vector3DBounds.BoundsCenter(existingPoints)) + (Vector3DBounds.BoundsCenter(pointsToPlace) - Vector3DBounds.MinCorner(pointsToPlace)) + New Vector3D(10, 10, 0)
         ' The directions scale the target itself, so -1 mirrors it through the origin on that
         ' axis.
         target.x *= xDirection
@@ -18,7 +18,7 @@ Friend Class OffsetCalculator
 
     Public Shared Function ComputeDisplacement(ByVal points As IEnumerable(Of Vector3D), ByVal target As Vector3D) As Vector3D
         ' Moves the points' bounds centre onto target.
-        Return Vector3D.Subtract(target, Vector3DBounds.BoundsCenter(points))
+        Return target - Vector3DBounds.BoundsCenter(points)
     End Function
 
 End Class

@@ -33,11 +33,11 @@ Friend Class StartupRunner
         App.Serialization.XmlHelpers.UtilXmlFixer = New Global.Transyt.Defaults.TransytXmlUpgrader
         App.Serialization.XmlHelpers.UtilXmlFixerPrompt = New App.UpgradeMessages.UpgradeMessageNotifier
         ' Data Model
-        Utilities.DataModelUtilities.UtilDataModelGenericModification = New Global.TRANSYT.Utilities.DataModel.UtilDataModelGenericModificationTransyt
-        Utilities.DataModelUtilities.UtilDataModelId = New App.Labels.DataModelIdUtility
-        Utilities.DataModelUtilities.UtilDataModelValidation = New RangeCheckReporting.RangeCheckReporter
-        Utilities.DataModelUtilities.UtilDataModelExploring = New App.Labels.CodeLabelBase
-        Utilities.DataModelUtilities.UtilDataModelXPathHelper = New App.Labels.LabelFormatter
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification = New Global.TRANSYT.Utilities.DataModel.UtilDataModelGenericModificationTransyt
+        Global.Utilities.DataModelUtilities.UtilDataModelId = New App.Labels.DataModelIdUtility
+        Global.Utilities.DataModelUtilities.UtilDataModelValidation = New RangeCheckReporting.RangeCheckReporter
+        Global.Utilities.DataModelUtilities.UtilDataModelExploring = New App.Labels.CodeLabelBase
+        Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper = New App.Labels.LabelFormatter
         'Items
         App.FileLoading.DataFileUtilities.UtilItemFinding = New App.Presentation.TransytItemFinder
         App.FileLoading.DataFileUtilities.UtilDataFile = New App.Presentation.TransytWelcomeFileOpener

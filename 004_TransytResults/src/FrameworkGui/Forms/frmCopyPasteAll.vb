@@ -125,10 +125,10 @@ Public Class frmCopyPasteAll
         If Not Me.frmTemplateMDIChild_0 Is Nothing Then
             Dim numberOfTimeSegments As Integer = dataFile_0.TimeSegmentManager.NumberOfTimeSegments
             For i As Integer = 1 To numberOfTimeSegments
-                timeSegmentShortName_ = dataFile_0.TimeSegmentManager.method_1(i, False)
+                timeSegmentShortName_ = dataFile_0.TimeSegmentManager.FormatTimeSegment(i, False)
                 str = str & timeSegmentShortName_
                 str = str & vbCrLf & vbCrLf
-                dataFile_0.TimeSegmentManager.method_0(i)
+                dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(i)
                 dataFile_0.RaiseRefresh(True, Me)
                 str = str & Me.frmTemplateMDIChild_0.CopyData(True)
                 str = str & vbCrLf & vbCrLf & vbCrLf
@@ -146,7 +146,7 @@ Public Class frmCopyPasteAll
 
         Clipboard.SetText(Me.method_2())
         ' method_2 leaves the last time segment selected, so go back to segment 1.
-        dataFile_0.TimeSegmentManager.method_0(1)
+        dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
         dataFile_0.RaiseRefresh(True, Me)
     End Sub
 
@@ -186,7 +186,7 @@ Public Class frmCopyPasteAll
                         MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
                         Exit For
                     Else
-                        dataFile_0.TimeSegmentManager.method_0(i)
+                        dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(i)
                         dataFile_0.RaiseRefresh(True, Me)
                         Clipboard.SetText(text1)
                         Me.frmTemplateMDIChild_0.PasteData(True)
@@ -202,7 +202,7 @@ Public Class frmCopyPasteAll
             End Try
 
             ' Return to time segment 1 after pasting, even if the paste failed.
-            dataFile_0.TimeSegmentManager.method_0(1)
+            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
             dataFile_0.RaiseRefresh(True, Me)
         End If
     End Sub
@@ -362,7 +362,7 @@ Public Class frmCopyPasteAll
                         AppState.StatusManager.ShowStatus("Pasting.", True)
                         ' Blocks for segments beyond NumberOfTimeSegments are read but not pasted.
                         If (collection_ <= dataFile_0.TimeSegmentManager.NumberOfTimeSegments) Then
-                            dataFile_0.TimeSegmentManager.method_0(collection_)
+                            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(collection_)
                             dataFile_0.RaiseRefresh(False, Me)
                             AppState.StatusManager.ShowStatus("Pasting...", True)
                             Clipboard.SetText(dictionary_(iFrameworkDemandSet.Index.Value))
@@ -379,7 +379,7 @@ Public Class frmCopyPasteAll
             End Try
 
             ' Always return to time segment 1, whatever the outcome.
-            dataFile_0.TimeSegmentManager.method_0(1)
+            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
             dataFile_0.RaiseRefresh(True, Me)
         End If
 

@@ -316,8 +316,8 @@ Partial Public Class frmMain
             ' The loop includes NumberOfTimeSegments itself. Only indexes for which vmethod_0
             ' returns True are listed.
             For i As Integer = 0 To Me._currentFile.TimeSegmentManager.NumberOfTimeSegments
-                If Me._currentFile.TimeSegmentManager.vmethod_0(i) Then
-                    Dim name As String = String.Format(Translator.Translate("Time Segment ({0})"), Me._currentFile.TimeSegmentManager.method_1(i, False))
+                If Me._currentFile.TimeSegmentManager.ShouldShowSegment(i) Then
+                    Dim name As String = String.Format(Translator.Translate("Time Segment ({0})"), Me._currentFile.TimeSegmentManager.FormatTimeSegment(i, False))
                     ' The tag is the segment index as an Integer, with no colour. It is matched
                     ' against CurrentTimeSegment in PopulateDropDown and read back as an Integer
                     ' on selection.
@@ -340,7 +340,7 @@ Partial Public Class frmMain
             Dim aaa As Integer = tsi.Tag
             ' Picking the segment that is already current raises no refresh.
             If Not aaa = Me._currentFile.TimeSegmentManager.CurrentTimeSegment Then
-                Me._currentFile.TimeSegmentManager.method_0(aaa)
+                Me._currentFile.TimeSegmentManager.SetCurrentTimeSegment(aaa)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If
         End If
