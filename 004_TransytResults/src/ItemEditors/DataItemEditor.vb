@@ -281,11 +281,11 @@ Public MustInherit Class DataItemEditor
 
                     ' LogOnly passes both the narrative and the generic text. LogAndDisplay passes
                     ' only the generic text with event type None.
-                    AuditTrail.EventLogHelper.LogEventWithoutLineBreaks(Me._dataFile, eventData_Narrative, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.vmethod_2(Me._dataFile, Me.DataItem.Parent, True, False))
+                    AuditTrail.EventLogHelper.LogEventWithoutLineBreaks(Me._dataFile, eventData_Narrative, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me._dataFile, Me.DataItem.Parent, True, False))
 
                 Case ChangeLogMode.LogAndDisplay
 
-                    AuditTrail.EventLogHelper.LogEventOnly(Me._dataFile, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.vmethod_2(Me._dataFile, Me.DataItem.Parent, True, False), Framework.DataFileNS.EventLogging.EnumEventType.None)
+                    AuditTrail.EventLogHelper.LogEventOnly(Me._dataFile, eventData_Generic, Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(Me._dataFile, Me.DataItem.Parent, True, False), Framework.DataFileNS.EventLogging.EnumEventType.None)
 
                 ' Silent and any other mode write no event.
                 Case ChangeLogMode.Silent

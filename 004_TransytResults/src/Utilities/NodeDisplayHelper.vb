@@ -19,13 +19,13 @@ Friend Class NodeDisplayHelper
         If xPath = "" Then
             Return "N/A"
         End If
-        Dim item As Core.IDataItem = DataModelUtilities.UtilDataModelXPathHelper.method_5(node, xPath)
+        Dim item As Core.IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(node, xPath)
         If Not item Is Nothing Then
             Dim editor As ItemEditors.DataItemEditor = ItemEditors.DataItemEditorFactory.Create(dataFile, item)
-            Dim text As String = editor.State.method_4(editor.DisplayValue)
+            Dim text As String = editor.State.GetDisplayText(editor.DisplayValue)
             If includeUnits Then
                 ' Value and unit text are joined by one space.
-                Return String.Format("{0} {1}", text, editor.State.string_2)
+                Return String.Format("{0} {1}", text, editor.State.Value)
             End If
             Return text
         End If
@@ -34,13 +34,13 @@ Friend Class NodeDisplayHelper
 
     Public Function GetSectionPresentationStyle(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal node As Core.IModelObject, Optional ByVal primary As Boolean = True) As String
         If primary Then
-            Return DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile, node).string_0
+            Return DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, node).Heading
         End If
-        Return DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile, node).string_1
+        Return DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile, node).Subheading
     End Function
 
     Public Function GetFieldPresentationStyle(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal field As Core.IXmlTextSerializable, Optional ByVal primary As Boolean = True) As String
-        Return DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.method_1(dataFile, field).string_0
+        Return DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(dataFile, field).DisplayName
     End Function
 
     ''' <summary>

@@ -286,7 +286,7 @@ Partial Friend Class frmExcelRefs
                     ' stays False, so there is no auto-progress and no refresh.
                     Dim cElement As FlowsAndResults2 = TryCast(Me.dataFile.SelectedItems.ActiveDataField.Parent, FlowsAndResults2)
                     If cElement IsNot Nothing Then
-                        Dim strDescription As String = DataModelUtilities.UtilDataModelDisplay.vmethod_2(dataFile, cElement, True, False)
+                        Dim strDescription As String = DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, cElement, True, False)
                         ' The event is logged before the value changes.
                         EventLogHelper.LogEvent(Me.dataFile, Translator.Translate("OD data Excel Refs"), strDescription, EnumEventType.None)
                         cElement.ExcelRef.Value = strCellRef

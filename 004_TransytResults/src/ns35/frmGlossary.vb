@@ -407,7 +407,7 @@ Friend Class frmGlossary
 
         End If
 
-        Dim glossary_item_nodedisplay As String = DataModelUtilities.UtilDataModelDisplay.DataItemDisplayName(dataFile, sf, True)
+        Dim glossary_item_nodedisplay As String = DataModelUtilities.UtilDataModelDisplay.GetFieldPresentationStyle(dataFile, sf, True)
         If sf.Schema.Readonly Then
             glossary_item_nodedisplay += " <I>" + Translator.Translate("(read-only)") + "</I>"
         End If

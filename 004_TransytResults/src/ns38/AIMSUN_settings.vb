@@ -89,7 +89,7 @@ Partial Friend Class AIMSUN_settings
             If node.Schema.ElementType = "b:AIMSUNResultItems" Then
 
                 'Create a data page
-                tabResults.TabPages.Add(node.Schema.Name, Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFile, node, True))
+                tabResults.TabPages.Add(node.Schema.Name, Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, node, True))
 
             End If
 
@@ -123,7 +123,7 @@ Partial Friend Class AIMSUN_settings
 
                 Next
 
-                Dim tabText As String = String.Format("{0} ({1}/{2})", Utilities.DataModelUtilities.UtilDataModelDisplay.GetDisplayName(dataFile, node, True), includedTabs, totalTabs)
+                Dim tabText As String = String.Format("{0} ({1}/{2})", Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, node, True), includedTabs, totalTabs)
 
                 ' Tabs are created only in the constructor, so every section found here must
                 ' already have a tab keyed by its schema name, or the lookup returns Nothing.

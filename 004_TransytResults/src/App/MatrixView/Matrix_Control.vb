@@ -39,7 +39,7 @@ Partial Friend Class Matrix_Control
         ' finding each sorted element's original position. Every sorted element must therefore
         ' appear in elements, or IndexOf returns -1 and the lookup fails. With duplicates, the
         ' first position wins.
-        Dim elementsSorted = DataModelUtilities.UtilDataModelDisplay.method_0(elements, Nothing)
+        Dim elementsSorted = DataModelUtilities.UtilDataModelDisplay.SortNodes(elements, Nothing)
 
 
         Dim data1 As New List(Of List(Of DataItemEditor))
@@ -93,7 +93,7 @@ Partial Friend Class Matrix_Control
 
         Dim data As New List(Of String)
         For Each s In sections
-            Dim name1 = DataModelUtilities.UtilDataModelDisplay.method_2(_dataFile, s, True)
+            Dim name1 = DataModelUtilities.UtilDataModelDisplay.GetFieldPresentationStyle(_dataFile, s, True)
             data.Add(name1)
         Next
 

@@ -469,7 +469,7 @@ Public Class DataGrid
         If Me.DisplayBreadcrumb And rowControllers.Count > 0 Then
             Dim breabcrumb As New Dictionary(Of DataNodeRow, List(Of IModelObject))
             For Each brcrmbcnt In rowControllers
-                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetBreadCrumb(brcrmbcnt._node, False))
+                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(brcrmbcnt._dataNode, False))
             Next
             Dim zerocrumbvalues As List(Of IModelObject) = breabcrumb(rowControllers(0))
 
@@ -495,7 +495,7 @@ Public Class DataGrid
                     Dim crumbColumn As New SchemaColumn(Me._dataFile, sectn, "")
                     Dim dl As New Dictionary(Of DataNodeRow, CellFormatter)
                     For Each rws In rowControllers
-                        Dim tw As String = DataModelUtilities.UtilDataModelDisplay.GetDescriptionFromNode(Me._dataFile, breabcrumb(rws)(bdcntr), False)
+                        Dim tw As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, breabcrumb(rws)(bdcntr), False)
                         Dim cell As New HeaderCellFormatter(tw)
                         dl.Add(rws, cell)
                     Next
@@ -510,7 +510,7 @@ Public Class DataGrid
 
             Dim ds As New Dictionary(Of DataNodeRow, CellFormatter)
             For Each rwcntr In rowControllers
-                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.SelectKey(rwcntr._node, colcntr._xPath))
+                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.SelectKey(rwcntr._dataNode, colcntr._xPath))
 
                 Dim owner As New ValidatedCellFormatter(Me._dataFile, schm6)
                 ds.Add(rwcntr, owner)
@@ -699,7 +699,7 @@ Public Class DataGrid
     Private Function HasSchemaDefinitionChanged() As Boolean
         For Each rowCells In PendingValidationState.Values
             For Each rowNode In rowCells.Keys
-                If rowNode._node Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.SchemaNodeFiltered(_dataFile, rowNode._node)) Then
+                If rowNode._dataNode Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.SchemaNodeFiltered(_dataFile, rowNode._dataNode)) Then
                     Return False
                 End If
             Next
@@ -932,7 +932,7 @@ Public Class DataGrid
                 If Me._datagridview.Rows.Count > 1 Then
                     For Each row As DataGridViewRow In Me._datagridview.Rows
                         Dim owner As DataNodeRow = row.Tag
-                        Dim test6 As IModelObject = owner._node
+                        Dim test6 As IModelObject = owner._dataNode
                         If test6 Is Nothing = False Then
                             If Me.NodeMatchFilter(sctn, test6, Me._ignoredItemType) Then
                                 ' With forcereload and the active field's column present, only
@@ -1067,7 +1067,7 @@ Public Class DataGrid
             For Each row As DataGridViewRow In Me._datagridview.SelectedRows
                 ' Every row's Tag is a DataNodeRow after a rebuild. Total rows carry a Nothing
                 ' node and are skipped.
-                Dim nde6 As IModelObject = CType(row.Tag, DataNodeRow)._node
+                Dim nde6 As IModelObject = CType(row.Tag, DataNodeRow)._dataNode
                 If nde6 Is Nothing = False Then
                     dl.Add(nde6)
                 End If
@@ -1627,7 +1627,7 @@ Public Class DataGrid
             If column._xPath <> "" Then
 
 
-                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(firstRow._node, column._xPath)
+                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(firstRow._dataNode, column._xPath)
                 If Not dataItem Is Nothing Then
 
                     Dim validator As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, dataItem)

@@ -141,7 +141,7 @@ Partial Public Class DataGridFileBound
         For Each entry3_Node As IModelObject In nodes
             ' Each node is replaced by the last entry vmethod_1 returns, as in the single-row
             ' menu. Nodes with an empty result, or that method_1 rejects, are left out.
-            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+            Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
             If list2.Count > 0 Then
                 Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
                 If RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node2) Then
@@ -184,7 +184,7 @@ Partial Public Class DataGridFileBound
 
     Private Sub ConfigureRowMenuItems(ByVal entry3_Node As IModelObject, ByVal addItem As ToolStripItem, ByVal addNewItem As ToolStripItem, ByVal deleteItem As ToolStripItem)
         'temporary fix until we get multiselect on row headers working
-        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.vmethod_1(entry3_Node, False)
+        Dim list As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
         If list.Count > 0 Then
             ' An empty result leaves the clicked node unchanged.
             entry3_Node = list.Item(list.Count - 1)
@@ -192,7 +192,7 @@ Partial Public Class DataGridFileBound
 
 
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
-        Dim text As String = DataModelUtilities.UtilDataModelDisplay.method_1(Me._dataFile, entry3_Node, True)
+        Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, entry3_Node, True)
         ' Both add items depend on method_0; only delete uses method_1.
         Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.method_0(Me._dataFile, entry3_Node)
         Dim flag As Boolean = RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node)
@@ -435,7 +435,7 @@ Partial Public Class DataGridFileBound
                 ' hidden rows cannot keep a column alive. Looping over a copy lets items be
                 ' removed during the loop.
                 For Each item As DataNodeRow In New List(Of DataNodeRow)(list2)
-                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, item.interface3_0)
+                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, item._dataNode)
                     If Not rule_object.VisibleInReport Then
                         list2.Remove(item)
                     End If
@@ -445,7 +445,7 @@ Partial Public Class DataGridFileBound
                 For Each column As SchemaColumn In New List(Of SchemaColumn)(list)
                     Dim flag As Boolean = False
                     For Each row As DataNodeRow In list2
-                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row.interface3_0, column._xPath)
+                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row._dataNode, column._xPath)
                         Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, eNTRY3_Child)
                         If rule_object.IsVisible Then
                             flag = True
@@ -532,7 +532,7 @@ Partial Public Class DataGridFileBound
                     'Is this part of a multiple section?
                     Dim list As New List(Of IModelObject)
                     For Each row As DataGridViewRow In DirectCast(sender, DataGridView).SelectedRows
-                        list.Add(DirectCast(row.Tag, DataNodeRow).interface3_0)
+                        list.Add(DirectCast(row.Tag, DataNodeRow)._dataNode)
                     Next
                     ' The multi-row menu is used only when the clicked row is itself one of two or
                     ' more selected rows. Otherwise the clicked row gets the single-row menu.
