@@ -368,7 +368,7 @@ Public Class File_List_Control
         ' Set by the right-click on a file button.
         Dim dataFileTarget As DataFile = CType(Me.ctxMenu.Tag, DataFile)
 
-        AppManagers.MainForm.makeCopyFileOpen(dataFileTarget, False)
+        AppManagers.MainForm.SaveFile(dataFileTarget, False)
 
     End Sub
 

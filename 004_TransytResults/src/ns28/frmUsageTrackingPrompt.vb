@@ -23,7 +23,7 @@ Friend Class frmUsageTrackingPrompt
             ' Runs only when tracking is off, so confirming Yes again does not log a second
             ' enabled event.
             If Not App.Base.UtilityRegistry.UtilUsageTracking.Enabled Then
-                App.Base.UtilityRegistry.UtilUsageTracking.Configure()
+                App.Base.UtilityRegistry.UtilUsageTracking.Start()
                 App.Base.UtilityRegistry.UtilUsageTracking.TrackEvent("Usage Tracking enabled", Nothing, Nothing)
             End If
 

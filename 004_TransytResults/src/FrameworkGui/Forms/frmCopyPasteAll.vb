@@ -449,10 +449,10 @@ Public Class frmCopyPasteAll
             MsgBox(Localisation.Translator.Translate("The action you requested is not valid for the current screen or tab, or is not possible with the currently selected options."), MsgBoxStyle.Exclamation, My.Application.Info.Title)
         Else
             If Me.chkCopy.Checked Then
-                UtilityRegistry.UtilUsageTracking.vmethod_1("Copy all demand sets/time segments", Nothing, Nothing)
+                UtilityRegistry.UtilUsageTracking.TrackEvent("Copy all demand sets/time segments", Nothing, Nothing)
                 MsgBox(Localisation.Translator.Translate("Data has been copied to the clipboard."), MsgBoxStyle.Information, My.Application.Info.Title)
             ElseIf (Me.chkPaste.Checked) Then
-                UtilityRegistry.UtilUsageTracking.vmethod_1("Paste all demand sets/time segments", Nothing, Nothing)
+                UtilityRegistry.UtilUsageTracking.TrackEvent("Paste all demand sets/time segments", Nothing, Nothing)
             End If
             MyBase.Close()
         End If

@@ -65,7 +65,7 @@ Partial Public Class frmMain
     Private Sub OnCurrentFileChanged(ByVal previousFile As Framework.DataFileNS.DataFile, ByVal newFile As Framework.DataFileNS.DataFile, _
             ByVal noDefaultWindow As Boolean, ByVal forceChange As Boolean) Handles _currentFileManager.CurrentFileChanged
         If Not previousFile Is Nothing Then
-            AppManagers.WindowManagerManager.method_0(previousFile).method_6()
+            AppManagers.WindowManagerManager.GetWindowManager(previousFile).SuspendDocking()
         End If
 
         ' ApplyDefaultLayout is only called when both flags are False. The outline window opens
@@ -75,7 +75,7 @@ Partial Public Class frmMain
         End If
 
         If Not newFile Is Nothing Then
-            AppManagers.WindowManagerManager.method_0(newFile).method_7()
+            AppManagers.WindowManagerManager.GetWindowManager(newFile).ResumeDocking()
         End If
 
         ' These three are WithEvents fields, so clearing them detaches handlers from the old

@@ -356,7 +356,7 @@ Partial Public Class frmMain
     Private Sub OpenWindowManager(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCloseAll.Click
         ' Throws when no file is open.
         If Me.CurrentFile Is Nothing Then Throw New Exception("No current file")
-        AppManagers.WindowManagerManager.method_0(CurrentFile).method_17(Nothing)
+        AppManagers.WindowManagerManager.GetWindowManager(CurrentFile).CloseWindowsOfType(Nothing)
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -450,7 +450,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub OpenDataFieldFinder(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHelpDataFieldFinder.Click
-        Dim frmDFF As frmDataFieldFinder = CType(AppManagers.WindowManagerManager.method_0(Me._currentFile).method_2(GetType(frmDataFieldFinder)), frmDataFieldFinder)
+        Dim frmDFF As frmDataFieldFinder = CType(AppManagers.WindowManagerManager.GetWindowManager(Me._currentFile).FindWindow(GetType(frmDataFieldFinder)), frmDataFieldFinder)
         ' An open finder for this file is reused. A new one is made only when none is found.
         If frmDFF Is Nothing Then
             frmDFF = New frmDataFieldFinder(Me._currentFile)

@@ -132,7 +132,7 @@ Partial Public Class frmTemplateMDIChild
             ' The type needs a public constructor that accepts the data file's runtime type as its
             ' only argument.
             window = CType(type.GetConstructor(constructors).Invoke(params), frmTemplateMDIChild)
-            AppManagers.MainForm.LoadActiveDataBasedMenus(window)
+            AppManagers.MainForm.OnChildActivated(window)
             If window Is Nothing Then
                 Throw New ArgumentException(String.Format("Can't instantiate type {0}", type.Name))
             End If
@@ -262,7 +262,7 @@ Partial Public Class frmTemplateMDIChild
 
             MdiParent = Nothing
 
-            AppManagers.MainForm.CleanUpAfterClose()
+            AppManagers.MainForm.RefreshAllState()
         End If
 
 

@@ -297,7 +297,7 @@ Partial Public Class frmTRANSYT
         Dim num As Integer = 0
         ' Counts only the diagram windows in the current file's window group, so the limit of
         ' three applies per data file, not across all open files.
-        For Each CW As frmTemplateMDIChild In AppManagers.WindowManagerManager.GetWindowGroupForDatafile(CurrentFile).windows
+        For Each CW As frmTemplateMDIChild In AppManagers.WindowManagerManager.GetWindowManager(CurrentFile).windows
             If TypeOf CW Is TRANSYTNetcon.Netcon.frmNetcon Then
                 num = num + 1
             End If

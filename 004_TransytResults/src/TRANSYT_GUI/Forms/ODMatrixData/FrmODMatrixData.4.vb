@@ -277,7 +277,7 @@ Partial Public Class frmODMatrixData
         Me.dataFile.RaiseRefresh(True, Me)
 
         ' usage tracking
-        UtilityRegistry.UtilUsageTracking.TrackFeatureUsage("Local flow allocation", Nothing, Nothing)
+        UtilityRegistry.UtilUsageTracking.TrackEvent("Local flow allocation", Nothing, Nothing)
     End Sub
 
     Private Sub CalculatePathsClick(sender As Object, e As EventArgs) Handles cmdCalculatePaths.Click
