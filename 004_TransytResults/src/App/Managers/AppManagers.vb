@@ -22,7 +22,7 @@ Namespace App.Managers
 		Private Shared gridLayouts As GridLayoutStore = Nothing
 		Private Shared windowLayouts As WindowLayoutStore = Nothing
 		Private Shared mainWindow As FrameworkGui.Forms.frmMain = Nothing
-		Public Shared MatrixFillStyle As FillStyle = FillStyle.None
+		Public Shared MatrixFillStyle As FillStyle = FillStyle.Normal
 
 		Public Shared ReadOnly Property GridLayoutManager() As GridLayoutStore
 			Get

@@ -1,9 +1,6 @@
 Namespace App.MatrixView
     Friend Enum FillStyle
-        ''' <summary>
-        ''' Solid is 0, so it is the default for an unset FillStyle.
-        ''' </summary>
-        Solid
-        Hatched
+        Normal
+        DownstreamFirst
     End Enum
 End Namespace

@@ -73,7 +73,7 @@ Partial Friend Class Matrix_Control
 
     Public Sub ApplyMatrixData(names As List(Of String), data As List(Of List(Of DataItemEditor)), phase As Integer, name As String, totalAcross As MarkerStyle, totalDown As MarkerStyle, Optional showBothTotals As Boolean = False)
 
-        _displayType = AppManagers.enum79_0
+        _displayType = AppManagers.MatrixFillStyle
 
         ' The totals styles, display type and cell size must be set before filling, because the
         ' header builders and FillDataStructure read these fields.
@@ -124,7 +124,7 @@ Partial Friend Class Matrix_Control
 
     Public Sub ApplyStyledMatrix(names As List(Of String), data1 As List(Of List(Of CellValue)), phase As Integer, name As String, totalAcross As MarkerStyle, totalDown As MarkerStyle, Optional showBothTotals As Boolean = False, Optional formatter As Func(Of List(Of CellFormatter), String) = Nothing)
 
-        _displayType = AppManagers.enum79_0
+        _displayType = AppManagers.MatrixFillStyle
 
         _totalsAcross = totalAcross
         _totalsDown = totalDown
@@ -288,7 +288,7 @@ Partial Friend Class Matrix_Control
         ' Unlike the read-only fill, this check does not test for HideTotals, and it accepts only
         ' Total on both sides. So asking for both totals with any other pair of styles throws.
         If _showBothTotals Then
-            If _totalsAcross = MarkerStyle.Total And _totalsDown = MarkerStyle.Total Then
+            If _totalsAcross = MarkerStyle.ShowTotals And _totalsDown = MarkerStyle.ShowTotals Then
                 'Overall Total
                 Dim totalsList As New List(Of CellFormatter)
                 For j = 1 To names.Count
@@ -296,7 +296,7 @@ Partial Friend Class Matrix_Control
                         totalsList.Add(tableView(columnsTableView(j))(rowsTableView(i)))
                     Next
                 Next
-                tableView(columnsTableView(iTotalsPosition))(rowsTableView(iTotalsPosition)) = New TotalCellFormatter(_dataFile, MarkerStyle.Total, totalsList)
+                tableView(columnsTableView(iTotalsPosition))(rowsTableView(iTotalsPosition)) = New TotalCellFormatter(_dataFile, MarkerStyle.ShowTotals, totalsList)
             Else
                 Throw New NotImplementedException("The row and column totalling style is not permitted for this grid.")
             End If
@@ -392,7 +392,7 @@ Partial Friend Class Matrix_Control
             tableView(columns(iTotalsPosition))(rows(iHeadCol)) = New HeaderCellFormatter("")
         End If
 
-        If _totalsAcross = MarkerStyle.Total Then
+        If _totalsAcross = MarkerStyle.ShowTotals Then
             tableView(columns(iTotalsPosition))(rows(iHeadCol)) = New NoteCellFormatter(New NoteText(Translator.Translate("Total")))
         End If
 
@@ -408,7 +408,7 @@ Partial Friend Class Matrix_Control
             tableView(columns(iHeadCol))(rows(iTotalsPosition)) = New HeaderCellFormatter("")
         End If
 
-        If _totalsDown = MarkerStyle.Total Then
+        If _totalsDown = MarkerStyle.ShowTotals Then
             tableView(columns(iHeadCol))(rows(iTotalsPosition)) = New NoteCellFormatter(New NoteText(Translator.Translate("Total")))
         End If
 

@@ -83,7 +83,7 @@ Partial Public Class frmODMatrixData
 
          Me.RebuildFlowTabs()
 
-         Dim indices As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+         Dim indices As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
          ' Rows and columns both come from this single sorted list, so the grid stays square and
          ' in the same order on both axes.
          indices.Sort(AppState.Comparer)
@@ -134,10 +134,10 @@ Partial Public Class frmODMatrixData
             flows.Add(currentRow)
          Next
 
-         dmJourneyTime.UseDerivedDimensions = False
-         dmJourneyTime.DecimalPlaces = TrackBar1.Value
-         dmJourneyTime.ScaleFactor = 1.0
-         dmJourneyTime.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
+         dmJourneyTime._useDefaultFont = False
+         dmJourneyTime._defaultFontSize = TrackBar1.Value
+         dmJourneyTime._rowHeightFactor = 1.0
+         dmJourneyTime.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.HideTotals, MarkerStyle.HideTotals, False)
       Else
          ' The grid is only rebuilt while its tab is selected. Otherwise it is just disabled.
          dmJourneyTime.Enabled = False
@@ -152,7 +152,7 @@ Partial Public Class frmODMatrixData
 
          Me.RebuildFlowTabs()
 
-         Dim indices As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+         Dim indices As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
          indices.Sort(AppState.Comparer)
 
          ' Get Flows
@@ -198,11 +198,11 @@ Partial Public Class frmODMatrixData
             flows.Add(currentRow)
          Next
 
-         dmJourneyDist.UseDerivedDimensions = False
-         dmJourneyDist.DecimalPlaces = TrackBar1.Value
-         dmJourneyDist.ScaleFactor = 1.0
+         dmJourneyDist._useDefaultFont = False
+         dmJourneyDist._defaultFontSize = TrackBar1.Value
+         dmJourneyDist._rowHeightFactor = 1.0
          ' The grid takes its decimal places from TrackBar1, the same as the journey time grid.
-         dmJourneyDist.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Outline, MarkerStyle.Outline, False)
+         dmJourneyDist.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.HideTotals, MarkerStyle.HideTotals, False)
       Else
          dmJourneyDist.Enabled = False
       End If
@@ -417,14 +417,14 @@ Partial Public Class frmODMatrixData
     End Sub
 
     Private Sub PopulateZoneDropDowns(ByVal matrix As ODMatrix)
-        Dim destinations As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+        Dim destinations As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
         destinations.Sort(AppState.Comparer)
         ' "All" is inserted after sorting so it always stays at index 0.
         destinations.Insert(0, Translator.Translate("All"))
         ' Each dropdown gets its own list. Two controls bound to the same list object share one
         ' CurrencyManager, so selecting in one would move the other.
         drpDestination.DataSource = destinations
-        Dim sources As List(Of String) = ReservedPlaceholder.GetListOfMatrixLocations(matrix)
+        Dim sources As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
         sources.Sort(AppState.Comparer)
         sources.Insert(0, Translator.Translate("All"))
         drpSource.DataSource = sources

@@ -456,7 +456,7 @@ Partial Public Class frmODMatrixData
             ' Rebuilt first so that tabControlFlows.SelectedTab below is one of the current tabs.
             RebuildFlowTabs()
 
-            Dim streams As List(Of String) = ReservedPlaceholder.ODMatrix_Display_GetInputFlowStreams(matrix)
+            Dim streams As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
             ' Rows and columns use this one sorted list, so the grid is square. Row i is origin i
             ' and column i is destination i.
             streams.Sort(AppState.Comparer)
@@ -541,10 +541,10 @@ Partial Public Class frmODMatrixData
                 flowContainersData.Add(newList)
             Next
 
-            dmFlowEntry.AutoResize = False
-            dmFlowEntry.ZoomPercent = TrackBar1.Value
-            dmFlowEntry.ColumnWidthFactor = 1
-            dmFlowEntry.ApplyMatrixData(streams, flowContainersData, 8, "22222", MarkerStyle.Input, MarkerStyle.Input, True)
+            dmFlowEntry._useDefaultFont = False
+            dmFlowEntry._defaultFontSize = TrackBar1.Value
+            dmFlowEntry._rowHeightFactor = 1
+            dmFlowEntry.ApplyMatrixData(streams, flowContainersData, 8, "22222", MarkerStyle.ShowTotals, MarkerStyle.ShowTotals, True)
         Else
             dmFlowEntry.Enabled = False
         End If
@@ -558,7 +558,7 @@ Partial Public Class frmODMatrixData
 
             ' Built and sorted the same way as the input flows, so both grids list locations in
             ' the same order.
-            Dim nodes As List(Of String) = ReservedPlaceholder.ODMatrix_Display_GetInputFlowStreams(matrix)
+            Dim nodes As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
             nodes.Sort(AppState.Comparer)
 
             Dim allFlowContainers As Dictionary(Of String, Dictionary(Of String, Object))
@@ -568,16 +568,16 @@ Partial Public Class frmODMatrixData
             ' LoadResultMatrix expects.
             Dim flowResults As List(Of List(Of CellValue)) = BuildFlowRows(allFlowContainers)
 
-            dmFlowResultant.AutoResize = False
-            dmFlowResultant.ZoomPercent = TrackBar1.Value
-            dmFlowResultant.ColumnWidthFactor = 2
+            dmFlowResultant._useDefaultFont = False
+            dmFlowResultant._defaultFontSize = TrackBar1.Value
+            dmFlowResultant._rowHeightFactor = 2
             dmFlowResultant.ApplyStyledMatrix(
                 nodes,
                 flowResults,
                 8,
                 "22222",
-                MarkerStyle.Result,
-                MarkerStyle.Result,
+                MarkerStyle.Sum,
+                MarkerStyle.Sum,
                 True,
                 AddressOf FormatFlowTotal)
         Else
