@@ -111,7 +111,7 @@ Friend Class ReportLayouts
     Public Sub AddLayout(stringBuilder As System.Text.StringBuilder, layout As String)
 
         'Cleanse and Validate 
-        layout = DataModelUtilities.UtilDataModelId.RemoveSpecialCharacters(layout, False)
+        layout = DataModelUtilities.UtilDataModelId.SanitiseId(layout, False)
         ' The length is checked after special characters are stripped, so the cleaned name must be
         ' 1 to 50 characters.
         If layout.Length <= 0 Or
@@ -206,7 +206,7 @@ Friend Class ReportLayouts
         If IsExternalLayout(existingName) = True Then Exit Sub
 
         'Cleanse and Validate 
-        newName = DataModelUtilities.UtilDataModelId.RemoveSpecialCharacters(newName, False)
+        newName = DataModelUtilities.UtilDataModelId.SanitiseId(newName, False)
         If newName.Length <= 0 Or
             newName.Length > 50 Then
             Throw New Exception(String.Format(Localisation.Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), newName, 50))

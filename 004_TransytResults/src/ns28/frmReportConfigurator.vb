@@ -178,7 +178,7 @@ Friend Class frmReportConfigurator
             Translate("Report Layout"))
         ' InputBox returns an empty string on Cancel, so both Cancel and a name that reduces to
         ' empty abort here.
-        newLayoutName = UtilDataModelId.method_7(newLayoutName, False)
+        newLayoutName = UtilDataModelId.SanitiseId(newLayoutName, False)
         If newLayoutName.Length = 0 Then Exit Sub
         _reportConfiguratorLayoutManager.AddLayout(GetCurrentSettingsXml(), newLayoutName)
         Me.drpReportLayouts.SelectedItem = newLayoutName
@@ -191,7 +191,7 @@ Friend Class frmReportConfigurator
             Dim newLayoutName As String = InputBox(
                 String.Format(Translate("Enter a new name for configuration '{0}'"), selectedRowName),
                 Translate("Report Layout"), selectedRowName)
-            newLayoutName = UtilDataModelId.method_7(newLayoutName, False)
+            newLayoutName = UtilDataModelId.SanitiseId(newLayoutName, False)
             ' Both Cancel and an empty name abort. Errors from the manager are shown as a message
             ' rather than thrown.
             If newLayoutName.Length = 0 Then Exit Sub
@@ -669,7 +669,7 @@ Friend Class frmReportConfigurator
             End If
             If Not e.Node.Parent Is Nothing Then
                 If e.Node.Parent.Name = _dataFile.TransytData.Options.Reporting.ReportSections.ReportCustomGrids.Schema.Name Then
-                    AppManagers.GridLayoutManager.method_13(e.Node.Name)
+                    AppManagers.GridLayoutManager.ToggleUseInReports(e.Node.Name)
                     Exit Sub
                 ElseIf e.Node.Parent.Name = _dataFile.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConViews.Schema.Name Then
                     _viewsManager.ToggleUseInReports(e.Node.Name)

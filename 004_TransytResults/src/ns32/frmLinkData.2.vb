@@ -119,7 +119,7 @@ Partial Class frmLinkData
         Dim links As TransytResults.LinkCollection = dataFileTransyt.TransytData.Network.Links
         Dim linksSchema As SchemaModel.SchemaElement = links.Links.Schema
 
-        Dim newID As String = Utilities.DataModelUtilities.UtilDataModelId.GetNewID(links, linksSchema)
+        Dim newID As String = Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(links, linksSchema)
 
         If newID IsNot Nothing Then
 

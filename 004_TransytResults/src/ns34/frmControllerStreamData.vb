@@ -343,7 +343,7 @@ Partial Friend Class frmControllerStreamData
         Dim controllerStreams As TransytResults.ControllerStreamContainer = Me.dataFileTransyt.TransytData.Network.ControllerStreams
 
         Dim controllerStreamSchema As SchemaModel.SchemaElement = controllerStreams.ControllerStreams.Schema
-        Dim controllerStreamId As String = Utilities.DataModelUtilities.UtilDataModelId.method_0(controllerStreams, controllerStreamSchema)
+        Dim controllerStreamId As String = Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(controllerStreams, controllerStreamSchema)
 
         If Not (controllerStreamId Is Nothing) Then
 

@@ -93,7 +93,7 @@ Friend Class frmRegressionControl
         Else
             listResults.Items.Clear()
             For Each fileTestResult As FileCheckResult In testResults(selectedFile)
-                If (fileTestResult.Level = Severity.Error) Then
+                If (fileTestResult.Status = Severity.Failure) Then
                     listResults.Items.Add(fileTestResult.Value)
                 End If
             Next
@@ -186,10 +186,10 @@ Friend Class frmRegressionControl
         progressForm.StopEnabled = False
         ' ShowDialog blocks until the job ends. The handler is removed afterwards so the disposed
         ' progress form holds no delegate to this form.
-        AddHandler progressForm.RunCalculateEvent, AddressOf FindNewFiles
+        AddHandler progressForm.RunCalculate, AddressOf FindNewFiles
         progressForm.StartPosition = FormStartPosition.CenterParent
         progressForm.ShowDialog()
-        RemoveHandler progressForm.RunCalculateEvent, AddressOf FindNewFiles
+        RemoveHandler progressForm.RunCalculate, AddressOf FindNewFiles
         ' A Nothing result is taken as failure, and the Add and Remove buttons stay disabled.
         discoveredFiles = progressForm.Result
         progressForm.Dispose()
@@ -217,10 +217,10 @@ Friend Class frmRegressionControl
 
             Dim progressForm As New frmCalcProgress(Of FileUpdateJob, BatchFileLists, BatchFileLists)(job)
             progressForm.StopEnabled = False
-            AddHandler progressForm.RunCalculateEvent, AddressOf AddNewFiles
+            AddHandler progressForm.RunCalculate, AddressOf AddNewFiles
             progressForm.StartPosition = FormStartPosition.CenterParent
             progressForm.ShowDialog()
-            RemoveHandler progressForm.RunCalculateEvent, AddressOf AddNewFiles
+            RemoveHandler progressForm.RunCalculate, AddressOf AddNewFiles
             progressForm.Dispose()
             ' The lists are stale after files change, so Add and Remove stay off until Discover
             ' runs again.
@@ -241,10 +241,10 @@ Friend Class frmRegressionControl
 
             Dim progressForm As New frmCalcProgress(Of FileUpdateJob, BatchFileLists, BatchFileLists)(job)
             progressForm.StopEnabled = False
-            AddHandler progressForm.RunCalculateEvent, AddressOf RemoveDudFiles
+            AddHandler progressForm.RunCalculate, AddressOf RemoveDudFiles
             progressForm.StartPosition = FormStartPosition.CenterParent
             progressForm.ShowDialog()
-            RemoveHandler progressForm.RunCalculateEvent, AddressOf RemoveDudFiles
+            RemoveHandler progressForm.RunCalculate, AddressOf RemoveDudFiles
             progressForm.Dispose()
             discoveredFiles = Nothing
             UpdateControlState()
@@ -262,10 +262,10 @@ Friend Class frmRegressionControl
         Dim job As FileUpdateJob = New FileUpdateJob(fileNames, batchDirectory)
         Dim progressForm As New frmCalcProgress(Of FileUpdateJob, BatchFileLists, BatchFileLists)(job)
         progressForm.StopEnabled = False
-        AddHandler progressForm.RunCalculateEvent, AddressOf FindFilesToUpdate
+        AddHandler progressForm.RunCalculate, AddressOf FindFilesToUpdate
         progressForm.StartPosition = FormStartPosition.CenterParent
         progressForm.ShowDialog()
-        RemoveHandler progressForm.RunCalculateEvent, AddressOf FindFilesToUpdate
+        RemoveHandler progressForm.RunCalculate, AddressOf FindFilesToUpdate
         updateFiles = progressForm.Result
         progressForm.Dispose()
         progressForm = Nothing
@@ -287,10 +287,10 @@ Friend Class frmRegressionControl
             job.ProcessedFiles = updateFiles.ProcessedFiles
 
             Dim progressForm As New frmCalcProgress(Of FileUpdateJob, BatchFileLists, BatchFileLists)(job)
-            AddHandler progressForm.RunCalculateEvent, AddressOf UpdateFilesResults
+            AddHandler progressForm.RunCalculate, AddressOf UpdateFilesResults
             progressForm.StartPosition = FormStartPosition.CenterParent
             progressForm.ShowDialog()
-            RemoveHandler progressForm.RunCalculateEvent, AddressOf UpdateFilesResults
+            RemoveHandler progressForm.RunCalculate, AddressOf UpdateFilesResults
             progressForm.Dispose()
             updateFiles = Nothing
             UpdateControlState()
@@ -344,20 +344,20 @@ Friend Class frmRegressionControl
         testResults.Add(testItem.Item1, testItem.Item2)
         ' Error outranks Warning. A warning never downgrades an error already found in the same
         ' file.
-        Dim worstSeverity As Severity = Severity.None
+        Dim worstSeverity As Severity = Severity.Information
         For Each fileTestResult As FileCheckResult In testItem.Item2
-            If (fileTestResult.Level = Severity.Error) Then
-                worstSeverity = Severity.Error
+            If (fileTestResult.Status = Severity.Failure) Then
+                worstSeverity = Severity.Failure
             End If
-            If (fileTestResult.Level = Severity.Warning) And (worstSeverity <> Severity.Error) Then
+            If (fileTestResult.Status = Severity.Warning) And (worstSeverity <> Severity.Failure) Then
                 worstSeverity = Severity.Warning
             End If
         Next
         Select Case worstSeverity
             ' Warnings still count as a pass and show green; only errors turn the node red.
-            Case Severity.None, Severity.Warning
+            Case Severity.Information, Severity.Warning
                 SetFileNodeColour(testItem.Item1, Color.Green)
-            Case Severity.Error
+            Case Severity.Failure
                 SetFileNodeColour(testItem.Item1, Color.Red)
         End Select
         btnRunTests.Text = String.Format("Run Tests {0}%", e.ProgressPercentage)
@@ -382,10 +382,10 @@ Friend Class frmRegressionControl
 
         Dim progressForm As New frmCalcProgress(Of FileUpdateJob, BatchFileLists, BatchFileLists)(job)
         progressForm.StopEnabled = False
-        AddHandler progressForm.RunCalculateEvent, AddressOf UpdateFilesResults
+        AddHandler progressForm.RunCalculate, AddressOf UpdateFilesResults
         progressForm.StartPosition = FormStartPosition.CenterParent
         progressForm.ShowDialog()
-        RemoveHandler progressForm.RunCalculateEvent, AddressOf UpdateFilesResults
+        RemoveHandler progressForm.RunCalculate, AddressOf UpdateFilesResults
         progressForm.Dispose()
         ' Blue marks a file whose results were rewritten since its test ran.
         SetFileNodeColour(selectedFile, Color.Blue)

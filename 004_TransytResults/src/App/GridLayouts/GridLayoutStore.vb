@@ -24,7 +24,7 @@ Friend Class GridLayoutStore
         ' neither saves nor raises LayoutsChanged, so these defaults reach the options only on the
         ' next save. The second validation removes any default that does not fit the schema.
         If AllLayouts.Count = 0 Then
-            For Each a In UtilityRegistry.UtilGrid.GetDefaultLayouts()
+            For Each a In UtilityRegistry.UtilGrid.GetLayouts()
                 AppendLayoutXml(a)
             Next
         End If
@@ -114,7 +114,7 @@ Friend Class GridLayoutStore
     Public Sub AddLayout(ByVal fieldLayout As FieldLayout, ByVal layoutName As String)
         ' The name is cleaned before the length and duplicate checks, so both checks and the error
         ' message use the cleaned name.
-        layoutName = DataModelUtilities.UtilDataModelId.RemoveSpecialCharacters(layoutName, False)
+        layoutName = DataModelUtilities.UtilDataModelId.SanitiseId(layoutName, False)
         If (layoutName.Length <= 0 Or layoutName.Length > GridLayoutStore.nameLength) Then Throw New System.Exception(String.Format(Localisation.Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), layoutName, GridLayoutStore.nameLength))
         Dim layoutNode As System.Xml.XmlNode = layoutsDocument.SelectSingleNode(String.Format("Layouts/Layout[Name={0}]", XPathLiteral(layoutName)))
         If fieldLayout Is Nothing Then Throw New System.Exception(Localisation.Translator.Translate("Data Grid Fields Missing"))
@@ -159,7 +159,7 @@ Friend Class GridLayoutStore
 
     Public Sub RenameLayout(ByVal existingLayoutName As String, ByVal newLayoutName As String)
         ' The duplicate check below uses the cleaned name, not the text the caller passed.
-        newLayoutName = DataModelUtilities.UtilDataModelId.RemoveSpecialCharacters(newLayoutName, False)
+        newLayoutName = DataModelUtilities.UtilDataModelId.SanitiseId(newLayoutName, False)
         If (newLayoutName.Length <= 0 Or newLayoutName.Length > GridLayoutStore.nameLength) Then Throw New System.Exception(String.Format(Localisation.Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), newLayoutName, GridLayoutStore.nameLength))
         Dim layoutNode As System.Xml.XmlNode = layoutsDocument.SelectSingleNode(String.Format("Layouts/Layout[Name={0}]", XPathLiteral(existingLayoutName)))
         Dim duplicateNode As System.Xml.XmlNode = layoutsDocument.SelectSingleNode(String.Format("Layouts/Layout[Name={0}]", XPathLiteral(newLayoutName)))
@@ -284,7 +284,7 @@ Friend Class GridLayoutStore
         'Remove layouts whose names are not unique
         Do
             Dim duplicatesByCaseInsesitiveComparison As New List(Of String)
-            For Each layout In AllLayouts
+            For Each layout As String In AllLayouts
                 Dim caseInsensitiveMatch = layout
                 If AllLayouts.Where(Function(s) s = caseInsensitiveMatch).Count > 1 AndAlso duplicatesByCaseInsesitiveComparison.Contains(caseInsensitiveMatch) = False Then
                     duplicatesByCaseInsesitiveComparison.Add(caseInsensitiveMatch)

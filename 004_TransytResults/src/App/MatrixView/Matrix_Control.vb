@@ -464,7 +464,7 @@ Partial Friend Class Matrix_Control
     Private Function CalculateCellSize(name As String, names As List(Of String)) As Size
 
         ' works out the size of row headings by finding the longest roadlink code.
-        Dim graphics As Graphics = Me.CreateGraphics()
+        Dim graphics As System.Drawing.Graphics = Me.CreateGraphics()
         Dim font As New Font("Tahoma", CSng(_defaultFontSize), FontStyle.Bold)
         Dim headingSize As SizeF = graphics.MeasureString(name, font)
         For Each name1 As String In names

@@ -37,7 +37,7 @@ Friend Class WindowLayoutStore
 	Public Sub AddLayout(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal layoutName As String)
 		' The name is cleaned before the length check, so the 1 to 50 character limit and the
 		' error text apply to the cleaned name.
-		layoutName = DataModelUtilities.UtilDataModelId.method_7(layoutName, False)
+		layoutName = DataModelUtilities.UtilDataModelId.SanitiseId(layoutName, False)
 		If (layoutName.Length <= 0) Or (layoutName.Length > 50) Then
 
 			Throw New Exception(String.Format(Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), layoutName, 50))
@@ -121,7 +121,7 @@ Friend Class WindowLayoutStore
 	End Sub
 	Public Sub RenameLayout(ByVal oldName As String, ByVal newName As String)
 		' Only the new name is cleaned. The old name must match the stored name exactly.
-		newName = DataModelUtilities.UtilDataModelId.method_7(newName, False)
+		newName = DataModelUtilities.UtilDataModelId.SanitiseId(newName, False)
 		If (newName.Length <= 0) Or (newName.Length > 50) Then
 
 			Throw New Exception(String.Format(Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), newName, 50))
@@ -166,7 +166,7 @@ Friend Class WindowLayoutStore
 		' The names are copied first because RemoveLayout edits the document while it is being
 		' walked. Each removal saves and raises LayoutsChanged separately.
 		Dim layoutsList As List(Of WindowLayout) = Layouts.ToList()
-		For Each layout In layoutsList
+		For Each layout As WindowLayout In layoutsList
 			RemoveLayout(layout.Name)
 		Next
 	End Sub

@@ -85,7 +85,7 @@ Namespace FrameworkGui.Forms
         If strLayoutName.Length = 0 Then Return
 
         Try
-          AppManagers.WindowLayoutsManager.StoreWindowLayout(Me.CurrentFile, strLayoutName)
+          AppManagers.WindowLayoutsManager.AddLayout(Me.CurrentFile, strLayoutName)
         Catch ex As Exception
           ' Unlike ApplyWindowLayoutClick, errors here are shown to the user.
           MsgBox(ex.Message)
@@ -112,7 +112,7 @@ Namespace FrameworkGui.Forms
         Dim targetLayoutName As String = CType(targetMenuItem.Tag, WindowLayout).Name
 
         Try
-          AppManagers.WindowLayoutsManager.WindowLayoutDisplay(Me.CurrentFile, targetLayoutName)
+          AppManagers.WindowLayoutsManager.ApplyLayout(Me.CurrentFile, targetLayoutName)
         Catch
         End Try
 
@@ -414,7 +414,7 @@ Namespace FrameworkGui.Forms
         If layoutText = "" Then Exit Sub
 
         Dim frm As frmDataGrid = CType(frmTemplateMDIChild.LoadForm(dataFile, GetType(frmDataGrid), True, True, True), frmDataGrid)
-        Dim layout As String = AppManagers.GridLayoutManager.LayoutFromLayoutId(layoutText)
+        Dim layout As String = AppManagers.GridLayoutManager.GetXPath(layoutText)
         frm.ShowGrid(layout, layoutText)
       End If
 
@@ -449,7 +449,7 @@ Namespace FrameworkGui.Forms
       ' strings "Manager" and "StoreCurrentWindowLayout". The separator has no tag and is caught
       ' by the check above.
       If TypeOf (e.ClickedItem.Tag) Is WindowLayout Then
-        AppManagers.WindowLayoutsManager.WindowLayoutDisplay(dataFile, CType(e.ClickedItem.Tag, WindowLayout).Name)
+        AppManagers.WindowLayoutsManager.ApplyLayout(dataFile, CType(e.ClickedItem.Tag, WindowLayout).Name)
       ElseIf e.ClickedItem.Tag.ToString = "Manager" Then
         frmTemplateMDIChild.LoadForm(dataFile, GetType(frmWindowLayoutManager), True, True, True)
       ElseIf e.ClickedItem.Tag.ToString = "StoreCurrentWindowLayout" Then

@@ -24,8 +24,8 @@ Namespace TRANSYT_GUI.Utilities
         End Sub
 
         Protected Overrides Sub ReloadLayouts()
-            If Not App.Managers.AppManagers.GridLayoutManager Is Nothing Then App.Managers.AppManagers.GridLayoutManager.Load_Layouts()
-            If Not App.Startup.AppState.ReportConfiguratorLayoutManager Is Nothing Then App.Startup.AppState.ReportConfiguratorLayoutManager.Load_Layouts()
+            If Not App.Managers.AppManagers.GridLayoutManager Is Nothing Then App.Managers.AppManagers.GridLayoutManager.LoadLayouts()
+            If Not App.Startup.AppState.ReportConfiguratorLayoutManager Is Nothing Then App.Startup.AppState.ReportConfiguratorLayoutManager.LoadLayouts()
         End Sub
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _

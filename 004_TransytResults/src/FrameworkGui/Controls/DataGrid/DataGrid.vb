@@ -1332,7 +1332,7 @@ Public Class DataGrid
     ''' </summary>
     Private Sub FixColumnWidth(ByRef column As DataGridViewColumn)
         Dim columnId As String = CType(column.Tag, SchemaColumn).UniqueID
-        column.Width = UtilityRegistry.UtilGrid.ColumnWidths(column.HeaderText, columnId, column.Width)
+        column.Width = UtilityRegistry.UtilGrid.GetColumnWidth(column.HeaderText, columnId, column.Width)
         If TypeOf (column) Is DataGridViewComboBoxColumn Then
             column.Width = Math.Max(column.Width, 120)
         End If

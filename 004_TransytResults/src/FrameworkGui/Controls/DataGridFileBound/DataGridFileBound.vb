@@ -429,7 +429,7 @@ Partial Public Class DataGridFileBound
                                   field.Title
                                  ))
             Next
-            showTotals = UtilityRegistry.UtilGrid.vmethod_1(_datagridFields.xschema.Lookup)
+            showTotals = UtilityRegistry.UtilGrid.IsResultsXPath(_datagridFields.xschema.Lookup)
             If Not Me._datagridFields.ForceShow Then
                 ' Rows hidden by the section rules are dropped before columns are tested, so
                 ' hidden rows cannot keep a column alive. Looping over a copy lets items be
