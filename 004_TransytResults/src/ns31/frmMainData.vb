@@ -126,10 +126,10 @@ Partial Friend Class frmMainData
 
         ' Create and delete buttons are enabled from the add/remove rules for the child schema
         ' element, not from how many rows the grid holds.
-        btnCreateAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.CreateNewVisible(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
-        btnDeleteAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.DeleteVisible(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
-        btnCreateDemandSet.Enabled = RuleRegistry.AddRemoveRules.CreateNewVisible(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
-        btnDeleteDemandSet.Enabled = RuleRegistry.AddRemoveRules.DeleteVisible(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
+        btnCreateAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.CanAddToNode(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
+        btnDeleteAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
+        btnCreateDemandSet.Enabled = RuleRegistry.AddRemoveRules.CanAddToNode(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
+        btnDeleteDemandSet.Enabled = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
 
         ' All five result group boxes show the flows label for the current time segment, so they
         ' follow whichever segment is active at refresh time.
@@ -145,7 +145,7 @@ Partial Friend Class frmMainData
 
         ' Hides the checkbox only when the setting is off and the file does not already use the
         ' option. A file that has it switched on still shows it.
-        If Not AppState.settings.EnableChileanPdmOption And Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value Then
+        If Not App.Startup.AppState.settings.EnableChileanPdmOption And Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value Then
             chkUseChileanPDM.Visible = False
         Else
             chkUseChileanPDM.Visible = True

@@ -62,7 +62,7 @@ Public Class ButtonMode : Implements IDisposable
     Private _checkingOnlyControlNames As New List(Of String)
     Private _controls As New List(Of ModeButton)
     Private _checkingOnlyControls As New List(Of ModeButton)
-    Private _buttonType As Level = Level.Standard
+    Private _buttonType As Level = Level.Segment
     Public ModeActivatedCallback As ModeActivatedHandler = Nothing
     Public Sub New(ByVal enumNameIn As String, ByVal controlsNamesIn As List(Of String), ByVal buttonTypeIn As Level)
         _enumName = enumNameIn

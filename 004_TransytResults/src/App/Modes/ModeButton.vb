@@ -192,7 +192,7 @@ Public Class ModeButton
                 If _inButton Then
                     _inButton = False
                     For Each mode As ButtonMode In DirectCast(Tag, List(Of ButtonMode))
-                        If mode.ButtonType = Level.Drag Then RaiseEvent ButtonClicked(Me, mode)
+                        If mode.ButtonType = Level.Point2 Then RaiseEvent ButtonClicked(Me, mode)
                     Next
                 End If
             End With
@@ -205,7 +205,7 @@ Public Class ModeButton
         If _inButton Then
             _inButton = False
             For Each mode As ButtonMode In DirectCast(Tag, List(Of ButtonMode))
-                If mode.ButtonType <> Level.Drag Then RaiseEvent ButtonClicked(Me, mode)
+                If mode.ButtonType <> Level.Point2 Then RaiseEvent ButtonClicked(Me, mode)
             Next
         End If
     End Sub

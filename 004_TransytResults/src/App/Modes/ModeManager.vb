@@ -18,7 +18,7 @@ Public Class ModeManager
    ''' Fallback mode: it is the initial current mode, and GetMode returns it for any unknown name,
    ''' so a lookup never yields Nothing.
    ''' </summary>
-   Private NORMALMode As New ButtonMode("NORMAL", New List(Of String), Level.Normal, Cursors.Arrow, New List(Of String), True)
+   Private NORMALMode As New ButtonMode("NORMAL", New List(Of String), Level.Segment, Cursors.Arrow, New List(Of String), True)
 #End Region
 
 #Region "Properties"
@@ -223,15 +223,15 @@ Public Class ModeManager
    ''' toggles. ClickEvent runs last, after the checked states are settled.
    ''' </summary>
    Private Sub ButtonClick(ByVal sender As ModeButton, ByVal mode As ButtonMode)
-      If mode.ButtonType = Level.Check Then sender.StartDrag(mode, DragDropEffects.Move)
+      If mode.ButtonType = Level.Point2 Then sender.StartDrag(mode, DragDropEffects.Move)
       If mode.ButtonType = Level.Segment Then
-         If mode.RadioGroup = RadioGroupKind.None Then
+         If mode.Category = Category2.General Then
             CurrentMode = mode
          Else
             For Each buttonBase As ButtonMode In modeDictionary.Values
                ' This also unchecks the clicked mode's own buttons, which are checked again just
                ' below.
-               If buttonBase.RadioGroup = mode.RadioGroup And buttonBase.ButtonType = Level.Segment Then
+               If buttonBase.Category = mode.Category And buttonBase.ButtonType = Level.Segment Then
                   For Each button As ModeButton In buttonBase.Controls
                      button.Checked = False
                   Next
@@ -248,7 +248,7 @@ Public Class ModeManager
             Next
          End If
       End If
-      If mode.ButtonType = Level.Button Then
+      If mode.ButtonType = Level.Toggle Then
          ' The sender's new state is copied to every control of the mode; checking-only controls
          ' are left as they are.
          sender.Checked = Not sender.Checked
@@ -256,7 +256,7 @@ Public Class ModeManager
             button.Checked = sender.Checked
          Next
       End If
-      If Not mode.ClickEvent Is Nothing Then mode.ClickEvent(sender)
+      If Not mode.ModeActivatedCallback Is Nothing Then mode.ModeActivatedCallback(sender)
    End Sub
 
    ''' <summary>

@@ -496,8 +496,8 @@ Namespace FrameworkGui.Forms
       Me.mnuDeleteDemandSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).Heading)
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.DemandSetManager.CurrentDataSet.Schema
-      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.AddPermitted(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
-      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.RemovePermitted(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
+      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.CanAddToNode(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
+      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
       Me.mnuAddDemandSet.Enabled = addPermitted
       ' Copying adds a set, so the copy item follows the same add permission as Add.
       Me.mnuCopyDemandSet.Enabled = addPermitted
@@ -512,8 +512,8 @@ Namespace FrameworkGui.Forms
       Me.mnuDeleteAnalysisSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).Heading)
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.AnalysisSetManager.CurrentDataSet.Schema
-      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.AddPermitted(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
-      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.RemovePermitted(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
+      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.CanAddToNode(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
+      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
       Me.mnuAddAnalysisSet.Enabled = addPermitted
       Me.mnuCopyAnalysisSet.Enabled = addPermitted
       Me.mnuDeleteAnalysisSet.Enabled = removePermitted

@@ -144,7 +144,7 @@ Partial Public Class DataGridFileBound
             Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
             If list2.Count > 0 Then
                 Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
-                If RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node2) Then
+                If RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, entry3_Node2) Then
                     list.Add(entry3_Node2)
                 End If
             End If
@@ -194,8 +194,8 @@ Partial Public Class DataGridFileBound
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
         Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, entry3_Node, True)
         ' Both add items depend on method_0; only delete uses method_1.
-        Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.method_0(Me._dataFile, entry3_Node)
-        Dim flag As Boolean = RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node)
+        Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.CanAdd(Me._dataFile, entry3_Node)
+        Dim flag As Boolean = RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, entry3_Node)
         'Add a copy menu item
 
         If copies_ok Then
