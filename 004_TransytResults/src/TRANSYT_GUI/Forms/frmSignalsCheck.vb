@@ -14,6 +14,15 @@ Public Class frmSignalsCheck
         Public Sub New()
             LaneFlows = New List(Of LaneQueueTracker)
         End Sub
+
+        ''' <summary>
+        ''' The movement as flow sampling names it: "source-destination".
+        ''' </summary>
+        Public ReadOnly Property ShortString As String
+            Get
+                Return String.Format("{0}-{1}", CType(SourceStream, Core.IUniquelyIdentified).UniqueID.Value, CType(DestinationStream, Core.IUniquelyIdentified).UniqueID.Value)
+            End Get
+        End Property
     End Class
 
     ''' <summary>
@@ -139,7 +148,7 @@ Public Class frmSignalsCheck
                                       Where pedx.Signals.ControllerStream.Value = controllerStream.UniqueID.Value
                                       Select pedx
 
-        For Each move In listMovements
+        For Each move As TRANSYTDataModel.TRANSYTData.TrafficStream In listMovements
             If Not listPhases.Contains(move.Signals.Phase.Value) Then listPhases.Add(move.Signals.Phase.Value)
         Next
 
@@ -330,11 +339,11 @@ Public Class frmSignalsCheck
             Dim info As New SignalGroup With {
                     .SourceStream = (From arm In datafiletransyt.TransytData.Network.Arms.Arms
                                      From ts In arm.TrafficStreams.TrafficStreams
-                                     Where ts.UniqueID.Value = textBoxSource.Text
+                                     Where CType(ts, Core.IUniquelyIdentified).UniqueID.Value = textBoxSource.Text
                                      Select ts).FirstOrDefault,
                     .DestinationStream = (From arm In datafiletransyt.TransytData.Network.Arms.Arms
                                           From ts In arm.TrafficStreams.TrafficStreams
-                                          Where ts.UniqueID.Value = textBoxDestination.Text
+                                          Where CType(ts, Core.IUniquelyIdentified).UniqueID.Value = textBoxDestination.Text
                                           Select ts).FirstOrDefault
                 }
 
