@@ -113,7 +113,7 @@ Namespace ActiveDataNavigation
         Public Sub Add(ByVal sender As Object, ByVal element As ActiveElement)
 
             f_DataList.Add(element)
-            Logger.smethod_1(String.Format("XML_ActiveElement{0}Adding (Single) Active Element {0}({1})", vbNewLine, element.DataNode.Schema.Name))
+            Logger.Log(String.Format("XML_ActiveElement{0}Adding (Single) Active Element {0}({1})", vbNewLine, element.DataNode.Schema.Name))
             UpdateActiveItems(sender)
         End Sub
 
@@ -135,9 +135,9 @@ Namespace ActiveDataNavigation
 
             If Clear Then
                 f_DataList.Clear()
-                Logger.smethod_1("XML_ActiveElement - Adding (Range) of Active Elements (With Clear)")
+                Logger.Log("XML_ActiveElement - Adding (Range) of Active Elements (With Clear)")
             Else
-                Logger.smethod_1("XML_ActiveElement - Adding (Range) of Active Elements (No Clear)")
+                Logger.Log("XML_ActiveElement - Adding (Range) of Active Elements (No Clear)")
 
             End If
             f_DataList.AddRange(collection)
@@ -155,7 +155,7 @@ Namespace ActiveDataNavigation
                 Throw New Exception("Error, Element not found")
             Else
                 f_DataList.Remove(element)
-                Logger.smethod_1(String.Format("Removing Active Element ({0})", element.DataNode.Schema.Name))
+                Logger.Log(String.Format("Removing Active Element ({0})", element.DataNode.Schema.Name))
                 UpdateActiveItems(sender)
             End If
         End Sub
@@ -165,7 +165,7 @@ Namespace ActiveDataNavigation
         ''' </summary>
         Public Sub ClearItems(ByVal sender As Object)
             f_DataList.Clear()
-            Logger.smethod_1("XML_ActiveElement - Clearing Active Elements")
+            Logger.Log("XML_ActiveElement - Clearing Active Elements")
             UpdateActiveItems(sender)
         End Sub
 
@@ -179,7 +179,7 @@ Namespace ActiveDataNavigation
                 f_DataList.Clear()
                 f_DataList.Add(element)
 
-                Logger.smethod_1("XML_ActiveElement - Setting Active Element")
+                Logger.Log("XML_ActiveElement - Setting Active Element")
                 UpdateActiveItems(sender)
 
                 AppState.StatusManager.ResetStatus()

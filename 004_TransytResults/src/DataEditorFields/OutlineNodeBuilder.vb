@@ -43,7 +43,7 @@ Friend Class OutlineNodeBuilder
 		If TypeOf modelObject Is IFrameworkAnalysisSet Then
 			Dim analysisSet As IFrameworkAnalysisSet = CType(modelObject, IFrameworkAnalysisSet)
 			section.Heading = Replace(section.Heading, "Analysis Set ", "A")
-			section.Heading &= " - " & Logger.smethod_4(analysisSet.Name.Value)
+			section.Heading &= " - " & Logger.FormatName(analysisSet.Name.Value)
 			If analysisSet.Locked.Value Then
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If
@@ -54,7 +54,7 @@ Friend Class OutlineNodeBuilder
 		If TypeOf modelObject Is IFrameworkDemandSet Then
 			Dim demandSet As IFrameworkDemandSet = CType(modelObject, IFrameworkDemandSet)
 			section.Heading = Replace(section.Heading, "Demand Set ", "D")
-			section.Heading &= " - " & Logger.smethod_4(demandSet.Name.Value)
+			section.Heading &= " - " & Logger.FormatName(demandSet.Name.Value)
 			If demandSet.Locked.Value Then
 				section.Heading = String.Format(Translator.Translate("{0} [Locked]"), section.Heading)
 			End If

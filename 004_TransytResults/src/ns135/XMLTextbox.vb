@@ -186,9 +186,9 @@ Friend Class XMLTextbox
                 InputBox.ReadOnly = True
                 If x.IsEditable Then
                     If x.ResultsUpToDate Then
-                        InputBox.BackColor = ColorPalette.smethod_4()
+                        InputBox.BackColor = ColorPalette.UpToDateResultColor
                     Else
-                        InputBox.BackColor = ColorPalette.smethod_5()
+                        InputBox.BackColor = ColorPalette.OutOfDateResultColor
                     End If
                 Else
                     InputBox.BackColor = Color.Empty
@@ -277,7 +277,7 @@ Friend Class XMLTextbox
     Public Function ValidateValue() As Boolean
         '*********************************************************************
         'Display the progress to the user in a status bar:
-        Logger.smethod_1("XML_Textbox - Validating Value")
+        Logger.Log("XML_Textbox - Validating Value")
         '*********************************************************************
 
         'Assume that once the textbox passes validation there is no validation error

@@ -220,9 +220,9 @@ Public Class ReportPopulating
                 ' they are not.
                 If isResult And report.IsEnabled Then
                     If upToDate Then
-                        existingXmlNode.Attributes("style").InnerText += String.Format(";background-color:{0};", ColorTranslator.ToHtml(App.FileLoading.ColorPalette.smethod_4()))
+                        existingXmlNode.Attributes("style").InnerText += String.Format(";background-color:{0};", ColorTranslator.ToHtml(App.FileLoading.ColorPalette.UpToDateResultColor))
                     Else
-                        existingXmlNode.Attributes("style").InnerText += String.Format(";background-color:{0};", ColorTranslator.ToHtml(App.FileLoading.ColorPalette.smethod_5()))
+                        existingXmlNode.Attributes("style").InnerText += String.Format(";background-color:{0};", ColorTranslator.ToHtml(App.FileLoading.ColorPalette.OutOfDateResultColor))
 
 
                     End If

@@ -14,7 +14,7 @@ Public Class AnalysisDemandSetTitleWriter
     If dataSetIDs IsNot Nothing Then
 
 
-      dataSetIDs = dataSetIDs.ConvertAll(Of String)(AddressOf App.FileLoading.Logger.smethod_4)
+      dataSetIDs = dataSetIDs.ConvertAll(Of String)(AddressOf App.FileLoading.Logger.FormatName)
 
       'default to the first one if not doing the master file
       Dim analysisSetName As String 'for Contents box
