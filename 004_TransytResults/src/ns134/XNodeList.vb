@@ -38,7 +38,7 @@ Friend Class XNodeList
         Dim entryList As New List(Of ListEntry)
 
         If Not nodes Is Nothing Then
-            nodes = DataModelUtilities.UtilDataModelGenericModification.method_9(nodes, Nothing)
+            nodes = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(nodes, Nothing)
             For Each dn In nodes
                 Dim style As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, dn)
                 ' Items whose report style is not visible are left out, so the list can be shorter

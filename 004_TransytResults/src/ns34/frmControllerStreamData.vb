@@ -374,7 +374,7 @@ Partial Friend Class frmControllerStreamData
 
     Private Sub lnkDeleteControllerStream_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         If Not Me._activeController Is Nothing Then
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.method_5(dataFile, _activeController.DataNode, False)
+            Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, _activeController.DataNode, False)
         End If
     End Sub
 

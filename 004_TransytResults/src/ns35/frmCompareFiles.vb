@@ -417,7 +417,7 @@ Friend Class frmCompareFiles
     Private Class DisplayNames
 
         Public Shared Function GetFileDisplayName(ByVal dataFile As DataFile) As String
-            Return dataFile.FileName.method_0(10)
+            Return dataFile.FileName.GetAbbreviatedFileName(10)
         End Function
 
         Public Shared Function GetAnalysisSetDisplayName(ByVal dataFile As DataFile, ByVal analysisSet As IFrameworkAnalysisSet) As String

@@ -124,7 +124,7 @@ Friend Class FileCommands
         If dataFile.Dirty = True Then
 
             ' Open dialog
-            Dim shortFilename = dataFile.FileName.ShortFilename(60)
+            Dim shortFilename = dataFile.FileName.GetAbbreviatedFileName(60)
             Dim msgRes = MsgBox(String.Format(Translator.Translate("The data in file {0} has changed.{1}Do you want to save the changes?"), shortFilename, vbNewLine & vbNewLine), MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Exclamation, My.Application.Info.Title) ' Buttons = Yes/No/Cancel and message type = Exclamation mark
 
             If msgRes = MsgBoxResult.Yes Then

@@ -46,7 +46,7 @@ Namespace FrameworkGui.DataFileNS
                 ' the missing-form message, so a duplicate name also surfaces as "missing from the
                 ' global lookup table".
                 Try
-                    Dim name As String = UtilityRegistry.UtilWindowLayout.GetName(classType)
+                    Dim name As String = UtilityRegistry.UtilWindowLayout.GetFormName(classType)
                     If formTypeLookupTable.ContainsKey(name) Then
                         Throw New Exception(String.Format("Duplicate Window Layout Form Name '{0}'", name))
                     End If
@@ -419,7 +419,7 @@ Namespace FrameworkGui.DataFileNS
                     Dim dataNode As Xml.XmlNode = windowNode.SelectSingleNode("Data")
                     ' Written with the same GetName used to build formTypeLookupTable, so
                     ' LoadLayout can map the name back to a form type.
-                    classNode.InnerText = UtilityRegistry.UtilWindowLayout.GetName(window.GetType)
+                    classNode.InnerText = UtilityRegistry.UtilWindowLayout.GetFormName(window.GetType)
                     window.SavePosition(dataNode)
 
                     indexToWindowDictionary.Add(windowIndex, window)

@@ -53,7 +53,7 @@ Public Class frmCopyPasteAll
             Try
                 ' Blocks are matched to demand sets by position, not by the "DEMAND SET:" name, so
                 ' the sets must come in the same order as when copied.
-                For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                     Dim text1 As String = ""
                     stringReader1.ReadLine()
                     stringReader1.ReadLine()
@@ -101,7 +101,7 @@ Public Class frmCopyPasteAll
 
         If Not Me.frmTemplateMDIChild_0 Is Nothing Then
             Dim str As String = ""
-            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                 str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading)
                 str = str & vbCrLf & vbCrLf
                 ' Select each set and refresh before CopyData so the copy comes from that set.
@@ -220,7 +220,7 @@ Public Class frmCopyPasteAll
         Dim num1 As Integer = 0
         Dim num2 As Integer = 0
         Dim collection_0 As List(Of List(Of String)) = New List(Of List(Of String))()
-        For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+        For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
             Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
             dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
             dataFile_0.RaiseRefresh(False, Me)
@@ -328,7 +328,7 @@ Public Class frmCopyPasteAll
 
                             Dim collection_0_ As List(Of String) = str1.Split(New [Char]() {Chr(9)}).ToList()
                             Dim num3 As Integer = 0
-                            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                            For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                                 Dim str2 As String = ""
                                 Dim num4 As Integer = collection_0(i)
                                 For num5 As Integer = 1 To num4
@@ -356,7 +356,7 @@ Public Class frmCopyPasteAll
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
-                    For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
+                    For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                         dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         dataFile_0.RaiseRefresh(False, Me)
                         AppState.StatusManager.ShowStatus("Pasting.", True)

@@ -61,7 +61,7 @@ Partial Public Class frmMain
 
                 ' A file that both has validation errors and allows a hard refresh is listed
                 ' twice.
-                df.Validator.ValidateDataFile(True, Nothing)
+                df.Validator.Revalidate(True, Nothing)
                 If df.Validator.Errors.Count > 0 Then
                     erroneousFiles &= s & vbNewLine
                     Console.WriteLine("ERRORS")
@@ -651,7 +651,7 @@ Partial Public Class frmMain
         If _currentFile IsNot Nothing Then
             ' Long file names are shortened to 80 characters, and " *" marks unsaved changes.
             Dim dirtyMarker As String = If(_currentFile.Dirty, " *", "")
-            Text = String.Format("{0} - {1}{2}", GetAppTitle(), _currentFile.FileName.Shorten(80), dirtyMarker)
+            Text = String.Format("{0} - {1}{2}", GetAppTitle(), _currentFile.FileName.GetAbbreviatedFileName(80), dirtyMarker)
             Return
         End If
         Text = GetAppTitle()

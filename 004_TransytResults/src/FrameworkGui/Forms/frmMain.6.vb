@@ -98,7 +98,7 @@ Partial Public Class frmMain
         Dim current As Object = Nothing
         If Me._currentFile IsNot Nothing Then
 
-            Dim analysissets = DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkAnalysisSet)(Me._currentFile.Data.AnalysisSets.AnalysisSet, Nothing)
+            Dim analysissets = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkAnalysisSet)(Me._currentFile.Data.AnalysisSets.AnalysisSet, Nothing)
             For Each ds As IFrameworkAnalysisSet In analysissets
                 Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._currentFile, ds).Heading
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))
@@ -121,7 +121,7 @@ Partial Public Class frmMain
         Dim current As Object = Nothing
         If Me._currentFile IsNot Nothing Then
 
-            Dim demandSets = DataModelUtilities.UtilDataModelGenericModification.method_9(Of IFrameworkDemandSet)(Me._currentFile.Data.DemandSets.DemandSet, Nothing)
+            Dim demandSets = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(Me._currentFile.Data.DemandSets.DemandSet, Nothing)
             For Each ds As IFrameworkDemandSet In demandSets
                 Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._currentFile, ds).Heading
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))

@@ -815,7 +815,7 @@ Public Class DataGrid
 
                                     owner_validator.validator.AddToAnalysisSet()
                                     Exit Sub
-                                Case DataItemEditor.InfoIconState.WorkingOn, DataItemEditor.InfoIconState.ClickForAdditional, DataItemEditor.InfoIconState.Edit
+                                Case DataItemEditor.InfoIconState.DemandInherited, DataItemEditor.InfoIconState.DemandUniform, DataItemEditor.InfoIconState.DemandIndependent
                                     owner_validator.validator.AddToDemandSet()
 
                             End Select
@@ -1100,7 +1100,7 @@ Public Class DataGrid
     ''' from the selection.
     ''' </summary>
     Private Function GetDesignNode(ByVal nde6 As IModelObject) As IModelObject
-        If PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, nde6).AllowCustomDisplay Then
+        If PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, nde6).VisibleInReport Then
             Return nde6
         End If
         Return Nothing
@@ -1108,7 +1108,7 @@ Public Class DataGrid
     End Function
     Private Sub ActivateDataField(ByVal ds3 As IDataItem)
         If ds3 Is Nothing = False Then
-            Me._dataFile.SelectedItems.Add(Me, ds3)
+            Me._dataFile.SelectedItems.SetActiveDataField(Me, ds3)
         End If
     End Sub
     Private Sub ActivateDataItem(ByVal nde6s As List(Of IModelObject))
@@ -1119,7 +1119,7 @@ Public Class DataGrid
                 DesNodes.Add(return_node)
             End If
         Next
-        Me._dataFile.SelectedItems.Add(Me, DesNodes, True)
+        Me._dataFile.SelectedItems.AddDataNodes(Me, DesNodes, True)
 
     End Sub
 

@@ -244,7 +244,7 @@ Partial Public Class DataGridFileBound
     Private Sub CtxAddNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxAddNew.Click
         Dim entry3_Node As IModelObject = CType(CType(sender, ToolStripItem).Tag, IModelObject)
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
-        DataModelUtilities.UtilDataModelGenericModification.method_3(Me._dataFile, entry3_Node.Parent, entry3_Schema, False, True)
+        DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me._dataFile, entry3_Node.Parent, entry3_Schema, False, True)
     End Sub
 
     Private Sub CtxDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ctxDel.Click
@@ -252,11 +252,11 @@ Partial Public Class DataGridFileBound
         ' The Tag is either one node from the single-row menu or a list from the multi-row menu.
         Dim entry3_Node As IModelObject = TryCast(toolStripItem.Tag, IModelObject)
         If entry3_Node IsNot Nothing Then
-            DataModelUtilities.UtilDataModelGenericModification.method_5(Me._dataFile, entry3_Node, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(Me._dataFile, entry3_Node, False)
         Else
             Dim list As List(Of IModelObject) = TryCast(toolStripItem.Tag, List(Of IModelObject))
             If list IsNot Nothing Then
-                DataModelUtilities.UtilDataModelGenericModification.method_4(Me._dataFile, list, False)
+                DataModelUtilities.UtilDataModelGenericModification.RemoveNodes(Me._dataFile, list, False)
             End If
         End If
     End Sub
