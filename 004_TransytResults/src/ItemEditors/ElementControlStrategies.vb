@@ -581,14 +581,14 @@ Namespace ItemEditors
         ''' Every bound check and the tolerance pass through this conversion into stored units.
         ''' </summary>
         Protected Overridable Function ToStoredNumber(ByVal number As Double) As Double
-            Return DataItem.Schema(_dataFile).vmethod_0(DataItem, DataFile, number)
+            Return DataItem.Schema(_dataFile).ToBaseValue(DataItem, DataFile, number)
         End Function
         ''' <summary>
         ''' Every shown number, including bounds and defaults, passes through this conversion into
         ''' display units.
         ''' </summary>
         Protected Overridable Function ToDisplayNumber(ByVal number As Double) As Double
-            Return DataItem.Schema(_dataFile).vmethod_1(DataItem, DataFile, number)
+            Return DataItem.Schema(_dataFile).ToDisplayValue(DataItem, DataFile, number)
         End Function
         Protected Overrides Function FormatForDisplay(ByVal text As String) As String
             ' Text in stored form is converted to display units and formatted with _numberFormat,

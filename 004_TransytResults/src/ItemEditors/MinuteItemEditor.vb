@@ -36,11 +36,11 @@ Friend Class MinuteItemEditor
         Get
             Dim minutes As Integer = Me._minuteItem.Value
 
-            If Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.[On] Then
+            If Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.Enabled Then
                 ' For example, a start of 08:00 with a stored 90 shows "09:30", and -15 shows
                 ' "07:45".
                 Return Format(Me._dataFile.DemandSetManager.CurrentDataSet.StartTime.Value.AddMinutes(minutes), "HH:mm")
-            ElseIf Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.[Off] Then
+            ElseIf Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.Disabled Then
                 Return minutes
             Else
                 ' A mode that is neither On nor Off shows the literal text "ERROR".
@@ -63,7 +63,7 @@ Friend Class MinuteItemEditor
     Public Overloads Overrides Function ParseAndSet(ByVal strIn As String, ByVal bIgnoreErrors As Boolean, ByVal bNoAsk As Boolean, ByVal bDoSelectChild As Boolean, Optional ByVal logModeIn As ChangeLogMode = ChangeLogMode.Automatic, Optional ByVal bNeverAllowSetToDefault As Boolean = False) As Boolean
 
         ' strIn should always be qty stored in standard units.
-        If Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.[On] Then
+        If Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.Enabled Then
             ' Four digits are read as hhmm, e.g. "0930" becomes "09:30" before CDate.
             If IsNumeric(strIn) And Len(strIn) = 4 Then strIn = String.Format("{0}:{1}", Mid(strIn, 1, 2), Mid(strIn, 3, 2))
 
@@ -88,7 +88,7 @@ Friend Class MinuteItemEditor
             ' ties to even, rather than truncating. A time 15 minutes before the start gives -15.
             Return Me.ApplyValue(int_In, bIgnoreErrors, bNoAsk, bDoSelectChild, logModeIn)
 
-        ElseIf Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.[Off] Then
+        ElseIf Me.[DataFile].UnitManager.RelativeTimeMode = DefaultBehaviour.ToggleState.Disabled Then
 
             Dim int_In As Integer = 0
             Try

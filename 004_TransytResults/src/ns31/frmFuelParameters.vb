@@ -104,14 +104,14 @@ Friend Class frmFuelParameters
         ' Leaf names containing "Proportion" are mapped to a class by removing that word from the
         ' name. The remainder must parse to a class already in pClassesInDataModel, and each class
         ' may match only once, or the lookup or Add throws.
-        For Each pProfile As IDataItem In DataModelUtilities.UtilDataModelExploring.LeafNodes(pFuelConsumption)
+        For Each pProfile As IDataItem In DataModelUtilities.UtilDataModelExploring.GetReferenceProperties(pFuelConsumption)
             If pProfile.Schema.Name.Contains("Proportion") Then
                 Dim pDataValue As CellFormatter = New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pProfile))
                 pDataArray(pProportion).Add(pClassesInDataModel(VehicleClassConverter.ParseVehicleClass(pProfile.Schema.Name.Replace("Proportion", ""))), pDataValue)
             End If
         Next
         ' Same mapping as above, using "MeanWeight" instead.
-        For Each pProfile As IDataItem In DataModelUtilities.UtilDataModelExploring.LeafNodes(pFuelConsumption)
+        For Each pProfile As IDataItem In DataModelUtilities.UtilDataModelExploring.GetReferenceProperties(pFuelConsumption)
             If pProfile.Schema.Name.Contains("MeanWeight") Then
                 Dim pDataValue As CellFormatter = New ValidatedCellFormatter(dataFile, DataItemEditorFactory.Create(dataFile, pProfile))
                 pDataArray(pMeanWeight).Add(pClassesInDataModel(VehicleClassConverter.ParseVehicleClass(pProfile.Schema.Name.Replace("MeanWeight", ""))), pDataValue)

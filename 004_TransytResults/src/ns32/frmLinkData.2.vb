@@ -174,9 +174,9 @@ Partial Class frmLinkData
         ' The summary controls are created only while tblResults1 is empty. This normally happens
         ' on the first refresh that has a link, and later refreshes reuse those controls.
         If newSelectedLink IsNot Nothing And tblResults1.Controls.Count = 0 Then
-            Dim summaryData As ICollection(Of Core.IDataItem) = App.Base.UtilityRegistry.UtilDataEditor.GetDataItemList(dataFile, newSelectedLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).VehicleSummary)
+            Dim summaryData As ICollection(Of Core.IDataItem) = App.Base.UtilityRegistry.UtilDataEditor.CollectItems(dataFile, newSelectedLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).VehicleSummary)
             Dim ctr As Integer = 0
-            For Each summaryVar As Core.IDataItem In App.Base.UtilityRegistry.UtilDataEditor.GetDataItemList(dataFile, newSelectedLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).VehicleSummary)
+            For Each summaryVar As Core.IDataItem In App.Base.UtilityRegistry.UtilDataEditor.CollectItems(dataFile, newSelectedLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).VehicleSummary)
                 Dim summaryEditor As ItemEditors.DataItemEditor = ItemEditors.DataItemEditorFactory.Create(dataFile, summaryVar)
                 Dim cmNew As ns135.XMLControl = ns135.ControlFactory.CreateControl(dataFile, summaryEditor)
                 ' Splits the summary items across the two result tables using non-integer

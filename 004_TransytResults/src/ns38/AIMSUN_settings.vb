@@ -84,7 +84,7 @@ Partial Friend Class AIMSUN_settings
         tabResults.TabPages.Clear()
 
         'Find out what measures are mentioned in the original network.
-        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaAndValues(list)
+        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(list)
 
             If node.Schema.ElementType = "b:AIMSUNResultItems" Then
 
@@ -105,7 +105,7 @@ Partial Friend Class AIMSUN_settings
 
         Dim resultsList As TransytResults.ResultsSection = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN.RunSettings.AResults
 
-        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaAndValues(resultsList)
+        For Each node As Core.IModelObject In Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(resultsList)
 
             If node.Schema.ElementType = "b:AIMSUNResultItems" Then
 

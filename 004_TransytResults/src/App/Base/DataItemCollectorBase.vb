@@ -10,7 +10,7 @@ Namespace App.Base
         End Sub
 
         Public Overridable Function CollectItems(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal dataObject As Core.IModelObject) As ICollection(Of Core.IDataItem)
-            Return Global.Utilities.DataModelUtilities.UtilDataModelExploring.method_2(dataObject)
+            Return Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetReferenceProperties(dataObject)
         End Function
     End Class
 End Namespace

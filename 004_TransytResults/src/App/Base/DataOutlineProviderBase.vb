@@ -15,7 +15,7 @@ Friend Class DataOutlineProviderBase
     ''' Nothing is passed as the filter argument. The result is built from target's child nodes.
     ''' </summary>
     Public Overridable Function GetChildItems(ByVal currentFile As Framework.DataFileNS.DataFile, ByVal target As Core.IModelObject) As List(Of Core.IModelObject)
-        Return Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.FilterList(Of Core.IModelObject)(Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildNodes(target), Nothing)
+        Return Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of Core.IModelObject)(Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(target), Nothing)
     End Function
 
 End Class

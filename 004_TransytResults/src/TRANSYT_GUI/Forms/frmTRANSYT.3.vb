@@ -522,7 +522,7 @@ Partial Public Class frmTRANSYT
     ''' default, with change logging set to automatic.
     ''' </summary>
     Private Sub ApplyDefaultValues(targetFile As DataFile, baseObject As IModelObject)
-        For Each ar As IDataItem In DataModelUtilities.UtilDataModelExploring.GetAHODescendantsOfType(baseObject)
+        For Each ar As IDataItem In DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of IDataItem)(baseObject)
             ' Items whose schema is flagged UniqueId are skipped, so identifiers keep their
             ' values.
             If ar.Schema.UniqueId = False Then
