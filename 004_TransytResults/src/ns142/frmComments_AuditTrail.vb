@@ -151,7 +151,7 @@ Friend Class frmComments_AuditTrail
     Private Sub loadStatus()
 
         Dim list As New List(Of String)
-        list.AddRange(App.Base.UtilityRegistry.UtilAuditTrail.FileStatus())
+        list.AddRange(App.Base.UtilityRegistry.UtilAuditTrail.GetStatusNames())
         ' The values are copied into a new List(Of String) so that AddToDatasource can cast the
         ' data source back and append to it without touching the registry's collection.
         drpStatus.DataSource = list

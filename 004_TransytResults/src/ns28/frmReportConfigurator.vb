@@ -250,7 +250,7 @@ Friend Class frmReportConfigurator
     Private Sub HighlightExternalLayouts()
         Dim scenarios = DirectCast(Me.gdView.DataSource, SortableBindingList(Of LayoutEntry))
 
-        For Each layout In scenarios
+        For Each layout As LayoutEntry In scenarios
             If _reportConfiguratorLayoutManager.IsExternalLayout(layout.LayoutName) Then
                 Me.gdView.Rows(scenarios.IndexOf(layout)).DefaultCellStyle.BackColor = Color.FromArgb(255, 220, 240, 255)
             End If
@@ -321,7 +321,7 @@ Friend Class frmReportConfigurator
 
     Private Sub BuildSectionsTree()
         Select Case _dataFile.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value
-            Case MetaEnumTrafficModel.VissimSimulation, MetaEnumTrafficModel.VissimOptimisation
+            Case MetaEnumTrafficModel.VISSIM
                 AddSimulationSections()
             Case Else
                 AddAllSections()

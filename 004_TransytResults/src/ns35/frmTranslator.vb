@@ -386,7 +386,7 @@ Friend Class frmTranslator
     End Sub
 
     Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnUpdate.Click
-        TranslationManager.LanguageManager.TranslationService.Load(TranslationManager.LanguageManager.CurrentLanguage)
+        TranslationManager.LanguageManager.TranslationService.PullLatest(TranslationManager.LanguageManager.CurrentLanguage)
         loadData()
         MsgBox("Update from web service finished", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "Translator")
     End Sub
@@ -398,7 +398,7 @@ Friend Class frmTranslator
             Exit Sub
         End If
 
-        TranslationManager.LanguageManager.TranslationService.save(TranslationManager.LanguageManager.CurrentLanguage)
+        TranslationManager.LanguageManager.TranslationService.PushUpdates(TranslationManager.LanguageManager.CurrentLanguage)
         loadData()
         MsgBox("Save to web service finished", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "Translator")
     End Sub
@@ -434,7 +434,7 @@ Friend Class frmTranslator
         Dim englishStringTemp As String = getCurrentEnglishString()
 
         If englishStringTemp <> "" Then
-            MsgBox(TranslationManager.LanguageManager.TranslationService.getForum(englishStringTemp), MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "Translator")
+            MsgBox(TranslationManager.LanguageManager.TranslationService.GetHistory(englishStringTemp), MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "Translator")
         End If
 
     End Sub

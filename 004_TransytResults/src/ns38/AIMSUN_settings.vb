@@ -238,7 +238,7 @@ Partial Friend Class AIMSUN_settings
         If Not CheckInitialSolutionOptimisable() Then
             Exit Sub
         End If
-        CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).RunNetwork()
+        CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).RunCurrentFile()
     End Sub
 
     Private Function CheckInitialSolutionOptimisable() As Boolean
