@@ -62,7 +62,7 @@ Namespace TRANSYT_GUI.Forms
             ' The cast throws if the current file is not a DataFileTransyt, so this command
             ' assumes a TRANSYT file is open.
             Dim crossing = CType(CurrentFileManager.CurrentFile, DataFileTransyt).
-                TransytData.Network.GetCrossing(New PedestrianSideId(crossingName))
+                TransytData.Network.FindPedestrianCrossing(New PedestrianSideId(crossingName))
             If crossing Is Nothing Then
                 MsgBox(Translator.Translate("Pedestrian crossing does not exist."), MsgBoxStyle.Exclamation)
                 Return

@@ -657,7 +657,7 @@ Partial Public Class frmTRANSYT
 
             Dim stid As New Global.App.TransytHelpers.ArmTrafficStreamId(ts)
 
-            Dim stream = DirectCast(CurrentFileManager.CurrentFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.GetTrafficStream(stid)
+            Dim stream = DirectCast(CurrentFileManager.CurrentFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.FindTrafficStream(stid)
 
             If stream Is Nothing Then
 
@@ -682,7 +682,7 @@ Partial Public Class frmTRANSYT
         If ln <> "" Then
 
             ' The typed text is passed as the link ID without trimming or parsing.
-            Dim link = DirectCast(CurrentFileManager.CurrentFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.GetLink(ln)
+            Dim link = DirectCast(CurrentFileManager.CurrentFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.FindLink(ln)
 
             If link Is Nothing Then
 

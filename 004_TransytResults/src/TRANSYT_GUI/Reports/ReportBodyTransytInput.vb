@@ -630,7 +630,7 @@ Namespace TRANSYT_GUI.Reports
 				If (trafficType = -1) Then
 					' Only the Vehicles and Pcu flow types assign flowsList in this Select Case.
 					Select Case (transytDataFile.UnitManager.TrafficInput.FlowType)
-						Case FlagState.Vehicles
+						Case FlagState.Vehicle
 							' Each flow element must hold exactly one FlowsAndResults entry for
 							' timeSegmentIndex, because Single throws when it finds none or more
 							' than one. The flow is read in vehicles or PCU to match the unit the

@@ -166,7 +166,7 @@ Namespace TRANSYT_GUI.Utilities
         ''' <returns></returns>
         ''' <remarks></remarks>
         Private Function shouldCopyProperty(ByVal prop As Configuration.SettingsProperty) As Boolean
-            For Each val In prop.Attributes.Values
+            For Each val As Object In prop.Attributes.Values
                 If TypeOf (val) Is Framework.Utilities.App_Options.ImportFromExternal Then
                     Return True
                 End If

@@ -473,7 +473,7 @@ Partial Public Class frmODMatrixData
                                 matrix.FlowMatrix.Flowelements,
                                 AddressOf _resultantFlowsHelper.GetFromToLocations,
                                 AddressOf _resultantFlowsHelper.GetFixedPcuFlow)
-                        Case FlagState.Vehicles
+                        Case FlagState.Vehicle
                             tabResultantFlows = builder.BuildNestedDictionary(
                                 matrix.FlowMatrix.Flowelements,
                                 AddressOf _resultantFlowsHelper.GetFromToLocations,

@@ -267,7 +267,7 @@ Public Class TransytToScats
             For Each controllerID In peakData.Keys
                 For Each dt In peakData(controllerID).Keys
                     writer.Write(controllerID & "," & dt.minute & ",")
-                    For Each data In peakData(controllerID)(dt)
+                    For Each data As String In peakData(controllerID)(dt)
                         If data.Contains("=") Then
                             writer.Write(data.Split("="c)(1) & ",")
                         End If
