@@ -29,13 +29,13 @@ Friend Class ColorPalette
 
     Public Shared Function MeasureText(ByVal text As String, ByVal font As Font) As SizeF
         Using bitmap As New Bitmap(1, 1)
-            Using g As Graphics = Graphics.FromImage(bitmap)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap)
                 Return MeasureText(text, font, g)
             End Using
         End Using
     End Function
 
-    Public Shared Function MeasureText(ByVal text As String, ByVal font As Font, ByVal g As Graphics) As SizeF
+    Public Shared Function MeasureText(ByVal text As String, ByVal font As Font, ByVal g As System.Drawing.Graphics) As SizeF
         Return g.MeasureString(text, font)
     End Function
 
@@ -50,7 +50,7 @@ Friend Class ColorPalette
     ''' <summary>
     ''' Draws the text centred between left and right, with its top at y.
     ''' </summary>
-    Public Shared Sub DrawLabel(ByVal g As Graphics, ByVal text As String, ByVal font As Font, ByVal brush As Brush, ByVal left As Integer, ByVal right As Integer, ByVal y As Integer)
+    Public Shared Sub DrawLabel(ByVal g As System.Drawing.Graphics, ByVal text As String, ByVal font As Font, ByVal brush As Brush, ByVal left As Integer, ByVal right As Integer, ByVal y As Integer)
         Dim size As SizeF = g.MeasureString(text, font)
         g.DrawString(text, font, brush, CSng((left + right) / 2.0 - size.Width / 2.0), y)
     End Sub

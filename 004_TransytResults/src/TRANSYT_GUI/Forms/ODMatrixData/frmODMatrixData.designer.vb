@@ -17,7 +17,7 @@ Partial Class frmODMatrixData
         Me.lblNotAutoGenerate = New System.Windows.Forms.Label()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.lstOdmatrix = New ns134.XNodeList()
-        Me.TabFlows = New ns134.XMLTabControl()
+        Me.TabFlows = New ns134.HideableTabControl()
         Me.tabGeneral = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
