@@ -25,7 +25,7 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_Glossary"
                 Case GetType(FrameworkGui.Forms.frmWindowLayoutManager)
                     Return "FRAMEWORK_FORM_WindowLayoutManager"
-                Case GetType(ns144.frmNewsFeeder)
+                Case GetType(ns198.frmUpdate)
                     Return "FRAMEWORK_FORM_NewsFeeder"
                 Case GetType(ns41.frmGraph)
                     Return "FRAMEWORK_FORM_Graph"
