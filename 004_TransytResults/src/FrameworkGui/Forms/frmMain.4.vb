@@ -625,8 +625,8 @@ Namespace FrameworkGui.Forms
       Dim schemaNodeName As String
       For Each schemaNodeName In elvitroApplicationSchema.SchemaNodeCache.Keys
         Dim schemaDataItem As SchemaElement = elvitroApplicationSchema.SchemaNodeCache.Item(schemaNodeName)
-        Dim bIsCollection As Boolean = PresentationRulesProvider.SectionPresentationStyleRules.UtilCalcSectionPresentationRuleForClassListCollection(Me.CurrentFile, schemaDataItem).IsCollection
-        Dim bIsField As Boolean = PresentationRulesProvider.FieldPresentationStyleRules.CalcFieldPresentationRuleDependingOnIsCollection(Me.CurrentFile, schemaDataItem).IsField
+        Dim bIsCollection As Boolean = schemaDataItem.HasChildren
+        Dim bIsField As Boolean = schemaDataItem.HasData
         ' A node that is a collection is never exported as a field.
         If bIsCollection Then bIsField = False
 
