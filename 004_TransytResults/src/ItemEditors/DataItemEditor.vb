@@ -8,7 +8,7 @@ Public MustInherit Class DataItemEditor
     Protected _dataFile As Framework.DataFileNS.DataFile = Nothing
     Public ReadOnly Property State() As DataEditorFields.FieldDisplayState
         Get
-            Return DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.method_1(Me._dataFile, Me.DataItem)
+            Return DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, Me.DataItem)
         End Get
     End Property
     Public ReadOnly Property [DataFile]() As Framework.DataFileNS.DataFile
@@ -152,8 +152,8 @@ Public MustInherit Class DataItemEditor
         Get
             ' Both set names are looked up before the Select, so both CurrentDataSet lookups run
             ' for every icon state, including NoIcon.
-            Dim str_AnalysisSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet).DisplayName
-            Dim str_DemandSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet).DisplayName
+            Dim str_AnalysisSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet).Heading
+            Dim str_DemandSetName As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet).Heading
 
             Select Case Me.GetCurrentInfoIcon
 
@@ -178,7 +178,7 @@ Public MustInherit Class DataItemEditor
                     Return String.Format(Localisation.Translator.Translate("{0}The value of this data item for the currently active Demand Set (""{1}"") is independent of the value for any other Demand Set."), vbCrLf, str_DemandSetName)
 
                 Case InfoIconState.TimeSegmentAvailable
-                    Dim str_TimeSegmentName As String = Me.DataFile.TimeSegmentManager.method_1(Me.DataFile.TimeSegmentManager.CurrentTimeSegment, False)
+                    Dim str_TimeSegmentName As String = Me.DataFile.TimeSegmentManager.FormatTimeSegment(Me.DataFile.TimeSegmentManager.CurrentTimeSegment, False)
 
                     ' {0} is two line breaks and {1} one, so the tooltip is the sentence, a blank
                     ' line, the label, then the segment name on its own line.

@@ -27,7 +27,7 @@ Friend Class frmFuelParameters
 
         Localisation.Translator.TranslateFormAndComponents(Me, components)
 
-        dgvFuelYear.SetDataTable(dataFile)
+        dgvFuelYear.SetDataFile(dataFile)
 
         OnRefresh(True, Me)
     End Sub
@@ -60,7 +60,7 @@ Friend Class frmFuelParameters
         Dim pFuelParam As FuelParameters = System.Linq.Enumerable.FirstOrDefault(Of FuelParameters)(pFuelConsumption.FuelParameterss)
         If pFuelParam Is Nothing Then
             dgvFuelYear.Enabled = False
-            dgvFuelYear.Caption = Localisation.Translator.Translate("No Fuel Parameters")
+            dgvFuelYear.DefaultGridString = Localisation.Translator.Translate("No Fuel Parameters")
             Exit Sub
         End If
 

@@ -99,18 +99,18 @@ Partial Friend Class frmMainData
             Me.Height = stdHeight * ScaleY
         End If
 
-        lnkAdvancedOptimisation.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced).VisibleFlag
+        lnkAdvancedOptimisation.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced).VisibleInReport
 
-        lnkSignalsAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced).VisibleFlag
+        lnkSignalsAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.SignalsOptions.Advanced).VisibleInReport
 
-        lnkTrafficAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced).VisibleFlag
+        lnkTrafficAdvanced.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced).VisibleInReport
 
-        lnkDispersion.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters).VisibleFlag
+        lnkDispersion.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.NormalParameters).VisibleInReport
 
         ' Tab visibility follows the presentation rules for each collection, re-evaluated on every
         ' refresh.
-        tabControlMain(tabAnalysisSets) = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets).VisibleFlag
-        tabControlMain(tabDemandSets) = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.DemandSets).VisibleFlag
+        tabControlMain(tabAnalysisSets) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets).VisibleInReport
+        tabControlMain(tabDemandSets) = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.DemandSets).VisibleInReport
 
         ' Table mode and column width are reapplied on every refresh.
         dgvAnalysisSets.TableMode = True
@@ -126,14 +126,14 @@ Partial Friend Class frmMainData
 
         ' Create and delete buttons are enabled from the add/remove rules for the child schema
         ' element, not from how many rows the grid holds.
-        btnCreateAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.CreateNewVisible(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
-        btnDeleteAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.DeleteVisible(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
-        btnCreateDemandSet.Enabled = RuleRegistry.AddRemoveRules.CreateNewVisible(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
-        btnDeleteDemandSet.Enabled = RuleRegistry.AddRemoveRules.DeleteVisible(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
+        btnCreateAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.CanAddToNode(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
+        btnDeleteAnalysisSet.Enabled = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.dataFile, dataFileTransyt.TransytData.AnalysisSets, dataFileTransyt.TransytData.AnalysisSets.Schema.Children("AnalysisSet"))
+        btnCreateDemandSet.Enabled = RuleRegistry.AddRemoveRules.CanAddToNode(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
+        btnDeleteDemandSet.Enabled = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.dataFile, dataFileTransyt.TransytData.DemandSets, dataFileTransyt.TransytData.DemandSets.Schema.Children("DemandSet"))
 
         ' All five result group boxes show the flows label for the current time segment, so they
         ' follow whichever segment is active at refresh time.
-        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.GetRules(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkResultss(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Label
+        grpResults1.Text = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, dataFileTransyt.TransytData.Network.NetworkResultss(Me.dataFile.TimeSegmentManager.CurrentTimeSegment)).Heading
         grpVehicleSummaryResults1.Text = grpResults1.Text
         grpVehicleSummaryResults2.Text = grpResults1.Text
         grpPedestrianSummaryResults1.Text = grpResults1.Text
@@ -145,7 +145,7 @@ Partial Friend Class frmMainData
 
         ' Hides the checkbox only when the setting is off and the file does not already use the
         ' option. A file that has it switched on still shows it.
-        If Not AppState.settings.EnableChileanPdmOption And Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value Then
+        If Not App.Startup.AppState.settings.EnableChileanPdmOption And Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value Then
             chkUseChileanPDM.Visible = False
         Else
             chkUseChileanPDM.Visible = True

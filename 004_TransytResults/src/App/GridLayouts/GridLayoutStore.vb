@@ -24,7 +24,7 @@ Friend Class GridLayoutStore
         ' neither saves nor raises LayoutsChanged, so these defaults reach the options only on the
         ' next save. The second validation removes any default that does not fit the schema.
         If AllLayouts.Count = 0 Then
-            For Each a In UtilityRegistry.UtilGrid.GetDefaultLayouts()
+            For Each a In UtilityRegistry.UtilGrid.GetLayouts()
                 AppendLayoutXml(a)
             Next
         End If
@@ -284,7 +284,7 @@ Friend Class GridLayoutStore
         'Remove layouts whose names are not unique
         Do
             Dim duplicatesByCaseInsesitiveComparison As New List(Of String)
-            For Each layout In AllLayouts
+            For Each layout As String In AllLayouts
                 Dim caseInsensitiveMatch = layout
                 If AllLayouts.Where(Function(s) s = caseInsensitiveMatch).Count > 1 AndAlso duplicatesByCaseInsesitiveComparison.Contains(caseInsensitiveMatch) = False Then
                     duplicatesByCaseInsesitiveComparison.Add(caseInsensitiveMatch)

@@ -18,7 +18,7 @@ Public Class ModeManager
    ''' Fallback mode: it is the initial current mode, and GetMode returns it for any unknown name,
    ''' so a lookup never yields Nothing.
    ''' </summary>
-   Private NORMALMode As New ButtonMode("NORMAL", New List(Of String), Level.Standard, Cursors.Arrow, New List(Of String), True)
+   Private NORMALMode As New ButtonMode("NORMAL", New List(Of String), Level.Segment, Cursors.Arrow, New List(Of String), True)
 #End Region
 
 #Region "Properties"
@@ -223,7 +223,7 @@ Public Class ModeManager
    ''' Toggle mode flips its buttons. ModeActivatedCallback runs last, after the checked states are settled.
    ''' </summary>
    Private Sub ButtonClick(ByVal sender As ModeButton, ByVal mode As ButtonMode)
-      If mode.ButtonType = Level.Drag Then sender.StartDrag(mode, DragDropEffects.Move)
+      If mode.ButtonType = Level.Point2 Then sender.StartDrag(mode, DragDropEffects.Move)
       If mode.ButtonType = Level.Segment Then
          If mode.Category = Category2.General Then
             CurrentMode = mode

@@ -77,7 +77,7 @@ Friend Class WindowLayoutStore
 		RaiseEvent LayoutsChanged()
 	End Sub
 	Public Function ApplyDefaultLayout(ByVal dataFile As Framework.DataFileNS.DataFile) As Boolean
-		dataFile.SelectedItems.method_5(Me, dataFile.Data)
+		dataFile.SelectedItems.SetActiveDataNode(Me, dataFile.Data)
 		Dim windowManager As WindowManager = AppManagers.WindowManagerManager.GetWindowManager(dataFile)
 		' The loop returns on the first match, so only one default layout is applied. It returns
 		' False when no layout is marked as default.
@@ -166,7 +166,7 @@ Friend Class WindowLayoutStore
 		' The names are copied first because RemoveLayout edits the document while it is being
 		' walked. Each removal saves and raises LayoutsChanged separately.
 		Dim layoutsList As List(Of WindowLayout) = Layouts.ToList()
-		For Each layout In layoutsList
+		For Each layout As WindowLayout In layoutsList
 			RemoveLayout(layout.Name)
 		Next
 	End Sub

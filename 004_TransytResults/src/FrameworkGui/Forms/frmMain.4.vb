@@ -40,10 +40,10 @@ Namespace FrameworkGui.Forms
     End Sub
 
     Private Sub SelectAllItemsClick(sender As Object, e As System.EventArgs) Handles cmdPrev.Click
-      Me._currentFile.SelectedItems.SelectPrevSibling()
+      Me._currentFile.SelectedItems.GoToPrevious()
     End Sub
     Private Sub ClearSelectedItemsClick(sender As Object, e As System.EventArgs) Handles cmdNext.Click
-      Me._currentFile.SelectedItems.SelectNextSibling()
+      Me._currentFile.SelectedItems.GoToNext()
     End Sub
     Private Sub ExpandDataOutlineClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdDown.Click
       ' Does nothing when no file is open or no outline window is open.
@@ -85,7 +85,7 @@ Namespace FrameworkGui.Forms
         If strLayoutName.Length = 0 Then Return
 
         Try
-          AppManagers.WindowLayoutsManager.StoreWindowLayout(Me.CurrentFile, strLayoutName)
+          AppManagers.WindowLayoutsManager.AddLayout(Me.CurrentFile, strLayoutName)
         Catch ex As Exception
           ' Unlike ApplyWindowLayoutClick, errors here are shown to the user.
           MsgBox(ex.Message)
@@ -112,7 +112,7 @@ Namespace FrameworkGui.Forms
         Dim targetLayoutName As String = CType(targetMenuItem.Tag, WindowLayout).Name
 
         Try
-          AppManagers.WindowLayoutsManager.WindowLayoutDisplay(Me.CurrentFile, targetLayoutName)
+          AppManagers.WindowLayoutsManager.ApplyLayout(Me.CurrentFile, targetLayoutName)
         Catch
         End Try
 
@@ -248,7 +248,7 @@ Namespace FrameworkGui.Forms
       ' ThirdChoice only changes the selection. It returns before the null check, so the selection
       ' call receives ddmi as given, Nothing included.
       If (selectionType = DisplayChoice.ThirdChoice) Then
-        _currentFile.SelectedItems.SelectRegularItem(Me, ddmi)
+        _currentFile.SelectedItems.SetActiveDataNode(Me, ddmi)
         Return
       End If
       ' From here on a Nothing node does nothing at all: no outline is opened and no editor is
@@ -414,7 +414,7 @@ Namespace FrameworkGui.Forms
         If layoutText = "" Then Exit Sub
 
         Dim frm As frmDataGrid = CType(frmTemplateMDIChild.LoadForm(dataFile, GetType(frmDataGrid), True, True, True), frmDataGrid)
-        Dim layout As String = AppManagers.GridLayoutManager.LayoutFromLayoutId(layoutText)
+        Dim layout As String = AppManagers.GridLayoutManager.GetXPath(layoutText)
         frm.ShowGrid(layout, layoutText)
       End If
 
@@ -449,7 +449,7 @@ Namespace FrameworkGui.Forms
       ' strings "Manager" and "StoreCurrentWindowLayout". The separator has no tag and is caught
       ' by the check above.
       If TypeOf (e.ClickedItem.Tag) Is WindowLayout Then
-        AppManagers.WindowLayoutsManager.WindowLayoutDisplay(dataFile, CType(e.ClickedItem.Tag, WindowLayout).Name)
+        AppManagers.WindowLayoutsManager.ApplyLayout(dataFile, CType(e.ClickedItem.Tag, WindowLayout).Name)
       ElseIf e.ClickedItem.Tag.ToString = "Manager" Then
         frmTemplateMDIChild.LoadForm(dataFile, GetType(frmWindowLayoutManager), True, True, True)
       ElseIf e.ClickedItem.Tag.ToString = "StoreCurrentWindowLayout" Then
@@ -492,12 +492,12 @@ Namespace FrameworkGui.Forms
     End Sub
 
     Protected Sub ShowDemandSetMenu()
-      Me.mnuCopyDemandSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).DataSetName)
-      Me.mnuDeleteDemandSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).DataSetName)
+      Me.mnuCopyDemandSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).Heading)
+      Me.mnuDeleteDemandSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet).Heading)
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.DemandSetManager.CurrentDataSet.Schema
-      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.AddPermitted(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
-      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.RemovePermitted(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
+      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.CanAddToNode(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
+      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.CurrentFile, Me.CurrentFile.Data.DemandSets, requiredSchema)
       Me.mnuAddDemandSet.Enabled = addPermitted
       ' Copying adds a set, so the copy item follows the same add permission as Add.
       Me.mnuCopyDemandSet.Enabled = addPermitted
@@ -508,12 +508,12 @@ Namespace FrameworkGui.Forms
       Me.ctxDemandSet.Show(System.Windows.Forms.Control.MousePosition)
     End Sub
     Protected Sub ShowAnalysisSetMenu()
-      Me.mnuCopyAnalysisSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).DataSetName)
-      Me.mnuDeleteAnalysisSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.GetRulesForDataSet(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).DataSetName)
+      Me.mnuCopyAnalysisSet.Text = String.Format(Translator.Translate("Add a copy of ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).Heading)
+      Me.mnuDeleteAnalysisSet.Text = String.Format(Translator.Translate("Delete ""{0}"""), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet).Heading)
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.AnalysisSetManager.CurrentDataSet.Schema
-      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.AddPermitted(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
-      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.RemovePermitted(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
+      Dim addPermitted As Boolean = RuleRegistry.AddRemoveRules.CanAddToNode(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
+      Dim removePermitted As Boolean = RuleRegistry.AddRemoveRules.CanRemoveFromNode(Me.CurrentFile, Me.CurrentFile.Data.AnalysisSets, requiredSchema)
       Me.mnuAddAnalysisSet.Enabled = addPermitted
       Me.mnuCopyAnalysisSet.Enabled = addPermitted
       Me.mnuDeleteAnalysisSet.Enabled = removePermitted
@@ -625,8 +625,8 @@ Namespace FrameworkGui.Forms
       Dim schemaNodeName As String
       For Each schemaNodeName In elvitroApplicationSchema.SchemaNodeCache.Keys
         Dim schemaDataItem As SchemaElement = elvitroApplicationSchema.SchemaNodeCache.Item(schemaNodeName)
-        Dim bIsCollection As Boolean = PresentationRulesProvider.SectionPresentationStyleRules.UtilCalcSectionPresentationRuleForClassListCollection(Me.CurrentFile, schemaDataItem).IsCollection
-        Dim bIsField As Boolean = PresentationRulesProvider.FieldPresentationStyleRules.CalcFieldPresentationRuleDependingOnIsCollection(Me.CurrentFile, schemaDataItem).IsField
+        Dim bIsCollection As Boolean = schemaDataItem.HasChildren
+        Dim bIsField As Boolean = schemaDataItem.HasData
         ' A node that is a collection is never exported as a field.
         If bIsCollection Then bIsField = False
 

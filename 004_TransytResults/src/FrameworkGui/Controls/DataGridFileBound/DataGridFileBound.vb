@@ -144,7 +144,7 @@ Partial Public Class DataGridFileBound
             Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
             If list2.Count > 0 Then
                 Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
-                If RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node2) Then
+                If RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, entry3_Node2) Then
                     list.Add(entry3_Node2)
                 End If
             End If
@@ -194,8 +194,8 @@ Partial Public Class DataGridFileBound
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
         Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, entry3_Node, True)
         ' Both add items depend on method_0; only delete uses method_1.
-        Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.method_0(Me._dataFile, entry3_Node)
-        Dim flag As Boolean = RuleRegistry.AddRemoveRules.method_1(Me._dataFile, entry3_Node)
+        Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.CanAdd(Me._dataFile, entry3_Node)
+        Dim flag As Boolean = RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, entry3_Node)
         'Add a copy menu item
 
         If copies_ok Then
@@ -314,7 +314,7 @@ Partial Public Class DataGridFileBound
             ' Elements with MinMaxPresent are never offered as columns.
             If (Not child.MinMaxPresent AndAlso (Not child.Equals(excludedChild))) Then
                 If child.Children.Count > 0 Then
-                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.method_0(Me._dataFile, child)
+                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildOutlineNode(Me._dataFile, child)
                     If rule_object.VisibleInReport Then
                         Dim toolStripMenuItem2 As ToolStripMenuItem = New ToolStripMenuItem()
                         toolStripMenuItem2.Text = rule_object.Heading
@@ -324,7 +324,7 @@ Partial Public Class DataGridFileBound
                         Me.BuildAddFieldMenu(child, False, Nothing, toolStripMenuItem2)
                     End If
                 Else
-                    Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_0(Me._dataFile, child)
+                    Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildField(Me._dataFile, child)
                     If rule_object.IsVisible Then
                         Dim toolStripMenuItem3 As ToolStripMenuItem = New ToolStripMenuItem()
                         toolStripMenuItem3.Text = String.Format(Translator.Translate("Add '{0}'"), rule_object.DisplayName)
@@ -429,13 +429,13 @@ Partial Public Class DataGridFileBound
                                   field.Title
                                  ))
             Next
-            showTotals = UtilityRegistry.UtilGrid.vmethod_1(_datagridFields.xschema.Lookup)
+            showTotals = UtilityRegistry.UtilGrid.IsResultsXPath(_datagridFields.xschema.Lookup)
             If Not Me._datagridFields.ForceShow Then
                 ' Rows hidden by the section rules are dropped before columns are tested, so
                 ' hidden rows cannot keep a column alive. Looping over a copy lets items be
                 ' removed during the loop.
                 For Each item As DataNodeRow In New List(Of DataNodeRow)(list2)
-                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._dataFile, item.interface3_0)
+                    Dim rule_object As ReportSection = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, item._dataNode)
                     If Not rule_object.VisibleInReport Then
                         list2.Remove(item)
                     End If
@@ -445,8 +445,8 @@ Partial Public Class DataGridFileBound
                 For Each column As SchemaColumn In New List(Of SchemaColumn)(list)
                     Dim flag As Boolean = False
                     For Each row As DataNodeRow In list2
-                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row.interface3_0, column._xPath)
-                        Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.method_1(Me._dataFile, eNTRY3_Child)
+                        Dim eNTRY3_Child As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(row._dataNode, column._xPath)
+                        Dim rule_object As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(Me._dataFile, eNTRY3_Child)
                         If rule_object.IsVisible Then
                             flag = True
                         End If
@@ -532,7 +532,7 @@ Partial Public Class DataGridFileBound
                     'Is this part of a multiple section?
                     Dim list As New List(Of IModelObject)
                     For Each row As DataGridViewRow In DirectCast(sender, DataGridView).SelectedRows
-                        list.Add(DirectCast(row.Tag, DataNodeRow).interface3_0)
+                        list.Add(DirectCast(row.Tag, DataNodeRow)._dataNode)
                     Next
                     ' The multi-row menu is used only when the clicked row is itself one of two or
                     ' more selected rows. Otherwise the clicked row gets the single-row menu.
