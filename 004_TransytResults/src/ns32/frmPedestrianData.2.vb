@@ -216,62 +216,8 @@ Partial Friend Class frmPedestrianData
 
     End Sub
 
-    ''' <summary>
-    ''' Shows the tabs for the crossing: its conflicts, and the connectors that join it to another
-    ''' crossing.
-    ''' </summary>
-    Private Sub ShowCrossing(ByVal selectedCrossing As PedestrianCrossing, ByVal selectedConflict As ConflictsConflict)
 
-        Me.lblNoLinks.Visible = False
-        Me.tabControlMain.Visible = True
 
-        If padlockCrossing.Locked Then
-            Me.Text = String.Format(Translator.Translate("Crossings - Locked to Crossing {0}"), selectedCrossing.UniqueID.Value)
-        Else
-            Me.Text = String.Format(Translator.Translate("Crossings - Crossing {0}"), selectedCrossing.UniqueID.Value)
-        End If
-
-        ' The conflicts grid takes its layout from the crossing's own conflicts schema.
-        Dim conflictsLayout As New FieldLayout(dataFile, selectedCrossing.Conflicts.Conflicts.Schema)
-        conflictsLayout.LoadDefaultFields()
-        dgvConflicts.SetDatagridFields(conflictsLayout)
-        dgvConflicts.Enabled = True
-        dgvConflicts.CurrentItemSet.FilterItemsNodeList = selectedCrossing.Conflicts.Conflicts
-
-        Dim crossingId As String = selectedCrossing.UniqueID.Value
-        dgvConnectors.CurrentItemSet.FilterItemsNodeList = dataFileTransyt.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors.Where(Function(connector) connector.PedestrianCrossing1.Value = crossingId OrElse connector.PedestrianCrossing2.Value = crossingId).Cast(Of IModelObject)().ToList()
-
-    End Sub
-
-    ''' <summary>
-    ''' Shows the given crossing, or the no-crossing view for Nothing.
-    ''' </summary>
-    Private Sub DisplayControlByNode(ByVal crossing As PedestrianCrossing)
-
-        If crossing Is Nothing Then
-            ShowNoCrossingState()
-        Else
-            ShowCrossing(crossing, Nothing)
-        End If
-
-    End Sub
-
-    ''' <summary>
-    ''' Opens the tab that shows the given part of a crossing.
-    ''' </summary>
-    Public Sub SelectPedestrianItem(ByVal item As IModelObject, ByVal node As IXmlTextSerializable)
-
-        If TypeOf item Is TRANSYTDataModel.TRANSYTData.PedestrianCrossingSignals Then
-            tabControlMain.SelectedTab = tabSignals
-        ElseIf TypeOf item Is TransytResults.PedestrianCrossingConflicts OrElse TypeOf item Is ConflictsConflict Then
-            tabControlMain.SelectedTab = tabConflicts
-        ElseIf TypeOf item Is PedestrianCrossingConnector Then
-            tabControlMain.SelectedTab = tabConnectors
-        Else
-            tabControlMain.SelectedTab = tabGeneral
-        End If
-
-    End Sub
 
     ''' <summary>
     ''' A padlock change refreshes at once, so the list's enabled state follows the lock without

@@ -822,15 +822,6 @@ Namespace ns33
 
 #Region "Results"
 
-        ''' <summary>
-        ''' Opens the editor on the stream's flows and signals results for the current time segment.
-        ''' With no stream nothing opens.
-        ''' </summary>
-        Private Sub ShowFlowsAndSignalsDialog(ByVal stream As TrafficStream)
-            If stream Is Nothing Then Return
-            Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.GetResultAt(Me.dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).FlowsAndSignals)
-            UtilityRegistry.UtilFormDisplayer.OpenItem(Me.dataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, Me.dataFile.SelectedItems.FirstElement.DataNode, Nothing)
-        End Sub
 
         Private Sub lnkFlowsAndSignals_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkFlowsAndSignals.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
