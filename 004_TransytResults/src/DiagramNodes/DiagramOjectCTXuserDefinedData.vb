@@ -1037,7 +1037,7 @@ Namespace DiagramNodes
                 oldWorld.Dispose()
             End If
 
-            AppState.StatusManager.UpdateStatus()
+            AppState.StatusManager.ResetStatus()
 
         End Sub
 

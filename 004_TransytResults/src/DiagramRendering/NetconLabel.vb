@@ -357,7 +357,7 @@ Public Class NetconLabel
         ' leave the text unchanged.
         If newText.Length > 0 Then
             Label.XDataNodeItemLabel.Description.Value = newText
-            Call NetconData.DataFile.method_5(False, Me)
+            Call NetconData.DataFile.RaiseRefresh(False, Me)
         End If
     End Sub
 

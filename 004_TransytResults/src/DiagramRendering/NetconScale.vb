@@ -330,7 +330,7 @@ Public Class NetconScale
                     ' scale 4, and 200 / 4 = 50.
                     Me.NetconData.ViewWorld.Scale.Scale.SetScale(graphicalLength / newLength)
                     Me.NetconData.RebuildViewWorld()
-                    Me._netconData.DataFile.method_5(False, Me)
+                    Me._netconData.DataFile.RaiseRefresh(False, Me)
                 End If
             Catch ex As Exception
                 MsgBox(String.Format(Translator.Translate("Unable to adjust scale {0} is not a valid decimal."), answer), MsgBoxStyle.Exclamation, Translator.Translate("Adjust Scale"))

@@ -505,7 +505,7 @@ Namespace FlowOverlay
             Dim schema = labels.Labels.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, labels, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, labels, schema) Then
                 ' When the rule refuses a new label, the user is told, the mode reverts to default
                 ' and nothing is created. The same pattern guards every other add in this file.
                 MsgBox(Translator.Translate("Sorry, the maximum number of labels has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Label"))
@@ -545,7 +545,7 @@ Namespace FlowOverlay
             Dim schema = links.Links.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, links, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, links, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of links has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Link"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -590,7 +590,7 @@ Namespace FlowOverlay
             Dim schema = controllerStreams.ControllerStreams.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, controllerStreams, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, controllerStreams, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of Controller Streams has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Controller Stream"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -623,7 +623,7 @@ Namespace FlowOverlay
             Dim schema = arms.Arms.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, arms, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, arms, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of arms has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Arm"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -667,7 +667,7 @@ Namespace FlowOverlay
             Dim schema = arms.Arms.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, arms, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, arms, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of arms has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Arm"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -746,7 +746,7 @@ Namespace FlowOverlay
             Dim schema = trafficNodes.TrafficNodes.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, trafficNodes, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, trafficNodes, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of traffic nodes has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Traffic Node"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -777,7 +777,7 @@ Namespace FlowOverlay
             Dim schema = odMatrices.ODMatrixs.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, odMatrices, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, odMatrices, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of OD matrices has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create OD Matrix"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -808,7 +808,7 @@ Namespace FlowOverlay
             Dim schema = assignmentMatrices.AssignmentMatrixs.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, assignmentMatrices, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, assignmentMatrices, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of wide-area matrices has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Wide-Area Matrix"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -855,7 +855,7 @@ Namespace FlowOverlay
             Dim schema = locations.Locations.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, locations, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, locations, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of locations has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -902,7 +902,7 @@ Namespace FlowOverlay
             Dim schema = locations.Locations.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, locations, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, locations, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of locations has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -1223,7 +1223,7 @@ Namespace FlowOverlay
             Dim schema = links.Links.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, links, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, links, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of links has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Link"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -1637,7 +1637,7 @@ Namespace FlowOverlay
             Dim schema = connectors.PedestrianCrossingConnectors.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, connectors, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, connectors, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of pedestrian crossing connectors has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to add pedestrian crossing connector"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -1993,7 +1993,7 @@ Namespace FlowOverlay
             Dim isConnected As Boolean = False
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, sources, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, sources, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of sources has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to add source"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -2121,7 +2121,7 @@ Namespace FlowOverlay
             Dim isConnected As Boolean = False
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, sources, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, sources, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of sources has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to add source"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub

@@ -123,7 +123,7 @@ Public Class LaneDiagramItem
                     ' otherwise. Offside is the mirror of this.
                     Case TrafficTurnStyleType.TurnStyle.Nearside
 
-                        If Me._diagramData.WorldTransyt.DrivingSide = Enum281.LeftSide Then
+                        If Me._diagramData.WorldTransyt.DrivingSide = DrivingSideSetting.DrivingSide.Left Then
                             bool_leftMovement = True
                         Else
                             bool_rightMovement = True
@@ -135,7 +135,7 @@ Public Class LaneDiagramItem
 
                     Case TrafficTurnStyleType.TurnStyle.Offside
 
-                        If Me._diagramData.WorldTransyt.DrivingSide = Enum281.LeftSide Then
+                        If Me._diagramData.WorldTransyt.DrivingSide = DrivingSideSetting.DrivingSide.Left Then
                             bool_rightMovement = True
                         Else
                             bool_leftMovement = True

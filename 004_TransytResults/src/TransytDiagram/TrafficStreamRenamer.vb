@@ -98,7 +98,7 @@ Friend Class TrafficStreamRenamer
         Next
 
         ' This is set unconditionally, even when no reference matched.
-        diagramData.DataFile.SetModified(True, Nothing)
+        diagramData.DataFile.RaiseRefresh(True, Nothing)
     End Sub
 
     Protected Shared Sub RenameMetaStringValue(ByVal metaString As Framework.DataModel.Types.MetaString, ByVal oldValue As String, ByVal newValue As String)

@@ -75,7 +75,7 @@ Friend Class GdiRenderer
 
 				' The centre colour is the sum of each colour divided by 3, which mainly averages
 				' the alphas, since RGB already matches.
-				gradientBrush.CenterColor = Colour.AddColour(Colour.AddColour(Colour.DivideWholeNumber(c1, 3), Colour.DivideWholeNumber(c2, 3)), Colour.DivideWholeNumber(c3, 3)).GetColor
+				gradientBrush.CenterColor = ((c1 / 3 + c2 / 3) + c3 / 3).GetColor
 				gradientBrush.SurroundColors = New Color() {c1.GetColor, c2.GetColor, c3.GetColor}
 				' With focus scales of (1,1) the centre colour covers the whole path.
 				gradientBrush.FocusScales = New Point(1, 1)
@@ -230,8 +230,8 @@ Friend Class GdiRenderer
 	Private Class TextureTriangle
 		Public Sub New(ByVal bmp As Bitmap, ByVal points() As TexturedVector)
 			SetBitmap(bmp)
-			_edge1 = TexturedVector.Subtract(points(1), points(0))
-			_edge2 = TexturedVector.Subtract(points(2), points(0))
+			_edge1 = points(1) - points(0)
+			_edge2 = points(2) - points(0)
 			_vertices = points
 		End Sub
 

@@ -48,7 +48,7 @@ Friend Class SvgWriter
 
 		' The stroke is the mean of the two end colours (half of each). Alpha is not written, so
 		' edges are opaque.
-		Dim c As Color = Colour.AddColour(Colour.DivideWholeNumber(c1, 2), Colour.DivideWholeNumber(c2, 2)).GetColor
+		Dim c As Color = (c1 / 2 + c2 / 2).GetColor
 
 
 		sw.WriteLine("<path d='M" & CStr(v1.x) & "," & CStr(v1.y) & " L" & CStr(v2.x) & "," & CStr(v2.y) & "' style=' fill:none; stroke:rgb(" & CStr(c.R) & "," & CStr(c.G) & "," & CStr(c.B) & "); stroke-width:0.50;'/>")
@@ -103,7 +103,7 @@ Friend Class SvgWriter
 		If c1.RedGdi = c2.RedGdi And c1.GreenGdi = c2.GreenGdi And c1.BlueGdi = c2.BlueGdi Then
 			If c1.RedGdi = c3.RedGdi And c1.GreenGdi = c3.GreenGdi And c1.BlueGdi = c3.BlueGdi Then
 				If c1.AlphaGdi = c2.AlphaGdi And c1.AlphaGdi = c3.AlphaGdi Then
-					Dim c As Color = Colour.AddColour(Colour.AddColour(Colour.DivideWholeNumber(c1, 3), Colour.DivideWholeNumber(c2, 3)), Colour.DivideWholeNumber(c3, 3)).GetColor
+					Dim c As Color = ((c1 / 3 + c2 / 3) + c3 / 3).GetColor
 
 					' Opacity is alpha / 255, e.g. 128 → about 0.502.
 					sw.WriteLine("<path d='M" & CStr(v1.x) & "," & CStr(v1.y) & " L" & CStr(v2.x) & "," & CStr(v2.y) & " L" & CStr(v3.x) & "," & CStr(v3.y) & " z'  fill='rgb(" & CStr(c.R) & "," & CStr(c.G) & "," & CStr(c.B) & ")' fill-opacity='" & CStr(c.A / 255) & "'  stroke='none'  />")

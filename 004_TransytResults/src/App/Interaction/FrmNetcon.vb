@@ -498,7 +498,7 @@ Public Class FrmNetcon
         Dim label As NetconLabel = TryCast(ctxLabel.Tag, NetconLabel)
         If label IsNot Nothing Then
             Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(_netconData.DataFile, label.Label.XDataNodeItem, True)
-            _netconData.DataFile.NotifyModified(True, Me)
+            _netconData.DataFile.RaiseRefresh(True, Me)
         End If
     End Sub
 
@@ -596,7 +596,7 @@ Public Class FrmNetcon
     ''' The demo edition copies, exports and prints nothing; it shows the demo message instead.
     ''' </summary>
     Private Shared Function IsDemoRefused() As Boolean
-        If AppHost2.ElvitroApplication.Demo Then
+        If App.Common.AppHost2.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
             Return True
         End If

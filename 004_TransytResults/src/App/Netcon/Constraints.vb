@@ -492,8 +492,8 @@ Namespace App.Netcon
                         Dim viewWidth = NetconData.OpenGLView.OpenGLSurface.GLWidth
                         Dim viewHeight = NetconData.OpenGLView.OpenGLSurface.GLHeight
 
-                        ' Paired with method_11 after the drawing; keep both outside the push/pop.
-                        NetconData.OpenGLView.OpenGLSurface.method_10()
+                        ' Paired with EndOrtho2D after the drawing; keep both outside the push/pop.
+                        NetconData.OpenGLView.OpenGLSurface.BeginOrtho2D()
 
                         OpenGL.GL.GLPushMatrix()
 
@@ -598,7 +598,7 @@ Namespace App.Netcon
 
                         OpenGL.GL.GLPopMatrix()
 
-                        NetconData.OpenGLView.OpenGLSurface.method_11()
+                        NetconData.OpenGLView.OpenGLSurface.EndOrtho2D()
 
                     End If
 

@@ -247,7 +247,7 @@ Namespace App.Netcon
                 End If
 
                 If isTimerRunning Then
-                    Me.NetconData.DataFile.NotifyModified(False, Me)
+                    Me.NetconData.DataFile.RaiseRefresh(False, Me)
                 End If
             End If
         End Sub
@@ -330,7 +330,7 @@ Namespace App.Netcon
                     End If
                 Next
 
-                Me.NetconData.DataFile.NotifyModified(True, Me)
+                Me.NetconData.DataFile.RaiseRefresh(True, Me)
             End If
 
         End Sub
@@ -671,7 +671,7 @@ Namespace App.Netcon
                 End If
 
                 If isTimerRunning Then
-                    Me.NetconData.DataFile.NotifyModified(False, Me)
+                    Me.NetconData.DataFile.RaiseRefresh(False, Me)
                 End If
             End If
         End Sub
@@ -736,7 +736,7 @@ Namespace App.Netcon
                 ' All qualifying objects are removed in one call, after the visitors have run.
                 Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNodes(Me.NetconData.DataFile, removeList, False)
 
-                Me.NetconData.DataFile.NotifyModified(True, Me)
+                Me.NetconData.DataFile.RaiseRefresh(True, Me)
                 ' This runs after NotifyModified, so anything run inside that call still sees the
                 ' deleted items as selected.
                 Me.NetconData.SelectionManager.ClearSelection()

@@ -129,7 +129,7 @@ Namespace App.Netcon
                         _netconData.Camera.FitToBounds(element.CollisionObject.min, element.CollisionObject.max, 4)
                     End If
                 End If
-                AppState.StatusManager.method_1()
+                AppState.StatusManager.ResetStatus()
             End If
         End Sub
 

@@ -106,8 +106,8 @@ Friend MustInherit Class ConnectionViewBase
                 startPos = Me.GetEndPosition()
             End If
             ' The hit quad is rebuilt whenever a drawn end differs from the value cached at the
-            ' last UpdateGeometry.
-            If (Not (startPos = Me.cachedStartPosition)) Then Me.UpdateGeometry()
+            ' last UpdateCollisionBounds.
+            If (Not (startPos = Me.cachedStartPosition)) Then Me.UpdateCollisionBounds()
 
             Dim endPos As Vector3D
             If Me.IsEntry Then
@@ -115,7 +115,7 @@ Friend MustInherit Class ConnectionViewBase
             Else
                 endPos = Me.GetStartPosition()
             End If
-            If (Not (endPos = Me.cachedEndPosition)) Then Me.UpdateGeometry()
+            If (Not (endPos = Me.cachedEndPosition)) Then Me.UpdateCollisionBounds()
 
             Dim bendWidth1 As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorWidth.Value
             Dim colour1 As Colour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.LocationConnectorColour.Value

@@ -17,6 +17,7 @@ Imports ArrowStyling
 Imports Validation.Reporting
 Imports ItemEditors
 Imports System.Math
+Imports LaneQueueModel
 Namespace App.Views
 Partial Public Class LaneDiagramObject
     Inherits ViewObjectBase
@@ -316,9 +317,9 @@ Partial Public Class LaneDiagramObject
         ' The flow labels below are still drawn.
         If (bRenderAnimatedSnapshots = True) Then
 
-            _animator.method_2(CurrentTime, NetconDataTransyt.GraphicsOptionsFileTransyt, NetconData, False)
+            _animator.Update(CurrentTime, NetconDataTransyt.GraphicsOptionsFileTransyt, NetconData, False)
 
-            Select Case _netconDataTransyt.DataFileTransyt.class1164_0.enum130_0
+            Select Case _netconDataTransyt.DataFileTransyt._reportConfiguration.Mode
                 Case ReportSettings.DisplayMode.Summary
                     RenderQueueCellAnimation(FrameworkModelMapping, CurrentTime)
                 Case ReportSettings.DisplayMode.Detailed
@@ -329,7 +330,7 @@ Partial Public Class LaneDiagramObject
                     RenderContinuousAndDensityAnimation(FrameworkModelMapping, CurrentSnapshot, NextSnapshot, ClampedFractionalPart)
             End Select
 
-            If _netconDataTransyt.DataFileTransyt.class1164_0.ShowDebug Then
+            If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowDebug Then
                 RenderConvergenceOverlay(FrameworkModelMapping)
             End If
 
@@ -344,6 +345,34 @@ Partial Public Class LaneDiagramObject
 
 
     End Sub
+
+    ''' <summary>
+    ''' The last lane run's snapshot for this lane, or Nothing when there is none. Snapshots are
+    ''' spread evenly over the time segments, as in the connectors' queue drawing; the run names
+    ''' its streams by display ID and numbers their lanes from 1.
+    ''' </summary>
+    Private Function GetSnapshotFromAnalysis(snapshotIndex As Integer) As AnimationSnapshot
+        Dim results As SimulationResults = NetconDataTransyt.DataFileTransyt.LastRunLaneAnalysisResults
+        If results Is Nothing Then Return Nothing
+
+        Dim segmentsPerSnapshot As Double = NetconDataTransyt.DataFileTransyt.TimeSegmentManager.NumberOfTimeSegments / NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.NumberOfSnapshots
+        Dim timeSegmentIndex As Integer = CInt(Math.Floor(snapshotIndex * segmentsPerSnapshot))
+        Dim snapshotInSegment As Integer = CInt(snapshotIndex Mod (1 / segmentsPerSnapshot))
+
+        Dim trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream = ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream
+        Dim streamId As String = trafficStream.DisplayID.ToString()
+        Dim laneId As String = (trafficStream.Lanes.Lanes.IndexOf(lane.xDataNodeItemLane) + 1).ToString()
+
+        Dim streamResult As TrafficStreamResult = results.TrafficStreamResults.Where(Function(r) r.Name = streamId).FirstOrDefault()
+        If streamResult Is Nothing OrElse Not streamResult.LaneResults.ContainsKey(laneId) Then Return Nothing
+
+        Dim laneResult As LaneResult = streamResult.LaneResults(laneId)
+        If laneResult.Timesegments.Count() <= timeSegmentIndex Then Return Nothing
+        Dim series As LaneQueueSeries = laneResult.Timesegments(timeSegmentIndex)
+        If series.Snapshots.Count() <= snapshotInSegment Then Return Nothing
+        Return series.Snapshots(snapshotInSegment)
+    End Function
+
     Private Sub RenderConvergenceOverlay(FrameworkModelMapping As NetconLineSegment)
         Dim col As Colour
         ' A converged stream is drawn pure green whatever its convergence measure.
@@ -460,7 +489,7 @@ Partial Public Class LaneDiagramObject
         If fill = True Then
             GL.GLBegin(GL.gl_QUADS)
             GL.GLNormal3d(0, 0, 1)
-            If ParentTrafficstream.Trafficstream.ParentArm.ParentWorld.DrivingSide = TDrivingSide.drive_on_left Then
+            If ParentTrafficstream.Trafficstream.ParentArm.ParentWorld.DrivingSide = DrivingSideSetting.DrivingSide.Left Then
                 GL.GLVertex3d(SP3.x, SP3.y, SP3.z)
                 GL.GLVertex3d(SP4.x, SP4.y, SP4.z)
                 GL.GLVertex3d(SP2.x, SP2.y, SP2.z)
@@ -528,7 +557,7 @@ Partial Public Class LaneDiagramObject
     ''' rather than to the raw pcu count.
     ''' </summary>
     Private Sub RenderDensityAnimation(FrameworkModelMapping As NetconLineSegment, CurrentSnapshot As AnimationSnapshot, NextSnapshot As AnimationSnapshot, ClampedFractionalPart As Double)
-        Dim maxPCUs As Double = NetconDataTransyt.DataFileTransyt.class1164_0.Tolerance
+        Dim maxPCUs As Double = NetconDataTransyt.DataFileTransyt._reportConfiguration.Tolerance
         ' Find current density 
         Dim currentDensity As MeasureModel.Occupancy = QueueStatistics.ComputePcuPercentile(CurrentSnapshot, maxPCUs)
         Dim nextDensity As MeasureModel.Occupancy = QueueStatistics.ComputePcuPercentile(NextSnapshot, maxPCUs)
@@ -614,15 +643,15 @@ Partial Public Class LaneDiagramObject
         '=========TRANSYT VERSION=========================================================================================
 
         Dim nNumberOfBoxesUsed As Double = 1
-        If _netconDataTransyt.DataFileTransyt.class1164_0.ShowLabels Then
+        If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowLabels Then
             ' With ShowLabels, slots 1 to QueueTotal minus the listed queue count are filled
             ' first, as far as they fall within the animated section. The counter then steps one
             ' past them, so listed cells start after. A difference below 1 skips the loop.
             nNumberOfBoxesUsed = _animator.QueueTotal - _animator.Queue.Count
             For i As Double = 1 To nNumberOfBoxesUsed
                 If i < nNumberOfPcusFirstSection Then
-                    Dim colourLine As Colour = If(_netconDataTransyt.DataFileTransyt.class1164_0.ShowGrid, NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value, Nothing)
-                    Dim colourFill As Colour = If(_netconDataTransyt.DataFileTransyt.class1164_0.ShowHidden, New Colour(Drawing.Color.White), Nothing)
+                    Dim colourLine As Colour = If(_netconDataTransyt.DataFileTransyt._reportConfiguration.ShowGrid, NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value, Nothing)
+                    Dim colourFill As Colour = If(_netconDataTransyt.DataFileTransyt._reportConfiguration.ShowHidden, New Colour(Drawing.Color.White), Nothing)
                     CellOverlayRenderer.DrawFlowAnimation(NetconDataTransyt, Me, FrameworkModelMapping, _netconDataTransyt, i, 1, "", colourFill, True, colourLine)
                 End If
             Next
@@ -636,7 +665,7 @@ Partial Public Class LaneDiagramObject
         For Each cellInfo As QueueEntry In _animator.Queue
 
             Dim col As Drawing.Color = cellInfo.DisplayColor
-            If _netconDataTransyt.DataFileTransyt.class1164_0.enum128_0 = ReportSettings.AnimationStyle.Fade Then
+            If _netconDataTransyt.DataFileTransyt._reportConfiguration.Animation = ReportSettings.AnimationStyle.Fade Then
                 ' In Fade style the colour moves from yellow towards red by 10 green steps per
                 ' second of the duration from smethod_7, reaching full red at 25.5 s. For example,
                 ' 12 s gives (255,135,0).
@@ -650,7 +679,7 @@ Partial Public Class LaneDiagramObject
             nNumberOfBoxesUsed += 1
         Next
 
-        If _netconDataTransyt.DataFileTransyt.class1164_0.ShowLegend Then
+        If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowLegend Then
             For Each cellInfo As QueueEntry In _animator.QueuePendingArrivals
 
                 Dim xCurrentTime As Cpdm.Units.Duration = NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeInModelledPeriod
@@ -681,10 +710,10 @@ Partial Public Class LaneDiagramObject
                 If distanceAway > 0.0 Then
                     Dim NumberOfPcusGone As Double = distanceAway / AppState.PcuLength
                     Dim NumberOfPcusAway As Double = nNumberOfPcusFirstSection - NumberOfPcusGone
-                    Dim RealOrModelledQueueLength As Double = If(_netconDataTransyt.DataFileTransyt.class1164_0.ShowLabels, _animator.QueueTotal, _animator.Queue.Count)
+                    Dim RealOrModelledQueueLength As Double = If(_netconDataTransyt.DataFileTransyt._reportConfiguration.ShowLabels, _animator.QueueTotal, _animator.Queue.Count)
                     If NumberOfPcusAway > RealOrModelledQueueLength Then
                         Dim col As Drawing.Color = cellInfo.DisplayColor
-                        If _netconDataTransyt.DataFileTransyt.class1164_0.enum128_0 = ReportSettings.AnimationStyle.Fade Then
+                        If _netconDataTransyt.DataFileTransyt._reportConfiguration.Animation = ReportSettings.AnimationStyle.Fade Then
                             col = Drawing.Color.Blue
                         End If
                         RenderHeadTailBox(FrameworkModelMapping, cellInfo, NumberOfPcusAway, False, col)
@@ -707,12 +736,12 @@ Partial Public Class LaneDiagramObject
         Dim bRenderCell As Boolean = True
 
         If cellInfo.IsPriority = False Then
-            If _netconDataTransyt.DataFileTransyt.class1164_0.ShowFlows Then
-                If _netconDataTransyt.DataFileTransyt.class1164_0.ShowPedestrians Then
+            If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowFlows Then
+                If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowPedestrians Then
                     prop = 1
                     CellColor = Drawing.Color.White
                 Else
-                    If _netconDataTransyt.DataFileTransyt.class1164_0.ShowGrid Then
+                    If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowGrid Then
                         prop = 0
                         ' Nothing on the Color structure is Color.Empty, with all components zero.
                         CellColor = Nothing
@@ -727,7 +756,7 @@ Partial Public Class LaneDiagramObject
 
         If bRenderCell Then
             Dim colourLine As Colour = Nothing
-            If _netconDataTransyt.DataFileTransyt.class1164_0.ShowGrid Then
+            If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowGrid Then
                 colourLine = NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value
             End If
             CellOverlayRenderer.DrawFlowAnimation(NetconDataTransyt, Me, FrameworkModelMapping, _netconDataTransyt, CellNumber, prop, atriodiffOfCell, New Colour(CellColor), bIgnorelanesStoppingCalc, colourLine)
@@ -927,11 +956,11 @@ Partial Public Class LaneDiagramObject
 
     Private Sub SegmentMnuShow(FrameworkModelMapping As NetconLineSegment, mouse As PickInput)
         Dim frmToolbar As TRANSYTNetcon.Netcon.frmNetcon = DirectCast(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
-        ParentTrafficstream.method_40()
+        ParentTrafficstream.PrepareContextMenu()
 
         Dim xDataNodeItemLane As Core.IModelObject = Me.lane.XDataNodeItem
         ' Add, copy and delete lane follow the data file's add/remove rules for this lane.
-        If DataFileRules.RuleRegistry.AddRemoveRules.method_0(NetconData.DataFile, xDataNodeItemLane) Then
+        If DataFileRules.RuleRegistry.AddRemoveRules.CanAdd(NetconData.DataFile, xDataNodeItemLane) Then
             frmToolbar.mnuAddCopyLane.Enabled = True
             frmToolbar.mnuAddNewLane.Enabled = True
         Else
@@ -939,7 +968,7 @@ Partial Public Class LaneDiagramObject
             frmToolbar.mnuAddNewLane.Enabled = False
         End If
 
-        If DataFileRules.RuleRegistry.AddRemoveRules.method_1(NetconData.DataFile, xDataNodeItemLane) Then
+        If DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(NetconData.DataFile, xDataNodeItemLane) Then
             frmToolbar.mnuDeleteLane.Enabled = True
         Else
             frmToolbar.mnuDeleteLane.Enabled = False

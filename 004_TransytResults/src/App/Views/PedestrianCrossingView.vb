@@ -1937,7 +1937,7 @@ Public Class PedestrianCrossingView
 
         Dim cr As PedestrianCrossing = Crossing.XDataNodeItemPedestrianCrossing
         ' Copy and add follow the same add rule, and delete has its own rule.
-        If RuleRegistry.AddRemoveRules.AllowAdd(NetconData.DataFile, cr) Then
+        If RuleRegistry.AddRemoveRules.CanAdd(NetconData.DataFile, cr) Then
             menuForm.mnuCopyPedCrossing.Enabled = True
             menuForm.mnuAddnewPedCrossing.Enabled = True
         Else
@@ -1945,7 +1945,7 @@ Public Class PedestrianCrossingView
             menuForm.mnuAddnewPedCrossing.Enabled = False
         End If
 
-        If RuleRegistry.AddRemoveRules.AllowDelete(NetconData.DataFile, cr) Then
+        If RuleRegistry.AddRemoveRules.CanRemove(NetconData.DataFile, cr) Then
             menuForm.mnuDeletePedCrossing.Enabled = True
         Else
             menuForm.mnuDeletePedCrossing.Enabled = False

@@ -350,7 +350,7 @@ Namespace App.Views
             Dim netconForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
             Dim nodeItem As IModelObject = TrafficNode.XDataNodeItem
 
-            If RuleRegistry.AddRemoveRules.method_0(NetconData.DataFile, nodeItem) Then
+            If RuleRegistry.AddRemoveRules.CanAdd(NetconData.DataFile, nodeItem) Then
                 netconForm.mnuAddCopyNode.Enabled = True
                 netconForm.mnuAddNewNode.Enabled = True
             Else
@@ -358,7 +358,7 @@ Namespace App.Views
                 netconForm.mnuAddNewNode.Enabled = False
             End If
 
-            If RuleRegistry.AddRemoveRules.method_1(NetconData.DataFile, nodeItem) Then
+            If RuleRegistry.AddRemoveRules.CanRemove(NetconData.DataFile, nodeItem) Then
                 netconForm.mnuDeleteNode.Enabled = True
             Else
                 netconForm.mnuDeleteNode.Enabled = False

@@ -148,7 +148,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub LoadTextSetClick(ByVal sender As Object, ByVal e As EventArgs)
 
             NetconTextsRegistry.NetconTextsManager.ReadLayoutTexts(CType(sender, System.Windows.Forms.ToolStripItem).Text, DataFileTransyt.TransytData.Netcon.Settings.Texts)
-            Me.dataFile.method_5(True, Me)
+            Me.dataFile.RaiseRefresh(True, Me)
 
         End Sub
 
@@ -343,7 +343,7 @@ Namespace TRANSYTNetcon.Netcon
 
             EventLogHelper.LogEvent(dataFile, sToAppend, "", EnumEventType.None)
             CType(connectionToRemove, IItemVisitor).Visit(Nothing)
-            dataFile.method_5(True, Me)
+            dataFile.RaiseRefresh(True, Me)
 
         End Sub
 
@@ -675,12 +675,12 @@ Namespace TRANSYTNetcon.Netcon
                 vWLink.link.xDataNodeItemLink.IsGiveWay.Value = False
             End If
 
-            Me.dataFile.method_5(False, Me)
+            Me.dataFile.RaiseRefresh(False, Me)
 
         End Sub
 
         Private Sub RefreshMainFormClick(sender As Object, e As EventArgs) Handles cmdAnimation.Click
-            AppManagers.MainForm.vmethod_16()
+            AppManagers.MainForm.OnFileOpened()
         End Sub
 
         ''' <summary>

@@ -67,7 +67,7 @@ Partial Public Class frmNetcon
     Private Function InsertElement(ByVal element As IModelObject, ByVal copy As Boolean) As IModelObject
         Dim GetParent As IModelObject = element.Parent
         Dim SchemaOfElement As SchemaElement = element.Schema
-        If RuleRegistry.AddRemoveRules.AddRemoveRuleTest(DataFile, GetParent, SchemaOfElement) Then
+        If RuleRegistry.AddRemoveRules.CanAddToNode(DataFile, GetParent, SchemaOfElement) Then
             Dim PasteElementValue As IModelObject
             If copy Then
                 PasteElementValue = DataModelUtilities.UtilDataModelGenericModification.ResolveNodeFromParent(element)

@@ -277,9 +277,13 @@ Public Class ViewObjectArm
 
     ''' <summary>
     ''' The menu's Tag is the bend or segment clicked, from which the menu handlers find the arm.
+    ''' The menu is shared with streams and lanes, so only the arm's items are shown.
     ''' </summary>
     Private Sub ShowContextMenu(ByVal element As DiagramElement)
         Dim form As frmNetcon = DirectCast(NetconData.OwnerForm, frmNetcon)
+        For Each item As ToolStripItem In form.ctxArmSegment.Items
+            item.Visible = CStr(item.Tag) = "Arm"
+        Next
         form.ctxArmSegment.Tag = element
         NetconData.ContextMenu.SetPendingContextMenu(form.ctxArmSegment)
     End Sub

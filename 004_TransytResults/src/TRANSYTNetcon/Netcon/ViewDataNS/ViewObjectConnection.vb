@@ -1307,7 +1307,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 _laneQueueTracker.Update(currentTime, NetconDataTransyt.GraphicsOptionsFileTransyt, NetconData, False)
 
                 Dim selectedMode As ReportSettings.DisplayMode =
-                    _netconDataTransyt.DataFileTransyt.AnimationSettings.SelectedDisplayMode
+                    _netconDataTransyt.DataFileTransyt._reportConfiguration.Mode
 
                 ' Pending arrivals are drawn only in the Summary display mode.
                 If selectedMode = ReportSettings.DisplayMode.Summary Then
@@ -1339,7 +1339,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 ' Results are matched by name against the downstream id. FirstOrDefault takes the
                 ' first match when names repeat, and gives Nothing when there is none.
                 Dim streamResult As TrafficStreamResult =
-                    _netconDataTransyt.DataFileTransyt.LastRunLaneAnalysisResults.Results.Where(
+                    _netconDataTransyt.DataFileTransyt.LastRunLaneAnalysisResults.TrafficStreamResults.Where(
                         Function(r) r.Name = downstreamId).FirstOrDefault()
 
                 If streamResult IsNot Nothing AndAlso streamResult.LaneResults.ContainsKey(laneId) Then
@@ -1370,7 +1370,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             OpenGL.GL.GLLineWidth(CSng(NetconData.Camera.NormalLineWidth))
 
-            If _netconDataTransyt.DataFileTransyt.AnimationSettings.ShowLegend Then
+            If _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowLegend Then
 
                 ' This method requires the parent to be a traffic stream and the source node to be
                 ' a TrafficStreamSourcesSource. Otherwise the casts throw.
@@ -1404,7 +1404,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     Dim metresPerSecond As Double = cruiseSpeed.mps
                     ' This is the distance covered since the entry arrived, at the current cruise
                     ' speed. Both times are read in seconds.
-                    Dim distanceTravelled As Double = (timeNow.second - entry.ArrivedAt.second) * metresPerSecond
+                    Dim distanceTravelled As Double = (timeNow.second - entry.StartTime.second) * metresPerSecond
                     Dim pcusTravelled As Double = distanceTravelled / AppState.PcuLength
                     ' The position counts down from the far end of the connector as the entry
                     ' travels. With 4 connector PCUs and 1.5 PCUs travelled, the entry is drawn at
@@ -1416,7 +1416,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     If distanceTravelled < connectorDistance Then
                         Dim entryColour As Color = entry.DisplayColor
 
-                        If _netconDataTransyt.DataFileTransyt.AnimationSettings.SelectedAnimationStyle =
+                        If _netconDataTransyt.DataFileTransyt._reportConfiguration.Animation =
                             ReportSettings.AnimationStyle.Fade Then
                             entryColour = Color.Blue
                         End If
@@ -1439,12 +1439,12 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' pedestrians are shown, with no colour at distance 0 when the grid is shown, and are
             ' otherwise hidden.
             If Not entry.IsPriority Then
-                If Not _netconDataTransyt.DataFileTransyt.AnimationSettings.ShowFlows Then
+                If Not _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowFlows Then
                     isVisible = False
-                ElseIf _netconDataTransyt.DataFileTransyt.AnimationSettings.ShowPedestrians Then
+                ElseIf _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowPedestrians Then
                     distance = 1
                     entryColour = Color.White
-                ElseIf _netconDataTransyt.DataFileTransyt.AnimationSettings.ShowGrid Then
+                ElseIf _netconDataTransyt.DataFileTransyt._reportConfiguration.ShowGrid Then
                     distance = 0
                     entryColour = Nothing
                 Else

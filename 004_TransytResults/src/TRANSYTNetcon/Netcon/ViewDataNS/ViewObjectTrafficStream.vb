@@ -1200,6 +1200,27 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub Line_SegmentOnMouseUpInternal(sender As NetconSegment, clickInfo As PickInput, dragFinishInfo As PickInput) Handles _line.SegmentOnMouseUpInternal
         End Sub
 
+        ''' <summary>
+        ''' Sets the stream's part of the arm segment menu and shows only the stream's items; a
+        ''' lane's menu calls this first and then shows its own items as well. Adding and deleting
+        ''' streams follow the data file's add/remove rules, separating into a new arm needs another
+        ''' stream on the arm, and the control type items show the stream's control.
+        ''' </summary>
+        Public Sub PrepareContextMenu()
+            Dim form As frmNetcon = DirectCast(Me.NetconData.OwnerForm, frmNetcon)
+            Dim stream As TRANSYTDataModel.TRANSYTData.TrafficStream = Me.Trafficstream.xDataNodeItemTrafficstream
+            Dim canAdd As Boolean = DataFileRules.RuleRegistry.AddRemoveRules.CanAdd(Me.NetconData.DataFile, stream)
+            form.mnuAddCopyTrafficStream.Enabled = canAdd
+            form.mnuAddNewTrafficStream.Enabled = canAdd
+            form.mnuDeleteTrafficStream.Enabled = DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, stream)
+            form.cmdSeparateTrafficStream.Enabled = Me.ParentArm.TrafficStreams.Count > 1
+            form.UpdateTrafficStreamControlMenu(stream)
+            For Each item As ToolStripItem In form.ctxArmSegment.Items
+                item.Visible = CStr(item.Tag) = "TrafficStream"
+            Next
+            form.cmdSeparateTrafficStream.Visible = form.cmdSeparateTrafficStream.Enabled
+        End Sub
+
         Private Sub ShowContextMenu(clickInfo As PickInput)
             Me.PrepareContextMenu()
             ' OwnerForm must be a frmNetcon, or DirectCast throws. The menu's Tag carries this
