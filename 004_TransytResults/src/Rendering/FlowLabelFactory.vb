@@ -57,8 +57,8 @@ Public Class FlowLabelFactory
             ' Every occurrence of the lookup plus "/" is removed, not only the leading one. For
             ' example, with lookup "Link", "Link/Flow" becomes "Flow".
             Dim variablePath As String = variable.Replace(lookup & "/", "")
-            ' When method_3 returns a value that is not Nothing, it replaces the variable path.
-            Dim transformOp As String = sourceFile.TimeSegmentManager.method_3(variablePath, applicationObjectId)
+            ' When ToTimeSegmentPath returns a value that is not Nothing, it replaces the variable path.
+            Dim transformOp As String = sourceFile.TimeSegmentManager.ToTimeSegmentPath(variablePath, applicationObjectId)
             If transformOp IsNot Nothing Then
                 variablePath = transformOp
             End If

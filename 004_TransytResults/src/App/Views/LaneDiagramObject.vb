@@ -217,7 +217,7 @@ Partial Public Class LaneDiagramObject
 
 
         If NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
-            sTempLabel = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.method_1(lane.XDataNodeItem))
+            sTempLabel = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.GetIssuesForNode(lane.XDataNodeItem))
             If sTempLabel = "" Then
                 ' do nothing, no name
             Else

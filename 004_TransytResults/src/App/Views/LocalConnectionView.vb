@@ -60,7 +60,7 @@ Friend Class LocalConnectionView
     Private _direction As ConnectionDirection
     Private _pedestrianCrossing As TransytDiagram.PedestrianCrossingView
     Private _crossingSide As String = "?"
-    Public Sub New(ByVal viewDataIn As TransytNetconView, ByVal parentIn As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLocalLocation, ByVal diagramObjectIn As TRANSYT.Netcon.DiagramDataNS.DiagramObjectLocalConnnection, ByVal entryOrExit As ConnectionDirection)
+    Public Sub New(ByVal viewDataIn As TransytNetconView, ByVal parentIn As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLocalLocation, ByVal diagramObjectIn As Global.TRANSYT.Netcon.DiagramDataNS.DiagramObjectLocalConnnection, ByVal entryOrExit As ConnectionDirection)
 
         MyBase.New(viewDataIn, diagramObjectIn)
 

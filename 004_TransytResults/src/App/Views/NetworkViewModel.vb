@@ -387,27 +387,27 @@ Namespace App.Views
             ' highlighter here.
             Select Case CType(NetconData, TransytNetconView).GraphicsOptionsTransyt.DisplayMode
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option1
-                    CType(NetconData, TransytNetconView).FadeManager.method_3(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.BusHighlighter)
+                    CType(NetconData, TransytNetconView).FadeManager.ApplyHighlighter(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.BusHighlighter)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option2
-                    CType(NetconData, TransytNetconView).FadeManager.method_3(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.PedestrianHightlighter)
+                    CType(NetconData, TransytNetconView).FadeManager.ApplyHighlighter(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.PedestrianHightlighter)
                 Case FlowOverlay.ViewSettings.DisplayModeKind.Option3
-                    CType(NetconData, TransytNetconView).FadeManager.method_3(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.TramHighlighter)
+                    CType(NetconData, TransytNetconView).FadeManager.ApplyHighlighter(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.TramHighlighter)
                 Case CType(0, FlowOverlay.ViewSettings.DisplayModeKind)
-                    CType(NetconData, TransytNetconView).FadeManager.method_3(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.NormalHighlighter)
+                    CType(NetconData, TransytNetconView).FadeManager.ApplyHighlighter(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour, New TRANSYTNetcon.Netcon.Highlighting.NormalHighlighter)
             End Select
             ' Option4 is not matched by the Select above and is handled on its own here.
             If CType(NetconData, TransytNetconView).GraphicsOptionsTransyt.DisplayMode = FlowOverlay.ViewSettings.DisplayModeKind.Option4 Then
-                CType(NetconData, TransytNetconView).FadeManager.method_1(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour)
+                CType(NetconData, TransytNetconView).FadeManager.ClearFade(TRANSYTNetcon.Netcon.Highlighting.FadeManager.FadableColours.OriginalColour)
             End If
         End Sub
 
         ''' <summary>
-        ''' Resets every controller's signal colours to their defaults. Called at the start of
-        ''' ApplyHighlighting and also available to outside callers.
+        ''' Resets every controller's colours to their defaults by clearing its faded state (1).
+        ''' Called at the start of ComputeLayout and also available to outside callers.
         ''' </summary>
         Public Sub UpdateSignalControllers()
             For Each vo As ControllerStreamView In ControllerStreams
-                vo.SignalController.SetDefaultColours()
+                vo.ClearState(1)
             Next
         End Sub
 

@@ -386,8 +386,8 @@ Public Class PedestrianCrossingConnector2
         Select Case NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value
             Case OverlayBoxOption.OverlayBoxType.ErrorOverlay
                 Dim issue As FileValidatorIssue = NetconData.DataFile.Validator.GetIssue(Connection.XDataNodeItem)
-                ' With no validator issue for this item, severity stays at const_4.
-                Dim severity As ViewMode = ViewMode.const_4
+                ' With no validator issue for this item, severity stays at NoIssue.
+                Dim severity As ViewMode = ViewMode.NoIssue
                 If issue IsNot Nothing Then
                     severity = issue.SeverityValue
                 End If

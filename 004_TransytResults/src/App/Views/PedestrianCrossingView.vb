@@ -1029,14 +1029,14 @@ Public Class PedestrianCrossingView
             ' Side 1's queue is drawn only at the first segment and side 2's only at the last,
             ' both from the current time segment's results.
             If seg.StartBend.StartSegment Is Nothing Then
-                Dim queue As Double = Crossing.XDataNodeItemPedestrianCrossing.Sides(0).ResultsForTimeSegment(timeSegment).QueuesAndBlocking.MeanMaxQueue.Value.value
+                Dim queue As Double = Crossing.XDataNodeItemPedestrianCrossing.Sides(0).Resultss(timeSegment).QueuesAndBlocking.MeanMaxQueue.Value.value
                 Dim position As Vector3D = Line.StartBend.Bend.Position.Value
                 Dim direction As Vector3D = seg.VectorDirection
                 DrawQueueBlocks(position, direction, queue, queueColour)
             End If
 
             If seg.EndBend.EndSegment Is Nothing Then
-                Dim queue As Double = Crossing.XDataNodeItemPedestrianCrossing.Sides(1).ResultsForTimeSegment(timeSegment).QueuesAndBlocking.MeanMaxQueue.Value.value
+                Dim queue As Double = Crossing.XDataNodeItemPedestrianCrossing.Sides(1).Resultss(timeSegment).QueuesAndBlocking.MeanMaxQueue.Value.value
                 Dim position As Vector3D = Line.EndBend.Bend.Position.Value
                 ' Negating the direction makes the end side's blocks stack outwards past the end
                 ' bend.
@@ -1981,7 +1981,7 @@ Public Class PedestrianCrossingView
         If (Crossing.XDataNodeItemPedestrianCrossing.Signals.ControllerStream.Value <> "" AndAlso Crossing.ControllerStream IsNot Nothing) Then
             ''create a menu item for each phase in the signal
             For Each stage As PlanPhase In Crossing.ControllerStream.SignalData.Phases.Values
-                Dim lmnu As New ToolStripMenuItem(PresentationRulesProvider.SectionPresentationStyleRules.GetData(NetconDataTransyt.DataFileTransyt, stage.XPhase).Description)
+                Dim lmnu As New ToolStripMenuItem(PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(NetconDataTransyt.DataFileTransyt, stage.XPhase).Heading)
                 lmnu.Tag = stage.Id
                 AddHandler lmnu.Click, AddressOf OnSignalPhaseClicked
 
@@ -2022,7 +2022,7 @@ Public Class PedestrianCrossingView
             menuForm.mnuPedCrossingSecondPhase.DropDownItems.Add(nonePhaseMenuItem)
 
             For Each stage As PlanPhase In Crossing.ControllerStream.SignalData.Phases.Values
-                Dim lmnu As New ToolStripMenuItem(PresentationRulesProvider.SectionPresentationStyleRules.GetData(NetconDataTransyt.DataFileTransyt, stage.XPhase).Description)
+                Dim lmnu As New ToolStripMenuItem(PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(NetconDataTransyt.DataFileTransyt, stage.XPhase).Heading)
                 lmnu.Tag = stage.Id
                 AddHandler lmnu.Click, AddressOf OnSecondPhaseClicked
 
@@ -2057,7 +2057,7 @@ Public Class PedestrianCrossingView
         End If
 
         ''need to update all signals
-        NetconData.DataFile.LiveUpdateSignalIobjectForPedestrianSignalCrossing(True, Me)
+        NetconData.DataFile.RaiseRefresh(True, Me)
     End Sub
 
     Public Sub OnSecondPhaseClicked(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -2087,7 +2087,7 @@ Public Class PedestrianCrossingView
         End If
 
         ''need to update all signals
-        NetconData.DataFile.LiveUpdateSignalIobjectForPedestrianSignalCrossing(True, Me)
+        NetconData.DataFile.RaiseRefresh(True, Me)
     End Sub
 
 End Class

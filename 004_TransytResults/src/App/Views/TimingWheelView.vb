@@ -462,7 +462,7 @@ Public Class TimingWheelView
             GL.GLLineWidth(3)
 
             ' CInt rounds the animator's second to a whole value before it is placed on the wheel.
-            Me.timingWheelBegin.TimingWheelLine.CurrentStageTime = CInt(Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT(timingwheel.xControllerstream.CycleTime.Value).second)
+            Me.timingWheelBegin.TimingWheelLine.CurrentStageTime = CInt(Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeSignals(timingwheel.xControllerstream.CycleTime.Value).second)
             Me.timingWheelBegin.TimingWheelLine.Position = Me.timingwheel.GetPointOnCircle(Me.timingwheel.position.Value, Me.timingWheelBegin.TimingWheelLine.CurrentStageTime, TimingWheelRadius)
             DirectCast(Me.timingWheelBegin, DiagramElement).Render()
             GL.GLPopMatrix()

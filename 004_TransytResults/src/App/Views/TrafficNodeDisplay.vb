@@ -553,7 +553,7 @@ Namespace App.Views
 
 
                     Dim area_overlayIn As Framework.FileValidation.FileValidatorIssue = NetconData.DataFile.Validator.GetIssue(TrafficNode.XDataNodeItem)
-                    Dim postSeverity As ViewMode = ViewMode.const_4
+                    Dim postSeverity As ViewMode = ViewMode.NoIssue
                     If area_overlayIn IsNot Nothing Then postSeverity = area_overlayIn.SeverityValue
 
                     Dim postColour As Colour = FileValidator.GetSeverityStyle(postSeverity)

@@ -42,7 +42,7 @@ Public Class TransytNetconView
     Private _explodeMode As ExplodeViewHandler
     Private _downstreamsHighlighter As NetconInteractionHandler
     Private _netconModifier As NetconEditor
-    Private _fadeManager As NetconNetworkUpdater
+    Private _fadeManager As TRANSYTNetcon.Netcon.Highlighting.FadeManager
     Private _selectedPaths As List(Of String)
     Private _graphicsOptions As FlowOverlay.ViewSettings
     Private _cellOverlayColours As OverlayColourScheme
@@ -77,7 +77,7 @@ Public Class TransytNetconView
         End Get
     End Property
 
-    Public ReadOnly Property FadeManager As NetconNetworkUpdater
+    Public ReadOnly Property FadeManager As TRANSYTNetcon.Netcon.Highlighting.FadeManager
         Get
             Return Me._fadeManager
         End Get
@@ -178,7 +178,7 @@ Public Class TransytNetconView
 
         Me._netconModifier = New NetconEditor(Me)
 
-        Me._fadeManager = New NetconNetworkUpdater(Me)
+        Me._fadeManager = New TRANSYTNetcon.Netcon.Highlighting.FadeManager(Me)
 
 
         Me._downstreamsHighlighter = New NetconInteractionHandler(Me)
@@ -918,16 +918,16 @@ Public Class TransytNetconView
 
 
                 ' The time segment is named only when there is more than one segment.
-                If Me.DataFile.TimeSegmentManager.NumberOfTimeSegments > 1 Then m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("Timesegment: {0}"), Me.DataFile.TimeSegmentManager.method_1(Me.DataFile.TimeSegmentManager.CurrentTimeSegment, False))))
+                If Me.DataFile.TimeSegmentManager.NumberOfTimeSegments > 1 Then m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("Timesegment: {0}"), Me.DataFile.TimeSegmentManager.FormatTimeSegment(Me.DataFile.TimeSegmentManager.CurrentTimeSegment, False))))
 
                 ' With more than one analysis set and more than one demand set, both names share
                 ' one line as "analysis, demand". Otherwise a set name is shown only when there is
                 ' more than one set of that kind.
                 If Me.DataFile.DemandSetManager.GetDataSets().Count() > 1 And Me.DataFile.AnalysisSetManager.GetDataSets().Count() > 1 Then
-                    m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("{0}, {1}"), PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet), PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet))))
+                    m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("{0}, {1}"), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet).Heading, PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet).Heading)))
                 Else
-                    If Me.DataFile.AnalysisSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet)))
-                    If Me.DataFile.DemandSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.method_5(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet)))
+                    If Me.DataFile.AnalysisSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.AnalysisSetManager.CurrentDataSet).Heading))
+                    If Me.DataFile.DemandSetManager.GetDataSets().Count() > 1 Then m_KeyItems.Add(New KeyItem(PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.DataFile, Me.DataFile.DemandSetManager.CurrentDataSet).Heading))
                 End If
 
 
@@ -981,7 +981,7 @@ Public Class TransytNetconView
             ' at resolution 2 gives 180 steps.
             Dim CyctimeSteps As Integer = NetworkCycleTime * Me.DataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.Resolution.Value
             ' The current cycle second is rounded to a whole second for display.
-            m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("Cycletime {0}s / {1}s"), Math.Round(Me.DataFileTransyt.AnimatorTRANSYT(NetworkCycleTime).second, 0), NetworkCycleTime)))
+            m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("Cycletime {0}s / {1}s"), Math.Round(Me.DataFileTransyt.AnimatorTRANSYT.CurrentTimeSignals(NetworkCycleTime).second, 0), NetworkCycleTime)))
             m_KeyItems.Add(New KeyItem(String.Format(Localisation.Translator.Translate("Timesteps {0} / {1}"), Me.DataFileTransyt.AnimatorTRANSYT.CurrentTimestep(NetworkCycleTime), CyctimeSteps)))
         End If
 

@@ -220,7 +220,7 @@ Public Class UniformFlowSourceView
         ' In the error overlay, any validation issues replace the whole description. With no
         ' issues, the normal description is kept.
         If Me.NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = TransytResults.OverlayBoxOption.OverlayBoxType.ErrorOverlay Then
-            Dim issues As String = Validation.Reporting.ValidationIssueFormatter.FormatIssues(Me.NetconData.DataFile.Validator.method_1(Me.UniformFlowSource.XDataNodeItem))
+            Dim issues As String = Validation.Reporting.ValidationIssueFormatter.FormatIssues(Me.NetconData.DataFile.Validator.GetIssuesForNode(Me.UniformFlowSource.XDataNodeItem))
             If issues <> "" Then
                 description = issues
             End If

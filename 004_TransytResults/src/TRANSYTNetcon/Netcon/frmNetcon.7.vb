@@ -309,11 +309,11 @@ Partial Public Class frmNetcon
         Dim title As String = Translator.Translate("Timing Diagram: Redistribute Timing")
         Dim listElementDescription As String = String.Format(Translator.Translate("Controller Stream {0}"), CObj(timingwheel.timingwheel.xControllerstream.UniqueID.Value))
         EventLogHelper.LogEvent(NetconData.DataFile, title, listElementDescription, Framework.DataFileNS.EventLogging.EnumEventType.None)
-        ' Stage timings are applied before UpdateTimings so the recalculated timings use the
+        ' Stage timings are applied before SaveToModel so the saved timings use the
         ' redistributed values. The data refresh comes before the rebuild so the view is built
         ' from the updated timings.
         StageTimingTools.ApplyStageTimings(timingwheel.timingwheel.ControllerStream.SignalData, True, 0)
-        timingwheel.timingwheel.ControllerStream.SignalData.UpdateTimings()
+        timingwheel.timingwheel.ControllerStream.SignalData.SaveToModel()
         Me.dataFile.RaiseRefresh(True, Nothing)
         Me.NetconDataTransyt.ViewWorldTransyt.World.Rebuild()
     End Sub
@@ -329,7 +329,7 @@ Partial Public Class frmNetcon
         ' Re-layout runs only when a signal-linking or direction-editing display option is on;
         ' otherwise the view is left as is.
         If NetconData IsNot Nothing AndAlso (NetconDataTransyt.GraphicsOptionsTransyt.LinkSegmentSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplineSignals.Value Or NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
-            NetconDataTransyt.ViewWorldTransyt.UpdateNetworkLayout()
+            NetconDataTransyt.ViewWorldTransyt.World.Recalculate()
             NetconData.OpenGLView.RefreshSurface(True)
         End If
     End Sub

@@ -492,7 +492,7 @@ Partial Public Class frmNetcon
                 Dim str2 = DataModelUtilities.UtilDataModelXPathHelper.GetValueXPath(dataFile.SelectedItems.ActiveDataField)
                 ' Prefers the path for the active time segment. When there is none, the result is
                 ' Nothing and the plain field path is used instead.
-                Dim path1 = dataFile.TimeSegmentManager.GetActiveSegmentPath(str2)
+                Dim path1 = dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(str2)
 
                 If path1 Is Nothing Then path1 = str2
 
@@ -589,77 +589,77 @@ Partial Public Class frmNetcon
         Dim path As String = ""
         ' Each of the eleven text paths is swapped for its active time segment path when one
         ' exists. A Nothing result keeps the stored path.
-        path = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value)
+        path = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value)
 
         If (path IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextAXPath.Value = path
         End If
 
         Dim str1 As String = ""
-        str1 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value)
+        str1 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value)
 
         If (str1 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextBXPath.Value = str1
         End If
 
         Dim str2 As String = ""
-        str2 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value)
+        str2 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value)
 
         If (str2 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextCXPath.Value = str2
         End If
 
         Dim str3 As String = ""
-        str3 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value)
+        str3 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value)
 
         If (str3 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextDXPath.Value = str3
         End If
 
         Dim str4 As String = ""
-        str4 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value)
+        str4 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value)
 
         If (str4 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextEXPath.Value = str4
         End If
 
         Dim str5 As String = ""
-        str5 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value)
+        str5 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value)
 
         If (str5 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value = str5
         End If
 
         Dim str6 As String = ""
-        str6 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value)
+        str6 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value)
 
         If (str6 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextAXPath.Value = str6
         End If
 
         Dim str7 As String = ""
-        str7 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value)
+        str7 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value)
 
         If (str7 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextBXPath.Value = str7
         End If
 
         Dim str8 As String = ""
-        str8 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value)
+        str8 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value)
 
         If (str8 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextCXPath.Value = str8
         End If
 
         Dim str9 As String = ""
-        str9 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value)
+        str9 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value)
 
         If (str9 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextEXPath.Value = str9
         End If
 
         Dim str10 As String = ""
-        str10 = Me.dataFile.TimeSegmentManager.GetActiveSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value)
+        str10 = Me.dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value)
 
         If (str10 IsNot Nothing) Then
             NetconDataTransyt.DiagramDataTransyt.GraphicsOptionsFileTransyt.ArmTextConnectorXPath.Value = str10
@@ -715,12 +715,12 @@ Partial Public Class frmNetcon
         Me.SetTrafficModelItemsEnabled()
         ' Link commands follow the visibility of the Links section. Traffic stream and crossing
         ' navigation follow the Arms and PedestrianCrossings sections.
-        Dim flag As Boolean = PresentationRulesProvider.SectionPresentationStyleRules.GetStyle(Me.dataFile, Me.DataFileTransyt.TransytData.Network.Links).IsVisible
+        Dim flag As Boolean = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, Me.DataFileTransyt.TransytData.Network.Links).VisibleInReport
         Me.GoToLinkToolStripMenuItem.Visible = flag
         Me.cmdAddLink.Visible = flag
         Me.cmdSharedLinks.Visible = flag
-        Me.GoToTrafficStreamToolStripMenuItem.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetStyle(Me.dataFile, Me.DataFileTransyt.TransytData.Network.Arms).IsVisible
-        Me.GoToCrossingToolStripMenuItem.Visible = PresentationRulesProvider.SectionPresentationStyleRules.GetStyle(Me.dataFile, Me.DataFileTransyt.TransytData.Network.PedestrianCrossings).IsVisible
+        Me.GoToTrafficStreamToolStripMenuItem.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, Me.DataFileTransyt.TransytData.Network.Arms).VisibleInReport
+        Me.GoToCrossingToolStripMenuItem.Visible = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, Me.DataFileTransyt.TransytData.Network.PedestrianCrossings).VisibleInReport
         NetconDataTransyt.ViewWorldTransyt.WorldTransyt.Rebuild()
         ' Adding an OD location needs at least one OD matrix, and adding a wide area location
         ' needs at least one assignment matrix.

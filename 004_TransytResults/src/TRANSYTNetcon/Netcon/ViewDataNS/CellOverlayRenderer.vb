@@ -1565,8 +1565,8 @@ Partial Public Class CellOverlayRenderer
 
             Case OverlayBoxType.ErrorOverlay
                 Dim verityIssue As FileValidatorIssue = netconView.DataFile.Validator.GetIssue(modelObject)
-                Dim Valid As ViewMode = ViewMode.None
-                ' With no issue the severity stays ViewMode.None.
+                Dim Valid As ViewMode = ViewMode.NoIssue
+                ' With no issue the severity stays ViewMode.NoIssue.
                 If Not verityIssue Is Nothing Then Valid = verityIssue.SeverityValue
                 colorvalue = FileValidator.GetSeverityStyle(Valid)
 
@@ -1591,7 +1591,7 @@ Partial Public Class CellOverlayRenderer
                     Dim StreamIndex As String = UtilDataModelXPathHelper.GetXPath(Fooxdatamodelbar)
                     ' The time-segment path is tried first so the value matches the current time
                     ' segment; the plain node path is the fallback.
-                    Dim timeSegmentPath As String = netconView.DataFile.TimeSegmentManager.GetTimeSegmentPath(ident3)
+                    Dim timeSegmentPath As String = netconView.DataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(ident3)
                     If timeSegmentPath Is Nothing Then timeSegmentPath = StreamIndex
                     Fooxdatamodelbar = UtilDataModelXPathHelper.SelectNode(netconView.DataFile.Data, timeSegmentPath)
                     If Fooxdatamodelbar IsNot Nothing Then

@@ -110,7 +110,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             strText &= vbNewLine
             strText &= String.Format(Localisation.Translator.Translate("Source: {0} (Link: {1})"), ConnectedLink.Index, ParentLink.link.ID)
             strText &= vbNewLine & vbNewLine
-            Dim part1 As String = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.method_1(ConnectedLink.XDataNodeItem))
+            Dim part1 As String = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.GetIssuesForNode(ConnectedLink.XDataNodeItem))
             ' When the validator reports issues, they replace the whole description rather than
             ' being appended to it.
             If (part1 <> "") Then

@@ -400,7 +400,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub drawTriangle(pointIn As Vector3D, sizeOfCircle As Double, colourStart As Colour)
 
             ' No triangle is drawn in background-and-numbers-only mode.
-            If NetconData.GraphicsOptions.OptShowBackground <> BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
+            If NetconData.GraphicsOptions.OptShowBackground <> BendContracts.BackgroundStyle.BackgroundStyleValue.BackgroundAndNumbersOnly Then
 
                 GL.GLBlendFunc(GL.gl_SRC_ALPHA, GL.gl_ONE_MINUS_SRC_ALPHA)
 
@@ -848,8 +848,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkMmq2D.Value Then
                 Dim mmqColour As New Colour(255.0, 185.0, 15.0)
                 Dim timeSegment As Integer = Me.NetconDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment
-                Dim maxQueueStorage As Double = Me.Trafficstream.xDataNodeItemTrafficstream.method_2(timeSegment).QueuesAndBlocking.MaxQueueStorage.Value.value
-                Dim meanMaxQueue As Double = Me.Trafficstream.xDataNodeItemTrafficstream.method_2(timeSegment).QueuesAndBlocking.MeanMaxQueue.Value.value
+                Dim maxQueueStorage As Double = Me.Trafficstream.xDataNodeItemTrafficstream.GetResultAt(timeSegment).QueuesAndBlocking.MaxQueueStorage.Value.value
+                Dim meanMaxQueue As Double = Me.Trafficstream.xDataNodeItemTrafficstream.GetResultAt(timeSegment).QueuesAndBlocking.MeanMaxQueue.Value.value
                 Dim proportion As Double
 
                 ' Skipping a zero mean max queue or zero storage avoids a division by zero and an
@@ -1233,7 +1233,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         Private Sub DrawQueueGauge(segment As NetconSegment)
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value = LinkDisplayOption.LinkDisplayMode.Queues Or Me.NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value = LinkDisplayOption.LinkDisplayMode.Traffic Then
                 Dim timeSegment As Integer = Me.NetconDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment
-                Dim maxQueueStorage As Occupancy = Me.Trafficstream.xDataNodeItemTrafficstream.method_2(timeSegment).QueuesAndBlocking.MaxQueueStorage.Value
+                Dim maxQueueStorage As Occupancy = Me.Trafficstream.xDataNodeItemTrafficstream.GetResultAt(timeSegment).QueuesAndBlocking.MaxQueueStorage.Value
 
                 If maxQueueStorage.value <> 0.0 Then
                     Dim greenColour As New Colour(0.0, 255.0, 0.0)
@@ -1255,7 +1255,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     ' Time segment 0 is never drawn from results, and neither is a segment with no
                     ' data.
                     If timeSegment <> 0 AndAlso Me.NetconDataTransyt.DataFileTransyt(timeSegment) IsNot Nothing Then
-                        Dim linkModel As CtmLink = Me.NetconDataTransyt.DataFileTransyt(timeSegment).InputData.imethod_2(Me.Trafficstream.xDataNodeItemTrafficstream)
+                        Dim linkModel As CtmLink = Me.NetconDataTransyt.DataFileTransyt(timeSegment).InputData.FindStoplineByStream(Me.Trafficstream.xDataNodeItemTrafficstream)
 
                         ' The queue arrays are indexed by currentTimestep and nextTimestep. So the
                         ' link model is only read when its time segment and timestep counts match
