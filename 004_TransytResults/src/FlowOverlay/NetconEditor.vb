@@ -629,7 +629,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim newArm = DataModelUtilities.UtilDataModelModification.CreateItem(Of Arm)(arms)
+            Dim newArm = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Arm)(arms)
             Dim armBends = newArm.Netcon.Bends
             Dim bend1 As IBend = DirectCast(armBends, IBendCollection).Bend.ElementAtOrDefault(0)
             Dim bend2 As IBend = DirectCast(armBends, IBendCollection).Bend.ElementAtOrDefault(1)
@@ -645,12 +645,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(arms, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(arms, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -690,13 +690,13 @@ Namespace FlowOverlay
 
             If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
                 If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
-                    Dim newArm = DataModelUtilities.UtilDataModelModification.CreateItem(Of Arm)(arms)
+                    Dim newArm = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Arm)(arms)
                     Dim armBends = newArm.Netcon.Bends
                     armBends.Bends.Clear()
 
                     Dim i = 0
                     For Each vBend In segmentPoints
-                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateItem(Of ArmNetconBendsBend)(armBends)
+                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ArmNetconBendsBend)(armBends)
                         bend.Index.Value = i
                         armBends.Bends.Add(bend)
                         Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
@@ -709,7 +709,7 @@ Namespace FlowOverlay
 
                     If GlobalSettings.ShowNodeLabels Then
                         'Generate a unique name
-                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(arms, schema)
+                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(arms, schema)
                         If newUniqueID Is Nothing Then
                             segmentState = DragState.Idle
                             Exit Sub
@@ -717,7 +717,7 @@ Namespace FlowOverlay
                         DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
                     End If
 
-                    DataModelUtilities.UtilDataModelModification.SaveItem(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                    DataModelUtilities.UtilDataModelModification.AttachNode(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
                     NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
                     segmentState = DragState.Idle
@@ -752,7 +752,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim trafficNode = DataModelUtilities.UtilDataModelModification.CreateItem(Of TrafficNode)(trafficNodes)
+            Dim trafficNode = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TrafficNode)(trafficNodes)
 
             Dim xTrafficNode As New PositionVector(trafficNode.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xTrafficNode.RawValue = pLoc
@@ -760,12 +760,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(trafficNodes, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(trafficNodes, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 trafficNode.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of TrafficNode)(NetconData.DataFile, trafficNode, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of TrafficNode)(NetconData.DataFile, trafficNode, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -783,7 +783,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim odMatrix = DataModelUtilities.UtilDataModelModification.CreateItem(Of ODMatrix)(odMatrices)
+            Dim odMatrix = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ODMatrix)(odMatrices)
 
             Dim xOdMatrix As New PositionVector(odMatrix.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xOdMatrix.RawValue = pLoc
@@ -791,12 +791,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(odMatrices, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(odMatrices, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 DirectCast(odMatrix, IUniquelyIdentified).UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of ODMatrix)(NetconData.DataFile, odMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of ODMatrix)(NetconData.DataFile, odMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -814,7 +814,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim assignmentMatrix = DataModelUtilities.UtilDataModelModification.CreateItem(Of AssignmentMatrix)(assignmentMatrices)
+            Dim assignmentMatrix = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of AssignmentMatrix)(assignmentMatrices)
 
             Dim xAssignmentMatrix As New PositionVector(assignmentMatrix.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xAssignmentMatrix.RawValue = pLoc
@@ -822,12 +822,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(assignmentMatrices, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(assignmentMatrices, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 assignmentMatrix.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of AssignmentMatrix)(NetconData.DataFile, assignmentMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of AssignmentMatrix)(NetconData.DataFile, assignmentMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -861,7 +861,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim location = DataModelUtilities.UtilDataModelModification.CreateItem(Of ODMatrixLocationsLocation)(locations)
+            Dim location = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ODMatrixLocationsLocation)(locations)
 
             Dim xLocation As New PositionVector(location.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xLocation.RawValue = pLoc
@@ -869,12 +869,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(locations, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(locations, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 location.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of ODMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of ODMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -908,7 +908,7 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            Dim location = DataModelUtilities.UtilDataModelModification.CreateItem(Of AssignmentMatrixLocationsLocation)(locations)
+            Dim location = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of AssignmentMatrixLocationsLocation)(locations)
 
             Dim xLocation As New PositionVector(location.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xLocation.RawValue = pLoc
@@ -916,12 +916,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(locations, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(locations, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 location.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of AssignmentMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of AssignmentMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -1077,6 +1077,27 @@ Namespace FlowOverlay
                 selectedItem = Nothing
                 connectState = DragState.Idle
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Moves the lane into another stream: a copy of it is added to the target stream's lanes
+        ''' and the lane is removed from its own stream, which keeps its other lanes. A stream's
+        ''' only lane stays where it is, as in MoveLanes.
+        ''' </summary>
+        Private Sub move_lane_within_stream(ByVal laneObject As LaneDiagramObject, ByVal targetStream As ViewObjectTrafficStream)
+            If laneObject.ParentTrafficstream.lanes.Count < 2 Then
+                Exit Sub
+            End If
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim xLane As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
+            Dim targetLanes As LaneCollection = targetStream.Trafficstream.xDataNodeItemTrafficstream.Lanes
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, targetLanes, xLane.Schema) Then
+                Exit Sub
+            End If
+            Dim movedLane As IModelObject = DataModelUtilities.UtilDataModelGenericModification.ResolveNode(xLane, targetLanes)
+            DataModelUtilities.UtilDataModelGenericModification.AddNode(dataFile, movedLane, False, True, True, True, xLane)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, xLane, False)
+            NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
         End Sub
 
         ''' <summary>

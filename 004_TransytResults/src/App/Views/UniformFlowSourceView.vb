@@ -193,7 +193,7 @@ Public Class UniformFlowSourceView
         OpenGL.GL.GLTranslated(0, 0.3 * _labelSide, 0)
         OpenGL.GL.GLPushMatrix()
         ' The flow for the current time segment is rounded to a whole number before printing.
-        Dim startOrCap = Math.Round(Me.UniformFlowSource.xDataNodeItemSource.item(Me.DiagramObject.DiagramData.DataFile.TimeSegmentManager.CurrentTimeSegment).TotalFlowPCU.Value.hour, 0)
+        Dim startOrCap = Math.Round(Me.UniformFlowSource.xDataNodeItemSource.getFlowsObj(Me.DiagramObject.DiagramData.DataFile.TimeSegmentManager.CurrentTimeSegment).TotalFlowPCU.Value.hour, 0)
         Me.NetconData.OpenGLView.FontNormal.Print(CStr(startOrCap) & "", 0, -_labelSide)
         OpenGL.GL.GLPopMatrix()
         ' The inner pop keeps the 0.3 offset, so the name sits at 1.2 units on the label side,
@@ -215,7 +215,7 @@ Public Class UniformFlowSourceView
 
         description &= String.Format(Localisation.Translator.Translate("Name: {0}"), Me.UniformFlowSource.Name) + vbNewLine
 
-        description += String.Format(Localisation.Translator.Translate("Flow: {0}"), Me.UniformFlowSource.xDataNodeItemSource.item(Me.DiagramObject.DiagramData.DataFile.TimeSegmentManager.CurrentTimeSegment).TotalFlow.Value)
+        description += String.Format(Localisation.Translator.Translate("Flow: {0}"), Me.UniformFlowSource.xDataNodeItemSource.getFlowsObj(Me.DiagramObject.DiagramData.DataFile.TimeSegmentManager.CurrentTimeSegment).TotalFlow.Value)
 
         ' In the error overlay, any validation issues replace the whole description. With no
         ' issues, the normal description is kept.

@@ -1759,6 +1759,126 @@ Partial Public Class CellOverlayRenderer
     End Function
 
     ''' <summary>
+    ''' Demand by path: every shown path through the stream adds its calculated flow for the
+    ''' current time segment to its entry. Scaled entries are scaled together so that they add up
+    ''' to the flow entering the stream.
+    ''' </summary>
+    Public Shared Function GetFlowEntriesByPath(netconView As TransytNetconView, trafficstreamItem As TrafficstreamDiagramItem, scaled As Boolean) As SortedDictionary(Of String, FlowEntry)
+
+        Dim currentTimeSegment As Integer = netconView.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment
+        Dim entries As New SortedDictionary(Of String, FlowEntry)
+        For Each shownPath As OverlayPath In GetOverlayPaths(netconView, trafficstreamItem)
+            For Each flowAndResult As IFlowAndResult In shownPath.Path.FlowsAndResults
+                If flowAndResult.AttTimesegment.Value = currentTimeSegment Then
+                    AddPathFlow(netconView, entries, shownPath, flowAndResult.CalculatedTotalFlowPCU.Value)
+                End If
+            Next
+        Next
+
+        If scaled Then
+            Dim total As Double = entries.Values.Sum(Function(entry) entry.Flow.hour)
+            Dim enteringFlow As FrameworkModelUnits.Flow.UnitFlowPCU = trafficstreamItem.xDataNodeItemTrafficstream.GetResultAt(currentTimeSegment).FlowsAndSignals.CalculatedFlowEnteringLTS.Value
+            If total > 0 Then
+                For Each entry As FlowEntry In entries.Values
+                    entry.Flow = entry.Flow * (enteringFlow.hour / total)
+                Next
+            End If
+        End If
+
+        Return entries
+
+    End Function
+
+    ''' <summary>
+    ''' Achieved flow by path: the flow entering each of the stream's path segments in the current
+    ''' time segment goes to the entry of the shown path the segment was built for. Path segments
+    ''' exist only while path segment results are calculated.
+    ''' </summary>
+    Public Shared Function GetPathFlowEntries(netconView As TransytNetconView, trafficstreamItem As TrafficstreamDiagramItem) As SortedDictionary(Of String, FlowEntry)
+
+        Dim currentTimeSegment As Integer = netconView.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment
+        Dim entries As New SortedDictionary(Of String, FlowEntry)
+        Dim segments = trafficstreamItem.xDataNodeItemTrafficstream.PathSegments.PathSegments
+        For Each shownPath As OverlayPath In GetOverlayPaths(netconView, trafficstreamItem)
+            Dim pathId As String = DirectCast(shownPath.Path, IUniquelyIdentified).UniqueID.Value
+            For Each vehicleKind As TRANSYTDataModel.Utilities.VehicleType In App.TransytHelpers.VehicleTypeHelper.AllVehicleTypes()
+                Dim segmentId As String = App.TransytHelpers.VehicleTypeHelper.PrefixWithVehicleType(pathId, vehicleKind)
+                For Each segment As PathSegmentsPathSegment In segments
+                    If segment.UniqueID.Value = segmentId Then
+                        AddPathFlow(netconView, entries, shownPath, segment.GetResult(currentTimeSegment).FlowsAndSignals.CalculatedFlowEnteringLTS.Value)
+                    End If
+                Next
+            Next
+        Next
+
+        Return entries
+
+    End Function
+
+    ''' <summary>
+    ''' The paths of the shown matrices (local, or wide area in the wide-area view mode) that pass
+    ''' through the stream. With filters on, only the chosen matrix and the chosen from and to
+    ''' locations count; an empty choice counts as all.
+    ''' </summary>
+    Private Shared Function GetOverlayPaths(netconView As TransytNetconView, trafficstreamItem As TrafficstreamDiagramItem) As List(Of OverlayPath)
+
+        Dim options As DisplayOptions = netconView.GraphicsOptionsTransyt.Options
+        Dim network = netconView.DataFileTransyt.TransytData.Network
+        Dim streamId As String = trafficstreamItem.xDataNodeItemTrafficstream.DisplayID.ToString().Trim().ToLower()
+
+        Dim matrices As New List(Of Tuple(Of String, List(Of String), IEnumerable(Of IAssignmentPath)))
+        If options.ViewMode = DisplayOptions.ViewModeKind.Option1 Then
+            For Each matrix As AssignmentMatrix In network.AssignmentMatrices.AssignmentMatrixs
+                matrices.Add(Tuple.Create(matrix.UniqueID.Value, matrix.Locations.Locations.Select(Function(location) location.UniqueID.Value).ToList(), matrix.Paths.Paths.Cast(Of IAssignmentPath)()))
+            Next
+        Else
+            For Each matrix As ODMatrix In network.ODMatrices.ODMatrixs
+                matrices.Add(Tuple.Create(DirectCast(matrix, IUniquelyIdentified).UniqueID.Value, matrix.Locations.Locations.Select(Function(location) location.UniqueID.Value).ToList(), matrix.Paths.Paths.Cast(Of IAssignmentPath)()))
+            Next
+        End If
+
+        Dim shownPaths As New List(Of OverlayPath)
+        For Each matrix In matrices
+            If options.IsVisible AndAlso Not String.IsNullOrEmpty(options.PrimaryText) AndAlso matrix.Item1 <> options.PrimaryText Then Continue For
+            For Each path As IAssignmentPath In matrix.Item3
+                If options.IsVisible AndAlso Not String.IsNullOrEmpty(options.SecondaryText) AndAlso path.FromLocation.Value <> options.SecondaryText Then Continue For
+                If options.IsVisible AndAlso Not String.IsNullOrEmpty(options.TertiaryText) AndAlso path.ToLocation.Value <> options.TertiaryText Then Continue For
+                If path.PathItems.ValueCsv.Any(Function(item) item.Trim().ToLower() = streamId) Then
+                    shownPaths.Add(New OverlayPath With {.MatrixId = matrix.Item1, .LocationIds = matrix.Item2, .Path = path})
+                End If
+            Next
+        Next
+        Return shownPaths
+
+    End Function
+
+    ''' <summary>
+    ''' Adds the flow to the entry the colour scheme gives the path: its origin (Option0), its
+    ''' destination (Option1) or the single yellow entry (Option2). A location keeps the colour of
+    ''' its place in its matrix.
+    ''' </summary>
+    Private Shared Sub AddPathFlow(netconView As TransytNetconView, entries As SortedDictionary(Of String, FlowEntry), shownPath As OverlayPath, flow As FrameworkModelUnits.Flow.UnitFlowPCU)
+
+        Dim key As String = ""
+        Dim entryColour As New Colour(Color.Yellow)
+        Dim colorScheme As DisplayOptions.ColorSchemeKind = netconView.GraphicsOptionsTransyt.Options.ColorScheme
+        If colorScheme <> DisplayOptions.ColorSchemeKind.Option2 Then
+            Dim locationId As String = If(colorScheme = DisplayOptions.ColorSchemeKind.Option0, shownPath.Path.FromLocation.Value, shownPath.Path.ToLocation.Value)
+            key = shownPath.MatrixId & ":" & locationId
+            Dim locationIndex As Integer = Math.Max(shownPath.LocationIds.IndexOf(locationId), 0)
+            entryColour = New Colour(LocationColours(locationIndex Mod LocationColours.Length))
+        End If
+
+        If Not entries.ContainsKey(key) Then
+            entries.Add(key, New FlowEntry With {.Colour = entryColour})
+        End If
+        entries(key).Flow = entries(key).Flow + flow
+
+    End Sub
+
+    Private Shared ReadOnly LocationColours As Color() = {Color.Blue, Color.Red, Color.FromArgb(0, 255, 0), Color.Yellow, Color.Cyan, Color.Magenta, Color.Green, Color.Orange, Color.Brown, Color.BlueViolet, Color.YellowGreen, Color.CornflowerBlue, Color.Tan}
+
+    ''' <summary>
     ''' One entry under the empty key, coloured yellow, holding the calculated flow entering the
     ''' stream in the current time segment.
     ''' </summary>
@@ -2043,6 +2163,15 @@ Partial Public Class CellOverlayRenderer
     ''' One coloured flow figure for a label. Flow starts at zero PCU per hour, so a new entry never
     ''' holds Nothing.
     ''' </summary>
+    ''' <summary>
+    ''' A path shown in the flow overlay, with its matrix and that matrix's location IDs.
+    ''' </summary>
+    Private Class OverlayPath
+        Public MatrixId As String
+        Public LocationIds As List(Of String)
+        Public Path As IAssignmentPath
+    End Class
+
     Public Class FlowEntry
         Public Colour As Colour
         Public Flow As FrameworkModelUnits.Flow.UnitFlowPCU = New FrameworkModelUnits.Flow.UnitFlowPCU(0, Kind.Hours)
