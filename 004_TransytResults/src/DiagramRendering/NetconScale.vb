@@ -178,12 +178,12 @@ Public Class NetconScale
         If NetconData.GraphicsOptions.ScaleSetting.Value Then
             NetconData.DiagramDataInternal.GraphicsOptionsFile.ForegroundColour.Value.ApplyGlColorWithAlpha(1)
             Dim startDistance As Double = 0 / Me.Scale.Scale
-            ' The label shows graphical length / scale, converted by vmethod_3 into the unit named
-            ' by method_1.
+            ' The label shows graphical length / scale, converted by ToBaseUnit into the unit named
+            ' by GetUnitsLabel.
             Dim scaleLength As Double = bend.ParentLine.Line.GraphicalLength / Me.Scale.Scale
-            Dim unitName As String = NetconData.DiagramDataInternal.DataFile.UnitManager.Distance.method_1()
-            startDistance = NetconData.DiagramDataInternal.DataFile.UnitManager.Distance.vmethod_3(startDistance)
-            scaleLength = NetconData.DiagramDataInternal.DataFile.UnitManager.Distance.vmethod_3(scaleLength)
+            Dim unitName As String = NetconData.DiagramDataInternal.DataFile.UnitManager.Distance.GetUnitsLabel()
+            startDistance = NetconData.DiagramDataInternal.DataFile.UnitManager.Distance.ToBaseUnit(startDistance)
+            scaleLength = NetconData.DiagramDataInternal.DataFile.UnitManager.Distance.ToBaseUnit(scaleLength)
 
 
             ' Only a bend with no EndSegment gets the length label. The other branch draws the
@@ -230,7 +230,7 @@ Public Class NetconScale
             Dim innerEnd As Vector3D = segment.VertexEnd + segment.VectorDirection * 1 - segment.VectorPerpendicular * 3
             Dim outerEnd As Vector3D = segment.VertexEnd + segment.VectorDirection * 1 + segment.VectorPerpendicular * 2
             Dim highlightColour As Colour = New Colour(CDbl(255), CDbl(255), CDbl(255), CDbl(128))
-            Dim drawBlack As Boolean = ((useBlack = True) And NetconData.DiagramDataInternal.GraphicsOptionsFile.vmethod_0())
+            Dim drawBlack As Boolean = ((useBlack = True) And NetconData.DiagramDataInternal.GraphicsOptionsFile.CanEdit())
 
             ' A white 2-unit line offset 0.1 in y goes down first. DrawTick then draws the segment
             ' over it in the foreground colour.
@@ -299,13 +299,13 @@ Public Class NetconScale
     End Sub
     'methods **** adjust scale
     Public Sub PromptScaleLength()
-        Dim scaleLineShape As Line = Me.NetconData.ViewWorld.Scale.ScaleLine.Line
+        Dim scaleLineShape As BendLine = Me.NetconData.ViewWorld.Scale.ScaleLine.Line
         Dim graphicalLength As Double = scaleLineShape.GraphicalLength
-        ' Real length = graphical length / scale. For example, 200 / 2 = 100, which vmethod_3 then
+        ' Real length = graphical length / scale. For example, 200 / 2 = 100, which ToBaseUnit then
         ' converts for display.
         Dim currentLength As Double = graphicalLength / Me.NetconData.ViewWorld.Scale.Scale.Scale
-        Dim displayLength As Double = Me._netconData.DataFile.UnitManager.Distance.vmethod_3(currentLength)
-        Dim answer As String = InputBox(String.Format(Translator.Translate("Enter Distance in {0}:"), Me._netconData.DataFile.UnitManager.Distance.method_1()), Translator.Translate("Adjust Scale Length"), CStr(displayLength), -1, -1)
+        Dim displayLength As Double = Me._netconData.DataFile.UnitManager.Distance.ToBaseUnit(currentLength)
+        Dim answer As String = InputBox(String.Format(Translator.Translate("Enter Distance in {0}:"), Me._netconData.DataFile.UnitManager.Distance.GetUnitsLabel()), Translator.Translate("Adjust Scale Length"), CStr(displayLength), -1, -1)
         ' InputBox returns an empty string on Cancel, so cancelling or clearing the box leaves the
         ' scale unchanged.
         If (CStr(answer) <> "") Then
@@ -315,9 +315,9 @@ Public Class NetconScale
                 ' CDbl parses with the current culture. Text it cannot read throws and goes to the
                 ' Catch.
                 Dim newDisplayLength As Double = CDbl(answer)
-                ' The entry is converted back with vmethod_4 before the range check, so the bounds
+                ' The entry is converted back with ToDisplayUnit before the range check, so the bounds
                 ' apply to the converted value. &H1869F is 99999, and both bounds are exclusive.
-                Dim newLength As Double = Me._netconData.DataFile.UnitManager.Distance.vmethod_4(newDisplayLength)
+                Dim newLength As Double = Me._netconData.DataFile.UnitManager.Distance.ToDisplayUnit(newDisplayLength)
                 If (((newLength <= 0) Or (newLength >= &H1869F)) = True) Then
                     MsgBox(Translator.Translate("Unable to adjust scale new distance must be larger than 0 and less than 99999."), MsgBoxStyle.Exclamation, Translator.Translate("Adjust Scale"))
                 Else

@@ -150,7 +150,7 @@ Public MustInherit Class WorldOverlay
             If ((TypeOf NetconData.Camera Is Flythrough.PerspectiveCamera) = False) Or (Me.Backgrounds.Count = 0) Then
                 Grid.Render()
             End If
-            If NetconData.DiagramDataInternal.ShapesManager IsNot Nothing Then NetconData.DiagramDataInternal.ShapesManager.method_2()
+            If NetconData.DiagramDataInternal.ShapesManager IsNot Nothing Then NetconData.DiagramDataInternal.ShapesManager.Draw()
             Compass.Render()
             For Each mLabel In Labels
                 mLabel.Render()

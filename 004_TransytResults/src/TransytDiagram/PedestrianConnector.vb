@@ -67,7 +67,7 @@ Namespace TransytDiagram
 
         Public ReadOnly Property Index As Integer
             Get
-                Return _xCrossingConnector.Index.Value
+                Return DirectCast(_xCrossingConnector, Framework.DataModel.IHasIndex).Index.Value
             End Get
         End Property
 

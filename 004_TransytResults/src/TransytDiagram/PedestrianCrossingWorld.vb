@@ -92,7 +92,7 @@ Public Class PedestrianCrossingWorld
             Dim connector As PedestrianConnector = New PedestrianConnector(Me.m_diagramData, Me, item2)
             ' A repeated connector Index also fails, because Dictionary.Add throws on a duplicate
             ' key.
-            Me.m_connectors.Add(item2.Index.Value, connector)
+            Me.m_connectors.Add(DirectCast(item2, Framework.DataModel.IHasIndex).Index.Value, connector)
         Next
 
         ' Connectors are linked only after every crossing exists, since either end may name any

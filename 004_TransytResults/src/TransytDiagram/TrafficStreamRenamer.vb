@@ -28,7 +28,7 @@ Friend Class TrafficStreamRenamer
             Next
         Next
         For Each cur_collection As TRANSYTDataModel.TRANSYTData.Collection In diagramData.WorldTransyt.XDataNodeItemTransytData.Network.Collections.Collections
-            RenameMetaCsvValues(cur_collection.Links, displayid, newname)
+            RenameMetaCsvValues(cur_collection.CollectionItems, displayid, newname)
         Next
         ' Link sources and every give-way controlling field are checked, because any of them can
         ' name the stream.

@@ -669,7 +669,7 @@ Partial Public Class LaneDiagramObject
                 ' In Fade style the colour moves from yellow towards red by 10 green steps per
                 ' second of the duration from smethod_7, reaching full red at 25.5 s. For example,
                 ' 12 s gives (255,135,0).
-                Dim diff As Cpdm.Units.Duration = Cpdm.Units.Duration.Subtract(CurrentTime, cellInfo.struct24_1)
+                Dim diff As Cpdm.Units.Duration = Cpdm.Units.Duration.Subtract(CurrentTime, cellInfo.EndTime)
                 Dim green As Integer = Min(255, CInt(diff.second * 10))
                 col = Drawing.Color.FromArgb(255, 255, 255 - green, 0)
             End If
@@ -697,7 +697,7 @@ Partial Public Class LaneDiagramObject
                 Else
                     SpeedofSource = TsSources.Sources.Entry.NormalCruiseSpeed.Value
                 End If
-                Dim DTarr As Cpdm.Units.Duration = cellInfo.struct24_0
+                Dim DTarr As Cpdm.Units.Duration = cellInfo.StartTime
                 Dim renderedTime As Cpdm.Units.Duration = Cpdm.Units.Duration.Subtract(xCurrentTime, DTarr)
                 Dim distanceAway As Double = renderedTime.second * SpeedofSource.mps
 

@@ -577,8 +577,8 @@ Public Class PedestrianCrossingView
         For Each pt As PriorityRoundabout In Me.ParentPedestrians.ParentWorld.PriorityRoundabouts
             pt.PriorityElement.Rebuild()
         Next
-        ' Signal groups are updated last, once all positions are final.
-        Crossing.SignalGroupUpdate()
+        ' The crossing is rebuilt last (its phases and connectors), once all positions are final.
+        Crossing.Rebuild()
     End Sub
 
     Private Sub _line_BendOnMouseUpInternal(elem As DiagramRendering.NetconBend, mouseDown As PickInput, mouseUp As PickInput) Handles _line.BendOnMouseUpInternal

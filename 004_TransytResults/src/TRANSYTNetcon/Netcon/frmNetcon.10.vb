@@ -39,37 +39,37 @@ Namespace TRANSYTNetcon.Netcon
                 ' first check is never switched back by the second. And does not short-circuit, so
                 ' both operands are always evaluated. Replace acts on every occurrence of the
                 ' text, not only on the ending that EndsWith matched.
-                If string_1.EndsWith("/TotalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowVeh Then
+                If string_1.EndsWith("/TotalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
                     string_1 = string_1.Replace("/TotalFlowVeh", "/TotalFlowPCU")
                 End If
 
-                If string_1.EndsWith("/TotalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowPCU Then
+                If string_1.EndsWith("/TotalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
                     string_1 = string_1.Replace("/TotalFlowPCU", "/TotalFlowVeh")
 
                 End If
 
 
-                If string_1.EndsWith("/NormalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowVeh Then
+                If string_1.EndsWith("/NormalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
                     string_1 = string_1.Replace("/NormalFlowVeh", "/NormalFlowPCU")
                 End If
 
-                If string_1.EndsWith("/NormalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowPCU Then
+                If string_1.EndsWith("/NormalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
                     string_1 = string_1.Replace("/NormalFlowPCU", "/NormalFlowVeh")
                 End If
 
-                If string_1.EndsWith("/BusFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowVeh Then
+                If string_1.EndsWith("/BusFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
                     string_1 = string_1.Replace("/BusFlowVeh", "/BusFlowPCU")
                 End If
 
-                If string_1.EndsWith("/BusFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowPCU Then
+                If string_1.EndsWith("/BusFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
                     string_1 = string_1.Replace("/BusFlowPCU", "/BusFlowVeh")
                 End If
 
-                If string_1.EndsWith("/TramFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowVeh Then
+                If string_1.EndsWith("/TramFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
                     string_1 = string_1.Replace("/TramFlowVeh", "/TramFlowPCU")
                 End If
 
-                If string_1.EndsWith("/TramFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.FlowPCU Then
+                If string_1.EndsWith("/TramFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
                     string_1 = string_1.Replace("/TramFlowPCU", "/TramFlowVeh")
                 End If
 
@@ -228,7 +228,7 @@ Namespace TRANSYTNetcon.Netcon
             ' found.
             If answers <> "" Then
 
-                If NetconDataTransyt.DataFileTransyt.TransytData.Network.method_5(answers) Is Nothing Then
+                If NetconDataTransyt.DataFileTransyt.TransytData.Network.FindLink(answers) Is Nothing Then
                     MsgBox(Translator.Translate("Link does not exist."), MsgBoxStyle.Exclamation)
                     Exit Sub
 
@@ -254,7 +254,7 @@ Namespace TRANSYTNetcon.Netcon
                 ' the existence check, and the raw text is used for the view lookup.
                 Dim id As ArmTrafficStreamId = New ArmTrafficStreamId(answers)
 
-                If NetconDataTransyt.DataFileTransyt.TransytData.Network.method_15(id) Is Nothing Then
+                If NetconDataTransyt.DataFileTransyt.TransytData.Network.FindTrafficStream(id) Is Nothing Then
                     MsgBox(Translator.Translate("Traffic Stream does not exist."), MsgBoxStyle.Exclamation)
                     Exit Sub
 
@@ -274,7 +274,7 @@ Namespace TRANSYTNetcon.Netcon
 
             If answers <> "" Then
 
-                If NetconDataTransyt.DataFileTransyt.TransytData.Network.method_25(New PedestrianSideId(answers)) Is Nothing Then
+                If NetconDataTransyt.DataFileTransyt.TransytData.Network.FindPedestrianCrossing(New PedestrianSideId(answers)) Is Nothing Then
                     MsgBox(Translator.Translate("Crossing does not exist."), MsgBoxStyle.Exclamation)
                     Exit Sub
 
@@ -372,7 +372,7 @@ Namespace TRANSYTNetcon.Netcon
         End Sub
 
         Private Sub ClearSelectionClick(sender As Object, e As EventArgs) Handles mnuDeleteSelection.Click
-            NetconData.SelectionMode.method_0()
+            NetconData.SelectionMode.DeleteSelected()
         End Sub
 
         Private Sub StoreNewCollectionClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuStoreNewCollection.Click
@@ -484,7 +484,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub ShowHelpClick(sender As Object, e As EventArgs) Handles DMousekeyboardControlsToolStripMenuItem.Click
 
             ' A new non-modal help window, owned by this form, is opened on every click.
-            Dim newHelp As New ns267.frmNetcon_TRANSYT_3D_help()
+            Dim newHelp As New ns267.frmBelvozo_TRANSYT_3D_help()
             newHelp.StartPosition = FormStartPosition.CenterParent
             newHelp.Show(Me)
 

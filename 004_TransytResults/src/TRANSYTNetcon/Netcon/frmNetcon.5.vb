@@ -86,29 +86,29 @@ Partial Public Class frmNetcon
         ' The link is reached through the view object stored in the segment menu's Tag. The
         ' sub-object is selected before its editor opens.
         Dim xLinkModelling As LinkModelling = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Modelling
-        DataFile.SelectedItems.SelectItem(Me, xLinkModelling)
+        DataFile.SelectedItems.SetActiveDataNode(Me, xLinkModelling)
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkModelling, Nothing)
     End Sub
     Private Sub mnuLinkFlows_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLinkFlows.Click
         Dim xLinkFlows As LinkFlowSet = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Flows
-        DataFile.SelectedItems.SelectItem(Me, xLinkFlows)
+        DataFile.SelectedItems.SetActiveDataNode(Me, xLinkFlows)
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkFlows, Nothing)
     End Sub
 
     Private Sub mnuEntrySource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEntrySource.Click
         Dim xLinkSources As LinkSources = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.Sources
-        DataFile.SelectedItems.SelectItem(Me, xLinkSources)
+        DataFile.SelectedItems.SetActiveDataNode(Me, xLinkSources)
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLinkSources, Nothing)
     End Sub
     Private Sub mnuGiveWayData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuGiveWayData.Click
         Dim xGiveWayData As LinkGiveWayData = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink.GiveWayData
-        DataFile.SelectedItems.SelectItem(Me, xGiveWayData)
+        DataFile.SelectedItems.SetActiveDataNode(Me, xGiveWayData)
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xGiveWayData, Nothing)
     End Sub
 
     Private Sub mnuLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLink.Click
         Dim xLink As Link = netcon.ViewDataNS.ViewObjectLink.GetViewObjectLink(ctxLinkSegment.Tag).link.xDataNodeItemLink
-        DataFile.SelectedItems.SelectItem(Me, xLink)
+        DataFile.SelectedItems.SetActiveDataNode(Me, xLink)
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, xLink, Nothing)
     End Sub
 
@@ -207,7 +207,7 @@ Partial Public Class frmNetcon
         Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend))
         ' The side's entry link is selected before the event fires, so anything reading the
         ' selection at that point sees that link.
-        DataFile.SelectedItems.SelectItem(Me, xSide.EntryLink)
+        DataFile.SelectedItems.SetActiveDataNode(Me, xSide.EntryLink)
         NetconDataTransyt.OnViewLoaded.Invoke()
     End Sub
 
@@ -215,7 +215,7 @@ Partial Public Class frmNetcon
         Dim xSide As Side = GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend))
         ' The side's entry link is selected before the event fires, so anything reading the
         ' selection at that point sees that link.
-        DataFile.SelectedItems.SelectItem(Me, xSide.EntryLink)
+        DataFile.SelectedItems.SetActiveDataNode(Me, xSide.EntryLink)
         NetconDataTransyt.OnViewClosed.Invoke()
     End Sub
 

@@ -277,7 +277,7 @@ Partial Public Class frmNetcon
 
         ' The item is selected before the editor opens, so selection and editor show the same
         ' object.
-        dataFile.SelectedItems.SetSelected(Me, lDatanodeItem)
+        dataFile.SelectedItems.SetActiveDataNode(Me, lDatanodeItem)
 
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt,
                                                      AppHost2.SettingsFramework.DefaultEditor,

@@ -37,17 +37,17 @@ Partial Public Class frmNetcon
         If armnew IsNot Nothing Then
             ' This implicit conversion throws if AddItemCopy returns something other than an Arm.
             Dim armOutput As Arm = armnew
-            ' Matching on the source Id finds the view arm for the new copy, and only connections
+            ' Matching on the arm ID finds the view arm for the new copy, and only connections
             ' leaving its streams have their bends reset. The query runs when the loop enumerates
             ' it, after the copy exists.
             Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
-                             Where item.Arm.xDataNodeItemSourceNetcon.Id = armOutput.xDataNodeItemSourceNetcon.Id _
+                             Where item.Arm.ID = DirectCast(armOutput, IUniquelyIdentified).UniqueID.Value _
                              From item2 In item.TrafficStreams _
                              From item3 In item2.Upstreams.Values _
                              Select item3.Connection
             For Each connection In ConStreams
 
-                SourceConnector.ResetBendsDense(connection.Connection.xDataNodeItemSourceNetcon, DataFileTransyt)
+                SourceConnector.ResetBendsDense(connection.xDataNodeItemSourceNetcon, DataFileTransyt)
             Next
 
             ' One refresh is raised after all bends are reset rather than one per connection.
@@ -109,7 +109,7 @@ Partial Public Class frmNetcon
         Dim segObject = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
         Dim seg As IModelObject = segObject.Arm.XDataNodeItem
         ' The arm is selected first so the edit form opens on the current selection.
-        dataFile.SelectedItems.SelectItem(Me, seg)
+        dataFile.SelectedItems.SetActiveDataNode(Me, seg)
         UtilityRegistry.UtilFormDisplayer.OpenItem(DataFileTransyt, AppHost2.SettingsFramework.DefaultEditor, seg, Nothing)
 
     End Sub
@@ -133,16 +133,16 @@ Partial Public Class frmNetcon
         If newtrafficstream IsNot Nothing Then
             ' This implicit conversion throws if the copy is not a TrafficStream.
             Dim streamOutput As TrafficStream = newtrafficstream
-            ' Matches the new stream by source Id and resets only the bends of connections leaving
+            ' Matches the new stream by display ID and resets only the bends of connections leaving
             ' it.
             Dim ConStreams = From item In NetconDataTransyt.ViewWorldTransyt.Arms _
                              From item2 In item.TrafficStreams _
-                             Where item2.TrafficStream.xDataNodeItemSourceNetcon.Id = streamOutput.xDataNodeItemSourceNetcon.Id _
+                             Where item2.TrafficStream.DisplayIDString = streamOutput.DisplayID.ToString() _
                              From item3 In item2.Upstreams.Values _
                              Select item3.Connection
             For Each connection In ConStreams
 
-                SourceConnector.ResetBendsDense(connection.Connection.xDataNodeItemSourceNetcon, DataFileTransyt)
+                SourceConnector.ResetBendsDense(connection.xDataNodeItemSourceNetcon, DataFileTransyt)
             Next
 
             NetconDataTransyt.DiagramDataTransyt.DataFile.RaiseRefresh(True, Me)

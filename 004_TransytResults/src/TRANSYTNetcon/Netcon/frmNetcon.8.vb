@@ -90,7 +90,7 @@ Partial Public Class frmNetcon
 
         End If
 
-        NetconDataTransyt.DiagramDataInternal.Refresh(True, Me)
+        NetconDataTransyt.DiagramDataInternal.NotifyChanged(True, Me)
         NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
         RefreshMetaStringsOnLoad(False, Me)

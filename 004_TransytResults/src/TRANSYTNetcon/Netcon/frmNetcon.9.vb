@@ -572,7 +572,7 @@ Partial Public Class frmNetcon
 
         ' Usage is tracked only when switching into 3D.
         If (Me.mnuSwitchTo3D.Checked) Then
-            UtilityRegistry.UtilUsageTracking.TrackFeatureUse("Netcon 3D mode", Nothing, Nothing)
+            UtilityRegistry.UtilUsageTracking.TrackEvent("Netcon 3D mode", Nothing, Nothing)
         End If
 
     End Sub

@@ -159,8 +159,8 @@ Partial Public Class frmNetconOptions
 
         Dim gr As SimulationSettings.DrawingStyleSettings = Me.NetconDataTransyt.GraphicsOptionsFileTransyt
 
-        method_16()
-        method_10()
+        FillBackgroundList()
+        FillModelList()
 
         sldLinkWidth.ValueIn = gr.LinkWidth.Value
         sldLinkIDSize.ValueIn = gr.LinkIdSize.Value
@@ -350,10 +350,9 @@ Partial Public Class frmNetconOptions
             grpArmTextConnector.Enabled = True
         End If
 
-        ' An arm counts as having sources when a network source's ArmInternalID equals the arm's
-        ' ID. Every source is scanned for each arm it tests, so 20 arms and 100 sources can take
-        ' up to 2000 comparisons per refresh.
-        Dim firstArmwithsrcs As TRANSYTDataModel.TRANSYTData.Arm = DataFileTransyt.TransytData.Network.Arms.Arms.Where(Function(x) DataFileTransyt.TransytData.Network.Sources.Sources.Where(Function(y) y.ArmInternalID = x.ID).Count <> 0).FirstOrDefault()
+        ' An arm counts as having sources when its first traffic stream has a source, which is
+        ' the source the example text below is read from.
+        Dim firstArmwithsrcs As TRANSYTDataModel.TRANSYTData.Arm = DataFileTransyt.TransytData.Network.Arms.Arms.Where(Function(x) x.TrafficStreams.TrafficStreams.Count <> 0 AndAlso x.TrafficStreams.TrafficStreams.First().Sources.Sources.Count <> 0).FirstOrDefault()
 
 
         If firstArmwithsrcs IsNot Nothing Then

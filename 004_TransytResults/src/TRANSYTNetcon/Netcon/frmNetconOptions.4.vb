@@ -171,10 +171,162 @@ Partial Public Class frmNetconOptions
         End If
         ' ShowDialog does not dispose the dialog, so it is released here on both paths.
         folderDialog.Dispose()
-        method_10()
+        FillModelList()
 
         Me.DataFileTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
+
+#Region "Backgrounds and 3D models"
+
+    ''' <summary>
+    ''' Lists the diagram's backgrounds. Nothing is selected afterwards, so the tint and alpha
+    ''' controls act on no background until one is picked.
+    ''' </summary>
+    Private Sub FillBackgroundList()
+        listBkGnd.Items.Clear()
+        For Each background As IBackground In DataFileTransyt.TransytData.Netcon.Backgrounds.Backgrounds
+            listBkGnd.Items.Add(New BackgroundListItem(background))
+        Next
+        _linkAppearanceState = Nothing
+        pictPrevBkGnd.Image = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Lists the diagram's 3D models and shows the folder they are read from.
+    ''' </summary>
+    Private Sub FillModelList()
+        txt3DModelsFolder.Text = AppHost2.SettingsFramework.FolderFor3DModels
+        listModels.Items.Clear()
+        For Each model As IModel In DataFileTransyt.TransytData.Netcon.Models.Models
+            listModels.Items.Add(New AppearanceState(model))
+        Next
+        _appearanceState = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' The picked background is previewed, its tint and alpha are shown and it is selected on the
+    ''' diagram.
+    ''' </summary>
+    Private Sub OnBackgroundSelected(sender As Object, e As EventArgs) Handles listBkGnd.SelectedIndexChanged
+        _linkAppearanceState = TryCast(listBkGnd.SelectedItem, BackgroundListItem)
+        If _linkAppearanceState Is Nothing Then
+            pictPrevBkGnd.Image = Nothing
+            Exit Sub
+        End If
+        pictPrevBkGnd.Image = _linkAppearanceState.picture
+        clrBackgroundTint.ValueIn = _linkAppearanceState.colour
+        sldBackgroundAlpha.ValueIn = _linkAppearanceState.alpha
+        _linkAppearanceState.SelectInView(NetconDataTransyt)
+    End Sub
+
+    Private Sub OnModelSelected(sender As Object, e As EventArgs) Handles listModels.SelectedIndexChanged
+        _appearanceState = TryCast(listModels.SelectedItem, AppearanceState)
+        If _appearanceState IsNot Nothing Then
+            _appearanceState.SelectInView(NetconDataTransyt)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Adds a picture as a background: the picture is kept in the data file, named after its file
+    ''' and laid out at its pixel size around the centre of the view.
+    ''' </summary>
+    Private Sub OnAddBackground(sender As Object, e As EventArgs) Handles cmdAddBkGnd.Click
+        Using openDialog As New OpenFileDialog()
+            openDialog.Filter = Localisation.Translator.Translate("Pictures") & "|*.bmp;*.jpg;*.jpeg;*.png;*.gif;*.tif;*.tiff|" & Localisation.Translator.Translate("All files") & "|*.*"
+            openDialog.InitialDirectory = _cachedPath
+            If openDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+            _cachedPath = IO.Path.GetDirectoryName(openDialog.FileName)
+
+            Dim image As String = Convert.ToBase64String(IO.File.ReadAllBytes(openDialog.FileName))
+            Dim picture As Bitmap = FileIo.LoadBitmap(image)
+            Dim backgrounds As TransytResults.BackgroundList = DataFileTransyt.TransytData.Netcon.Backgrounds
+            Dim background As TransytResults.NetconBackground = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TransytResults.NetconBackground)(backgrounds)
+            ' Pictures are cached by description, so each background gets a description of its own.
+            Dim description As String = IO.Path.GetFileName(openDialog.FileName)
+            Dim existing As List(Of String) = backgrounds.Backgrounds.Select(Function(item) item.Description.Value).ToList()
+            Dim number As Integer = 1
+            Dim uniqueDescription As String = description
+            While existing.Contains(uniqueDescription)
+                number += 1
+                uniqueDescription = String.Format("{0} ({1})", description, number)
+            End While
+            background.Description.Value = uniqueDescription
+            background.Image.Value = image
+            background.width.Value = picture.Width
+            background.height.Value = picture.Height
+            Dim centre As Framework.GenericClasses.Geometry.Vector3D = NetconDataTransyt.Camera.LookAt
+            Dim halfSize As New Framework.GenericClasses.Geometry.Vector3D(picture.Width / 2, picture.Height / 2, 0)
+            background.Start.Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x, centre.y, 0) - halfSize
+            background.[End].Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x, centre.y, 0) + halfSize
+            DataModelUtilities.UtilDataModelModification.AttachNode(DataFileTransyt, background, True)
+        End Using
+        DataFileTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        FillBackgroundList()
+    End Sub
+
+    Private Sub OnRemoveBackground(sender As Object, e As EventArgs) Handles cmdRemBkGnd.Click
+        Dim selected As BackgroundListItem = TryCast(listBkGnd.SelectedItem, BackgroundListItem)
+        If selected Is Nothing Then Exit Sub
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFileTransyt, selected.XBackground, True)
+        DataFileTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        FillBackgroundList()
+    End Sub
+
+    Private Sub OnRemoveAllBackgrounds(sender As Object, e As EventArgs) Handles cmdRemAllBkGnd.Click
+        For Each background As IBackground In DataFileTransyt.TransytData.Netcon.Backgrounds.Backgrounds.ToList()
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFileTransyt, background, True)
+        Next
+        DataFileTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        FillBackgroundList()
+    End Sub
+
+    ''' <summary>
+    ''' Saves the picked background's picture to a file.
+    ''' </summary>
+    Private Sub OnExportBackground(sender As Object, e As EventArgs) Handles cmdExportBkGnd.Click
+        Dim selected As BackgroundListItem = TryCast(listBkGnd.SelectedItem, BackgroundListItem)
+        If selected Is Nothing Then Exit Sub
+        Using saveDialog As New SaveFileDialog()
+            saveDialog.Filter = "PNG|*.png"
+            saveDialog.InitialDirectory = _cachedPath
+            saveDialog.FileName = IO.Path.GetFileNameWithoutExtension(selected.description) & ".png"
+            If saveDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+            _cachedPath = IO.Path.GetDirectoryName(saveDialog.FileName)
+            selected.picture.Save(saveDialog.FileName, System.Drawing.Imaging.ImageFormat.Png)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Adds a 3D model file from the models folder, laid out across the centre of the view.
+    ''' </summary>
+    Private Sub OnAddModel(sender As Object, e As EventArgs) Handles cmdAddModel.Click
+        Using openDialog As New OpenFileDialog()
+            openDialog.Filter = Localisation.Translator.Translate("3D models") & "|*.dae|" & Localisation.Translator.Translate("All files") & "|*.*"
+            openDialog.InitialDirectory = AppHost2.SettingsFramework.FolderFor3DModels
+            If openDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+
+            Dim models As TransytResults.ModelList = DataFileTransyt.TransytData.Netcon.Models
+            Dim model As TransytResults.NetconModel = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TransytResults.NetconModel)(models)
+            model.Description.Value = IO.Path.GetFileNameWithoutExtension(openDialog.FileName)
+            model.Filename.Value = openDialog.FileName
+            Dim centre As Framework.GenericClasses.Geometry.Vector3D = NetconDataTransyt.Camera.LookAt
+            model.Start.Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x - 10, centre.y, 0)
+            model.[End].Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x + 10, centre.y, 0)
+            DataModelUtilities.UtilDataModelModification.AttachNode(DataFileTransyt, model, True)
+        End Using
+        DataFileTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        FillModelList()
+    End Sub
+
+    Private Sub OnRemoveModel(sender As Object, e As EventArgs) Handles cmdRemModel.Click
+        Dim selected As AppearanceState = TryCast(listModels.SelectedItem, AppearanceState)
+        If selected Is Nothing Then Exit Sub
+        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(DataFileTransyt, selected.XModel, True)
+        DataFileTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        FillModelList()
+    End Sub
+
+#End Region
 
     ''' <summary>
     ''' Wraps one 3D model for a list. ToString supplies the model file name as the display text.
@@ -210,7 +362,7 @@ Partial Public Class frmNetconOptions
             Dim model3DDisplay As ModelView
             For Each model3DDisplay In netcon.ViewWorldTransyt.Models
                 If model3DDisplay.Model.XDataNodeItem.Equals(XModel) Then
-                    model3DDisplay.Model.method_1()
+                    model3DDisplay.Model.Recalculate()
                     Exit For
                 End If
             Next
@@ -285,7 +437,7 @@ Partial Public Class frmNetconOptions
 
             For Each backgoundView As BackgroundOverlay In netcon.ViewWorldTransyt.Backgrounds
                 If backgoundView.Background.XDataNodeItem.Equals(XBackground) Then
-                    backgoundView.Background.method_1()
+                    backgoundView.Background.Recalculate()
                     Exit For
                 End If
             Next
