@@ -79,9 +79,9 @@ Class StoplineBar
             ' In effective-green mode _isEnabled decides the colour; otherwise _isLocked does.
             ' True is drawn green.
             If If(effectiveGreens, state._isEnabled, state._isLocked) Then
-                gfx.FillRectangle(brushGreen, point_temp.x, point_temp.y, SignalStateWidth, Height)
+                gfx.FillRectangle(brushGreen, CSng(point_temp.x), CSng(point_temp.y), CSng(SignalStateWidth), CSng(Height))
             Else
-                gfx.FillRectangle(brushRed, point_temp.x, point_temp.y, SignalStateWidth, Height)
+                gfx.FillRectangle(brushRed, CSng(point_temp.x), CSng(point_temp.y), CSng(SignalStateWidth), CSng(Height))
             End If
             gfx.DrawLine(Pens.Black, point_temp.getPoint, point_temp.getPoint + New SizeF(0, Height))
         Next
@@ -91,9 +91,9 @@ Class StoplineBar
 
             Dim state As NetworkModel.ResettableFlowState = _stopline.Timesteps(i)
             If If(effectiveGreens, state._isEnabled, state._isLocked) Then
-                gfx.FillRectangle(brushGreen, point_temp.x, point_temp.y, SignalStateWidth, Height)
+                gfx.FillRectangle(brushGreen, CSng(point_temp.x), CSng(point_temp.y), CSng(SignalStateWidth), CSng(Height))
             Else
-                gfx.FillRectangle(brushRed, point_temp.x, point_temp.y, SignalStateWidth, Height)
+                gfx.FillRectangle(brushRed, CSng(point_temp.x), CSng(point_temp.y), CSng(SignalStateWidth), CSng(Height))
             End If
             gfx.DrawLine(Pens.Black, point_temp.getPoint, point_temp.getPoint + New SizeF(0, Height))
         Next

@@ -123,6 +123,104 @@ Partial Friend Class frmFlowOptions
     End Sub
 
     ''' <summary>
+    ''' Fills the local and wide-area matrix lists with the matrix IDs and picks the matrix, from
+    ''' and to locations the settings hold for the shown kind of matrix, or the first entries.
+    ''' </summary>
+    Private Sub FillMatrices()
+        Me.updatingfiller_ = True
+
+        Dim network = Me.DataFileTransyt.TransytData.Network
+        Dim options As DisplayOptions = Me._graphicsSettings.Options
+        Dim isLocal As Boolean = options.ViewMode = DisplayOptions.ViewModeKind.Option0
+
+        Me.cmbLocalMatrix.Items.Clear()
+        For Each matrix As TRANSYTDataModel.TRANSYTData.ODMatrix In network.ODMatrices.ODMatrixs
+            Me.cmbLocalMatrix.Items.Add(DirectCast(matrix, Core.IUniquelyIdentified).UniqueID.Value)
+        Next
+        Me.cmbWAMatrix.Items.Clear()
+        For Each matrix As TRANSYTDataModel.TRANSYTData.AssignmentMatrix In network.AssignmentMatrices.AssignmentMatrixs
+            Me.cmbWAMatrix.Items.Add(matrix.UniqueID.Value)
+        Next
+
+        Me.SelectText(Me.cmbLocalMatrix, If(isLocal, options.PrimaryText, Nothing))
+        Me.SelectText(Me.cmbWAMatrix, If(isLocal, Nothing, options.PrimaryText))
+        Me.FillLocations(Me.cmbLocalMatrix)
+        Me.FillLocations(Me.cmbWAMatrix)
+        If isLocal Then
+            Me.SelectText(Me.cmbFrom, options.SecondaryText)
+            Me.SelectText(Me.cmbTo, options.TertiaryText)
+        Else
+            Me.SelectText(Me.cmbFromWA, options.SecondaryText)
+            Me.SelectText(Me.cmbToWA, options.TertiaryText)
+        End If
+
+        Me.updatingfiller_ = False
+    End Sub
+
+    ''' <summary>
+    ''' Refills the from and to lists of the matrix list that changed, then redraws the overlay
+    ''' unless the lists are being loaded.
+    ''' </summary>
+    Private Sub cmbMatrix_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.FillLocations(DirectCast(sender, ComboBox))
+        If Not (Me.suspendedCheckBox_ Or Me.updatingfiller_) Then
+            UpdateOverlay()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The from and to lists of a matrix list hold an "All" entry first, which the settings store
+    ''' as an empty string, then the location IDs of the picked matrix.
+    ''' </summary>
+    Private Sub FillLocations(ByVal matrixList As ComboBox)
+        Dim wasUpdating As Boolean = Me.updatingfiller_
+        Me.updatingfiller_ = True
+
+        Dim isLocal As Boolean = matrixList Is Me.cmbLocalMatrix
+        Dim fromList As ComboBox = If(isLocal, Me.cmbFrom, Me.cmbFromWA)
+        Dim toList As ComboBox = If(isLocal, Me.cmbTo, Me.cmbToWA)
+        fromList.Items.Clear()
+        toList.Items.Clear()
+        fromList.Items.Add(Localisation.Translator.Translate("All"))
+        toList.Items.Add(Localisation.Translator.Translate("All"))
+
+        Dim matrixId As String = If(matrixList.SelectedItem Is Nothing, "", matrixList.SelectedItem.ToString())
+        Dim network = Me.DataFileTransyt.TransytData.Network
+        Dim locationIds As New List(Of String)
+        If isLocal Then
+            For Each matrix As TRANSYTDataModel.TRANSYTData.ODMatrix In network.ODMatrices.ODMatrixs
+                If DirectCast(matrix, Core.IUniquelyIdentified).UniqueID.Value = matrixId Then
+                    locationIds.AddRange(matrix.Locations.Locations.Select(Function(location) location.UniqueID.Value))
+                End If
+            Next
+        Else
+            For Each matrix As TRANSYTDataModel.TRANSYTData.AssignmentMatrix In network.AssignmentMatrices.AssignmentMatrixs
+                If matrix.UniqueID.Value = matrixId Then
+                    locationIds.AddRange(matrix.Locations.Locations.Select(Function(location) location.UniqueID.Value))
+                End If
+            Next
+        End If
+        For Each locationId As String In locationIds
+            fromList.Items.Add(locationId)
+            toList.Items.Add(locationId)
+        Next
+        fromList.SelectedIndex = 0
+        toList.SelectedIndex = 0
+
+        Me.updatingfiller_ = wasUpdating
+    End Sub
+
+    ''' <summary>
+    ''' Picks the entry with the given text, or the first entry when the text is empty or not
+    ''' listed.
+    ''' </summary>
+    Private Sub SelectText(ByVal list As ComboBox, ByVal text As String)
+        If list.Items.Count = 0 Then Return
+        Dim index As Integer = If(String.IsNullOrEmpty(text), -1, list.Items.IndexOf(text))
+        list.SelectedIndex = Math.Max(index, 0)
+    End Sub
+
+    ''' <summary>
     ''' Update whether the filter and width boxes are enabled
     ''' </summary>
     Private Sub UpdateFiltersAndValues()

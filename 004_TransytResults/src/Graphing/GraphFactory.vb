@@ -431,7 +431,7 @@ Module GraphFactory
             '---- the code will loop through the intervals converting the data and the graphing every time. 
 
             REF_X = XParameter.Min
-            UtilityRegistry.UtilGraph.PrepareVariable(dataFileClone, XParameter.XElement)
+            UtilityRegistry.UtilGraph.ProcessDataFile(dataFileClone, XParameter.XElement)
 
             '---- First of all record all the possible steps in the range.
             Dim ListOfVariablesToMap As New List(Of Double)

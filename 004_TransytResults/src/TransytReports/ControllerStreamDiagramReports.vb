@@ -28,7 +28,7 @@ Friend Class ControllerStreamDiagramReports
 
         SectionWriter.WriteTableHeader(context, String.Format(Translator.Translate("Phase Timings Diagram for Controller Stream {0}"), stream.UniqueID.Value), 2, True)
 
-        Dim diagram As New DiagramPainter(DrawStyle.SignalTimingsDiagram)
+        Dim diagram As New DiagramPainter(DrawStyle.Highlighted)
         diagram.ShowPhaseTypes = AppState.settings.UsePhaseColours
         Dim controllerModel As New SignalControllerModel(transytFile, stream)
         ' The model is switched to its first stage sequence before the diagram receives it, so the
@@ -92,7 +92,7 @@ Friend Class ControllerStreamDiagramReports
         controllerModel.ApplyFirstStageSequence()
         diagram.method_1(controllerModel, ns133.LineStyle.StageSequenceDiagramCopy)
         ' No stage connectors are drawn, and stages get a transparent fill.
-        diagram.ConnectorStyle = App_Options.enumStageSequenceDepictionOfConnectors.None
+        diagram.ConnectorDepiction = App_Options.enumStageSequenceDepictionOfConnectors.None
         diagram.StageColour = Color.Transparent
         diagram.bool_5 = False
 

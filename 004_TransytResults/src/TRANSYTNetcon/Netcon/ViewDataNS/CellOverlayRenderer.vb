@@ -2098,8 +2098,8 @@ Partial Public Class CellOverlayRenderer
         Dim Lanepolys As New List(Of BoundingQuad)
 
         Lanepolys.AddRange(BuildLinkCellQuads(linknet, boxToboxOffset, boxToboxOffset, FourthsmallBox, FourthsmallBox, TimeSampleLocation + (fractionEquivalentHeightOfCellMeasurement * 0.1), TimeSampleLocation + fractionEquivalentHeightOfCellMeasurement, 0, 0, False, FillColorPrepMul, PCULocationstartheight, False, NumberSmallboxesEnteringIFollow, FractionCellIfill))
-        ' Outlines are drawn only when ShowBorders is on; passing Nothing skips them.
-        DrawCellList(Lanepolys, If(netconView.DataFileTransyt.RenderSettings.ShowBorders = True, New Colour(Color.Black), Nothing), netconView)
+        ' Outlines are drawn only when the animation grid is on; passing Nothing skips them.
+        DrawCellList(Lanepolys, If(netconView.DataFileTransyt._reportConfiguration.ShowGrid = True, New Colour(Color.Black), Nothing), netconView)
 
     End Sub
 

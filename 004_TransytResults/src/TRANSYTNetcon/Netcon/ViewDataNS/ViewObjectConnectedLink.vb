@@ -139,11 +139,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             ' Alpha 1 draws the arrow fully opaque.
             colourFore.ApplyGlColorWithAlpha(1)
 
-            If (NetconDataTransyt.GraphicsOptionsTransyt.bool_8) Then
+            If (NetconDataTransyt.GraphicsOptionsTransyt.ShowLinks) Then
                 If (Me.Link IsNot Nothing Or Me.UpstreamTrafficStream IsNot Nothing) Then
                     Dim vecDirection As Vector3D = ptStart.VectorDirection * 1
                     Dim vecPerpendicular As Vector3D = ptStart.VectorPerpendicular * 1
-                    If (GlobalSettings.LinkArrowStyle = GlobalSettings.enumLinkConnectorArrowType.enumLinkConnectorArrowType_1_EndProjection_ShowArrowHead_1EndProjectHeadLengthNarrower) Then
+                    If (GlobalSettings.LinkArrowStyle = Framework.Utilities.App_Options.EnumLinkConnectorArrowType.Downstream_Link_Direction) Then
                         Dim vecAfterArrowPos As Vector3D = Me.Connection.BezierEndPosition.Value
                         Dim vecArrowPos As Vector3D = Me.Connection.BezierEndProjection.Value
                         ' This points from the Bezier end position toward its projection.

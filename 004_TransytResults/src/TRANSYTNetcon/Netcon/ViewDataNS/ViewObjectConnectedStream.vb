@@ -95,7 +95,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             End If
             GetDescription += vbNewLine
             GetDescription += String.Format(Localisation.Translator.Translate("Source: {0}"), ConnectedTrafficstream.Index)
-            Return BuildDisplayText
+            Return GetDescription
         End Function
 
         Protected Overrides Function GetSeverity() As ViewMode
@@ -116,7 +116,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
                             ' Per-movement give-way data is keyed by the downstream stream's
                             ' display ID as a string. A missing entry means no conflict.
-                            Dim giveWayMovement As Movement = UpstreamTrafficStream.Trafficstream.xDataNodeItemTrafficstream.GiveWayData(ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream.DisplayID.ToString())
+                            Dim giveWayMovement As Movement = UpstreamTrafficStream.Trafficstream.xDataNodeItemTrafficstream.GiveWayData.Movements.Cast(Of Movement)().FirstOrDefault(Function(item) item.DestinationTrafficStream.Value = ParentTrafficstream.Trafficstream.xDataNodeItemTrafficstream.DisplayID.ToString())
                             If giveWayMovement Is Nothing Then
                                 Return False
                             Else
