@@ -122,8 +122,8 @@ Namespace DiagramRendering
 
                     Dim foreground As Colour = NetconData.GraphicsOptions.ViewerSettings.ForegroundColour.Value
                     Dim background As Colour = NetconData.GraphicsOptions.ViewerSettings.BackgroundColour.Value
-                    Dim darkGrid As New Colour(ColorPalette.Blend(foreground.GetColor, background.GetColor, 0.5))
-                    Dim lightGrid As New Colour(ColorPalette.Blend(foreground.GetColor, background.GetColor, 0.8))
+                    Dim darkGrid As New Colour(ColorPalette.BlendColors(foreground.GetColor, background.GetColor, 0.5))
+                    Dim lightGrid As New Colour(ColorPalette.BlendColors(foreground.GetColor, background.GetColor, 0.8))
 
                     For i As Integer = 0 To lineCountX Step 1
                         ' The extents are whole multiples of the spacing, so these quotients are

@@ -463,7 +463,7 @@ Friend Class DiagramPainter
                 ' hatch, so the phase bars stay visible underneath.
                 endColor = Color.FromArgb(36, 255, 255, 255)
                 If UseSolidBaseFill Then
-                    brush5 = New SolidBrush(Color.FromArgb(50, ColorPalette.BlendColors(startColor, endColor, 0.5)))
+                    brush5 = New SolidBrush(Color.FromArgb(50, App.FileLoading.ColorPalette.BlendColors(startColor, endColor, 0.5)))
                 Else
                     brush5 = New LinearGradientBrush(Rectangle.Truncate(pick._region.GetBounds(g)), startColor, endColor, LinearGradientMode.Horizontal)
                 End If
@@ -504,8 +504,8 @@ Friend Class DiagramPainter
                 ' The timing labels sit just above the stage's top edge, which was offset 3 px
                 ' down just above.
                 Dim num As Integer = CInt(stageRect.Y - 3 - sizeF2.Height / 2.0F)
-                If flag Then ColorPalette.DrawLabel(g, text, font5, fillBrush, stageRect.X, stageRect.X, num)
-                If flag2 Then ColorPalette.DrawLabel(g, text2, font5, fillBrush, stageRect.X + stageRect.Width, stageRect.X + stageRect.Width, num)
+                If flag Then App.FileLoading.ColorPalette.DrawLabel(g, text, font5, fillBrush, stageRect.X, stageRect.X, num)
+                If flag2 Then App.FileLoading.ColorPalette.DrawLabel(g, text2, font5, fillBrush, stageRect.X + stageRect.Width, stageRect.X + stageRect.Width, num)
                 ' The length label is drawn only when the piece is wider than half the length
                 ' label plus half the end label plus 5 px.
                 If stageRect.Width - (sizeF2.Width / 2.0F + sizeF3.Width / 2.0F + 5.0F) > 0 Then
@@ -524,7 +524,7 @@ Friend Class DiagramPainter
                     ' so the label goes at its left edge. This keeps the length label to one
                     ' piece.
                     Dim num6 As Double = ((num4 + (num5 - num4) / 2.0R) Mod Controller.Cycletime - num2) / (num3 - num2)
-                    If num6 >= 0 And num6 < 1 Then ColorPalette.DrawLabel(g, text3, font5, fillBrush, CInt(Math.Round(stageRect.X + stageRect.Width * num6)), CInt(Math.Round(stageRect.X + stageRect.Width * num6)), num)
+                    If num6 >= 0 And num6 < 1 Then App.FileLoading.ColorPalette.DrawLabel(g, text3, font5, fillBrush, CInt(Math.Round(stageRect.X + stageRect.Width * num6)), CInt(Math.Round(stageRect.X + stageRect.Width * num6)), num)
                 End If
             End If
 

@@ -52,7 +52,7 @@ Class DelayCalculator
         ElseIf TypeOf xItem Is TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource Then
             result = CType(xItem, TRANSYTDataModel.TRANSYTData.PathSegmentsPathSegmentSourcesSource).CruiseTime.Value
         ElseIf TypeOf xItem Is TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource Then
-            result = CType(xItem, TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource).CruiseTime.Value
+            result = CType(xItem, TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource).NormalCruiseTime.Value
         Else
             Throw New [NotImplementedException]("Unknown Item for Travel Time Coefff")
         End If

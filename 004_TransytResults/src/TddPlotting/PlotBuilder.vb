@@ -44,7 +44,7 @@ Friend Class PlotBuilder
             ' The cell count is read from timestep 0 of the first link and used for every link and
             ' timestep in the group.
             Dim num_cells = GetCellCount(res_util_sim, item.links.Item(0))
-            For signal_group As Integer = 0 To item.network.int_0 - 1
+            For signal_group As Integer = 0 To item.network.TimeSteps - 1
                 For index As Integer = 0 To num_cells - 1
                     Dim single_flow = SumCellFlow(res_util_sim, item.links, num_link_utilisation_per_timeseg, signal_group, index)
                     cycle_flow_unit = UnitFlowPCU.Max(single_flow, cycle_flow_unit)
@@ -67,7 +67,7 @@ Friend Class PlotBuilder
             Dim tdd_visualisation As New PlotSeries
             tdd_visualisation.IncludeInvalidPointsInCalculation = True
             Dim bar_end As Double = item.tddItem(_dataFile)
-            For signal_group As Integer = 0 To item.network.int_0 - 1
+            For signal_group As Integer = 0 To item.network.TimeSteps - 1
                 ' tot_timestep is never changed from 0, so grp equals signal_group.
                 Dim grp As Integer = signal_group + tot_timestep
                 Dim grp_start As Double = tot_timestep_start + item.tddItem(_dataFile)
@@ -104,9 +104,9 @@ Friend Class PlotBuilder
                     ' Decremented before use, so num_steps runs from num_cells - 1 down to 0 as
                     ' index rises.
                     num_steps = num_steps - 1
-                    ' Each timestep is a column 1/double_4 wide, centred on grp times that width.
-                    ' Example: double_4 = 0.5 gives width 2, so step 3 spans 5 to 7.
-                    Dim tdditemcposvig = 1 / item.network.double_4
+                    ' Each timestep is a column 1/StepsPerSecond wide, centred on grp times that width.
+                    ' Example: StepsPerSecond = 0.5 gives width 2, so step 3 spans 5 to 7.
+                    Dim tdditemcposvig = 1 / item.network.StepsPerSecond
                     Dim curtimestep = grp * tdditemcposvig
                     Dim p0 As Double = curtimestep - 0.5 * tdditemcposvig
                     Dim p1 As Double = curtimestep + 0.5 * tdditemcposvig
@@ -156,10 +156,10 @@ Friend Class PlotBuilder
                     Dim iqVig As New PlotSeries()
                     iqVig.IncludeInvalidPointsInCalculation = True
                     Dim _iqPoints As IList(Of PlotBuilder.QueueSpan) = PlotBuilder.GetQueueSpans(_dataFile(num_link_utilisation_per_timeseg), iqLink, num_link_utilisation_per_timeseg)
-                    For signal_group As Integer = 0 To item.network.int_0 - 1
+                    For signal_group As Integer = 0 To item.network.TimeSteps - 1
                         Dim grp As Integer = signal_group + tot_timestep
-                        ' Mod keeps the index within 0 to int_0 - 1.
-                        Dim cyclegroup As Integer = grp Mod item.network.int_0
+                        ' Mod keeps the index within 0 to TimeSteps - 1.
+                        Dim cyclegroup As Integer = grp Mod item.network.TimeSteps
                         ' GetQueueSpans never returns Nothing. An unmatched target or results type
                         ' gives an empty list.
                         If _iqPoints IsNot Nothing Then
@@ -167,7 +167,7 @@ Friend Class PlotBuilder
                             Dim distanceStart As Double = Me.ToDistance(iqPoint.QueueStart, iqLink)
                             Dim distanceEnd As Double = Me.ToDistance(iqPoint.QueueEnd, iqLink)
                             Dim start As Double = tot_timestep_start + item.tddItem(_dataFile)
-                            Dim tddItemPosition As Double = 1 / item.network.double_4
+                            Dim tddItemPosition As Double = 1 / item.network.StepsPerSecond
 
                             Dim curtimestep = grp * tddItemPosition
                             Dim p0 As Double = curtimestep - 0.5 * tddItemPosition
@@ -260,7 +260,7 @@ Friend Class PlotBuilder
         ' The queue value is taken as a share of the stopline's struct26_0 value, scaled to the
         ' link length in metres and converted to the file's unit. Example: 10 of 40 on a 200 m
         ' link gives 50 m.
-        Return _dataFile.UnitManager.Distance.vmethod_3(value.value / mstotalm * lengthMetres)
+        Return _dataFile.UnitManager.Distance.ToBaseUnit(value.value / mstotalm * lengthMetres)
     End Function
     Private Function GetCellCount(network As INetwork, link As Approach) As Integer
         Return network(link).Results.timesteps(0).Cells.Length
@@ -271,32 +271,32 @@ Friend Class PlotBuilder
     Private Function SumCellFlow(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As UnitFlowPCU
         Dim result As UnitFlowPCU = UnitFlowPCU.Zero
         For Each link As Approach In links
-            Dim curinflow As UnitFlowPCU = network(link).Results.timesteps(timestep).Cells(cell).unitFlowPCU_0
+            Dim curinflow As UnitFlowPCU = network(link).Results.timesteps(timestep).Cells(cell).Flow
             result = UnitFlowPCU.Add(result, curinflow)
         Next
 
         Return result
     End Function
     ''' <summary>
-    ''' Same sum for the cell's struct26_1 value, starting from Occupancy.Zero.
+    ''' Same sum for the cell's Queue value, starting from Occupancy.Zero.
     ''' </summary>
     Private Function SumCellOccupancy(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As Occupancy
         Dim result As Occupancy = Occupancy.Zero
         For Each link In links
-            Dim curinflowSt = network(link).Results.timesteps(timestep).Cells(cell).struct26_1
+            Dim curinflowSt = network(link).Results.timesteps(timestep).Cells(cell).Queue
             result = Occupancy.Add(result, curinflowSt)
         Next
 
         Return result
     End Function
     ''' <summary>
-    ''' Same sum for the cell's struct26_2 value, used as the divisor for occupancy.
+    ''' Same sum for the cell's MaxOccupancy value, used as the divisor for occupancy.
     ''' </summary>
     Private Function SumCellCapacity(network As INetwork, links As List(Of Approach), timeSegment As Integer, timestep As Integer, cell As Integer) As Occupancy
         Dim result As Occupancy = Occupancy.Zero
 
         For Each link As Approach In links
-            Dim curinflow As Occupancy = network(link).Results.timesteps(timestep).Cells(cell).struct26_2
+            Dim curinflow As Occupancy = network(link).Results.timesteps(timestep).Cells(cell).MaxOccupancy
             result = Occupancy.Add(result, curinflow)
         Next
 
@@ -504,24 +504,24 @@ Friend Class PlotBuilder
     'Creates Visualisation Links for start and end of red if ShowDispersion is true
     ''</Summary>
     Public Function BuildPlot(linkGroups As List(Of LinkGroup), plotWeight As Weight, includeInterGreen As Boolean) As GraphListCollection2
-        ' const_0 carries bands with their shift, const_1 projects the upstream phase windows, and
-        ' const_2 uses each upstream item's phase intervals. const_3 and const_4 draw the cell
+        ' Lightest carries bands with their shift, Light projects the upstream phase windows, and
+        ' Normal uses each upstream item's phase intervals. Heavy and Heaviest draw the cell
         ' plot without and with the flow threshold. Any other value returns Nothing.
         Dim plotType As Weight = plotWeight
         Select Case plotType
-            Case Weight.const_0
+            Case Weight.Lightest
                 Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, False, False, includeInterGreen)
                 Return timeDetails
-            Case Weight.const_1
+            Case Weight.Light
                 Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, False, True, includeInterGreen)
                 Return timeDetails
-            Case Weight.const_2
+            Case Weight.Normal
                 Dim timeDetails As GraphListCollection2 = BuildDispersionPlot(linkGroups, True, False, includeInterGreen)
                 Return timeDetails
-            Case Weight.const_3
+            Case Weight.Heavy
                 Dim timeDetails As GraphListCollection2 = BuildCellPlot(linkGroups, False)
                 Return timeDetails
-            Case Weight.const_4
+            Case Weight.Heaviest
                 Dim timeDetails As GraphListCollection2 = BuildCellPlot(linkGroups, True)
                 Return timeDetails
         End Select

@@ -55,7 +55,7 @@ Friend Class DxfWriter
 
         ' Text height is 0.6 of the pos1 to pos2 distance, so a distance of 10 gives height 6.
         Dim length = (pos2 - pos1).Length()
-        Dim textsize = App.FileLoading.ColorPalette.smethod_9(fonttext, font)
+        Dim textsize = App.FileLoading.ColorPalette.MeasureText(fonttext, font)
         Dim vNorth = New Framework.GenericClasses.Geometry.Vector3D(1, 0, 0)
 
         Dim dAngle = -(pos2 - pos1).AngleTo(vNorth) * 180.0 / Math.PI
