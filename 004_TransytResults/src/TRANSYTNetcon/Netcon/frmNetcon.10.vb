@@ -39,37 +39,37 @@ Namespace TRANSYTNetcon.Netcon
                 ' first check is never switched back by the second. And does not short-circuit, so
                 ' both operands are always evaluated. Replace acts on every occurrence of the
                 ' text, not only on the ending that EndsWith matched.
-                If string_1.EndsWith("/TotalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
+                If string_1.EndsWith("/TotalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
                     string_1 = string_1.Replace("/TotalFlowVeh", "/TotalFlowPCU")
                 End If
 
-                If string_1.EndsWith("/TotalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
+                If string_1.EndsWith("/TotalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
                     string_1 = string_1.Replace("/TotalFlowPCU", "/TotalFlowVeh")
 
                 End If
 
 
-                If string_1.EndsWith("/NormalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
+                If string_1.EndsWith("/NormalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
                     string_1 = string_1.Replace("/NormalFlowVeh", "/NormalFlowPCU")
                 End If
 
-                If string_1.EndsWith("/NormalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
+                If string_1.EndsWith("/NormalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
                     string_1 = string_1.Replace("/NormalFlowPCU", "/NormalFlowVeh")
                 End If
 
-                If string_1.EndsWith("/BusFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
+                If string_1.EndsWith("/BusFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
                     string_1 = string_1.Replace("/BusFlowVeh", "/BusFlowPCU")
                 End If
 
-                If string_1.EndsWith("/BusFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
+                If string_1.EndsWith("/BusFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
                     string_1 = string_1.Replace("/BusFlowPCU", "/BusFlowVeh")
                 End If
 
-                If string_1.EndsWith("/TramFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.Vehicles Then
+                If string_1.EndsWith("/TramFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
                     string_1 = string_1.Replace("/TramFlowVeh", "/TramFlowPCU")
                 End If
 
-                If string_1.EndsWith("/TramFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = FlagState.PCU Then
+                If string_1.EndsWith("/TramFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
                     string_1 = string_1.Replace("/TramFlowPCU", "/TramFlowVeh")
                 End If
 

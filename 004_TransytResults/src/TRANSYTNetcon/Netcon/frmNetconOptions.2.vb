@@ -350,8 +350,8 @@ Partial Public Class frmNetconOptions
             grpArmTextConnector.Enabled = True
         End If
 
-        ' An arm counts as having sources when its first traffic stream has a source, which is
-        ' the source the example text below is read from.
+        ' An arm counts as having sources when its first traffic stream has a source, the source
+        ' the connector text is read from below.
         Dim firstArmwithsrcs As TRANSYTDataModel.TRANSYTData.Arm = DataFileTransyt.TransytData.Network.Arms.Arms.Where(Function(x) x.TrafficStreams.TrafficStreams.Count <> 0 AndAlso x.TrafficStreams.TrafficStreams.First().Sources.Sources.Count <> 0).FirstOrDefault()
 
 
