@@ -140,8 +140,8 @@ Namespace TransytNetconInput
             ElseIf TypeOf node Is TransytDiagram.TrafficstreamDiagramItem Then
                 Dim arm As TransytDiagram.TrafficstreamDiagramItem = DirectCast(node, TransytDiagram.TrafficstreamDiagramItem)
                 ' Traffic streams are found through their parent arm, so the arm lookup and
-                ' method_8 both need IDs from the diagram item.
-                Dim trafficStream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(arm.ParentArm.ID).method_8(arm.ID)
+                ' FindTrafficStream both need IDs from the diagram item.
+                Dim trafficStream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(arm.ParentArm.ID).FindTrafficStream(arm.ID)
                 If Not (trafficStream.HasState(4, Nothing) And trafficStream.GetStateLevel(4) <= depth) Then
                     trafficStream.SetState(4, False, depth)
                     If downstream Then
@@ -151,7 +151,7 @@ Namespace TransytNetconInput
                                 HighlightConnected(traffic.ParentLink, viewModel, downstream, depth + 1)
                             ElseIf TypeOf item Is TransytDiagram.TrafficStreamSourceConnector Then
                                 Dim traffic = CType(item, TransytDiagram.TrafficStreamSourceConnector)
-                                Dim trafficStream1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(traffic.ParentTrafficstream.ParentArm.ID).method_8(traffic.ParentTrafficstream.ID)
+                                Dim trafficStream1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(traffic.ParentTrafficstream.ParentArm.ID).FindTrafficStream(traffic.ParentTrafficstream.ID)
                                 For Each upstream In trafficStream1.Upstreams.Values
                                     ' Stream IDs are compared together with the parent arm ID, so
                                     ' an equal stream ID on another arm does not match.
@@ -185,7 +185,7 @@ Namespace TransytNetconInput
 
                             ElseIf TypeOf item Is TransytDiagram.TrafficStreamSourceConnector Then
                                 Dim streamConnector As TransytDiagram.TrafficStreamSourceConnector = DirectCast(item, TransytDiagram.TrafficStreamSourceConnector)
-                                Dim trafficStream1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(streamConnector.ParentTrafficstream.ParentArm.ID).method_8(streamConnector.ParentTrafficstream.ID)
+                                Dim trafficStream1 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream = viewModel.FindArm(streamConnector.ParentTrafficstream.ParentArm.ID).FindTrafficStream(streamConnector.ParentTrafficstream.ID)
                                 For Each upstream As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectConnectedStream In trafficStream1.Upstreams.Values
                                     If (upstream.ParentTrafficstream.Trafficstream IsNot Nothing AndAlso upstream.ParentTrafficstream.Trafficstream.ParentArm.ID = arm.ParentArm.ID) AndAlso upstream.ParentTrafficstream.Trafficstream.ID = arm.ID Then
                                         upstream.SetState(4, False, depth)
