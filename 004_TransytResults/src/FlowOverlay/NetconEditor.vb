@@ -505,7 +505,7 @@ Namespace FlowOverlay
             Dim schema = labels.Labels.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, labels, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, labels, schema) Then
                 ' When the rule refuses a new label, the user is told, the mode reverts to default
                 ' and nothing is created. The same pattern guards every other add in this file.
                 MsgBox(Translator.Translate("Sorry, the maximum number of labels has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Label"))
@@ -545,7 +545,7 @@ Namespace FlowOverlay
             Dim schema = links.Links.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, links, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, links, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of links has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Link"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -590,7 +590,7 @@ Namespace FlowOverlay
             Dim schema = controllerStreams.ControllerStreams.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, controllerStreams, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, controllerStreams, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of Controller Streams has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Controller Stream"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -623,13 +623,13 @@ Namespace FlowOverlay
             Dim schema = arms.Arms.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, arms, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, arms, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of arms has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Arm"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
             End If
 
-            Dim newArm = DataModelUtilities.UtilDataModelModification.CreateItem(Of Arm)(arms)
+            Dim newArm = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Arm)(arms)
             Dim armBends = newArm.Netcon.Bends
             Dim bend1 As IBend = DirectCast(armBends, IBendCollection).Bend.ElementAtOrDefault(0)
             Dim bend2 As IBend = DirectCast(armBends, IBendCollection).Bend.ElementAtOrDefault(1)
@@ -645,12 +645,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(arms, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(arms, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -667,7 +667,7 @@ Namespace FlowOverlay
             Dim schema = arms.Arms.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, arms, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, arms, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of arms has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Arm"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -690,13 +690,13 @@ Namespace FlowOverlay
 
             If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
                 If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
-                    Dim newArm = DataModelUtilities.UtilDataModelModification.CreateItem(Of Arm)(arms)
+                    Dim newArm = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Arm)(arms)
                     Dim armBends = newArm.Netcon.Bends
                     armBends.Bends.Clear()
 
                     Dim i = 0
                     For Each vBend In segmentPoints
-                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateItem(Of ArmNetconBendsBend)(armBends)
+                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ArmNetconBendsBend)(armBends)
                         bend.Index.Value = i
                         armBends.Bends.Add(bend)
                         Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
@@ -709,7 +709,7 @@ Namespace FlowOverlay
 
                     If GlobalSettings.ShowNodeLabels Then
                         'Generate a unique name
-                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(arms, schema)
+                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(arms, schema)
                         If newUniqueID Is Nothing Then
                             segmentState = DragState.Idle
                             Exit Sub
@@ -717,7 +717,7 @@ Namespace FlowOverlay
                         DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
                     End If
 
-                    DataModelUtilities.UtilDataModelModification.SaveItem(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                    DataModelUtilities.UtilDataModelModification.AttachNode(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
                     NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
                     segmentState = DragState.Idle
@@ -746,13 +746,13 @@ Namespace FlowOverlay
             Dim schema = trafficNodes.TrafficNodes.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, trafficNodes, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, trafficNodes, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of traffic nodes has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Traffic Node"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
             End If
 
-            Dim trafficNode = DataModelUtilities.UtilDataModelModification.CreateItem(Of TrafficNode)(trafficNodes)
+            Dim trafficNode = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TrafficNode)(trafficNodes)
 
             Dim xTrafficNode As New PositionVector(trafficNode.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xTrafficNode.RawValue = pLoc
@@ -760,12 +760,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(trafficNodes, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(trafficNodes, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 trafficNode.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of TrafficNode)(NetconData.DataFile, trafficNode, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of TrafficNode)(NetconData.DataFile, trafficNode, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -777,13 +777,13 @@ Namespace FlowOverlay
             Dim schema = odMatrices.ODMatrixs.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, odMatrices, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, odMatrices, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of OD matrices has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create OD Matrix"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
             End If
 
-            Dim odMatrix = DataModelUtilities.UtilDataModelModification.CreateItem(Of ODMatrix)(odMatrices)
+            Dim odMatrix = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ODMatrix)(odMatrices)
 
             Dim xOdMatrix As New PositionVector(odMatrix.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xOdMatrix.RawValue = pLoc
@@ -791,12 +791,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(odMatrices, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(odMatrices, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 DirectCast(odMatrix, IUniquelyIdentified).UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of ODMatrix)(NetconData.DataFile, odMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of ODMatrix)(NetconData.DataFile, odMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -808,13 +808,13 @@ Namespace FlowOverlay
             Dim schema = assignmentMatrices.AssignmentMatrixs.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, assignmentMatrices, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, assignmentMatrices, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of wide-area matrices has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Wide-Area Matrix"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
             End If
 
-            Dim assignmentMatrix = DataModelUtilities.UtilDataModelModification.CreateItem(Of AssignmentMatrix)(assignmentMatrices)
+            Dim assignmentMatrix = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of AssignmentMatrix)(assignmentMatrices)
 
             Dim xAssignmentMatrix As New PositionVector(assignmentMatrix.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xAssignmentMatrix.RawValue = pLoc
@@ -822,12 +822,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(assignmentMatrices, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(assignmentMatrices, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 assignmentMatrix.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of AssignmentMatrix)(NetconData.DataFile, assignmentMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of AssignmentMatrix)(NetconData.DataFile, assignmentMatrix, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -855,13 +855,13 @@ Namespace FlowOverlay
             Dim schema = locations.Locations.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, locations, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, locations, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of locations has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
             End If
 
-            Dim location = DataModelUtilities.UtilDataModelModification.CreateItem(Of ODMatrixLocationsLocation)(locations)
+            Dim location = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ODMatrixLocationsLocation)(locations)
 
             Dim xLocation As New PositionVector(location.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xLocation.RawValue = pLoc
@@ -869,12 +869,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(locations, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(locations, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 location.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of ODMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of ODMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -902,13 +902,13 @@ Namespace FlowOverlay
             Dim schema = locations.Locations.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, locations, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, locations, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of locations has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Location"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
             End If
 
-            Dim location = DataModelUtilities.UtilDataModelModification.CreateItem(Of AssignmentMatrixLocationsLocation)(locations)
+            Dim location = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of AssignmentMatrixLocationsLocation)(locations)
 
             Dim xLocation As New PositionVector(location.Netcon.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
             xLocation.RawValue = pLoc
@@ -916,12 +916,12 @@ Namespace FlowOverlay
 
             If GlobalSettings.ShowNodeLabels Then
                 'Generate a unique name
-                Dim newUniqueID = DataModelUtilities.UtilDataModelId.method_0(locations, schema)
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(locations, schema)
                 If newUniqueID Is Nothing Then Exit Sub
                 location.UniqueID.Value = newUniqueID
             End If
 
-            DataModelUtilities.UtilDataModelModification.SaveItem(Of AssignmentMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of AssignmentMatrixLocationsLocation)(NetconData.DataFile, location, False, Not GlobalSettings.ShowNodeLabels, False, True)
         End Sub
 
         ''' <summary>
@@ -1080,6 +1080,27 @@ Namespace FlowOverlay
         End Sub
 
         ''' <summary>
+        ''' Moves the lane into another stream: a copy of it is added to the target stream's lanes
+        ''' and the lane is removed from its own stream, which keeps its other lanes. A stream's
+        ''' only lane stays where it is, as in MoveLanes.
+        ''' </summary>
+        Private Sub move_lane_within_stream(ByVal laneObject As LaneDiagramObject, ByVal targetStream As ViewObjectTrafficStream)
+            If laneObject.ParentTrafficstream.lanes.Count < 2 Then
+                Exit Sub
+            End If
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim xLane As TrafficStreamLanesLane = laneObject.lane.xDataNodeItemLane
+            Dim targetLanes As LaneCollection = targetStream.Trafficstream.xDataNodeItemTrafficstream.Lanes
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, targetLanes, xLane.Schema) Then
+                Exit Sub
+            End If
+            Dim movedLane As IModelObject = DataModelUtilities.UtilDataModelGenericModification.ResolveNode(xLane, targetLanes)
+            DataModelUtilities.UtilDataModelGenericModification.AddNode(dataFile, movedLane, False, True, True, True, xLane)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, xLane, False)
+            NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        End Sub
+
+        ''' <summary>
         ''' Appends (1), (2), ... to originalName until the result is not in existingNames. While
         ''' searching, the counter is written as (&lt;n&gt;) so that Replace only touches the suffix
         ''' added here and never an identical (n) already in originalName. Example: "Link" with
@@ -1223,7 +1244,7 @@ Namespace FlowOverlay
             Dim schema = links.Links.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, links, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, links, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of links has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Link"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -1637,7 +1658,7 @@ Namespace FlowOverlay
             Dim schema = connectors.PedestrianCrossingConnectors.Schema
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, connectors, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, connectors, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of pedestrian crossing connectors has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to add pedestrian crossing connector"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -1993,7 +2014,7 @@ Namespace FlowOverlay
             Dim isConnected As Boolean = False
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, sources, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, sources, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of sources has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to add source"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
@@ -2121,7 +2142,7 @@ Namespace FlowOverlay
             Dim isConnected As Boolean = False
 
             'Check if action is allowable
-            If Not RuleRegistry.AddRemoveRules.method_2(dataFile, sources, schema) Then
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, sources, schema) Then
                 MsgBox(Translator.Translate("Sorry, the maximum number of sources has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to add source"))
                 NetconData.NetconModes.ApplyDefaultMode()
                 Exit Sub
