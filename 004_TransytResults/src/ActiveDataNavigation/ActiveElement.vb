@@ -64,7 +64,7 @@ Namespace ActiveDataNavigation
             f_DataNode = dataItemIn
             ' dataItemIn must not be Nothing because its Schema is read immediately.
             _schema = f_DataNode.Schema
-            _xPath = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(DataNode)
+            _xPath = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(DataNode)
 
             ''Locktype is useful where selections follow a structural patterns
             _lockType = lockTypeIn
@@ -131,11 +131,11 @@ Namespace ActiveDataNavigation
             End If
 
             If f_DataNode IsNot Nothing Then
-                _xPath = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(DataNode)
+                _xPath = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(DataNode)
             End If
 
             'Handle time segments selections 
-            Dim newXPath As String = DataFile.TimeSegmentManager.method_4(_xPath)
+            Dim newXPath As String = DataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(_xPath)
             ' A non-Nothing result replaces the stored path, and the node is resolved again from
             ' the file root.
             If newXPath IsNot Nothing Then

@@ -216,6 +216,9 @@ Partial Friend Class frmPedestrianData
 
     End Sub
 
+
+
+
     ''' <summary>
     ''' A padlock change refreshes at once, so the list's enabled state follows the lock without
     ''' waiting for another refresh.

@@ -822,6 +822,7 @@ Namespace ns33
 
 #Region "Results"
 
+
         Private Sub lnkFlowsAndSignals_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkFlowsAndSignals.LinkClicked
             If Me._primaryStreamData IsNot Nothing AndAlso Me._primaryStreamData.DataNode IsNot Nothing Then
                 Dim stream As TrafficStream = CType(Me._primaryStreamData.DataNode, TrafficStream)

@@ -159,8 +159,8 @@ Partial Public Class frmNetconOptions
 
         Dim gr As SimulationSettings.DrawingStyleSettings = Me.NetconDataTransyt.GraphicsOptionsFileTransyt
 
-        method_16()
-        method_10()
+        FillBackgroundList()
+        FillModelList()
 
         sldLinkWidth.ValueIn = gr.LinkWidth.Value
         sldLinkIDSize.ValueIn = gr.LinkIdSize.Value

@@ -469,7 +469,7 @@ Public Class DataGrid
         If Me.DisplayBreadcrumb And rowControllers.Count > 0 Then
             Dim breabcrumb As New Dictionary(Of DataNodeRow, List(Of IModelObject))
             For Each brcrmbcnt In rowControllers
-                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(brcrmbcnt._node, False))
+                breabcrumb.Add(brcrmbcnt, DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(brcrmbcnt._dataNode, False))
             Next
             Dim zerocrumbvalues As List(Of IModelObject) = breabcrumb(rowControllers(0))
 
@@ -510,7 +510,7 @@ Public Class DataGrid
 
             Dim ds As New Dictionary(Of DataNodeRow, CellFormatter)
             For Each rwcntr In rowControllers
-                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.SelectKey(rwcntr._node, colcntr._xPath))
+                Dim schm6 As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, DataModelUtilities.UtilDataModelXPathHelper.SelectKey(rwcntr._dataNode, colcntr._xPath))
 
                 Dim owner As New ValidatedCellFormatter(Me._dataFile, schm6)
                 ds.Add(rwcntr, owner)
@@ -699,7 +699,7 @@ Public Class DataGrid
     Private Function HasSchemaDefinitionChanged() As Boolean
         For Each rowCells In PendingValidationState.Values
             For Each rowNode In rowCells.Keys
-                If rowNode._node Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.IsDetachedFromRoot(_dataFile, rowNode._node)) Then
+                If rowNode._dataNode Is Nothing = False AndAlso (DataModelUtilities.UtilDataModel.IsDetachedFromRoot(_dataFile, rowNode._dataNode)) Then
                     Return False
                 End If
             Next
@@ -815,7 +815,7 @@ Public Class DataGrid
 
                                     owner_validator.validator.AddToAnalysisSet()
                                     Exit Sub
-                                Case DataItemEditor.InfoIconState.WorkingOn, DataItemEditor.InfoIconState.ClickForAdditional, DataItemEditor.InfoIconState.Edit
+                                Case DataItemEditor.InfoIconState.DemandInherited, DataItemEditor.InfoIconState.DemandUniform, DataItemEditor.InfoIconState.DemandIndependent
                                     owner_validator.validator.AddToDemandSet()
 
                             End Select
@@ -932,7 +932,7 @@ Public Class DataGrid
                 If Me._datagridview.Rows.Count > 1 Then
                     For Each row As DataGridViewRow In Me._datagridview.Rows
                         Dim owner As DataNodeRow = row.Tag
-                        Dim test6 As IModelObject = owner._node
+                        Dim test6 As IModelObject = owner._dataNode
                         If test6 Is Nothing = False Then
                             If Me.NodeMatchFilter(sctn, test6, Me._ignoredItemType) Then
                                 ' With forcereload and the active field's column present, only
@@ -1067,7 +1067,7 @@ Public Class DataGrid
             For Each row As DataGridViewRow In Me._datagridview.SelectedRows
                 ' Every row's Tag is a DataNodeRow after a rebuild. Total rows carry a Nothing
                 ' node and are skipped.
-                Dim nde6 As IModelObject = CType(row.Tag, DataNodeRow)._node
+                Dim nde6 As IModelObject = CType(row.Tag, DataNodeRow)._dataNode
                 If nde6 Is Nothing = False Then
                     dl.Add(nde6)
                 End If
@@ -1100,7 +1100,7 @@ Public Class DataGrid
     ''' from the selection.
     ''' </summary>
     Private Function GetDesignNode(ByVal nde6 As IModelObject) As IModelObject
-        If PresentationRulesProvider.SectionPresentationStyleRules.Create(Me._dataFile, nde6).AllowCustomDisplay Then
+        If PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._dataFile, nde6).VisibleInReport Then
             Return nde6
         End If
         Return Nothing
@@ -1108,7 +1108,7 @@ Public Class DataGrid
     End Function
     Private Sub ActivateDataField(ByVal ds3 As IDataItem)
         If ds3 Is Nothing = False Then
-            Me._dataFile.SelectedItems.Add(Me, ds3)
+            Me._dataFile.SelectedItems.SetActiveDataField(Me, ds3)
         End If
     End Sub
     Private Sub ActivateDataItem(ByVal nde6s As List(Of IModelObject))
@@ -1119,7 +1119,7 @@ Public Class DataGrid
                 DesNodes.Add(return_node)
             End If
         Next
-        Me._dataFile.SelectedItems.Add(Me, DesNodes, True)
+        Me._dataFile.SelectedItems.AddDataNodes(Me, DesNodes, True)
 
     End Sub
 
@@ -1332,7 +1332,7 @@ Public Class DataGrid
     ''' </summary>
     Private Sub FixColumnWidth(ByRef column As DataGridViewColumn)
         Dim columnId As String = CType(column.Tag, SchemaColumn).UniqueID
-        column.Width = UtilityRegistry.UtilGrid.ColumnWidths(column.HeaderText, columnId, column.Width)
+        column.Width = UtilityRegistry.UtilGrid.GetColumnWidth(column.HeaderText, columnId, column.Width)
         If TypeOf (column) Is DataGridViewComboBoxColumn Then
             column.Width = Math.Max(column.Width, 120)
         End If
@@ -1498,7 +1498,7 @@ Public Class DataGrid
                         ' items. SpaceAfter adds a blank " " entry after an item.
                         Dim comobox As New DataGridViewComboBoxCell
                         comobox.FlatStyle = FlatStyle.Flat
-                        For Each item In PresentationRulesProvider.FieldPresentationStyleRules.Create(Me._dataFile, owner.validator.DataItem).Items.Values
+                        For Each item In PresentationRulesProvider.FieldPresentationStyleRules.GetEnumerationList(Me._dataFile, owner.validator.DataItem).Items.Values
                             comobox.Items.Add(item.DisplayName)
                             If item.SpaceAfter Then
                                 comobox.Items.Add(" ")
@@ -1627,7 +1627,7 @@ Public Class DataGrid
             If column._xPath <> "" Then
 
 
-                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(firstRow._node, column._xPath)
+                Dim dataItem As IDataItem = DataModelUtilities.UtilDataModelXPathHelper.SelectKey(firstRow._dataNode, column._xPath)
                 If Not dataItem Is Nothing Then
 
                     Dim validator As DataItemEditor = DataItemEditorFactory.Create(Me._dataFile, dataItem)
@@ -1804,7 +1804,7 @@ Public Class DataGrid
 
                 End If
             Next
-            Value = Me.ComboBoxdialog("Choose value for selected items", "Items", PresentationRulesProvider.FieldPresentationStyleRules.Create(comcel.DataFile, comcel.DataItem), translation)
+            Value = Me.ComboBoxdialog("Choose value for selected items", "Items", PresentationRulesProvider.FieldPresentationStyleRules.GetEnumerationList(comcel.DataFile, comcel.DataItem), translation)
 
         Else
             Value = InputBox(bdc.validator.DisplayRange, bdc.validator.State.DisplayName, "")
