@@ -63,7 +63,7 @@ Partial Public Class frmFileMerge
             Return item.ControllerStreams
         End Function
         Public Function GetCollectionItems(ByVal item As TRANSYTDataModel.TRANSYTData.Collection) As MetaCSV
-            Return item.Items
+            Return item.CollectionItems
         End Function
         Public Function GetODMatrixLocationsEntries(ByVal item As ODMatrixLocationsLocation) As MetaCSV
             Return item.Entries
