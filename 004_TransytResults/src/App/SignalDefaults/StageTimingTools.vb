@@ -681,7 +681,7 @@ Namespace App.SignalDefaults
 
             If targetStage Is Nothing Then Return Nothing
 
-            Dim dataController As TRANSYTDataModel.TRANSYTData.ControllerStream = signalManip.DataFile.vmethod_18(signalManip.XSignalController.Optimisation.ControllerStream2.Value)
+            Dim dataController As TRANSYTDataModel.TRANSYTData.ControllerStream = signalManip.DataFile.FindByName(signalManip.XSignalController.Optimisation.ControllerStream2.Value)
             If dataController Is Nothing Then Return Nothing
 
             Dim resultantStage As TRANSYTDataModel.TRANSYTData.ResultantStage = Nothing
