@@ -52,7 +52,7 @@ Public Class Lane
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Indicates how vehicles are allowed to depart from this lane </summary>
     ''' -------------------------------------------------------------------------------------------------
-    Private arrivalMode_ As PathType = PathType.const_2
+    Private arrivalMode_ As PathType = PathType.Exponential
 
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Queue for representing 'Waiting' vehicles </summary>
@@ -299,10 +299,10 @@ Public Class Lane
         Dim arrivalsPCU_ As UnitFlowPCU = Nothing
         Dim trafficStreamVehNumber As Boolean = False
 
-        If ParentStream.enum114_0 = PathKind.const_0 Then
+        If ParentStream.PathType = PathKind.Unopposed Then
             arrivalsPCU_ = UnitFlowPCU.Divide(ParentStream.Flow, ParentStream.Lanes.Count)
         Else
-            Dim MaxFlowPermitted As Tuple(Of UnitFlowPCU?, Boolean) = ConflictCalculator.GetConflictFlow(ParentStream.OwningNetwork, vehicle, ParentStream.Profiles, ParentStream.enum114_0, timeStep)
+            Dim MaxFlowPermitted As Tuple(Of UnitFlowPCU?, Boolean) = ConflictCalculator.GetConflictFlow(ParentStream.OwningNetwork, vehicle, ParentStream.Profiles, ParentStream.PathType, timeStep)
             trafficStreamVehNumber = True
             arrivalsPCU_ = UnitFlowPCU.Divide(MaxFlowPermitted.Item1.Value, ParentStream.Lanes.Count)
             ' A signalised stream whose conflict result sets the flag is not treated as
@@ -360,13 +360,13 @@ Public Class Lane
                     For Each movement As TrafficStreamPair In ParentStream.Movements
 
                         ' With signals, the signal's movement limit is used. It is replaced by the
-                        ' opposed maximum for const_1 streams, and for const_2 streams that have a
+                        ' opposed maximum for SingleConflict streams, and for MultipleConflicts streams that have a
                         ' matching conflict. Without signals, the lane capacity is used.
                         If Signals IsNot Nothing Then
                             maxFlow_ = Signals.method_1(movement)
-                            If ParentStream.enum114_0 = PathKind.const_1 Then
+                            If ParentStream.PathType = PathKind.SingleConflict Then
                                 maxFlow_ = ParentStream.Profiles.First().MaxFlowOpposed
-                            ElseIf ParentStream.enum114_0 = PathKind.const_2 AndAlso movement.Destination IsNot Nothing Then
+                            ElseIf ParentStream.PathType = PathKind.MultipleConflicts AndAlso movement.Destination IsNot Nothing Then
                                 Dim conflict As StreamConflict = ParentStream.Profiles.Where(Function(candidate) candidate.DestinationTrafficStream = movement.Destination.Name).FirstOrDefault()
                                 If conflict IsNot Nothing Then
                                     maxFlow_ = conflict.MaxFlowOpposed
@@ -459,14 +459,14 @@ Public Class Lane
 
                 'Calculate the time after which the vehicle at the head of the queue may depart
                 departureTime = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
-                ' Mode const_1 applies for a single headway and then becomes const_0.
-                If arrivalMode_ = PathType.const_1 Then
-                    arrivalMode_ = PathType.const_0
+                ' Mode Staggered applies for a single headway and then becomes Uniform.
+                If arrivalMode_ = PathType.Staggered Then
+                    arrivalMode_ = PathType.Uniform
                 End If
 
-                ' A lone vehicle in const_0 mode may be released at once, depending on how the
+                ' A lone vehicle in Uniform mode may be released at once, depending on how the
                 ' time since the last departure compares with the headway.
-                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.Time, _lastDepartureTime), departureTime) Then
+                If arrivalMode_ = PathType.Uniform AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.Time, _lastDepartureTime), departureTime) Then
                     departureTime = Duration.Zero
                 End If
 
@@ -502,16 +502,16 @@ Public Class Lane
 
             If Not UnitFlowPCU.AreEqual(_departureRate.pcu, previousRate.pcu) Then
                 Select Case arrivalMode_
-                    Case PathType.const_0, PathType.const_1
-                        ' In modes const_0 and const_1 the original headway is rescaled by the
+                    Case PathType.Uniform, PathType.Staggered
+                        ' In modes Uniform and Staggered the original headway is rescaled by the
                         ' ratio of the scheduled rate to the new rate. It stays anchored at the
                         ' original schedule time, so the wait already served is not restarted.
                         Dim rateRatio As Double = UnitFlowPCU.Divide(_departureScheduledRate.pcu, _departureRate.pcu)
                         headway = Duration.Multiply(_departureHeadway, rateRatio)
                         departureTime = Duration.Add(_departureScheduledAt, headway)
-                    ' In modes const_2 and const_3 a fresh headway is calculated from the current
+                    ' In modes Exponential and Immediate a fresh headway is calculated from the current
                     ' time instead.
-                    Case PathType.const_2, PathType.const_3
+                    Case PathType.Exponential, PathType.Immediate
                         headway = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
                         departureTime = Duration.Add(timeStep.Time, headway)
                 End Select
@@ -572,7 +572,7 @@ Public Class Lane
         ' When the downstream lanes are blocked, the vehicle stays at the front of the queue. Its
         ' identity is remembered for the give-way state calculation.
         If bool_4 Then
-            arrivalMode_ = PathType.const_3
+            arrivalMode_ = PathType.Immediate
             expectedArrivingVeh_ = vehicle
             Signals_corresponding_to_expectedArrivingVeh = False
             Return
@@ -581,7 +581,7 @@ Public Class Lane
         ' When the signal does not release, the vehicle also stays queued. The flag records that
         ' the hold was caused by the signal, not by lack of downstream space.
         If (Signals IsNot Nothing) AndAlso (Not Signals.method_0(timeStep, context)) Then
-            arrivalMode_ = PathType.const_3
+            arrivalMode_ = PathType.Immediate
             Signals_corresponding_to_expectedArrivingVeh = True
             Return
         End If
@@ -633,13 +633,13 @@ Public Class Lane
         DelayUpdater.ApplyStreamDelay(timeStep, departingVeh, ParentStream, True)
         ParentStream.TimesegmentDelay = VehiclePcuDelay.Add(ParentStream.TimesegmentDelay, DelayUpdater.GetStreamDelayAdjustment(context, timeStep, vehicle))
 
-        ' An empty queue resets the give-way state. In mode const_2 the vehicle that just left is
+        ' An empty queue resets the give-way state. In mode Exponential the vehicle that just left is
         ' remembered for the next give-way calculation.
         If _queue.Count = 0 Then
-            arrivalMode_ = PathType.const_3
+            arrivalMode_ = PathType.Immediate
             Signals_corresponding_to_expectedArrivingVeh = False
             expectedArrivingVeh_ = Nothing
-        ElseIf arrivalMode_ = PathType.const_2 Then
+        ElseIf arrivalMode_ = PathType.Exponential Then
             expectedArrivingVeh_ = vehicle
             Signals_corresponding_to_expectedArrivingVeh = False
         End If
@@ -764,7 +764,7 @@ Public Class Lane
         _departureCount = 0
         _pendingDelay = 0.0
         _departureRate = FlowRate.Zero
-        arrivalMode_ = PathType.const_2
+        arrivalMode_ = PathType.Exponential
         Signals_corresponding_to_expectedArrivingVeh = False
         expectedArrivingVeh_ = Nothing
         ' Only the reference to the pending departure is dropped here. Any event already queued in

@@ -1,9 +1,9 @@
 Namespace Control
 
     Public Enum PathKind
-        Entry
-        Through
-        Leaving
+        Unopposed
+        SingleConflict
+        MultipleConflicts
     End Enum
 
     Public Enum PathState
@@ -15,10 +15,10 @@ Namespace Control
     End Enum
 
     Friend Enum PathType
-        None
-        Vehicle
-        Pedestrian
-        Bus
+        Uniform
+        Staggered
+        Exponential
+        Immediate
     End Enum
 
 End Namespace

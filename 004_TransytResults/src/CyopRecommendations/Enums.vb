@@ -11,9 +11,9 @@ Namespace CyopRecommendations
         ''' <summary>
         ''' Priority and Direction start at 1, so zero is not a member.
         ''' </summary>
-        Low = 1
-        Medium = 2
-        High = 3
+        Current = 1
+        Proposed = 2
+        Recommended = 3
     End Enum
 
     Friend Enum Direction

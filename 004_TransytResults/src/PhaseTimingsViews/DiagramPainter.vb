@@ -1101,7 +1101,7 @@ Friend Class DiagramPainter
             Dim effectiveStart As Integer = period.StartTimeEffective
             Dim effectiveEnd As Integer = period.EndTimeEffective
             Select Case effectiveState
-                Case Tier2.Normal
+                Case Tier2.Exists
                     ' The effective green band sits above the centre line, from half to one sixth
                     ' of the half-row. That is the strip GetRowTop leaves free when
                     ' ShowEffectiveGreen is set.

@@ -2,21 +2,21 @@ Namespace SignalModel
 
     Public Enum Rank
         ''' <summary>
-        ''' Primary is 0, so an unset Rank reads as Primary.
+        ''' Losing is 0, so an unset Rank reads as Losing.
         ''' </summary>
-        Primary
-        Secondary
+        Losing
+        Gaining
     End Enum
 
     Public Enum Tier2
-        Low
-        Medium
-        High
+        Exists
+        Zero
+        FullCycle
     End Enum
 
     Public Enum Flag
-        Cleared
-        Raised
+        Absolute
+        Relative
     End Enum
 
 End Namespace

@@ -125,9 +125,9 @@ Namespace SignalModel
             'Determine Type
             Select Case delayIn.Type.Value
                 Case LaneGainLoss.LaneGainLossValue.Losing
-                    Return Rank.LoseDelay
+                    Return Rank.Losing
                 Case LaneGainLoss.LaneGainLossValue.Gaining
-                    Return Rank.GainDelay
+                    Return Rank.Gaining
                 Case Else
                     Throw New NotImplementedException("Unknown Delay Type")
             End Select

@@ -147,7 +147,7 @@ Namespace SignalModel
                 If StartDisplacement >= EndDisplacement + theGreenLength Then
                     Return Tier2.Zero
                 ElseIf EndDisplacement + theGreenLength - StartDisplacement >= _signals.Cycletime Then
-                    Return Tier2.Full
+                    Return Tier2.FullCycle
                 Else
                     Return Tier2.Exists
                 End If

@@ -14,7 +14,7 @@ Namespace ValidationResults
 
             If severity = ViewMode.Error2 Then severityString = "Error"
             If severity = ViewMode.Warning Then severityString = "Warning"
-            If severity = ViewMode.Info Then severityString = "Info"
+            If severity = ViewMode.Information Then severityString = "Info"
             If severity = ViewMode.Critical2 Then severityString = "Last Run"
             If severity = ViewMode.SignalsWarning Then severityString = "Signals Warning"
 
@@ -36,7 +36,7 @@ Namespace ValidationResults
                 category = App.Common.AppState.LabelTextColor
             ElseIf severity = ViewMode.Critical2 Then
                 category = App.Common.AppState.LabelTextColor
-            ElseIf severity = ViewMode.Info Then
+            ElseIf severity = ViewMode.Information Then
                 category = App.Common.AppState.HeaderTextColor
             ElseIf severity = ViewMode.SignalsWarning Then
                 category = App.Common.AppState.LabelTextColor

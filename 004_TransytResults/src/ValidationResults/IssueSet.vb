@@ -51,7 +51,7 @@ Namespace ValidationResults
 				Case ViewMode.Critical2
 					_warnings.Add(issue)
 					Exit Select
-				Case ViewMode.Info
+				Case ViewMode.Information
 					_informations.Add(issue)
 					Exit Select
 				Case ViewMode.SignalsWarning

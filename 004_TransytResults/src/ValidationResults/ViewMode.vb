@@ -1,13 +1,13 @@
 Namespace ValidationResults
     Public Enum ViewMode
         ''' <summary>
-        ''' Error2 is 0, so an unset ViewMode reads as Error2, not Hidden.
+        ''' Error2 is 0, so an unset ViewMode reads as Error2, not NoIssue.
         ''' </summary>
         Error2
         Warning
         Critical2
         Information
-        Note
-        Hidden
+        NoIssue
+        SignalsWarning
     End Enum
 End Namespace

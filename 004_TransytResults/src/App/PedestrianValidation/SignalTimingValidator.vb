@@ -34,7 +34,7 @@ Friend Class SignalTimingValidator
                         ' for this stream. Otherwise it counts as an error. A severity not listed
                         ' here adds nothing.
                         If autoRedistribute Then
-                            errors.AddIssue(dataFile, ViewMode.Repairable, Translator.Translate("Signal Timings"),
+                            errors.AddIssue(dataFile, ViewMode.Critical2, Translator.Translate("Signal Timings"),
                                             String.Format(Translator.Translate("{0} (This will be repaired automatically if doing a full optimised run.)"), issue.Message),
                                             "Signal Timings", controllerStream)
                         Else

@@ -26,7 +26,7 @@ Friend Class TxcDetectorDistanceValidator
                         If linkLength < detectorDistance Then
                             ' This is Info, not an error, because it only means TxC cannot be
                             ' calculated for this item.
-                            errors.AddIssue(dataFile, ViewMode.Info,
+                            errors.AddIssue(dataFile, ViewMode.Information,
                                             String.Format(Translator.Translate("Signals Results")),
                                             String.Format(Translator.Translate("{0}, {1}: TxC could not be calculated as {2} first detector distance is larger than its length."),
                                                           DataModelUtilities.UtilDataModelDisplay.GetItemName(dataFile, controllerStream, True),
@@ -41,7 +41,7 @@ Friend Class TxcDetectorDistanceValidator
                         Dim streamLength As Double = trafficStream.Length.Value.metre
                         Dim detectorDistance As Double = trafficStream.FirstDetectorLocation.Value.metre
                         If streamLength < detectorDistance Then
-                            errors.AddIssue(dataFile, ViewMode.Info,
+                            errors.AddIssue(dataFile, ViewMode.Information,
                                             String.Format(Translator.Translate("Signals Results")),
                                             String.Format(Translator.Translate("{0}, {1}: TxC could not be calculated as {2} first detector distance is larger than its length."),
                                                           DataModelUtilities.UtilDataModelDisplay.GetItemName(dataFile, controllerStream, True),

@@ -2,16 +2,17 @@ Namespace App.RouteCreation
 
     Public Enum Region2
         ''' <summary>
-        ''' Eight compass regions clockwise from North, with values 0 to 7.
+        ''' The kind of item a renaming entry stands for, and the parent kind items are named
+        ''' after. UNSPECIFIED is 0, so unset naming options read as no naming method.
         ''' </summary>
-        North
-        NorthEast
-        East
-        SouthEast
-        South
-        SouthWest
-        West
-        NorthWest
+        UNSPECIFIED
+        Node
+        Controller
+        Arm
+        Link
+        TrafficStream
+        RoadUserClass
+        PedestrianCrossing
     End Enum
 
     Public Enum Mode2

@@ -67,9 +67,9 @@ Friend Class PhaseStateQueries
 
         For Each gp As PhaseGreenPeriod In phaseData.GreenPeriods
             Dim greenState As Tier2 = gp.GetEffectiveGreenState
-            If (greenState = Tier2.const_2) Then
+            If (greenState = Tier2.FullCycle) Then
                 Return Status.Green
-            ElseIf (greenState = Tier2.const_1) Then
+            ElseIf (greenState = Tier2.Zero) Then
                 Return Status.Red
             End If
             Exit For

@@ -89,9 +89,9 @@ Namespace App.SignalDefaults
 
                 Console.WriteLine(gainAmount & ", " & intergreen)
 
-                ' Flag.const_0 stores the absolute gain and Flag.const_1 stores the gain beyond
+                ' Flag.Absolute stores the absolute gain and Flag.Relative stores the gain beyond
                 ' the intergreen. A zero length removes the delay instead of keeping an empty one.
-                If signalManip.GainingDelayType = Flag.const_0 Then
+                If signalManip.GainingDelayType = Flag.Absolute Then
                     If gainAmount = 0 Then
                         If signalManip.Delays.Contains(phaseDelay) Then signalManip.Delays.Remove(phaseDelay)
                     Else
@@ -101,7 +101,7 @@ Namespace App.SignalDefaults
                 End If
 
 
-                If signalManip.GainingDelayType = Flag.const_1 Then
+                If signalManip.GainingDelayType = Flag.Relative Then
                     If gainAmountRelative = 0 Then
                         If signalManip.Delays.Contains(phaseDelay) Then signalManip.Delays.Remove(phaseDelay)
                     Else

@@ -1,9 +1,9 @@
 Namespace App.SignalStages
     Friend Enum Polarity
         ''' <summary>
-        ''' Positive is 0, so it is the default for an unset Polarity.
+        ''' Rising is 0, so it is the default for an unset Polarity.
         ''' </summary>
-        Positive
-        Negative
+        Rising
+        Falling
     End Enum
 End Namespace

@@ -1,9 +1,9 @@
 Namespace App.Traffic
     Public Enum FlagState
         ''' <summary>
-        ''' Cleared is 0, which matches the numbering of SignalModel.Flag.
+        ''' PCU is 0: the traffic input and results flow unit.
         ''' </summary>
-        Cleared
-        Raised
+        PCU
+        Vehicles
     End Enum
 End Namespace

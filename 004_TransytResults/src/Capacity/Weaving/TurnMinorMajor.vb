@@ -4,7 +4,7 @@ Imports FrameworkModelUnits.Flow
 
 Namespace Capacity.Weaving
 ''' <summary>
-''' Builds coefficients for three movements only: const_3, const_2 and const_6. Lookup of any other
+''' Builds coefficients for three movements only: Extended, MultipleItems and All. Lookup of any other
 ''' movement throws KeyNotFoundException.
 ''' </summary>
 Friend Class WeavingCoefficients
@@ -57,23 +57,23 @@ Friend Class WeavingCoefficients
         _coefficients = New Dictionary(Of SelectionMode2, WeavingCoefficient)
         'BC
         Dim slopesBC As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBC.Add(SelectionMode2.const_1, bcToAB)
-        slopesBC.Add(SelectionMode2.const_0, bcToBA)
-        _coefficients.Add(SelectionMode2.const_3, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
+        slopesBC.Add(SelectionMode2.SingleItem, bcToAB)
+        slopesBC.Add(SelectionMode2.None, bcToBA)
+        _coefficients.Add(SelectionMode2.Extended, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
 
         'BA
         Dim slopesBA As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBA.Add(SelectionMode2.const_1, baToBC)
-        slopesBA.Add(SelectionMode2.const_0, baToCB)
-        slopesBA.Add(SelectionMode2.const_5, baToDA)
-        slopesBA.Add(SelectionMode2.const_6, baToAC)
-        _coefficients.Add(SelectionMode2.const_2, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
+        slopesBA.Add(SelectionMode2.SingleItem, baToBC)
+        slopesBA.Add(SelectionMode2.None, baToCB)
+        slopesBA.Add(SelectionMode2.Nodes, baToDA)
+        slopesBA.Add(SelectionMode2.All, baToAC)
+        _coefficients.Add(SelectionMode2.MultipleItems, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
 
         'CB
         Dim slopesCB As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesCB.Add(SelectionMode2.const_0, cbToBC)
-        slopesCB.Add(SelectionMode2.const_1, cbToBCAlt)
-        _coefficients.Add(SelectionMode2.const_6, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
+        slopesCB.Add(SelectionMode2.None, cbToBC)
+        slopesCB.Add(SelectionMode2.SingleItem, cbToBCAlt)
+        _coefficients.Add(SelectionMode2.All, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
     End Sub
     ''' <summary>
     ''' Splits the width across sides: BC slopes use the left width, BA slopes the right, and CB
@@ -118,24 +118,24 @@ Friend Class WeavingCoefficients
         _coefficients = New Dictionary(Of SelectionMode2, WeavingCoefficient)
         'BC
         Dim slopesBC As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBC.Add(SelectionMode2.const_1, bcToAB)
-        slopesBC.Add(SelectionMode2.const_0, bcToBA)
+        slopesBC.Add(SelectionMode2.SingleItem, bcToAB)
+        slopesBC.Add(SelectionMode2.None, bcToBA)
 
-        _coefficients.Add(SelectionMode2.const_3, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
+        _coefficients.Add(SelectionMode2.Extended, New WeavingCoefficient(New UnitFlowPCU(bcIntercept, Kind.Hours), slopesBC))
 
         'BA
         Dim slopesBA As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesBA.Add(SelectionMode2.const_1, baToBC)
-        slopesBA.Add(SelectionMode2.const_0, baToCB)
-        slopesBA.Add(SelectionMode2.const_5, baToDA)
-        slopesBA.Add(SelectionMode2.const_6, baToAC)
-        _coefficients.Add(SelectionMode2.const_2, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
+        slopesBA.Add(SelectionMode2.SingleItem, baToBC)
+        slopesBA.Add(SelectionMode2.None, baToCB)
+        slopesBA.Add(SelectionMode2.Nodes, baToDA)
+        slopesBA.Add(SelectionMode2.All, baToAC)
+        _coefficients.Add(SelectionMode2.MultipleItems, New WeavingCoefficient(New UnitFlowPCU(baIntercept, Kind.Hours), slopesBA))
 
         'CB
         Dim slopesCB As Dictionary(Of SelectionMode2, Double) = New Dictionary(Of SelectionMode2, Double)
-        slopesCB.Add(SelectionMode2.const_0, cbToBC)
-        slopesCB.Add(SelectionMode2.const_1, cbToBCAlt)
-        _coefficients.Add(SelectionMode2.const_6, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
+        slopesCB.Add(SelectionMode2.None, cbToBC)
+        slopesCB.Add(SelectionMode2.SingleItem, cbToBCAlt)
+        _coefficients.Add(SelectionMode2.All, New WeavingCoefficient(New UnitFlowPCU(cbIntercept, Kind.Hours), slopesCB))
     End Sub
 
 End Class

@@ -13,7 +13,7 @@ Imports Cpdm.Units
 Namespace Cpdm.Timing
     ''' <summary>
     ''' Compares flows entering and leaving a network object, connector or OD zone and reports a
-    ''' ViewMode. NoFlow is returned when the flows balance within tolerance.
+    ''' ViewMode. NoIssue is returned when the flows balance within tolerance.
     ''' </summary>
     Friend Class FlowClassifier
 
@@ -46,7 +46,7 @@ Namespace Cpdm.Timing
                     Return ViewMode.Warning
                 End If
             End If
-            Return ViewMode.NoFlow
+            Return ViewMode.NoIssue
         End Function
 
 
@@ -65,7 +65,7 @@ Namespace Cpdm.Timing
             If Math.Abs((uhpOut - uhpOutDS).pcu.hour) / uhpOut.pcu.hour > 0.2 Then
                 Return ViewMode.Error2
             Else
-                Return ViewMode.NoFlow
+                Return ViewMode.NoIssue
             End If
         End Function
 
@@ -197,7 +197,7 @@ Namespace Cpdm.Timing
             If Math.Abs((accumulator.GetTotalInflow(timestep).pcu - totalOutflow.pcu).hour) / totalOutflow.pcu.hour > 0.1 Then
                 Return ViewMode.Error2
             Else
-                Return ViewMode.NoFlow
+                Return ViewMode.NoIssue
             End If
         End Function
 

@@ -34,11 +34,11 @@ Namespace Model.PedestrianCrossing
             pedestrianStopline.Timesteps2(timestep).Period = pedIntergreenPeriod
 
             Select Case pedIntergreenPeriod
-                Case OpposingFlowCapacity.Colour2.First     'If there is a demand Then the demand is always filtered, but in this instance, the demand is nothing
+                Case OpposingFlowCapacity.Colour2.Green     'If there is a demand Then the demand is always filtered, but in this instance, the demand is nothing
                     Return potentialOutFlowPcu
-                Case OpposingFlowCapacity.Colour2.Pedestrians  'I have realised that Intergreen does not increase the pedestrian demand. The PedestrianFilteredOutFlow follows the Opposing traffic flow, but this can never follw the pedestrian demand
+                Case OpposingFlowCapacity.Colour2.Red  'I have realised that Intergreen does not increase the pedestrian demand. The PedestrianFilteredOutFlow follows the Opposing traffic flow, but this can never follw the pedestrian demand
                     Return potentialOutFlowPcu
-                Case OpposingFlowCapacity.Colour2.MixedTraffic, OpposingFlowCapacity.Colour2.Empty
+                Case OpposingFlowCapacity.Colour2.Amber, OpposingFlowCapacity.Colour2.Blue
                     Return CrossingFlowCalculator.ComputeIntergreenFlow(pedestrianStopline, timestep, delaysPedestrians, potentialOutFlowPcu, pedIntergreenPeriod)
             End Select
 
@@ -119,9 +119,9 @@ Namespace Model.PedestrianCrossing
                     Dim crossingProbability As Double = 0
                     ' Empty and MixedTraffic currently use the same call. Any other period leaves
                     ' the crossing probability at zero.
-                    If period = OpposingFlowCapacity.Colour2.Empty Then
+                    If period = OpposingFlowCapacity.Colour2.Blue Then
                         crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._signalState, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._crossingType, walkOnRedData._controlType, walkOnRedData._adultShare, walkOnRedData._over60Share)
-                    ElseIf period = OpposingFlowCapacity.Colour2.MixedTraffic Then
+                    ElseIf period = OpposingFlowCapacity.Colour2.Amber Then
                         crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._signalState, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._crossingType, walkOnRedData._controlType, walkOnRedData._adultShare, walkOnRedData._over60Share)
                     Else
                         'Do nothing
@@ -429,15 +429,15 @@ Namespace Model.PedestrianCrossing
             Dim result As OpposingFlowCapacity.Colour2
 
             If pedestrianStopline.Timesteps(timestep).Input._isEnabled Then
-                result = OpposingFlowCapacity.Colour2.First
+                result = OpposingFlowCapacity.Colour2.Green
             Else
                 If OpposingTrafficCache.ReachesGreenForward(pedestrianStopline, timestep) Then
-                    result = OpposingFlowCapacity.Colour2.Pedestrians
+                    result = OpposingFlowCapacity.Colour2.Red
                 Else
                     If OpposingTrafficCache.ReachesGreenBackward(pedestrianStopline, timestep) Then
-                        result = OpposingFlowCapacity.Colour2.MixedTraffic
+                        result = OpposingFlowCapacity.Colour2.Amber
                     Else
-                        result = OpposingFlowCapacity.Colour2.Empty
+                        result = OpposingFlowCapacity.Colour2.Blue
                     End If
                 End If
             End If

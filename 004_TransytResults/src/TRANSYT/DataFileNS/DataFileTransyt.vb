@@ -108,7 +108,7 @@ Partial Public Class DataFileTransyt
     ''' </summary>
     Public Overrides Function AllowsHardRefresh(suppressMessages As Boolean) As Boolean
         If Validator.AllIssues.Where(Function(ByVal x As Framework.FileValidation.FileValidatorIssue)
-                                         Return x.SeverityValue = ValidationResults.ViewMode.Error AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
+                                         Return x.SeverityValue = ValidationResults.ViewMode.Error2 AndAlso Not App.Common.AppHost2.ElvitroApplication.RegressionTestHarness.CheckIssue(x)
                                      End Function).Count > 0 Then
             Return False
         End If

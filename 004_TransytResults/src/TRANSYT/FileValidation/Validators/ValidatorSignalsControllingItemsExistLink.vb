@@ -76,12 +76,12 @@ Namespace TRANSYT.FileValidation.Validators
 			If signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Or link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian Then
 				' A pedestrian link may use a phase of type NotSpecified without an advisory.
 				If link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian And Not (signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian Or signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.NotSpecified) Then
-					validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be pedestrian."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
+					validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be pedestrian."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 				End If
 				' Together with the check above, a mismatch is flagged in either direction,
 				' pedestrian link on a non-pedestrian phase or the reverse.
 				If signalPhase.Type.Value = Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian And Not link.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian Then
-					validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be pedestrian."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
+					validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be pedestrian."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 				End If
 			End If
 			Select Case signalPhase.Type.Value
@@ -92,12 +92,12 @@ Namespace TRANSYT.FileValidation.Validators
 					If link.Sources.Sources.Count > 0 Then
 						For Each source As LinkSourcesSource In link.Sources.Sources
 							If Not source.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses Then
-								validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Bus."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
+								validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Bus."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 							End If
 						Next
 					Else
 						If Not link.Sources.Entry.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses Then
-							validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Bus."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
+							validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Bus."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 						End If
 					End If
 				' Tram and LRT phases share one rule: every source must carry trams.
@@ -105,19 +105,19 @@ Namespace TRANSYT.FileValidation.Validators
 					If link.Sources.Sources.Count > 0 Then
 						For Each source As LinkSourcesSource In link.Sources.Sources
 							If Not source.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams Then
-								validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Tram."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
+								validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Tram."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 							End If
 						Next
 					Else
 						If Not link.Sources.Entry.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams Then
-							validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Tram."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
+							validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0} and Phase {1} phase type both expected to be Tram."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 						End If
 					End If
 				' VB Select Case does not fall through, so Cycle phases raise nothing here, and
 				' Dummy is reported on its own.
 				Case Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Cycle
 				Case Framework.FrameworkData.MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Dummy
-					validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0}  is controlled by dummy phase {1}."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
+					validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")), String.Format(Translator.Translate("Link {0}  is controlled by dummy phase {1}."), link.UniqueID.Value, signalPhase.UniqueID.Value), "", link.Signals)
 			End Select
 		End Sub
 
@@ -145,7 +145,7 @@ Namespace TRANSYT.FileValidation.Validators
                 ' "S1,S2".
                 Dim sequenceNames = (From s In controllerStream.StageSequences.StageSequences Select s.UniqueID.Value).ToList
                 Dim sequenceNamesString = String.Join(",", sequenceNames)
-                validator.AddIssue(fileTransYT, ViewMode.Advisory, String.Format(Translator.Translate("Link Signals")),
+                validator.AddIssue(fileTransYT, ViewMode.SignalsWarning, String.Format(Translator.Translate("Link Signals")),
                                            String.Format(Translator.Translate("Link {0} controlling phase {1} never runs in stage sequence {2}."), link.UniqueID.Value, phaseID, sequenceNamesString), "", link.Signals)
             End If
         End Sub

@@ -108,7 +108,7 @@ Namespace TRANSYT.FileValidation.Validators
             Select Case phase.Type.Value
                 Case MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Pedestrian
                     'pedestrians can never be a linked with traffic streams.
-                    errorHandler.AddIssue(transytFile, ViewMode.Error_C_70, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0}: Traffic Stream {0} and Phase {1} phase type is pedestrian, pedestrians cannot use Traffic Streams."), stream.DisplayID.ToString, phase.UniqueID.Value, phase.Type.Value), String.Empty, stream.Signals)
+                    errorHandler.AddIssue(transytFile, ViewMode.SignalsWarning, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0}: Traffic Stream {0} and Phase {1} phase type is pedestrian, pedestrians cannot use Traffic Streams."), stream.DisplayID.ToString, phase.UniqueID.Value, phase.Type.Value), String.Empty, stream.Signals)
                 Case MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Bus, MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.LRT, MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Tram
                     ' An LRT phase is accepted for any stream that permits trams. Otherwise a Bus,
                     ' LRT or Tram phase passes only if the stream's traffic type text contains the
@@ -118,13 +118,13 @@ Namespace TRANSYT.FileValidation.Validators
                     ElseIf DirectCast(stream.TrafficType, StringNodeBase).Value.Contains(DirectCast(phase.Type, StringNodeBase).Value) Then
                         Return
                     Else
-                        errorHandler.AddIssue(transytFile, ViewMode.Error_C_70, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0}: Traffic Stream {0} and Phase {1} phase type both expected to be {2}."), stream.DisplayID.ToString, phase.UniqueID.Value, phase.Type.Value), String.Empty, stream.Signals)
+                        errorHandler.AddIssue(transytFile, ViewMode.SignalsWarning, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0}: Traffic Stream {0} and Phase {1} phase type both expected to be {2}."), stream.DisplayID.ToString, phase.UniqueID.Value, phase.Type.Value), String.Empty, stream.Signals)
                     End If
 
                 ' A dummy phase is always an error on a traffic stream.
                 Case MetaEnumerationPhaseTypes.MetaEnumPhaseTypes.Dummy
                     'Dummy phases should be deleted
-                    errorHandler.AddIssue(transytFile, ViewMode.Error_C_70, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0} is controlled by dummy phase {1}."), stream.DisplayID.TrafficStream, phase.UniqueID.Value), String.Empty, stream.Signals)
+                    errorHandler.AddIssue(transytFile, ViewMode.SignalsWarning, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0} is controlled by dummy phase {1}."), stream.DisplayID.TrafficStream, phase.UniqueID.Value), String.Empty, stream.Signals)
 
             End Select
         End Sub
@@ -148,7 +148,7 @@ Namespace TRANSYT.FileValidation.Validators
                     ' The message names every sequence of the controller, joined with commas,
                     ' because none of them runs the phase.
                     Dim sequenceIds = String.Join(",", (From seq In controller.StageSequences.StageSequences Select seq.UniqueID.Value).ToList)
-                    errorHandler.AddIssue(transytFile, ViewMode.Error_C_70, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0} controlling phase {1} never runs in stage sequence {2}."), stream.DisplayID.TrafficStream, unique_id, sequenceIds), String.Empty, stream.Signals)
+                    errorHandler.AddIssue(transytFile, ViewMode.SignalsWarning, String.Format(Translator.Translate("Traffic Stream Signals")), String.Format(Translator.Translate("Traffic Stream {0} controlling phase {1} never runs in stage sequence {2}."), stream.DisplayID.TrafficStream, unique_id, sequenceIds), String.Empty, stream.Signals)
                 End If
             End If ' end control stream from sequence exists
         End Sub

@@ -46,7 +46,7 @@ Partial Public Class ValidatorTrafficNodes
                 ' A missing node is only reported when the link has downstream objects and is not
                 ' an OD exit. Even then it is only Info.
                 If link.DownstreamObj.Count > 0 And Not linkDownstreamExits Then
-                    errors.AddIssue(dataFile, ViewMode.Info,
+                    errors.AddIssue(dataFile, ViewMode.Information,
                                    String.Format(Translator.Translate("Link Data")),
                                    String.Format(Translator.Translate("Link {0} does not specify a traffic node."),
                                        link.UniqueID.Value),
