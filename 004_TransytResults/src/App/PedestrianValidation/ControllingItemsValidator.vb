@@ -10,12 +10,12 @@ Friend Class ControllingItemsValidator
     ''' </summary>
     Public Shared Sub ValidateControllingItems(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As DataFileTransyt)
         For Each currentLink As Link In dataFile.TransytData.Network.Links.Links
-            TRANSYT.FileValidation.Validators.ValidatorSignalsControllingItemsExistLink.Validate(issues, dataFile, currentLink)
+            Global.TRANSYT.FileValidation.Validators.ValidatorSignalsControllingItemsExistLink.Validate(issues, dataFile, currentLink)
         Next
 
         For Each currentArm As Arm In dataFile.TransytData.Network.Arms.Arms
             For Each stream As TrafficStream In currentArm.TrafficStreams.TrafficStreams
-                TRANSYT.FileValidation.Validators.ValidatorSignalsControllingItemsExistTrafficStream.Validate(issues, dataFile, stream)
+                Global.TRANSYT.FileValidation.Validators.ValidatorSignalsControllingItemsExistTrafficStream.Validate(issues, dataFile, stream)
             Next
         Next
 

@@ -32,7 +32,7 @@ Friend Class GiveWayConflictChecks
                 Select Case conflict.ControllingType.Value
                     Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
                         Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link
-                        controllingLink = dataFile.TransytData.Network.method_5(conflict.ControllingLink.Value)
+                        controllingLink = dataFile.TransytData.Network.FindLink(conflict.ControllingLink.Value)
                         ' A minor shared link is replaced by its major link, so conflicts
                         ' controlled by either one fall into one group and must agree.
                         If controllingLink IsNot Nothing AndAlso controllingLink.IsMinorShared.Value Then
@@ -41,11 +41,11 @@ Friend Class GiveWayConflictChecks
                         controllingObject = controllingLink
 
                     Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                        controllingObject = dataFile.TransytData.Network.method_15(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
+                        controllingObject = dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
 
                     ' For a movement conflict, only the from-stream decides the group.
                     Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
-                        controllingObject = dataFile.TransytData.Network.method_15(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
+                        controllingObject = dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
 
                     ' An unrecognised controlling kind stops the whole validation with an
                     ' exception instead of adding an issue.
@@ -102,17 +102,17 @@ Friend Class GiveWayConflictChecks
                             Select Case conflict.ControllingType.Value
                                 Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
                                     Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link
-                                    controllingLink = dataFile.TransytData.Network.method_5(conflict.ControllingLink.Value)
+                                    controllingLink = dataFile.TransytData.Network.FindLink(conflict.ControllingLink.Value)
                                     If controllingLink IsNot Nothing AndAlso controllingLink.IsMinorShared.Value Then
                                         controllingLink = controllingLink.MajorLinkObj
                                     End If
                                     controllingObject = controllingLink
 
                                 Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                                    controllingObject = dataFile.TransytData.Network.method_15(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
+                                    controllingObject = dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
 
                                 Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
-                                    controllingObject = dataFile.TransytData.Network.method_15(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
+                                    controllingObject = dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
 
                                 Case Else
                                     Throw New NotImplementedException("Unknown Type of Conflict")
@@ -149,17 +149,17 @@ Friend Class GiveWayConflictChecks
                         Select Case conflict.ControllingType.Value
                             Case TransytResults.ControllingTypeNode.ControllingKind.Link, TransytResults.ControllingTypeNode.ControllingKind.LinkShare
                                 Dim controllingLink As TRANSYTDataModel.TRANSYTData.Link
-                                controllingLink = dataFile.TransytData.Network.method_5(conflict.ControllingLink.Value)
+                                controllingLink = dataFile.TransytData.Network.FindLink(conflict.ControllingLink.Value)
                                 If controllingLink IsNot Nothing AndAlso controllingLink.IsMinorShared.Value Then
                                     controllingLink = controllingLink.MajorLinkObj
                                 End If
                                 controllingObject = controllingLink
 
                             Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStream
-                                controllingObject = dataFile.TransytData.Network.method_15(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
+                                controllingObject = dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value))
 
                             Case TransytResults.ControllingTypeNode.ControllingKind.TrafficStreamMovement
-                                controllingObject = dataFile.TransytData.Network.method_15(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
+                                controllingObject = dataFile.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingFromTrafficStream.Value))
 
                             Case Else
                                 Throw New NotImplementedException("Unknown Type of Conflict")

@@ -14,7 +14,7 @@ Namespace App.PedestrianValidation
 				If pedestrianCrossing.AllowWalkOnRed.Value Then
 					' Each conflict of a walk-on-red crossing is checked on its own.
 					For Each conflictsConflict As ConflictsConflict In pedestrianCrossing.Conflicts.Conflicts
-						smethod_1(validator, fileTransYT, conflictsConflict)
+						ValidateWalkOnRedConflict(validator, fileTransYT, conflictsConflict)
 					Next
 				End If
 			Next

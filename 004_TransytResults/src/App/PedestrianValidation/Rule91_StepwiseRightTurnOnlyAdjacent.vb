@@ -36,7 +36,7 @@ Partial Friend Class StepwiseRightTurnValidator
 
 						' Streams are named in the message by their arm/stream id, while links use
 						' UniqueID.
-						Dim tr = New App.TransytHelpers.ArmTrafficStreamId(trafficStream)
+						Dim tr = trafficStream.DisplayID
 
 						dataIssues.AddIssue(dataFileTransyt, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Traffic Stream Give-Way")), String.Format(Localisation.Translator.Translate("Traffic Stream {0}: Is using the stepwise opposed right turn model and so is not allowed to be included in Mutual Opposition."), tr.ToString), "", trafficStream)
 

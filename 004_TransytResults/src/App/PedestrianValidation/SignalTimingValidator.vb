@@ -18,19 +18,19 @@ Friend Class SignalTimingValidator
             ' This runs before GetValidationIssues, so the issues are computed on the model after
             ' the first stage sequence has been applied.
             controllerModel.ApplyFirstStageSequence()
-            Dim issues As List(Of ValidationIssue) = SignalsValidation.GetValidationIssues(controllerModel)
+            Dim issues As List(Of Global.Validation.ValidationIssue) = SignalsValidation.GetValidationIssues(controllerModel)
             Dim autoRedistribute As Boolean = controllerStream.Optimisation.AutoRedistribute.Value
 
             For Each issue In issues
                 Select Case issue.ErrorType
-                    Case ValidationIssue.Severity.Error
+                    Case Global.Validation.ValidationIssue.Severity.Error
                         errors.AddIssue(dataFile, ViewMode.Error2, Translator.Translate("Signal Timings"), issue.Message, "Signal Timings", controllerStream)
-                    Case ValidationIssue.Severity.Warning
+                    Case Global.Validation.ValidationIssue.Severity.Warning
                         errors.AddIssue(dataFile, ViewMode.Warning, Translator.Translate("Signal Timings"), issue.Message, "Signal Timings", controllerStream)
-                    Case ValidationIssue.Severity.Notice
-                        errors.AddIssue(dataFile, ViewMode.Info, Translator.Translate("Signal Timings"), issue.Message, "Signal Timings", controllerStream)
-                    Case ValidationIssue.Severity.Violation
-                        ' A violation is reported as Repairable only when AutoRedistribute is on
+                    Case Global.Validation.ValidationIssue.Severity.Notice
+                        errors.AddIssue(dataFile, ViewMode.Information, Translator.Translate("Signal Timings"), issue.Message, "Signal Timings", controllerStream)
+                    Case Global.Validation.ValidationIssue.Severity.Violation
+                        ' A violation is reported as Critical2 only when AutoRedistribute is on
                         ' for this stream. Otherwise it counts as an error. A severity not listed
                         ' here adds nothing.
                         If autoRedistribute Then

@@ -29,7 +29,7 @@ Friend Class SignalTimingsValidator
 
             For Each stage As LibraryStage In stream.StageLibrary.LibraryStages
                 For Each current2 As String In stage.PhasesInStage.ValueCsv
-                    If stream.phaseObj(current2) Is Nothing Then
+                    If stream.getPhaseObj(current2) Is Nothing Then
                         issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Translator.Translate("Signal Timings"), New Object(-1) {}), String.Format(Translator.Translate("Controller Stream {0}: The phase {1} specified in Library Stage {2} is missing"), streamId, current2, stage.UniqueID.Value), "Signal Timings", stage)
                     End If
                 Next
@@ -41,7 +41,7 @@ Friend Class SignalTimingsValidator
                 Dim value As String = delay.Phase.Value
                 Dim value2 As String = delay.FromStage.Value
                 Dim value3 As String = delay.ToStage.Value
-                If value <> "" AndAlso stream.phaseObj(value) Is Nothing Then
+                If value <> "" AndAlso stream.getPhaseObj(value) Is Nothing Then
                     issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, Translator.Translate("Signal Timings"), String.Format(Translator.Translate("Controller Stream {0}: Delay {1}->{2}; Phase ""{3}"" is missing"), New Object() {streamId, value2, value3, value}), "Signal Timings", delay)
                 End If
                 If stream.getLibraryStageObjByID(value2) Is Nothing Then

@@ -227,6 +227,13 @@ Public Class Network
         Return PedestrianCrossings.PedestrianCrossings(id.PedestrianId)
     End Function
 
+    ''' <summary>The crossing side named by the pedestrian and side parts of the ID, or Nothing when either is missing.</summary>
+    Public Function FindPedestrianCrossingSide(ByVal id As App.TransytHelpers.PedestrianSideId) As Side
+        Dim crossing As PedestrianCrossing = FindPedestrianCrossing(id)
+        If crossing Is Nothing Then Return Nothing
+        Return crossing.Sides.FirstOrDefault(Function(side) side.UniqueID.Value = id.SideId)
+    End Function
+
     Public Function GetAllArms() As List(Of Arm)
         Return Arms.Arms.ToList()
     End Function
