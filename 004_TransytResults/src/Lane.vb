@@ -276,7 +276,7 @@ Public Class Lane
 
         For Each queuedVeh As Vehicle In _queue
             Dim adjustment As VehiclePcuDelay = DelayUpdater.GetLaneDelayAdjustment(context, timeStep, queuedVeh)
-            _accumulatedDelay = VehiclePcuDelay.Add(_accumulatedDelay, adjustment)
+            _accumulatedDelay = _accumulatedDelay + adjustment
         Next
 
         timeSegmentData.AccumulateIntegratedQueue(_accumulatedDelay.veh, _accumulatedDelay.pcu, timeStep.Trial)
@@ -631,7 +631,7 @@ Public Class Lane
         ' Update delays
         DelayUpdater.ApplyLaneDelay(timeStep, departingVeh, Me, True)
         DelayUpdater.ApplyStreamDelay(timeStep, departingVeh, ParentStream, True)
-        ParentStream.TimesegmentDelay = VehiclePcuDelay.Add(ParentStream.TimesegmentDelay, DelayUpdater.GetStreamDelayAdjustment(context, timeStep, vehicle))
+        ParentStream.TimesegmentDelay = ParentStream.TimesegmentDelay + DelayUpdater.GetStreamDelayAdjustment(context, timeStep, vehicle)
 
         ' An empty queue resets the give-way state. In mode Exponential the vehicle that just left is
         ' remembered for the next give-way calculation.

@@ -642,7 +642,7 @@ Namespace TransytImport
                 links.Add(routeLinkId)
             Next
 
-            collection.Links.ValueCsv = links
+            collection.CollectionItems.ValueCsv = links
             ' The description starts right after the last link id. With 3 links it starts at 3 * 5
             ' + 16 = 31.
             collection.Description.Value = _importSettings.GetStringField(_importSettings.GetIntField(11, 5) * 5 + 16, 255)

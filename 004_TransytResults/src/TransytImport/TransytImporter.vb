@@ -1361,8 +1361,8 @@ Namespace TransytImport
 
             Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "R")
 
-            Dim linksAndStreamsA As List(Of String) = linksInA.Links.ValueCsv
-            Dim linksAndStreamsB As List(Of String) = linksInB.Links.ValueCsv
+            Dim linksAndStreamsA As List(Of String) = linksInA.CollectionItems.ValueCsv
+            Dim linksAndStreamsB As List(Of String) = linksInB.CollectionItems.ValueCsv
 
             For index1 As Integer = 0 To 6
                 Dim offset As Integer = 11 + (index1 * 2 * 5)
@@ -1381,8 +1381,8 @@ Namespace TransytImport
                 End If
             Next
 
-            linksInA.Links.ValueCsv = linksAndStreamsA
-            linksInB.Links.ValueCsv = linksAndStreamsB
+            linksInA.CollectionItems.ValueCsv = linksAndStreamsA
+            linksInB.CollectionItems.ValueCsv = linksAndStreamsB
         End Sub
 
         ''' <summary>
@@ -1415,8 +1415,8 @@ Namespace TransytImport
 
                 If (hasLinks) Then
 
-                    Dim linksAndStreamsA As List(Of String) = linksInA.Links.ValueCsv
-                    Dim linksAndStreamsB As List(Of String) = linksInB.Links.ValueCsv
+                    Dim linksAndStreamsA As List(Of String) = linksInA.CollectionItems.ValueCsv
+                    Dim linksAndStreamsB As List(Of String) = linksInB.CollectionItems.ValueCsv
 
                     For index1 As Integer = 0 To 6
                         Dim offset As Integer = 6 + (index1 * 2 * 5)
@@ -1432,8 +1432,8 @@ Namespace TransytImport
                         End If
                     Next
 
-                    linksInA.Links.ValueCsv = linksAndStreamsA
-                    linksInB.Links.ValueCsv = linksAndStreamsB
+                    linksInA.CollectionItems.ValueCsv = linksAndStreamsA
+                    linksInB.CollectionItems.ValueCsv = linksAndStreamsB
                 End If
 
 

@@ -276,7 +276,7 @@ Namespace App.Results
                 networkResults_loopVariable.CycleTimeUsed.Value = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value
                 ' The total delay combines the uniform and the random-plus-oversaturation delay of
                 ' the totalled result.
-                networkResults_loopVariable.TotalNetworkDelay.Value = PcuDelayRate.Add(networkResults_loopVariable.StopsAndDelays.UniformDelay.Value, networkResults_loopVariable.StopsAndDelays.RandomPlusOversatDelay.Value)
+                networkResults_loopVariable.TotalNetworkDelay.Value = networkResults_loopVariable.StopsAndDelays.UniformDelay.Value + networkResults_loopVariable.StopsAndDelays.RandomPlusOversatDelay.Value
                 networkResults_loopVariable.HighestDOS.Value = networkResults_loopVariable.FlowsAndSignals.DegreeOfSaturation.Value
 
                 ' Starting at 0 with a strict ">" means LTSWithHighestDOS stays empty when no
@@ -449,7 +449,7 @@ Namespace App.Results
             ' Every collection segment gets the demand set start time, with no per-segment offset.
             collectionResults_0.ModellingStartTime.Value = StartDateTime
             collectionResults_0.CycleTimeUsed.Value = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value
-            collectionResults_0.TotalNetworkDelay.Value = PcuDelayRate.Add(collectionResults_0.StopsAndDelays.UniformDelay.Value, collectionResults_0.StopsAndDelays.RandomPlusOversatDelay.Value)
+            collectionResults_0.TotalNetworkDelay.Value = collectionResults_0.StopsAndDelays.UniformDelay.Value + collectionResults_0.StopsAndDelays.RandomPlusOversatDelay.Value
             collectionResults_0.HighestDOS.Value = collectionResults_0.FlowsAndSignals.DegreeOfSaturation.Value
 
             Dim SpareVarDOS As Double = 0

@@ -62,7 +62,7 @@ Namespace Model.PedestrianCrossing
 
             'Create a queue that grows as time interval (Queue delay)
             Dim pcuLength As FrameworkModelUnits.UnitDistance = intergreenPeriodDataIn.PcuLength
-            Dim CT_Condition As DelayMetrics.AverageDelayPerVeh = DelayMetrics.PcuTotalDelay.DivideToAverage(queueDelay.Delay, queueDelay.Queue)
+            Dim CT_Condition As DelayMetrics.AverageDelayPerVeh = queueDelay.Delay / queueDelay.Queue
             ' The division runs first. An empty queue then replaces its result with a zero average
             ' delay.
             If queueDelay.Queue.value = 0 Then CT_Condition = New DelayMetrics.AverageDelayPerVeh(0, Kind.Seconds)

@@ -65,7 +65,7 @@ Namespace Model.Pedestrians
             Do
                 Dim demand As Double = Me.CurrentStep.Demands(Cpdm.Timing.ModuloWrapper.WrapIntoRange(i, timeSteps))
                 queue += demand * Me._network.InputData.TimestepLength.second
-                timeCondition = DelayMetrics.PcuTotalDelay.Add(timeCondition, New DelayMetrics.PcuTotalDelay(queue, Kind.Seconds))
+                timeCondition = timeCondition + New DelayMetrics.PcuTotalDelay(queue, Kind.Seconds)
                 If Not (i < System.Math.Min(timestepEnd, Me.CurrentStep.StartIndex + timeSteps)) Then Exit Do
                 i += 1
             Loop

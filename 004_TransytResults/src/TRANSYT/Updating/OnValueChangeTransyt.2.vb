@@ -121,7 +121,7 @@ Partial Public Class OnValueChangeTransyt
                          Function(p) p.ExitC)
 
         ' From here on the fields go to ReplaceCsvValues rather than ReplaceStringValues.
-        ReplaceCsvValues(movementCollections, pathToMetaString, pathToChangedValue, Function(p) p.Links)
+        ReplaceCsvValues(movementCollections, pathToMetaString, pathToChangedValue, Function(p) p.CollectionItems)
 
         ReplaceCsvValues(movementsCFPGraphs, pathToMetaString, pathToChangedValue, Function(p) p.LinksAndTrafficStreams)
 

@@ -70,7 +70,7 @@ Partial Public Class OnValueChangeTransyt
         ReplaceStringValues(tJunctions, prefix, suffix, Function(x) x.DisplayName, Function(x) x.InnerMinTimeGap, Function(x) x.InnerMinTimeHeadway, Function(x) x.MajorAdjustedTimeGap, Function(x) x.MajorAdjustedTimeMinHeadway, Function(x) x.MajorCapacityAdjustmentFactor, Function(x) x.MinorAdjustedTimeHeadway, Function(x) x.MinorAdjustedTimeMajorMinTimeGap, Function(x) x.MinorAdjustedTimeMinTotalTimeGap)
         ' These fields are handled as comma-separated lists by ReplaceCsvValues rather than as
         ' single strings.
-        ReplaceCsvValues([Collections], prefix, suffix, Function(x) x.Reference)
+        ReplaceCsvValues([Collections], prefix, suffix, Function(x) x.CollectionItems)
         ReplaceCsvValues(cfpGraphs, prefix, suffix, Function(x) x.Reference)
         ReplaceCsvValues(locations, prefix, suffix, Function(x) x.Reference, Function(x) x.OriginZone)
     End Sub

@@ -28,6 +28,12 @@ Public Class Collection
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property CollectionItems As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultantPedCrossings As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultantControllerStreams As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property IncludeInReport As DataTypes.BoolDataItem
     Private WithEvents _Resultss As Core.TimeSegmentCollection(Of CollectionResults)
     <Core.CollectionItem(True, True)>
@@ -50,12 +56,18 @@ Public Class Collection
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, "ID")
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _Description = New Framework.DataModel.Types.MetaString(Me, "Description")
+        _CollectionItems = New Framework.DataModel.Types.MetaCSV(Me, "CollectionItems")
+        _ResultantPedCrossings = New Framework.DataModel.Types.MetaCSV(Me, "ResultantPedCrossings")
+        _ResultantControllerStreams = New Framework.DataModel.Types.MetaCSV(Me, "ResultantControllerStreams")
         _IncludeInReport = New DataTypes.BoolDataItem(Me, "IncludeInReport")
         _Resultss = New Core.TimeSegmentCollection(Of CollectionResults)(Me, "Results")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CollectionItems)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultantPedCrossings)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ResultantControllerStreams)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInReport)
         End If
         HookChildren()
@@ -70,6 +82,9 @@ Public Class Collection
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._UniqueID.Schema)
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _Description = New Framework.DataModel.Types.MetaString(Me, itemToClone._Description.Schema)
+        _CollectionItems = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._CollectionItems.Schema)
+        _ResultantPedCrossings = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ResultantPedCrossings.Schema)
+        _ResultantControllerStreams = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ResultantControllerStreams.Schema)
         _IncludeInReport = New DataTypes.BoolDataItem(Me, itemToClone._IncludeInReport.Schema)
         _Resultss = New Core.TimeSegmentCollection(Of CollectionResults)(Me, itemToClone._Resultss.Schema)
         HookChildren()
@@ -77,9 +92,9 @@ Public Class Collection
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _IncludeInReport}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _CollectionItems, _ResultantPedCrossings, _ResultantControllerStreams, _IncludeInReport}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "IncludeInReport"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "CollectionItems", "ResultantPedCrossings", "ResultantControllerStreams", "IncludeInReport"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
