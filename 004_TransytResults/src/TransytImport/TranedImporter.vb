@@ -634,7 +634,7 @@ Namespace TransytImport
 
         Private Sub ReadRouteCard()
             Dim routeId As Integer = _importSettings.GetIntField(6, 5)
-            Dim collection As TRANSYTDataModel.TRANSYTData.Collection = method_8(routeId.ToString)
+            Dim collection As TRANSYTDataModel.TRANSYTData.Collection = GetOrAddCollection(routeId.ToString)
 
             Dim links As New List(Of String)
             For index As Integer = 1 To _importSettings.GetIntField(11, 5)

@@ -662,7 +662,7 @@ Namespace TransytImport
             ' set up the controller stream , phases and library stages need adding 
             Dim controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = GetOrAddControllerStream(thisStage.NodeID)
 
-            method_9(thisStage.NodeID)
+            GetOrAddTrafficNode(thisStage.NodeID)
 
             If thisStage.IsEnabled Then
                 controllerStream.UseSequenceObj.MultipleCycling.Value = BendContracts.CyclingMultiplicity.CyclingMultiplicityValue.[Double]
@@ -1357,9 +1357,9 @@ Namespace TransytImport
         Private Sub ProcessLinkSequences()
             Dim nodeId As Integer = _importSettings.GetIntField(6, 5)
 
-            Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "F")
+            Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "F")
 
-            Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "R")
+            Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "R")
 
             Dim linksAndStreamsA As List(Of String) = linksInA.CollectionItems.ValueCsv
             Dim linksAndStreamsB As List(Of String) = linksInB.CollectionItems.ValueCsv
@@ -1399,8 +1399,8 @@ Namespace TransytImport
 
             If (Not hasLinks) Then
                 Dim nodeId As Integer = _importSettings.GetIntField(6, 5)
-                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "F")
-                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "R")
+                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "F")
+                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "R")
                 linksInA.Description.Value = _importSettings.GetPreviousLine()
                 linksInB.Description.Value = _importSettings.GetPreviousLine()
             Else
@@ -1408,8 +1408,8 @@ Namespace TransytImport
                 ' Cards with links use collections named "<n>RF" and "<n>RR", where n is the
                 ' counter. Their link pairs start at field 6, not 11 as on card 42.
                 Dim id As String = sequenceCounter.ToString & "R"
-                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(id & "F")
-                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(id & "R")
+                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(id & "F")
+                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(id & "R")
                 linksInA.Description.Value = _importSettings.GetPreviousLine()
                 linksInB.Description.Value = _importSettings.GetPreviousLine()
 

@@ -110,7 +110,7 @@ Partial Friend Class RouteCreator
         Dim collections As TransytResults.NetworkCollections = dataFileTransyt.TransytData.Network.Collections
         Dim schema As SchemaModel.SchemaElement = collections.Collections.Schema
         ' The rule is checked before an ID is generated, so a refused add creates nothing.
-        If Not DataFileRules.RuleRegistry.AddRemoveRules.CanAddCollection(dataFileTransyt, collections, schema) Then
+        If Not DataFileRules.RuleRegistry.AddRemoveRules.CanAddToNode(dataFileTransyt, collections, schema) Then
             MsgBox(Translator.Translate("Cannot add any more collections to this file."), MsgBoxStyle.Information)
             Exit Sub
         End If

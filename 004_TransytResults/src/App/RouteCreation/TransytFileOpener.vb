@@ -24,7 +24,7 @@ Namespace App.RouteCreation
                 ' leaves the file as saved.
                 Case App.Serialization.UpgradeMessages2.MessageLevel.Change, App.Serialization.UpgradeMessages2.MessageLevel.Warning
                     '16.4.3.1 - Align bus and tram accel defaults, if equal previous default change to new default
-                    Dim transytFile As TRANSYT.DataFileNS.DataFileTransyt = CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt)
+                    Dim transytFile As Global.TRANSYT.DataFileNS.DataFileTransyt = CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
                     ' Only the network-wide bus and tram parameters are changed. Per-stream and
                     ' per-link values keep their saved values.
                     SetAccelForOneTo16415(transytFile.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters)
@@ -34,7 +34,7 @@ Namespace App.RouteCreation
             Select Case App.Serialization.UpgradeMessages2.CompareVersions(attVersionSavedFrom, "15.5.2.0")
                 Case App.Serialization.UpgradeMessages2.MessageLevel.Change, App.Serialization.UpgradeMessages2.MessageLevel.Warning
                     '16.5.1.2 - Turn off UseChileanPDM for all older files
-                    Dim transytFile As TRANSYT.DataFileNS.DataFileTransyt = CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt)
+                    Dim transytFile As Global.TRANSYT.DataFileNS.DataFileTransyt = CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
                     ' The option is forced off whatever value was saved.
                     transytFile.TransytData.Network.NetworkOptions.TrafficOptions.UseChileanPDM.Value = False
             End Select
@@ -70,7 +70,7 @@ Namespace App.RouteCreation
             End If
             ' Any other extension, or a .t15 file that neither importer returned, is opened as a
             ' native file.
-            Return New TRANSYT.DataFileNS.DataFileTransyt(filePath, automatedTest)
+            Return New Global.TRANSYT.DataFileNS.DataFileTransyt(filePath, automatedTest)
 
 
         End Function
@@ -80,7 +80,7 @@ Namespace App.RouteCreation
                 ' This opener has no GUI, so it can only create a blank file.
                 Throw New NotImplementedException("Welcome Screen is not supported in non GUI mode.")
             End If
-            Return New TRANSYT.DataFileNS.DataFileTransyt(True)
+            Return New Global.TRANSYT.DataFileNS.DataFileTransyt(True)
         End Function
     End Class
 End Namespace

@@ -253,37 +253,37 @@ Namespace App.TrafficStreamValidation
 
                 If field.Equals(flowResults.BusFlowInPCU) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow In"), busname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
                 If field.Equals(flowResults.BusFlowInVeh) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow In"), busname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
                 If field.Equals(flowResults.BusFlowOutPCU) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow Out"), busname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
                 If field.Equals(flowResults.BusFlowOutVeh) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow Out"), busname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
 
 
                 If field.Equals(flowResults.TramFlowInPCU) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow In"), tramname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
                 If field.Equals(flowResults.TramFlowInVeh) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow In"), tramname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
                 If field.Equals(flowResults.TramFlowOutPCU) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow Out"), tramname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
                 If field.Equals(flowResults.TramFlowOutVeh) Then
                     display.DisplayName = String.Format(Translator.Translate("{0} Flow Out"), tramname)
-                    display.Tooltip = TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
+                    display.Tooltip = Global.TRANSYT.Presentation.FieldPresentationRulesTransyt.FormatTooltip(dataFile, display.Tooltip)
                 End If
 
                 If field.Equals(flowResults.NormalFlowInPCU) Or
