@@ -651,8 +651,8 @@ Namespace PerformanceCalculation
                 For Each toPhase As PhaseMapping In phasesByTransytId.Values
                     Mid(line, 5, 1) = "4"
                     column = CInt(IIf(toPhase.PhaseIndex < 15, toPhase.PhaseIndex, toPhase.PhaseIndex - 15 + 1))
-                    Dim intergreen As IGelement = signalController.IntergreenMatrix.method_1(fromPhase.TransytPhaseId, toPhase.TransytPhaseId)
-                    Dim reverseIntergreen As IGelement = signalController.IntergreenMatrix.method_1(toPhase.TransytPhaseId, fromPhase.TransytPhaseId)
+                    Dim intergreen As IGelement = signalController.IntergreenMatrix.FromToElement(fromPhase.TransytPhaseId, toPhase.TransytPhaseId)
+                    Dim reverseIntergreen As IGelement = signalController.IntergreenMatrix.FromToElement(toPhase.TransytPhaseId, fromPhase.TransytPhaseId)
                     Dim intergreenValue As Integer = -1
                     Dim reverseIntergreenValue As Integer = -1
                     If reverseIntergreen IsNot Nothing Then

@@ -758,7 +758,7 @@ Friend Class DiagramPainter
                 For Each period In phaseFrom.GreenPeriods
                     period.EndStage.FindPreviousStage(Controller.ResultantStages)
                     Dim flag As Boolean = period.EndStage.LibraryStage.PhaseIds.Contains(phaseTo.Id)
-                    Dim flag2 As Boolean = SignalsValidation.CheckIntergreen(Controller, phaseFrom, phaseTo, period) <> IntergreenIssue.None
+                    Dim flag2 As Boolean = SignalsValidation.CheckIntergreen(Controller, phaseFrom, phaseTo, period) <> SignalsValidation.IntergreenCheckResult.None
                     ' The intergreen is shown when the to-phase is in the period's end stage, when
                     ' the intergreen check reports an issue, or when ShowAllIntergreens is set. A
                     ' zero value is hidden unless it has an issue or ShowZeroIntergreens is set.
@@ -904,7 +904,7 @@ Friend Class DiagramPainter
         RightLabelWidth = 20
         For Each record In BuildColumns().Values
             LabelWidth = Math.Max(LabelWidth, CInt(ColorPalette.MeasureText(record._phaseId, font, g).Width + 10.0!))
-            For Each text In record._names.Values
+            For Each text As String In record._names.Values
                 RightLabelWidth = Math.Max(RightLabelWidth, CInt(ColorPalette.MeasureText(text, font, g).Width + 10.0!))
             Next
         Next

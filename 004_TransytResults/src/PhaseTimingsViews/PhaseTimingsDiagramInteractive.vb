@@ -71,7 +71,7 @@ Friend Class PhaseTimingsDiagramInteractive
     Public Sub New()
         InitializeComponent()
 
-        Me._timings = New DiagramPainter(DrawStyle.Standard)
+        Me._timings = New DiagramPainter(DrawStyle.Normal)
 
     End Sub
 
@@ -527,7 +527,7 @@ Friend Class PhaseTimingsDiagramInteractive
     Private Sub mnuRemoveGreenPeriod_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuRemoveGreenPeriod.Click
         ' Confirmation is asked only in library stage mode. Any answer other than Cancel removes
         ' the period.
-        If Me._timings.Controller.SignalsManipulationMode <> SignalsManipulationMode.LibraryStages OrElse MsgBox(Localisation.Translator.Translate("Warning, Removing a Green Period will alter your Library Stages and so any other Stage Sequences containing those Library Stages will change. Continue ?"), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, Localisation.Translator.Translate("Remove Green Period")) <> MsgBoxResult.Cancel Then
+        If Me._timings.Controller.SignalsManipulationMode <> App.SignalDefaults.StreamSettingsConverter.ManipulationMode.Off OrElse MsgBox(Localisation.Translator.Translate("Warning, Removing a Green Period will alter your Library Stages and so any other Stage Sequences containing those Library Stages will change. Continue ?"), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, Localisation.Translator.Translate("Remove Green Period")) <> MsgBoxResult.Cancel Then
             StageTimingTools.RemoveGreenPeriod(Me._timings.Controller, Me._contextGreenPeriod)
             RaiseEvent TimingsChangeFinished(True, True)
         End If

@@ -319,7 +319,7 @@ Namespace TransytImport
         ''' separate elements.
         ''' </summary>
         Friend Function GetOrAddIntergreen(controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream, fromPhase As String, toPhase As String) As TRANSYTDataModel.TRANSYTData.IGelement
-            Dim ige As TRANSYTDataModel.TRANSYTData.IGelement = controllerStream.IntergreenMatrix.GetIntergreen(fromPhase, toPhase)
+            Dim ige As TRANSYTDataModel.TRANSYTData.IGelement = controllerStream.IntergreenMatrix.FromToElement(fromPhase, toPhase)
 
             If ige IsNot Nothing Then
                 Return ige

@@ -479,9 +479,9 @@ Namespace App.SignalDefaults
             If stage.Equals(nextStage) Then Exit Sub
             Dim xsequence As TRANSYTDataModel.TRANSYTData.StageSequence = signalManip.XSequence
             Dim Ids As List(Of String) = xsequence.StageIDs.ValueCsv
-            Dim stageEnds As List(Of Integer) = xsequence.StageEnds.ValueCsv
+            Dim stageEnds As List(Of String) = xsequence.StageEnds.ValueCsv
             Dim cyclingIds As List(Of String) = xsequence.MultipleCyclingStageIDs.ValueCsv
-            Dim cyclingEnds As List(Of Integer) = xsequence.MultipleCyclingStageEnds.ValueCsv
+            Dim cyclingEnds As List(Of String) = xsequence.MultipleCyclingStageEnds.ValueCsv
 
             Dim resultantStageList As List(Of TransytSignals.Model.GuiResultantStage) = New List(Of TransytSignals.Model.GuiResultantStage)(signalManip.ResultantStages)
             Dim stageIdTemp As String = Ids(signalManip.ResultantStages.IndexOf(stage))
@@ -681,7 +681,7 @@ Namespace App.SignalDefaults
 
             If targetStage Is Nothing Then Return Nothing
 
-            Dim dataController As TRANSYTDataModel.TRANSYTData.ControllerStream = signalManip.DataFile.vmethod_18(signalManip.XSignalController.Optimisation.ControllerStream2.Value)
+            Dim dataController As TRANSYTDataModel.TRANSYTData.ControllerStream = signalManip.DataFile.FindByName(signalManip.XSignalController.Optimisation.ControllerStream2.Value)
             If dataController Is Nothing Then Return Nothing
 
             Dim resultantStage As TRANSYTDataModel.TRANSYTData.ResultantStage = Nothing

@@ -35,7 +35,7 @@ Namespace App.SignalStages
         Dim col As Integer = 1
         Phs.Add(cur, phase.UniqueID.Value)
         For Each phase2 As SignalPhase In phases.Phases
-          Dim val As IGelement = controllerStream.IntergreenMatrix.method_1(phase.UniqueID.Value, phase2.UniqueID.Value)
+          Dim val As IGelement = controllerStream.IntergreenMatrix.FromToElement(phase.UniqueID.Value, phase2.UniqueID.Value)
           ' True only for an intergreen of exactly -1, meaning no intergreen for that ordered
           ' pair.
           conmat(cur, col) = (val.Value.Value = -1)
@@ -275,8 +275,8 @@ Namespace App.SignalStages
       For row As Integer = 1 To Phases
         For col As Integer = 1 To row
           'set elements from the intergreen matrix
-          Dim item1 As IGelement = controllerStream.IntergreenMatrix.method_1(PhsIDs(row - 1), PhsIDs(col - 1))
-          Dim item2 As IGelement = controllerStream.IntergreenMatrix.method_1(PhsIDs(col - 1), PhsIDs(row - 1))
+          Dim item1 As IGelement = controllerStream.IntergreenMatrix.FromToElement(PhsIDs(row - 1), PhsIDs(col - 1))
+          Dim item2 As IGelement = controllerStream.IntergreenMatrix.FromToElement(PhsIDs(col - 1), PhsIDs(row - 1))
 
           Dim v1 As Integer = -1
           Dim v2 As Integer = -1

@@ -211,7 +211,7 @@ Friend Class StagePlanBuilder
             Dim following As IntervalBoundary = boundaries(nextIndex)
             ' A stage is a rising edge directly followed by a falling edge in boundary order,
             ' running from the rise time to the fall time.
-            If current.Polarity = Polarity.Rising And following.Polarity = Polarity.Falling Then
+            If current.BoundaryType = Polarity.Rising And following.BoundaryType = Polarity.Falling Then
                 Dim activeGreenPeriods As List(Of PhaseGreenPeriod) = GetActiveGreenPeriods(boundaries, following)
                 Dim phaseIds As New List(Of String)
                 For Each greenPeriod In activeGreenPeriods
@@ -319,12 +319,12 @@ Friend Class StagePlanBuilder
         Dim activeGreenPeriods As New List(Of PhaseGreenPeriod)
         Dim startedGreenPeriods As New List(Of PhaseGreenPeriod)
         Do
-            If current.Polarity = Polarity.Rising Then
+            If current.BoundaryType = Polarity.Rising Then
                 If Not startedGreenPeriods.Contains(current.GreenPeriod) AndAlso current.GreenPeriod IsNot Nothing Then
                     startedGreenPeriods.Add(current.GreenPeriod)
                 End If
             End If
-            If current.Polarity = Polarity.Falling AndAlso Not startedGreenPeriods.Contains(current.GreenPeriod) AndAlso current.GreenPeriod IsNot Nothing Then
+            If current.BoundaryType = Polarity.Falling AndAlso Not startedGreenPeriods.Contains(current.GreenPeriod) AndAlso current.GreenPeriod IsNot Nothing Then
                 activeGreenPeriods.Add(current.GreenPeriod)
             End If
             current = current.GetNext(boundaries)

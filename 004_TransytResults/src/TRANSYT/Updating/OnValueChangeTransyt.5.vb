@@ -129,7 +129,7 @@ Partial Public Class OnValueChangeTransyt
             resultantStagesDataModels.ApplyFirstStageSequence()
             ' With no manipulation mode, the edit stays as entered. Nothing dependent is
             ' recalculated and nothing is saved.
-            If resultantStagesDataModels.SignalsManipulationMode = SignalControllerModel.enumSignalsManipulationMode.noMode Then
+            If resultantStagesDataModels.SignalsManipulationMode = StreamSettingsConverter.ManipulationMode.Off Then
                 Return
             End If
 
@@ -155,7 +155,7 @@ Partial Public Class OnValueChangeTransyt
 
             Dim resultantStagesDataModels As New SignalControllerModel(dataFileTransyt, updatedGreenPeriod.Parent.Parent.Parent.Parent)
             resultantStagesDataModels.ApplyFirstStageSequence()
-            If resultantStagesDataModels.SignalsManipulationMode = SignalControllerModel.enumSignalsManipulationMode.noMode Then
+            If resultantStagesDataModels.SignalsManipulationMode = StreamSettingsConverter.ManipulationMode.Off Then
                 Return
             End If
 
