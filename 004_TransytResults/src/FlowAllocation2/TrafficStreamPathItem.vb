@@ -49,7 +49,7 @@ Namespace FlowAllocation2
             ' Per-type flows are written only for the stream vehicle types. The totals below still
             ' add up all four kinds.
             For Each vehType In VehicleTypeHelper.StreamVehicleTypes()
-                _trafficStream.GetFlowAt(index).setFlow(vehType, flowIn(vehType))
+                _trafficStream.GetFlowAt(index).SetFlow(vehType, flowIn(vehType))
             Next
             _trafficStream.GetFlowAt(index).TotalFlowPCU.Value = flowIn.TotalFlow.pcu
             _trafficStream.GetFlowAt(index).TotalFlowVeh.Value = flowIn.TotalFlow.veh

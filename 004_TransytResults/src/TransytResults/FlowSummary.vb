@@ -30,6 +30,18 @@ Public Class FlowSummary
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property TotalFlowVeh As DataTypes.FlowNode
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property NormalFlowPCU As DataTypes.FlowPcuNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property NormalFlowVeh As DataTypes.FlowNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property BusFlowPCU As DataTypes.FlowPcuNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property BusFlowVeh As DataTypes.FlowNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property TramFlowPCU As DataTypes.FlowPcuNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property TramFlowVeh As DataTypes.FlowNode
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property PCUFactor As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
@@ -48,6 +60,12 @@ Public Class FlowSummary
         _TotalFlow = New DataTypes.PcuFlowItem(Me, "TotalFlow")
         _TotalFlowPCU = New DataTypes.FlowPcuNode(Me, "TotalFlowPCU")
         _TotalFlowVeh = New DataTypes.FlowNode(Me, "TotalFlowVeh")
+        _NormalFlowPCU = New DataTypes.FlowPcuNode(Me, "NormalFlowPCU")
+        _NormalFlowVeh = New DataTypes.FlowNode(Me, "NormalFlowVeh")
+        _BusFlowPCU = New DataTypes.FlowPcuNode(Me, "BusFlowPCU")
+        _BusFlowVeh = New DataTypes.FlowNode(Me, "BusFlowVeh")
+        _TramFlowPCU = New DataTypes.FlowPcuNode(Me, "TramFlowPCU")
+        _TramFlowVeh = New DataTypes.FlowNode(Me, "TramFlowVeh")
         _PCUFactor = New DataTypes.DoubleField(Me, "PCUFactor")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
         If SetDefaults Then
@@ -55,6 +73,12 @@ Public Class FlowSummary
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlow)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowPCU)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TotalFlowVeh)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowPCU)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalFlowVeh)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowPCU)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_BusFlowVeh)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowPCU)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TramFlowVeh)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PCUFactor)
         End If
         HookChildren()
@@ -70,6 +94,12 @@ Public Class FlowSummary
         _TotalFlow = New DataTypes.PcuFlowItem(Me, itemToClone._TotalFlow.Schema)
         _TotalFlowPCU = New DataTypes.FlowPcuNode(Me, itemToClone._TotalFlowPCU.Schema)
         _TotalFlowVeh = New DataTypes.FlowNode(Me, itemToClone._TotalFlowVeh.Schema)
+        _NormalFlowPCU = New DataTypes.FlowPcuNode(Me, itemToClone._NormalFlowPCU.Schema)
+        _NormalFlowVeh = New DataTypes.FlowNode(Me, itemToClone._NormalFlowVeh.Schema)
+        _BusFlowPCU = New DataTypes.FlowPcuNode(Me, itemToClone._BusFlowPCU.Schema)
+        _BusFlowVeh = New DataTypes.FlowNode(Me, itemToClone._BusFlowVeh.Schema)
+        _TramFlowPCU = New DataTypes.FlowPcuNode(Me, itemToClone._TramFlowPCU.Schema)
+        _TramFlowVeh = New DataTypes.FlowNode(Me, itemToClone._TramFlowVeh.Schema)
         _PCUFactor = New DataTypes.DoubleField(Me, itemToClone._PCUFactor.Schema)
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, itemToClone._DemandSetDataGroup.Schema)
         HookChildren()
@@ -77,9 +107,9 @@ Public Class FlowSummary
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_AttTimesegment, _TotalFlow, _TotalFlowPCU, _TotalFlowVeh, _PCUFactor, _DemandSetDataGroup}
+        Return New Core.IXmlTextSerializable() {_AttTimesegment, _TotalFlow, _TotalFlowPCU, _TotalFlowVeh, _NormalFlowPCU, _NormalFlowVeh, _BusFlowPCU, _BusFlowVeh, _TramFlowPCU, _TramFlowVeh, _PCUFactor, _DemandSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"@TimeSegment", "TotalFlow", "TotalFlowPCU", "TotalFlowVeh", "PCUFactor", "DemandSetDataGroup"}
+    Private Shared ReadOnly LeafNames As String() = {"@TimeSegment", "TotalFlow", "TotalFlowPCU", "TotalFlowVeh", "NormalFlowPCU", "NormalFlowVeh", "BusFlowPCU", "BusFlowVeh", "TramFlowPCU", "TramFlowVeh", "PCUFactor", "DemandSetDataGroup"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
@@ -154,6 +184,24 @@ Public Class FlowSummary
     End Sub
 
     ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    ''' <summary>
+    ''' Writes one traffic type's flow, in PCU and vehicles: normal, bus or tram. Pedestrians have
+    ''' no flow of their own on a traffic stream, so they change nothing.
+    ''' </summary>
+    Public Sub SetFlow(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType, ByVal flow As ns179.FlowRate)
+        Select Case vehicleType
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind0
+                NormalFlowPCU.Value = flow.pcu
+                NormalFlowVeh.Value = flow.veh
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind1
+                BusFlowPCU.Value = flow.pcu
+                BusFlowVeh.Value = flow.veh
+            Case TRANSYTDataModel.Utilities.VehicleType.Kind2
+                TramFlowPCU.Value = flow.pcu
+                TramFlowVeh.Value = flow.veh
+        End Select
+    End Sub
+
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs)
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
