@@ -58,15 +58,15 @@ Public Class AssignmentFlowResult
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property PedestrianJourneyTime As DataTypes.SecondMetricItemB
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AvgJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property AvgJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.AvgJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property NormalJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property NormalJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.NormalJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BusJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property BusJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.BusJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property TramJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property TramJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.TramJourneyDist
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianJourneyDist As DataTypes.DistanceNode
+    Public ReadOnly Property PedestrianJourneyDist As DataTypes.DistanceNode Implements IFlowAndResult2.PedestrianJourneyDist
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
     Private WithEvents _NormalFlowss As Core.CollectionNode(Of TRANSYTDataModel.TRANSYTData.AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows)

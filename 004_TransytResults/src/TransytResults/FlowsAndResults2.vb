@@ -218,7 +218,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _AvgJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property AvgJourneyDist() As DataTypes.DistanceNode
+	Public ReadOnly Property AvgJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.AvgJourneyDist
 		Get
 			Return _AvgJourneyDist
 		End Get
@@ -226,7 +226,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _NormalJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property NormalJourneyDist() As DataTypes.DistanceNode
+	Public ReadOnly Property NormalJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.NormalJourneyDist
 		Get
 			Return _NormalJourneyDist
 		End Get
@@ -234,7 +234,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _BusJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property BusJourneyDist() As DataTypes.DistanceNode
+	Public ReadOnly Property BusJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.BusJourneyDist
 		Get
 			Return _BusJourneyDist
 		End Get
@@ -242,7 +242,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _TramJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property TramJourneyDist() As DataTypes.DistanceNode
+	Public ReadOnly Property TramJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.TramJourneyDist
 		Get
 			Return _TramJourneyDist
 		End Get
@@ -250,7 +250,7 @@ Public Class FlowsAndResults2
 
 	Private WithEvents _PedestrianJourneyDist As DataTypes.DistanceNode
 	<Core.CollectionItem(True, False)>
-	Public ReadOnly Property PedestrianJourneyDist() As DataTypes.DistanceNode
+	Public ReadOnly Property PedestrianJourneyDist() As DataTypes.DistanceNode Implements IFlowAndResult2.PedestrianJourneyDist
 		Get
 			Return _PedestrianJourneyDist
 		End Get

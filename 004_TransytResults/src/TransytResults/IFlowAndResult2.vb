@@ -28,6 +28,11 @@ Namespace TransytResults
         ReadOnly Property BusJourneyTime As SecondMetricItemB
         ReadOnly Property TramJourneyTime As SecondMetricItemB
         ReadOnly Property PedestrianJourneyTime As SecondMetricItemB
+        ReadOnly Property AvgJourneyDist As DistanceNode
+        ReadOnly Property NormalJourneyDist As DistanceNode
+        ReadOnly Property BusJourneyDist As DistanceNode
+        ReadOnly Property TramJourneyDist As DistanceNode
+        ReadOnly Property PedestrianJourneyDist As DistanceNode
 
     End Interface
 

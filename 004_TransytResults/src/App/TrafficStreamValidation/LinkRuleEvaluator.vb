@@ -43,7 +43,7 @@ Friend Class LinkRuleEvaluator
         If Demand IsNot Nothing Then
             If field.Equals(Demand.TotalFlow) Or field.Equals(Demand.PCUFactor) Then
                 Dim TS_Index As Integer = Demand.AttTimesegment.Value
-                state.DisplayName &= " " & dataFile.TimeSegmentManager.GetTimeSegmentName(TS_Index, False)
+                state.DisplayName &= " " & dataFile.TimeSegmentManager.FormatTimeSegment(TS_Index, False)
                 state.IsVisible = True
                 ' Flat and Gaussian profiles take their input in segment 0 and mark the other
                 ' segments intermediate. Direct profiles do the reverse: each segment from 1
@@ -75,7 +75,7 @@ Friend Class LinkRuleEvaluator
         If DemandSource IsNot Nothing Then
             If field.Equals(DemandSource.TotalFlow) Or field.Equals(DemandSource.PCUFactor) Then
                 Dim TS_Index As Integer = DemandSource.AttTimesegment.Value
-                state.DisplayName &= " " & dataFile.TimeSegmentManager.GetTimeSegmentName(TS_Index, False)
+                state.DisplayName &= " " & dataFile.TimeSegmentManager.FormatTimeSegment(TS_Index, False)
                 state.IsVisible = True
                 Select Case DemandSource.Parent.ProfileType.Value
                     Case ProfileTypeSetting.ProfileType.Flat, ProfileTypeSetting.ProfileType.Gaussian
@@ -330,16 +330,16 @@ Friend Class LinkRuleEvaluator
     Private Shared Function EvaluateLaneRules(ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt, ByVal link As TRANSYTDataModel.TRANSYTData.ILink, ByVal Lane As ILinkTraffic, ByVal field As IXmlTextSerializable, ByVal state As FieldDisplayState) As FieldDisplayState
         ' When the network forces or fixes the traffic model, the lane field shows the network's
         ' choice as read-only text. The "ForceTo" prefix is removed from the model's text, so a
-        ' text of ForceToMinor would read "[Forced to Minor]". Other network settings leave the
+        ' text of ForceToPDM would read "[Forced to PDM]". Other network settings leave the
         ' lane's own value in use.
         If field.Equals(Lane.TrafficModel) Then
             Dim TrafficModel As TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel = dataFile.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel
             Select Case TrafficModel.Value
-                Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.ForceToMajor, TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.ForceToMinor
+                Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.ForceToCTM, TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.ForceToPDM
                     state.OverrideText = String.Format(Localisation.Translator.Translate("[Forced to {0}]"), TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.TrafficModelToText(TrafficModel.Value).Replace("ForceTo", ""))
                     state.MakeReadOnly()
                     state.ShowValue = False
-                Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.Sign2017, TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.MinorLink2017
+                Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM, TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN
                     state.OverrideText = String.Format(Localisation.Translator.Translate("[{0}]"), TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.TrafficModelToText(TrafficModel.Value))
                     state.MakeReadOnly()
                     state.ShowValue = False

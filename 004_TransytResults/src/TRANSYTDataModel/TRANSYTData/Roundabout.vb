@@ -30,6 +30,12 @@ Public Class Roundabout
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property RoundaboutType As TransytResults.RoundaboutTypeProperty
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property RoadSurface As TransytResults.RoadSurfaceProperty
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property InLondon As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ArmOrder As Framework.DataModel.Types.MetaCSV
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property Entries As TransytResults.EntriesContainer
 
     Public Sub New(ByVal parentIn As TransytResults.RoundaboutCopier)
@@ -46,12 +52,18 @@ Public Class Roundabout
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _Description = New Framework.DataModel.Types.MetaString(Me, "Description")
         _RoundaboutType = New TransytResults.RoundaboutTypeProperty(Me, "RoundaboutType")
+        _RoadSurface = New TransytResults.RoadSurfaceProperty(Me, "RoadSurface")
+        _InLondon = New DataTypes.BoolDataItem(Me, "InLondon")
+        _ArmOrder = New Framework.DataModel.Types.MetaCSV(Me, "ArmOrder")
         _Entries = New TransytResults.EntriesContainer(Me, SetDefaults)
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RoundaboutType)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RoadSurface)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InLondon)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ArmOrder)
         End If
         HookChildren()
     End Sub
@@ -66,15 +78,18 @@ Public Class Roundabout
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _Description = New Framework.DataModel.Types.MetaString(Me, itemToClone._Description.Schema)
         _RoundaboutType = New TransytResults.RoundaboutTypeProperty(Me, itemToClone._RoundaboutType.Schema)
+        _RoadSurface = New TransytResults.RoadSurfaceProperty(Me, itemToClone._RoadSurface.Schema)
+        _InLondon = New DataTypes.BoolDataItem(Me, itemToClone._InLondon.Schema)
+        _ArmOrder = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ArmOrder.Schema)
         _Entries = New TransytResults.EntriesContainer(Me, itemToClone._Entries)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _RoundaboutType}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _RoundaboutType, _RoadSurface, _InLondon, _ArmOrder}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "RoundaboutType"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "RoundaboutType", "RoadSurface", "InLondon", "ArmOrder"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Entries}

@@ -28,6 +28,8 @@ Public Class TrafficStreamGiveWayData
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property NumberOfStorageSpaces As DataTypes.IntNode
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property UseConnectorTurningRadius As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property RadiusOfTurn As DataTypes.DistanceNode
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property VisibilityRestricted As DataTypes.BoolDataItem
@@ -62,6 +64,7 @@ Public Class TrafficStreamGiveWayData
         _OpposedTraffic = New TRANSYTDataModel.TRANSYTData.MetaEnumerationGiveWayDataMovementType(Me, "OpposedTraffic")
         _UseRR67 = New DataTypes.BoolDataItem(Me, "UseRR67")
         _NumberOfStorageSpaces = New DataTypes.IntNode(Me, "NumberOfStorageSpaces")
+        _UseConnectorTurningRadius = New DataTypes.BoolDataItem(Me, "UseConnectorTurningRadius")
         _RadiusOfTurn = New DataTypes.DistanceNode(Me, "RadiusOfTurn")
         _VisibilityRestricted = New DataTypes.BoolDataItem(Me, "VisibilityRestricted")
         _VisibilityRestrictedBy = New TransytResults.VisibilityRestrictedByType(Me, "VisibilityRestrictedBy")
@@ -74,6 +77,7 @@ Public Class TrafficStreamGiveWayData
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_OpposedTraffic)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseRR67)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfStorageSpaces)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UseConnectorTurningRadius)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_RadiusOfTurn)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestricted)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VisibilityRestrictedBy)
@@ -92,6 +96,7 @@ Public Class TrafficStreamGiveWayData
         _OpposedTraffic = New TRANSYTDataModel.TRANSYTData.MetaEnumerationGiveWayDataMovementType(Me, itemToClone._OpposedTraffic.Schema)
         _UseRR67 = New DataTypes.BoolDataItem(Me, itemToClone._UseRR67.Schema)
         _NumberOfStorageSpaces = New DataTypes.IntNode(Me, itemToClone._NumberOfStorageSpaces.Schema)
+        _UseConnectorTurningRadius = New DataTypes.BoolDataItem(Me, itemToClone._UseConnectorTurningRadius.Schema)
         _RadiusOfTurn = New DataTypes.DistanceNode(Me, itemToClone._RadiusOfTurn.Schema)
         _VisibilityRestricted = New DataTypes.BoolDataItem(Me, itemToClone._VisibilityRestricted.Schema)
         _VisibilityRestrictedBy = New TransytResults.VisibilityRestrictedByType(Me, itemToClone._VisibilityRestrictedBy.Schema)
@@ -105,9 +110,9 @@ Public Class TrafficStreamGiveWayData
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_OpposedTraffic, _UseRR67, _NumberOfStorageSpaces, _RadiusOfTurn, _VisibilityRestricted, _VisibilityRestrictedBy, _VisibilityRestrictedByLink, _VisibilityRestrictedByTrafficStream, _AnalysisSetDataGroup}
+        Return New Core.IXmlTextSerializable() {_OpposedTraffic, _UseRR67, _NumberOfStorageSpaces, _UseConnectorTurningRadius, _RadiusOfTurn, _VisibilityRestricted, _VisibilityRestrictedBy, _VisibilityRestrictedByLink, _VisibilityRestrictedByTrafficStream, _AnalysisSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"OpposedTraffic", "UseRR67", "NumberOfStorageSpaces", "RadiusOfTurn", "VisibilityRestricted", "VisibilityRestrictedBy", "VisibilityRestrictedByLink", "VisibilityRestrictedByTrafficStream", "AnalysisSetDataGroup"}
+    Private Shared ReadOnly LeafNames As String() = {"OpposedTraffic", "UseRR67", "NumberOfStorageSpaces", "UseConnectorTurningRadius", "RadiusOfTurn", "VisibilityRestricted", "VisibilityRestrictedBy", "VisibilityRestrictedByLink", "VisibilityRestrictedByTrafficStream", "AnalysisSetDataGroup"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_AllMovements}
