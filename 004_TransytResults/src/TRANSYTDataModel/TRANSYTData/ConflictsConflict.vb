@@ -26,11 +26,15 @@ Public Class ConflictsConflict
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ControllingType As TransytResults.ControllingTypeNode
+    Public ReadOnly Property ControllingType As TransytResults.ControllingTypeSetting
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ControllingLink As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ControllingTrafficStream As Framework.DataModel.Types.MetaString
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property PedestrianTrafficDirection As TransytResults.FirstVehicleDirectionSetting
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property VehicleSaturationFlow As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ControllingFromTrafficStream As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
@@ -60,9 +64,11 @@ Public Class ConflictsConflict
         _Schema = parentIn.Schema.Children("Conflict")
         _Index = New DataTypes.ResultIntField(Me, "Index")
         _Description = New Framework.DataModel.Types.MetaString(Me, "Description")
-        _ControllingType = New TransytResults.ControllingTypeNode(Me, "ControllingType")
+        _ControllingType = New TransytResults.ControllingTypeSetting(Me, "ControllingType")
         _ControllingLink = New Framework.DataModel.Types.MetaString(Me, "ControllingLink")
         _ControllingTrafficStream = New Framework.DataModel.Types.MetaString(Me, "ControllingTrafficStream")
+        _PedestrianTrafficDirection = New TransytResults.FirstVehicleDirectionSetting(Me, "PedestrianTrafficDirection")
+        _VehicleSaturationFlow = New DataTypes.FlowPcuNode(Me, "VehicleSaturationFlow")
         _ControllingFromTrafficStream = New Framework.DataModel.Types.MetaString(Me, "ControllingFromTrafficStream")
         _ControllingToTrafficStream = New Framework.DataModel.Types.MetaString(Me, "ControllingToTrafficStream")
         _PercentageOpposing = New DataTypes.IntNode(Me, "PercentageOpposing")
@@ -77,6 +83,8 @@ Public Class ConflictsConflict
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingLink)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingTrafficStream)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianTrafficDirection)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleSaturationFlow)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingFromTrafficStream)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ControllingToTrafficStream)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposing)
@@ -96,9 +104,11 @@ Public Class ConflictsConflict
         _Schema = itemToClone.Schema
         _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _Description = New Framework.DataModel.Types.MetaString(Me, itemToClone._Description.Schema)
-        _ControllingType = New TransytResults.ControllingTypeNode(Me, itemToClone._ControllingType.Schema)
+        _ControllingType = New TransytResults.ControllingTypeSetting(Me, itemToClone._ControllingType.Schema)
         _ControllingLink = New Framework.DataModel.Types.MetaString(Me, itemToClone._ControllingLink.Schema)
         _ControllingTrafficStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._ControllingTrafficStream.Schema)
+        _PedestrianTrafficDirection = New TransytResults.FirstVehicleDirectionSetting(Me, itemToClone._PedestrianTrafficDirection.Schema)
+        _VehicleSaturationFlow = New DataTypes.FlowPcuNode(Me, itemToClone._VehicleSaturationFlow.Schema)
         _ControllingFromTrafficStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._ControllingFromTrafficStream.Schema)
         _ControllingToTrafficStream = New Framework.DataModel.Types.MetaString(Me, itemToClone._ControllingToTrafficStream.Schema)
         _PercentageOpposing = New DataTypes.IntNode(Me, itemToClone._PercentageOpposing.Schema)
@@ -112,9 +122,9 @@ Public Class ConflictsConflict
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_Index, _Description, _ControllingType, _ControllingLink, _ControllingTrafficStream, _ControllingFromTrafficStream, _ControllingToTrafficStream, _PercentageOpposing, _SlopeCoefficient, _UpstreamSignalsVisible, _ConflictShift, _ConflictDuration, _AnalysisSetDataGroup}
+        Return New Core.IXmlTextSerializable() {_Index, _Description, _ControllingType, _ControllingLink, _ControllingTrafficStream, _PedestrianTrafficDirection, _VehicleSaturationFlow, _ControllingFromTrafficStream, _ControllingToTrafficStream, _PercentageOpposing, _SlopeCoefficient, _UpstreamSignalsVisible, _ConflictShift, _ConflictDuration, _AnalysisSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"@Index", "Description", "ControllingType", "ControllingLink", "ControllingTrafficStream", "ControllingFromTrafficStream", "ControllingToTrafficStream", "PercentageOpposing", "SlopeCoefficient", "UpstreamSignalsVisible", "ConflictShift", "ConflictDuration", "AnalysisSetDataGroup"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "Description", "ControllingType", "ControllingLink", "ControllingTrafficStream", "PedestrianTrafficDirection", "VehicleSaturationFlow", "ControllingFromTrafficStream", "ControllingToTrafficStream", "PercentageOpposing", "SlopeCoefficient", "UpstreamSignalsVisible", "ConflictShift", "ConflictDuration", "AnalysisSetDataGroup"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged

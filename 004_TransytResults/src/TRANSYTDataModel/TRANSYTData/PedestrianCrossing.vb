@@ -36,7 +36,17 @@ Public Class PedestrianCrossing
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Length As DataTypes.DistanceNode
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property CruiseTime As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property CruiseSpeed As DataTypes.SpeedNode
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property AllowWalkOnRed As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property NumberOfLanes As DataTypes.IntNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property CrossingWidth As DataTypes.DistanceNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property VehicleBunchingScalingFactor As DataTypes.IntNode
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Signals As PedestrianCrossingSignals
     <Core.CollectionItem(True, False)>
@@ -68,7 +78,12 @@ Public Class PedestrianCrossing
         _CrossingType = New Framework.DataModel.Types.MetaString(Me, "CrossingType")
         _PedestrianCrossingLabel = New Framework.DataModel.Types.MetaString(Me, "PedestrianCrossingLabel")
         _Length = New DataTypes.DistanceNode(Me, "Length")
+        _CruiseTime = New DataTypes.DoubleField(Me, "CruiseTime")
+        _CruiseSpeed = New DataTypes.SpeedNode(Me, "CruiseSpeed")
         _AllowWalkOnRed = New DataTypes.BoolDataItem(Me, "AllowWalkOnRed")
+        _NumberOfLanes = New DataTypes.IntNode(Me, "NumberOfLanes")
+        _CrossingWidth = New DataTypes.DistanceNode(Me, "CrossingWidth")
+        _VehicleBunchingScalingFactor = New DataTypes.IntNode(Me, "VehicleBunchingScalingFactor")
         _Signals = New PedestrianCrossingSignals(Me, SetDefaults)
         _Conflicts = New TransytResults.PedestrianCrossingConflicts(Me, SetDefaults)
         _Netcon = New TransytResults.CrossingNetcon(Me, SetDefaults)
@@ -81,7 +96,12 @@ Public Class PedestrianCrossing
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CrossingType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossingLabel)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Length)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseTime)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CruiseSpeed)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AllowWalkOnRed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfLanes)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CrossingWidth)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleBunchingScalingFactor)
         End If
         HookChildren()
     End Sub
@@ -99,7 +119,12 @@ Public Class PedestrianCrossing
         _CrossingType = New Framework.DataModel.Types.MetaString(Me, itemToClone._CrossingType.Schema)
         _PedestrianCrossingLabel = New Framework.DataModel.Types.MetaString(Me, itemToClone._PedestrianCrossingLabel.Schema)
         _Length = New DataTypes.DistanceNode(Me, itemToClone._Length.Schema)
+        _CruiseTime = New DataTypes.DoubleField(Me, itemToClone._CruiseTime.Schema)
+        _CruiseSpeed = New DataTypes.SpeedNode(Me, itemToClone._CruiseSpeed.Schema)
         _AllowWalkOnRed = New DataTypes.BoolDataItem(Me, itemToClone._AllowWalkOnRed.Schema)
+        _NumberOfLanes = New DataTypes.IntNode(Me, itemToClone._NumberOfLanes.Schema)
+        _CrossingWidth = New DataTypes.DistanceNode(Me, itemToClone._CrossingWidth.Schema)
+        _VehicleBunchingScalingFactor = New DataTypes.IntNode(Me, itemToClone._VehicleBunchingScalingFactor.Schema)
         _Signals = New PedestrianCrossingSignals(Me, itemToClone._Signals)
         _Conflicts = New TransytResults.PedestrianCrossingConflicts(Me, itemToClone._Conflicts)
         _Netcon = New TransytResults.CrossingNetcon(Me, itemToClone._Netcon)
@@ -109,9 +134,9 @@ Public Class PedestrianCrossing
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _TrafficNode, _CrossingType, _PedestrianCrossingLabel, _Length, _AllowWalkOnRed}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _TrafficNode, _CrossingType, _PedestrianCrossingLabel, _Length, _CruiseTime, _CruiseSpeed, _AllowWalkOnRed, _NumberOfLanes, _CrossingWidth, _VehicleBunchingScalingFactor}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "TrafficNode", "CrossingType", "PedestrianCrossingLabel", "Length", "AllowWalkOnRed"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "TrafficNode", "CrossingType", "PedestrianCrossingLabel", "Length", "CruiseTime", "CruiseSpeed", "AllowWalkOnRed", "NumberOfLanes", "CrossingWidth", "VehicleBunchingScalingFactor"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Signals, _Conflicts, _Netcon}
@@ -229,6 +254,13 @@ Public Class PedestrianCrossing
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Sides.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
+
+    ''' <summary>The controller stream named in this crossing's signals, or Nothing.</summary>
+    Public ReadOnly Property ControllerStreamObj As ControllerStream
+        Get
+            Return Parent.Parent.GetControllerStream(Signals.ControllerStream.Value)
+        End Get
+    End Property
 
     ''' <summary>The controller stream's phase that controls this crossing, or Nothing.</summary>
     Public ReadOnly Property PhaseObj As SignalPhase
