@@ -45,6 +45,13 @@ Public Structure Occupancy
     Public Shared Function Divide(l As Occupancy, r As Occupancy) As Double
         Return l.mvarPcu / r.mvarPcu
     End Function
+    ''' <summary>
+    ''' The flow that moves this amount in the given time, e.g. 6 PCU in 2 seconds gives 3 PCU per
+    ''' second.
+    ''' </summary>
+    Public Shared Function Divide(l As Occupancy, r As Cpdm.Units.Duration) As FrameworkModelUnits.Flow.UnitFlowPCU
+        Return New FrameworkModelUnits.Flow.UnitFlowPCU(l.mvarPcu / r.second, Cpdm.Units.Kind.Seconds)
+    End Function
     Public Shared Function Max(l As Occupancy, r As Occupancy) As Occupancy
         Return New Occupancy(Math.Max(l.mvarPcu, r.mvarPcu))
     End Function

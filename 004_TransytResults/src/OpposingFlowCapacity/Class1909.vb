@@ -55,19 +55,19 @@ Namespace OpposingFlowCapacity
             If nlaneS = 2 Then lanesS1 = 1
             If nlaneS = 3 Then lanesL1 = 1
             Dim rampoffType1 As Double = 0
-            If rampoffType = SignalState.RampOfftypeOn Then rampoffType1 = 1
+            If rampoffType = SignalState.OutOfJunction Then rampoffType1 = 1
 
             Dim FLOWUPDirect1 As Double = 0
             Dim FLOWUPREC1 As Double = 0
             ' Each category sets at most one indicator; categories not listed leave both at 0.
-            If upFlowDirType = LinkKind.NET Then FLOWUPDirect1 = 1
-            If upFlowDirType = LinkKind.REC Then FLOWUPREC1 = 1
+            If upFlowDirType = LinkKind.LookRight Then FLOWUPDirect1 = 1
+            If upFlowDirType = LinkKind.LookBoth Then FLOWUPREC1 = 1
 
             Dim FLOWUPLANES1 As Double = 0
             Dim FLOWUPLANES_NONE1 As Double = 0
 
-            If upFlowLanesType = StoplineKind.LT Then FLOWUPLANES1 = 1
-            If upFlowLanesType = StoplineKind.RT Then FLOWUPLANES_NONE1 = 1
+            If upFlowLanesType = StoplineKind.PavementToIsland Then FLOWUPLANES1 = 1
+            If upFlowLanesType = StoplineKind.IslandToPavement Then FLOWUPLANES_NONE1 = 1
 
             ' The hourly upstream flow is divided by 4 here and in gsInCreasing before its
             ' coefficients apply.

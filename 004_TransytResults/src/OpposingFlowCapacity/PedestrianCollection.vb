@@ -36,8 +36,8 @@ Namespace OpposingFlowCapacity
             For i As Integer = firstStep To lastStep
                 Dim opposingFlow As ApproachFlow = trafficCache.GetApproach(ModuloWrapper.WrapIntoRange(i + offset, offset))
                 totalFlow += opposingFlow.Arrivals
-                weightedSpeed += opposingFlow.AverageSpeed * totalFlow.veh.hour
-                speedSum += opposingFlow.AverageSpeed
+                weightedSpeed = Speed.Add(weightedSpeed, Speed.Multiply(opposingFlow.AverageSpeed, totalFlow.veh.hour))
+                speedSum = Speed.Add(speedSum, opposingFlow.AverageSpeed)
                 weightedSatFlow += opposingFlow.SaturationFlow * totalFlow.veh.hour
                 satFlowSum += opposingFlow.SaturationFlow
                 stepsCounted += 1
@@ -69,7 +69,7 @@ Namespace OpposingFlowCapacity
             Dim offset As Integer = pedStopline.InputData._network.TimeSteps
 
             Dim trafficCache As OpposingTrafficCache = pedStopline.PedOpposingTrafficCache
-            Dim WalkOnRed As Double = pedStopline.WalkOnRedData.class2009_0.double_0
+            Dim WalkOnRed As Double = pedStopline.WalkOnRedData.Input._bunchingFactor
             Dim index As Integer = ModuloWrapper.WrapIntoRange(timestep, offset)
             Dim opposingFlow As ApproachFlow = trafficCache.GetApproach(index)
             Dim result As OpposingFlowState = OpposingFlowCalculator.CreateOpposingFlowState(opposingFlow, WalkOnRed)
@@ -101,7 +101,7 @@ Namespace OpposingFlowCapacity
         Public Shared Function NextOpposingFlowState(ByVal previous As OpposingFlowState, ByVal pedStopline As PedestrianStopline, ByVal startStep As Integer, ByVal stepIndex As Integer, ByVal firstStepIndex As Integer) As OpposingFlowState
             Dim offset As Integer = pedStopline.InputData._network.TimeSteps
             Dim trafficCache As OpposingTrafficCache = pedStopline.PedOpposingTrafficCache
-            Dim WalkOnRed As Double = pedStopline.WalkOnRedData.class2009_0.double_0
+            Dim WalkOnRed As Double = pedStopline.WalkOnRedData.Input._bunchingFactor
             ' The previous state must cover exactly the steps before this one, counted from
             ' firstStepIndex; any gap or repeat throws.
             If previous.TimestepsOver + 1 <> stepIndex - firstStepIndex Then
@@ -187,15 +187,15 @@ Namespace OpposingFlowCapacity
         Public Shared Function AdvanceOpposingFlowSummary(ByVal pedAccumulate As OpposingFlowData, ByVal opposingTrafficThisTime As ApproachFlow) As OpposingFlowData
             Dim stepCount As Integer = pedAccumulate.TimestepsOver + 1
             Dim flowDenseCurveFlowCS As FlowRate = pedAccumulate.OpposingFlow * stepCount
-            Dim kph As Speed = pedAccumulate.OpposingVehicleSpeed * flowDenseCurveFlowCS.veh.hour
-            Dim kph2 As Speed = pedAccumulate.OpposingVehicleSpeed * stepCount
+            Dim kph As Speed = Speed.Multiply(pedAccumulate.OpposingVehicleSpeed, flowDenseCurveFlowCS.veh.hour)
+            Dim kph2 As Speed = Speed.Multiply(pedAccumulate.OpposingVehicleSpeed, stepCount)
             Dim veh As FlowRate = pedAccumulate.OpposingVehicleSatFlow * flowDenseCurveFlowCS.veh.hour
             Dim veh2 As FlowRate = pedAccumulate.OpposingVehicleSatFlow * stepCount
 
             flowDenseCurveFlowCS += opposingTrafficThisTime.Arrivals
 
-            kph += opposingTrafficThisTime.AverageSpeed * flowDenseCurveFlowCS.veh.hour
-            kph2 += opposingTrafficThisTime.AverageSpeed
+            kph = Speed.Add(kph, Speed.Multiply(opposingTrafficThisTime.AverageSpeed, flowDenseCurveFlowCS.veh.hour))
+            kph2 = Speed.Add(kph2, opposingTrafficThisTime.AverageSpeed)
             veh += opposingTrafficThisTime.SaturationFlow * flowDenseCurveFlowCS.veh.hour
             veh2 += opposingTrafficThisTime.SaturationFlow
             stepCount += 1

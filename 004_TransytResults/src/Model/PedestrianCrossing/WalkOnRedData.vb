@@ -97,7 +97,7 @@ Namespace Model.PedestrianCrossing
                 If nextOpposingTraffic.OpposingFlowVehHour = 0 Then
                     probNoOpposingTraffic = 1
                 End If
-                FrameworkModelUnits.UnitDistance.Divide(FrameworkModelUnits.UnitDistance.Multiply(pcuLength, probNoOpposingTraffic), nextOpposingTraffic.AverageSpeed)
+                FrameworkModelUnits.UnitDistance.Divide(FrameworkModelUnits.UnitDistance.Multiply(pcuLength, probNoOpposingTraffic), nextOpposingTraffic.OpposingVehicleSpeed)
                 ' Elapsed time at the start of this step and at its end. With 2 s timesteps and an
                 ' index of 3, these are 6 s and 8 s.
                 Dim stopPedestrianSafetyMargin As Duration = Duration.Multiply(intergreenPeriodDataIn.TimestepLength, timestepIndex)
@@ -120,9 +120,9 @@ Namespace Model.PedestrianCrossing
                     ' Empty and MixedTraffic currently use the same call. Any other period leaves
                     ' the crossing probability at zero.
                     If period = OpposingFlowCapacity.Colour2.Blue Then
-                        crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._signalState, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._crossingType, walkOnRedData._controlType, walkOnRedData._adultShare, walkOnRedData._over60Share)
+                        crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._trafficDirection, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._lookDirection, walkOnRedData._crossingStyle, walkOnRedData._adultShare, walkOnRedData._over60Share)
                     ElseIf period = OpposingFlowCapacity.Colour2.Amber Then
-                        crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._signalState, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._crossingType, walkOnRedData._controlType, walkOnRedData._adultShare, walkOnRedData._over60Share)
+                        crossingProbability = OpposingFlowCapacity.LogisticModel.ComputeLogitProbability(stopPedestrianSafetyMargin, walkOnRedData._crossingWidth, CT_Condition, walkOnRedData._laneCount, linkTimestep24hr, walkOnRedData._trafficDirection, walkOnRedData._impairedShare, opposingTrafficSafetyMargin, walkOnRedData._lookDirection, walkOnRedData._crossingStyle, walkOnRedData._adultShare, walkOnRedData._over60Share)
                     Else
                         'Do nothing
                     End If
@@ -309,7 +309,7 @@ Namespace Model.PedestrianCrossing
                 ' The conflict's offset shifts the timestep read from its links. CInt rounds a
                 ' fractional offset ratio to the nearest whole timestep, with halves going to the
                 ' even number.
-                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._offset, intergreenPeriodDataIn.TimestepLength)), timeSteps)
+                offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._clearanceTime, intergreenPeriodDataIn.TimestepLength)), timeSteps)
 
                 Dim arrivals_Part As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
 
@@ -318,13 +318,13 @@ Namespace Model.PedestrianCrossing
                     Dim configurationLinkHourlyArrivals As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                     Dim congurationLink24Pcu As ns179.FlowRate2 = ns179.FlowRate2.Zero
 
-                    Select Case obj.ApproachInput._direction
-                        Case NetworkModel.SignalState.Link
-                            configurationLinkHourlyArrivals = New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink._stoplineStates(offsetTimestep).OutFlow, Kind.Seconds)
+                    Select Case obj.ApproachInput._trafficDirection
+                        Case NetworkModel.SignalState.OutOfJunction
+                            configurationLinkHourlyArrivals = New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink._stoplineStates(offsetTimestep)._outFlow, Kind.Seconds)
                             ' Vehicle flow is pcu flow divided by the link's PcuFactor. For
                             ' example, 0.5 pcu/s at 1.25 gives 0.4 veh/s.
                             congurationLink24Pcu = New ns179.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
-                        Case NetworkModel.SignalState.DiversionLink
+                        Case NetworkModel.SignalState.IntoJunction
                             configurationLinkHourlyArrivals = New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink._stoplineStates(offsetTimestep).getSomeKindOfUnifiedResultOutFlow, Kind.Seconds)
                             congurationLink24Pcu = New ns179.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
                         Case Else
@@ -343,13 +343,13 @@ Namespace Model.PedestrianCrossing
                 Dim saturationPart As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
                 Dim saturationPart24Pcu As ns179.FlowRate2 = ns179.FlowRate2.Zero
 
-                Select Case obj.ApproachInput._direction
-                    Case NetworkModel.SignalState.Link
+                Select Case obj.ApproachInput._trafficDirection
+                    Case NetworkModel.SignalState.OutOfJunction
                         saturationPart = obj.ApproachInput._conflictFlow
                         ' The conversion uses the PcuFactor of this conflict's summed arrivals,
                         ' not a single link's factor.
                         saturationPart24Pcu = New ns179.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
-                    Case NetworkModel.SignalState.DiversionLink
+                    Case NetworkModel.SignalState.IntoJunction
                         saturationPart = obj.Stopline.InputData._saturationFlow
                         saturationPart24Pcu = New ns179.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
                     Case Else
