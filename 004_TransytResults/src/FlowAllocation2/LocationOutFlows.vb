@@ -34,11 +34,11 @@ Public Class LocationOutFlows
 
     End Sub
     ''' <summary>
-    ''' The index selects the time-period result through method_1. All four kinds are written first,
+    ''' The index selects the time-period result through GetFlowsAndResultsAt. All four kinds are written first,
     ''' then the totals from TotalFlow.
     ''' </summary>
     Public Sub SetIndex(index As Integer) Implements FlowAllocation2.IFlowAllocation.SetIndex
-        Dim results As TransytResults.FlowResults = _location.method_1(index)
+        Dim results As TransytResults.FlowResults = _location.GetFlowsAndResultsAt(index)
         results.SetFlowOut(TRANSYTDataModel.Utilities.VehicleType.Kind0, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind0))
         results.SetFlowOut(TRANSYTDataModel.Utilities.VehicleType.Kind1, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind1))
         results.SetFlowOut(TRANSYTDataModel.Utilities.VehicleType.Kind2, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind2))

@@ -45,7 +45,7 @@ Friend Class CyclePerformanceCalculator
             If VP IsNot Nothing Then
                 ' This is applied after each sample so the next pass scores the next second of the
                 ' cycle.
-                VP.ControllerStream.UseLastVPValue(1)
+                VP.ControllerStream.ShiftStages(1)
             End If
 
         Next

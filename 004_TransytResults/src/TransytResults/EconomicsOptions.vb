@@ -23,6 +23,8 @@ Public Class EconomicsOptions
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property VehicleMonetaryValueOfDelay As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property PedestrianMonetaryValueOfDelay As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property VehicleMonetaryValueOfStops As DataTypes.DoubleField
 
     Public Sub New(ByVal parentIn As NetworkOptions2)
@@ -36,9 +38,11 @@ Public Class EconomicsOptions
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Economics")
         _VehicleMonetaryValueOfDelay = New DataTypes.DoubleField(Me, "VehicleMonetaryValueOfDelay")
+        _PedestrianMonetaryValueOfDelay = New DataTypes.DoubleField(Me, "PedestrianMonetaryValueOfDelay")
         _VehicleMonetaryValueOfStops = New DataTypes.DoubleField(Me, "VehicleMonetaryValueOfStops")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleMonetaryValueOfDelay)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianMonetaryValueOfDelay)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleMonetaryValueOfStops)
         End If
         HookChildren()
@@ -51,15 +55,16 @@ Public Class EconomicsOptions
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _VehicleMonetaryValueOfDelay = New DataTypes.DoubleField(Me, itemToClone._VehicleMonetaryValueOfDelay.Schema)
+        _PedestrianMonetaryValueOfDelay = New DataTypes.DoubleField(Me, itemToClone._PedestrianMonetaryValueOfDelay.Schema)
         _VehicleMonetaryValueOfStops = New DataTypes.DoubleField(Me, itemToClone._VehicleMonetaryValueOfStops.Schema)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_VehicleMonetaryValueOfDelay, _VehicleMonetaryValueOfStops}
+        Return New Core.IXmlTextSerializable() {_VehicleMonetaryValueOfDelay, _PedestrianMonetaryValueOfDelay, _VehicleMonetaryValueOfStops}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"VehicleMonetaryValueOfDelay", "VehicleMonetaryValueOfStops"}
+    Private Shared ReadOnly LeafNames As String() = {"VehicleMonetaryValueOfDelay", "PedestrianMonetaryValueOfDelay", "VehicleMonetaryValueOfStops"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged

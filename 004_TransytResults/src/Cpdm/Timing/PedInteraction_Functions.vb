@@ -256,7 +256,7 @@ Namespace Cpdm.Timing
         Public Function GetTotalOutflow(ByVal timestep As Integer) As FlowRate
             Dim total As FlowRate = FlowRate.Zero
             For Each location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation In Me.OutflowLocations
-                Dim locationFlow As New FlowRate(location.method_1(timestep).TotalFlowOutPCU.Value, location.method_1(timestep).TotalFlowOutVeh.Value)
+                Dim locationFlow As New FlowRate(location.GetFlowsAndResultsAt(timestep).TotalFlowOutPCU.Value, location.GetFlowsAndResultsAt(timestep).TotalFlowOutVeh.Value)
                 total += locationFlow
             Next
             Return total
@@ -270,7 +270,7 @@ Namespace Cpdm.Timing
         Public Function GetTotalInflow(ByVal timestep As Integer) As FlowRate
             Dim total As FlowRate = FlowRate.Zero
             For Each location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation In Me.InflowLocations
-                Dim locationFlow As New FlowRate(location.method_1(timestep).TotalFlowInPCU.Value, location.method_1(timestep).TotalFlowInVeh.Value)
+                Dim locationFlow As New FlowRate(location.GetFlowsAndResultsAt(timestep).TotalFlowInPCU.Value, location.GetFlowsAndResultsAt(timestep).TotalFlowInVeh.Value)
                 total += locationFlow
             Next
             Return total

@@ -202,5 +202,9 @@ Public Class ODMatrixLocationsLocation
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _FlowsAndResultss.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
+    ''' <summary>The location's flows and results for time segment i (0 is the summary).</summary>
+    Public Function GetFlowsAndResultsAt(ByVal i As Integer) As TransytResults.FlowResults
+        Return FlowsAndResultss(i)
+    End Function
 End Class
 End Namespace
