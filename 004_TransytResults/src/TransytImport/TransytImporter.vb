@@ -783,7 +783,7 @@ Namespace TransytImport
                 ' The first card for a stage fixes its cutback and red time. Later cards for the
                 ' same stage still append to _stageOrder and _stageStartTimes, so the sequence
                 ' follows card order, repeats included.
-                _stageCutbacks(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).double_4))
+                _stageCutbacks(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).Remainder))
             End If
 
 
@@ -797,19 +797,19 @@ Namespace TransytImport
             If Not _stageStartTimes.ContainsKey(thisStage.NodeID) Then
                 _stageStartTimes.Add(thisStage.NodeID, New List(Of Integer))
             End If
-            _stageStartTimes(thisStage.NodeID).Add(CInt(thisStage.Nodes(stageId).double_0))
+            _stageStartTimes(thisStage.NodeID).Add(CInt(thisStage.Nodes(stageId).Difference))
 
             If Not _stageRedTimes.ContainsKey(thisStage.NodeID) Then
                 _stageRedTimes.Add(thisStage.NodeID, New Dictionary(Of String, Integer))
             End If
             If Not _stageRedTimes(thisStage.NodeID).ContainsKey(stageId) Then
-                _stageRedTimes(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).double_1 + thisStage.Nodes(stageId).double_2))
+                _stageRedTimes(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).FirstShare + thisStage.Nodes(stageId).SecondShare))
             End If
 
 
             ' Each phase number is also used as a link ID. The link is created if needed and tied
             ' to the controller and the traffic node named after this node.
-            For Each phaseId As Integer In thisStage.Nodes(stageId).list_0
+            For Each phaseId As Integer In thisStage.Nodes(stageId).NonZeroValues
                 If Not _controllerPhases.ContainsKey(thisStage.NodeID) Then
                     _controllerPhases.Add(thisStage.NodeID, New List(Of String))
                 End If
@@ -823,7 +823,7 @@ Namespace TransytImport
                 link.TrafficNode.Value = thisStage.NodeID
 
             Next
-            For Each phaseId As Integer In thisStage.Nodes(stageId).list_0
+            For Each phaseId As Integer In thisStage.Nodes(stageId).NonZeroValues
 
                 If Not _stagePhases.ContainsKey(thisStage.NodeID) Then
                     _stagePhases.Add(thisStage.NodeID, New Dictionary(Of String, List(Of String)))
@@ -838,9 +838,9 @@ Namespace TransytImport
             Next
 
 
-            ' Phases in list_1 only mark their links as give-way. They are not added to the
+            ' Phases in NegativeValues only mark their links as give-way. They are not added to the
             ' controller's phases.
-            For Each minorPhase As Integer In thisStage.Nodes(stageId).list_1
+            For Each minorPhase As Integer In thisStage.Nodes(stageId).NegativeValues
                 Dim link As TRANSYTDataModel.TRANSYTData.Link = GetOrAddLink(minorPhase.ToString())
                 link.IsGiveWay.Value = True
             Next
