@@ -212,12 +212,12 @@ Public Class LocationInFlows
 
     End Sub
     ''' <summary>
-    ''' The index selects the time-period result through method_1. Each call overwrites that
+    ''' The index selects the time-period result through GetFlowsAndResultsAt. Each call overwrites that
     ''' result's in-flow values.
     ''' </summary>
     Public Sub SetIndex(index As Integer) Implements FlowAllocation2.IFlowAllocation.SetIndex
         'go straight to the time period object - much simpler code
-        Dim results As TransytResults.FlowResults = _location.method_1(index)
+        Dim results As TransytResults.FlowResults = _location.GetFlowsAndResultsAt(index)
         results.SetFlowIn(TRANSYTDataModel.Utilities.VehicleType.Kind0, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind0))
         results.SetFlowIn(TRANSYTDataModel.Utilities.VehicleType.Kind1, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind1))
         results.SetFlowIn(TRANSYTDataModel.Utilities.VehicleType.Kind2, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind2))

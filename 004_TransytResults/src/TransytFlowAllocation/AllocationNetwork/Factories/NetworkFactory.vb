@@ -73,7 +73,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.Factories
             Dim out As New List(Of ODMatrixPathItem)
 
             ' ToDictionary throws ArgumentException if two traffic nodes share an id.
-            Dim nodes = doc.Network.TrafficNodes.TrafficNodes.ToDictionary(Function(p) p.Id.Value, Function(pp) pp)
+            Dim nodes = doc.Network.TrafficNodes.TrafficNodes.ToDictionary(Function(p) p.UniqueID.Value, Function(pp) pp)
 
 
             ' Shared by all three builders so one pass below can resolve every upstream
@@ -382,7 +382,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.Factories
                 Dim items0 = path.PathItems.First
 
                 ' Searches only this matrix's locations; the first match in Locations order wins.
-                For Each loc In odmatrix.Locations
+                For Each loc As Location In odmatrix.Locations
                     If loc.EntryItems.Contains(items0) Then
                         Return loc
                     End If
@@ -405,7 +405,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.Factories
 
                 Dim itemsl = path.PathItems.Last
 
-                For Each loc In odmatrix.Locations
+                For Each loc As Location In odmatrix.Locations
                     If loc.ExitItems.Contains(itemsl) Then
                         Return loc
                     End If
@@ -508,7 +508,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.Factories
             Dim traffic_stream_factory As IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream) = New TrafficStreamParameters(doc.Network.NetworkOptions.TrafficOptions.Advanced.TypeOfRandomParameter.Value,
                                                                                                                                            doc.Network.NetworkOptions.TrafficOptions.Advanced.TypeOfVehicleInService.Value)
 
-            Dim nodes = doc.Network.TrafficNodes.TrafficNodes.ToDictionary(Function(p) p.Id.Value,
+            Dim nodes = doc.Network.TrafficNodes.TrafficNodes.ToDictionary(Function(p) p.UniqueID.Value,
                                                                            Function(pp) pp)
 
             ' Create path items, including side entry and exit items.
