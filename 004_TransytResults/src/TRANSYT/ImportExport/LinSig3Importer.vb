@@ -1310,7 +1310,7 @@ Namespace TRANSYT.ImportExport
                 If (giveWayPointer.Success = True) Then
                     Dim firstId As String = giveWayPointer.Value.Split("/"c).First()
                     Dim secondID As String = giveWayPointer.Value.Split("/"c).Last()
-                    Dim trafficStreamGiveWay As TrafficStream = transytFile.TransytData.Network.Arms.Arms(firstId).GetTrafficStreamByID(secondID)
+                    Dim trafficStreamGiveWay As TrafficStream = transytFile.TransytData.Network.Arms.Arms(firstId).GetTrafficStream(secondID)
                     Dim giveWayEditor As DataItemEditor = DataItemEditorFactory.Create(transytFile, trafficStreamGiveWay.IsGiveWay)
                     giveWayEditor.ParseAndSet(True.ToString(), True, False, False, DataItemEditor.ChangeLogMode.Silent, True)
                     Dim opposedTrafficEditor As DataItemEditor = DataItemEditorFactory.Create(transytFile, trafficStreamGiveWay.GiveWayData.OpposedTraffic)
@@ -1349,7 +1349,7 @@ Namespace TRANSYT.ImportExport
             If trafficStreamTags.Success Then
                 Dim linkID As String = trafficStreamTags.Value.Split("/"c).First
                 Dim streamID As String = trafficStreamTags.Value.Split("/"c).Last
-                Dim giveWayStream As TrafficStream = transytFile.TransytData.Network.Arms.Arms(linkID).GetTrafficStreamByID(streamID)
+                Dim giveWayStream As TrafficStream = transytFile.TransytData.Network.Arms.Arms(linkID).GetTrafficStream(streamID)
 
                 For Each eachMovement In giveWayStream.GiveWayData.Movements
                     If rowGiveWayContent(1).Contains(eachMovement.DestinationTrafficStream.Value) Then
@@ -1406,7 +1406,7 @@ Namespace TRANSYT.ImportExport
             If trafficStreamTags.Success = True Then
                 Dim trafficStreamFromID As String = trafficStreamTags.Value.Split("/"c).First
                 Dim trafficStreamToID As String = trafficStreamTags.Value.Split("/"c).Last
-                Dim trafficStreamToChange As TrafficStream = transytFile.TransytData.Network.Arms.Arms(trafficStreamFromID).GetTrafficStreamByID(trafficStreamToID)
+                Dim trafficStreamToChange As TrafficStream = transytFile.TransytData.Network.Arms.Arms(trafficStreamFromID).GetTrafficStream(trafficStreamToID)
                 ' Only restricted streams take a value. processLaneInputData sets that flag from
                 ' the lane type in an earlier pass.
                 If trafficStreamToChange.HasRestrictedFlow.IsTrue Then
@@ -1450,7 +1450,7 @@ Namespace TRANSYT.ImportExport
                 If destinationMatch.Success Then
                     Dim linkID As String = destinationMatch.Value.Split("/"c).First
                     Dim streamID As String = destinationMatch.Value.Split("/"c).Last
-                    Dim destination As TrafficStream = transytFile.TransytData.Network.Arms.Arms(linkID).GetTrafficStreamByID(streamID)
+                    Dim destination As TrafficStream = transytFile.TransytData.Network.Arms.Arms(linkID).GetTrafficStream(streamID)
                     ' Only sources created by addLaneConnectorSources receive a cruise time from
                     ' cell 3.
                     If destination.Sources(sourceMatch.Value) IsNot Nothing Then
@@ -1467,7 +1467,7 @@ Namespace TRANSYT.ImportExport
             If trafficStreamTags.Success Then
                 Dim linkID As String = trafficStreamTags.Value.Split("/"c).First
                 Dim streamID As String = trafficStreamTags.Value.Split("/"c).Last
-                Dim laneStream As TrafficStream = transytFile.TransytData.Network.Arms.Arms(linkID).GetTrafficStreamByID(streamID)
+                Dim laneStream As TrafficStream = transytFile.TransytData.Network.Arms.Arms(linkID).GetTrafficStream(streamID)
 
                 ' A one-character cell is a single phase, and anything else is read as two
                 ' space-separated phases. An empty cell also takes the two-phase branch and is

@@ -209,5 +209,9 @@ Public Class Buses
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _PerPaths.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
+    ''' <summary>The per-path weighting for the path with this ID, or Nothing when there is none.</summary>
+    Public Function FindPerPath(ByVal pathId As String) As BusesPerPath
+        Return PerPaths.Where(Function(perPath As BusesPerPath) perPath.PathID.Value = pathId).FirstOrDefault()
+    End Function
 End Class
 End Namespace

@@ -210,5 +210,9 @@ Public Class Normal
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _PerPaths.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
+    ''' <summary>The per-path weighting for the path with this ID, or Nothing when there is none.</summary>
+    Public Function FindPerPath(ByVal pathId As String) As NormalPerPath
+        Return PerPaths.Where(Function(perPath As NormalPerPath) perPath.PathID.Value = pathId).FirstOrDefault()
+    End Function
 End Class
 End Namespace

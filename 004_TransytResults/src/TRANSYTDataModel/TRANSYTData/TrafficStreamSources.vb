@@ -147,5 +147,19 @@ Public Class TrafficStreamSources
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Sources.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
+    ''' <summary>
+    ''' Looks up a source by the id it comes from, as the link and path segment sources do: an id
+    ''' with a stream separator is matched against the sources' traffic streams, any other id
+    ''' against their links. The first match is returned, or Nothing.
+    ''' </summary>
+    Default Public ReadOnly Property getSourceObj(ByVal sourceIdentifier As String) As TrafficStreamSourcesSource
+        Get
+            If App.TransytHelpers.ArmTrafficStreamId.HasSeparator(sourceIdentifier) Then
+                Return (From source In Sources Where source.SourceTrafficStream.Value = sourceIdentifier).FirstOrDefault()
+            Else
+                Return (From source In Sources Where source.SourceLink.Value = sourceIdentifier).FirstOrDefault()
+            End If
+        End Get
+    End Property
 End Class
 End Namespace

@@ -27,7 +27,7 @@ Public Class ConvertTrafficStreamsToPathSegments
         Dim StreamPathSegments As PathSegmentsFeeder = stream.PathSegmentsFeeder
         Dim feederPathSegment = DataModelUtilities.UtilDataModelModification.GetObjectOrCreate(Of Link2)(dataFileTransyt, StreamPathSegments, True, False)
 
-        Dim traffStreamNameSource As New ArmTrafficStreamId(stream)
+        Dim traffStreamNameSource As ArmTrafficStreamId = stream.DisplayID
 
         ' Old conflicts are removed the same way as on path segments; the loop ends only when
         ' RemoveObject empties the collection.
@@ -481,7 +481,7 @@ Public Class ConvertTrafficStreamsToPathSegments
                 ' exists; only its weightings follow the per-path entry.
                 stationaryTime = 5
 
-                Dim normalPerPath As NormalPerPath = stream.Normal.GetNormalPerPath(uniqueIdTrafficStream)
+                Dim normalPerPath As NormalPerPath = stream.Normal.FindPerPath(uniqueIdTrafficStream)
                 If normalPerPath IsNot Nothing Then
                     stopWeight = normalPerPath.StopWeighting.Value
                     estWeight = normalPerPath.DelayWeighting.Value
@@ -493,7 +493,7 @@ Public Class ConvertTrafficStreamsToPathSegments
                 estWeight = stream.Buses.DelayWeighting.Value
                 stationaryTime = stream.Buses.StationaryTime.Value
 
-                Dim busesPerPath As BusesPerPath = stream.Buses.GetBusesPerPath(uniqueIdTrafficStream)
+                Dim busesPerPath As BusesPerPath = stream.Buses.FindPerPath(uniqueIdTrafficStream)
                 If busesPerPath IsNot Nothing Then
                     stopWeight = busesPerPath.StopWeighting.Value
                     estWeight = busesPerPath.DelayWeighting.Value
@@ -505,7 +505,7 @@ Public Class ConvertTrafficStreamsToPathSegments
                 estWeight = stream.Trams.DelayWeighting.Value
                 stationaryTime = stream.Trams.StationaryTime.Value
 
-                Dim tramsPerPath As TramsPerPath = stream.Trams.GetTramsPerPath(uniqueIdTrafficStream)
+                Dim tramsPerPath As TramsPerPath = stream.Trams.FindPerPath(uniqueIdTrafficStream)
                 If tramsPerPath IsNot Nothing Then
                     stopWeight = tramsPerPath.StopWeighting.Value
                     estWeight = tramsPerPath.DelayWeighting.Value
@@ -627,7 +627,7 @@ Public Class ConvertTrafficStreamsToPathSegments
 
                     Dim pcuFlowsInPerTimeSegment As New Dictionary(Of Integer, FlowRate)
                     For timeSegment = 1 To dataFileTransyt.TimeSegmentManager.NumberOfTimeSegments
-                        Dim flowsPerTimeSegment As FlowRate = path.GetFlowsAndResultsItem(timeSegment).GetFlow(vehicleKind)
+                        Dim flowsPerTimeSegment As FlowRate = path.GetFlowsAndResultsItem(timeSegment).GetCalculatedFlow(vehicleKind)
                         ' A path counts as having flow only if some time segment reaches 1 pcu per
                         ' hour. A path at 0.6 pcu/h in every time segment gets no path segments
                         ' for that vehicle class.
@@ -772,7 +772,7 @@ Public Class ConvertTrafficStreamsToPathSegments
                 ' "Blank" with the Kind0 prefix, zero flow in every time segment, and no source.
                 ' With Movement give-way it copies no conflicts.
                 If stream.PathSegments.PathSegments.Count = 0 Then
-                    Dim nameOfDestinationTrafficStream As String = ArmTrafficStreamId.GetUnusedTrafficStreamName(stream, False)
+                    Dim nameOfDestinationTrafficStream As String = ArmTrafficStreamId.BuildTrafficStreamId(stream, False)
                     CreateNewStreamTypeLinkWithSource(dataFileTransyt, "Blank", flowsPerTimeSegmentInBlank, Nothing, nameOfDestinationTrafficStream, Nothing, VehicleType.Kind0)
                 End If
             Next
