@@ -30,6 +30,10 @@ Public Class AssignmentMatrixLocationsLocation
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Exits As Framework.DataModel.Types.MetaCSV
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Colour As DataTypes.ColourDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ColourChosen As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TransytResults.NetconPositionItem
 
     Public Sub New(ByVal parentIn As TransytResults.LocationListHolder)
@@ -46,12 +50,16 @@ Public Class AssignmentMatrixLocationsLocation
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _Entries = New Framework.DataModel.Types.MetaCSV(Me, "Entries")
         _Exits = New Framework.DataModel.Types.MetaCSV(Me, "Exits")
+        _Colour = New DataTypes.ColourDataItem(Me, "Colour")
+        _ColourChosen = New DataTypes.BoolDataItem(Me, "ColourChosen")
         _Netcon = New TransytResults.NetconPositionItem(Me, SetDefaults)
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Entries)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Exits)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Colour)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ColourChosen)
         End If
         HookChildren()
     End Sub
@@ -66,15 +74,17 @@ Public Class AssignmentMatrixLocationsLocation
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _Entries = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._Entries.Schema)
         _Exits = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._Exits.Schema)
+        _Colour = New DataTypes.ColourDataItem(Me, itemToClone._Colour.Schema)
+        _ColourChosen = New DataTypes.BoolDataItem(Me, itemToClone._ColourChosen.Schema)
         _Netcon = New TransytResults.NetconPositionItem(Me, itemToClone._Netcon)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Entries, _Exits}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Entries, _Exits, _Colour, _ColourChosen}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Entries", "Exits"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Entries", "Exits", "Colour", "ColourChosen"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Netcon}

@@ -31,6 +31,10 @@ Public Class ODMatrixLocationsLocation
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Exits As Framework.DataModel.Types.MetaCSV
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Colour As DataTypes.ColourDataItem
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ColourChosen As DataTypes.BoolDataItem
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TransytResults.OdMatrixLocationNetcon
     Private WithEvents _FlowsAndResultss As Core.TimeSegmentCollection(Of TransytResults.FlowResults)
     <Core.CollectionItem(True, True)>
@@ -54,6 +58,8 @@ Public Class ODMatrixLocationsLocation
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _Entries = New Framework.DataModel.Types.MetaCSV(Me, "Entries")
         _Exits = New Framework.DataModel.Types.MetaCSV(Me, "Exits")
+        _Colour = New DataTypes.ColourDataItem(Me, "Colour")
+        _ColourChosen = New DataTypes.BoolDataItem(Me, "ColourChosen")
         _Netcon = New TransytResults.OdMatrixLocationNetcon(Me, SetDefaults)
         _FlowsAndResultss = New Core.TimeSegmentCollection(Of TransytResults.FlowResults)(Me, "FlowsAndResults")
         If SetDefaults Then
@@ -61,6 +67,8 @@ Public Class ODMatrixLocationsLocation
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Entries)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Exits)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Colour)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ColourChosen)
         End If
         HookChildren()
     End Sub
@@ -75,6 +83,8 @@ Public Class ODMatrixLocationsLocation
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _Entries = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._Entries.Schema)
         _Exits = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._Exits.Schema)
+        _Colour = New DataTypes.ColourDataItem(Me, itemToClone._Colour.Schema)
+        _ColourChosen = New DataTypes.BoolDataItem(Me, itemToClone._ColourChosen.Schema)
         _Netcon = New TransytResults.OdMatrixLocationNetcon(Me, itemToClone._Netcon)
         _FlowsAndResultss = New Core.TimeSegmentCollection(Of TransytResults.FlowResults)(Me, itemToClone._FlowsAndResultss.Schema)
         HookChildren()
@@ -82,9 +92,9 @@ Public Class ODMatrixLocationsLocation
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Entries, _Exits}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Entries, _Exits, _Colour, _ColourChosen}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Entries", "Exits"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Entries", "Exits", "Colour", "ColourChosen"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Netcon}
