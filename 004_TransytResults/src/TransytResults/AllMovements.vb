@@ -23,6 +23,8 @@ Public Class AllMovements
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property PercentageOpposed As DataTypes.IntNode
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property OpposedByConflict1Only As DataTypes.IntNode
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property MaxFlowAtGiveWay As DataTypes.FlowPcuNode
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property MaxFlowAtGiveWayUnopposed As DataTypes.FlowPcuNode
@@ -47,12 +49,14 @@ Public Class AllMovements
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("AllMovements")
         _PercentageOpposed = New DataTypes.IntNode(Me, "PercentageOpposed")
+        _OpposedByConflict1Only = New DataTypes.IntNode(Me, "OpposedByConflict1Only")
         _MaxFlowAtGiveWay = New DataTypes.FlowPcuNode(Me, "MaxFlowAtGiveWay")
         _MaxFlowAtGiveWayUnopposed = New DataTypes.FlowPcuNode(Me, "MaxFlowAtGiveWayUnopposed")
         _MaxCongestedCapacity = New DataTypes.FlowPcuNode(Me, "MaxCongestedCapacity")
         _Conflicts = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(Me, "Conflict")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PercentageOpposed)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_OpposedByConflict1Only)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWay)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxFlowAtGiveWayUnopposed)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxCongestedCapacity)
@@ -67,6 +71,7 @@ Public Class AllMovements
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _PercentageOpposed = New DataTypes.IntNode(Me, itemToClone._PercentageOpposed.Schema)
+        _OpposedByConflict1Only = New DataTypes.IntNode(Me, itemToClone._OpposedByConflict1Only.Schema)
         _MaxFlowAtGiveWay = New DataTypes.FlowPcuNode(Me, itemToClone._MaxFlowAtGiveWay.Schema)
         _MaxFlowAtGiveWayUnopposed = New DataTypes.FlowPcuNode(Me, itemToClone._MaxFlowAtGiveWayUnopposed.Schema)
         _MaxCongestedCapacity = New DataTypes.FlowPcuNode(Me, itemToClone._MaxCongestedCapacity.Schema)
@@ -76,9 +81,9 @@ Public Class AllMovements
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_PercentageOpposed, _MaxFlowAtGiveWay, _MaxFlowAtGiveWayUnopposed, _MaxCongestedCapacity}
+        Return New Core.IXmlTextSerializable() {_PercentageOpposed, _OpposedByConflict1Only, _MaxFlowAtGiveWay, _MaxFlowAtGiveWayUnopposed, _MaxCongestedCapacity}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"PercentageOpposed", "MaxFlowAtGiveWay", "MaxFlowAtGiveWayUnopposed", "MaxCongestedCapacity"}
+    Private Shared ReadOnly LeafNames As String() = {"PercentageOpposed", "OpposedByConflict1Only", "MaxFlowAtGiveWay", "MaxFlowAtGiveWayUnopposed", "MaxCongestedCapacity"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged

@@ -98,9 +98,9 @@ Friend Class DisplaySettingsApplier
         ' assignments.
         Select Case dataFile.TransytData.FileDescription.DrivingSide.Value
             Case DrivingSideSetting.DrivingSide.Right
-                GlobalSettings.RightHandTraffic = YesNoChoice.Yes
+                GlobalSettings.DrivingSideChoice = YesNoChoice.Yes
             Case DrivingSideSetting.DrivingSide.Left
-                GlobalSettings.RightHandTraffic = YesNoChoice.No
+                GlobalSettings.DrivingSideChoice = YesNoChoice.No
             Case Else
                 Throw New Exception("Unsupported Driving Side")
         End Select

@@ -12,6 +12,23 @@ Namespace Transyt.CycleTiming
     Friend Class RoundaboutGiveWayBuilder
 
         ''' <summary>
+        ''' Sets up the give-way data of every entry of every roundabout, as a link or a traffic
+        ''' stream entry according to the entry's type.
+        ''' </summary>
+        Public Shared Sub Update(ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt)
+            For Each roundabout As TRANSYTDataModel.TRANSYTData.Roundabout In data_file.TransytData.Network.Priority.Roundabouts.Roundabouts
+                For Each entries_entry As TRANSYTDataModel.TRANSYTData.EntriesEntry In roundabout.Entries.Entrys
+                    Select Case entries_entry.Type.Value
+                        Case TrafficStreamTypeSetting.TrafficStreamType.Link
+                            SetupLinkEntry(entries_entry, data_file)
+                        Case TrafficStreamTypeSetting.TrafficStreamType.TrafficStream
+                            SetupTrafficStreamEntry(entries_entry, data_file)
+                    End Select
+                Next
+            Next
+        End Sub
+
+        ''' <summary>
         ''' Link-based entry: the entry key names the give-way link, and the circulating keys name
         ''' the links that oppose it.
         ''' </summary>

@@ -8,7 +8,7 @@ Public Class Updater_CopyODFlows
     For Each toMatrix In matricesWithCopyFlows
       ' A target whose source ID matches no matrix is skipped. SingleOrDefault throws if two
       ' matrices share that ID.
-      Dim fromMatrix = allMatrices.Where(Function(m) m.MatrixID.Value = toMatrix.CopiedFromMatrixID.Value).SingleOrDefault
+      Dim fromMatrix = allMatrices.Where(Function(m) DirectCast(m, Core.IUniquelyIdentified).UniqueID.Value = toMatrix.CopiedFromMatrixID.Value).SingleOrDefault
       If fromMatrix Is Nothing Then Continue For
 
       For Each fromMatrixFlowElement In fromMatrix.FlowMatrix.Flowelements
