@@ -2,17 +2,16 @@ Namespace App.RouteCreation
 
     Public Enum Region2
         ''' <summary>
-        ''' The kind of item a renaming entry stands for, and the parent kind items are named
-        ''' after. UNSPECIFIED is 0, so unset naming options read as no naming method.
+        ''' Eight compass regions clockwise from North, with values 0 to 7.
         ''' </summary>
-        UNSPECIFIED
-        Node
-        Controller
-        Arm
-        Link
-        TrafficStream
-        RoadUserClass
-        PedestrianCrossing
+        North
+        NorthEast
+        East
+        SouthEast
+        South
+        SouthWest
+        West
+        NorthWest
     End Enum
 
     Public Enum Mode2
