@@ -2,16 +2,17 @@ Namespace App.RouteCreation
 
     Public Enum Region2
         ''' <summary>
-        ''' Eight compass regions clockwise from North, with values 0 to 7.
+        ''' Kinds of network object the automatic namer renames, and the parent kinds it names them
+        ''' by. UNSPECIFIED (0) means no naming method is chosen.
         ''' </summary>
-        North
-        NorthEast
-        East
-        SouthEast
-        South
-        SouthWest
-        West
-        NorthWest
+        UNSPECIFIED
+        Node
+        Controller
+        Arm
+        Link
+        TrafficStream
+        RoadUserClass
+        PedestrianCrossing
     End Enum
 
     Public Enum Mode2

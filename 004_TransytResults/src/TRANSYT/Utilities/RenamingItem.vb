@@ -106,30 +106,30 @@ Namespace TRANSYT.Utilities
 		''' An item with no controller stream, or any other pairing of types, gives False.
 		''' </summary>
 		Public Function IsMatchingItem(exitForMatching As RenamingItem) As Boolean
-			If exitForMatching.ItemType = Region2.controllerStreams Then
-				If Me.ItemType = Region2.arms Then
+			If exitForMatching.ItemType = Region2.Node Then
+				If Me.ItemType = Region2.Arm Then
 					' ItemType must agree with the runtime type of Item, or DirectCast throws
 					' InvalidCastException.
 					If DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm).TrafficNode.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.pedestrianCrossings Then
+				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
 					If DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing).TrafficNode.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.links Then
+				ElseIf Me.ItemType = Region2.Link Then
 					If DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link).TrafficNode.Value <> exitForMatching.ExistingName Then Return False
 					Return True
 				End If
-			ElseIf exitForMatching.ItemType = Region2.trafficStreamIds Then
-				If Me.ItemType = Region2.arms Then
+			ElseIf exitForMatching.ItemType = Region2.Controller Then
+				If Me.ItemType = Region2.Arm Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Arm = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm)
 					' Arms are matched on their first traffic stream only.
 					If baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj Is Nothing OrElse baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj.UniqueID.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.pedestrianCrossings Then
+				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
 					If baseItem.ControllerStreamObj Is Nothing OrElse baseItem.ControllerStreamObj.UniqueID.Value <> exitForMatching.ExistingName Then Return False
 					Return True
-				ElseIf Me.ItemType = Region2.links Then
+				ElseIf Me.ItemType = Region2.Link Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Link = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link)
 					If baseItem.ControllerStreamObj IsNot Nothing AndAlso baseItem.ControllerStreamObj.UniqueID.Value = exitForMatching.ExistingName Then Return True
 				End If
@@ -142,24 +142,24 @@ Namespace TRANSYT.Utilities
 		''' string when there is no controller stream or the type pairing is not handled.
 		''' </summary>
 		Public Function GetIdentifierFor(typeToGet As Region2) As String
-			If typeToGet = Region2.controllerStreams Then
-				If Me.ItemType = Region2.arms Then
+			If typeToGet = Region2.Node Then
+				If Me.ItemType = Region2.Arm Then
 					Return DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm).TrafficNode.Value
-				ElseIf Me.ItemType = Region2.pedestrianCrossings Then
+				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
 					Return DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing).TrafficNode.Value
-				ElseIf Me.ItemType = Region2.links Then
+				ElseIf Me.ItemType = Region2.Link Then
 					Return DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link).TrafficNode.Value
 				End If
-			ElseIf typeToGet = Region2.trafficStreamIds Then
-				If Me.ItemType = Region2.arms Then
+			ElseIf typeToGet = Region2.Controller Then
+				If Me.ItemType = Region2.Arm Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Arm = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Arm)
 					If baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj Is Nothing Then Return String.Empty
 					Return baseItem.TrafficStreams.TrafficStreams.FirstOrDefault.ControllerStreamObj.UniqueID.Value
-				ElseIf Me.ItemType = Region2.pedestrianCrossings Then
+				ElseIf Me.ItemType = Region2.PedestrianCrossing Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
 					If baseItem.ControllerStreamObj Is Nothing Then Return String.Empty
 					Return baseItem.ControllerStreamObj.UniqueID.Value
-				ElseIf Me.ItemType = Region2.links Then
+				ElseIf Me.ItemType = Region2.Link Then
 					Dim baseItem As TRANSYTDataModel.TRANSYTData.Link = DirectCast(Me.Item, TRANSYTDataModel.TRANSYTData.Link)
 					If baseItem.ControllerStreamObj IsNot Nothing Then Return baseItem.ControllerStreamObj.UniqueID.Value
 				End If
