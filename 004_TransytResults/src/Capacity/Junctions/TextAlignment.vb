@@ -1,29 +1,30 @@
 Namespace Capacity.Junctions
+    ''' <summary>
+    ''' Movements of a four-arm priority junction (arms A to D): the twelve turning flows AB to DC,
+    ''' then the movements whose capacity MovementCoefficients holds.
+    ''' </summary>
     Friend Enum TextAlignment
-        Left
-        Centre
-        Right
-        Top
-        Middle
-        Bottom
-        TopLeft
-        TopCentre
-        TopRight
-        MiddleLeft
-        MiddleCentre
-        MiddleRight
-        BottomLeft
-        BottomCentre
-        BottomRight
-        Justified
-        Rotated90
-        Rotated180
-        Rotated270
-        Vertical
-        Horizontal
-        ''' <summary>
-        ''' None is last, with value 21, so a zero TextAlignment means Left, not None.
-        ''' </summary>
-        None
+        AB
+        AC
+        AD
+        BA
+        BC
+        BD
+        CA
+        CB
+        CD
+        DA
+        DB
+        DC
+        CBCapacity
+        ADCapacity
+        BACapacity
+        BCCapacity
+        DACapacity
+        DCCapacity
+        DAAdjustedCapacity
+        DCAltCapacity
+        BCAdjustedCapacity
+        BAAltCapacity
     End Enum
 End Namespace
