@@ -64,7 +64,7 @@ Public Class PcuFlowItem
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Function GetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As ns179.FlowRate2
-		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Veh) Then
+		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Vehicle) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If
 		Return New ns179.FlowRate2(MyBase.Value, Kind.Hours)
@@ -93,7 +93,7 @@ Public Class PcuFlowItem
 	''' <param name="flowVeh"></param>
 	''' <remarks></remarks>
 	Public Sub SetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flowVeh As ns179.FlowRate2)
-		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Veh) Then
+		If (dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Vehicle) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If
 		MyBase.Value = flowVeh.hour
@@ -110,7 +110,7 @@ Public Class PcuFlowItem
 		' numbers under Veh and PCU. Any other flow type throws and leaves the stored value
 		' unchanged.
 		Select Case dataFile.UnitManager.TrafficInput.FlowType
-			Case FlagState.Veh
+			Case FlagState.Vehicle
 				MyBase.Value = flow.veh.hour
 			Case FlagState.PCU
 				MyBase.Value = flow.pcu.hour

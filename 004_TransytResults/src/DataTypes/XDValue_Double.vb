@@ -41,7 +41,7 @@ Namespace DataTypes
         Public Function ToVehicleFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As Fraction
             ' Throws unless the data file's flow type is Vehicles. The number is wrapped without
             ' conversion.
-            If dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Vehicles Then Throw New Exception("This value is not in Veh so this function should NOT be called.")
+            If dataFile.UnitManager.TrafficInput.FlowType <> FlagState.Vehicle Then Throw New Exception("This value is not in Veh so this function should NOT be called.")
             Return New Fraction(Value)
         End Function
 #End Region

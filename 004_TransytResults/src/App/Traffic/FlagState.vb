@@ -4,6 +4,6 @@ Namespace App.Traffic
         ''' PCU is 0: the traffic input and results flow unit.
         ''' </summary>
         PCU
-        Vehicles
+        Vehicle
     End Enum
 End Namespace

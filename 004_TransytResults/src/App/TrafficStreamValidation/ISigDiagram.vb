@@ -231,7 +231,7 @@ Namespace App.TrafficStreamValidation
                     If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.PCU AndAlso Not AppState.DebugMode Then display.HideAndWarn()
                 End If
                 If field.Equals(pathResults.NormalCalculatedFlowVeh) Or field.Equals(pathResults.BusCalculatedFlowVeh) Or field.Equals(pathResults.TramCalculatedFlowVeh) Or field.Equals(pathResults.CalculatedTotalFlowVeh) Then
-                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.Vehicles AndAlso Not AppState.DebugMode Then display.HideAndWarn()
+                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.Vehicle AndAlso Not AppState.DebugMode Then display.HideAndWarn()
                 End If
 
             End If
@@ -305,7 +305,7 @@ Namespace App.TrafficStreamValidation
                     field.Equals(flowResults.BusFlowOutVeh) Or
                     field.Equals(flowResults.TramFlowOutVeh) Or
                     field.Equals(flowResults.TotalFlowOutVeh) Then
-                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.Vehicles AndAlso Not AppState.DebugMode Then display.HideAndWarn()
+                    If dataFile.UnitManager.TrafficResults.FlowType <> FlagState.Vehicle AndAlso Not AppState.DebugMode Then display.HideAndWarn()
                 End If
 
             End If

@@ -72,7 +72,7 @@ Friend Class StreamFieldValidator
                 state.HideAndWarn()
             End If
 
-            If (field.Equals(networkData.TotalFlowVeh) Or field.Equals(networkData.NormalFlowVeh) Or field.Equals(networkData.BusFlowVeh) Or field.Equals(networkData.TramFlowVeh)) AndAlso Not dataFileTransyt.UnitManager.TrafficResults.FlowType = App.Traffic.FlagState.Vehicles AndAlso Not App.Common.AppState.DebugMode Then
+            If (field.Equals(networkData.TotalFlowVeh) Or field.Equals(networkData.NormalFlowVeh) Or field.Equals(networkData.BusFlowVeh) Or field.Equals(networkData.TramFlowVeh)) AndAlso Not dataFileTransyt.UnitManager.TrafficResults.FlowType = App.Traffic.FlagState.Vehicle AndAlso Not App.Common.AppState.DebugMode Then
                 state.HideAndWarn()
             End If
         End If

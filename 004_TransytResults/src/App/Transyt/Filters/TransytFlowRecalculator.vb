@@ -49,7 +49,7 @@ Class TransytFlowRecalculator
       Dim fta As FlagState = dataFileTransyt.UnitManager.TrafficInput.FlowType
 
       Select Case fta
-         Case FlagState.Vehicles
+         Case FlagState.Vehicle
             For Each l As Link In dataFileTransyt.TransytData.Network.Links.Links
                For Each iFlow As LinkFlow In l.Flows.Flowss
                   Dim Total As FlowRate = New FlowRate(iFlow.TotalFlow.GetFlow(dataFile), iFlow.PCUFactor.Value)
@@ -123,7 +123,7 @@ Class TransytFlowRecalculator
       fta = dataFileTransyt.UnitManager.TrafficInput.FlowType
 
       Select Case fta
-         Case FlagState.Vehicles
+         Case FlagState.Vehicle
             For Each m As IFlowAndResult2 In iMatrices
                ' This runs once per flow result. The old single normal flow is moved into the
                ' first per-type entry, and the flag is set so the move is not repeated.
@@ -204,7 +204,7 @@ Class TransytFlowRecalculator
       fta = dataFileTransyt.UnitManager.TrafficInput.FlowType
 
       Select Case fta
-         Case FlagState.Vehicles
+         Case FlagState.Vehicle
             For Each t As Tuple(Of IAssignmentPath, IFlowMatrix) In pMatrices
                Dim p As IAssignmentPath = t.Item1, m As IFlowMatrix = t.Item2
 
