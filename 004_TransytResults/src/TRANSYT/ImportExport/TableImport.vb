@@ -361,7 +361,7 @@ Namespace TRANSYT.ImportExport
                 End If
 
                 Dim newItem As IModelObject = DataModelUtilities.UtilDataModelGenericModification.AddChild(parentItem, schemaItem)
-                For Each key As Tuple(Of String, String) In PathParser.ParseArrayReferences(arrayReferences)
+                For Each key As Tuple(Of String, String) In App.FileLoading.PathParser.ParsePredicates(arrayReferences)
 
                     ' now find the key
                     Dim keyName As String = key.Item1.Trim()

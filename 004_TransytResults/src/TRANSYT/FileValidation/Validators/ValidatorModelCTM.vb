@@ -145,7 +145,7 @@ Public Class ValidatorModelCTM
     ''' </summary>
     Public Shared Sub ValidateLink(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As DataFileNS.DataFileTransyt, ByVal linkItem As Link)
 
-        Dim flares As LinkFlares = linkItem.Flares
+        Dim flares As TransytResults.LinkFlaresCollection = linkItem.Flares
         ' Each flare with storage over 2 gets its own error, attached to that flare.
         For Each flare As LinkFlaresFlare In flares.Flares
             ' MSG-22020 Model CTM - Multiple lanes on link
