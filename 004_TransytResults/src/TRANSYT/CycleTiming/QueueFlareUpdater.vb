@@ -13,7 +13,7 @@ Friend Class QueueFlareUpdater
                 flag = True
                 If Not (flare.UseQueProb.Value) Then Continue For
                 ' PercentageOfTraffic is a percent, e.g. 25 is passed as 0.25.
-                flare.EffectiveStorage.Value = QueueStorageCalculator.smethod_0(flare.MaximumVehicles.Value, flare.PercentageOfTraffic.Value / 100)
+                flare.EffectiveStorage.Value = QueueStorageCalculator.ExpectedFlareStorage(flare.MaximumVehicles.Value, flare.PercentageOfTraffic.Value / 100)
             Next
         Next
         For Each arm As Arm In dataFile.TransytData.Network.Arms.Arms
@@ -21,7 +21,7 @@ Friend Class QueueFlareUpdater
                 For Each streamFlare As TrafficStreamFlaresFlare In stream.Flares.Flares
                     flag = True
                     If Not (streamFlare.UseQueProb.Value) Then Continue For
-                    streamFlare.EffectiveStorage.Value = QueueStorageCalculator.smethod_0(streamFlare.MaximumVehicles.Value, streamFlare.PercentageOfTraffic.Value / 100)
+                    streamFlare.EffectiveStorage.Value = QueueStorageCalculator.ExpectedFlareStorage(streamFlare.MaximumVehicles.Value, streamFlare.PercentageOfTraffic.Value / 100)
                 Next
             Next
         Next
