@@ -23,17 +23,17 @@ Partial Public Class OnValueChangeTransyt
 
         ' Links
         Dim mspCrossingsLinkSourceOrigins = (From lnk In network.Links.Links
-                                             From mov In lnk.Sources.Source
+                                             From mov In lnk.Sources.Sources
                                              Select mov)
 
         ' Give-way conflicts carry three controlling fields (stream, from-stream and to-stream),
         ' the same shape as the traffic stream conflicts below.
         Dim mspCrossingsGiveWayDataConflicts = (From lnk In network.Links.Links
-                                                From mov In lnk.GiveWayDataConflicts.Conflict
+                                                From mov In lnk.GiveWayData.Conflicts
                                                 Select mov)
 
         Dim mspCrossingsPedestrianCrossings = (From ped In network.PedestrianCrossings.PedestrianCrossings
-                                               From mov In ped.Conflicts.Conflict
+                                               From mov In ped.Conflicts.Conflicts
                                                Select mov)
 
         ' The traffic streams are fetched once and shared by the four queries that follow.
@@ -41,27 +41,27 @@ Partial Public Class OnValueChangeTransyt
 
         ' Movements in traffic streams and conflicts
         Dim movementsTrafficStreamSources = (From trs In trafficStreams
-                                             From mov In trs.Sources.Source
+                                             From mov In trs.Sources.Sources
                                              Select mov)
 
         Dim movementsTrafficStreamsAllMovements = (From trs In trafficStreams
-                                                   From mov In trs.AllMovements.Conflict
+                                                   From mov In trs.GiveWayData.AllMovements.Conflicts
                                                    Select mov)
 
         Dim movementsTrafficStreamsMovements = (From trs In trafficStreams
-                                                From mov In trs.Movements
+                                                From mov In trs.GiveWayData.Movements
                                                 Select mov)
 
         ' Flattens two levels, so every conflict of every movement of every stream is reached, not
         ' just the movements themselves.
         Dim movementsTrafficStreamsMovementsConflicts = (From trs In trafficStreams
-                                                         From mov In trs.Movements
-                                                         From con In mov.Conflicts.Conflict
+                                                         From mov In trs.GiveWayData.Movements
+                                                         From con In mov.Conflicts
                                                          Select con)
 
 
         Dim movementsRoundabout = (From rndb In network.Priority.Roundabouts.Roundabouts
-                                   From ent In rndb.Entries.Entry
+                                   From ent In rndb.Entries.Entrys
                                    Select ent)
 
         ' T-junctions, collections and CFP graphs hold their reference fields directly, so their
@@ -77,34 +77,34 @@ Partial Public Class OnValueChangeTransyt
         ' The OD locations and OD paths come from the same matrices but are queried separately
         ' because they expose different fields.
         Dim nodesLocationsOD = From odmtx In DataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
-                               From nod In odmtx.Locations.Location
+                               From nod In odmtx.Locations.Locations
                                Select nod
 
         Dim nodesPathOD = From odmtx In DataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
-                          From nod In odmtx.Paths.Path
+                          From nod In odmtx.Paths.Paths
                           Select nod
 
         Dim linkesPathAssignment = From asgmtx In DataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
-                          From lnk In asgmtx.Paths.Path
+                          From lnk In asgmtx.Paths.Paths
                           Select lnk
 
         ' The queries above are LINQ query expressions, which are deferred, so each one is only
         ' enumerated when the routine it is passed to walks it.
-        ReplaceStringValues(mspCrossingsLinkSourceOrigins, pathToMetaString, pathToChangedValue, Function(p) p.Stream)
+        ReplaceStringValues(mspCrossingsLinkSourceOrigins, pathToMetaString, pathToChangedValue, Function(p) p.SourceLink, Function(p) p.SourceTrafficStream)
 
-        ReplaceStringValues(mspCrossingsGiveWayDataConflicts, pathToMetaString, pathToChangedValue, Function(p) p.ControllingStream,
-                         Function(p) p.ControllingFromStream, Function(p) p.ControllingToStream)
+        ReplaceStringValues(mspCrossingsGiveWayDataConflicts, pathToMetaString, pathToChangedValue, Function(p) p.ControllingTrafficStream,
+                         Function(p) p.ControllingFromTrafficStream, Function(p) p.ControllingToTrafficStream)
 
-        ReplaceStringValues(mspCrossingsPedestrianCrossings, pathToMetaString, pathToChangedValue, Function(p) p.ControllingStream)
+        ReplaceStringValues(mspCrossingsPedestrianCrossings, pathToMetaString, pathToChangedValue, Function(p) p.ControllingTrafficStream)
 
-        ReplaceStringValues(movementsTrafficStreamSources, pathToMetaString, pathToChangedValue, Function(p) p.Stream)
+        ReplaceStringValues(movementsTrafficStreamSources, pathToMetaString, pathToChangedValue, Function(p) p.SourceLink, Function(p) p.SourceTrafficStream)
 
-        ReplaceStringValues(movementsTrafficStreamsAllMovements, pathToMetaString, pathToChangedValue, Function(p) p.ControllingStream,
-                         Function(p) p.ControllingFromStream, Function(p) p.ControllingToStream)
-        ReplaceStringValues(movementsTrafficStreamsMovements, pathToMetaString, pathToChangedValue, Function(p) p.DestinationStream)
+        ReplaceStringValues(movementsTrafficStreamsAllMovements, pathToMetaString, pathToChangedValue, Function(p) p.ControllingTrafficStream,
+                         Function(p) p.ControllingFromTrafficStream, Function(p) p.ControllingToTrafficStream)
+        ReplaceStringValues(movementsTrafficStreamsMovements, pathToMetaString, pathToChangedValue, Function(p) p.DestinationTrafficStream)
 
-        ReplaceStringValues(movementsTrafficStreamsMovementsConflicts, pathToMetaString, pathToChangedValue, Function(p) p.ControllingStream,
-                         Function(p) p.ControllingFromStream, Function(p) p.ControllingToStream)
+        ReplaceStringValues(movementsTrafficStreamsMovementsConflicts, pathToMetaString, pathToChangedValue, Function(p) p.ControllingTrafficStream,
+                         Function(p) p.ControllingFromTrafficStream, Function(p) p.ControllingToTrafficStream)
 
 
         ReplaceStringValues(movementsRoundabout, pathToMetaString, pathToChangedValue, Function(p) p.Entry,
@@ -128,9 +128,9 @@ Partial Public Class OnValueChangeTransyt
         ReplaceCsvValues(nodesLocationsOD, pathToMetaString, pathToChangedValue, Function(p) p.Entries,
                          Function(p) p.Exits)
 
-        ReplaceCsvValues(nodesPathOD, pathToMetaString, pathToChangedValue, Function(p) p.Items)
+        ReplaceCsvValues(nodesPathOD, pathToMetaString, pathToChangedValue, Function(p) p.PathItems)
 
-        ReplaceCsvValues(linkesPathAssignment, pathToMetaString, pathToChangedValue, Function(p) p.Items)
+        ReplaceCsvValues(linkesPathAssignment, pathToMetaString, pathToChangedValue, Function(p) p.PathItems)
 
 #End Region 'Network
     End Sub

@@ -15,11 +15,11 @@ Namespace TRANSYT.Updating
             Dim flowElements = From fe In linkCentres.Parent.Parent.FlowMatrix.Flowelements _
                                Select fe
             Dim assigMatLoc = From am In dataFile.TransytData.Network.AssignmentMatrices.AssignmentMatrixs _
-                               From amLoc In am.Locations _
+                               From amLoc In am.Locations.Locations _
                                Select amLoc
 
-            ReplaceStringValues(flowElements, oldValue, newValue, Function(x) x.Origin, Function(x) x.Destination)
-            ReplaceStringValues(assigMatLoc, oldValue, newValue, Function(x) x.Id)
+            ReplaceStringValues(flowElements, oldValue, newValue, Function(x) x.FromLocation, Function(x) x.ToLocation)
+            ReplaceStringValues(assigMatLoc, oldValue, newValue, Function(x) x.UniqueID)
 
 
 
@@ -36,21 +36,21 @@ Namespace TRANSYT.Updating
             Dim pedCrossingList As IEnumerable(Of PedestrianCrossing) = dataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings
 
 
-            ' Ids of links, arms and crossings change only when the whole trimmed id equals
-            ' oldValue; ids that merely contain it stay as they are.
-            ReplaceStringValues(linkList, oldValue, newValue, Function(x) x.Id)
-            ReplaceStringValues(armList, oldValue, newValue, Function(x) x.Id)
-            ReplaceStringValues(pedCrossingList, oldValue, newValue, Function(x) x.Id)
+            ' The traffic node of links, arms and crossings changes only when the whole trimmed
+            ' value equals oldValue; values that merely contain it stay as they are.
+            ReplaceStringValues(linkList, oldValue, newValue, Function(x) x.TrafficNode)
+            ReplaceStringValues(armList, oldValue, newValue, Function(x) x.TrafficNode)
+            ReplaceStringValues(pedCrossingList, oldValue, newValue, Function(x) x.TrafficNode)
 
         End Sub
 
         Private Sub ReplaceAssignmentMatrixValues(dataFile As DataFileTransyt, oldValue As String, newValue As String)
             Dim assigMatLoc = From am In dataFile.TransytData.Network.AssignmentMatrices.AssignmentMatrixs _
-                               From amLoc In am.Locations _
+                               From amLoc In am.Locations.Locations _
                                Select amLoc
 
 
-            ReplaceStringValues(assigMatLoc, oldValue, newValue, Function(x) x.Id)
+            ReplaceStringValues(assigMatLoc, oldValue, newValue, Function(x) x.UniqueID)
 
 
 
@@ -58,17 +58,16 @@ Namespace TRANSYT.Updating
         Private Sub ReplaceOdMatrixLocationValues(dataFile As DataFileTransyt, oldValue As String, newValue As String)
 
             Dim linkCentres = From am In dataFile.TransytData.Network.ODMatrices.ODMatrixs _
-                               From amLoc In am.Locations _
+                               From amLoc In am.Locations.Locations _
                                Select amLoc
 
             Dim pccList As IEnumerable(Of PedestrianCrossingConnector) = dataFile.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
 
 
-            ' Origin and Destination here are comma-separated lists, so matching entries are
-            ' replaced inside the list; connector Start and End are single values and must match
-            ' whole.
-            ReplaceCsvValues(linkCentres, oldValue, newValue, Function(x) x.Origin, Function(x) x.Destination)
-            ReplaceStringValues(pccList, oldValue, newValue, Function(x) x.Start, Function(x) x.End)
+            ' Entries and Exits are comma-separated lists, so matching entries are replaced inside
+            ' the list; the connector's two crossing sides are single values and must match whole.
+            ReplaceCsvValues(linkCentres, oldValue, newValue, Function(x) x.Entries, Function(x) x.Exits)
+            ReplaceStringValues(pccList, oldValue, newValue, Function(x) x.PedestrianCrossing1, Function(x) x.PedestrianCrossing2)
 
 
         End Sub
