@@ -344,7 +344,7 @@ Namespace TransytImport
             Else
                 Dim workingGraphs As TransytResults.CfpGraphCollection = _dataFile.TransytData.Options.Reporting.CFPGraphs
                 Dim newGraph As New TRANSYTDataModel.TRANSYTData.CFPGraph(workingGraphs)
-                newGraph.Index.Value = index
+                DirectCast(newGraph, Framework.DataModel.IHasIndex).Index.Value = index
                 workingGraphs.CFPGraphs.Add(newGraph)
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SortByIndex(workingGraphs.CFPGraphs, 0)

@@ -740,7 +740,7 @@ Namespace TransytImport
             'Set intergreen in data model
             Dim controller As Integer = _importSettings.GetIntField(6, 5)
             Dim trafficSignalStream As ControllerStream = GetOrAddControllerStream(controller.ToString()) 'lookup data model based on Controller ID
-            Dim intergreenMatrix As IntergreenMatrix = trafficSignalStream.IntergreenMatrix
+            Dim intergreenMatrix As TransytResults.IgPhaseRecord = trafficSignalStream.IntergreenMatrix
             Dim fromPhase As Integer = _importSettings.GetIntField(11, 5)
             Dim toPhase As Integer = _importSettings.GetIntField(16, 5)
             Dim intergreen As Integer = _importSettings.GetIntField(21, 5)

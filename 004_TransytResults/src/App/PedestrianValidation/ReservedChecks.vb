@@ -1,7 +1,13 @@
 Namespace App.PedestrianValidation
 ''' <summary>
-''' Declares no members, so it performs no checks.
+''' Performs no checks.
 ''' </summary>
 Friend Class ReservedChecks
+    ''' <summary>
+    ''' Called with the other validators by the data file validation run; as the class says, it
+    ''' adds no issues.
+    ''' </summary>
+    Public Shared Sub Validate(ByVal issues As ValidationResults.ValidationIssueCollector, ByVal dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt)
+    End Sub
 End Class
 End Namespace

@@ -447,7 +447,7 @@ Friend Class VissimImporter
                     For Each gp In sigGroup.GreenPeriods
                         ' Green start and end are converted from milliseconds to whole seconds
                         ' with the same rounding, so 4500 ms becomes 4 s.
-                        phase.GreenPeriods.Add(New PhaseGreenPeriod(scm, phase.Id, CInt(gp.GreenStartMs / 1000), CInt(gp.GreenEndMs / 1000), True))
+                        phase.GreenPeriods.Add(New SignalModel.PhaseGreenPeriod(scm, phase.Id, CInt(gp.GreenStartMs / 1000), CInt(gp.GreenEndMs / 1000), True))
                     Next
 
                 Next

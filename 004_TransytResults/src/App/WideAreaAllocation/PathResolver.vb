@@ -240,7 +240,7 @@ Namespace App.WideAreaAllocation
                 ' pairs.
                 For Each oDMatrix As TransytFlowAllocation.AllocationNetwork.ODMatrix In Me.odMatricesById.Values
 
-                    flow = oDMatrix.FlowMatrix.getFlowsFromOriginAndDestination(location.Item1, location.Item2)
+                    flow = oDMatrix.FlowMatrix.FindFlow(location.Item1, location.Item2)
 
                     If flow IsNot Nothing Then
                         Exit For
