@@ -58,10 +58,10 @@ Public Class RunAllSetsTransyt
         dataFileTransyt.AutoRecalculate = False
 
         Dim frm As New frmCalcProgress(Of RunContext, Object, Boolean)(param) With {.StopEnabled = True}
-        AddHandler frm.RunCalculateEvent, AddressOf RunCalculate
+        AddHandler frm.RunCalculate, AddressOf RunCalculate
         frm.StartPosition = FormStartPosition.CenterParent
         frm.ShowDialog()
-        RemoveHandler frm.RunCalculateEvent, AddressOf RunCalculate
+        RemoveHandler frm.RunCalculate, AddressOf RunCalculate
         Dim result = frm.Result
         frm.Dispose()
 
