@@ -301,8 +301,8 @@ Friend Class VissimSettings
 
     Private Sub cmdRunTRANSYT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRunTRANSYT.Click
         If Me.configureOptimisation Then
-            Call CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).runTRANSYT()
-            ' Runs after runTRANSYT returns, reading the journey-time results that the run left in
+            Call CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).RunCurrentFile()
+            ' Runs after RunCurrentFile returns, reading the journey-time results that the run left in
             ' the model.
             Call messageCheck()
         End If

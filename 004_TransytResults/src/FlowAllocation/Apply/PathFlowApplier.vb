@@ -46,7 +46,7 @@ Namespace FlowAllocation.Apply
             If path Is Nothing Then
                 Throw New ArgumentNullException("path")
             End If
-            If Not path.Item(vehicleKind) = MetaEnumerationAllocationType.MetaEnumAllocationType.Disabled Then
+            If Not path.AllocationTypeFor(vehicleKind) = MetaEnumerationAllocationType.MetaEnumAllocationType.Disabled Then
                 For Each item As IFlowAllocation In path.GetAllocations()
                     item.Clear()
                 Next
