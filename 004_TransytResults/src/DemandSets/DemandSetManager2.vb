@@ -176,7 +176,7 @@ Namespace DemandSets
         ''' <param name="dataItem"></param>
         ''' <param name="valueIn"></param>
         Public Overridable Sub ToggleDemandSetOverride(dataItem As IXmlTextSerializable, valueIn As Object)
-            Dim fieldState As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.GetRule(DataFile, dataItem)
+            Dim fieldState As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(DataFile, dataItem)
 
             ' This follows the same flow as the analysis set toggle. The prompt, the log entry
             ' before the change and the refresh after it apply in the same way.
