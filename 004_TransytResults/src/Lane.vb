@@ -287,7 +287,7 @@ Public Class Lane
 
         timeSegmentData.FeedConvergenceSample(timeStep.Trial, context)
 
-        timeSegmentData.SetConvergence(timeSegmentData(context.Options.double_0), timeStep.Trial, context.Options.double_0)
+        timeSegmentData.SetConvergence(timeSegmentData(context.Options.StopCriteriaValue), timeStep.Trial, context.Options.StopCriteriaValue)
 
     End Sub
 
@@ -436,7 +436,7 @@ Public Class Lane
 
         ' If this is the first vehicle in the queue, let the front of the queue update
         If _queue.Count = 1 Then
-            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
+            context.Results.AddReadyEvent(New VehicleEvent(timeStep.Time, StateE.signalsGoGreen, Me, Nothing))
         End If
     End Sub
 
@@ -476,8 +476,8 @@ Public Class Lane
                 _departureScheduledRate = _departureRate
                 _departureHeadway = departureTime
 
-                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.Time, departureTime), StateE.const_2, Me, vehBeingReleased_)
-                context.Results.method_3(allowResumeBackOfQueue_)
+                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.Time, departureTime), StateE.depart, Me, vehBeingReleased_)
+                context.Results.AddEvent(allowResumeBackOfQueue_)
             End If
         End If
     End Sub
@@ -524,9 +524,9 @@ Public Class Lane
                 ' The event is replaced only when its time changes. The old event is removed
                 ' before the new one is added, so at most one departure per lane is ever pending.
                 If allowResumeBackOfQueue_._timeSeconds <> departureTime.second Then
-                    context.Results.method_2(allowResumeBackOfQueue_)
-                    allowResumeBackOfQueue_ = New VehicleEvent(departureTime, StateE.const_2, Me, allowResumeBackOfQueue_._vehicle)
-                    context.Results.method_3(allowResumeBackOfQueue_)
+                    context.Results.MarkCancelled(allowResumeBackOfQueue_)
+                    allowResumeBackOfQueue_ = New VehicleEvent(departureTime, StateE.depart, Me, allowResumeBackOfQueue_._vehicle)
+                    context.Results.AddEvent(allowResumeBackOfQueue_)
                 End If
             End If
         End If
@@ -679,7 +679,7 @@ Public Class Lane
             ' stream's name.
             Dim arrivalTime_ As New Duration(nextLaneGroup(ParentStream.Name), Kind.Seconds)
 
-            context.Results.method_3(New VehicleEvent(Duration.Add(timeStep.Time, arrivalTime_), StateE.const_0, targetLane, vehicle))
+            context.Results.AddEvent(New VehicleEvent(Duration.Add(timeStep.Time, arrivalTime_), StateE.arrive, targetLane, vehicle))
         End If
 
         ' Departing frees space, so every non-empty lane in the group gets a front-of-queue event.
@@ -687,7 +687,7 @@ Public Class Lane
         UnblockLaneGroupQueues(context, timeStep)
 
         If Queue.Length.veh.value > 0.0# Then
-            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
+            context.Results.AddReadyEvent(New VehicleEvent(timeStep.Time, StateE.signalsGoGreen, Me, Nothing))
         End If
 
         If ParentStream.IsMonitored Then
@@ -725,7 +725,7 @@ Public Class Lane
     ''' -------------------------------------------------------------------------------------------------
     Public Sub Initialize(ByVal context As SimulationContext, ByVal firstInterval As Boolean)
 
-        _controllingFlowEnabled = context.Options.bool_1
+        _controllingFlowEnabled = context.Options.UseQuickResponseV2
 
         _queue = New VehicleQueue(ParentStream.Movements, Signals IsNot Nothing, ParentStream.Name)
 
@@ -778,11 +778,11 @@ Public Class Lane
 
         If firstInterval Then
 
-            ' VB array bounds are inclusive, so Options.int_2 = 4 gives five segments, 0 to 4.
+            ' VB array bounds are inclusive, so Options.TimesegmentCount = 4 gives five segments, 0 to 4.
             ' These statistics are created only on the first interval and are kept across later
             ' intervals.
-            _timesegments = New RollingLaneStatistics(context.Options.int_2) {}
-            For i_ = 0 To context.Options.int_2
+            _timesegments = New RollingLaneStatistics(context.Options.TimesegmentCount) {}
+            For i_ = 0 To context.Options.TimesegmentCount
                 _timesegments(i_) = New RollingLaneStatistics(context.Options, New Occupancy(StoragePcu))
             Next
 
@@ -838,7 +838,7 @@ Public Class Lane
 
         For Each i As Lane In New RandomOrderEnumerable(Of Lane)(context.RandomSource, ParentStream.LaneGroup)
             If i.Queue.Length.veh.value > 0.0# Then
-                context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, i, Nothing))
+                context.Results.AddReadyEvent(New VehicleEvent(timeStep.Time, StateE.signalsGoGreen, i, Nothing))
             End If
         Next
 
@@ -869,7 +869,7 @@ Public Class Lane
         For Each downstreamLane As Lane In _downstreamLanes
             For Each pausedPath As Path2 In pausedPaths
                 If downstreamLane.ParentStream.Paths.Contains(pausedPath) AndAlso downstreamLane.ParentStream(ParentStream.Name) > 0.0# Then
-                    context.Results.method_3(New WindowPauseEvent(Duration.Add(timeStep.Time, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.const_0, pausedPath, downstreamLane))
+                    context.Results.AddEvent(New WindowPauseEvent(Duration.Add(timeStep.Time, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.pause, pausedPath, downstreamLane))
                 End If
             Next
         Next
