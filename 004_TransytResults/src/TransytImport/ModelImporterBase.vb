@@ -319,7 +319,7 @@ Namespace TransytImport
         ''' separate elements.
         ''' </summary>
         Friend Function GetOrAddIntergreen(controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream, fromPhase As String, toPhase As String) As TRANSYTDataModel.TRANSYTData.IGelement
-            Dim ige As TRANSYTDataModel.TRANSYTData.IGelement = controllerStream.IntergreenMatrix.GetIntergreen(fromPhase, toPhase)
+            Dim ige As TRANSYTDataModel.TRANSYTData.IGelement = controllerStream.IntergreenMatrix.FromToElement(fromPhase, toPhase)
 
             If ige IsNot Nothing Then
                 Return ige
@@ -344,7 +344,7 @@ Namespace TransytImport
             Else
                 Dim workingGraphs As TransytResults.CfpGraphCollection = _dataFile.TransytData.Options.Reporting.CFPGraphs
                 Dim newGraph As New TRANSYTDataModel.TRANSYTData.CFPGraph(workingGraphs)
-                newGraph.Index.Value = index
+                DirectCast(newGraph, Framework.DataModel.IHasIndex).Index.Value = index
                 workingGraphs.CFPGraphs.Add(newGraph)
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingGraphs.CFPGraphs, 0)

@@ -634,7 +634,7 @@ Namespace TransytImport
 
         Private Sub ReadRouteCard()
             Dim routeId As Integer = _importSettings.GetIntField(6, 5)
-            Dim collection As TRANSYTDataModel.TRANSYTData.Collection = method_8(routeId.ToString)
+            Dim collection As TRANSYTDataModel.TRANSYTData.Collection = GetOrAddCollection(routeId.ToString)
 
             Dim links As New List(Of String)
             For index As Integer = 1 To _importSettings.GetIntField(11, 5)
@@ -642,7 +642,7 @@ Namespace TransytImport
                 links.Add(routeLinkId)
             Next
 
-            collection.Links.ValueCsv = links
+            collection.CollectionItems.ValueCsv = links
             ' The description starts right after the last link id. With 3 links it starts at 3 * 5
             ' + 16 = 31.
             collection.Description.Value = _importSettings.GetStringField(_importSettings.GetIntField(11, 5) * 5 + 16, 255)
@@ -740,7 +740,7 @@ Namespace TransytImport
             'Set intergreen in data model
             Dim controller As Integer = _importSettings.GetIntField(6, 5)
             Dim trafficSignalStream As ControllerStream = GetOrAddControllerStream(controller.ToString()) 'lookup data model based on Controller ID
-            Dim intergreenMatrix As IntergreenMatrix = trafficSignalStream.IntergreenMatrix
+            Dim intergreenMatrix As TransytResults.IgPhaseRecord = trafficSignalStream.IntergreenMatrix
             Dim fromPhase As Integer = _importSettings.GetIntField(11, 5)
             Dim toPhase As Integer = _importSettings.GetIntField(16, 5)
             Dim intergreen As Integer = _importSettings.GetIntField(21, 5)

@@ -662,7 +662,7 @@ Namespace TransytImport
             ' set up the controller stream , phases and library stages need adding 
             Dim controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream = GetOrAddControllerStream(thisStage.NodeID)
 
-            method_9(thisStage.NodeID)
+            GetOrAddTrafficNode(thisStage.NodeID)
 
             If thisStage.IsEnabled Then
                 controllerStream.UseSequenceObj.MultipleCycling.Value = BendContracts.CyclingMultiplicity.CyclingMultiplicityValue.[Double]
@@ -783,7 +783,7 @@ Namespace TransytImport
                 ' The first card for a stage fixes its cutback and red time. Later cards for the
                 ' same stage still append to _stageOrder and _stageStartTimes, so the sequence
                 ' follows card order, repeats included.
-                _stageCutbacks(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).double_4))
+                _stageCutbacks(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).Remainder))
             End If
 
 
@@ -797,19 +797,19 @@ Namespace TransytImport
             If Not _stageStartTimes.ContainsKey(thisStage.NodeID) Then
                 _stageStartTimes.Add(thisStage.NodeID, New List(Of Integer))
             End If
-            _stageStartTimes(thisStage.NodeID).Add(CInt(thisStage.Nodes(stageId).double_0))
+            _stageStartTimes(thisStage.NodeID).Add(CInt(thisStage.Nodes(stageId).Difference))
 
             If Not _stageRedTimes.ContainsKey(thisStage.NodeID) Then
                 _stageRedTimes.Add(thisStage.NodeID, New Dictionary(Of String, Integer))
             End If
             If Not _stageRedTimes(thisStage.NodeID).ContainsKey(stageId) Then
-                _stageRedTimes(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).double_1 + thisStage.Nodes(stageId).double_2))
+                _stageRedTimes(thisStage.NodeID).Add(stageId, CInt(thisStage.Nodes(stageId).FirstShare + thisStage.Nodes(stageId).SecondShare))
             End If
 
 
             ' Each phase number is also used as a link ID. The link is created if needed and tied
             ' to the controller and the traffic node named after this node.
-            For Each phaseId As Integer In thisStage.Nodes(stageId).list_0
+            For Each phaseId As Integer In thisStage.Nodes(stageId).NonZeroValues
                 If Not _controllerPhases.ContainsKey(thisStage.NodeID) Then
                     _controllerPhases.Add(thisStage.NodeID, New List(Of String))
                 End If
@@ -823,7 +823,7 @@ Namespace TransytImport
                 link.TrafficNode.Value = thisStage.NodeID
 
             Next
-            For Each phaseId As Integer In thisStage.Nodes(stageId).list_0
+            For Each phaseId As Integer In thisStage.Nodes(stageId).NonZeroValues
 
                 If Not _stagePhases.ContainsKey(thisStage.NodeID) Then
                     _stagePhases.Add(thisStage.NodeID, New Dictionary(Of String, List(Of String)))
@@ -838,9 +838,9 @@ Namespace TransytImport
             Next
 
 
-            ' Phases in list_1 only mark their links as give-way. They are not added to the
+            ' Phases in NegativeValues only mark their links as give-way. They are not added to the
             ' controller's phases.
-            For Each minorPhase As Integer In thisStage.Nodes(stageId).list_1
+            For Each minorPhase As Integer In thisStage.Nodes(stageId).NegativeValues
                 Dim link As TRANSYTDataModel.TRANSYTData.Link = GetOrAddLink(minorPhase.ToString())
                 link.IsGiveWay.Value = True
             Next
@@ -1357,12 +1357,12 @@ Namespace TransytImport
         Private Sub ProcessLinkSequences()
             Dim nodeId As Integer = _importSettings.GetIntField(6, 5)
 
-            Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "F")
+            Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "F")
 
-            Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "R")
+            Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "R")
 
-            Dim linksAndStreamsA As List(Of String) = linksInA.Links.ValueCsv
-            Dim linksAndStreamsB As List(Of String) = linksInB.Links.ValueCsv
+            Dim linksAndStreamsA As List(Of String) = linksInA.CollectionItems.ValueCsv
+            Dim linksAndStreamsB As List(Of String) = linksInB.CollectionItems.ValueCsv
 
             For index1 As Integer = 0 To 6
                 Dim offset As Integer = 11 + (index1 * 2 * 5)
@@ -1381,8 +1381,8 @@ Namespace TransytImport
                 End If
             Next
 
-            linksInA.Links.ValueCsv = linksAndStreamsA
-            linksInB.Links.ValueCsv = linksAndStreamsB
+            linksInA.CollectionItems.ValueCsv = linksAndStreamsA
+            linksInB.CollectionItems.ValueCsv = linksAndStreamsB
         End Sub
 
         ''' <summary>
@@ -1399,8 +1399,8 @@ Namespace TransytImport
 
             If (Not hasLinks) Then
                 Dim nodeId As Integer = _importSettings.GetIntField(6, 5)
-                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "F")
-                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(nodeId.ToString & "R")
+                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "F")
+                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(nodeId.ToString & "R")
                 linksInA.Description.Value = _importSettings.GetPreviousLine()
                 linksInB.Description.Value = _importSettings.GetPreviousLine()
             Else
@@ -1408,15 +1408,15 @@ Namespace TransytImport
                 ' Cards with links use collections named "<n>RF" and "<n>RR", where n is the
                 ' counter. Their link pairs start at field 6, not 11 as on card 42.
                 Dim id As String = sequenceCounter.ToString & "R"
-                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(id & "F")
-                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.method_8(id & "R")
+                Dim linksInA As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(id & "F")
+                Dim linksInB As TRANSYTDataModel.TRANSYTData.Collection = Me.GetOrAddCollection(id & "R")
                 linksInA.Description.Value = _importSettings.GetPreviousLine()
                 linksInB.Description.Value = _importSettings.GetPreviousLine()
 
                 If (hasLinks) Then
 
-                    Dim linksAndStreamsA As List(Of String) = linksInA.Links.ValueCsv
-                    Dim linksAndStreamsB As List(Of String) = linksInB.Links.ValueCsv
+                    Dim linksAndStreamsA As List(Of String) = linksInA.CollectionItems.ValueCsv
+                    Dim linksAndStreamsB As List(Of String) = linksInB.CollectionItems.ValueCsv
 
                     For index1 As Integer = 0 To 6
                         Dim offset As Integer = 6 + (index1 * 2 * 5)
@@ -1432,8 +1432,8 @@ Namespace TransytImport
                         End If
                     Next
 
-                    linksInA.Links.ValueCsv = linksAndStreamsA
-                    linksInB.Links.ValueCsv = linksAndStreamsB
+                    linksInA.CollectionItems.ValueCsv = linksAndStreamsA
+                    linksInB.CollectionItems.ValueCsv = linksAndStreamsB
                 End If
 
 
