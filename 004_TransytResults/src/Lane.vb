@@ -52,7 +52,7 @@ Public Class Lane
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Indicates how vehicles are allowed to depart from this lane </summary>
     ''' -------------------------------------------------------------------------------------------------
-    Private arrivalMode_ As PathType = PathType.const_2
+    Private arrivalMode_ As PathType = PathType.Exponential
 
     ''' -------------------------------------------------------------------------------------------------
     ''' <summary>   Queue for representing 'Waiting' vehicles </summary>
@@ -203,7 +203,7 @@ Public Class Lane
     ''' <summary>   Records the queue length for a frame. </summary>
     ''' -------------------------------------------------------------------------------------------------
     Public Sub UpdateTimesegment(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal frameNo As Integer)
-        ' The time segment index must lie within 0 to Options.int_2, the bounds created in
+        ' The time segment index must lie within 0 to Options.TimesegmentCount, the bounds created in
         ' Initialize.
         Dim stats As RollingLaneStatistics = _timesegments(timeStep.TimeSegment)
         stats.RecordSegmentQueue(_queue.Length, frameNo, timeStep.Trial)
@@ -276,7 +276,7 @@ Public Class Lane
 
         For Each queuedVeh As Vehicle In _queue
             Dim adjustment As VehiclePcuDelay = DelayUpdater.GetLaneDelayAdjustment(context, timeStep, queuedVeh)
-            _accumulatedDelay = VehiclePcuDelay.Add(_accumulatedDelay, adjustment)
+            _accumulatedDelay = _accumulatedDelay + adjustment
         Next
 
         timeSegmentData.AccumulateIntegratedQueue(_accumulatedDelay.veh, _accumulatedDelay.pcu, timeStep.Trial)
@@ -287,7 +287,7 @@ Public Class Lane
 
         timeSegmentData.FeedConvergenceSample(timeStep.Trial, context)
 
-        timeSegmentData.SetConvergence(timeSegmentData(context.Options.double_0), timeStep.Trial, context.Options.double_0)
+        timeSegmentData.SetConvergence(timeSegmentData(context.Options.StopCriteriaValue), timeStep.Trial, context.Options.StopCriteriaValue)
 
     End Sub
 
@@ -299,10 +299,10 @@ Public Class Lane
         Dim arrivalsPCU_ As UnitFlowPCU = Nothing
         Dim trafficStreamVehNumber As Boolean = False
 
-        If ParentStream.enum114_0 = PathKind.const_0 Then
+        If ParentStream.PathType = PathKind.Unopposed Then
             arrivalsPCU_ = UnitFlowPCU.Divide(ParentStream.Flow, ParentStream.Lanes.Count)
         Else
-            Dim MaxFlowPermitted As Tuple(Of UnitFlowPCU?, Boolean) = ConflictCalculator.GetConflictFlow(ParentStream.OwningNetwork, vehicle, ParentStream.Profiles, ParentStream.enum114_0, timeStep)
+            Dim MaxFlowPermitted As Tuple(Of UnitFlowPCU?, Boolean) = ConflictCalculator.GetConflictFlow(ParentStream.OwningNetwork, vehicle, ParentStream.Profiles, ParentStream.PathType, timeStep)
             trafficStreamVehNumber = True
             arrivalsPCU_ = UnitFlowPCU.Divide(MaxFlowPermitted.Item1.Value, ParentStream.Lanes.Count)
             ' A signalised stream whose conflict result sets the flag is not treated as
@@ -360,13 +360,13 @@ Public Class Lane
                     For Each movement As TrafficStreamPair In ParentStream.Movements
 
                         ' With signals, the signal's movement limit is used. It is replaced by the
-                        ' opposed maximum for const_1 streams, and for const_2 streams that have a
+                        ' opposed maximum for SingleConflict streams, and for ConflictByDestination streams that have a
                         ' matching conflict. Without signals, the lane capacity is used.
                         If Signals IsNot Nothing Then
-                            maxFlow_ = Signals.method_1(movement)
-                            If ParentStream.enum114_0 = PathKind.const_1 Then
+                            maxFlow_ = Signals.GetUnitFlow(movement)
+                            If ParentStream.PathType = PathKind.SingleConflict Then
                                 maxFlow_ = ParentStream.Profiles.First().MaxFlowOpposed
-                            ElseIf ParentStream.enum114_0 = PathKind.const_2 AndAlso movement.Destination IsNot Nothing Then
+                            ElseIf ParentStream.PathType = PathKind.ConflictByDestination AndAlso movement.Destination IsNot Nothing Then
                                 Dim conflict As StreamConflict = ParentStream.Profiles.Where(Function(candidate) candidate.DestinationTrafficStream = movement.Destination.Name).FirstOrDefault()
                                 If conflict IsNot Nothing Then
                                     maxFlow_ = conflict.MaxFlowOpposed
@@ -409,7 +409,7 @@ Public Class Lane
     ''' <param name="vehicle"></param>
     ''' <remarks></remarks>
     Public Sub AddArrivingVehicle(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal vehicle As Vehicle)
-        vehicle.Traverser.method_0()
+        vehicle.Traverser.Advance()
 
         ' If vehicle is on the arriving list, remove it
         If VehiclesInLane.Remove(vehicle) Then
@@ -436,7 +436,7 @@ Public Class Lane
 
         ' If this is the first vehicle in the queue, let the front of the queue update
         If _queue.Count = 1 Then
-            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
+            context.Results.AddReadyEvent(New VehicleEvent(timeStep.Time, StateE.signalsGoGreen, Me, Nothing))
         End If
     End Sub
 
@@ -459,14 +459,14 @@ Public Class Lane
 
                 'Calculate the time after which the vehicle at the head of the queue may depart
                 departureTime = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
-                ' Mode const_1 applies for a single headway and then becomes const_0.
-                If arrivalMode_ = PathType.const_1 Then
-                    arrivalMode_ = PathType.const_0
+                ' Staggered mode applies for a single headway and then becomes Uniform.
+                If arrivalMode_ = PathType.Staggered Then
+                    arrivalMode_ = PathType.Uniform
                 End If
 
-                ' A lone vehicle in const_0 mode may be released at once, depending on how the
+                ' A lone vehicle in Uniform mode may be released at once, depending on how the
                 ' time since the last departure compares with the headway.
-                If arrivalMode_ = PathType.const_0 AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.Time, _lastDepartureTime), departureTime) Then
+                If arrivalMode_ = PathType.Uniform AndAlso Queue.Count = 1 AndAlso Duration.IsAtLeast(Duration.Subtract(timeStep.Time, _lastDepartureTime), departureTime) Then
                     departureTime = Duration.Zero
                 End If
 
@@ -476,8 +476,8 @@ Public Class Lane
                 _departureScheduledRate = _departureRate
                 _departureHeadway = departureTime
 
-                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.Time, departureTime), StateE.const_2, Me, vehBeingReleased_)
-                context.Results.method_3(allowResumeBackOfQueue_)
+                allowResumeBackOfQueue_ = New VehicleEvent(Duration.Add(timeStep.Time, departureTime), StateE.depart, Me, vehBeingReleased_)
+                context.Results.AddEvent(allowResumeBackOfQueue_)
             End If
         End If
     End Sub
@@ -502,16 +502,16 @@ Public Class Lane
 
             If Not UnitFlowPCU.AreEqual(_departureRate.pcu, previousRate.pcu) Then
                 Select Case arrivalMode_
-                    Case PathType.const_0, PathType.const_1
-                        ' In modes const_0 and const_1 the original headway is rescaled by the
+                    Case PathType.Uniform, PathType.Staggered
+                        ' In Uniform and Staggered modes the original headway is rescaled by the
                         ' ratio of the scheduled rate to the new rate. It stays anchored at the
                         ' original schedule time, so the wait already served is not restarted.
                         Dim rateRatio As Double = UnitFlowPCU.Divide(_departureScheduledRate.pcu, _departureRate.pcu)
                         headway = Duration.Multiply(_departureHeadway, rateRatio)
                         departureTime = Duration.Add(_departureScheduledAt, headway)
-                    ' In modes const_2 and const_3 a fresh headway is calculated from the current
+                    ' In Exponential and Immediate modes a fresh headway is calculated from the current
                     ' time instead.
-                    Case PathType.const_2, PathType.const_3
+                    Case PathType.Exponential, PathType.Immediate
                         headway = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
                         departureTime = Duration.Add(timeStep.Time, headway)
                 End Select
@@ -524,9 +524,9 @@ Public Class Lane
                 ' The event is replaced only when its time changes. The old event is removed
                 ' before the new one is added, so at most one departure per lane is ever pending.
                 If allowResumeBackOfQueue_._timeSeconds <> departureTime.second Then
-                    context.Results.method_2(allowResumeBackOfQueue_)
-                    allowResumeBackOfQueue_ = New VehicleEvent(departureTime, StateE.const_2, Me, allowResumeBackOfQueue_._vehicle)
-                    context.Results.method_3(allowResumeBackOfQueue_)
+                    context.Results.MarkCancelled(allowResumeBackOfQueue_)
+                    allowResumeBackOfQueue_ = New VehicleEvent(departureTime, StateE.depart, Me, allowResumeBackOfQueue_._vehicle)
+                    context.Results.AddEvent(allowResumeBackOfQueue_)
                 End If
             End If
         End If
@@ -560,7 +560,7 @@ Public Class Lane
             Next
         ElseIf ParentStream.Parameters IsNot Nothing Then
 
-            newLaneGroup = ParentStream.Parameters.method_1(context, vehicle, timeStep)
+            newLaneGroup = ParentStream.Parameters.RouteIncomingVehicle(context, vehicle, timeStep)
             If newLaneGroup Is Nothing Then
                 nextLaneGroup = Nothing
                 bool_4 = True
@@ -572,7 +572,7 @@ Public Class Lane
         ' When the downstream lanes are blocked, the vehicle stays at the front of the queue. Its
         ' identity is remembered for the give-way state calculation.
         If bool_4 Then
-            arrivalMode_ = PathType.const_3
+            arrivalMode_ = PathType.Immediate
             expectedArrivingVeh_ = vehicle
             Signals_corresponding_to_expectedArrivingVeh = False
             Return
@@ -580,8 +580,8 @@ Public Class Lane
 
         ' When the signal does not release, the vehicle also stays queued. The flag records that
         ' the hold was caused by the signal, not by lack of downstream space.
-        If (Signals IsNot Nothing) AndAlso (Not Signals.method_0(timeStep, context)) Then
-            arrivalMode_ = PathType.const_3
+        If (Signals IsNot Nothing) AndAlso (Not Signals.IsBlocked(timeStep, context)) Then
+            arrivalMode_ = PathType.Immediate
             Signals_corresponding_to_expectedArrivingVeh = True
             Return
         End If
@@ -631,15 +631,15 @@ Public Class Lane
         ' Update delays
         DelayUpdater.ApplyLaneDelay(timeStep, departingVeh, Me, True)
         DelayUpdater.ApplyStreamDelay(timeStep, departingVeh, ParentStream, True)
-        ParentStream.TimesegmentDelay = VehiclePcuDelay.Add(ParentStream.TimesegmentDelay, DelayUpdater.GetStreamDelayAdjustment(context, timeStep, vehicle))
+        ParentStream.TimesegmentDelay = ParentStream.TimesegmentDelay + DelayUpdater.GetStreamDelayAdjustment(context, timeStep, vehicle)
 
-        ' An empty queue resets the give-way state. In mode const_2 the vehicle that just left is
+        ' An empty queue resets the give-way state. In Exponential mode the vehicle that just left is
         ' remembered for the next give-way calculation.
         If _queue.Count = 0 Then
-            arrivalMode_ = PathType.const_3
+            arrivalMode_ = PathType.Immediate
             Signals_corresponding_to_expectedArrivingVeh = False
             expectedArrivingVeh_ = Nothing
-        ElseIf arrivalMode_ = PathType.const_2 Then
+        ElseIf arrivalMode_ = PathType.Exponential Then
             expectedArrivingVeh_ = vehicle
             Signals_corresponding_to_expectedArrivingVeh = False
         End If
@@ -672,14 +672,14 @@ Public Class Lane
 
             If context.CurrentAnimationLog IsNot Nothing Then
                 'Remember it joins a new lane
-                context.CurrentAnimationLog.method_0(New QueueEvent(timeStep.Time, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
+                context.CurrentAnimationLog.Add(New QueueEvent(timeStep.Time, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
             End If
 
             ' The arrival time is this stream's travel time to the next stream, looked up by this
             ' stream's name.
             Dim arrivalTime_ As New Duration(nextLaneGroup(ParentStream.Name), Kind.Seconds)
 
-            context.Results.method_3(New VehicleEvent(Duration.Add(timeStep.Time, arrivalTime_), StateE.const_0, targetLane, vehicle))
+            context.Results.AddEvent(New VehicleEvent(Duration.Add(timeStep.Time, arrivalTime_), StateE.arrive, targetLane, vehicle))
         End If
 
         ' Departing frees space, so every non-empty lane in the group gets a front-of-queue event.
@@ -687,7 +687,7 @@ Public Class Lane
         UnblockLaneGroupQueues(context, timeStep)
 
         If Queue.Length.veh.value > 0.0# Then
-            context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, Me, Nothing))
+            context.Results.AddReadyEvent(New VehicleEvent(timeStep.Time, StateE.signalsGoGreen, Me, Nothing))
         End If
 
         If ParentStream.IsMonitored Then
@@ -725,7 +725,7 @@ Public Class Lane
     ''' -------------------------------------------------------------------------------------------------
     Public Sub Initialize(ByVal context As SimulationContext, ByVal firstInterval As Boolean)
 
-        _controllingFlowEnabled = context.Options.bool_1
+        _controllingFlowEnabled = context.Options.UseQuickResponseV2
 
         _queue = New VehicleQueue(ParentStream.Movements, Signals IsNot Nothing, ParentStream.Name)
 
@@ -764,7 +764,7 @@ Public Class Lane
         _departureCount = 0
         _pendingDelay = 0.0
         _departureRate = FlowRate.Zero
-        arrivalMode_ = PathType.const_2
+        arrivalMode_ = PathType.Exponential
         Signals_corresponding_to_expectedArrivingVeh = False
         expectedArrivingVeh_ = Nothing
         ' Only the reference to the pending departure is dropped here. Any event already queued in
@@ -778,11 +778,11 @@ Public Class Lane
 
         If firstInterval Then
 
-            ' VB array bounds are inclusive, so Options.int_2 = 4 gives five segments, 0 to 4.
+            ' VB array bounds are inclusive, so Options.TimesegmentCount = 4 gives five segments, 0 to 4.
             ' These statistics are created only on the first interval and are kept across later
             ' intervals.
-            _timesegments = New RollingLaneStatistics(context.Options.int_2) {}
-            For i_ = 0 To context.Options.int_2
+            _timesegments = New RollingLaneStatistics(context.Options.TimesegmentCount) {}
+            For i_ = 0 To context.Options.TimesegmentCount
                 _timesegments(i_) = New RollingLaneStatistics(context.Options, New Occupancy(StoragePcu))
             Next
 
@@ -824,7 +824,7 @@ Public Class Lane
         If eventLane Is Nothing Then eventLane = Me
 
         Dim cpv As New QueueEvent(timeStep.Time, eventLane.ParentStream.Name, eventLane.Id, eventType, vehicle, Queue, "")
-        context.CurrentAnimationLog.method_0(cpv)
+        context.CurrentAnimationLog.Add(cpv)
         Return cpv
     End Function
 
@@ -838,7 +838,7 @@ Public Class Lane
 
         For Each i As Lane In New RandomOrderEnumerable(Of Lane)(context.RandomSource, ParentStream.LaneGroup)
             If i.Queue.Length.veh.value > 0.0# Then
-                context.Results.method_5(New VehicleEvent(timeStep.Time, StateE.const_1, i, Nothing))
+                context.Results.AddReadyEvent(New VehicleEvent(timeStep.Time, StateE.signalsGoGreen, i, Nothing))
             End If
         Next
 
@@ -869,7 +869,7 @@ Public Class Lane
         For Each downstreamLane As Lane In _downstreamLanes
             For Each pausedPath As Path2 In pausedPaths
                 If downstreamLane.ParentStream.Paths.Contains(pausedPath) AndAlso downstreamLane.ParentStream(ParentStream.Name) > 0.0# Then
-                    context.Results.method_3(New WindowPauseEvent(Duration.Add(timeStep.Time, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.const_0, pausedPath, downstreamLane))
+                    context.Results.AddEvent(New WindowPauseEvent(Duration.Add(timeStep.Time, New Duration(downstreamLane.ParentStream(ParentStream.Name), Kind.Seconds)), StateB.pause, pausedPath, downstreamLane))
                 End If
             Next
         Next

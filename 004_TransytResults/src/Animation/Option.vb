@@ -1,9 +1,12 @@
 Namespace Animation
     Friend Enum [Option]
         ''' <summary>
-        ''' Paused is 0, so the default option is Paused.
+        ''' A stage starts running.
         ''' </summary>
-        Paused
-        Playing
+        stage
+        ''' <summary>
+        ''' Every signalled item agrees with the running stage (or no longer does).
+        ''' </summary>
+        Stgchg
     End Enum
 End Namespace

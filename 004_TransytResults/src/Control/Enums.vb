@@ -1,24 +1,21 @@
 Namespace Control
 
     Public Enum PathKind
-        Entry
-        Through
-        Leaving
+        Unopposed
+        SingleConflict
+        ConflictByDestination
     End Enum
 
     Public Enum PathState
-        ''' <summary>
-        ''' Closed is 0, so a new PathState defaults to Closed.
-        ''' </summary>
-        Closed
-        Open
+        TrafficStream
+        TrafficStreamMovement
     End Enum
 
     Friend Enum PathType
-        None
-        Vehicle
-        Pedestrian
-        Bus
+        Uniform
+        Staggered
+        Exponential
+        Immediate
     End Enum
 
 End Namespace

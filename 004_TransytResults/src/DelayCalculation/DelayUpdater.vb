@@ -34,7 +34,7 @@ Namespace DelayCalculation
         ''' </summary>
         Public Shared Sub ApplyStreamDelay(ByVal simStep As SimulationStep, ByVal movingVehicle As Vehicle, ByVal stream As TrafficStream, Optional ByVal recordDelay As Boolean = True)
             Dim delay As AverageDelayPerVeh = New AverageDelayPerVeh((simStep.Time - movingVehicle.LastTimeStep.Time).second, Kind.Seconds)
-            stream.Timesegments(movingVehicle.LastTimeStep.TimeSegment).AccumulateDelayPerArrival(delay, simStep.Trial, recordDelay)
+            stream.Timesegments(movingVehicle.LastTimeStep.TimeSegment).AddDelayPerArr(delay, simStep.Trial, recordDelay)
         End Sub
 
         ''' <summary>

@@ -51,10 +51,10 @@ Namespace DelayCalculation
             If context.Options.UseQuickResponseV2 AndAlso targetLane.DepartingVehsWindowForControllingFlow IsNot Nothing Then
                 ' Each call reports exactly one of blocked or released, never both.
                 If blocked Then
-                    targetLane.DepartingVehsWindowForControllingFlow.OnBlocked(context, simStep)
+                    targetLane.DepartingVehsWindowForControllingFlow.Pause(context, simStep)
                     Return
                 End If
-                targetLane.DepartingVehsWindowForControllingFlow.OnReleased(context, simStep)
+                targetLane.DepartingVehsWindowForControllingFlow.Unpause(context, simStep)
             End If
         End Sub
     End Class

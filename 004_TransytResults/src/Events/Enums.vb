@@ -1,54 +1,45 @@
 Namespace Events
 
     Friend Enum StateA
-        Waiting
-        Done
+        generateVehicles
+        start
     End Enum
 
     Friend Enum StateB
-        Closed
-        Open
+        pause
+        unpause
     End Enum
 
     Friend Enum StateC
-        None
-        Entering
-        Moving
-        Leaving
+        stageStarts
+        stageEnds
+        startCycle
+        noteStartOfMethodOfControlStage
     End Enum
 
     Friend Enum StateD
-        Idle
-        Queued
-        Moving
-        Departed
+        actualGreenBegins
+        effectiveGreenBegins
+        actualGreenEnds
+        effectiveGreenEnds
     End Enum
 
     Friend Enum StateE
-        ''' <summary>
-        ''' Red is 0, so a default StateE is Red.
-        ''' </summary>
-        Red
-        Amber
-        Green
+        arrive
+        signalsGoGreen
+        depart
     End Enum
 
     Friend Enum StateF
-        None
-        Start
-        Running
-        Stopping
-        Finished
+        animationResults
+        timeSegmentStart
+        timeSegmentEnd
+        timeSegmentMidpoint
+        timePeriodEnds
     End Enum
 
     Friend Enum StateG
-        ''' <summary>
-        ''' Unknown is 0, so an unset StateG reads as Unknown.
-        ''' </summary>
-        Unknown
-        Front
-        Middle
-        Back
+        vehicleEnters
     End Enum
 
 End Namespace

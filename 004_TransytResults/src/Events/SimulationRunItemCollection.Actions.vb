@@ -26,7 +26,7 @@ Namespace Events
                 If _runNumber = LoggedRun Then
                     If _loggedLineCount < 6000 Then
                         Dim m_file As New StreamWriter(LogFilePath, True)
-                        m_file.WriteLine(CStr(_runNumber) + ";" + "List.GetAndRemoveNextEvent; " + " Current Time Now; " + CStr(eventAction.Time.second) + "; Processing; " + eventAction.ToString)
+                        m_file.WriteLine(CStr(_runNumber) + ";" + "List.GetAndRemoveNextEvent; " + " Current Time Now; " + CStr(eventAction._time.second) + "; Processing; " + eventAction.ToString)
                         m_file.Close()
                     End If
                 End If

@@ -50,7 +50,7 @@ Class SimulationRunner
         Dim ve As New SimulationStep(simulationRun, trial, VehicleGeneratingWindowInterval)
 
         ' Cleared first so events left from an earlier trial are never replayed.
-        simulationRun.Results.Clear()
+        simulationRun.Results.Reset()
 
         For Each stream In roadNetwork.TrafficStreams
             stream.PrepareTimeSegments(simulationRun, False)
@@ -70,7 +70,7 @@ Class SimulationRunner
                 If BackgroundWorker.CancellationPending Then
                     Exit Do
                 End If
-                Dim [ev] = simulationRun.Results.GetNext()
+                Dim [ev] = simulationRun.Results.GetAndRemoveNextEvent()
                 ' A normal run returns at timePeriodEnds before the queue empties, so an empty
                 ' queue is treated as an error.
                 If [ev] Is Nothing Then Throw New Exception("Error")
@@ -98,7 +98,7 @@ Class SimulationRunner
                 ' Once the step's segment index reaches NumberOfTimeSegments, only time segment
                 ' events are handled. All other events are dropped, and a dropped event never
                 ' becomes prev.
-                If (ve.TimeSegment + 1) > simulationRun.Options.NumberOfTimeSegments Then
+                If (ve.TimeSegment + 1) > simulationRun.Options.TimesegmentCount Then
                     If Not TypeOf [ev] Is TimeSegmentEvent Then
                         Continue Do
                     End If
@@ -162,13 +162,13 @@ Class SimulationRunner
                     With CType([ev], SignalEvent)
                         Select Case ._type
                             Case StateD.actualGreenBegins
-                                ._itemWithSignals.Signals.StartActualGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Activate(simulationRun, ve)
                             Case StateD.effectiveGreenBegins
-                                ._itemWithSignals.Signals.StartEffectiveGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Block(simulationRun, ve)
                             Case StateD.actualGreenEnds
-                                ._itemWithSignals.Signals.EndActualGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Deactivate(simulationRun, ve)
                             Case StateD.effectiveGreenEnds
-                                ._itemWithSignals.Signals.EndEffectiveGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Unblock(simulationRun, ve)
                             Case Else
                                 Throw New Exception("Unknown Pedestrian Event Type")
                         End Select
@@ -202,8 +202,8 @@ Class SimulationRunner
                                 ' segment. An event at 1,830.000001 s has timeIndex 30 and slot 0.
                                 ' CInt rounds, so a segment length that is not a whole multiple of
                                 ' the interval gives a rounded slot count.
-                                Dim numSegmentsInALightCycle As Integer = CInt(simulationRun.Options.TimeSegmentLength / simulationRun.Options.AnimationResultsInterval)
-                                Dim timeIndex As Integer = CInt(Math.Floor(ve.Time / simulationRun.Options.AnimationResultsInterval))
+                                Dim numSegmentsInALightCycle As Integer = CInt(simulationRun.Options.TimeSegmentLength / simulationRun.Options.captureInterval)
+                                Dim timeIndex As Integer = CInt(Math.Floor(ve.Time / simulationRun.Options.captureInterval))
                                 Dim timeIndexInCurrentLightCycle = timeIndex Mod numSegmentsInALightCycle
                                 For Each ts In roadNetwork.TrafficStreams
                                     ts.UpdateFlows(simulationRun, ve, timeIndexInCurrentLightCycle)
@@ -212,8 +212,8 @@ Class SimulationRunner
                                 ' 900 s segments end at 3,600 s, so timeIndex 58 schedules 3,540 s
                                 ' but timeIndex 59 schedules nothing. The extra 1 µs puts the next
                                 ' event strictly past the boundary, so Floor yields timeIndex + 1.
-                                If (timeIndex + 1) * simulationRun.Options.AnimationResultsInterval < simulationRun.Options.TimeSegmentLength * simulationRun.Options.NumberOfTimeSegments Then
-                                    simulationRun.Results.Add(New TimeSegmentEvent((timeIndex + 1) * simulationRun.Options.AnimationResultsInterval + New Duration(0.000001, Kind.Seconds), StateF.animationResults))
+                                If (timeIndex + 1) * simulationRun.Options.captureInterval < simulationRun.Options.TimeSegmentLength * simulationRun.Options.TimesegmentCount Then
+                                    simulationRun.Results.AddEvent(New TimeSegmentEvent((timeIndex + 1) * simulationRun.Options.captureInterval + New Duration(0.000001, Kind.Seconds), StateF.animationResults))
                                 End If
                             Case StateF.timeSegmentStart
                                 For Each ts In roadNetwork.TrafficStreams
@@ -222,8 +222,8 @@ Class SimulationRunner
                                 ' Example: for segment 0 of 900 s, the midpoint falls at
                                 ' 450.000001 s and the end at 900.000001 s. Each start schedules
                                 ' its own midpoint and end, and each end schedules the next start.
-                                simulationRun.Results.Add(New TimeSegmentEvent(ve.TimeSegment * simulationRun.Options.TimeSegmentLength + simulationRun.Options.TimeSegmentLength / 2.0 + New Duration(0.000001, Kind.Seconds), StateF.timeSegmentMidpoint))
-                                simulationRun.Results.Add(New TimeSegmentEvent((ve.TimeSegment + 1) * simulationRun.Options.TimeSegmentLength + New Duration(0.000001, Kind.Seconds), StateF.timeSegmentEnd))
+                                simulationRun.Results.AddEvent(New TimeSegmentEvent(ve.TimeSegment * simulationRun.Options.TimeSegmentLength + simulationRun.Options.TimeSegmentLength / 2.0 + New Duration(0.000001, Kind.Seconds), StateF.timeSegmentMidpoint))
+                                simulationRun.Results.AddEvent(New TimeSegmentEvent((ve.TimeSegment + 1) * simulationRun.Options.TimeSegmentLength + New Duration(0.000001, Kind.Seconds), StateF.timeSegmentEnd))
                             Case StateF.timeSegmentEnd
                                 For Each ts In roadNetwork.TrafficStreams
                                     ' The end event lies 1 µs past the boundary. Delays are
@@ -234,10 +234,10 @@ Class SimulationRunner
                                 ' The next start, or the period end after the last segment, is
                                 ' given the end event's own time, so segments follow one another
                                 ' with no gap.
-                                If ve.TimeSegment >= simulationRun.Options.NumberOfTimeSegments Then
-                                    simulationRun.Results.AddToFront(New TimeSegmentEvent(ve.Time, StateF.timePeriodEnds))
+                                If ve.TimeSegment >= simulationRun.Options.TimesegmentCount Then
+                                    simulationRun.Results.AddReadyEvent(New TimeSegmentEvent(ve.Time, StateF.timePeriodEnds))
                                 Else
-                                    simulationRun.Results.AddToFront(New TimeSegmentEvent(ve.Time, StateF.timeSegmentStart))
+                                    simulationRun.Results.AddReadyEvent(New TimeSegmentEvent(ve.Time, StateF.timeSegmentStart))
                                 End If
                             Case StateF.timeSegmentMidpoint
                                 For Each ts In roadNetwork.TrafficStreams
@@ -266,7 +266,7 @@ Class SimulationRunner
                         ' Logging reschedules itself every _interval whole seconds for as long as
                         ' the run lasts. After the last segment these events are dropped by the
                         ' segment check above.
-                        simulationRun.Results.Add(New LoggingEvent(New Duration(ve.Time.second + ._interval, Kind.Seconds), ._interval, ._trafficStreamId))
+                        simulationRun.Results.AddEvent(New LoggingEvent(New Duration(ve.Time.second + ._interval, Kind.Seconds), ._interval, ._trafficStreamId))
                     End With
                 End If
 
@@ -295,7 +295,7 @@ Class SimulationRunner
             If ve.Trial > 1 Then
                 For Each ts In trafficStreams
                     For Each dest In ts.Movements
-                        If simulationRun.Options.FlowsToLog.Contains(dest.ToKey) Then
+                        If simulationRun.Options.FlowSamplingMovements.Contains(dest.ToKey) Then
                             Dim timeSeriesFlows = New FlowRate
                             Dim controllingFlowPedFlow = New FlowRate
                             Dim controllingFlowUnclearedFlow = New FlowRate
@@ -318,7 +318,7 @@ Class SimulationRunner
                                     End With
                                 End If
                             Next
-                            simulationRun.CurrentAnimationLog.AddEntry(New FlowEvent(ve.Time, ts.Name, dest.ToKey, controllingFlowClearedFlow, controllingFlowPedFlow, controllingFlowUnclearedFlow, timeSeriesFlows))
+                            simulationRun.CurrentAnimationLog.Add(New FlowEvent(ve.Time, ts.Name, dest.ToKey, controllingFlowClearedFlow, controllingFlowPedFlow, controllingFlowUnclearedFlow, timeSeriesFlows))
                         End If
                     Next
                 Next
@@ -328,9 +328,9 @@ Class SimulationRunner
 
     Private Shared Sub ScheduleInitialEvents(simulationRun As SimulationContext, roadNetwork As Network, VehicleGeneratingWindowInterval As Duration)
 
-        For Each loc In roadNetwork.Locations
+        For Each loc As Location2 In roadNetwork.Locations
             If loc.GenerateTraffic Then
-                simulationRun.Results.Add(New LocationEvent(Duration.Zero, StateA.start, loc))
+                simulationRun.Results.AddEvent(New LocationEvent(Duration.Zero, StateA.start, loc))
             End If
         Next
 
@@ -338,13 +338,13 @@ Class SimulationRunner
             If Not cont Is Nothing Then
                 ' Each controller's first stage starts its cycle at the negative window interval,
                 ' ahead of time zero. Entries that are Nothing are skipped.
-                simulationRun.Results.Add(New JunctionStageEvent(VehicleGeneratingWindowInterval, StateC.startCycle, cont.Stages.First))
+                simulationRun.Results.AddEvent(New JunctionStageEvent(VehicleGeneratingWindowInterval, StateC.startCycle, cont.Stages.First))
             End If
         Next
 
-        If simulationRun.Options.EnableLogging Then
+        If simulationRun.Options.DoSampling Then
             ' The first logging event uses a one-second interval and an empty traffic stream ID.
-            simulationRun.Results.Add(New LoggingEvent(Duration.Zero, 1, ""))
+            simulationRun.Results.AddEvent(New LoggingEvent(Duration.Zero, 1, ""))
         End If
 
         ' Thrown after the events above are already queued; the next run clears the queue before
@@ -355,8 +355,8 @@ Class SimulationRunner
     Private Shared Sub ScheduleTimeSegmentEvents(simulationRun As SimulationContext)
         ' Both recurring chains begin at zero. The segment start schedules the rest of segment 0,
         ' and the animation event reschedules itself.
-        simulationRun.Results.Add(New TimeSegmentEvent(Duration.Zero, StateF.timeSegmentStart))
-        simulationRun.Results.Add(New TimeSegmentEvent(Duration.Zero, StateF.animationResults))
+        simulationRun.Results.AddEvent(New TimeSegmentEvent(Duration.Zero, StateF.timeSegmentStart))
+        simulationRun.Results.AddEvent(New TimeSegmentEvent(Duration.Zero, StateF.animationResults))
     End Sub
 
 End Class

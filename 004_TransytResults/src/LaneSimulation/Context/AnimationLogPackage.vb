@@ -190,13 +190,13 @@ Namespace LaneSimulation.Context
 
                     For i = 0 To numberOfIntervals - 1
 
-                        Dim lastIndex = ld.Timesegments(i).class1089_0.Length - 1
+                        Dim lastIndex = ld.Timesegments(i).TimeSegments.Length - 1
 
                         Dim vehicleLogData(lastIndex) As AnimationSnapshot
 
                         For j = 0 To lastIndex - 1
 
-                            vehicleLogData(j) = New AnimationSnapshot(ld.Timesegments(i).class1089_0(j))
+                            vehicleLogData(j) = New AnimationSnapshot(ld.Timesegments(i).TimeSegments(j))
 
                         Next
 

@@ -41,8 +41,8 @@ Namespace LaneSimulation.Statistics
             If QueueStatistics.IsSampleDue(count) Then
                 ' Running mean: mean += (sample - mean) / count, with count at least 1; vehicle
                 ' and pcu use the same count.
-                meanIntegratedQueueVeh = VehicleTotalDelay.Add(meanIntegratedQueueVeh, VehicleTotalDelay.Divide(VehicleTotalDelay.Subtract(vehDelay, meanIntegratedQueueVeh), count))
-                meanIntegratedQueuePcu = PcuTotalDelay.Add(meanIntegratedQueuePcu, PcuTotalDelay.Divide(PcuTotalDelay.Subtract(pcuDelay, meanIntegratedQueuePcu), count))
+                meanIntegratedQueueVeh = meanIntegratedQueueVeh + (vehDelay - meanIntegratedQueueVeh) / count
+                meanIntegratedQueuePcu = meanIntegratedQueuePcu + (pcuDelay - meanIntegratedQueuePcu) / count
             End If
         End Sub
         Public Sub AddDelayPerArr(sample As AverageDelayPerVeh, count As Integer, Optional adjustBack As Boolean = True)
@@ -51,7 +51,7 @@ Namespace LaneSimulation.Statistics
                 ' mean never falls.
                 If adjustBack OrElse sample.second >= meanDelayPerArr.second Then
                     delaySamples += 1
-                    meanDelayPerArr = AverageDelayPerVeh.Add(meanDelayPerArr, AverageDelayPerVeh.Divide(AverageDelayPerVeh.Subtract(sample, meanDelayPerArr), delaySamples))
+                    meanDelayPerArr = meanDelayPerArr + (sample - meanDelayPerArr) / delaySamples
                 End If
             End If
         End Sub

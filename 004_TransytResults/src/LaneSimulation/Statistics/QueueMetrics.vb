@@ -123,8 +123,8 @@ Namespace LaneSimulation.Statistics
         Public Sub AddRollingIntegratedQueue(vehDelay As VehicleTotalDelay, pcuDelay As PcuTotalDelay, count As Integer)
             If QueueStatistics.IsSampleDue(count) Then
                 ' Vehicle and pcu totals share one count, so they must always be updated together.
-                meanIntegratedQueueVeh = VehicleTotalDelay.Add(meanIntegratedQueueVeh, VehicleTotalDelay.Divide(VehicleTotalDelay.Subtract(vehDelay, meanIntegratedQueueVeh), count))
-                meanIntegratedQueuePcu = PcuTotalDelay.Add(meanIntegratedQueuePcu, PcuTotalDelay.Divide(PcuTotalDelay.Subtract(pcuDelay, meanIntegratedQueuePcu), count))
+                meanIntegratedQueueVeh = meanIntegratedQueueVeh + (vehDelay - meanIntegratedQueueVeh) / count
+                meanIntegratedQueuePcu = meanIntegratedQueuePcu + (pcuDelay - meanIntegratedQueuePcu) / count
             End If
         End Sub
         Public Sub AddRollingDelayPerArr(sample As AverageDelayPerVeh, count As Integer, Optional adjustBack As Boolean = True)
@@ -135,7 +135,7 @@ Namespace LaneSimulation.Statistics
                     delaySamples += 1
                     ' Divides by the accepted-sample counter: the first accepted sample becomes
                     ' the mean, and mean 10 s with a second sample of 16 s gives 13 s.
-                    meanDelayPerArr = AverageDelayPerVeh.Add(meanDelayPerArr, AverageDelayPerVeh.Divide(AverageDelayPerVeh.Subtract(sample, meanDelayPerArr), delaySamples))
+                    meanDelayPerArr = meanDelayPerArr + (sample - meanDelayPerArr) / delaySamples
                 End If
             End If
         End Sub

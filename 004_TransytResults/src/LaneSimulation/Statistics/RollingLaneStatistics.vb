@@ -219,9 +219,9 @@ Namespace LaneSimulation.Statistics
 		Public Sub New(options As SimulationOptions, maxQueueStorageIn As Occupancy)
 			_maxQueueStorage = maxQueueStorageIn
 
-			' CInt rounds half to even. The array is declared with upper bound length, so 3600 s /
-			' 900 s = 4 gives indices 0..4, which is five trackers.
-			Dim length = CInt(options.ModelledPeriod.second / options.TimeSegmentLength.second)
+			' CInt rounds half to even. The array is declared with upper bound length, so 900 s /
+			' 60 s = 15 gives indices 0..15, one tracker per animation interval of a segment and a spare.
+			Dim length = CInt(options.timesegmentLength.second / options.captureInterval.second)
 			TimeSegments = New LaneQueueTracker(length) {}
 
 			For index = 0 To UBound(TimeSegments)
@@ -296,8 +296,8 @@ Namespace LaneSimulation.Statistics
 
 		Public Sub AccumulateIntegratedQueue(ByVal integratedQueueVeh As VehicleTotalDelay, ByVal integratedQueuePcu As PcuTotalDelay, ByVal asStats As Integer)
 			If QueueStatistics.IsSampleDue(asStats) Then
-				Me._rollingMeanIntegratedQueueVeh = VehicleTotalDelay.Add(Me._rollingMeanIntegratedQueueVeh, VehicleTotalDelay.Divide(VehicleTotalDelay.Subtract(integratedQueueVeh, Me._rollingMeanIntegratedQueueVeh), asStats))
-				Me._rollingMeanIntegratedQueuePcu = PcuTotalDelay.Add(Me._rollingMeanIntegratedQueuePcu, PcuTotalDelay.Divide(PcuTotalDelay.Subtract(integratedQueuePcu, Me._rollingMeanIntegratedQueuePcu), asStats))
+				Me._rollingMeanIntegratedQueueVeh = Me._rollingMeanIntegratedQueueVeh + (integratedQueueVeh - Me._rollingMeanIntegratedQueueVeh) / asStats
+				Me._rollingMeanIntegratedQueuePcu = Me._rollingMeanIntegratedQueuePcu + (integratedQueuePcu - Me._rollingMeanIntegratedQueuePcu) / asStats
 			End If
 		End Sub
 
@@ -307,7 +307,7 @@ Namespace LaneSimulation.Statistics
 				' are taken in, so this mean cannot fall.
 				If appendOnly OrElse meanDelayPerArrInSeconds.second >= Me._rollingMeanDelayPerArr.second Then
 					Me._delaySampleCount += 1
-					Me._rollingMeanDelayPerArr = AverageDelayPerVeh.Add(Me._rollingMeanDelayPerArr, AverageDelayPerVeh.Divide(AverageDelayPerVeh.Subtract(meanDelayPerArrInSeconds, Me._rollingMeanDelayPerArr), Me._delaySampleCount))
+					Me._rollingMeanDelayPerArr = Me._rollingMeanDelayPerArr + (meanDelayPerArrInSeconds - Me._rollingMeanDelayPerArr) / Me._delaySampleCount
 				End If
 			End If
 		End Sub
@@ -361,7 +361,7 @@ Namespace LaneSimulation.Statistics
 
 			' The stop criterion chooses which rolling mean feeds the tracker: queue pcu, delay
 			' seconds or throughput pcu per hour. Any other criterion adds no sample.
-			Select Case randomSeed.Options.StopCriteria
+			Select Case randomSeed.Options.criteriaType
 				Case SimulationOptions.StopCriteriaType.Convergence
 					Me._convergence.AddSample(Me._rollingQueue.pcu.value)
 				Case SimulationOptions.StopCriteriaType.Time

@@ -44,8 +44,8 @@ Public Class SignalsController
     ''' </summary>
     Public Sub ScheduleStage(model As SimulationContext, time As SimulationStep)
         'start the controller running Stage 1 (or last stage)
-        model.Results.Schedule(New JunctionStageEvent(Duration.Add(New Duration(mnFirstStageStart, Kind.Seconds), time.CurrentTime),
-                                                StateC.toChosenStage, Stages.Last))
+        model.Results.AddEvent(New JunctionStageEvent(Duration.Add(New Duration(mnFirstStageStart, Kind.Seconds), time.Time),
+                                                StateC.stageEnds, Stages.Last))
 
     End Sub
 
@@ -53,7 +53,7 @@ Public Class SignalsController
     ''' Position within the cycle, for example second 130 with CycleTime 60 gives 10.
     ''' </summary>
     Public Function CycleOffset(time As SimulationStep) As Object
-        Return time.CurrentTime.second Mod CycleTime
+        Return time.Time.second Mod CycleTime
     End Function
 
     ''' <summary>
@@ -74,7 +74,7 @@ Public Class SignalsController
             Dim anyNotHappen As Boolean = True
 
             For Each item In items
-                If item.Signals.blnGreen Then
+                If item.Signals.IsActive Then
                     'signals green but item not in current stage
                     If Not CurrentStage.Items.Contains(item) Then
                         anyNotHappen = False
@@ -91,7 +91,7 @@ Public Class SignalsController
                 If moPrevStage IsNot CurrentStage Then
                     moPrevStage = CurrentStage
                     If m.CurrentAnimationLog IsNot Nothing Then m.CurrentAnimationLog.Add(
-                        New StageEvent(t.CurrentTime, Id, CurrentStage.Name, t.CurrentTime, Animation.Option.Stgchg))
+                        New StageEvent(t.Time, Id, CurrentStage.Name, t.Time, Animation.Option.Stgchg))
                 End If
             Else
                 ' Clearing the remembered stage makes the next full agreement log the stage name
@@ -99,7 +99,7 @@ Public Class SignalsController
                 ' while items disagree.
                 moPrevStage = Nothing
                 If m.CurrentAnimationLog IsNot Nothing Then m.CurrentAnimationLog.Add(
-                    New StageEvent(t.CurrentTime, Id, "", t.CurrentTime, Animation.Option.Stgchg))
+                    New StageEvent(t.Time, Id, "", t.Time, Animation.Option.Stgchg))
             End If
 
         End If
@@ -162,7 +162,7 @@ Public Class SignalStage
                 End If
             End If
             'if running then randomly select this stage, otherwise switch to another stage to consider
-            If modelData.RandomSource.NextDouble() < stgCheck.Probability Then
+            If modelData.RandomSource.NextDoubleHalfOpen() < stgCheck.Probability Then
                 mStgRunsThisCycle = stgCheck
             Else
                 stgCheck = stgCheck.NextStage
@@ -179,12 +179,12 @@ Public Class SignalStage
         Controller.CurrentStage = Me
         'begin the stage
         If modelData.CurrentAnimationLog IsNot Nothing Then modelData.CurrentAnimationLog.Add(
-            New StageEvent(time.CurrentTime, Controller.Id, Name, time.CurrentTime, Animation.Option.stage))
+            New StageEvent(time.Time, Controller.Id, Name, time.Time, Animation.Option.stage))
 
         ' Despite its name, this is the end of this stage: now plus Duration seconds. The next
         ' stage event is scheduled for that time.
-        Dim startTime As Cpdm.Units.Duration = Cpdm.Units.Duration.Add(time.CurrentTime, New Cpdm.Units.Duration(Duration, Kind.Seconds))
-        modelData.Results.Schedule(New JunctionStageEvent(startTime, StateC.toChosenStage, Me))
+        Dim startTime As Cpdm.Units.Duration = Cpdm.Units.Duration.Add(time.Time, New Cpdm.Units.Duration(Duration, Kind.Seconds))
+        modelData.Results.AddEvent(New JunctionStageEvent(startTime, StateC.stageEnds, Me))
         'set signals green in this phase, then remove them for the next cycle it is run
         For Each itm In Items
             ' Only items that are not also in the following stage get green events here. Items
@@ -195,7 +195,7 @@ Public Class SignalStage
                 ' A lag applies only to this phase on the transition from this stage to the chosen
                 ' successor.
                 Dim lagsRep = From l As PhaseLag In Controller.Lags
-                              Where l.PhaseName = itm.Signals.baseIDstg And
+                              Where l.PhaseName = itm.Signals.PhaseId And
                               l.FromStage = Me.Index And
                               l.ToStage = Me.NextStageThatRuns.Index
                 Select Case lagsRep.Count
@@ -206,13 +206,13 @@ Public Class SignalStage
                         ' s.
                         lagStartTime = Cpdm.Units.Duration.Add(lagStartTime, New Cpdm.Units.Duration(lagsRep.First().DelayBefore, Kind.Seconds))
                     Case Else
-                        Throw New WindowException("More than one phase lag for same stage transition on phase " + itm.Signals.baseIDstg)
+                        Throw New WindowException("More than one phase lag for same stage transition on phase " + itm.Signals.PhaseId)
                 End Select
 
-                modelData.Results.Schedule(New SignalEvent(lagStartTime, StateD.green, itm))
+                modelData.Results.AddEvent(New SignalEvent(lagStartTime, StateD.actualGreenEnds, itm))
                 ' Max only keeps the time from going negative: lag start 5 s with greenLagStart -8
                 ' gives 0.
-                modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, lagStartTime.second + itm.Signals.greenLagStart), Kind.Seconds), StateD.greenLagDetermined, itm))
+                modelData.Results.AddEvent(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, lagStartTime.second + itm.Signals.EndDisplacement), Kind.Seconds), StateD.effectiveGreenEnds, itm))
             End If
         Next
     End Sub
@@ -220,15 +220,15 @@ Public Class SignalStage
     Public Sub Finish(modelData As SimulationContext, time As SimulationStep) 'Stage finishes
         ' ApplyStageSignals does nothing until the next Run sets a stage again.
         Controller.CurrentStage = Nothing
-        modelData.Results.Unschedule(New JunctionStageEvent(time.CurrentTime, StateC.toNewStage, NextStageThatRuns))
+        modelData.Results.AddReadyEvent(New JunctionStageEvent(time.Time, StateC.stageStarts, NextStageThatRuns))
 
         For Each itm In NextStageThatRuns.Items 'On each change of Stage
             'find any lag for the phase from the next stage
-            Dim endTime As Double = time.CurrentTime.second
+            Dim endTime As Double = time.Time.second
             ' Unlike Run, this matches on FromStage only. Two lags for the same phase from the
             ' same stage throw, even if their ToStage differs.
             Dim lagsRep = From l As PhaseLag In Controller.Lags
-                          Where l.PhaseName = itm.Signals.baseIDstg And
+                          Where l.PhaseName = itm.Signals.PhaseId And
                           l.FromStage = NextStageThatRuns.Index
             Select Case lagsRep.Count
                 Case 0
@@ -237,11 +237,11 @@ Public Class SignalStage
                     ' DelayAfter is in seconds: red at now plus DelayAfter.
                     endTime += lagsRep.First().DelayAfter
                 Case Else
-                    Throw New WindowException("More than one phase lag for same stage transition on phase " + itm.Signals.baseIDstg)
+                    Throw New WindowException("More than one phase lag for same stage transition on phase " + itm.Signals.PhaseId)
             End Select
 
-            modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(endTime, Kind.Seconds), StateD.red, itm))
-            modelData.Results.Schedule(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, endTime + itm.Signals.greenLagEnd), Kind.Seconds), StateD.redLagDetermined, itm))
+            modelData.Results.AddEvent(New SignalEvent(New Cpdm.Units.Duration(endTime, Kind.Seconds), StateD.actualGreenBegins, itm))
+            modelData.Results.AddEvent(New SignalEvent(New Cpdm.Units.Duration(Math.Max(0, endTime + itm.Signals.StartDisplacement), Kind.Seconds), StateD.effectiveGreenBegins, itm))
         Next
 
     End Sub

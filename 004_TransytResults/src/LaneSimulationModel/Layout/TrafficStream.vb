@@ -133,11 +133,11 @@ Public Class TrafficStream
 
         _timesegmentDelayUpToDate = VehiclePcuDelay.Unit()
         If createSegments Then
-            ' ReDim(n) gives n+1 slots, so indices run 0 to LastTimeSegmentIndex. AccumulateDelays
+            ' ReDim(n) gives n+1 slots, so indices run 0 to TimesegmentCount. AccumulateDelays
             ' needs this, so createSegments must have been True.
-            ReDim _timesegments(modelData.Options.LastTimeSegmentIndex)
+            ReDim _timesegments(modelData.Options.TimesegmentCount)
 
-            For segmentIndex As Integer = 0 To modelData.Options.LastTimeSegmentIndex
+            For segmentIndex As Integer = 0 To modelData.Options.TimesegmentCount
                 _timesegments(segmentIndex) = New DelayQueueMetrics(modelData.Options)
             Next
         End If
@@ -169,7 +169,7 @@ Public Class TrafficStream
 
         For Each lnk In Lanes
             For Each activeItem As Vehicle In lnk.Queue
-                _timesegmentDelayUpToDate = VehiclePcuDelay.Add(_timesegmentDelayUpToDate, DelayUpdater.GetStreamDelayAdjustment(modelData, time_int, activeItem))
+                _timesegmentDelayUpToDate = _timesegmentDelayUpToDate + DelayUpdater.GetStreamDelayAdjustment(modelData, time_int, activeItem)
             Next
 
         Next

@@ -5,5 +5,6 @@ Namespace LaneSimulationModel.Vehicles
         ''' </summary>
         Upstream
         Downstream
+        Forward
     End Enum
 End Namespace

@@ -79,10 +79,10 @@ Namespace LaneSimulationModel.Vehicles
         End Sub
 
         Public Sub ApplyDelay(ByVal context As SimulationContext, ByVal currentTime As SimulationStep, ByVal arrivingVehicle As Vehicle) Implements IFlowSource.ApplyDelay
-            Dim request As New VehicleRequest(arrivingVehicle.Id, arrivingVehicle.DesiredMovement, arrivingVehicle.Occupancy, currentTime.Time, arrivingVehicle.Traverser.Path)
+            Dim request As New VehicleRequest(arrivingVehicle.Id, arrivingVehicle.DesiredMovement, arrivingVehicle.QueueLength, currentTime.Time, arrivingVehicle.Traverser.Path)
             ' A vehicle's share is its occupancy spread over the window; e.g. occupancy 2 with a
             ' window of 60 adds 2/60 to its movement.
-            Dim vehicleFlow As FlowRate = New QueueState(New Fraction(1.0), request.Occupancy.value) / _windowSize
+            Dim vehicleFlow As FlowRate = New QueueState(New Fraction(1.0), request.PcuValue.value) / _windowSize
             _flows(arrivingVehicle.DesiredMovement) += vehicleFlow
 
             ' The removal fires one window after arrival, so each vehicle counts toward the flow
@@ -100,7 +100,7 @@ Namespace LaneSimulationModel.Vehicles
             ' Must equal the amount ApplyDelay added. _windowSize is set only in the constructor,
             ' so the same occupancy gives the same share and the movement's flow returns to its
             ' earlier value.
-            Dim vehicleFlow As FlowRate = New QueueState(New Fraction(1.0), removal._vehicle.Occupancy.value) / _windowSize
+            Dim vehicleFlow As FlowRate = New QueueState(New Fraction(1.0), removal._vehicle.PcuValue.value) / _windowSize
             _flows(removal._vehicle.Movement) -= vehicleFlow
             _pendingRemovals.Remove(removal)
             RaiseEvent FlowChanged(context, currentTime, "")

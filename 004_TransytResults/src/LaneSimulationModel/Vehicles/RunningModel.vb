@@ -25,9 +25,9 @@ Namespace LaneSimulationModel.Vehicles
 
         Public Sub New(runItems As SimulationContext, trialIn As Integer, timeIn As Duration)
 
-            ' The segment is the whole number of ModelTime periods elapsed. With a 900 s
-            ' ModelTime, a time of 1000 s falls in segment 1.
-            Me.New(trialIn, timeIn, CInt(Math.Floor(timeIn.second / runItems.Options.ModelTime.second)))
+            ' The segment is the whole number of segment lengths elapsed. With a 900 s
+            ' segment length, a time of 1000 s falls in segment 1.
+            Me.New(trialIn, timeIn, CInt(Math.Floor(timeIn.second / runItems.Options.timesegmentLength.second)))
 
         End Sub
 
@@ -257,7 +257,7 @@ Namespace Control
             Dim arrivalDelay As Duration
             ' With discrete arrivals the gap is one mean headway: 720 veh/h is 0.2 veh/s, which
             ' gives 5 s.
-            If runItems.Options.VehicleArrivalTimeDiscreet Then
+            If runItems.Options.UniformArrivals Then
                 arrivalDelay = New Duration(1 / totalTraffic.second, Kind.Seconds)
             Else
                 arrivalDelay = New Duration(RandomVariates.SampleExponential(runItems.RandomSource, totalTraffic.second), Kind.Seconds)
@@ -289,9 +289,9 @@ Namespace Control
             End If
 
             ' The vehicle joins its lane and the next generation happens at the same time.
-            runItems.Results.AddEvent(New VehicleEvent(currentTime.Time + arrivalDelay, StateE.EnterQueue, startingLane, v))
+            runItems.Results.AddEvent(New VehicleEvent(currentTime.Time + arrivalDelay, StateE.arrive, startingLane, v))
 
-            runItems.Results.AddEvent(New LocationEvent(currentTime.Time + arrivalDelay, StateA.GenerateVehicle, Me))
+            runItems.Results.AddEvent(New LocationEvent(currentTime.Time + arrivalDelay, StateA.generateVehicles, Me))
 
         End Sub
 
@@ -589,7 +589,7 @@ Namespace Control
             If itemAsLane IsNot Nothing Then
                 ' The block event and the give-way update apply only to lanes. The display is
                 ' logged for lanes and crossings alike.
-                runItems.Results.InsertEvent(New VehicleEvent(currentTime.Time, StateE.BlockLane, itemAsLane, Nothing))
+                runItems.Results.AddReadyEvent(New VehicleEvent(currentTime.Time, StateE.signalsGoGreen, itemAsLane, Nothing))
 
                 GiveWayUtilities.UpdateGiveWayController(runItems, currentTime, Me)
 
@@ -645,7 +645,7 @@ Namespace Control
 
                 If asLane IsNot Nothing Then
 
-                    runItems.CurrentAnimationLog.AddSignalRecord(New GreenEvent(currentTime.Time, asLane.ParentStream.Name, asLane.Id, "", Me.IsActive, Me._isBlocked, asLane.Queue))
+                    runItems.CurrentAnimationLog.Add(New GreenEvent(currentTime.Time, asLane.ParentStream.Name, asLane.Id, "", Me.IsActive, Me._isBlocked, asLane.Queue))
 
                 End If
 
@@ -655,7 +655,7 @@ Namespace Control
 
                 If asCrossing IsNot Nothing Then
 
-                    runItems.CurrentAnimationLog.AddSignalRecord(New GreenEvent(currentTime.Time, "", "", asCrossing.Name, Me.IsActive, Me._isBlocked, Nothing))
+                    runItems.CurrentAnimationLog.Add(New GreenEvent(currentTime.Time, "", "", asCrossing.Name, Me.IsActive, Me._isBlocked, Nothing))
 
                 End If
 

@@ -315,7 +315,7 @@ Namespace LaneSimulationModel.Vehicles
             ' without a step stay current.
             pause.Elapsed = GetElapsed(simulationStep, pause.StartTime)
 
-            Dim req = New VehicleRequest(vehicle.Id, vehicle.DesiredMovement, vehicle.PcuValue, simulationStep.Time, vehicle.Traverser.Path)
+            Dim req = New VehicleRequest(vehicle.Id, vehicle.DesiredMovement, vehicle.QueueLength, simulationStep.Time, vehicle.Traverser.Path)
 
             Dim unitWindow As Fraction = New Fraction(1)
             ' Each vehicle adds its pcu value with a unit fraction; ApplyQueue later takes off the
@@ -346,7 +346,7 @@ Namespace LaneSimulationModel.Vehicles
 
             ' Removals that end before the path's current start time leave the queue unchanged.
             ' RemovePath empties the queue when it moves the start time.
-            If Duration.IsBefore(requestIn.EndTime, pause.StartTime) Then Exit Sub
+            If Duration.IsBefore(requestIn._timeOfGeneration, pause.StartTime) Then Exit Sub
 
             Dim unitWindow As Fraction = New Fraction(1)
             Dim windowValue = New QueueState(unitWindow, requestIn._vehicle.PcuValue.value)
