@@ -5,7 +5,7 @@ Namespace Animation2
 Friend Class TimeSegmentAligner
     'set the total number of timesegments
     Public Shared Sub SyncTimeSegmentItems(Of T As {ITimeSegmentItem, IModelObject})(ByVal collectionParent As IModelObject, ByVal NumTimeSegments As Integer, ByVal smallestTimeSegment0Index As Boolean, Optional ByVal setTo1 As Boolean = False)
-        Dim TimeSegList As IList(Of T) = DataModelUtilities.UtilDataModelExploring.GetCollection(Of T)(collectionParent)
+        Dim TimeSegList As IList(Of T) = DataModelUtilities.UtilDataModelExploring.GetFirstCollection(Of T)(collectionParent)
         If TimeSegList Is Nothing Then Throw New Exception("Unable to find collection for Timesegment items!")
         Dim smallestTimeSegPoss As Integer = 0
         Dim largestTimeSegPoss As Integer = NumTimeSegments
@@ -49,9 +49,9 @@ Friend Class TimeSegmentAligner
                 End If
                 Dim ts1 As T = Nothing
                 If TimeSegList.Count > 0 Then
-                    ts1 = DataModelUtilities.UtilDataModelModification.Clone(Of T)(TimeSegList(0))
+                    ts1 = DataModelUtilities.UtilDataModelModification.CopyNode(Of T)(TimeSegList(0))
                 Else
-                    ts1 = DataModelUtilities.UtilDataModelModification.CreateItem(Of T)(collectionParent)
+                    ts1 = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of T)(collectionParent)
                 End If
 
                 ts1.AttTimesegment.Value = MoveToTimeSeg

@@ -69,7 +69,7 @@ Friend Class NetconTextLayouts
         Return layoutNode.SelectSingleNode("Default").InnerText = "true"
     End Function
     Public Sub AddLayout(ByVal layoutName As String, ByVal model As IModelObject)
-        layoutName = DataModelUtilities.UtilDataModelId.CleanName(layoutName, False)
+        layoutName = DataModelUtilities.UtilDataModelId.SanitiseId(layoutName, False)
         ' The length is checked after cleaning, so a name must keep 1 to 50 characters once
         ' special characters are removed.
         If layoutName.Length <= 0 Or layoutName.Length > 50 Then
@@ -126,7 +126,7 @@ Friend Class NetconTextLayouts
     End Sub
 
     Public Sub RenameLayout(ByVal oldName As String, ByVal newName As String)
-        newName = DataModelUtilities.UtilDataModelId.CleanName(newName, False)
+        newName = DataModelUtilities.UtilDataModelId.SanitiseId(newName, False)
         If newName.Length <= 0 Or newName.Length > 50 Then
             Throw New Exception(String.Format(Translator.Translate("Invalid Layout name ""{0}"", ensure it is not longer than {1} characters and is longer than 0 after special characters are removed."), newName, 50))
         End If

@@ -272,7 +272,7 @@ Namespace TransytResults
       _CalculatePathSegmentResults = New DataTypes.BoolDataItem(Me, "CalculatePathSegmentResults")
       _GeneratePDMProfileData = New DataTypes.BoolDataItem(Me, "GeneratePDMProfileData")
       ' The four parameter groups receive SetDefaults and apply their own defaults. That is why
-      ' they are absent from the ApplyDefaults list below.
+      ' they are absent from the InitializeFieldValue list below.
       _NormalParameters = New NormalParameters(Me, SetDefaults)
       _BusParameters = New BusParameters(Me, SetDefaults)
       _TramParameters = New TramParameters(Me, SetDefaults)

@@ -58,7 +58,7 @@ Public Class AdvancedSettings5
         _CycleTimeControllerStream = New MetaString(Me, "CycleTimeControllerStream")
         _CycleTime = New DataTypes.IntNode(Me, "CycleTime")
         ' AnalysisSetDataGroup and DemandSetDataGroup are constructed here but are not in the
-        ' ApplyDefaults list below. They keep whatever state their constructors give them until
+        ' InitializeFieldValue list below. They keep whatever state their constructors give them until
         ' loaded or copied.
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")

@@ -417,7 +417,7 @@ Namespace TransytResults
             _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
             ' With SetDefaults False, each child keeps whatever its own constructor set.
-            ' AnalysisSetDataGroup and DemandSetDataGroup are never passed to ApplyDefaults, even
+            ' AnalysisSetDataGroup and DemandSetDataGroup are never passed to InitializeFieldValue, even
             ' when SetDefaults is True.
             If SetDefaults = True Then
                 Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalType)
@@ -876,7 +876,7 @@ Namespace TransytResults
                 streamWriter.WriteLine("<Advanced>")
 
                 ' NormalDispersalType
-                Dim dataToSave As String = [_NormalDispersalType].GetXmlText()
+                Dim dataToSave As String = [_NormalDispersalType].SaveToXml()
                 ' Empty text is written as a self-closing element, so the element is still present
                 ' on reload and is passed to the child's reader. For example, an empty value gives
                 ' "<NormalDispersalType/>", and the text "60" gives
@@ -906,7 +906,7 @@ Namespace TransytResults
                 End If
 
                 ' BusDispersalType
-                dataToSave = [_BusDispersalType].GetXmlText()
+                dataToSave = [_BusDispersalType].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<BusDispersalType/>")
                 Else
@@ -946,7 +946,7 @@ Namespace TransytResults
                 End If
 
                 ' TramDispersalType
-                dataToSave = [_TramDispersalType].GetXmlText()
+                dataToSave = [_TramDispersalType].SaveToXml()
                 If dataToSave = "" Then
                     streamWriter.Write("<TramDispersalType/>")
                 Else

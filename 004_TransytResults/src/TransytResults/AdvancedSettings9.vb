@@ -334,8 +334,8 @@ Implements IAdvancedOptions
         ' ------------------------------------------------------------------------------------------------------------------
         If SetDefaults Then
             ' Defaults go to 25 of the 27 nodes. AnalysisSetDataGroup and DemandSetDataGroup are
-            ' not passed to ApplyDefaults, so they keep whatever state their constructors give
-            ' them. Defaults are applied only after every node exists, so no ApplyDefaults call
+            ' not passed to InitializeFieldValue, so they keep whatever state their constructors give
+            ' them. Defaults are applied only after every node exists, so no InitializeFieldValue call
             ' runs while a later field is still Nothing.
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalType)
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_NormalDispersalCoefficient)
@@ -855,7 +855,7 @@ Implements IAdvancedOptions
             ' exactly as returned.
             Dim value As String
 
-            value = CType(_NormalDispersalType, DataTypes.StringNodeBase).SaveToXml()
+            value = _NormalDispersalType.SaveToXml()
 
             ' An empty string is written as a self-closing element, so every child element is
             ' always present. For example, an empty CycleTime gives "<CycleTime/>", while "90"
@@ -896,7 +896,7 @@ Implements IAdvancedOptions
 
             End If
 
-            value = CType(_BusDispersalType, DataTypes.StringNodeBase).SaveToXml()
+            value = _BusDispersalType.SaveToXml()
 
             If value = "" Then
 
@@ -956,7 +956,7 @@ Implements IAdvancedOptions
 
             End If
 
-            value = CType(_TramDispersalType, DataTypes.StringNodeBase).SaveToXml()
+            value = _TramDispersalType.SaveToXml()
 
             If value = "" Then
 

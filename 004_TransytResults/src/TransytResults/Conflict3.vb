@@ -259,7 +259,7 @@ Namespace TransytResults
       _ConflictDuration = New DataTypes.IntNode(Me, "ConflictDuration")
       _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
       ' With SetDefaults False the fields keep their initial state, for example when values will
-      ' be loaded next. AnalysisSetDataGroup is never passed to ApplyDefaults.
+      ' be loaded next. AnalysisSetDataGroup is never passed to InitializeFieldValue.
       If SetDefaults Then
         Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AttIndex)
         Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
@@ -472,7 +472,7 @@ Namespace TransytResults
         Else
           writer.Write("<Description>" & value & "</Description>")
         End If
-        value = CType(_ControllingType, DataTypes.StringNodeBase).SaveToXml()
+        value = _ControllingType.SaveToXml()
         If value = "" Then
           writer.Write("<ControllingType/>")
         Else

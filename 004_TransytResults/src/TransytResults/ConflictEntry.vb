@@ -310,7 +310,7 @@ Namespace TransytResults
             End If
             ' Node-typed fields supply their inner XML through GetXmlText, which is written
             ' between the tags unchanged.
-            data = CType(Me._ControllingType, DataTypes.StringNodeBase).SaveToXml()
+            data = Me._ControllingType.SaveToXml()
             If data = "" Then
                 xmlStreamWriter.Write("<ControllingType/>")
             Else

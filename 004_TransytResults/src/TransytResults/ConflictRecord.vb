@@ -366,7 +366,7 @@ Namespace TransytResults
 				Else
 					writer.Write("<Description>" + elementValue + "</Description>")
 				End If
-				elementValue = CType(_ControllingType, DataTypes.StringNodeBase).SaveToXml()
+				elementValue = _ControllingType.SaveToXml()
 				If (elementValue = "") Then
 					writer.Write("<ControllingType/>")
 				Else
@@ -384,7 +384,7 @@ Namespace TransytResults
 				Else
 					writer.Write("<ControllingTrafficStream>" + elementValue + "</ControllingTrafficStream>")
 				End If
-				elementValue = CType(_PedestrianTrafficDirection, DataTypes.StringNodeBase).SaveToXml()
+				elementValue = _PedestrianTrafficDirection.SaveToXml()
 				If (elementValue = "") Then
 					writer.Write("<PedestrianTrafficDirection/>")
 				Else

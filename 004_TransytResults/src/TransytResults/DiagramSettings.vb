@@ -689,7 +689,7 @@ Public Class DiagramSettings
         End If
 
 
-        str = CType(Me._BackgroundStyle, DataTypes.StringNodeBase).SaveToXml()
+        str = Me._BackgroundStyle.SaveToXml()
         If str = "" Then
             streamWriter.Write("<BackgroundStyle/>")
         Else

@@ -187,7 +187,7 @@ Namespace TransytResults
         Public Sub WriteText(ByVal streamWriter As StreamWriter) Implements IModelObject.WriteText
             If PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then
                 streamWriter.WriteLine("<" & "Flows" & ">")
-                Dim value As String = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+                Dim value As String = _ProfileType.SaveToXml()
                 If value = "" Then
                     streamWriter.Write("<" & "ProfileType" & "/>")
                 Else

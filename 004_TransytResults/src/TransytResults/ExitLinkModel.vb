@@ -67,9 +67,9 @@ Namespace TransytResults
             _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
             _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
             ' Advanced receives the flag and deals with its own defaults, which is why it is not
-            ' in the ApplyDefaults list below.
+            ' in the InitializeFieldValue list below.
             _Advanced = New AdvancedSettings7(Me, SetDefaults)
-            ' AnalysisSetDataGroup gets no ApplyDefaults call, so it keeps its constructor state
+            ' AnalysisSetDataGroup gets no InitializeFieldValue call, so it keeps its constructor state
             ' even when SetDefaults is True.
             _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 

@@ -513,7 +513,7 @@ Namespace TransytResults
         Else
           streamWriter.Write("<UTCRegion>" & attributeString & "</UTCRegion>")
         End If
-        attributeString = CType(Me._DrivingSide, DataTypes.StringNodeBase).SaveToXml()
+        attributeString = Me._DrivingSide.SaveToXml()
         If attributeString = "" Then
           streamWriter.Write("<DrivingSide/>")
         Else

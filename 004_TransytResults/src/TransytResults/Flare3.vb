@@ -289,7 +289,7 @@ Namespace TransytResults
 
             temp = xmlNode.SelectSingleNode("SaturationFlow")
             If temp IsNot Nothing Then
-                _SaturationFlow.CopyFrom(temp)
+                _SaturationFlow.LoadFromXml(temp)
             End If
 
             temp = xmlNode.SelectSingleNode("UseQueProb")
@@ -299,7 +299,7 @@ Namespace TransytResults
 
             temp = xmlNode.SelectSingleNode("MaximumVehicles")
             If temp IsNot Nothing Then
-                _MaximumVehicles.CopyFrom(temp)
+                _MaximumVehicles.LoadFromXml(temp)
             End If
 
             temp = xmlNode.SelectSingleNode("PercentageOfTraffic")
@@ -309,7 +309,7 @@ Namespace TransytResults
 
             temp = xmlNode.SelectSingleNode("EffectiveStorage")
             If temp IsNot Nothing Then
-                _EffectiveStorage.CopyFrom(temp)
+                _EffectiveStorage.LoadFromXml(temp)
             End If
 
             temp = xmlNode.SelectSingleNode("AnalysisSetDataGroup")

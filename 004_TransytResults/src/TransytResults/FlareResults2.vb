@@ -121,7 +121,7 @@ Public Class FlareResults2
         Me._PracticalReserveCapacity = New DoubleField(Me, "PracticalReserveCapacity")
 
         ' With SetDefaults False, the fields are left exactly as their constructors made them,
-        ' without ApplyDefaults.
+        ' without InitializeFieldValue.
         If SetDefaults Then
             'VARIABLES**********************************
 

@@ -252,7 +252,7 @@ Public Class FlowResults
 
 
 	''' <summary>
-	''' Builds every child field before any defaults are applied. Each ApplyDefaults call below
+	''' Builds every child field before any defaults are applied. Each InitializeFieldValue call below
 	''' needs its field to already exist.
 	''' </summary>
 	Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation, SetDefaults As Boolean)

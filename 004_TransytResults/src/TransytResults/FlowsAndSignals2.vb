@@ -169,7 +169,7 @@ Public Class FlowsAndSignals2
     End Property
 
     ''' <summary>
-    ''' Same as passing SetDefaults True, so ApplyDefaults runs on every field.
+    ''' Same as passing SetDefaults True, so InitializeFieldValue runs on every field.
     ''' </summary>
     Public Sub New(parentIn As ResultsNode)
         Me.New(parentIn, True)

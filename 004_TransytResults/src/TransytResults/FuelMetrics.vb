@@ -119,7 +119,7 @@ Namespace TransytResults
             _FuelEconomyStops = New DataTypes.PlainNode(Me, "FuelEconomyStops")
             _FuelEconomyTotal = New DataTypes.PlainNode(Me, "FuelEconomyTotal")
 
-            ' Defaults are applied only after all eight children exist, because ApplyDefaults
+            ' Defaults are applied only after all eight children exist, because InitializeFieldValue
             ' works on the child objects. Pass False when values will be loaded straight away, for
             ' example from XML.
             If SetDefaults Then

@@ -361,7 +361,7 @@ Public Class GiveWayRecord
             Else
                 writer.Write("<VisibilityRestricted>" + stringTemp + "</VisibilityRestricted>")
             End If
-            stringTemp = CType(_VisibilityRestrictedBy, DataTypes.StringNodeBase).SaveToXml()
+            stringTemp = _VisibilityRestrictedBy.SaveToXml()
             If stringTemp = "" Then ' nothing here
                 writer.Write("<VisibilityRestrictedBy/>")
             Else

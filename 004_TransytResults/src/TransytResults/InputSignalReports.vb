@@ -36,7 +36,7 @@ Namespace TransytResults
             _IntergreenMatrix = New DataTypes.BoolDataItem(Me, "IntergreenMatrix")
             _BannedStageChangeMatrix = New DataTypes.BoolDataItem(Me, "BannedStageChangeMatrix")
 
-            ' Each flag needs its own ApplyDefaults call; a flag created above but left out here
+            ' Each flag needs its own InitializeFieldValue call; a flag created above but left out here
             ' gets no schema default.
             If SetDefaults Then
                 Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._ControllerStreamData)

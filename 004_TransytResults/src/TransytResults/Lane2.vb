@@ -180,7 +180,7 @@ Public Class Lane2
     _NearsideLane = New BoolDataItem(Me, "NearsideLane")
     _SaturationFlow = New FlowPcuNode(Me, "SaturationFlow")
     ' Netcon3 takes SetDefaults directly and applies its own defaults, so it is not listed in the
-    ' ApplyDefaults block.
+    ' InitializeFieldValue block.
     _Netcon = New Netcon3(Me, SetDefaults)
     _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 

@@ -189,7 +189,7 @@ Public Class Lane6
         _TurningRadius = New DataTypes.DistanceNode(Me, "TurningRadius")
         _NearsideLane = New DataTypes.BoolDataItem(Me, "NearsideLane")
         _SaturationFlow = New DataTypes.FlowPcuNode(Me, "SaturationFlow")
-        ' Netcon receives SetDefaults directly instead of going through ApplyDefaults below.
+        ' Netcon receives SetDefaults directly instead of going through InitializeFieldValue below.
         _Netcon = New NetconElement2(Me, SetDefaults)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 

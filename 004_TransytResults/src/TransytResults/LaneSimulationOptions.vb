@@ -586,7 +586,7 @@ Public Class LaneSimulationOptions
             ' The value text is placed between the tags exactly as the field returns it. An empty
             ' string is written as a self-closing element, so reading the file back finds the
             ' element present but empty.
-            Dim _itemData As String = CType(Me._CriteriaType, DataTypes.StringNodeBase).SaveToXml()
+            Dim _itemData As String = Me._CriteriaType.SaveToXml()
             If _itemData = "" Then
                 writer.Write("<CriteriaType/>")
             Else

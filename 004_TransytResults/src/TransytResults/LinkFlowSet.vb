@@ -241,7 +241,7 @@ Public Class LinkFlowSet
     ' out.
     If PermittedTrafficChecker.IsSchemaPermitted(Me, m_Schema) Then
       streamWriter.WriteLine("<Flows>")
-      OutString = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+      OutString = _ProfileType.SaveToXml()
       ' An empty value is written as a self-closing element.
       If OutString = "" Then
         streamWriter.Write("<ProfileType/>")

@@ -208,12 +208,12 @@ Public Class LinkModelSettings
         _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
         _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
         ' Advanced takes the SetDefaults flag itself, which is why it is absent from the
-        ' ApplyDefaults list below.
+        ' InitializeFieldValue list below.
         _Advanced = New AdvancedTransitParameters(Me, SetDefaults)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")
 
         ' When SetDefaults is False the children keep whatever their constructors leave.
-        ' AnalysisSetDataGroup is not passed to ApplyDefaults on either path.
+        ' AnalysisSetDataGroup is not passed to InitializeFieldValue on either path.
         If SetDefaults Then
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModel)
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TrafficModelActive)

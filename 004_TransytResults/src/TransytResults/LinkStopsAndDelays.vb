@@ -194,7 +194,7 @@ Public Class LinkStopsAndDelays
 
 
         ' The three NestedMeasureNode fields (UniformDelay, RandomPlusOversatDelay, TotalDelay)
-        ' are not passed to ApplyDefaults here, so they keep whatever state their constructor
+        ' are not passed to InitializeFieldValue here, so they keep whatever state their constructor
         ' gives them.
         If SetDefaults Then
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)

@@ -32,7 +32,7 @@ Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkSourcesSource,
     ' here before any field exists.
     Me.m_Schema = Me.m_parent.Schema.Children("Netcon")
     ' The Bends collection takes the SetDefaults flag itself. The value fields below get defaults
-    ' through ApplyDefaults instead.
+    ' through InitializeFieldValue instead.
     Me._Bends = New LinkSourcesBendCollection(Me, SetDefaults)
     Me._UFS = New DoubleField(Me, "UFS")
     Me._BezierStrPos = New Framework.DataModel.Types.MetaVector(Me, "BezierStrPos")

@@ -54,7 +54,7 @@ Public Class NetconGroup
         mySchema = mParent.Schema.Children("Netcon")
 
         ' The bend group receives SetDefaults in its constructor and handles defaults itself. The
-        ' other five fields get theirs through ApplyDefaults below.
+        ' other five fields get theirs through InitializeFieldValue below.
         _Bends = New BendGroup(Me, SetDefaults)
         _UFS = New DoubleField(Me, "UFS")
         _BezierStrPos = New Framework.DataModel.Types.MetaVector(Me, "BezierStrPos")

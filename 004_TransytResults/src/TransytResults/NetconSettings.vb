@@ -26,7 +26,7 @@ Namespace TransytResults
         End Sub
         ''' <summary>
         ''' The parent must not be Nothing, and its schema must have a "Netcon" child. The bend
-        ''' collection receives SetDefaults directly instead of going through ApplyDefaults like the
+        ''' collection receives SetDefaults directly instead of going through InitializeFieldValue like the
         ''' other fields.
         ''' </summary>
         Public Sub New(ByVal parentIn As SourceItem3, ByVal SetDefaults As Boolean)

@@ -120,7 +120,7 @@ Public Class OverlayBoxSet
         ' Then initialise to default values
         '
         If SetDefaults Then
-            ' This runs only after every field exists, because ApplyDefaults works on the field
+            ' This runs only after every field exists, because InitializeFieldValue works on the field
             ' objects themselves.
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBox)
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_OverlayBoxAlpha)

@@ -128,7 +128,7 @@ Public Class PedestrianSummary10
         ' fill it, for example from XML.
         If SetDefaults = True Then
 
-            ' ApplyDefaults needs every field to exist already, so this block has to stay after
+            ' InitializeFieldValue needs every field to exist already, so this block has to stay after
             ' the field creation above.
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DegreeOfSaturation)
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CalculatedFlowEnteringLTS)

@@ -44,7 +44,7 @@ Namespace TransytResults
       Me.New(parentIn, True)
     End Sub
     ''' <summary>
-    ''' Passing False skips ApplyDefaults, so the fields keep whatever their constructors set.
+    ''' Passing False skips InitializeFieldValue, so the fields keep whatever their constructors set.
     ''' </summary>
     Public Sub New(parentIn As ResultsSection2, SetDefaults As Boolean)
       MyBase.New()

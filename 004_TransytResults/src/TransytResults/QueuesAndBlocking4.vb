@@ -55,19 +55,19 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
     ' When SetDefaults is False, the values stay exactly as their constructors left them.
     If SetDefaults Then
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal) 
-      Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_InitialQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanMaxQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxQueueStorage) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UtilisedStorage) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLinkExcessQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_AverageLimitExcessQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ExcessQueuePenalty) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfGreenQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MaxEndOfRedQueue) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeStarvation) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeBlockingBack) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_WastedTimeTotal) 
+      Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_EstimatedBlocking) 
     End If
   End Sub
 

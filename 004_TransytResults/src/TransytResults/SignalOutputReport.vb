@@ -74,7 +74,7 @@ Namespace TransytResults
       Call Me.New(parentIn, True)
     End Sub
     ''' <summary>
-    ''' With SetDefaults False, ApplyDefaults is skipped and each flag keeps whatever BoolDataItem
+    ''' With SetDefaults False, InitializeFieldValue is skipped and each flag keeps whatever BoolDataItem
     ''' starts with.
     ''' </summary>
     Public Sub New(ByVal parentIn As ReportSignalsSet, ByVal SetDefaults As Boolean)

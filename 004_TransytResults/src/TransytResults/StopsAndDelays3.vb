@@ -184,7 +184,7 @@ Namespace TransytResults
             _TotalStops = New DataTypes.DoubleField(Me, "TotalStops")
             _UnweightedCostOfStops = New DataTypes.DoubleField(Me, "UnweightedCostOfStops")
             _WeightedCostOfStops = New DataTypes.DoubleField(Me, "WeightedCostOfStops")
-            ' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to ApplyDefaults.
+            ' UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to InitializeFieldValue.
             ' They keep whatever state their own constructors give them. With SetDefaults False,
             ' no field is defaulted here.
             If SetDefaults Then

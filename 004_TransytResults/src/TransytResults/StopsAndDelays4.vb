@@ -193,7 +193,7 @@ Implements IResultsStopsAndDelays
         _UnweightedCostOfStops = New DataTypes.DoubleField(Me, "UnweightedCostOfStops")
         _WeightedCostOfStops = New DataTypes.DoubleField(Me, "WeightedCostOfStops")
         ' Defaults go to eleven of the values only. UniformDelay, RandomPlusOversatDelay and
-        ' TotalDelay are never passed to ApplyDefaults, so they keep whatever their constructors
+        ' TotalDelay are never passed to InitializeFieldValue, so they keep whatever their constructors
         ' set.
         If SetDefaults Then
             Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanCruiseTimePerPCU)

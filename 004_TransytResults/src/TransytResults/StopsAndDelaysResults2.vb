@@ -192,7 +192,7 @@ Namespace TransytResults
             _TotalStops = New DoubleField(Me, "TotalStops")
             _UnweightedCostOfStops = New DoubleField(Me, "UnweightedCostOfStops")
             _WeightedCostOfStops = New DoubleField(Me, "WeightedCostOfStops")
-            ' ApplyDefaults is only called for the DoubleField, MetaString and VehicleFlowItem
+            ' InitializeFieldValue is only called for the DoubleField, MetaString and VehicleFlowItem
             ' fields. UniformDelay, RandomPlusOversatDelay and TotalDelay are not passed to it
             ' here.
             If SetDefaults Then

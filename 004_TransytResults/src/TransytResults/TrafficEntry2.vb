@@ -204,7 +204,7 @@ Namespace TransytResults
                 ' on one line between them.
                 streamWriter.WriteLine("<Entry>")
 
-                CurrentValue = CType(Me._SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+                CurrentValue = Me._SourceTrafficType.SaveToXml()
                 ' An empty value is written as a self-closing element, so every permitted entry
                 ' always contains all six elements in this fixed order.
                 If CurrentValue = "" Then

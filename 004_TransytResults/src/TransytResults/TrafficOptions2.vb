@@ -63,7 +63,7 @@ Public Class TrafficOptions2
         _CruiseTimesOrSpeeds = New CruiseModeSetting(Me, "CruiseTimesOrSpeeds")
 
         ' The sub-objects receive SetDefaults themselves, so they are left out of the
-        ' ApplyDefaults block below. AnalysisSetDataGroup gets no defaults here.
+        ' InitializeFieldValue block below. AnalysisSetDataGroup gets no defaults here.
         _VISSIM = New LinkSourceNode(Me, SetDefaults)
         _AIMSUN = New AimsunSettings(Me, SetDefaults)
         _Advanced = New AdvancedParameters(Me, SetDefaults)
@@ -273,7 +273,7 @@ Public Class TrafficOptions2
 
         streamWriter.WriteLine("<TrafficOptions>")
 
-        Dim dataString As String = CType(_TrafficModel, DataTypes.StringNodeBase).SaveToXml()
+        Dim dataString As String = _TrafficModel.SaveToXml()
         ' An empty value text is written as a self-closing tag, so the element is always present
         ' in the output whether or not it holds a value.
         If dataString = "" Then
@@ -303,7 +303,7 @@ Public Class TrafficOptions2
             streamWriter.Write("<PedestrianFlowScalingFactor>" & dataString & "</PedestrianFlowScalingFactor>")
         End If
 
-        dataString = CType(_CruiseTimesOrSpeeds, DataTypes.StringNodeBase).SaveToXml()
+        dataString = _CruiseTimesOrSpeeds.SaveToXml()
         If dataString = "" Then
             streamWriter.Write("<CruiseTimesOrSpeeds/>")
         Else

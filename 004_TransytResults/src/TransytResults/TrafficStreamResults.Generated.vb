@@ -74,7 +74,7 @@ Namespace TransytResults
             Me._RouteJourneyTime = New DoubleField(Me, "RouteJourneyTime")
 
             ' The fields must exist before defaults are applied. Because they are WithEvents, any
-            ' change raised by ApplyDefaults already goes through OnDataChanged, but no outside
+            ' change raised by InitializeFieldValue already goes through OnDataChanged, but no outside
             ' listener can be subscribed yet. With False, each field keeps whatever state its own
             ' constructor gives it.
             If SetDefaults Then

@@ -9,8 +9,8 @@ Namespace TransytSorting
             Dim xIndex As DataTypes.IntValueField
             Dim yIndex As DataTypes.IntValueField
             Dim value As Integer
-            xIndex = Utilities.DataModelUtilities.UtilDataModelId.method_11(o1)
-            yIndex = Utilities.DataModelUtilities.UtilDataModelId.method_11(o2)
+            xIndex = Utilities.DataModelUtilities.UtilDataModelId.FindTimesegment(o1)
+            yIndex = Utilities.DataModelUtilities.UtilDataModelId.FindTimesegment(o2)
             If xIndex IsNot Nothing And yIndex IsNot Nothing Then
                 value = xIndex.Value - yIndex.Value
                 If value <> 0 Then
@@ -60,10 +60,10 @@ Namespace TransytSorting
             Return 0
         End Function
         Private Function GetAnalysisSet(ByVal item As Core.IModelObject) As TRANSYTDataModel.TRANSYTData.AnalysisSet
-            Return Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.AnalysisSet)(item)
+            Return Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.AnalysisSet)(item)
         End Function
         Private Function GetDemandSet(ByVal item As Core.IModelObject) As TRANSYTDataModel.TRANSYTData.DemandSet
-            Return Utilities.DataModelUtilities.UtilDataModel.method_1(Of TRANSYTDataModel.TRANSYTData.DemandSet)(item)
+            Return Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.DemandSet)(item)
         End Function
         ''' <summary>
         ''' The key source is tried in a fixed order: index, unique ID, time segment, then name.

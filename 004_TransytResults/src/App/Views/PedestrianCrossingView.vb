@@ -365,7 +365,7 @@ Public Class PedestrianCrossingView
                 If Not NetconDataTransyt.GraphicsOptionsTransyt.PhaseSignals.Value AndAlso NetconData.DataFile.SelectedItems.ActiveDataItems.Count = 1 Then
 
                     ''check to see if the only selected element is a phase of this crossing
-                    Dim phase As SignalPhase = DataModelUtilities.UtilDataModel.FindAncestorWithClassType(Of SignalPhase)(selectedElements.First().DataNode)
+                    Dim phase As SignalPhase = DataModelUtilities.UtilDataModel.FindAncestorByType(Of SignalPhase)(selectedElements.First().DataNode)
                     If phase IsNot Nothing Then
                         ' A phase from another controller stream hides the label. Its
                         ' grandparent's id is compared with this crossing's stream id.
@@ -390,7 +390,7 @@ Public Class PedestrianCrossingView
                         End If
                     End If
 
-                    Dim stage As ResultantStage = DataModelUtilities.UtilDataModel.FindAncestorWithClassType(Of ResultantStage)(selectedElements.First().DataNode)
+                    Dim stage As ResultantStage = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ResultantStage)(selectedElements.First().DataNode)
 
                     Dim phases As New List(Of String)
                     If stage IsNot Nothing Then
@@ -1825,7 +1825,7 @@ Public Class PedestrianCrossingView
             Dim upper As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossHigher
             Dim lower As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower
 
-            Dim imobject As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.GetIObject(Crossing.XDataNodeItemPedestrianCrossing, id)
+            Dim imobject As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(Crossing.XDataNodeItemPedestrianCrossing, id)
 
             Dim autAlias As Colour
             Dim valueAlias As Double = 1.0
@@ -1835,7 +1835,7 @@ Public Class PedestrianCrossingView
                 autAlias = FileValidator.GetSeverityStyle(ViewMode.Error2)
             Else
                 autAlias = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxRootColour.Value
-                valueAlias = DataModelUtilities.UtilDataModelIO.GetNumericDataValue(imobject)
+                valueAlias = DataModelUtilities.UtilDataModelIO.GetDouble(imobject)
             End If
 
             ' Maps the value linearly between the lower and upper limits. Lower 0, upper 20 and

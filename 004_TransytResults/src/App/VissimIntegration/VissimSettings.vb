@@ -94,12 +94,12 @@ Friend Class VissimSettings
 
         ' Only children whose element type is "b:VISSIMResultItems" get a tab. Other children of
         ' VResults are ignored.
-        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaChildrenNodes(VResults)
+        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(VResults)
 
             If xmlNode.Schema.ElementType = "b:VISSIMResultItems" Then
                 ' The key is the schema name, which later code uses to find the tab and the result
                 ' group again. The text is the display description.
-                Me.tabResults.TabPages.Add(xmlNode.Schema.Name, Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetXMLNodeDescription(Me.dataFile, xmlNode, True))
+                Me.tabResults.TabPages.Add(xmlNode.Schema.Name, Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me.dataFile, xmlNode, True))
             End If
 
         Next
@@ -117,7 +117,7 @@ Friend Class VissimSettings
     Private Sub populateTrabsysGrid()
         Dim VResults As TransytResults.ErrorResultsContainer = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.VResults
 
-        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetSchemaChildrenNodes(VResults)
+        For Each xmlNode As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(VResults)
 
             If xmlNode.Schema.ElementType = "b:VISSIMResultItems" Then
 
@@ -141,7 +141,7 @@ Friend Class VissimSettings
                 ' Looks up the tab by the schema name used as its key when it was added, so the
                 ' filter here must match the one in setupResultsForFname. Example: 12 items, 5 of
                 ' them present with a non-zero multiplier, gives "Description (5/12)".
-                Me.tabResults.TabPages.Item(xmlNode.Schema.Name).Text = String.Format("{0} ({1}/{2})", Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetXMLNodeDescription(Me.dataFile, xmlNode, True), numberPresent, maxNumber)
+                Me.tabResults.TabPages.Item(xmlNode.Schema.Name).Text = String.Format("{0} ({1}/{2})", Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me.dataFile, xmlNode, True), numberPresent, maxNumber)
 
 
             End If
@@ -202,10 +202,10 @@ Friend Class VissimSettings
             Dim VResults As TransytResults.ErrorResultsContainer = Me.dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.VResults
             ' The tab's Name is the schema name given as its key when it was added, so it resolves
             ' to the matching result group under VResults.
-            Dim groupNode As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetSchemaNodeFromXpath(VResults, groupName)
+            Dim groupNode As Core.IModelObject = Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(VResults, groupName)
 
-            Me.xmlResFilename.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetChildNodeFromXpath(groupNode, "ResultsFilename"))
-            Me.xmlResFilePresent.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.GetChildNodeFromXpath(groupNode, "FilePresent"))
+            Me.xmlResFilename.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectKey(groupNode, "ResultsFilename"))
+            Me.xmlResFilePresent.Validator = ItemEditors.DataItemEditorFactory.Create(Me.dataFile, Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectKey(groupNode, "FilePresent"))
 
             Me.xmlResFilename.Visible = True
             Me.xmlResFilePresent.Visible = True

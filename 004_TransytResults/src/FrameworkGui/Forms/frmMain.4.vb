@@ -237,7 +237,7 @@ Namespace FrameworkGui.Forms
     Private Sub OpenNodeFromTagClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
       ' The menu item's Tag holds an XPath into the current file's data.
       Dim xPath As String = CType(sender, ToolStripMenuItem).Tag.ToString()
-      Dim ddmi As IModelObject = DataModelUtilities.UtilDataModelXPathHelper.ddmiGetDataModelItemFromrXPath(Me.CurrentFile.Data, xPath)
+      Dim ddmi As IModelObject = DataModelUtilities.UtilDataModelXPathHelper.SelectNode(Me.CurrentFile.Data, xPath)
       ShowDataNode(ddmi)
     End Sub
 
@@ -524,7 +524,7 @@ Namespace FrameworkGui.Forms
     Private Sub AddDemandSetClick(sender As Object, e As EventArgs) Handles mnuAddDemandSet.Click
 
       Dim requiredSchema As SchemaElement = Me.CurrentFile.DemandSetManager.CurrentDataSet.Schema
-      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.UserAddsNewDataObjectGeneric(Me.CurrentFile,
+      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.CurrentFile,
                                                                                                                            Me.CurrentFile.Data.DemandSets,
                                                                                                                            requiredSchema,
                                                                                                                            False, True)
@@ -536,7 +536,7 @@ Namespace FrameworkGui.Forms
 
     Private Sub AddAnalysisSetClick(sender As Object, e As EventArgs) Handles mnuAddAnalysisSet.Click
       Dim requiredSchema As SchemaElement = Me.CurrentFile.AnalysisSetManager.CurrentDataSet.Schema
-      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.UserAddsNewDataObjectGeneric(Me.CurrentFile,
+      Dim newDataSetDDMI As IModelObject = DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(Me.CurrentFile,
                                                                                                                            Me.CurrentFile.Data.AnalysisSets,
                                                                                                                            requiredSchema,
                                                                                                                            False, True)
@@ -546,27 +546,27 @@ Namespace FrameworkGui.Forms
 
     Private Sub CopyDemandSetClick(sender As Object, e As EventArgs) Handles mnuCopyDemandSet.Click
 
-      Dim sourceDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.GetTypedDDMIFromDDMI(Of IFrameworkDemandSet)(Me.CurrentFile.DemandSetManager.CurrentDataSet)
-      DataModelUtilities.UtilDataModelGenericModification.UserAddsCopy(Me.CurrentFile, sourceDemandSet, False, True, False, False, Nothing)
-      Me.CurrentFile.DemandSetManager.CopySetData(Me.CurrentFile.DemandSetManager.CurrentDataSet, sourceDemandSet)
+      Dim sourceDemandSet As IFrameworkDemandSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkDemandSet)(Me.CurrentFile.DemandSetManager.CurrentDataSet)
+      DataModelUtilities.UtilDataModelGenericModification.AddNode(Me.CurrentFile, sourceDemandSet, False, True, False, False, Nothing)
+      Me.CurrentFile.DemandSetManager.ChangeCurrentDataSet(Me.CurrentFile.DemandSetManager.CurrentDataSet, sourceDemandSet)
 
       ShowDataNode(sourceDemandSet)
 
     End Sub
     Private Sub CopyAnalysisSetClick(sender As Object, e As EventArgs) Handles mnuCopyAnalysisSet.Click
 
-      Dim sourceAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.GetTypedDDMIFromDDMI(Of IFrameworkAnalysisSet)(Me.CurrentFile.AnalysisSetManager.CurrentDataSet)
-      DataModelUtilities.UtilDataModelGenericModification.UserAddsCopy(Me.CurrentFile, sourceAnalysisSet, False, True, False, False, Nothing)
-      Me.CurrentFile.AnalysisSetManager.CopySetData(Me.CurrentFile.AnalysisSetManager.CurrentDataSet, sourceAnalysisSet)
+      Dim sourceAnalysisSet As IFrameworkAnalysisSet = DataModelUtilities.UtilDataModelModification.CopyNode(Of IFrameworkAnalysisSet)(Me.CurrentFile.AnalysisSetManager.CurrentDataSet)
+      DataModelUtilities.UtilDataModelGenericModification.AddNode(Me.CurrentFile, sourceAnalysisSet, False, True, False, False, Nothing)
+      Me.CurrentFile.AnalysisSetManager.ChangeCurrentDataSet(Me.CurrentFile.AnalysisSetManager.CurrentDataSet, sourceAnalysisSet)
 
       ShowDataNode(sourceAnalysisSet)
     End Sub
 
     Private Sub DeleteDemandSetClick(sender As Object, e As EventArgs) Handles mnuDeleteDemandSet.Click
-      DataModelUtilities.UtilDataModelModification.DeleteSetIfOK(Of IFrameworkDemandSet)(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet, False)
+      DataModelUtilities.UtilDataModelModification.RemoveNode(Of IFrameworkDemandSet)(Me.CurrentFile, Me.CurrentFile.DemandSetManager.CurrentDataSet, False)
     End Sub
     Private Sub DeleteAnalysisSetClick(sender As Object, e As EventArgs) Handles mnuDeleteAnalysisSet.Click
-      DataModelUtilities.UtilDataModelModification.DeleteSetIfOK(Of IFrameworkAnalysisSet)(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, False)
+      DataModelUtilities.UtilDataModelModification.RemoveNode(Of IFrameworkAnalysisSet)(Me.CurrentFile, Me.CurrentFile.AnalysisSetManager.CurrentDataSet, False)
     End Sub
 
     Private Sub ShowCurrentDemandSetClick(sender As Object, e As EventArgs) Handles mnuPropertiesDemandSet.Click

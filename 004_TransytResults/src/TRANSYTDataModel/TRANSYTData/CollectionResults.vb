@@ -54,7 +54,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             ' Each field is assigned to a WithEvents variable, so its DataChanged is wired to
             ' ChildChanged from this point on. Any change event raised later in the constructor,
-            ' including during ApplyDefaults, is already relayed.
+            ' including during InitializeFieldValue, is already relayed.
             _AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
             _AnalysisSetUsed = New Framework.DataModel.Types.MetaString(Me, "AnalysisSetUsed")
             _RunStartTime = New Framework.DataModel.Types.MetaString(Me, "RunStartTime")
@@ -86,7 +86,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Advanced = New AdvancedResults(Me, SetDefaults)
 
 
-            ' Runs after every field and subsection exists, so each ApplyDefaults call has a
+            ' Runs after every field and subsection exists, so each InitializeFieldValue call has a
             ' constructed field to work on.
             If SetDefaults Then
                 Call DataModelUtilities.UtilDataModel.InitializeFieldValue(Me._AttTimeSegment)

@@ -382,7 +382,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' <summary>
         ''' The parent must be non-null and its schema must have an "ExitLink" child, or
         ''' construction fails. Composite children receive SetDefaults and apply their own defaults.
-        ''' Scalar items get defaults only through the ApplyDefaults calls below.
+        ''' Scalar items get defaults only through the InitializeFieldValue calls below.
         ''' </summary>
         Public Sub New(parentIn As Side, SetDefaults As Boolean)
             _parentSide = parentIn
@@ -880,7 +880,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<IsGiveWay>" & text & "</IsGiveWay>")
                 End If
-                text = CType(_TrafficType, DataTypes.StringNodeBase).SaveToXml()
+                text = _TrafficType.SaveToXml()
                 If text = "" Then
                     writer.Write("<TrafficType/>")
                 Else

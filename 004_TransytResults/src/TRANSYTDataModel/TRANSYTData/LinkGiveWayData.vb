@@ -507,7 +507,7 @@ Public Class LinkGiveWayData
         strValue = Me._NumberOfStorageSpaces.SaveToXml : If strValue = "" Then streamWriter.Write("<NumberOfStorageSpaces/>") Else streamWriter.Write("<NumberOfStorageSpaces>" & strValue & "</NumberOfStorageSpaces>")
         strValue = Me._RadiusOfTurn.ToXmlValue : If strValue = "" Then streamWriter.Write("<RadiusOfTurn/>") Else streamWriter.Write("<RadiusOfTurn>" & strValue & "</RadiusOfTurn>")
         strValue = Me._VisibilityRestricted.WriteXml : If strValue = "" Then streamWriter.Write("<VisibilityRestricted/>") Else streamWriter.Write("<VisibilityRestricted>" & strValue & "</VisibilityRestricted>")
-        strValue = CType(Me._VisibilityRestrictedBy, DataTypes.StringNodeBase).SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedBy/>") Else streamWriter.Write("<VisibilityRestrictedBy>" & strValue & "</VisibilityRestrictedBy>")
+        strValue = Me._VisibilityRestrictedBy.SaveToXml : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedBy/>") Else streamWriter.Write("<VisibilityRestrictedBy>" & strValue & "</VisibilityRestrictedBy>")
         strValue = Me._VisibilityRestrictedByLink.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByLink/>") Else streamWriter.Write("<VisibilityRestrictedByLink>" & strValue & "</VisibilityRestrictedByLink>")
         strValue = Me._VisibilityRestrictedByTrafficStream.GetXmlText : If strValue = "" Then streamWriter.Write("<VisibilityRestrictedByTrafficStream/>") Else streamWriter.Write("<VisibilityRestrictedByTrafficStream>" & strValue & "</VisibilityRestrictedByTrafficStream>")
 

@@ -210,7 +210,7 @@ Public Class LinkModelling
         _RelativeStartDisplacement = New DataTypes.IntNode(Me, "RelativeStartDisplacement")
         _RelativeEndDisplacement = New DataTypes.IntNode(Me, "RelativeEndDisplacement")
         ' Advanced receives the SetDefaults flag and handles its own defaults, which is why it has
-        ' no ApplyDefaults call below. AnalysisSetDataGroup is also missing from that list and
+        ' no InitializeFieldValue call below. AnalysisSetDataGroup is also missing from that list and
         ' keeps whatever its constructor gives it.
         _Advanced = New LinkModellingAdvanced(Me, SetDefaults)
         _AnalysisSetDataGroup = New DataTypes.SimpleDataItem(Me, "AnalysisSetDataGroup")

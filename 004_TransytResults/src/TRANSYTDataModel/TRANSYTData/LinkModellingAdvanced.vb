@@ -383,7 +383,7 @@ Public Class LinkModellingAdvanced
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_RandomParameter)
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_AutoCycleTime)
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTimeControllerStream)
-            ' AnalysisSetDataGroup and DemandSetDataGroup are not passed to ApplyDefaults. They
+            ' AnalysisSetDataGroup and DemandSetDataGroup are not passed to InitializeFieldValue. They
             ' start as their constructors leave them even when SetDefaults is True.
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_CycleTime)
         End If
@@ -704,7 +704,7 @@ Public Class LinkModellingAdvanced
 
             Dim TempString As String
 
-            TempString = CType(_NormalDispersalType, DataTypes.StringNodeBase).SaveToXml
+            TempString = _NormalDispersalType.SaveToXml
             ' An empty value is written as a self-closing element rather than omitted. On reading,
             ' SelectSingleNode still finds the element and passes it to the node's loader, rather
             ' than skipping it as a missing setting.
@@ -728,7 +728,7 @@ Public Class LinkModellingAdvanced
                 sw.Write("<NormalTravelTimeCoefficient>" & TempString & "</NormalTravelTimeCoefficient>")
             End If
 
-            TempString = CType(_BusDispersalType, DataTypes.StringNodeBase).SaveToXml
+            TempString = _BusDispersalType.SaveToXml
             If TempString = "" Then
                 sw.Write("<BusDispersalType/>")
             Else
@@ -763,7 +763,7 @@ Public Class LinkModellingAdvanced
                 sw.Write("<BusTravelTimeCoefficient2>" & TempString & "</BusTravelTimeCoefficient2>")
             End If
 
-            TempString = CType(_TramDispersalType, DataTypes.StringNodeBase).SaveToXml
+            TempString = _TramDispersalType.SaveToXml
             If TempString = "" Then
                 sw.Write("<TramDispersalType/>")
             Else

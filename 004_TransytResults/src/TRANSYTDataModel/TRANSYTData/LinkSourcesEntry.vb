@@ -270,7 +270,7 @@ Public Class LinkSourcesEntry
       streamWriter.WriteLine("<Entry>")
 
       ' Write SourceTrafficType
-      strValue = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+      strValue = _SourceTrafficType.SaveToXml()
       ' An empty value gives a self-closing tag, so the element is written even when the field
       ' holds nothing.
       If (strValue = "") Then

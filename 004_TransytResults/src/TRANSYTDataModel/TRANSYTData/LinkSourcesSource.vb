@@ -471,7 +471,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 writer.Write(_AttIndex.ToXmlValue())
                 writer.Write("""")
                 writer.WriteLine(">")
-                value = CType(_SourceType, DataTypes.StringNodeBase).SaveToXml()
+                value = _SourceType.SaveToXml()
                 ' An empty value still writes a self-closing element, so every field element is
                 ' always present in the output. The order of the elements matches the order
                 ' WriteXml reads them in.
@@ -498,7 +498,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<SourceUniformFlowName>" & value & "</SourceUniformFlowName>")
                 End If
-                value = CType(_SourceTrafficType, DataTypes.StringNodeBase).SaveToXml()
+                value = _SourceTrafficType.SaveToXml()
                 If value = "" Then
                     writer.Write("<SourceTrafficType/>")
                 Else
@@ -534,7 +534,7 @@ Namespace TRANSYTDataModel.TRANSYTData
                 Else
                     writer.Write("<StationaryTime>" & value & "</StationaryTime>")
                 End If
-                value = CType(_ProfileType, DataTypes.StringNodeBase).SaveToXml()
+                value = _ProfileType.SaveToXml()
                 If value = "" Then
                     writer.Write("<ProfileType/>")
                 Else

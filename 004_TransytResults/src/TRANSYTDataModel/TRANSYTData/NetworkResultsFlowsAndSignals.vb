@@ -175,7 +175,7 @@ Public Class NetworkResultsFlowsAndSignals
     ''' <summary>
     ''' The schema comes from the parent's "FlowsAndSignals" child, so parentIn must already have
     ''' its schema. Each field is wired to its DataChangedEvent as soon as it is assigned, because
-    ''' the fields are WithEvents. Changes made by ApplyDefaults therefore already bubble out
+    ''' the fields are WithEvents. Changes made by InitializeFieldValue therefore already bubble out
     ''' through DataChangedEvent.
     ''' </summary>
     Public Sub New(parentIn As NetworkResults, SetDefaults As Boolean)

@@ -303,7 +303,7 @@ Public Class ODMatrix
 		_FlowMatrix = New TransytResults.FlowMatrix(Me, SetDefaults)
 		_Netcon = New NetconElement3(Me, SetDefaults)
 		' DemandSetDataGroup is built by name like a scalar item, not with SetDefaults, and gets
-		' no ApplyDefaults call either.
+		' no InitializeFieldValue call either.
 		_DemandSetDataGroup = New DataTypes.DemandSetNode( _
 			Me, _
 			"DemandSetDataGroup")

@@ -133,7 +133,7 @@ Public Class ODMatrixPathsPathPedestrianFlows
         _FixedFlowVeh = New FlowNode(Me, "FixedFlowVeh")
         _DemandSetDataGroup = New DataTypes.DemandSetNode(Me, "DemandSetDataGroup")
 
-        ' DemandSetDataGroup is not passed to ApplyDefaults, so it keeps the state its constructor
+        ' DemandSetDataGroup is not passed to InitializeFieldValue, so it keeps the state its constructor
         ' gives it.
         If SetDefaults Then
             ' Set Defaults
@@ -257,19 +257,19 @@ Public Class ODMatrixPathsPathPedestrianFlows
         Dim ndPermittedFlowType As XmlNode = xmlNode.SelectSingleNode("PermittedFlowType")
         If Not ndPermittedFlowType Is Nothing Then _PermittedFlowType.ReadXml(ndPermittedFlowType)
         Dim ndAllocationType As XmlNode = xmlNode.SelectSingleNode("AllocationType")
-        If Not ndAllocationType Is Nothing Then _AllocationType.CopyFrom(ndAllocationType)
+        If Not ndAllocationType Is Nothing Then _AllocationType.LoadFromXml(ndAllocationType)
         Dim ndDisabledType As XmlNode = xmlNode.SelectSingleNode("DisabledType")
-        If Not ndDisabledType Is Nothing Then _DisabledType.CopyFrom(ndDisabledType)
+        If Not ndDisabledType Is Nothing Then _DisabledType.LoadFromXml(ndDisabledType)
         Dim ndPercentage As XmlNode = xmlNode.SelectSingleNode("Percentage")
         ' Percentage is the one child loaded through LoadFromXml and saved through SaveToXml. The
         ' other children use ReadXml together with WriteXml or GetXmlText.
         If Not ndPercentage Is Nothing Then _Percentage.LoadFromXml(ndPercentage)
         Dim ndFixedFlow As XmlNode = xmlNode.SelectSingleNode("FixedFlow")
-        If Not ndFixedFlow Is Nothing Then _FixedFlow.CopyFrom(ndFixedFlow)
+        If Not ndFixedFlow Is Nothing Then _FixedFlow.LoadFromXml(ndFixedFlow)
         Dim ndFixedFlowPCU As XmlNode = xmlNode.SelectSingleNode("FixedFlowPCU")
-        If Not ndFixedFlowPCU Is Nothing Then _FixedFlowPCU.CopyFrom(ndFixedFlowPCU)
+        If Not ndFixedFlowPCU Is Nothing Then _FixedFlowPCU.LoadFromXml(ndFixedFlowPCU)
         Dim ndFixedFlowVeh As XmlNode = xmlNode.SelectSingleNode("FixedFlowVeh")
-        If Not ndFixedFlowVeh Is Nothing Then _FixedFlowVeh.CopyFrom(ndFixedFlowVeh)
+        If Not ndFixedFlowVeh Is Nothing Then _FixedFlowVeh.LoadFromXml(ndFixedFlowVeh)
         Dim ndDemandSetDataGroup As XmlNode = xmlNode.SelectSingleNode("DemandSetDataGroup")
         If Not ndDemandSetDataGroup Is Nothing Then _DemandSetDataGroup.ReadXml(ndDemandSetDataGroup)
     End Sub

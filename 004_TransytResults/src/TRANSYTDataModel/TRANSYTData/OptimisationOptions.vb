@@ -239,7 +239,7 @@ Implements IModelObject, IDisposable
             Else
                 streamWriter.Write("<AutoRedistribute>" + tmpString + "</AutoRedistribute>")
             End If
-            tmpString = CType(_OptimisationLevel, DataTypes.StringNodeBase).SaveToXml()
+            tmpString = _OptimisationLevel.SaveToXml()
             If (tmpString = "") Then
                 streamWriter.Write("<OptimisationLevel/>")
             Else

@@ -406,7 +406,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _IncludeInTxC = New BoolDataItem(Me, "IncludeInTxC")
             _FirstDetectorLocation = New DistanceNode(Me, "FirstDetectorLocation")
             ' Sub-sections receive SetDefaults and handle their own defaults. The scalar members
-            ' above get theirs from ApplyDefaults below.
+            ' above get theirs from InitializeFieldValue below.
             _Modelling = New PathSegmentModelling(Me, SetDefaults)
             _Flows = New PathSegmentFlow(Me, SetDefaults)
             _Signals = New SignalSettings(Me, SetDefaults)

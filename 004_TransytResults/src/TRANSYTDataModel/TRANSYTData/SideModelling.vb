@@ -247,7 +247,7 @@ Public Class SideModelling
         _RelativeStartDisplacement = New IntNode(Me, "RelativeStartDisplacement")
         _RelativeEndDisplacement = New IntNode(Me, "RelativeEndDisplacement")
         ' The advanced group receives the flag itself and applies its own defaults. Neither it nor
-        ' AnalysisSetDataGroup is in the ApplyDefaults list below.
+        ' AnalysisSetDataGroup is in the InitializeFieldValue list below.
         _Advanced = New AdvancedSettings9(Me, SetDefaults)
         _AnalysisSetDataGroup = New SimpleDataItem(Me, "AnalysisSetDataGroup")
 

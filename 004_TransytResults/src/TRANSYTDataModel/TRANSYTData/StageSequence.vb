@@ -389,7 +389,7 @@ Public Class StageSequence
             Else
                 writer.Write("<Name>" & str & "</Name>")
             End If
-            str = CType(_MultipleCycling, DataTypes.StringNodeBase).SaveToXml()
+            str = _MultipleCycling.SaveToXml()
             If str = "" Then
                 writer.Write("<MultipleCycling/>")
             Else

@@ -334,7 +334,7 @@ Public Class Properties
 
             ' An empty value is written as a self-closing element. For example, an empty
             ' ModelNumber gives <ModelNumber/> and not <ModelNumber></ModelNumber>.
-            dataString = CType(_ManufacturerName, DataTypes.StringNodeBase).SaveToXml()
+            dataString = _ManufacturerName.SaveToXml()
             If dataString = "" Then
                 writer.Write("<ManufacturerName/>")
             Else
@@ -384,7 +384,7 @@ Public Class Properties
                 writer.Write("<GridReference>" & dataString & "</GridReference>")
             End If
 
-            dataString = CType(_GainingDelayType, DataTypes.StringNodeBase).SaveToXml()
+            dataString = _GainingDelayType.SaveToXml()
             If dataString = "" Then
                 writer.Write("<GainingDelayType/>")
             Else

@@ -456,14 +456,14 @@ Namespace TRANSYTDataModel.TRANSYTData
                     streamWriter.Write("<UseRR67>" & temp & "</UseRR67>")
                 End If
 
-                temp = CType(_SurfaceCondition, DataTypes.StringNodeBase).SaveToXml
+                temp = _SurfaceCondition.SaveToXml
                 If temp = "" Then
                     streamWriter.Write("<SurfaceCondition/>")
                 Else
                     streamWriter.Write("<SurfaceCondition>" & temp & "</SurfaceCondition>")
                 End If
 
-                temp = CType(_SiteQualityFactor, DataTypes.StringNodeBase).SaveToXml
+                temp = _SiteQualityFactor.SaveToXml
                 If temp = "" Then
                     streamWriter.Write("<SiteQualityFactor/>")
                 Else

@@ -168,7 +168,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub DeleteControllerStreamClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDeleteSignalController.Click
             Dim selectedStream As ControllerStream = CType(ctxSignalController.Tag, ControllerStreamView).SignalController.XDataNodeItemControllerStream
 
-            DataModelUtilities.UtilDataModelModification.method_3(Of ControllerStream)(dataFile, selectedStream, False)
+            DataModelUtilities.UtilDataModelModification.RemoveNode(Of ControllerStream)(dataFile, selectedStream, False)
 
         End Sub
 
@@ -198,7 +198,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub DeletePriorityElementClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDeletePriority.Click
 
             Dim iPriorityElement As IModelObject = CType(ctxPriorityElement.Tag, PriorityElementView).PriorityElement.XDataNodeItem
-            DataModelUtilities.UtilDataModelGenericModification.method_5(dataFile, iPriorityElement, False)
+            DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, iPriorityElement, False)
 
         End Sub
 
@@ -338,8 +338,8 @@ Namespace TRANSYTNetcon.Netcon
             ' The names are read and the event is logged before Visit(Nothing), so the entry
             ' describes the connection as it stood.
             Dim sToAppend As String = String.Format(Translator.Translate("Delete Connection from {0} to {1}"),
-                                                    DataModelUtilities.UtilDataModelDisplay.method_1(dataFile, connectionToRemove.AttachedLinkOrTrafficStream.XDataNodeItem, True),
-                                                    DataModelUtilities.UtilDataModelDisplay.method_1(dataFile, connectionToRemove.DiagramObject.Parent.XDataNodeItem, True))
+                                                    DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, connectionToRemove.AttachedLinkOrTrafficStream.XDataNodeItem, True),
+                                                    DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(dataFile, connectionToRemove.DiagramObject.Parent.XDataNodeItem, True))
 
             EventLogHelper.LogEvent(dataFile, sToAppend, "", EnumEventType.None)
             CType(connectionToRemove, IItemVisitor).Visit(Nothing)

@@ -489,7 +489,7 @@ Partial Public Class frmNetcon
             Dim owner As IModelObject = DataFileUtilities.UtilItemFinding.FindRequiredItem(Me.dataFile, dataFile.SelectedItems.ActiveDataField.Parent, kinds, False, False)
             If owner IsNot Nothing Then
                 Dim str1 = DataModelUtilities.UtilDataModelXPathHelper.GetXPath(owner)
-                Dim str2 = DataModelUtilities.UtilDataModelXPathHelper.GetFieldXPath(dataFile.SelectedItems.ActiveDataField)
+                Dim str2 = DataModelUtilities.UtilDataModelXPathHelper.GetValueXPath(dataFile.SelectedItems.ActiveDataField)
                 ' Prefers the path for the active time segment. When there is none, the result is
                 ' Nothing and the plain field path is used instead.
                 Dim path1 = dataFile.TimeSegmentManager.GetActiveSegmentPath(str2)
@@ -523,7 +523,7 @@ Partial Public Class frmNetcon
                     Try
                         ' Values are rounded to three decimals before they are compared, so
                         ' 7.12345 becomes 7.123.
-                        d1 = Math.Round(DataModelUtilities.UtilDataModelIO.ReadDouble(element), 3)
+                        d1 = Math.Round(DataModelUtilities.UtilDataModelIO.GetDouble(element), 3)
                     Catch ex As Exception
                     End Try
 
