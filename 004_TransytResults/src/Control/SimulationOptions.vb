@@ -37,9 +37,9 @@ Namespace Control
         End Sub
 
         Public Enum StopCriteriaType
-            Convergence = 0
-            Time = 1
-            Trials = 2
+            Queue = 0
+            Delay = 1
+            Throughput = 2
         End Enum
 
         ''' <summary>

@@ -106,13 +106,13 @@ Friend Class frmSimulation
         ' For example, 10 streams with 2 unconverged give "8 of 10 items converged".
         Dim num_items_converged As Integer = num_items_total - num_items_not_converged
 
-        Me.UpdateDurationLabel(laneAnalysisResults.Options.timeSpan_0, laneAnalysisResults.Options.maxConvergeTime)
+        Me.UpdateDurationLabel(laneAnalysisResults.Options.ModelRunTime, laneAnalysisResults.Options.maxConvergeTime)
 
         Me.linklabelConvergenceTotal.Visible = False
 
         ' Convergence is shown only when there is more than one trial, the same count reported in
         ' lblTotalTrials.
-        If laneAnalysisResults.Options.int_3 > 1 Then
+        If laneAnalysisResults.Options.TrialCount > 1 Then
 
             Me.LinkLabelConvergenceXofY.Text = String.Format(Translator.Translate("{0} of {1} items converged"), num_items_converged, num_items_total)
 
@@ -120,7 +120,7 @@ Friend Class frmSimulation
             ' A negative sum is treated as unknown. It reads "calculating" while the runner is
             ' busy and "?" once it has stopped.
             If (convergence_sum >= 0) Then
-                Me.linklabelConvergenceTotal.Text = String.Format(Translator.Translate("Convergence: {0}%"), System.Math.Round(convergence_sum + laneAnalysisResults.Options.double_0, 3)) & vbCrLf
+                Me.linklabelConvergenceTotal.Text = String.Format(Translator.Translate("Convergence: {0}%"), System.Math.Round(convergence_sum + laneAnalysisResults.Options.StopCriteriaValue, 3)) & vbCrLf
             Else
                 If (running) Then
                     Me.linklabelConvergenceTotal.Text = String.Format(Translator.Translate("Convergence: (calculating)"))
@@ -140,7 +140,7 @@ Friend Class frmSimulation
 
         End If
 
-        Me.lblTotalTrials.Text = String.Format(Translator.Translate("Number of trials: {0}"), laneAnalysisResults.Options.int_3)
+        Me.lblTotalTrials.Text = String.Format(Translator.Translate("Number of trials: {0}"), laneAnalysisResults.Options.TrialCount)
 
     End Sub
 
@@ -178,7 +178,7 @@ Friend Class frmSimulation
         ' Buttons are refreshed both before and after the main form call so that they match the
         ' runner state on either side of it.
         Me.RefreshLaneAnalysisBtns()
-        AppManagers.MainForm.method_26()
+        AppManagers.MainForm.RunCurrentFile()
         Me.RefreshLaneAnalysisBtns()
 
     End Sub
@@ -195,7 +195,7 @@ Friend Class frmSimulation
 
     Private Sub btnStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStop.Click
         Me.RefreshLaneAnalysisBtns()  '== Disable the stop button (and enable run) immediately.  It also gives time for the stop instruction to register before re-enabling stop button
-        DirectCast(Me.dataFile, DataFileTransyt).LaneAnalysisRunner.method_1()  '== Important this comes after we re-enable the run button, because it gives fast analysis time to stop
+        DirectCast(Me.dataFile, DataFileTransyt).LaneAnalysisRunner.CancelRun()  '== Important this comes after we re-enable the run button, because it gives fast analysis time to stop
         Me.RefreshLaneAnalysisBtns()
     End Sub
 
@@ -229,7 +229,7 @@ Friend Class frmSimulation
 
         Dim data As AppGlobals.ReportSettings = DirectCast(Me.dataFile, DataFileTransyt)._reportConfiguration
 
-        Dim mode As AppGlobals.ReportSettings.DisplayMode = data.enum130_0
+        Dim mode As AppGlobals.ReportSettings.DisplayMode = data.Mode
         ' If the stored mode matches none of the five, no radio button ends up checked.
         Me.rbNone.Checked = (mode = AppGlobals.ReportSettings.DisplayMode.Hidden)
         Me.rbIndividualVehicles.Checked = (mode = AppGlobals.ReportSettings.DisplayMode.Summary)
@@ -246,15 +246,15 @@ Friend Class frmSimulation
         Me.chkBackOfQueueHolesSolid.Checked = data.ShowHidden
         Me.chkDrawConvergenceOverlay.Checked = data.ShowDebug
 
-        Me.optColourNone.Checked = data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.None
-        Me.optColourByLocationOrigin.Checked = data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.Arrows
-        Me.optColourByLocationDest.Checked = data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.Pulse
-        Me.optColorDelay.Checked = data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.Fade
+        Me.optColourNone.Checked = data.Animation = AppGlobals.ReportSettings.AnimationStyle.None
+        Me.optColourByLocationOrigin.Checked = data.Animation = AppGlobals.ReportSettings.AnimationStyle.Arrows
+        Me.optColourByLocationDest.Checked = data.Animation = AppGlobals.ReportSettings.AnimationStyle.Pulse
+        Me.optColorDelay.Checked = data.Animation = AppGlobals.ReportSettings.AnimationStyle.Fade
 
-        Me.optFilterNone.Checked = data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.Ascending
-        Me.optFilterPath.Checked = data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.Descending
-        Me.optFilterFromLocation.Checked = data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.ByName
-        Me.optFilterToLocation.Checked = data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.ByValue
+        Me.optFilterNone.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.Ascending
+        Me.optFilterPath.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.Descending
+        Me.optFilterFromLocation.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.ByName
+        Me.optFilterToLocation.Checked = data.Sort = AppGlobals.ReportSettings.SortOrder2.ByValue
         Me.chkFilterEvery10th.Checked = data.ShowArrows
 
         Me.chkDrawOthers.Checked = data.ShowFlows
@@ -280,13 +280,13 @@ Friend Class frmSimulation
             ' Starts from the stored value, so if no radio button is checked the stored mode is
             ' kept. The same applies to the colour and filter settings below, which are only
             ' assigned when a button is checked.
-            Dim mode As AppGlobals.ReportSettings.DisplayMode = data.enum130_0
+            Dim mode As AppGlobals.ReportSettings.DisplayMode = data.Mode
             If Me.rbNone.Checked Then mode = AppGlobals.ReportSettings.DisplayMode.Hidden
             If Me.rbIndividualVehicles.Checked Then mode = AppGlobals.ReportSettings.DisplayMode.Summary
             If Me.rbAverageQueues.Checked Then mode = AppGlobals.ReportSettings.DisplayMode.Detailed
             If Me.rbShadedVariationQueues.Checked Then mode = AppGlobals.ReportSettings.DisplayMode.Full
             If Me.rbSinglePercentileQueues.Checked Then mode = AppGlobals.ReportSettings.DisplayMode.Flow
-            data.enum130_0 = mode
+            data.Mode = mode
             data.Tolerance = Me.sldQueuePercentile.Value
 
             data.ShowTitles = Me.chkIndicateOverflow.Checked
@@ -297,15 +297,15 @@ Friend Class frmSimulation
             data.ShowDebug = Me.chkDrawConvergenceOverlay.Checked
 
 
-            If Me.optColourNone.Checked Then data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.None
-            If Me.optColourByLocationOrigin.Checked Then data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.Arrows
-            If Me.optColourByLocationDest.Checked Then data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.Pulse
-            If Me.optColorDelay.Checked Then data.enum128_0 = AppGlobals.ReportSettings.AnimationStyle.Fade
+            If Me.optColourNone.Checked Then data.Animation = AppGlobals.ReportSettings.AnimationStyle.None
+            If Me.optColourByLocationOrigin.Checked Then data.Animation = AppGlobals.ReportSettings.AnimationStyle.Arrows
+            If Me.optColourByLocationDest.Checked Then data.Animation = AppGlobals.ReportSettings.AnimationStyle.Pulse
+            If Me.optColorDelay.Checked Then data.Animation = AppGlobals.ReportSettings.AnimationStyle.Fade
 
-            If Me.optFilterNone.Checked Then data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.Ascending
-            If Me.optFilterPath.Checked Then data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.Descending
-            If Me.optFilterFromLocation.Checked Then data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.ByName
-            If Me.optFilterToLocation.Checked Then data.enum129_0 = AppGlobals.ReportSettings.SortOrder2.ByValue
+            If Me.optFilterNone.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.Ascending
+            If Me.optFilterPath.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.Descending
+            If Me.optFilterFromLocation.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.ByName
+            If Me.optFilterToLocation.Checked Then data.Sort = AppGlobals.ReportSettings.SortOrder2.ByValue
             data.ShowArrows = Me.chkFilterEvery10th.Checked
 
             data.ShowFlows = Me.chkDrawOthers.Checked
@@ -372,16 +372,16 @@ Friend Class frmSimulation
 
     Private Sub LinkLabelSignals_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelSignals.LinkClicked
         frmTemplateMDIChild.LoadForm(dataFile, GetType(TRANSYT_GUI.Forms.frmSignalsCheck), True, True, True)
-        UtilityRegistry.UtilUsageTracking.vmethod_1("Signals Log form opened", Nothing, Nothing)
+        UtilityRegistry.UtilUsageTracking.TrackEvent("Signals Log form opened", Nothing, Nothing)
     End Sub
 
     Private Sub LinkLabelConvergenceXofY_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelConvergenceXofY.LinkClicked
-        AppManagers.WindowManagerManager.method_0(dataFile).method_4()
+        AppManagers.WindowManagerManager.GetWindowManager(dataFile).GetDataEditor()
 
         ' First() throws InvalidOperationException if the network has no arms or the first arm has
         ' no traffic streams.
         Dim advanced As TransytResults.AdvancedResults7 = DirectCast(dataFile, DataFileTransyt).TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First().GetResultAt(1).Advanced
-        dataFile.SelectedItems.method_5(Me, advanced)
+        dataFile.SelectedItems.SetActiveDataNode(Me, advanced)
     End Sub
 End Class
 End Namespace

@@ -362,11 +362,11 @@ Namespace LaneSimulation.Statistics
 			' The stop criterion chooses which rolling mean feeds the tracker: queue pcu, delay
 			' seconds or throughput pcu per hour. Any other criterion adds no sample.
 			Select Case randomSeed.Options.criteriaType
-				Case SimulationOptions.StopCriteriaType.Convergence
+				Case SimulationOptions.StopCriteriaType.Queue
 					Me._convergence.AddSample(Me._rollingQueue.pcu.value)
-				Case SimulationOptions.StopCriteriaType.Time
+				Case SimulationOptions.StopCriteriaType.Delay
 					Me._convergence.AddSample(Me._rollingMeanDelayPerArr.second)
-				Case SimulationOptions.StopCriteriaType.Trials
+				Case SimulationOptions.StopCriteriaType.Throughput
 					Me._convergence.AddSample(Me._rollingThroughput.pcu.hour)
 				Case Else
 					Exit Sub

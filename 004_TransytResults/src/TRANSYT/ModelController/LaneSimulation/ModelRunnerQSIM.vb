@@ -282,12 +282,12 @@ Partial Public Class ModelRunnerQSIM
 
         If aHighItemID.ControllingType.Value = ControllingTypeNode.ControllingKind.TrafficStream Then
 
-            aControllingLink.ControllingType = PathState.const_0
+            aControllingLink.ControllingType = PathState.TrafficStream
 
             aControllingLink.FromStream = aHighItemID.ControllingTrafficStream.Value
 
         Else
-            aControllingLink.ControllingType = PathState.const_1
+            aControllingLink.ControllingType = PathState.TrafficStreamMovement
             aControllingLink.FromStream = aHighItemID.ControllingFromTrafficStream.Value
             aControllingLink.ToStream = aHighItemID.ControllingToTrafficStream.Value
 
@@ -423,7 +423,7 @@ Partial Public Class ModelRunnerQSIM
 
     Public Sub Run(worker As IWorkerBase)
         If AppManagers.MainForm IsNot Nothing AndAlso AppManagers.MainForm.CurrentFile IsNot Nothing Then
-            DirectCast(AppManagers.MainForm.CurrentFile, DataFileTransyt).LaneAnalysisRunner.method_1()
+            DirectCast(AppManagers.MainForm.CurrentFile, DataFileTransyt).LaneAnalysisRunner.CancelRun()
         End If
 
         Dim simulation As Global.LaneSimulation.Context.SimulationRunner = CreateSimulation()
