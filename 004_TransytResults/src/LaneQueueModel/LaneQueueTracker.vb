@@ -106,13 +106,13 @@ Namespace LaneQueueModel
             movementString_0 = movementStringIn
         End Sub
         ''' <summary>
-        ''' The schedule is cleared and rewound before method_2 runs. ResetQueue runs last so
-        ''' nextScheduledTime_0 is read from whatever schedule method_2 leaves.
+        ''' The schedule is cleared and rewound before Update runs. ResetQueue runs last so
+        ''' nextScheduledTime_0 is read from whatever schedule Update leaves.
         ''' </summary>
         Private Sub Initialise()
             scheduledTimes_0.Clear()
             scheduleIndex_0 = 0
-            method_2(New Cpdm.Units.Duration(9999, Cpdm.Units.Kind.Hours), Nothing, Nothing, True)
+            Update(New Cpdm.Units.Duration(9999, Cpdm.Units.Kind.Hours), Nothing, Nothing, True)
             initialised_0 = True
             ResetQueue()
         End Sub

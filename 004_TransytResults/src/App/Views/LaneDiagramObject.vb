@@ -316,7 +316,7 @@ Partial Public Class LaneDiagramObject
         ' The flow labels below are still drawn.
         If (bRenderAnimatedSnapshots = True) Then
 
-            _animator.method_2(CurrentTime, NetconDataTransyt.GraphicsOptionsFileTransyt, NetconData, False)
+            _animator.Update(CurrentTime, NetconDataTransyt.GraphicsOptionsFileTransyt, NetconData, False)
 
             Select Case _netconDataTransyt.DataFileTransyt.class1164_0.enum130_0
                 Case ReportSettings.DisplayMode.Summary

@@ -221,9 +221,9 @@ Public Class frmSignalsCheck
                     Dim yLongTerm As Integer = 0
 
                     For Each pd As LaneQueueTracker In .LaneFlows
-                        ' calculateResult must run for fs before the Flow properties are read, so
+                        ' Update must run for fs before the Flow properties are read, so
                         ' the reads reflect this second.
-                        pd.calculateResult(fs, Nothing, Nothing, False)
+                        pd.Update(fs, Nothing, Nothing, False)
 
                         yResult += CInt(pd.FlowResult.pcu.minute * mult)
                         yMeasured += CInt(pd.FlowMeasured.pcu.minute * mult)

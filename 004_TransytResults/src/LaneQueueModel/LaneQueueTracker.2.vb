@@ -1,0 +1,166 @@
+Imports Animation
+Imports Cpdm.Units
+
+Namespace LaneQueueModel
+    Partial Public Class LaneQueueTracker
+
+        ''' <summary>
+        ''' Replays the lane simulation's animation log up to timeIn: vehicles heading for this
+        ''' lane, joining and leaving its queue, its signals (or its crossing's), its controller's
+        ''' stage and the flows of its movement. Going back in time replays from the start. With
+        ''' buildSchedule the log is only scanned for the events that concern this lane.
+        ''' </summary>
+        Public Sub Update(ByVal timeIn As Duration, ByVal drawingSettingsIn As SimulationSettings.DrawingStyleSettings, ByVal netconDataIn As DiagramRendering.NetconDataBase, ByVal buildSchedule As Boolean)
+
+            If netconDataIn IsNot Nothing Then parentNetconData_0 = netconDataIn
+            If drawingSettingsIn IsNot Nothing Then drawingSettings_0 = drawingSettingsIn
+
+            If resultsSnapshot_0 Is Nothing OrElse resultsSnapshot_0.Animation Is Nothing Then Exit Sub
+            Dim events As IList(Of TimedEvent) = resultsSnapshot_0.Animation.Events
+
+            If buildSchedule Then
+                If trafficStream_0 Is Nothing AndAlso lane_0 IsNot Nothing Then trafficStream_0 = lane_0.Parent.Parent
+                For eventIndex As Integer = 0 To events.Count - 1
+                    If ConcernsThisLane(events(eventIndex)) Then scheduledTimes_0.Add(eventIndex)
+                Next
+                Exit Sub
+            End If
+
+            If Not initialised_0 Then Initialise()
+
+            ' Time running backwards (a rewind or a new loop of the animation) replays from the
+            ' first event.
+            If timeIn < currentTime_0 Then ResetQueue()
+            currentTime_0 = timeIn
+
+            While scheduleIndex_0 < scheduledTimes_0.Count
+                Dim timedEvent As TimedEvent = events(nextScheduledTime_0)
+                If timedEvent.Time > timeIn Then Exit While
+                ApplyEvent(timedEvent)
+                scheduleIndex_0 += 1
+                If scheduleIndex_0 < scheduledTimes_0.Count Then nextScheduledTime_0 = scheduledTimes_0.Item(scheduleIndex_0)
+            End While
+
+        End Sub
+
+        Private ReadOnly Property StreamId As String
+            Get
+                Return trafficStream_0.DisplayID.ToString()
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Lanes are numbered from 1 in their stream's order, as the simulation numbers them.
+        ''' </summary>
+        Private ReadOnly Property LaneId As String
+            Get
+                Return (trafficStream_0.Lanes.Lanes.IndexOf(lane_0) + 1).ToString()
+            End Get
+        End Property
+
+        Private Function ConcernsThisLane(ByVal timedEvent As TimedEvent) As Boolean
+            If TypeOf timedEvent Is StageEvent Then
+                Return controllerID_0 <> "" AndAlso DirectCast(timedEvent, StageEvent).ControllerId = controllerID_0
+            End If
+            If TypeOf timedEvent Is GreenEvent AndAlso crossingID_0 <> "" Then
+                Return timedEvent.CrossingId = crossingID_0
+            End If
+            If trafficStream_0 Is Nothing OrElse timedEvent.TrafficStreamId <> StreamId Then Return False
+            If TypeOf timedEvent Is FlowEvent Then
+                Return movementString_0 <> "" AndAlso DirectCast(timedEvent, FlowEvent).MovementShortString = movementString_0
+            End If
+            Return timedEvent.LaneId = LaneId
+        End Function
+
+        Private Sub ApplyEvent(ByVal timedEvent As TimedEvent)
+
+            If TypeOf timedEvent Is QueueEvent Then
+                Dim queueEvent As QueueEvent = DirectCast(timedEvent, QueueEvent)
+                Select Case queueEvent.EventType
+                    Case QueueEvent.QueueEventType.Hold
+                        ' The vehicle has left its upstream stream and is on its way here.
+                        pendingArrivals_0.Add(NewEntry(queueEvent))
+                    Case QueueEvent.QueueEventType.Release
+                        pendingArrivals_0.RemoveAll(Function(entry) entry.VehicleId = queueEvent.VehicleId)
+                    Case QueueEvent.QueueEventType.Join
+                        Dim pending As QueueEntry = pendingArrivals_0.FirstOrDefault(Function(entry) entry.VehicleId = queueEvent.VehicleId)
+                        If pending IsNot Nothing Then pendingArrivals_0.Remove(pending)
+                        Dim joined As QueueEntry = If(pending, NewEntry(queueEvent))
+                        joined.EndTime = queueEvent.Time
+                        queue_0.Enqueue(joined)
+                    Case QueueEvent.QueueEventType.Leave
+                        Dim remaining = queue_0.Where(Function(entry) entry.VehicleId <> queueEvent.VehicleId).ToList()
+                        queue_0.Clear()
+                        For Each entry In remaining
+                            queue_0.Enqueue(entry)
+                        Next
+                End Select
+                QueueTotal = Math.Max(queueEvent.BackOfQueuePcu, queue_0.Count)
+
+            ElseIf TypeOf timedEvent Is GreenEvent Then
+                Dim greenEvent As GreenEvent = DirectCast(timedEvent, GreenEvent)
+                signalsActualGreen_0 = greenEvent.ActualGreen
+                signalsEffectiveGreen_0 = greenEvent.EffectiveGreen
+                If crossingID_0 = "" Then QueueTotal = Math.Max(greenEvent.BackOfQueuePcu, queue_0.Count)
+
+            ElseIf TypeOf timedEvent Is StageEvent Then
+                Dim stageEvent As StageEvent = DirectCast(timedEvent, StageEvent)
+                signalStageID_0 = stageEvent.StageId
+                signalStageStarted_0 = stageEvent.Time
+
+            ElseIf TypeOf timedEvent Is FlowEvent Then
+                Dim flowEvent As FlowEvent = DirectCast(timedEvent, FlowEvent)
+                flowMeasured_0 = flowEvent.FlowMeasured
+                flowResult_0 = flowEvent.FlowResult
+                flowMax_0 = flowEvent.FlowMax
+                flowLongTerm_0 = flowEvent.FlowLongTerm
+            End If
+
+        End Sub
+
+        Private Function NewEntry(ByVal queueEvent As QueueEvent) As QueueEntry
+            Dim entry As New QueueEntry()
+            entry.VehicleId = queueEvent.VehicleId
+            entry.Stream = trafficStream_0
+            entry.ArrivalTime = queueEvent.Time.second
+            entry.StartTime = queueEvent.Time
+            entry.EndTime = queueEvent.Time
+            entry.OriginLink = queueEvent.StartLinkId
+            entry.DestinationLink = queueEvent.EndLinkId
+            entry.RouteName = queueEvent.PathName
+            entry.MovementType = queueEvent.SourceTrafficStream
+            entry.DistanceToStop = 1.0
+
+            Dim settings As AppGlobals.ReportSettings = Nothing
+            If parentNetconData_0 IsNot Nothing Then settings = TryCast(parentNetconData_0.DataFile, TRANSYT.DataFileNS.DataFileTransyt)._reportConfiguration
+
+            ' With "every 10th vehicle" only the travel time markers are picked out.
+            entry.IsPriority = settings Is Nothing OrElse Not settings.ShowArrows OrElse queueEvent.IsMarker
+
+            Select Case If(settings Is Nothing, AppGlobals.ReportSettings.AnimationStyle.None, settings.Animation)
+                Case AppGlobals.ReportSettings.AnimationStyle.Arrows
+                    entry.DisplayColor = LocationColour(queueEvent.StartLinkId)
+                Case AppGlobals.ReportSettings.AnimationStyle.Pulse
+                    entry.DisplayColor = LocationColour(queueEvent.EndLinkId)
+                Case Else
+                    entry.DisplayColor = Color.Yellow
+            End Select
+
+            Return entry
+        End Function
+
+        Private Shared ReadOnly LocationColours As Color() = {Color.Red, Color.Blue, Color.Green, Color.Orange, Color.Purple, Color.Cyan, Color.Magenta, Color.Brown, Color.Olive, Color.Teal}
+
+        ''' <summary>
+        ''' The same location always gets the same colour.
+        ''' </summary>
+        Private Shared Function LocationColour(ByVal locationName As String) As Color
+            Dim total As Integer = 0
+            For Each character As Char In If(locationName, "")
+                total += AscW(character)
+            Next
+            Return LocationColours(total Mod LocationColours.Length)
+        End Function
+
+    End Class
+End Namespace
