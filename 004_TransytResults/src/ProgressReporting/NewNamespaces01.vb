@@ -326,7 +326,7 @@ Namespace ProgressReporting
             RaiseEvent RunWorkerCompleted(Me, New CompletionResult(Of V)(e.Cancelled, e.Error, Result))
         End Sub
 
-        Public ReadOnly Property IsBusy() As Boolean
+        Public ReadOnly Property IsBusy() As Boolean Implements IWorker(Of T, U, V).IsBusy
             Get
                 Return _bw.IsBusy
             End Get
