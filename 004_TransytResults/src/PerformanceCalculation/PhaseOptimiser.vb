@@ -42,11 +42,11 @@ Namespace PerformanceCalculation
                         Throw New Exception(Localisation.Translator.Translate("Can't find signal controller with this ID"))
                     End If
 
-                    AppState.StatusManager.method_2(String.Format(Localisation.Translator.Translate("Running Phase Optimiser for controller {0}..."), signalController.UniqueID.Value), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Localisation.Translator.Translate("Running Phase Optimiser for controller {0}..."), signalController.UniqueID.Value), True)
 
                     RunOSCADYProPhaseOptimiser(dataFile, signalController, isFullCyclePhaseOptimisation)
 
-                    AppState.StatusManager.method_1()
+                    AppState.StatusManager.ResetStatus()
 
                 Next
 
@@ -651,8 +651,8 @@ Namespace PerformanceCalculation
                 For Each toPhase As PhaseMapping In phasesByTransytId.Values
                     Mid(line, 5, 1) = "4"
                     column = CInt(IIf(toPhase.PhaseIndex < 15, toPhase.PhaseIndex, toPhase.PhaseIndex - 15 + 1))
-                    Dim intergreen As IGelement = signalController.IntergreenMatrix.method_1(fromPhase.TransytPhaseId, toPhase.TransytPhaseId)
-                    Dim reverseIntergreen As IGelement = signalController.IntergreenMatrix.method_1(toPhase.TransytPhaseId, fromPhase.TransytPhaseId)
+                    Dim intergreen As IGelement = signalController.IntergreenMatrix.FromToElement(fromPhase.TransytPhaseId, toPhase.TransytPhaseId)
+                    Dim reverseIntergreen As IGelement = signalController.IntergreenMatrix.FromToElement(toPhase.TransytPhaseId, fromPhase.TransytPhaseId)
                     Dim intergreenValue As Integer = -1
                     Dim reverseIntergreenValue As Integer = -1
                     If reverseIntergreen IsNot Nothing Then

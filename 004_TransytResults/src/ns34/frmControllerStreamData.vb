@@ -501,13 +501,13 @@ Partial Friend Class frmControllerStreamData
 
             AuditTrail.EventLogHelper.LogEvent(dataFile, String.Format(Localisation.Translator.Translate("Run Phase Optimiser to generate optimal sequence on Controller Stream {0}"), controllerStream.UniqueID.Value), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
-            App.Common.AppState.StatusManager.method_2(Localisation.Translator.Translate("Running Phase Optimiser"), True)
+            App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Running Phase Optimiser"), True)
 
             ' The third argument is False here and True in btnRunOSC_Click. It is the only
             ' difference between the two optimiser runs.
             PerformanceCalculation.PhaseOptimiser.RunOptimiser(Me.dataFileTransyt, controllerStreamIDs, False)
 
-            App.Common.AppState.StatusManager.method_1()
+            App.Common.AppState.StatusManager.ResetStatus()
         End If
     End Sub
 
@@ -531,13 +531,13 @@ Partial Friend Class frmControllerStreamData
 
             AuditTrail.EventLogHelper.LogEvent(dataFile, String.Format(Localisation.Translator.Translate("Run Phase Optimiser on Current Sequence on Controller Stream {0}"), controllerStream.UniqueID.Value), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
 
-            App.Common.AppState.StatusManager.method_2(Localisation.Translator.Translate("Running Phase Optimiser"), True)
+            App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Running Phase Optimiser"), True)
 
             ' True selects the run on the current sequence, as opposed to generating an optimal
             ' one.
             PerformanceCalculation.PhaseOptimiser.RunOptimiser(Me.dataFileTransyt, controllerStreamIDs, True)
 
-            App.Common.AppState.StatusManager.method_1()
+            App.Common.AppState.StatusManager.ResetStatus()
         End If
 
     End Sub
