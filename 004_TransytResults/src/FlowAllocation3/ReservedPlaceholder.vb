@@ -1,7 +1,7 @@
 Namespace FlowAllocation3
     ''' <summary>
     ''' Declares the FlowAllocation3 namespace that AssignedPath imports, and gives the column
-    ''' headings of the flow matrices.
+    ''' headings of the flow matrices and the locations the OD matrix screen lists.
     ''' </summary>
     Friend Class ReservedPlaceholder
 
@@ -17,6 +17,20 @@ Namespace FlowAllocation3
         ''' </summary>
         Public Shared Function GetFlowHeaders(ByVal matrix As TRANSYTDataModel.TRANSYTData.AssignmentMatrix) As List(Of String)
             Return (From location In matrix.Locations.Locations Select CType(location, Core.IUniquelyIdentified).UniqueID.Value).ToList()
+        End Function
+
+        ''' <summary>
+        ''' The locations the matrix holds entry flows from, in the order of its flow elements.
+        ''' </summary>
+        Public Shared Function ODMatrix_Display_GetInputFlowStreams(ByVal matrix As TRANSYTDataModel.TRANSYTData.ODMatrix) As List(Of String)
+            Return (From element In matrix.FlowMatrix.Flowelements Select element.FromLocation.Value).Distinct().ToList()
+        End Function
+
+        ''' <summary>
+        ''' A matrix is local when its flows are its own, not copied from another matrix.
+        ''' </summary>
+        Public Shared Function IsLocal(ByVal matrix As TRANSYTDataModel.TRANSYTData.ODMatrix) As Boolean
+            Return Not matrix.CopyFlows.Value
         End Function
 
     End Class

@@ -97,6 +97,25 @@ Public Class ArmDiagramItem
     End Property
 
     ''' <summary>
+    ''' Builds the arm's bend line and one item per traffic stream, kept in the arm's stream order.
+    ''' The end nodes are found later, in ProcessUpdate.
+    ''' </summary>
+    Public Sub New(ByVal diagramDataIn As TransytDiagramData, ByVal parentIn As TransytNetwork, ByVal xarmIn As Arm)
+        Me._diagramData = diagramDataIn
+        Me._parentWorld = parentIn
+        Me._arm = xarmIn
+        Me._offsetCache = New Dictionary(Of IModelObject, Dictionary(Of Double, Double))
+        Me._line = New BendLine(diagramDataIn, Me, xarmIn.Netcon.Bends, parentIn.Grid, False)
+        Me._trafficStreams = New Dictionary(Of String, TrafficstreamDiagramItem)
+        Me._trafficStreamIds = New List(Of String)
+        For Each xtrafficStream As TrafficStream In xarmIn.TrafficStreams.TrafficStreams
+            Dim trafficstream As New TrafficstreamDiagramItem(diagramDataIn, Me, xtrafficStream)
+            Me._trafficStreams.Add(trafficstream.ID, trafficstream)
+            Me._trafficStreamIds.Add(trafficstream.ID)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Returns Nothing for an unknown id rather than throwing.
     ''' </summary>
     Public Function FindTrafficstream(ByVal id As String) As TrafficstreamDiagramItem
@@ -187,18 +206,18 @@ Public Class ArmDiagramItem
             If Not (bend_c.EndSegment.EndBend.EndSegment Is Nothing) Then
                 vec2 = GeometryRenderer.InterpolateBendPosition(bend_c.EndSegment, bend_c.EndSegment.EndBend.EndSegment, num1)
             Else
-                vec2 = Vector3D.Add(bend_c.EndSegment.EndBend.Position.Value, Vector3D.Scale(bend_c.EndSegment.VectorPerpendicular, num1))
+                vec2 = bend_c.EndSegment.EndBend.Position.Value + bend_c.EndSegment.VectorPerpendicular * num1
             End If
 
             If Not (bend_c.StartSegment Is Nothing) Then
                 vec1 = GeometryRenderer.InterpolateBendPosition(bend_c.StartSegment, bend_c.EndSegment, num1)
             Else
 
-                vec1 = Vector3D.Add(bend_c.Position.Value, Vector3D.Scale(bend_c.EndSegment.VectorPerpendicular, num1))
+                vec1 = bend_c.Position.Value + bend_c.EndSegment.VectorPerpendicular * num1
 
             End If
 
-            totLength = totLength + Vector3D.Subtract(vec2, vec1).Length()
+            totLength = totLength + (vec2 - vec1).Length()
 
             bend_c = bend_c.EndSegment.EndBend
 

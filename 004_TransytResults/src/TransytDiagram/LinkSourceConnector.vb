@@ -129,14 +129,14 @@ Public Class LinkSourceConnector
         Select Case (_linkSource.SourceType.Value)
             Case TransytResults.SourceTypeProperty.SourceTypeKind.Link
                 Dim strValueULnk As String = _linkSource.SourceLink.Value
-                _upstreamLink = ParentLink.ParentWorld.method_5(strValueULnk)
+                _upstreamLink = ParentLink.ParentWorld.FindLink(strValueULnk)
 
             Case TransytResults.SourceTypeProperty.SourceTypeKind.TrafficStream
 
                 Dim strValueUArm As String = _linkSource.SourceTrafficStream.Value
                 Dim sourceId As App.TransytHelpers.ArmTrafficStreamId = New App.TransytHelpers.ArmTrafficStreamId(strValueUArm)
 
-                _upstreamTrafficStream = ParentLink.ParentWorld.method_7(sourceId.Arm, sourceId.TrafficStream)
+                _upstreamTrafficStream = ParentLink.ParentWorld.FindTrafficStream(sourceId.Arm, sourceId.TrafficStream)
 
             ' A uniform source leaves both upstream fields Nothing. OnPreRaise and UpdateRouting
             ' then draw a straight stub instead of a curve.
@@ -180,9 +180,9 @@ Public Class LinkSourceConnector
     ''' </summary>
     Public Sub UpdateConnectorText()
 
-        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_9.Value Then
+        If Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorShow.Value Then
 
-            _connectorText = Rendering.FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.metaString_5.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.class398_20.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
+            _connectorText = Rendering.FlowLabelFactory.GetDisplayResult(Me.XDataNodeItem, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorXPath.Value, Me.DiagramDataTransyt.GraphicsOptionsFileTransyt.LinkTextConnectorUnits.Value, Me.DiagramDataTransyt.DataFileTransyt.TimeSegmentManager.CurrentTimeSegment, Me.DiagramDataTransyt.DataFileTransyt, Nothing)
 
 
         Else

@@ -15,10 +15,10 @@ Friend Class TrafficStreamRenamer
     ''' </summary>
     Public Shared Sub RenameStreamReferences(ByVal diagramData As TransytDiagramData, ByVal trafficStreamItem As TrafficstreamDiagramItem)
         Dim displayid As String = trafficStreamItem.DisplayIDString
-        Dim transytMvtFrom As TrafficStream = trafficStreamItem.ParentArm.GetTransytStreamForInfrastructureStream(trafficStreamItem)
+        Dim transytMvtFrom As TrafficStream = trafficStreamItem.xDataNodeItemTrafficstream
         ' The new name is the ArmTrafficStreamId text of the stream, so it must use the same
         ' format the references are stored in.
-        Dim newname As String = New ArmTrafficStreamId(transytMvtFrom).ToString()
+        Dim newname As String = transytMvtFrom.DisplayID.ToString()
         ' OD matrix entries and exits are lists of identifiers, so single items inside each list
         ' are replaced.
         For Each _matrix As ODMatrix In diagramData.WorldTransyt.XDataNodeItemTransytData.Network.ODMatrices.ODMatrixs

@@ -70,12 +70,12 @@ Namespace App.Interaction
             ' listed twice gets both deltas, so run Merge first.
             For Each request As MoveRequest In requests
                 With request._vector
-                    .RawValue = Vector3D.Add(.RawValue, request._delta)
+                    .RawValue = .RawValue + request._delta
                 End With
             Next
 
             For Each request As MoveRequest In requests
-                request._item.DiagramObject.method_0()
+                request._item.DiagramObject.Rebuild()
             Next
 
         End Sub
@@ -92,7 +92,7 @@ Namespace App.Interaction
             Next
 
             For Each request As MoveRequest In requests
-                request._item.DiagramObject.method_0()
+                request._item.DiagramObject.Rebuild()
             Next
 
         End Sub

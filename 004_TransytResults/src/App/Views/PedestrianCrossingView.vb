@@ -242,13 +242,13 @@ Public Class PedestrianCrossingView
 
         Dim point As Vector3D = Line.EndBend.Bend.Position.Value
 
-        Dim centre As Vector3D = Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.Exact).Point
+        Dim centre As Vector3D = Line.GetSegmentAtLength(0.5).GetPointAtOffset(0.5, PositionMode.Exact).Position
 
         ' The triangle's base is perpendicular to the line from the icon to the crossing's
         ' midpoint, 2 × size wide, and its apex is at the midpoint.
-        Dim vectorPerpendicular As Vector3D = Vector3D.Subtract(centre, vertex).Normalized().Cross(New Vector3D(0, 0, 1)).Normalized()
-        Dim point1 As Vector3D = Vector3D.Subtract(vertex, Vector3D.Scale(vectorPerpendicular, size))
-        Dim point2 As Vector3D = Vector3D.Add(vertex, Vector3D.Scale(vectorPerpendicular, size))
+        Dim vectorPerpendicular As Vector3D = (centre - vertex).Normalized().Cross(New Vector3D(0, 0, 1)).Normalized()
+        Dim point1 As Vector3D = vertex - vectorPerpendicular * size
+        Dim point2 As Vector3D = vertex + vectorPerpendicular * size
         Dim point3 As Vector3D = centre
 
         color.ApplyGlColorWithAlpha(0.1)
@@ -271,7 +271,7 @@ Public Class PedestrianCrossingView
             ' And binds tighter than Or here. The flash is drawn when cones are on, or when the
             ' stream is selected while signal boxes are off.
             If NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsCones.Value Or ControllerStream.HitSelected And (Not NetconDataTransyt.GraphicsOptionsTransyt.NodeSignalsBoxes.Value) Then
-                Me.RenderStageWarningFlash(Crossing.ControllerStream.Position.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.SignHeight.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.SignCylinderColour.Value)
+                Me.RenderStageWarningFlash(Crossing.ControllerStream.Position.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSignalsConeColour.Value)
             End If
         End If
 
@@ -287,7 +287,7 @@ Public Class PedestrianCrossingView
         ' Flag 4 is driven from the end status only in this selection mode. In any other mode it
         ' keeps whatever state it already had, and it alone decides whether the moving arrows
         ' below are drawn.
-        If (NetconDataTransyt.GraphicsOptionsTransyt.NodeSelectionMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
+        If (NetconDataTransyt.GraphicsOptionsTransyt.LinkDisplayMode = FlowOverlay.ViewSettings.LinkDisplayModeKind.Option2) Then
             If Crossing.GetEndStatus() = Status.Red Then
                 Me.ClearState(4)
             Else
@@ -421,7 +421,7 @@ Public Class PedestrianCrossingView
 
                 Dim bend As DiagramRendering.NetconBend = Line.EndBend
                 Dim seg As NetconLineSegment = Line.EndBend.StartSegment
-                Dim iconScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignalIconScale
+                Dim iconScale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NodeSize.Value
 
                 ' The disc radius is 4 units, drawn with 15 segments for both the fill and the
                 ' outline.
@@ -552,7 +552,7 @@ Public Class PedestrianCrossingView
             menu.Tag = Me
             ' The handlers behind the menu find this crossing through the Tag, so the Tag must be
             ' set before the menu is attached.
-            Me.NetconData.ContextMenu.AttachContextMenu(menu)
+            Me.NetconData.ContextMenu.SetPendingContextMenu(menu)
         End If
     End Sub
 
@@ -572,10 +572,10 @@ Public Class PedestrianCrossingView
         ' Every priority T-junction and roundabout in the world is refreshed after a bend move,
         ' not only those near this crossing.
         For Each pt As PriorityTJunction In Me.ParentPedestrians.ParentWorld.PriorityTJunctions
-            pt.PriorityElement.MoveUpdate()
+            pt.PriorityElement.Rebuild()
         Next
         For Each pt As PriorityRoundabout In Me.ParentPedestrians.ParentWorld.PriorityRoundabouts
-            pt.PriorityElement.MoveUpdate()
+            pt.PriorityElement.Rebuild()
         Next
         ' Signal groups are updated last, once all positions are final.
         Crossing.SignalGroupUpdate()
@@ -591,14 +591,14 @@ Public Class PedestrianCrossingView
         If (elem.HitSelected) Then
             ' Offset from the mouse-down to the mouse-up point. It is applied only when the bend
             ' is selected.
-            Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
+            Dim diff As Vector3D = mouseUp.IntersectPoint - mouseDown.IntersectPoint
             moving.Add(TransytNetconView.CreateMovableItem(elem, diff, Grade.Medium))
         End If
     End Sub
 
     Private Sub _line_BendRecalculateCollisionModel(elem As DiagramRendering.NetconBend, sphere As BoundingCircle) Handles _line.BendRecalculateCollisionModel
         sphere.sphereCenter = elem.Bend.Position.Value
-        sphere.Radius = NetconData.GraphicsOptions.DefaultCollisionRadius
+        sphere.Radius = NetconData.GraphicsOptions.ControlPointRadius
         ' Bend picking is turned off while bend handles are shown and on while they are hidden.
         elem.CollisionObject.IsDisabled = Not NetconDataTransyt.GraphicsOptionsTransyt.LinkBendHandles.Value
     End Sub
@@ -672,7 +672,7 @@ Public Class PedestrianCrossingView
         ''we are setting the tag of the context to be a reference to this element.
         Dim menu As System.Windows.Forms.ContextMenuStrip = menuForm.ctxPedCrossingNode
         menu.Tag = element
-        Me.NetconData.ContextMenu.AttachContextMenu(menu)
+        Me.NetconData.ContextMenu.SetPendingContextMenu(menu)
 
     End Sub
 
@@ -695,7 +695,7 @@ Public Class PedestrianCrossingView
 
             handleColor.ApplyGlColorWithAlpha(1)
 
-            NetconDataTransyt.Templates.BendHandleDisplayList.Execute()
+            NetconDataTransyt.Templates.BendHandleDisplayList.Call()
 
             If (elem.StartSegment Is Nothing) Then
                 OpenGL.GL.GLPushMatrix()
@@ -746,10 +746,10 @@ Public Class PedestrianCrossingView
 
         ' The pick rectangle runs the segment's length, and its half width is taken from
         ' LowQueueThreshold.
-        rect.Vertex1 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Vertex2 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Vertex3 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
-        rect.Vertex0 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, lineOffset))
+        rect.Vertex1 = seg.VertexEnd - seg.VectorPerpendicular * lineOffset
+        rect.Vertex2 = seg.VertexEnd + seg.VectorPerpendicular * lineOffset
+        rect.Vertex3 = seg.VertexStart + seg.VectorPerpendicular * lineOffset
+        rect.Vertex0 = seg.VertexStart - seg.VectorPerpendicular * lineOffset
     End Sub
 
     Private Sub _line_SegmentRender2D(seg As NetconLineSegment) Handles _line.SegmentRender2D
@@ -837,18 +837,18 @@ Public Class PedestrianCrossingView
                 ' The side 1 arrow is centred 7 units back from the segment midpoint towards the
                 ' start and runs 5 units either side across the crossing. The look-direction sign
                 ' picks which way it points.
-                Dim centre1 As Vector3D = Vector3D.Subtract(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 7))
-                Dim from1 As Vector3D = Vector3D.Add(centre1, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign1))
-                Dim to1 As Vector3D = Vector3D.Subtract(centre1, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign1))
+                Dim centre1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position - seg.VectorDirection * 7
+                Dim from1 As Vector3D = centre1 + seg.VectorPerpendicular * 5 * sign1
+                Dim to1 As Vector3D = centre1 - seg.VectorPerpendicular * 5 * sign1
                 DrawTrafficArrow(from1, to1, Translator.Translate("Traffic"))
 
                 ''traffic direction at side 2
                 Dim sign2 As Integer = GetLookDirectionSign(pedCrossing.Sides(1))
                 ' Side 2 sits 7 units towards the end, with from and to swapped relative to side
                 ' 1. The same sign therefore points the opposite way, as seen from the other end.
-                Dim centre2 As Vector3D = Vector3D.Add(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 7))
-                Dim from2 As Vector3D = Vector3D.Subtract(centre2, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign2))
-                Dim to2 As Vector3D = Vector3D.Add(centre2, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), sign2))
+                Dim centre2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position + seg.VectorDirection * 7
+                Dim from2 As Vector3D = centre2 - seg.VectorPerpendicular * 5 * sign2
+                Dim to2 As Vector3D = centre2 + seg.VectorPerpendicular * 5 * sign2
                 DrawTrafficArrow(from2, to2, Translator.Translate("Traffic"))
 
                 ' Only side 1's first-vehicle setting is tested, and it gates the junction arrows
@@ -857,13 +857,13 @@ Public Class PedestrianCrossingView
                     Dim junctionSign1 As Integer = GetVehicleDirectionSign(pedCrossing.Sides(0))
                     ' Junction arrows start 4 units either side of the midpoint, nearer than the
                     ' traffic arrows at 7, and run 5 units across the crossing.
-                    Dim junctionFrom1 As Vector3D = Vector3D.Subtract(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 4))
-                    Dim junctionTo1 As Vector3D = Vector3D.Add(junctionFrom1, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), junctionSign1))
+                    Dim junctionFrom1 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position - seg.VectorDirection * 4
+                    Dim junctionTo1 As Vector3D = junctionFrom1 + seg.VectorPerpendicular * 5 * junctionSign1
                     DrawJunctionArrow(junctionFrom1, junctionTo1, Translator.Translate("Junction"))
 
                     Dim junctionSign2 As Integer = GetVehicleDirectionSign(pedCrossing.Sides(1))
-                    Dim junctionFrom2 As Vector3D = Vector3D.Add(seg.GetPointAtOffset(0.5, PositionMode.Exact).Point, Vector3D.ScaleByInt(seg.VectorDirection, 4))
-                    Dim junctionTo2 As Vector3D = Vector3D.Subtract(junctionFrom2, Vector3D.ScaleByInt(Vector3D.ScaleByInt(seg.VectorPerpendicular, 5), junctionSign2))
+                    Dim junctionFrom2 As Vector3D = seg.GetPointAtOffset(0.5, PositionMode.Exact).Position + seg.VectorDirection * 4
+                    Dim junctionTo2 As Vector3D = junctionFrom2 - seg.VectorPerpendicular * 5 * junctionSign2
                     DrawJunctionArrow(junctionFrom2, junctionTo2, Translator.Translate("Junction"))
                 End If
             End If
@@ -886,20 +886,20 @@ Public Class PedestrianCrossingView
         ''get a reference to the Netcon form
         Dim menuForm As TRANSYTNetcon.Netcon.frmNetcon = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
 
-        ' The doubled half width is used as the offset on each side, so the quad is twice this
-        ' value wide. A half width of 1.5 gives 3 each side, 6 in all.
-        Dim cw As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.HalfPedCrossingWidth.Value * 2.0
+        ' The link width is used as the offset on each side, so the quad is twice this value
+        ' wide. A width of 3 gives 3 each side, 6 in all.
+        Dim cw As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value
 
         Dim v1 As Vector3D
         Dim v2 As Vector3D
         Dim v3 As Vector3D
         Dim v4 As Vector3D
 
-        v1 = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, cw))
-        v2 = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, cw))
+        v1 = seg.VertexEnd - seg.VectorPerpendicular * cw
+        v2 = seg.VertexEnd + seg.VectorPerpendicular * cw
 
-        v3 = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, cw))
-        v4 = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, cw))
+        v3 = seg.VertexStart + seg.VectorPerpendicular * cw
+        v4 = seg.VertexStart - seg.VectorPerpendicular * cw
 
         ' A crossing colour of pure black stands for "no colour set" and falls back to the
         ' foreground colour.
@@ -939,7 +939,7 @@ Public Class PedestrianCrossingView
         ' Overlay lanes are each twice the island width. The pattern is centred on the crossing:
         ' with island width 2 and both overlays on, the start is −4, the centroid is at −4, and
         ' the crossing and pavement are at 0.
-        Dim CrossingIslandWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value
+        Dim CrossingIslandWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value
 
         ''count the overlays that are shown
         Dim numberOfExtras As Integer = 0
@@ -971,11 +971,11 @@ Public Class PedestrianCrossingView
         islandRight = positiveOffset
 
         If (NetconDataTransyt.GraphicsOptionsTransyt.LinkLengthLabels.Value) Then
-            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value * 2)
+            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value * 2)
         End If
 
         If (NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes2D.Value <> LinkDisplayOption.LinkDisplayMode.None) Then
-            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value * 2)
+            islandRight = Math.Max(islandRight, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value * 2)
         End If
 
         ' The label offset is a tenth of the right edge, e.g. 4 gives 0.4, so more overlays push
@@ -1040,7 +1040,7 @@ Public Class PedestrianCrossingView
                 Dim position As Vector3D = Line.EndBend.Bend.Position.Value
                 ' Negating the direction makes the end side's blocks stack outwards past the end
                 ' bend.
-                Dim direction As Vector3D = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+                Dim direction As Vector3D = New Vector3D(0, 0, 0) - seg.VectorDirection
                 DrawQueueBlocks(position, direction, queue, queueColour)
             End If
         End If
@@ -1061,7 +1061,7 @@ Public Class PedestrianCrossingView
             ' to 1, which reversal maps to 0 to 0.5.
             Dim ratio As Double = modelledLength / (drawnLength * factor)
             Dim barColour As New Colour(255, 255, 0)
-            Dim width As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.PedCrossingNodeExtras.Value
+            Dim width As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value
 
             If NetconDataTransyt.GraphicsOptionsTransyt.TransparentQueues.Value Then
                 barColour.AlphaOpenGL = 0.7
@@ -1088,10 +1088,10 @@ Public Class PedestrianCrossingView
         ' times, so nothing is drawn.
         Dim blockSize As Double = 2
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
-        Dim signWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignWidth.Value
+        Dim signWidth As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkArrowSize.Value
         ' Steps back 3 units against the direction. Callers pass the direction pointing into the
         ' crossing, so the blocks are drawn outside the crossing's end.
-        position = Vector3D.Subtract(position, Vector3D.Scale(direction, 3))
+        position = position - direction * 3
 
         Dim firstRow As Double = queue
         Dim secondRow As Double = 0
@@ -1114,7 +1114,7 @@ Public Class PedestrianCrossingView
         ' -2.5 to 2.5. A whole-number row ends with a zero-width block.
         For i As Integer = 0 To firstCount
             Dim offset As Double = i * blockSize - firstRow / 2 * blockSize
-            Dim blockPosition As Vector3D = Vector3D.Add(position, Vector3D.Scale(perpendicular, offset))
+            Dim blockPosition As Vector3D = position + perpendicular * offset
             ' The last block's width is the fractional part of the row times the block size. A row
             ' of 6 therefore ends with a zero-width block.
             If i = firstCount Then
@@ -1133,7 +1133,7 @@ Public Class PedestrianCrossingView
                 Dim offset As Double = i * blockSize - secondRow / 2 * blockSize
                 ' ScaleByInt by 1 or 2 moves the second and third rows one and two block depths
                 ' further from the crossing.
-                Dim blockPosition As Vector3D = Vector3D.Subtract(Vector3D.Add(position, Vector3D.Scale(perpendicular, offset)), Vector3D.ScaleByInt(Vector3D.Scale(direction, blockSize), 1))
+                Dim blockPosition As Vector3D = position + perpendicular * offset - direction * blockSize * 1
                 If i = secondCount Then
                     Dim partWidth As Double = (secondRow - secondCount) * blockSize
                     DrawQueueBlock(colour, blockPosition, direction, perpendicular, partWidth, blockSize)
@@ -1147,7 +1147,7 @@ Public Class PedestrianCrossingView
         If thirdRow > 0 Then
             For i As Integer = 0 To thirdCount
                 Dim offset As Double = i * blockSize - thirdRow / 2 * blockSize
-                Dim blockPosition As Vector3D = Vector3D.Subtract(Vector3D.Add(position, Vector3D.Scale(perpendicular, offset)), Vector3D.ScaleByInt(Vector3D.Scale(direction, blockSize), 2))
+                Dim blockPosition As Vector3D = position + perpendicular * offset - direction * blockSize * 2
                 If i = thirdCount Then
                     Dim partWidth As Double = (thirdRow - thirdCount) * blockSize
                     DrawQueueBlock(colour, blockPosition, direction, perpendicular, partWidth, blockSize)
@@ -1164,9 +1164,9 @@ Public Class PedestrianCrossingView
     ''' </summary>
     Private Sub DrawQueueBlock(colour As Colour, position As Vector3D, direction As Vector3D, perpendicular As Vector3D, width As Double, depth As Double)
         Dim corner1 As Vector3D = position
-        Dim corner2 As Vector3D = Vector3D.Add(position, Vector3D.Scale(perpendicular, width))
-        Dim corner3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(direction, depth)), Vector3D.Scale(perpendicular, width))
-        Dim corner4 As Vector3D = Vector3D.Add(position, Vector3D.Scale(direction, depth))
+        Dim corner2 As Vector3D = position + perpendicular * width
+        Dim corner3 As Vector3D = position + direction * depth + perpendicular * width
+        Dim corner4 As Vector3D = position + direction * depth
         Dim borderColour As New Colour(0, 0, 0, 1, Colour.ColourSpace.OpenGl)
 
         If HasState(1, Nothing) Then
@@ -1217,7 +1217,7 @@ Public Class PedestrianCrossingView
                     Dim queue As Double = range.Item2 - range.Item1
                     Dim queueColour As New Colour(255, 0, 0)
                     Dim position As Vector3D = Line.EndBend.Bend.Position.Value
-                    Dim direction As Vector3D = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+                    Dim direction As Vector3D = New Vector3D(0, 0, 0) - seg.VectorDirection
                     DrawQueueBlocks(position, direction, queue, queueColour)
                 End If
             End If
@@ -1273,7 +1273,7 @@ Public Class PedestrianCrossingView
                     Dim queueEnd As Double = currentWindow.QueueEnd.value
                     ' Linear interpolation towards the next step, e.g. start 2, end 10, next start
                     ' 4, next end 12, fraction 0.25 gives 2.5 and 10.5.
-                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateAnimation.Value Then
+                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateValues.Value Then
                         Dim nextStart As Double = nextWindow.QueueStart.value
                         Dim nextEnd As Double = nextWindow.QueueEnd.value
                         ' Interpolation is skipped when the next window's end is zero, so a queue
@@ -1293,7 +1293,7 @@ Public Class PedestrianCrossingView
                     Dim nextOccupancy As MeasureModel.Occupancy = ctmResults.TimestepsCtm(nextStep).QueueBack
                     Dim queueStart As Double = 0
                     Dim queueEnd As Double = currentOccupancy.value
-                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateAnimation.Value Then
+                    If NetconDataTransyt.GraphicsOptionsFileTransyt.InterpolateValues.Value Then
                         Dim nextEnd As Double = nextOccupancy.value
                         ' queueStart is already 0 here, so only the end is interpolated, and only
                         ' when the next occupancy is non-zero.
@@ -1341,15 +1341,15 @@ Public Class PedestrianCrossingView
         End If
 
         ' Nothing is drawn when either frame cannot be found for the fraction.
-        startFrame = seg.LineSegment.GetFrameAtFraction(startFraction, PositionMode.ExtendStart)
-        endFrame = seg.LineSegment.GetFrameAtFraction(endFraction, PositionMode.ExtendEnd)
+        startFrame = seg.LineSegment.GetPositionAt(startFraction, PositionMode.ExtendStart)
+        endFrame = seg.LineSegment.GetPositionAt(endFraction, PositionMode.ExtendEnd)
 
         If startFrame IsNot Nothing AndAlso endFrame IsNot Nothing Then
             ' Offsets and widths are given in tenths of a drawing unit.
-            Dim corner1 As Vector3D = Vector3D.Add(startFrame.Point, Vector3D.Scale(seg.VectorPerpendicular, startOffset * 0.1))
-            Dim corner2 As Vector3D = Vector3D.Add(corner1, Vector3D.Scale(seg.VectorPerpendicular, startWidth * 0.1))
-            Dim corner4 As Vector3D = Vector3D.Add(endFrame.Point, Vector3D.Scale(seg.VectorPerpendicular, endOffset * 0.1))
-            Dim corner3 As Vector3D = Vector3D.Add(corner4, Vector3D.Scale(seg.VectorPerpendicular, endWidth * 0.1))
+            Dim corner1 As Vector3D = startFrame.Position + seg.VectorPerpendicular * (startOffset * 0.1)
+            Dim corner2 As Vector3D = corner1 + seg.VectorPerpendicular * (startWidth * 0.1)
+            Dim corner4 As Vector3D = endFrame.Position + seg.VectorPerpendicular * (endOffset * 0.1)
+            Dim corner3 As Vector3D = corner4 + seg.VectorPerpendicular * (endWidth * 0.1)
 
             colour.ApplyGlColor()
             OpenGL.GL.GLBegin(OpenGL.GL.gl_QUADS)
@@ -1407,9 +1407,9 @@ Public Class PedestrianCrossingView
     ''' </summary>
     ''' <param name="seg">the segment to render on</param>
     Private Sub DrawCrossingLabels(seg As NetconLineSegment)
-        Dim linelength As Double = Vector3D.Subtract(seg.VertexEnd, seg.VertexStart).Length()
+        Dim linelength As Double = (seg.VertexEnd - seg.VertexStart).Length()
 
-        Dim posit As Vector3D = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorDirection, linelength / 2))
+        Dim posit As Vector3D = seg.VertexStart + seg.VectorDirection * (linelength / 2)
 
         OpenGL.GL.GLPushMatrix()
         OpenGL.GL.GLTranslated(posit.x, posit.y, posit.z)
@@ -1421,9 +1421,9 @@ Public Class PedestrianCrossingView
 
         Dim col As Colour
 
-        If NetconDataTransyt.GraphicsOptionsFileTransyt.ShowCrossingId.Value Then
-            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
-            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.IdTextSize.Value
+        If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdShow.Value Then
+            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdColour.Value
+            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdSize.Value
 
             If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
@@ -1433,16 +1433,16 @@ Public Class PedestrianCrossingView
             OpenGL.GL.GLPushMatrix()
             ' The ID sits just past the pavement half width plus OffsetShadow, so it clears any
             ' overlay lanes.
-            OpenGL.GL.GLTranslated(0, -seg.TextFlip * (NetconDataTransyt.GraphicsOptionsFileTransyt.HalfPedCrossingWidth.Value + 0.5 + OffsetShadow), 0)
+            OpenGL.GL.GLTranslated(0, -seg.TextFlip * (NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value / 2 + 0.5 + OffsetShadow), 0)
             OpenGL.GL.GLScaled(scale, scale, 1)
             NetconData.OpenGLView.FontBold.Print(Crossing.ID, 0, seg.TextFlip)
             OpenGL.GL.GLPopMatrix()
         End If
 
-        If NetconDataTransyt.GraphicsOptionsFileTransyt.ShowCrossingName.Value Then
+        If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextNameShow.Value Then
             Dim crossingName As String = Crossing.XDataNodeItemPedestrianCrossing.Name.Value
-            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LabelColour.Value
-            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.NameTextSize.Value
+            col = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdColour.Value
+            Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextNameSize.Value
 
             If seg.HasState(1, Nothing) Then
                 col = col.BlendWithWhite()
@@ -1451,7 +1451,7 @@ Public Class PedestrianCrossingView
             col.ApplyGlColorWithAlpha(1)
             OpenGL.GL.GLPushMatrix()
             ' The name's offset does not use TextFlip; only its print alignment follows the flip.
-            OpenGL.GL.GLTranslated(0, -(NetconDataTransyt.GraphicsOptionsFileTransyt.HalfPedCrossingWidth.Value + 0.5 + OffsetShadow), 0)
+            OpenGL.GL.GLTranslated(0, -(NetconDataTransyt.GraphicsOptionsFileTransyt.LinkWidth.Value / 2 + 0.5 + OffsetShadow), 0)
             OpenGL.GL.GLScaled(scale, scale, 0)
             NetconData.OpenGLView.FontNormal.Print(Crossing.XDataNodeItemPedestrianCrossing.Name.Value, 0, -seg.TextFlip)
             OpenGL.GL.GLPopMatrix()
@@ -1511,15 +1511,15 @@ Public Class PedestrianCrossingView
     ''' Draws a line of arrow heads showing the direction of traffic, with a label at its start
     ''' </summary>
     Private Sub DrawTrafficArrow(fromPoint As Vector3D, toPoint As Vector3D, textLabel As String)
-        Dim direction As Vector3D = Vector3D.Subtract(toPoint, fromPoint).Normalized()
+        Dim direction As Vector3D = (toPoint - fromPoint).Normalized()
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
         ' The label goes one unit before the tail. The four arrow heads sit at 10, 40, 70 and 100
         ' percent of the line.
-        Dim labelPosition As Vector3D = Vector3D.Subtract(fromPoint, Vector3D.ScaleByInt(direction, 1))
+        Dim labelPosition As Vector3D = fromPoint - direction * 1
         Dim arrowPoints As New List(Of Vector3D)
-        arrowPoints.Add(Vector3D.Add(fromPoint, Vector3D.Scale(Vector3D.Subtract(toPoint, fromPoint), 0.1)))
-        arrowPoints.Add(Vector3D.Add(fromPoint, Vector3D.Scale(Vector3D.Subtract(toPoint, fromPoint), 0.4)))
-        arrowPoints.Add(Vector3D.Add(fromPoint, Vector3D.Scale(Vector3D.Subtract(toPoint, fromPoint), 0.7)))
+        arrowPoints.Add(fromPoint + (toPoint - fromPoint) * 0.1)
+        arrowPoints.Add(fromPoint + (toPoint - fromPoint) * 0.4)
+        arrowPoints.Add(fromPoint + (toPoint - fromPoint) * 0.7)
         arrowPoints.Add(toPoint)
 
         OpenGL.GL.GLBegin(OpenGL.GL.gl_LINES)
@@ -1532,8 +1532,8 @@ Public Class PedestrianCrossingView
         Dim alignment As Integer
         For Each arrowPoint As Vector3D In arrowPoints
             ' Each head is 1.5 units long and 1.4 wide, drawn back from its point.
-            Dim left As Vector3D = Vector3D.Add(Vector3D.Subtract(arrowPoint, Vector3D.Scale(direction, 1.5)), Vector3D.Scale(perpendicular, 0.7))
-            Dim right As Vector3D = Vector3D.Subtract(Vector3D.Subtract(arrowPoint, Vector3D.Scale(direction, 1.5)), Vector3D.Scale(perpendicular, 0.7))
+            Dim left As Vector3D = arrowPoint - direction * 1.5 + perpendicular * 0.7
+            Dim right As Vector3D = arrowPoint - direction * 1.5 - perpendicular * 0.7
             OpenGL.GL.GLVertex3d(arrowPoint.x, arrowPoint.y, arrowPoint.z)
             OpenGL.GL.GLVertex3d(right.x, right.y, right.z)
             OpenGL.GL.GLVertex3d(left.x, left.y, left.z)
@@ -1561,11 +1561,11 @@ Public Class PedestrianCrossingView
     ''' Draws an arrow showing the direction of the junction, with a label at its head
     ''' </summary>
     Private Sub DrawJunctionArrow(fromPoint As Vector3D, toPoint As Vector3D, textLabel As String)
-        Dim direction As Vector3D = Vector3D.Subtract(toPoint, fromPoint).Normalized()
+        Dim direction As Vector3D = (toPoint - fromPoint).Normalized()
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
-        Dim headLeft As Vector3D = Vector3D.Add(Vector3D.Subtract(toPoint, direction), perpendicular)
-        Dim headRight As Vector3D = Vector3D.Subtract(Vector3D.Subtract(toPoint, direction), perpendicular)
-        Dim labelPosition As Vector3D = Vector3D.Add(toPoint, Vector3D.ScaleByInt(direction, 1))
+        Dim headLeft As Vector3D = toPoint - direction + perpendicular
+        Dim headRight As Vector3D = toPoint - direction - perpendicular
+        Dim labelPosition As Vector3D = toPoint + direction * 1
 
         OpenGL.GL.GLBegin(OpenGL.GL.gl_LINES)
         OpenGL.GL.GLVertex3d(fromPoint.x, fromPoint.y, fromPoint.z)
@@ -1620,10 +1620,10 @@ Public Class PedestrianCrossingView
             boxColour.ApplyGlColor()
 
             Dim width As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.OverlayBoxWidth.Value
-            Dim v1 As Vector3D = Vector3D.Subtract(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, width))
-            Dim v2 As Vector3D = Vector3D.Add(seg.VertexEnd, Vector3D.Scale(seg.VectorPerpendicular, width))
-            Dim v3 As Vector3D = Vector3D.Add(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, width))
-            Dim v4 As Vector3D = Vector3D.Subtract(seg.VertexStart, Vector3D.Scale(seg.VectorPerpendicular, width))
+            Dim v1 As Vector3D = seg.VertexEnd - seg.VectorPerpendicular * width
+            Dim v2 As Vector3D = seg.VertexEnd + seg.VectorPerpendicular * width
+            Dim v3 As Vector3D = seg.VertexStart + seg.VectorPerpendicular * width
+            Dim v4 As Vector3D = seg.VertexStart - seg.VectorPerpendicular * width
 
             OpenGL.GL.GLBegin(OpenGL.GL.gl_QUADS)
             OpenGL.GL.GLVertex3d(v1.x, v1.y, v1.z)
@@ -1645,17 +1645,17 @@ Public Class PedestrianCrossingView
             direction = seg.VectorDirection
         Else
             position = seg.EndBend.Bend.Position.Value
-            direction = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+            direction = New Vector3D(0, 0, 0) - seg.VectorDirection
         End If
 
         ' The marker is moved 1.5 units outside the crossing's end. At the end bend the direction
         ' is reversed so it still points into the crossing.
-        position = Vector3D.Subtract(position, Vector3D.Scale(direction, 1.5))
+        position = position - direction * 1.5
         Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
         ' The marker size is three times the sign width, and the island and pavement shapes scale
         ' from it.
-        Dim size As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.SignWidth.Value * 3
-        Dim markerColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.PedestrianMarkingColour.Value
+        Dim size As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkArrowSize.Value * 3
+        Dim markerColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkPedArrowsColour.Value
         If seg.HasState(1, Nothing) Then
             markerColour = markerColour.BlendWithWhite()
         End If
@@ -1697,7 +1697,7 @@ Public Class PedestrianCrossingView
             If lookText <> "" Then
                 ' Text sits 4 units into the crossing from the marker. That is 2.5 units inside
                 ' the end, since the marker was moved 1.5 outwards.
-                Dim textPosition As Vector3D = Vector3D.Add(position, Vector3D.ScaleByInt(direction, 4))
+                Dim textPosition As Vector3D = position + direction * 4
                 Dim textAngle As Double = seg.TextAngle
                 ' Turning by π on a flipped segment and again at the start end orients each end's
                 ' text to its own side. The two turns cancel when both apply.
@@ -1722,8 +1722,8 @@ Public Class PedestrianCrossingView
     Private Sub DrawIslandMarker(position As Vector3D, direction As Vector3D, perpendicular As Vector3D, size As Double, colour As Colour, borderColour As Colour)
         Dim tip As Vector3D = position
         ' The tip is at the position and the base lies size units further out, 2 × size wide.
-        Dim corner1 As Vector3D = Vector3D.Add(Vector3D.Subtract(position, Vector3D.Scale(direction, size)), Vector3D.Scale(perpendicular, size))
-        Dim corner2 As Vector3D = Vector3D.Subtract(Vector3D.Subtract(position, Vector3D.Scale(direction, size)), Vector3D.Scale(perpendicular, size))
+        Dim corner1 As Vector3D = position - direction * size + perpendicular * size
+        Dim corner2 As Vector3D = position - direction * size - perpendicular * size
         DrawOutlinedTriangle(corner2, corner1, tip, colour, borderColour)
     End Sub
 
@@ -1749,17 +1749,17 @@ Public Class PedestrianCrossingView
         ' The pairs angle1/angle9, angle2/angle8, angle3/angle7 and angle4/angle6 each sum to
         ' about −π. The x and z triangles mirror each other across the crossing axis, and y's
         ' inner point sits on that axis.
-        Dim x1 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle1)), outerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle1)), outerOffset))
-        Dim x2 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle2)), innerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle2)), innerOffset))
-        Dim x3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle3)), farOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle3)), farOffset))
+        Dim x1 As Vector3D = position + direction * Math.Sin(angle1) * outerOffset + perpendicular * Math.Cos(angle1) * outerOffset
+        Dim x2 As Vector3D = position + direction * Math.Sin(angle2) * innerOffset + perpendicular * Math.Cos(angle2) * innerOffset
+        Dim x3 As Vector3D = position + direction * Math.Sin(angle3) * farOffset + perpendicular * Math.Cos(angle3) * farOffset
 
-        Dim y1 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle4)), outerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle4)), outerOffset))
-        Dim y2 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle5)), innerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle5)), innerOffset))
-        Dim y3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle6)), farOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle6)), farOffset))
+        Dim y1 As Vector3D = position + direction * Math.Sin(angle4) * outerOffset + perpendicular * Math.Cos(angle4) * outerOffset
+        Dim y2 As Vector3D = position + direction * Math.Sin(angle5) * innerOffset + perpendicular * Math.Cos(angle5) * innerOffset
+        Dim y3 As Vector3D = position + direction * Math.Sin(angle6) * farOffset + perpendicular * Math.Cos(angle6) * farOffset
 
-        Dim z1 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle7)), outerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle7)), outerOffset))
-        Dim z2 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle8)), innerOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle8)), innerOffset))
-        Dim z3 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(Vector3D.Scale(direction, Math.Sin(angle9)), farOffset)), Vector3D.Scale(Vector3D.Scale(perpendicular, Math.Cos(angle9)), farOffset))
+        Dim z1 As Vector3D = position + direction * Math.Sin(angle7) * outerOffset + perpendicular * Math.Cos(angle7) * outerOffset
+        Dim z2 As Vector3D = position + direction * Math.Sin(angle8) * innerOffset + perpendicular * Math.Cos(angle8) * innerOffset
+        Dim z3 As Vector3D = position + direction * Math.Sin(angle9) * farOffset + perpendicular * Math.Cos(angle9) * farOffset
 
         DrawOutlinedTriangle(x1, x2, x3, colour, borderColour)
 
@@ -1780,15 +1780,15 @@ Public Class PedestrianCrossingView
                 direction = seg.VectorDirection
             Else
                 position = seg.EndBend.Bend.Position.Value
-                direction = Vector3D.Subtract(New Vector3D(0, 0, 0), seg.VectorDirection)
+                direction = New Vector3D(0, 0, 0) - seg.VectorDirection
             End If
 
             Dim perpendicular As Vector3D = direction.Cross(New Vector3D(0, 0, 1))
             Dim halfWidth As Double = 4
-            Dim corner1 As Vector3D = Vector3D.Add(Vector3D.Subtract(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
-            Dim corner2 As Vector3D = Vector3D.Subtract(Vector3D.Subtract(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
-            Dim corner3 As Vector3D = Vector3D.Subtract(Vector3D.Add(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
-            Dim corner4 As Vector3D = Vector3D.Add(Vector3D.Add(position, Vector3D.Scale(direction, 0.5)), Vector3D.Scale(perpendicular, halfWidth))
+            Dim corner1 As Vector3D = position - direction * 0.5 + perpendicular * halfWidth
+            Dim corner2 As Vector3D = position - direction * 0.5 - perpendicular * halfWidth
+            Dim corner3 As Vector3D = position + direction * 0.5 - perpendicular * halfWidth
+            Dim corner4 As Vector3D = position + direction * 0.5 + perpendicular * halfWidth
 
             Dim signalColour As Colour = Nothing
             ' Both ends show the start status. The box is 1 unit deep along the direction and 8
@@ -1821,9 +1821,9 @@ Public Class PedestrianCrossingView
         ''show the overlay block at the end of the link
         If seg.EndBend.EndSegment Is Nothing AndAlso NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value = OverlayBoxOption.OverlayBoxType.ValueComparison Then
             ''get the name of the attribute we want to select for this display node
-            Dim id As String = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossNode
-            Dim upper As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossHigher
-            Dim lower As Double = NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower
+            Dim id As String = NetconDataTransyt.GraphicsOptionsTransyt.FlowVariable
+            Dim upper As Double = NetconDataTransyt.GraphicsOptionsTransyt.MaxFlow
+            Dim lower As Double = NetconDataTransyt.GraphicsOptionsTransyt.MinFlow
 
             Dim imobject As IXmlTextSerializable = DataModelUtilities.UtilDataModelXPathHelper.SelectValue(Crossing.XDataNodeItemPedestrianCrossing, id)
 
@@ -1841,7 +1841,7 @@ Public Class PedestrianCrossingView
             ' Maps the value linearly between the lower and upper limits. Lower 0, upper 20 and
             ' value 5 give 0.25, a box 2.5 units high. The fraction is not clamped, so values
             ' outside the limits give heights outside 0 to 10.
-            Dim fraction As Double = (valueAlias - NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower) / (NetconDataTransyt.GraphicsOptionsTransyt.TimeLossHigher - NetconDataTransyt.GraphicsOptionsTransyt.TimeLossLower)
+            Dim fraction As Double = (valueAlias - NetconDataTransyt.GraphicsOptionsTransyt.MinFlow) / (NetconDataTransyt.GraphicsOptionsTransyt.MaxFlow - NetconDataTransyt.GraphicsOptionsTransyt.MinFlow)
 
             Dim length As Vector3D = seg.VectorDirection
             Dim perpendicular As Vector3D = seg.VectorPerpendicular
@@ -1849,15 +1849,15 @@ Public Class PedestrianCrossingView
 
             ' The footprint extends one unit either side of the end vertex along the direction and
             ' the perpendicular. The direction vectors are used unscaled for this.
-            Dim one As Vector3D = Vector3D.Add(Vector3D.Add(seg.VertexEnd, length), perpendicular)
-            Dim two As Vector3D = Vector3D.Subtract(Vector3D.Add(seg.VertexEnd, length), perpendicular)
-            Dim three As Vector3D = Vector3D.Subtract(Vector3D.Subtract(seg.VertexEnd, length), perpendicular)
-            Dim four As Vector3D = Vector3D.Add(Vector3D.Subtract(seg.VertexEnd, length), perpendicular)
+            Dim one As Vector3D = seg.VertexEnd + length + perpendicular
+            Dim two As Vector3D = seg.VertexEnd + length - perpendicular
+            Dim three As Vector3D = seg.VertexEnd - length - perpendicular
+            Dim four As Vector3D = seg.VertexEnd - length + perpendicular
 
-            Dim five As Vector3D = Vector3D.Add(Vector3D.Add(Vector3D.Add(seg.VertexEnd, length), perpendicular), widen)
-            Dim six As Vector3D = Vector3D.Add(Vector3D.Subtract(Vector3D.Add(seg.VertexEnd, length), perpendicular), widen)
-            Dim seven As Vector3D = Vector3D.Add(Vector3D.Subtract(Vector3D.Subtract(seg.VertexEnd, length), perpendicular), widen)
-            Dim eight As Vector3D = Vector3D.Add(Vector3D.Add(Vector3D.Subtract(seg.VertexEnd, length), perpendicular), widen)
+            Dim five As Vector3D = seg.VertexEnd + length + perpendicular + widen
+            Dim six As Vector3D = seg.VertexEnd + length - perpendicular + widen
+            Dim seven As Vector3D = seg.VertexEnd - length - perpendicular + widen
+            Dim eight As Vector3D = seg.VertexEnd - length + perpendicular + widen
 
             ' Only the four vertical faces are emitted, each with an outward normal. The box has
             ' no top or bottom face.
@@ -1900,7 +1900,7 @@ Public Class PedestrianCrossingView
         ' positions.
         seg.LineSegment.EndBend.Position.ConstrainToXYAtZero()
         seg.LineSegment.StartBend.Position.ConstrainToXYAtZero()
-        seg.LineSegment.Parent.SignalGroupUpdate()
+        seg.LineSegment.Parent.Rebuild()
     End Sub
 
     Private Sub _line_SegmentOnMouseUpInternal(seg As NetconLineSegment, mouseDown As PickInput, mouseUp As PickInput) Handles _line.SegmentOnMouseUpInternal
@@ -1911,7 +1911,7 @@ Public Class PedestrianCrossingView
 
     Public Sub AddSegmentDragItems(seg As NetconLineSegment, mouseDown As PickInput, mouseUp As PickInput, moving As List(Of MoveRequest)) Handles _line.SegmentGetItemsMoving
         If (seg.HitSelected) Then
-            Dim diff As Vector3D = Vector3D.Subtract(mouseUp.IntersectPoint, mouseDown.IntersectPoint)
+            Dim diff As Vector3D = mouseUp.IntersectPoint - mouseDown.IntersectPoint
             ' Both bends move by the same offset, so the segment keeps its shape and the
             ' neighbouring segments stretch.
             moving.Add(TransytNetconView.CreateMovableItem(seg.EndBend, diff, Grade.Medium))
@@ -1927,7 +1927,7 @@ Public Class PedestrianCrossingView
         ''we are setting the tag of the context to be a reference to this element.
         Dim menu As System.Windows.Forms.ContextMenuStrip = CType(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon).ctxPedCrossing
         menu.Tag = seg
-        Me.NetconData.ContextMenu.AttachContextMenu(menu)
+        Me.NetconData.ContextMenu.SetPendingContextMenu(menu)
     End Sub
 
     Private Sub UpdateControlValues(seg As NetconLineSegment)
