@@ -360,13 +360,13 @@ Public Class Lane
                     For Each movement As TrafficStreamPair In ParentStream.Movements
 
                         ' With signals, the signal's movement limit is used. It is replaced by the
-                        ' opposed maximum for SingleConflict streams, and for ConflictByDestination streams that have a
+                        ' opposed maximum for SingleConflict streams, and for MultipleConflicts streams that have a
                         ' matching conflict. Without signals, the lane capacity is used.
                         If Signals IsNot Nothing Then
                             maxFlow_ = Signals.GetUnitFlow(movement)
                             If ParentStream.PathType = PathKind.SingleConflict Then
                                 maxFlow_ = ParentStream.Profiles.First().MaxFlowOpposed
-                            ElseIf ParentStream.PathType = PathKind.ConflictByDestination AndAlso movement.Destination IsNot Nothing Then
+                            ElseIf ParentStream.PathType = PathKind.MultipleConflicts AndAlso movement.Destination IsNot Nothing Then
                                 Dim conflict As StreamConflict = ParentStream.Profiles.Where(Function(candidate) candidate.DestinationTrafficStream = movement.Destination.Name).FirstOrDefault()
                                 If conflict IsNot Nothing Then
                                     maxFlow_ = conflict.MaxFlowOpposed
@@ -459,7 +459,7 @@ Public Class Lane
 
                 'Calculate the time after which the vehicle at the head of the queue may depart
                 departureTime = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
-                ' Staggered mode applies for a single headway and then becomes Uniform.
+                ' Mode Staggered applies for a single headway and then becomes Uniform.
                 If arrivalMode_ = PathType.Staggered Then
                     arrivalMode_ = PathType.Uniform
                 End If
@@ -503,13 +503,13 @@ Public Class Lane
             If Not UnitFlowPCU.AreEqual(_departureRate.pcu, previousRate.pcu) Then
                 Select Case arrivalMode_
                     Case PathType.Uniform, PathType.Staggered
-                        ' In Uniform and Staggered modes the original headway is rescaled by the
+                        ' In modes Uniform and Staggered the original headway is rescaled by the
                         ' ratio of the scheduled rate to the new rate. It stays anchored at the
                         ' original schedule time, so the wait already served is not restarted.
                         Dim rateRatio As Double = UnitFlowPCU.Divide(_departureScheduledRate.pcu, _departureRate.pcu)
                         headway = Duration.Multiply(_departureHeadway, rateRatio)
                         departureTime = Duration.Add(_departureScheduledAt, headway)
-                    ' In Exponential and Immediate modes a fresh headway is calculated from the current
+                    ' In modes Exponential and Immediate a fresh headway is calculated from the current
                     ' time instead.
                     Case PathType.Exponential, PathType.Immediate
                         headway = ConflictCalculator.CalculateHeadway(Me, context, _departureRate, arrivalMode_)
@@ -633,7 +633,7 @@ Public Class Lane
         DelayUpdater.ApplyStreamDelay(timeStep, departingVeh, ParentStream, True)
         ParentStream.TimesegmentDelay = ParentStream.TimesegmentDelay + DelayUpdater.GetStreamDelayAdjustment(context, timeStep, vehicle)
 
-        ' An empty queue resets the give-way state. In Exponential mode the vehicle that just left is
+        ' An empty queue resets the give-way state. In mode Exponential the vehicle that just left is
         ' remembered for the next give-way calculation.
         If _queue.Count = 0 Then
             arrivalMode_ = PathType.Immediate

@@ -3,12 +3,15 @@ Namespace Control
     Public Enum PathKind
         Unopposed
         SingleConflict
-        ConflictByDestination
+        MultipleConflicts
     End Enum
 
     Public Enum PathState
-        TrafficStream
-        TrafficStreamMovement
+        ''' <summary>
+        ''' Closed is 0, so a new PathState defaults to Closed.
+        ''' </summary>
+        Closed
+        Open
     End Enum
 
     Friend Enum PathType

@@ -202,8 +202,8 @@ Class SimulationRunner
                                 ' segment. An event at 1,830.000001 s has timeIndex 30 and slot 0.
                                 ' CInt rounds, so a segment length that is not a whole multiple of
                                 ' the interval gives a rounded slot count.
-                                Dim numSegmentsInALightCycle As Integer = CInt(simulationRun.Options.TimeSegmentLength / simulationRun.Options.captureInterval)
-                                Dim timeIndex As Integer = CInt(Math.Floor(ve.Time / simulationRun.Options.captureInterval))
+                                Dim numSegmentsInALightCycle As Integer = CInt(Duration.Divide(simulationRun.Options.TimeSegmentLength, simulationRun.Options.captureInterval))
+                                Dim timeIndex As Integer = CInt(Math.Floor(Duration.Divide(ve.Time, simulationRun.Options.captureInterval)))
                                 Dim timeIndexInCurrentLightCycle = timeIndex Mod numSegmentsInALightCycle
                                 For Each ts In roadNetwork.TrafficStreams
                                     ts.UpdateFlows(simulationRun, ve, timeIndexInCurrentLightCycle)

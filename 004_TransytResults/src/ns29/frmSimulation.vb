@@ -376,7 +376,7 @@ Friend Class frmSimulation
     End Sub
 
     Private Sub LinkLabelConvergenceXofY_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabelConvergenceXofY.LinkClicked
-        AppManagers.WindowManagerManager.GetWindowManager(dataFile).GetDataEditor()
+        AppManagers.WindowManagerManager.GetWindowManager(dataFile).FocusOrCreateDataGrid()
 
         ' First() throws InvalidOperationException if the network has no arms or the first arm has
         ' no traffic streams.

@@ -174,7 +174,7 @@ Partial Public Class ModelRunnerQSIM
                 stream.Profiles.Add(CreateStreamConflict(Nothing, giveWay.AllMovements.PercentageOpposed.Value, giveWay.AllMovements.MaxFlowAtGiveWay.Value, giveWay.AllMovements.MaxFlowAtGiveWayUnopposed.Value,
                                                          giveWay.AllMovements.Conflicts.Cast(Of TransytResults.IConflict), streamsByName, controllingStreams, controlledByStream, stream.Name))
             Else
-                stream.PathType = PathKind.ConflictByDestination
+                stream.PathType = PathKind.MultipleConflicts
                 For Each movement In giveWay.Movements
                     stream.Profiles.Add(CreateStreamConflict(movement.DestinationTrafficStream.Value, movement.PercentageOpposed.Value, movement.MaxFlowAtGiveWay.Value, movement.MaxFlowAtGiveWayUnopposed.Value,
                                                              movement.Conflicts.Cast(Of TransytResults.IConflict), streamsByName, controllingStreams, controlledByStream, stream.Name))

@@ -282,12 +282,12 @@ Partial Public Class ModelRunnerQSIM
 
         If aHighItemID.ControllingType.Value = ControllingTypeNode.ControllingKind.TrafficStream Then
 
-            aControllingLink.ControllingType = PathState.TrafficStream
+            aControllingLink.ControllingType = PathState.Closed
 
             aControllingLink.FromStream = aHighItemID.ControllingTrafficStream.Value
 
         Else
-            aControllingLink.ControllingType = PathState.TrafficStreamMovement
+            aControllingLink.ControllingType = PathState.Open
             aControllingLink.FromStream = aHighItemID.ControllingFromTrafficStream.Value
             aControllingLink.ToStream = aHighItemID.ControllingToTrafficStream.Value
 
