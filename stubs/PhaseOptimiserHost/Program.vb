@@ -1,10 +1,9 @@
 ' Stand-in for the outside phase optimiser that PerformanceCalculation/PhaseOptimiser.vb starts by
 ' name (the launcher program the program copies this one to, beside App.exe). Like the real one it
-' takes no useful arguments: it reads the card file RESERVE#.ISG from the folder stored under
-' HKCU\Software\VB and VBA Program Settings\OSCADY PRO\Settings\TempFilePath (else the temporary
-' folder), works out green times for each stage sequence of the card file and writes them, with
-' their delay, as RESERVE#.XML in the same folder. The last line it prints is its return code
-' (1: no error).
+' takes no useful arguments: it reads the card file RESERVE#.ISG from the temporary folder (where
+' the program writes it, naming that folder to its outside program in the registry), works out
+' green times for each stage sequence of the card file and writes them, with their delay, as
+' RESERVE#.XML in the same folder. The last line it prints is its return code (1: no error).
 '
 ' The timings come from a plain calculation: each sequence's green time (cycle less interstages)
 ' is shared out between its stages in proportion to the highest flow ratio (flow / saturation flow)
@@ -43,8 +42,7 @@ Module Program
     End Class
 
     Function Main() As Integer
-        Dim folder As String = TryCast(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\VB and VBA Program Settings\OSCADY PRO\Settings", "TempFilePath", Nothing), String)
-        If String.IsNullOrEmpty(folder) Then folder = Path.GetTempPath()
+        Dim folder As String = Path.GetTempPath()
 
         Dim code As Integer
         Try
