@@ -41,7 +41,7 @@ Module Program
         Public Sequences As New List(Of Tuple(Of List(Of Integer), List(Of Integer)))
     End Class
 
-    Function Main() As Integer
+    Sub Main()
         Dim folder As String = Path.GetTempPath()
 
         Dim code As Integer
@@ -56,8 +56,7 @@ Module Program
             code = InvalidCharacter
         End Try
         Console.WriteLine(code)
-        Return code
-    End Function
+    End Sub
 
     ''' <summary>
     ''' A field of a card, by its 1-based column and width as the card layout gives them.
