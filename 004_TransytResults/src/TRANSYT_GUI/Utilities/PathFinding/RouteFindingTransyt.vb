@@ -186,7 +186,7 @@ Public Class RouteFindingTransyt
         Next
         For Each lane In ReportPartialHelpers.GetTrafficStreams(dijkstraNetwork.Network)
             For Each source In lane.Sources.Sources
-                If source.SourceType.Value = SourceTypeNode.SourceKind.LinkOrigin Then
+                If source.SourceType.Value = SourceTypeNode.SourceKind.Link Then
                     If source.SourceLink.Value = displayId Then
                         result.Add(lane)
                     End If
@@ -352,6 +352,43 @@ Public Class RouteFindingTransyt
 
         Return result
     End Function
+    ''' <summary>
+    ''' Adds a route for each pair of locations of each OD matrix that the network joins: the
+    ''' shortest way (by length) from the origin's entries to the destination's exits.
+    ''' </summary>
+    Public Shared Sub ChooseBestRoutesForEachCombination(dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt)
+        Dim transytNetwork As Network = dataFileTransyt.TransytData.Network
+        Dim routesAdded As Integer = 0
+
+        For Each odMatrix In transytNetwork.ODMatrices.ODMatrixs
+            Dim locations As New List(Of ODMatrixLocationsLocation)(odMatrix.Locations.Locations)
+            Dim nodes As IDictionary(Of IModelObject, IGraphNode) = BuildRouteNodeMap(transytNetwork, locations)
+
+            For Each origin In locations
+                For Each destination In locations
+                    If origin Is destination Then Continue For
+                    Dim path As List(Of IGraphNode) = DijkstraSolver.FindShortestPath(nodes(origin), nodes(destination))
+                    If path Is Nothing Then Continue For
+
+                    ' The locations at either end are not part of the route.
+                    Dim itemIds As New List(Of String)
+                    For Each node In path
+                        If TypeOf node.XNode Is Framework.DataModel.IisConnectableObject Then
+                            itemIds.Add(DirectCast(node.XNode, Framework.DataModel.IisConnectableObject).ID)
+                        ElseIf TypeOf node.XNode Is IUniquelyIdentified AndAlso Not TypeOf node.XNode Is ODMatrixLocationsLocation Then
+                            itemIds.Add(DirectCast(node.XNode, IUniquelyIdentified).UniqueID.Value)
+                        End If
+                    Next
+                    If itemIds.Count = 0 Then Continue For
+
+                    Global.App.RouteCreation.RouteCreator.AddRoute(dataFileTransyt, "", itemIds, Nothing, String.Format(Localisation.Translator.Translate("{0} to {1}"), origin.UniqueID.Value, destination.UniqueID.Value), Nothing)
+                    routesAdded += 1
+                Next
+            Next
+        Next
+
+        MsgBox(String.Format(Localisation.Translator.Translate("{0} routes have been added to the file."), routesAdded), MsgBoxStyle.Information)
+    End Sub
 #End Region ' Methods
 
 
