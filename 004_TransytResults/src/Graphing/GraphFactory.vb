@@ -98,12 +98,12 @@ Module GraphFactory
         Dim firstUnits As String = Nothing
         For Each objParameter As OptimiserAnalysis.ResultTarget In yParameterList
             If firstUnits IsNot Nothing Then
-                If objParameter.XSchemaNode(DataFileIn).GetUnits(objParameter.XSchemaNode) = firstUnits Then
+                If objParameter.XSchemaNode(DataFileIn).GetUnitsText(objParameter.XSchemaNode) = firstUnits Then
                 Else
                     Return False
                 End If
             Else
-                firstUnits = objParameter.XSchemaNode(DataFileIn).GetUnits(objParameter.XSchemaNode)
+                firstUnits = objParameter.XSchemaNode(DataFileIn).GetUnitsText(objParameter.XSchemaNode)
             End If
         Next
         Return True
@@ -286,12 +286,12 @@ Module GraphFactory
             Dim firstUnits As String = Nothing
             For Each objParameter As OptimiserAnalysis.ResultTarget In YParameterListIn
                 If firstUnits IsNot Nothing Then
-                    If objParameter.XSchemaNode(DataFileIn).GetUnits(objParameter.XSchemaNode) = firstUnits Then
+                    If objParameter.XSchemaNode(DataFileIn).GetUnitsText(objParameter.XSchemaNode) = firstUnits Then
                     Else
                         Exit For
                     End If
                 Else
-                    firstUnits = objParameter.XSchemaNode(DataFileIn).GetUnits(objParameter.XSchemaNode)
+                    firstUnits = objParameter.XSchemaNode(DataFileIn).GetUnitsText(objParameter.XSchemaNode)
                 End If
             Next
 

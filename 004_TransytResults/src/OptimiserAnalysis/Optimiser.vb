@@ -68,7 +68,7 @@ Friend Class Optimiser
               mut = Math.Max(mut, variable.Min)
 
               Dim initString = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
-              DataFileRules.RuleRegistry.OnValueChange.method_0(workingFile, element, initString.ToString, mut.ToString, True)
+              DataFileRules.RuleRegistry.OnValueChange.OnBeforeChange(workingFile, element, initString.ToString, mut.ToString, True)
               Utilities.DataModelUtilities.UtilDataModelIO.SetDouble(element, mut)
               variable.OptimisedValue = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
 

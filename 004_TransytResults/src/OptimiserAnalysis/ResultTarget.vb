@@ -4,7 +4,7 @@ Namespace OptimiserAnalysis
 ''' <summary>
 ''' A model result with a user target, the range seen while sampling, a capture window that filters
 ''' sampled rows, and the last achieved value. Display properties pass stored values through
-''' ParameterValueReader.smethod_0 for the grid. Their unbrowsable twins hold the raw values used in
+''' ParameterValueReader.ConvertValue for the grid. Their unbrowsable twins hold the raw values used in
 ''' code.
 ''' </summary>
 Public Class ResultTarget
@@ -24,7 +24,7 @@ Public Class ResultTarget
   Private _achieved As Double
 
   Public Overrides Function Clone() As ParameterBase
-    Return New ResultTarget(dataFile_0, interface22_0) With _
+    Return New ResultTarget(ParameterFile, Element) With _
      {._low = _low, _
      ._high = _high, _
      ._current = _current, _
@@ -72,12 +72,12 @@ Public Class ResultTarget
   <System.ComponentModel.DisplayName("Capture Min")> _
   Property DisplayCaptureMin() As Double
     Get
-      Return ParameterValueReader.smethod_0(dataFile_0, interface22_0, _captureMin)
+      Return ParameterValueReader.ConvertValue(ParameterFile, Element, _captureMin)
     End Get
     Set(ByVal value As Double)
-      ' The entered value is converted back with smethod_1 before it is stored, so the field holds
+      ' The entered value is converted back with ConvertBackValue before it is stored, so the field holds
       ' the same raw units that ReadValue returns and the optimiser compares against.
-      value = ParameterValueReader.smethod_1(dataFile_0, interface22_0, value)
+      value = ParameterValueReader.ConvertBackValue(ParameterFile, Element, value)
       _captureMin = value
     End Set
   End Property
@@ -95,10 +95,10 @@ Public Class ResultTarget
   <Annotations.LocalisedDisplayName("Capture Max")> _
   Property DisplayCaptureMax() As Double
     Get
-      Return ParameterValueReader.smethod_0(dataFile_0, interface22_0, _captureMax)
+      Return ParameterValueReader.ConvertValue(ParameterFile, Element, _captureMax)
     End Get
     Set(ByVal value As Double)
-      value = ParameterValueReader.smethod_1(dataFile_0, interface22_0, value)
+      value = ParameterValueReader.ConvertBackValue(ParameterFile, Element, value)
       _captureMax = value
     End Set
   End Property
@@ -120,21 +120,21 @@ Public Class ResultTarget
   <Annotations.LocalisedDisplayName("Low")> _
   ReadOnly Property DisplayLow() As Double
     Get
-      Return ParameterValueReader.smethod_0(dataFile_0, interface22_0, _low)
+      Return ParameterValueReader.ConvertValue(ParameterFile, Element, _low)
     End Get
   End Property
 
   <Annotations.LocalisedDisplayName("High")> _
   ReadOnly Property DisplayHigh() As Double
     Get
-      Return ParameterValueReader.smethod_0(dataFile_0, interface22_0, _high)
+      Return ParameterValueReader.ConvertValue(ParameterFile, Element, _high)
     End Get
   End Property
 
   <Annotations.LocalisedDisplayName("Current")> _
   ReadOnly Property DisplayCurrent() As Double
     Get
-      Return ParameterValueReader.smethod_0(dataFile_0, interface22_0, _current)
+      Return ParameterValueReader.ConvertValue(ParameterFile, Element, _current)
     End Get
   End Property
 
@@ -153,10 +153,10 @@ Public Class ResultTarget
   <Annotations.LocalisedDisplayName("Target")> _
   Property DisplayTarget() As Double
     Get
-      Return ParameterValueReader.smethod_0(dataFile_0, interface22_0, _target)
+      Return ParameterValueReader.ConvertValue(ParameterFile, Element, _target)
     End Get
     Set(ByVal value As Double)
-      value = ParameterValueReader.smethod_1(dataFile_0, interface22_0, value)
+      value = ParameterValueReader.ConvertBackValue(ParameterFile, Element, value)
       _target = value
     End Set
   End Property
@@ -175,7 +175,7 @@ Public Class ResultTarget
   <Annotations.LocalisedDisplayName("Achieved")> _
   ReadOnly Property DisplayAchieved() As Double
     Get
-      Return ParameterValueReader.smethod_0(dataFile_0, interface22_0, _achieved)
+      Return ParameterValueReader.ConvertValue(ParameterFile, Element, _achieved)
     End Get
   End Property
 
@@ -192,12 +192,12 @@ Public Class ResultTarget
   Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal xelementIn As Core.IXmlTextSerializable)
     MyBase.New(dataFileIn, xelementIn)
     ' Current is a snapshot of the bound element, taken here and again in Refresh.
-    Current = ReadValue(interface22_0)
+    Current = ReadValue(Element)
   End Sub
 
   Overrides Sub Refresh()
     MyBase.Refresh()
-    Current = ReadValue(interface22_0)
+    Current = ReadValue(Element)
   End Sub
 
   ''' <summary>

@@ -66,9 +66,9 @@ Friend Class ScatterSampler
           End If
 
           Dim original As Double = Utilities.DataModelUtilities.UtilDataModelIO.GetDouble(element)
-          DataFileRules.RuleRegistry.OnValueChange.method_0(workingFile, element, original.ToString, value.ToString, True)
+          DataFileRules.RuleRegistry.OnValueChange.OnBeforeChange(workingFile, element, original.ToString, value.ToString, True)
           Utilities.DataModelUtilities.UtilDataModelIO.SetDouble(element, value)
-          s &= ParameterValueReader.smethod_0(dataFile, element, value) & vbTab
+          s &= ParameterValueReader.ConvertValue(dataFile, element, value) & vbTab
         Next
         s &= vbTab & vbTab
 
@@ -89,7 +89,7 @@ Friend Class ScatterSampler
               ' A row is written only if every target lies inside its capture window. An
               ' out-of-window value drops the row but has already updated Low and High.
               If value >= target.CaptureMin And value <= target.CaptureMax Then
-                s &= ParameterValueReader.smethod_0(dataFile, element, value) & vbTab
+                s &= ParameterValueReader.ConvertValue(dataFile, element, value) & vbTab
               Else
                 valid = False
               End If

@@ -56,13 +56,13 @@ Friend Class TimeGraphBuilder
             Dim segmentXPath As String = Replace(target.XPath, String.Format("[@TimeSegment='{0}']", segment), String.Format("[@TimeSegment='{0}']", i))
             Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(dataFile.Data, segmentXPath)
             If element IsNot Nothing Then
-              Dim fieldData = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.method_1(dataFile, element)
-              Dim str As String = fieldData.string_3
+              Dim fieldData = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildFieldFromItem(dataFile, element)
+              Dim str As String = fieldData.OverrideText
               ' An element whose presented text is non-empty and not numeric still gets a point,
               ' with height 0 and a blank table cell.
               If str = "" Or IsNumeric(str) Then
                 Dim numberFormat As String = ns41.frmGraph.smethod_6(target)
-                Dim value As Double = ParameterValueReader.smethod_0(dataFile, element, ResultTarget.ReadValue(element))
+                Dim value As Double = ParameterValueReader.ConvertValue(dataFile, element, ResultTarget.ReadValue(element))
                 Dim displayValue As String = value.ToString(numberFormat)
                 If Double.IsNaN(value) Or Double.IsInfinity(value) Then
                   value = 0
@@ -97,11 +97,11 @@ Friend Class TimeGraphBuilder
       Dim schemaName As String = Nothing
       For Each target As ResultTarget In targets
         If schemaName IsNot Nothing Then
-          If target.XSchemaNode(dataFile).method_0(target.XSchemaNode) = schemaName Then Continue For
+          If target.XSchemaNode(dataFile).GetUnitsText(target.XSchemaNode) = schemaName Then Continue For
           sameSchema = False
           Exit For
         End If
-        schemaName = target.XSchemaNode(dataFile).method_0(target.XSchemaNode)
+        schemaName = target.XSchemaNode(dataFile).GetUnitsText(target.XSchemaNode)
       Next
 
       For Each target As ResultTarget In targets
