@@ -61,7 +61,7 @@ Friend Class TimeGraphBuilder
               ' An element whose presented text is non-empty and not numeric still gets a point,
               ' with height 0 and a blank table cell.
               If str = "" Or IsNumeric(str) Then
-                Dim numberFormat As String = ns41.frmGraph.smethod_6(target)
+                Dim numberFormat As String = ns41.frmGraph.NumberFormatOf(target)
                 Dim value As Double = ParameterValueReader.ConvertValue(dataFile, element, ResultTarget.ReadValue(element))
                 Dim displayValue As String = value.ToString(numberFormat)
                 If Double.IsNaN(value) Or Double.IsInfinity(value) Then
@@ -92,7 +92,7 @@ Friend Class TimeGraphBuilder
       Next
 
       ' True only when every target resolves to the same schema name. The result is handed to
-      ' method_11 with the series.
+      ' ShowSeries with the series.
       Dim sameSchema As Boolean = True
       Dim schemaName As String = Nothing
       For Each target As ResultTarget In targets
@@ -129,7 +129,7 @@ Friend Class TimeGraphBuilder
         frm.Opacity = 0.6
       End If
       frm.Refresh()
-      frm.method_11(seriesList, graphType, sameSchema)
+      frm.ShowSeries(seriesList, graphType, sameSchema)
     Else
 
 
