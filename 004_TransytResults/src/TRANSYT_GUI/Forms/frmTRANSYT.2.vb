@@ -262,7 +262,7 @@ Partial Public Class frmTRANSYT
             Exit Sub
         End If
         frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(AnalysisForm), False, True, True)
-        UtilityRegistry.UtilUsageTracking.TrackUsage("X-Y Analyser form opened", Nothing, Nothing)
+        UtilityRegistry.UtilUsageTracking.TrackEvent("X-Y Analyser form opened", Nothing, Nothing)
 
     End Sub
 
@@ -286,7 +286,7 @@ Partial Public Class frmTRANSYT
             Exit Sub
         End If
         frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(frmCYOP), False, True, True)
-        UtilityRegistry.UtilUsageTracking.TrackUsage("CYOP form opened", Nothing, Nothing)
+        UtilityRegistry.UtilUsageTracking.TrackEvent("CYOP form opened", Nothing, Nothing)
 
     End Sub
 
