@@ -250,7 +250,7 @@ Friend Class frmReportConfigurator
     Private Sub HighlightExternalLayouts()
         Dim scenarios = DirectCast(Me.gdView.DataSource, SortableBindingList(Of LayoutEntry))
 
-        For Each layout In scenarios
+        For Each layout As LayoutEntry In scenarios
             If _reportConfiguratorLayoutManager.IsExternalLayout(layout.LayoutName) Then
                 Me.gdView.Rows(scenarios.IndexOf(layout)).DefaultCellStyle.BackColor = Color.FromArgb(255, 220, 240, 255)
             End If
@@ -321,7 +321,7 @@ Friend Class frmReportConfigurator
 
     Private Sub BuildSectionsTree()
         Select Case _dataFile.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value
-            Case MetaEnumTrafficModel.VissimSimulation, MetaEnumTrafficModel.VissimOptimisation
+            Case MetaEnumTrafficModel.VISSIM
                 AddSimulationSections()
             Case Else
                 AddAllSections()
@@ -669,7 +669,7 @@ Friend Class frmReportConfigurator
             End If
             If Not e.Node.Parent Is Nothing Then
                 If e.Node.Parent.Name = _dataFile.TransytData.Options.Reporting.ReportSections.ReportCustomGrids.Schema.Name Then
-                    AppManagers.GridLayoutManager.method_13(e.Node.Name)
+                    AppManagers.GridLayoutManager.ToggleUseInReports(e.Node.Name)
                     Exit Sub
                 ElseIf e.Node.Parent.Name = _dataFile.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConViews.Schema.Name Then
                     _viewsManager.ToggleUseInReports(e.Node.Name)

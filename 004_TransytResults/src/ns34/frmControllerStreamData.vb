@@ -257,7 +257,7 @@ Partial Friend Class frmControllerStreamData
 
 
         ' The link is shown only when the Properties section is visible in the report.
-        Me.lnkControllerProperties.Visible = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.dataFile, controllerStream.Properties)).VisibleInReport
+        Me.lnkControllerProperties.Visible = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, controllerStream.Properties)).VisibleInReport
 
         ' The offset and cycle time groups appear only in advanced mode.
         Me.grpOffsets.Visible = Me.dataFileTransyt.TransytData.Mode.AdvancedMode.Value
@@ -282,7 +282,7 @@ Partial Friend Class frmControllerStreamData
 
         ' Shows or hides the offsets tab according to whether the Offsets section is visible in
         ' the report.
-        Me.tabControlResultant(Me.tabResultantOffsets) = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me.dataFile, controllerStream.Offsets)).VisibleInReport
+        Me.tabControlResultant(Me.tabResultantOffsets) = (DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.dataFile, controllerStream.Offsets)).VisibleInReport
 
 
         'update sequence optimisation items.
@@ -569,7 +569,7 @@ Partial Friend Class frmControllerStreamData
             If Not controllerStream Is Nothing Then
                 ' The Properties node becomes the selection, and the default editor opens on the
                 ' first selected element.
-                Me.dataFile.SelectedItems.method_5(Me, controllerStream.Properties)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, controllerStream.Properties)
                 App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If
@@ -587,7 +587,7 @@ Partial Friend Class frmControllerStreamData
 
             If Not controllerStream Is Nothing Then
                 ' Same as the properties link, but selects the Optimisation node.
-                Me.dataFile.SelectedItems.method_5(Me, controllerStream.Optimisation)
+                Me.dataFile.SelectedItems.SetActiveDataNode(Me, controllerStream.Optimisation)
                 App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(dataFileTransyt, App.Common.AppHost2.SettingsFramework.DefaultEditor, dataFile.SelectedItems.FirstElement.DataNode, Nothing)
             End If
         End If

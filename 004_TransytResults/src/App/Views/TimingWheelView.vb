@@ -455,14 +455,14 @@ Public Class TimingWheelView
     End Sub
 
     Public Sub UpdateAnimationDial()
-        If Not Me.NetconDataTransyt.DataFileTransyt.method_25() Then
+        If Not Me.NetconDataTransyt.DataFileTransyt.UseEntryLaneSimulation() Then
             ' Line width is set to 3 for the dial and restored to the camera's normal width
             ' afterwards, so later lines are not drawn thick.
             GL.GLPushMatrix()
             GL.GLLineWidth(3)
 
             ' CInt rounds the animator's second to a whole value before it is placed on the wheel.
-            Me.timingWheelBegin.TimingWheelLine.CurrentStageTime = CInt(Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT(timingwheel.xControllerstream.CycleTime.Value).second)
+            Me.timingWheelBegin.TimingWheelLine.CurrentStageTime = CInt(Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeSignals(timingwheel.xControllerstream.CycleTime.Value).second)
             Me.timingWheelBegin.TimingWheelLine.Position = Me.timingwheel.GetPointOnCircle(Me.timingwheel.position.Value, Me.timingWheelBegin.TimingWheelLine.CurrentStageTime, TimingWheelRadius)
             DirectCast(Me.timingWheelBegin, DiagramElement).Render()
             GL.GLPopMatrix()

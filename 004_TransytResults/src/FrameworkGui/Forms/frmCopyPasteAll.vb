@@ -102,7 +102,7 @@ Public Class frmCopyPasteAll
         If Not Me.frmTemplateMDIChild_0 Is Nothing Then
             Dim str As String = ""
             For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-                str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0)
+                str = str & String.Concat("DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading)
                 str = str & vbCrLf & vbCrLf
                 ' Select each set and refresh before CopyData so the copy comes from that set.
                 dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
@@ -125,10 +125,10 @@ Public Class frmCopyPasteAll
         If Not Me.frmTemplateMDIChild_0 Is Nothing Then
             Dim numberOfTimeSegments As Integer = dataFile_0.TimeSegmentManager.NumberOfTimeSegments
             For i As Integer = 1 To numberOfTimeSegments
-                timeSegmentShortName_ = dataFile_0.TimeSegmentManager.method_1(i, False)
+                timeSegmentShortName_ = dataFile_0.TimeSegmentManager.FormatTimeSegment(i, False)
                 str = str & timeSegmentShortName_
                 str = str & vbCrLf & vbCrLf
-                dataFile_0.TimeSegmentManager.method_0(i)
+                dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(i)
                 dataFile_0.RaiseRefresh(True, Me)
                 str = str & Me.frmTemplateMDIChild_0.CopyData(True)
                 str = str & vbCrLf & vbCrLf & vbCrLf
@@ -146,7 +146,7 @@ Public Class frmCopyPasteAll
 
         Clipboard.SetText(Me.method_2())
         ' method_2 leaves the last time segment selected, so go back to segment 1.
-        dataFile_0.TimeSegmentManager.method_0(1)
+        dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
         dataFile_0.RaiseRefresh(True, Me)
     End Sub
 
@@ -186,7 +186,7 @@ Public Class frmCopyPasteAll
                         MsgBox(Localisation.Translator.Translate("Some or all data cannot be pasted because the number of rows is unexpected.  Make sure that the format of data being pasted is in exactly the same format as data originally copied from the screen."), MsgBoxStyle.Exclamation, Nothing)
                         Exit For
                     Else
-                        dataFile_0.TimeSegmentManager.method_0(i)
+                        dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(i)
                         dataFile_0.RaiseRefresh(True, Me)
                         Clipboard.SetText(text1)
                         Me.frmTemplateMDIChild_0.PasteData(True)
@@ -202,7 +202,7 @@ Public Class frmCopyPasteAll
             End Try
 
             ' Return to time segment 1 after pasting, even if the paste failed.
-            dataFile_0.TimeSegmentManager.method_0(1)
+            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
             dataFile_0.RaiseRefresh(True, Me)
         End If
     End Sub
@@ -221,7 +221,7 @@ Public Class frmCopyPasteAll
         Dim num2 As Integer = 0
         Dim collection_0 As List(Of List(Of String)) = New List(Of List(Of String))()
         For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.method_1(dataFile_0, iFrameworkDemandSet).string_0), vbCrLf & vbCrLf & vbCrLf)
+            Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
             dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
             dataFile_0.RaiseRefresh(False, Me)
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
@@ -357,14 +357,14 @@ Public Class frmCopyPasteAll
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
                     For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
-                        dataFile_0.DemandSetManager.method_23(iFrameworkDemandSet, False, False)
+                        dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
                         dataFile_0.RaiseRefresh(False, Me)
-                        AppState.StatusManager.method_2("Pasting.", True)
+                        AppState.StatusManager.ShowStatus("Pasting.", True)
                         ' Blocks for segments beyond NumberOfTimeSegments are read but not pasted.
                         If (collection_ <= dataFile_0.TimeSegmentManager.NumberOfTimeSegments) Then
-                            dataFile_0.TimeSegmentManager.method_0(collection_)
+                            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(collection_)
                             dataFile_0.RaiseRefresh(False, Me)
-                            AppState.StatusManager.method_2("Pasting...", True)
+                            AppState.StatusManager.ShowStatus("Pasting...", True)
                             Clipboard.SetText(dictionary_(iFrameworkDemandSet.Index.Value))
                             Me.frmTemplateMDIChild_0.PasteData(True)
                         End If
@@ -379,11 +379,11 @@ Public Class frmCopyPasteAll
             End Try
 
             ' Always return to time segment 1, whatever the outcome.
-            dataFile_0.TimeSegmentManager.method_0(1)
+            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
             dataFile_0.RaiseRefresh(True, Me)
         End If
 
-        AppState.StatusManager.method_1()
+        AppState.StatusManager.ResetStatus()
     End Sub
 
     Private Sub method_7(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -449,10 +449,10 @@ Public Class frmCopyPasteAll
             MsgBox(Localisation.Translator.Translate("The action you requested is not valid for the current screen or tab, or is not possible with the currently selected options."), MsgBoxStyle.Exclamation, My.Application.Info.Title)
         Else
             If Me.chkCopy.Checked Then
-                UtilityRegistry.UtilUsageTracking.vmethod_1("Copy all demand sets/time segments", Nothing, Nothing)
+                UtilityRegistry.UtilUsageTracking.TrackEvent("Copy all demand sets/time segments", Nothing, Nothing)
                 MsgBox(Localisation.Translator.Translate("Data has been copied to the clipboard."), MsgBoxStyle.Information, My.Application.Info.Title)
             ElseIf (Me.chkPaste.Checked) Then
-                UtilityRegistry.UtilUsageTracking.vmethod_1("Paste all demand sets/time segments", Nothing, Nothing)
+                UtilityRegistry.UtilUsageTracking.TrackEvent("Paste all demand sets/time segments", Nothing, Nothing)
             End If
             MyBase.Close()
         End If

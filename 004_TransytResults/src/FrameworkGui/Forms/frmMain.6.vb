@@ -84,7 +84,7 @@ Partial Public Class frmMain
         ' selection is then set again to the new current set.
         If wasFocused AndAlso (Me._currentFile.SelectedItems.FirstElement IsNot Nothing) AndAlso Me._currentFile.SelectedItems.FirstElement.DataNode.Schema.Name = "AnalysisSet" Then
             'This is very inefficient, but we don';t have a better way to force the selected items to be reset
-            Me._currentFile.SelectedItems.method_5(Me, Me._currentFile.AnalysisSetManager.CurrentDataSet)
+            Me._currentFile.SelectedItems.SetActiveDataNode(Me, Me._currentFile.AnalysisSetManager.CurrentDataSet)
         End If
     End Sub
 
@@ -100,7 +100,7 @@ Partial Public Class frmMain
 
             Dim analysissets = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkAnalysisSet)(Me._currentFile.Data.AnalysisSets.AnalysisSet, Nothing)
             For Each ds As IFrameworkAnalysisSet In analysissets
-                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._currentFile, ds).string_0
+                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._currentFile, ds).Heading
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))
             Next
 
@@ -123,7 +123,7 @@ Partial Public Class frmMain
 
             Dim demandSets = DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(Me._currentFile.Data.DemandSets.DemandSet, Nothing)
             For Each ds As IFrameworkDemandSet In demandSets
-                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.method_1(Me._currentFile, ds).string_0
+                Dim description As String = PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me._currentFile, ds).Heading
                 entries.Add(New Tuple(Of String, Object, ColourDataItem)(description, ds, ds.Colour))
             Next
 
@@ -163,7 +163,7 @@ Partial Public Class frmMain
         ' selection is then set again to the new current set.
         If wasFocused AndAlso (Me._currentFile.SelectedItems.FirstElement IsNot Nothing) AndAlso Me._currentFile.SelectedItems.FirstElement.DataNode.Schema.Name = "DemandSet" Then
             'This is very inefficient, but we don';t have a better way to force the selected items to be reset
-            Me._currentFile.SelectedItems.method_5(Me, Me._currentFile.DemandSetManager.CurrentDataSet)
+            Me._currentFile.SelectedItems.SetActiveDataNode(Me, Me._currentFile.DemandSetManager.CurrentDataSet)
         End If
     End Sub
 
@@ -316,8 +316,8 @@ Partial Public Class frmMain
             ' The loop includes NumberOfTimeSegments itself. Only indexes for which vmethod_0
             ' returns True are listed.
             For i As Integer = 0 To Me._currentFile.TimeSegmentManager.NumberOfTimeSegments
-                If Me._currentFile.TimeSegmentManager.vmethod_0(i) Then
-                    Dim name As String = String.Format(Translator.Translate("Time Segment ({0})"), Me._currentFile.TimeSegmentManager.method_1(i, False))
+                If Me._currentFile.TimeSegmentManager.ShouldShowSegment(i) Then
+                    Dim name As String = String.Format(Translator.Translate("Time Segment ({0})"), Me._currentFile.TimeSegmentManager.FormatTimeSegment(i, False))
                     ' The tag is the segment index as an Integer, with no colour. It is matched
                     ' against CurrentTimeSegment in PopulateDropDown and read back as an Integer
                     ' on selection.
@@ -340,7 +340,7 @@ Partial Public Class frmMain
             Dim aaa As Integer = tsi.Tag
             ' Picking the segment that is already current raises no refresh.
             If Not aaa = Me._currentFile.TimeSegmentManager.CurrentTimeSegment Then
-                Me._currentFile.TimeSegmentManager.method_0(aaa)
+                Me._currentFile.TimeSegmentManager.SetCurrentTimeSegment(aaa)
                 Me._currentFile.RaiseRefresh(True, Me)
             End If
         End If
@@ -356,7 +356,7 @@ Partial Public Class frmMain
     Private Sub OpenWindowManager(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCloseAll.Click
         ' Throws when no file is open.
         If Me.CurrentFile Is Nothing Then Throw New Exception("No current file")
-        AppManagers.WindowManagerManager.method_0(CurrentFile).method_17(Nothing)
+        AppManagers.WindowManagerManager.GetWindowManager(CurrentFile).CloseWindowsOfType(Nothing)
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -465,7 +465,7 @@ Partial Public Class frmMain
 
     Private Sub ResetStatus(ByVal sender As Object, ByVal e As EventArgs) Handles _dockingHost.MdiChildActivate
         Me.RefreshAllState()
-        AppState.StatusManager.method_1()
+        AppState.StatusManager.ResetStatus()
     End Sub
 
     Private Sub RunPendingUpdate(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAuditTrail.Click

@@ -24,8 +24,8 @@ Namespace TRANSYT_GUI.Utilities
         End Sub
 
         Protected Overrides Sub ReloadLayouts()
-            If Not App.Managers.AppManagers.GridLayoutManager Is Nothing Then App.Managers.AppManagers.GridLayoutManager.Load_Layouts()
-            If Not App.Startup.AppState.ReportConfiguratorLayoutManager Is Nothing Then App.Startup.AppState.ReportConfiguratorLayoutManager.Load_Layouts()
+            If Not App.Managers.AppManagers.GridLayoutManager Is Nothing Then App.Managers.AppManagers.GridLayoutManager.LoadLayouts()
+            If Not App.Startup.AppState.ReportConfiguratorLayoutManager Is Nothing Then App.Startup.AppState.ReportConfiguratorLayoutManager.LoadLayouts()
         End Sub
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
@@ -166,7 +166,7 @@ Namespace TRANSYT_GUI.Utilities
         ''' <returns></returns>
         ''' <remarks></remarks>
         Private Function shouldCopyProperty(ByVal prop As Configuration.SettingsProperty) As Boolean
-            For Each val In prop.Attributes.Values
+            For Each val As Object In prop.Attributes.Values
                 If TypeOf (val) Is Framework.Utilities.App_Options.ImportFromExternal Then
                     Return True
                 End If

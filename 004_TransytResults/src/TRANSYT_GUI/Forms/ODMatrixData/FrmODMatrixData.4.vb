@@ -137,7 +137,7 @@ Partial Public Class frmODMatrixData
          dmJourneyTime._useDefaultFont = False
          dmJourneyTime._defaultFontSize = TrackBar1.Value
          dmJourneyTime._rowHeightFactor = 1.0
-         dmJourneyTime.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Average, MarkerStyle.Average, False)
+         dmJourneyTime.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.HideTotals, MarkerStyle.HideTotals, False)
       Else
          ' The grid is only rebuilt while its tab is selected. Otherwise it is just disabled.
          dmJourneyTime.Enabled = False
@@ -202,7 +202,7 @@ Partial Public Class frmODMatrixData
          dmJourneyDist._defaultFontSize = TrackBar1.Value
          dmJourneyDist._rowHeightFactor = 1.0
          ' The grid takes its decimal places from TrackBar1, the same as the journey time grid.
-         dmJourneyDist.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.Average, MarkerStyle.Average, False)
+         dmJourneyDist.ApplyMatrixData(indices, flows, 8, "22222", MarkerStyle.HideTotals, MarkerStyle.HideTotals, False)
       Else
          dmJourneyDist.Enabled = False
       End If

@@ -456,7 +456,7 @@ Partial Public Class frmODMatrixData
             ' Rebuilt first so that tabControlFlows.SelectedTab below is one of the current tabs.
             RebuildFlowTabs()
 
-            Dim streams As List(Of String) = ReservedPlaceholder.ODMatrix_Display_GetInputFlowStreams(matrix)
+            Dim streams As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
             ' Rows and columns use this one sorted list, so the grid is square. Row i is origin i
             ' and column i is destination i.
             streams.Sort(AppState.Comparer)
@@ -468,12 +468,12 @@ Partial Public Class frmODMatrixData
             Select Case tabControlFlows.SelectedTab.Name 'which flow/journey time are we on
                 Case tabFlowsCars.Name
                     Select Case dataFileTransyt.UnitManager.TrafficInput.FlowType
-                        Case FlagState.PCU
+                        Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
                             tabResultantFlows = builder.BuildNestedDictionary(
                                 matrix.FlowMatrix.Flowelements,
                                 AddressOf _resultantFlowsHelper.GetFromToLocations,
                                 AddressOf _resultantFlowsHelper.GetFixedPcuFlow)
-                        Case FlagState.Vehicles
+                        Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
                             tabResultantFlows = builder.BuildNestedDictionary(
                                 matrix.FlowMatrix.Flowelements,
                                 AddressOf _resultantFlowsHelper.GetFromToLocations,
@@ -558,7 +558,7 @@ Partial Public Class frmODMatrixData
 
             ' Built and sorted the same way as the input flows, so both grids list locations in
             ' the same order.
-            Dim nodes As List(Of String) = ReservedPlaceholder.ODMatrix_Display_GetInputFlowStreams(matrix)
+            Dim nodes As List(Of String) = ReservedPlaceholder.GetMatrixFlowHeaders(matrix)
             nodes.Sort(AppState.Comparer)
 
             Dim allFlowContainers As Dictionary(Of String, Dictionary(Of String, Object))
@@ -576,8 +576,8 @@ Partial Public Class frmODMatrixData
                 flowResults,
                 8,
                 "22222",
-                MarkerStyle.Custom,
-                MarkerStyle.Custom,
+                MarkerStyle.Sum,
+                MarkerStyle.Sum,
                 True,
                 AddressOf FormatFlowTotal)
         Else
