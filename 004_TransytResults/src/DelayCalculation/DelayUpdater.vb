@@ -13,7 +13,7 @@ Namespace DelayCalculation
         ''' </summary>
         Public Shared Sub ApplyLaneDelay(ByVal simStep As SimulationStep, ByVal movingVehicle As Vehicle, ByVal targetLane As Lane, Optional ByVal recordDelay As Boolean = True)
             Dim delay As AverageDelayPerVeh = New AverageDelayPerVeh((simStep.Time - movingVehicle.LastTimeStep.Time).second, Kind.Seconds)
-            targetLane.Timesegments(movingVehicle.LastTimeStep.TimeSegment).AddDelayPerArr(delay, simStep.Trial, recordDelay)
+            targetLane.Timesegments(movingVehicle.LastTimeStep.TimeSegment).AccumulateDelayPerArrival(delay, simStep.Trial, recordDelay)
         End Sub
 
         ''' <summary>
