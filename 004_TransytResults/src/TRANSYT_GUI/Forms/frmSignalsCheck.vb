@@ -5,7 +5,7 @@ Imports App.Common
 Imports App.FileLoading
 
 Namespace TRANSYT_GUI.Forms
-Public Class frmSignalsCheck
+Partial Public Class frmSignalsCheck
     Private Partial Class SignalGroup
         Public SourceStream, DestinationStream As TRANSYTDataModel.TRANSYTData.TrafficStream
         Public LaneFlows As List(Of LaneQueueTracker)
