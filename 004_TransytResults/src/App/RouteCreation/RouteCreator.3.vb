@@ -61,5 +61,38 @@ Partial Friend Class RouteCreator
 
     End Function
 
+    ''' <summary>
+    ''' Appends the selected links and traffic streams to the collection with the given ID, each
+    ''' once: links by ID, traffic streams by their arm/stream ID. Other selected items are
+    ''' passed over, and an unknown collection ID adds nothing.
+    ''' </summary>
+    Public Shared Sub AddSelectionToCollection(ByVal dataFileTransyt As DataFileTransyt, ByVal collectionId As String)
+
+        Dim collection As TRANSYTDataModel.TRANSYTData.Collection = dataFileTransyt.TransytData.Network.Collections.Collections.FirstOrDefault(Function(c) c.UniqueID.Value = collectionId)
+        If collection Is Nothing Then Exit Sub
+
+        Dim items As List(Of String) = collection.CollectionItems.ValueCsv
+        Dim added As Integer = 0
+        For Each element As ActiveDataNavigation.ActiveElement In dataFileTransyt.SelectedItems.ActiveDataItems
+            If Not element.Alive Then Continue For
+            Dim itemId As String = Nothing
+            If TypeOf element.DataNode Is TRANSYTDataModel.TRANSYTData.Link Then
+                itemId = DirectCast(element.DataNode, TRANSYTDataModel.TRANSYTData.Link).UniqueID.Value
+            ElseIf TypeOf element.DataNode Is TRANSYTDataModel.TRANSYTData.TrafficStream Then
+                itemId = DirectCast(element.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream).DisplayID.ToString()
+            End If
+            If itemId IsNot Nothing AndAlso Not items.Contains(itemId) Then
+                items.Add(itemId)
+                added += 1
+            End If
+        Next
+        If added = 0 Then Exit Sub
+
+        AuditTrail.EventLogHelper.LogEvent(dataFileTransyt, String.Format(Translator.Translate("Add Selection To Collection {0}"), collectionId), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
+        collection.CollectionItems.ValueCsv = items
+        dataFileTransyt.RaiseRefresh(True, Nothing)
+
+    End Sub
+
 End Class
 End Namespace
