@@ -37,10 +37,10 @@ Namespace Animation
             SourceTrafficStream = sourceTrafficStreamIn
             VehicleId = CStr(vehicleIn.Id)
             ' Path and link ids are read now, so the event keeps the route as it was at this time.
-            PathId = vehicleIn.Traverser.Path.Id
+            PathId = vehicleIn.Traverser.Path.Label
             PathName = vehicleIn.Traverser.Path.Name
-            StartLinkId = vehicleIn.Traverser.Path.StartLink.Id
-            EndLinkId = vehicleIn.Traverser.Path.EndLink.Id
+            StartLinkId = vehicleIn.Traverser.Path.StartLocation.Name
+            EndLinkId = vehicleIn.Traverser.Path.EndLocation.Name
             BackOfQueuePcu = queue.BackOfQueue.pcu.value
         End Sub
         Public Overrides Function ToString() As String

@@ -162,13 +162,13 @@ Class SimulationRunner
                     With CType([ev], SignalEvent)
                         Select Case ._type
                             Case StateD.actualGreenBegins
-                                ._itemWithSignals.Signals.StartActualGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Activate(simulationRun, ve)
                             Case StateD.effectiveGreenBegins
-                                ._itemWithSignals.Signals.StartEffectiveGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Block(simulationRun, ve)
                             Case StateD.actualGreenEnds
-                                ._itemWithSignals.Signals.EndActualGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Deactivate(simulationRun, ve)
                             Case StateD.effectiveGreenEnds
-                                ._itemWithSignals.Signals.EndEffectiveGreen(simulationRun, ve)
+                                ._itemWithSignals.Signals.Unblock(simulationRun, ve)
                             Case Else
                                 Throw New Exception("Unknown Pedestrian Event Type")
                         End Select
@@ -202,8 +202,8 @@ Class SimulationRunner
                                 ' segment. An event at 1,830.000001 s has timeIndex 30 and slot 0.
                                 ' CInt rounds, so a segment length that is not a whole multiple of
                                 ' the interval gives a rounded slot count.
-                                Dim numSegmentsInALightCycle As Integer = CInt(simulationRun.Options.TimeSegmentLength / simulationRun.Options.captureInterval)
-                                Dim timeIndex As Integer = CInt(Math.Floor(ve.Time / simulationRun.Options.captureInterval))
+                                Dim numSegmentsInALightCycle As Integer = CInt(Duration.Divide(simulationRun.Options.TimeSegmentLength, simulationRun.Options.captureInterval))
+                                Dim timeIndex As Integer = CInt(Math.Floor(Duration.Divide(ve.Time, simulationRun.Options.captureInterval)))
                                 Dim timeIndexInCurrentLightCycle = timeIndex Mod numSegmentsInALightCycle
                                 For Each ts In roadNetwork.TrafficStreams
                                     ts.UpdateFlows(simulationRun, ve, timeIndexInCurrentLightCycle)

@@ -163,7 +163,7 @@ Namespace PerformanceCalculation
             If Not optimise Then
                 networkSet.ComputeTotalFlow(0.0, False)
             Else
-                Dim properties = UtilityRegistry.UtilUsageTracking.JsonPropertiesDictionary()
+                Dim properties = UtilityRegistry.UtilUsageTracking.GetDefaultProperties()
                 properties(FrameworkGui.Utilities.TelemetryProperty.Run_TrafficModel) =
                     dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value.ToString()
                 properties(FrameworkGui.Utilities.TelemetryProperty.Run_Type) = "Optimisation"
@@ -237,7 +237,7 @@ Namespace PerformanceCalculation
         ''' <param name="pFprogress"></param>
         Public Shared Sub RunEvaluation(dataFileTransyt As DataFileTransyt, pFprogress As IWorkerBase)
             ' Property holder for future tracking
-            Dim properties = UtilityRegistry.UtilUsageTracking.JsonPropertiesDictionary()
+            Dim properties = UtilityRegistry.UtilUsageTracking.GetDefaultProperties()
             ' Model Run with no Optimisation.     - Can be either a formal evaluation run of the model,
             '  - or a parameter that is being modified to create a response curve (evaluation by definition!)
 

@@ -133,11 +133,11 @@ Friend Class TransytAnalysisRunner
             ' Logged in every mode before deciding how to report.
             App.Common.AppHost2.ElvitroApplication.Log.LogException(excep, False)
             If silentIn = True Then
-                App.FileLoading.Logger.LogMessage("TRANSYT ANALYSIS ERROR - " & ErrMsg)
+                App.FileLoading.Logger.Log("TRANSYT ANALYSIS ERROR - " & ErrMsg)
 
             Else
                 If (TypeOf excep Is Aimsun.Session.ModelException) Then
-                    App.FileLoading.Logger.LogMessage("TRANSYT ANALYSIS ERROR - " & ErrMsg)
+                    App.FileLoading.Logger.Log("TRANSYT ANALYSIS ERROR - " & ErrMsg)
                     MsgBox(ErrMsg, MsgBoxStyle.Critical, Translator.Translate("TRANSYT Error"))
                 Else
                     Throw New Exception("TRANSYT Analysis Error", excep)
@@ -179,14 +179,14 @@ Friend Class TransytAnalysisRunner
         ' One timestamp, in the current culture's format, is shared by all results of this run.
         Dim formattedDateString As String = Time.ToString()
         For Each NetworkResult In transytDataFile.TransytData.Network.NetworkResultss
-            NetworkResult.AnalysisSetUsed.Value = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetAnalysisSetDescription(transytDataFile, transytDataFile.AnalysisSetManager.CurrentDataSet)
+            NetworkResult.AnalysisSetUsed.Value = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(transytDataFile, transytDataFile.AnalysisSetManager.CurrentDataSet).Heading
             NetworkResult.RunStartTime.Value = formattedDateString
             NetworkResult.RunFinishTime.Value = "RUN FAILED"
             NetworkResult.RunDuration.Value = 0
         Next
         For Each CollectionIn As TRANSYTDataModel.TRANSYTData.Collection In transytDataFile.TransytData.Network.Collections.Collections
             For Each CollectionResult In CollectionIn.Resultss
-                CollectionResult.AnalysisSetUsed.Value = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetAnalysisSetDescription(transytDataFile, transytDataFile.AnalysisSetManager.CurrentDataSet)
+                CollectionResult.AnalysisSetUsed.Value = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(transytDataFile, transytDataFile.AnalysisSetManager.CurrentDataSet).Heading
                 CollectionResult.RunStartTime.Value = formattedDateString
                 CollectionResult.RunFinishTime.Value = "RUN FAILED"
                 CollectionResult.RunDuration.Value = 0
