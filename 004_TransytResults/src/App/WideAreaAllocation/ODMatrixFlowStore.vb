@@ -30,6 +30,15 @@ Namespace App.WideAreaAllocation
             Return False
         End Function
 
+        ''' <summary>
+        ''' The stored paths and flows hold one state of the data; any change may alter them, so
+        ''' every OD combination is dropped.
+        ''' </summary>
+        Public Sub Clear()
+            _paths.Clear()
+            _flows.Clear()
+        End Sub
+
     End Class
 
 End Namespace

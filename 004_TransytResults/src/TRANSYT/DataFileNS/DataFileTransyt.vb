@@ -454,8 +454,8 @@ Partial Public Class DataFileTransyt
     End Sub
 
     Public Overrides Function RequiresRefresh(ByVal node As Core.IHierarchyNode, ByVal value As Object) As Boolean
-        ' The assignment data store is updated on every call, before the node is examined.
-        AssignmentDataStore.method_1(TransytData)
+        ' The assignment data store is cleared on every call, before the node is examined.
+        AssignmentDataStore.Clear()
         'Check if a attribute should be treated as ignored rather than changed
         Dim ignored As Boolean = False
         If node.Schema.Name = "ID" _

@@ -138,7 +138,7 @@ Namespace TRANSYT.ImportExport
                 newFile.DemandSetManager.EnableEnablingAndDisabling = False
                 newFile.AnalysisSetManager.EnableEnablingAndDisabling = False
                 For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetDataSets()
-                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Adding Analysis Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Adding Analysis Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(newFile, currentAnalysisSet).Heading), True)
                     ' Re-applied on every pass so each set is selected with the widened segment
                     ' count.
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
@@ -149,14 +149,14 @@ Namespace TRANSYT.ImportExport
                 Next
 
                 For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDataSets()
-                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Adding Demand Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Adding Demand Set '{0}'"), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(newFile, currentDemandSet).Heading), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.DemandSetManager.SelectDemandSet(currentDemandSet, True, False)
                     UpdateDocumentFromDictionary(newFile, updateList, True, True)
                 Next
 
                 For Each currentAnalysisSet As IFrameworkAnalysisSet In newFile.AnalysisSetManager.GetDataSets()
-                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing Analysis Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentAnalysisSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing Analysis Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(newFile, currentAnalysisSet).Heading), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.AnalysisSetManager.SelectAnalysisSet(currentAnalysisSet, False, False)
                     tableLoader.SaveFile(newFile)
@@ -172,7 +172,7 @@ Namespace TRANSYT.ImportExport
                 Next
 
                 For Each currentDemandSet As IFrameworkDemandSet In newFile.DemandSetManager.GetDataSets()
-                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing Demand Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.GetName(newFile, currentDemandSet)), True)
+                    AppState.StatusManager.ShowStatus(String.Format(Translator.Translate("Importing Demand Set '{0}' Data"), PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(newFile, currentDemandSet).Heading), True)
                     newFile.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = numberOfTimeSegments
                     newFile.DemandSetManager.SelectDemandSet(currentDemandSet, True, False)
                     tableLoader.ValidateFile(newFile)

@@ -253,5 +253,14 @@ Public Class PathSegmentsPathSegmentSourcesSource
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Flowss.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
+
+    ''' <summary>
+    ''' The flows of one time segment, or Nothing when the source has none for it.
+    ''' </summary>
+    Default Public ReadOnly Property getFlowsObj(ByVal timeSegment As Integer) As TransytResults.PathSegmentFlows
+        Get
+            Return Flowss(timeSegment)
+        End Get
+    End Property
 End Class
 End Namespace

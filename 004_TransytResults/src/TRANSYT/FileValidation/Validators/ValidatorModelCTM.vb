@@ -156,7 +156,7 @@ Public Class ValidatorModelCTM
 
         ' Check for the whole number of cells for the link
         Dim resolution As Double = 1.0 / dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.Resolution.Value
-        checkForWholeNumberCells(listOfFailures, dataFileTransyt, linkItem, PresentationRulesProvider.SectionPresentationStyleRules.getInputDataModel(dataFileTransyt, linkItem).Xname, linkItem.Length.Value, resolution)
+        checkForWholeNumberCells(listOfFailures, dataFileTransyt, linkItem, PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFileTransyt, linkItem).Heading, linkItem.Length.Value, resolution)
 
         Dim vehicularXnodeMaxSpeed As Speed
         If linkItem.Sources.Sources.Count > 0 Then
