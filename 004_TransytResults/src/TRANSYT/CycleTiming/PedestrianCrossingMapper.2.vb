@@ -1,0 +1,60 @@
+Imports TRANSYTDataModel
+Imports TransytResults
+
+Namespace Transyt.CycleTiming
+    Partial Friend Class PedestrianCrossingMapper
+
+        ''' <summary>
+        ''' Joins the sides of one crossing. A side is one kerb: its exit link takes the pedestrians
+        ''' who entered at the crossing's other sides, at the crossing's cruise time and speed; its
+        ''' entry link takes the pedestrians leaving every side that a connector joins to it (the
+        ''' "crossing:side" keys of the lookup), at that connector's cruise time and speed. Link
+        ''' sources set before are replaced.
+        ''' </summary>
+        Private Shared Sub SetupCrossing(ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt, ByVal ped_crossing As TRANSYTData.PedestrianCrossing, ByVal crossing_connector_dictionary As Dictionary(Of String, Dictionary(Of String, TRANSYTData.PedestrianCrossingConnector)))
+            For Each side As TRANSYTData.Side In ped_crossing.Sides
+
+                For Each oldSource In New List(Of SourceItem3)(side.ExitLink.Sources.Sources)
+                    If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link Then side.ExitLink.Sources.Sources.Remove(oldSource)
+                Next
+                For Each otherSide As TRANSYTData.Side In ped_crossing.Sides
+                    If otherSide Is side Then Continue For
+                    Dim exitSource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem3)(data_file, side.ExitLink.Sources, True, False)
+                    exitSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
+                    exitSource.SourceLink.Value = otherSide.EntryLink.UniqueID.Value
+                    exitSource.SourceTrafficStream.Value = ""
+                    exitSource.CruiseTime.Value = ped_crossing.CruiseTime.Value
+                    exitSource.CruiseSpeed.Value = ped_crossing.CruiseSpeed.Value
+                Next
+
+                For Each oldSource In New List(Of SourceItem2)(side.EntryLink.Sources.Sources)
+                    If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link Then side.EntryLink.Sources.Sources.Remove(oldSource)
+                Next
+                Dim sideKey As String = side.DisplayID.ToString()
+                If Not crossing_connector_dictionary.ContainsKey(sideKey) Then Continue For
+                For Each joined As KeyValuePair(Of String, TRANSYTData.PedestrianCrossingConnector) In crossing_connector_dictionary(sideKey)
+                    Dim joinedSide As TRANSYTData.Side = FindSide(data_file, joined.Key)
+                    If joinedSide Is Nothing Then Continue For
+                    Dim entrySource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem2)(data_file, side.EntryLink.Sources, True, False)
+                    entrySource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
+                    entrySource.SourceLink.Value = joinedSide.ExitLink.UniqueID.Value
+                    entrySource.SourceTrafficStream.Value = ""
+                    entrySource.CruiseTime.Value = joined.Value.CruiseTime.Value
+                    entrySource.CruiseSpeed.Value = joined.Value.CruiseSpeed.Value
+                Next
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The crossing side whose "crossing:side" ID is given, or Nothing.
+        ''' </summary>
+        Private Shared Function FindSide(ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt, ByVal sideKey As String) As TRANSYTData.Side
+            For Each ped_crossing As TRANSYTData.PedestrianCrossing In data_file.TransytData.Network.PedestrianCrossings.PedestrianCrossings
+                For Each side As TRANSYTData.Side In ped_crossing.Sides
+                    If side.DisplayID.ToString() = sideKey Then Return side
+                Next
+            Next
+            Return Nothing
+        End Function
+    End Class
+End Namespace
