@@ -45,5 +45,35 @@ Namespace TransytDiagram
             SetConvertOldFileToNewFormatAsConvertedAndClearInterrupt(diagramData)
         End Sub
 
+        ''' <summary>
+        ''' Gives every link a straight line from its start node to its end node. A link missing
+        ''' one of its nodes reaches out from the other one, its own length long, on the side the
+        ''' layout says it approaches from.
+        ''' </summary>
+        Public Shared Sub PlaceLinks(ByVal diagramData As TransytDiagramData, ByVal layout As LayoutBase)
+            For Each link As DiagramLink In diagramData.WorldTransyt.Links
+                Dim reach As Double = Math.Max(link.xDataNodeItemLink.Length.Value.metre, 50.0)
+                Dim startPoint As Framework.GenericClasses.Geometry.Vector3D
+                Dim endPoint As Framework.GenericClasses.Geometry.Vector3D
+                If link.EndTrafficNode IsNot Nothing Then
+                    endPoint = New Framework.GenericClasses.Geometry.Vector3D(link.EndTrafficNode.Position.RawValue)
+                    If link.StartTrafficNode IsNot Nothing AndAlso link.StartTrafficNode IsNot link.EndTrafficNode Then
+                        startPoint = New Framework.GenericClasses.Geometry.Vector3D(link.StartTrafficNode.Position.RawValue)
+                    Else
+                        startPoint = endPoint + layout.GetApproachVector(link) * reach
+                    End If
+                ElseIf link.StartTrafficNode IsNot Nothing Then
+                    startPoint = New Framework.GenericClasses.Geometry.Vector3D(link.StartTrafficNode.Position.RawValue)
+                    endPoint = startPoint - layout.GetApproachVector(link) * reach
+                Else
+                    Continue For
+                End If
+                link.line.StartBend.Position.RawValue = startPoint
+                link.line.StartBend.Position.SnapAndCommit()
+                link.line.EndBend.Position.RawValue = endPoint
+                link.line.EndBend.Position.SnapAndCommit()
+            Next
+        End Sub
+
     End Class
 End Namespace

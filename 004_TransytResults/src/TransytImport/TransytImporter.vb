@@ -119,7 +119,7 @@ Namespace TransytImport
             ' downstream end nodes. Neighbours at (0,0) and (100,200) give (50,100). Nodes placed
             ' earlier in this same pass feed their new position into later estimates.
             For Each diagramWorldNode As TransytDiagram.TrafficNodeDiagram In _dataFile.DiagramDataTransyt.WorldTransyt.TrafficNodes
-                If _dataFile.DiagramDataTransyt.WorldTransyt.method_3(diagramWorldNode.ID) Is Nothing Then
+                If _dataFile.DiagramDataTransyt.WorldTransyt.FindControllerStream(diagramWorldNode.ID) Is Nothing Then
                     ' traffic node was not presisted, must attempt estimation of location
                     Dim average As New Vector3D(0, 0, 0)
                     Dim values As Integer = 0
@@ -162,16 +162,16 @@ Namespace TransytImport
             ' Unplaced nodes are positioned before the layout runs, so it starts from estimated
             ' coordinates.
             EstimateTrafficNodePositions()
-            TransytDiagram.DiagramStateHelper.smethod_3(_dataFile.DiagramDataTransyt, layout)
-            TransytDiagram.DiagramStateHelper.smethod_5(_dataFile.DiagramDataTransyt, layout)
+            TransytDiagram.DiagramStateHelper.PlaceLinks(_dataFile.DiagramDataTransyt, layout)
+            TransytDiagram.DiagramStateHelper.AutolinkAllElements(_dataFile.DiagramDataTransyt)
 
             ' At most one movement flag is true. A direction other than the three shown leaves all
             ' three false.
             For Each Link As TransytDiagram.DiagramLink In _dataFile.DiagramDataTransyt.WorldTransyt.Links
-                Dim direction As TransytDiagram.MovementDirection = layout.method_2(Link)
-                Link.xDataNodeItemLink.Netcon.LeftUserMovement.Value = direction = TransytDiagram.MovementDirection.const_0
-                Link.xDataNodeItemLink.Netcon.AheadUserMovement.Value = direction = TransytDiagram.MovementDirection.const_1
-                Link.xDataNodeItemLink.Netcon.RightUserMovement.Value = direction = TransytDiagram.MovementDirection.const_2
+                Dim direction As TransytDiagram.MovementDirection = layout.GetMovementDirection(Link)
+                Link.xDataNodeItemLink.Netcon.LeftUserMovement.Value = direction = TransytDiagram.MovementDirection.Left
+                Link.xDataNodeItemLink.Netcon.AheadUserMovement.Value = direction = TransytDiagram.MovementDirection.Ahead
+                Link.xDataNodeItemLink.Netcon.RightUserMovement.Value = direction = TransytDiagram.MovementDirection.Right
             Next
 
         End Sub
