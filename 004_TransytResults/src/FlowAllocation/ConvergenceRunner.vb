@@ -59,7 +59,7 @@ Namespace FlowAllocation
 
                 ' Measured across all items of the pass, as the largest single cell change.
                 convergence = Me.CompareMatrices(previousFlows, _flowSource.FlowValues)
-                App.Common.AppState.StatusManager.method_2(Localisation.Translator.Translate(String.Concat(New String() {"Convergence Factor:", CStr(CSng(convergence)), ", Steps remaining:", CStr(iteration), "/", CStr(MaxIterations)})), True)
+                App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate(String.Concat(New String() {"Convergence Factor:", CStr(CSng(convergence)), ", Steps remaining:", CStr(iteration), "/", CStr(MaxIterations)})), True)
                 If convergence < ConvergenceThreshold Then
                     Exit Do
                 End If
@@ -144,7 +144,7 @@ Namespace FlowAllocation
                 ' The whole matrix is stored once per pass. Every cell is computed from the
                 ' previous pass's values.
                 _flowSource.SetFlowValues(newFlows)
-                App.Common.AppState.StatusManager.method_2(Localisation.Translator.Translate(String.Concat(New String() {"Convergence Factor:", CStr(CSng(convergence)), ", Steps remaining:", CStr(iteration), "/", CStr(MaxIterations)})), True)
+                App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate(String.Concat(New String() {"Convergence Factor:", CStr(CSng(convergence)), ", Steps remaining:", CStr(iteration), "/", CStr(MaxIterations)})), True)
                 If convergence < ConvergenceThreshold Then
                     Exit Do
                 End If

@@ -555,10 +555,10 @@ Module GraphFactory
         End If
 
         '---- Use x schema node to work out the decimal places to round the value to.
-        Dim DPX As Double = XParameterIn.XSchemaNode(dataFileIn).RoundValue(variableX, dataFileIn, VariableXValue)
+        Dim DPX As Double = XParameterIn.XSchemaNode(dataFileIn).ToDisplayValue(variableX, dataFileIn, VariableXValue)
         ' Each value is rounded by its own schema node, so X and Y can keep different decimal
         ' places.
-        Dim DPY As Double = YParameterIn.XSchemaNode(dataFileIn).RoundValue(variableY, dataFileIn, variableYValue)
+        Dim DPY As Double = YParameterIn.XSchemaNode(dataFileIn).ToDisplayValue(variableY, dataFileIn, variableYValue)
 
         ' Labels use the node's number format when present, else the application default, as
         ' GetNumberFormat does.

@@ -212,9 +212,6 @@ Namespace LaneSimulationUi
                 LinkPhase += linkPhases.ElementAtOrDefault(j).Id
             Next
 
-            Dim linkPresentationStyleRule = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.GetLinkPresentationStyleRule(Me.CurrentDataFile, link)
-            Dim Direction = linkPresentationStyleRule.Direction
-
             Dim LinkText As String = ""
 
             If link.IsMinorShared.Value = True Then
