@@ -19,6 +19,7 @@ Namespace FlowAllocation2
         Private pathItemsIn As List(Of ODMatrixPathItem)
         Private flowIn As FlowSet
         Private isMultipleRoadsScenario As Boolean
+        Private timeSegmentIn As Integer
         Protected ReadOnly _odMatrixPath As ODMatrixPathsPath
 
         Public Property Origin As Location Implements IPathAllocation.Origin
@@ -91,6 +92,16 @@ Namespace FlowAllocation2
             If pathIn Is Nothing Then Throw New ArgumentNullException("pathIn")
             Me._odMatrixPath = pathIn
             pathItemsIn = New List(Of ODMatrixPathItem)()
+            timeSegmentIn = timesegment
+        End Sub
+
+        ''' <summary>
+        ''' Starts the path with no flow and writes that into its results for the time segment it
+        ''' was made for.
+        ''' </summary>
+        Public Sub Instantiate()
+            Clear()
+            SetIndex(timeSegmentIn)
         End Sub
 
         Public Sub SetFlow(ByVal newFlow As FlowSet) Implements IFlowAllocation.SetFlow

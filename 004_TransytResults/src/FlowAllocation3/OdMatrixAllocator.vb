@@ -17,7 +17,7 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
                 FlowAllocator.AllocateFlows(odMatrix, earliestLinkProfileIndex)
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationODMatrixallocationmode.MetaEnumODMatrixallocationmode.LaneBalancing
-                OdMatrixBalancer.smethod_0(odMatrix, earliestLinkProfileIndex)
+                OdMatrixBalancer.BalanceFlows(odMatrix, earliestLinkProfileIndex)
 
             Case TRANSYTDataModel.TRANSYTData.MetaEnumerationODMatrixallocationmode.MetaEnumODMatrixallocationmode.UserEquilibrium
                 ' do nothing
@@ -41,7 +41,7 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
 
         ' As flows moves down the path, zero out the actual flows
 
-        smethod_9(transytData, earliestLinkProfileIndex, Nothing)
+        ClearAllMatrixFlows(transytData, earliestLinkProfileIndex, Nothing)
         ' Pedestrian crossing flows are zeroed before Allocate runs, so the prescribed flows it
         ' transfers back onto them start from zero rather than adding to earlier values.
         ClearPedestrianCrossingFlows(transytData, earliestLinkProfileIndex)
@@ -263,7 +263,7 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
 
         ' load all the path sources
         Dim dictLinksTrafficStreamIds As IDictionary(Of String, Core.IModelObject) = BuildSourceDictionary(odmatrix.Parent.Parent)
-        smethod_12(odmatrix, earliestProfileIndex)
+        ClearLocationFlows(odmatrix, earliestProfileIndex)
 
         ' One list per vehicle class. An entity cleared for normal vehicles is still processed
         ' again for buses and trams, so the same entity can be zeroed up to three times.

@@ -13,7 +13,7 @@ Namespace FlowAllocation.Compute
         ''' percentage paths that share of what is left, and the normal paths split the remainder
         ''' equally. Every path gets an entry, with zero flow where none reaches it.
         ''' </summary>
-        Private Shared Function CreatePathFlows(locations As ICollection(Of AllocationNetwork.Location), paths As ICollection(Of IPathAllocation), flowMatrix As OdFlowMatrix) As IDictionary(Of IPathAllocation, FlowSet)
+        Friend Shared Function CreatePathFlows(locations As ICollection(Of AllocationNetwork.Location), paths As ICollection(Of IPathAllocation), flowMatrix As OdFlowMatrix) As IDictionary(Of IPathAllocation, FlowSet)
 
             Dim result As New Dictionary(Of IPathAllocation, FlowSet)
             Dim pathsByPair = CreateLocationMatrix(locations)
