@@ -113,5 +113,47 @@ Friend Class FlowAllocationPathCalculation
         Next
     End Sub
 
+    ''' <summary>
+    ''' Assigns the flows of every assignment matrix that calculates itself, in each time segment:
+    ''' each origin-destination flow is shared among the matrix paths between that pair by user
+    ''' equilibrium, each path's flows and costs are written into its results for the segment, and
+    ''' the flows the paths carry are loaded onto the local OD matrix flows along them.
+    ''' </summary>
+    Public Shared Sub CalculateAssignmentFlows(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal transytData As TRANSYTDATA)
+        ' The period value is read as minutes and the cycle time as seconds, as on the OD screen.
+        Dim settings As New ns228.AllocationSettings(New Cpdm.Units.Duration(CDbl(transytData.Network.NetworkOptions.NetworkTimings.ModelledTimePeriod.Value), Cpdm.Units.Kind.Minutes), New Cpdm.Units.Duration(CDbl(transytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value), Cpdm.Units.Kind.Seconds))
+        Dim vehicleTypes As List(Of TRANSYTDataModel.Utilities.VehicleType) = App.TransytHelpers.VehicleTypeHelper.StreamVehicleTypes()
+
+        For Each matrix As AssignmentMatrix In transytData.Network.AssignmentMatrices.AssignmentMatrixs
+            If Not matrix.AutoCalculate.Value Then Continue For
+            For timeSegment As Integer = 1 To dataFile.TimeSegmentManager.NumberOfTimeSegments
+                Dim network As FlowAllocation2.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
+                Dim resolver As New App.WideAreaAllocation.PathResolver(network.PathItems.ToDictionary(Function(pathItem) pathItem.Id), network.ODMatrices.ToDictionary(Function(allocationMatrix) allocationMatrix.Id))
+                Dim assignment As App.WideAreaAllocation.RouteAssignment = resolver.BuildRouteAssignment(matrix, transytData, timeSegment)
+
+                Dim pathCosts As Dictionary(Of App.WideAreaAllocation.AssignedPath, App.WideAreaAllocation.UserEquilibriumAllocator.PathCostResult) = New App.WideAreaAllocation.UserEquilibriumAllocator(settings).AllocateWithCosts(Nothing, assignment, timeSegment, vehicleTypes)
+                For Each pathCost As KeyValuePair(Of App.WideAreaAllocation.AssignedPath, App.WideAreaAllocation.UserEquilibriumAllocator.PathCostResult) In pathCosts
+                    Dim result As AssignmentMatrixPathsPathFlowsAndResults = DirectCast(pathCost.Key.Path, AssignmentMatrixPathsPath).GetFlowsAndResultsAt(timeSegment)
+                    If result Is Nothing Then Continue For
+
+                    Dim flows As FlowAllocation2.FlowSet = pathCost.Value.VehicleFlows
+                    result.NormalCalculatedFlowPCU.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind0).pcu
+                    result.NormalCalculatedFlowVeh.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind0).veh
+                    result.BusCalculatedFlowPCU.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind1).pcu
+                    result.BusCalculatedFlowVeh.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind1).veh
+                    result.TramCalculatedFlowPCU.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind2).pcu
+                    result.TramCalculatedFlowVeh.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind2).veh
+                    result.CalculatedTotalFlowPCU.Value = FrameworkModelUnits.Flow.UnitFlowPCU.Add(FrameworkModelUnits.Flow.UnitFlowPCU.Add(result.NormalCalculatedFlowPCU.Value, result.BusCalculatedFlowPCU.Value), result.TramCalculatedFlowPCU.Value)
+                    result.CalculatedTotalFlowVeh.Value = ns179.FlowRate2.Add(ns179.FlowRate2.Add(result.NormalCalculatedFlowVeh.Value, result.BusCalculatedFlowVeh.Value), result.TramCalculatedFlowVeh.Value)
+
+                    result.NormalCalculatedCost.Value = pathCost.Value.Costs(TRANSYTDataModel.Utilities.VehicleType.Kind0)
+                    result.BusCalculatedCost.Value = pathCost.Value.Costs(TRANSYTDataModel.Utilities.VehicleType.Kind1)
+                    result.TramCalculatedCost.Value = pathCost.Value.Costs(TRANSYTDataModel.Utilities.VehicleType.Kind2)
+                    result.CalculatedTotalCost.Value = result.NormalCalculatedCost.Value + result.BusCalculatedCost.Value + result.TramCalculatedCost.Value
+                Next
+            Next
+        Next
+    End Sub
+
 End Class
 End Namespace
