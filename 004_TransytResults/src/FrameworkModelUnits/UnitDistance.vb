@@ -33,6 +33,14 @@ Public Structure UnitDistance
             kilometre = mvarMetres / 1000
         End Get
     End Property
+    ''' <summary>
+    ''' (Read Only) Distance in miles.
+    ''' </summary>
+    Public ReadOnly Property mile() As Double
+        Get
+            mile = mvarMetres / MetresPerMile
+        End Get
+    End Property
 
     ''' <summary>
     ''' value is read in units: 0.4 km becomes 400 m.

@@ -23,7 +23,7 @@ Friend Class SupportReportProvider
         Dim currentFile As DataFile = AppState.FileManager.CurrentFile
         Dim str As String = ""
 
-        For Each window As frmTemplateMDIChild In AppManagers.WindowManagerManager.GetWindowsList(currentFile).windows
+        For Each window As frmTemplateMDIChild In AppManagers.WindowManagerManager.GetWindowManager(currentFile).windows
             ' Windows without a parent form are skipped, because their position is converted to
             ' screen coordinates through the parent.
             If window.ParentForm IsNot Nothing Then

@@ -11,7 +11,7 @@ Friend Class DataEditorDispatcher
     ''' </summary>
     Public Overrides Sub OpenItem(ByVal currentFile As Framework.DataFileNS.DataFile, ByVal editorOrGridMode As Framework.Utilities.App_Options.EnumShowDataEditorOrGrid, ByVal dataItem As Core.IModelObject, Optional ByVal specificDataInterface As Core.IXmlTextSerializable = Nothing)
         'Special cases here for the simplified results data
-        If (TypeOf dataItem Is TransytResults.ResultsSummary) Then
+        If (TypeOf dataItem Is TransytResults.SummaryResultsSettings) Then
             ' Returns before any selection, so these items change neither the selection nor any
             ' window.
             Return
@@ -31,7 +31,7 @@ Friend Class DataEditorDispatcher
                TypeOf dataItem Is TRANSYTDataModel.TRANSYTData.IResultsAdvanced Or
                TypeOf dataItem Is TRANSYTDataModel.TRANSYTData.OptimisationOptionsAdvanced Or
            TypeOf dataItem Is TransytResults.AdvancedParameters Or
-           TypeOf dataItem Is TransytResults.GeneralParameters Or
+           TypeOf dataItem Is TransytResults.NormalParameters Or
            TypeOf dataItem Is TransytResults.BusParameters Or
            TypeOf dataItem Is TransytResults.TramParameters Or
             TypeOf dataItem Is TransytResults.AdvancedSettings Or
