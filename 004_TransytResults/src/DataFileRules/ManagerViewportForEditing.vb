@@ -129,7 +129,7 @@ Namespace DataFileRules
             ' sees upper-case ids and rebuilt names.
             UpdateDemandSetIDs(dataFile)
             ApplyUpdate(dataFile, changedData)
-            App.Common.AppState.StatusManager.method_1()
+            App.Common.AppState.StatusManager.ResetStatus()
         End Sub
 
         Public Overridable Sub PreUpdate(ByVal dataFile As DataFileNS.DataFile, ByRef changesMade As Boolean)
@@ -153,7 +153,7 @@ Namespace DataFileRules
             For Each ds As Framework.FrameworkData.IFrameworkDemandSet In dataFile.Data.DemandSets.DemandSet
                 ds.DemandSets.Value = ds.DemandSets.Value.ToUpper
                 'allways contruct the name internally in the same way
-                ds.Name.Value = String.Format("{0}, {1}", App.FileLoading.Logger.smethod_4(ds.ScenarioName.Value), App.FileLoading.Logger.smethod_4(ds.TimePeriodName.Value))
+                ds.Name.Value = String.Format("{0}, {1}", App.FileLoading.Logger.FormatName(ds.ScenarioName.Value), App.FileLoading.Logger.FormatName(ds.TimePeriodName.Value))
             Next
 
             ' AfterSetUpdates runs after ids and names are normalised and before ApplyUpdate.

@@ -169,7 +169,7 @@ Namespace ValidationResults
             Next
 
             CommitResults()
-            App.Common.AppState.StatusManager.method_1()
+            App.Common.AppState.StatusManager.ResetStatus()
         End Sub
 
         Private Sub ResetPendingResults()

@@ -37,7 +37,7 @@ Friend Class VissimImporter
     Public Shared Function CreateDataFileFromVissim() As DataFile
         Dim result As New DataFileTransyt(False)
 
-        AppState.StatusManager.Status(Translator.Translate("Importing VISSIM File..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing VISSIM File..."), True)
 
         ' Show dialog box for user to select the INP file
         Dim openDialog As New OpenFileDialog
@@ -70,7 +70,7 @@ Friend Class VissimImporter
         Dim connector As VissimConnector = Nothing
         Dim importSignals As Boolean = False
 
-        AppState.StatusManager.Status(Translator.Translate("Reconnecting to VISSIM File..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Reconnecting to VISSIM File..."), True)
 
         ' Try and connect again
         If dataFile.VissimConnector IsNot Nothing Then
@@ -159,7 +159,7 @@ Friend Class VissimImporter
     ''' Imports the network from a connected VISSIM program into the data model
     ''' </summary>
     Private Shared Sub ImportVissim(ByVal dataFile As DataFileTransyt, ByVal connector As VissimConnector, dictControllerStreams As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream), ByVal importSignalTimings As Boolean)
-        AppState.StatusManager.Status(Translator.Translate("Loading VISSIM..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Loading VISSIM..."), True)
 
         Dim utcs As List(Of SignalController) = connector.GetFixedTimeSignalPlans()
 
@@ -233,16 +233,16 @@ Friend Class VissimImporter
         End If
 
 
-        AppState.StatusManager.Status(Translator.Translate("Importing VISSIM Network..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing VISSIM Network..."), True)
 
         'Import shapes and store the origin
-        AppState.StatusManager.Status(Translator.Translate("Importing Network Background Image..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing Network Background Image..."), True)
         ' Must run before ImportVISSIMNetworkSignals, because that step places stop-bar bends
         ' relative to the shared origin this call sets.
         Call ImportVISSIMNetworkBackgrounds(connector, dataFile)
 
         'Import controller streams, phases, groups etc and links (to controller streams/groups)
-        AppState.StatusManager.Status(Translator.Translate("Importing Network Signals Data..."), True)
+        AppState.StatusManager.ShowStatus(Translator.Translate("Importing Network Signals Data..."), True)
         Call ImportVISSIMNetworkSignals(connector, dataFile, dictControllerStreams, importSignalTimings, cycleTime)
 
         dataFile.VissimConnector = connector

@@ -113,7 +113,7 @@ Namespace Framework.Netcon
             If GetView(viewName) IsNot Nothing Then
                 Throw New System.Exception(Translate("Duplicate View Name"))
             End If
-            viewName = UtilDataModelId.ReplaceSpecialChars(viewName, False)
+            viewName = UtilDataModelId.SanitiseId(viewName, False)
             If viewName.Length <= 0 Or viewName.Length > 50 Then
                 Throw New System.Exception(
                     String.Format(
@@ -139,7 +139,7 @@ Namespace Framework.Netcon
             Dim frameworkView As IFrameworkView = GetView(viewName)
             If frameworkView Is Nothing Then
                 Dim schema = viewParentDataItem.View.Schema
-                frameworkView = CType(UtilDataModelGenericModification.CreateMultiple(_sourceDataFile, viewParentDataItem, schema, True, False), IFrameworkView)
+                frameworkView = CType(UtilDataModelGenericModification.CreateAndAddNode(_sourceDataFile, viewParentDataItem, schema, True, False), IFrameworkView)
             End If
             frameworkView.Name.Value = viewName
             frameworkView.Position.Value = view.Position
@@ -147,6 +147,15 @@ Namespace Framework.Netcon
             frameworkView.Camera3D.Value = view.Is3D
             Return frameworkView
         End Function
+
+        ''' <summary>
+        ''' Stores the camera's view as the "Zoom Out" view, replacing the one stored before, so the
+        ''' view of the whole network can be loaded again from the views list.
+        ''' </summary>
+        Public Sub SetZoomoutViewpoint(ByVal view As ICameraHost)
+            CreateView(Translate("Zoom Out"), view)
+            RaiseEvent ViewsChangedEvent()
+        End Sub
 
         Public Sub LoadView(ByVal view As ICameraHost, ByVal viewName As String)
             'Check view exists
@@ -190,7 +199,7 @@ Namespace Framework.Netcon
                 Throw New System.Exception(Translate("Missing NetCon View"))
             End If
             'Delete
-            UtilDataModelGenericModification.Delete(_sourceDataFile, frameworkView, True)
+            UtilDataModelGenericModification.RemoveNode(_sourceDataFile, frameworkView, True)
             RaiseEvent ViewsChangedEvent()
         End Sub
 
@@ -205,7 +214,7 @@ Namespace Framework.Netcon
             If frameworkView2 IsNot Nothing Then
                 Throw New System.Exception(Translate(Translate("Duplicate View Name")))
             End If
-            newName = UtilDataModelId.ReplaceSpecialChars(newName, False)
+            newName = UtilDataModelId.SanitiseId(newName, False)
             If newName.Length <= 0 Or newName.Length > 50 Then
                 Throw New System.Exception(
                     String.Format(

@@ -399,9 +399,9 @@ Class TransytFlowRecalculator
       ' as it was.
       If Not CType(dataFile, DataFileTransyt).LaneAnalysisRunner Is Nothing Then
          If CType(dataFile, DataFileTransyt).LaneAnalysisRunner.Running Then
-            AppState.StatusManager.Text = Translator.Translate("Running simulation...")
+            AppState.StatusManager.ShowStatus(Translator.Translate("Running simulation..."), True)
          Else
-            AppState.StatusManager.Text = Translator.Translate("Ready")
+            AppState.StatusManager.ShowStatus(Translator.Translate("Ready"), False)
          End If
       End If
    End Sub

@@ -113,14 +113,14 @@ Public Class UtilDataModelGenericModification
             Me.OnNodeAdded(dataFile, node)
             ' A detached node gets no audit entry and no selection.
             If Global.Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(dataFile, node) Then
-                App.FileLoading.Logger.smethod_1("WARNING!!!, The New Xnode was detached so will not be made active!")
+                App.FileLoading.Logger.Log("WARNING!!!, The New Xnode was detached so will not be made active!")
                 Return
             End If
             Dim description As String = String.Format(Localisation.Translator.Translate("Add: {0}"), Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, node, True, False))
             Dim details As String = String.Format("{0}", Global.Utilities.DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, node, True, False))
             AuditTrail.EventLogHelper.LogEventWithUndo(dataFile, description, details, undoSnapshot)
             If selectNode Then
-                dataFile.SelectedItems.method_4(Nothing, New ActiveDataNavigation.ActiveElement(dataFile, node, False))
+                dataFile.SelectedItems.SetActiveItem(Nothing, New ActiveDataNavigation.ActiveElement(dataFile, node, False))
             End If
         End If
     End Sub
@@ -140,7 +140,7 @@ Public Class UtilDataModelGenericModification
 
     ''' <summary>
     ''' Writes one audit entry for the whole batch, before any removal and even if none succeeds.
-    ''' Nodes that are detached or refused by method_1 are skipped silently. Refresh runs once at
+    ''' Nodes that are detached or refused by CanRemove are skipped silently. Refresh runs once at
     ''' the end.
     ''' </summary>
     Public Sub RemoveNodes(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal nodes As List(Of Core.IModelObject), ByVal silent As Boolean)
@@ -148,7 +148,7 @@ Public Class UtilDataModelGenericModification
             AuditTrail.EventLogHelper.LogEvent(dataFile, Localisation.Translator.Translate("Remove items"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         End If
         For Each node As Core.IModelObject In nodes
-            If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(dataFile, node) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.method_1(dataFile, node) Then
+            If Not Global.Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(dataFile, node) AndAlso DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(dataFile, node) Then
                 Me.RemoveNodeCore(dataFile, node)
             End If
         Next
@@ -200,7 +200,7 @@ Public Class UtilDataModelGenericModification
 
     ''' <summary>
     ''' Always returns a new list. An explicit comparer sorts everything. Otherwise, unless the sort
-    ''' mode is UNSORTED, the items method_0 marks as unsortable are appended unsorted after the
+    ''' mode is the one the File Order setting selects (Alphabetic), the items method_0 marks as unsortable are appended unsorted after the
     ''' sorted ones. List.Sort is not stable. items is enumerated twice.
     ''' </summary>
     Public Function SortNodesForDisplay(Of T As Core.IModelObject)(ByVal items As IEnumerable(Of T), Optional ByVal comparer As IComparer(Of Core.IModelObject) = Nothing) As List(Of T)
@@ -209,7 +209,7 @@ Public Class UtilDataModelGenericModification
             list.Add(item)
         Next
         If comparer Is Nothing Then
-            If App.Common.AppState.Comparer.SortMode <> Framework.FrameworkApp.EnumComparerSortMode.UNSORTED Then
+            If App.Common.AppState.Comparer.SortMode <> Framework.Utilities.Sorting.GenericComparer.SortStrategy.Alphabetic Then
                 Dim sortable As New List(Of Core.IModelObject)
                 Dim unsortable As New List(Of Core.IModelObject)
                 App.Common.AppHost2.ElvitroApplication.ComparerUniversal.SplitByLookupValue(list, sortable, unsortable)
