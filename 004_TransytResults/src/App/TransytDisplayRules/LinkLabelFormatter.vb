@@ -16,8 +16,8 @@ Namespace App.TransytDisplayRules
 
                 ' CType throws InvalidCastException unless the data file is a DataFileTransyt.
                 ' Both names are read before the Select, even for pedestrian links.
-                Dim text As String = (CType(dataFile_0, TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
-                Dim text2 As String = (CType(dataFile_0, TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
+                Dim text As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
+                Dim text2 As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
                 Select Case link_0.TrafficType.Value
                     Case TransytResults.TrafficTypeSetting2.TrafficType.Bus
                         ' The suffix is the vehicle name set in the network options, so a heading
@@ -94,7 +94,7 @@ Namespace App.TransytDisplayRules
             ' This runs regardless of the previous rule, and either one alone hides flares.
             If TypeOf interface3_0 Is TransytResults.LinkFlaresCollection Then
                 'If we aren't doing quickflares then don't show this
-                If (CType(dataFile_0, TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Options.ModelAndResults.EnableQuickFlares.Value = False Then
+                If (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Options.ModelAndResults.EnableQuickFlares.Value = False Then
                     class695_0.VisibleInReport = False
                 End If
             End If
@@ -133,8 +133,8 @@ Namespace App.TransytDisplayRules
                 End Select
                 'Rewrite the traffic name into the text
                 If link_0.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.BySource Then
-                    Dim text As String = (CType(dataFile_0, TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
-                    Dim text2 As String = (CType(dataFile_0, TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
+                    Dim text As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
+                    Dim text2 As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
 
                     Select Case linkSourcesSource.SourceTrafficType.Value
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses

@@ -17,8 +17,8 @@ Namespace App.TransytDisplayRules
             If TypeOf item Is TrafficStream Then
                 ' Both names are read for every TrafficStream item, even when its type uses
                 ' neither.
-                Dim BusParametersName As String = CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
-                Dim TramParametersName As String = CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
+                Dim BusParametersName As String = CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
+                Dim TramParametersName As String = CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
 
                 ' Adds the parameter-set names for the vehicle classes the stream carries, e.g.
                 ' NormalBusTram gives "<heading> (Normal, <bus name>, <tram name>)". Other types
@@ -167,7 +167,7 @@ Namespace App.TransytDisplayRules
 
             If TypeOf item Is FlareCollection Then
                 ' Quick flares appear only when enabled and entry-lane simulation is off.
-                If Not CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Options.ModelAndResults.EnableQuickFlares.Value OrElse CType(dataFile, TRANSYT.DataFileNS.DataFileTransyt).UseEntryLaneSimulation() Then
+                If Not CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt).TransytData.Options.ModelAndResults.EnableQuickFlares.Value OrElse CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt).UseEntryLaneSimulation() Then
                     section.VisibleInReport = False
                 End If
             End If
