@@ -93,8 +93,8 @@ Public Class FilteredGridItems
 
         If Not _dataGridFields Is Nothing Then
             For Each item In DataModelUtilities.UtilDataModelExploring.FindByLookupPath(CurrentDataFile.Data, _dataGridFields.xschema.Lookup)
-                ' Only items accepted by TimeSegmentManager.method_2 are kept.
-                If Me.CurrentDataFile.TimeSegmentManager.method_2(item) Then items.Add(item)
+                ' Only items in the current time segment are kept.
+                If Me.CurrentDataFile.TimeSegmentManager.IsInCurrentSegment(item) Then items.Add(item)
             Next
         End If
 

@@ -236,7 +236,7 @@ Friend Class AimsunImporter
             Next
 
             Dim l As New RouteStrip(road.width, linePoints)
-            dataFileTransyt.DiagramData.ShapesManager.Add(l)
+            dataFileTransyt.DiagramData.ShapesManager.AddStrip(l)
         Next
 
     End Sub

@@ -334,7 +334,7 @@ Friend Class VissimImporter
 
             Dim shape As New RouteStrip(link.Item2, newPoints)
 
-            dataFile.DiagramData.ShapesManager.Add(shape)
+            dataFile.DiagramData.ShapesManager.AddStrip(shape)
 
         Next
 

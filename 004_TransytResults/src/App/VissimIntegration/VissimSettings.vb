@@ -259,14 +259,6 @@ Friend Class VissimSettings
     End Class
 
 
-    Private Sub showOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Call CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowOptions()
-    End Sub
-
-    Private Sub transytVoyagepanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Call CType(Global.App.Managers.AppManagers.MainForm, Global.TRANSYT_GUI.Forms.frmTRANSYT).ShowTransytVoyage()
-    End Sub
-
     Private Sub discoverVissimResults_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDiscover.Click
         ' Without a connector the click does nothing and shows no message.
         If Me.dataFileTransyt.VissimConnector IsNot Nothing Then
