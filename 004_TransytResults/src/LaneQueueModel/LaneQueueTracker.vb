@@ -106,13 +106,13 @@ Namespace LaneQueueModel
             movementString_0 = movementStringIn
         End Sub
         ''' <summary>
-        ''' The schedule is cleared and rewound before Update collects it. ResetQueue runs last so
-        ''' nextScheduledTime_0 is read from whatever schedule Update leaves.
+        ''' The schedule is cleared and rewound before method_2 runs. ResetQueue runs last so
+        ''' nextScheduledTime_0 is read from whatever schedule method_2 leaves.
         ''' </summary>
         Private Sub Initialise()
             scheduledTimes_0.Clear()
             scheduleIndex_0 = 0
-            Update(New Cpdm.Units.Duration(9999, Cpdm.Units.Kind.Hours), Nothing, Nothing, True)
+            method_2(New Cpdm.Units.Duration(9999, Cpdm.Units.Kind.Hours), Nothing, Nothing, True)
             initialised_0 = True
             ResetQueue()
         End Sub
@@ -130,126 +130,5 @@ Namespace LaneQueueModel
             ' ArgumentOutOfRangeException.
             If scheduledTimes_0.Count > 0 Then nextScheduledTime_0 = scheduledTimes_0.Item(scheduleIndex_0)
         End Sub
-
-        ''' <summary>
-        ''' Replays this lane's animation events up to the given time: vehicles on their way to the
-        ''' lane, the queue, the lane's (or crossing's) green state, the controller's stage and the
-        ''' movement's flows. A time earlier than the last one replays from the start. With
-        ''' collectSchedule the indices of the lane's events up to the time are collected instead.
-        ''' </summary>
-        Public Sub Update(ByVal time As Cpdm.Units.Duration, ByVal drawingSettings As SimulationSettings.DrawingStyleSettings, ByVal netconData As DiagramRendering.NetconDataBase, ByVal collectSchedule As Boolean)
-            If drawingSettings IsNot Nothing Then drawingSettings_0 = drawingSettings
-            If netconData IsNot Nothing Then parentNetconData_0 = netconData
-            If resultsSnapshot_0 Is Nothing OrElse resultsSnapshot_0.Animation Is Nothing Then Exit Sub
-            Dim events As IList(Of Animation.TimedEvent) = resultsSnapshot_0.Animation.Events
-
-            If collectSchedule Then
-                If lane_0 IsNot Nothing Then trafficStream_0 = lane_0.Parent.Parent
-                For index As Integer = 0 To events.Count - 1
-                    If Not events(index).Time > time AndAlso IsLaneEvent(events(index)) Then scheduledTimes_0.Add(index)
-                Next
-                Exit Sub
-            End If
-
-            If Not initialised_0 Then Initialise()
-            If time < currentTime_0 Then ResetQueue()
-            currentTime_0 = time
-            While scheduleIndex_0 < scheduledTimes_0.Count AndAlso Not events(nextScheduledTime_0).Time > time
-                ApplyEvent(events(nextScheduledTime_0))
-                scheduleIndex_0 += 1
-                If scheduleIndex_0 < scheduledTimes_0.Count Then nextScheduledTime_0 = scheduledTimes_0.Item(scheduleIndex_0)
-            End While
-        End Sub
-
-        ''' <summary>
-        ''' The lane simulation names a stream by its display id and a lane by its position in the
-        ''' stream, counted from 1. A tracker made without a lane follows only its controller or
-        ''' crossing.
-        ''' </summary>
-        Private Function IsLaneEvent(ByVal timedEvent As Animation.TimedEvent) As Boolean
-            If TypeOf timedEvent Is Animation.StageEvent Then
-                Return controllerID_0 <> "" AndAlso DirectCast(timedEvent, Animation.StageEvent).ControllerId = controllerID_0
-            End If
-            If TypeOf timedEvent Is Animation.GreenEvent AndAlso crossingID_0 <> "" Then
-                Return timedEvent.CrossingId = crossingID_0
-            End If
-            If trafficStream_0 Is Nothing Then Return False
-            Dim streamId As String = trafficStream_0.DisplayID.ToString()
-            If TypeOf timedEvent Is Animation.FlowEvent Then
-                Return movementString_0 <> "" AndAlso timedEvent.TrafficStreamId = streamId AndAlso DirectCast(timedEvent, Animation.FlowEvent).MovementShortString = movementString_0
-            End If
-            Dim laneId As String = (trafficStream_0.Lanes.Lanes.IndexOf(lane_0) + 1).ToString()
-            Return timedEvent.TrafficStreamId = streamId AndAlso timedEvent.LaneId = laneId
-        End Function
-
-        Private Sub ApplyEvent(ByVal timedEvent As Animation.TimedEvent)
-            If TypeOf timedEvent Is Animation.StageEvent Then
-                signalStageID_0 = DirectCast(timedEvent, Animation.StageEvent).StageId
-                signalStageStarted_0 = timedEvent.Time
-            ElseIf TypeOf timedEvent Is Animation.FlowEvent Then
-                Dim flowEvent As Animation.FlowEvent = DirectCast(timedEvent, Animation.FlowEvent)
-                flowMeasured_0 = flowEvent.FlowMeasured
-                flowResult_0 = flowEvent.FlowResult
-                flowMax_0 = flowEvent.FlowMax
-                flowLongTerm_0 = flowEvent.FlowLongTerm
-            ElseIf TypeOf timedEvent Is Animation.GreenEvent Then
-                Dim greenEvent As Animation.GreenEvent = DirectCast(timedEvent, Animation.GreenEvent)
-                signalsActualGreen_0 = greenEvent.ActualGreen
-                signalsEffectiveGreen_0 = greenEvent.EffectiveGreen
-                If crossingID_0 = "" Then QueueTotal = greenEvent.BackOfQueuePcu
-            ElseIf TypeOf timedEvent Is Animation.QueueEvent Then
-                ApplyQueueEvent(DirectCast(timedEvent, Animation.QueueEvent))
-            End If
-        End Sub
-
-        ''' <summary>
-        ''' Hold: a vehicle sets off towards the lane. Release: it reaches the lane. Join: it joins
-        ''' the back of the queue. Leave: it departs from the queue.
-        ''' </summary>
-        Private Sub ApplyQueueEvent(ByVal queueEvent As Animation.QueueEvent)
-            Dim pending As QueueEntry = pendingArrivals_0.FirstOrDefault(Function(e) e.VehicleId = queueEvent.VehicleId)
-            Select Case queueEvent.EventType
-                Case Animation.QueueEvent.QueueEventType.Hold
-                    If pending Is Nothing Then pendingArrivals_0.Add(NewEntry(queueEvent))
-                Case Animation.QueueEvent.QueueEventType.Release
-                    If pending IsNot Nothing Then pendingArrivals_0.Remove(pending)
-                Case Animation.QueueEvent.QueueEventType.Join
-                    Dim entry As QueueEntry = NewEntry(queueEvent)
-                    If pending IsNot Nothing Then
-                        entry.StartTime = pending.StartTime
-                        pendingArrivals_0.Remove(pending)
-                    End If
-                    entry.EndTime = queueEvent.Time
-                    queue_0.Enqueue(entry)
-                    QueueTotal = queueEvent.BackOfQueuePcu
-                Case Animation.QueueEvent.QueueEventType.Leave
-                    If queue_0.Count > 0 AndAlso queue_0.Peek().VehicleId = queueEvent.VehicleId Then
-                        queue_0.Dequeue()
-                    Else
-                        Dim remaining As New List(Of QueueEntry)(queue_0.Where(Function(e) e.VehicleId <> queueEvent.VehicleId))
-                        queue_0 = New System.Collections.Generic.Queue(Of QueueEntry)(remaining)
-                    End If
-                    QueueTotal = queueEvent.BackOfQueuePcu
-            End Select
-        End Sub
-
-        ''' <summary>
-        ''' Marked vehicles are drawn red, every other vehicle yellow.
-        ''' </summary>
-        Private Function NewEntry(ByVal queueEvent As Animation.QueueEvent) As QueueEntry
-            Dim entry As New QueueEntry
-            entry.Stream = trafficStream_0
-            entry.VehicleId = queueEvent.VehicleId
-            entry.StartTime = queueEvent.Time
-            entry.EndTime = queueEvent.Time
-            entry.ArrivalTime = queueEvent.Time.second
-            entry.IsPriority = queueEvent.IsMarker
-            entry.DisplayColor = If(queueEvent.IsMarker, Color.Red, Color.Yellow)
-            entry.OriginLink = queueEvent.StartLinkId
-            entry.DestinationLink = queueEvent.EndLinkId
-            entry.RouteName = queueEvent.PathName
-            entry.MovementType = queueEvent.SourceTrafficStream
-            Return entry
-        End Function
     End Class
 End Namespace

@@ -42,11 +42,11 @@ Namespace PerformanceCalculation
                         Throw New Exception(Localisation.Translator.Translate("Can't find signal controller with this ID"))
                     End If
 
-                    AppState.StatusManager.ShowStatus(String.Format(Localisation.Translator.Translate("Running Phase Optimiser for controller {0}..."), signalController.UniqueID.Value), True)
+                    AppState.StatusManager.method_2(String.Format(Localisation.Translator.Translate("Running Phase Optimiser for controller {0}..."), signalController.UniqueID.Value), True)
 
                     RunOSCADYProPhaseOptimiser(dataFile, signalController, isFullCyclePhaseOptimisation)
 
-                    AppState.StatusManager.ResetStatus()
+                    AppState.StatusManager.method_1()
 
                 Next
 

@@ -709,7 +709,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub ApplyCollectionClick(ByVal sender As Object, ByVal e As EventArgs)
 
             Dim tsMenuItem As System.Windows.Forms.ToolStripMenuItem = CType(sender, System.Windows.Forms.ToolStripMenuItem)
-            RouteCreator.AddSelectionToCollection(DataFileTransyt, tsMenuItem.Text)
+            RouteCreator.smethod_3(DataFileTransyt, tsMenuItem.Text)
 
         End Sub
 

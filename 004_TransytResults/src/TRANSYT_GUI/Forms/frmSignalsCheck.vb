@@ -168,71 +168,6 @@ Public Class frmSignalsCheck
         Return height
     End Function
 
-    ''' <summary>
-    ''' Draws the controller's signals second by second from the last lane simulation, on the same
-    ''' time axis as the flows: one 25 px row per phase (green while the phase's first stream or
-    ''' crossing had green, with the effective green beneath when asked for), then a 50 px band
-    ''' naming each stage where it starts. The flows are drawn below the diagram.
-    ''' </summary>
-    Private Sub DrawControllerStream(ByVal controllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream, ByVal g As Graphics)
-        Dim results As App.Traffic.Analysis.SimulationResults = datafiletransyt.LastRunLaneAnalysisResults
-        Dim controllerId As String = controllerStream.UniqueID.Value
-        Dim phaseIds As New List(Of String)
-        Dim phaseTrackers As New List(Of LaneQueueTracker)
-
-        For Each arm As TRANSYTDataModel.TRANSYTData.Arm In datafiletransyt.TransytData.Network.Arms.Arms
-            For Each ts As TRANSYTDataModel.TRANSYTData.TrafficStream In arm.TrafficStreams.TrafficStreams
-                If ts.IsSignalControlled.IsTrue AndAlso ts.Signals.ControllerStream.Value = controllerId AndAlso Not phaseIds.Contains(ts.Signals.Phase.Value) AndAlso ts.Lanes.Lanes.Count > 0 Then
-                    phaseIds.Add(ts.Signals.Phase.Value)
-                    phaseTrackers.Add(New LaneQueueTracker(ts.Lanes.Lanes.First, results, controllerId))
-                End If
-            Next
-        Next
-        For Each pedx As TRANSYTDataModel.TRANSYTData.PedestrianCrossing In datafiletransyt.TransytData.Network.PedestrianCrossings.PedestrianCrossings
-            If pedx.Signals.ControllerStream.Value = controllerId AndAlso Not phaseIds.Contains(pedx.Signals.Phase.Value) Then
-                phaseIds.Add(pedx.Signals.Phase.Value)
-                phaseTrackers.Add(New LaneQueueTracker(Nothing, results, controllerId, pedx.UniqueID.Value))
-            End If
-        Next
-        Dim stageTracker As New LaneQueueTracker(Nothing, results, controllerId)
-
-        Dim rowHeight As Integer = CInt(PhaseUnit * 2.5)
-        Dim stageBandTop As Integer = PhaseUnit + phaseIds.Count * rowHeight
-        Dim font As New Font("Arial", 7)
-        Dim actualGreen As New SolidBrush(AppGlobals.GlobalSettings.settings.SignalsActualGreenColour)
-        Dim effectiveGreen As New SolidBrush(AppGlobals.GlobalSettings.settings.SignalsEffectiveGreenColour)
-        Dim barWidth As Integer = spacing - If(spacing < 3, 0, 1)
-
-        For row As Integer = 0 To phaseIds.Count - 1
-            g.DrawString(phaseIds(row), font, Brushes.White, xOrigin + 2, PhaseUnit + row * rowHeight + 5)
-        Next
-
-        Dim lastStage As String = Nothing
-        Dim time As Duration = Duration.Zero
-        For second As Integer = 0 To totalSeconds
-            time = time + New Duration(1.0, Kind.Seconds)
-            Dim x As Integer = xOrigin + (30 + (second * spacing))
-            For row As Integer = 0 To phaseTrackers.Count - 1
-                Dim tracker As LaneQueueTracker = phaseTrackers(row)
-                tracker.Update(time, Nothing, Nothing, False)
-                Dim y As Integer = PhaseUnit + row * rowHeight
-                g.FillRectangle(If(tracker.SignalsActualGreen, actualGreen, Brushes.DarkRed), x, y, barWidth, PhaseUnit)
-                If chkEffectiveGreens.Checked AndAlso tracker.SignalsEffectiveGreen Then g.FillRectangle(effectiveGreen, x, y + PhaseUnit + 2, barWidth, 4)
-            Next
-            stageTracker.Update(time, Nothing, Nothing, False)
-            If stageTracker.SignalStageID <> lastStage Then
-                lastStage = stageTracker.SignalStageID
-                g.FillRectangle(Brushes.White, x, stageBandTop, 1, 10)
-                g.DrawString(lastStage, font, Brushes.White, x + 1, stageBandTop + 10)
-            End If
-        Next
-
-        actualGreen.Dispose()
-        effectiveGreen.Dispose()
-        ' The flows start below the diagram.
-        yOrigin = stageBandTop + 50
-    End Sub
-
     Private Sub DrawFlows(g As Graphics)
         Dim drawMeasuredOutline As Boolean = chkMeasuredOutline.Checked
         Dim drawMeasuredFilled As Boolean = chkMeasuredFilled.Checked
@@ -295,9 +230,9 @@ Public Class frmSignalsCheck
                     Dim yLongTerm As Integer = 0
 
                     For Each pd As LaneQueueTracker In .LaneFlows
-                        ' Update must run for fs before the Flow properties are read, so
+                        ' calculateResult must run for fs before the Flow properties are read, so
                         ' the reads reflect this second.
-                        pd.Update(fs, Nothing, Nothing, False)
+                        pd.calculateResult(fs, Nothing, Nothing, False)
 
                         yResult += CInt(pd.FlowResult.pcu.minute * mult)
                         yMeasured += CInt(pd.FlowMeasured.pcu.minute * mult)
