@@ -203,7 +203,7 @@ Public Class Lane
     ''' <summary>   Records the queue length for a frame. </summary>
     ''' -------------------------------------------------------------------------------------------------
     Public Sub UpdateTimesegment(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal frameNo As Integer)
-        ' The time segment index must lie within 0 to Options.int_2, the bounds created in
+        ' The time segment index must lie within 0 to Options.TimesegmentCount, the bounds created in
         ' Initialize.
         Dim stats As RollingLaneStatistics = _timesegments(timeStep.TimeSegment)
         stats.RecordSegmentQueue(_queue.Length, frameNo, timeStep.Trial)
@@ -363,7 +363,7 @@ Public Class Lane
                         ' opposed maximum for SingleConflict streams, and for MultipleConflicts streams that have a
                         ' matching conflict. Without signals, the lane capacity is used.
                         If Signals IsNot Nothing Then
-                            maxFlow_ = Signals.method_1(movement)
+                            maxFlow_ = Signals.GetUnitFlow(movement)
                             If ParentStream.PathType = PathKind.SingleConflict Then
                                 maxFlow_ = ParentStream.Profiles.First().MaxFlowOpposed
                             ElseIf ParentStream.PathType = PathKind.MultipleConflicts AndAlso movement.Destination IsNot Nothing Then
@@ -409,7 +409,7 @@ Public Class Lane
     ''' <param name="vehicle"></param>
     ''' <remarks></remarks>
     Public Sub AddArrivingVehicle(ByVal context As SimulationContext, ByVal timeStep As SimulationStep, ByVal vehicle As Vehicle)
-        vehicle.Traverser.method_0()
+        vehicle.Traverser.Advance()
 
         ' If vehicle is on the arriving list, remove it
         If VehiclesInLane.Remove(vehicle) Then
@@ -560,7 +560,7 @@ Public Class Lane
             Next
         ElseIf ParentStream.Parameters IsNot Nothing Then
 
-            newLaneGroup = ParentStream.Parameters.method_1(context, vehicle, timeStep)
+            newLaneGroup = ParentStream.Parameters.RouteIncomingVehicle(context, vehicle, timeStep)
             If newLaneGroup Is Nothing Then
                 nextLaneGroup = Nothing
                 bool_4 = True
@@ -580,7 +580,7 @@ Public Class Lane
 
         ' When the signal does not release, the vehicle also stays queued. The flag records that
         ' the hold was caused by the signal, not by lack of downstream space.
-        If (Signals IsNot Nothing) AndAlso (Not Signals.method_0(timeStep, context)) Then
+        If (Signals IsNot Nothing) AndAlso (Not Signals.IsBlocked(timeStep, context)) Then
             arrivalMode_ = PathType.Immediate
             Signals_corresponding_to_expectedArrivingVeh = True
             Return
@@ -672,7 +672,7 @@ Public Class Lane
 
             If context.CurrentAnimationLog IsNot Nothing Then
                 'Remember it joins a new lane
-                context.CurrentAnimationLog.method_0(New QueueEvent(timeStep.Time, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
+                context.CurrentAnimationLog.Add(New QueueEvent(timeStep.Time, nextLaneGroup.Name, targetLane.Id, QueueEvent.QueueEventType.Hold, vehicle, targetLane.Queue, ParentStream.Name))
             End If
 
             ' The arrival time is this stream's travel time to the next stream, looked up by this
@@ -824,7 +824,7 @@ Public Class Lane
         If eventLane Is Nothing Then eventLane = Me
 
         Dim cpv As New QueueEvent(timeStep.Time, eventLane.ParentStream.Name, eventLane.Id, eventType, vehicle, Queue, "")
-        context.CurrentAnimationLog.method_0(cpv)
+        context.CurrentAnimationLog.Add(cpv)
         Return cpv
     End Function
 

@@ -195,7 +195,7 @@ Friend Class frmSimulation
 
     Private Sub btnStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStop.Click
         Me.RefreshLaneAnalysisBtns()  '== Disable the stop button (and enable run) immediately.  It also gives time for the stop instruction to register before re-enabling stop button
-        DirectCast(Me.dataFile, DataFileTransyt).LaneAnalysisRunner.method_1()  '== Important this comes after we re-enable the run button, because it gives fast analysis time to stop
+        DirectCast(Me.dataFile, DataFileTransyt).LaneAnalysisRunner.CancelRun()  '== Important this comes after we re-enable the run button, because it gives fast analysis time to stop
         Me.RefreshLaneAnalysisBtns()
     End Sub
 

@@ -5,7 +5,7 @@ Imports App.Common
 Imports App.FileLoading
 
 Namespace TRANSYT_GUI.Forms
-Public Class frmSignalsCheck
+Partial Public Class frmSignalsCheck
     Private Partial Class SignalGroup
         Public SourceStream, DestinationStream As TRANSYTDataModel.TRANSYTData.TrafficStream
         Public LaneFlows As List(Of LaneQueueTracker)
@@ -230,9 +230,9 @@ Public Class frmSignalsCheck
                     Dim yLongTerm As Integer = 0
 
                     For Each pd As LaneQueueTracker In .LaneFlows
-                        ' calculateResult must run for fs before the Flow properties are read, so
+                        ' Update must run for fs before the Flow properties are read, so
                         ' the reads reflect this second.
-                        pd.calculateResult(fs, Nothing, Nothing, False)
+                        pd.Update(fs, Nothing, Nothing, False)
 
                         yResult += CInt(pd.FlowResult.pcu.minute * mult)
                         yMeasured += CInt(pd.FlowMeasured.pcu.minute * mult)
