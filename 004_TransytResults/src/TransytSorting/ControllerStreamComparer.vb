@@ -7,7 +7,7 @@ Namespace TransytSorting
             Return Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.ControllerStream)(item)
 
         End Function
-        Private Function Compare(ByVal x As Core.IModelObject, ByVal y As Core.IModelObject) As Integer Implements IComparer(Of Core.IModelObject).Compare
+        Public Function Compare(ByVal x As Core.IModelObject, ByVal y As Core.IModelObject) As Integer Implements IComparer(Of Core.IModelObject).Compare
             'Get controller streams
             Dim ControllerStream1 As TRANSYTDataModel.TRANSYTData.ControllerStream
             Dim ControllerStream2 As TRANSYTDataModel.TRANSYTData.ControllerStream

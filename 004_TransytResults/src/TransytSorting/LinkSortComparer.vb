@@ -29,7 +29,7 @@ Namespace TransytSorting
             returnValue.Sort(Me)
             Return returnValue
         End Function
-        Private Function Compare(ByVal x As Core.IModelObject, ByVal y As Core.IModelObject) As Integer Implements IComparer(Of Core.IModelObject).Compare
+        Public Function Compare(ByVal x As Core.IModelObject, ByVal y As Core.IModelObject) As Integer Implements IComparer(Of Core.IModelObject).Compare
             'Get links
             Dim link1 As TRANSYTDataModel.TRANSYTData.Link
             Dim link2 As TRANSYTDataModel.TRANSYTData.Link

@@ -30,7 +30,7 @@ Namespace TransytSorting
                 _sortMode = value
             End Set
         End Property
-        Private Function Compare(ByVal x As Core.IModelObject, ByVal y As Core.IModelObject) As Integer Implements IComparer(Of Core.IModelObject).Compare
+        Public Function Compare(ByVal x As Core.IModelObject, ByVal y As Core.IModelObject) As Integer Implements IComparer(Of Core.IModelObject).Compare
             'Get items
             Dim EntryExit1 As Core.IModelObject = FindSourceNode(x)
             Dim EntryExit2 As Core.IModelObject = FindSourceNode(y)

@@ -1226,8 +1226,9 @@ Public Class UnitsCatalogue
     ''' </summary>
     Protected _massUnits As MassUnits.MassUnitsBase = New MassUnits.KilogramUnits()
 
-    ''' <summary>Is time relative to model start time, or of the day?</summary>
-    Protected _relativeTimeMode As ToggleState = ToggleState.relativeToModelStartTime
+    ''' <summary>Is time relative to model start time, or of the day? Disabled (the default) shows
+    ''' minutes from the model start; Enabled shows the time of day.</summary>
+    Protected _relativeTimeMode As ToggleState = ToggleState.Disabled
 
 #End Region ' CONSTRUCTION
 

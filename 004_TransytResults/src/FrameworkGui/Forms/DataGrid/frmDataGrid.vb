@@ -60,6 +60,21 @@ Partial Public Class frmDataGrid
         _dataGrid.RefreshGrid()
     End Sub
 
+    ''' <summary>
+    ''' Shows the items whose schema has the given lookup in the columns of the named grid layout,
+    ''' and locks the padlock on that type.
+    ''' </summary>
+    Public Sub ShowGrid(ByVal lookup As String, ByVal layoutName As String)
+        padlock.State = PadlockMultiStateControl.LockState.OnType
+        _lookup = lookup
+        Dim schema As SchemaModel.SchemaElement = AppHost2.ElvitroApplication.Schema.FindSchemaNode(lookup)
+        Me.Text = String.Format(Localisation.Translator.Translate("Data Grid - {0}"), layoutName)
+        Dim layout As New FieldLayout(dataFile, schema)
+        Global.App.Managers.AppManagers.GridLayoutManager.ApplyLayout(layout, layoutName)
+        _dataGrid.SetDatagridFields(layout)
+        _dataGrid.RefreshGrid()
+    End Sub
+
     Protected Overrides Sub OnActiveItemsChanged(ByVal obj As Object)
         MyBase.OnActiveItemsChanged(obj)
         If padlock.State = PadlockMultiStateControl.LockState.Unlocked AndAlso dataFile.SelectedItems.FirstElement IsNot Nothing Then

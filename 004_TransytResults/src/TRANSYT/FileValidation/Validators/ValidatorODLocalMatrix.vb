@@ -78,5 +78,33 @@ Public Class ValidatorODLocalMatrix
 
     End Sub
 
+    ''' <summary>
+    ''' Checks the paths of every local matrix that gives flows: each link and traffic stream on a
+    ''' path must exist, and each must lie directly downstream of the one before it.
+    ''' </summary>
+    Public Shared Sub Validate(ByVal listOfFailures As ValidationIssueCollector, ByVal dataFileTransyt As DataFileNS.DataFileTransyt)
+        For Each od As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
+            If Not FlowAllocation3.ReservedPlaceholder.IsLocal(od) Then Continue For
+            If Not doesAMatrixHaveResultantFlows(od, dataFileTransyt) Then Continue For
+            Dim matrixName As String = CType(od, IUniquelyIdentified).UniqueID.Value
+            For Each path As ODMatrixPathsPath In od.Paths.Paths
+                Dim pathId As String = path.UniqueID.Value
+                Dim previous As Framework.DataModel.IisConnectableObject = Nothing
+                For Each itemId As String In path.PathItems.ValueCsv
+                    Dim current As Framework.DataModel.IisConnectableObject
+                    If ArmTrafficStreamId.HasSeparator(itemId) Then
+                        checkStreamExists(listOfFailures, dataFileTransyt, matrixName, pathId, itemId, path)
+                        current = dataFileTransyt.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(itemId))
+                    Else
+                        checkLinkExists(listOfFailures, dataFileTransyt, matrixName, pathId, itemId, path)
+                        current = dataFileTransyt.TransytData.Network.FindLink(itemId)
+                    End If
+                    CheckAdjacentDownstreams(listOfFailures, dataFileTransyt, current, previous, matrixName, pathId, path)
+                    previous = current
+                Next
+            Next
+        Next
+    End Sub
+
 End Class
 End Namespace
