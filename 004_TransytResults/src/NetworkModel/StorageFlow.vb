@@ -33,7 +33,7 @@ Public Class StorageFlow
         If _remainingStorage.value = 0.0 Then
             Return FrameworkModelUnits.Flow.UnitFlowPCU.Zero
         End If
-        Dim flowPerCycleUnit As MeasureModel.Occupancy = Capacity * Network.TimestepLength
+        Dim flowPerCycleUnit As MeasureModel.Occupancy = FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(Capacity, Network.TimestepLength)
         Dim num As Double = _remainingStorage / flowPerCycleUnit
         ' Negative remaining storage releases nothing, and the release never exceeds Capacity.
         num = Math.Max(Math.Min(num, 1.0), 0.0)

@@ -160,7 +160,7 @@ Friend Class TransytOutlineRules
 		End If
 		Dim odMatrix As ODMatrix = DataModelUtilities.UtilDataModel.FindAncestorByType(Of ODMatrix)(modelObject)
 		If odMatrix IsNot Nothing Then
-			Return LabelHelperPlaceholder.smethod_0(dataFileTransyt, odMatrix, modelObject, section)
+			Return LabelHelperPlaceholder.LabelOdMatrixItem(dataFileTransyt, odMatrix, modelObject, section)
 		End If
 		Dim assignmentMatrix As AssignmentMatrix = DataModelUtilities.UtilDataModel.FindAncestorByType(Of AssignmentMatrix)(modelObject)
 		If assignmentMatrix IsNot Nothing Then

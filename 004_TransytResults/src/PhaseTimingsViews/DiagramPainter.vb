@@ -903,9 +903,9 @@ Friend Class DiagramPainter
         LabelWidth = 20
         RightLabelWidth = 20
         For Each record In BuildColumns().Values
-            LabelWidth = Math.Max(LabelWidth, CInt(ColorPalette.MeasureText(record._phaseId, font, g).Width + 10.0!))
+            LabelWidth = Math.Max(LabelWidth, CInt(App.FileLoading.ColorPalette.MeasureText(record._phaseId, font, g).Width + 10.0!))
             For Each text As String In record._names.Values
-                RightLabelWidth = Math.Max(RightLabelWidth, CInt(ColorPalette.MeasureText(text, font, g).Width + 10.0!))
+                RightLabelWidth = Math.Max(RightLabelWidth, CInt(App.FileLoading.ColorPalette.MeasureText(text, font, g).Width + 10.0!))
             Next
         Next
     End Sub

@@ -61,7 +61,7 @@ Public Class Dockable_Form
         If SetChildFalse Then
             Dim mdiChild As frmTemplateMDIChild = TryCast(Me, frmTemplateMDIChild)
             If mdiChild IsNot Nothing Then
-                mdiChild.dataFile.setIsChildAndUnChild(False, Me)
+                mdiChild.dataFile.RaiseRefresh(False, Me)
             End If
         End If
     End Sub

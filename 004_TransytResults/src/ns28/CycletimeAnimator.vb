@@ -42,7 +42,7 @@ Friend Class CycletimeAnimator
     End Sub
 
     Public Sub RefreshDisplay()
-        Me.Label1.Text = String.Format(Localisation.Translator.Translate("{0}s / {1}s"), CStr(CInt(transytFile.AnimatorTRANSYT(cycletime).second)), cycletime)
+        Me.Label1.Text = String.Format(Localisation.Translator.Translate("{0}s / {1}s"), CStr(CInt(transytFile.AnimatorTRANSYT.CurrentTimeSignals(cycletime).second)), cycletime)
         Me.Label2.Text = String.Format(Localisation.Translator.Translate("Controller Streams: {0}"), Me.controllerStreams)
         ' 47 characters plus "..." keeps the label at 50.
         If Me.Label2.Text.Length > 50 Then Me.Label2.Text = Me.Label2.Text.Substring(0, 47) & "..."
@@ -54,7 +54,7 @@ Friend Class CycletimeAnimator
             synchro = True
             Me.trackBarTime.Minimum = 0
             Me.trackBarTime.Maximum = cycletime
-            Me.trackBarTime.Value = CInt(transytFile.AnimatorTRANSYT(cycletime).second)
+            Me.trackBarTime.Value = CInt(transytFile.AnimatorTRANSYT.CurrentTimeSignals(cycletime).second)
             synchro = False
         End If
     End Sub

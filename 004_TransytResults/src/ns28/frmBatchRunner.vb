@@ -158,9 +158,9 @@ Partial Friend Class frmBatchRunner
         network.NetworkOptions.TrafficOptions.Advanced.CalculatePathSegmentResults.Value = False
         network.NetworkOptions.TrafficOptions.Advanced.GeneratePDMProfileData.Value = False
 
-        ' The file runs in optimisation mode if its own options enable it, and in simulation mode
-        ' otherwise.
-        Dim runMode = If(network.NetworkOptions.OptimisationOptions.EnableOptimisation.IsTrue, Animation2.ModelRunner.RunMode.Optimisation, Animation2.ModelRunner.RunMode.Simulation)
+        ' The file runs the full model (with optimisation) if its own options enable optimisation,
+        ' and only evaluates (Background) otherwise.
+        Dim runMode = If(network.NetworkOptions.OptimisationOptions.EnableOptimisation.IsTrue, Animation2.ModelRunner.RunMode.Interactive, Animation2.ModelRunner.RunMode.Background)
 
         ' Cancellation is checked before success, so a cancelled run is not reported as a failure.
         Dim success As Boolean = ModelRunning.RunAllSetsTransyt.RunAllSets(dataFile, True, runMode)

@@ -176,7 +176,7 @@ Friend Class frmFuelParameters
         pFuelParam.Description.Value = String.Format(Localisation.Translator.Translate("Year {0} extrapolated from {1} base figures (WebTAG, October 2013)"), pResult, "2010")
 
         For Each pFuelParamRow As VehicleClassCoefficients In pFuelParamTable.CoefficientsByClass.Values
-            Dim pFuelParamNode As IEquationCoefficients = CType(DataModelUtilities.UtilDataModelXPathHelper.SelectNode(pFuelParam, VehicleClassConverter.FormatVehicleClass(pFuelParamRow.VehicleType)), IEquationCoefficients)
+            Dim pFuelParamNode As IEquationCoefficients = CType(DataModelUtilities.UtilDataModelXPathHelper.SelectNode(pFuelParam, VehicleClassConverter.FormatVehicleClass(pFuelParamRow.ClassName)), IEquationCoefficients)
             ' Each coefficient has its own power-of-ten exponent (-2, -4, -7, -8, -8). Each
             ' exponent must stay paired with its coefficient.
             pFuelParamNode.CoefficientA.Value = VehicleClassConverter.ScaleByPowerOfTen(pFuelParamRow.CoefficientA, -2)

@@ -46,9 +46,9 @@ Partial Friend Class FieldSelectionMenu
 
     Private Sub BuildMenuFromSchemaList(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal xmlSchemaList As System.Collections.Generic.List(Of SchemaModel.SchemaElement), ByVal displayFormat As String, ByVal contextMenuItems As System.Windows.Forms.ToolStripItemCollection)
         For Each xmlSchema In xmlSchemaList
-            Dim fieldStyle = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.Lookup(dataFile, xmlSchema)
+            Dim fieldStyle = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFile, xmlSchema)
             ' Every element must have a grandparent, whose section supplies the heading.
-            Dim sectionStyle = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.Lookup(dataFile, xmlSchema.Parent.Parent)
+            Dim sectionStyle = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildOutlineNode(dataFile, xmlSchema.Parent.Parent)
 
 
             Dim menuItem As New System.Windows.Forms.ToolStripMenuItem
@@ -93,7 +93,7 @@ Partial Friend Class FieldSelectionMenu
                 If Not childTest.Equals(skipDisplaySchema) Then
                     If childTest.Children.Count > 0 Then
                         'build a menuList for this
-                        Dim sectionStyle = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.Lookup(dataFile, childTest)
+                        Dim sectionStyle = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildOutlineNode(dataFile, childTest)
                         If sectionStyle.VisibleInReport = False And minMaxNode = False Then
                             Continue For
                         End If
@@ -107,7 +107,7 @@ Partial Friend Class FieldSelectionMenu
                     Else
                         'build a single menu option for this
 
-                        Dim fieldStyle = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.Lookup(dataFile, childTest)
+                        Dim fieldStyle = DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFile, childTest)
                         If fieldStyle.IsVisible = False And minMaxNode = False Then
                             Continue For
                         End If

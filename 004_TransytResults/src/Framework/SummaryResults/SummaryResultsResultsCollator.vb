@@ -180,10 +180,10 @@ Namespace Framework.SummaryResults
 
             If iSimplePropertyState.ResultsUpToDate = True Then
                 strBackColor = True
-                cellBackColor = ColorPalette.smethod_4()
+                cellBackColor = ColorPalette.UpToDateResultColor
             Else
                 strBackColor = True
-                cellBackColor = ColorPalette.smethod_5()
+                cellBackColor = ColorPalette.OutOfDateResultColor
             End If
 
             Return New CellValue(propertyDisplayValueString, strTextColor, cellForeColor, strBackColor, cellBackColor)
