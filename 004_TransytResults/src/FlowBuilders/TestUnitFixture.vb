@@ -100,7 +100,7 @@ Friend Class TrafficStreamFlowBuilder
         ' rejects empty IDs.
         Return New FlowAllocation2.TrafficStreamPathItem(trafficStream, saturationFlow, capacity, isConstrainedEntry,
                            trafficStream.Length.Value, trafficStream.Sources.Entry.NormalCruiseSpeed.Value, randomness,
-                           vehicleInService, New App.TransytHelpers.ArmTrafficStreamId(trafficStream).ToString(), trafficNode)
+                           vehicleInService, trafficStream.DisplayID.ToString(), trafficNode)
     End Function
 End Class
 End Namespace

@@ -90,11 +90,10 @@ Friend Class ControllerStreamDiagramReports
         diagram.ApplyDataFile(transytFile)
         Dim controllerModel As New SignalControllerModel(transytFile, stream)
         controllerModel.ApplyFirstStageSequence()
-        diagram.method_1(controllerModel, ns133.LineStyle.StageSequenceDiagramCopy)
+        diagram.LoadControllerPlan(controllerModel)
         ' No stage connectors are drawn, and stages get a transparent fill.
         diagram.ConnectorDepiction = App_Options.enumStageSequenceDepictionOfConnectors.None
         diagram.StageColour = Color.Transparent
-        diagram.bool_5 = False
 
         pictureSize = New Size(600, 150)
 
@@ -104,7 +103,7 @@ Friend Class ControllerStreamDiagramReports
         For Each item As ImageReport.ImageOutput In outputs
             ' Unlike the phase timings painter, nothing is changed per format here, so all files
             ' come from identical settings.
-            diagram.method_23(item.Format, item.FileName, item.Size)
+            diagram.SaveImage(item.Format, item.FileName, item.Size)
         Next
         ImageReport.WriteImages(context, outputs, False, 0, 0)
 

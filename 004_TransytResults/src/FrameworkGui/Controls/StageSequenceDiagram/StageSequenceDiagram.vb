@@ -100,21 +100,49 @@ Public MustInherit Class StageSequenceDiagram
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         MyBase.OnPaint(e)
+        Render(e.Graphics, ClientSize)
+    End Sub
+
+    ''' <summary>
+    ''' Draws the diagram at the given size into an image file. For EMF the bitmap only provides a
+    ''' reference device context and the metafile records the drawing.
+    ''' </summary>
+    Public Sub SaveImage(ByVal format As System.Drawing.Imaging.ImageFormat, ByVal fileName As String, ByVal size As Size)
+        Using image As New Bitmap(size.Width, size.Height)
+            Dim gr As Graphics = Graphics.FromImage(image)
+            If format Is System.Drawing.Imaging.ImageFormat.Emf Then
+                Dim hdc As IntPtr = gr.GetHdc()
+                Dim metafile As New System.Drawing.Imaging.Metafile(fileName, hdc, New Rectangle(0, 0, size.Width, size.Height), System.Drawing.Imaging.MetafileFrameUnit.Pixel)
+                gr.ReleaseHdc(hdc)
+                gr.Dispose()
+                gr = Graphics.FromImage(metafile)
+                Render(gr, size)
+                gr.Dispose()
+                metafile.Dispose()
+            Else
+                Render(gr, size)
+                gr.Dispose()
+                image.Save(fileName, format)
+            End If
+        End Using
+    End Sub
+
+    Private Sub Render(ByVal g As Graphics, ByVal area As Size)
         If _controllerPlan Is Nothing OrElse _controllerPlan.ResultantStages.Count = 0 Then
-            e.Graphics.DrawString(EmptySelectionMessage, Font, Brushes.Black, 10, 10)
+            g.DrawString(EmptySelectionMessage, Font, Brushes.Black, 10, 10)
             Return
         End If
 
         Dim stages As IList(Of TransytSignals.Model.GuiResultantStage) = _controllerPlan.ResultantStages
-        Dim boxWidth As Single = CSng((ClientSize.Width - 10) / stages.Count)
+        Dim boxWidth As Single = CSng((area.Width - 10) / stages.Count)
         For i As Integer = 0 To stages.Count - 1
             Dim left As Single = 5 + i * boxWidth
             Using fill As New SolidBrush(StageColour)
-                e.Graphics.FillRectangle(fill, left, 20, boxWidth - 5, ClientSize.Height - 25)
+                g.FillRectangle(fill, left, 20, boxWidth - 5, area.Height - 25)
             End Using
-            e.Graphics.DrawRectangle(Pens.Black, left, 20, boxWidth - 5, ClientSize.Height - 25)
-            e.Graphics.DrawString(stages(i).GetStageLabel(), Font, Brushes.Black, left, 3)
-            DrawSignalElements(e.Graphics, stages(i), New Vector3D(left + 5, 25, 0), New Vector3D(left + boxWidth - 10, ClientSize.Height - 10, 0))
+            g.DrawRectangle(Pens.Black, left, 20, boxWidth - 5, area.Height - 25)
+            g.DrawString(stages(i).GetStageLabel(), Font, Brushes.Black, left, 3)
+            DrawSignalElements(g, stages(i), New Vector3D(left + 5, 25, 0), New Vector3D(left + boxWidth - 10, area.Height - 10, 0))
         Next
     End Sub
 
