@@ -24,7 +24,7 @@ Class TransytFlowRecalculator
    Inherits DataFileUpdateBase
 
    Private Shared Sub RefreshDiagram(dataFileTransyt As DataFileTransyt, hard As Boolean)
-      dataFileTransyt.DiagramData.DoOnUpdate(hard, Nothing)
+      dataFileTransyt.DiagramData.NotifyChanged(hard, Nothing)
    End Sub
 
    Protected Overrides Sub ApplyUpdate(dataFile As DataFile, ByRef hard As Boolean)
@@ -39,7 +39,7 @@ Class TransytFlowRecalculator
          Dim d As DiagramRefreshDelegate = New DiagramRefreshDelegate(AddressOf RefreshDiagram)
          AppManagers.MainForm.Invoke(d, New Object() {dataFileTransyt, hard})
       Else
-         dataFileTransyt.DiagramData.DoOnUpdate(hard, Nothing)
+         dataFileTransyt.DiagramData.NotifyChanged(hard, Nothing)
       End If
 
       DisplaySettingsApplier.ApplyUserSettings(dataFileTransyt)
@@ -305,13 +305,13 @@ Class TransytFlowRecalculator
 
       SourceDestinationLinker.LinkSourcesToDestinations(dataFileTransyt)
 
-      UnusedHelpers2.Update(dataFileTransyt)
+      StreamLengthCalculator.ApplyAutoLengths(dataFileTransyt)
 
       SaturationFlowUpdater.SetCellSaturationFlows(dataFileTransyt)
 
       TurningRadiusCalculator.ApplyTurningRadii(dataFileTransyt)
 
-      FlowStateUpdaterH.Update(dataFileTransyt)
+      PedestrianCrossingMapper.ApplyPedestrianCrossings(dataFileTransyt)
 
       DispersalDefaults.ApplyDispersalDefaults(dataFileTransyt)
 
@@ -319,13 +319,13 @@ Class TransytFlowRecalculator
 
       CruiseSpeedConverter.ConvertAllCruiseValues(dataFileTransyt)
 
-      FlowStateUpdaterL.Update(dataFileTransyt)
+      CycleTimeCalculator.CalculateCycleTimes(dataFileTransyt)
 
       RoundaboutGiveWayBuilder.Update(dataFileTransyt)
 
-      FlowStateUpdaterN.Update(dataFileTransyt)
+      GiveWayMovementPruner.RemoveOpposedGiveWayMovements(dataFileTransyt)
 
-      FlowStateUpdaterO.Update(dataFileTransyt)
+      OdMatrixReferenceCleaner.RemoveDanglingOdReferences(dataFileTransyt)
 
       ' Updates stay off while OD and assignment flows are calculated and copied for each time
       ' segment. They are turned back on only after both passes finish.
@@ -353,10 +353,8 @@ Class TransytFlowRecalculator
 
       TurningRadiusCalculator.SetGiveWayRadius(dataFileTransyt)
 
-      ' Runs a second time so that it sees the flows produced by path allocation.
-      FlowStateUpdaterL.Update(dataFileTransyt)
-
-      NoOpStep.Execute(dataFileTransyt)
+      ' Runs again after the path allocation.
+      CycleTimeCalculator.CalculateCycleTimes(dataFileTransyt)
 
       ProfileFlowBuilder.ApplyProfileFlows(dataFileTransyt)
 
@@ -379,11 +377,7 @@ Class TransytFlowRecalculator
          Next
       Next
 
-      FlowStateUpdaterT.Update(dataFileTransyt)
-
       StageOffsetApplier.ApplyStageOffsets(dataFileTransyt)
-
-      UnusedHelpers.Update(dataFileTransyt)
 
       LocationColourAssigner.AssignLocationColours(dataFileTransyt)
 
