@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' Where the pedestrian crossing is drawn on the network diagram, with its bends.
 ''' </summary>
 Public Class CrossingNetcon
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, IPosition
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.PedestrianCrossing
@@ -21,7 +21,7 @@ Public Class CrossingNetcon
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements IPosition.Position
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Bends As CrossingNetconBends
 

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' Where the controller stream is drawn on the network diagram.
 ''' </summary>
 Public Class NetconTable
-    Implements IDisposable, Core.IModelObject, BendContracts.INetcon
+    Implements IDisposable, Core.IModelObject, BendContracts.INetcon, IPosition
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.ControllerStream
@@ -21,7 +21,7 @@ Public Class NetconTable
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.INetcon.Position
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.INetcon.Position, IPosition.Position
 
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.ControllerStream)
         Me.New(parentIn, True)

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' Where the traffic node is drawn on the network diagram.
 ''' </summary>
 Public Class TrafficNodeNetcon
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, IPosition
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.TrafficNode
@@ -21,7 +21,7 @@ Public Class TrafficNodeNetcon
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements IPosition.Position
 
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficNode)
         Me.New(parentIn, True)

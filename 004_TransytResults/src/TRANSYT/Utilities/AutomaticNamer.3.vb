@@ -1,0 +1,62 @@
+Imports TRANSYTDataModel.TRANSYTData
+Imports App.RouteCreation
+Imports App.Utilities
+Imports ItemEditors
+Imports Framework.DataModel.Types
+Imports TransytResults
+
+Namespace TRANSYT.Utilities
+
+Partial Public Class AutomaticNamer
+
+    ''' <summary>
+    ''' The network's items gathered for naming, with their proposed names. Nodes and controller
+    ''' streams are always gathered, since other items are named after them; arms with their
+    ''' traffic streams and links only when asked for. With the Manual scope only the file's
+    ''' selected items are included.
+    ''' </summary>
+    Public Function CreateRenamingList() As SortableBindingList(Of RenamingItem)
+        Dim network As TRANSYTDataModel.TRANSYTData.Network = transytFile.TransytData.Network
+        Dim selectedOnly As Boolean = options.Scope = Mode2.Manual
+        Dim selected As New HashSet(Of Core.IModelObject)(transytFile.SelectedItems.ActiveDataItems.Select(Function(element) element.DataNode))
+        Dim itemsByRegion As New Dictionary(Of Region2, List(Of RenamingItem))
+
+        itemsByRegion.Add(Region2.Node, network.TrafficNodes.TrafficNodes.Select(Function(node) New RenamingItem(node, node.Netcon, selectedOnly, selected, Region2.Node, node.UniqueID.Value)).ToList())
+        itemsByRegion.Add(Region2.Controller, network.ControllerStreams.ControllerStreams.Select(Function(controller) New RenamingItem(controller, controller.Netcon, selectedOnly, selected, Region2.Controller, controller.UniqueID.Value)).ToList())
+        If options.IncludeArmIds Then
+            itemsByRegion.Add(Region2.Arm, network.Arms.Arms.Select(Function(arm) New RenamingItem(arm, DirectCast(arm.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, Region2.Arm, CType(arm, Core.IUniquelyIdentified).UniqueID.Value)).ToList())
+            Dim streams As New List(Of RenamingItem)
+            For Each arm As Arm In network.Arms.Arms
+                For Each stream As TrafficStream In arm.TrafficStreams.TrafficStreams
+                    streams.Add(New RenamingItem(stream, DirectCast(arm.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, Region2.TrafficStream, CType(stream, Core.IUniquelyIdentified).UniqueID.Value))
+                Next
+            Next
+            itemsByRegion.Add(Region2.TrafficStream, streams)
+        End If
+        If options.IncludeLinkIds Then
+            itemsByRegion.Add(Region2.Link, network.Links.Links.Select(Function(link) New RenamingItem(link, DirectCast(link.Netcon, IMovementSettings).Bends.Bend, selectedOnly, selected, Region2.Link, link.UniqueID.Value)).ToList())
+        End If
+        If options.ParentForNaming = Region2.RoadUserClass AndAlso itemsByRegion.ContainsKey(Region2.TrafficStream) Then
+            itemsByRegion.Add(Region2.RoadUserClass, itemsByRegion(Region2.TrafficStream))
+        End If
+
+        Return BuildRenamingList(itemsByRegion)
+    End Function
+
+    ''' <summary>
+    ''' Gives each included item its proposed name, through the item's ID editor so that every
+    ''' reference to the old ID in the network follows. Items with no proposed name, or one equal to
+    ''' their name, are left alone.
+    ''' </summary>
+    Public Sub ApplyNames(ByVal items As IEnumerable(Of RenamingItem))
+        For Each item As RenamingItem In items
+            If Not item.IsIncluded OrElse String.IsNullOrEmpty(item.ProposedName) Then Continue For
+            Dim itemId As MetaUniqueID = DirectCast(item.Item, Core.IUniquelyIdentified).UniqueID
+            If itemId.Value = item.ProposedName Then Continue For
+            DataItemEditorFactory.Create(transytFile, itemId).ParseAndSet(item.ProposedName, True, True, False, DataItemEditor.ChangeLogMode.Automatic, False)
+        Next
+    End Sub
+
+End Class
+
+End Namespace
