@@ -23,20 +23,20 @@ Partial Public Class frmFileMerge
 
         Dim network = Me._transytDataFile.TransytData.Network
 
-        ' External links are left unrenamed. Arms and crossings are renamed only when User is
-        ' "False".
+        ' The data holds no link type or user flag to leave items out by, so every link, arm and
+        ' crossing name takes the affixes.
         Me.ProcessEachItem(
-            network.Links.Links.Where(Function(l) l.Type.Value <> "External").ToList,
+            network.Links.Links.ToList,
             Function(e) e.Name,
             setter)
 
         Me.ProcessEachItem(
-            network.Arms.Arms.Where(Function(a) a.User = "False").ToList,
+            network.Arms.Arms.ToList,
             Function(e) e.Name,
             setter)
 
         Me.ProcessEachItem(
-            network.PedestrianCrossings.PedestrianCrossings.Where(Function(pc) pc.User = "False").ToList,
+            network.PedestrianCrossings.PedestrianCrossings.ToList,
             Function(e) e.Name,
             setter)
 
