@@ -7,7 +7,7 @@ Namespace TransytFlowAllocation
 ''' Finds the paths of the local OD matrices through the network, and allocates their flows to
 ''' those paths.
 ''' </summary>
-Friend Class FlowAllocationPathCalculation
+Partial Friend Class FlowAllocationPathCalculation
 
     ''' <summary>
     ''' Replaces the matrix's paths with every route from an entry of one of its locations, along

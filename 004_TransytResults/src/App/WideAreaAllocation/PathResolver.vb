@@ -28,6 +28,52 @@ Namespace App.WideAreaAllocation
         End Sub
 
         ''' <summary>
+        ''' The route assignment of a wide-area matrix in one time segment: a location for each of
+        ''' its locations, tied to its local OD location; the matrix's flows between them; and an
+        ''' assigned path for each path whose ends are among its locations, with its path items, the
+        ''' local OD flows along it and the vehicle types it does not disable.
+        ''' </summary>
+        Public Function BuildRouteAssignment(ByVal matrix As TRANSYTData.AssignmentMatrix, ByVal transytDataIn As TRANSYTData.TRANSYTDATA, ByVal timeSegment As Integer) As RouteAssignment
+            Dim locations As New Dictionary(Of String, WideAreaLocation)
+            Dim matrixLocations As New Dictionary(Of String, TRANSYTData.AssignmentMatrixLocationsLocation)
+            For Each matrixLocation As TRANSYTData.AssignmentMatrixLocationsLocation In matrix.Locations.Locations
+                Dim location As New WideAreaLocation(matrixLocation.UniqueID.Value)
+                location.AssociatedLocalLocation = localLocationFromId(matrixLocation.ODMatrixID.Value, matrixLocation.ODLocationID.Value)
+                locations.Add(location.Id, location)
+                matrixLocations.Add(location.Id, matrixLocation)
+            Next
+
+            Dim flows As New OdFlowSet()
+            For Each element As TransytResults.FlowElement In matrix.FlowMatrix.Flowelements
+                If Not locations.ContainsKey(element.FromLocation.Value) OrElse Not locations.ContainsKey(element.ToLocation.Value) Then Continue For
+                Dim result As TransytResults.AssignmentFlowResult = element.FlowsAndResultss(timeSegment)
+                Dim flowSet As New FlowSet(New ns179.FlowRate(result.NormalFlowPCU.Value, result.NormalFlowVeh.Value),
+                                           New ns179.FlowRate(result.BusFlowPCU.Value, result.BusFlowVeh.Value),
+                                           New ns179.FlowRate(result.TramFlowPCU.Value, result.TramFlowVeh.Value),
+                                           New ns179.FlowRate(result.PedestrianFlow.Value, 1))
+                flows.AddFlow(New OdFlowEntry(locations(element.FromLocation.Value), locations(element.ToLocation.Value), flowSet))
+            Next
+
+            Dim paths As New List(Of AssignedPath)
+            For Each path As TRANSYTData.AssignmentMatrixPathsPath In matrix.Paths.Paths
+                Dim origin As WideAreaLocation = fromLocationFromPath(path, locations)
+                Dim destination As WideAreaLocation = toLocationFromPath(path, locations)
+                If origin Is Nothing OrElse destination Is Nothing Then Continue For
+                Dim items As List(Of ODMatrixPathItem) = pathItemsFromPath(path, transytDataIn)
+                Dim permittedVehicleTypes As New List(Of TRANSYTDataModel.Utilities.VehicleType)
+                Dim disabled As TRANSYTData.MetaEnumerationAllocationType.MetaEnumAllocationType = TRANSYTData.MetaEnumerationAllocationType.MetaEnumAllocationType.Disabled
+                If path.NormalFlows.AllocationType.Value <> disabled Then permittedVehicleTypes.Add(TRANSYTDataModel.Utilities.VehicleType.Kind0)
+                If path.BusFlows.AllocationType.Value <> disabled Then permittedVehicleTypes.Add(TRANSYTDataModel.Utilities.VehicleType.Kind1)
+                If path.TramFlows.AllocationType.Value <> disabled Then permittedVehicleTypes.Add(TRANSYTDataModel.Utilities.VehicleType.Kind2)
+                If path.PedestrianFlows.AllocationType.Value <> disabled Then permittedVehicleTypes.Add(TRANSYTDataModel.Utilities.VehicleType.Kind3)
+                Dim originLocation As TRANSYTData.AssignmentMatrixLocationsLocation = matrixLocations(origin.Id)
+                paths.Add(New AssignedPath(path, items, linkFlowsFromPath(path, originLocation.ODMatrixID.Value, originLocation.ODLocationID.Value), permittedVehicleTypes, origin, destination))
+            Next
+
+            Return New RouteAssignment(paths, locations.Values.ToList(), flows)
+        End Function
+
+        ''' <summary>
         ''' Builds the path's items from its comma-separated IDs. Then, for every path in every OD
         ''' matrix, it copies the four allocation types when that path contains all of these items.
         ''' </summary>
