@@ -300,50 +300,5 @@ Namespace App.WideAreaAllocation
             Return flows
         End Function
 
-        ''' <summary>
-        ''' The route assignment of an assignment matrix for one time segment: a wide-area location
-        ''' per matrix location, tied to the local location it names; the matrix's flows of the
-        ''' segment between them; and an assigned path per matrix path whose ends are matrix
-        ''' locations, with its path items, the local OD flows along it and the stream vehicle types
-        ''' it permits. No local matrix is associated, so an allocation loads the local flows.
-        ''' </summary>
-        Public Function BuildRouteAssignment(ByVal matrix As TRANSYTData.AssignmentMatrix, ByVal transytDataIn As TRANSYTData.TRANSYTDATA, ByVal timeSegment As Integer) As RouteAssignment
-            Dim locationsByOriginalId As New Dictionary(Of String, WideAreaLocation)
-            Dim dataLocationsById As New Dictionary(Of String, TRANSYTData.AssignmentMatrixLocationsLocation)
-            For Each dataLocation As TRANSYTData.AssignmentMatrixLocationsLocation In matrix.Locations.Locations
-                Dim location As New WideAreaLocation(dataLocation.UniqueID.Value)
-                location.AssociatedLocalLocation = localLocationFromId(dataLocation.ODMatrixID.Value, dataLocation.ODLocationID.Value)
-                locationsByOriginalId.Add(location.Id, location)
-                dataLocationsById.Add(location.Id, dataLocation)
-            Next
-
-            Dim flows As New OdFlowSet()
-            For Each element As TransytResults.FlowElement In matrix.FlowMatrix.Flowelements
-                Dim result As TransytResults.AssignmentFlowResult = element.FlowsAndResultss(timeSegment)
-                If result Is Nothing OrElse Not locationsByOriginalId.ContainsKey(element.FromLocation.Value) OrElse Not locationsByOriginalId.ContainsKey(element.ToLocation.Value) Then Continue For
-                Dim flowSet As New FlowSet(New ns179.FlowRate(result.NormalFlowPCU.Value, result.NormalFlowVeh.Value),
-                                           New ns179.FlowRate(result.BusFlowPCU.Value, result.BusFlowVeh.Value),
-                                           New ns179.FlowRate(result.TramFlowPCU.Value, result.TramFlowVeh.Value),
-                                           New ns179.FlowRate(result.PedestrianFlow.Value, 1.0))
-                flows.AddFlow(New OdFlowEntry(locationsByOriginalId(element.FromLocation.Value), locationsByOriginalId(element.ToLocation.Value), flowSet))
-            Next
-
-            Dim paths As New List(Of AssignedPath)
-            For Each path As TRANSYTData.AssignmentMatrixPathsPath In matrix.Paths.Paths
-                Dim origin As WideAreaLocation = fromLocationFromPath(path, locationsByOriginalId)
-                Dim destination As WideAreaLocation = toLocationFromPath(path, locationsByOriginalId)
-                If origin Is Nothing OrElse destination Is Nothing Then Continue For
-
-                Dim permittedVehicleTypes As New List(Of TRANSYTDataModel.Utilities.VehicleType)
-                For Each vehicleType As TRANSYTDataModel.Utilities.VehicleType In App.TransytHelpers.VehicleTypeHelper.StreamVehicleTypes()
-                    If path.GetFlowsByVehicleType(vehicleType).PermittedFlowType.Value Then permittedVehicleTypes.Add(vehicleType)
-                Next
-
-                Dim originLocation As TRANSYTData.AssignmentMatrixLocationsLocation = dataLocationsById(origin.Id)
-                paths.Add(New AssignedPath(path, pathItemsFromPath(path, transytDataIn), linkFlowsFromPath(path, originLocation.ODMatrixID.Value, originLocation.ODLocationID.Value), permittedVehicleTypes, origin, destination))
-            Next
-
-            Return New RouteAssignment(paths, locationsByOriginalId.Values.ToList(), flows)
-        End Function
     End Class
 End Namespace
