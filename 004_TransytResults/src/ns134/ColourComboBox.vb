@@ -66,7 +66,7 @@ Public Class ColourComboBox
     End Sub
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim g As Graphics = Me.CreateGraphics()
-        ItemHeight = 17
+        If ItemHeight <> 17 Then ItemHeight = 17
 
         g.Clear(BackColor)
         ' The button rectangle overhangs the client area by one pixel on each side so its border
