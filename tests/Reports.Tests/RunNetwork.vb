@@ -1,5 +1,8 @@
 Imports TRANSYT.DataFileNS
 
+' The program's registries and caches are shared and single-threaded: the tests take turns.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' A small network imported from a Synchro file and run once, behind the demo gate (the model run
 ''' is called directly).
