@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The bends of a traffic stream source drawing, in order.
 ''' </summary>
 Public Class SourceNetconBends
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As SourceNetcon
@@ -21,6 +21,16 @@ Public Class SourceNetconBends
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     Private WithEvents _Bends As Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)
+    Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
+    Private ReadOnly Property IBendCollection_Bend As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.IBend) Implements IBendCollection.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Bends As Core.ISortableList(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)
         Get
@@ -39,6 +49,11 @@ Public Class SourceNetconBends
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Bends")
         _Bends = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)(Me, "Bend")
+        ' With defaults the list starts with two default bends (the connector's two ends).
+        If SetDefaults Then
+            _Bends.Add(New TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend(Me, SetDefaults))
+            _Bends.Add(New TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>
