@@ -284,11 +284,11 @@ Public Class PathSegmentFlow
     End Sub
 
     ''' <summary>
-    ''' Default property, so flow(0) gives the first time segment.
+    ''' Default property, so flow(n) gives the flows of time segment n (Nothing when it has none).
     ''' </summary>
     Default Public ReadOnly Property getFlowsObj(ByVal index As Integer) As FlowSegment
         Get
-            Return Me.Flowss.Item(index)
+            Return Me.Flowss.GetItemByTimeSegment(index)
         End Get
     End Property
 End Class

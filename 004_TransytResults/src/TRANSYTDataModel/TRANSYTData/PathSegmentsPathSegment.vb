@@ -1048,7 +1048,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         ''' replaces the list.
         ''' </summary>
         Public Function GetResult(index As Integer) As ResultsSection2
-            Return Me.Resultss.Item(index)
+            Return Me.Resultss.GetItemByTimeSegment(index)
         End Function
         Public Function GetFlare(index As Integer) As Flare2
             Return Me.Flares.Flares(index)
