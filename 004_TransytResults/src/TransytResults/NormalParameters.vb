@@ -50,6 +50,8 @@ Public Class NormalParameters
         _TravelTimeCoefficient = New DataTypes.IntNode(Me, "TravelTimeCoefficient")
         _TrafficTypes = New Core.DataCollection(Of TrafficTypeItem)(Me, "TrafficType")
         If SetDefaults Then
+            ' A new file has one normal traffic type (index 1), the type new flows are entered in.
+            _TrafficTypes.Add(New TrafficTypeItem(Me, SetDefaults))
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalCoefficient)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TravelTimeCoefficient)
