@@ -29,6 +29,8 @@ Class TransytFlowRecalculator
 
    Protected Overrides Sub ApplyUpdate(dataFile As DataFile, ByRef hard As Boolean)
       Dim dataFileTransyt As DataFileTransyt = CType(dataFile, DataFileTransyt)
+      ' The connection index the steps below walk is rebuilt from the data as it stands.
+      dataFileTransyt.TransytData.RefreshCache()
 
       DisplaySettingsApplier.ApplyClearanceAndAmberTimes(dataFileTransyt)
 
