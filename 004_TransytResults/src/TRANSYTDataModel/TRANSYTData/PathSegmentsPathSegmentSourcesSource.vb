@@ -4,7 +4,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' segment and drawing.
 ''' </summary>
 Public Class PathSegmentsPathSegmentSourcesSource
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, ILinkSource
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As PathSegmentsPathSegmentSources
@@ -25,36 +25,46 @@ Public Class PathSegmentsPathSegmentSourcesSource
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceType As TransytResults.SourceTypeProperty
+    Public ReadOnly Property SourceType As TransytResults.SourceTypeProperty Implements ILinkSource.SourceType
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceLink As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property SourceLink As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceLink
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceTrafficStream As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property SourceTrafficStream As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceTrafficStream
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceUniformFlowName As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property SourceUniformFlowName As Framework.DataModel.Types.MetaString Implements ILinkSource.SourceUniformFlowName
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property SourceTrafficType As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType
+    Public ReadOnly Property SourceTrafficType As TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType Implements ILinkSource.SourceTrafficType
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DestinationLink As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property DestinationLink As Framework.DataModel.Types.MetaString Implements ILinkSource.DestinationLink
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseTime As DataTypes.DoubleField
+    Public ReadOnly Property CruiseTime As DataTypes.DoubleField Implements ILinkSource.CruiseTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CruiseSpeed As DataTypes.SpeedNode
+    Public ReadOnly Property CruiseSpeed As DataTypes.SpeedNode Implements ILinkSource.CruiseSpeed
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property FreeRunningSpeed As DataTypes.SpeedNode
+    Public ReadOnly Property FreeRunningSpeed As DataTypes.SpeedNode Implements ILinkSource.FreeRunningSpeed
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property StationaryTime As DataTypes.DoubleField
+    Public ReadOnly Property StationaryTime As DataTypes.DoubleField Implements ILinkSource.StationaryTime
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting
+    Public ReadOnly Property ProfileType As TransytResults.ProfileTypeSetting Implements ILinkSource.ProfileType
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem
+    Public ReadOnly Property AnalysisSetDataGroup As DataTypes.SimpleDataItem Implements ILinkSource.AnalysisSetDataGroup
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode
+    Public ReadOnly Property DemandSetDataGroup As DataTypes.DemandSetNode Implements ILinkSource.DemandSetDataGroup
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TransytResults.Netcon2
+    Private ReadOnly Property ILinkSource_Netcon As TransytResults.ILinkGeometry Implements ILinkSource.Netcon
+        Get
+            Return _Netcon
+        End Get
+    End Property
     Private WithEvents _Flowss As Core.TimeSegmentCollection(Of TransytResults.PathSegmentFlows)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Flowss As Core.ITimeSegmentList(Of TransytResults.PathSegmentFlows)
+        Get
+            Return _Flowss
+        End Get
+    End Property
+    Private ReadOnly Property ILinkSource_Flows As Core.ISchemaEnumerable(Of TransytResults.IFlowInput) Implements ILinkSource.Flows
         Get
             Return _Flowss
         End Get
