@@ -239,7 +239,7 @@ Namespace NetworkModel
             Get
                 Dim list_ As New List(Of CtmLink)
                 For Each network In Me.networks
-                    list_.AddRange(network.stoplines)
+                    list_.AddRange(network.stoplines.Values)
                 Next
                 Return list_
             End Get
