@@ -78,6 +78,10 @@ Public Class Network
         _AssignmentMatrices = New TransytResults.NetworkAssignmentMatrices(Me, SetDefaults)
         _AuditTrail = New TransytResults.NetworkAuditTrail(Me, SetDefaults)
         _NetworkResultss = New Core.TimeSegmentCollection(Of NetworkResults)(Me, "NetworkResults")
+        ' With defaults the network holds one results entry, as its streams and links do.
+        If SetDefaults Then
+            _NetworkResultss.Add(New NetworkResults(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>
