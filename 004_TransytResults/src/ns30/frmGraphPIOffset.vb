@@ -46,14 +46,20 @@ Friend Class frmGraphPIOffset
         If Not network.InputData.signals.ControllerStreams.ContainsKey(controllerStreamId) Then Return values
         Dim stream As SignalControl.ControllerStream2 = network.InputData.signals.ControllerStreams(controllerStreamId)
         Dim startTimes As Dictionary(Of Integer, Integer) = stream.GetStartTimes()
+        ' The stored model keeps the run's results only (its working state is released after the
+        ' run), so the sweep runs models built on the run's signal plan, from path segments built
+        ' and cleared again as a run does.
+        TRANSYT.Model.TrafficStreams.ConvertTrafficStreamsToPathSegments.BuildPathSegments(file)
+        Dim runs As ModelNetworks.ModelNetworkSet = PerformanceCalculation.OptimisationRunner.BuildModelRuns(file, network.InputData.signals, False)
         Try
             For offset As Integer = 0 To stream.CycleTime - 1
-                values.Add(offset, network.ComputeValue(0, False))
+                values.Add(offset, runs.ComputeTotalFlow(0, False))
                 stream.ShiftStages(1)
             Next
         Finally
             stream.RestoreStartTimes(startTimes)
-            network.ComputeValue(0, True)
+            runs.Dispose()
+            file.ClearPathSegmentResults()
         End Try
         Return values
     End Function
