@@ -99,12 +99,14 @@ Partial Friend Class FlowAllocationPathCalculation
     End Sub
 
     ''' <summary>
-    ''' Allocates the flows of every matrix that calculates itself to its paths, in each time
+    ''' Finds the paths of every matrix that calculates itself and allocates its flows to them, in each time
     ''' segment, by the matrix's allocation mode.
     ''' </summary>
     Public Shared Sub CalculateODFlows(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal transytData As TRANSYTDATA)
         For Each matrix As ODMatrix In transytData.Network.ODMatrices.ODMatrixs
             If Not matrix.AutoCalculate.Value Then Continue For
+            ' A matrix that calculates itself finds its paths before its flows are allocated.
+            CalculatePaths(dataFile, transytData, matrix)
             Dim matrixId As String = CType(matrix, IUniquelyIdentified).UniqueID.Value
             For timeSegment As Integer = 1 To dataFile.TimeSegmentManager.NumberOfTimeSegments
                 Dim network As FlowAllocation2.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)

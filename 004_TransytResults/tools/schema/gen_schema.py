@@ -116,7 +116,7 @@ def leaf_type(typename, ctx):
 
 # ---------------------------------------------------------------- defaults
 # Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere.
-DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true'}
+DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true', 'AutoCalculate': 'true'}
 
 # ---------------------------------------------------------------- custom defaults
 CUSTOM = [
