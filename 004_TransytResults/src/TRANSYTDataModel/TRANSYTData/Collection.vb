@@ -83,6 +83,7 @@ Public Class Collection
         _IsRoute = New DataTypes.BoolDataItem(Me, "IsRoute")
         _Resultss = New Core.TimeSegmentCollection(Of CollectionResults)(Me, "Results")
         If SetDefaults Then
+            _Resultss.Add(New CollectionResults(Me, SetDefaults))
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)

@@ -63,6 +63,7 @@ Public Class ODMatrixLocationsLocation
         _Netcon = New TransytResults.OdMatrixLocationNetcon(Me, SetDefaults)
         _FlowsAndResultss = New Core.TimeSegmentCollection(Of TransytResults.FlowResults)(Me, "FlowsAndResults")
         If SetDefaults Then
+            _FlowsAndResultss.Add(New TransytResults.FlowResults(Me, SetDefaults))
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Entries)

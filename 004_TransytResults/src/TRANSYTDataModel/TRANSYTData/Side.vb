@@ -63,6 +63,7 @@ Public Class Side
         _Modelling = New SideModelling(Me, SetDefaults)
         _Resultss = New Core.TimeSegmentCollection(Of SideResults)(Me, "Results")
         If SetDefaults Then
+            _Resultss.Add(New SideResults(Me, SetDefaults))
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FirstVehicleDirection)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossingStyle)
