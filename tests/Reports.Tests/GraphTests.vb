@@ -5,9 +5,8 @@ Public Class GraphTests
 
     <Fact> Public Sub FlowGraphSeriesComeFromTheLinksFlowProfile()
         Dim file As DataFileTransyt = RunNetwork.Load()
-        Dim link = file.TransytData.Network.Links.Links.First(Function(l) RunNetwork.FindApproach(file, l, Nothing) IsNot Nothing)
-        Dim model As NetworkModel.SignalizedNetwork = Nothing
-        Dim approach As NetworkModel.Approach = RunNetwork.FindApproach(file, link, model)
+        Dim model As NetworkModel.SignalizedNetwork = file(1).InputData.networks.First()
+        Dim approach As NetworkModel.Approach = model.links.Values.First(Function(a) Enumerable.Range(0, model.TimeSteps).Any(Function(n) CType(file(1)(a).Results.timesteps(n), Object).OutFlow.hour > 0))
 
         Dim graphs = App.Graphs.FlowGraphBuilder.BuildFlowGraph(file, model, frmGraphFlow.FlowGraphType.Flow_OutProfile, TRANSYT.Utilities.App_Options_TRANSYT.EnumFlowGraphUnits.FlowPerHour, 0, 1, approach, 0.5)
 

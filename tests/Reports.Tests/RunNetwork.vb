@@ -4,8 +4,8 @@ Imports TRANSYT.DataFileNS
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' A small network imported from a Synchro file and run once, behind the demo gate (the model run
-''' is called directly).
+''' The program's starter network (two signalled entries through one controller), built in code
+''' and run once, behind the demo gate (the model run is called directly).
 ''' </summary>
 Friend Module RunNetwork
     Private _file As DataFileTransyt
@@ -24,24 +24,11 @@ Friend Module RunNetwork
         Global.App.Common.AppHost2.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
         Global.App.Common.AppHost2.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
         Global.App.Base.UtilityRegistry.UtilReport = New Global.App.Presentation.TransytReportProvider
+        Global.FileRunnerProviders.FileRunnerProvider.UtilDataFileRunner = New Global.TransytRunners.TransytAnalysisRunner
+        Global.App.Base.UtilityRegistry.UtilUsageTracking = New Global.TRANSYT_GUI.Utilities.UtilUsageTrackingTRANSYT
         Global.App.Common.AppState.ParseCommandLineFlags()
-        Dim path As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestFiles", "synchro-two-junctions.csv")
-        _file = DirectCast(New TRANSYT.ImportExport.SyncroImport().LoadDataFile(path, True), DataFileTransyt)
+        _file = New DataFileTransyt(True)
         Assert.True(_file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
         Return _file
-    End Function
-
-    ''' <summary>
-    ''' The model network holding the approach of a link, and the approach.
-    ''' </summary>
-    Public Function FindApproach(file As DataFileTransyt, link As TRANSYTDataModel.TRANSYTData.Link, ByRef model As NetworkModel.SignalizedNetwork) As NetworkModel.Approach
-        For Each candidate As NetworkModel.SignalizedNetwork In file(1).InputData.networks
-            Dim approach As NetworkModel.Approach = candidate.FindLink(link)
-            If approach IsNot Nothing Then
-                model = candidate
-                Return approach
-            End If
-        Next
-        Return Nothing
     End Function
 End Module
