@@ -24,6 +24,10 @@ Friend Module RunNetwork
         Global.App.Common.AppHost2.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
         Global.App.Common.AppHost2.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
         Global.App.Base.UtilityRegistry.UtilReport = New Global.App.Presentation.TransytReportProvider
+        Global.App.Base.UtilityRegistry.UtilGrid = New Global.App.Presentation.ReportLayoutProvider
+        Global.App.Base.UtilityRegistry.UtilDataGrid = New Global.App.Presentation.NetworkFilterProvider
+        Global.DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules = New Global.TRANSYT.Presentation.FieldPresentationRulesTransyt
+        Global.DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules = New Global.PresentationOverrides.PresentationOverride
         Global.FileRunnerProviders.FileRunnerProvider.UtilDataFileRunner = New Global.TransytRunners.TransytAnalysisRunner
         Global.App.Base.UtilityRegistry.UtilUsageTracking = New Global.TRANSYT_GUI.Utilities.UtilUsageTrackingTRANSYT
         Global.App.Common.AppState.ParseCommandLineFlags()

@@ -72,10 +72,11 @@ Friend Class FilterProviderBase
     End Function
 
     ''' <summary>
-    ''' The XPaths of the columns the grid shows for rows of node.
+    ''' The XPaths of the fields of node that a report leaves to a data grid of their own, so its
+    ''' tables do not repeat them; none by default (the default grid columns are every field).
     ''' </summary>
     Public Overridable Function ListItems(dataFile As DataFile, node As SchemaElement) As List(Of String)
-        Return GetDataGridFields(dataFile, node).Select(Function(field) field.XPath).ToList()
+        Return New List(Of String)
     End Function
 
     ''' <summary>
