@@ -75,7 +75,7 @@ namespace OpenGL.Tests
             WithContext(hdc =>
             {
                 FontManager fonts = new FontManager();
-                FontGeneric font = fonts.NewFont(new Font("Arial", 240f));
+                FontGeneric font = fonts.NewFont(new Font("DejaVu Sans", 240f));
                 fonts.RegenerateFonts(hdc);
                 Assert.True(font.ExtentX("W") > 0.5 && font.ExtentX("W") < 1.5);
 
@@ -116,7 +116,7 @@ namespace OpenGL.Tests
             WithContext(hdc =>
             {
                 FontManager fonts = new FontManager();
-                fonts.NewFont(new Font("Arial", 240f));
+                fonts.NewFont(new Font("DejaVu Sans", 240f));
                 FontGeneric font = fonts.NewFont(new Font("Arial", 240f, FontStyle.Bold));
                 fonts.RegenerateFonts(hdc);
 
