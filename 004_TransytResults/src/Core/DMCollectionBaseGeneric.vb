@@ -116,9 +116,9 @@ Namespace Core
             End If
 
             _items.Add(item)
-            ' The item must implement IHasIndex or DirectCast throws. Adding a second item with an
-            ' index already in use makes Dictionary.Add throw.
-            _itemsByIndex.Add(DirectCast(item, Framework.DataModel.IHasIndex).Index.Value, item)
+            ' Only items with an index are keyed (some collections hold items without one). Adding
+            ' a second item with an index already in use makes Dictionary.Add throw.
+            If TypeOf item Is Framework.DataModel.IHasIndex Then _itemsByIndex.Add(DirectCast(item, Framework.DataModel.IHasIndex).Index.Value, item)
 
             'Register a DataChanged Event on this new element 
             AddHandler item.DataChangedEvent, AddressOf Item_DataChanged
@@ -223,7 +223,7 @@ Namespace Core
             End If
 
             _items.Insert(index, item)
-            _itemsByIndex.Add(DirectCast(item, Framework.DataModel.IHasIndex).Index.Value, item)
+            If TypeOf item Is Framework.DataModel.IHasIndex Then _itemsByIndex.Add(DirectCast(item, Framework.DataModel.IHasIndex).Index.Value, item)
 
             'Register a DataChanged Event on this new element 
             AddHandler item.DataChangedEvent, AddressOf Item_DataChanged
@@ -411,7 +411,7 @@ Namespace Core
 
                 ' The item is re-keyed under its current index. If another item already holds that
                 ' index, Add throws and the moved item is left out of the dictionary.
-                _itemsByIndex.Add(DirectCast(genericObj, Framework.DataModel.IHasIndex).Index.Value, genericObj)
+                If TypeOf genericObj Is Framework.DataModel.IHasIndex Then _itemsByIndex.Add(DirectCast(genericObj, Framework.DataModel.IHasIndex).Index.Value, genericObj)
             End If
         End Sub
 
