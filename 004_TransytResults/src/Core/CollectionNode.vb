@@ -293,10 +293,9 @@ Namespace Core
         Public ReadOnly IsPartOfRawStructure As Boolean
 
         ''' <summary>
-        ''' Parameter order is (part of raw structure, collection item), the reverse of the field
-        ''' order.
+        ''' (True, False) marks a value or child object, (True, True) a collection of items.
         ''' </summary>
-        Public Sub New(IsPartOfRawStructureIn As Boolean, IsCollectionItemIn As Boolean)
+        Public Sub New(IsCollectionItemIn As Boolean, IsPartOfRawStructureIn As Boolean)
             IsCollectionItem = IsCollectionItemIn
             IsPartOfRawStructure = IsPartOfRawStructureIn
         End Sub
