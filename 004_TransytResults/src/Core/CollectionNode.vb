@@ -292,11 +292,7 @@ Namespace Core
         Public ReadOnly IsCollectionItem As Boolean
         Public ReadOnly IsPartOfRawStructure As Boolean
 
-        ''' <summary>
-        ''' Parameter order is (part of raw structure, collection item), the reverse of the field
-        ''' order.
-        ''' </summary>
-        Public Sub New(IsPartOfRawStructureIn As Boolean, IsCollectionItemIn As Boolean)
+        Public Sub New(IsCollectionItemIn As Boolean, IsPartOfRawStructureIn As Boolean)
             IsCollectionItem = IsCollectionItemIn
             IsPartOfRawStructure = IsPartOfRawStructureIn
         End Sub

@@ -61,16 +61,20 @@ Public Class NetconBends2
     End Sub
 
     ''' <summary>
-    ''' With defaults there are two bends, so FirstBend and LastBend return different items. Without
-    ''' defaults the list starts empty.
+    ''' With defaults there are two bends, indexed 0 and 1 as the diagram editor numbers a link's
+    ''' bends, so FirstBend and LastBend return different items. Without defaults the list starts
+    ''' empty.
     ''' </summary>
     Public Sub New(parentIn As LinkNetcon, SetDefaults As Boolean)
         _parent = parentIn
         _schema = _parent.Schema.Children("Bends")
         _Bends = New DataCollection(Of LinkNetconBendsBend)(Me, "Bend")
         If SetDefaults Then
-            _Bends.Add(New LinkNetconBendsBend(Me, SetDefaults))
-            _Bends.Add(New LinkNetconBendsBend(Me, SetDefaults))
+            For index As Integer = 0 To 1
+                Dim bend As New LinkNetconBendsBend(Me, SetDefaults)
+                bend.Index.Value = index
+                _Bends.Add(bend)
+            Next
         End If
     End Sub
 

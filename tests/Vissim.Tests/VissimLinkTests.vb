@@ -1,0 +1,147 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TRANSYT.DataFileNS
+Imports TransytVissimLink
+Imports Vissim.Results
+
+''' <summary>
+''' The microsimulator link through the stand-in (stubs/VissimHost), reached by CreateObject from
+''' the test's folder. Both start behind the TRANSYT-VISSIM licence gate: they call the importer's
+''' connected import and the model runner directly.
+''' </summary>
+Public Class VissimLinkTests
+
+    Private Shared _started As Boolean
+
+    Private Shared Sub EnsureStarted()
+        If _started Then Return
+        System.Threading.Thread.CurrentThread.CurrentUICulture = System.Globalization.CultureInfo.InvariantCulture
+        Dim dicLanguages As New Dictionary(Of Global.LanguageManagement.Stage, String)
+        dicLanguages.Add(Global.LanguageManagement.Stage.Russian, Global.GuiResources.UiResources.Russian_Translation)
+        dicLanguages.Add(Global.LanguageManagement.Stage.Portuguese, Global.GuiResources.UiResources.Portugues_Translation)
+        dicLanguages.Add(Global.LanguageManagement.Stage.French, Global.GuiResources.UiResources.French_Translation)
+        Global.LanguageManagement.DebugFlags.DefaultLanguage()
+        Global.LanguageManagement.TranslationManager.LanguageManager = New Global.LanguageManagement.TranslationManager
+        Global.LanguageManagement.TranslationManager.LanguageManager.Initialize(dicLanguages, New Guid("00000000-0000-0000-0000-000000000000"))
+
+        Global.App.Serialization.XmlHelpers.UtilXml = New Global.XmlValidationMessages.DataFieldLocator
+        Global.App.Serialization.XmlHelpers.UtilXmlValidation = New Global.XmlValidationMessages.ValidationMessageReporter
+        Global.App.Serialization.XmlHelpers.UtilXmlFixer = New Global.Transyt.Defaults.TransytXmlUpgrader
+        Global.App.Serialization.XmlHelpers.UtilXmlFixerPrompt = New Global.App.UpgradeMessages.UpgradeMessageNotifier
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification = New Global.TRANSYT.Utilities.DataModel.UtilDataModelGenericModificationTransyt
+        Global.Utilities.DataModelUtilities.UtilDataModelId = New Global.App.Labels.DataModelIdUtility
+        Global.Utilities.DataModelUtilities.UtilDataModelValidation = New Global.RangeCheckReporting.RangeCheckReporter
+        Global.Utilities.DataModelUtilities.UtilDataModelExploring = New Global.App.Labels.CodeLabelBase
+        Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper = New Global.App.Labels.LabelFormatter
+        Global.App.FileLoading.DataFileUtilities.UtilItemFinding = New Global.App.Presentation.TransytItemFinder
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile = New Global.App.Presentation.TransytWelcomeFileOpener
+        Global.FileRunnerProviders.FileRunnerProvider.UtilDataFileRunner = New Global.TransytRunners.TransytAnalysisRunner
+        Global.DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules = New Global.TRANSYT.Presentation.FieldPresentationRulesTransyt
+        Global.DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules = New Global.PresentationOverrides.PresentationOverride
+        Global.ValidationResults.ValidatorRulesProvider.FileValidatorRules = New Global.ValidationRunner.DataFileValidationRunner
+        Global.DataFileRules.RuleRegistry.DataFileUpdater = New Global.App.Transyt.Filters.TransytFlowRecalculator
+        Global.DataFileRules.RuleRegistry.AddRemoveRules = New Global.App.Transyt.Filters.TransytElementFilter
+        Global.DataFileRules.RuleRegistry.OnValueChange = New Global.CycleTimeChange.OverlappingGreenPeriodHandler
+        Global.Totalling.TotaliserHolder.DataTotaliser = New Global.App.Results.LevelOfServiceValueProvider
+        Global.App.Base.UtilityRegistry.UtilGrid = New Global.App.Presentation.ReportLayoutProvider
+        Global.App.Base.UtilityRegistry.UtilFormDisplayer = New Global.App.Presentation.DataEditorDispatcher
+        Global.App.Base.UtilityRegistry.UtilDataGrid = New Global.App.Presentation.NetworkFilterProvider
+        Global.App.Base.UtilityRegistry.UtilReport = New Global.App.Presentation.TransytReportProvider
+        Global.App.Base.UtilityRegistry.UtilWindowLayout = New Global.App.Presentation.TransytFormNameResolver
+        Global.App.Base.UtilityRegistry.UtilDataEditor = New Global.App.Presentation.TransytLinkDataCollector
+        Global.App.Base.UtilityRegistry.UtilDataOutline = New Global.App.Presentation.DataOutlineProvider
+        Global.App.Base.UtilityRegistry.UtilAuditTrail = New Global.App.Presentation.ProjectStatusOptions
+        Global.Localisation.Translator.AppSpecificTranslations = New Global.App.Presentation.PhaseStageTermTranslator
+        Global.App.Common.AppHost2.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
+        Global.App.Common.AppHost2.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
+        Global.TransytImport.ImportUtilityHolder.UtilImport = New Global.Dialogues.WinFormsDialogueService
+
+        Global.App.Common.AppState.ParseCommandLineFlags()
+        Global.ConfigFlags.StartupOptions.ReadDebugFlag()
+        Global.App.Managers.AppManagers.Initialize()
+        Global.AppGlobals.GlobalSettings.Initialize()
+        Global.App.Startup.AppState.InitializeLayoutAndNetcon()
+        Global.App.Common.AppHost2.ElvitroApplication.Log.AddSink(New Global.App.Diagnostics.SupportReportProvider)
+        Global.App.Base.UtilityRegistry.UtilUsageTracking = New Global.TRANSYT_GUI.Utilities.UtilUsageTrackingTRANSYT
+        _started = True
+    End Sub
+
+    ''' <summary>
+    ''' The sample network copied to a folder of its own (the link writes its signal file).
+    ''' </summary>
+    Private Shared Function CopySample() As String
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "vissim-tests-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(folder)
+        For Each file As String In IO.Directory.GetFiles(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sample"))
+            IO.File.Copy(file, IO.Path.Combine(folder, IO.Path.GetFileName(file)))
+        Next
+        Return IO.Path.Combine(folder, "Junction.inpx")
+    End Function
+
+    ''' <summary>
+    ''' Imports the network through the connected import (the controller choice accepted as it
+    ''' opens, every fixed-time controller ticked).
+    ''' </summary>
+    Private Shared Function ImportSample(networkFile As String) As DataFileTransyt
+        EnsureStarted()
+        Dim dataFile As New DataFileTransyt(False)
+        Dim connector As New VissimConnector
+        connector.ConnectAndLoadNetwork(networkFile)
+        connector.EnableDataCollection()
+        Dim accept As New Timer With {.Interval = 100}
+        AddHandler accept.Tick, Sub()
+                                    For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If form.GetType().Name = "VissimCycletimeSelect" Then DirectCast(form.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
+                                    Next
+                                End Sub
+        accept.Start()
+        Try
+            GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ImportVissim", BindingFlags.NonPublic Or BindingFlags.Static, Nothing,
+                {GetType(DataFileTransyt), GetType(VissimConnector), GetType(Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream)), GetType(Boolean)}, Nothing) _
+                .Invoke(Nothing, {dataFile, connector, New Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream), True})
+        Catch ex As TargetInvocationException
+            Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
+        Finally
+            accept.Dispose()
+        End Try
+        Return dataFile
+    End Function
+
+    ''' <summary>
+    ''' Group 1's green (start, end) in s as the signal file holds it.
+    ''' </summary>
+    Private Shared Function GroupOneCommands(signalFile As String) As String
+        Dim document As New Xml.XmlDocument
+        document.Load(signalFile)
+        Return String.Join(",", document.SelectNodes("/sc/progs/prog[@id='1']/sgs/sg[@sg_id='1']/cmds/cmd").Cast(Of Xml.XmlElement)().Select(Function(command) command.GetAttribute("display") & "@" & command.GetAttribute("begin")))
+    End Function
+
+    <Fact>
+    Public Sub TheLinkBuildsADataFileAndWritesTimingsTheSimulatorReadsBack()
+        Dim networkFile As String = CopySample()
+        Dim dataFile As DataFileTransyt = ImportSample(networkFile)
+        Dim network = dataFile.TransytData.Network
+
+        Assert.Equal(TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM, network.NetworkOptions.TrafficOptions.TrafficModel.Value)
+        Dim stream = network.ControllerStreams.ControllerStreams.Single()
+        Assert.Equal(60, stream.CycleTime.Value)
+        Assert.Equal({"1", "2"}, stream.Phases.Phases.Select(Function(phase) phase.UniqueID.Value).ToArray())
+        Dim greenOne = stream.Phases.Phases(0).GreenPeriods.GreenPeriods.Single()
+        Assert.Equal({2, 25}, {greenOne.StartTime.Value, greenOne.EndTime.Value})
+        Assert.Equal(2, network.Links.Links.Count)
+
+        ' A longer green for group 1, written to the signal file and read back by a fresh simulator.
+        greenOne.EndTime.Value = 30
+        Dim signalFile As String = IO.Path.ChangeExtension(networkFile, ".sig")
+        Dim before As String = GroupOneCommands(signalFile)
+        GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ExportSignalsNoCatch", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {dataFile})
+        Dim after As String = GroupOneCommands(signalFile)
+        Assert.NotEqual(before, after)
+
+        Dim simulator As Object = CreateObject("VISSIM.Vissim")
+        simulator.LoadNet(networkFile, 0)
+        Dim readBack As SignalController = New VissimConnector().ReadPlanFromFiles(simulator.Net.SignalControllers.ItemByKey(1))
+        Assert.Equal({2000, 30000}, {readBack.SignalGroups(1).GreenPeriods(0).GreenStartMs, readBack.SignalGroups(1).GreenPeriods(0).GreenEndMs})
+    End Sub
+
+End Class
