@@ -108,12 +108,13 @@ Public Class VissimLinkTests
     End Function
 
     ''' <summary>
-    ''' Group 1's green (start, end) in s as the signal file holds it.
+    ''' The delay a fresh simulator measures on link 1 (signal group 1) from the signal file.
     ''' </summary>
-    Private Shared Function GroupOneCommands(signalFile As String) As String
-        Dim document As New Xml.XmlDocument
-        document.Load(signalFile)
-        Return String.Join(",", document.SelectNodes("/sc/progs/prog[@id='1']/sgs/sg[@sg_id='1']/cmds/cmd").Cast(Of Xml.XmlElement)().Select(Function(command) command.GetAttribute("display") & "@" & command.GetAttribute("begin")))
+    Private Shared Function GroupOneDelay(networkFile As String) As Double
+        Dim simulator As Object = CreateObject("VISSIM.Vissim")
+        simulator.LoadNet(networkFile, 0)
+        simulator.Simulation.RunContinuous()
+        Return CDbl(simulator.Net.DelayMeasurements.ItemByKey(1).AttValue("VehDelay(Avg,Avg,All)"))
     End Function
 
     <Fact>
@@ -126,22 +127,20 @@ Public Class VissimLinkTests
         Dim stream = network.ControllerStreams.ControllerStreams.Single()
         Assert.Equal(60, stream.CycleTime.Value)
         Assert.Equal({"1", "2"}, stream.Phases.Phases.Select(Function(phase) phase.UniqueID.Value).ToArray())
-        Dim greenOne = stream.Phases.Phases(0).GreenPeriods.GreenPeriods.Single()
-        Assert.Equal({2, 25}, {greenOne.StartTime.Value, greenOne.EndTime.Value})
+        Dim greenOne = stream.Phases.Phases.First().GreenPeriods.GreenPeriods.Single()
+        Assert.Equal({2, 22}, {greenOne.StartTime.Value, greenOne.EndTime.Value})
         Assert.Equal(2, network.Links.Links.Count)
 
-        ' A longer green for group 1, written to the signal file and read back by a fresh simulator.
-        greenOne.EndTime.Value = 30
-        Dim signalFile As String = IO.Path.ChangeExtension(networkFile, ".sig")
-        Dim before As String = GroupOneCommands(signalFile)
+        ' Stage 2 starts 8 s later (a longer green for group 1), written to the signal file; the simulator reads it back and
+        ' measures less delay on link 1.
+        Dim delayBefore As Double = GroupOneDelay(networkFile)
+        stream.Stages.Stages.Single(Function(stage) stage.Index.Value = 2).TRANSYTStageStart.Value = 30
         GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ExportSignalsNoCatch", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {dataFile})
-        Dim after As String = GroupOneCommands(signalFile)
-        Assert.NotEqual(before, after)
-
-        Dim simulator As Object = CreateObject("VISSIM.Vissim")
-        simulator.LoadNet(networkFile, 0)
-        Dim readBack As SignalController = New VissimConnector().ReadPlanFromFiles(simulator.Net.SignalControllers.ItemByKey(1))
-        Assert.Equal({2000, 30000}, {readBack.SignalGroups(1).GreenPeriods(0).GreenStartMs, readBack.SignalGroups(1).GreenPeriods(0).GreenEndMs})
+        Dim reader As New VissimConnector
+        reader.ConnectAndLoadNetwork(networkFile)
+        Dim readBack As GreenPeriod2 = reader.GetFixedTimeSignalPlans().Single().SignalGroups(1).GreenPeriods.Single()
+        Assert.Equal({2000, 30000}, {readBack.GreenStartMs, readBack.GreenEndMs})
+        Assert.True(GroupOneDelay(networkFile) < delayBefore)
     End Sub
 
 End Class

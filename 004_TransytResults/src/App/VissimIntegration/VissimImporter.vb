@@ -510,6 +510,8 @@ Friend Class VissimImporter
         'Clear all traffic nodes (not loading traffic nodes from VISSIM file)
         dataFile.TransytData.Network.TrafficNodes.TrafficNodes.Clear()
 
+        dataFile.TransytData.RefreshCache()
+
     End Sub
 
     Public Shared Sub ExportSignalsToVissim(ByVal dataFile As DataFileTransyt)
