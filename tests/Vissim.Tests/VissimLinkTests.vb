@@ -131,8 +131,8 @@ Public Class VissimLinkTests
         Assert.Equal({2, 22}, {greenOne.StartTime.Value, greenOne.EndTime.Value})
         Assert.Equal(2, network.Links.Links.Count)
 
-        ' Stage 2 starts 8 s later (a longer green for group 1), written to the signal file; the simulator reads it back and
-        ' measures less delay on link 1.
+        ' Stage 2 starts 8 s later (a longer green for group 1), written to the signal file; the
+        ' simulator reads it back and measures less delay on link 1.
         Dim delayBefore As Double = GroupOneDelay(networkFile)
         stream.Stages.Stages.Single(Function(stage) stage.Index.Value = 2).TRANSYTStageStart.Value = 30
         GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ExportSignalsNoCatch", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {dataFile})
@@ -141,6 +141,35 @@ Public Class VissimLinkTests
         Dim readBack As GreenPeriod2 = reader.GetFixedTimeSignalPlans().Single().SignalGroups(1).GreenPeriods.Single()
         Assert.Equal({2000, 30000}, {readBack.GreenStartMs, readBack.GreenEndMs})
         Assert.True(GroupOneDelay(networkFile) < delayBefore)
+        IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
+    End Sub
+
+    <Fact>
+    Public Sub ARunWithTrafficModelVissimGivesAPerformanceIndexThatFollowsTheTimings()
+        Dim networkFile As String = CopySample()
+        Dim dataFile As DataFileTransyt = ImportSample(networkFile)
+        ' Discovery, as the settings window runs it, finds the result items (its report closed).
+        Dim close As New Timer With {.Interval = 100}
+        AddHandler close.Tick, Sub()
+                                   For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If form.GetType().Name = "MessageBoxForm" Then form.Close()
+                                   Next
+                               End Sub
+        close.Start()
+        Try
+            dataFile.VissimConnector.ShowDiscoveredMessages(dataFile.TransytData)
+        Finally
+            close.Dispose()
+        End Try
+
+        Dim data = dataFile.TransytData
+        Dim before As Double = New VissimSession(New NetworkModel.NetworkPlan(data, SignalControl.TransytModelBuilder.BuildNetwork(data), False, 0), dataFile.VissimConnector, data).ComputeValue(0, False)
+        data.Network.ControllerStreams.ControllerStreams.Single().Stages.Stages.Single(Function(stage) stage.Index.Value = 2).TRANSYTStageStart.Value = 30
+        Dim after As Double = New VissimSession(New NetworkModel.NetworkPlan(data, SignalControl.TransytModelBuilder.BuildNetwork(data), False, 0), dataFile.VissimConnector, data).ComputeValue(0, False)
+
+        Assert.True(before > 0)
+        Assert.NotEqual(before, after)
+        IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
     End Sub
 
 End Class
