@@ -7,7 +7,7 @@ Public Class SynchroImportTests
         AppTestSetup.EnsureStarted()
         Dim filePath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestFiles", "synchro-two-junctions.csv")
 
-        Dim imported = DirectCast(New TRANSYT.ImportExport.SyncroImport().LoadDataFile(filePath, True), DataFileTransyt)
+        Dim imported = DirectCast(New Global.TRANSYT.ImportExport.SyncroImport().LoadDataFile(filePath, True), DataFileTransyt)
         Dim network As Network = imported.TransytData.Network
 
         ' External nodes 11 and 12 are not junctions.
