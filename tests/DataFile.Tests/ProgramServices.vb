@@ -30,6 +30,7 @@ Friend NotInheritable Class ProgramServices
         Totalling.TotaliserHolder.DataTotaliser = New App.Results.LevelOfServiceValueProvider
         App.Common.AppHost2.SettingsFramework = New TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
         App.Common.AppHost2.ElvitroApplication = New App.Startup.ElvitroApplicationInfo
+        App.Common.AppState.ParseCommandLineFlags()
         _started = True
     End Sub
 

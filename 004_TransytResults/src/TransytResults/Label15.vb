@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' One text label on the network diagram: its text and its two end points.
 ''' </summary>
 Public Class Label15
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.ILabel
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As LabelList
@@ -22,11 +22,13 @@ Public Class Label15
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property A As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property Description As Framework.DataModel.Types.MetaString Implements BendContracts.ILabel.Description
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property B As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property A As Framework.DataModel.Types.MetaVector Implements BendContracts.ILabel.Start
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property B As Framework.DataModel.Types.MetaVector Implements BendContracts.ILabel.End
 
     Public Sub New(ByVal parentIn As LabelList)
         Me.New(parentIn, True)
@@ -38,10 +40,12 @@ Public Class Label15
     Public Sub New(ByVal parentIn As LabelList, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Label")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
         _Description = New Framework.DataModel.Types.MetaString(Me, "Description")
         _A = New Framework.DataModel.Types.MetaVector(Me, "A")
         _B = New Framework.DataModel.Types.MetaVector(Me, "B")
         If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_A)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_B)
@@ -55,6 +59,7 @@ Public Class Label15
     Public Sub New(ByVal parentIn As LabelList, ByVal itemToClone As Label15)
         _Parent = parentIn
         _Schema = itemToClone.Schema
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _Description = New Framework.DataModel.Types.MetaString(Me, itemToClone._Description.Schema)
         _A = New Framework.DataModel.Types.MetaVector(Me, itemToClone._A.Schema)
         _B = New Framework.DataModel.Types.MetaVector(Me, itemToClone._B.Schema)
@@ -63,9 +68,9 @@ Public Class Label15
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_Description, _A, _B}
+        Return New Core.IXmlTextSerializable() {_Index, _Description, _A, _B}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"Description", "A", "B"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "Description", "A", "B"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
@@ -123,9 +128,12 @@ Public Class Label15
     ''' </summary>
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
-        writer.WriteLine("<Label>")
+        writer.Write("<Label")
+        writer.Write(" Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """")
+        writer.WriteLine(">")
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
             Dim dataString As String = myLeaves(index).GetXmlText()
             If dataString = "" Then
                 writer.Write("<" & LeafNames(index) & "/>")
