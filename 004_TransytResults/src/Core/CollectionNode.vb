@@ -293,10 +293,10 @@ Namespace Core
         Public ReadOnly IsPartOfRawStructure As Boolean
 
         ''' <summary>
-        ''' Parameter order is (part of raw structure, collection item), the reverse of the field
-        ''' order.
+        ''' Parameter order is (collection item, part of raw structure): a list of items is marked
+        ''' (True, True), a single child (True, False).
         ''' </summary>
-        Public Sub New(IsPartOfRawStructureIn As Boolean, IsCollectionItemIn As Boolean)
+        Public Sub New(IsCollectionItemIn As Boolean, IsPartOfRawStructureIn As Boolean)
             IsCollectionItem = IsCollectionItemIn
             IsPartOfRawStructure = IsPartOfRawStructureIn
         End Sub
