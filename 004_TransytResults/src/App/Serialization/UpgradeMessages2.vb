@@ -40,23 +40,22 @@ Namespace App.Serialization
         End Function
 
         ''' <summary>
-        ''' Upgrades xmlDocument when it was saved by a version other than this one. When silent,
-        ''' nothing is shown.
+        ''' Upgrades xmlDocument when it was saved by a version other than this one; the items a
+        ''' document of any version lacks are added from the schema. When silent, or when the
+        ''' version is this one, nothing is shown.
         ''' </summary>
         Public Sub FixIfRequired(ByVal silent As Boolean, ByVal xmlDocument As XmlDocument)
             Dim savedNode As XmlNode = xmlDocument.DocumentElement.Attributes("VersionLastSavedFrom")
             Dim versionSavedFrom As String = If(savedNode Is Nothing, "", savedNode.Value)
             Dim level As MessageLevel = CompareVersions(versionSavedFrom, App.Common.AppHost2.ElvitroApplication.Version.VersionText())
-            If level = MessageLevel.None Then Exit Sub
-
-            UpgradeXml(xmlDocument)
+            If level <> MessageLevel.None Then UpgradeXml(xmlDocument)
 
             Dim changeLog As New XmlDocumentNormalizer.ChangeLog
             Dim root As SchemaElement = App.Common.AppHost2.ElvitroApplication.Schema.Root
             XmlHelpers.UtilXmlValidation.SyncNodeWithSchema(xmlDocument, xmlDocument.DocumentElement, root, changeLog)
             XmlHelpers.UtilXmlValidation.NormalizeNodeValues(xmlDocument.DocumentElement, changeLog)
 
-            If Not silent Then ShowChanges(versionSavedFrom, False, changeLog)
+            If Not silent AndAlso level <> MessageLevel.None Then ShowChanges(versionSavedFrom, False, changeLog)
         End Sub
 
         ''' <summary>
