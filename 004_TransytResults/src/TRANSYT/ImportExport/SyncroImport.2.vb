@@ -307,7 +307,7 @@ Namespace TRANSYT.ImportExport
                     If sources.Sources.Any(Function(s) s.SourceTrafficStream.Value = upstreamId) Then Continue For
 
                     Dim source As New TrafficStreamSourcesSource(sources)
-                    source.SourceType.Value = TransytResults.SourceTypeProperty.SourceTypeKind.TrafficStream
+                    source.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
                     source.SourceTrafficStream.Value = upstreamId
                     sources.Sources.Add(source)
                 Next
