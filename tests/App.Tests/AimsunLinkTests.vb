@@ -67,7 +67,7 @@ Public Class AimsunLinkTests
         _simulator_thread = New Thread(AddressOf RunSimulator)
         _simulator_thread.IsBackground = True
         _simulator_thread.Start()
-        _started.WaitOne()
+        Assert.True(_started.WaitOne(15000), "The simulator did not start its link.")
         WaitForSimulatorReady()
     End Sub
 
@@ -102,7 +102,7 @@ Public Class AimsunLinkTests
     Public Sub Dispose() Implements IDisposable.Dispose
         _controller.Disconnect()
         _running = False
-        _simulator_thread.Join()
+        _simulator_thread.Join(15000)
     End Sub
 
     Private Shared Function NetworkDelay(results As TRANSYT_Aimsun_Results) As Double
