@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' change event as its own.
 ''' </summary>
 Public Class FuelParameters
-    Implements System.IDisposable, IModelObject, IMembershipItem, Framework.DataModel.IHasIndex
+    Implements System.IDisposable, IModelObject, IMembershipItem
 
 #Region " Parent and schema"
 
@@ -46,7 +46,6 @@ Public Class FuelParameters
 
 #Region "Children"
 
-    Private WithEvents _Index As DataTypes.ResultIntField
     Private WithEvents _Description As MetaString
     Private WithEvents _CarPetrol As CarPetrol
     Private WithEvents _CarDiesel As CarDieselItem
@@ -55,13 +54,6 @@ Public Class FuelParameters
     Private WithEvents _OGV1 As Ogv1Settings
     Private WithEvents _OGV2 As Ogv2Group
     Private WithEvents _PSV As PsvGroup
-
-    <CollectionItem(True, False)>
-    Public ReadOnly Property Index() As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
-        Get
-            Return _Index
-        End Get
-    End Property
 
     <CollectionItem(True, False)>
     Public ReadOnly Property Description() As MetaString
@@ -133,7 +125,6 @@ Public Class FuelParameters
         ' The schema is looked up by name under the parent's schema, so parentIn must not be
         ' Nothing and that schema must have a "FuelParameters" child.
         mySchema = myParentCollection.Schema.Children.Item("FuelParameters")
-        _Index = New DataTypes.ResultIntField(Me, "Index")
         _Description = New MetaString(Me, "Description")
         _CarPetrol = New CarPetrol(Me, SetDefaults)
         _CarDiesel = New CarDieselItem(Me, SetDefaults)
@@ -145,7 +136,6 @@ Public Class FuelParameters
         ' Only Description gets its defaults here; each vehicle child is handed SetDefaults and
         ' decides for itself.
         If SetDefaults Then
-            DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
         End If
     End Sub
@@ -157,7 +147,6 @@ Public Class FuelParameters
     Public Sub New(ByVal parentIn As FuelConsumptionOptions, ByVal itemToClone As FuelParameters)
         myParentCollection = parentIn
         mySchema = itemToClone.Schema
-        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _Description = New MetaString(Me, itemToClone._Description.Schema)
         _CarPetrol = New CarPetrol(Me, itemToClone._CarPetrol)
         _CarDiesel = New CarDieselItem(Me, itemToClone._CarDiesel)
@@ -185,8 +174,6 @@ Public Class FuelParameters
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not bool_DisposeAlreadyCalled Then
             If disposing Then
-                _Index.Dispose()
-                _Index = Nothing
                 _Description.Dispose()
                 _Description = Nothing
                 _CarPetrol.Dispose()
@@ -237,7 +224,6 @@ Public Class FuelParameters
     ''' </summary>
     Public Sub AddChild(ByVal itemIn As IHierarchyNode) Implements IHierarchyNode.AddChild
         Dim item As FuelParameters = CType(itemIn, FuelParameters)
-        DirectCast(_Index, Core.IXmlTextSerializable).AddChild(item._Index)
         _Description.CopyFrom(item._Description)
         _CarPetrol.AddChild(item._CarPetrol)
         _CarDiesel.AddChild(item._CarDiesel)
@@ -254,11 +240,6 @@ Public Class FuelParameters
     ''' </summary>
     Public Sub WriteXml(ByVal xmlNode As XmlNode) Implements IModelObject.WriteXml
         Dim node As XmlNode
-
-        node = xmlNode.SelectSingleNode("@Index")
-        If Not node Is Nothing Then
-            DirectCast(_Index, Core.IXmlTextSerializable).ReadXml(node)
-        End If
 
         node = xmlNode.SelectSingleNode("Description")
         If Not node Is Nothing Then
@@ -308,7 +289,7 @@ Public Class FuelParameters
         'write xml for current values of a node to disk
         If PermittedTrafficChecker.IsSchemaPermitted(Me, mySchema) Then
 
-            streamWriter.WriteLine("<FuelParameters Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """>")
+            streamWriter.WriteLine("<FuelParameters>")
 
             tempValue = _Description.GetXmlText
             ' An empty value becomes a self-closing element, so a reader gets an empty node rather
@@ -338,7 +319,7 @@ Public Class FuelParameters
     ''' The original sender is passed on unchanged, so listeners higher up can tell which field
     ''' changed.
     ''' </summary>
-    Private Sub childDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Index.DataChangedEvent, _Description.DataChangedEvent, _CarPetrol.DataChangedEvent, _CarDiesel.DataChangedEvent, _LGVPetrol.DataChangedEvent, _LGVDiesel.DataChangedEvent, _OGV1.DataChangedEvent, _OGV2.DataChangedEvent, _PSV.DataChangedEvent
+    Private Sub childDataChanged(ByVal sender As IHierarchyNode, ByVal e As IDataChangeArgs) Handles _Description.DataChangedEvent, _CarPetrol.DataChangedEvent, _CarDiesel.DataChangedEvent, _LGVPetrol.DataChangedEvent, _LGVDiesel.DataChangedEvent, _OGV1.DataChangedEvent, _OGV2.DataChangedEvent, _PSV.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
