@@ -292,6 +292,9 @@ Namespace Core
         Public ReadOnly IsCollectionItem As Boolean
         Public ReadOnly IsPartOfRawStructure As Boolean
 
+        ''' <summary>
+        ''' (True, False) marks a value or child object, (True, True) a collection of items.
+        ''' </summary>
         Public Sub New(IsCollectionItemIn As Boolean, IsPartOfRawStructureIn As Boolean)
             IsCollectionItem = IsCollectionItemIn
             IsPartOfRawStructure = IsPartOfRawStructureIn

@@ -32,7 +32,7 @@ Public Class SourceNetcon
     Public ReadOnly Property BezierEndProjection As Framework.DataModel.Types.MetaVector Implements ILinkGeometry.BezierEndProjection
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Bends As SourceNetconBends
-    Private ReadOnly Property ILinkGeometry_Bends As IBendCollection Implements ILinkGeometry.Bends
+    Private ReadOnly Property LinkGeometryBends As IBendCollection Implements ILinkGeometry.Bends
         Get
             Return _Bends
         End Get

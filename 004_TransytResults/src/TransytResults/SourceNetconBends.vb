@@ -21,18 +21,18 @@ Public Class SourceNetconBends
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     Private WithEvents _Bends As Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)
+    <Core.CollectionItem(True, True)>
+    Public ReadOnly Property Bends As Core.ISortableList(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)
+        Get
+            Return _Bends
+        End Get
+    End Property
     Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
         Get
             Return _Bends
         End Get
     End Property
     Private ReadOnly Property IBendCollection_Bend As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.IBend) Implements IBendCollection.Bend
-        Get
-            Return _Bends
-        End Get
-    End Property
-    <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Bends As Core.ISortableList(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)
         Get
             Return _Bends
         End Get
@@ -49,7 +49,8 @@ Public Class SourceNetconBends
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Bends")
         _Bends = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)(Me, "Bend")
-        ' With defaults the list starts with two default bends (the connector's two ends).
+        ' As a link source's bends: with defaults the list starts with two bends, the two ends the
+        ' diagram draws the source between.
         If SetDefaults Then
             _Bends.Add(New TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend(Me, SetDefaults))
             _Bends.Add(New TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend(Me, SetDefaults))

@@ -4,7 +4,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' flows per time segment and drawing.
 ''' </summary>
 Public Class TrafficStreamSourcesSource
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, Core.IConnectable
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.IConnectable, Framework.DataModel.IHasIndex
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TrafficStreamSources
