@@ -4,7 +4,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' flows per time segment and drawing.
 ''' </summary>
 Public Class TrafficStreamSourcesSource
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, Core.IConnectable
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.IConnectable, Framework.DataModel.IHasIndex
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TrafficStreamSources
@@ -99,6 +99,7 @@ Public Class TrafficStreamSourcesSource
         _Netcon = New TransytResults.SourceNetcon(Me, SetDefaults)
         _Flowss = New Core.TimeSegmentCollection(Of TransytResults.FlowTotalsDetail)(Me, "Flows")
         If SetDefaults Then
+            _Flowss.Add(New TransytResults.FlowTotalsDetail(Me, SetDefaults))
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
