@@ -116,7 +116,10 @@ def leaf_type(typename, ctx):
 
 # ---------------------------------------------------------------- defaults
 # Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere.
-DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true', 'AutoCalculate': 'true'}
+DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true', 'AutoCalculate': 'true',
+            'AutoCycleTime': 'true', 'ModelledTimePeriod': '60', 'MaximumGreen': '999'}
+# Upper bounds the code checks values against (Schema.NumberMax).
+MAXIMA = {'ModelledTimePeriod': '1440'}
 
 # ---------------------------------------------------------------- custom defaults
 CUSTOM = [
@@ -265,6 +268,8 @@ for full, entry in complex_types.items():
     for e in entry['elements']:
         if e['kind'] == 'leaf' and e['name'] in DEFAULTS:
             e['extra']['b:default'] = DEFAULTS[e['name']]
+        if e['kind'] == 'leaf' and e['name'] in MAXIMA:
+            e['extra']['b:max'] = MAXIMA[e['name']]
         if e['kind'] == 'leaf' and e['name'] in custom_marks.get(full, ()):
             e['extra']['b:hascustomdefault'] = 'true'
     for i, (n, t, x) in enumerate(entry['attributes']):
