@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' One bend point of a lane drawing.
 ''' </summary>
 Public Class LaneNetconBend
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As LaneNetconBends
@@ -22,7 +22,7 @@ Public Class LaneNetconBend
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index As DataTypes.ResultIntField
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector
 

@@ -53,6 +53,7 @@ Public Class NormalParameters
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalCoefficient)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TravelTimeCoefficient)
+            _TrafficTypes.Add(New TrafficTypeItem(Me, SetDefaults))
         End If
         HookChildren()
     End Sub

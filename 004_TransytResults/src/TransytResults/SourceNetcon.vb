@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' How a traffic stream source is drawn: its curve and bends.
 ''' </summary>
 Public Class SourceNetcon
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, ILinkGeometry
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource
@@ -21,17 +21,22 @@ Public Class SourceNetcon
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property UFS As DataTypes.DoubleField
+    Public ReadOnly Property UFS As DataTypes.DoubleField Implements ILinkGeometry.UFS
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BezierStrPos As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property BezierStrPos As Framework.DataModel.Types.MetaVector Implements ILinkGeometry.BezierStrPos
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BezierStrProjection As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property BezierStrProjection As Framework.DataModel.Types.MetaVector Implements ILinkGeometry.BezierStrProjection
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BezierEndPos As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property BezierEndPos As Framework.DataModel.Types.MetaVector Implements ILinkGeometry.BezierEndPos
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property BezierEndProjection As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property BezierEndProjection As Framework.DataModel.Types.MetaVector Implements ILinkGeometry.BezierEndProjection
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Bends As SourceNetconBends
+    Private ReadOnly Property LinkGeometryBends As IBendCollection Implements ILinkGeometry.Bends
+        Get
+            Return _Bends
+        End Get
+    End Property
 
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)
         Me.New(parentIn, True)

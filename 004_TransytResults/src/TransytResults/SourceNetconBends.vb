@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The bends of a traffic stream source drawing, in order.
 ''' </summary>
 Public Class SourceNetconBends
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As SourceNetcon
@@ -27,6 +27,16 @@ Public Class SourceNetconBends
             Return _Bends
         End Get
     End Property
+    Private ReadOnly Property BendListBend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
+    Private ReadOnly Property BendCollectionBend As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.IBend) Implements IBendCollection.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
 
     Public Sub New(ByVal parentIn As SourceNetcon)
         Me.New(parentIn, True)
@@ -39,6 +49,10 @@ Public Class SourceNetconBends
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Bends")
         _Bends = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend)(Me, "Bend")
+        If SetDefaults Then
+            _Bends.Add(New TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend(Me, SetDefaults))
+            _Bends.Add(New TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSourceNetconBendsBend(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>

@@ -3,7 +3,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' One conflict of a pedestrian crossing: what controls it and how strongly it opposes.
 ''' </summary>
 Public Class ConflictsConflict
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TransytResults.PedestrianCrossingConflicts
@@ -22,7 +22,7 @@ Public Class ConflictsConflict
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index As DataTypes.ResultIntField
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>

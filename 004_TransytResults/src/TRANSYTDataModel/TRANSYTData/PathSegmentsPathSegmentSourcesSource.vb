@@ -4,7 +4,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' segment and drawing.
 ''' </summary>
 Public Class PathSegmentsPathSegmentSourcesSource
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As PathSegmentsPathSegmentSources
@@ -23,7 +23,7 @@ Public Class PathSegmentsPathSegmentSourcesSource
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index As DataTypes.ResultIntField
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property SourceType As TransytResults.SourceTypeProperty
     <Core.CollectionItem(True, False)>

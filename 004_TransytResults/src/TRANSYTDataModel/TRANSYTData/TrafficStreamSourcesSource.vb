@@ -4,7 +4,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' flows per time segment and drawing.
 ''' </summary>
 Public Class TrafficStreamSourcesSource
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Core.IConnectable
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, Core.IConnectable
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TrafficStreamSources
@@ -23,7 +23,7 @@ Public Class TrafficStreamSourcesSource
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index As DataTypes.ResultIntField
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property SourceType As TransytResults.SourceTypeNode
     <Core.CollectionItem(True, False)>
@@ -115,6 +115,7 @@ Public Class TrafficStreamSourcesSource
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
+            _Flowss.Add(New TransytResults.FlowTotalsDetail(Me, SetDefaults))
         End If
         HookChildren()
     End Sub

@@ -3,7 +3,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' One bend point of a traffic stream source drawing.
 ''' </summary>
 Public Class TrafficStreamSourcesSourceNetconBendsBend
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IBend2, IBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TransytResults.SourceNetconBends
@@ -22,9 +22,9 @@ Public Class TrafficStreamSourcesSourceNetconBendsBend
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Index As DataTypes.ResultIntField
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, IBend.Position
 
     Public Sub New(ByVal parentIn As TransytResults.SourceNetconBends)
         Me.New(parentIn, True)

@@ -29,6 +29,8 @@ Class TransytFlowRecalculator
 
    Protected Overrides Sub ApplyUpdate(dataFile As DataFile, ByRef hard As Boolean)
       Dim dataFileTransyt As DataFileTransyt = CType(dataFile, DataFileTransyt)
+      ' The steps below read the connections between links, streams and their sources.
+      dataFileTransyt.TransytData.RefreshCache()
 
       DisplaySettingsApplier.ApplyClearanceAndAmberTimes(dataFileTransyt)
 
