@@ -116,6 +116,7 @@ Public Class TrafficStreamSourcesSource
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
+            _Flowss.Add(New TransytResults.FlowTotalsDetail(Me, SetDefaults))
         End If
         HookChildren()
     End Sub
