@@ -99,7 +99,6 @@ Public Class TrafficStreamSourcesSource
         _Netcon = New TransytResults.SourceNetcon(Me, SetDefaults)
         _Flowss = New Core.TimeSegmentCollection(Of TransytResults.FlowTotalsDetail)(Me, "Flows")
         If SetDefaults Then
-            _Flowss.Add(New TransytResults.FlowTotalsDetail(Me, SetDefaults))
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
