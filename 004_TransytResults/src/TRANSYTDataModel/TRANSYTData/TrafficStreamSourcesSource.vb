@@ -99,7 +99,6 @@ Public Class TrafficStreamSourcesSource
         _Netcon = New TransytResults.SourceNetcon(Me, SetDefaults)
         _Flowss = New Core.TimeSegmentCollection(Of TransytResults.FlowTotalsDetail)(Me, "Flows")
         If SetDefaults Then
-            _Flowss.Add(New TransytResults.FlowTotalsDetail(Me, SetDefaults))
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SourceLink)
@@ -116,6 +115,7 @@ Public Class TrafficStreamSourcesSource
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_IncludeInTxC)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_StationaryTime)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ProfileType)
+            _Flowss.Add(New TransytResults.FlowTotalsDetail(Me, SetDefaults))
         End If
         HookChildren()
     End Sub

@@ -29,8 +29,7 @@ Class TransytFlowRecalculator
 
    Protected Overrides Sub ApplyUpdate(dataFile As DataFile, ByRef hard As Boolean)
       Dim dataFileTransyt As DataFileTransyt = CType(dataFile, DataFileTransyt)
-
-      ' The connection index is rebuilt for the edited network before the steps below read it.
+      ' The steps below read the connections between links, streams and their sources.
       dataFileTransyt.TransytData.RefreshCache()
 
       DisplaySettingsApplier.ApplyClearanceAndAmberTimes(dataFileTransyt)
