@@ -117,7 +117,8 @@ def leaf_type(typename, ctx):
 # ---------------------------------------------------------------- defaults
 # Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere.
 DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true', 'AutoCalculate': 'true',
-            'AutoCycleTime': 'true', 'ModelledTimePeriod': '60', 'MaximumGreen': '999'}
+            'AutoCycleTime': 'true', 'ModelledTimePeriod': '60', 'MaximumGreen': '999',
+            'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 
