@@ -1,0 +1,84 @@
+Imports TRANSYT.DataFileNS
+Imports RunMode = Animation2.ModelRunner.RunMode
+
+' The program's registries and caches are shared and single-threaded: the tests take turns.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class EvaluationTests
+
+    Private Class Outcome
+        Public PerformanceIndex As Double
+        Public Delay As Double
+        Public Queue As Double
+    End Class
+
+    Private Shared Function Evaluate(file As DataFileTransyt, flow As Double, saturationFlow As Double) As Outcome
+        TwoJunctions.SetDemand(file, flow, saturationFlow)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+        Dim network = file.TransytData.Network.NetworkResultss(1)
+        Dim streams = file.TransytData.Network.Arms.Arms.SelectMany(Function(a) a.TrafficStreams.TrafficStreams).Select(Function(s) s.Resultss(1))
+        Return New Outcome With {
+            .PerformanceIndex = network.PerformanceIndex.Value,
+            .Delay = streams.Sum(Function(r) r.StopsAndDelays.MeanDelayPerPCU.Value.second),
+            .Queue = streams.Sum(Function(r) r.QueuesAndBlocking.MeanMaxQueue.Value.value)}
+    End Function
+
+    <Fact>
+    Public Sub MoreFlowGivesMoreDelayAndQueueAndMoreSaturationFlowLess()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+
+        Dim light As Outcome = Evaluate(file, 300, 1800)
+        Dim heavy As Outcome = Evaluate(file, 600, 1800)
+        Dim wider As Outcome = Evaluate(file, 600, 2400)
+
+        Assert.True(light.PerformanceIndex > 0)
+        Assert.True(heavy.Delay > light.Delay)
+        Assert.True(heavy.Queue > light.Queue)
+        Assert.True(heavy.PerformanceIndex > light.PerformanceIndex)
+        Assert.True(wider.Delay < heavy.Delay)
+        Assert.True(wider.Queue < heavy.Queue)
+    End Sub
+
+End Class
+
+Public Class OptimisationTests
+
+    <Fact>
+    Public Sub OptimisationLowersThePerformanceIndexOfAPoorTiming()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim network = file.TransytData.Network
+        ' Both entries carry the same flow, but the first junction gives one 80 s of the cycle.
+        network.ControllerStreams.ControllerStreams.First().StageSequences.StageSequences.First().StageEnds.ValueCsv = New List(Of String) From {"0", "80"}
+        file.RaiseRefresh(True, Nothing)
+        network.NetworkOptions.OptimisationOptions.EnableOptimisation.Value = True
+
+        TwoJunctions.SetDemand(file, 600, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+        Dim poor As Double = network.NetworkResultss(1).PerformanceIndex.Value
+        TwoJunctions.SetDemand(file, 600, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Interactive))
+        Dim optimised As Double = network.NetworkResultss(1).PerformanceIndex.Value
+
+        Assert.True(poor > 0)
+        Assert.True(optimised < poor)
+    End Sub
+
+End Class
+
+Public Class RefusedRunTests
+
+    <Fact>
+    Public Sub ControllerWithOneStageIsRefusedWithTheValidatorsMessage()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim second = file.TransytData.Network.ControllerStreams.ControllerStreams.Last()
+        Dim sequence = second.StageSequences.StageSequences.First()
+        sequence.StageIDs.ValueCsv = New List(Of String) From {sequence.StageIDs.ValueCsv.First()}
+        sequence.StageEnds.ValueCsv = New List(Of String) From {"0"}
+        file.RaiseRefresh(True, Nothing)
+        file.Validator.Revalidate(True, Nothing)
+
+        Assert.False(TwoJunctions.Run(file, RunMode.Background))
+        Assert.Contains(file.Validator.Errors, Function(issue) issue.Problem.Contains("less than 2 stages"))
+    End Sub
+
+End Class

@@ -1,0 +1,123 @@
+Imports TRANSYT.DataFileNS
+Imports TRANSYTDataModel.TRANSYTData
+
+''' <summary>
+''' A small network of two signalled junctions in a row, imported from a Synchro file, and its runs
+''' through the program's own run path behind the demo gate (the guarded run is called directly).
+''' </summary>
+Friend Module TwoJunctions
+
+    ''' <summary>Progress reporting for a run without the progress window.</summary>
+    Friend NotInheritable Class Worker
+        Implements ProgressReporting.IWorkerBase
+        Public Sub Start(Optional message As String = "", Optional flag As Boolean = False) Implements ProgressReporting.IWorkerBase.Start
+        End Sub
+        Public Sub ReportProgress(progress As Double, message As String) Implements ProgressReporting.IWorkerBase.ReportProgress
+        End Sub
+        Public Sub ReportResult(value As Double, message As String) Implements ProgressReporting.IWorkerBase.ReportResult
+        End Sub
+        Public ReadOnly Property NumberOfItems As Integer Implements ProgressReporting.IWorkerBase.NumberOfItems
+        Public ReadOnly Property CancellationPending As Boolean Implements ProgressReporting.IWorkerBase.CancellationPending
+    End Class
+
+    Private _started As Boolean
+
+    Private Sub StartServices()
+        If _started Then Exit Sub
+        Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
+        Global.App.Serialization.XmlHelpers.UtilXml = New Global.XmlValidationMessages.DataFieldLocator
+        Global.App.Serialization.XmlHelpers.UtilXmlFixer = New Global.Transyt.Defaults.TransytXmlUpgrader
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification = New Global.TRANSYT.Utilities.DataModel.UtilDataModelGenericModificationTransyt
+        Global.Utilities.DataModelUtilities.UtilDataModelId = New Global.App.Labels.DataModelIdUtility
+        Global.Utilities.DataModelUtilities.UtilDataModelValidation = New Global.RangeCheckReporting.RangeCheckReporter
+        Global.Utilities.DataModelUtilities.UtilDataModelExploring = New Global.App.Labels.CodeLabelBase
+        Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper = New Global.App.Labels.LabelFormatter
+        Global.App.FileLoading.DataFileUtilities.UtilItemFinding = New Global.App.Presentation.TransytItemFinder
+        Global.DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules = New Global.TRANSYT.Presentation.FieldPresentationRulesTransyt
+        Global.DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules = New Global.PresentationOverrides.PresentationOverride
+        Global.Totalling.TotaliserHolder.DataTotaliser = New Global.App.Results.LevelOfServiceValueProvider
+        Global.ValidationResults.ValidatorRulesProvider.FileValidatorRules = New Global.ValidationRunner.DataFileValidationRunner
+        Global.DataFileRules.RuleRegistry.DataFileUpdater = New Global.App.Transyt.Filters.TransytFlowRecalculator
+        Global.DataFileRules.RuleRegistry.AddRemoveRules = New Global.App.Transyt.Filters.TransytElementFilter
+        Global.App.Common.AppHost2.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
+        Global.App.Common.AppHost2.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
+        Global.FileRunnerProviders.FileRunnerProvider.UtilDataFileRunner = New Global.TransytRunners.TransytAnalysisRunner
+        Global.App.Base.UtilityRegistry.UtilUsageTracking = New Global.TRANSYT_GUI.Utilities.UtilUsageTrackingTRANSYT
+        Global.App.Common.AppState.ParseCommandLineFlags()
+        _started = True
+    End Sub
+
+    ''' <summary>
+    ''' The program's starter network (one controller, an entry from each side, each on its own
+    ''' stage) with a second junction added: a second controller signals both exits, each on its
+    ''' own stage, so the traffic of either side passes two signals.
+    ''' </summary>
+    Public Function Load() As DataFileTransyt
+        StartServices()
+        Dim file As New DataFileTransyt(True)
+        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
+        Dim network = file.TransytData.Network
+        Dim second = modify.CreateAndAttachNode(Of ControllerStream)(file, network.ControllerStreams, True, True)
+        second.Phases.Phases.Clear()
+        Dim stageIds As New List(Of String)
+        For Each exitArm As Integer In {2, 3}
+            Dim phase = modify.CreateAndAttachNode(Of SignalPhase)(file, second.Phases, True, False)
+            Dim stage = modify.CreateAndAttachNode(Of LibraryStage)(file, second.StageLibrary, True, False)
+            stage.PhasesInStage.ValueCsv = New List(Of String) From {phase.UniqueID.Value}
+            stageIds.Add(stage.UniqueID.Value)
+            Dim stream = network.Arms.Arms.ElementAt(exitArm).TrafficStreams.TrafficStreams.First()
+            stream.IsSignalControlled.Value = True
+            stream.HasRestrictedFlow.Value = True
+            stream.Signals.ControllerStream.Value = second.UniqueID.Value
+            stream.Signals.Phase.Value = phase.UniqueID.Value
+        Next
+        Dim sequence = second.StageSequences.StageSequences.First
+        sequence.StageIDs.ValueCsv = stageIds
+        sequence.StageEnds.ValueCsv = New List(Of String) From {"0", "45"}
+        network.NetworkOptions.OptimisationOptions.Advanced.OptimisationOrder.ValueCsv =
+            network.ControllerStreams.ControllerStreams.Select(Function(c) c.UniqueID.Value).ToList()
+        file.RaiseRefresh(True, Nothing)
+        Return file
+    End Function
+
+    ''' <summary>
+    ''' Every path, stream and source carries the given flow and every stream the given saturation
+    ''' flow. Set after the last refresh: a refresh in demo mode fills random flows.
+    ''' </summary>
+    Public Sub SetDemand(file As DataFileTransyt, flow As Double, saturationFlow As Double)
+        Dim pcu As New FrameworkModelUnits.Flow.UnitFlowPCU(flow, Cpdm.Units.Kind.Hours)
+        Dim vehicles As New ns179.FlowRate2(flow, Cpdm.Units.Kind.Hours)
+        For Each matrix In file.TransytData.Network.ODMatrices.ODMatrixs
+            For Each path In matrix.Paths.Paths
+                Dim results = path.FlowsAndResultss(1)
+                results.CalculatedTotalFlowPCU.Value = pcu
+                results.NormalCalculatedFlowPCU.Value = pcu
+                results.CalculatedTotalFlowVeh.Value = vehicles
+                results.NormalCalculatedFlowVeh.Value = vehicles
+            Next
+        Next
+        For Each arm In file.TransytData.Network.Arms.Arms
+            For Each stream In arm.TrafficStreams.TrafficStreams
+                stream.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(saturationFlow, Cpdm.Units.Kind.Hours)
+                SetFlow(stream.GetFlowAt(1), pcu, vehicles)
+                For Each source In stream.Sources.Sources
+                    SetFlow(source.GetFlowAt(1), pcu, vehicles)
+                Next
+            Next
+        Next
+    End Sub
+
+    ''' <summary>A stream's or a source's flows of one time segment (their classes share no type).</summary>
+    Private Sub SetFlow(flows As Object, pcu As FrameworkModelUnits.Flow.UnitFlowPCU, vehicles As ns179.FlowRate2)
+        flows.TotalFlowPCU.Value = pcu
+        flows.NormalFlowPCU.Value = pcu
+        flows.TotalFlowVeh.Value = vehicles
+        flows.NormalFlowVeh.Value = vehicles
+    End Sub
+
+    ''' <summary>Runs the file as the program's run command does once past the demo gate.</summary>
+    Public Function Run(file As DataFileTransyt, mode As Global.Animation2.ModelRunner.RunMode) As Boolean
+        Return file.Runner.ExecuteGuarded(True, mode, False, New Worker(), False)
+    End Function
+
+End Module
