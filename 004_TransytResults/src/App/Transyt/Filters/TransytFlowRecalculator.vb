@@ -30,6 +30,9 @@ Class TransytFlowRecalculator
    Protected Overrides Sub ApplyUpdate(dataFile As DataFile, ByRef hard As Boolean)
       Dim dataFileTransyt As DataFileTransyt = CType(dataFile, DataFileTransyt)
 
+      ' The connection index is rebuilt for the edited network before the steps below read it.
+      dataFileTransyt.TransytData.RefreshCache()
+
       DisplaySettingsApplier.ApplyClearanceAndAmberTimes(dataFileTransyt)
 
       ' Invoke runs the refresh on the UI thread and blocks until it finishes. Without a created
