@@ -44,6 +44,11 @@ Public Class NetconBendsScale
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("BendsScale")
         _Bends = New Core.DataCollection(Of NetconScaleBend)(Me, "Bend")
+        If SetDefaults Then
+            ' The scale bar line starts with its two end points.
+            _Bends.Add(New NetconScaleBend(Me, SetDefaults))
+            _Bends.Add(New NetconScaleBend(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>

@@ -53,6 +53,8 @@ Public Class NormalParameters
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalType)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DispersalCoefficient)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_TravelTimeCoefficient)
+            ' A new file has one normal traffic type, the one a new flow's Type names.
+            _TrafficTypes.Add(New TrafficTypeItem(Me, SetDefaults))
         End If
         HookChildren()
     End Sub

@@ -217,50 +217,50 @@ Partial Public Class DataFileTransyt
         Dim a1 As TRANSYTDataModel.TRANSYTData.Arm
         a1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         '---assign the traffic streams
-        a1.TrafficStreams.TrafficStreams(0).Signals.Phase.Value = p1.UniqueID.Value
+        a1.TrafficStreams.TrafficStreams.Item(0).Signals.Phase.Value = p1.UniqueID.Value
         '---position
-        a1.Netcon.Bends.Bends(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(60, -10, 0)
-        a1.Netcon.Bends.Bends(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(20, -10, 0)
+        a1.Netcon.Bends.Bends.Item(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(60, -10, 0)
+        a1.Netcon.Bends.Bends.Item(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(20, -10, 0)
         '
         od1Location2.Entries.Value = "1/1"
         Dim a2 As TRANSYTDataModel.TRANSYTData.Arm
         a2 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
         '---assign the traffic streams
-        a2.TrafficStreams.TrafficStreams(0).Signals.Phase.Value = p2.UniqueID.Value
+        a2.TrafficStreams.TrafficStreams.Item(0).Signals.Phase.Value = p2.UniqueID.Value
         '---position
-        a2.Netcon.Bends.Bends(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-60, 10, 0)
-        a2.Netcon.Bends.Bends(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-20, 10, 0)
+        a2.Netcon.Bends.Bends.Item(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-60, 10, 0)
+        a2.Netcon.Bends.Bends.Item(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-20, 10, 0)
         '
         od1Location1.Entries.Value = "2/1"
         Dim a1d As TRANSYTDataModel.TRANSYTData.Arm
         ' The exit arms carry no signals and no flow restriction; they only receive traffic from
         ' the entries.
         a1d = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
-        a1d.TrafficStreams.TrafficStreams(0).IsSignalControlled.Value = False
-        a1d.TrafficStreams.TrafficStreams(0).HasRestrictedFlow.Value = False
+        a1d.TrafficStreams.TrafficStreams.Item(0).IsSignalControlled.Value = False
+        a1d.TrafficStreams.TrafficStreams.Item(0).HasRestrictedFlow.Value = False
         '---position
-        a1d.Netcon.Bends.Bends(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(60, 10, 0)
-        a1d.Netcon.Bends.Bends(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(20, 10, 0)
+        a1d.Netcon.Bends.Bends.Item(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(60, 10, 0)
+        a1d.Netcon.Bends.Bends.Item(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(20, 10, 0)
         '
         od1Location2.Exits.Value = "3/1"
         Dim a2d As TRANSYTDataModel.TRANSYTData.Arm
         a2d = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Arm)(Me, TransytData.Network.Arms, True, False)
-        a2d.TrafficStreams.TrafficStreams(0).IsSignalControlled.Value = False
-        a2d.TrafficStreams.TrafficStreams(0).HasRestrictedFlow.Value = False
+        a2d.TrafficStreams.TrafficStreams.Item(0).IsSignalControlled.Value = False
+        a2d.TrafficStreams.TrafficStreams.Item(0).HasRestrictedFlow.Value = False
         '---position
-        a2d.Netcon.Bends.Bends(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-60, -10, 0)
-        a2d.Netcon.Bends.Bends(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-20, -10, 0)
+        a2d.Netcon.Bends.Bends.Item(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-60, -10, 0)
+        a2d.Netcon.Bends.Bends.Item(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(-20, -10, 0)
         '
         od1Location1.Exits.Value = "4/1"
         '
-        Dim ts2s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a1d.TrafficStreams.TrafficStreams(0).Sources)
+        Dim ts2s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a1d.TrafficStreams.TrafficStreams.Item(0).Sources)
         ts2s1.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
         ' The source is a traffic stream, so the link reference is left empty.
         ts2s1.SourceLink.Value = ""
         ts2s1.SourceTrafficStream.Value = "2/1"
         Global.Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(Me, ts2s1, True, True, False, True)
 
-        Dim ts3s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a2d.TrafficStreams.TrafficStreams(0).Sources)
+        Dim ts3s1 = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.TrafficStreamSourcesSource)(a2d.TrafficStreams.TrafficStreams.Item(0).Sources)
         ts3s1.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
         ts3s1.SourceLink.Value = ""
         ts3s1.SourceTrafficStream.Value = "1/1"
@@ -294,8 +294,8 @@ Partial Public Class DataFileTransyt
         Call RaiseRefresh(True, Nothing)
         ' The data model scale bars are given the same 20-unit line at y = -30 as the diagram
         ' scale, and the scale is then recalculated.
-        TransytData.Netcon.Scale.BendsScale.Bends(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(0, -30, 0)
-        TransytData.Netcon.Scale.BendsScale.Bends(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(20, -30, 0)
+        TransytData.Netcon.Scale.BendsScale.Bends.Item(0).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(0, -30, 0)
+        TransytData.Netcon.Scale.BendsScale.Bends.Item(1).Position.Value = New Framework.GenericClasses.Geometry.Vector3D(20, -30, 0)
         DiagramData.World.Scale.Recalculate()
         Call RaiseRefresh(True, Nothing)
 
