@@ -147,7 +147,8 @@ Class UpdateInfo
         ' The worker can finish after the panel has been disposed, so the browser is written only
         ' while it still exists.
         If Me.m_showNewsInfo AndAlso Me._WBUpdateInfo.IsDisposed = False Then
-            Me._WBUpdateInfo.Document.OpenNew(True)
+            ' Mono's browser control has no document without a browser engine.
+            Me._WBUpdateInfo.Document?.OpenNew(True)
             Me._WBUpdateInfo.DocumentText = result.Message
         End If
 
