@@ -232,7 +232,7 @@ Friend Class XMLControl
             Me.ParentForm.Focus()
         End If
         RaiseEvent ReceivedFocus(Me)
-        Validator.DataFile.SelectedItems.SetActiveDataNode(Me, Validator.DataItem)
+        Validator.DataFile.SelectedItems.SetActiveDataField(Me, Validator.DataItem)
     End Sub
 
     Private Sub Label_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _label.Click

@@ -31,6 +31,17 @@ Namespace Framework.Utilities
         End Sub
 
         ''' <summary>
+        ''' Mono saves a setting that was never assigned as empty text, which then reads back as an
+        ''' empty string or not at all; assigning each setting its current value first keeps it.
+        ''' </summary>
+        Protected Overrides Sub OnSettingsSaving(sender As Object, e As CancelEventArgs)
+            For Each setting As System.Configuration.SettingsProperty In Properties
+                Me(setting.Name) = Me(setting.Name)
+            Next
+            MyBase.OnSettingsSaving(sender, e)
+        End Sub
+
+        ''' <summary>
         ''' The property grid sorts categories alphabetically, so the numeric prefix sets their
         ''' order on screen: "0. Appearance" comes first and "8. Comparison Tool" last. Changing
         ''' this text changes both the heading and its position.

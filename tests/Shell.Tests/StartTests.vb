@@ -1,0 +1,92 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Threading
+
+''' <summary>
+''' The README's start, run as a process on the test's X display: the licence engine finds no
+''' licence, so the program asks whether to run the demo, and after its start windows it shows its
+''' main window. The start's questions and windows are answered with keys, as a user would (xdotool).
+''' </summary>
+Public Class StartTests
+
+    <Fact>
+    Public Sub StartAsksForTheDemoAndShowsTheMainWindow()
+        ' The test runner may run a shadow copy of this assembly; its code base is where it was built.
+        Dim testFolder As String = Path.GetDirectoryName(New Uri(GetType(StartTests).Assembly.CodeBase).LocalPath)
+        Dim configuration As String = Path.GetFileName(Path.GetDirectoryName(testFolder))
+        Dim root As String = Path.GetFullPath(Path.Combine(testFolder, "..", "..", "..", "..", ".."))
+        Dim program As String = Path.Combine(root, "004_TransytResults", "src", "bin", configuration, "net48", "App.exe")
+        ' The main window's title carries the program's version; the start's dialogs do not.
+        Dim version As String = GetType(Global.App.Startup.StartupRunner).Assembly.GetName().Version.ToString()
+
+        Dim start As New ProcessStartInfo("mono", """" & program & """") With {.UseShellExecute = False, .WorkingDirectory = root}
+        start.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim demoAsked As Boolean = False
+        Dim fileWindowAnswered As Boolean = False
+        Dim quietPolls As Integer = 0
+
+        Using app As Process = Process.Start(start)
+            Try
+                Dim deadline As Date = Date.Now.AddMinutes(3)
+                Do While quietPolls < 3 AndAlso Date.Now < deadline AndAlso Not app.HasExited
+                    Thread.Sleep(1000)
+                    Dim windows As List(Of KeyValuePair(Of String, String)) = TopWindows()
+                    Dim dialogs = windows.Where(Function(window) Not window.Value.Contains(version)).ToList()
+                    If dialogs.Count = 0 Then
+                        If fileWindowAnswered AndAlso windows.Count > 0 Then quietPolls += 1
+                        Continue Do
+                    End If
+                    quietPolls = 0
+                    Dim dialog As KeyValuePair(Of String, String) = dialogs(0)
+                    Select Case dialog.Value
+                        Case "Run Demo"
+                            demoAsked = True
+                            Press(dialog.Key, "Return")
+                        Case "File Missing"
+                            Press(dialog.Key, "Return")
+                        Case "Open File"
+                            fileWindowAnswered = True
+                            Press(dialog.Key, "Escape")
+                        Case Else
+                            ' The first-start wizard and the usage tracking question are cancelled.
+                            Press(dialog.Key, "Escape")
+                    End Select
+                Loop
+
+                Assert.False(app.HasExited)
+                Assert.True(demoAsked)
+                Assert.True(fileWindowAnswered)
+                Assert.Equal(3, quietPolls)
+            Finally
+                If Not app.HasExited Then app.Kill()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The shown windows at the top of the display (there is no window manager): id and title.
+    ''' </summary>
+    Private Shared Function TopWindows() As List(Of KeyValuePair(Of String, String))
+        Dim windows As New List(Of KeyValuePair(Of String, String))
+        For Each id As String In RunTool("search --maxdepth 1 --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            windows.Add(New KeyValuePair(Of String, String)(id, RunTool("getwindowname " & id).TrimEnd(vbLf.ToCharArray())))
+        Next
+        Return windows
+    End Function
+
+    Private Shared Sub Press(window As String, key As String)
+        RunTool("windowfocus " & window)
+        RunTool("key " & key)
+    End Sub
+
+    Private Shared Function RunTool(arguments As String) As String
+        Dim start As New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Using tool As Process = Process.Start(start)
+            Dim output As String = tool.StandardOutput.ReadToEnd()
+            tool.StandardError.ReadToEnd()
+            tool.WaitForExit()
+            Return output
+        End Using
+    End Function
+
+End Class
