@@ -24,6 +24,7 @@ Public Class StartTests
         Dim demoAsked As Boolean = False
         Dim fileWindowAnswered As Boolean = False
         Dim quietPolls As Integer = 0
+        Dim escaped As String = ""
 
         Using app As Process = Process.Start(start)
             Try
@@ -48,8 +49,11 @@ Public Class StartTests
                             fileWindowAnswered = True
                             Press(dialog.Key, "Escape")
                         Case Else
-                            ' The first-start wizard and the usage tracking question are cancelled.
-                            Press(dialog.Key, "Escape")
+                            ' The first-start wizard is cancelled with Escape; the usage tracking
+                            ' question (third start) has no cancel key, so its focused Cancel button
+                            ' is pressed when Escape left it open.
+                            Press(dialog.Key, If(dialog.Key = escaped, "space", "Escape"))
+                            escaped = dialog.Key
                     End Select
                 Loop
 

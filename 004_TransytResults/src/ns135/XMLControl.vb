@@ -266,7 +266,7 @@ Friend Class XMLControl
         ' Before the control is created, property changes are only stored. Load runs this again to
         ' apply them.
         If Me.Created Then
-            _label.Bounds = New Rectangle(0, 4, _labelWidth, Height)
+            _label.Bounds = New Rectangle(0, 4, _labelWidth, Height - 4)
             If _fontSizeMode = FontSizeMode.Compact Then
                 _label.Font = _compactFont
             Else

@@ -17,6 +17,17 @@ Namespace NewsFeederClient.Controls.NewsFeeder
             End If
         End Sub
 
+        ''' <summary>
+        ''' Mono saves a setting that was never assigned as empty text; assigning each setting its
+        ''' current value first keeps it.
+        ''' </summary>
+        Protected Overrides Sub OnSettingsSaving(sender As Object, e As CancelEventArgs)
+            For Each setting As SettingsProperty In Properties
+                Me(setting.Name) = Me(setting.Name)
+            Next
+            MyBase.OnSettingsSaving(sender, e)
+        End Sub
+
         <UserScopedSetting(), Browsable(False), DefaultSettingValue("True")> _
         Public Property CallUpgrade As Boolean
             Get
