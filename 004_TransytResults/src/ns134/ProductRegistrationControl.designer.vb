@@ -67,7 +67,8 @@ Partial Class ProductRegistrationControl
         Me.tbMain.Location = New System.Drawing.Point(0, 0)
         Me.tbMain.Name = "tbMain"
         Me.tbMain.RowCount = 1
-        Me.tbMain.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        ' Sized to its contents: under Mono a percent row of an auto-sized table takes all the height its parent offers.
+        Me.tbMain.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.tbMain.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
         Me.tbMain.Size = New System.Drawing.Size(560, 27)
         Me.tbMain.TabIndex = 1

@@ -58,7 +58,8 @@ Partial Class frmRegistrationManager
         '
         Me.flwAdditionalProducts.AutoSize = True
         Me.flwAdditionalProducts.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-        Me.flwAdditionalProducts.Dock = System.Windows.Forms.DockStyle.Fill
+        ' Not docked: under Mono an auto-sized panel filling an auto-sized group box grows without end.
+        Me.flwAdditionalProducts.Dock = System.Windows.Forms.DockStyle.None
         Me.flwAdditionalProducts.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
         Me.flwAdditionalProducts.Location = New System.Drawing.Point(20, 22)
         Me.flwAdditionalProducts.Name = "flwAdditionalProducts"
@@ -84,7 +85,8 @@ Partial Class frmRegistrationManager
         '
         Me.flwMainProduct.AutoSize = True
         Me.flwMainProduct.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-        Me.flwMainProduct.Dock = System.Windows.Forms.DockStyle.Fill
+        ' Not docked: under Mono an auto-sized panel filling an auto-sized group box grows without end.
+        Me.flwMainProduct.Dock = System.Windows.Forms.DockStyle.None
         Me.flwMainProduct.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
         Me.flwMainProduct.Location = New System.Drawing.Point(20, 22)
         Me.flwMainProduct.Name = "flwMainProduct"
