@@ -135,6 +135,17 @@ Public Class Dockable_Form
 
     End Sub
 
+    ''' <summary>
+    ''' Mono keeps the closed-window handler of a form's former MDI parent after MdiParent is set to
+    ''' Nothing, and that handler fails on the missing parent; the window is closed all the same.
+    ''' </summary>
+    Protected Overrides Sub OnClosed(ByVal e As EventArgs)
+        Try
+            MyBase.OnClosed(e)
+        Catch ex As NullReferenceException When Me.MdiParent Is Nothing
+        End Try
+    End Sub
+
     Public Sub SetSuppressNcActivate(ByVal suppress As Boolean)
         ' Handle cannot be read after disposal.
         If Me.IsDisposed Then Exit Sub
