@@ -38,7 +38,8 @@ Friend Class ControlFactory
             Case SortOrder2.RadioButton
                 CreateControl = getRadioButton(existingControls)
 
-            Case SortOrder2.None
+            Case SortOrder2.None, SortOrder2.Colour
+                ' The data editor has no colour field, so a colour item gets no control.
                 Return Nothing
 
             Case Else
