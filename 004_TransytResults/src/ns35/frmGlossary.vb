@@ -59,9 +59,9 @@ Friend Class frmGlossary
 
         ' The text reaches the caller only through the clipboard. The empty return value carries
         ' nothing.
-        WebBrowser1.Document.ExecCommand("SelectAll", False, Nothing)
-        WebBrowser1.Document.ExecCommand("Copy", False, Nothing)
-        WebBrowser1.Document.ExecCommand("Unselect", False, Nothing)
+        WebBrowser1.Document?.ExecCommand("SelectAll", False, Nothing)
+        WebBrowser1.Document?.ExecCommand("Copy", False, Nothing)
+        WebBrowser1.Document?.ExecCommand("Unselect", False, Nothing)
         Return ""
 
 
@@ -84,7 +84,7 @@ Friend Class frmGlossary
     Public Overrides Sub Print()
 
         ' Passing True shows the browser print dialogue.
-        WebBrowser1.Document.ExecCommand("Print", True, Nothing)
+        WebBrowser1.Document?.ExecCommand("Print", True, Nothing)
 
     End Sub
 
@@ -304,11 +304,12 @@ Friend Class frmGlossary
 
         s += "</DIV></BODY></HTML>"
 
-        WebBrowser1.Document.OpenNew(True)
-        WebBrowser1.Document.Write(s)
+        ' Mono's browser control has no document without a browser engine, so nothing is written there.
+        WebBrowser1.Document?.OpenNew(True)
+        WebBrowser1.Document?.Write(s)
 
         ' This waits only while the control reports Loading after the write.
-        If WebBrowser1.Document.Body IsNot Nothing Then
+        If WebBrowser1.Document?.Body IsNot Nothing Then
             Do
             Loop While WebBrowser1.ReadyState = WebBrowserReadyState.Loading
         End If
@@ -373,8 +374,8 @@ Friend Class frmGlossary
             WebBrowser1.DocumentText = Translator.Translate("(loading)")
         End If
 
-        WebBrowser1.Document.OpenNew(True)
-        WebBrowser1.Document.Write(htmltocontent)
+        WebBrowser1.Document?.OpenNew(True)
+        WebBrowser1.Document?.Write(htmltocontent)
 
     End Sub
 
