@@ -146,6 +146,17 @@ Public Class Dockable_Form
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Mono's handling of an MDI child being shown or hidden fails once the main window holding it
+    ''' is being disposed (as on exit); the window is hidden all the same.
+    ''' </summary>
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        Try
+            MyBase.OnVisibleChanged(e)
+        Catch ex As NullReferenceException When Me.MdiParent IsNot Nothing AndAlso Me.MdiParent.Disposing
+        End Try
+    End Sub
+
     Public Sub SetSuppressNcActivate(ByVal suppress As Boolean)
         ' Handle cannot be read after disposal.
         If Me.IsDisposed Then Exit Sub
