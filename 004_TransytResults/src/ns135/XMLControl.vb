@@ -232,7 +232,7 @@ Friend Class XMLControl
             Me.ParentForm.Focus()
         End If
         RaiseEvent ReceivedFocus(Me)
-        Validator.DataFile.SelectedItems.SetActiveDataNode(Me, Validator.DataItem)
+        Validator.DataFile.SelectedItems.SetActiveDataField(Me, Validator.DataItem)
     End Sub
 
     Private Sub Label_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _label.Click
@@ -266,7 +266,7 @@ Friend Class XMLControl
         ' Before the control is created, property changes are only stored. Load runs this again to
         ' apply them.
         If Me.Created Then
-            _label.Bounds = New Rectangle(0, 4, _labelWidth, Height)
+            _label.Bounds = New Rectangle(0, 4, _labelWidth, Height - 4)
             If _fontSizeMode = FontSizeMode.Compact Then
                 _label.Font = _compactFont
             Else

@@ -32,6 +32,9 @@ Class TransytFlowRecalculator
       ' The steps below read the connections between links, streams and their sources.
       dataFileTransyt.TransytData.RefreshCache()
 
+      ' The connection index is rebuilt for the edited network before the steps below read it.
+      dataFileTransyt.TransytData.RefreshCache()
+
       DisplaySettingsApplier.ApplyClearanceAndAmberTimes(dataFileTransyt)
 
       ' Invoke runs the refresh on the UI thread and blocks until it finishes. Without a created
