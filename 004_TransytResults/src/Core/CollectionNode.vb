@@ -293,8 +293,7 @@ Namespace Core
         Public ReadOnly IsPartOfRawStructure As Boolean
 
         ''' <summary>
-        ''' Parameter order is (collection item, part of raw structure): a list of items is marked
-        ''' (True, True), a single child (True, False).
+        ''' (True, False) marks a value or child object, (True, True) a collection of items.
         ''' </summary>
         Public Sub New(IsCollectionItemIn As Boolean, IsPartOfRawStructureIn As Boolean)
             IsCollectionItem = IsCollectionItemIn
