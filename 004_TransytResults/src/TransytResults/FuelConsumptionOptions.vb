@@ -48,9 +48,9 @@ Public Class FuelConsumptionOptions
     Public ReadOnly Property ProportionOGV2 As DataTypes.DoubleField
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ProportionPSV As DataTypes.DoubleField
-    Private WithEvents _FuelParameterss As Core.CollectionNode(Of FuelParameters)
+    Private WithEvents _FuelParameterss As Core.DataCollection(Of FuelParameters)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property FuelParameterss As Core.ISchemaList(Of FuelParameters)
+    Public ReadOnly Property FuelParameterss As Core.ISortableList(Of FuelParameters)
         Get
             Return _FuelParameterss
         End Get
@@ -80,7 +80,7 @@ Public Class FuelConsumptionOptions
         _ProportionOGV1 = New DataTypes.DoubleField(Me, "ProportionOGV1")
         _ProportionOGV2 = New DataTypes.DoubleField(Me, "ProportionOGV2")
         _ProportionPSV = New DataTypes.DoubleField(Me, "ProportionPSV")
-        _FuelParameterss = New Core.CollectionNode(Of FuelParameters)(Me, "FuelParameters")
+        _FuelParameterss = New Core.DataCollection(Of FuelParameters)(Me, "FuelParameters")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanWeightCarPetrol)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_MeanWeightCarDiesel)
@@ -120,7 +120,7 @@ Public Class FuelConsumptionOptions
         _ProportionOGV1 = New DataTypes.DoubleField(Me, itemToClone._ProportionOGV1.Schema)
         _ProportionOGV2 = New DataTypes.DoubleField(Me, itemToClone._ProportionOGV2.Schema)
         _ProportionPSV = New DataTypes.DoubleField(Me, itemToClone._ProportionPSV.Schema)
-        _FuelParameterss = New Core.CollectionNode(Of FuelParameters)(Me, itemToClone._FuelParameterss.Schema)
+        _FuelParameterss = New Core.DataCollection(Of FuelParameters)(Me, itemToClone._FuelParameterss.Schema)
         HookChildren()
     End Sub
 
