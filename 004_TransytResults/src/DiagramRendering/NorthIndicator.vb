@@ -141,36 +141,36 @@ Public Class NorthIndicator
         ' Each arm is covered by two triangles, one on either side of its axis. Triangles 0 to 3
         ' take one side and 4 to 7 the other, so together they cover the whole star for picking.
         ' These corners are the points computed in UpdateRadius.
-        _hitTriangle0.Point1 = _northPoint
-        _hitTriangle0.Point2 = _innerNorthWest
+        _hitTriangle0.point0 = _northPoint
+        _hitTriangle0.point1 = _innerNorthWest
         _hitTriangle0.point2 = _centre
 
-        _hitTriangle1.Point1 = _eastPoint
-        _hitTriangle1.Point2 = _innerNorthEast
+        _hitTriangle1.point0 = _eastPoint
+        _hitTriangle1.point1 = _innerNorthEast
         _hitTriangle1.point2 = _centre
 
-        _hitTriangle2.Point1 = _southPoint
-        _hitTriangle2.Point2 = _innerSouthEast
+        _hitTriangle2.point0 = _southPoint
+        _hitTriangle2.point1 = _innerSouthEast
         _hitTriangle2.point2 = _centre
 
-        _hitTriangle3.Point1 = _westPoint
-        _hitTriangle3.Point2 = _innerSouthWest
+        _hitTriangle3.point0 = _westPoint
+        _hitTriangle3.point1 = _innerSouthWest
         _hitTriangle3.point2 = _centre
 
-        _hitTriangle4.Point1 = _northPoint
-        _hitTriangle4.Point2 = _innerNorthEast
+        _hitTriangle4.point0 = _northPoint
+        _hitTriangle4.point1 = _innerNorthEast
         _hitTriangle4.point2 = _centre
 
-        _hitTriangle5.Point1 = _eastPoint
-        _hitTriangle5.Point2 = _innerSouthEast
+        _hitTriangle5.point0 = _eastPoint
+        _hitTriangle5.point1 = _innerSouthEast
         _hitTriangle5.point2 = _centre
 
-        _hitTriangle6.Point1 = _southPoint
-        _hitTriangle6.Point2 = _innerSouthWest
+        _hitTriangle6.point0 = _southPoint
+        _hitTriangle6.point1 = _innerSouthWest
         _hitTriangle6.point2 = _centre
 
-        _hitTriangle7.Point1 = _westPoint
-        _hitTriangle7.Point2 = _innerNorthWest
+        _hitTriangle7.point0 = _westPoint
+        _hitTriangle7.point1 = _innerNorthWest
         _hitTriangle7.point2 = _centre
 
         CollisionObject.RecalculateBounds()

@@ -6,7 +6,7 @@ Friend Class TransytTableImporter
         Dim dataFile As Framework.DataFileNS.DataFile = TRANSYT.ImportExport.TableImport.ImportFile(fileName, New ImportOptions(), updatesEnabled)
 
         ' DirectCast throws InvalidCastException if the imported file is not a DataFileTransyt.
-        For Each view As TRANSYTDataModel.TRANSYTData.View In DirectCast(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Netcon.Views.Items
+        For Each view As TRANSYTDataModel.TRANSYTData.View In DirectCast(dataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Netcon.Views.Views
             ' Looking along negative Z points every saved view straight down onto the network.
             view.LookAt.Value = New Framework.GenericClasses.Geometry.Vector3D(0, 0, -1)
             view.Position.Value = view.Position.Value * 10000

@@ -21,7 +21,7 @@ Friend Class NetworkDiagramReport
             ImageReport.WriteImages(class827_0, fileDetails, False, 0, 0)
         End If
         If dataFileTransyt.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConViews.Value Then
-            Dim views As ICollection(Of View) = dataFileTransyt.TransytData.Netcon.Views.Items
+            Dim views As ICollection(Of View) = dataFileTransyt.TransytData.Netcon.Views.Views
             For Each view As View In views
                 Dim str As String = Localisation.Translator.Translate("View: {0}")
                 str = String.Format(str, view.Name.Value)

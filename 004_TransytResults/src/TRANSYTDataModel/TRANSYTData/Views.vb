@@ -22,7 +22,7 @@ Public Class Views
 
     Private WithEvents _Items As Core.DataCollection(Of View)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property Items As Core.ISortableList(Of View)
+    Public ReadOnly Property Views As Core.ISortableList(Of View)
         Get
             Return _Items
         End Get
@@ -65,7 +65,7 @@ Public Class Views
             For Each childItem As View In _Items
                 childItem.Dispose()
             Next
-            Items.Clear()
+            Views.Clear()
             _Items = Nothing
             _Parent = Nothing
         End If
@@ -87,7 +87,7 @@ Public Class Views
     ''' </summary>
     Public Sub AddChild(ByVal dataNode As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         Dim dataToClone As Views = DirectCast(dataNode, Views)
-        Items.Clear()
+        Views.Clear()
         For Each childItem As View In dataToClone._Items
             _Items.Add(DirectCast(childItem.Merge(Me), View))
         Next
@@ -98,7 +98,7 @@ Public Class Views
     ''' lists are rebuilt from the elements found.
     ''' </summary>
     Public Sub WriteXml(ByVal sourceNode As System.Xml.XmlNode) Implements Core.IModelObject.WriteXml
-        Items.Clear()
+        Views.Clear()
         For Each childNode As System.Xml.XmlNode In sourceNode.SelectNodes("View")
             Dim childItem As New View(Me, False)
             childItem.WriteXml(childNode)
