@@ -11,6 +11,21 @@ Friend Class DxfWriter
     Private _fileStream As FileStream
     Private _writer As StreamWriter
 
+    ''' <summary>
+    ''' DXF readers take numbers with a decimal point, whatever the user's culture.
+    ''' </summary>
+    Private Class InvariantStreamWriter
+        Inherits StreamWriter
+        Public Sub New(ByVal stream As Stream)
+            MyBase.New(stream)
+        End Sub
+        Public Overrides ReadOnly Property FormatProvider As IFormatProvider
+            Get
+                Return Globalization.CultureInfo.InvariantCulture
+            End Get
+        End Property
+    End Class
+
 
     ''' <summary>
     ''' FileMode.Create overwrites an existing file; Finish must be called to write ENDSEC and EOF
@@ -18,7 +33,7 @@ Friend Class DxfWriter
     ''' </summary>
     Public Sub New(ByVal filename As String)
         Me._fileStream = New FileStream(filename, FileMode.Create)
-        Me._writer = New StreamWriter(_fileStream)
+        Me._writer = New InvariantStreamWriter(_fileStream)
         Me._writer.WriteLine("0")
         Me._writer.WriteLine("SECTION")
         Me._writer.WriteLine("2")

@@ -331,13 +331,13 @@ Public Class ViewObjectLink
     Private Sub RenderSegment2D(ByVal segment As NetconLineSegment) Handles _line.SegmentRender2D
         Dim offset As Vector3D = segment.VectorPerpendicular * HalfWidth
         GetLinkColour().ApplyGlColorWithAlpha(1)
-        GeometryRenderer.DrawQuad(segment.VertexStart - offset, segment.VertexEnd - offset, segment.VertexEnd + offset, segment.VertexStart + offset)
+        GeometryRenderer.DrawQuad(segment.VertexStart + offset, segment.VertexEnd + offset, segment.VertexEnd - offset, segment.VertexStart - offset)
 
         ' The last segment ends in an arrow head pointing down the link.
         If segment.EndBend.EndSegment Is Nothing Then
             Dim tip As Vector3D = segment.VertexEnd
             Dim back As Vector3D = tip - segment.VectorDirection * (HalfWidth * 4)
-            GeometryRenderer.DrawTriangle(tip, back + offset * 2, back - offset * 2)
+            GeometryRenderer.DrawTriangle(tip, back - offset * 2, back + offset * 2)
         End If
     End Sub
 
