@@ -29,6 +29,8 @@ Class TransytFlowRecalculator
 
    Protected Overrides Sub ApplyUpdate(dataFile As DataFile, ByRef hard As Boolean)
       Dim dataFileTransyt As DataFileTransyt = CType(dataFile, DataFileTransyt)
+      ' The steps below read the connections between links, streams and their sources.
+      dataFileTransyt.TransytData.RefreshCache()
 
       ' The connection index is rebuilt for the edited network before the steps below read it.
       dataFileTransyt.TransytData.RefreshCache()
