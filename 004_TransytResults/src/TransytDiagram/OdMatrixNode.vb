@@ -30,6 +30,7 @@ Namespace TransytDiagram
             _parentWorld = parentIn
 
             _xOdMatrix = xodmatrixIn
+            _position = New PositionVector(xodmatrixIn.Netcon.Position, ParentWorld.Grid)
 
             ' Locations start empty and are filled through the Locations dictionary after
             ' construction. AssignmentLocation looks locations up by ID, so they must be present

@@ -38,12 +38,16 @@ Public Class LaneCollection
     End Sub
     ''' <summary>
     ''' The schema is looked up under the parent's "Lanes" child, so parentIn must not be Nothing.
-    ''' With SetDefaults False the values are left for a load that follows at once.
+    ''' With SetDefaults True a new stream starts with one lane; with False the lanes are left for
+    ''' a load that follows at once.
     ''' </summary>
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Lanes")
         _Lanes = New Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane)(Me, "Lane")
+        If SetDefaults Then
+            _Lanes.Add(New TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>
