@@ -1,0 +1,148 @@
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports TRANSYT.DataFileNS
+Imports TRANSYTNetcon.Netcon
+
+''' <summary>
+''' The main window with the program's starter network (File > New), and the diagram window its
+''' Diagram button opens on it.
+''' </summary>
+Public Class DiagramWindowFixture
+    Implements IDisposable
+
+    Public ReadOnly MainWindow As TRANSYT_GUI.Forms.frmTRANSYT
+    Public ReadOnly File As DataFileTransyt
+    Public ReadOnly Diagram As frmNetcon
+
+    Public Sub New()
+        ProgramServices.Start()
+        ' A user who has run the program before: no welcome wizard, no usage question.
+        App.Startup.AppState.settings.ShowWelcomeScreen = False
+        App.Startup.AppState.settings.UsageTrackingRunCount = -1
+        MainWindow = New TRANSYT_GUI.Forms.frmTRANSYT()
+        File = New DataFileTransyt(True)
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(File, True)
+        MainWindow.Show()
+        Application.DoEvents()
+        MainWindow.cmdNetcon.PerformClick()
+        Application.DoEvents()
+        Diagram = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(File).windows.OfType(Of frmNetcon)().Single()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        MainWindow.Close()
+    End Sub
+End Class
+
+''' <summary>
+''' The diagram window draws the network in OpenGL; its editor modes add to the data file, and its
+''' export writes the drawing to SVG and DXF through GL feedback (called behind the demo gate).
+''' </summary>
+Public Class DiagramWindowTests
+    Implements IClassFixture(Of DiagramWindowFixture)
+
+    Private ReadOnly _window As DiagramWindowFixture
+
+    Public Sub New(ByVal window As DiagramWindowFixture)
+        _window = window
+    End Sub
+
+    ''' <summary>A press and release on a tool-strip item, as the mouse gives it.</summary>
+    Private Shared Sub Press(ByVal item As ToolStripItem)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
+        GetType(ToolStripItem).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {args})
+        GetType(ToolStripItem).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {args})
+    End Sub
+
+    ''' <summary>A click on the drawing surface at a pixel of the diagram.</summary>
+    Private Sub ClickDiagram(ByVal x As Integer, ByVal y As Integer, ByVal button As MouseButtons)
+        Dim surface As System.Windows.Forms.Control = _window.Diagram.OpenGlControl.Controls.OfType(Of Panel)().First()
+        GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(button, 1, x, y, 0)})
+    End Sub
+
+    ''' <summary>Draws a two-point item with the editor mode behind a button: click, click, right click.</summary>
+    Private Sub DrawWithMode(ByVal modeButton As ToolStripItem, ByVal y As Integer)
+        ' Clicks are placed through the view the last frame drew.
+        _window.Diagram.OpenGlControl.Render()
+        Press(modeButton)
+        ClickDiagram(150, y, MouseButtons.Left)
+        ClickDiagram(450, y, MouseButtons.Left)
+        ClickDiagram(450, y, MouseButtons.Right)
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub EditorModesAddALinkAndAnArmWithItsTrafficStreamToTheFile()
+        Dim network = _window.File.TransytData.Network
+        Dim links As Integer = network.Links.Links.Count
+        Dim arms As Integer = network.Arms.Arms.Count
+
+        DrawWithMode(_window.Diagram.cmdAddLinkSignal, 60)
+        DrawWithMode(_window.Diagram.cmdAddArmSignal, 380)
+
+        Assert.Equal(links + 1, network.Links.Links.Count)
+        Assert.True(network.Links.Links.Last().IsSignalControlled.Value)
+        Assert.Equal(arms + 1, network.Arms.Arms.Count)
+        Dim newStream = network.Arms.Arms.Last().TrafficStreams.TrafficStreams.Single()
+        Assert.True(newStream.IsSignalControlled.Value)
+        Assert.True(_window.File.Dirty)
+    End Sub
+
+    <Fact>
+    Public Sub DiagramExportedToSvgAndDxfHoldsTheLinksFacesAndLabels()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim svgBefore As String = ExportSvg(diagram)
+        DrawWithMode(diagram.cmdAddLinkSignal, 200)
+        Dim link = _window.File.TransytData.Network.Links.Links.Last()
+        link.Name.Value = "High St"
+        _window.File.RaiseRefresh(True, Nothing)
+        Dim svg As String = ExportSvg(diagram)
+        Dim dxf As String = ExportDxfInCommaCulture(diagram)
+
+        ' The link is drawn as filled faces, and carries its ID and its name (text A of the
+        ' standard text set).
+        Assert.True(Regex.Matches(svg, "<path d='M[^']* z'").Count > Regex.Matches(svgBefore, "<path d='M[^']* z'").Count)
+        Assert.Contains(">" & link.UniqueID.Value & "</text>", svg)
+        Assert.Contains(">High St</text>", svg)
+        Assert.DoesNotContain(">High St</text>", svgBefore)
+
+        Dim lines As String() = dxf.Split({vbCrLf, vbLf}, StringSplitOptions.None)
+        Assert.Contains("SOLID", lines)
+        Assert.Contains("High St", lines)
+        Assert.Contains(link.UniqueID.Value, lines)
+        ' Coordinates (group codes 10 and 20) are invariant numbers, whatever the user's culture.
+        For i As Integer = 0 To lines.Length - 2
+            If lines(i) = "10" OrElse lines(i) = "20" Then
+                Assert.Matches("^-?[0-9]+(\.[0-9]+)?(E[-+][0-9]+)?$", lines(i + 1))
+            End If
+        Next
+    End Sub
+
+    Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
+        Dim path As String = IO.Path.GetTempFileName()
+        Try
+            ' The fit reads the view the last frame drew, as after a paint.
+            diagram.OpenGlControl.Render()
+            diagram.cmdFitToScreen.PerformClick()
+            diagram.ExportSvg(path)
+            Return IO.File.ReadAllText(path)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Function
+
+    Private Shared Function ExportDxfInCommaCulture(ByVal diagram As frmNetcon) As String
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            diagram.ExportDxf(path)
+            Return IO.File.ReadAllText(path)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+            IO.File.Delete(path)
+        End Try
+    End Function
+
+End Class
