@@ -115,12 +115,26 @@ def leaf_type(typename, ctx):
 
 
 # ---------------------------------------------------------------- defaults
-# Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere.
+# Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere (weightings and
+# scaling factors are percentages).
 DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true', 'AutoCalculate': 'true',
             'AutoCycleTime': 'true', 'ModelledTimePeriod': '60', 'MaximumGreen': '999',
-            'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1'}
+            'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1',
+            'StopWeighting': '100', 'DelayWeighting': '100', 'AssignmentDelayWeighting': '100',
+            'VehicleFlowScalingFactor': '100', 'PedestrianFlowScalingFactor': '100', 'CruiseScalingFactor': '100'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
+# Result lists (b:result, inherited by their items) and how the totals (ResultsCalculator through
+# Totaliser) combine their plain number items over streams and links and over time segments.
+RESULT_LISTS = {'Results', 'NetworkResults', 'NormalResults', 'BusResults', 'TramResults'}
+SUMMED = {'PerformanceIndex', 'UnweightedPerformanceIndex', 'WeightedCostOfDelay', 'WeightedCostOfStops',
+          'UnweightedCostOfDelay', 'UnweightedCostOfStops', 'TotalDelay', 'TotalStops', 'UniformDelay',
+          'RandomPlusOversatDelay', 'UniformStops', 'RandomStops', 'CostOfPenalties', 'ControllerStreamPenalties',
+          'DegreeOfSaturationPenalty', 'PedGapAcceptingPenalty', 'ExcessQueuePenalty', 'DistanceTravelled',
+          'TimeSpent', 'FuelConsumptionCruise', 'FuelConsumptionDelay', 'FuelConsumptionStops',
+          'FuelConsumptionTotal', 'TotalNetworkDelay'}
+HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
+PLAIN_NUMBERS = {'DataTypes.DoubleField', 'DataTypes.IntNode'}
 
 # ---------------------------------------------------------------- custom defaults
 CUSTOM = [
@@ -271,6 +285,12 @@ for full, entry in complex_types.items():
             e['extra']['b:default'] = DEFAULTS[e['name']]
         if e['kind'] == 'leaf' and e['name'] in MAXIMA:
             e['extra']['b:max'] = MAXIMA[e['name']]
+        if e['kind'] == 'list' and e['name'] in RESULT_LISTS:
+            e['extra']['b:result'] = 'true'
+        if e['kind'] == 'leaf' and e.get('leafcls') in PLAIN_NUMBERS and e['name'] in SUMMED | HIGHEST:
+            aggregate = 'Sum' if e['name'] in SUMMED else 'Highest'
+            e['extra']['b:spaceAggregateType'] = aggregate
+            e['extra']['b:timeAggregateType'] = aggregate
         if e['kind'] == 'leaf' and e['name'] in custom_marks.get(full, ()):
             e['extra']['b:hascustomdefault'] = 'true'
     for i, (n, t, x) in enumerate(entry['attributes']):

@@ -160,6 +160,8 @@ Public Class NetworkSimulator
         ' Each pass is one signal cycle. The pass ends early only once every source stopline and
         ' its give-way conflicts have warmed up.
         While Not Me._allWarmedUp And cycle < Me._maxWarmupCycles
+            ' Cleared as each cycle starts, so the last cycle's stopline steps stay for the results.
+            Me.ResetTimesteps()
             RefreshPedestrianCaches(tracker._priorityStoplines)
             ' ProcessGivewayModels sets _allWarmedUp to True as a side effect, so the next line
             ' must clear it. Only the convergence block below may set it again.
@@ -237,8 +239,6 @@ Public Class NetworkSimulator
                 Next
             Next
 
-
-            Me.ResetTimesteps()
 
             ' Advances by two cycles of timesteps because ProcessGivewayModel runs two passes of
             ' TimeSteps indices each. With 60 timesteps the base index goes 0, 120, 240 and so on.
@@ -819,6 +819,8 @@ Public Class NetworkSimulator
         Dim allWarmedUp As Boolean
         ' Loop Until using last batch of simulation - or steady state achieved for all links
         Do
+            ' Cleared as each cycle starts, so the last cycle's stopline steps stay for the results.
+            Me.ResetTimesteps()
 
             For timestep As Integer = 0 To Me.InputData.TimeSteps - 1
                 Dim resimulate As Boolean = False
@@ -974,8 +976,6 @@ Public Class NetworkSimulator
                 ' streams.
                 model.UpdateScale()
             Next
-
-            Me.ResetTimesteps()
 
             ' The Do loop always runs at least one cycle. Because the test is <=, up to maxCycles
             ' + 1 cycles run; with maxCycles 40 that is cycles 0 to 40.
