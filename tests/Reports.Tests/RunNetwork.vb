@@ -21,6 +21,7 @@ Friend Module RunNetwork
         Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper = New Global.App.Labels.LabelFormatter
         Global.DataFileRules.RuleRegistry.DataFileUpdater = New Global.App.Transyt.Filters.TransytFlowRecalculator
         Global.DataFileRules.RuleRegistry.AddRemoveRules = New Global.App.Transyt.Filters.TransytElementFilter
+        Global.Totalling.TotaliserHolder.DataTotaliser = New Global.App.Results.LevelOfServiceValueProvider
         Global.App.Common.AppHost2.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
         Global.App.Common.AppHost2.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
         Global.App.Base.UtilityRegistry.UtilReport = New Global.App.Presentation.TransytReportProvider
