@@ -159,9 +159,10 @@ Public Class NetworkSimulator
 
         ' Each pass is one signal cycle. The pass ends early only once every source stopline and
         ' its give-way conflicts have warmed up.
+        ' Cleared once before the first cycle: each cycle carries on the stopline queues the cycle
+        ' before left (their links keep theirs), and the last cycle's steps stay for the results.
+        Me.ResetTimesteps()
         While Not Me._allWarmedUp And cycle < Me._maxWarmupCycles
-            ' Cleared as each cycle starts, so the last cycle's stopline steps stay for the results.
-            Me.ResetTimesteps()
             RefreshPedestrianCaches(tracker._priorityStoplines)
             ' ProcessGivewayModels sets _allWarmedUp to True as a side effect, so the next line
             ' must clear it. Only the convergence block below may set it again.
@@ -818,9 +819,10 @@ Public Class NetworkSimulator
         Dim cycle As Integer = 0
         Dim allWarmedUp As Boolean
         ' Loop Until using last batch of simulation - or steady state achieved for all links
+        ' Cleared once before the first cycle: each cycle carries on the stopline queues the cycle
+        ' before left (their links keep theirs), and the last cycle's steps stay for the results.
+        Me.ResetTimesteps()
         Do
-            ' Cleared as each cycle starts, so the last cycle's stopline steps stay for the results.
-            Me.ResetTimesteps()
 
             For timestep As Integer = 0 To Me.InputData.TimeSteps - 1
                 Dim resimulate As Boolean = False

@@ -10,8 +10,8 @@ Namespace Cpdm.Cycles
         End Sub
 
         ''' <summary>
-        ''' Summed queue over summed departures for the cycle. Both sums are divided by the cycle
-        ''' time, so it cancels. A zero queue gives 0. Zero departures gives 999999, and that check
+        ''' Summed arrivals joining the queue over summed departures for the cycle. Both sums are divided by the cycle
+        ''' time, so it cancels. No arrivals give 0. Zero departures gives 999999, and that check
         ''' comes last so it wins when both are zero.
         ''' </summary>
         Protected Overrides Function ComputeDemandRatio() As Double
@@ -27,7 +27,7 @@ Namespace Cpdm.Cycles
             Dim intTotalTimeSteps As Integer = Me._network.InputData.TimeSteps
             For Each obj As Cpdm.Approaches.GivewayController In Me.LinksPdm
                 For j As Integer = 0 To intTotalTimeSteps - 1
-                    m_0 += obj.States(j).Backlog
+                    m_0 += obj.States(j).Inflow
                 Next
             Next
             Dim avgQueueRate As Double = m_0 / Me._network.InputData.CycleLength.second
