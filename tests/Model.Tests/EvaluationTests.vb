@@ -39,6 +39,21 @@ Public Class EvaluationTests
         Assert.True(wider.Queue < heavy.Queue)
     End Sub
 
+    <Fact>
+    Public Sub EveryStreamPassesOnWhatEntersItWithinItsCapacity()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        TwoJunctions.SetDemand(file, 600, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+
+        For Each stream In file.TransytData.Network.Arms.Arms.SelectMany(Function(a) a.TrafficStreams.TrafficStreams)
+            Dim flows = stream.Resultss(1).FlowsAndSignals
+            Assert.Equal(600, flows.CalculatedFlowEnteringLTS.Value.hour, 0)
+            Assert.Equal(flows.CalculatedFlowEnteringLTS.Value.hour, flows.CalculatedFlowOutOfLTS.Value.hour, 0)
+            ' Half the cycle green at 1800 pcu/h.
+            Assert.Equal(900, flows.CalculatedCapacity.Value.hour, 0)
+        Next
+    End Sub
+
 End Class
 
 Public Class OptimisationTests
