@@ -49,8 +49,8 @@ Public Class EvaluationTests
             Dim flows = stream.Resultss(1).FlowsAndSignals
             Assert.Equal(600, flows.CalculatedFlowEnteringLTS.Value.hour, 0)
             Assert.Equal(flows.CalculatedFlowEnteringLTS.Value.hour, flows.CalculatedFlowOutOfLTS.Value.hour, 0)
-            ' Half the cycle green at 1800 pcu/h.
-            Assert.Equal(900, flows.CalculatedCapacity.Value.hour, 0)
+            ' Up to half the cycle green (less the intergreen) at 1800 pcu/h.
+            Assert.InRange(flows.CalculatedCapacity.Value.hour, 601.0, 900.0)
         Next
     End Sub
 

@@ -134,9 +134,9 @@ Namespace App.SignalStages
       For seqno As Long = 1 To finder.TotalSequencesGenerated
         Dim stagesInSequence(0) As String
         Dim j As Integer = 0
-        ' Reading stops at the first value <= 0, or after TotalSequencesGenerated entries,
-        ' whichever comes first.
-        Do While j + 1 <= finder.TotalSequencesGenerated
+        ' Reading stops at the first value <= 0, or after NumberOfStages entries, whichever
+        ' comes first.
+        Do While j + 1 <= finder.NumberOfStages
           If sequenceMatrix(CInt(seqno), j + 1) <= 0 Then
             Exit Do
           End If
