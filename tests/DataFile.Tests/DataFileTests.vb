@@ -116,4 +116,24 @@ Public Class DataFileTests
         Assert.Equal("Before", file.TransytData.FileDescription.Title.Value)
     End Sub
 
+    <Fact>
+    Public Sub ItemsAddedToIndexKeyedListsAreFoundByTheirIndex()
+        Dim file As New DataFileTransyt(True)
+        Dim stream As TRANSYTDataModel.TRANSYTData.ControllerStream = file.TransytData.Network.ControllerStreams.ControllerStreams.First()
+        Dim lists As New List(Of Tuple(Of Core.IModelObject, String)) From {
+            Tuple.Create(Of Core.IModelObject, String)(stream.IntergreenMatrix, "IGelement"),
+            Tuple.Create(Of Core.IModelObject, String)(stream.InterstageMatrix, "ISelement"),
+            Tuple.Create(Of Core.IModelObject, String)(file.TransytData.Graphs, "Graph")}
+        For Each list In lists
+            Dim first = Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, list.Item1, list.Item1.Schema.Children(list.Item2), True)
+            Dim second = Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, list.Item1, list.Item1.Schema.Children(list.Item2), True)
+            Dim items As IList = Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(list.Item1, list.Item2)
+
+            Dim secondIndex As Integer = DirectCast(second, Framework.DataModel.IHasIndex).Index.Value
+            Assert.Equal(items.Count, secondIndex)
+            Assert.Same(second, items(secondIndex))
+            Assert.Same(first, items(secondIndex - 1))
+        Next
+    End Sub
+
 End Class

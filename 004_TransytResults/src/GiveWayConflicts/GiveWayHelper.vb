@@ -52,7 +52,7 @@ Namespace GiveWayConflicts
                 If linkGiveWayData.Conflicts.Count > numberOfConflicts Then
                     ' Surplus conflicts are removed from the front, so the ones kept are the last
                     ' in the list.
-                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)(dataFile, linkGiveWayData.Conflicts(0), True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.LinkGiveWayDataConflict)(dataFile, linkGiveWayData.Conflicts.Item(0), True)
                 End If
             End While
             Dim conflictList As New List(Of TransytResults.IConflict)
@@ -73,7 +73,7 @@ Namespace GiveWayConflicts
                     Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.MovementConflict)(dataFile, movement, True, False)
                 End If
                 If movement.Conflicts.Count > numberOfConflicts Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.MovementConflict)(dataFile, movement.Conflicts(0), True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.MovementConflict)(dataFile, movement.Conflicts.Item(0), True)
                 End If
             End While
             Dim conflictList As New List(Of TransytResults.IConflict)
@@ -95,7 +95,7 @@ Namespace GiveWayConflicts
                     Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(dataFile, allMovements, True, False)
                 End If
                 If allMovements.Conflicts.Count > numberOfConflicts Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(dataFile, allMovements.Conflicts(0), True)
+                    Utilities.DataModelUtilities.UtilDataModelModification.RemoveNode(Of TRANSYTDataModel.TRANSYTData.AllMovementsConflict)(dataFile, allMovements.Conflicts.Item(0), True)
                 End If
             End While
             Dim conflictList As New List(Of TransytResults.IConflict)

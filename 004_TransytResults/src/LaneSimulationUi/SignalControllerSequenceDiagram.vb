@@ -372,7 +372,7 @@ Namespace LaneSimulationUi
             Dim pointInBoundaries As Framework.GenericClasses.Geometry.Vector3D = Nothing
             For Each bend As TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend In crossing.Netcon.Bends.Bends
                 If pointInBoundaries Is Nothing Then
-                    Dim oldDirection As Vector3D = bend.Position.Value - crossing.Netcon.Bends.Bends(1).Position.Value
+                    Dim oldDirection As Vector3D = bend.Position.Value - crossing.Netcon.Bends.Bends.Item(1).Position.Value
                     oldDirection = oldDirection.Normalized()
                     pointInBoundaries = bend.Position.Value - oldDirection * 10
 
@@ -409,9 +409,9 @@ Namespace LaneSimulationUi
             ' At least two bends are required. The outline starts at the last bend and runs back
             ' towards the previous bend. The bar length, lane offset and minimum lane-type size
             ' set how far back each of the other three points lie.
-            Dim endPointInBoundaries As Framework.GenericClasses.Geometry.Vector3D = link.Netcon.Bends.Bends(link.Netcon.Bends.Bends.Count - 1).Position.Value
+            Dim endPointInBoundaries As Framework.GenericClasses.Geometry.Vector3D = link.Netcon.Bends.Bends.Item(link.Netcon.Bends.Bends.Count - 1).Position.Value
 
-            Dim oldDirection As Vector3D = link.Netcon.Bends.Bends(link.Netcon.Bends.Bends.Count - 2).Position.Value - endPointInBoundaries
+            Dim oldDirection As Vector3D = link.Netcon.Bends.Bends.Item(link.Netcon.Bends.Bends.Count - 2).Position.Value - endPointInBoundaries
             oldDirection = oldDirection.Normalized()
             Dim pointInBoundaries = endPointInBoundaries + oldDirection * Me.DoubleMovementBarLength
 
@@ -427,8 +427,8 @@ Namespace LaneSimulationUi
             ' The stream outline is taken from the geometry two parents up, so every stream on the
             ' same parent shares its last two bends. Only the sideways offset w differs between
             ' streams.
-            Dim point2 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(stream.Parent.Parent.Netcon.Bends.Bends.Count - 1).Position.Value
-            Dim point1 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(stream.Parent.Parent.Netcon.Bends.Bends.Count - 2).Position.Value
+            Dim point2 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends.Item(stream.Parent.Parent.Netcon.Bends.Bends.Count - 1).Position.Value
+            Dim point1 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends.Item(stream.Parent.Parent.Netcon.Bends.Bends.Count - 2).Position.Value
             Dim direction As Framework.GenericClasses.Geometry.Vector3D = point2 - point1
             Dim unitVector As Framework.GenericClasses.Geometry.Vector3D = direction.Normalized()
             Dim c As Framework.GenericClasses.Geometry.Vector3D = unitVector.Cross(New Vector3D(0, 0, 1))
@@ -452,10 +452,10 @@ Namespace LaneSimulationUi
 
 
         Private Function GetLinkFirstBendBoundaries(ByVal link As TRANSYTDataModel.TRANSYTData.Link, ByVal ptTopLeft As Framework.GenericClasses.Geometry.Vector3D, ByVal ptBottomRight As Framework.GenericClasses.Geometry.Vector3D) As SegmentBounds
-            Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = link.Netcon.Bends.Bends(0).Position.Value
+            Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = link.Netcon.Bends.Bends.Item(0).Position.Value
             ' The first two bends fix the direction. The same three lengths as at the link's end
             ' are used, each scaled to a quarter.
-            Dim oldDirection As Framework.GenericClasses.Geometry.Vector3D = (link.Netcon.Bends.Bends(1).Position.Value - startBoundaryCentre).Normalized()
+            Dim oldDirection As Framework.GenericClasses.Geometry.Vector3D = (link.Netcon.Bends.Bends.Item(1).Position.Value - startBoundaryCentre).Normalized()
             Dim controlPoint = startBoundaryCentre + oldDirection * Me.DoubleMovementBarLength * 0.25
             Dim oldDirection2 = startBoundaryCentre + oldDirection * Me.DoubleLaneOffset * 0.25
             Dim pointAlongCentreLine = startBoundaryCentre + oldDirection * Me.DoubleLanetypeMinSize * 0.25
@@ -464,8 +464,8 @@ Namespace LaneSimulationUi
         End Function
 
         Private Function GetTrafficStreamFirstBendBoundaries(ByVal stream As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal ptTopLeft As Framework.GenericClasses.Geometry.Vector3D, ByVal ptBottomRight As Framework.GenericClasses.Geometry.Vector3D) As SegmentBounds
-            Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(0).Position.Value
-            Dim direction1 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends(1).Position.Value
+            Dim startBoundaryCentre As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends.Item(0).Position.Value
+            Dim direction1 As Framework.GenericClasses.Geometry.Vector3D = stream.Parent.Parent.Netcon.Bends.Bends.Item(1).Position.Value
             Dim direction As Framework.GenericClasses.Geometry.Vector3D = (direction1 - startBoundaryCentre).Normalized()
             Dim c As Framework.GenericClasses.Geometry.Vector3D = direction.Cross(New Vector3D(0, 0, 1))
 

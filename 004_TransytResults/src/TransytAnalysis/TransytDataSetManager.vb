@@ -85,12 +85,12 @@ Class TransytDataSetManager
             If TypeOf item.Parent Is PedestrianCrossing Then
                 For Each crossingSide In DirectCast(item.Parent, PedestrianCrossing).Sides
                     ' Sources(0) requires each exit link to have at least one source.
-                    AttachToEntryAttributeIfExit(crossingSide.ExitLink.Sources.Sources(0).CruiseSpeed, toEntry)
+                    AttachToEntryAttributeIfExit(crossingSide.ExitLink.Sources.Sources.Item(0).CruiseSpeed, toEntry)
                     AttachToEntryAttributeIfExit(crossingSide.EntryLink.Sources.Entry.CruiseSpeed, toEntry)
                     For Each source In crossingSide.EntryLink.Sources.Sources
                         AttachToEntryAttributeIfExit(source.CruiseSpeed, toEntry)
                     Next
-                    AttachToEntryAttributeIfExit(crossingSide.ExitLink.Sources.Sources(0).CruiseTime, toEntry)
+                    AttachToEntryAttributeIfExit(crossingSide.ExitLink.Sources.Sources.Item(0).CruiseTime, toEntry)
                     AttachToEntryAttributeIfExit(crossingSide.EntryLink.Sources.Entry.CruiseTime, toEntry)
                     For Each source In crossingSide.EntryLink.Sources.Sources
                         AttachToEntryAttributeIfExit(source.CruiseTime, toEntry)

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The bends of a pedestrian crossing's drawing, in order.
 ''' </summary>
 Public Class CrossingNetconBends
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As CrossingNetcon
@@ -27,6 +27,16 @@ Public Class CrossingNetconBends
             Return _Bends
         End Get
     End Property
+    Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
+    Private ReadOnly Property IBendCollection_Bend As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.IBend) Implements IBendCollection.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
 
     Public Sub New(ByVal parentIn As CrossingNetcon)
         Me.New(parentIn, True)
@@ -39,6 +49,12 @@ Public Class CrossingNetconBends
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Bends")
         _Bends = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend)(Me, "Bend")
+        ' As the other drawings' bends: with defaults the list starts with the two ends the diagram
+        ' draws the crossing between.
+        If SetDefaults Then
+            _Bends.Add(New TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend(Me, SetDefaults))
+            _Bends.Add(New TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' One sensitivity graph: the input varied over a range and the outputs drawn against it.
 ''' </summary>
 Public Class DataGraph
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.IGraph
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IGraph
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As GraphsSection
@@ -20,6 +20,9 @@ Public Class DataGraph
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
     Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
 
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Name As Framework.DataModel.Types.MetaString Implements BendContracts.IGraph.Name
@@ -50,11 +53,13 @@ Public Class DataGraph
     Public Sub New(ByVal parentIn As GraphsSection, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Graph")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _DoOptimisationRuns = New DataTypes.BoolDataItem(Me, "DoOptimisationRuns")
         _Input = New GraphInput(Me, SetDefaults)
         _Outputs = New GraphOutputs(Me, SetDefaults)
         If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_DoOptimisationRuns)
         End If
@@ -67,6 +72,7 @@ Public Class DataGraph
     Public Sub New(ByVal parentIn As GraphsSection, ByVal itemToClone As DataGraph)
         _Parent = parentIn
         _Schema = itemToClone.Schema
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _DoOptimisationRuns = New DataTypes.BoolDataItem(Me, itemToClone._DoOptimisationRuns.Schema)
         _Input = New GraphInput(Me, itemToClone._Input)
@@ -76,9 +82,9 @@ Public Class DataGraph
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_Name, _DoOptimisationRuns}
+        Return New Core.IXmlTextSerializable() {_Index, _Name, _DoOptimisationRuns}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"Name", "DoOptimisationRuns"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "Name", "DoOptimisationRuns"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_Input, _Outputs}
@@ -158,9 +164,12 @@ Public Class DataGraph
     ''' </summary>
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
-        writer.WriteLine("<Graph>")
+        writer.Write("<Graph")
+        writer.Write(" Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """")
+        writer.WriteLine(">")
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
             Dim dataString As String = myLeaves(index).GetXmlText()
             If dataString = "" Then
                 writer.Write("<" & LeafNames(index) & "/>")

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' One output of a sensitivity graph: the value drawn and its colour.
 ''' </summary>
 Public Class GraphOutput
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.IGraphOutput
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IGraphOutput
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As GraphOutputs
@@ -22,6 +22,9 @@ Public Class GraphOutput
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
+
+    <Core.CollectionItem(True, False)>
     Public ReadOnly Property XPath As Framework.DataModel.Types.MetaString Implements BendContracts.IGraphOutput.XPath
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Colour As DataTypes.ColourDataItem Implements BendContracts.IGraphOutput.Colour
@@ -36,9 +39,11 @@ Public Class GraphOutput
     Public Sub New(ByVal parentIn As GraphOutputs, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Output")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
         _XPath = New Framework.DataModel.Types.MetaString(Me, "XPath")
         _Colour = New DataTypes.ColourDataItem(Me, "Colour")
         If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_XPath)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Colour)
         End If
@@ -51,6 +56,7 @@ Public Class GraphOutput
     Public Sub New(ByVal parentIn As GraphOutputs, ByVal itemToClone As GraphOutput)
         _Parent = parentIn
         _Schema = itemToClone.Schema
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _XPath = New Framework.DataModel.Types.MetaString(Me, itemToClone._XPath.Schema)
         _Colour = New DataTypes.ColourDataItem(Me, itemToClone._Colour.Schema)
         HookChildren()
@@ -58,9 +64,9 @@ Public Class GraphOutput
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_XPath, _Colour}
+        Return New Core.IXmlTextSerializable() {_Index, _XPath, _Colour}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"XPath", "Colour"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "XPath", "Colour"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
@@ -118,9 +124,12 @@ Public Class GraphOutput
     ''' </summary>
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
-        writer.WriteLine("<Output>")
+        writer.Write("<Output")
+        writer.Write(" Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """")
+        writer.WriteLine(">")
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
             Dim dataString As String = myLeaves(index).GetXmlText()
             If dataString = "" Then
                 writer.Write("<" & LeafNames(index) & "/>")

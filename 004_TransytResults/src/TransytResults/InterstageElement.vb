@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The interstage from one stage to another, and whether the change is banned.
 ''' </summary>
 Public Class InterstageElement
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.IInterstage
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IInterstage
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As InterstageMatrixTable
@@ -20,6 +20,9 @@ Public Class InterstageElement
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
     Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
 
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property FromStage As Framework.DataModel.Types.MetaString Implements BendContracts.IInterstage.FromStage
@@ -40,11 +43,13 @@ Public Class InterstageElement
     Public Sub New(ByVal parentIn As InterstageMatrixTable, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("ISelement")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
         _FromStage = New Framework.DataModel.Types.MetaString(Me, "FromStage")
         _ToStage = New Framework.DataModel.Types.MetaString(Me, "ToStage")
         _Banned = New DataTypes.BoolDataItem(Me, "Banned")
         _Value = New DataTypes.IntNode(Me, "Value")
         If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FromStage)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ToStage)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Banned)
@@ -59,6 +64,7 @@ Public Class InterstageElement
     Public Sub New(ByVal parentIn As InterstageMatrixTable, ByVal itemToClone As InterstageElement)
         _Parent = parentIn
         _Schema = itemToClone.Schema
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _FromStage = New Framework.DataModel.Types.MetaString(Me, itemToClone._FromStage.Schema)
         _ToStage = New Framework.DataModel.Types.MetaString(Me, itemToClone._ToStage.Schema)
         _Banned = New DataTypes.BoolDataItem(Me, itemToClone._Banned.Schema)
@@ -68,9 +74,9 @@ Public Class InterstageElement
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_FromStage, _ToStage, _Banned, _Value}
+        Return New Core.IXmlTextSerializable() {_Index, _FromStage, _ToStage, _Banned, _Value}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"FromStage", "ToStage", "Banned", "Value"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "FromStage", "ToStage", "Banned", "Value"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
@@ -128,9 +134,12 @@ Public Class InterstageElement
     ''' </summary>
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
-        writer.WriteLine("<ISelement>")
+        writer.Write("<ISelement")
+        writer.Write(" Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """")
+        writer.WriteLine(">")
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
             Dim dataString As String = myLeaves(index).GetXmlText()
             If dataString = "" Then
                 writer.Write("<" & LeafNames(index) & "/>")

@@ -39,6 +39,11 @@ Public Class LaneNetconBends
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Bends")
         _Bends = New Core.DataCollection(Of LaneNetconBend)(Me, "Bend")
+        ' As the other drawings' bends: with defaults the list starts with two bends.
+        If SetDefaults Then
+            _Bends.Add(New LaneNetconBend(Me, SetDefaults))
+            _Bends.Add(New LaneNetconBend(Me, SetDefaults))
+        End If
         HookChildren()
     End Sub
     ''' <summary>

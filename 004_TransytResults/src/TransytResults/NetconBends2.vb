@@ -163,11 +163,11 @@ Public Class NetconBends2
     ''' Needs at least one bend. With exactly one, FirstBend and LastBend return the same item.
     ''' </summary>
     Public Function FirstBend() As LinkNetconBendsBend
-        Return Bends(0)
+        Return Bends.Item(0)
     End Function
 
     Public Function LastBend() As LinkNetconBendsBend
-        Return Bends(Bends.Count - 1)
+        Return Bends.Item(Bends.Count - 1)
     End Function
 
 End Class

@@ -239,7 +239,7 @@ Namespace ns33
                         Case MetaEnumerationGiveWayDataMovementType.MetaEnumGiveWayDataMovementType.Movement
 
                             If currentTrafficStream.GiveWayData.Movements.Count > 0 Then
-                                Me._secondaryStreamData = New ActiveElement(Me.dataFile, currentTrafficStream.GiveWayData.Movements(0), False)
+                                Me._secondaryStreamData = New ActiveElement(Me.dataFile, currentTrafficStream.GiveWayData.Movements.Item(0), False)
                             End If
 
                         Case MetaEnumerationGiveWayDataMovementType.MetaEnumGiveWayDataMovementType.AllTraffic

@@ -399,8 +399,8 @@ Friend Class AimsunImporter
                         Dim v2 As Vector3D = New Vector3D(CInt(transyt_aimsun_signal_head.EndLocation.x - ms_vector.x), CInt(transyt_aimsun_signal_head.EndLocation.y - ms_vector.y))
 
                         ' The head start becomes the first bend and the head end the second.
-                        link.Netcon.Bends.Bends(0).Position.Value = v1
-                        link.Netcon.Bends.Bends(1).Position.Value = v2
+                        link.Netcon.Bends.Bends.Item(0).Position.Value = v1
+                        link.Netcon.Bends.Bends.Item(1).Position.Value = v2
                     Next
                 Next
             Next

@@ -500,8 +500,8 @@ Friend Class VissimImporter
                 Dim Bend1 = New Vector3D(CInt(zeroBend.x - origin.x), CInt(zeroBend.y - origin.y), 0)
                 Dim Bend2 = New Vector3D(CInt(oneBend.x - origin.x), CInt(oneBend.y - origin.y), 0)
 
-                newLink.Netcon.Bends.Bends(0).Position.Value = Bend1
-                newLink.Netcon.Bends.Bends(1).Position.Value = Bend2
+                newLink.Netcon.Bends.Bends.Item(0).Position.Value = Bend1
+                newLink.Netcon.Bends.Bends.Item(1).Position.Value = Bend2
 
             End If
         Next

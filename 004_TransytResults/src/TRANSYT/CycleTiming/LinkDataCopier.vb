@@ -70,20 +70,20 @@ Friend Class LinkDataCopier
                 If lnk.GiveWayData.Conflicts.Count <> MajorLink.GiveWayData.Conflicts.Count Then
                     'Need to add the same number of conflicts as the major link.  
                     While lnk.GiveWayData.Conflicts.Count > MajorLink.GiveWayData.Conflicts.Count
-                        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFileTransyt, lnk.GiveWayData.Conflicts(0), True)
+                        DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFileTransyt, lnk.GiveWayData.Conflicts.Item(0), True)
                     End While
                     While lnk.GiveWayData.Conflicts.Count < MajorLink.GiveWayData.Conflicts.Count
                         ' New conflicts are created from the major link's first conflict's schema,
                         ' so the added entries have the same kind as the major link's.
-                        DataModelUtilities.UtilDataModelGenericModification.AddNode(dataFileTransyt, DataModelUtilities.UtilDataModelGenericModification.CreateNode(lnk.GiveWayData, MajorLink.GiveWayData.Conflicts(0).Schema), True, False, False, True, Nothing)
+                        DataModelUtilities.UtilDataModelGenericModification.AddNode(dataFileTransyt, DataModelUtilities.UtilDataModelGenericModification.CreateNode(lnk.GiveWayData, MajorLink.GiveWayData.Conflicts.Item(0).Schema), True, False, False, True, Nothing)
                     End While
                 End If
                 ' Conflicts are paired by index and rely on the counts being equal after the
                 ' resize above. Every field is overwritten, so which entries survived the resize
                 ' has no effect on the result.
                 For idx = 0 To lnk.GiveWayData.Conflicts.Count - 1
-                    Dim linkConflict As LinkGiveWayDataConflict = lnk.GiveWayData.Conflicts(idx)
-                    Dim majorLinkConflcit As LinkGiveWayDataConflict = MajorLink.GiveWayData.Conflicts(idx)
+                    Dim linkConflict As LinkGiveWayDataConflict = lnk.GiveWayData.Conflicts.Item(idx)
+                    Dim majorLinkConflcit As LinkGiveWayDataConflict = MajorLink.GiveWayData.Conflicts.Item(idx)
                     'Set all the conflict properties equal to the major link conflicts properties
                     linkConflict.Description.Value = majorLinkConflcit.Description.Value
                     linkConflict.ControllingType.Value = majorLinkConflcit.ControllingType.Value

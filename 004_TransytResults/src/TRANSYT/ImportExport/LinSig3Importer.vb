@@ -1428,7 +1428,7 @@ Namespace TRANSYT.ImportExport
 
             For Each couldBeBanned As String In rowData
                 If couldBeBanned.ToUpper.Contains("X") Then
-                    controller.InterstageMatrix.ISelements(currentIndex).Banned.Value = True
+                    controller.InterstageMatrix.ISelements.Item(currentIndex).Banned.Value = True
                 End If
                 currentIndex += 1
             Next
@@ -1587,7 +1587,7 @@ Namespace TRANSYT.ImportExport
 
             For Each eachIG As String In rowContent
 
-                interGreen.IGelements(currentIndex).Value.Value =
+                interGreen.IGelements.Item(currentIndex).Value.Value =
                    If(eachIG = "-", -1, CInt(eachIG))
 
                 currentIndex += 1

@@ -3,7 +3,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' The intergreen and clearance time from one phase to another.
 ''' </summary>
 Public Class IGelement
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.IIntergreen
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, Framework.DataModel.IHasIndex, BendContracts.IIntergreen
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TransytResults.IgPhaseRecord
@@ -20,6 +20,9 @@ Public Class IGelement
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
     Public Property IsInCollection As Boolean Implements Core.IMembershipItem.IsInCollection
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
+
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
 
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property FromPhase As Framework.DataModel.Types.MetaString Implements BendContracts.IIntergreen.FromPhase
@@ -40,11 +43,13 @@ Public Class IGelement
     Public Sub New(ByVal parentIn As TransytResults.IgPhaseRecord, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("IGelement")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
         _FromPhase = New Framework.DataModel.Types.MetaString(Me, "FromPhase")
         _ToPhase = New Framework.DataModel.Types.MetaString(Me, "ToPhase")
         _Value = New DataTypes.IntValueNode(Me, "Value")
         _ClearanceTime = New DataTypes.IntValueNode(Me, "ClearanceTime")
         If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FromPhase)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_ToPhase)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Value)
@@ -59,6 +64,7 @@ Public Class IGelement
     Public Sub New(ByVal parentIn As TransytResults.IgPhaseRecord, ByVal itemToClone As IGelement)
         _Parent = parentIn
         _Schema = itemToClone.Schema
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _FromPhase = New Framework.DataModel.Types.MetaString(Me, itemToClone._FromPhase.Schema)
         _ToPhase = New Framework.DataModel.Types.MetaString(Me, itemToClone._ToPhase.Schema)
         _Value = New DataTypes.IntValueNode(Me, itemToClone._Value.Schema)
@@ -68,9 +74,9 @@ Public Class IGelement
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_FromPhase, _ToPhase, _Value, _ClearanceTime}
+        Return New Core.IXmlTextSerializable() {_Index, _FromPhase, _ToPhase, _Value, _ClearanceTime}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"FromPhase", "ToPhase", "Value", "ClearanceTime"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "FromPhase", "ToPhase", "Value", "ClearanceTime"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
@@ -128,9 +134,12 @@ Public Class IGelement
     ''' </summary>
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
-        writer.WriteLine("<IGelement>")
+        writer.Write("<IGelement")
+        writer.Write(" Index=""" & DirectCast(_Index, Core.IXmlTextSerializable).GetXmlText() & """")
+        writer.WriteLine(">")
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
             Dim dataString As String = myLeaves(index).GetXmlText()
             If dataString = "" Then
                 writer.Write("<" & LeafNames(index) & "/>")
