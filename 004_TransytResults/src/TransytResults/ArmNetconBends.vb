@@ -32,8 +32,12 @@ Public Class ArmNetconBends
 
         ' Set Default Values for attributes. 
         If SetDefaults Then
-            _Bends.Add(New TRANSYTDataModel.TRANSYTData.ArmNetconBendsBend(Me, SetDefaults))
-            _Bends.Add(New TRANSYTDataModel.TRANSYTData.ArmNetconBendsBend(Me, SetDefaults))
+            ' Bends are indexed from 0, as a link's default bends and the diagram editor's are.
+            For index As Integer = 0 To 1
+                Dim bend As New TRANSYTDataModel.TRANSYTData.ArmNetconBendsBend(Me, SetDefaults)
+                bend.Index.Value = index
+                _Bends.Add(bend)
+            Next
         End If
     End Sub
 

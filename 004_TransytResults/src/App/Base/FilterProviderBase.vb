@@ -63,7 +63,7 @@ Friend Class FilterProviderBase
     Public Overridable Function GetDataGridFields(dataFile As DataFile, schema As SchemaElement) As List(Of DataGridXmlField)
         Dim fields As New List(Of DataGridXmlField)
         For Each child As SchemaElement In schema.Children.Values
-            If child.GetDataEntryKind() <> SortOrder2.Node AndAlso Not child.UniqueId Then
+            If child.Children.Count = 0 AndAlso Not child.UniqueId Then
                 Dim state As FieldDisplayState = PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFile, child)
                 If state.ShowValue And state.IsVisible Then fields.Add(New DataGridXmlField(child.Name))
             End If

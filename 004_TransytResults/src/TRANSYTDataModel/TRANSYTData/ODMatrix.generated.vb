@@ -935,7 +935,7 @@ Public Class ODMatrix
     ''' </summary>
     Default Public ReadOnly Property getLocationObj(ByVal key As String) As ODMatrixLocationsLocation
         Get
-            Return Me.Locations.Locations.Item(key)
+            Return Me.Locations.Locations.GetItemByUniqueID(key)
         End Get
     End Property
 

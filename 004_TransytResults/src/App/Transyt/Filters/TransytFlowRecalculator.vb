@@ -35,6 +35,17 @@ Class TransytFlowRecalculator
       ' The connection index is rebuilt for the edited network before the steps below read it.
       dataFileTransyt.TransytData.RefreshCache()
 
+      ' Each matrix holds one element per ordered pair of its locations or phases.
+      For Each m As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
+         Global.Utilities.ListSynchronizer(Of FlowMatrix, ODMatrixFlowMatrixFlowelement).SynchronizeStringPairs(FlowAllocation3.ReservedPlaceholder.GetMatrixFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf ODMatrixFlowMatrixFlowelementConstructor, AddressOf ODMatrixFlowMatrixFlowelementKeyGetter)
+      Next
+      For Each m As AssignmentMatrix In dataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
+         Global.Utilities.ListSynchronizer(Of FlowMatrix2, FlowElement).SynchronizeStringPairs(FlowAllocation3.ReservedPlaceholder.GetFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf AssignmentMatrixFlowMatrixFlowelementConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementKeyGetter)
+      Next
+      For Each cs As ControllerStream In dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams
+         Global.Utilities.ListSynchronizer(Of IgPhaseRecord, IGelement).SynchronizeStringPairs((From phase In cs.Phases.Phases Select phase.UniqueID.Value).ToList(), cs.IntergreenMatrix, cs.IntergreenMatrix.IGelements, AddressOf IGtableElementConstructor, AddressOf IGtableKeyGetter)
+      Next
+
       DisplaySettingsApplier.ApplyClearanceAndAmberTimes(dataFileTransyt)
 
       ' Invoke runs the refresh on the UI thread and blocks until it finishes. Without a created
