@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' The bends of a pedestrian crossing's drawing, in order.
 ''' </summary>
 Public Class CrossingNetconBends
-    Implements IDisposable, Core.IModelObject
+    Implements IDisposable, Core.IModelObject, BendContracts.IBendList, IBendCollection
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As CrossingNetcon
@@ -23,6 +23,17 @@ Public Class CrossingNetconBends
     Private WithEvents _Bends As Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Bends As Core.ISortableList(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingNetconBendsBend)
+        Get
+            Return _Bends
+        End Get
+    End Property
+
+    Private ReadOnly Property IBendList_Bend As Core.ISchemaEnumerable(Of BendContracts.IBend2) Implements BendContracts.IBendList.Bend
+        Get
+            Return _Bends
+        End Get
+    End Property
+    Private ReadOnly Property IBendCollection_Bend As Core.ISchemaEnumerable(Of TRANSYTDataModel.TRANSYTData.IBend) Implements IBendCollection.Bend
         Get
             Return _Bends
         End Get

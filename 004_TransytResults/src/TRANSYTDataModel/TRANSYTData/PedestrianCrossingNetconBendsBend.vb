@@ -3,7 +3,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 ''' One bend point of a pedestrian crossing's drawing.
 ''' </summary>
 Public Class PedestrianCrossingNetconBendsBend
-    Implements IDisposable, Core.IModelObject, Core.IMembershipItem
+    Implements IDisposable, Core.IModelObject, Core.IMembershipItem, BendContracts.IBend2, IBend
 
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
     Private _Parent As TransytResults.CrossingNetconBends
@@ -22,7 +22,10 @@ Public Class PedestrianCrossingNetconBendsBend
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector
+    Public ReadOnly Property Position As Framework.DataModel.Types.MetaVector Implements BendContracts.IBend2.Position, IBend.Position
+    ''' <summary>The bend's place in the drawing's order, as the other bends of the diagram hold it.</summary>
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property Index As DataTypes.ResultIntField Implements Framework.DataModel.IHasIndex.Index
 
     Public Sub New(ByVal parentIn As TransytResults.CrossingNetconBends)
         Me.New(parentIn, True)
@@ -34,8 +37,10 @@ Public Class PedestrianCrossingNetconBendsBend
     Public Sub New(ByVal parentIn As TransytResults.CrossingNetconBends, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("Bend")
+        _Index = New DataTypes.ResultIntField(Me, "Index")
         _Position = New Framework.DataModel.Types.MetaVector(Me, "Position")
         If SetDefaults Then
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Position)
         End If
         HookChildren()
@@ -47,15 +52,16 @@ Public Class PedestrianCrossingNetconBendsBend
     Public Sub New(ByVal parentIn As TransytResults.CrossingNetconBends, ByVal itemToClone As PedestrianCrossingNetconBendsBend)
         _Parent = parentIn
         _Schema = itemToClone.Schema
+        _Index = New DataTypes.ResultIntField(Me, itemToClone._Index.Schema)
         _Position = New Framework.DataModel.Types.MetaVector(Me, itemToClone._Position.Schema)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_Position}
+        Return New Core.IXmlTextSerializable() {_Position, _Index}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"Position"}
+    Private Shared ReadOnly LeafNames As String() = {"Position", "@Index"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
@@ -113,9 +119,10 @@ Public Class PedestrianCrossingNetconBendsBend
     ''' </summary>
     Public Sub WriteText(ByVal writer As System.IO.StreamWriter) Implements Core.IModelObject.WriteText
         If Not TransytResults.PermittedTrafficChecker.IsSchemaPermitted(Me, _Schema) Then Exit Sub
-        writer.WriteLine("<Bend>")
+        writer.WriteLine("<Bend Index=""" & _Index.ToXmlValue() & """>")
         Dim myLeaves = Leaves()
         For index As Integer = 0 To myLeaves.Length - 1
+            If LeafNames(index).StartsWith("@") Then Continue For
             Dim dataString As String = myLeaves(index).GetXmlText()
             If dataString = "" Then
                 writer.Write("<" & LeafNames(index) & "/>")
