@@ -160,4 +160,46 @@ Public Class AimsunLinkTests
         Assert.Equal(2, _controller.RequestHandshake().experiments.Count)
     End Sub
 
+    ''' <summary>
+    ''' The import as the Tools menu runs it behind its licence check: the confirmation answered OK,
+    ''' and in the selection window the morning plan with every controller ("All").
+    ''' </summary>
+    <Fact>
+    Public Sub TheImportBuildsADataFileFromTheSimulatorsSignals()
+        AppTestSetup.EnsureStarted()
+        Dim old_port As Integer = AppGlobals.GlobalSettings.settings.Port_number
+        AppGlobals.GlobalSettings.settings.Port_number = _port
+        Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each form As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
+                                        If form.GetType().Name = "MessageBoxForm" AndAlso form.Text = "TRANSYT-Aimsun" Then
+                                            form.Controls.OfType(Of System.Windows.Forms.Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                        ElseIf TypeOf form Is ns38.AimsunExperimentSelect Then
+                                            DirectCast(form.Controls.Find("comboCycletimes", True).Single(), System.Windows.Forms.ComboBox).SelectedIndex = 1
+                                            DirectCast(form.Controls.Find("btnOK", True).Single(), System.Windows.Forms.Button).PerformClick()
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Dim dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt
+        Try
+            dataFile = ns38.AimsunImporter.Connect()
+        Finally
+            answer.Dispose()
+            AppGlobals.GlobalSettings.settings.Port_number = old_port
+        End Try
+
+        Dim network = dataFile.TransytData.Network
+        Assert.Equal(TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN, network.NetworkOptions.TrafficOptions.TrafficModel.Value)
+        Dim streams = network.ControllerStreams.ControllerStreams
+        Assert.Equal({"101", "102", "103"}, streams.Select(Function(s) s.UniqueID.Value).OrderBy(Function(id) id).ToArray())
+        Assert.Equal(60, streams.Single(Function(s) s.UniqueID.Value = "103").CycleTime.Value)
+        Dim millLane = streams.Single(Function(s) s.UniqueID.Value = "101").Phases.Phases.Single(Function(p) p.UniqueID.Value = "2")
+        Assert.Equal({56, 84}, {millLane.GreenPeriods.GreenPeriods.Single().StartTime.Value, millLane.GreenPeriods.GreenPeriods.Single().EndTime.Value})
+        Assert.Equal(12, network.Links.Links.Count)
+        Assert.True(network.Links.Links.All(Function(l) l.IsSignalControlled.Value))
+        Assert.True(dataFile.AimsunConnector.IsLinkActive())
+        dataFile.AimsunConnector.Disconnect()
+    End Sub
+
 End Class
