@@ -172,4 +172,39 @@ Public Class VissimLinkTests
         IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
     End Sub
 
+    ''' <summary>
+    ''' The settings window (Tools > TRANSYT - VISSIM > Show VISSIM Dialog, behind its licence check)
+    ''' opens on the imported file with a tab per result group, and its Discover button counts the
+    ''' result items found in each.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSettingsWindowShowsTheDiscoveredResultItemsPerGroup()
+        Dim networkFile As String = CopySample()
+        Dim dataFile As DataFileTransyt = ImportSample(networkFile)
+        App.Startup.AppState.settings.ShowWelcomeScreen = False
+        App.Startup.AppState.settings.UsageTrackingRunCount = -1
+        Dim main As New TRANSYT_GUI.Forms.frmTRANSYT()
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(dataFile, True)
+        main.Show()
+        Dim close As New Timer With {.Interval = 100}
+        AddHandler close.Tick, Sub()
+                                   For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If form.GetType().Name = "MessageBoxForm" Then form.Close()
+                                   Next
+                               End Sub
+        close.Start()
+        Try
+            Dim settings As New App.VissimIntegration.VissimSettings(dataFile)
+            settings.Show()
+            DirectCast(settings.Controls.Find("cmdDiscover", True).Single(), Button).PerformClick()
+            Dim tabs As TabControl = DirectCast(settings.Controls.Find("tabResults", True).Single(), TabControl)
+            Assert.Equal(5, tabs.TabPages.Count)
+            Assert.EndsWith("(6/6)", tabs.TabPages("VDelayResults").Text)
+        Finally
+            close.Dispose()
+            main.Close()
+        End Try
+        IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
+    End Sub
+
 End Class

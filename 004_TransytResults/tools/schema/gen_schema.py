@@ -156,7 +156,25 @@ used_type_names = set(['distance', 'speed', 'flow_pcu', 'flow_veh', 'csv', 'vect
 complex_types = collections.OrderedDict()   # class full -> dict(elements=[...], attributes=[...])
 
 
+# The result groups of a simulator link share one type, which the program's settings windows,
+# report and PI form look for (ElementType "b:VISSIMResultItems" / "b:AIMSUNResultItems").
+SHARED_TYPES = {
+    'TransytResults.NetworkResults2': 'VISSIMResultItems',
+    'TransytResults.JourneyTimeResults': 'VISSIMResultItems',
+    'TransytResults.ErrorResultSet': 'VISSIMResultItems',
+    'TransytResults.QueueResults': 'VISSIMResultItems',
+    'TransytResults.DelayResults': 'VISSIMResultItems',
+    'TransytResults.AimsunNetworkResults': 'AIMSUNResultItems',
+    'TransytResults.AimsunJourneyTimeResults': 'AIMSUNResultItems',
+    'TransytResults.AimsunQueueResults': 'AIMSUNResultItems',
+    'TransytResults.AimsunDelayResults': 'AIMSUNResultItems',
+    'TransytResults.OtherResults': 'AIMSUNResultItems',
+}
+
+
 def type_name_for(c):
+    if c.full in SHARED_TYPES:
+        type_names[c.full] = SHARED_TYPES[c.full]
     if c.full not in type_names:
         name = c.name
         if name in used_type_names:
@@ -289,7 +307,11 @@ def attrs_text(extra):
     return ''.join(' %s=%s' % (k, quoteattr(v)) for k, v in extra.items())
 
 
+written = set()
 for full, entry in complex_types.items():
+    if type_names[full] in written:
+        continue
+    written.add(type_names[full])
     w('  <xs:complexType name="%s">' % type_names[full])
     if entry['elements']:
         w('    <xs:sequence>')
