@@ -199,7 +199,25 @@ Public Class AimsunLinkTests
         Assert.Equal(12, network.Links.Links.Count)
         Assert.True(network.Links.Links.All(Function(l) l.IsSignalControlled.Value))
         Assert.True(dataFile.AimsunConnector.IsLinkActive())
-        dataFile.AimsunConnector.Disconnect()
+
+        ' The settings window (Tools > TRANSYT - Aimsun > Show Aimsun Dialog) opens on the file
+        ' with a tab per result group, and its Discover button counts the simulator's results.
+        App.Startup.AppState.settings.ShowWelcomeScreen = False
+        App.Startup.AppState.settings.UsageTrackingRunCount = -1
+        Dim main As New TRANSYT_GUI.Forms.frmTRANSYT()
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(dataFile, True)
+        main.Show()
+        Try
+            Dim settings As New ns38.AIMSUN_settings(dataFile)
+            settings.Show()
+            DirectCast(settings.Controls.Find("cmdDiscover", True).Single(), System.Windows.Forms.Button).PerformClick()
+            Dim tabs = DirectCast(settings.Controls.Find("tabResults", True).Single(), System.Windows.Forms.TabControl)
+            Assert.Equal(5, tabs.TabPages.Count)
+            Assert.EndsWith("/2)", tabs.TabPages("ANetworkResults").Text)
+        Finally
+            main.Close()
+            dataFile.AimsunConnector.Disconnect()
+        End Try
     End Sub
 
 End Class
