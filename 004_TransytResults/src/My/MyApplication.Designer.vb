@@ -2,7 +2,7 @@ Namespace My
 
     ''' <summary>
     ''' The program's start: the Startup event runs the start sequence, the main form is frmTRANSYT,
-    ''' Shutdown stops the services, and an unhandled exception shows the error log.
+    ''' Shutdown stops the services, and an unhandled exception is written to the program's log and shows the error log.
     ''' </summary>
     Partial Friend Class MyApplication
 
@@ -28,6 +28,7 @@ Namespace My
 
         Private Sub MyApplication_UnhandledException(sender As Object, e As Global.Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
             e.ExitApplication = False
+            Global.App.Common.AppHost2.ElvitroApplication.Log.LogException(e.Exception)
             Using frm As New Global.ns35.frmErrorLog(e.Exception)
                 frm.ShowDialog()
             End Using
