@@ -66,11 +66,11 @@ Public MustInherit Class TimeUnitBase
     End Sub
 
     Public Overrides Function ToBaseValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.PrimaryComponent(value)
+        Return Me.SecondaryComponent(value)
     End Function
 
     Public Overrides Function ToDisplayValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.SecondaryComponent(value)
+        Return Me.PrimaryComponent(value)
     End Function
 
 End Class
@@ -208,11 +208,11 @@ Public MustInherit Class DelayUnitsBase
     End Sub
 
     Public Overrides Function ToBaseValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.ConvertRateToTotalDelay(item, value)
+        Return Me.ConvertTotalDelayToRate(item, value)
     End Function
 
     Public Overrides Function ToDisplayValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.ConvertTotalDelayToRate(item, value)
+        Return Me.ConvertRateToTotalDelay(item, value)
     End Function
 
 End Class
@@ -458,11 +458,11 @@ Public MustInherit Class TotalDelayUnitsBase
     End Sub
 
     Public Overrides Function ToBaseValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.ToTrafficResultsBase(item, value)
+        Return Me.FromTrafficResults(item, value)
     End Function
 
     Public Overrides Function ToDisplayValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.FromTrafficResults(item, value)
+        Return Me.ToTrafficResultsBase(item, value)
     End Function
 End Class
 Class HourTotalDelayUnit
@@ -559,11 +559,11 @@ Public MustInherit Class DistanceUnitBase
     End Function
 
     Public Overrides Function ToBaseValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.ToBaseUnit(value)
+        Return Me.ToDisplayUnit(value)
     End Function
 
     Public Overrides Function ToDisplayValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.ToDisplayUnit(value)
+        Return Me.ToBaseUnit(value)
     End Function
 End Class
 Class BusLengthUnit

@@ -27,13 +27,13 @@ Namespace FlowRateUnits
         ''' </summary>
         Public Overrides Function ToBaseValue(ByVal source As IXmlTextSerializable, ByVal file As DataFile, ByVal decIn As Double) As Double
 
-            Return ConvertForward(source, decIn)
+            Return ConvertBackward(source, decIn)
 
         End Function
 
         Public Overrides Function ToDisplayValue(ByVal source As IXmlTextSerializable, ByVal file As DataFile, ByVal decIn As Double) As Double
 
-            Return ConvertBackward(source, decIn)
+            Return ConvertForward(source, decIn)
 
         End Function
 

@@ -41,11 +41,11 @@ Friend Class AxisLimitsReader
         If activeItem.Schema.NumberMaxPresent Then maximum = activeItem.Schema.NumberMax Else maximum = 9999
 
 
-        ' Bounds are converted to base values with the file's converter. The label comes from the
+        ' Bounds are converted to display values with the file's converter. The label comes from the
         ' converter, falling back to the schema's units when the converter gives Nothing.
         Dim converter As UnitsBase = activeItem.Schema(sourceFile)
-        minimum = converter.ToBaseValue(activeItem, sourceFile, minimum)
-        maximum = converter.ToBaseValue(activeItem, sourceFile, maximum)
+        minimum = converter.ToDisplayValue(activeItem, sourceFile, minimum)
+        maximum = converter.ToDisplayValue(activeItem, sourceFile, maximum)
         units = converter.GetUnitsLabel()
         If units Is Nothing Then units = activeItem.Schema.Units
 

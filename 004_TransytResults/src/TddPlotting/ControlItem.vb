@@ -39,7 +39,7 @@ MustInherit Class ControlItem
     ''' </summary>
     Default Public ReadOnly Property LinkLengthDisplay(ByVal dataFile As Framework.DataFileNS.DataFile) As Double
         Get
-            Return dataFile.UnitManager.Distance.ToDisplayUnit(LinkLength.metre)
+            Return dataFile.UnitManager.Distance.ToBaseUnit(LinkLength.metre)
         End Get
     End Property
 

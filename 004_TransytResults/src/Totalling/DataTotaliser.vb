@@ -227,7 +227,7 @@ Namespace Totalling
                         ' The finished average is converted once, with the first node as context.
                         ' The other kinds convert each node before combining.
                         If nodes.Count > 0 Then
-                            denominatorValueFromFirst = units.ToBaseValue(nodes.First(), dataFile, numerator)
+                            denominatorValueFromFirst = units.ToDisplayValue(nodes.First(), dataFile, numerator)
                         End If
 
                         Return New Totaliser.DecimalResult(numerator, denominatorValueFromFirst)
@@ -238,7 +238,7 @@ Namespace Totalling
                         Dim denominatorResult As Double = 0.0
                         For Each node As IXmlTextSerializable In nodes
                             Dim numeratorValue As Double = Totaliser.DecimalResult.GetNumericValue(node)
-                            Dim denominatorValue As Double = units.ToBaseValue(node, dataFile, numeratorValue)
+                            Dim denominatorValue As Double = units.ToDisplayValue(node, dataFile, numeratorValue)
                             numeratorResult += numeratorValue
                             denominatorResult += denominatorValue
                         Next
@@ -257,7 +257,7 @@ Namespace Totalling
                         Else
                             For Each node As IXmlTextSerializable In nodes
                                 Dim numeratorValue As Double = Totaliser.DecimalResult.GetNumericValue(node)
-                                Dim denominatorValue As Double = units.ToBaseValue(node, dataFile, numeratorValue)
+                                Dim denominatorValue As Double = units.ToDisplayValue(node, dataFile, numeratorValue)
                                 numeratorMax = Math.Max(numeratorMax, numeratorValue)
                                 denominatorMax = Math.Max(denominatorMax, denominatorValue)
                             Next
@@ -277,7 +277,7 @@ Namespace Totalling
                         Else
                             For Each node As IXmlTextSerializable In nodes
                                 Dim numeratorVal As Double = Totaliser.DecimalResult.GetNumericValue(node)
-                                Dim denominatorVal As Double = units.ToBaseValue(node, dataFile, numeratorVal)
+                                Dim denominatorVal As Double = units.ToDisplayValue(node, dataFile, numeratorVal)
                                 numeratorMin = Math.Min(numeratorMin, numeratorVal)
                                 denominatorMin = Math.Min(denominatorMin, denominatorVal)
                             Next
@@ -292,7 +292,7 @@ Namespace Totalling
                         Dim denominatorSum As Double = 0.0
                         For Each node As IXmlTextSerializable In nodes
                             Dim numeratorValue As Double = Totaliser.DecimalResult.GetNumericValue(node)
-                            Dim denominatorValue As Double = units.ToBaseValue(node, dataFile, numeratorValue)
+                            Dim denominatorValue As Double = units.ToDisplayValue(node, dataFile, numeratorValue)
                             numeratorSum += numeratorValue
                             denominatorSum += denominatorValue
                         Next

@@ -223,7 +223,7 @@ Namespace App.Graphs
             ' A value of 0 plots metres formatted by the unit manager. Any other setting combines
             ' the position with the length and struct26_0 of the approach or link.
             If SpatialGraphUnits = 0 Then
-                retd = dataFile.UnitManager.Distance.ToDisplayUnit(distanceIn.metre)
+                retd = dataFile.UnitManager.Distance.ToBaseUnit(distanceIn.metre)
             Else
                 Dim distance1 As New UnitDistance
                 Dim unitAllLength1 As Occupancy
@@ -263,7 +263,7 @@ Namespace App.Graphs
                     Throw New NotImplementedException("Error, Unknown Type!")
                 End If
 
-                Return dataFile.UnitManager.Distance.ToDisplayUnit(distanceIn.value / unitAllLength1 * distance1)
+                Return dataFile.UnitManager.Distance.ToBaseUnit(distanceIn.value / unitAllLength1 * distance1)
             End If
         End Function
 

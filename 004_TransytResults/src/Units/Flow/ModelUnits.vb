@@ -95,7 +95,7 @@ Friend Class FlowPerHourUnits
 End Class
 
 ''' <summary>
-''' Time factor 60. Display multiplies by it and base divides by it, so the two calls undo each
+''' Time factor 60. Display divides by it and base multiplies by it, so the two calls undo each
 ''' other apart from rounding.
 ''' </summary>
 Friend Class FlowPerMinuteUnits
@@ -117,8 +117,8 @@ Friend Class FlowPerMinuteUnits
     ''' <returns></returns>
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' Scaling comes before the wrapped conversion here and after it in ToBaseValue. For
-        ' example, 2.5 becomes 150 before the wrapped conversion, and 150 comes back as 2.5.
-        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value * 60), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        ' example, 150 becomes 2.5 before the wrapped conversion, and 2.5 comes back as 150.
+        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / 60), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     ''' <summary>How to represent the flow in the storage units</summary>
@@ -126,9 +126,8 @@ Friend Class FlowPerMinuteUnits
     ''' <param name="value">Flow value</param>
     ''' <returns></returns>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        ' The wrapped result is rounded before the division and again after it, so small values
-        ' lose digits twice. At two decimal places 0.5 becomes 0.00833 and is stored as 0.01.
-        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) / 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        ' The wrapped result is rounded before the multiplication and again after it.
+        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -142,7 +141,7 @@ Friend Class FlowPerMinuteUnits
 End Class
 
 ''' <summary>
-''' Time factor 3600. A stored 0.05 is passed on as 180.
+''' Time factor 3600. A stored 180 is passed on as 0.05.
 ''' </summary>
 Friend Class FlowPerSecondUnits
     Inherits FlowResultsUnitsBase
@@ -154,12 +153,12 @@ Friend Class FlowPerSecondUnits
     End Sub
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value * 3600), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / 3600), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' At two decimal places a wrapped result of 10 becomes 0.00278 and is stored as 0.
-        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) / 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -189,17 +188,17 @@ Friend Class FlowPerTimeSegmentUnits
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' The length is read on every call, so changing the segment length rescales displayed
         ' values without touching stored ones. With 15-minute segments the factor is 4, and a
-        ' stored 100 is passed on as 400.
+        ' stored 400 is passed on as 100.
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        ' A zero segment length makes the factor +Infinity. The result is then Infinity, or NaN
-        ' for a stored 0, because 0 × Infinity is NaN.
-        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value * (60 / minutesPerTsU)), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        ' A zero segment length makes the factor +Infinity, so any finite value is shown as 0.
+        Return Math.Round(_trafficResults.ToDisplayValue(uc, dataFile, value / (60 / minutesPerTsU)), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         Dim minutesPerTsU As Double = dataFile.TimeSegmentManager.TimeSegmentLength.minute
-        ' A zero segment length divides by +Infinity, so any finite value is stored as 0.
-        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) / (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+        ' A zero segment length makes the factor +Infinity, so the stored value is Infinity, or NaN
+        ' for 0.
+        Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * (60 / minutesPerTsU), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
 #End Region ' CONVERSIONS
@@ -236,11 +235,11 @@ Public MustInherit Class PcuRateUnitsBase
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' This delegates to the subclass's ToInternalValue, so its time scaling applies. uc is not
         ' passed on.
-        Return ToInternalValue(dataFile, value)
+        Return ToDisplayValue(dataFile, value)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToDisplayValue(dataFile, value)
+        Return ToInternalValue(dataFile, value)
     End Function
 End Class
 
@@ -274,7 +273,7 @@ Friend Class PcuPerHourUnits
 End Class
 
 ''' <summary>
-''' Factor 60: a stored 2 displays as 120, and 120 converts back to 2.
+''' Factor 60: a shown 2 converts to a stored 120, and 120 displays as 2.
 ''' </summary>
 Friend Class PcuPerMinuteUnits
     Inherits PcuRateUnitsBase
@@ -301,7 +300,7 @@ Friend Class PcuPerMinuteUnits
 End Class
 
 ''' <summary>
-''' Factor 3600: a stored 0.01 displays as 36.
+''' Factor 3600: a shown 0.01 converts to a stored 36.
 ''' </summary>
 Friend Class PcuPerSecondUnits
     Inherits PcuRateUnitsBase
@@ -329,7 +328,7 @@ End Class
 
 ''' <summary>
 ''' Same segment factor as FlowPerTimeSegmentUnits, with the same behaviour at zero length. With
-''' 15-minute segments a stored 100 displays as 400.
+''' 15-minute segments a shown 100 converts to a stored 400.
 ''' </summary>
 Friend Class PcuPerTimeSegmentUnits
     Inherits PcuRateUnitsBase
@@ -381,11 +380,11 @@ Public MustInherit Class PedestrianRateUnitsBase
     ''' <param name="dataFile"></param>
     ''' <param name="value">In same as out for any of this type of conversion</param>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToInternalValue(dataFile, value)
+        Return ToDisplayValue(dataFile, value)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToDisplayValue(dataFile, value)
+        Return ToInternalValue(dataFile, value)
     End Function
 End Class
 
@@ -510,11 +509,11 @@ Public MustInherit Class VehicleRateUnitsBase
     ''' <param name="dataFile"></param>
     ''' <param name="value">In same as out for any of this type of conversion</param>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToInternalValue(dataFile, value)
+        Return ToDisplayValue(dataFile, value)
     End Function
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToDisplayValue(dataFile, value)
+        Return ToInternalValue(dataFile, value)
     End Function
 End Class
 
@@ -664,11 +663,11 @@ Public MustInherit Class MassUnitsBase
     ''' <param name="dataFile"></param>
     ''' <param name="value">In same as out for any of this type of conversion</param>
     Public Overloads Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToInternalValue(value)
+        Return ToDisplayValue(value)
     End Function
 
     Public Overloads Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToDisplayValue(value)
+        Return ToInternalValue(value)
     End Function
 End Class
 
@@ -693,7 +692,7 @@ End Class
 
 ''' <summary>
 ''' ToDisplayValue divides by LongTonPerKg and ToInternalValue multiplies by it, so each reverses
-''' the other. For example, 1 displays as about 1016.05 and converts back to 1.
+''' the other. For example, 1 long ton converts to about 1016.05 kg and back to 1.
 ''' </summary>
 Friend Class LongTonUnits
     Inherits MassUnitsBase
@@ -712,7 +711,7 @@ Friend Class LongTonUnits
 End Class
 
 ''' <summary>
-''' For example, 2 displays as 2000 and converts back to 2.
+''' For example, 2 tonnes convert to 2000 kg and back to 2.
 ''' </summary>
 Friend Class MetricTonUnits
     Inherits MassUnitsBase
@@ -731,7 +730,7 @@ Friend Class MetricTonUnits
 End Class
 
 ''' <summary>
-''' For example, 10 displays as about 4.536 and converts back to 10.
+''' For example, 10 lb convert to about 4.536 kg and back to 10.
 ''' </summary>
 Friend Class PoundUnits
     Inherits MassUnitsBase
@@ -750,7 +749,7 @@ Friend Class PoundUnits
 End Class
 
 ''' <summary>
-''' For example, 1 displays as about 907.18 and converts back to 1.
+''' For example, 1 short ton converts to about 907.18 kg and back to 1.
 ''' </summary>
 Friend Class ShortTonUnits
     Inherits MassUnitsBase
@@ -793,19 +792,19 @@ Public MustInherit Class SpeedUnitsBase
     ''' <param name="value">In same as out for any of this type of conversion</param>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' Speed conversions drop both the data file and the converter.
-        Return ToInternalValue(value)
+        Return ToDisplayValue(value)
     End Function
 
 
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToDisplayValue(value)
+        Return ToInternalValue(value)
     End Function
 
 End Class
 
 ''' <summary>
 ''' ToDisplayValue divides by the factor and ToInternalValue multiplies by it. For example, 10
-''' displays as about 18.52 and converts back to 10.
+''' knots convert to about 18.52 kph and back to 10.
 ''' </summary>
 Friend Class KnotsUnits
     Inherits SpeedUnitsBase
@@ -843,7 +842,7 @@ Friend Class KilometresPerHourUnits
 End Class
 
 ''' <summary>
-''' For example, 0.5 displays as 612.55. ToInternalValue divides by the same factor.
+''' For example, 0.5 mach converts to 612.55 kph. ToInternalValue divides by the same factor.
 ''' </summary>
 Friend Class MachUnits
     Inherits SpeedUnitsBase
@@ -862,7 +861,7 @@ Friend Class MachUnits
 End Class
 
 ''' <summary>
-''' For example, 10 displays as about 16.093 and converts back to 10.
+''' For example, 10 mph convert to about 16.093 kph and back to 10.
 ''' </summary>
 Friend Class MilesPerHourUnits
     Inherits SpeedUnitsBase
@@ -881,7 +880,7 @@ Friend Class MilesPerHourUnits
 End Class
 
 ''' <summary>
-''' Dividing by 0.2777… is the same as multiplying by 3.6, so 10 displays as 36.
+''' Dividing by 0.2777… is the same as multiplying by 3.6, so 10 m/s convert to 36 kph.
 ''' </summary>
 Friend Class MetresPerSecondUnits
     Inherits SpeedUnitsBase
@@ -1013,7 +1012,7 @@ Public MustInherit Class TrafficResultsUnitsBase
     ''' <returns></returns>
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' The data file is dropped, so the result depends only on uc and the value.
-        Return ToDisplayValue(uc, value)
+        Return ToInternalValue(uc, value)
     End Function
 
     ''' <summary>How to represent a flow in the storage units (PCU/hr)</summary>
@@ -1021,7 +1020,7 @@ Public MustInherit Class TrafficResultsUnitsBase
     ''' <param name="value">Flow value</param>
     ''' <returns></returns>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToInternalValue(uc, value)
+        Return ToDisplayValue(uc, value)
     End Function
 End Class
 
@@ -1081,8 +1080,8 @@ Friend Class VehicleTrafficResultsUnits
     ''' <param name="value">Flow value to convert</param>
     ''' <returns></returns>
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal value As Double) As Double
-        ' There is no NaN guard here, so a NaN value stays NaN. For example, a stored 60 with
-        ' factor 2 displays as 120, and ToInternalValue turns 120 back into 60.
+        ' There is no NaN guard here, so a NaN value stays NaN. For example, 60 vehicles with
+        ' factor 2 convert to 120 PCU, and ToInternalValue turns 120 back into 60.
         Return Math.Round(value * GetPcuFactor(uc), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
@@ -1136,7 +1135,7 @@ Public MustInherit Class VolumeDistanceUnitsBase
     ''' <returns></returns>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
         ' The data file is dropped; only uc and the value reach the subclass.
-        Return ToInternalValue(uc, value)
+        Return ToDisplayValue(uc, value)
     End Function
 
     ''' <summary>Convert to display units</summary>
@@ -1144,7 +1143,7 @@ Public MustInherit Class VolumeDistanceUnitsBase
     ''' <param name="value">Flow value to convert</param>
     ''' <returns></returns>
     Public Overrides Function ToDisplayValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        Return ToDisplayValue(uc, value)
+        Return ToInternalValue(uc, value)
     End Function
 
 #End Region ' CONVERSIONS

@@ -31,11 +31,11 @@ Public MustInherit Class FlowUnitBase
     End Sub
 
     Public Overrides Function ToBaseValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.ToBaseFlow(dataFile, value)
+        Return Me.ToDisplayFlow(dataFile, value)
     End Function
 
     Public Overrides Function ToDisplayValue(item As Core.IXmlTextSerializable, dataFile As Framework.DataFileNS.DataFile, value As Double) As Double
-        Return Me.ToDisplayFlow(dataFile, value)
+        Return Me.ToBaseFlow(dataFile, value)
     End Function
 
 End Class
@@ -86,8 +86,8 @@ Class PerMinuteFlowUnit
 
 #Region "Get Values (BY UNIT, BY INTERNAL)"
     ''' <summary>
-    ''' Display is base times 60, and base is display divided by 60. For example, 0.5 shows as 30
-    ''' and 30 stores as 0.5.
+    ''' A shown flow per minute times 60 is the stored flow per hour, and the stored flow divided by
+    ''' 60 is shown. For example, a shown 0.5 is stored as 30 and a stored 30 shows as 0.5.
     ''' </summary>
     Public Overrides Function ToDisplayFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perMin As Double) As Double
         Return Math.Round(perMin * 60, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
@@ -125,7 +125,7 @@ Class PerSecondFlowUnit
 
 #Region "Get Values (BY UNIT, BY INTERNAL)"
     ''' <summary>
-    ''' The factor is 3600, so 0.25 shows as 900 and 900 stores as 0.25.
+    ''' The factor is 3600, so a shown 0.25 is stored as 900 and a stored 900 shows as 0.25.
     ''' </summary>
     Public Overrides Function ToDisplayFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perSecond As Double) As Double
         Return Math.Round(perSecond * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
@@ -164,7 +164,7 @@ Class PerTimeSegmentFlowUnit
 #Region "Get Values (BY UNIT, BY INTERNAL)"
     ''' <summary>
     ''' The factor comes from the data file's time-segment length, so dataFile must not be Nothing
-    ''' here. With 15-minute segments the factor is 4: 25 shows as 100 and 100 stores as 25.
+    ''' here. With 15-minute segments the factor is 4: a shown 25 is stored as 100 and a stored 100 shows as 25.
     ''' </summary>
     Public Overrides Function ToDisplayFlow(dataFile As Framework.DataFileNS.DataFile, ByVal perSegBins As Double) As Double
         ' The length is read on every call, so the conversion follows the current segment length,
