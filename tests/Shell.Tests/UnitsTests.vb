@@ -1,0 +1,33 @@
+Imports TRANSYT.DataFileNS
+Imports TransytResults
+
+''' <summary>
+''' Data > Units: the flow unit chosen in the file's options reaches the value a data editor shows
+''' for a stored flow (stored as PCU per hour).
+''' </summary>
+Public Class UnitsTests
+
+    Public Sub New()
+        ProgramServices.Start()
+    End Sub
+
+    <Fact>
+    Public Sub ChosenFlowUnitReachesTheShownSaturationFlow()
+        Dim file As New DataFileTransyt(True)
+        Dim saturationFlow As DataTypes.FlowPcuNode = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First().SaturationFlow
+
+        file.TransytData.Options.Units.FlowUnits.Value = FlowUnitsSetting.FlowUnit.PerMinute
+        file.RaiseRefresh(True, Nothing)
+        saturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Cpdm.Units.Kind.Hours)
+        Dim editor As ItemEditors.DataItemEditor = ItemEditors.DataItemEditorFactory.Create(file, saturationFlow)
+        Assert.Equal(30.0, Double.Parse(editor.DisplayValue, Globalization.CultureInfo.InvariantCulture))
+        Assert.Equal("PCU/min", saturationFlow.Schema(file).GetUnitsLabel())
+        Assert.Equal(1800.0, saturationFlow.Schema(file).ToBaseValue(saturationFlow, file, 30))
+
+        file.TransytData.Options.Units.FlowUnits.Value = FlowUnitsSetting.FlowUnit.PerHour
+        file.RaiseRefresh(True, Nothing)
+        saturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Cpdm.Units.Kind.Hours)
+        Assert.Equal(1800.0, Double.Parse(ItemEditors.DataItemEditorFactory.Create(file, saturationFlow).DisplayValue, Globalization.CultureInfo.InvariantCulture))
+    End Sub
+
+End Class
