@@ -111,6 +111,49 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             End Get
         End Property
 
+        ''' <summary>
+        ''' The shown tab's grid of each matrix BuildMatrixList gives, as PasteData reads them back:
+        ''' one block per matrix, each starting with its header row, blank rows between blocks.
+        ''' </summary>
+        Public Overrides Function CopyData(Optional ByVal bUserAllSelectedItems As Boolean = False) As String
+
+            Dim selectedMatrices As List(Of ODMatrix) = BuildMatrixList(bUserAllSelectedItems)
+            Dim copiedBlocks As New List(Of String)
+
+            For Each selectedMatrix In selectedMatrices
+
+                ' Each matrix is made active before its copy, because the tab controls show
+                ' whichever matrix is current.
+                dataFile.SelectedItems.SetActiveItem(Nothing, New ActiveDataNavigation.ActiveElement(dataFile, selectedMatrix.FlowMatrix.Parent, False))
+
+                Select Case TabFlows.SelectedTab.Name
+                    Case tabGeneral.Name
+                        Return ""
+                    Case tabInput.Name
+                        copiedBlocks.Add(dmFlowEntry.Copy)
+                    Case tabOutput.Name
+                        copiedBlocks.Add(dmFlowResultant.Copy)
+                    Case tabJourneyTime.Name
+                        copiedBlocks.Add(dmJourneyTime.Copy)
+                    Case tabJourneyDist.Name
+                        copiedBlocks.Add(dmJourneyDist.Copy)
+                    Case tabLocations.Name
+                        copiedBlocks.Add(dgvLocations.Copy)
+                    Case tabPaths.Name
+                        copiedBlocks.Add(dgvPaths.Copy)
+                    Case Else
+                        Throw New NotImplementedException("Tab Error")
+                End Select
+
+            Next
+
+            dataFile.SelectedItems.SetActiveItem(Nothing,
+                New ActiveDataNavigation.ActiveElement(dataFile, selectedMatrices.First.FlowMatrix.Parent, False))
+
+            Return String.Join(vbCrLf & vbCrLf, copiedBlocks)
+
+        End Function
+
         Public Overrides Sub PasteData(Optional ByVal bUserAllSelectedItems As Boolean = False)
 
             Dim selectedMatrices As List(Of ODMatrix) = BuildMatrixList(bUserAllSelectedItems)
