@@ -1,6 +1,9 @@
 Imports TRANSYT.DataFileNS
 Imports TransytResults
 
+' The tests share the program's settings and services, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Data > Units: the flow unit chosen in the file's options reaches the value a data editor shows
 ''' for a stored flow (stored as PCU per hour).
