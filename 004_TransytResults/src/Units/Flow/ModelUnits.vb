@@ -157,7 +157,6 @@ Friend Class FlowPerSecondUnits
     End Function
 
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        ' At two decimal places a wrapped result of 10 becomes 0.00278 and is stored as 0.
         Return Math.Round(_trafficResults.ToBaseValue(uc, dataFile, value) * 3600, App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
     End Function
 
@@ -222,7 +221,7 @@ Public MustInherit Class PcuRateUnitsBase
     End Sub
 
     ''' <summary>
-    ''' This is an overload without the converter argument. The three-argument ToDisplayValue
+    ''' This is an overload without the converter argument. The three-argument ToBaseValue
     ''' forwards here and drops uc.
     ''' </summary>
     Public MustOverride Overloads Function ToDisplayValue(ByVal dataFile As DataFile, ByVal value As Double) As Double
@@ -233,8 +232,8 @@ Public MustInherit Class PcuRateUnitsBase
     ''' <param name="dataFile"></param>
     ''' <param name="value">In same as out for any of this type of conversion</param>
     Public Overrides Function ToBaseValue(ByVal uc As IXmlTextSerializable, ByVal dataFile As DataFile, ByVal value As Double) As Double
-        ' This delegates to the subclass's ToInternalValue, so its time scaling applies. uc is not
-        ' passed on.
+        ' This delegates to the subclass's two-argument ToDisplayValue, so its time scaling applies.
+        ' uc is not passed on.
         Return ToDisplayValue(dataFile, value)
     End Function
 
