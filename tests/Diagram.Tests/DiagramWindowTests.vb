@@ -97,8 +97,8 @@ Public Class DiagramWindowTests
         Dim link = _window.File.TransytData.Network.Links.Links.Last()
         link.Name.Value = "High St"
         _window.File.RaiseRefresh(True, Nothing)
-        Dim svg As String = ExportSvg(diagram)
-        Dim dxf As String = ExportDxfInCommaCulture(diagram)
+        Dim svg As String = InCommaCulture(Function() ExportSvg(diagram))
+        Dim dxf As String = InCommaCulture(Function() ExportDxf(diagram))
 
         ' The link is drawn as filled faces, and carries its ID and its name (text A of the
         ' standard text set).
@@ -106,6 +106,10 @@ Public Class DiagramWindowTests
         Assert.Contains(">" & link.UniqueID.Value & "</text>", svg)
         Assert.Contains(">High St</text>", svg)
         Assert.DoesNotContain(">High St</text>", svgBefore)
+        ' Path coordinates are invariant numbers, whatever the user's culture.
+        For Each path As Match In Regex.Matches(svg, "<path d='([^']*)'")
+            Assert.Matches("^M-?[0-9.E+-]+,-?[0-9.E+-]+( L-?[0-9.E+-]+,-?[0-9.E+-]+)+( z)?$", path.Groups(1).Value)
+        Next
 
         Dim lines As String() = dxf.Split({vbCrLf, vbLf}, StringSplitOptions.None)
         Assert.Contains("SOLID", lines)
@@ -132,16 +136,23 @@ Public Class DiagramWindowTests
         End Try
     End Function
 
-    Private Shared Function ExportDxfInCommaCulture(ByVal diagram As frmNetcon) As String
+    Private Shared Function ExportDxf(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
-        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Try
-            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
             diagram.ExportDxf(path)
             Return IO.File.ReadAllText(path)
         Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
             IO.File.Delete(path)
+        End Try
+    End Function
+
+    Private Shared Function InCommaCulture(ByVal export As Func(Of String)) As String
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Return export()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Function
 

@@ -15,6 +15,8 @@ Friend Class SvgWriter
 #Region "Privates"
 	Private classfile As FileStream
 	Private sw As StreamWriter
+	''' <summary>SVG readers take numbers with a decimal point, whatever the user's culture.</summary>
+	Private Shared ReadOnly Invariant As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
 #End Region
 
 
@@ -51,7 +53,7 @@ Friend Class SvgWriter
 		Dim c As Color = (c1 / 2 + c2 / 2).GetColor
 
 
-		sw.WriteLine("<path d='M" & CStr(v1.x) & "," & CStr(v1.y) & " L" & CStr(v2.x) & "," & CStr(v2.y) & "' style=' fill:none; stroke:rgb(" & CStr(c.R) & "," & CStr(c.G) & "," & CStr(c.B) & "); stroke-width:0.50;'/>")
+		sw.WriteLine("<path d='M" & v1.x.ToString(Invariant) & "," & v1.y.ToString(Invariant) & " L" & v2.x.ToString(Invariant) & "," & v2.y.ToString(Invariant) & "' style=' fill:none; stroke:rgb(" & CStr(c.R) & "," & CStr(c.G) & "," & CStr(c.B) & "); stroke-width:0.50;'/>")
 	End Sub
 
 	Sub DrawPoint(ByVal v As Vector3D, ByVal c As Colour) Implements IGeometryDrawer.DrawPoint
@@ -85,7 +87,7 @@ Friend Class SvgWriter
                 If textFont.Style = FontStyle.Bold Then txtBold = " font-weight='bold' "
 
                 ' Rotation is about the unrounded v1, while x and y are rounded.
-                Dim svgtext As String = String.Format("<text x='{0}' y='{1}'  {12} fill='rgb({8},{9},{10})' font-family='{3}' font-size='{4}' transform='rotate({5} {6},{7})' {11}>{2}</text>", x, y, txt, textFont.FontFamily.Name, scale, angle, v1.x, v1.y, CInt(c1.RedGdi), CInt(c1.GreenGdi), CInt(c1.BlueGdi), txtBold, txtJustification)
+                Dim svgtext As String = String.Format(Invariant, "<text x='{0}' y='{1}'  {12} fill='rgb({8},{9},{10})' font-family='{3}' font-size='{4}' transform='rotate({5} {6},{7})' {11}>{2}</text>", x, y, txt, textFont.FontFamily.Name, scale, angle, v1.x, v1.y, CInt(c1.RedGdi), CInt(c1.GreenGdi), CInt(c1.BlueGdi), txtBold, txtJustification)
                 sw.WriteLine(svgtext)
 
             End If
@@ -106,7 +108,7 @@ Friend Class SvgWriter
 					Dim c As Color = ((c1 / 3 + c2 / 3) + c3 / 3).GetColor
 
 					' Opacity is alpha / 255, e.g. 128 → about 0.502.
-					sw.WriteLine("<path d='M" & CStr(v1.x) & "," & CStr(v1.y) & " L" & CStr(v2.x) & "," & CStr(v2.y) & " L" & CStr(v3.x) & "," & CStr(v3.y) & " z'  fill='rgb(" & CStr(c.R) & "," & CStr(c.G) & "," & CStr(c.B) & ")' fill-opacity='" & CStr(c.A / 255) & "'  stroke='none'  />")
+					sw.WriteLine("<path d='M" & v1.x.ToString(Invariant) & "," & v1.y.ToString(Invariant) & " L" & v2.x.ToString(Invariant) & "," & v2.y.ToString(Invariant) & " L" & v3.x.ToString(Invariant) & "," & v3.y.ToString(Invariant) & " z'  fill='rgb(" & CStr(c.R) & "," & CStr(c.G) & "," & CStr(c.B) & ")' fill-opacity='" & (c.A / 255).ToString(Invariant) & "'  stroke='none'  />")
 
 				End If
 			End If
