@@ -90,6 +90,24 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub TrafficStreamMenuSetsTheStreamsControlType()
+        Dim diagram As frmNetcon = _window.Diagram
+        ' The stream's right-click menu carries the stream's view in its Tag.
+        Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().TrafficStreams.First()
+        Dim stream = view.Trafficstream.xDataNodeItemTrafficstream
+        diagram.ctxArmSegment.Tag = view
+
+        diagram.mnuTrafficStreamGiveway.PerformClick()
+
+        Assert.False(stream.IsSignalControlled.Value)
+        Assert.False(stream.HasRestrictedFlow.Value)
+        Assert.True(stream.IsGiveWay.Value)
+        view.PrepareContextMenu()
+        Assert.True(diagram.mnuTrafficStreamGiveway.Checked)
+        Assert.False(diagram.mnuTrafficStreamSignalised.Checked)
+    End Sub
+
+    <Fact>
     Public Sub DiagramExportedToSvgAndDxfHoldsTheLinksFacesAndLabels()
         Dim diagram As frmNetcon = _window.Diagram
         Dim svgBefore As String = ExportSvg(diagram)

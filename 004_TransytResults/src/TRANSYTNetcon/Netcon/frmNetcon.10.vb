@@ -679,6 +679,45 @@ Namespace TRANSYTNetcon.Netcon
 
         End Sub
 
+        ''' <summary>
+        ''' The traffic stream menu's control types, written as ControlTypeChanged writes a link's, so
+        ''' UpdateTrafficStreamControlMenu ticks the item chosen.
+        ''' </summary>
+        Private Sub TrafficStreamControlTypeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles mnuTrafficStreamSignalised.Click, mnuTrafficStreamSignalisedGiveway.Click, mnuTrafficStreamGivewayBottleneck.Click, mnuTrafficStreamGiveway.Click, mnuTrafficStreamBottleneck.Click, mnuTrafficStreamUnrestricted.Click
+
+            Dim stream As TrafficStream = ViewDataNS.ViewObjectTrafficStream.FindFromObject(Me.ctxArmSegment.Tag).Trafficstream.xDataNodeItemTrafficstream
+            EventLogHelper.LogEvent(NetconData.DataFile, Translator.Translate("Control type changed"), stream.DisplayID.ToString(), EnumEventType.None)
+
+            If sender Is mnuTrafficStreamSignalised Then
+                stream.IsSignalControlled.Value = True
+                stream.HasRestrictedFlow.Value = True
+                stream.IsGiveWay.Value = False
+            ElseIf sender Is mnuTrafficStreamSignalisedGiveway Then
+                stream.IsSignalControlled.Value = True
+                stream.HasRestrictedFlow.Value = True
+                stream.IsGiveWay.Value = True
+            ElseIf sender Is mnuTrafficStreamGivewayBottleneck Then
+                stream.IsSignalControlled.Value = False
+                stream.HasRestrictedFlow.Value = True
+                stream.IsGiveWay.Value = True
+            ElseIf sender Is mnuTrafficStreamGiveway Then
+                stream.IsSignalControlled.Value = False
+                stream.HasRestrictedFlow.Value = False
+                stream.IsGiveWay.Value = True
+            ElseIf sender Is mnuTrafficStreamBottleneck Then
+                stream.IsSignalControlled.Value = False
+                stream.HasRestrictedFlow.Value = True
+                stream.IsGiveWay.Value = False
+            ElseIf sender Is mnuTrafficStreamUnrestricted Then
+                stream.IsSignalControlled.Value = False
+                stream.HasRestrictedFlow.Value = False
+                stream.IsGiveWay.Value = False
+            End If
+
+            Me.dataFile.RaiseRefresh(False, Me)
+
+        End Sub
+
         Private Sub RefreshMainFormClick(sender As Object, e As EventArgs) Handles cmdAnimation.Click
             AppManagers.MainForm.OnFileOpened()
         End Sub

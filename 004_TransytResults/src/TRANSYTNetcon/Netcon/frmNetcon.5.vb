@@ -196,6 +196,16 @@ Partial Public Class frmNetcon
         DataFile.RaiseRefresh(False, Me)
     End Sub
 
+    Private Sub mnuPedCrossingLookLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingLookLeft.Click
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookLeft
+        DataFile.RaiseRefresh(False, Me)
+    End Sub
+
+    Private Sub mnuPedCrossingLookRight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingLookRight.Click
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookRight
+        DataFile.RaiseRefresh(False, Me)
+    End Sub
+
     Private Sub mnuPedCrossingLookLeftAndRight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingLookLeftAndRight.Click
         ' The look direction is always written to the first side of the crossing, whichever end
         ' was clicked.
