@@ -339,6 +339,16 @@ Public Class FrmNetcon
         End If
     End Sub
 
+    ''' <summary>
+    ''' The data file's heartbeat (every 30 ms while the file is active) draws the next frame, so
+    ''' camera moves, flythroughs and the views' animations show.
+    ''' </summary>
+    Public Overrides Sub OnHeartbeatTimeChanged()
+        If _netconData IsNot Nothing Then
+            _netconData.OpenGLView.RefreshSurface(True)
+        End If
+    End Sub
+
     Private Sub FrmNetcon_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         CloseChildForms()
         If _netconData IsNot Nothing Then
