@@ -108,6 +108,23 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub LinkMenuSplitsALinkAfterABendWasAdded()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim links = _window.File.TransytData.Network.Links.Links
+        DrawWithMode(diagram.cmdAddLinkSignal, 320)
+        Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Links.Last()
+        diagram.ctxLinkSegment.Tag = view.line.Segments(0)
+        ' Adding a bend numbers the link's bends afresh.
+        diagram.mnuAddLinkBend.PerformClick()
+        Dim count As Integer = links.Count
+
+        diagram.ctxLinkSegment.Tag = diagram.NetconDataTransyt.ViewWorldTransyt.Links.Last().line.Segments(0)
+        diagram.mnuSplitLink.PerformClick()
+
+        Assert.Equal(count + 1, links.Count)
+    End Sub
+
+    <Fact>
     Public Sub DiagramExportedToSvgAndDxfHoldsTheLinksFacesAndLabels()
         Dim diagram As frmNetcon = _window.Diagram
         Dim svgBefore As String = ExportSvg(diagram)

@@ -160,14 +160,16 @@ Public Class NetconBends2
     End Sub
 
     ''' <summary>
-    ''' Needs at least one bend. With exactly one, FirstBend and LastBend return the same item.
+    ''' Needs at least one bend. With exactly one, FirstBend and LastBend return the same item. The
+    ''' bends are taken in index order, whether the editor numbered them from 0 or adding a bend
+    ''' renumbered them from 1.
     ''' </summary>
     Public Function FirstBend() As LinkNetconBendsBend
-        Return Bends(0)
+        Return Bends.ToSortedList.First()
     End Function
 
     Public Function LastBend() As LinkNetconBendsBend
-        Return Bends(Bends.Count - 1)
+        Return Bends.ToSortedList.Last()
     End Function
 
 End Class

@@ -284,6 +284,9 @@ Public Class ViewObjectArm
         For Each item As ToolStripItem In form.ctxArmSegment.Items
             item.Visible = CStr(item.Tag) = "Arm"
         Next
+        form.mnuAddCopyArm.Text = String.Format(Translator.Translate("Add copy of Arm {0}"), Arm.ID)
+        form.mnuDeleteArm.Text = String.Format(Translator.Translate("Delete Arm {0}"), Arm.ID)
+        form.mnuSplitArm.Text = String.Format(Translator.Translate("Split Arm {0}"), Arm.ID)
         form.ctxArmSegment.Tag = element
         NetconData.ContextMenu.SetPendingContextMenu(form.ctxArmSegment)
     End Sub

@@ -1215,6 +1215,8 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             form.mnuDeleteTrafficStream.Enabled = DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, stream)
             form.cmdSeparateTrafficStream.Enabled = Me.ParentArm.TrafficStreams.Count > 1
             form.UpdateTrafficStreamControlMenu(stream)
+            form.mnuAddCopyTrafficStream.Text = String.Format(Localisation.Translator.Translate("Add copy of Traffic Stream {0}"), stream.DisplayID)
+            form.mnuDeleteTrafficStream.Text = String.Format(Localisation.Translator.Translate("Delete Traffic Stream {0}"), stream.DisplayID)
             For Each item As ToolStripItem In form.ctxArmSegment.Items
                 item.Visible = CStr(item.Tag) = "TrafficStream"
             Next
