@@ -90,6 +90,41 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub TrafficStreamMenuSetsTheStreamsControlType()
+        Dim diagram As frmNetcon = _window.Diagram
+        ' The stream's right-click menu carries the stream's view in its Tag.
+        Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().TrafficStreams.First()
+        Dim stream = view.Trafficstream.xDataNodeItemTrafficstream
+        diagram.ctxArmSegment.Tag = view
+
+        diagram.mnuTrafficStreamGiveway.PerformClick()
+
+        Assert.False(stream.IsSignalControlled.Value)
+        Assert.False(stream.HasRestrictedFlow.Value)
+        Assert.True(stream.IsGiveWay.Value)
+        view.PrepareContextMenu()
+        Assert.True(diagram.mnuTrafficStreamGiveway.Checked)
+        Assert.False(diagram.mnuTrafficStreamSignalised.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub LinkMenuSplitsALinkAfterABendWasAdded()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim links = _window.File.TransytData.Network.Links.Links
+        DrawWithMode(diagram.cmdAddLinkSignal, 320)
+        Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Links.Last()
+        diagram.ctxLinkSegment.Tag = view.line.Segments(0)
+        ' Adding a bend numbers the link's bends afresh.
+        diagram.mnuAddLinkBend.PerformClick()
+        Dim count As Integer = links.Count
+
+        diagram.ctxLinkSegment.Tag = diagram.NetconDataTransyt.ViewWorldTransyt.Links.Last().line.Segments(0)
+        diagram.mnuSplitLink.PerformClick()
+
+        Assert.Equal(count + 1, links.Count)
+    End Sub
+
+    <Fact>
     Public Sub DiagramExportedToSvgAndDxfHoldsTheLinksFacesAndLabels()
         Dim diagram As frmNetcon = _window.Diagram
         Dim svgBefore As String = ExportSvg(diagram)
@@ -97,8 +132,8 @@ Public Class DiagramWindowTests
         Dim link = _window.File.TransytData.Network.Links.Links.Last()
         link.Name.Value = "High St"
         _window.File.RaiseRefresh(True, Nothing)
-        Dim svg As String = ExportSvg(diagram)
-        Dim dxf As String = ExportDxfInCommaCulture(diagram)
+        Dim svg As String = InCommaCulture(Function() ExportSvg(diagram))
+        Dim dxf As String = InCommaCulture(Function() ExportDxf(diagram))
 
         ' The link is drawn as filled faces, and carries its ID and its name (text A of the
         ' standard text set).
@@ -106,6 +141,10 @@ Public Class DiagramWindowTests
         Assert.Contains(">" & link.UniqueID.Value & "</text>", svg)
         Assert.Contains(">High St</text>", svg)
         Assert.DoesNotContain(">High St</text>", svgBefore)
+        ' Path coordinates are invariant numbers, whatever the user's culture.
+        For Each path As Match In Regex.Matches(svg, "<path d='([^']*)'")
+            Assert.Matches("^M-?[0-9.E+-]+,-?[0-9.E+-]+( L-?[0-9.E+-]+,-?[0-9.E+-]+)+( z)?$", path.Groups(1).Value)
+        Next
 
         Dim lines As String() = dxf.Split({vbCrLf, vbLf}, StringSplitOptions.None)
         Assert.Contains("SOLID", lines)
@@ -132,16 +171,23 @@ Public Class DiagramWindowTests
         End Try
     End Function
 
-    Private Shared Function ExportDxfInCommaCulture(ByVal diagram As frmNetcon) As String
+    Private Shared Function ExportDxf(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
-        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Try
-            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
             diagram.ExportDxf(path)
             Return IO.File.ReadAllText(path)
         Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
             IO.File.Delete(path)
+        End Try
+    End Function
+
+    Private Shared Function InCommaCulture(ByVal export As Func(Of String)) As String
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Return export()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Function
 
