@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Math
 Imports Framework.DataFileNS
 Imports TRANSYT.DataFileNS
@@ -411,11 +411,12 @@ Namespace TransytImport
             'Create a phase for each link.
             For Each stream As ControllerStream In _dataFile.TransytData.Network.ControllerStreams.ControllerStreams
                 Dim controllerId As String = stream.UniqueID.Value
-                ' Existing phases are discarded. Each link that is not a minor shared link gets
-                ' one phase whose ID is the link ID, with a minimum green of 1.
+                ' Existing phases are discarded. Each signalled link that is not a minor shared link
+                ' gets one phase whose ID is the link ID, with a minimum green of 1. (A link with no
+                ' controller on its card keeps the default controller stream, but has no timings.)
                 stream.Phases.Phases.Clear()
                 For Each streamLink As Link In _dataFile.TransytData.Network.GetLinksFromControllerStreamID(controllerId)
-                    If streamLink.IsMinorShared.Value = False Then
+                    If streamLink.IsMinorShared.Value = False AndAlso streamLink.IsSignalControlled.Value Then
                         Dim phaseId As String = streamLink.UniqueID.Value
                         streamLink.Signals.Phase.Value = phaseId
                         GetOrAddSignalPhase(stream, phaseId).MinimumGreen.Value = 1

@@ -1,0 +1,38 @@
+Imports TRANSYT.DataFileNS
+Imports TRANSYTDataModel.TRANSYTData
+
+''' <summary>
+''' Imports of other programs' files (card, table, TRANED and 7F files), each from a small
+''' hand-made file under TestFiles.
+''' </summary>
+Public Class CardImportTests
+
+    Friend Shared Function TestFilePath(fileName As String) As String
+        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestFiles", fileName)
+    End Function
+
+    ''' <summary>Opens a test file the way the program opens a file by its extension.</summary>
+    Friend Shared Function OpenByExtension(fileName As String) As Network
+        AppTestSetup.EnsureStarted()
+        Dim opened = Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(TestFilePath(fileName), True)
+        Return DirectCast(opened, DataFileTransyt).TransytData.Network
+    End Function
+
+    <Fact> Public Sub Transyt12CardFileGivesSignalledLinksSourcesAndStages()
+        Dim network As Network = OpenByExtension("t12-two-links.dat")
+
+        Assert.Equal(New String() {"101", "102", "201"}, network.Links.Links.Select(Function(l) l.UniqueID.Value).ToArray())
+        Assert.Equal("1", network.FindLink("101").TrafficNode.Value)
+        Assert.True(network.FindLink("101").IsSignalControlled.Value)
+        Assert.False(network.FindLink("201").IsSignalControlled.Value)
+        Assert.Equal(120.0, network.FindLink("102").Length.Value.metre, 3)
+        ' Demo mode draws random flows on every update, so only the flows' places are checked.
+        Assert.NotNull(network.FindLink("101").Flows.getFlowsObj(1))
+        Assert.Equal("101", network.FindLink("201").Sources.Sources.Single().SourceLink.Value)
+
+        Dim controller As ControllerStream = network.GetControllerStream("1")
+        Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
+        Assert.Equal(2, controller.Stages.Stages.Count)
+    End Sub
+
+End Class
