@@ -18,6 +18,48 @@ Public Class CardImportTests
         Return DirectCast(opened, DataFileTransyt).TransytData.Network
     End Function
 
+    ''' <summary>
+    ''' Runs an import with its message boxes closed as they open and its import dialogues
+    ''' answered by the console defaults (first flow group, no layout file picked).
+    ''' </summary>
+    Friend Shared Function WithoutDialogues(Of T)(work As Func(Of T)) As T
+        AppTestSetup.EnsureStarted()
+        Dim dialogues = Global.TransytImport.ImportUtilityHolder.UtilImport
+        Global.TransytImport.ImportUtilityHolder.UtilImport = New Global.TransytImport.ConsoleDialogueService
+        Dim closer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    For Each form As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
+                                        If form.GetType().Name = "MessageBoxForm" Then form.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            Return work()
+        Finally
+            closer.Dispose()
+            Global.TransytImport.ImportUtilityHolder.UtilImport = dialogues
+        End Try
+    End Function
+
+    <Fact> Public Sub TranedFileGivesNodesLinksConnectionsAndStages()
+        Dim network As Network = WithoutDialogues(Function() OpenByExtension("traned-two-nodes.tnd"))
+
+        Assert.Equal(New String() {"101", "102", "201"}, network.Links.Links.Select(Function(l) l.UniqueID.Value).ToArray())
+        Assert.Equal("2", network.FindLink("201").TrafficNode.Value)
+        Assert.True(network.FindLink("102").IsSignalControlled.Value)
+        Assert.False(network.FindLink("201").IsSignalControlled.Value)
+        Assert.Equal(200.0, network.FindLink("201").Length.Value.metre, 3)
+        Assert.Equal("101", network.FindLink("201").Sources.Sources.Single().SourceLink.Value)
+        ' Node 1 was placed at (1000, 500) tenths, and moved 20 aside for its controller.
+        Assert.Equal(120.0, network.GetTrafficNode("1").Netcon.Position.Value.x, 3)
+        Assert.Equal(-50.0, network.GetTrafficNode("2").Netcon.Position.Value.y, 3)
+
+        Dim controller As ControllerStream = network.GetControllerStream("1")
+        Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
+        Assert.Equal(New String() {"101"}, controller.getLibraryStageObjByID("1").PhasesInStage.ValueCsv.ToArray())
+        Assert.Equal(2, controller.IntergreenMatrix.IGelements.Count)
+    End Sub
+
     <Fact> Public Sub Transyt12CardFileGivesSignalledLinksSourcesAndStages()
         Dim network As Network = OpenByExtension("t12-two-links.dat")
 
