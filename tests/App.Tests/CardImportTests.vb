@@ -60,6 +60,29 @@ Public Class CardImportTests
         Assert.Equal(2, controller.IntergreenMatrix.IGelements.Count)
     End Sub
 
+    <Fact> Public Sub Transyt7FFileGivesLinksStagesSequenceAndStandardLayoutMovements()
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.TransytImporter().LoadDataFile(TestFilePath("t7f-two-links.tin"), True))
+        Dim network As Network = DirectCast(imported, DataFileTransyt).TransytData.Network
+
+        Assert.Equal(New String() {"101", "102", "201"}, network.Links.Links.Select(Function(l) l.UniqueID.Value).OrderBy(Function(id) id).ToArray())
+        Assert.Equal("1", network.FindLink("102").TrafficNode.Value)
+        Assert.False(network.FindLink("201").IsSignalControlled.Value)
+        Assert.Equal("101", network.FindLink("201").Sources.Sources.Single().SourceLink.Value)
+        ' Card 70 places node 1 at (2, 3) in 2500ths, the node 50 aside from its controller.
+        Assert.Equal(5050.0, network.GetTrafficNode("1").Netcon.Position.Value.x, 3)
+
+        Dim controller As ControllerStream = network.GetControllerStream("1")
+        Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
+        Dim sequence = controller.getStageSequenceObjByID("1")
+        Assert.Equal(New String() {"1", "2"}, sequence.StageIDs.ValueCsv.ToArray())
+        ' Stages start at 5 and 35 with 3 seconds of red, so they end at 32 and 2.
+        Assert.Equal(New String() {"32", "2"}, sequence.StageEnds.ValueCsv.ToArray())
+
+        ' Card 10's layout code 10 is the standard layout: a link number's last digit is its turn.
+        Assert.True(network.FindLink("101").Netcon.LeftUserMovement.Value)
+        Assert.True(network.FindLink("102").Netcon.AheadUserMovement.Value)
+    End Sub
+
     <Fact> Public Sub Transyt12CardFileGivesSignalledLinksSourcesAndStages()
         Dim network As Network = OpenByExtension("t12-two-links.dat")
 

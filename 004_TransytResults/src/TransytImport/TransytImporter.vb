@@ -401,6 +401,10 @@ Namespace TransytImport
                 ' set the timings and stages
                 sequence.StageIDs.ValueCsv = stages
                 sequence.StageEnds.ValueCsv = timings
+                ' A new sequence's cycling lists hold the csv default ("0"); the imported sequence has no
+                ' cycling stages, and the pass below looks up every stage it finds among the imported ones.
+                sequence.MultipleCyclingStageIDs.ValueCsv = New List(Of String)
+                sequence.MultipleCyclingStageEnds.ValueCsv = New List(Of String)
 
             Next
 
