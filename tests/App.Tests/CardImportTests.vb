@@ -100,4 +100,14 @@ Public Class CardImportTests
         Assert.Equal(2, controller.Stages.Stages.Count)
     End Sub
 
+    <Fact> Public Sub Transyt12LayoutFileBesideTheCardFilePlacesTheStopLineNodes()
+        ' The layout file is read only in an interactive import.
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12Importer2().LoadDataFile(TestFilePath("t12-two-links.dat"), False))
+        Dim network As Network = DirectCast(imported, DataFileTransyt).TransytData.Network
+
+        ' Link 101's drawn points end at its stop line, (300, 200) drawn downwards.
+        Assert.Equal(300.0, network.GetTrafficNode("1").Netcon.Position.Value.x, 3)
+        Assert.Equal(-200.0, network.GetTrafficNode("1").Netcon.Position.Value.y, 3)
+    End Sub
+
 End Class
