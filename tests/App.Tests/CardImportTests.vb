@@ -110,4 +110,20 @@ Public Class CardImportTests
         Assert.Equal(-200.0, network.GetTrafficNode("1").Netcon.Position.Value.y, 3)
     End Sub
 
+    <Theory>
+    <InlineData("t13-one-junction.t13")>
+    <InlineData("t14-one-junction.t14")>
+    Public Sub TableFileOpenedByItsExtensionGivesItsNodesLinksPhasesAndStages(fileName As String)
+        Dim network As Network = WithoutDialogues(Function() OpenByExtension(fileName))
+
+        Assert.Equal("Junction One", network.GetTrafficNode("1").Name.Value)
+        Assert.Equal(New String() {"101", "102"}, network.Links.Links.Select(Function(l) l.UniqueID.Value).ToArray())
+        Assert.Equal("1", network.FindLink("102").TrafficNode.Value)
+        Assert.Equal(120.0, network.FindLink("102").Length.Value.metre, 3)
+        Dim controller As ControllerStream = network.GetControllerStream("1")
+        Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
+        Assert.Equal(New String() {"102"}, controller.getLibraryStageObjByID("2").PhasesInStage.ValueCsv.ToArray())
+        Assert.Equal(New String() {"25", "55"}, controller.getStageSequenceObjByID("1").StageEnds.ValueCsv.ToArray())
+    End Sub
+
 End Class
