@@ -126,4 +126,19 @@ Public Class CardImportTests
         Assert.Equal(New String() {"25", "55"}, controller.getStageSequenceObjByID("1").StageEnds.ValueCsv.ToArray())
     End Sub
 
+    <Fact> Public Sub BatchRunnerLoadsACardFileAndRefusesItsEvaluationRunInDemoMode()
+        ' The batch runner's menu item is closed in demo mode; its file run is called directly.
+        Dim folder As New IO.DirectoryInfo(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestFiles"))
+        Dim cardFile As New IO.FileInfo(TestFilePath("t12-two-links.dat"))
+        Assert.True(Global.App.RouteCreation.BatchRunner.IsSupportedFile(cardFile))
+        Assert.False(Global.App.RouteCreation.BatchRunner.IsSupportedFile(New IO.FileInfo(TestFilePath("t7f-two-links.tin"))))
+
+        Dim row = WithoutDialogues(Function() Global.App.RouteCreation.BatchRunner.RunFile(folder, cardFile, , , True))
+
+        ' The file loaded; the demo notice is a warning, and any warning stops an evaluation run.
+        Assert.Null(row.Item5)
+        Assert.Equal(-9999999.0, row.Item1)
+        Assert.Equal("Validation Errors (Due to Evaluation Mode)", row.Item2)
+    End Sub
+
 End Class
