@@ -116,6 +116,8 @@ Public Class CardImportTests
     Public Sub TableFileOpenedByItsExtensionGivesItsNodesLinksPhasesAndStages(fileName As String)
         Dim network As Network = WithoutDialogues(Function() OpenByExtension(fileName))
 
+        Dim sets = network.Parent.AnalysisSets.AnalysisSets
+        Assert.Equal("Morning peak", sets.Single().Name.Value)
         Assert.Equal("Junction One", network.GetTrafficNode("1").Name.Value)
         Assert.Equal(New String() {"101", "102"}, network.Links.Links.Select(Function(l) l.UniqueID.Value).ToArray())
         Assert.Equal("1", network.FindLink("102").TrafficNode.Value)
