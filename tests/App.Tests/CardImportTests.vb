@@ -100,6 +100,21 @@ Public Class CardImportTests
         Assert.Equal(2, controller.Stages.Stages.Count)
     End Sub
 
+    <Fact> Public Sub Transyt7SetCardFileWithoutHeadingTakesItsStageMinimumsLessTheInterstage()
+        Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12Importer2().LoadDataFile(TestFilePath("t7set-two-links.in"), True))
+        Dim data As TRANSYTDATA = DirectCast(imported, DataFileTransyt).TransytData
+
+        ' An older file has no heading: its first line is the title.
+        Assert.Equal("Two links 7-SET test", data.FileDescription.Title.Value)
+        Assert.Equal(60, data.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value)
+        Dim controller As ControllerStream = data.Network.GetControllerStream("1")
+        Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
+        ' Card 12 gives stage minimums 12 and 7; the links' greens end 3 s into the next stage,
+        ' so each stage keeps its minimum less that 3 s interstage.
+        Assert.Equal(New Integer() {9, 4}, controller.StageLibrary.LibraryStages.Select(Function(s) CInt(s.UserStageMinimum.Value)).ToArray())
+        Assert.Equal(New String() {"30", "0"}, controller.getStageSequenceObjByID("1").StageEnds.ValueCsv.ToArray())
+    End Sub
+
     <Fact> Public Sub Transyt12LayoutFileBesideTheCardFilePlacesTheStopLineNodes()
         ' The layout file is read only in an interactive import.
         Dim imported = WithoutDialogues(Function() New Global.TransytImport.Transyt12Importer2().LoadDataFile(TestFilePath("t12-two-links.dat"), False))
