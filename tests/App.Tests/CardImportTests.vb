@@ -53,6 +53,9 @@ Public Class CardImportTests
         ' Node 1 was placed at (1000, 500) tenths, and moved 20 aside for its controller.
         Assert.Equal(120.0, network.GetTrafficNode("1").Netcon.Position.Value.x, 3)
         Assert.Equal(-50.0, network.GetTrafficNode("2").Netcon.Position.Value.y, 3)
+        ' Link 201 is drawn from (1000, 500) to (3000, 500) tenths; its first bend is its end.
+        Assert.Equal(300.0, network.FindLink("201").Netcon.Bends.Bends(0).Position.Value.x, 3)
+        Assert.Equal(100.0, network.FindLink("201").Netcon.Bends.Bends(1).Position.Value.x, 3)
 
         Dim controller As ControllerStream = network.GetControllerStream("1")
         Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
