@@ -12,6 +12,8 @@ Friend MustInherit Class frmSummaryResults
 
     Protected WithEvents webResults As WebBrowser
     Private _html As String = ""
+    ' Collating the table switches the file's sets, which refreshes the file's windows, this one too.
+    Private _refreshing As Boolean
 
     Public Sub New(ByVal dataFileIn As DataFile)
         MyBase.New(dataFileIn)
@@ -38,6 +40,16 @@ Friend MustInherit Class frmSummaryResults
     End Property
 
     Public Sub RefreshTable()
+        If _refreshing Then Return
+        _refreshing = True
+        Try
+            RenderTable()
+        Finally
+            _refreshing = False
+        End Try
+    End Sub
+
+    Private Sub RenderTable()
         Dim settings As New SummaryTables.SummaryTableSettings(dataFile, True, True, Color.White)
         settings.ShowAllSets = ShowAllSets
         settings.ShowCollections = ShowCollections

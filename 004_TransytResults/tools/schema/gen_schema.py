@@ -118,7 +118,10 @@ def leaf_type(typename, ctx):
 # Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere.
 DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true', 'AutoCalculate': 'true',
             'AutoCycleTime': 'true', 'ModelledTimePeriod': '60', 'MaximumGreen': '999',
-            'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1'}
+            'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1',
+            # the summary results table shows the run's main figures until the user picks others
+            'SummaryResultsShowCycleTime': 'true', 'SummaryResultsShowPI': 'true', 'SummaryResultsShowTotalDelay': 'true',
+            'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 
