@@ -9,7 +9,7 @@ Public Class LibraryFileTests
 
     <Fact> Public Sub LibraryFilesTemplateImageIsShownOnTheTemplateScreen()
         AppTestSetup.EnsureStarted()
-        Dim file = DirectCast(Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(CardImportTests.TestFilePath("t12-two-links.dat"), True), DataFileTransyt)
+        Dim file = DirectCast(Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(FileImportTests.TestFilePath("t12-two-links.dat"), True), DataFileTransyt)
 
         ' File > Save As Library File in the main window (a user who has run the program before):
         ' the picture is made, and the save that follows is refused in demo mode.
@@ -20,7 +20,7 @@ Public Class LibraryFileTests
             Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
             mainWindow.Show()
             System.Windows.Forms.Application.DoEvents()
-            CardImportTests.WithoutDialogues(Function()
+            FileImportTests.WithoutDialogues(Function()
                                                  mainWindow.mnuSaveTemplate.PerformClick()
                                                  Return True
                                              End Function)

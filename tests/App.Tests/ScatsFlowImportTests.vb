@@ -15,7 +15,7 @@ Public Class ScatsFlowImportTests
     ''' <summary>The card-file network: controller 1 runs links 101 (detectors 1 and 2) and 102 (detector 3).</summary>
     Private Shared Function NetworkWithDetectors() As DataFileTransyt
         AppTestSetup.EnsureStarted()
-        Dim file = DirectCast(Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(CardImportTests.TestFilePath("t12-two-links.dat"), True), DataFileTransyt)
+        Dim file = DirectCast(Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(FileImportTests.TestFilePath("t12-two-links.dat"), True), DataFileTransyt)
         file.TransytData.Network.FindLink("101").Flows.Advanced.Detectors.ValueCsv = New List(Of String) From {"1", "2"}
         file.TransytData.Network.FindLink("102").Flows.Advanced.Detectors.ValueCsv = New List(Of String) From {"3"}
         Return file
@@ -32,7 +32,7 @@ Public Class ScatsFlowImportTests
 
     <Fact> Public Sub VolumeFileOfAControllerGivesItsLinksTheirDetectorFlows()
         Dim file = NetworkWithDetectors()
-        Dim folder As String = CardImportTests.TestFilePath("scats")
+        Dim folder As String = FileImportTests.TestFilePath("scats")
 
         Dim message As String = ImportMessage("ImportVolumeFiles", file, folder, "Volume_{0}.txt", PeakStart, PeakLength, 1, True)
         Assert.StartsWith("The following Controllers were Imported: 1", message)
@@ -47,7 +47,7 @@ Public Class ScatsFlowImportTests
 
     <Fact> Public Sub DumpFileGivesTheLinksOfItsControllersTheirDetectorFlows()
         Dim file = NetworkWithDetectors()
-        Dim dumpPath As String = CardImportTests.TestFilePath(IO.Path.Combine("scats", "scats-dump.txt"))
+        Dim dumpPath As String = FileImportTests.TestFilePath(IO.Path.Combine("scats", "scats-dump.txt"))
 
         Dim message As String = ImportMessage("ImportDumpFile", file, dumpPath, PeakStart, PeakLength, 1, False)
         ' Controller 7 of the dump is not in the network.

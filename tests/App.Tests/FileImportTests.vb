@@ -2,10 +2,10 @@ Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData
 
 ''' <summary>
-''' Imports of other programs' files (card, table, TRANED and 7F files), each from a small
-''' hand-made file under TestFiles.
+''' Imports of other programs' files (card, layout, table, TRANED and 7F files) and the batch
+''' runner's file run, each from a small hand-made file under TestFiles.
 ''' </summary>
-Public Class CardImportTests
+Public Class FileImportTests
 
     Friend Shared Function TestFilePath(fileName As String) As String
         Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestFiles", fileName)
