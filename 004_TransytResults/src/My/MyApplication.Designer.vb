@@ -2,7 +2,8 @@ Namespace My
 
     ''' <summary>
     ''' The program's start: the Startup event runs the start sequence, the main form is frmTRANSYT,
-    ''' Shutdown stops the services, and an unhandled exception is written to the program's log and shows the error log.
+    ''' Shutdown stops the services, and an unhandled exception is written to the program's log and
+    ''' shows the error log, whose Close button ends the program.
     ''' </summary>
     Partial Friend Class MyApplication
 
@@ -27,10 +28,10 @@ Namespace My
         End Sub
 
         Private Sub MyApplication_UnhandledException(sender As Object, e As Global.Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
-            e.ExitApplication = False
             Global.App.Common.AppHost2.ElvitroApplication.Log.LogException(e.Exception)
             Using frm As New Global.ns35.frmErrorLog(e.Exception)
-                frm.ShowDialog()
+                ' Its Close button (Abort) ends the program; Continue / Ignore goes on.
+                e.ExitApplication = (frm.ShowDialog() = Global.System.Windows.Forms.DialogResult.Abort)
             End Using
         End Sub
 
