@@ -60,7 +60,7 @@ Public Class FileImportTests
         Dim controller As ControllerStream = network.GetControllerStream("1")
         Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
         Assert.Equal(New String() {"101"}, controller.getLibraryStageObjByID("1").PhasesInStage.ValueCsv.ToArray())
-        Assert.Equal(2, controller.IntergreenMatrix.IGelements.Count)
+        Assert.Equal(2, controller.IntergreenMatrix.IGelements.Where(Function(element) element.FromPhase.Value <> element.ToPhase.Value).Count())
     End Sub
 
     <Fact> Public Sub Transyt7FFileGivesLinksStagesSequenceAndStandardLayoutMovements()

@@ -334,8 +334,7 @@ Class TransytFlowRecalculator
       TrafficRandomnessUpdater.ApplyRandomnessToAll(dataFileTransyt)
 
       For Each controllerStream As ControllerStream In dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams
-         AddMissingMatrixElements(controllerStream.IntergreenMatrix, controllerStream.IntergreenMatrix.IGelements, controllerStream.Phases.Phases.Select(Function(phase) phase.UniqueID.Value).ToList(), AddressOf IGtableElementConstructor, AddressOf IGtableKeyGetter)
-         AddMissingMatrixElements(controllerStream.InterstageMatrix, controllerStream.InterstageMatrix.ISelements, controllerStream.StageLibrary.LibraryStages.Select(Function(stage) stage.UniqueID.Value).ToList(), AddressOf CMTableGelementConstructor, AddressOf CMTableKeyGetter)
+         Global.Utilities.ListSynchronizer(Of InterstageMatrixTable, InterstageElement).SynchronizeStringPairs(controllerStream.StageLibrary.LibraryStages.Select(Function(stage) stage.UniqueID.Value).ToList(), controllerStream.InterstageMatrix, controllerStream.InterstageMatrix.ISelements, AddressOf CMTableGelementConstructor, AddressOf CMTableKeyGetter)
       Next
 
       CruiseSpeedConverter.ConvertAllCruiseValues(dataFileTransyt)
@@ -500,19 +499,6 @@ Class TransytFlowRecalculator
    Private Function CMTableKeyGetter(RowHeading As InterstageElement) As Tuple(Of String, String)
       Return New Tuple(Of String, String)(RowHeading.FromStage.Value, RowHeading.ToStage.Value)
    End Function
-
-   ''' <summary>
-   ''' A from/to matrix gets an element, made by the constructor, for each ordered pair of the IDs
-   ''' it lacks; the elements it has are kept as they are.
-   ''' </summary>
-   Private Sub AddMissingMatrixElements(Of TParent, TElement)(parent As TParent, elements As Core.ISortableList(Of TElement), ids As List(Of String), constructor As Func(Of TParent, String, String, TElement), keyGetter As Func(Of TElement, Tuple(Of String, String)))
-      Dim existing As New HashSet(Of Tuple(Of String, String))(elements.Select(keyGetter))
-      For Each fromId As String In ids
-         For Each toId As String In ids
-            If Not existing.Contains(New Tuple(Of String, String)(fromId, toId)) Then elements.Add(constructor(parent, fromId, toId))
-         Next
-      Next
-   End Sub
 #End Region
 
 #Region "Link Name Conversion Functions Temp"
