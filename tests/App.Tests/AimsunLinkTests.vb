@@ -161,19 +161,19 @@ Public Class AimsunLinkTests
     End Sub
 
     ''' <summary>
-    ''' The import as the Tools menu runs it behind its licence check: the confirmation answered OK,
-    ''' and in the selection window the morning plan with every controller ("All").
+    ''' Runs an importer job as the Tools menu runs it behind its licence check: the confirmation
+    ''' answered OK, the question whether to import the timings Yes, and in the selection window the
+    ''' morning plan with every controller ("All").
     ''' </summary>
-    <Fact>
-    Public Sub TheImportBuildsADataFileFromTheSimulatorsSignals()
+    Private Function AnsweringTheImportWindows(Of T)(job As Func(Of T)) As T
         AppTestSetup.EnsureStarted()
         Dim old_port As Integer = AppGlobals.GlobalSettings.settings.Port_number
         AppGlobals.GlobalSettings.settings.Port_number = _port
         Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler answer.Tick, Sub()
                                     For Each form As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
-                                        If form.GetType().Name = "MessageBoxForm" AndAlso form.Text = "TRANSYT-Aimsun" Then
-                                            form.Controls.OfType(Of System.Windows.Forms.Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                        If form.GetType().Name = "MessageBoxForm" AndAlso {"TRANSYT-Aimsun", "Import Signal Timings"}.Contains(form.Text) Then
+                                            form.Controls.OfType(Of System.Windows.Forms.Button)().Single(Function(b) b.Text = "OK" OrElse b.Text = "Yes").PerformClick()
                                         ElseIf TypeOf form Is ns38.AimsunExperimentSelect Then
                                             DirectCast(form.Controls.Find("comboCycletimes", True).Single(), System.Windows.Forms.ComboBox).SelectedIndex = 1
                                             DirectCast(form.Controls.Find("btnOK", True).Single(), System.Windows.Forms.Button).PerformClick()
@@ -181,13 +181,20 @@ Public Class AimsunLinkTests
                                     Next
                                 End Sub
         answer.Start()
-        Dim dataFile As Global.TRANSYT.DataFileNS.DataFileTransyt
         Try
-            dataFile = ns38.AimsunImporter.Connect()
+            Return job()
         Finally
             answer.Dispose()
             AppGlobals.GlobalSettings.settings.Port_number = old_port
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The import (Tools > TRANSYT - Aimsun > Connect to Aimsun) builds the file from the signals.
+    ''' </summary>
+    <Fact>
+    Public Sub TheImportBuildsADataFileFromTheSimulatorsSignals()
+        Dim dataFile = AnsweringTheImportWindows(AddressOf ns38.AimsunImporter.Connect)
 
         Dim network = dataFile.TransytData.Network
         Assert.Equal(TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN, network.NetworkOptions.TrafficOptions.TrafficModel.Value)
@@ -218,6 +225,24 @@ Public Class AimsunLinkTests
             main.Close()
             dataFile.AimsunConnector.Disconnect()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The reconnect puts the file's own controller streams back, keeping what was set on them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheReconnectKeepsTheFilesControllerStreams()
+        Dim dataFile = AnsweringTheImportWindows(AddressOf ns38.AimsunImporter.Connect)
+        Dim highStreet = dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single(Function(s) s.UniqueID.Value = "101")
+        highStreet.Description.Value = "kept"
+        AnsweringTheImportWindows(Function()
+                                      ns38.AimsunImporter.ReconnectAimsun(dataFile)
+                                      Return True
+                                  End Function)
+        Assert.Same(highStreet, dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single(Function(s) s.UniqueID.Value = "101"))
+        Assert.Equal("kept", highStreet.Description.Value)
+        Assert.Equal(2, highStreet.Phases.Phases.Count)
+        dataFile.AimsunConnector.Disconnect()
     End Sub
 
 End Class

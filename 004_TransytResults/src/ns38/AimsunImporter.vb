@@ -94,7 +94,11 @@ Friend Class AimsunImporter
 
         ' Links and streams are rebuilt from Aimsun. On reconnect the old streams were collected
         ' into the dictionary beforehand so they can be matched by ID.
-        dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams.Clear()
+        ' The streams are taken out without being disposed (Clear disposes), so that a reconnect
+        ' can put the old ones back.
+        For Each crs In dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams.ToList()
+            DirectCast(dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams, Global.Core.UniqueIdCollection(Of TRANSYTData.ControllerStream)).Remove(crs)
+        Next
         dataFileTransyt.TransytData.Network.Links.Links.Clear()
 
         dataFileTransyt.TransytData.Network.NetworkOptions.OptimisationOptions.EnableOptimisation.Value = False
@@ -318,8 +322,11 @@ Friend Class AimsunImporter
                     dctPhases.Add(sp.UniqueID.Value, sp)
                 Next
                 ' Existing phases are indexed by ID and then removed. Only groups still present in
-                ' Aimsun are put back, and matching ones keep their other settings.
-                controllerStream.Phases.Phases.Clear()
+                ' Aimsun are put back, and matching ones keep their other settings (so they are
+                ' taken out without being disposed).
+                For Each sp In controllerStream.Phases.Phases.ToList()
+                    DirectCast(controllerStream.Phases.Phases, Global.Core.UniqueIdCollection(Of TRANSYTData.SignalPhase)).Remove(sp)
+                Next
 
                 For Each transyt_aimsun_signal_group As TRANSYT_Aimsun_SignalGroup In transyt_aimsun_node.signal_groups
                     Dim spID As String = transyt_aimsun_signal_group.id
