@@ -88,6 +88,14 @@ Public Class VissimLinkTests
         Dim connector As New VissimConnector
         connector.ConnectAndLoadNetwork(networkFile)
         connector.EnableDataCollection()
+        Import(dataFile, connector, New Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream))
+        Return dataFile
+    End Function
+
+    ''' <summary>
+    ''' The connected import into a file, given the file's streams to reuse (a reconnect's resync).
+    ''' </summary>
+    Private Shared Sub Import(dataFile As DataFileTransyt, connector As VissimConnector, existing As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream))
         Dim accept As New Timer With {.Interval = 100}
         AddHandler accept.Tick, Sub()
                                     For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -98,14 +106,13 @@ Public Class VissimLinkTests
         Try
             GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ImportVissim", BindingFlags.NonPublic Or BindingFlags.Static, Nothing,
                 {GetType(DataFileTransyt), GetType(VissimConnector), GetType(Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream)), GetType(Boolean)}, Nothing) _
-                .Invoke(Nothing, {dataFile, connector, New Dictionary(Of String, TRANSYTDataModel.TRANSYTData.ControllerStream), True})
+                .Invoke(Nothing, {dataFile, connector, existing, True})
         Catch ex As TargetInvocationException
             Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex.InnerException).Throw()
         Finally
             accept.Dispose()
         End Try
-        Return dataFile
-    End Function
+    End Sub
 
     ''' <summary>
     ''' The delay a fresh simulator measures on link 1 (signal group 1) from the signal file.
@@ -204,6 +211,22 @@ Public Class VissimLinkTests
             close.Dispose()
             main.Close()
         End Try
+        IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
+    End Sub
+
+    ''' <summary>
+    ''' A reconnect's resync puts the file's own controller streams back, keeping what was set on them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheResyncKeepsTheFilesControllerStreams()
+        Dim networkFile As String = CopySample()
+        Dim dataFile As DataFileTransyt = ImportSample(networkFile)
+        Dim stream = dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single()
+        stream.Description.Value = "kept"
+        Import(dataFile, dataFile.VissimConnector, dataFile.TransytData.Network.ControllerStreams.ControllerStreams.ToDictionary(Function(s) s.UniqueID.Value))
+        Assert.Same(stream, dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single())
+        Assert.Equal("kept", stream.Description.Value)
+        Assert.Equal(2, stream.Phases.Phases.Count)
         IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
     End Sub
 

@@ -185,7 +185,10 @@ Friend Class VissimImporter
             dataFile.Data.Mode.AdvancedMode.Value = True
 
             'Remove all controllers and links from previous import so they can be reimported with updated geometry
-            dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Clear()
+            ' (the streams without disposing them, as Clear would, so a resync can put them back)
+            For Each existingStream In dataFile.TransytData.Network.ControllerStreams.ControllerStreams.ToList()
+                DirectCast(dataFile.TransytData.Network.ControllerStreams.ControllerStreams, Global.Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.ControllerStream)).Remove(existingStream)
+            Next
 
             dataFile.TransytData.Network.Links.Links.Clear()
 
@@ -397,8 +400,10 @@ Friend Class VissimImporter
                 phasesExisting.Add(ph.UniqueID.Value, ph)
             Next
 
-            'Now remove all phases
-            cs.Phases.Phases.Clear()
+            'Now remove all phases (without disposing them, so the ones kept can be put back)
+            For Each ph In cs.Phases.Phases.ToList()
+                DirectCast(cs.Phases.Phases, Global.Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.SignalPhase)).Remove(ph)
+            Next
 
             For Each sigGroup In ctlr.SignalGroups.Values
                 Dim spId As String = XmlHelpers.UtilXmlIO.WriteInteger(sigGroup.Id)
