@@ -122,7 +122,7 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1',
             'StopWeighting': '100', 'DelayWeighting': '100', 'AssignmentDelayWeighting': '100',
             'VehicleFlowScalingFactor': '100', 'PedestrianFlowScalingFactor': '100', 'CruiseScalingFactor': '100',
-            'AllowOffsetOptimisation': 'true', 'AllowGreenSplitOptimisation': 'true'}
+            'AllowOffsetOptimisation': 'true', 'AllowGreenSplitOptimisation': 'true', 'TimeSegmentLength': '60', 'AutoLength': 'true'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 # Result lists (b:result, inherited by their items) and how the totals (ResultsCalculator through
