@@ -122,7 +122,7 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1',
             'StopWeighting': '100', 'DelayWeighting': '100', 'AssignmentDelayWeighting': '100',
             'VehicleFlowScalingFactor': '100', 'PedestrianFlowScalingFactor': '100', 'CruiseScalingFactor': '100',
-            'AllowOffsetOptimisation': 'true', 'AllowGreenSplitOptimisation': 'true',
+            'AllowOffsetOptimisation': 'true', 'AllowGreenSplitOptimisation': 'true', 'TimeSegmentLength': '60', 'AutoLength': 'true',
             # the summary results table shows the run's main figures until the user picks others
             'SummaryResultsShowCycleTime': 'true', 'SummaryResultsShowPI': 'true', 'SummaryResultsShowTotalDelay': 'true',
             'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true'}
