@@ -209,11 +209,8 @@ Public Class AimsunLinkTests
 
         ' The settings window (Tools > TRANSYT - Aimsun > Show Aimsun Dialog) opens on the file
         ' with a tab per result group, and its Discover button counts the simulator's results.
-        App.Startup.AppState.settings.ShowWelcomeScreen = False
-        App.Startup.AppState.settings.UsageTrackingRunCount = -1
-        Dim main As New TRANSYT_GUI.Forms.frmTRANSYT()
         App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(dataFile, True)
-        main.Show()
+        AppTestSetup.MainWindow()
         Try
             Dim settings As New ns38.AIMSUN_settings(dataFile)
             settings.Show()
@@ -222,7 +219,6 @@ Public Class AimsunLinkTests
             Assert.Equal(5, tabs.TabPages.Count)
             Assert.EndsWith("/2)", tabs.TabPages("ANetworkResults").Text)
         Finally
-            main.Close()
             dataFile.AimsunConnector.Disconnect()
         End Try
     End Sub

@@ -13,20 +13,13 @@ Public Class LibraryFileTests
 
         ' File > Save As Library File in the main window (a user who has run the program before):
         ' the picture is made, and the save that follows is refused in demo mode.
-        Global.App.Startup.AppState.settings.ShowWelcomeScreen = False
-        Global.App.Startup.AppState.settings.UsageTrackingRunCount = -1
-        Dim mainWindow As New TRANSYT_GUI.Forms.frmTRANSYT()
-        Try
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
-            mainWindow.Show()
-            System.Windows.Forms.Application.DoEvents()
-            FileImportTests.WithoutDialogues(Function()
-                                                 mainWindow.mnuSaveTemplate.PerformClick()
-                                                 Return True
-                                             End Function)
-        Finally
-            mainWindow.Close()
-        End Try
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = AppTestSetup.MainWindow()
+        System.Windows.Forms.Application.DoEvents()
+        FileImportTests.WithoutDialogues(Function()
+                                             mainWindow.mnuSaveTemplate.PerformClick()
+                                             Return True
+                                         End Function)
         ' The diagram on a 700 x 600 canvas.
         Dim image As Drawing.Bitmap = Global.App.FileLoading.FileIo.LoadBitmap(file.Data.FileDescription.TemplateImage.Value)
         Assert.Equal(New Drawing.Size(700, 600), image.Size)
