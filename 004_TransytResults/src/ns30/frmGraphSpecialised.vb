@@ -134,7 +134,8 @@ Friend MustInherit Class frmGraphSpecialised
     End Function
 
     ''' <summary>
-    ''' Follows the selection to a link or traffic stream; with none selected yet, the first link.
+    ''' Follows the selection to a link or traffic stream; with none selected yet, the first link, or
+    ''' the first traffic stream of a network without links.
     ''' </summary>
     Private Sub UpdateSelection()
         For Each item As ActiveDataNavigation.ActiveElement In dataFile.SelectedItems.ActiveDataItems
@@ -145,6 +146,7 @@ Friend MustInherit Class frmGraphSpecialised
             End If
         Next
         If _element Is Nothing Then _element = TransytFile.TransytData.Network.Links.Links.FirstOrDefault()
+        If _element Is Nothing Then _element = TransytFile.TransytData.Network.GetAllTrafficStreams().FirstOrDefault()
     End Sub
 
     Protected Overrides Sub OnActiveItemsChanged(ByVal obj As Object)
