@@ -47,4 +47,19 @@ Public Class ReportTests
         End Using
     End Sub
 
+    <Fact> Public Sub ReportViewerSavesTheGeneratedReportAsPdf()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        file.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
+        Dim pdf As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportTests" & Guid.NewGuid().ToString("N") & ".pdf")
+
+        Using viewer As New ns42.frmReportViewer(file)
+            viewer.GenerateReport(False)
+            Assert.True(IO.File.Exists(viewer.ReportPath))
+            viewer.SavePdf(pdf)
+        End Using
+
+        Dim bytes As Byte() = IO.File.ReadAllBytes(pdf)
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(bytes, 0, 4))
+    End Sub
+
 End Class

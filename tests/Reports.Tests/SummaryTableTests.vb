@@ -2,16 +2,18 @@ Imports TRANSYT.DataFileNS
 
 Public Class SummaryTableTests
 
-    <Fact> Public Sub SummaryTableShowsTheNetworksHighestDegreeOfSaturationAndItsStream()
+    ''' <summary>
+    ''' The summary results window's table (its collation switches the file's sets, which refreshes
+    ''' the window itself) holds the network's highest degree of saturation and its stream.
+    ''' </summary>
+    <Fact> Public Sub SummaryWindowShowsTheNetworksHighestDegreeOfSaturationAndItsStream()
         Dim file As DataFileTransyt = RunNetwork.Load()
-        file.TransytData.Options.SummaryResults.SummaryResultsShowHighestDOS.Value = True
         Dim results = file.TransytData.Network.NetworkResultss(1)
 
-        Dim settings As New SummaryTables.SummaryTableSettings(file, False, False, Drawing.Color.White)
-        Dim html As String = New SummaryResultsTables.TransytSummaryResultsTable().RenderHtml(file, settings, False, New ProgressReporting.ProgressReporter(Nothing, 1))
-
-        Assert.Contains(String.Format("{0}% ", Math.Round(results.HighestDOS.Value, 0)), html)
-        Assert.Contains(results.LTSWithHighestDOS.Value, html)
+        Using window As New ns28.frmSummaryResultsAPP(file)
+            Assert.Contains(String.Format("{0}% ", Math.Round(results.HighestDOS.Value, 0)), window.Html)
+            Assert.Contains(results.LTSWithHighestDOS.Value, window.Html)
+        End Using
     End Sub
 
 End Class
