@@ -121,9 +121,7 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1',
             # the summary results table shows the run's main figures until the user picks others
             'SummaryResultsShowCycleTime': 'true', 'SummaryResultsShowPI': 'true', 'SummaryResultsShowTotalDelay': 'true',
-            'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true',
-            # the event log records the file's events until the user stops it (or the log is full)
-            'LogEvents': 'true'}
+            'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 
