@@ -147,13 +147,34 @@ Public Class Dockable_Form
     End Sub
 
     ''' <summary>
+    ''' Likewise Mono keeps the former MDI parent's size and position handlers, which fail when
+    ''' clearing MdiParent gives the window back its own border, size and place (the diagram's options
+    ''' and flythrough windows).
+    ''' </summary>
+    Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+        Try
+            MyBase.OnSizeChanged(e)
+        Catch ex As NullReferenceException When Me.MdiParent Is Nothing
+        End Try
+    End Sub
+
+    Protected Overrides Sub OnLocationChanged(ByVal e As EventArgs)
+        Try
+            MyBase.OnLocationChanged(e)
+        Catch ex As NullReferenceException When Me.MdiParent Is Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Mono's handling of an MDI child being shown or hidden fails once the main window holding it
-    ''' is being disposed (as on exit); the window is hidden all the same.
+    ''' is being disposed (as on exit); the window is hidden all the same. A window that was an MDI
+    ''' child keeps the former parent's handler, which fails to activate it there; it shows on its own.
     ''' </summary>
     Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
         Try
             MyBase.OnVisibleChanged(e)
         Catch ex As NullReferenceException When Me.MdiParent IsNot Nothing AndAlso Me.MdiParent.Disposing
+        Catch ex As InvalidCastException When Me.MdiParent Is Nothing
         End Try
     End Sub
 
