@@ -55,7 +55,7 @@ Public Class NetconBackground
         _End = New Framework.DataModel.Types.MetaVector(Me, "End")
         _width = New DataTypes.DoubleField(Me, "width")
         _height = New DataTypes.DoubleField(Me, "height")
-        _BackgroundColour = New DataTypes.ColourDataItem(Me, "BackgroundColour")
+        _BackgroundColour = New DataTypes.ColourDataItem(Me, "Background_Colour")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Index)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Description)
@@ -90,7 +90,7 @@ Public Class NetconBackground
     Private Function Leaves() As Core.IXmlTextSerializable()
         Return New Core.IXmlTextSerializable() {_Index, _Description, _Image, _Start, _End, _width, _height, _BackgroundColour}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"@Index", "Description", "Image", "Start", "End", "width", "height", "BackgroundColour"}
+    Private Shared ReadOnly LeafNames As String() = {"@Index", "Description", "Image", "Start", "End", "width", "height", "Background_Colour"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged
