@@ -19,6 +19,29 @@ Public Class GraphTests
         Next
     End Sub
 
+    <Fact> Public Sub SpatialGraphSeriesComeFromTheRunsCells()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        Dim model As NetworkModel.SignalizedNetwork = file(1).InputData.networks.First()
+        Dim approach As NetworkModel.Approach = model.links.Values.First()
+        Dim timesteps = file(1)(approach).Results.timesteps
+        Dim highest As Double = Math.Max(1, timesteps.Max(Function(s) s.Cells.Max(Function(c) c.Flow.hour)))
+
+        Dim graphs = App.Graphs.SpatialGraphBuilder.BuildSpatialGraph(file, model, frmGraphSpatial.GEnum0.flow_At_End, TRANSYT.Utilities.App_Options_TRANSYT.EnumSpatialGraphUnits.Distance, 0, 1, approach)
+
+        ' One segment per cell and timestep; each step's cell 0 is drawn highest.
+        Dim byStep = graphs(0).Items.GroupBy(Function(p) p.X1).ToList()
+        Assert.Equal(model.TimeSteps, byStep.Count)
+        Assert.True(timesteps(0).Cells.Length > 1)
+        For n As Integer = 0 To model.TimeSteps - 1
+            Dim segments = byStep(n).OrderByDescending(Function(p) p.Y1).ToList()
+            Assert.Equal(timesteps(n).Cells.Length, segments.Count)
+            For d As Integer = 0 To segments.Count - 1
+                Assert.Equal(timesteps(n).Cells(d).Flow.hour * 255 / highest, segments(d).Colour.AlphaGdi, 6)
+            Next
+        Next
+        Assert.True(timesteps.Any(Function(s) s.Cells.Any(Function(c) c.Flow.hour > 0)))
+    End Sub
+
     <Fact> Public Sub PIOffsetSweepCoversTheCycleAndPutsTheTimingsBack()
         Dim file As DataFileTransyt = RunNetwork.Load()
         Dim network = file(1)

@@ -522,9 +522,19 @@ Namespace App.Links
 
         ''' <summary>
         ''' Every measure is worked out when the results are built, so the links built after them
-        ''' can read them; nothing is left to do here.
+        ''' can read them. This runs once every link's results are built: the cells along each
+        ''' platoon dispersion link come from its upstream links' dispersed out-flows.
         ''' </summary>
         Public Sub SetResults(ByVal simulator As NetworkSimulator, ByVal warmUp As Boolean) Implements IStoplineDetailedResults.SetResults
+            For Each approach As Approach In _inputData.Links
+                Dim linkResults As IStoplineResults = simulator.Links(approach).Results
+                If TypeOf linkResults Is LinkQueueResults Then
+                    Dim cells As List(Of List(Of SourceStoplineTimestep)) = GapAnalysis.FlowDistributor.BuildTimestepGrid(simulator, linkResults, warmUp)
+                    For timestep As Integer = 0 To cells.Count - 1
+                        DirectCast(linkResults.timesteps(timestep), LinkTimestep).SetCells(cells(timestep).ToArray())
+                    Next
+                End If
+            Next
         End Sub
 
         Public Overridable Sub Dispose() Implements IStoplineDetailedResults.Dispose
