@@ -420,6 +420,28 @@ Class TransytFlowRecalculator
       End If
    End Sub
 
+   ''' <summary>
+   ''' Before the recalculation, every list of time segment items (flows, results) holds one item
+   ''' for each time segment of the network, and the summary (0) when there are several.
+   ''' </summary>
+   Public Overrides Sub PreUpdate(dataFile As DataFile, ByRef changesMade As Boolean)
+      SyncTimeSegmentItems(dataFile.Data, dataFile.TimeSegmentManager.NumberOfTimeSegments)
+   End Sub
+
+   Private Shared Sub SyncTimeSegmentItems(modelObject As Core.IModelObject, numberOfTimeSegments As Integer)
+      Dim itemTypes As New List(Of Type)
+      For Each child As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(modelObject)
+         If Not TypeOf child Is Core.ITimeSegmentItem Then
+            SyncTimeSegmentItems(child, numberOfTimeSegments)
+         ElseIf Not itemTypes.Contains(child.GetType()) Then
+            itemTypes.Add(child.GetType())
+         End If
+      Next
+      For Each itemType As Type In itemTypes
+         GetType(Animation2.TimeSegmentAligner).GetMethod("SyncTimeSegmentItems").MakeGenericMethod(itemType).Invoke(Nothing, New Object() {modelObject, numberOfTimeSegments, True, False})
+      Next
+   End Sub
+
    Protected Overrides Sub AfterSetUpdates(dataFile As DataFile)
       ' The name is stored in upper case on every update. A Nothing value makes ToUpper throw
       ' NullReferenceException.
