@@ -136,4 +136,41 @@ Public Class DataFileTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' More time segments in the network: the refresh gives each stream and OD flow its entries for
+    ''' the new segments, and switching segment (as the main window's selection does) shows that
+    ''' segment's values.
+    ''' </summary>
+    <Fact>
+    Public Sub RaisingTheSegmentCountGivesEachSegmentItsEntriesAndSwitchingShowsItsValues()
+        Dim file As New DataFileTransyt(True)
+        Dim network As TRANSYTDataModel.TRANSYTData.Network = file.TransytData.Network
+        network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 3
+        file.RaiseRefresh(True, Nothing)
+
+        Assert.Equal(3, file.TimeSegmentManager.NumberOfTimeSegments)
+        Dim element As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement = network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements.First()
+        For Each segment As Integer In {0, 1, 2, 3}
+            Assert.NotNull(element.FlowsAndResultss(segment))
+            For Each stream As TRANSYTDataModel.TRANSYTData.TrafficStream In network.GetAllTrafficStreams()
+                Assert.NotNull(stream.Flowss(segment))
+                Assert.NotNull(stream.Resultss(segment))
+            Next
+        Next
+
+        element.FlowsAndResultss(2).BusFlow.Value = New ns179.FlowValue(120, Cpdm.Units.Kind.Hours)
+        Dim flows As New TRANSYT.Utilities.MatrixResultantFlowsHelper(file)
+        file.TimeSegmentManager.SetCurrentTimeSegment(2)
+        file.RaiseRefresh(True, Nothing)
+        Assert.Equal(120.0, flows.GetBusFlow(element).Value)
+        file.TimeSegmentManager.SetCurrentTimeSegment(1)
+        file.RaiseRefresh(True, Nothing)
+        Assert.NotEqual(120.0, flows.GetBusFlow(element).Value)
+
+        ' Back to one segment: the entries of the others go.
+        network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 1
+        file.RaiseRefresh(True, Nothing)
+        Assert.Equal(1, element.FlowsAndResultss.Count())
+    End Sub
+
 End Class
