@@ -119,10 +119,13 @@ Class TransytFlowRecalculator
       ' OD and assignment results are gathered into one list so both matrix kinds share the same
       ' unit conversion below.
       Dim iMatrices As List(Of IFlowAndResult2) = New List(Of IFlowAndResult2)
+      ' Each flow holds one normal flow per traffic type.
+      Dim trafficTypes As List(Of String) = PCUs.Keys.Select(Function(index) CStr(index)).ToList()
 
       For Each m As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
          For Each f As ODMatrixFlowMatrixFlowelement In m.FlowMatrix.Flowelements
             For Each fr As FlowsAndResults2 In f.FlowsAndResultss
+               Global.Utilities.SimpleListSynchronizer(Of FlowsAndResults2, ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows).SynchronizeStrings(trafficTypes, fr, fr.NormalFlowss, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsKeyGetter)
                iMatrices.Add(fr)
             Next
          Next
@@ -131,6 +134,7 @@ Class TransytFlowRecalculator
       For Each m As AssignmentMatrix In dataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
          For Each f As FlowElement In m.FlowMatrix.Flowelements
             For Each fr As AssignmentFlowResult In f.FlowsAndResultss
+               Global.Utilities.SimpleListSynchronizer(Of AssignmentFlowResult, AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows).SynchronizeStrings(trafficTypes, fr, fr.NormalFlowss, AddressOf AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsKeyGetter)
                iMatrices.Add(fr)
             Next
          Next
