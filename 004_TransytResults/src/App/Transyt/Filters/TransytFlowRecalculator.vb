@@ -119,10 +119,13 @@ Class TransytFlowRecalculator
       ' OD and assignment results are gathered into one list so both matrix kinds share the same
       ' unit conversion below.
       Dim iMatrices As List(Of IFlowAndResult2) = New List(Of IFlowAndResult2)
+      ' Each flow holds one normal flow per traffic type.
+      Dim trafficTypes As List(Of String) = PCUs.Keys.Select(Function(index) CStr(index)).ToList()
 
       For Each m As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
          For Each f As ODMatrixFlowMatrixFlowelement In m.FlowMatrix.Flowelements
             For Each fr As FlowsAndResults2 In f.FlowsAndResultss
+               Global.Utilities.SimpleListSynchronizer(Of FlowsAndResults2, ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows).SynchronizeStrings(trafficTypes, fr, fr.NormalFlowss, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor, AddressOf ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsKeyGetter)
                iMatrices.Add(fr)
             Next
          Next
@@ -131,6 +134,7 @@ Class TransytFlowRecalculator
       For Each m As AssignmentMatrix In dataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
          For Each f As FlowElement In m.FlowMatrix.Flowelements
             For Each fr As AssignmentFlowResult In f.FlowsAndResultss
+               Global.Utilities.SimpleListSynchronizer(Of AssignmentFlowResult, AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows).SynchronizeStrings(trafficTypes, fr, fr.NormalFlowss, AddressOf AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlowsKeyGetter)
                iMatrices.Add(fr)
             Next
          Next
@@ -418,6 +422,28 @@ Class TransytFlowRecalculator
             AppState.StatusManager.ShowStatus(Translator.Translate("Ready"), False)
          End If
       End If
+   End Sub
+
+   ''' <summary>
+   ''' Before the recalculation, every list of time segment items (flows, results) holds one item
+   ''' for each time segment of the network, and the summary (0) when there are several.
+   ''' </summary>
+   Public Overrides Sub PreUpdate(dataFile As DataFile, ByRef changesMade As Boolean)
+      SyncTimeSegmentItems(dataFile.Data, dataFile.TimeSegmentManager.NumberOfTimeSegments)
+   End Sub
+
+   Private Shared Sub SyncTimeSegmentItems(modelObject As Core.IModelObject, numberOfTimeSegments As Integer)
+      Dim itemTypes As New List(Of Type)
+      For Each child As Core.IModelObject In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildObjects(modelObject)
+         If Not TypeOf child Is Core.ITimeSegmentItem Then
+            SyncTimeSegmentItems(child, numberOfTimeSegments)
+         ElseIf Not itemTypes.Contains(child.GetType()) Then
+            itemTypes.Add(child.GetType())
+         End If
+      Next
+      For Each itemType As Type In itemTypes
+         GetType(Animation2.TimeSegmentAligner).GetMethod("SyncTimeSegmentItems").MakeGenericMethod(itemType).Invoke(Nothing, New Object() {modelObject, numberOfTimeSegments, True, False})
+      Next
    End Sub
 
    Protected Overrides Sub AfterSetUpdates(dataFile As DataFile)
