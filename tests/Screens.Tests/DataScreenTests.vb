@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
@@ -107,9 +108,45 @@ Public Class DataScreenTests
     ''' <summary>Pastes text into a grid cell, at the column with the heading and the row.</summary>
     Private Shared Sub PasteInto(ByVal grid As FrameworkGui.Controls.DataGrid.DataGrid, ByVal heading As String, ByVal row As Integer, ByVal text As String)
         Dim view As DataGridView = grid.Controls.OfType(Of DataGridView)().Single()
-        Dim column As Integer = view.Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.HeaderText = heading).Index
+        ' The grid shows a new state on its refresh timer's tick.
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        While view.Columns.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
+            Application.DoEvents()
+        End While
+        Dim headings As List(Of String) = view.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) c.HeaderText).ToList()
+        Assert.True(headings.Contains(heading), heading & " not in " & String.Join("|", headings) & " rows " & view.Rows.Count)
+        Dim column As Integer = headings.IndexOf(heading)
         grid.PasteFromText(text, True, column, row)
     End Sub
+
+    ''' <summary>A left-button release on a main window toolbar button, as the mouse gives it.</summary>
+    Private Sub LeftClick(ByVal itemName As String)
+        Dim item As ToolStripItem = MainItem(itemName)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)
+        GetType(ToolStripItem).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, {args})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The intergreen from one phase to another in the first controller stream.</summary>
+    Private Function Intergreen(ByVal fromPhase As String, ByVal toPhase As String) As IGelement
+        Return _network.ControllerStreams.ControllerStreams.First().IntergreenMatrix.IGelements.Single(Function(element) element.FromPhase.Value = fromPhase AndAlso element.ToPhase.Value = toPhase)
+    End Function
+
+    ''' <summary>The first controller stream, made the file's selected item.</summary>
+    Private Function SelectFirstControllerStream() As ControllerStream
+        Dim controllerStream As ControllerStream = _network.ControllerStreams.ControllerStreams.First()
+        _file.SelectedItems.SetActiveDataNode(Nothing, controllerStream)
+        Application.DoEvents()
+        Return controllerStream
+    End Function
+
+    ''' <summary>The first traffic stream, made the file's selected item.</summary>
+    Private Function SelectFirstStream() As TrafficStream
+        Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+        _file.SelectedItems.SetActiveDataNode(Nothing, stream)
+        Application.DoEvents()
+        Return stream
+    End Function
 
 #End Region
 
@@ -129,7 +166,7 @@ Public Class DataScreenTests
 
     <Fact>
     Public Sub LinkData()
-        Dim link As Link = _network.Links.Links.Single()
+        Dim link As Link = _network.Links.Links.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, link)
         Dim screen As ns32.frmLinkData = Open(Of ns32.frmLinkData)("cmdLinksData")
         TypeInto(screen, "LIST:LINK/Name", "Station Rd")
@@ -138,7 +175,7 @@ Public Class DataScreenTests
 
     <Fact>
     Public Sub PedestrianData()
-        Dim crossing As PedestrianCrossing = _network.PedestrianCrossings.PedestrianCrossings.Single()
+        Dim crossing As PedestrianCrossing = _network.PedestrianCrossings.PedestrianCrossings.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, crossing)
         Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
         TypeInto(screen, "LIST:LINK/Name", "School crossing")
@@ -158,7 +195,7 @@ Public Class DataScreenTests
     Public Sub OdMatrixData()
         Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
         TypeInto(screen, "LIST:ODMATRIX/Name", "Morning peak")
-        Assert.Equal("Morning peak", _network.ODMatrices.ODMatrixs.Single().Name.Value)
+        Assert.Contains(_network.ODMatrices.ODMatrixs, Function(matrix) matrix.Name.Value = "Morning peak")
     End Sub
 
     <Fact>
@@ -168,6 +205,117 @@ Public Class DataScreenTests
         Dim before As Boolean = _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value
         enable._check.Checked = Not enable._check.Checked
         Assert.NotEqual(before, _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value)
+    End Sub
+
+    <Fact>
+    Public Sub IntergreenMatrix()
+        SelectFirstControllerStream()
+        Dim screen As ns28.frmIntergreenMatrix = Open(Of ns28.frmIntergreenMatrix)("cmdIntergreenMatrix")
+        Dim row As Integer = _network.ControllerStreams.ControllerStreams.First().IntergreenMatrix.IGelements.IndexOf(Intergreen("A", "B"))
+        PasteInto(screen.dgvMatrix, Intergreen("A", "B").Value.Schema.DisplayName, row, "7")
+        Assert.Equal(7, CInt(Intergreen("A", "B").Value.Value))
+    End Sub
+
+    <Fact>
+    Public Sub PhaseTimingsAndStageSequenceDiagramsShowTheControllerStream()
+        ' Both diagrams only draw: they have no field to edit.
+        Dim name As String = SelectFirstControllerStream().Name.Value
+        Assert.Contains(name, Open(Of ns37.frmPhaseTimingsDiagram)("cmdPhaseTimings").Text)
+        Assert.Contains(name, Open(Of TRANSYT_GUI.Forms.StageSequenceDiagram.frmStageSequenceDiagram)("cmdStageSequence").Text)
+    End Sub
+
+    <Fact>
+    Public Sub DataEditor()
+        Dim stream As TrafficStream = SelectFirstStream()
+        LeftClick("cmdDataEditor")
+        TypeInto(FieldOf(OpenWindow(Of ns35.frmDataEditor)(), stream.Description), "Bus gate")
+        Assert.Equal("Bus gate", stream.Description.Value)
+    End Sub
+
+    <Fact>
+    Public Sub DataOutlineSelectsTheItemTheEditorShows()
+        Dim outline As ns35.frmDataOutline = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_file).windows.OfType(Of ns35.frmDataOutline)().LastOrDefault()
+        If outline Is Nothing Then outline = Open(Of ns35.frmDataOutline)("cmdDataOutline")
+        LeftClick("cmdDataEditor")
+        Dim controllerStream As ControllerStream = _network.ControllerStreams.ControllerStreams.First()
+        outline.tvMain.SelectedNode = FindNode(outline.tvMain.Nodes, controllerStream)
+        Application.DoEvents()
+        TypeInto(FieldOf(OpenWindow(Of ns35.frmDataEditor)(), controllerStream.Description), "Outline edit")
+        Assert.Equal("Outline edit", controllerStream.Description.Value)
+    End Sub
+
+    ''' <summary>The outline node of the item, opening branches down to it.</summary>
+    Private Shared Function FindNode(ByVal nodes As TreeNodeCollection, ByVal item As Object) As TreeNode
+        For Each node As TreeNode In nodes
+            If node.Tag Is item Then Return node
+            If node.Level >= 3 Then Continue For
+            node.Expand()
+            Dim found As TreeNode = FindNode(node.Nodes, item)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub DataGrid()
+        Dim stream As TrafficStream = SelectFirstStream()
+        LeftClick("cmdDataGrid")
+        Dim grid As FrameworkGui.Forms.DataGrid.frmDataGrid = OpenWindow(Of FrameworkGui.Forms.DataGrid.frmDataGrid)()
+        PasteInto(grid._dataGrid, stream.Description.Schema.DisplayName, 0, "Grid edit")
+        Assert.Contains(_network.GetAllTrafficStreams(), Function(anyStream) anyStream.Description.Value = "Grid edit")
+    End Sub
+
+    <Fact>
+    Public Sub DataFieldFinderOpensTheFoundFieldInTheEditor()
+        Dim finder As ns40.frmDataFieldFinder = Open(Of ns40.frmDataFieldFinder)("mnuHelpDataFieldFinder")
+        finder.txtSearch.Text = "Title"
+        finder.lstResults.SelectedIndex = 0
+        GetType(System.Windows.Forms.Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(finder.lstResults, {EventArgs.Empty})
+        Application.DoEvents()
+        TypeInto(FieldOf(OpenWindow(Of ns35.frmDataEditor)(), _file.TransytData.FileDescription.Title), "Found")
+        Assert.Equal("Found", _file.TransytData.FileDescription.Title.Value)
+    End Sub
+
+    <Fact>
+    Public Sub TaskListShowsAValueOutOfRange()
+        _network.NetworkOptions.NetworkTimings.ModelledTimePeriod.Value = 2000
+        Try
+            Dim tasks As Tasks2.frmTaskList = Open(Of Tasks2.frmTaskList)("cmdTaskList")
+            tasks.btnValidate.PerformClick()
+            Assert.Contains(tasks.lstIssues.Items.Cast(Of ListViewItem)(), Function(row) row.SubItems(3).Text.Contains("2000"))
+        Finally
+            _network.NetworkOptions.NetworkTimings.ModelledTimePeriod.Value = 60
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MirrorFileSwapsTheDrivingSide()
+        Dim side = _file.TransytData.FileDescription.DrivingSide.Value
+        Dim bend As String = _network.Arms.Arms.First().Netcon.Bends.Bends(0).Position.Value.ToString()
+        MainItem("mnuMirrorFile").PerformClick()
+        Assert.NotEqual(side, _file.TransytData.FileDescription.DrivingSide.Value)
+        Assert.NotEqual(bend, _network.Arms.Arms.First().Netcon.Bends.Bends(0).Position.Value.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub MergeFileAddsTheOtherFilesArms()
+        ' The menu refuses in demo mode; the merge window is used as the menu opens it, with the
+        ' file its template dialogue would read already read.
+        Dim arms As Integer = _network.Arms.Arms.Count
+        Dim merge As New TRANSYT_GUI.Forms.frmFileMerge(_file)
+        merge.MdiParent = Nothing
+        GetType(TRANSYT_GUI.Forms.frmFileMerge).GetField("_transytDataFile", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(merge, New DataFileTransyt(True))
+        For Each prefix As TextBox In {merge.txtControllerPrefix, merge.txtTrafficnodePrefix, merge.txtLinkPrefix, merge.txtArmPrefix, merge.txtRoutePrefix, merge.txtOdmatrixPrefix, merge.txtWamatrixPrefix, merge.txtCrossingPrefix, merge.txtTjunctionPrefix, merge.txtRoundaboutPrefix, merge.txtCrossroadPrefix}
+            prefix.Text = "M"
+        Next
+        ' The window is not shown (showing it asks for the file), so its button is pressed as a click does.
+        ' It ends with a message, which is answered.
+        Using answer As New Timer() With {.Interval = 200}
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(form) form.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(box) box.Close())
+            answer.Start()
+            GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(merge.cmdOK, {EventArgs.Empty})
+        End Using
+        Assert.Equal(2 * arms, _network.Arms.Arms.Count)
     End Sub
 
 End Class

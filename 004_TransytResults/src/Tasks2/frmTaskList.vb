@@ -59,7 +59,7 @@ Partial Public Class frmTaskList
     End Sub
 
     Private Sub OnValidateClick(ByVal sender As Object, ByVal e As EventArgs) Handles btnValidate.Click
-        dataFile.Validator.Run(False)
+        dataFile.Validator.Revalidate(False, Nothing)
         LoadIssues()
     End Sub
 

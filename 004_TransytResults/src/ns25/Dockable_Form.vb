@@ -147,6 +147,18 @@ Public Class Dockable_Form
     End Sub
 
     ''' <summary>
+    ''' Mono's size handler of a form's former MDI parent stays after MdiParent is set to Nothing
+    ''' (as the merge window is, to open as a dialogue) and fails on the missing parent; the size
+    ''' is set all the same.
+    ''' </summary>
+    Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+        Try
+            MyBase.OnSizeChanged(e)
+        Catch ex As NullReferenceException When Me.MdiParent Is Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Mono's handling of an MDI child being shown or hidden fails once the main window holding it
     ''' is being disposed (as on exit); the window is hidden all the same.
     ''' </summary>
