@@ -318,4 +318,32 @@ Public Class DataScreenTests
         Assert.Equal(2 * arms, _network.Arms.Arms.Count)
     End Sub
 
+    <Fact>
+    Public Sub OdMatrixAssignsFlowsFromTheLocalMatrixToItsPaths()
+        Dim matrix As ODMatrix = _network.ODMatrices.ODMatrixs.First()
+        _file.SelectedItems.SetActiveDataNode(Nothing, matrix)
+        matrix.AllocationMode.Value = MetaEnumerationODMatrixallocationmode.MetaEnumODMatrixallocationmode.UserEquilibrium
+        For Each element As ODMatrixFlowMatrixFlowelement In matrix.FlowMatrix.Flowelements
+            If element.FromLocation.Value <> element.ToLocation.Value Then element.FlowsAndResultss(1).NormalFlow.Value = New ns179.FlowValue(300, Cpdm.Units.Kind.Hours)
+        Next
+        Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
+        ' In demo mode the file's refresh at the end randomises path flows; the costs the assignment
+        ' writes with the flows onto each path stay.
+        For Each path As ODMatrixPathsPath In matrix.Paths.Paths
+            path.FlowsAndResultss(1).NormalCalculatedCost.Value = 0
+        Next
+        Dim messages As New List(Of String)
+        Using answer As New Timer() With {.Interval = 200}
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(form) form.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(box)
+                                                                                                                                                                    messages.Add(String.Join(" ", box.Controls.Cast(Of System.Windows.Forms.Control)().Select(Function(c) c.Text)))
+                                                                                                                                                                    box.Close()
+                                                                                                                                                                End Sub)
+            answer.Start()
+            GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen.UECalculate, {EventArgs.Empty})
+        End Using
+        Assert.Empty(messages)
+        Assert.Equal({"1>2", "2>1"}, matrix.Paths.Paths.Select(Function(path) path.FromLocation.Value & ">" & path.ToLocation.Value).OrderBy(Function(pair) pair))
+        Assert.All(matrix.Paths.Paths, Sub(path) Assert.True(path.FlowsAndResultss(1).NormalCalculatedCost.Value > 0))
+    End Sub
+
 End Class

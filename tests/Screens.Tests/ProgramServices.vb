@@ -1,3 +1,6 @@
+' The program's services and its settings file are shared, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The registrations of App.Startup.StartupRunner.RunStartup, and the steps after them, made once
 ''' per test run without its dialogues (missing-file check, demo prompt, about box). The licences
