@@ -346,4 +346,15 @@ Public Class DataScreenTests
         Assert.All(matrix.Paths.Paths, Sub(path) Assert.True(path.FlowsAndResultss(1).NormalCalculatedCost.Value > 0))
     End Sub
 
+    <Fact>
+    Public Sub LinkTimingsGrid()
+        ' Nothing in the main window opens this grid; it is opened as the main window opens the
+        ' other controller stream screens.
+        ' Green starts are typed in only while the stream's timings are phase based.
+        SelectFirstControllerStream().Advanced.SignalsManipulationMode.Value = BendContracts.ManipulationMode.ManipulationModeValue.PhaseBased
+        Dim screen = CType(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(_file, GetType(ns37.frmLinkTimingsGrid), True, True, True), ns37.frmLinkTimingsGrid)
+        PasteInto(screen.dgvTimings, "StartTime", 0, "11")
+        Assert.Contains(_network.ControllerStreams.ControllerStreams.First().getGreenPeriodsObj(), Function(period) period.StartTime.Value = 11)
+    End Sub
+
 End Class
