@@ -118,7 +118,7 @@ def leaf_type(typename, ctx):
 # Numbers without a default start at 1 (SchemaNodeHelper); these start elsewhere (weightings and
 # scaling factors are percentages).
 DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRunsCount': '0', 'UseSequence': '1', 'GeneratePDMProfileData': 'true', 'AutoCalculate': 'true',
-            'AutoCycleTime': 'true', 'ModelledTimePeriod': '60', 'MaximumGreen': '999',
+            'AutoCycleTime': 'true', 'SortingDirection': 'Ascending', 'ModelledTimePeriod': '60', 'MaximumGreen': '999',
             'IsSignalControlled': 'true', 'HasRestrictedFlow': 'true', 'ControllerStream': '1',
             'StopWeighting': '100', 'DelayWeighting': '100', 'AssignmentDelayWeighting': '100',
             'VehicleFlowScalingFactor': '100', 'PedestrianFlowScalingFactor': '100', 'CruiseScalingFactor': '100',
@@ -305,6 +305,8 @@ for full, entry in complex_types.items():
     for e in entry['elements']:
         if e['kind'] == 'leaf' and e['name'] in DEFAULTS:
             e['extra']['b:default'] = DEFAULTS[e['name']]
+            if 'default' in e['extra']:
+                e['extra']['default'] = DEFAULTS[e['name']]
         if e['kind'] == 'leaf' and e['name'] in MAXIMA:
             e['extra']['b:max'] = MAXIMA[e['name']]
         if e['kind'] == 'list' and e['name'] in RESULT_LISTS:
