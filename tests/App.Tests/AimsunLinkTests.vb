@@ -4,6 +4,10 @@ Imports System.Threading
 Imports Aimsun.Session
 Imports GARMEVEL
 
+' The simulator stand-in saves its port into the settings file that the program's settings also
+' save into (one per test assembly), so the test classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' 004's simulator link end to end: its AimsunController connects over loopback to the simulator
 ''' stand-in (stubs/AimsunHost), whose plug-in runs on a thread of its own and is pumped there as the
@@ -166,7 +170,7 @@ Public Class AimsunLinkTests
     ''' morning plan with every controller ("All").
     ''' </summary>
     Private Function AnsweringTheImportWindows(Of T)(job As Func(Of T)) As T
-        AppTestSetup.EnsureStarted()
+        ProgramServices.Start()
         Dim old_port As Integer = AppGlobals.GlobalSettings.settings.Port_number
         AppGlobals.GlobalSettings.settings.Port_number = _port
         Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
@@ -210,7 +214,7 @@ Public Class AimsunLinkTests
         ' The settings window (Tools > TRANSYT - Aimsun > Show Aimsun Dialog) opens on the file
         ' with a tab per result group, and its Discover button counts the simulator's results.
         App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(dataFile, True)
-        AppTestSetup.MainWindow()
+        ProgramServices.MainWindow()
         Try
             Dim settings As New ns38.AIMSUN_settings(dataFile)
             settings.Show()

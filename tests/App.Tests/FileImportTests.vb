@@ -13,7 +13,7 @@ Public Class FileImportTests
 
     ''' <summary>Opens a test file the way the program opens a file by its extension.</summary>
     Friend Shared Function OpenByExtension(fileName As String) As Network
-        AppTestSetup.EnsureStarted()
+        ProgramServices.Start()
         Dim opened = Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(TestFilePath(fileName), True)
         Return DirectCast(opened, DataFileTransyt).TransytData.Network
     End Function
@@ -23,7 +23,7 @@ Public Class FileImportTests
     ''' answered by the console defaults (first flow group, no layout file picked).
     ''' </summary>
     Friend Shared Function WithoutDialogues(Of T)(work As Func(Of T)) As T
-        AppTestSetup.EnsureStarted()
+        ProgramServices.Start()
         Dim dialogues = Global.TransytImport.ImportUtilityHolder.UtilImport
         Global.TransytImport.ImportUtilityHolder.UtilImport = New Global.TransytImport.ConsoleDialogueService
         Dim closer As New System.Windows.Forms.Timer With {.Interval = 100}

@@ -8,13 +8,13 @@ Imports TRANSYT.DataFileNS
 Public Class LibraryFileTests
 
     <Fact> Public Sub LibraryFilesTemplateImageIsShownOnTheTemplateScreen()
-        AppTestSetup.EnsureStarted()
+        ProgramServices.Start()
         Dim file = DirectCast(Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(FileImportTests.TestFilePath("t12-two-links.dat"), True), DataFileTransyt)
 
         ' File > Save As Library File in the main window (a user who has run the program before):
         ' the picture is made, and the save that follows is refused in demo mode.
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
-        Dim mainWindow = AppTestSetup.MainWindow()
+        Dim mainWindow = ProgramServices.MainWindow()
         System.Windows.Forms.Application.DoEvents()
         FileImportTests.WithoutDialogues(Function()
                                              mainWindow.mnuSaveTemplate.PerformClick()

@@ -14,7 +14,7 @@ Public Class ScatsFlowImportTests
 
     ''' <summary>The card-file network: controller 1 runs links 101 (detectors 1 and 2) and 102 (detector 3).</summary>
     Private Shared Function NetworkWithDetectors() As DataFileTransyt
-        AppTestSetup.EnsureStarted()
+        ProgramServices.Start()
         Dim file = DirectCast(Global.App.FileLoading.DataFileUtilities.UtilDataFile.LoadFile(FileImportTests.TestFilePath("t12-two-links.dat"), True), DataFileTransyt)
         file.TransytData.Network.FindLink("101").Flows.Advanced.Detectors.ValueCsv = New List(Of String) From {"1", "2"}
         file.TransytData.Network.FindLink("102").Flows.Advanced.Detectors.ValueCsv = New List(Of String) From {"3"}

@@ -4,7 +4,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Public Class SynchroImportTests
 
     <Fact> Public Sub TwoJunctionFileGivesNodesArmsStreamsSourcesAndFlows()
-        AppTestSetup.EnsureStarted()
+        ProgramServices.Start()
         Dim filePath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestFiles", "synchro-two-junctions.csv")
 
         Dim imported = DirectCast(New Global.TRANSYT.ImportExport.SyncroImport().LoadDataFile(filePath, True), DataFileTransyt)

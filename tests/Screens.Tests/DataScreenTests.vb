@@ -4,6 +4,9 @@ Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData
 
+' The program's services and its settings file are shared, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The main window with the program's starter network (File > New) plus a link and a pedestrian
 ''' crossing, so that every data screen has an item to show.

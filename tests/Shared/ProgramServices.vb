@@ -58,4 +58,25 @@ Friend Module ProgramServices
         Global.App.Base.UtilityRegistry.UtilUsageTracking = New Global.TRANSYT_GUI.Utilities.UtilUsageTrackingTRANSYT
         _started = True
     End Sub
+
+    Private _mainWindow As TRANSYT_GUI.Forms.frmTRANSYT
+
+    ''' <summary>
+    ''' The main window, made and shown once per test run as the program makes it once: closing it
+    ''' disposes the program's one status bar manager.
+    ''' </summary>
+    Public Function MainWindow() As TRANSYT_GUI.Forms.frmTRANSYT
+        If _mainWindow Is Nothing Then
+            Global.App.Startup.AppState.settings.ShowWelcomeScreen = False
+            Global.App.Startup.AppState.settings.UsageTrackingRunCount = -1
+            _mainWindow = New TRANSYT_GUI.Forms.frmTRANSYT()
+            _mainWindow.Show()
+        End If
+        Return _mainWindow
+    End Function
+
+    ''' <summary>A file name in the temporary folder, removed by the caller.</summary>
+    Public Function TempFileName() As String
+        Return IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".t16")
+    End Function
 End Module
