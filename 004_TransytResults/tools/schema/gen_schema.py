@@ -125,7 +125,10 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'AllowOffsetOptimisation': 'true', 'AllowGreenSplitOptimisation': 'true',
             # the summary results table shows the run's main figures until the user picks others
             'SummaryResultsShowCycleTime': 'true', 'SummaryResultsShowPI': 'true', 'SummaryResultsShowTotalDelay': 'true',
-            'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true'}
+            'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true',
+            # a new analysis set (and collection) is reported and a new demand set is run: the report,
+            # compare, summary table and run-all-sets take only sets with these set (ShouldIncludeSet)
+            'IncludeInReport': 'true', 'RunAutomatically': 'true'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 # Result lists (b:result, inherited by their items) and how the totals (ResultsCalculator through
