@@ -1,0 +1,31 @@
+Imports TRANSYT.DataFileNS
+Imports App.RunSets
+
+Public Class CompareReportTests
+
+    <Fact> Public Sub CompareReportOfTwoRunFilesHoldsBothFilesNumbers()
+        Dim basis As DataFileTransyt = RunNetwork.Load()
+        Dim other As New DataFileTransyt(True)
+        other.TransytData.Network.ControllerStreams.ControllerStreams.First().CycleTime.Value = 60
+        Assert.True(other.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        basis.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
+
+        ' Both entries as the compare dialog gives them by default: the entire file (all analysis and demand sets).
+        Dim group As New ComparisonGroup(New ComparisonFile(basis, Drawing.Color.DarkBlue, Nothing, Nothing), New List(Of ComparisonFile) From {New ComparisonFile(other, Drawing.Color.Red, Nothing, Nothing)})
+        ' The report window's steps (frmReportViewer.RunReport) for the group the compare dialog hands on.
+        Dim report As FrameworkGui.Reports.Report = Global.App.Base.UtilityRegistry.UtilReport.CreateReport(basis)
+        report.ProcessDataFile(basis)
+        Assert.True(report.CreateReportFolder(basis))
+        Using runSet As RunSetBuilder = RunSetBuilder.BuildRunSets(group, False, Global.App.Base.UtilityRegistry.UtilReport.GetScope() = Global.App.Base.ReportProviderBase.ReportScope.Unscoped)
+            Assert.NotEmpty(runSet.RunSetItems)
+            Dim outcome = report.RunWithProgress(runSet, False)
+            Assert.True(outcome.Succeeded, If(outcome.Error Is Nothing, "", outcome.Error.ToString()))
+        End Using
+        Dim html As String = IO.File.ReadAllText(report.GetReportFullPath(report.GetImageFormat(basis)))
+        Assert.NotEqual(basis.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value, other.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value)
+        For Each file As DataFileTransyt In {basis, other}
+            Assert.Contains(">" & Math.Round(file.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value, 2).ToString("0.00") & "<", html)
+        Next
+    End Sub
+
+End Class
