@@ -22,6 +22,8 @@ Public Class CompareReportTests
             Assert.True(outcome.Succeeded, If(outcome.Error Is Nothing, "", outcome.Error.ToString()))
         End Using
         Dim html As String = IO.File.ReadAllText(report.GetReportFullPath(report.GetImageFormat(basis)))
+        ' Report sections chosen after the run leave the results up to date.
+        Assert.DoesNotContain("Results are NOT up to date", html)
         Assert.NotEqual(basis.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value, other.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value)
         For Each file As DataFileTransyt In {basis, other}
             Assert.Contains(">" & Math.Round(file.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value, 2).ToString("0.00") & "<", html)

@@ -107,7 +107,12 @@ Friend Class frmReportViewer
     End Sub
 
     Private Sub cmdConfigure_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdConfigure.Click
-        ShowConfigureReportDialog(True)
+        ' A comparison shown here is written again as a comparison with the new configuration.
+        If _lastGroup IsNot Nothing AndAlso _lastGroup.CompareFiles.Count > 0 Then
+            If UtilityRegistry.UtilReport.ShowConfigurator(dataFile) Then RunReport(_lastGroup, _lastOnlyDifferences, _lastRunIfNotUpToDate)
+        Else
+            ShowConfigureReportDialog(True)
+        End If
     End Sub
 
     Private Sub cmdRefresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRefresh.Click

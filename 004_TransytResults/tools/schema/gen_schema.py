@@ -129,6 +129,9 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # a new analysis set (and collection) is reported and a new demand set is run: the report,
             # compare, summary table and run-all-sets take only sets with these set (ShouldIncludeSet)
             'IncludeInReport': 'true', 'RunAutomatically': 'true'}
+# Option groups that only say how results are shown (report and summary table): changing them
+# leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).
+NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 # Result lists (b:result, inherited by their items) and how the totals (ResultsCalculator through
@@ -310,6 +313,8 @@ for full, entry in complex_types.items():
             e['extra']['b:default'] = DEFAULTS[e['name']]
         if e['kind'] == 'leaf' and e['name'] in MAXIMA:
             e['extra']['b:max'] = MAXIMA[e['name']]
+        if e['kind'] == 'node' and e['name'] in NOT_AFFECTING_RESULTS:
+            e['extra']['b:affectsResults'] = 'false'
         if e['kind'] == 'list' and e['name'] in RESULT_LISTS:
             e['extra']['b:result'] = 'true'
         if e['kind'] == 'leaf' and e.get('leafcls') in PLAIN_NUMBERS and e['name'] in SUMMED | HIGHEST:
