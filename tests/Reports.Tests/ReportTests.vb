@@ -62,4 +62,14 @@ Public Class ReportTests
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(bytes, 0, 4))
     End Sub
 
+    <Fact> Public Sub ReportGridColumnsAreFieldsNotChildSections()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        Dim stream = file.TransytData.Network.GetAllTrafficStreams().First()
+
+        Dim columns = FrameworkGui.Reports.ReportWriters.GridWriter.BuildColumnsFromSchema(file, stream, False)
+
+        Assert.Contains(columns, Function(c) c.FieldXPath = "SaturationFlow")
+        Assert.DoesNotContain(columns, Function(c) c.FieldXPath = "Flows")
+    End Sub
+
 End Class

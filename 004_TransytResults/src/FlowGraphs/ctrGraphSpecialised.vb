@@ -197,7 +197,8 @@ Partial Friend Class ctrGraphSpecialised
     ''' <summary>
     ''' The x range is snapped to whole timesteps and its maximum is extended by _startTime /
     ''' TimeSteps. For example, a max of 59.2 with _startTime 30 and 60 timesteps gives
-    ''' Ceiling(59.7) = 60. The y range is only rounded when AutomaticYScale is off.
+    ''' Ceiling(59.7) = 60. The x scale step is one timestep (double_0), so labels fall every ten
+    ''' timesteps. The y range is only rounded when AutomaticYScale is off.
     ''' </summary>
     Protected Overrides Function CreateAxisScale(ByVal axis As Graphing.ctrGraphBase.AxisKind, ByVal minValue As Double, ByVal maxValue As Double) As Graphing.AxisRange
         Dim range As Graphing.AxisRange = MyBase.CreateAxisScale(axis, minValue, maxValue)
@@ -205,6 +206,7 @@ Partial Friend Class ctrGraphSpecialised
         If axis = Graphing.ctrGraphBase.AxisKind.const_0 Then
             range.Min = Math.Floor(minValue)
             range.Max = Math.Ceiling(maxValue + _startTime / _network.TimeSteps)
+            range.Interval = double_0
         ElseIf axis = Graphing.ctrGraphBase.AxisKind.const_1 Then
             If Not AutomaticYScale Then
                 range.Min = Math.Floor(minValue)

@@ -93,7 +93,7 @@ Namespace App.Base
             For Each item In node.Children.Values
                 ' Child nodes and unique-id fields are never listed; only plain fields are
                 ' candidates.
-                If item.GetDataEntryKind() <> SortOrder2.Node AndAlso Not item.UniqueId Then
+                If item.Children.Count = 0 AndAlso Not item.UniqueId Then
                     Dim _props = PresentationRulesProvider.FieldPresentationStyleRules.BuildField(dataFile, item)
                     ' ShowValue is always required. showAllInstances only lifts the visibility
                     ' requirement.
