@@ -56,4 +56,28 @@ Public Class GraphTests
     End Sub
 
 
+    ''' <summary>Opens the flow graph's x scale step (labels fall every ten steps) to the test.</summary>
+    Private Class OpenFlowGraph
+        Inherits FlowGraphs.ctrGraphSpecialised
+
+        Public ReadOnly Property XScaleStep As Double
+            Get
+                Return vector3D_2.x
+            End Get
+        End Property
+    End Class
+
+    <Fact> Public Sub FlowGraphTimeAxisIsLabelledEveryTenTimestepsOfTheCycle()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        Dim model As NetworkModel.SignalizedNetwork = file(1).InputData.networks.First()
+        Dim approach As NetworkModel.Approach = model.links.Values.First()
+        Dim graph As New OpenFlowGraph With {.Size = New Drawing.Size(640, 400)}
+        graph.SetSource(model, approach, approach.UpstreamSources.ToList(), 1)
+
+        graph.RenderToImage("", "", "", App.Graphs.FlowGraphBuilder.BuildFlowGraph(file, model, frmGraphFlow.FlowGraphType.Flow_InProfile, TRANSYT.Utilities.App_Options_TRANSYT.EnumFlowGraphUnits.FlowPerHour, 0, 1, approach, 0.5), 0, 0, New Graphing.InfoBox, 1 / model.StepsPerSecond)
+
+        Assert.Equal(1 / model.StepsPerSecond, graph.XScaleStep, 6)
+        Assert.True(graph.MaxAxisScale.x - graph.MinAxisScale.x >= 10 * graph.XScaleStep)
+    End Sub
+
 End Class
