@@ -125,7 +125,9 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'AllowOffsetOptimisation': 'true', 'AllowGreenSplitOptimisation': 'true', 'TimeSegmentLength': '60', 'AutoLength': 'true',
             # the summary results table shows the run's main figures until the user picks others
             'SummaryResultsShowCycleTime': 'true', 'SummaryResultsShowPI': 'true', 'SummaryResultsShowTotalDelay': 'true',
-            'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true'}
+            'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true',
+            # a library stage runs every cycle (the lane simulation draws its stages by this chance in %)
+            'RunEveryNCycles': '1', 'ProbabilityOfRunning': '100'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 # Result lists (b:result, inherited by their items) and how the totals (ResultsCalculator through
