@@ -3,8 +3,8 @@ Imports TRANSYT.DataFileNS
 Namespace App.RouteCreation
 Partial Friend Class RouteCreator
     ''' <summary>
-    ''' Adds an empty collection with the given ID to the network's collections and refreshes the
-    ''' data file's lookups, so the new collection can be found by ID at once.
+    ''' Adds a collection with the given ID to the network's collections, refreshes the data file's
+    ''' lookups, so the new collection can be found by ID at once, and stores the selected items in it.
     ''' </summary>
     Private Shared Function CreateCollection(ByVal dataFileTransyt As DataFileTransyt, ByVal collectionId As String) As TRANSYTDataModel.TRANSYTData.Collection
         Dim collections As TransytResults.NetworkCollections = dataFileTransyt.TransytData.Network.Collections
@@ -12,6 +12,7 @@ Partial Friend Class RouteCreator
         newCollection.UniqueID.Value = collectionId
         collections.Collections.Add(newCollection)
         dataFileTransyt.TransytData.RefreshCache()
+        AddSelectionToCollection(dataFileTransyt, collectionId)
         Return newCollection
     End Function
 End Class

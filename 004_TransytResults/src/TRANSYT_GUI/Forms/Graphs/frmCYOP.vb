@@ -83,6 +83,11 @@ Friend Class frmCYOP
     ''' oversaturated.
     ''' </summary>
     Public Shared Function SweepCycleTimes(ByVal file As DataFileTransyt, ByVal first As Integer, ByVal last As Integer, ByVal stepSize As Integer, ByVal percentageOversaturated As Dictionary(Of Integer, Double)) As CycleRunSet
+        Return SweepCycleTimes(file, first, last, stepSize, percentageOversaturated, Function(working) working.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, Nothing, True))
+    End Function
+
+    ''' <summary>The sweep with the run made at each cycle time given.</summary>
+    Public Shared Function SweepCycleTimes(ByVal file As DataFileTransyt, ByVal first As Integer, ByVal last As Integer, ByVal stepSize As Integer, ByVal percentageOversaturated As Dictionary(Of Integer, Double), ByVal run As Func(Of DataFileTransyt, Boolean)) As CycleRunSet
         Dim controllerIds As List(Of String) = file.TransytData.Network.ControllerStreams.ControllerStreams.Select(Function(stream) stream.UniqueID.Value).ToList()
         Dim runs As New CycleRunSet()
         runs.SetNodeIds(controllerIds)
@@ -92,7 +97,7 @@ Friend Class frmCYOP
             For cycleTime As Integer = first To last Step stepSize
                 network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value = cycleTime
                 working.RefreshSystem(False, Nothing, False)
-                If Not working.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, Nothing, True) Then Continue For
+                If Not run(working) Then Continue For
 
                 Dim summary As TRANSYTDataModel.TRANSYTData.NetworkResults = If(network.NetworkResultss(0), network.NetworkResultss(1))
                 If summary Is Nothing Then Continue For

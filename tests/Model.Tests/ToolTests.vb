@@ -1,0 +1,69 @@
+Imports System.Windows.Forms
+Imports TRANSYT.DataFileNS
+Imports RunMode = Animation2.ModelRunner.RunMode
+
+Public Class CycleTimeOptimisationTests
+
+    <Fact>
+    Public Sub TheSweepRunsEachCycleTimeAndCountsOnlyOversaturatedStreams()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        file.TransytData.Network.NetworkOptions.OptimisationOptions.EnableOptimisation.Value = True
+        Dim oversaturated As New Dictionary(Of Integer, Double)
+        ' The sweep's runs behind the demo gate.
+        Dim runs = TRANSYT_GUI.Forms.Graphs.frmCYOP.SweepCycleTimes(file, 40, 120, 40, oversaturated,
+            Function(working) working.Runner.ExecuteGuarded(True, RunMode.Interactive, False, New TwoJunctions.Worker(), True))
+
+        Assert.Equal({40, 80, 120}, runs.runs.Select(Function(run) run.cycletime).OrderBy(Function(cycle) cycle))
+        Assert.All(runs.runs, Sub(run) Assert.True(run.pi > 0))
+        ' The streams behind the first signals get no more than it lets through, so not every stream counts as oversaturated.
+        Assert.All(oversaturated.Values, Sub(percentage) Assert.True(percentage < 100))
+    End Sub
+
+End Class
+
+Public Class LaneSimulationRunTests
+
+    <Fact>
+    Public Sub TheFileRunsInSimulationMode()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        DirectCast(file.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True
+        file.RaiseRefresh(True, Nothing)
+        TwoJunctions.SetDemand(file, 600, 1800)
+        ' A failed simulation is reported by an exception rather than a silent False.
+        Assert.True(file.Runner.ExecuteGuarded(False, RunMode.Background, False, New TwoJunctions.Worker(), False))
+    End Sub
+
+End Class
+
+Public Class RouteTests
+
+    <Fact>
+    Public Sub StoringANewCollectionStoresTheSelectedStream()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+        file.SelectedItems.SetActiveDataNode(Nothing, stream)
+        ' Answers the program's prompt for the new ID with "C9" and closes its message.
+        Dim answerer As New Timer With {.Interval = 200}
+        AddHandler answerer.Tick, Sub()
+                                      For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                          Dim box = dialog.Controls.OfType(Of TextBox)().FirstOrDefault()
+                                          If box IsNot Nothing AndAlso dialog.AcceptButton IsNot Nothing Then
+                                              box.Text = "C9"
+                                              dialog.AcceptButton.PerformClick()
+                                          Else
+                                              dialog.Close()
+                                          End If
+                                      Next
+                                  End Sub
+        answerer.Start()
+        Try
+            Global.App.RouteCreation.RouteCreator.AddCollection(file)
+        Finally
+            answerer.Dispose()
+        End Try
+
+        Dim stored = file.TransytData.Network.Collections.Collections.Single(Function(c) c.UniqueID.Value = "C9")
+        Assert.Contains(stream.DisplayID.ToString(), stored.CollectionItems.ValueCsv)
+    End Sub
+
+End Class
