@@ -24,13 +24,22 @@ End Class
 Public Class LaneSimulationRunTests
 
     <Fact>
-    Public Sub TheFileRunsInSimulationMode()
+    Public Sub ASimulationOfTheFileWritesItsQueuesIntoIt()
         Dim file As DataFileTransyt = TwoJunctions.Load()
         DirectCast(file.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True
+        Dim streams = file.TransytData.Network.Arms.Arms.SelectMany(Function(a) a.TrafficStreams.TrafficStreams).ToList()
+        ' Room for 200 PCU behind each stop line.
+        For Each stream In streams
+            stream.Modelling.MaxQueueStorage.Value = New MeasureModel.Occupancy(200)
+        Next
         file.RaiseRefresh(True, Nothing)
-        TwoJunctions.SetDemand(file, 600, 1800)
-        ' A failed simulation is reported by an exception rather than a silent False.
+        TwoJunctions.SetDemand(file, 300, 1800)
+
         Assert.True(file.Runner.ExecuteGuarded(False, RunMode.Background, False, New TwoJunctions.Worker(), False))
+
+        Assert.Equal("", file.LastRunLaneAnalysisResults.SimulationMessage)
+        Assert.All(streams, Sub(stream) Assert.True(stream.Resultss(1).QueuesAndBlocking.MeanMaxQueue.Value.value > 0))
+        Assert.All(streams, Sub(stream) Assert.True(stream.Resultss(1).FlowsAndSignals.CalculatedFlowOutOfLTS.Value.hour > 0))
     End Sub
 
 End Class

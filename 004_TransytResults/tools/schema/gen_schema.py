@@ -129,7 +129,9 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # a library stage runs every cycle (the lane simulation draws its stages by this chance in %)
             'RunEveryNCycles': '1', 'ProbabilityOfRunning': '100',
             # a stream counts as oversaturated from 100% degree of saturation (network within capacity below it)
-            'DOSThreshold': '100'}
+            'DOSThreshold': '100',
+            # no queue storage entered: the lane simulation takes a stream's length over the PCU length
+            'MaxQueueStorage': '0', 'PCULength': '5.75'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 # Result lists (b:result, inherited by their items) and how the totals (ResultsCalculator through
