@@ -128,7 +128,13 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'SummaryResultsShowHighestDOS': 'true', 'SummaryResultsShowNumberOversaturated': 'true',
             # a new analysis set (and collection) is reported and a new demand set is run: the report,
             # compare, summary table and run-all-sets take only sets with these set (ShouldIncludeSet)
-            'IncludeInReport': 'true', 'RunAutomatically': 'true'}
+            'IncludeInReport': 'true', 'RunAutomatically': 'true',
+            # a library stage runs every cycle (the lane simulation draws its stages by this chance in %)
+            'RunEveryNCycles': '1', 'ProbabilityOfRunning': '100',
+            # a stream counts as oversaturated from 100% degree of saturation (network within capacity below it)
+            'DOSThreshold': '100',
+            # no queue storage entered: the lane simulation takes a stream's length over the PCU length
+            'MaxQueueStorage': '0', 'PCULength': '5.75'}
 # Option groups that only say how results are shown (report and summary table): changing them
 # leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).
 NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults'}
