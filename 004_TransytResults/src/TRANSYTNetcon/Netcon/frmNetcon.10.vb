@@ -202,6 +202,28 @@ Namespace TRANSYTNetcon.Netcon
 
         End Sub
 
+        ''' <summary>
+        ''' Stores the links and traffic streams entering and leaving the priority junction as a new
+        ''' collection, under an ID the user enters; a blank or cancelled ID adds nothing.
+        ''' </summary>
+        Private Sub PriorityAddToCollectionClick(ByVal sender As Object, ByVal e As EventArgs) Handles mnuPriorityAddToCollection.Click
+            Dim junction As TransytDiagram.JunctionNodeBase = CType(ctxPriorityElement.Tag, PriorityElementView).PriorityElement
+            Dim items As New List(Of String)
+            For Each link As TransytDiagram.DiagramLink In junction.EnteringLinks.Concat(junction.ExitingLinks)
+                items.Add(link.ID)
+            Next
+            For Each stream As TransytDiagram.TrafficstreamDiagramItem In junction.EnteringTrafficstreams.Concat(junction.ExitingTrafficstreams)
+                items.Add(stream.xDataNodeItemTrafficstream.DisplayID.ToString())
+            Next
+
+            Dim collections As TransytResults.NetworkCollections = DataFileTransyt.TransytData.Network.Collections
+            Dim modelID As String = Global.Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(collections, collections.Collections.Schema)
+            If String.IsNullOrEmpty(modelID) Then Exit Sub
+            EventLogHelper.LogEvent(DataFileTransyt, String.Format(Translator.Translate("Add Selection To Collection {0}"), modelID), "", EnumEventType.None)
+            RouteCreator.AddRoute(DataFileTransyt, modelID, New List(Of String), Nothing, Nothing, items.Distinct().ToList())
+            DataFileTransyt.RaiseRefresh(True, Me)
+        End Sub
+
         Public Overrides Sub ShowToolStrips()
             MyBase.ShowToolStrips()
 

@@ -69,6 +69,48 @@ Partial Public Class frmNetcon
 
     End Sub
 
+    ''' <summary>
+    ''' Splits the arm under the cursor into two halves, as a link is split: a copy becomes the
+    ''' upstream half, and each of its traffic streams feeds the original's stream in the same
+    ''' place, which keeps the downstream half and the stream's control. Each stream keeps half its
+    ''' length.
+    ''' </summary>
+    Private Sub SplitArm(sender As Object, e As EventArgs) Handles mnuSplitArm.Click
+        Dim viewArm As ViewObjectArm = ViewObjectArm.FindFromObject(ctxArmSegment.Tag)
+        Dim armToSplit As Arm = viewArm.Arm.xDataNodeItemArm
+        viewArm.Arm.Line.RemoveInnerBends()
+        Dim armCopy As Arm = CType(InsertElement(armToSplit, True), Arm)
+        If armCopy Is Nothing Then Exit Sub
+
+        Dim p1 As Framework.GenericClasses.Geometry.Vector3D = armToSplit.Netcon.Bends.Bends.ToSortedList.First().Position.Value
+        Dim p2 As Framework.GenericClasses.Geometry.Vector3D = armToSplit.Netcon.Bends.Bends.ToSortedList.Last().Position.Value
+        Dim p0 As Framework.GenericClasses.Geometry.Vector3D = (p2 - p1).Normalized() * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
+        Dim p5 As Framework.GenericClasses.Geometry.Vector3D = (p2 + p1) / 2
+        armToSplit.Netcon.Bends.Bends.ToSortedList.First().Position.Value = p5 + p0
+        armCopy.Netcon.Bends.Bends.ToSortedList.Last().Position.Value = p5 - p0
+
+        Dim copyStreams = armCopy.TrafficStreams.TrafficStreams.ToList()
+        Dim index As Integer = 0
+        For Each stream As TrafficStream In armToSplit.TrafficStreams.TrafficStreams.ToList()
+            Dim copyStream As TrafficStream = copyStreams(index)
+            index += 1
+            Dim slength As Double = stream.Length.Value.metre
+            stream.Length.Value = New FrameworkModelUnits.UnitDistance(slength / 2, Cpdm.Units.Phase.Metre)
+            copyStream.Length.Value = New FrameworkModelUnits.UnitDistance(slength / 2, Cpdm.Units.Phase.Metre)
+            copyStream.IsSignalControlled.Value = False
+            copyStream.IsGiveWay.Value = False
+            copyStream.HasRestrictedFlow.Value = False
+
+            stream.Sources.Sources.Clear()
+            Dim source As New TrafficStreamSourcesSource(stream.Sources)
+            source.SourceType.Value = TransytResults.SourceTypeNode.SourceKind.TrafficStream
+            source.SourceLink.Value = ""
+            source.SourceTrafficStream.Value = copyStream.DisplayID.ToString()
+            stream.Sources.Sources.Add(source)
+        Next
+        NetconDataTransyt.DiagramDataTransyt.DataFile.RaiseRefresh(True, Me)
+    End Sub
+
     Private Sub AddArmSection(sender As Object, e As EventArgs) Handles mnuAddArmSection.Click
         Dim modelSegment As Segment = CType(ctxArmSegment.Tag, NetconLineSegment).LineSegment
         ' The event is logged under the parent line's unique ID before the split changes the line.
