@@ -125,6 +125,23 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub ArmMenuSplitsAnArmIntoAnUpstreamCopyFeedingTheOriginal()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First()
+        Dim stream = view.Arm.xDataNodeItemArm.TrafficStreams.TrafficStreams.First()
+        Dim length As Double = stream.Length.Value.metre
+        diagram.ctxArmSegment.Tag = view
+
+        diagram.mnuSplitArm.PerformClick()
+
+        Dim copyStream = _window.File.TransytData.Network.Arms.Arms.Last().TrafficStreams.TrafficStreams.First()
+        ' Each half is shorter than the arm was, by the gap left between them.
+        Assert.InRange(stream.Length.Value.metre, 1, length / 2)
+        Assert.Equal(stream.Length.Value.metre, copyStream.Length.Value.metre, 6)
+        Assert.Equal(copyStream.DisplayID.ToString(), stream.Sources.Sources.Single().SourceTrafficStream.Value)
+    End Sub
+
+    <Fact>
     Public Sub DiagramExportedToSvgAndDxfHoldsTheLinksFacesAndLabels()
         Dim diagram As frmNetcon = _window.Diagram
         Dim svgBefore As String = ExportSvg(diagram)

@@ -285,10 +285,7 @@ Public MustInherit Class NetconDataBase
         Else
             wanted = _camera2D
         End If
-        If wanted IsNot _camera Then
-            _camera = wanted
-            _camera.ResetView()
-        End If
+        _camera = wanted
         _camera.Is3D = is3D
     End Sub
 

@@ -40,8 +40,8 @@ Friend Class FlythroughCamera
         panMode = New ButtonMode("CAMERA_PAN", New List(Of String) From {NetconData.OwnerForm.cmdPan.Name}, Level.Segment, Cursors.Hand)
         zoomMode = New ButtonMode("CAMERA_ZOOM", New List(Of String) From {NetconData.OwnerForm.cmdZoom.Name}, Level.Segment, New Cursor(ResourceAccess3.Resources2.pic_Zoom.GetHicon()))
 
-        ' ResetView replaces the base default up vector with +y and looks along -z from the
-        ' origin.
+        ' ResetView replaces the base default up vector with +y and looks along -z from height 1
+        ' over the origin, a height from which the view can be fitted.
         Is3D = False
         ResetView()
         netconDataIn.NetconModes.RegisterMode(panMode)
@@ -61,7 +61,7 @@ Friend Class FlythroughCamera
         Position = New Vector3D( _
                   0,
                   0,
-                  0)
+                  1)
     End Sub
 
     Public Overrides Sub Dispose()

@@ -549,7 +549,7 @@ Partial Public Class frmNetcon
 
         ' The viewport is set up and the camera reset to its default before the data refresh.
         ' Viewport and camera are applied again after it, so every switch between 2D and 3D starts
-        ' from the default camera.
+        ' from the default camera; the top-down camera is then fitted to the network.
         NetconDataTransyt.OpenGLView.InitializeView(False)
         NetconDataTransyt.Camera.ResetView()
         NetconDataTransyt.Camera.ApplyCamera()
@@ -557,6 +557,7 @@ Partial Public Class frmNetcon
         DataFileTransyt.RaiseRefresh(False, Me)
 
         NetconDataTransyt.OpenGLView.InitializeView(False)
+        If Not NetconDataTransyt.Camera.Is3D Then NetconDataTransyt.Camera.FitToViewBounds()
         NetconDataTransyt.Camera.ApplyCamera()
 
         ' An open flythroughs window is closed on every switch, in either direction.
