@@ -21,6 +21,13 @@ Partial Public Class frmTRANSYT
 
 #Region "Toolstrip Buttons"
 
+    ''' <summary>
+    ''' The data buttons on the left open windows of the current file, so they work only while one is open.
+    ''' </summary>
+    Protected Overrides Sub RefreshExtraPanels()
+        ToolStrip1.Enabled = CurrentFile IsNot Nothing
+    End Sub
+
 #End Region
 
     ''' <summary>
