@@ -4,10 +4,14 @@ Imports App.RunSets
 Public Class CompareReportTests
 
     <Fact> Public Sub CompareReportOfTwoRunFilesHoldsBothFilesNumbers()
-        Dim basis As DataFileTransyt = RunNetwork.Load()
+        ' Two files of their own (other tests edit the shared run file after its run).
+        RunNetwork.Load()
+        Dim basis As New DataFileTransyt(True)
         Dim other As New DataFileTransyt(True)
         other.TransytData.Network.ControllerStreams.ControllerStreams.First().CycleTime.Value = 60
-        Assert.True(other.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        For Each file As DataFileTransyt In {basis, other}
+            Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        Next
         basis.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
 
         ' Both entries as the compare dialog gives them by default: the entire file (all analysis and demand sets).
