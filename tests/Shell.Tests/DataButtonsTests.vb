@@ -9,24 +9,18 @@ Public Class DataButtonsTests
     <Fact>
     Public Sub DataButtonsFollowTheCurrentFile()
         ProgramServices.Start()
-        App.Startup.AppState.settings.ShowWelcomeScreen = False
-        App.Startup.AppState.settings.UsageTrackingRunCount = -1
-        Dim mainWindow As New TRANSYT_GUI.Forms.frmTRANSYT()
-        Try
-            Dim file As New DataFileTransyt(True)
-            App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
-            mainWindow.Show()
-            System.Windows.Forms.Application.DoEvents()
-            Assert.True(mainWindow.ToolStrip1.Enabled)
+        Dim file As New DataFileTransyt(True)
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
 
-            ' No file current, as when the last one has been closed.
-            App.Common.AppState.FileManager.SetCurrentFile(Nothing, False, True)
-            System.Windows.Forms.Application.DoEvents()
-            Assert.False(mainWindow.ToolStrip1.Enabled)
-            App.Common.AppState.FileManager.SetCurrentFile(file, False, True)
-        Finally
-            mainWindow.Close()
-        End Try
+        ' No file current, as when the last one has been closed.
+        App.Common.AppState.FileManager.SetCurrentFile(Nothing, False, True)
+        System.Windows.Forms.Application.DoEvents()
+        Assert.False(mainWindow.ToolStrip1.Enabled)
+
+        App.Common.AppState.FileManager.SetCurrentFile(file, False, True)
+        System.Windows.Forms.Application.DoEvents()
+        Assert.True(mainWindow.ToolStrip1.Enabled)
     End Sub
 
 End Class
