@@ -20,40 +20,13 @@ Friend Module TwoJunctions
         Public ReadOnly Property CancellationPending As Boolean Implements ProgressReporting.IWorkerBase.CancellationPending
     End Class
 
-    Private _started As Boolean
-
-    Private Sub StartServices()
-        If _started Then Exit Sub
-        Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
-        Global.App.Serialization.XmlHelpers.UtilXml = New Global.XmlValidationMessages.DataFieldLocator
-        Global.App.Serialization.XmlHelpers.UtilXmlFixer = New Global.Transyt.Defaults.TransytXmlUpgrader
-        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification = New Global.TRANSYT.Utilities.DataModel.UtilDataModelGenericModificationTransyt
-        Global.Utilities.DataModelUtilities.UtilDataModelId = New Global.App.Labels.DataModelIdUtility
-        Global.Utilities.DataModelUtilities.UtilDataModelValidation = New Global.RangeCheckReporting.RangeCheckReporter
-        Global.Utilities.DataModelUtilities.UtilDataModelExploring = New Global.App.Labels.CodeLabelBase
-        Global.Utilities.DataModelUtilities.UtilDataModelXPathHelper = New Global.App.Labels.LabelFormatter
-        Global.App.FileLoading.DataFileUtilities.UtilItemFinding = New Global.App.Presentation.TransytItemFinder
-        Global.DataEditorFields.PresentationRulesProvider.FieldPresentationStyleRules = New Global.TRANSYT.Presentation.FieldPresentationRulesTransyt
-        Global.DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules = New Global.PresentationOverrides.PresentationOverride
-        Global.Totalling.TotaliserHolder.DataTotaliser = New Global.App.Results.LevelOfServiceValueProvider
-        Global.ValidationResults.ValidatorRulesProvider.FileValidatorRules = New Global.ValidationRunner.DataFileValidationRunner
-        Global.DataFileRules.RuleRegistry.DataFileUpdater = New Global.App.Transyt.Filters.TransytFlowRecalculator
-        Global.DataFileRules.RuleRegistry.AddRemoveRules = New Global.App.Transyt.Filters.TransytElementFilter
-        Global.App.Common.AppHost2.SettingsFramework = New Global.TRANSYT_GUI.Utilities.App_Options_TRANSYT_GUI
-        Global.App.Common.AppHost2.ElvitroApplication = New Global.App.Startup.ElvitroApplicationInfo
-        Global.FileRunnerProviders.FileRunnerProvider.UtilDataFileRunner = New Global.TransytRunners.TransytAnalysisRunner
-        Global.App.Base.UtilityRegistry.UtilUsageTracking = New Global.TRANSYT_GUI.Utilities.UtilUsageTrackingTRANSYT
-        Global.App.Common.AppState.ParseCommandLineFlags()
-        _started = True
-    End Sub
-
     ''' <summary>
     ''' The program's starter network (one controller, an entry from each side, each on its own
     ''' stage) with a second junction added: a second controller signals both exits, each on its
     ''' own stage, so the traffic of either side passes two signals.
     ''' </summary>
     Public Function Load() As DataFileTransyt
-        StartServices()
+        ProgramServices.Start()
         Dim file As New DataFileTransyt(True)
         Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
         Dim network = file.TransytData.Network
