@@ -142,6 +142,27 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub TrafficStreamMenuSeparatesTheStreamIntoANewArm()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim arms = _window.File.TransytData.Network.Arms.Arms
+        ' A second stream on the arm, added through its own menu item, makes separating possible.
+        diagram.ctxArmSegment.Tag = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().TrafficStreams.First()
+        diagram.mnuAddCopyTrafficStream.PerformClick()
+        diagram.OpenGlControl.Render()
+        Dim armView = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First()
+        Dim oldArm = armView.Arm.xDataNodeItemArm
+        Dim streams As Integer = oldArm.TrafficStreams.TrafficStreams.Count
+        Dim count As Integer = arms.Count
+        diagram.ctxArmSegment.Tag = armView.TrafficStreams.Last()
+
+        diagram.cmdSeparateTrafficStream.PerformClick()
+
+        Assert.Equal(count + 1, arms.Count)
+        Assert.Equal(streams - 1, oldArm.TrafficStreams.TrafficStreams.Count)
+        Assert.Single(arms.Last().TrafficStreams.TrafficStreams)
+    End Sub
+
+    <Fact>
     Public Sub DiagramExportedToSvgAndDxfHoldsTheLinksFacesAndLabels()
         Dim diagram As frmNetcon = _window.Diagram
         Dim svgBefore As String = ExportSvg(diagram)

@@ -209,6 +209,20 @@ Partial Public Class frmNetcon
         Dim trafficstreamChosen = selectedtrafficstreamobject.Trafficstream
         Dim trafficstreamchosenXDataItem As IModelObject = trafficstreamChosen.XDataNodeItem
         TrafficStreamRenamer.RenameStreamReferences(NetconDataTransyt.DiagramDataTransyt, selectedtrafficstreamobject.Trafficstream)
+        ' The new arm is a copy of the old one that keeps only the copy of this stream; the old arm
+        ' then loses the stream.
+        Dim oldArm As Arm = trafficstreamchosenXDataItem.Parent.Parent
+        Dim streamIndex As Integer = New List(Of TrafficStream)(oldArm.TrafficStreams.TrafficStreams).IndexOf(trafficstreamchosenXDataItem)
+        Dim newArm As Arm = TryCast(InsertElement(oldArm, True), Arm)
+        If newArm Is Nothing Then Exit Sub
+        Dim newStreams As New List(Of TrafficStream)(newArm.TrafficStreams.TrafficStreams)
+        For index As Integer = newStreams.Count - 1 To 0 Step -1
+            If index <> streamIndex Then
+                DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStream)(dataFile, newStreams(index), False)
+            End If
+        Next
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStream)(dataFile, trafficstreamchosenXDataItem, False)
+        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
     End Sub
 
