@@ -211,18 +211,7 @@ Partial Public Class frmNetcon
         TrafficStreamRenamer.RenameStreamReferences(NetconDataTransyt.DiagramDataTransyt, selectedtrafficstreamobject.Trafficstream)
         ' The new arm is a copy of the old one that keeps only the copy of this stream; the old arm
         ' then loses the stream.
-        Dim oldArm As Arm = trafficstreamchosenXDataItem.Parent.Parent
-        Dim streamIndex As Integer = New List(Of TrafficStream)(oldArm.TrafficStreams.TrafficStreams).IndexOf(trafficstreamchosenXDataItem)
-        Dim newArm As Arm = TryCast(InsertElement(oldArm, True), Arm)
-        If newArm Is Nothing Then Exit Sub
-        Dim newStreams As New List(Of TrafficStream)(newArm.TrafficStreams.TrafficStreams)
-        For index As Integer = newStreams.Count - 1 To 0 Step -1
-            If index <> streamIndex Then
-                DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStream)(dataFile, newStreams(index), False)
-            End If
-        Next
-        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStream)(dataFile, trafficstreamchosenXDataItem, False)
-        NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+        SeparateIntoCopy(Of TrafficStream)(trafficstreamchosenXDataItem.Parent.Parent, Function(arm) DirectCast(arm, Arm).TrafficStreams.TrafficStreams, DirectCast(trafficstreamchosenXDataItem, TrafficStream))
 
     End Sub
 
@@ -340,17 +329,26 @@ Partial Public Class frmNetcon
         If oldLanes.Count < 2 OrElse laneIndex < 0 Then
             Return
         End If
-        Dim newStream As TrafficStream = TryCast(InsertElement(oldStream, True), TrafficStream)
-        If newStream Is Nothing Then
+        SeparateIntoCopy(Of TrafficStreamLanesLane)(oldStream, Function(stream) DirectCast(stream, TrafficStream).Lanes.Lanes, xLane)
+    End Sub
+
+    ''' <summary>
+    ''' Copies the parent, keeps in the copy only the child at the separated child's place, and
+    ''' removes the separated child from the parent.
+    ''' </summary>
+    Private Sub SeparateIntoCopy(Of TChild As IModelObject)(ByVal parent As IModelObject, ByVal childrenOf As Func(Of IModelObject, IEnumerable(Of TChild)), ByVal child As TChild)
+        Dim childIndex As Integer = New List(Of TChild)(childrenOf(parent)).IndexOf(child)
+        Dim parentCopy As IModelObject = InsertElement(parent, True)
+        If parentCopy Is Nothing Then
             Return
         End If
-        Dim newLanes As New List(Of TrafficStreamLanesLane)(newStream.Lanes.Lanes)
-        For index As Integer = newLanes.Count - 1 To 0 Step -1
-            If index <> laneIndex Then
-                DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, newLanes(index), False)
+        Dim copiedChildren As New List(Of TChild)(childrenOf(parentCopy))
+        For index As Integer = copiedChildren.Count - 1 To 0 Step -1
+            If index <> childIndex Then
+                DataModelUtilities.UtilDataModelModification.RemoveNode(Of TChild)(dataFile, copiedChildren(index), False)
             End If
         Next
-        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TrafficStreamLanesLane)(dataFile, xLane, False)
+        DataModelUtilities.UtilDataModelModification.RemoveNode(Of TChild)(dataFile, child, False)
         NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub
 
