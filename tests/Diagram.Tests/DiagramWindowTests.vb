@@ -4,6 +4,9 @@ Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
 Imports TRANSYTNetcon.Netcon
 
+' The GL control and the windows share one X display and the program's services, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The main window with the program's starter network (File > New), and the diagram window its
 ''' Diagram button opens on it.
