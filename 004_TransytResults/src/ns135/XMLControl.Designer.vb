@@ -6,7 +6,7 @@ Partial Class XMLControl
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        ReleaseReferences()
+        If disposing Then ReleaseReferences()
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If

@@ -6,7 +6,7 @@ Partial Class frmTemplateMDIChild
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        ReleaseForm()
+        If disposing Then ReleaseForm()
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
