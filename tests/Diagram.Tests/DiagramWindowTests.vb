@@ -199,6 +199,29 @@ Public Class DiagramWindowTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub SavedThreeDViewLoadsOntoThePerspectiveCamera()
+        Dim data = _window.Diagram.NetconDataTransyt
+        Dim views = data.DiagramDataInternal.ViewManager
+        data.Camera.Position = New Framework.GenericClasses.Geometry.Vector3D(10, 20, 30)
+        data.Camera.LookAt = New Framework.GenericClasses.Geometry.Vector3D(0, 1, -1)
+        data.Camera.Is3D = True
+        views.AddView("Tilted", data.Camera)
+        data.Camera.Is3D = False
+        data.Camera.ResetView()
+
+        views.LoadView(data.Camera, "Tilted")
+        _window.Diagram.OpenGlControl.Render()
+
+        Assert.Equal("PerspectiveCamera", data.Camera.GetType().Name)
+        Assert.Equal({10.0, 20.0, 30.0}, {data.Camera.Position.x, data.Camera.Position.y, data.Camera.Position.z})
+        ' Back to the fitted top-down view for the other tests.
+        data.Camera.Is3D = False
+        _window.Diagram.OpenGlControl.Render()
+        data.Camera.ResetView()
+        data.Camera.FitToViewBounds()
+    End Sub
+
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
         Try

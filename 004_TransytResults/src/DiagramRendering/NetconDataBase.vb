@@ -276,7 +276,9 @@ Public MustInherit Class NetconDataBase
 
     ''' <summary>
     ''' Makes the perspective camera current when is3D is set, and the top-down camera otherwise.
-    ''' The camera taken over keeps its own position and carries the requested flag.
+    ''' The camera taken over starts from the position and look direction set on the camera it
+    ''' replaces (a saved view loaded onto the current camera sets them there before its flag), and
+    ''' carries the requested flag.
     ''' </summary>
     Public Sub SetCameraView(ByVal is3D As Boolean)
         Dim wanted As CameraControllerBase
@@ -284,6 +286,10 @@ Public MustInherit Class NetconDataBase
             wanted = _camera3D
         Else
             wanted = _camera2D
+        End If
+        If wanted IsNot _camera Then
+            wanted.Position = New Framework.GenericClasses.Geometry.Vector3D(_camera.Position)
+            wanted.LookAt = New Framework.GenericClasses.Geometry.Vector3D(_camera.LookAt)
         End If
         _camera = wanted
         _camera.Is3D = is3D
