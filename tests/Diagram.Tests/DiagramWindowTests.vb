@@ -222,6 +222,37 @@ Public Class DiagramWindowTests
         data.Camera.FitToViewBounds()
     End Sub
 
+    <Fact>
+    Public Sub ThreeDModelFromTheOptionsWindowIsLoadedIntoTheDiagram()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "diagram-test-model.dae")
+        IO.File.WriteAllText(path,
+            "<COLLADA xmlns='http://www.collada.org/2005/11/COLLADASchema' version='1.4.1'>" &
+            "<library_effects><effect id='fx'><profile_COMMON><technique sid='c'><lambert><diffuse><color>1 0 0 1</color></diffuse></lambert></technique></profile_COMMON></effect></library_effects>" &
+            "<library_materials><material id='red'><instance_effect url='#fx'/></material></library_materials>" &
+            "<library_geometries><geometry id='g'><mesh><source id='p'><float_array id='pa' count='9'>0 0 0 10 0 0 0 10 5</float_array>" &
+            "<technique_common><accessor source='#pa' count='3' stride='3'/></technique_common></source>" &
+            "<vertices id='v'><input semantic='POSITION' source='#p'/></vertices>" &
+            "<triangles count='1' material='m'><input semantic='VERTEX' source='#v' offset='0'/><p>0 1 2</p></triangles></mesh></geometry></library_geometries>" &
+            "<library_visual_scenes><visual_scene id='s'><node id='n'><instance_geometry url='#g'><bind_material><technique_common>" &
+            "<instance_material symbol='m' target='#red'/></technique_common></bind_material></instance_geometry></node></visual_scene></library_visual_scenes></COLLADA>")
+        Dim data = _window.Diagram.NetconDataTransyt
+        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
+        ' As the options window's Add button adds one.
+        Dim model = modify.CreateChildNode(Of TransytResults.NetconModel)(_window.File.TransytData.Netcon.Models)
+        model.Description.Value = "diagram-test-model"
+        model.Filename.Value = path
+        model.Start.Value = New Framework.GenericClasses.Geometry.Vector3D(-10, 0, 0)
+        model.[End].Value = New Framework.GenericClasses.Geometry.Vector3D(10, 0, 0)
+        modify.AttachNode(_window.File, model, True)
+        _window.File.DiagramDataTransyt.NotifyChanged(True, Nothing)
+        _window.Diagram.OpenGlControl.Render()
+
+        Assert.Empty(data.ViewWorldTransyt.Failed3DModels)
+        Assert.Single(data.ViewWorldTransyt.Models)
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(_window.File, model, True)
+        IO.File.Delete(path)
+    End Sub
+
     Private Shared Function ExportSvg(ByVal diagram As frmNetcon) As String
         Dim path As String = IO.Path.GetTempFileName()
         Try

@@ -28,7 +28,7 @@ Namespace DiagramRendering
             Dim imageFilenames As Dictionary(Of String, String) = New Dictionary(Of String, String)
 
             For Each imageNode As XmlNode In openGLDoc.SelectNodes("ns1:COLLADA/ns1:library_images/ns1:image", nsmgr)
-                Dim imageId As String = imageNode.Attributes.Item("id").InnerText
+                Dim imageId As String = imageNode.Attributes.ItemOf("id").InnerText
                 ' init_from is taken as relative to the folder holding the loaded file.
                 Dim filename As String = fileInfo.Directory.FullName + "\" + imageNode.SelectSingleNode("ns1:init_from", nsmgr).InnerText
 
@@ -38,7 +38,7 @@ Namespace DiagramRendering
             Dim effectNameToTransparent As Dictionary(Of String, TriangleMaterial) = New Dictionary(Of String, TriangleMaterial)
 
             For Each effectnode As XmlNode In openGLDoc.SelectNodes("ns1:COLLADA/ns1:library_effects/ns1:effect", nsmgr)
-                Dim id As String = effectnode.Attributes.Item("id").InnerText
+                Dim id As String = effectnode.Attributes.ItemOf("id").InnerText
                 ' The init_from text is looked up below as an image id, so it must match a
                 ' library_images entry.
                 Dim node As XmlNode = effectnode.SelectSingleNode("ns1:profile_COMMON/ns1:newparam/ns1:surface/ns1:init_from", nsmgr)
@@ -81,7 +81,7 @@ Namespace DiagramRendering
 
                             Dim textureNode As XmlNode = surfaceNode.SelectSingleNode("ns1:diffuse/ns1:texture", nsmgr)   'second approach
                             If (textureNode Is Nothing = False) Then
-                                Dim imageId As String = textureNode.Attributes.Item("texture").InnerText
+                                Dim imageId As String = textureNode.Attributes.ItemOf("texture").InnerText
                                 textureFileName = imageFilenames.Item(imageId)
                                 textureFileName = textureFileName.Replace("%20", " ")
                                 hasTexture = True
@@ -111,10 +111,10 @@ Namespace DiagramRendering
             Dim materialIdToTransparent As Dictionary(Of String, TriangleMaterial) = New Dictionary(Of String, TriangleMaterial)
 
             For Each materialNode As XmlNode In openGLDoc.SelectNodes("ns1:COLLADA/ns1:library_materials/ns1:material", nsmgr)
-                Dim materialId As String = materialNode.Attributes.Item("id").InnerText
+                Dim materialId As String = materialNode.Attributes.ItemOf("id").InnerText
                 ' The url is "#effectId". Every '#' is removed, and the effect must already be in
                 ' the table.
-                Dim effectId As String = materialNode.SelectSingleNode("ns1:instance_effect", nsmgr).Attributes.Item("url").InnerText.Replace("#", "")
+                Dim effectId As String = materialNode.SelectSingleNode("ns1:instance_effect", nsmgr).Attributes.ItemOf("url").InnerText.Replace("#", "")
                 materialIdToTransparent.Add(materialId, effectNameToTransparent.Item(effectId))
             Next
 
@@ -183,7 +183,7 @@ Namespace DiagramRendering
             Next
 
             For Each instance_nodeNode As XmlNode In node.SelectNodes("ns1:instance_node", nsmgr)
-                Dim id As String = instance_nodeNode.Attributes.Item("url").InnerText.Replace("#", "")
+                Dim id As String = instance_nodeNode.Attributes.ItemOf("url").InnerText.Replace("#", "")
                 ' Only library_nodes is searched. An unmatched id gives Nothing, and the recursive
                 ' call fails on it.
                 Dim target As XmlNode = xmlDocument.SelectSingleNode(String.Format("ns1:COLLADA/ns1:library_nodes/ns1:node[@id='{0}']", id), nsmgr)
@@ -196,12 +196,12 @@ Namespace DiagramRendering
                 ' Maps each symbol used by the triangles to the material it is bound to for this
                 ' instance.
                 For Each componentId As XmlNode In node_instance_geometry.SelectNodes("ns1:bind_material/ns1:technique_common/ns1:instance_material", nsmgr)
-                    Dim symbol As String = componentId.Attributes.Item("symbol").InnerText
-                    Dim targetId As String = componentId.Attributes.Item("target").InnerText.Replace("#", "")
+                    Dim symbol As String = componentId.Attributes.ItemOf("symbol").InnerText
+                    Dim targetId As String = componentId.Attributes.ItemOf("target").InnerText.Replace("#", "")
                     symbolToMaterial.Add(symbol, materialIdToTransparent.Item(targetId))
                 Next
 
-                Dim geometryId As String = node_instance_geometry.Attributes.Item("url").InnerText.Replace("#", "")
+                Dim geometryId As String = node_instance_geometry.Attributes.ItemOf("url").InnerText.Replace("#", "")
 
                 Dim geometryNode As XmlNode = xmlDocument.SelectSingleNode(String.Format("ns1:COLLADA/ns1:library_geometries/ns1:geometry[@id='{0}']", geometryId), nsmgr)
 
@@ -209,13 +209,13 @@ Namespace DiagramRendering
 
                 For Each sourceTagInMesh As XmlNode In geometryNode.SelectNodes("ns1:mesh/ns1:source", nsmgr)
 
-                    Dim sourceId As String = sourceTagInMesh.Attributes.Item("id").InnerText
+                    Dim sourceId As String = sourceTagInMesh.Attributes.ItemOf("id").InnerText
 
                     idToVertices.Add(sourceId, New Dictionary(Of Integer, Vector3D))
 
                     Dim vertexValues() As String = ColladaSceneLoader.middleTwoSpaces(sourceTagInMesh.SelectSingleNode("ns1:float_array", nsmgr).InnerText()).Split(" "c)
 
-                    Dim stride As Integer = CInt(sourceTagInMesh.SelectSingleNode("ns1:technique_common/ns1:accessor", nsmgr).Attributes.Item("stride").InnerText)
+                    Dim stride As Integer = CInt(sourceTagInMesh.SelectSingleNode("ns1:technique_common/ns1:accessor", nsmgr).Attributes.ItemOf("stride").InnerText)
 
                     Dim i As Integer = 0
 
@@ -249,12 +249,12 @@ Namespace DiagramRendering
 
                 For Each verticesTagInMesh As XmlNode In geometryNode.SelectNodes("ns1:mesh/ns1:vertices", nsmgr)
 
-                    Dim verticesId As String = verticesTagInMesh.Attributes.Item("id").InnerText
+                    Dim verticesId As String = verticesTagInMesh.Attributes.ItemOf("id").InnerText
 
                     verticesSources.Add(verticesId, New Dictionary(Of String, String))
 
                     For Each inputNode As XmlNode In verticesTagInMesh.SelectNodes("ns1:input", nsmgr)
-                        verticesSources.Item(verticesId).Add(inputNode.Attributes.Item("semantic").InnerText, inputNode.Attributes.Item("source").InnerText.Trim("#"c))
+                        verticesSources.Item(verticesId).Add(inputNode.Attributes.ItemOf("semantic").InnerText, inputNode.Attributes.ItemOf("source").InnerText.Trim("#"c))
                     Next
 
                 Next
@@ -269,7 +269,7 @@ Namespace DiagramRendering
                     Dim texCoordsOffset As Integer = 0
                     Dim normCoordsOffset As Integer = 0
 
-                    Dim materialId As String = trianglesInMesh.Attributes.Item("material").InnerText
+                    Dim materialId As String = trianglesInMesh.Attributes.ItemOf("material").InnerText
 
                     Dim material As TriangleMaterial = Nothing
                     ' The triangles' material attribute is normally a bound symbol. Otherwise it
@@ -281,13 +281,13 @@ Namespace DiagramRendering
                     End If
 
                     For Each input As XmlNode In trianglesInMesh.SelectNodes("ns1:input", nsmgr)
-                        Dim id As String = input.Attributes.Item("source").InnerText.Trim("#"c)
-                        Dim semantic As String = input.Attributes.Item("semantic").InnerText
+                        Dim id As String = input.Attributes.ItemOf("source").InnerText.Trim("#"c)
+                        Dim semantic As String = input.Attributes.ItemOf("semantic").InnerText
                         Select Case semantic
                             Case "VERTEX"
                                 Dim vertCoordsId As String = verticesSources.Item(id).Item("POSITION")
                                 vertexCoords = idToVertices.Item(vertCoordsId)
-                                vertCoordsOffset = CInt(input.Attributes.Item("offset").InnerText)
+                                vertCoordsOffset = CInt(input.Attributes.ItemOf("offset").InnerText)
                                 ' A NORMAL listed inside vertices is addressed by the same index
                                 ' as POSITION, so it shares VERTEX's offset.
                                 If verticesSources.Item(id).ContainsKey("NORMAL") Then
@@ -297,10 +297,10 @@ Namespace DiagramRendering
                                 End If
                             Case "NORMAL"
                                 normalCoords = idToVertices.Item(id.Trim("#"c))
-                                normCoordsOffset = CInt(input.Attributes.Item("offset").InnerText)
+                                normCoordsOffset = CInt(input.Attributes.ItemOf("offset").InnerText)
                             Case "TEXCOORD"
                                 texCoords = idToVertices.Item(id.Trim("#"c))
-                                texCoordsOffset = CInt(input.Attributes.Item("offset").InnerText)
+                                texCoordsOffset = CInt(input.Attributes.ItemOf("offset").InnerText)
                         End Select
                     Next
 
