@@ -254,7 +254,8 @@ Partial Public Class frmNetconOptions
             background.Image.Value = image
             background.width.Value = picture.Width
             background.height.Value = picture.Height
-            Dim centre As Framework.GenericClasses.Geometry.Vector3D = NetconDataTransyt.Camera.LookAt
+            ' LookAt is a direction: the centre of the view is where the line of sight meets the ground.
+            Dim centre As Framework.GenericClasses.Geometry.Vector3D = NetconDataTransyt.Camera.Position - NetconDataTransyt.Camera.LookAt * (NetconDataTransyt.Camera.Position.z / NetconDataTransyt.Camera.LookAt.z)
             Dim halfSize As New Framework.GenericClasses.Geometry.Vector3D(picture.Width / 2, picture.Height / 2, 0)
             background.Start.Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x, centre.y, 0) - halfSize
             background.[End].Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x, centre.y, 0) + halfSize
@@ -309,7 +310,7 @@ Partial Public Class frmNetconOptions
             Dim model As TransytResults.NetconModel = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TransytResults.NetconModel)(models)
             model.Description.Value = IO.Path.GetFileNameWithoutExtension(openDialog.FileName)
             model.Filename.Value = openDialog.FileName
-            Dim centre As Framework.GenericClasses.Geometry.Vector3D = NetconDataTransyt.Camera.LookAt
+            Dim centre As Framework.GenericClasses.Geometry.Vector3D = NetconDataTransyt.Camera.Position - NetconDataTransyt.Camera.LookAt * (NetconDataTransyt.Camera.Position.z / NetconDataTransyt.Camera.LookAt.z)
             model.Start.Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x - 10, centre.y, 0)
             model.[End].Value = New Framework.GenericClasses.Geometry.Vector3D(centre.x + 10, centre.y, 0)
             DataModelUtilities.UtilDataModelModification.AttachNode(DataFileTransyt, model, True)
