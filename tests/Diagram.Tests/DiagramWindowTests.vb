@@ -200,7 +200,7 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
-    Public Sub SavedThreeDViewLoadsOntoThePerspectiveCamera()
+    Public Sub SavedThreeDViewChosenFromTheViewsMenuLoadsOntoThePerspectiveCamera()
         Dim data = _window.Diagram.NetconDataTransyt
         Dim views = data.DiagramDataInternal.ViewManager
         data.Camera.Position = New Framework.GenericClasses.Geometry.Vector3D(10, 20, 30)
@@ -210,7 +210,10 @@ Public Class DiagramWindowTests
         data.Camera.Is3D = False
         data.Camera.ResetView()
 
-        views.LoadView(data.Camera, "Tilted")
+        ' Chosen from the Views menu, which lists the stored views.
+        _window.Diagram.mnuViews.ShowDropDown()
+        _window.Diagram.mnuViews.DropDownItems.OfType(Of ToolStripItem)().Single(Function(item) item.Text = "Tilted").PerformClick()
+        _window.Diagram.mnuViews.HideDropDown()
         _window.Diagram.OpenGlControl.Render()
 
         Assert.Equal("PerspectiveCamera", data.Camera.GetType().Name)

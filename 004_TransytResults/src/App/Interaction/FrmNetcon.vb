@@ -471,6 +471,28 @@ Public Class FrmNetcon
         End If
     End Sub
 
+    ''' <summary>
+    ''' Lists the stored views above the menu's own items; choosing one loads it onto the camera.
+    ''' </summary>
+    Private Sub ViewsOpening(ByVal sender As Object, ByVal e As EventArgs) Handles mnuViews.DropDownOpening
+        For Each item As ToolStripItem In mnuViews.DropDownItems.OfType(Of ToolStripItem)().Where(Function(viewItem) TypeOf viewItem.Tag Is String).ToList()
+            mnuViews.DropDownItems.Remove(item)
+        Next
+        Dim index As Integer = 0
+        For Each viewName As String In ViewManager.AllViews
+            Dim item As New ToolStripMenuItem(viewName) With {.Tag = viewName}
+            AddHandler item.Click, AddressOf LoadViewClick
+            mnuViews.DropDownItems.Insert(index, item)
+            index += 1
+        Next
+    End Sub
+
+    Private Sub LoadViewClick(ByVal sender As Object, ByVal e As EventArgs)
+        ViewManager.LoadView(_netconData.Camera, CStr(DirectCast(sender, ToolStripItem).Tag))
+        RefreshCheckedStates()
+        RefreshOpenGLView()
+    End Sub
+
     Private Sub StoreViewClick(ByVal sender As Object, ByVal e As EventArgs) Handles StoreViewToolStripMenuItem.Click
         Dim viewName As String = InputBox(Localisation.Translator.Translate("Enter a name for this view."), Localisation.Translator.Translate("Store View"))
         If viewName <> "" Then

@@ -512,6 +512,17 @@ Namespace TRANSYTNetcon.Netcon
 
         End Sub
 
+        ''' <summary>
+        ''' Opens the list of stored views, owned by the main form like the flythroughs window.
+        ''' </summary>
+        Private Sub ManageViewsClick(sender As Object, e As EventArgs) Handles mnuManageViews.Click
+            Dim viewManagerForm As New App.Controls.frmNetConViewManager(dataFile)
+            viewManagerForm.SetViewsManager(ViewManager)
+            viewManagerForm.MdiParent = Nothing
+            viewManagerForm.StartPosition = FormStartPosition.CenterParent
+            viewManagerForm.Show(AppManagers.MainForm)
+        End Sub
+
         Private Sub ShowFlythroughsClick(sender As Object, e As EventArgs) Handles mnuFlythroughs.Click
 
             ' Only one flythroughs window exists at a time, and a disposed one is replaced. Focus

@@ -74,6 +74,8 @@ Partial Public Class frmNetcon
 
         'add 3D camera as viewpoint for zoom out
         ViewManager.SetZoomoutViewpoint(NetconDataTransyt.Camera)
+        ' A view marked as the default opens in place of the fitted one.
+        ViewManager.LoadDefaultView(NetconDataTransyt.Camera)
 
 
 
@@ -314,6 +316,7 @@ Partial Public Class frmNetcon
         LinkRibbonButton(mnuMaximiseR, mnuMaximise)
         LinkRibbonButton(mnuStoreViewR, StoreViewToolStripMenuItem)
         LinkRibbonButton(mnuViewsR, mnuViews)
+        mnuViews.DropDownItems.Add(mnuManageViews)
 
         ' Effective greens is a toggle with no category. The no-arrows, downstream and upstream
         ' modes below share the Arrows category instead. Each mode finds its button through the
