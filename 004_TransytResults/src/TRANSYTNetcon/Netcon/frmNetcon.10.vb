@@ -501,6 +501,9 @@ Namespace TRANSYTNetcon.Netcon
         End Function
 
         Private Sub frmNetcon_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+            ' A view marked as the default opens in place of the fitted one; windows never shown
+            ' (report pictures, template thumbnails) keep the fitted view.
+            ViewManager.LoadDefaultView(NetconDataTransyt.Camera)
         End Sub
 
         Private Sub ShowHelpClick(sender As Object, e As EventArgs) Handles DMousekeyboardControlsToolStripMenuItem.Click

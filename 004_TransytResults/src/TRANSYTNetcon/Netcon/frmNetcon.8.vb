@@ -74,8 +74,6 @@ Partial Public Class frmNetcon
 
         'add 3D camera as viewpoint for zoom out
         ViewManager.SetZoomoutViewpoint(NetconDataTransyt.Camera)
-        ' A view marked as the default opens in place of the fitted one.
-        ViewManager.LoadDefaultView(NetconDataTransyt.Camera)
 
 
 
