@@ -501,6 +501,9 @@ Namespace TRANSYTNetcon.Netcon
         End Function
 
         Private Sub frmNetcon_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+            ' A view marked as the default opens in place of the fitted one; windows never shown
+            ' (report pictures, template thumbnails) keep the fitted view.
+            ViewManager.LoadDefaultView(NetconDataTransyt.Camera)
         End Sub
 
         Private Sub ShowHelpClick(sender As Object, e As EventArgs) Handles DMousekeyboardControlsToolStripMenuItem.Click
@@ -510,6 +513,17 @@ Namespace TRANSYTNetcon.Netcon
             newHelp.StartPosition = FormStartPosition.CenterParent
             newHelp.Show(Me)
 
+        End Sub
+
+        ''' <summary>
+        ''' Opens the list of stored views, owned by the main form like the flythroughs window.
+        ''' </summary>
+        Private Sub ManageViewsClick(sender As Object, e As EventArgs) Handles mnuManageViews.Click
+            Dim viewManagerForm As New App.Controls.frmNetConViewManager(dataFile)
+            viewManagerForm.SetViewsManager(ViewManager)
+            viewManagerForm.MdiParent = Nothing
+            viewManagerForm.StartPosition = FormStartPosition.CenterParent
+            viewManagerForm.Show(AppManagers.MainForm)
         End Sub
 
         Private Sub ShowFlythroughsClick(sender As Object, e As EventArgs) Handles mnuFlythroughs.Click

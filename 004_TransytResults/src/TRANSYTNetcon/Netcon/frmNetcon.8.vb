@@ -314,6 +314,7 @@ Partial Public Class frmNetcon
         LinkRibbonButton(mnuMaximiseR, mnuMaximise)
         LinkRibbonButton(mnuStoreViewR, StoreViewToolStripMenuItem)
         LinkRibbonButton(mnuViewsR, mnuViews)
+        mnuViews.DropDownItems.Add(mnuManageViews)
 
         ' Effective greens is a toggle with no category. The no-arrows, downstream and upstream
         ' modes below share the Arrows category instead. Each mode finds its button through the
