@@ -1,10 +1,12 @@
 Imports Control
 Imports Cpdm.Units
 Imports LaneSimulationModel.Layout
+Imports TRANSYT.DataFileNS
 
 ''' <summary>
-''' The lane simulation run on a small network of two streams in a row, the first behind signals
-''' that give it half of a 60 s cycle.
+''' The lane simulation of the program's starter network (one controller giving each of its two
+''' entries 44 s green of a 90 s cycle at 1800 PCU/h; each entry feeds an unsignalled exit 40 m
+''' long), run as the program runs it from the data file, behind the demo gate.
 ''' </summary>
 Public Class LaneSimulationTests
 
@@ -20,70 +22,54 @@ Public Class LaneSimulationTests
         Public ReadOnly Property CancellationPending As Boolean Implements ProgressReporting.IWorkerBase.CancellationPending
     End Class
 
-    Private Shared Function NewStream(name As String) As TrafficStream
-        Dim stream As New TrafficStream()
-        stream.Name = name
-        stream.Flow = New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours)
-        stream.PathType = PathKind.Unopposed
-        stream.Profiles = New List(Of StreamConflict)
-        stream.LaneGroup = New List(Of Lane)
-        stream.Lanes.Add(New Lane("1", 60, stream))
-        stream(name) = 10
-        Return stream
-    End Function
+    ''' <summary>
+    ''' Each path carries the given flow and each stream 1800 PCU/h saturation flow (set after the
+    ''' refresh: a refresh in demo mode fills random ones); returns each entry's results. The
+    ''' entries hold 500 PCU, the exits what their length gives.
+    ''' </summary>
+    Private Shared Function Simulate(file As DataFileTransyt, flowPerHour As Double) As List(Of TRANSYTDataModel.TRANSYTData.TrafficStreamResults)
+        Dim streams = file.TransytData.Network.Arms.Arms.SelectMany(Function(a) a.TrafficStreams.TrafficStreams).ToList()
+        Dim entries = streams.Where(Function(s) s.IsSignalControlled.IsTrue).ToList()
+        For Each entry In entries
+            entry.Modelling.MaxQueueStorage.Value = New MeasureModel.Occupancy(500)
+        Next
+        file.RaiseRefresh(True, Nothing)
+        For Each stream In streams
+            stream.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours)
+        Next
+        For Each path In file.TransytData.Network.ODMatrices.ODMatrixs.SelectMany(Function(m) m.Paths.Paths)
+            path.FlowsAndResultss(1).CalculatedTotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(flowPerHour, Kind.Hours)
+        Next
 
-    Private Shared Function Simulate(flowPerHour As Double, streams As Integer) As App.Traffic.Analysis.SimulationResults
-        Dim signalled As TrafficStream = NewStream("1/1")
-        Dim downstream As TrafficStream = NewStream("2/1")
-        downstream("1/1") = 15
-
-        Dim origin As New Location2() With {.Name = "A", .MatrixName = "M"}
-        Dim destination As New Location2() With {.Name = "B", .MatrixName = "M", .GenerateTraffic = False}
-        Dim path As New Path2() With {.Name = "A-B", .Label = "1", .StartLocation = origin, .EndLocation = destination}
-        path.Streams.AddRange({signalled, downstream})
-        path.Flows = {New ns179.FlowRate2(flowPerHour, Kind.Hours)}
-        origin.Paths.Add(path)
-        signalled.Paths.Add(path)
-        downstream.Paths.Add(path)
-        signalled.AddMovement(New TrafficStreamPair(signalled, downstream))
-        downstream.AddMovement(New TrafficStreamPair(downstream, Nothing))
-        downstream.LaneGroup.AddRange(signalled.Lanes)
-        signalled.BuildPathsByMovement()
-        downstream.BuildPathsByMovement()
-
-        Dim green As New SignalStage() With {.Name = "1", .Index = "1", .Duration = 30, .Items = New List(Of ItemWithSignals) From {signalled.Lanes(0)}}
-        Dim red As New SignalStage() With {.Name = "2", .Index = "2", .Duration = 30, .Items = New List(Of ItemWithSignals)}
-        green.NextStage = red
-        red.NextStage = green
-        Dim controller As New SignalsController("C1", New List(Of SignalStage) From {green, red}, 60, 0, New List(Of PhaseLag))
-        green.Controller = controller
-        red.Controller = controller
-        signalled.IsSignalised = True
-        signalled.IsMonitored = True
-        signalled.Lanes(0).Signals = New SignalApproach(2, 3, signalled.Lanes(0), "A") With {.Controller = controller}
-
-        Dim network As New Network((New List(Of TrafficStream) From {signalled, downstream}).Take(streams).ToList(), New List(Of Location2) From {origin, destination},
-                                   New List(Of SignalsController) From {controller}, New List(Of Crossing))
-        Dim options As New SimulationOptions(New Duration(1, Kind.Seconds), 42, SimulationOptions.StopCriteriaType.Queue, 1, New Duration(60, Kind.Seconds), 5,
-                                             New Duration(900, Kind.Seconds), 1, False, False, 60, False, False, New List(Of String))
-        Return New LaneSimulation.Context.SimulationRunner(options, network).Run(New Worker())
+        Assert.True(file.Runner.ExecuteGuarded(False, Animation2.ModelRunner.RunMode.Background, False, New Worker(), False))
+        Assert.Equal("", file.LastRunLaneAnalysisResults.SimulationMessage)
+        Return entries.Select(Function(s) s.Resultss(1)).ToList()
     End Function
 
     <Fact>
-    Public Sub QueuesFormBehindTheRedAndGrowWithTheFlow()
-        Dim light = Simulate(300, 2).TrafficStreamResults.First(Function(s) s.Name = "1/1").Timesegments(0)
-        Dim heavy = Simulate(700, 2).TrafficStreamResults.First(Function(s) s.Name = "1/1").Timesegments(0)
+    Public Sub QueuesFormBehindTheRedAndAnOversaturatedEntryDischargesWhatItsGreenGives()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+        DirectCast(file.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True
 
-        Assert.True(light.rollingQueueMeanMax.pcu.value > 1)
-        Assert.True(heavy.rollingQueueMeanMax.pcu.value > light.rollingQueueMeanMax.pcu.value)
-        Assert.True(heavy.rollingMeanDelayPerArrival.second > light.rollingMeanDelayPerArrival.second)
-        ' Every vehicle that reached the stop line went on to the next stream.
-        Assert.True(heavy.rollingThroughput.pcu.hour > 500)
+        Dim light = Simulate(file, 300)
+        Dim lightQueue = light.Average(Function(r) r.QueuesAndBlocking.MeanMaxQueue.Value.value)
+        Dim lightDelay = light.Average(Function(r) r.StopsAndDelays.MeanDelayPerPCU.Value.second)
+        Dim heavy = Simulate(file, 1200)
+
+        Assert.True(lightQueue > 1)
+        Assert.True(heavy.Average(Function(r) r.QueuesAndBlocking.MeanMaxQueue.Value.value) > lightQueue)
+        Assert.True(heavy.Average(Function(r) r.StopsAndDelays.MeanDelayPerPCU.Value.second) > lightDelay)
+        ' Saturation flow × green / cycle: 1800 × 44 / 90 = 880 PCU/h.
+        Assert.InRange(heavy.Average(Function(r) r.FlowsAndSignals.CalculatedFlowOutOfLTS.Value.hour), 800.0, 960.0)
     End Sub
 
     <Fact>
     Public Sub NetworkWithoutStreamsIsRefusedWithTheSimulationsMessage()
-        Dim refused = Assert.ThrowsAny(Of Exception)(Function() Simulate(300, 0))
+        Dim network As New Network(New List(Of TrafficStream), New List(Of Location2), New List(Of SignalsController), New List(Of Crossing))
+        Dim options As New SimulationOptions(New Duration(1, Kind.Seconds), 42, SimulationOptions.StopCriteriaType.Queue, 1, New Duration(60, Kind.Seconds), 5,
+                                             New Duration(900, Kind.Seconds), 1, False, False, 60, False, False, New List(Of String))
+        Dim refused = Assert.ThrowsAny(Of Exception)(Function() New LaneSimulation.Context.SimulationRunner(options, network).Run(New Worker()))
         Assert.Equal("Network does not contain any traffic streams.", refused.Message)
     End Sub
 

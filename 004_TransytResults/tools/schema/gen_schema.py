@@ -134,7 +134,11 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # a stream counts as oversaturated from 100% degree of saturation (network within capacity below it)
             'DOSThreshold': '100',
             # no queue storage entered: the lane simulation takes a stream's length over the PCU length
-            'MaxQueueStorage': '0', 'PCULength': '5.75'}
+            'MaxQueueStorage': '0', 'PCULength': '5.75',
+            # a stream's traffic cruises at 48 km/h (30 mph), as on an urban road; at the numbers' 1 km/h a
+            # vehicle took 144 s over a 40 m stream, and the lane simulation, which holds a moving vehicle's
+            # place in the stream it drives into, let a short stream pass only its storage per 144 s
+            'NormalCruiseSpeed': '48'}
 # Option groups that only say how results are shown (report and summary table): changing them
 # leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).
 NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults'}
