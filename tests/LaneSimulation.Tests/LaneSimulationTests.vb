@@ -60,7 +60,8 @@ Public Class LaneSimulationTests
         Assert.True(lightQueue > 1)
         Assert.True(heavy.Average(Function(r) r.QueuesAndBlocking.MeanMaxQueue.Value.value) > lightQueue)
         Assert.True(heavy.Average(Function(r) r.StopsAndDelays.MeanDelayPerPCU.Value.second) > lightDelay)
-        ' Saturation flow × green / cycle: 1800 × 44 / 90 = 880 PCU/h.
+        ' Saturation flow × green / cycle: 1800 × 44 / 90 = 880 PCU/h, as long as the vehicles driving
+        ' along the short exits (each holding 7 PCU, moving vehicles included) leave them in time.
         Assert.InRange(heavy.Average(Function(r) r.FlowsAndSignals.CalculatedFlowOutOfLTS.Value.hour), 800.0, 960.0)
     End Sub
 
