@@ -145,7 +145,7 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
-    Public Sub TrafficStreamMenuSeparatesTheStreamIntoANewArm()
+    Public Sub TrafficStreamMenuSeparatesTheStreamIntoANewArmBesideTheOld()
         Dim diagram As frmNetcon = _window.Diagram
         Dim arms = _window.File.TransytData.Network.Arms.Arms
         ' A second stream on the arm, added through its own menu item, makes separating possible.
@@ -156,13 +156,21 @@ Public Class DiagramWindowTests
         Dim oldArm = armView.Arm.xDataNodeItemArm
         Dim streams As Integer = oldArm.TrafficStreams.TrafficStreams.Count
         Dim count As Integer = arms.Count
-        diagram.ctxArmSegment.Tag = armView.TrafficStreams.Last()
+        ' The starter network's first stream feeds another arm's stream.
+        Dim streamView = armView.TrafficStreams.First()
+        Dim oldId As String = streamView.Trafficstream.DisplayIDString
+        Dim references = (From arm In arms From stream In arm.TrafficStreams.TrafficStreams From source In stream.Sources.Sources Where source.SourceTrafficStream.Value = oldId Select source).ToList()
+        Assert.NotEmpty(references)
+        diagram.ctxArmSegment.Tag = streamView
 
         diagram.cmdSeparateTrafficStream.PerformClick()
 
         Assert.Equal(count + 1, arms.Count)
         Assert.Equal(streams - 1, oldArm.TrafficStreams.TrafficStreams.Count)
-        Assert.Single(arms.Last().TrafficStreams.TrafficStreams)
+        Dim newStream = arms.Last().TrafficStreams.TrafficStreams.Single()
+        Assert.All(references, Sub(source) Assert.Equal(newStream.DisplayID.ToString(), source.SourceTrafficStream.Value))
+        ' The new arm lies beside the old one, not on top of it.
+        Assert.NotEqual(oldArm.Netcon.Bends.Bends.ToSortedList.First().Position.Value.y, arms.Last().Netcon.Bends.Bends.ToSortedList.First().Position.Value.y)
     End Sub
 
     <Fact>

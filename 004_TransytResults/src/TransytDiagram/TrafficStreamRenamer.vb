@@ -9,13 +9,11 @@ Namespace TransytDiagram
 ''' </summary>
 Friend Class TrafficStreamRenamer
     ''' <summary>
-    ''' The old identifier comes from the diagram item and the new one from the data-model stream.
-    ''' Where the two already match, no value changes. The data file is marked modified in either
-    ''' case.
+    ''' The old identifier is the one the stream's references hold and the new one comes from the
+    ''' data-model stream that now stands for it. Where the two already match, no value changes.
+    ''' The data file is marked modified in either case.
     ''' </summary>
-    Public Shared Sub RenameStreamReferences(ByVal diagramData As TransytDiagramData, ByVal trafficStreamItem As TrafficstreamDiagramItem)
-        Dim displayid As String = trafficStreamItem.DisplayIDString
-        Dim transytMvtFrom As TrafficStream = trafficStreamItem.xDataNodeItemTrafficstream
+    Public Shared Sub RenameStreamReferences(ByVal diagramData As TransytDiagramData, ByVal displayid As String, ByVal transytMvtFrom As TrafficStream)
         ' The new name is the ArmTrafficStreamId text of the stream, so it must use the same
         ' format the references are stored in.
         Dim newname As String = transytMvtFrom.DisplayID.ToString()

@@ -207,9 +207,7 @@ Partial Public Class frmNetcon
     End Sub
 
     Private Sub mnuPedCrossingLookLeftAndRight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPedCrossingLookLeftAndRight.Click
-        ' The look direction is always written to the first side of the crossing, whichever end
-        ' was clicked.
-        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).Parent.Sides(0).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookLeftAndRight
+        GetSide(CType(ctxPedCrossingNode.Tag, DiagramRendering.NetconBend)).PedestrianLookDirection.Value = PedestrianLookSetting.PedestrianLookDirection.LookLeftAndRight
         DataFile.RaiseRefresh(False, Me)
     End Sub
 

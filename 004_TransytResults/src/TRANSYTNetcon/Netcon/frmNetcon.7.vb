@@ -208,10 +208,15 @@ Partial Public Class frmNetcon
         Dim selectedtrafficstreamobject = ViewObjectTrafficStream.FindFromObject(ctxArmSegment.Tag)
         Dim trafficstreamChosen = selectedtrafficstreamobject.Trafficstream
         Dim trafficstreamchosenXDataItem As IModelObject = trafficstreamChosen.XDataNodeItem
-        TrafficStreamRenamer.RenameStreamReferences(NetconDataTransyt.DiagramDataTransyt, selectedtrafficstreamobject.Trafficstream)
-        ' The new arm is a copy of the old one that keeps only the copy of this stream; the old arm
-        ' then loses the stream.
-        SeparateIntoCopy(Of TrafficStream)(trafficstreamchosenXDataItem.Parent.Parent, Function(arm) DirectCast(arm, Arm).TrafficStreams.TrafficStreams, DirectCast(trafficstreamchosenXDataItem, TrafficStream))
+        Dim oldId As String = trafficstreamChosen.DisplayIDString
+        ' The new arm is a copy of the old one, set off beside it, that keeps only the copy of this
+        ' stream; references to the stream are repointed at the copy, and the old arm then loses
+        ' the stream.
+        SeparateIntoCopy(Of TrafficStream)(trafficstreamchosenXDataItem.Parent.Parent, Function(arm) DirectCast(arm, Arm).TrafficStreams.TrafficStreams, DirectCast(trafficstreamchosenXDataItem, TrafficStream),
+            Sub(streamCopy)
+                DataModelUtilities.UtilDataModelModification.ApplyBendOffsets(DirectCast(streamCopy.Parent.Parent, Arm).Netcon.Bends, False)
+                TrafficStreamRenamer.RenameStreamReferences(NetconDataTransyt.DiagramDataTransyt, oldId, streamCopy)
+            End Sub)
 
     End Sub
 
@@ -333,10 +338,10 @@ Partial Public Class frmNetcon
     End Sub
 
     ''' <summary>
-    ''' Copies the parent, keeps in the copy only the child at the separated child's place, and
-    ''' removes the separated child from the parent.
+    ''' Copies the parent, keeps in the copy only the child at the separated child's place, hands
+    ''' that kept copy to placeCopy (if given), and removes the separated child from the parent.
     ''' </summary>
-    Private Sub SeparateIntoCopy(Of TChild As IModelObject)(ByVal parent As IModelObject, ByVal childrenOf As Func(Of IModelObject, IEnumerable(Of TChild)), ByVal child As TChild)
+    Private Sub SeparateIntoCopy(Of TChild As IModelObject)(ByVal parent As IModelObject, ByVal childrenOf As Func(Of IModelObject, IEnumerable(Of TChild)), ByVal child As TChild, Optional ByVal placeCopy As Action(Of TChild) = Nothing)
         Dim childIndex As Integer = New List(Of TChild)(childrenOf(parent)).IndexOf(child)
         Dim parentCopy As IModelObject = InsertElement(parent, True)
         If parentCopy Is Nothing Then
@@ -348,6 +353,9 @@ Partial Public Class frmNetcon
                 DataModelUtilities.UtilDataModelModification.RemoveNode(Of TChild)(dataFile, copiedChildren(index), False)
             End If
         Next
+        If placeCopy IsNot Nothing Then
+            placeCopy(copiedChildren(childIndex))
+        End If
         DataModelUtilities.UtilDataModelModification.RemoveNode(Of TChild)(dataFile, child, False)
         NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
     End Sub

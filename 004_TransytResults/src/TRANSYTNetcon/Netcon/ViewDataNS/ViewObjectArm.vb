@@ -287,6 +287,12 @@ Public Class ViewObjectArm
         form.mnuAddCopyArm.Text = String.Format(Translator.Translate("Add copy of Arm {0}"), Arm.ID)
         form.mnuDeleteArm.Text = String.Format(Translator.Translate("Delete Arm {0}"), Arm.ID)
         form.mnuSplitArm.Text = String.Format(Translator.Translate("Split Arm {0}"), Arm.ID)
+        ' The section items act on a clicked section; an arm's only section can be neither deleted
+        ' nor straightened, as with link and crossing sections.
+        Dim segment As NetconLineSegment = TryCast(element, NetconLineSegment)
+        form.mnuAddArmSection.Enabled = segment IsNot Nothing
+        form.mnuDeleteArmSection.Enabled = segment IsNot Nothing AndAlso Not (segment.StartBend.StartSegment Is Nothing AndAlso segment.EndBend.EndSegment Is Nothing)
+        form.mnuStraightenArm.Enabled = form.mnuDeleteArmSection.Enabled
         form.ctxArmSegment.Tag = element
         NetconData.ContextMenu.SetPendingContextMenu(form.ctxArmSegment)
     End Sub
