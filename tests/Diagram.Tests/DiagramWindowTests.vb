@@ -93,7 +93,7 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
-    Public Sub TrafficStreamMenuSetsTheStreamsControlType()
+    Public Sub TrafficStreamMenuSetsTheStreamsControlTypeAndPhase()
         Dim diagram As frmNetcon = _window.Diagram
         ' The stream's right-click menu carries the stream's view in its Tag.
         Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().TrafficStreams.First()
@@ -108,6 +108,15 @@ Public Class DiagramWindowTests
         view.PrepareContextMenu()
         Assert.True(diagram.mnuTrafficStreamGiveway.Checked)
         Assert.False(diagram.mnuTrafficStreamSignalised.Checked)
+        ' The controlling phases are those of the stream's controller; choosing one sets it.
+        view = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().TrafficStreams.First()
+        diagram.ctxArmSegment.Tag = view
+        view.PrepareContextMenu()
+        Dim phaseItems = diagram.mnuTrafficStreamControllingPhases.DropDownItems.OfType(Of ToolStripMenuItem)().ToList()
+        Assert.True(phaseItems.Single(Function(item) CStr(item.Tag) = stream.Signals.Phase.Value).Checked)
+        Dim otherPhase = phaseItems.First(Function(item) item.Tag IsNot Nothing AndAlso Not item.Checked)
+        otherPhase.PerformClick()
+        Assert.Equal(CStr(otherPhase.Tag), stream.Signals.Phase.Value)
     End Sub
 
     <Fact>

@@ -417,17 +417,37 @@ Public Class ViewObjectLink
         End If
     End Sub
 
+    ''' <summary>
+    ''' A bend has its own menu, whose Delete Bend takes the bend from the Tag; only a bend between
+    ''' two sections can be deleted, as with crossing bends.
+    ''' </summary>
     Private Sub OnBendMouseUp(ByVal bend As NetconBend, ByVal lastMouse As PickInput, ByVal currentMouse As PickInput) Handles _line.BendOnMouseUpInternal
         If currentMouse.Button = MouseButtons.Right AndAlso bend.HitSelected Then
-            ShowContextMenu(bend)
+            Dim form As frmNetcon = DirectCast(NetconData.OwnerForm, frmNetcon)
+            form.mnuDeleteBend.Enabled = bend.StartSegment IsNot Nothing AndAlso bend.EndSegment IsNot Nothing
+            form.ctxLinkNode.Tag = bend
+            NetconData.ContextMenu.SetPendingContextMenu(form.ctxLinkNode)
         End If
     End Sub
 
     ''' <summary>
-    ''' The menu's Tag is the bend or segment clicked, from which the menu handlers find the link.
+    ''' The menu's Tag is the segment clicked, from which the menu handlers find the link.
+    ''' The items name the link and show its control type and user arrows.
     ''' </summary>
     Private Sub ShowContextMenu(ByVal element As DiagramElement)
         Dim form As frmNetcon = DirectCast(NetconData.OwnerForm, frmNetcon)
+        form.mnuAddCopyLink.Text = String.Format(Translator.Translate("Add copy of Link {0}"), link.ID)
+        form.mnuSplitLink.Text = String.Format(Translator.Translate("Split Link {0}"), link.ID)
+        form.mnuDeleteLink.Text = String.Format(Translator.Translate("Delete Link {0}"), link.ID)
+        form.UpdateLinkControlMenu(link.xDataNodeItemLink)
+        form.mnuLeftMovement.Checked = link.xDataNodeItemLink.Netcon.LeftUserMovement.Value
+        form.mnuStraightMovement.Checked = link.xDataNodeItemLink.Netcon.AheadUserMovement.Value
+        form.mnuRightMovement.Checked = link.xDataNodeItemLink.Netcon.RightUserMovement.Value
+        ' A link's only section can be neither deleted nor straightened, as with arm and crossing
+        ' sections.
+        Dim segment As NetconLineSegment = DirectCast(element, NetconLineSegment)
+        form.mnuDeleteSegment.Enabled = Not (segment.StartBend.StartSegment Is Nothing AndAlso segment.EndBend.EndSegment Is Nothing)
+        form.mnuStraightenLink.Enabled = form.mnuDeleteSegment.Enabled
         form.ctxLinkSegment.Tag = element
         NetconData.ContextMenu.SetPendingContextMenu(form.ctxLinkSegment)
     End Sub

@@ -1215,6 +1215,21 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             form.mnuDeleteTrafficStream.Enabled = DataFileRules.RuleRegistry.AddRemoveRules.CanRemove(Me.NetconData.DataFile, stream)
             form.cmdSeparateTrafficStream.Enabled = Me.ParentArm.TrafficStreams.Count > 1
             form.UpdateTrafficStreamControlMenu(stream)
+            ' The controlling phases are those of the stream's controller, ticked as the stream
+            ' holds them; a click sets or clears the phase (SetPhase) or the second phase
+            ' (SetPhase2, whose "[None]" turns the second phase on or off).
+            form.mnuTrafficStreamControllingPhases.DropDownItems.Clear()
+            form.mnuArmSegmentSecondPhase.DropDownItems.Clear()
+            If Me.Trafficstream.ControllerStream IsNot Nothing Then
+                form.mnuArmSegmentSecondPhase.DropDownItems.Add(New ToolStripMenuItem("[None]", Nothing, AddressOf form.SetPhase2) With {.Tag = "[None]", .Checked = Not stream.Signals.Phase2Enabled.Value})
+                For Each phase As SignalModel.PlanPhase In Me.Trafficstream.ControllerStream.SignalData.Phases.Values
+                    Dim heading As String = DataEditorFields.PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(Me.NetconDataTransyt.DataFileTransyt, phase.XPhase).Heading
+                    form.mnuTrafficStreamControllingPhases.DropDownItems.Add(New ToolStripMenuItem(heading, Nothing, AddressOf form.SetPhase) With {.Tag = phase.Id, .Checked = stream.Signals.Phase.Value = phase.Id})
+                    form.mnuArmSegmentSecondPhase.DropDownItems.Add(New ToolStripMenuItem(heading, Nothing, AddressOf form.SetPhase2) With {.Tag = phase.Id, .Checked = stream.Signals.Phase2.Value = phase.Id})
+                Next
+            End If
+            form.mnuTrafficStreamControllingPhases.DropDownItems.Add(New ToolStripSeparator())
+            form.mnuTrafficStreamControllingPhases.DropDownItems.Add(form.mnuArmSegmentSecondPhase)
             form.mnuAddCopyTrafficStream.Text = String.Format(Localisation.Translator.Translate("Add copy of Traffic Stream {0}"), stream.DisplayID)
             form.mnuDeleteTrafficStream.Text = String.Format(Localisation.Translator.Translate("Delete Traffic Stream {0}"), stream.DisplayID)
             For Each item As ToolStripItem In form.ctxArmSegment.Items
