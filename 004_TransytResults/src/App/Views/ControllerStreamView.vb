@@ -159,6 +159,11 @@ Public Class ControllerStreamView
     Public Overrides Sub OnMouseUp(ByVal previousInput As PickInput, ByVal currentInput As PickInput)
         If currentInput.Button = MouseButtons.Right AndAlso HitSelected Then
             Dim form As TRANSYTNetcon.Netcon.frmNetcon = DirectCast(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
+            ' The copy and delete items name the controller, and Show Timing Wheel (checked on
+            ' click) starts from the controller's own setting.
+            form.mnuAddCopySignalController.Text = String.Format(Translator.Translate("Add copy of Controller Stream {0}"), SignalController.ID)
+            form.mnuDeleteSignalController.Text = String.Format(Translator.Translate("Delete Controller Stream {0}"), SignalController.ID)
+            form.mnuShowTimingWheel.Checked = SignalController.XDataNodeItemControllerStream.TimingWheel.ShowTimingWheel.Value
             form.ctxSignalController.Tag = Me
             NetconData.ContextMenu.SetPendingContextMenu(form.ctxSignalController)
         End If

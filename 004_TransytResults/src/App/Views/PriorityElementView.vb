@@ -143,6 +143,8 @@ Public MustInherit Class PriorityElementView
     Public Overrides Sub OnMouseUp(ByVal previousInput As PickInput, ByVal currentInput As PickInput)
         If currentInput.Button = MouseButtons.Right AndAlso HitSelected Then
             Dim form As TRANSYTNetcon.Netcon.frmNetcon = DirectCast(NetconData.OwnerForm, TRANSYTNetcon.Netcon.frmNetcon)
+            form.mnuAddCopyPriority.Text = String.Format(Translator.Translate("Copy Priority Element {0}"), PriorityElement.ID)
+            form.mnuDeletePriority.Text = String.Format(Translator.Translate("Delete Priority Element {0}"), PriorityElement.ID)
             form.ctxPriorityElement.Tag = Me
             NetconData.ContextMenu.SetPendingContextMenu(form.ctxPriorityElement)
         End If

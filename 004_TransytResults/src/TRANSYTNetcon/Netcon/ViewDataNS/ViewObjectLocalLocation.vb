@@ -162,6 +162,8 @@ Public Class ViewObjectLocalLocation
     Public Overrides Sub OnMouseUp(ByVal previousInput As PickInput, ByVal currentInput As PickInput)
         If currentInput.Button = MouseButtons.Right AndAlso HitSelected Then
             Dim form As frmNetcon = DirectCast(NetconData.OwnerForm, frmNetcon)
+            form.mnuOdLocationAddCopyOf.Text = String.Format(Translator.Translate("Add copy of OD Location {0}"), Location.ID)
+            form.mnuOdLocationDelete.Text = String.Format(Translator.Translate("Delete Location {0}"), Location.ID)
             form.ctxODLocation.Tag = Me
             NetconData.ContextMenu.SetPendingContextMenu(form.ctxODLocation)
         End If

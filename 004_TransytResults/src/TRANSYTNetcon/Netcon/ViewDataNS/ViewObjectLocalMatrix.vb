@@ -143,6 +143,8 @@ Public Class ViewObjectLocalMatrix
     Public Overrides Sub OnMouseUp(ByVal previousInput As PickInput, ByVal currentInput As PickInput)
         If currentInput.Button = MouseButtons.Right AndAlso HitSelected Then
             Dim form As frmNetcon = DirectCast(NetconData.OwnerForm, frmNetcon)
+            form.mnuOdMatrixAddCopyOf.Text = String.Format(Translator.Translate("Add copy of Matrix {0}"), Matrix.ID)
+            form.mnuOdMatrixDelete.Text = String.Format(Translator.Translate("Delete Matrix {0}"), Matrix.ID)
             form.ctxODMatrix.Tag = Me
             NetconData.ContextMenu.SetPendingContextMenu(form.ctxODMatrix)
         End If
