@@ -87,6 +87,8 @@ Partial Public Class frmNetcon
         Dim p0 As Framework.GenericClasses.Geometry.Vector3D = (p2 - p1).Normalized() * DataFileTransyt.TransytData.Netcon.Settings.Links.LinkArrowSize.Value * 5
         Dim p5 As Framework.GenericClasses.Geometry.Vector3D = (p2 + p1) / 2
         armToSplit.Netcon.Bends.Bends.ToSortedList.First().Position.Value = p5 + p0
+        ' The copy, set off as copies are, runs from the old start, as a split link's copy does.
+        armCopy.Netcon.Bends.Bends.ToSortedList.First().Position.Value = p1
         armCopy.Netcon.Bends.Bends.ToSortedList.Last().Position.Value = p5 - p0
 
         Dim copyStreams = armCopy.TrafficStreams.TrafficStreams.ToList()
@@ -209,14 +211,11 @@ Partial Public Class frmNetcon
         Dim trafficstreamChosen = selectedtrafficstreamobject.Trafficstream
         Dim trafficstreamchosenXDataItem As IModelObject = trafficstreamChosen.XDataNodeItem
         Dim oldId As String = trafficstreamChosen.DisplayIDString
-        ' The new arm is a copy of the old one, set off beside it, that keeps only the copy of this
-        ' stream; references to the stream are repointed at the copy, and the old arm then loses
-        ' the stream.
+        ' The new arm is a copy of the old one (set off beside it, as copies are) that keeps only
+        ' the copy of this stream; references to the stream are repointed at the copy, and the old
+        ' arm then loses the stream.
         SeparateIntoCopy(Of TrafficStream)(trafficstreamchosenXDataItem.Parent.Parent, Function(arm) DirectCast(arm, Arm).TrafficStreams.TrafficStreams, DirectCast(trafficstreamchosenXDataItem, TrafficStream),
-            Sub(streamCopy)
-                DataModelUtilities.UtilDataModelModification.ApplyBendOffsets(DirectCast(streamCopy.Parent.Parent, Arm).Netcon.Bends, False)
-                TrafficStreamRenamer.RenameStreamReferences(NetconDataTransyt.DiagramDataTransyt, oldId, streamCopy)
-            End Sub)
+            Sub(streamCopy) TrafficStreamRenamer.RenameStreamReferences(NetconDataTransyt.DiagramDataTransyt, oldId, streamCopy))
 
     End Sub
 
@@ -339,9 +338,9 @@ Partial Public Class frmNetcon
 
     ''' <summary>
     ''' Copies the parent, keeps in the copy only the child at the separated child's place, hands
-    ''' that kept copy to placeCopy (if given), and removes the separated child from the parent.
+    ''' that kept copy to withCopy (if given), and removes the separated child from the parent.
     ''' </summary>
-    Private Sub SeparateIntoCopy(Of TChild As IModelObject)(ByVal parent As IModelObject, ByVal childrenOf As Func(Of IModelObject, IEnumerable(Of TChild)), ByVal child As TChild, Optional ByVal placeCopy As Action(Of TChild) = Nothing)
+    Private Sub SeparateIntoCopy(Of TChild As IModelObject)(ByVal parent As IModelObject, ByVal childrenOf As Func(Of IModelObject, IEnumerable(Of TChild)), ByVal child As TChild, Optional ByVal withCopy As Action(Of TChild) = Nothing)
         Dim childIndex As Integer = New List(Of TChild)(childrenOf(parent)).IndexOf(child)
         Dim parentCopy As IModelObject = InsertElement(parent, True)
         If parentCopy Is Nothing Then
@@ -353,8 +352,8 @@ Partial Public Class frmNetcon
                 DataModelUtilities.UtilDataModelModification.RemoveNode(Of TChild)(dataFile, copiedChildren(index), False)
             End If
         Next
-        If placeCopy IsNot Nothing Then
-            placeCopy(copiedChildren(childIndex))
+        If withCopy IsNot Nothing Then
+            withCopy(copiedChildren(childIndex))
         End If
         DataModelUtilities.UtilDataModelModification.RemoveNode(Of TChild)(dataFile, child, False)
         NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)

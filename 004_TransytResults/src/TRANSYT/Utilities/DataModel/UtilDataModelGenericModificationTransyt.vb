@@ -8,6 +8,17 @@ Namespace TRANSYT.Utilities.DataModel
 Friend Class UtilDataModelGenericModificationTransyt
     Inherits Framework.Utilities.DataModel.UtilDataModelGenericModification
 
+    ''' <summary>
+    ''' An item inserted beside a source item (the diagram's add copy and add new) is set off from
+    ''' it, so it is not drawn on top of it: its bends take the default insert offset.
+    ''' </summary>
+    Protected Overrides Sub OnNodeInserted(ByVal node As Core.IModelObject, Optional ByVal sourceNode As Core.IModelObject = Nothing)
+        If sourceNode Is Nothing Then Exit Sub
+        For Each bends As BendContracts.IBendList In Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of BendContracts.IBendList)(node)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.ApplyBendOffsets(bends, True)
+        Next
+    End Sub
+
     Protected Overrides Sub OnNodeRemoved(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal node As Core.IModelObject)
         Dim transytFile As DataFileTransyt = TryCast(dataFile, DataFileTransyt)
         If transytFile Is Nothing Then Exit Sub
