@@ -64,6 +64,16 @@ Public Class DiagramWindowTests
         GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(button, 1, x, y, 0)})
     End Sub
 
+    ''' <summary>A left then a right press and release on the diagram, as a right click on an item opens its menu.</summary>
+    Private Sub RightClickDiagram(ByVal x As Integer, ByVal y As Integer)
+        Dim surface As System.Windows.Forms.Control = _window.Diagram.OpenGlControl.Controls.OfType(Of Panel)().First()
+        For Each button As MouseButtons In {MouseButtons.Left, MouseButtons.Right}
+            For Each handler As String In {"OnMouseDown", "OnMouseUp"}
+                GetType(System.Windows.Forms.Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(button, 1, x, y, 0)})
+            Next
+        Next
+    End Sub
+
     ''' <summary>Draws a two-point item with the editor mode behind a button: click, click, right click.</summary>
     Private Sub DrawWithMode(ByVal modeButton As ToolStripItem, ByVal y As Integer)
         ' Clicks are placed through the view the last frame drew.
@@ -180,6 +190,32 @@ Public Class DiagramWindowTests
         Assert.All(references, Sub(source) Assert.Equal(newStream.DisplayID.ToString(), source.SourceTrafficStream.Value))
         ' The new arm lies beside the old one, not on top of it.
         Assert.NotEqual(oldArm.Netcon.Bends.Bends.ToSortedList.First().Position.Value.y, arms.Last().Netcon.Bends.Bends.ToSortedList.First().Position.Value.y)
+    End Sub
+
+    <Fact>
+    Public Sub SectionMenusOfALinkAndAnArmKeepTheirOnlySection()
+        Dim diagram As frmNetcon = _window.Diagram
+        ' Away from the other tests' items.
+        Dim camera = diagram.NetconData.Camera
+        camera.Position = New Framework.GenericClasses.Geometry.Vector3D(5000, 5000, camera.Position.z)
+        DrawWithMode(diagram.cmdAddArmSignal, 380)
+        DrawWithMode(diagram.cmdAddLinkSignal, 60)
+        diagram.OpenGlControl.Render()
+        Press(diagram.cmdSelect)
+
+        RightClickDiagram(300, 380)
+        Assert.IsType(Of DiagramRendering.NetconLineSegment)(diagram.ctxArmSegment.Tag)
+        Assert.False(diagram.mnuDeleteArmSection.Enabled)
+        RightClickDiagram(300, 60)
+        Assert.IsType(Of DiagramRendering.NetconLineSegment)(diagram.ctxLinkSegment.Tag)
+        Assert.False(diagram.mnuDeleteSegment.Enabled)
+        Assert.True(diagram.mnuLinkSignalised.Checked)
+
+        ' With a second section, one can go.
+        diagram.mnuAddArmSection.PerformClick()
+        diagram.OpenGlControl.Render()
+        RightClickDiagram(200, 380)
+        Assert.True(diagram.mnuDeleteArmSection.Enabled)
     End Sub
 
     <Fact>
