@@ -64,6 +64,16 @@ Public Class DiagramWindowTests
         GetType(System.Windows.Forms.Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(button, 1, x, y, 0)})
     End Sub
 
+    ''' <summary>A left then a right press and release on the diagram, as a right click on an item opens its menu.</summary>
+    Private Sub RightClickDiagram(ByVal x As Integer, ByVal y As Integer)
+        Dim surface As System.Windows.Forms.Control = _window.Diagram.OpenGlControl.Controls.OfType(Of Panel)().First()
+        For Each button As MouseButtons In {MouseButtons.Left, MouseButtons.Right}
+            For Each handler As String In {"OnMouseDown", "OnMouseUp"}
+                GetType(System.Windows.Forms.Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(button, 1, x, y, 0)})
+            Next
+        Next
+    End Sub
+
     ''' <summary>Draws a two-point item with the editor mode behind a button: click, click, right click.</summary>
     Private Sub DrawWithMode(ByVal modeButton As ToolStripItem, ByVal y As Integer)
         ' Clicks are placed through the view the last frame drew.
@@ -93,7 +103,7 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
-    Public Sub TrafficStreamMenuSetsTheStreamsControlType()
+    Public Sub TrafficStreamMenuSetsTheStreamsControlTypeAndPhase()
         Dim diagram As frmNetcon = _window.Diagram
         ' The stream's right-click menu carries the stream's view in its Tag.
         Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().TrafficStreams.First()
@@ -108,6 +118,15 @@ Public Class DiagramWindowTests
         view.PrepareContextMenu()
         Assert.True(diagram.mnuTrafficStreamGiveway.Checked)
         Assert.False(diagram.mnuTrafficStreamSignalised.Checked)
+        ' The controlling phases are those of the stream's controller; choosing one sets it.
+        view = diagram.NetconDataTransyt.ViewWorldTransyt.Arms.First().TrafficStreams.First()
+        diagram.ctxArmSegment.Tag = view
+        view.PrepareContextMenu()
+        Dim phaseItems = diagram.mnuTrafficStreamControllingPhases.DropDownItems.OfType(Of ToolStripMenuItem)().ToList()
+        Assert.True(phaseItems.Single(Function(item) CStr(item.Tag) = stream.Signals.Phase.Value).Checked)
+        Dim otherPhase = phaseItems.First(Function(item) item.Tag IsNot Nothing AndAlso Not item.Checked)
+        otherPhase.PerformClick()
+        Assert.Equal(CStr(otherPhase.Tag), stream.Signals.Phase.Value)
     End Sub
 
     <Fact>
@@ -145,7 +164,7 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
-    Public Sub TrafficStreamMenuSeparatesTheStreamIntoANewArm()
+    Public Sub TrafficStreamMenuSeparatesTheStreamIntoANewArmBesideTheOld()
         Dim diagram As frmNetcon = _window.Diagram
         Dim arms = _window.File.TransytData.Network.Arms.Arms
         ' A second stream on the arm, added through its own menu item, makes separating possible.
@@ -156,13 +175,47 @@ Public Class DiagramWindowTests
         Dim oldArm = armView.Arm.xDataNodeItemArm
         Dim streams As Integer = oldArm.TrafficStreams.TrafficStreams.Count
         Dim count As Integer = arms.Count
-        diagram.ctxArmSegment.Tag = armView.TrafficStreams.Last()
+        ' The starter network's first stream feeds another arm's stream.
+        Dim streamView = armView.TrafficStreams.First()
+        Dim oldId As String = streamView.Trafficstream.DisplayIDString
+        Dim references = (From arm In arms From stream In arm.TrafficStreams.TrafficStreams From source In stream.Sources.Sources Where source.SourceTrafficStream.Value = oldId Select source).ToList()
+        Assert.NotEmpty(references)
+        diagram.ctxArmSegment.Tag = streamView
 
         diagram.cmdSeparateTrafficStream.PerformClick()
 
         Assert.Equal(count + 1, arms.Count)
         Assert.Equal(streams - 1, oldArm.TrafficStreams.TrafficStreams.Count)
-        Assert.Single(arms.Last().TrafficStreams.TrafficStreams)
+        Dim newStream = arms.Last().TrafficStreams.TrafficStreams.Single()
+        Assert.All(references, Sub(source) Assert.Equal(newStream.DisplayID.ToString(), source.SourceTrafficStream.Value))
+        ' The new arm lies beside the old one, not on top of it.
+        Assert.NotEqual(oldArm.Netcon.Bends.Bends.ToSortedList.First().Position.Value.y, arms.Last().Netcon.Bends.Bends.ToSortedList.First().Position.Value.y)
+    End Sub
+
+    <Fact>
+    Public Sub SectionMenusOfALinkAndAnArmKeepTheirOnlySection()
+        Dim diagram As frmNetcon = _window.Diagram
+        ' Away from the other tests' items.
+        Dim camera = diagram.NetconData.Camera
+        camera.Position = New Framework.GenericClasses.Geometry.Vector3D(5000, 5000, camera.Position.z)
+        DrawWithMode(diagram.cmdAddArmSignal, 380)
+        DrawWithMode(diagram.cmdAddLinkSignal, 60)
+        diagram.OpenGlControl.Render()
+        Press(diagram.cmdSelect)
+
+        RightClickDiagram(300, 380)
+        Assert.IsType(Of DiagramRendering.NetconLineSegment)(diagram.ctxArmSegment.Tag)
+        Assert.False(diagram.mnuDeleteArmSection.Enabled)
+        RightClickDiagram(300, 60)
+        Assert.IsType(Of DiagramRendering.NetconLineSegment)(diagram.ctxLinkSegment.Tag)
+        Assert.False(diagram.mnuDeleteSegment.Enabled)
+        Assert.True(diagram.mnuLinkSignalised.Checked)
+
+        ' With a second section, one can go.
+        diagram.mnuAddArmSection.PerformClick()
+        diagram.OpenGlControl.Render()
+        RightClickDiagram(200, 380)
+        Assert.True(diagram.mnuDeleteArmSection.Enabled)
     End Sub
 
     <Fact>
