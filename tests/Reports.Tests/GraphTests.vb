@@ -80,4 +80,18 @@ Public Class GraphTests
         Assert.True(graph.MaxAxisScale.x - graph.MinAxisScale.x >= 10 * graph.XScaleStep)
     End Sub
 
+    <Fact> Public Sub TimeDistanceDiagramRedrawsForEachSelection()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        Using window As New TRANSYT_GUI.Forms.TimeDistance.frmTimeDistance(file)
+            window.Show()
+            file.SelectedItems.SetActiveDataNode(Nothing, file.TransytData.Network.Arms)
+            Assert.NotNull(window.ctlGraph.DisplayMessage)
+
+            file.SelectedItems.SetActiveDataNode(Nothing, file.TransytData.Network.ODMatrices.ODMatrixs.First().Paths.Paths.First())
+
+            Assert.Equal(2, window.ctlGraph.ItemController.Items.Count)
+            Assert.Null(window.ctlGraph.DisplayMessage)
+        End Using
+    End Sub
+
 End Class

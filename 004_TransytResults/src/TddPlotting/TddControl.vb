@@ -10,7 +10,7 @@ Friend Class TddControl
     Inherits Graphing.ctrGraphBase
 
     Private _dataFile As TRANSYT.DataFileNS.DataFileTransyt
-    Private _itemController As TddController
+    Private WithEvents _itemController As TddController
     Private _graphSize As New Vector3D(0, 0)
     Private _rowLabels As New List(Of KeyValuePair(Of Double, String))
 
@@ -80,6 +80,10 @@ Friend Class TddControl
     Public Sub method_33(ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt)
         _dataFile = dataFileIn
         _itemController = New TddController(dataFileIn)
+    End Sub
+
+    Private Sub OnItemsChanged() Handles _itemController.ItemsChanged
+        method_35()
     End Sub
 
     ''' <summary>

@@ -19,6 +19,9 @@ Friend Class TddController
     ''' </summary>
     Public Property TrafficMode As Orientation2 = Orientation2.None
 
+    ''' <summary>Raised when the items are replaced, so the diagram shows the new selection.</summary>
+    Public Event ItemsChanged()
+
     Public Sub New(ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt)
         _dataFile = dataFileIn
     End Sub
@@ -45,6 +48,7 @@ Friend Class TddController
         For Each element As ActiveDataNavigation.ActiveElement In elements
             AddItems(element.DataNode)
         Next
+        RaiseEvent ItemsChanged()
     End Sub
 
     ''' <summary>
