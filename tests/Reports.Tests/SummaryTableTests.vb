@@ -16,4 +16,16 @@ Public Class SummaryTableTests
         End Using
     End Sub
 
+    ''' <summary>The report's (not interactive) summary table, with the run's warning line, is well-formed XML for the report's populating.</summary>
+    <Fact> Public Sub ReportSummaryTableWithRunWarningsIsWellFormed()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        Dim settings As New SummaryTables.SummaryTableSettings(file, False, False, Drawing.Color.White)
+
+        Dim html As String = New SummaryResultsTables.TransytSummaryResultsTable().RenderHtml(file, settings, False, New ProgressReporting.ProgressReporter(Nothing, 1, ""))
+
+        Assert.Contains("There are warnings", html)
+        Dim document As New Xml.XmlDocument()
+        document.LoadXml(html.Replace("&nbsp;", "&#160;"))
+    End Sub
+
 End Class

@@ -213,7 +213,7 @@ Namespace Framework.SummaryResults
                     tablesHtml = tablesHtml + "<I>" + warningText + "</I><BR/><BR/>"
                 Else
                     ' Output that is not interactive shows the warning in red, without a link.
-                    tablesHtml = tablesHtml + "<I><span style='color:red';>" + warningText + "</span></I><BR/><BR/>"
+                    tablesHtml = tablesHtml + "<I><span style='color:red;'>" + warningText + "</span></I><BR/><BR/>"
                 End If
 
             End If
