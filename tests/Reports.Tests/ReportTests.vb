@@ -72,4 +72,16 @@ Public Class ReportTests
         Assert.DoesNotContain(columns, Function(c) c.FieldXPath = "Flows")
     End Sub
 
+    ''' <summary>Report cells find their values by the item's path: each traffic stream's path leads back to that stream, not the first.</summary>
+    <Fact> Public Sub ReportCellPathOfEachTrafficStreamLeadsToThatStream()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        Dim xpath = Utilities.DataModelUtilities.UtilDataModelXPathHelper
+        Dim streams = file.TransytData.Network.GetAllTrafficStreams().ToList()
+        Assert.True(streams.Count > 1)
+
+        For Each stream In streams
+            Assert.Same(stream, xpath.SelectNode(file.Data, xpath.GetXPath(stream)))
+        Next
+    End Sub
+
 End Class

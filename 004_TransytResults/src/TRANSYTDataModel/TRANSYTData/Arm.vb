@@ -44,11 +44,10 @@ Namespace TRANSYTDataModel.TRANSYTData
 #Region " Declare ""ID"" "
         Private WithEvents _ID As Framework.DataModel.Types.MetaUniqueID
         ''' <summary>
-        ''' The ID is reachable only through IUniquelyIdentified.UniqueID, because this property is
-        ''' private.
+        ''' Public like the other items' IDs, so the data model's reflection finds it as the arm's key.
         ''' </summary>
         <CollectionItem(True, False)> _
-        Private ReadOnly Property Framework_ID() As Framework.DataModel.Types.MetaUniqueID Implements IUniquelyIdentified.UniqueID
+        Public ReadOnly Property Framework_ID() As Framework.DataModel.Types.MetaUniqueID Implements IUniquelyIdentified.UniqueID
             Get
                 Return _ID
             End Get

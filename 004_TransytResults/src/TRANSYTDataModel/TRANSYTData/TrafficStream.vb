@@ -55,7 +55,7 @@ Public Class TrafficStream
 
     Private WithEvents _ID As Framework.DataModel.Types.MetaUniqueID
     <Core.CollectionItem(True, False)>
-    Private ReadOnly Property UniqueID As Framework.DataModel.Types.MetaUniqueID Implements Core.IUniquelyIdentified.UniqueID
+    Public ReadOnly Property UniqueID As Framework.DataModel.Types.MetaUniqueID Implements Core.IUniquelyIdentified.UniqueID
         Get
             Return _ID
         End Get

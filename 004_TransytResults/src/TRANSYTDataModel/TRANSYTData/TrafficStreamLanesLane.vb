@@ -55,11 +55,10 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _ID As MetaUniqueID
 
         ''' <summary>
-        ''' The unique ID is reached only through IUniquelyIdentified, not through a public property
-        ''' on the lane.
+        ''' Public like the other items' IDs, so the data model's reflection finds it as the lane's key.
         ''' </summary>
         <CollectionItem(True, False)> _
-        Private ReadOnly Property UniqueID() As MetaUniqueID Implements IUniquelyIdentified.UniqueID
+        Public ReadOnly Property UniqueID() As MetaUniqueID Implements IUniquelyIdentified.UniqueID
             Get
                 Return _ID
             End Get
