@@ -74,6 +74,16 @@ Public Class DiagramWindowTests
         Next
     End Sub
 
+    ''' <summary>Right clicks down the diagram from a pixel until what the arm menu opens on passes the check; the row it stopped on.</summary>
+    Private Function RightClickDownUntil(ByVal x As Integer, ByVal y As Integer, ByVal picked As Func(Of Object, Boolean)) As Integer
+        For row As Integer = y To y + 60
+            _window.Diagram.ctxArmSegment.Tag = Nothing
+            RightClickDiagram(x, row)
+            If picked(_window.Diagram.ctxArmSegment.Tag) Then Return row
+        Next
+        Return -1
+    End Function
+
     ''' <summary>Draws a two-point item with the editor mode behind a button: click, click, right click.</summary>
     Private Sub DrawWithMode(ByVal modeButton As ToolStripItem, ByVal y As Integer)
         ' Clicks are placed through the view the last frame drew.
@@ -181,6 +191,8 @@ Public Class DiagramWindowTests
         Dim references = (From arm In arms From stream In arm.TrafficStreams.TrafficStreams From source In stream.Sources.Sources Where source.SourceTrafficStream.Value = oldId Select source).ToList()
         Assert.NotEmpty(references)
         diagram.ctxArmSegment.Tag = streamView
+        ' As the stream's menu opens.
+        streamView.PrepareContextMenu()
 
         diagram.cmdSeparateTrafficStream.PerformClick()
 
@@ -203,8 +215,9 @@ Public Class DiagramWindowTests
         diagram.OpenGlControl.Render()
         Press(diagram.cmdSelect)
 
-        RightClickDiagram(300, 380)
-        Assert.IsType(Of DiagramRendering.NetconLineSegment)(diagram.ctxArmSegment.Tag)
+        ' The arm's own section lies along its line, beside its lane.
+        Dim armRow As Integer = RightClickDownUntil(300, 350, Function(tag) TypeOf tag Is DiagramRendering.NetconLineSegment AndAlso Global.App.Views.LaneDiagramObject.FindLaneObject(tag) Is Nothing)
+        Assert.NotEqual(-1, armRow)
         Assert.False(diagram.mnuDeleteArmSection.Enabled)
         RightClickDiagram(300, 60)
         Assert.IsType(Of DiagramRendering.NetconLineSegment)(diagram.ctxLinkSegment.Tag)
@@ -214,17 +227,23 @@ Public Class DiagramWindowTests
         ' With a second section, one can go.
         diagram.mnuAddArmSection.PerformClick()
         diagram.OpenGlControl.Render()
-        RightClickDiagram(200, 380)
+        RightClickDiagram(200, armRow)
         Assert.True(diagram.mnuDeleteArmSection.Enabled)
+        ' Below it, the lane opens its own menu.
+        Assert.NotEqual(-1, RightClickDownUntil(250, armRow, Function(tag) Global.App.Views.LaneDiagramObject.FindLaneObject(tag) IsNot Nothing))
     End Sub
 
     <Fact>
     Public Sub DiagramExportedToSvgAndDxfHoldsTheLinksFacesAndLabels()
         Dim diagram As frmNetcon = _window.Diagram
+        _window.File.TransytData.Network.Arms.Arms.First().Name.Value = "North Rd"
         Dim svgBefore As String = ExportSvg(diagram)
         DrawWithMode(diagram.cmdAddLinkSignal, 200)
         Dim link = _window.File.TransytData.Network.Links.Links.Last()
         link.Name.Value = "High St"
+        ' IDs and names are drawn as the display options ask.
+        diagram.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdShow.Value = True
+        diagram.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextNameShow.Value = True
         _window.File.RaiseRefresh(True, Nothing)
         Dim svg As String = InCommaCulture(Function() ExportSvg(diagram))
         Dim dxf As String = InCommaCulture(Function() ExportDxf(diagram))
@@ -235,6 +254,8 @@ Public Class DiagramWindowTests
         Assert.Contains(">" & link.UniqueID.Value & "</text>", svg)
         Assert.Contains(">High St</text>", svg)
         Assert.DoesNotContain(">High St</text>", svgBefore)
+        Assert.Contains(">North Rd</text>", svg)
+        Assert.DoesNotContain(">North Rd</text>", svgBefore)
         ' Path coordinates are invariant numbers, whatever the user's culture.
         For Each path As Match In Regex.Matches(svg, "<path d='([^']*)'")
             Assert.Matches("^M-?[0-9.E+-]+,-?[0-9.E+-]+( L-?[0-9.E+-]+,-?[0-9.E+-]+)+( z)?$", path.Groups(1).Value)
@@ -250,6 +271,18 @@ Public Class DiagramWindowTests
                 Assert.Matches("^-?[0-9]+(\.[0-9]+)?(E[-+][0-9]+)?$", lines(i + 1))
             End If
         Next
+    End Sub
+
+    <Fact>
+    Public Sub SpacingButtonIsTheOnlyExplodeViewButtonAndStartsTheExplodeMode()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim buttons = From strip In diagram.Panel1.Controls.OfType(Of ToolStrip)() From item In strip.Items.OfType(Of ToolStripItem)() Where item.Name = diagram.cmdExplodeView.Name Select item
+        Assert.Same(diagram.cmdExplodeView, buttons.Single())
+
+        Press(diagram.cmdExplodeView)
+
+        Assert.Equal("EXPLODE_VIEW", diagram.NetconData.NetconModes.CurrentMode.EnumName)
+        Press(diagram.cmdSelect)
     End Sub
 
     <Fact>

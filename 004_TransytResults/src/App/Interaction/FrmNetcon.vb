@@ -30,6 +30,7 @@ Public Class FrmNetcon
     Public WithEvents cmdZoom As ToolStripButton
     Public WithEvents cmdZoomRect As ToolStripButton
     Public WithEvents cmdRotateView As ToolStripButton
+    ' The derived form's designer makes this button (Spacing) and lays it out in its own strip.
     Public WithEvents cmdExplodeView As ToolStripButton
     Friend WithEvents cmdFitToScreen As ToolStripButton
     Friend WithEvents cmdPrintZone As ToolStripButton
@@ -124,7 +125,6 @@ Public Class FrmNetcon
         cmdZoom = NewButton("cmdZoom", "Zoom")
         cmdZoomRect = NewButton("cmdZoomRect", "Zoom area")
         cmdRotateView = NewButton("cmdRotateView", "Rotate")
-        cmdExplodeView = NewButton("cmdExplodeView", "Explode")
         cmdFitToScreen = NewButton("cmdFitToScreen", "Fit")
         cmdPrintZone = NewButton("cmdPrintZone", "Print zone")
         cmdPrintZone.CheckOnClick = True
@@ -175,7 +175,7 @@ Public Class FrmNetcon
         mnuViews.DropDownItems.Add(StoreViewToolStripMenuItem)
 
         tspNetcon = New ToolStrip With {.Name = "tspNetcon", .Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden}
-        tspNetcon.Items.AddRange(New ToolStripItem() {cmdSelect, cmdSelectRect, cmdPan, cmdZoom, cmdZoomRect, cmdRotateView, cmdExplodeView, cmdFitToScreen, New ToolStripSeparator,
+        tspNetcon.Items.AddRange(New ToolStripItem() {cmdSelect, cmdSelectRect, cmdPan, cmdZoom, cmdZoomRect, cmdRotateView, cmdFitToScreen, New ToolStripSeparator,
                                                       cmdPrintZone, cmdToggleGrid, cmdBackgrounds, cmdAddLabel, cmdOverlays, cmdToggleMinimal, cmdOptions, New ToolStripSeparator,
                                                       mnuView, mnuTools, mnuCopy, mnuExport, mnuViews})
 

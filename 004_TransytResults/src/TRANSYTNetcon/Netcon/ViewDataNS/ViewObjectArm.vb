@@ -174,6 +174,43 @@ Public Class ViewObjectArm
 
     Protected Overrides Sub DrawOverlay()
         _line.Render2D()
+        DrawLabels()
+    End Sub
+
+    ''' <summary>
+    ''' The arm's ID at the start of its line and its name at the middle of its first section, as
+    ''' the display options ask, in the arm ID colour and size.
+    ''' </summary>
+    Private Sub DrawLabels()
+        Dim options = NetconDataTransyt.GraphicsOptionsFileTransyt
+        If HasState(1, Nothing) OrElse _line.StartBend Is Nothing OrElse _line.StartBend.EndSegment Is Nothing Then
+            Return
+        End If
+        options.ArmIdColour.Value.ApplyGlColorWithAlpha(1)
+        If options.ArmIdShow.Value Then
+            DrawLabel(_line.StartBend.EndSegment, 0.0, Arm.ID)
+        End If
+        If options.ArmTextNameShow.Value Then
+            DrawLabel(_line.StartBend.EndSegment, 0.5, Arm.xDataNodeItemArm.Name.Value)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Prints text on the arm line at fraction along the segment, turned so it never reads upside
+    ''' down.
+    ''' </summary>
+    Private Sub DrawLabel(ByVal segment As NetconLineSegment, ByVal fraction As Double, ByVal text As String)
+        If String.IsNullOrEmpty(text) Then
+            Return
+        End If
+        Dim position As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) * fraction
+        Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.ArmIdSize.Value
+        OpenGL.GL.GLPushMatrix()
+        OpenGL.GL.GLTranslated(position.x, position.y, position.z)
+        OpenGL.GL.GLRotated(Vector3D.RadiansToDegrees(segment.TextAngle) - 90, 0, 0, 1)
+        OpenGL.GL.GLScaled(scale, scale, 1)
+        NetconData.OpenGLView.FontNormal.Print(text, 0, -segment.TextFlip)
+        OpenGL.GL.GLPopMatrix()
     End Sub
 
     Protected Overrides Sub DrawOverlay3D()
@@ -213,10 +250,12 @@ Public Class ViewObjectArm
 #Region "Picking and moving"
 
     ''' <summary>
-    ''' A segment is picked over the arm's frontage, which lies on the left of the arm line.
+    ''' A segment is picked on the arm's own strip, from the arm line to the near edge of its first
+    ''' traffic stream, where no lane lies: the lanes (and their streams) over the rest of the
+    ''' frontage are picked as themselves.
     ''' </summary>
     Private Sub RecalculateSegmentCollision(ByVal segment As NetconLineSegment, ByVal bounds As BoundingQuad) Handles _line.SegmentRecalculateCollisionModel
-        Dim offset As Vector3D = segment.VectorPerpendicular * (HalfWidth * 2)
+        Dim offset As Vector3D = segment.VectorPerpendicular * Arm.GetCachedDistance(Arm.TrafficStreams.First().XDataNodeItem, 0)
         bounds.Vertex0 = segment.VertexStart
         bounds.Vertex1 = segment.VertexEnd
         bounds.Vertex2 = segment.VertexEnd + offset

@@ -289,7 +289,8 @@ Public Class ViewObjectLink
 
     ''' <summary>
     ''' Draws the link's texts over everything drawn before, once every link has been drawn: the
-    ''' link name at the start of the line and the first text label at its middle.
+    ''' link ID at the start of the line and its name at the end, as the display options ask, and
+    ''' the first text label at its middle.
     ''' </summary>
     Public Sub DrawOverlays()
         If HasState(1, Nothing) OrElse _line Is Nothing OrElse _line.StartBend Is Nothing OrElse _line.StartBend.EndSegment Is Nothing Then
@@ -298,11 +299,16 @@ Public Class ViewObjectLink
         Dim foreColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
         foreColour.ApplyGlColorWithAlpha(1)
 
-        DrawSegmentText(_line.StartBend.EndSegment, 0.0, link.ID)
+        If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdShow.Value Then
+            DrawSegmentText(_line.StartBend.EndSegment, 0.0, link.ID, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdSize.Value)
+        End If
+        If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextNameShow.Value Then
+            DrawSegmentText(_line.EndBend.StartSegment, 0.75, link.xDataNodeItemLink.Name.Value, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextNameSize.Value)
+        End If
         If link.TextA IsNot Nothing Then
             Dim middle As NetconLineSegment = _line.GetSegmentAtLength(0.5)
             If middle IsNot Nothing Then
-                DrawSegmentText(middle, 0.5, link.TextA.DisplayValue)
+                DrawSegmentText(middle, 0.5, link.TextA.DisplayValue, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextASize.Value)
             End If
         End If
     End Sub
@@ -311,14 +317,13 @@ Public Class ViewObjectLink
     ''' Prints text along a segment, on the left of the link at fraction along the segment, turned
     ''' so it never reads upside down.
     ''' </summary>
-    Private Sub DrawSegmentText(ByVal segment As NetconLineSegment, ByVal fraction As Double, ByVal text As String)
+    Private Sub DrawSegmentText(ByVal segment As NetconLineSegment, ByVal fraction As Double, ByVal text As String, ByVal scale As Double)
         If String.IsNullOrEmpty(text) Then
             Return
         End If
         Dim position As Vector3D = segment.VertexStart + (segment.VertexEnd - segment.VertexStart) * fraction
         position = position + segment.VectorPerpendicular * (HalfWidth * 2)
         Dim angle As Double = segment.TextAngle
-        Dim scale As Double = NetconDataTransyt.GraphicsOptionsFileTransyt.LinkTextASize.Value
 
         GL.GLPushMatrix()
         GL.GLTranslated(position.x, position.y, position.z)
