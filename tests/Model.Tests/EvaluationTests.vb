@@ -97,3 +97,31 @@ Public Class RefusedRunTests
     End Sub
 
 End Class
+
+Public Class RunAllSetsTests
+
+    <Fact>
+    Public Sub RunningAllSetsKeepsTheResultsOfEachDemandSet()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        ' A second demand set, as the demand set menu's Add makes it.
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
+        Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+        Dim delays As New Dictionary(Of String, Double)
+
+        ' Each pair of sets is run behind the demo gate (the demo refresh before each run gives each set its own random flows).
+        TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, RunMode.Background, New TwoJunctions.Worker(),
+            Function(working, mode, status)
+                Dim ran As Boolean = working.Runner.ExecuteGuarded(True, mode, False, status, False)
+                delays(working.DemandSetManager.CurrentDataSet.ID.Value) = stream.Resultss(1).StopsAndDelays.MeanDelayPerPCU.Value.second
+                Return ran
+            End Function)
+
+        Assert.Equal(2, delays.Count)
+        For Each demandSet In file.Data.DemandSets.DemandSet
+            file.DemandSetManager.SelectDemandSet(demandSet, True, False)
+            Assert.True(delays(demandSet.ID.Value) > 0)
+            Assert.Equal(delays(demandSet.ID.Value), stream.Resultss(1).StopsAndDelays.MeanDelayPerPCU.Value.second, 3)
+        Next
+    End Sub
+
+End Class

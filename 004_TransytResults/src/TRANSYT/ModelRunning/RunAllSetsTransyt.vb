@@ -91,8 +91,12 @@ Public Class RunAllSetsTransyt
     ''' were before the run.
     ''' </summary>
     Private Shared Sub RunCalculate([Object] As IWorker(Of RunContext, Object, Boolean), param As WorkPayload(Of RunContext, Boolean))
+        RunSets(param.Argument.DataFile, param.Argument.IncludeSimulation, param.Argument.Mode, [Object], Function(file, mode, status) file.Runner.Execute(True, mode, False, status, False))
+    End Sub
 
-        Dim dataFile = param.Argument.DataFile
+    ''' <summary>The runs of every pair of sets with the run made for each pair given.</summary>
+    Public Shared Sub RunSets(dataFile As TRANSYT.DataFileNS.DataFileTransyt, includeSimulation As Boolean, mode As ModelRunner.RunMode, [Object] As IWorkerBase, run As Func(Of TRANSYT.DataFileNS.DataFileTransyt, ModelRunner.RunMode, IWorkerBase, Boolean))
+
         Dim AnalysisSet As IFrameworkAnalysisSet = dataFile.AnalysisSetManager.CurrentDataSet
         Dim DemandSet As IFrameworkDemandSet = dataFile.DemandSetManager.CurrentDataSet
 
@@ -100,7 +104,7 @@ Public Class RunAllSetsTransyt
         ' will not match the steps reported.
         Dim SimSets = 0
         For Each eachSet In dataFile.Data.AnalysisSets.AnalysisSet
-            If (DirectCast(eachSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True And Not param.Argument.IncludeSimulation) Then
+            If (DirectCast(eachSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True And Not includeSimulation) Then
                 Continue For
             Else
                 For Each eachDemandSet In dataFile.Data.DemandSets.DemandSet
@@ -125,7 +129,7 @@ Public Class RunAllSetsTransyt
             Dim anAnalysisSet = DirectCast(eachAnalysisSet, TRANSYTDataModel.TRANSYTData.AnalysisSet)
             Dim DemandSetsOnCurrentWorklist As New List(Of IFrameworkDemandSet)
             Dim DemandSetsNotOnCurrentWorkList As New List(Of IFrameworkDemandSet)
-            If (anAnalysisSet.UseEntryLaneSimulation.Value = True And Not param.Argument.IncludeSimulation) Then
+            If (anAnalysisSet.UseEntryLaneSimulation.Value = True And Not includeSimulation) Then
                 Continue For
             Else
                 For Each eachDemandSet In dataFile.Data.DemandSets.DemandSet
@@ -169,11 +173,11 @@ Public Class RunAllSetsTransyt
                         Dim DSId As String = eachDemandSet.ID.Value
                         status.Start(String.Format(Translator.Translate("Run all Data Sets: A{0}, D{1}"), Msg, DSId), False)
 
-                        Dim RunMode As ModelRunner.RunMode = param.Argument.Mode
+                        Dim RunMode As ModelRunner.RunMode = mode
                         If Not DemandSetsOnCurrentWorklist.Contains(eachDemandSet) Then
                             RunMode = ModelRunner.RunMode.Background
                         End If
-                        dataFile.Runner.Execute(True, RunMode, False, status, False)
+                        run(dataFile, RunMode, status)
 
 
                     End If
