@@ -76,3 +76,31 @@ Public Class RouteTests
     End Sub
 
 End Class
+
+Public Class AnalyserTests
+
+    <Fact>
+    Public Sub TheAnalysersOptimisationMovesTheInputUntilTheResultMeetsItsTarget()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim network = file.TransytData.Network
+        ' Input: the network cycle time from 60 s to 120 s (the search starts at 120 s); result: the network's performance index, aimed at 30.
+        Dim input As New OptimiserAnalysis.XParameter(file, network.NetworkOptions.NetworkTimings.NetworkCycleTime) With {.Min = 60, .Max = 120}
+        Dim target As New OptimiserAnalysis.ResultTarget(file, network.NetworkResultss(1).PerformanceIndex) With {.Target = 30}
+        Dim first As Double = 0
+
+        ' The trial runs behind the demo gate, each on the working copy's flows set again (a demo refresh fills random ones).
+        OptimiserAnalysis.Optimiser.RunOptimisation(file, {input}, {target}, 1, Nothing,
+            Function(working, progress)
+                TwoJunctions.SetDemand(DirectCast(working, DataFileTransyt), 600, 1800)
+                Dim ran As Boolean = working.Runner.ExecuteGuarded(True, RunMode.Background, False, progress, False)
+                If first = 0 Then first = DirectCast(working, DataFileTransyt).TransytData.Network.NetworkResultss(1).PerformanceIndex.Value
+                Return ran
+            End Function)
+
+        ' Within 10 % of the target (accuracy 1), from a start well off it.
+        Assert.True(Math.Abs(first - 30) > 3)
+        Assert.InRange(target.Achieved, 27.0, 33.0)
+        Assert.InRange(input.OptimisedValue, 60.0, 119.0)
+    End Sub
+
+End Class

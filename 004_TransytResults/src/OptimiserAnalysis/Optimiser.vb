@@ -8,6 +8,11 @@ Namespace OptimiserAnalysis
 Friend Class Optimiser
 
   Public Shared Sub RunOptimisation(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal variables As Generic.IList(Of XParameter), ByVal targets As Generic.IList(Of ResultTarget), ByVal accuracy As Integer, ByVal worker As ProgressReporting.IWorkerBase)
+    RunOptimisation(dataFile, variables, targets, accuracy, worker, Function(working, progress) working.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, progress, True))
+  End Sub
+
+  ''' <summary>The optimisation with the run made at each trial given.</summary>
+  Public Shared Sub RunOptimisation(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal variables As Generic.IList(Of XParameter), ByVal targets As Generic.IList(Of ResultTarget), ByVal accuracy As Integer, ByVal worker As ProgressReporting.IWorkerBase, ByVal run As Func(Of Framework.DataFileNS.DataFile, ProgressReporting.IWorkerBase, Boolean))
 
     ' All trial runs use a clone. Results reach the caller only through OptimisedValue and
     ' Achieved.
@@ -75,7 +80,7 @@ Friend Class Optimiser
               Dim valid As Boolean = False
               workingFile.RefreshSystem(False, Nothing, False)
               If workingFile.Validator.Valid Then
-                If workingFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, frm, True) Then
+                If run(workingFile, frm) Then
 
                   penalty = 0
                   For Each target As ResultTarget In targets
@@ -127,7 +132,7 @@ Friend Class Optimiser
       workingFile.RefreshSystem(False, Nothing, False)
       ' A final run, so the outputs read below come from the kept values rather than from the last
       ' rejected trial.
-      workingFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, Nothing, True)
+      run(workingFile, Nothing)
 
 
       For Each variable As XParameter In variables
