@@ -104,3 +104,25 @@ Public Class AnalyserTests
     End Sub
 
 End Class
+
+Public Class ReduceCycleTimeTests
+
+    <Fact>
+    Public Sub ReducingToTheMinimumRetimesEveryControllerToTheMinimumCycleTime()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, False, True)
+        Dim timings = file.TransytData.Network.NetworkOptions.NetworkTimings
+
+        mainWindow.mnuReduceCycleTimeToMinumum.PerformClick()
+
+        ' Two stages of 1 s minimum green and 1 s intergreen each.
+        Assert.Equal(4, timings.MinimumPossibleCycleTime.Value)
+        Assert.Equal(4, timings.NetworkCycleTime.Value)
+        Assert.All(file.TransytData.Network.ControllerStreams.ControllerStreams, Sub(controller) Assert.Equal(4, controller.CycleTime.Value))
+        TwoJunctions.SetDemand(file, 300, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+    End Sub
+
+End Class
