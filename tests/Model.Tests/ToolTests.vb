@@ -75,6 +75,29 @@ Public Class RouteTests
         Assert.Contains(stream.DisplayID.ToString(), stored.CollectionItems.ValueCsv)
     End Sub
 
+    <Fact>
+    Public Sub CalculatingAllRoutesAddsARouteFromEachEntryToItsExit()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        ' Closes the program's message with the number of routes added.
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                        dialog.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            Global.App.RouteCreation.RouteCreator.CalculateAllRoutes(file)
+        Finally
+            closer.Dispose()
+        End Try
+
+        ' Arms 1 and 2 enter, each through both junctions to the exit arm opposite (4 and 3).
+        Dim routes = file.TransytData.Network.Collections.Collections.ToList()
+        Assert.Equal({"1/1,4/1", "2/1,3/1"}, routes.Select(Function(r) String.Join(",", r.CollectionItems.ValueCsv)).OrderBy(Function(text) text))
+        Assert.All(routes, Sub(route) Assert.True(route.IsRoute.Value))
+    End Sub
+
 End Class
 
 Public Class AnalyserTests

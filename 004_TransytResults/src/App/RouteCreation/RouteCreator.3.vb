@@ -52,9 +52,11 @@ Partial Friend Class RouteCreator
         route.UniqueID.Value = routeId
         If routeId = "" Then Global.Utilities.DataModelUtilities.UtilDataModelId.AssignUniqueId(collections, route)
         route.Links.ValueCsv = New List(Of String)(linkIds)
+        ' A collection along links is a route (its route journey time is shown); the results total its items, so they are the route's own unless others are given.
+        route.IsRoute.Value = linkIds.Count > 0
         If name IsNot Nothing Then route.Name.Value = name
         If description IsNot Nothing Then route.Description.Value = description
-        If items IsNot Nothing Then route.CollectionItems.ValueCsv = New List(Of String)(items)
+        route.CollectionItems.ValueCsv = New List(Of String)(If(items, linkIds))
         collections.Collections.Add(route)
         dataFileTransyt.TransytData.RefreshCache()
         Return route
