@@ -75,4 +75,77 @@ Public Class RouteTests
         Assert.Contains(stream.DisplayID.ToString(), stored.CollectionItems.ValueCsv)
     End Sub
 
+    <Fact>
+    Public Sub CalculatingAllRoutesAddsARouteFromEachEntryToItsExit()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        ' Closes the program's message with the number of routes added.
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                        dialog.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            Global.App.RouteCreation.RouteCreator.CalculateAllRoutes(file)
+        Finally
+            closer.Dispose()
+        End Try
+
+        ' Arms 1 and 2 enter, each through both junctions to the exit arm opposite (4 and 3).
+        Dim routes = file.TransytData.Network.Collections.Collections.ToList()
+        Assert.Equal({"1/1,4/1", "2/1,3/1"}, routes.Select(Function(r) String.Join(",", r.CollectionItems.ValueCsv)).OrderBy(Function(text) text))
+        Assert.All(routes, Sub(route) Assert.True(route.IsRoute.Value))
+    End Sub
+
+End Class
+
+Public Class AnalyserTests
+
+    <Fact>
+    Public Sub TheAnalysersOptimisationMovesTheInputUntilTheResultMeetsItsTarget()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim network = file.TransytData.Network
+        ' Input: the network cycle time from 60 s to 120 s (the search starts at 120 s); result: the network's performance index, aimed at 30.
+        Dim input As New OptimiserAnalysis.XParameter(file, network.NetworkOptions.NetworkTimings.NetworkCycleTime) With {.Min = 60, .Max = 120}
+        Dim target As New OptimiserAnalysis.ResultTarget(file, network.NetworkResultss(1).PerformanceIndex) With {.Target = 30}
+        Dim first As Double = 0
+
+        ' The trial runs behind the demo gate, each on the working copy's flows set again (a demo refresh fills random ones).
+        OptimiserAnalysis.Optimiser.RunOptimisation(file, {input}, {target}, 1, Nothing,
+            Function(working, progress)
+                TwoJunctions.SetDemand(DirectCast(working, DataFileTransyt), 600, 1800)
+                Dim ran As Boolean = working.Runner.ExecuteGuarded(True, RunMode.Background, False, progress, False)
+                If first = 0 Then first = DirectCast(working, DataFileTransyt).TransytData.Network.NetworkResultss(1).PerformanceIndex.Value
+                Return ran
+            End Function)
+
+        ' Within 10 % of the target (accuracy 1), from a start well off it.
+        Assert.True(Math.Abs(first - 30) > 3)
+        Assert.InRange(target.Achieved, 27.0, 33.0)
+        Assert.InRange(input.OptimisedValue, 60.0, 119.0)
+    End Sub
+
+End Class
+
+Public Class ReduceCycleTimeTests
+
+    <Fact>
+    Public Sub ReducingToTheMinimumRetimesEveryControllerToTheMinimumCycleTime()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, False, True)
+        Dim timings = file.TransytData.Network.NetworkOptions.NetworkTimings
+
+        mainWindow.mnuReduceCycleTimeToMinumum.PerformClick()
+
+        ' Two stages of 1 s minimum green and 1 s intergreen each.
+        Assert.Equal(4, timings.MinimumPossibleCycleTime.Value)
+        Assert.Equal(4, timings.NetworkCycleTime.Value)
+        Assert.All(file.TransytData.Network.ControllerStreams.ControllerStreams, Sub(controller) Assert.Equal(4, controller.CycleTime.Value))
+        TwoJunctions.SetDemand(file, 300, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+    End Sub
+
 End Class
