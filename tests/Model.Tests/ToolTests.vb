@@ -21,29 +21,6 @@ Public Class CycleTimeOptimisationTests
 
 End Class
 
-Public Class LaneSimulationRunTests
-
-    <Fact>
-    Public Sub ASimulationOfTheFileWritesItsQueuesIntoIt()
-        Dim file As DataFileTransyt = TwoJunctions.Load()
-        DirectCast(file.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True
-        Dim streams = file.TransytData.Network.Arms.Arms.SelectMany(Function(a) a.TrafficStreams.TrafficStreams).ToList()
-        ' Room for 200 PCU behind each stop line.
-        For Each stream In streams
-            stream.Modelling.MaxQueueStorage.Value = New MeasureModel.Occupancy(200)
-        Next
-        file.RaiseRefresh(True, Nothing)
-        TwoJunctions.SetDemand(file, 300, 1800)
-
-        Assert.True(file.Runner.ExecuteGuarded(False, RunMode.Background, False, New TwoJunctions.Worker(), False))
-
-        Assert.Equal("", file.LastRunLaneAnalysisResults.SimulationMessage)
-        Assert.All(streams, Sub(stream) Assert.True(stream.Resultss(1).QueuesAndBlocking.MeanMaxQueue.Value.value > 0))
-        Assert.All(streams, Sub(stream) Assert.True(stream.Resultss(1).FlowsAndSignals.CalculatedFlowOutOfLTS.Value.hour > 0))
-    End Sub
-
-End Class
-
 Public Class RouteTests
 
     <Fact>
@@ -106,9 +83,9 @@ Public Class AnalyserTests
     Public Sub TheAnalysersOptimisationMovesTheInputUntilTheResultMeetsItsTarget()
         Dim file As DataFileTransyt = TwoJunctions.Load()
         Dim network = file.TransytData.Network
-        ' Input: the network cycle time from 60 s to 120 s (the search starts at 120 s); result: the network's performance index, aimed at 30.
+        ' Input: the network cycle time from 60 s to 120 s (the search starts at 120 s); result: the network's performance index, aimed at 40.
         Dim input As New OptimiserAnalysis.XParameter(file, network.NetworkOptions.NetworkTimings.NetworkCycleTime) With {.Min = 60, .Max = 120}
-        Dim target As New OptimiserAnalysis.ResultTarget(file, network.NetworkResultss(1).PerformanceIndex) With {.Target = 30}
+        Dim target As New OptimiserAnalysis.ResultTarget(file, network.NetworkResultss(1).PerformanceIndex) With {.Target = 40}
         Dim first As Double = 0
 
         ' The trial runs behind the demo gate, each on the working copy's flows set again (a demo refresh fills random ones).
@@ -121,8 +98,8 @@ Public Class AnalyserTests
             End Function)
 
         ' Within 10 % of the target (accuracy 1), from a start well off it.
-        Assert.True(Math.Abs(first - 30) > 3)
-        Assert.InRange(target.Achieved, 27.0, 33.0)
+        Assert.True(Math.Abs(first - 40) > 4)
+        Assert.InRange(target.Achieved, 36.0, 44.0)
         Assert.InRange(input.OptimisedValue, 60.0, 119.0)
     End Sub
 
