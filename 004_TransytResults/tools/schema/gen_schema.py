@@ -152,8 +152,15 @@ SUMMED = {'PerformanceIndex', 'UnweightedPerformanceIndex', 'WeightedCostOfDelay
           'RandomPlusOversatDelay', 'UniformStops', 'RandomStops', 'CostOfPenalties', 'ControllerStreamPenalties',
           'DegreeOfSaturationPenalty', 'PedGapAcceptingPenalty', 'ExcessQueuePenalty', 'DistanceTravelled',
           'TimeSpent', 'FuelConsumptionCruise', 'FuelConsumptionDelay', 'FuelConsumptionStops',
-          'FuelConsumptionTotal', 'TotalNetworkDelay'}
+          'FuelConsumptionTotal', 'TotalNetworkDelay', 'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS'}
 HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
+# Means per PCU are weighted by each stream's entering flow, the mean speed by its time spent
+# (distance over time); the weight paths are those the totaliser's weight lookup
+# (LevelOfServiceValueProvider.FindNode) answers from the stream's results.
+WEIGHTED = {'MeanDelayPerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS', 'MeanStopsPerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
+            'MeanCruiseTimePerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS', 'JourneyTimePerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
+            'MeanJourneySpeed': 'TimeSpent'}
+# Numbers the totaliser reads: these classes and those built on them (delays, flows, speeds...)
 PLAIN_NUMBERS = {'DataTypes.DoubleField', 'DataTypes.IntNode'}
 
 # ---------------------------------------------------------------- custom defaults
@@ -329,10 +336,14 @@ for full, entry in complex_types.items():
             e['extra']['b:affectsResults'] = 'false'
         if e['kind'] == 'list' and e['name'] in RESULT_LISTS:
             e['extra']['b:result'] = 'true'
-        if e['kind'] == 'leaf' and e.get('leafcls') in PLAIN_NUMBERS and e['name'] in SUMMED | HIGHEST:
-            aggregate = 'Sum' if e['name'] in SUMMED else 'Highest'
-            e['extra']['b:spaceAggregateType'] = aggregate
-            e['extra']['b:timeAggregateType'] = aggregate
+        if e['kind'] == 'leaf' and e.get('leafcls') in by_full and PLAIN_NUMBERS & set(ancestors(by_full[e['leafcls']])):
+            if e['name'] in SUMMED | HIGHEST:
+                aggregate = 'Sum' if e['name'] in SUMMED else 'Highest'
+                e['extra']['b:spaceAggregateType'] = aggregate
+                e['extra']['b:timeAggregateType'] = aggregate
+            elif e['name'] in WEIGHTED:
+                e['extra']['b:spaceAggregateType'] = e['extra']['b:timeAggregateType'] = 'Weighted Average'
+                e['extra']['b:SpaceWeightedBy'] = e['extra']['b:TimeWeightedBy'] = WEIGHTED[e['name']]
         if e['kind'] == 'leaf' and e['name'] in custom_marks.get(full, ()):
             e['extra']['b:hascustomdefault'] = 'true'
     for i, (n, t, x) in enumerate(entry['attributes']):
