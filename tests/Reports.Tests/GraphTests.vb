@@ -94,4 +94,17 @@ Public Class GraphTests
         End Using
     End Sub
 
+    <Fact> Public Sub SpatialGraphDrawsANewFilesQueueWithinTheStream()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        Dim model As NetworkModel.SignalizedNetwork = file(1).InputData.networks.First()
+        Dim approach As NetworkModel.Approach = model.links.Values.First()
+
+        ' The default view: density with the queue drawn over it, distances in metres.
+        Dim graphs = App.Graphs.SpatialGraphBuilder.BuildSpatialGraph(file, model, frmGraphSpatial.GEnum0.flow_In_Green, TRANSYT.Utilities.App_Options_TRANSYT.EnumSpatialGraphUnits.Distance, 0, 1, approach)
+
+        Dim length As Double = file.UnitManager.Distance.ToBaseUnit(approach.Length.metre)
+        Assert.True(graphs(1).Items.Any(Function(p) p.Y2 > 0))
+        Assert.All(graphs(1).Items, Sub(p) Assert.InRange(p.Y2, 0.0, length + 0.000001))
+    End Sub
+
 End Class

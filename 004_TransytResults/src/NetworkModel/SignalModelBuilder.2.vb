@@ -144,6 +144,11 @@ Partial Friend Class SignalModelBuilder
                 randomParameter = 1.0
         End Select
 
+        ' No queue storage entered (0): each lane stores the stream's length over the PCU length, as
+        ' the lane simulation takes it.
+        Dim storage As MeasureModel.Occupancy = modelling.MaxQueueStorage.Value
+        If storage.value = 0 Then storage = New MeasureModel.Occupancy(link.Length.Value.metre / network.PcuLength.metre * Math.Max(1, link.Lanes.Lane.Count()))
+
         Dim modelType As SideKind = SideKind.Signal
         Select Case modelling.TrafficModelActive.Value
             Case MetaEnumerationLinkTrafficModelActive.MetaEnumLinkTrafficModelActive.CTM
@@ -157,7 +162,7 @@ Partial Friend Class SignalModelBuilder
                            link.IsSignalControlled.Value,
                            link.IsGiveWay.Value,
                            link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian,
-                           modelling.MaxQueueStorage.Value,
+                           storage,
                            link.Length.Value,
                            modelling.Advanced.InitialQueue.Value,
                            link.SaturationFlow.Value,
