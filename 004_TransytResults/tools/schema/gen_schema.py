@@ -152,8 +152,10 @@ SUMMED = {'PerformanceIndex', 'UnweightedPerformanceIndex', 'WeightedCostOfDelay
           'RandomPlusOversatDelay', 'UniformStops', 'RandomStops', 'CostOfPenalties', 'ControllerStreamPenalties',
           'DegreeOfSaturationPenalty', 'PedGapAcceptingPenalty', 'ExcessQueuePenalty', 'DistanceTravelled',
           'TimeSpent', 'FuelConsumptionCruise', 'FuelConsumptionDelay', 'FuelConsumptionStops',
-          'FuelConsumptionTotal', 'TotalNetworkDelay', 'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS'}
+          'FuelConsumptionTotal', 'TotalNetworkDelay'}
 HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
+# Flows (PCU/h) add up over streams and are averaged over the (equal) time segments.
+SUMMED_IN_SPACE = {'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS'}
 # Means per PCU are weighted by each stream's entering flow, the mean speed by its time spent
 # (distance over time); the weight paths are those the totaliser's weight lookup
 # (LevelOfServiceValueProvider.FindNode) answers from the stream's results.
@@ -341,6 +343,9 @@ for full, entry in complex_types.items():
                 aggregate = 'Sum' if e['name'] in SUMMED else 'Highest'
                 e['extra']['b:spaceAggregateType'] = aggregate
                 e['extra']['b:timeAggregateType'] = aggregate
+            elif e['name'] in SUMMED_IN_SPACE:
+                e['extra']['b:spaceAggregateType'] = 'Sum'
+                e['extra']['b:timeAggregateType'] = 'Average'
             elif e['name'] in WEIGHTED:
                 e['extra']['b:spaceAggregateType'] = e['extra']['b:timeAggregateType'] = 'Weighted Average'
                 e['extra']['b:SpaceWeightedBy'] = e['extra']['b:TimeWeightedBy'] = WEIGHTED[e['name']]
