@@ -133,7 +133,8 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'RunEveryNCycles': '1', 'ProbabilityOfRunning': '100',
             # a stream counts as oversaturated from 100% degree of saturation (network within capacity below it)
             'DOSThreshold': '100',
-            # no queue storage entered: the lane simulation takes a stream's length over the PCU length
+            # no queue storage entered: the lane simulation and the model (SignalModelBuilder.CreateStopline)
+            # take a stream's length over the PCU length in each lane
             'MaxQueueStorage': '0', 'PCULength': '5.75',
             # a stream's traffic cruises at 48 km/h (30 mph), as on an urban road; at the numbers' 1 km/h a
             # vehicle took 144 s over a 40 m stream, and the lane simulation, which holds a moving vehicle's
