@@ -133,7 +133,8 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'RunEveryNCycles': '1', 'ProbabilityOfRunning': '100',
             # a stream counts as oversaturated from 100% degree of saturation (network within capacity below it)
             'DOSThreshold': '100',
-            # no queue storage entered: the lane simulation takes a stream's length over the PCU length
+            # no queue storage entered: the lane simulation and the model (SignalModelBuilder.CreateStopline)
+            # take a stream's length over the PCU length in each lane
             'MaxQueueStorage': '0', 'PCULength': '5.75',
             # a stream's traffic cruises at 48 km/h (30 mph), as on an urban road; at the numbers' 1 km/h a
             # vehicle took 144 s over a 40 m stream, and the lane simulation, which holds a moving vehicle's
@@ -154,6 +155,15 @@ SUMMED = {'PerformanceIndex', 'UnweightedPerformanceIndex', 'WeightedCostOfDelay
           'TimeSpent', 'FuelConsumptionCruise', 'FuelConsumptionDelay', 'FuelConsumptionStops',
           'FuelConsumptionTotal', 'TotalNetworkDelay'}
 HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
+# Flows (PCU/h) add up over streams and are averaged over the (equal) time segments.
+SUMMED_IN_SPACE = {'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS'}
+# Means per PCU are weighted by each stream's entering flow, the mean speed by its time spent
+# (distance over time); the weight paths are those the totaliser's weight lookup
+# (LevelOfServiceValueProvider.FindNode) answers from the stream's results.
+WEIGHTED = {'MeanDelayPerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS', 'MeanStopsPerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
+            'MeanCruiseTimePerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS', 'JourneyTimePerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
+            'MeanJourneySpeed': 'TimeSpent'}
+# Numbers the totaliser reads: these classes and those built on them (delays, flows, speeds...)
 PLAIN_NUMBERS = {'DataTypes.DoubleField', 'DataTypes.IntNode'}
 
 # ---------------------------------------------------------------- custom defaults
@@ -329,10 +339,17 @@ for full, entry in complex_types.items():
             e['extra']['b:affectsResults'] = 'false'
         if e['kind'] == 'list' and e['name'] in RESULT_LISTS:
             e['extra']['b:result'] = 'true'
-        if e['kind'] == 'leaf' and e.get('leafcls') in PLAIN_NUMBERS and e['name'] in SUMMED | HIGHEST:
-            aggregate = 'Sum' if e['name'] in SUMMED else 'Highest'
-            e['extra']['b:spaceAggregateType'] = aggregate
-            e['extra']['b:timeAggregateType'] = aggregate
+        if e['kind'] == 'leaf' and e.get('leafcls') in by_full and PLAIN_NUMBERS & set(ancestors(by_full[e['leafcls']])):
+            if e['name'] in SUMMED | HIGHEST:
+                aggregate = 'Sum' if e['name'] in SUMMED else 'Highest'
+                e['extra']['b:spaceAggregateType'] = aggregate
+                e['extra']['b:timeAggregateType'] = aggregate
+            elif e['name'] in SUMMED_IN_SPACE:
+                e['extra']['b:spaceAggregateType'] = 'Sum'
+                e['extra']['b:timeAggregateType'] = 'Average'
+            elif e['name'] in WEIGHTED:
+                e['extra']['b:spaceAggregateType'] = e['extra']['b:timeAggregateType'] = 'Weighted Average'
+                e['extra']['b:SpaceWeightedBy'] = e['extra']['b:TimeWeightedBy'] = WEIGHTED[e['name']]
         if e['kind'] == 'leaf' and e['name'] in custom_marks.get(full, ()):
             e['extra']['b:hascustomdefault'] = 'true'
     for i, (n, t, x) in enumerate(entry['attributes']):
