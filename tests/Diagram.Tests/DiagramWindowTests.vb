@@ -103,6 +103,25 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub CrossingModeDrawsAPedestrianCrossingWithItsTwoSides()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim crossings = _window.File.TransytData.Network.PedestrianCrossings.PedestrianCrossings
+        Dim count As Integer = crossings.Count
+
+        DrawWithMode(diagram.cmdAddPedLink, 250)
+        ' The next frame draws it: its overlay reads both sides.
+        diagram.OpenGlControl.Render()
+
+        Assert.Equal(count + 1, crossings.Count)
+        Dim crossing = crossings.Last()
+        Assert.Contains(diagram.NetconDataTransyt.ViewWorldTransyt.Pedestrians.PedestrianCrossings, Function(view) view.Crossing.XDataNodeItemPedestrianCrossing Is crossing)
+        ' Side 1 at the start of the drawing, side 2 at its end, both written to the file.
+        Assert.Equal({"1", "2"}, crossing.Sides.Select(Function(side) side.UniqueID.Value).ToArray())
+        Dim written As String = Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(crossing)
+        Assert.Equal(2, Regex.Matches(written, "<Side>").Count)
+    End Sub
+
+    <Fact>
     Public Sub TrafficStreamMenuSetsTheStreamsControlTypeAndPhase()
         Dim diagram As frmNetcon = _window.Diagram
         ' The stream's right-click menu carries the stream's view in its Tag.

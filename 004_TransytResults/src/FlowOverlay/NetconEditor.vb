@@ -358,7 +358,7 @@ Namespace FlowOverlay
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_LINK_SIGNAL_PED.EnumName Then
-                create_link(startPick, currentPick, True, True, False, True)
+                create_link_ped(startPick, currentPick)
                 linkClicked = True
             End If
             If NetconData.NetconModes.CurrentMode.EnumName = m_ADD_SEGMENT_LINK_UNRESTRICTED.EnumName Then
@@ -462,7 +462,7 @@ Namespace FlowOverlay
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_SIGNAL_GIVEWAY.EnumName Then create_link(currentPick.IntersectPoint, True, True, True)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_BOTTLENECK_GIVEWAY.EnumName Then create_link(currentPick.IntersectPoint, False, True, True)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_GIVEWAY.EnumName Then create_link(currentPick.IntersectPoint, False, False, True)
-            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_SIGNAL_PED.EnumName Then create_link(currentPick.IntersectPoint, True, True, False, True)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_SIGNAL_PED.EnumName Then create_link_ped(currentPick.IntersectPoint)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_LINK_UNRESTRICTED.EnumName Then create_link(currentPick.IntersectPoint, False, False, False)
 
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ARM_SIGNAL.EnumName Then create_Arm(currentPick.IntersectPoint, True, True, False)
@@ -539,7 +539,7 @@ Namespace FlowOverlay
         ''' both ends snapped to the grid. It relies on the new link already having at least two
         ''' bends, since ElementAtOrDefault gives Nothing otherwise.
         ''' </summary>
-        Private Sub create_link(ByVal pLoc As Vector3D, ByVal isSignalControlled As Boolean, ByVal hasRestrictedFlow As Boolean, ByVal isGiveWay As Boolean, Optional ByVal isPedestrian As Boolean = False)
+        Private Sub create_link(ByVal pLoc As Vector3D, ByVal isSignalControlled As Boolean, ByVal hasRestrictedFlow As Boolean, ByVal isGiveWay As Boolean)
             Dim dataFile = NetconDataTransyt.DataFileTransyt
             Dim links = NetconDataTransyt.DataFileTransyt.TransytData.Network.Links
             Dim schema = links.Links.Schema
@@ -565,7 +565,6 @@ Namespace FlowOverlay
 
             newLink.IsSignalControlled.Value = isSignalControlled
             newLink.HasRestrictedFlow.Value = hasRestrictedFlow
-            If isPedestrian Then newLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
             newLink.IsGiveWay.Value = isGiveWay
 
             ' With node labels on, an ID is generated here, and the link is left unsaved when none
@@ -1314,6 +1313,108 @@ Namespace FlowOverlay
                     End If
 
                     DataModelUtilities.UtilDataModelModification.AttachNode(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                    NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+
+                    segmentState = DragState.Idle
+                End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Creates a dropped pedestrian crossing as a fixed 20-unit line along x, centred on the drop
+        ''' point, as a dropped link is. A new crossing comes with its two sides.
+        ''' </summary>
+        Private Sub create_link_ped(ByVal pLoc As Vector3D)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim crossings = NetconDataTransyt.DataFileTransyt.TransytData.Network.PedestrianCrossings
+            Dim schema = crossings.PedestrianCrossings.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, crossings, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of pedestrian crossings has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Pedestrian Crossing"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            Dim newCrossing = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of PedestrianCrossing)(crossings)
+            Dim crossingBends = newCrossing.Netcon.Bends
+            Dim xA = New PositionVector(crossingBends.Bends(0).Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            Dim xB = New PositionVector(crossingBends.Bends(1).Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+            xA.RawValue = pLoc - New Vector3D(10, 0, 0)
+            xA.SnapAndCommit()
+            xB.RawValue = pLoc + New Vector3D(10, 0, 0)
+            xB.SnapAndCommit()
+
+            If GlobalSettings.ShowNodeLabels Then
+                'Generate a unique name
+                Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(crossings, schema)
+                If newUniqueID Is Nothing Then Exit Sub
+                newCrossing.UniqueID.Value = newUniqueID
+            End If
+
+            DataModelUtilities.UtilDataModelModification.AttachNode(Of PedestrianCrossing)(NetconData.DataFile, newCrossing, False, Not GlobalSettings.ShowNodeLabels, False, True)
+        End Sub
+
+        ''' <summary>
+        ''' Runs on each click while the crossing segment mode is active, collecting points as
+        ''' create_link does, and creates the pedestrian crossing with one bend per picked point
+        ''' once the drawing is finished. A new crossing comes with its two sides.
+        ''' </summary>
+        Private Sub create_link_ped(ByVal startPick As PickInput, ByVal currentPick As PickInput)
+            Dim dataFile = NetconDataTransyt.DataFileTransyt
+            Dim crossings = NetconDataTransyt.DataFileTransyt.TransytData.Network.PedestrianCrossings
+            Dim schema = crossings.PedestrianCrossings.Schema
+
+            'Check if action is allowable
+            If Not RuleRegistry.AddRemoveRules.CanAddToNode(dataFile, crossings, schema) Then
+                MsgBox(Translator.Translate("Sorry, the maximum number of pedestrian crossings has been reached"), MsgBoxStyle.Exclamation, Translator.Translate("Unable to create Pedestrian Crossing"))
+                NetconData.NetconModes.ApplyDefaultMode()
+                Exit Sub
+            End If
+
+            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems AndAlso currentPick.Button = MouseButtons.Right Then
+                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+                Exit Sub
+            End If
+
+            If currentPick.Button = MouseButtons.Left Or currentPick.Button = MouseButtons.Middle And Not isMoving And GlobalSettings.settings.NoBendPointsForNewlyCreatedItems Then
+                If segmentState = DragState.Idle Then
+                    segmentPoints.Clear()
+                    segmentPoints.Add(currentPick.IntersectPoint)
+                    segmentState = DragState.Dragging
+                ElseIf segmentState = DragState.Dragging Then
+                    segmentPoints.Add(currentPick.IntersectPoint)
+                End If
+            End If
+
+            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
+                If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
+                    Dim newCrossing = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of PedestrianCrossing)(crossings)
+                    Dim crossingBends = newCrossing.Netcon.Bends
+                    crossingBends.Bends.Clear()
+
+                    Dim i = 0
+                    For Each vBend In segmentPoints
+                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of PedestrianCrossingNetconBendsBend)(crossingBends)
+                        bend.Index.Value = i
+                        crossingBends.Bends.Add(bend)
+                        Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+                        xPos.RawValue = vBend
+                        xPos.SnapAndCommit()
+                        i += 1
+                    Next
+
+                    If GlobalSettings.ShowNodeLabels Then
+                        'Generate a unique name
+                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(crossings, schema)
+                        If newUniqueID Is Nothing Then
+                            segmentState = DragState.Idle
+                            Exit Sub
+                        End If
+                        newCrossing.UniqueID.Value = newUniqueID
+                    End If
+
+                    DataModelUtilities.UtilDataModelModification.AttachNode(Of PedestrianCrossing)(NetconData.DataFile, newCrossing, False, Not GlobalSettings.ShowNodeLabels, False, True)
                     NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
 
                     segmentState = DragState.Idle

@@ -53,7 +53,7 @@ Public Class PedestrianCrossing
     Public ReadOnly Property Conflicts As TransytResults.PedestrianCrossingConflicts
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property Netcon As TransytResults.CrossingNetcon
-    Private WithEvents _Sides As Core.CollectionNode(Of Side)
+    Private WithEvents _Sides As Core.UniqueIdCollection(Of Side)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Sides As Core.ISchemaList(Of Side)
         Get
@@ -87,7 +87,7 @@ Public Class PedestrianCrossing
         _Signals = New PedestrianCrossingSignals(Me, SetDefaults)
         _Conflicts = New TransytResults.PedestrianCrossingConflicts(Me, SetDefaults)
         _Netcon = New TransytResults.CrossingNetcon(Me, SetDefaults)
-        _Sides = New Core.CollectionNode(Of Side)(Me, "Side")
+        _Sides = New Core.UniqueIdCollection(Of Side)(Me, "Side")
         If SetDefaults Then
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_UniqueID)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_Name)
@@ -102,6 +102,13 @@ Public Class PedestrianCrossing
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_NumberOfLanes)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_CrossingWidth)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_VehicleBunchingScalingFactor)
+            ' A crossing has a side at each end of its drawing: side 1 at the start bend, side 2 at
+            ' the end (the "crossing:side" IDs of connectors and locations).
+            For Each sideId As String In {"1", "2"}
+                Dim side As New Side(Me, SetDefaults)
+                side.UniqueID.Value = sideId
+                _Sides.Add(side)
+            Next
         End If
         HookChildren()
     End Sub
@@ -128,7 +135,7 @@ Public Class PedestrianCrossing
         _Signals = New PedestrianCrossingSignals(Me, itemToClone._Signals)
         _Conflicts = New TransytResults.PedestrianCrossingConflicts(Me, itemToClone._Conflicts)
         _Netcon = New TransytResults.CrossingNetcon(Me, itemToClone._Netcon)
-        _Sides = New Core.CollectionNode(Of Side)(Me, itemToClone._Sides.Schema)
+        _Sides = New Core.UniqueIdCollection(Of Side)(Me, itemToClone._Sides.Schema)
         HookChildren()
     End Sub
 

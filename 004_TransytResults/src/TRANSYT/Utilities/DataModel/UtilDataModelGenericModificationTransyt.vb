@@ -10,12 +10,34 @@ Friend Class UtilDataModelGenericModificationTransyt
 
     ''' <summary>
     ''' An item inserted beside a source item (the diagram's add copy and add new) is set off from
-    ''' it, so it is not drawn on top of it: its bends take the default insert offset.
+    ''' it, so it is not drawn on top of it: its bends and its diagram positions (nodes,
+    ''' controllers, matrices, locations) take the default insert offset.
     ''' </summary>
     Protected Overrides Sub OnNodeInserted(ByVal node As Core.IModelObject, Optional ByVal sourceNode As Core.IModelObject = Nothing)
         If sourceNode Is Nothing Then Exit Sub
         For Each bends As BendContracts.IBendList In Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of BendContracts.IBendList)(node)
             Global.Utilities.DataModelUtilities.UtilDataModelModification.ApplyBendOffsets(bends, True)
+        Next
+        For Each netcon As TransytResults.IPosition In Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of TransytResults.IPosition)(node)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.OffsetVector(netcon.Position)
+        Next
+        For Each netcon As TransytResults.INetconItem In Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of TransytResults.INetconItem)(node)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.OffsetVector(netcon.Position)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A crossing added to the file (drawn, added new or copied) names its sides' entry and exit
+    ''' links after its own ID and the side's, in the external ("P1:e1") and cell ("P1:x1") forms
+    ''' that PedestrianSideId reads: the flow allocation and the routes take every link by its ID,
+    ''' so a side's links need IDs of their own.
+    ''' </summary>
+    Protected Overrides Sub OnBeforeNodeAdded(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal node As Core.IModelObject)
+        Dim crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = TryCast(node, TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
+        If crossing Is Nothing Then Exit Sub
+        For Each side As TRANSYTDataModel.TRANSYTData.Side In crossing.Sides
+            side.EntryLink.UniqueID.Value = crossing.UniqueID.Value & ":e" & side.UniqueID.Value
+            side.ExitLink.UniqueID.Value = crossing.UniqueID.Value & ":x" & side.UniqueID.Value
         Next
     End Sub
 
