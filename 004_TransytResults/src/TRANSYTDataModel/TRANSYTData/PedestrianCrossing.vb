@@ -109,6 +109,7 @@ Public Class PedestrianCrossing
                 side.UniqueID.Value = sideId
                 _Sides.Add(side)
             Next
+            NameSideLinks(_UniqueID.Value)
         End If
         HookChildren()
     End Sub
@@ -257,9 +258,25 @@ Public Class PedestrianCrossing
         writer.WriteLine("</PedestrianCrossing>")
     End Sub
 
-    ''' <summary>Passes a child's change on with the child kept as sender.</summary>
+    ''' <summary>
+    ''' Passes a child's change on with the child kept as sender. A new ID (given when the crossing
+    ''' is added, copied or renamed) renames the sides' links.
+    ''' </summary>
     Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _Sides.DataChangedEvent
+        If sender Is _UniqueID Then NameSideLinks(DirectCast(e, Core.ValueChange(Of String))._newValue)
         RaiseEvent DataChangedEvent(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Names the sides' entry and exit links after the crossing and the side, in the external
+    ''' ("P1:e1") and cell ("P1:x1") forms that PedestrianSideId reads: the flow allocation and the
+    ''' routes take every link by its own ID.
+    ''' </summary>
+    Private Sub NameSideLinks(ByVal crossingId As String)
+        For Each side As Side In _Sides
+            side.EntryLink.UniqueID.Value = crossingId & ":e" & side.UniqueID.Value
+            side.ExitLink.UniqueID.Value = crossingId & ":x" & side.UniqueID.Value
+        Next
     End Sub
 
     ''' <summary>The controller stream named in this crossing's signals, or Nothing.</summary>

@@ -26,21 +26,6 @@ Friend Class UtilDataModelGenericModificationTransyt
         Next
     End Sub
 
-    ''' <summary>
-    ''' A crossing added to the file (drawn, added new or copied) names its sides' entry and exit
-    ''' links after its own ID and the side's, in the external ("P1:e1") and cell ("P1:x1") forms
-    ''' that PedestrianSideId reads: the flow allocation and the routes take every link by its ID,
-    ''' so a side's links need IDs of their own.
-    ''' </summary>
-    Protected Overrides Sub OnBeforeNodeAdded(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal node As Core.IModelObject)
-        Dim crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing = TryCast(node, TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
-        If crossing Is Nothing Then Exit Sub
-        For Each side As TRANSYTDataModel.TRANSYTData.Side In crossing.Sides
-            side.EntryLink.UniqueID.Value = crossing.UniqueID.Value & ":e" & side.UniqueID.Value
-            side.ExitLink.UniqueID.Value = crossing.UniqueID.Value & ":x" & side.UniqueID.Value
-        Next
-    End Sub
-
     Protected Overrides Sub OnNodeRemoved(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal node As Core.IModelObject)
         Dim transytFile As DataFileTransyt = TryCast(dataFile, DataFileTransyt)
         If transytFile Is Nothing Then Exit Sub
