@@ -10,12 +10,19 @@ Friend Class UtilDataModelGenericModificationTransyt
 
     ''' <summary>
     ''' An item inserted beside a source item (the diagram's add copy and add new) is set off from
-    ''' it, so it is not drawn on top of it: its bends take the default insert offset.
+    ''' it, so it is not drawn on top of it: its bends and its diagram positions (nodes,
+    ''' controllers, matrices, locations) take the default insert offset.
     ''' </summary>
     Protected Overrides Sub OnNodeInserted(ByVal node As Core.IModelObject, Optional ByVal sourceNode As Core.IModelObject = Nothing)
         If sourceNode Is Nothing Then Exit Sub
         For Each bends As BendContracts.IBendList In Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of BendContracts.IBendList)(node)
             Global.Utilities.DataModelUtilities.UtilDataModelModification.ApplyBendOffsets(bends, True)
+        Next
+        For Each netcon As TransytResults.IPosition In Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of TransytResults.IPosition)(node)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.OffsetVector(netcon.Position)
+        Next
+        For Each netcon As TransytResults.INetconItem In Global.Utilities.DataModelUtilities.UtilDataModelExploring.FindAllOfType(Of TransytResults.INetconItem)(node)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.OffsetVector(netcon.Position)
         Next
     End Sub
 
