@@ -96,6 +96,23 @@ Public Class RouteTests
         Dim routes = file.TransytData.Network.Collections.Collections.ToList()
         Assert.Equal({"1/1,4/1", "2/1,3/1"}, routes.Select(Function(r) String.Join(",", r.CollectionItems.ValueCsv)).OrderBy(Function(text) text))
         Assert.All(routes, Sub(route) Assert.True(route.IsRoute.Value))
+
+        ' With its associated controller streams, the first route takes in the controllers of both junctions it passes.
+        routes(0).IncludeAssociatedControllerStreams.Value = True
+        file.RaiseRefresh(True, Nothing)
+        Dim network = file.TransytData.Network
+        Assert.Equal(network.ControllerStreams.ControllerStreams.Select(Function(c) c.UniqueID.Value), routes(0).ResultantControllerStreams.ValueCsv)
+        Assert.Empty(routes(1).ResultantControllerStreams.ValueCsv)
+
+        ' A run behind the demo gate totals each route over its own streams: its journey time is theirs added up.
+        TwoJunctions.SetDemand(file, 300, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+        For Each route In routes
+            Dim streams = route.CollectionItems.ValueCsv.Select(Function(id) network.FindTrafficStream(id).GetResultAt(1)).ToList()
+            Assert.True(route.Resultss(1).JourneyTimes.RouteJourneyTime.Value > 0)
+            Assert.Equal(streams.Sum(Function(stream) stream.JourneyTimes.RouteJourneyTime.Value), route.Resultss(1).JourneyTimes.RouteJourneyTime.Value, 6)
+            Assert.True(route.Resultss(1).StopsAndDelays.TotalDelay.Value.hour.hour > 0)
+        Next
     End Sub
 
 End Class

@@ -129,6 +129,8 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # a new analysis set (and collection) is reported and a new demand set is run: the report,
             # compare, summary table and run-all-sets take only sets with these set (ShouldIncludeSet)
             'IncludeInReport': 'true', 'RunAutomatically': 'true',
+            # a new analysis set names the first demand set (its collection totals take their start time from it)
+            'DemandSet': 'D1',
             # a library stage runs every cycle (the lane simulation draws its stages by this chance in %)
             'RunEveryNCycles': '1', 'ProbabilityOfRunning': '100',
             # a stream counts as oversaturated from 100% degree of saturation (network within capacity below it)
@@ -154,7 +156,10 @@ SUMMED = {'PerformanceIndex', 'UnweightedPerformanceIndex', 'WeightedCostOfDelay
           'TimeSpent', 'FuelConsumptionCruise', 'FuelConsumptionDelay', 'FuelConsumptionStops',
           'FuelConsumptionTotal', 'TotalNetworkDelay'}
 HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
-PLAIN_NUMBERS = {'DataTypes.DoubleField', 'DataTypes.IntNode'}
+# a route's journey time is the sum of its streams' and links' times, and over time segments their average
+ALONG_ROUTE = {'RouteJourneyTime'}
+# a NestedMeasureNode (delays) holds its number as a DoubleField does
+PLAIN_NUMBERS = {'DataTypes.DoubleField', 'DataTypes.IntNode', 'DataTypes.NestedMeasureNode'}
 
 # ---------------------------------------------------------------- custom defaults
 CUSTOM = [
@@ -333,6 +338,9 @@ for full, entry in complex_types.items():
             aggregate = 'Sum' if e['name'] in SUMMED else 'Highest'
             e['extra']['b:spaceAggregateType'] = aggregate
             e['extra']['b:timeAggregateType'] = aggregate
+        if e['kind'] == 'leaf' and e.get('leafcls') in PLAIN_NUMBERS and e['name'] in ALONG_ROUTE:
+            e['extra']['b:spaceAggregateType'] = 'Sum'
+            e['extra']['b:timeAggregateType'] = 'Average'
         if e['kind'] == 'leaf' and e['name'] in custom_marks.get(full, ()):
             e['extra']['b:hascustomdefault'] = 'true'
     for i, (n, t, x) in enumerate(entry['attributes']):

@@ -388,6 +388,8 @@ Class TransytFlowRecalculator
 
       LinkDataCopier.CopyMajorLinkData(dataFileTransyt)
 
+      CollectionResultantUpdater.UpdateResultantItems(dataFileTransyt)
+
       ' Each controller stream's model is rebuilt before its phases are touched.
       For Each cs As ControllerStream In dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams
          Dim tfs As SignalControllerModel = New SignalControllerModel(dataFileTransyt, cs)
