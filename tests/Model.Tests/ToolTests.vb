@@ -72,7 +72,11 @@ Public Class RouteTests
         End Try
 
         Dim stored = file.TransytData.Network.Collections.Collections.Single(Function(c) c.UniqueID.Value = "C9")
-        Assert.Contains(stream.DisplayID.ToString(), stored.CollectionItems.ValueCsv)
+        Assert.Equal({stream.DisplayID.ToString()}, stored.CollectionItems.ValueCsv)
+        ' The file runs with its collection behind the demo gate, which totals the stream's delay.
+        TwoJunctions.SetDemand(file, 300, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+        Assert.True(stored.Resultss(1).StopsAndDelays.TotalDelay.Value.hour.hour > 0)
     End Sub
 
     <Fact>

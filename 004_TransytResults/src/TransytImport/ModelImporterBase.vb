@@ -63,6 +63,8 @@ Namespace TransytImport
                 Dim workingCollections As TransytResults.NetworkCollections = _dataFile.TransytData.Network.Collections
                 Dim newCollection As New TRANSYTDataModel.TRANSYTData.Collection(workingCollections)
                 newCollection.UniqueID.Value = collectionId
+                ' The items read are appended to none (a list field's default is "0", which names none).
+                newCollection.CollectionItems.Value = ""
                 workingCollections.Collections.Add(newCollection)
 
                 _dataFile.TransytData.RefreshCache()

@@ -10,6 +10,8 @@ Partial Friend Class RouteCreator
         Dim collections As TransytResults.NetworkCollections = dataFileTransyt.TransytData.Network.Collections
         Dim newCollection As New TRANSYTDataModel.TRANSYTData.Collection(collections)
         newCollection.UniqueID.Value = collectionId
+        ' A new collection holds no items (a list field's default is "0", which names none).
+        newCollection.CollectionItems.Value = ""
         collections.Collections.Add(newCollection)
         dataFileTransyt.TransytData.RefreshCache()
         AddSelectionToCollection(dataFileTransyt, collectionId)
