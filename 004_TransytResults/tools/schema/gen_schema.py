@@ -129,6 +129,8 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # a new analysis set (and collection) is reported and a new demand set is run: the report,
             # compare, summary table and run-all-sets take only sets with these set (ShouldIncludeSet)
             'IncludeInReport': 'true', 'RunAutomatically': 'true',
+            # a new analysis set names the first demand set (its collection totals take their start time from it)
+            'DemandSet': 'D1',
             # a library stage runs every cycle (the lane simulation draws its stages by this chance in %)
             'RunEveryNCycles': '1', 'ProbabilityOfRunning': '100',
             # a stream counts as oversaturated from 100% degree of saturation (network within capacity below it)
@@ -155,8 +157,9 @@ SUMMED = {'PerformanceIndex', 'UnweightedPerformanceIndex', 'WeightedCostOfDelay
           'TimeSpent', 'FuelConsumptionCruise', 'FuelConsumptionDelay', 'FuelConsumptionStops',
           'FuelConsumptionTotal', 'TotalNetworkDelay'}
 HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
-# Flows (PCU/h) add up over streams and are averaged over the (equal) time segments.
-SUMMED_IN_SPACE = {'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS'}
+# Flows (PCU/h) add up over streams and are averaged over the (equal) time segments; so is a route's
+# journey time, the sum of its streams' and links' times.
+SUMMED_IN_SPACE = {'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS', 'RouteJourneyTime'}
 # Means per PCU are weighted by each stream's entering flow, the mean speed by its time spent
 # (distance over time); the weight paths are those the totaliser's weight lookup
 # (LevelOfServiceValueProvider.FindNode) answers from the stream's results.
