@@ -127,6 +127,9 @@ Public Class DiagramWindowTests
         Assert.Contains(diagram.NetconDataTransyt.ViewWorldTransyt.Pedestrians.PedestrianCrossings, Function(view) view.Crossing.XDataNodeItemPedestrianCrossing Is crossing)
         ' Side 1 at the start of the drawing, side 2 at its end, both written to the file.
         Assert.Equal({"1", "2"}, crossing.Sides.Select(Function(side) side.UniqueID.Value).ToArray())
+        ' Its side links bear the IDs the diagram writes into an OD location's entries and exits.
+        Assert.Equal(crossing.UniqueID.Value & ":2E", crossing.Sides.Last().EntryLink.UniqueID.Value)
+        Assert.Equal(crossing.UniqueID.Value & ":2X", crossing.Sides.Last().ExitLink.UniqueID.Value)
         Dim written As String = Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(crossing)
         Assert.Equal(2, Regex.Matches(written, "<Side>").Count)
     End Sub
@@ -262,6 +265,7 @@ Public Class DiagramWindowTests
         link.Name.Value = "High St"
         ' IDs and names are drawn as the display options ask.
         diagram.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdShow.Value = True
+        diagram.NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdColour.Value = New App.Utilities.Colour(255, 0, 255)
         diagram.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextNameShow.Value = True
         _window.File.RaiseRefresh(True, Nothing)
         Dim svg As String = InCommaCulture(Function() ExportSvg(diagram))
@@ -270,7 +274,7 @@ Public Class DiagramWindowTests
         ' The link is drawn as filled faces, and carries its ID and its name (text A of the
         ' standard text set).
         Assert.True(Regex.Matches(svg, "<path d='M[^']* z'").Count > Regex.Matches(svgBefore, "<path d='M[^']* z'").Count)
-        Assert.Contains(">" & link.UniqueID.Value & "</text>", svg)
+        Assert.Matches("fill='rgb\(255,0,255\)'[^>]*>" & Regex.Escape(link.UniqueID.Value) & "</text>", svg)
         Assert.Contains(">High St</text>", svg)
         Assert.DoesNotContain(">High St</text>", svgBefore)
         Assert.Contains(">North Rd</text>", svg)

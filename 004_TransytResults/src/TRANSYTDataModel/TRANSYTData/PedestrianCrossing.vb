@@ -268,14 +268,14 @@ Public Class PedestrianCrossing
     End Sub
 
     ''' <summary>
-    ''' Names the sides' entry and exit links after the crossing and the side, in the external
-    ''' ("P1:e1") and cell ("P1:x1") forms that PedestrianSideId reads: the flow allocation and the
-    ''' routes take every link by its own ID.
+    ''' Names the sides' entry and exit links after the crossing and the side ("P1:1E", "P1:1X"),
+    ''' the forms the diagram writes into an OD location's entries and exits and the OD reference
+    ''' cleaner keeps: the flow allocation and the routes take every link by its own ID.
     ''' </summary>
     Private Sub NameSideLinks(ByVal crossingId As String)
         For Each side As Side In _Sides
-            side.EntryLink.UniqueID.Value = crossingId & ":e" & side.UniqueID.Value
-            side.ExitLink.UniqueID.Value = crossingId & ":x" & side.UniqueID.Value
+            side.EntryLink.UniqueID.Value = crossingId & ":" & side.UniqueID.Value & "E"
+            side.ExitLink.UniqueID.Value = crossingId & ":" & side.UniqueID.Value & "X"
         Next
     End Sub
 

@@ -93,7 +93,7 @@ Public Class ViewObjectArm
 
     Private ReadOnly Property HalfWidth As Double
         Get
-            Return Math.Max(Arm.FrontageWidth / 2, 1.0)
+            Return Math.Max(Math.Abs(Arm.FrontageWidth) / 2, 1.0) * If(Arm.FrontageWidth < 0, -1, 1)
         End Get
     End Property
 

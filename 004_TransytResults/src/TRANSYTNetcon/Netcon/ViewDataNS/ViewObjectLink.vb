@@ -296,8 +296,7 @@ Public Class ViewObjectLink
         If HasState(1, Nothing) OrElse _line Is Nothing OrElse _line.StartBend Is Nothing OrElse _line.StartBend.EndSegment Is Nothing Then
             Return
         End If
-        Dim foreColour As Colour = NetconDataTransyt.GraphicsOptionsFileTransyt.ForegroundColour.Value
-        foreColour.ApplyGlColorWithAlpha(1)
+        NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdColour.Value.ApplyGlColorWithAlpha(1)
 
         If NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdShow.Value Then
             DrawSegmentText(_line.StartBend.EndSegment, 0.0, link.ID, NetconDataTransyt.GraphicsOptionsFileTransyt.LinkIdSize.Value)
