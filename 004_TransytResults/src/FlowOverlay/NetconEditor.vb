@@ -672,55 +672,27 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems AndAlso currentPick.Button = MouseButtons.Right Then
-                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
-                Exit Sub
-            End If
+            If CollectSegmentPoint(currentPick) Then
+                Dim newArm = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Arm)(arms)
+                Dim armBends = newArm.Netcon.Bends
+                SetBendsFromSegmentPoints(armBends, armBends.Bends)
 
-            If currentPick.Button = MouseButtons.Left Or currentPick.Button = MouseButtons.Middle And Not isMoving And GlobalSettings.settings.NoBendPointsForNewlyCreatedItems Then
-                If segmentState = DragState.Idle Then
-                    segmentPoints.Clear()
-                    segmentPoints.Add(currentPick.IntersectPoint)
-                    segmentState = DragState.Dragging
-                ElseIf segmentState = DragState.Dragging Then
-                    segmentPoints.Add(currentPick.IntersectPoint)
-                End If
-            End If
+                SetArmStreamControl(newArm, isSignalControlled, hasRestrictedFlow, isGiveWay)
 
-            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
-                If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
-                    Dim newArm = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Arm)(arms)
-                    Dim armBends = newArm.Netcon.Bends
-                    armBends.Bends.Clear()
-
-                    Dim i = 0
-                    For Each vBend In segmentPoints
-                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ArmNetconBendsBend)(armBends)
-                        bend.Index.Value = i
-                        armBends.Bends.Add(bend)
-                        Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
-                        xPos.RawValue = vBend
-                        xPos.SnapAndCommit()
-                        i += 1
-                    Next
-
-                    SetArmStreamControl(newArm, isSignalControlled, hasRestrictedFlow, isGiveWay)
-
-                    If GlobalSettings.ShowNodeLabels Then
-                        'Generate a unique name
-                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(arms, schema)
-                        If newUniqueID Is Nothing Then
-                            segmentState = DragState.Idle
-                            Exit Sub
-                        End If
-                        DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
+                If GlobalSettings.ShowNodeLabels Then
+                    'Generate a unique name
+                    Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(arms, schema)
+                    If newUniqueID Is Nothing Then
+                        segmentState = DragState.Idle
+                        Exit Sub
                     End If
-
-                    DataModelUtilities.UtilDataModelModification.AttachNode(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
-                    NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
-
-                    segmentState = DragState.Idle
+                    DirectCast(newArm, IUniquelyIdentified).UniqueID.Value = newUniqueID
                 End If
+
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of Arm)(NetconData.DataFile, newArm, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+
+                segmentState = DragState.Idle
             End If
         End Sub
 
@@ -1229,8 +1201,62 @@ Namespace FlowOverlay
         End Sub
 
         ''' <summary>
+        ''' Records a click of a drawn line (link, arm, crossing) in segmentPoints and tells whether
+        ''' it finishes the drawing with at least two points.
+        ''' </summary>
+        Private Function CollectSegmentPoint(ByVal currentPick As PickInput) As Boolean
+            ' With NoBendPointsForNewlyCreatedItems on, a right click abandons the drawing without
+            ' creating anything. segmentState is not changed here; OnDragLeave resets it on the
+            ' same right click.
+            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems AndAlso currentPick.Button = MouseButtons.Right Then
+                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+                Return False
+            End If
+
+            ' And binds tighter than Or, so a left click always records a point. A middle click
+            ' records one only when the pointer did not move since the press and
+            ' NoBendPointsForNewlyCreatedItems is on. Right clicks never add a point, so a line
+            ' finished by a right click ends at the last recorded point.
+            If currentPick.Button = MouseButtons.Left Or currentPick.Button = MouseButtons.Middle And Not isMoving And GlobalSettings.settings.NoBendPointsForNewlyCreatedItems Then
+                If segmentState = DragState.Idle Then
+                    segmentPoints.Clear()
+                    segmentPoints.Add(currentPick.IntersectPoint)
+                    segmentState = DragState.Dragging
+                ElseIf segmentState = DragState.Dragging Then
+                    segmentPoints.Add(currentPick.IntersectPoint)
+                End If
+            End If
+
+            ' Read as (NoBend And Left) Or (Not NoBend And Right). With the setting on, a left
+            ' click completes the line once two points exist, which gives a straight two-point
+            ' line. With it off, left clicks keep adding bends and a right click completes the
+            ' polyline. With fewer than two points the drawing stays open and nothing is created.
+            Return (GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right) AndAlso
+                segmentState = DragState.Dragging And segmentPoints.Count > 1
+        End Function
+
+        ''' <summary>
+        ''' The default bends are cleared so the new item has exactly one bend per picked point,
+        ''' indexed 0..n-1 in click order. Example: three clicks give bends 0, 1 and 2.
+        ''' </summary>
+        Private Sub SetBendsFromSegmentPoints(Of TBend As BendContracts.IBend2)(ByVal bendsNode As Core.IModelObject, ByVal bends As Core.ISortableList(Of TBend))
+            bends.Clear()
+
+            Dim i = 0
+            For Each vBend In segmentPoints
+                Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TBend)(bendsNode)
+                bend.Index.Value = i
+                bends.Add(bend)
+                Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
+                xPos.RawValue = vBend
+                xPos.SnapAndCommit()
+                i += 1
+            Next
+        End Sub
+
+        ''' <summary>
         ''' Runs on each click while a segment mode is active. It collects points in segmentPoints
-        ''' and creates the link once the finish condition below holds.
+        ''' and creates the link once CollectSegmentPoint finishes the drawing.
         ''' </summary>
         Private Sub create_link(ByVal startPick As PickInput,
                                 ByVal currentPick As PickInput,
@@ -1249,74 +1275,32 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            ' With NoBendPointsForNewlyCreatedItems on, a right click abandons the drawing without
-            ' creating anything. segmentState is not changed here; OnDragLeave resets it on the
-            ' same right click.
-            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems AndAlso currentPick.Button = MouseButtons.Right Then
-                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
-                Exit Sub
-            End If
+            If CollectSegmentPoint(currentPick) Then
+                Dim newLink = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Link)(links)
+                Dim linkBends = newLink.Netcon.Bends
+                SetBendsFromSegmentPoints(linkBends, linkBends.Bends)
+                newLink.IsSignalControlled.Value = isSignalControlled
+                newLink.HasRestrictedFlow.Value = hasRestrictedFlow
+                ' TrafficType is set only for pedestrian links; other links keep the default.
+                If isPedestrian Then newLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                newLink.IsGiveWay.Value = isGiveWay
 
-            ' And binds tighter than Or, so a left click always records a point. A middle click
-            ' records one only when the pointer did not move since the press and
-            ' NoBendPointsForNewlyCreatedItems is on. Right clicks never add a point, so a link
-            ' finished by a right click ends at the last recorded point.
-            If currentPick.Button = MouseButtons.Left Or currentPick.Button = MouseButtons.Middle And Not isMoving And GlobalSettings.settings.NoBendPointsForNewlyCreatedItems Then
-                If segmentState = DragState.Idle Then
-                    segmentPoints.Clear()
-                    segmentPoints.Add(currentPick.IntersectPoint)
-                    segmentState = DragState.Dragging
-                ElseIf segmentState = DragState.Dragging Then
-                    segmentPoints.Add(currentPick.IntersectPoint)
-                End If
-            End If
-
-            ' Read as (NoBend And Left) Or (Not NoBend And Right). With the setting on, a left
-            ' click completes the link once two points exist, which gives a straight two-point
-            ' link. With it off, left clicks keep adding bends and a right click completes the
-            ' polyline. With fewer than two points the drawing stays open and nothing is created.
-            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
-                If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
-                    Dim newLink = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of Link)(links)
-                    Dim linkBends = newLink.Netcon.Bends
-                    ' The default bends are cleared so the link has exactly one bend per picked
-                    ' point, indexed 0..n-1 in click order. Example: three clicks give bends 0, 1
-                    ' and 2.
-                    linkBends.Bends.Clear()
-
-                    Dim i = 0
-                    For Each vBend In segmentPoints
-                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of LinkNetconBendsBend)(linkBends)
-                        bend.Index.Value = i
-                        linkBends.Bends.Add(bend)
-                        Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
-                        xPos.RawValue = vBend
-                        xPos.SnapAndCommit()
-                        i += 1
-                    Next
-                    newLink.IsSignalControlled.Value = isSignalControlled
-                    newLink.HasRestrictedFlow.Value = hasRestrictedFlow
-                    ' TrafficType is set only for pedestrian links; other links keep the default.
-                    If isPedestrian Then newLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
-                    newLink.IsGiveWay.Value = isGiveWay
-
-                    If GlobalSettings.ShowNodeLabels Then
-                        'Generate a unique name
-                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(links, schema)
-                        ' When no ID can be made, the drawing is dropped and the link is left
-                        ' unsaved.
-                        If newUniqueID Is Nothing Then
-                            segmentState = DragState.Idle
-                            Exit Sub
-                        End If
-                        newLink.UniqueID.Value = newUniqueID
+                If GlobalSettings.ShowNodeLabels Then
+                    'Generate a unique name
+                    Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(links, schema)
+                    ' When no ID can be made, the drawing is dropped and the link is left
+                    ' unsaved.
+                    If newUniqueID Is Nothing Then
+                        segmentState = DragState.Idle
+                        Exit Sub
                     End If
-
-                    DataModelUtilities.UtilDataModelModification.AttachNode(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
-                    NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
-
-                    segmentState = DragState.Idle
+                    newLink.UniqueID.Value = newUniqueID
                 End If
+
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of Link)(NetconData.DataFile, newLink, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+
+                segmentState = DragState.Idle
             End If
         End Sub
 
@@ -1372,53 +1356,25 @@ Namespace FlowOverlay
                 Exit Sub
             End If
 
-            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems AndAlso currentPick.Button = MouseButtons.Right Then
-                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
-                Exit Sub
-            End If
+            If CollectSegmentPoint(currentPick) Then
+                Dim newCrossing = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of PedestrianCrossing)(crossings)
+                Dim crossingBends = newCrossing.Netcon.Bends
+                SetBendsFromSegmentPoints(crossingBends, crossingBends.Bends)
 
-            If currentPick.Button = MouseButtons.Left Or currentPick.Button = MouseButtons.Middle And Not isMoving And GlobalSettings.settings.NoBendPointsForNewlyCreatedItems Then
-                If segmentState = DragState.Idle Then
-                    segmentPoints.Clear()
-                    segmentPoints.Add(currentPick.IntersectPoint)
-                    segmentState = DragState.Dragging
-                ElseIf segmentState = DragState.Dragging Then
-                    segmentPoints.Add(currentPick.IntersectPoint)
-                End If
-            End If
-
-            If GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Left Or Not GlobalSettings.settings.NoBendPointsForNewlyCreatedItems And currentPick.Button = MouseButtons.Right Then
-                If segmentState = DragState.Dragging And segmentPoints.Count > 1 Then
-                    Dim newCrossing = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of PedestrianCrossing)(crossings)
-                    Dim crossingBends = newCrossing.Netcon.Bends
-                    crossingBends.Bends.Clear()
-
-                    Dim i = 0
-                    For Each vBend In segmentPoints
-                        Dim bend = DataModelUtilities.UtilDataModelModification.CreateChildNode(Of PedestrianCrossingNetconBendsBend)(crossingBends)
-                        bend.Index.Value = i
-                        crossingBends.Bends.Add(bend)
-                        Dim xPos = New PositionVector(bend.Position, NetconDataTransyt.DiagramDataTransyt.World.Grid)
-                        xPos.RawValue = vBend
-                        xPos.SnapAndCommit()
-                        i += 1
-                    Next
-
-                    If GlobalSettings.ShowNodeLabels Then
-                        'Generate a unique name
-                        Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(crossings, schema)
-                        If newUniqueID Is Nothing Then
-                            segmentState = DragState.Idle
-                            Exit Sub
-                        End If
-                        newCrossing.UniqueID.Value = newUniqueID
+                If GlobalSettings.ShowNodeLabels Then
+                    'Generate a unique name
+                    Dim newUniqueID = DataModelUtilities.UtilDataModelId.PromptForNewId(crossings, schema)
+                    If newUniqueID Is Nothing Then
+                        segmentState = DragState.Idle
+                        Exit Sub
                     End If
-
-                    DataModelUtilities.UtilDataModelModification.AttachNode(Of PedestrianCrossing)(NetconData.DataFile, newCrossing, False, Not GlobalSettings.ShowNodeLabels, False, True)
-                    NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
-
-                    segmentState = DragState.Idle
+                    newCrossing.UniqueID.Value = newUniqueID
                 End If
+
+                DataModelUtilities.UtilDataModelModification.AttachNode(Of PedestrianCrossing)(NetconData.DataFile, newCrossing, False, Not GlobalSettings.ShowNodeLabels, False, True)
+                NetconDataTransyt.DiagramDataTransyt.NotifyChanged(True, Me)
+
+                segmentState = DragState.Idle
             End If
         End Sub
 
