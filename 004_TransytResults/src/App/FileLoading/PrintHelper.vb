@@ -11,6 +11,10 @@ Friend Class PrintHelper
     ''' Shows the pages in a preview window, from which they can be printed.
     ''' </summary>
     Public Shared Sub PrintPreview()
+        ' Mono's preview and print dialogs leave their print controller on the shared document (after
+        ' a preview the next print went to the preview, after a print the next preview went to the
+        ' printer): each job starts from the standard controller.
+        AppState.PrintDocument.PrintController = New Printing.StandardPrintController()
         Using dialog As New PrintPreviewDialog()
             dialog.Document = AppState.PrintDocument
             dialog.ShowDialog(App.Managers.AppManagers.MainForm)
@@ -21,6 +25,7 @@ Friend Class PrintHelper
     ''' Asks for the printer and prints; nothing is printed when the dialog is cancelled.
     ''' </summary>
     Public Shared Sub PrintDirect()
+        AppState.PrintDocument.PrintController = New Printing.StandardPrintController()
         Using dialog As New PrintDialog()
             dialog.Document = AppState.PrintDocument
             dialog.UseEXDialog = True

@@ -520,10 +520,16 @@ Public Class frmTimeDistance
         rectangle = e.MarginBounds
 
         Dim rectangle2 As Rectangle = e.MarginBounds
-        ' Inflate grows every side by 100, so the graph is drawn beyond the margins. MarginBounds
-        ' (100,100,650,900) becomes (0,0,850,1100), in the hundredths of an inch PrintPage uses.
-        rectangle2.Inflate(100, 100)
-        Me.ctlGraph.method_18(e.Graphics, rectangle2)
+        ' The graph is drawn within the margins, as a picture at twice their hundredths of an inch:
+        ' drawn straight on Mono's printer page, text lands at its coordinates read as points while
+        ' lines follow the page unit, so the axis labels fell off the page.
+        Using picture As New Bitmap(rectangle2.Width * 2, rectangle2.Height * 2)
+            Using gfx As Graphics = Graphics.FromImage(picture)
+                gfx.ScaleTransform(2, 2)
+                Me.ctlGraph.method_18(gfx, New Rectangle(0, 0, rectangle2.Width, rectangle2.Height))
+            End Using
+            e.Graphics.DrawImage(picture, rectangle2)
+        End Using
 
     End Sub
 
