@@ -147,3 +147,42 @@ Public Class ReduceCycleTimeTests
     End Sub
 
 End Class
+
+Public Class AutomaticNamingTests
+
+    <Fact>
+    Public Sub NamingArmsFromTheToolsMenuKeepsTheirStreamsSourcesAndUndoBringsTheOldIdsBack()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+        ' The new file's four arms on one node, arms 3 and 4 fed by the streams of arms 2 and 1.
+        Dim node = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.TrafficNode)(file, file.TransytData.Network.TrafficNodes, True, True)
+        For Each arm In file.TransytData.Network.Arms.Arms
+            arm.TrafficNode.Value = node.UniqueID.Value
+        Next
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Dim arms = Function() file.TransytData.Network.Arms.Arms.Select(Function(arm) CType(arm, Core.IUniquelyIdentified).UniqueID.Value).OrderBy(Function(id) id)
+        Dim sources = Function() file.TransytData.Network.Arms.Arms.SelectMany(Function(arm) arm.TrafficStreams.TrafficStreams).SelectMany(Function(stream) stream.Sources.Sources).Select(Function(source) source.SourceTrafficStream.Value)
+        Dim missing = Function() New ValidationRunner.DataFileValidationRunner().Validate(file, False, Nothing).Where(Function(issue) issue.Problem.Contains("does not exist"))
+
+        mainWindow.mnuAutomaticNamingTool.PerformClick()
+        Dim tool = Application.OpenForms.OfType(Of TRANSYT_GUI.Forms.frmAutomaticNamingTool)().Single()
+        Dim layout = tool.Controls.OfType(Of FlowLayoutPanel)().Single()
+        layout.Controls.OfType(Of CheckBox)().Single(Function(box) box.Text = "Arms and their traffic streams").Checked = True
+        layout.Controls.OfType(Of Button)().Single().PerformClick()
+        Dim preview = Application.OpenForms.OfType(Of TRANSYT_GUI.Forms.frmAutomaticNamingPreview)().Single()
+        preview.Controls.OfType(Of Button)().Single().PerformClick()
+        tool.Close()
+
+        Assert.Equal({"101", "102", "103", "104"}, arms())
+        Assert.Equal({"104/1", "102/1"}, sources())
+        Assert.Empty(missing())
+
+        mainWindow.MainMenuStrip.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(menu) menu.DropDownItems.OfType(Of ToolStripItem)()).Single(Function(item) item.Name = "mnuUndo").PerformClick()
+        Assert.Equal({"1", "2", "3", "4"}, arms())
+        Assert.Equal({"2/1", "1/1"}, sources())
+        Assert.Empty(missing())
+    End Sub
+
+End Class

@@ -24,6 +24,11 @@ Partial Public Class OnValueChangeTransyt
             ' Streams are named as arm/stream wherever they are referenced.
             Dim armId As String = DirectCast(owner, TrafficStream).DisplayID.Arm
             ExportNetworkTables(dataFileTransyt, armId & "/" & oldValue, armId & "/" & newValue)
+        ElseIf TypeOf owner Is Arm Then
+            ' Every reference to one of the arm's streams (arm/stream) takes the arm's new ID.
+            For Each stream As TrafficStream In DirectCast(owner, Arm).TrafficStreams.TrafficStreams
+                ExportNetworkTables(dataFileTransyt, oldValue & "/" & stream.DisplayID.TrafficStream, newValue & "/" & stream.DisplayID.TrafficStream)
+            Next
         ElseIf TypeOf owner Is TrafficNode Then
             ReplaceNetworkNodeValues(dataFileTransyt, DirectCast(owner, TrafficNode), oldValue, newValue)
         ElseIf TypeOf owner Is ControllerStream Then

@@ -35,7 +35,6 @@ Friend Class frmAutomaticNamingPreview
     End Sub
 
     Private Sub ApplyClick(ByVal sender As Object, ByVal e As EventArgs)
-        AuditTrail.EventLogHelper.LogEvent(Me.dataFile, Translator.Translate("Automatic network item naming"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         _namer.ApplyNames(_items)
         Me.dataFile.RaiseRefresh(True, Me)
         Me.Close()

@@ -77,6 +77,8 @@ Friend Class frmAutomaticNamingTool
         End If
         Dim transytFile As Global.TRANSYT.DataFileNS.DataFileTransyt = DirectCast(Me.dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt)
         Dim namer As New Global.TRANSYT.Utilities.AutomaticNamer(transytFile, options)
+        ' Naming already tags IDs that clash with a proposed name, so the undo point goes before it.
+        AuditTrail.EventLogHelper.LogEvent(transytFile, Translator.Translate("Automatic network item naming"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
         Dim items As App.Utilities.SortableBindingList(Of Global.TRANSYT.Utilities.RenamingItem) = namer.CreateRenamingList()
         Dim preview As frmAutomaticNamingPreview = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(transytFile, GetType(frmAutomaticNamingPreview), False, True, True), frmAutomaticNamingPreview)
         preview.ShowRenaming(namer, items, options.GetActionTitle())
