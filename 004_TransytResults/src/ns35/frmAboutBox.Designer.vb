@@ -118,10 +118,12 @@ Partial Class frmAboutBox
         '
         'frmAboutBox
         '
+        Me.AcceptButton = Me.btnOK
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.White
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
+        Me.CancelButton = Me.btnOK
         Me.ClientSize = New System.Drawing.Size(545, 284)
         Me.Controls.Add(Me.ProgressBar1)
         Me.Controls.Add(Me.btnOK)
