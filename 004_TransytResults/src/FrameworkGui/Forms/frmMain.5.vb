@@ -86,7 +86,7 @@ Partial Public Class frmMain
 #Region "View XML of file (unfiltered)"
 
     Private Sub ShowTempXmlInExplorer(sender As Object, e As EventArgs) Handles mnuViewXML.Click
-        Dim tempFile As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & "temp.xml"
+        Dim tempFile As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, "temp.xml")
 
         Try
             ' A delete that fails, for example because no earlier file exists, is ignored. The
@@ -129,7 +129,7 @@ Partial Public Class frmMain
 
             ' Uses the same temp.xml as the unfiltered view, so each view overwrites the other's
             ' output.
-            Dim tempFile As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & "temp.xml"
+            Dim tempFile As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, "temp.xml")
 
             Try
                 My.Computer.FileSystem.DeleteFile(tempFile)
