@@ -203,11 +203,19 @@ Public Class DataScreenTests
 
     <Fact>
     Public Sub FuelParameters()
-        Dim screen As ns31.frmFuelParameters = Open(Of ns31.frmFuelParameters)("mnuFuelConsumption")
-        Dim enable As ns135.XmlCheckboxField = CType(Fields(screen).Single(Function(field) "*/Options/ModelAndResults/EnableFuelConsumption".Equals(field.Tag)), ns135.XmlCheckboxField)
-        Dim before As Boolean = _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value
-        enable._check.Checked = Not enable._check.Checked
-        Assert.NotEqual(before, _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value)
+        ' With the program's debug flag, whose grids mark the cells the schema hides outside debug.
+        App.Common.AppState.DebugMode = True
+        Try
+            Dim screen As ns31.frmFuelParameters = Open(Of ns31.frmFuelParameters)("mnuFuelConsumption")
+            Dim enable As ns135.XmlCheckboxField = CType(Fields(screen).Single(Function(field) "*/Options/ModelAndResults/EnableFuelConsumption".Equals(field.Tag)), ns135.XmlCheckboxField)
+            Dim before As Boolean = _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value
+            enable._check.Checked = Not enable._check.Checked
+            ' The screen's grids show the change on their refresh.
+            Application.DoEvents()
+            Assert.NotEqual(before, _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value)
+        Finally
+            App.Common.AppState.DebugMode = False
+        End Try
     End Sub
 
     <Fact>

@@ -111,7 +111,7 @@ Namespace CellFormatting
                 cell.Style = cellStyle
                 ' This runs after the style is assigned, so the yellow debug marker overrides any
                 ' other background colour.
-                If (AppState.DebugMode AndAlso (Not Me.validator.DataItem.Schema.SchemaNode.Attributes.Item("b:debug_hide_element") Is Nothing)) Then
+                If (AppState.DebugMode AndAlso (Not Me.validator.DataItem.Schema.SchemaNode.Attributes.ItemOf("b:debug_hide_element") Is Nothing)) Then
                     cell.Style.BackColor = Color.Yellow
                 End If
                 Me.SetCellText(cell, state.GetDisplayText(Me.validator.DisplayValue))
