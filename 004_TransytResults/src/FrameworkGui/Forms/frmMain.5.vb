@@ -152,7 +152,7 @@ Partial Public Class frmMain
 
     Private Sub ShowFullHtmlReport(sender As Object, e As EventArgs) Handles mnuCreateDemandAnalysisSetOverview.Click
         ' Both schema reports share temp.html, so only the last one generated is kept.
-        Dim tempFile As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & "temp.html"
+        Dim tempFile As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, "temp.html")
 
         Try
             My.Computer.FileSystem.DeleteFile(tempFile)
@@ -165,7 +165,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ShowSimpleHtmlReport(sender As Object, e As EventArgs) Handles mnuCreateAdvancedModeOverview.Click
-        Dim tempFile As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & "temp.html"
+        Dim tempFile As String = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, "temp.html")
 
         Try
             My.Computer.FileSystem.DeleteFile(tempFile)
