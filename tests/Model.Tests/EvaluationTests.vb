@@ -101,26 +101,40 @@ End Class
 Public Class RunAllSetsTests
 
     <Fact>
-    Public Sub RunningAllSetsKeepsTheResultsOfEachDemandSet()
+    Public Sub RunningAllSetsKeepsTheStreamNetworkAndCollectionResultsOfEachDemandSet()
         Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
         ' A second demand set, as the demand set menu's Add makes it.
         Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
         Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
-        Dim delays As New Dictionary(Of String, Double)
+        Dim collection = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.Collection)(file, file.TransytData.Network.Collections, True, True)
+        collection.CollectionItems.ValueCsv = New List(Of String) From {stream.DisplayID.ToString()}
+        ' The stream's mean delay, the network's performance index and the collection's total delay.
+        Dim results = Function() New Double() {stream.Resultss(1).StopsAndDelays.MeanDelayPerPCU.Value.second, file.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value, collection.Resultss(1).StopsAndDelays.TotalDelay.Value.hour.hour}
+        Dim kept As New Dictionary(Of String, Double())
 
         ' Each pair of sets is run behind the demo gate (the demo refresh before each run gives each set its own random flows).
         TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, RunMode.Background, New TwoJunctions.Worker(),
             Function(working, mode, status)
                 Dim ran As Boolean = working.Runner.ExecuteGuarded(True, mode, False, status, False)
-                delays(working.DemandSetManager.CurrentDataSet.ID.Value) = stream.Resultss(1).StopsAndDelays.MeanDelayPerPCU.Value.second
+                kept(working.DemandSetManager.CurrentDataSet.ID.Value) = results()
                 Return ran
             End Function)
 
-        Assert.Equal(2, delays.Count)
-        For Each demandSet In file.Data.DemandSets.DemandSet
-            file.DemandSetManager.SelectDemandSet(demandSet, True, False)
-            Assert.True(delays(demandSet.ID.Value) > 0)
-            Assert.Equal(delays(demandSet.ID.Value), stream.Resultss(1).StopsAndDelays.MeanDelayPerPCU.Value.second, 3)
+        Assert.Equal(2, kept.Count)
+        ' Each set picked in the main window's demand set box.
+        Assert.Equal(2, mainWindow.ctlDemandSets.Items.Count)
+        For Each selected As Integer In {1, 0}
+            mainWindow.ctlDemandSets.SelectedIndex = selected
+            Assert.Same(mainWindow.ctlDemandSets.Items(selected).Tag, file.DemandSetManager.CurrentDataSet)
+            Dim id As String = file.DemandSetManager.CurrentDataSet.ID.Value
+            Dim shown = results()
+            For index As Integer = 0 To 2
+                Assert.True(kept(id)(index) > 0)
+                Assert.Equal(kept(id)(index), shown(index), 3)
+            Next
         Next
     End Sub
 

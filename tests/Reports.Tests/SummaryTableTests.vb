@@ -8,9 +8,10 @@ Public Class SummaryTableTests
     ''' </summary>
     <Fact> Public Sub SummaryWindowShowsTheNetworksHighestDegreeOfSaturationAndItsStream()
         Dim file As DataFileTransyt = RunNetwork.Load()
-        Dim results = file.TransytData.Network.NetworkResultss(1)
 
         Using window As New ns28.frmSummaryResultsAPP(file)
+            ' Read after the collation: switching sets loads the network's results anew, as a stream's.
+            Dim results = file.TransytData.Network.NetworkResultss(1)
             Assert.Contains(String.Format("{0}% ", Math.Round(results.HighestDOS.Value, 0)), window.Html)
             Assert.Contains(results.LTSWithHighestDOS.Value, window.Html)
         End Using

@@ -49,6 +49,9 @@ Public Class Collection
     Public ReadOnly Property ResultantTrafficNodes As Framework.DataModel.Types.MetaCSV
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property IsRoute As DataTypes.BoolDataItem
+    ' The results of the other pairs of sets, as a stream's are kept.
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
     Private WithEvents _Resultss As Core.TimeSegmentCollection(Of CollectionResults)
     <Core.CollectionItem(True, True)>
     Public ReadOnly Property Resultss As Core.ITimeSegmentList(Of CollectionResults)
@@ -81,6 +84,7 @@ Public Class Collection
         _IncludeAssociatedControllerStreams = New DataTypes.BoolDataItem(Me, "IncludeAssociatedControllerStreams")
         _ResultantTrafficNodes = New Framework.DataModel.Types.MetaCSV(Me, "ResultantTrafficNodes")
         _IsRoute = New DataTypes.BoolDataItem(Me, "IsRoute")
+        _ResultSetDataGroup = New DataTypes.ResultSetField(Me, "ResultSetDataGroup")
         _Resultss = New Core.TimeSegmentCollection(Of CollectionResults)(Me, "Results")
         If SetDefaults Then
             _Resultss.Add(New CollectionResults(Me, SetDefaults))
@@ -122,15 +126,16 @@ Public Class Collection
         _IncludeAssociatedControllerStreams = New DataTypes.BoolDataItem(Me, itemToClone._IncludeAssociatedControllerStreams.Schema)
         _ResultantTrafficNodes = New Framework.DataModel.Types.MetaCSV(Me, itemToClone._ResultantTrafficNodes.Schema)
         _IsRoute = New DataTypes.BoolDataItem(Me, itemToClone._IsRoute.Schema)
+        _ResultSetDataGroup = New DataTypes.ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         _Resultss = New Core.TimeSegmentCollection(Of CollectionResults)(Me, itemToClone._Resultss.Schema)
         HookChildren()
     End Sub
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _CollectionItems, _ResultantPedCrossings, _ResultantControllerStreams, _IncludeInReport, _Links, _TrafficNodes, _ControllerStreams, _IncludeAssociatedLinks, _IncludeAssociatedControllerStreams, _ResultantTrafficNodes, _IsRoute}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _Name, _Description, _CollectionItems, _ResultantPedCrossings, _ResultantControllerStreams, _IncludeInReport, _Links, _TrafficNodes, _ControllerStreams, _IncludeAssociatedLinks, _IncludeAssociatedControllerStreams, _ResultantTrafficNodes, _IsRoute, _ResultSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "CollectionItems", "ResultantPedCrossings", "ResultantControllerStreams", "IncludeInReport", "Links", "TrafficNodes", "ControllerStreams", "IncludeAssociatedLinks", "IncludeAssociatedControllerStreams", "ResultantTrafficNodes", "IsRoute"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "Name", "Description", "CollectionItems", "ResultantPedCrossings", "ResultantControllerStreams", "IncludeInReport", "Links", "TrafficNodes", "ControllerStreams", "IncludeAssociatedLinks", "IncludeAssociatedControllerStreams", "ResultantTrafficNodes", "IsRoute", "ResultSetDataGroup"}
     Private Sub HookChildren()
         For Each child In Leaves()
             AddHandler child.DataChangedEvent, AddressOf OnChildDataChanged

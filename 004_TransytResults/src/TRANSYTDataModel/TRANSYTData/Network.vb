@@ -54,6 +54,14 @@ Public Class Network
             Return _NetworkResultss
         End Get
     End Property
+    ' The network results of the other pairs of sets, as a stream's are kept.
+    Private WithEvents _ResultSetDataGroup As DataTypes.ResultSetField
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
+        Get
+            Return _ResultSetDataGroup
+        End Get
+    End Property
 
     Public Sub New(ByVal parentIn As TRANSYTDATA)
         Me.New(parentIn, True)
@@ -78,6 +86,7 @@ Public Class Network
         _AssignmentMatrices = New TransytResults.NetworkAssignmentMatrices(Me, SetDefaults)
         _AuditTrail = New TransytResults.NetworkAuditTrail(Me, SetDefaults)
         _NetworkResultss = New Core.TimeSegmentCollection(Of NetworkResults)(Me, "NetworkResults")
+        _ResultSetDataGroup = New DataTypes.ResultSetField(Me, "ResultSetDataGroup")
         ' With defaults the network holds one results entry, as its streams and links do.
         If SetDefaults Then
             _NetworkResultss.Add(New NetworkResults(Me, SetDefaults))
@@ -104,6 +113,7 @@ Public Class Network
         _AssignmentMatrices = New TransytResults.NetworkAssignmentMatrices(Me, itemToClone._AssignmentMatrices)
         _AuditTrail = New TransytResults.NetworkAuditTrail(Me, itemToClone._AuditTrail)
         _NetworkResultss = New Core.TimeSegmentCollection(Of NetworkResults)(Me, itemToClone._NetworkResultss.Schema)
+        _ResultSetDataGroup = New DataTypes.ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         HookChildren()
     End Sub
 
@@ -129,6 +139,8 @@ Public Class Network
             Next
             NetworkResultss.Clear()
             _NetworkResultss = Nothing
+            _ResultSetDataGroup.Dispose()
+            _ResultSetDataGroup = Nothing
             _Parent = Nothing
         End If
         ' Set on every call, so a second call does nothing.
@@ -158,6 +170,7 @@ Public Class Network
         For Each childItem As NetworkResults In dataToClone._NetworkResultss
             _NetworkResultss.Add(DirectCast(childItem.Merge(Me), NetworkResults))
         Next
+        _ResultSetDataGroup.AddChild(dataToClone._ResultSetDataGroup)
     End Sub
 
     ''' <summary>
@@ -177,6 +190,8 @@ Public Class Network
             childItem.WriteXml(childNode)
             _NetworkResultss.Add(childItem)
         Next
+        xmlNode = sourceNode.SelectSingleNode("ResultSetDataGroup")
+        If xmlNode IsNot Nothing Then _ResultSetDataGroup.ReadXml(xmlNode)
     End Sub
     ''' <summary>
     ''' Writes the TRANSYTNetwork element, or nothing when its schema is not permitted. An empty value is
@@ -191,11 +206,17 @@ Public Class Network
         For Each childItem As NetworkResults In _NetworkResultss
             childItem.WriteText(writer)
         Next
+        Dim text As String = _ResultSetDataGroup.GetXmlText()
+        If text = "" Then
+            writer.Write("<ResultSetDataGroup/>")
+        Else
+            writer.Write("<ResultSetDataGroup>" & text & "</ResultSetDataGroup>")
+        End If
         writer.WriteLine("</TRANSYTNetwork>")
     End Sub
 
     ''' <summary>Passes a child's change on with the child kept as sender.</summary>
-    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _NetworkResultss.DataChangedEvent
+    Private Sub OnChildDataChanged(ByVal sender As Core.IHierarchyNode, ByVal e As Core.IDataChangeArgs) Handles _NetworkResultss.DataChangedEvent, _ResultSetDataGroup.DataChangedEvent
         RaiseEvent DataChangedEvent(sender, e)
     End Sub
 
