@@ -17,6 +17,31 @@ Public Class SummaryTableTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The main window's Summary Results button opens the window on a new file that has not been run,
+    ''' and after a run (behind the demo gate) its highest degree of saturation links its stream.
+    ''' </summary>
+    <Fact> Public Sub SummaryResultsButtonOpensOnAFileNotRunAndLinksTheHighestStreamAfterARun()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+
+        mainWindow.cmdSummaryResults.PerformClick()
+        Dim window = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns28.frmSummaryResultsAPP)), ns28.frmSummaryResultsAPP)
+        ' Its highest degree of saturation names no stream or link yet.
+        Assert.Contains("Highest DOS", window.Html)
+        Assert.DoesNotContain("(L )", window.Html)
+
+        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        Dim highest As String = file.TransytData.Network.NetworkResultss(1).LTSWithHighestDOS.Value
+        Dim link = Text.RegularExpressions.Regex.Match(window.Html, "CLICK_XPATH=""([^""]*)"">\(TS " & highest & "\)")
+        Assert.True(link.Success, window.Html)
+        Assert.Same(file.TransytData.Network.FindTrafficStream(highest), Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectNode(file.Data, link.Groups(1).Value))
+        window.Close()
+    End Sub
+
     ''' <summary>The report's (not interactive) summary table, with the run's warning line, is well-formed XML for the report's populating.</summary>
     <Fact> Public Sub ReportSummaryTableWithRunWarningsIsWellFormed()
         Dim file As DataFileTransyt = RunNetwork.Load()

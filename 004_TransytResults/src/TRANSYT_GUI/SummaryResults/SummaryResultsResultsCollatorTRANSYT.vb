@@ -96,12 +96,13 @@ Namespace TRANSYT_GUI.SummaryResults
                                     selectXpathResult = ArmTrafficStreamId.GetTrafficStream(transytdataFile.TransytData, tsReference)
                                     postfix = String.Format("(TS {0})", value)
 
-                                Else
+                                ElseIf value <> "" Then
                                     selectXpathResult = transytdataFile.TransytData.Network.FindLink(value)
                                     postfix = String.Format("(L {0})", value)
                                 End If
 
-                                If context.Settings._isInteractive Then
+                                ' Before a run no stream or link is named, and the cell shows the value alone.
+                                If context.Settings._isInteractive AndAlso selectXpathResult IsNot Nothing Then
                                     Dim selectXpathResultXpath As String = ""
                                     selectXpathResultXpath = DataModelUtilities.UtilDataModelXPathHelper.GetNodeXPath(selectXpathResult)
 
