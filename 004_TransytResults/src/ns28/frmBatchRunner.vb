@@ -106,6 +106,12 @@ Partial Friend Class frmBatchRunner
             newSource.DataSource = TRANSYTResultsTable
 
             dgvOutput.DataSource = newSource
+            ' Mono names the generated columns by their DisplayName (and heads them by their name
+            ' until a header is set); the lookups below key them by property name, as .NET does.
+            For Each column As DataGridViewColumn In dgvOutput.Columns
+                column.HeaderText = column.HeaderText
+                column.Name = column.DataPropertyName
+            Next
 
             ' The error column starts hidden. ReportError, or a result row with an error, makes it
             ' visible.
