@@ -59,6 +59,9 @@ Public Class RouteTests
     <Fact>
     Public Sub CalculatingAllRoutesAddsARouteFromEachEntryToItsExit()
         Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, False, True)
         ' Closes the program's message with the number of routes added.
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
@@ -68,7 +71,7 @@ Public Class RouteTests
                                 End Sub
         closer.Start()
         Try
-            Global.App.RouteCreation.RouteCreator.CalculateAllRoutes(file)
+            mainWindow.mnuRoutesCalcAll.PerformClick()
         Finally
             closer.Dispose()
         End Try
@@ -78,14 +81,8 @@ Public Class RouteTests
         Assert.Equal({"1/1,4/1", "2/1,3/1"}, routes.Select(Function(r) String.Join(",", r.CollectionItems.ValueCsv)).OrderBy(Function(text) text))
         Assert.All(routes, Sub(route) Assert.True(route.IsRoute.Value))
 
-        ' With its associated controller streams, the first route takes in the controllers of both junctions it passes.
-        routes(0).IncludeAssociatedControllerStreams.Value = True
-        file.RaiseRefresh(True, Nothing)
+        ' A run straight after, behind the demo gate, totals each route over its own streams: its journey time is theirs added up.
         Dim network = file.TransytData.Network
-        Assert.Equal(network.ControllerStreams.ControllerStreams.Select(Function(c) c.UniqueID.Value), routes(0).ResultantControllerStreams.ValueCsv)
-        Assert.Empty(routes(1).ResultantControllerStreams.ValueCsv)
-
-        ' A run behind the demo gate totals each route over its own streams: its journey time is theirs added up.
         TwoJunctions.SetDemand(file, 300, 1800)
         Assert.True(TwoJunctions.Run(file, RunMode.Background))
         For Each route In routes
@@ -94,6 +91,12 @@ Public Class RouteTests
             Assert.Equal(streams.Sum(Function(stream) stream.JourneyTimes.RouteJourneyTime.Value), route.Resultss(1).JourneyTimes.RouteJourneyTime.Value, 6)
             Assert.True(route.Resultss(1).StopsAndDelays.TotalDelay.Value.hour.hour > 0)
         Next
+
+        ' With its associated controller streams, the first route takes in the controllers of both junctions it passes.
+        routes(0).IncludeAssociatedControllerStreams.Value = True
+        file.RaiseRefresh(True, Nothing)
+        Assert.Equal(network.ControllerStreams.ControllerStreams.Select(Function(c) c.UniqueID.Value), routes(0).ResultantControllerStreams.ValueCsv)
+        Assert.Empty(routes(1).ResultantControllerStreams.ValueCsv)
     End Sub
 
 End Class
@@ -144,6 +147,48 @@ Public Class ReduceCycleTimeTests
         Assert.All(file.TransytData.Network.ControllerStreams.ControllerStreams, Sub(controller) Assert.Equal(4, controller.CycleTime.Value))
         TwoJunctions.SetDemand(file, 300, 1800)
         Assert.True(TwoJunctions.Run(file, RunMode.Background))
+    End Sub
+
+End Class
+
+Public Class BatchRunTests
+
+    <Fact>
+    Public Sub BatchRunGivesARowForEachFile()
+        ' Two files written as Save writes them once past the demo check.
+        Dim paths As New List(Of String)
+        For i As Integer = 1 To 2
+            Dim file As DataFileTransyt = TwoJunctions.Load()
+            file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+            paths.Add(ProgramServices.TempFileName())
+            Framework.DataFileNS.DataFile.WriteFile(paths.Last(), Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
+        Next
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(TwoJunctions.Load(), True)
+        ProgramServices.MainWindow()
+        ' The window Tools > Batch run opens once past the demo check; its file dialogue is given both files.
+        Dim chooser As New Timer With {.Interval = 200}
+        AddHandler chooser.Tick, Sub()
+                                     For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                         dialog.Controls.OfType(Of ComboBox)().First(Function(box) box.DropDownStyle = ComboBoxStyle.DropDown).Text = String.Join(" ", paths.Select(Function(path) """" & path & """"))
+                                         dialog.Controls.OfType(Of Button)().First(Function(button) button.Text = "Open").PerformClick()
+                                     Next
+                                 End Sub
+        chooser.Start()
+        Using runner As New ns28.frmBatchRunner
+            runner.Show()
+            Try
+                runner.btnSelectfiles.PerformClick()
+            Finally
+                chooser.Dispose()
+            End Try
+            runner.btnDoBatchRun.PerformClick()
+
+            ' In demo mode the program refuses each file (its demo warning stops a run): a row for each.
+            Dim rows = runner.dgvOutput.Rows.Cast(Of DataGridViewRow)().ToList()
+            Assert.Equal(paths.Select(Function(path) IO.Path.GetFileName(path)), rows.Select(Function(row) CStr(row.Cells("FileName").Value)))
+            Assert.All(rows, Sub(row) Assert.Equal("Invalid File", row.Cells("ErrorMessage").Value))
+        End Using
+        paths.ForEach(AddressOf IO.File.Delete)
     End Sub
 
 End Class

@@ -36,6 +36,7 @@ Partial Friend Class RouteCreator
         For Each route In routes
             AddRoute(dataFileTransyt, "", route.LinkIds, Nothing, Nothing, Nothing)
         Next
+        dataFileTransyt.RaiseRefresh(True, Nothing)
         MsgBox(String.Format(Translator.Translate("{0} routes have been added to the file."), routes.Count), MsgBoxStyle.Information, My.Application.Info.Title)
 
     End Sub
@@ -43,7 +44,8 @@ Partial Friend Class RouteCreator
     ''' <summary>
     ''' Adds a route: a collection of the links and traffic streams it runs along, in order. An
     ''' empty ID takes the next free one; a name, description or further items given are stored
-    ''' with it.
+    ''' with it. The caller refreshes the file once its routes are added: the refresh fills their
+    ''' resultant controller streams and crossings, which a run totals.
     ''' </summary>
     Friend Shared Function AddRoute(ByVal dataFileTransyt As DataFileTransyt, ByVal routeId As String, ByVal linkIds As List(Of String), ByVal name As String, ByVal description As String, ByVal items As List(Of String)) As TRANSYTDataModel.TRANSYTData.Collection
 

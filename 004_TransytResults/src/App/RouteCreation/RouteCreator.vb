@@ -93,6 +93,7 @@ Partial Friend Class RouteCreator
             If Not modelID = "" Then
                 AuditTrail.EventLogHelper.LogEvent(dataFileTransyt, Translator.Translate("Convert Selected Path To Route"), "", Framework.DataFileNS.EventLogging.EnumEventType.None)
                 AddRoute(dataFileTransyt, modelID, netPath.PathItems.ValueCsv, Nothing, Nothing, Nothing)
+                dataFileTransyt.RaiseRefresh(True, Nothing)
                 MsgBox(String.Format(Translator.Translate("Route {0} has been added to the file."), modelID), MsgBoxStyle.Information, My.Application.Info.Title)
             End If
         Else

@@ -386,6 +386,7 @@ Public Class RouteFindingTransyt
                 Next
             Next
         Next
+        dataFileTransyt.RaiseRefresh(True, Nothing)
 
         MsgBox(String.Format(Localisation.Translator.Translate("{0} routes have been added to the file."), routesAdded), MsgBoxStyle.Information)
     End Sub
