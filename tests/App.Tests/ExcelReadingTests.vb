@@ -1,4 +1,6 @@
 Imports ClosedXML.Excel
+Imports System.Windows.Forms
+Imports TRANSYT.DataFileNS
 
 Public Class ExcelReadingTests
 
@@ -28,6 +30,63 @@ Public Class ExcelReadingTests
             Assert.Equal("120", excel.ReadCell("B2"))
         Finally
             excel.Close()
+            IO.File.Delete(filePath)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Data > Read data from Excel: the window opens (its fields fill table cells of their own
+    ''' height), its fields take the workbook and sheet, and Read (behind the demo gate) takes the
+    ''' referenced cell's flow into the OD matrix.
+    ''' </summary>
+    <Fact> Public Sub ReadDataFromExcelWindowTakesTheReferencedFlows()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Application.DoEvents()
+        Dim filePath As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".xlsx")
+        Using workbook As New XLWorkbook()
+            workbook.Worksheets.Add("Other").Cell("B2").Value = 5
+            workbook.Worksheets.Add("Flows").Cell("B2").Value = 240
+            workbook.SaveAs(filePath)
+        End Using
+
+        Dim flow = file.TransytData.Network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements.First(Function(element) element.FromLocation.Value <> element.ToLocation.Value)
+        file.SelectedItems.SetActiveDataNode(Nothing, file.TransytData.Network.ODMatrices.ODMatrixs.First())
+        mainWindow.mnuReadFromExcel.PerformClick()
+        Dim window = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of ns28.frmExcelRefs)().Single()
+        ' A layout loop never lets DoEvents return; then the watchdog closes the window.
+        Dim hung As Boolean = False
+        Using watchdog As New Threading.Timer(Sub(state) mainWindow.BeginInvoke(Sub()
+                                                                                     hung = True
+                                                                                     window.Dispose()
+                                                                                 End Sub), Nothing, 15000, Threading.Timeout.Infinite)
+            Application.DoEvents()
+        End Using
+        Assert.False(hung)
+
+        ' The confirmation and the report are answered OK.
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                        If form.GetType().Name = "MessageBoxForm" Then form.DialogResult = DialogResult.OK
+                                    Next
+                                End Sub
+        Try
+            window.xmlExcelFile.InputBox.Text = filePath
+            Assert.True(window.xmlExcelFile.ValidateValue())
+            window.xmlUseExcel._check.Checked = True
+            window.xmlSheetForDemandSet.InputBox.Text = "Flows"
+            Assert.True(window.xmlSheetForDemandSet.ValidateValue())
+            flow.FlowsAndResultss(1).ExcelRef.Value = "B2"
+            window.btnOpen.PerformClick()
+            answer.Start()
+            window.ReadFromExcel()
+            Assert.Equal("240.00", ItemEditors.DataItemEditorFactory.Create(file, flow.FlowsAndResultss(1).NormalFlowss(0).NormalFlow).DisplayValue)
+        Finally
+            window.Close()
+            answer.Dispose()
             IO.File.Delete(filePath)
         End Try
     End Sub

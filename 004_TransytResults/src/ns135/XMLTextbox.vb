@@ -164,7 +164,9 @@ Friend Class XMLTextbox
             InputBox.AcceptsReturn = True
             Return
         Else
-            Me.Height = CInt(25 * scale / 100)
+            ' A field docked to fill its cell keeps the cell's height: setting its own would undo
+            ' the parent's layout, whose next pass resizes it again, without end under Mono.
+            If Me.Dock <> DockStyle.Fill Then Me.Height = CInt(25 * scale / 100)
             Return
         End If
     End Sub

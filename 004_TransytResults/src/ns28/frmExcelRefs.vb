@@ -38,6 +38,7 @@ Partial Friend Class frmExcelRefs
         End Get
     End Property
     Dim odmatrix As ODMatrix
+    Dim odmatrixSelection As ActiveDataNavigation.ActiveElement
     ''' <summary>
     ''' Used as both the origin and the destination list.
     ''' </summary>
@@ -62,6 +63,44 @@ Partial Friend Class frmExcelRefs
     Protected Sub ShowNoMatrixSelected()
         Me.Text = String.Format(Localisation.Translator.Translate("Excel References - no selected matrix"))
         dgvExcelOD.Enabled = False
+    End Sub
+
+    ''' <summary>
+    ''' Binds the file's Excel workbook and the current demand set's Excel options to their fields,
+    ''' and fills the grid with the cell references of the selected OD matrix.
+    ''' </summary>
+    Protected Overrides Sub OnRefresh(ByVal shouldActivate As Boolean, ByVal sender As Object)
+        MyBase.OnRefresh(shouldActivate, sender)
+        Dim connections As DemandSetExcelConnections = CType(datafiletransyt.DemandSetManager.CurrentDataSet, DemandSet).ExcelConnections
+        BindField(xmlExcelFile, datafiletransyt.TransytData.FileDescription.ExcelFile)
+        BindField(xmlUseExcel, connections.UseExcel)
+        BindField(xmlSheetForDemandSet, connections.ExcelSheetForDemandSet)
+        BindField(xmlTimeSegments, connections.ExcelTimeSegmentsSource)
+        BindField(xmlTimeSegmentOffsetX, connections.ExcelTimeSegmentsOffsetX)
+        BindField(xmlTimeSegmentOffsetY, connections.ExcelTimeSegmentsOffsetY)
+        BindField(xmlTimeSegmentSheets, connections.ExcelTimeSegmentSheets)
+
+        ' The matrix follows the file's selection, as on the OD matrix screen.
+        odmatrixSelection = UtilityRegistry.UtilSelection.ResolveSelection(dataFile, odmatrixSelection, Nothing, New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.ODMatrix})
+        If odmatrixSelection Is Nothing Then
+            ShowNoMatrixSelected()
+            Exit Sub
+        End If
+        odmatrix = CType(odmatrixSelection.DataNode, ODMatrix)
+        Me.Text = String.Format(Localisation.Translator.Translate("Excel References - Matrix {0}"), odmatrix.Name.Value)
+        dgvExcelOD.Enabled = True
+        ' Flow elements name their locations by ID, in the order of the matrix's locations.
+        listLocTo = odmatrix.Locations.Locations.Select(Function(location As ODMatrixLocationsLocation) location.UniqueID.Value).ToList()
+        LoadODRefs(odmatrix)
+    End Sub
+
+    ''' <summary>
+    ''' A field already showing the item keeps its editor, which refreshes itself with the file.
+    ''' </summary>
+    Private Sub BindField(ByVal field As ns135.XMLControl, ByVal dataItem As Core.IDataItem)
+        If field.Validator Is Nothing OrElse field.Validator.DataItem IsNot dataItem Then
+            field.Validator = DataItemEditorFactory.Create(dataFile, dataItem)
+        End If
     End Sub
 
     Public Overrides ReadOnly Property CanCopy As Boolean
@@ -354,6 +393,11 @@ Partial Friend Class frmExcelRefs
             DemoMode.ShowDemoMessage()
             Exit Sub
         End If
+        ReadFromExcel()
+    End Sub
+
+    ' The read behind the demo gate of the Read button.
+    Friend Sub ReadFromExcel()
 
         ' Cancel leaves all data untouched.
         If MsgBox(Localisation.Translator.Translate("This will read data from the specified cells in the Excel spreadsheet and use it to replace any existing Traffic Demand and Vehicle Mix, for all time segments and all Demand Sets.   (You can undo this operation.)   Continue?"), MsgBoxStyle.OkCancel + MsgBoxStyle.Question) = MsgBoxResult.Cancel Then
