@@ -29,4 +29,16 @@ Public Class SynchroImportTests
         Assert.NotNull(network.GetControllerStream("2"))
     End Sub
 
+    <Fact> Public Sub ThreeJunctionFileGivesJustItsStreamsNumberedFromOne()
+        ProgramServices.Start()
+        Dim filePath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestFiles", "synchro-three-junctions.csv")
+
+        Dim imported = DirectCast(New Global.TRANSYT.ImportExport.SyncroImport().LoadDataFile(filePath, True), DataFileTransyt)
+
+        ' Each arm holds one stream per movement with lanes, numbered from 1; the middle
+        ' junction's southbound arm carries its left and right turns.
+        Dim arms As String() = imported.TransytData.Network.Arms.Arms.Select(Function(arm) arm.TrafficNode.Value & ": " & String.Join(", ", arm.TrafficStreams.TrafficStreams.Select(Function(s) CType(s, Core.IUniquelyIdentified).UniqueID.Value & " " & s.Name.Value))).ToArray()
+        Assert.Equal(New String() {"1: 1 EBT", "1: 1 WBT", "2: 1 EBT", "2: 1 WBT", "2: 1 SBL, 2 SBR", "3: 1 EBT", "3: 1 WBT"}, arms)
+    End Sub
+
 End Class

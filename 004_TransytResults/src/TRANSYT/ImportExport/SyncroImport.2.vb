@@ -194,6 +194,8 @@ Namespace TRANSYT.ImportExport
                     If Not junction.intoArms.TryGetValue(armDirection(movement), arm) Then
                         armNumber += 1
                         arm = New Arm(data.Network.Arms)
+                        ' A new arm comes with a default stream; the file's movements replace it.
+                        arm.TrafficStreams.TrafficStreams.Clear()
                         CType(arm, Core.IUniquelyIdentified).UniqueID.Value = CStr(armNumber)
                         arm.TrafficNode.Value = node.INTID
                         arm.Name.Value = RecordValue(ApproachRecords(node, movement), "Name")
