@@ -202,6 +202,43 @@ Public Class DataScreenTests
     End Sub
 
     <Fact>
+    Public Sub MainDataTakesAGoodValueAfterARefusedOne()
+        Dim screen As ns31.frmMainData = Open(Of ns31.frmMainData)("cmdCommonData")
+        Dim period = _network.NetworkOptions.NetworkTimings.ModelledTimePeriod
+        Dim box As TextBox = CType(FieldOf(screen, period), ns135.XMLTextbox).InputBox
+        ' The refusal shows a message box; a fault would show the program's error window, which
+        ' Application.ThreadException feeds.
+        Dim windows As New List(Of String)
+        Dim faults As New List(Of Exception)
+        Dim onFault As System.Threading.ThreadExceptionEventHandler = Sub(sender, e) faults.Add(e.Exception)
+        AddHandler Application.ThreadException, onFault
+        Try
+            Using answer As New Timer() With {.Interval = 200}
+                AddHandler answer.Tick, Sub()
+                                            For Each window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(form) form.GetType().Name.Contains("MessageBox") OrElse TypeOf form Is ns35.frmErrorLog).ToList()
+                                                windows.Add(window.GetType().Name)
+                                                window.Close()
+                                            Next
+                                        End Sub
+                answer.Start()
+                box.Focus()
+                For Each text As String In {"2000", "50"}
+                    box.Text = text
+                    ' Tab, as the key reaches the box's form.
+                    GetType(System.Windows.Forms.Control).GetMethod("ProcessDialogKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, {Keys.Tab})
+                    Application.DoEvents()
+                Next
+            End Using
+            Assert.Equal({"MessageBoxForm"}, windows)
+            Assert.Empty(faults)
+            Assert.Equal(50, CInt(period.Value))
+        Finally
+            RemoveHandler Application.ThreadException, onFault
+            period.Value = 60
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FuelParameters()
         Dim screen As ns31.frmFuelParameters = Open(Of ns31.frmFuelParameters)("mnuFuelConsumption")
         Dim enable As ns135.XmlCheckboxField = CType(Fields(screen).Single(Function(field) "*/Options/ModelAndResults/EnableFuelConsumption".Equals(field.Tag)), ns135.XmlCheckboxField)
@@ -347,6 +384,35 @@ Public Class DataScreenTests
         Assert.Empty(messages)
         Assert.Equal({"1>2", "2>1"}, matrix.Paths.Paths.Select(Function(path) path.FromLocation.Value & ">" & path.ToLocation.Value).OrderBy(Function(pair) pair))
         Assert.All(matrix.Paths.Paths, Sub(path) Assert.True(path.FlowsAndResultss(1).NormalCalculatedCost.Value > 0))
+    End Sub
+
+    <Fact>
+    Public Sub OdResultantFlowsShowTheirTotals()
+        Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
+        screen.TabFlows.SelectedTab = screen.tabOutput
+        Application.DoEvents()
+        Dim rows As List(Of List(Of String)) = screen.dmFlowResultant.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Function(row) row.Cells.Cast(Of DataGridViewCell)().Select(Function(cell) CStr(cell.FormattedValue)).ToList()).ToList()
+        ' A flow reads "12 (3)"; the corner adds up every flow.
+        Dim flows = rows.Skip(1).Take(rows.Count - 2).SelectMany(Function(row) row.Skip(1).Take(row.Count - 2))
+        Assert.Equal("Total", rows.Last().First())
+        Assert.Equal(flows.Sum(Function(flow) CInt(flow.Split(" "c)(0))), CInt(rows.Last().Last()))
+    End Sub
+
+    <Fact>
+    Public Sub OdPathsTabOpensAgainWithItsPaths()
+        Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
+        Dim view As DataGridView = screen.dgvPaths.Controls.OfType(Of DataGridView)().Single()
+        For visit As Integer = 1 To 3
+            screen.TabFlows.SelectedTab = screen.tabPaths
+            ' The grid shows its paths on its refresh timer's tick.
+            Dim waited As Stopwatch = Stopwatch.StartNew()
+            While view.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
+                Application.DoEvents()
+            End While
+            Assert.Equal(_network.ODMatrices.ODMatrixs.First().Paths.Paths.Count, view.Rows.Count)
+            screen.TabFlows.SelectedTab = screen.tabLocations
+            Application.DoEvents()
+        Next
     End Sub
 
     <Fact>

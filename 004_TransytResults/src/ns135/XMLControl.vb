@@ -239,9 +239,19 @@ Friend Class XMLControl
         [Select]()
     End Sub
 
-    Public Shadows Sub [Select]()
+    Public Overloads Sub [Select]()
         Me.Focus()
         NotifyFocusReceived()
+    End Sub
+
+    ''' <summary>
+    ''' Tab moves into the field's input only once its form has taken the field as its active
+    ''' control. While another field refuses its value the form keeps that field, and Mono's
+    ''' container would otherwise validate it again and keep it as this field's active control.
+    ''' </summary>
+    Protected Overloads Overrides Sub [Select](ByVal directed As Boolean, ByVal forward As Boolean)
+        MyBase.Select(False, forward)
+        If directed AndAlso Parent.GetContainerControl().ActiveControl Is Me Then SelectNextControl(Nothing, forward, True, True, False)
     End Sub
 
     Private Sub XMLControl_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize

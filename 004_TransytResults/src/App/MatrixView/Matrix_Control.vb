@@ -212,7 +212,7 @@ Partial Friend Class Matrix_Control
             End If
         Next
 
-        ' The corner cell needs both totals shown and both styles set to Sum. Any other pair of
+        ' The corner cell needs both totals shown and both styles set to Custom. Any other pair of
         ' visible styles throws, while a hidden total quietly skips the corner.
         If _showBothTotals AndAlso (_totalsAcross <> MarkerStyle.HideTotals And _totalsDown <> MarkerStyle.HideTotals) Then
             If _totalsAcross = MarkerStyle.Custom And _totalsDown = MarkerStyle.Custom Then

@@ -1284,7 +1284,7 @@ Public Class DataGrid
                         col.Width = _otherColumnWidth
                     End If
                 Else
-                    col.Width = col.Width - 15
+                    If col.Width - 15 >= col.MinimumWidth Then col.Width = col.Width - 15
                 End If
                 ColWidthsThisSession.Item(storedId) = col.Width
             Next

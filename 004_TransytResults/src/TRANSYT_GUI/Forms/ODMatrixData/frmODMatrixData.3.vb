@@ -576,8 +576,8 @@ Partial Public Class frmODMatrixData
                 flowResults,
                 8,
                 "22222",
-                MarkerStyle.Sum,
-                MarkerStyle.Sum,
+                MarkerStyle.Custom,
+                MarkerStyle.Custom,
                 True,
                 AddressOf FormatFlowTotal)
         Else
