@@ -10,33 +10,29 @@ Public Class OdCopyPasteTests
     <Fact>
     Public Sub CopiedEntryFlowsPasteBack()
         ProgramServices.Start()
-        App.Startup.AppState.settings.ShowWelcomeScreen = False
-        App.Startup.AppState.settings.UsageTrackingRunCount = -1
-        Dim mainWindow As New TRANSYT_GUI.Forms.frmTRANSYT()
-        Try
-            Dim file As New DataFileTransyt(True)
-            App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
-            mainWindow.Show()
-            Application.DoEvents()
-            mainWindow.cmdOdmatrixData.PerformClick()
-            Application.DoEvents()
-            Dim odWindow = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)().Single()
-            odWindow.TabFlows.SelectedTab = odWindow.tabInput
-            Application.DoEvents()
+        ' The run's one main window (closing a window of its own disposed what the other tests' one
+        ' uses), there before the file is added, as File > New adds it.
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(New DataFileTransyt(True), True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Dim file As New DataFileTransyt(True)
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Application.DoEvents()
+        mainWindow.cmdOdmatrixData.PerformClick()
+        Application.DoEvents()
+        Dim odWindow = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)().Single()
+        odWindow.TabFlows.SelectedTab = odWindow.tabInput
+        Application.DoEvents()
 
-            Dim copied As String = odWindow.CopyData()
-            Dim firstFlow As String = copied.Split({vbCrLf}, StringSplitOptions.None)(1).Split(vbTab(0))(1)
-            Dim edited As String = copied.Replace(vbCrLf & "1" & vbTab & firstFlow & vbTab, vbCrLf & "1" & vbTab & "7.50" & vbTab)
-            Assert.NotEqual(copied, edited)
+        Dim copied As String = odWindow.CopyData()
+        Dim firstFlow As String = copied.Split({vbCrLf}, StringSplitOptions.None)(1).Split(vbTab(0))(1)
+        Dim edited As String = copied.Replace(vbCrLf & "1" & vbTab & firstFlow & vbTab, vbCrLf & "1" & vbTab & "7.50" & vbTab)
+        Assert.NotEqual(copied, edited)
 
-            Clipboard.SetText(edited)
-            odWindow.PasteData()
-            Application.DoEvents()
-            ' The rows may come back in another order once the window refreshes.
-            Assert.Equal(edited.Split({vbCrLf}, StringSplitOptions.None).OrderBy(Function(row) row), odWindow.CopyData().Split({vbCrLf}, StringSplitOptions.None).OrderBy(Function(row) row))
-        Finally
-            mainWindow.Close()
-        End Try
+        Clipboard.SetText(edited)
+        odWindow.PasteData()
+        Application.DoEvents()
+        ' The rows may come back in another order once the window refreshes.
+        Assert.Equal(edited.Split({vbCrLf}, StringSplitOptions.None).OrderBy(Function(row) row), odWindow.CopyData().Split({vbCrLf}, StringSplitOptions.None).OrderBy(Function(row) row))
     End Sub
 
 End Class
