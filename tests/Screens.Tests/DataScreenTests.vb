@@ -398,8 +398,13 @@ Public Class DataScreenTests
     Public Sub OdResultantFlowsShowTheirTotals()
         Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
         screen.TabFlows.SelectedTab = screen.tabOutput
-        Application.DoEvents()
-        Dim rows As List(Of List(Of String)) = screen.dmFlowResultant.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Function(row) row.Cells.Cast(Of DataGridViewCell)().Select(Function(cell) CStr(cell.FormattedValue)).ToList()).ToList()
+        Dim grid As DataGridView = screen.dmFlowResultant.Controls.OfType(Of DataGridView)().Single()
+        ' The tab fills its grid when it refreshes.
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+        Loop While grid.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
+        Dim rows As List(Of List(Of String)) = grid.Rows.Cast(Of DataGridViewRow)().Select(Function(row) row.Cells.Cast(Of DataGridViewCell)().Select(Function(cell) CStr(cell.FormattedValue)).ToList()).ToList()
         ' A flow reads "12 (3)"; the corner adds up every flow.
         Dim flows = rows.Skip(1).Take(rows.Count - 2).SelectMany(Function(row) row.Skip(1).Take(row.Count - 2))
         Assert.Equal("Total", rows.Last().First())
