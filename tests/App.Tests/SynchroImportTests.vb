@@ -39,6 +39,12 @@ Public Class SynchroImportTests
         ' junction's southbound arm carries its left and right turns.
         Dim arms As String() = imported.TransytData.Network.Arms.Arms.Select(Function(arm) arm.TrafficNode.Value & ": " & String.Join(", ", arm.TrafficStreams.TrafficStreams.Select(Function(s) CType(s, Core.IUniquelyIdentified).UniqueID.Value & " " & s.Name.Value))).ToArray()
         Assert.Equal(New String() {"1: 1 EBT", "1: 1 WBT", "2: 1 EBT", "2: 1 WBT", "2: 1 SBL, 2 SBR", "3: 1 EBT", "3: 1 WBT"}, arms)
+
+        ' Westbound traffic into junction 1 leaves junction 2 by its through stream and its
+        ' southbound right turn.
+        Dim streams = imported.TransytData.Network.GetAllTrafficStreams()
+        Dim streamAt = Function(node As String, name As String) streams.Single(Function(s) s.Parent.Parent.TrafficNode.Value = node AndAlso s.Name.Value = name)
+        Assert.Equal(New String() {streamAt("2", "WBT").DisplayID.ToString(), streamAt("2", "SBR").DisplayID.ToString()}.OrderBy(Function(id) id), streamAt("1", "WBT").Sources.Sources.Select(Function(s) s.SourceTrafficStream.Value).OrderBy(Function(id) id))
     End Sub
 
 End Class

@@ -113,9 +113,9 @@ Namespace TRANSYT.ImportExport
                 Case Movement.NBR, Movement.SBL, Movement.EBT, Movement.WBU
                     Return SimpleDirection.e
                 Case Movement.NBU, Movement.SBT, Movement.EBR, Movement.WBL
-                    Return SimpleDirection.w
-                Case Movement.NBL, Movement.SBR, Movement.EBU, Movement.WBT
                     Return SimpleDirection.s
+                Case Movement.NBL, Movement.SBR, Movement.EBU, Movement.WBT
+                    Return SimpleDirection.w
                 Case Movement.NBT, Movement.SBU, Movement.EBL, Movement.WBR
                     Return SimpleDirection.n
 
