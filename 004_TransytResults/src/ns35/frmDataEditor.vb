@@ -63,7 +63,7 @@ Partial Public Class frmDataEditor
     Private Sub ShowFields()
         pnlFields.SuspendLayout()
         pnlFields.Controls.Clear()
-        If _currentItem Is Nothing OrElse _currentItem.DataNode Is Nothing Then
+        If _currentItem Is Nothing OrElse Not _currentItem.Alive Then
             Me.Text = Localisation.Translator.Translate("Data Editor - No Item Selected")
         Else
             Me.Text = String.Format(Localisation.Translator.Translate("Data Editor - {0}"), _currentItem.DataNode.Schema.DisplayName)
@@ -80,6 +80,19 @@ Partial Public Class frmDataEditor
             Next
         End If
         pnlFields.ResumeLayout()
+    End Sub
+
+    ''' <summary>
+    ''' A hard refresh can put a new node where the item stood (a demand set picked swaps in that
+    ''' set's results), so the item (kept by a locked padlock too) finds its node again and the
+    ''' fields are built on it.
+    ''' </summary>
+    Protected Overrides Sub OnRefresh(ByVal shouldActivate As Boolean, ByVal sender As Object)
+        MyBase.OnRefresh(shouldActivate, sender)
+        If shouldActivate AndAlso _currentItem IsNot Nothing AndAlso _currentItem.Alive Then
+            _currentItem.Refresh()
+            ShowFields()
+        End If
     End Sub
 
     Protected Overrides Sub OnActiveItemsChanged(ByVal obj As Object)
