@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
 
 ''' <summary>
-''' Printing the time-distance diagram, opened from the main window's menu, through the program's
+''' Printing the time-distance diagram and the flow graph, opened from the main window, through the program's
 ''' print path (behind the demo gate) to the CUPS printer PDF, which writes each job as a PDF into
 ''' the user's ~/PDF. The print dialogue is answered OK, a preview is closed once drawn.
 ''' </summary>
@@ -54,16 +54,23 @@ Public Class PrintTests
         End Using
     End Function
 
-    <Fact> Public Sub PrintedPageHoldsTheWholeCycleAndItsTimeLabelsWithinTheMargins()
-        Dim window = OpenDiagram()
-
-        Dim pdf As String = Printed(AddressOf window.Print).Single()
-
-        ' The one page at 100 dots per inch: nothing is drawn in its one-inch margins.
+    ''' <summary>The one page that print sends, read at 100 dots per inch.</summary>
+    Private Shared Function PrintedPage(print As Action) As Bitmap
+        Dim pdf As String = Printed(print).Single()
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(folder)
         Run("pdftoppm", "-r 100 -png """ & pdf & """ " & IO.Path.Combine(folder, "page"))
-        Using page As New Bitmap(IO.Directory.GetFiles(folder).Single())
+        Using file As New Bitmap(IO.Directory.GetFiles(folder).Single())
+            PrintedPage = New Bitmap(file)
+        End Using
+        IO.Directory.Delete(folder, True)
+    End Function
+
+    <Fact> Public Sub PrintedPageHoldsTheWholeCycleAndItsTimeLabelsWithinTheMargins()
+        Dim window = OpenDiagram()
+
+        ' The one page at 100 dots per inch: nothing is drawn in its one-inch margins.
+        Using page As Bitmap = PrintedPage(AddressOf window.Print)
             Dim inked = Function(x As Integer, y As Integer) page.GetPixel(x, y).GetBrightness() < 0.97
             Dim dark = Function(x As Integer, y As Integer) page.GetPixel(x, y).GetBrightness() < 0.5
             Dim xs = Enumerable.Range(0, page.Width)
@@ -77,7 +84,25 @@ Public Class PrintTests
                 Assert.True(Enumerable.Range(axis + 7, 8).Any(Function(y) Enumerable.Range(axisEnd - 5, 11).Any(Function(x) dark(x, y))), "no label below " & axisEnd)
             Next
         End Using
-        IO.Directory.Delete(folder, True)
+    End Sub
+
+    <Fact> Public Sub PrintedFlowGraphLiesWithinTheMargins()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        If App.Common.AppState.FileManager.CurrentFile IsNot file Then App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        ProgramServices.MainWindow().cmdFlowGraph.PerformClick()
+        Application.DoEvents()
+        Dim window = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYT_GUI.Forms.Graphs.frmGraphFlow)().Last()
+
+        ' What is drawn reaches to within 40 dots of each side of the margin box (the heading above,
+        ' the legend on the left, the file name and date on the right, the time axis label below)
+        ' and no further.
+        Using page As Bitmap = PrintedPage(AddressOf window.Print)
+            Dim ink = Enumerable.Range(0, page.Width).SelectMany(Function(x) Enumerable.Range(0, page.Height).Where(Function(y) page.GetPixel(x, y).GetBrightness() < 0.97).Select(Function(y) New Point(x, y))).ToList()
+            Assert.InRange(ink.Min(Function(p) p.X), 95, 135)
+            Assert.InRange(ink.Min(Function(p) p.Y), 95, 135)
+            Assert.InRange(ink.Max(Function(p) p.X), page.Width - 135, page.Width - 96)
+            Assert.InRange(ink.Max(Function(p) p.Y), page.Height - 135, page.Height - 96)
+        End Using
     End Sub
 
     <Fact> Public Sub PreviewPrintsNothingAndPrintOneJobWhicheverComesFirst()

@@ -203,8 +203,12 @@ Friend MustInherit Class frmGraphSpecialised
     End Sub
 
     Private Sub OnPrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
-        ctlGraph.method_18(e.Graphics, e.MarginBounds)
-        App.FileLoading.PrintHelper.DrawLogo(e.Graphics, e.MarginBounds, dataFile, GraphName, ElementName())
+        ' The heading and, below it, the graph are drawn within the margins, as a picture.
+        App.FileLoading.PrintHelper.DrawAsPicture(e.Graphics, e.MarginBounds, Sub(gfx, bounds)
+                                                                                  Dim graph As New Rectangle(0, 40, bounds.Width, bounds.Height - 40)
+                                                                                  ctlGraph.method_18(gfx, graph)
+                                                                                  App.FileLoading.PrintHelper.DrawLogo(gfx, graph, dataFile, GraphName, ElementName())
+                                                                              End Sub)
     End Sub
 
 End Class

@@ -36,6 +36,21 @@ Friend Class PrintHelper
     End Sub
 
     ''' <summary>
+    ''' Draws a page's contents within bounds as a picture at twice their hundredths of an inch:
+    ''' drawn straight on Mono's printer page, text lands at its coordinates read as points while
+    ''' lines follow the page unit, so labels fell off the page.
+    ''' </summary>
+    Public Shared Sub DrawAsPicture(ByVal gfx As System.Drawing.Graphics, ByVal bounds As Rectangle, ByVal draw As Action(Of System.Drawing.Graphics, Rectangle))
+        Using picture As New Bitmap(bounds.Width * 2, bounds.Height * 2)
+            Using pictureGfx As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(picture)
+                pictureGfx.ScaleTransform(2, 2)
+                draw(pictureGfx, New Rectangle(0, 0, bounds.Width, bounds.Height))
+            End Using
+            gfx.DrawImage(picture, bounds)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Writes the page heading above bounds: the program and version on the left, the title (and
     ''' subtitle) in the middle, the file name and the date on the right.
     ''' </summary>

@@ -520,16 +520,8 @@ Public Class frmTimeDistance
         rectangle = e.MarginBounds
 
         Dim rectangle2 As Rectangle = e.MarginBounds
-        ' The graph is drawn within the margins, as a picture at twice their hundredths of an inch:
-        ' drawn straight on Mono's printer page, text lands at its coordinates read as points while
-        ' lines follow the page unit, so the axis labels fell off the page.
-        Using picture As New Bitmap(rectangle2.Width * 2, rectangle2.Height * 2)
-            Using gfx As Graphics = Graphics.FromImage(picture)
-                gfx.ScaleTransform(2, 2)
-                Me.ctlGraph.method_18(gfx, New Rectangle(0, 0, rectangle2.Width, rectangle2.Height))
-            End Using
-            e.Graphics.DrawImage(picture, rectangle2)
-        End Using
+        ' The graph is drawn within the margins, as a picture.
+        App.FileLoading.PrintHelper.DrawAsPicture(e.Graphics, rectangle2, AddressOf Me.ctlGraph.method_18)
 
     End Sub
 
