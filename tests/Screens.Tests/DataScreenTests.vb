@@ -439,4 +439,60 @@ Public Class DataScreenTests
         Assert.Contains(_network.ControllerStreams.ControllerStreams.First().getGreenPeriodsObj(), Function(period) period.StartTime.Value = 11)
     End Sub
 
+    ''' <summary>The OD screen's Entry Flows grid, once the tab has filled it.</summary>
+    Private Function OdEntryFlows() As App.MatrixView.Matrix_Control
+        Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
+        screen.TabFlows.SelectedTab = screen.tabInput
+        Dim view As DataGridView = screen.dmFlowEntry.Controls.OfType(Of DataGridView)().Single()
+        ' The tab fills its grid when it refreshes.
+        Dim waited As Stopwatch = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+        Loop While view.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
+        Return screen.dmFlowEntry
+    End Function
+
+    <Fact>
+    Public Sub OdEntryFlowsKeepTheirRowsThroughARefusedValue()
+        Dim view As DataGridView = OdEntryFlows().Controls.OfType(Of DataGridView)().Single()
+        Dim rows As Integer = view.Rows.Count
+        Dim cell As DataGridViewCell = view.Rows.Cast(Of DataGridViewRow)().SelectMany(Function(row) row.Cells.Cast(Of DataGridViewCell)()).First(Function(c) TypeOf c.Tag Is CellFormatting.ValidatedCellFormatter AndAlso Not c.ReadOnly)
+        Dim place As System.Drawing.Rectangle = view.GetCellDisplayRectangle(cell.ColumnIndex, cell.RowIndex, False)
+        Dim mouseMove As MethodInfo = GetType(System.Windows.Forms.Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance)
+        ' The refusal shows a message box; a fault would show the program's error window.
+        Dim windows As New List(Of String)
+        Dim faults As New List(Of Exception)
+        Dim onFault As System.Threading.ThreadExceptionEventHandler = Sub(sender, e) faults.Add(e.Exception)
+        AddHandler Application.ThreadException, onFault
+        Try
+            Using answer As New Timer() With {.Interval = 200}
+                AddHandler answer.Tick, Sub()
+                                            For Each window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(form) form.GetType().Name.Contains("MessageBox")).ToList()
+                                                windows.Add(window.GetType().Name)
+                                                window.Close()
+                                            Next
+                                        End Sub
+                answer.Start()
+                ' With the mouse over the cell, abc is typed into it and Tab pressed, as the key reaches the grid.
+                mouseMove.Invoke(view, {New MouseEventArgs(MouseButtons.None, 0, place.X + 2, place.Y + 2, 0)})
+                view.Focus()
+                view.CurrentCell = cell
+                view.BeginEdit(True)
+                view.EditingControl.Text = "abc"
+                GetType(System.Windows.Forms.Control).GetMethod("ProcessDialogKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(view.EditingControl, {Keys.Tab})
+                Application.DoEvents()
+                ' The mouse then moves off the cell.
+                mouseMove.Invoke(view, {New MouseEventArgs(MouseButtons.None, 0, 1, 1, 0)})
+                Application.DoEvents()
+            End Using
+            Assert.Equal({"MessageBoxForm"}, windows)
+            Assert.Empty(faults)
+            Assert.True(view.Visible)
+            Assert.Equal(rows, view.Rows.Count)
+        Finally
+            RemoveHandler Application.ThreadException, onFault
+            view.CancelEdit()
+        End Try
+    End Sub
+
 End Class

@@ -664,8 +664,10 @@ Public Class DataGrid
         Me.Timer_Inactive = True
 
         ' Follows Enabled. When disabled, the label with DefaultGridString replaces the grid, and
-        ' an empty state is queued so the grid is emptied on this same tick.
-        If Me.Visible AndAlso Me.Enabled <> Me._datagridview.Visible Then
+        ' an empty state is queued so the grid is emptied on this same tick. Not while the form
+        ' itself is disabled: Mono disables every open form while a modal box is up, where .NET
+        ' keeps the grid enabled.
+        If Me.Visible AndAlso Me.Enabled <> Me._datagridview.Visible AndAlso Me.ParentForm.Enabled Then
             Me.lblMessage.Text = Me.DefaultGridString
             Me._datagridview.Visible = Me.Enabled
             Me.lblMessage.Visible = Not Me.Enabled
@@ -880,7 +882,9 @@ Public Class DataGrid
     End Sub
     ''' <summary>
     ''' Writes the edited text into the model. A rejected value cancels so the cell stays in edit
-    ''' mode. Each enclosing TabPage is then selected so the cell can be seen.
+    ''' mode. Each enclosing TabPage is then selected so the cell can be seen, and the grid takes
+    ''' the focus, not its form: under Mono focusing the form made its containers leave the grid,
+    ''' which validated the cell again and showed the refusal twice.
     ''' </summary>
     Private Sub OnCellValueDatagridValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles _datagridview.CellValidating
         If Me._updatingGrid Then Exit Sub
@@ -890,7 +894,6 @@ Public Class DataGrid
             Dim owner As ValidatedCellFormatter = dgvCell.Tag
             If Not owner.validator.ParseAndSet(CStr(e.FormattedValue), False, Not Me.AllowProgramUpdates, False, DataItemEditor.ChangeLogMode.Automatic, False) Then
                 e.Cancel = True
-                Me.ParentForm.Focus()
                 Dim cellparent As System.Windows.Forms.Control = Me.Parent
                 Dim isparent As Boolean = False
                 Dim Tab As TabPage = Nothing
