@@ -495,4 +495,15 @@ Public Class DataScreenTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub OdEntryFlowsKeepTheirRowOrderThroughAnEdit()
+        Dim grid As App.MatrixView.Matrix_Control = OdEntryFlows()
+        ' The edit rebuilds the grid, and Copy reads it after the rebuild.
+        grid.PasteFromText("7", True, 2, 1)
+        Dim rows As List(Of String()) = grid.Copy.Split({vbCrLf}, StringSplitOptions.None).Select(Function(row) row.Split(CChar(vbTab))).ToList()
+        ' The header row lists the locations across, first; the rows below list them in the same order, then the total.
+        Dim locations As Integer = rows.Count - 2
+        Assert.Equal(rows(0).Skip(1).Take(locations), rows.Skip(1).Take(locations).Select(Function(row) row(0)))
+    End Sub
+
 End Class

@@ -1191,7 +1191,8 @@ Public Class DataGrid
         For Each c As DataGridViewColumn In Me._datagridview.Columns
 
 
-            If c.HeaderCell.Visible = False Then Continue For
+            ' A hidden header row hides the header cells, as on .NET; Mono keeps them Visible.
+            If c.HeaderCell.Visible = False OrElse Not Me._datagridview.ColumnHeadersVisible Then Continue For
 
 
             If TypeOf (c.Tag) Is SchemaColumn Then
