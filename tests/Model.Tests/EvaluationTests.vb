@@ -138,4 +138,52 @@ Public Class RunAllSetsTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub AFileSavedWithSeveralSetsReopensWithEachSetsOwnValuesAndResults()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        For Each added As Integer In {2, 3}
+            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
+        Next
+        ' The stream's initial queue made independent in the first demand set.
+        Dim queue = Function(data As DataFileTransyt) data.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First().Modelling.Advanced.InitialQueue
+        Dim globalQueue As Double = queue(file).Value.value
+        file.DemandSetManager.ActivateIndependence(queue(file))
+        queue(file).Value = New MeasureModel.Occupancy(globalQueue + 7)
+        Dim kept As New Dictionary(Of String, Double)
+        TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, RunMode.Background, New TwoJunctions.Worker(),
+            Function(working, mode, status)
+                Dim ran As Boolean = working.Runner.ExecuteGuarded(True, mode, False, status, False)
+                kept(working.DemandSetManager.CurrentDataSet.ID.Value) = working.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value
+                Return ran
+            End Function)
+        ' Saved as Save saves once past the demo gate.
+        Dim path As String = ProgramServices.TempFileName()
+        file.PrepareSetsForSave()
+        file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
+        Try
+            ' The file fixer run on opening finds nothing to change in it.
+            Dim document As New Xml.XmlDocument()
+            document.Load(Framework.DataFileNS.DataFile.OpenFileStream(path))
+            Dim changes As New Global.App.Serialization.XmlDocumentNormalizer.ChangeLog()
+            Global.App.Serialization.XmlHelpers.UtilXmlValidation.SyncNodeWithSchema(document, document.DocumentElement, Global.App.Common.AppHost2.ElvitroApplication.Schema.Root, changes)
+            Assert.Equal(0, changes.GetChangeCount())
+
+            ' Reopened as File > Open opens it; each set picked in the main window's demand set box.
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
+            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
+            Assert.Equal(3, mainWindow.ctlDemandSets.Items.Count)
+            For Each selected As Integer In {2, 0, 1}
+                mainWindow.ctlDemandSets.SelectedIndex = selected
+                Dim id As String = opened.DemandSetManager.CurrentDataSet.ID.Value
+                Assert.Equal(kept(id), opened.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value, 3)
+                Assert.Equal(If(id = "1", globalQueue + 7, globalQueue), queue(opened).Value.value)
+            Next
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
 End Class

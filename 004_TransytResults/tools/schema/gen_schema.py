@@ -62,7 +62,9 @@ SIMPLE_BY_CLASS = {
     'DataTypes.DateTimeDataItem': 'xs:date',
     'DataTypes.TimestampDataItem': 'xs:date',
 }
-GROUPS = {'DataTypes.SimpleDataItem', 'DataTypes.DemandSetNode', 'DataTypes.ResultSetField'}
+# The set data groups and the element each writes per set index (Index attribute, the set's values as
+# escaped text in InnerXML): declared, as the file fixer (SyncNodeWithSchema) drops what is not.
+GROUPS = {'DataTypes.SimpleDataItem': 'AnalysisSetData', 'DataTypes.DemandSetNode': 'DemandSetData', 'DataTypes.ResultSetField': 'ResultSetData'}
 
 enumerations = collections.OrderedDict()   # type name -> values
 problems = []
@@ -94,7 +96,7 @@ def leaf_type(typename, ctx):
         return 'xs:string', {}
     anc = ancestors(c)
     if c.full in GROUPS:
-        return 'xs:anyType', {'minOccurs': '0', 'b:hide_from_user': 'true'}
+        return 'b:%sGroup' % GROUPS[c.full], {'minOccurs': '0', 'b:hide_from_user': 'true'}
     if c.full == 'Framework.DataModel.Types.MetaUniqueID':
         return 'xs:string', {'b:uniqueid': 'true'}
     for a in anc:
@@ -309,7 +311,7 @@ for full, entry in complex_types.items():
     names = [e['name'] for e in entry['elements']]
     has = {g: g in names for g in ('AnalysisSetDataGroup', 'DemandSetDataGroup', 'ResultSetDataGroup')}
     eligible = [e for e in entry['elements'] if e['kind'] == 'leaf' and e['name'] not in NOT_IN_SETS
-                and e['type'] != 'xs:anyType' and 'b:uniqueid' not in e['extra']]
+                and e.get('leafcls') not in GROUPS and 'b:uniqueid' not in e['extra']]
     ds, mas = [], []
     if has['DemandSetDataGroup']:
         ds = [e for e in eligible if FLOWISH.search(e['name'])]
@@ -395,6 +397,9 @@ for name, vals in enumerations.items():
         w('      <xs:enumeration value=%s/>' % quoteattr(v))
     w('    </xs:restriction>')
     w('  </xs:simpleType>')
+for item in GROUPS.values():
+    w('  <xs:complexType name="%sGroup"><xs:sequence><xs:element name="%s" type="b:%s" minOccurs="0" maxOccurs="9999"/></xs:sequence></xs:complexType>' % (item, item, item))
+    w('  <xs:complexType name="%s"><xs:sequence><xs:element name="InnerXML" type="xs:string"/></xs:sequence><xs:attribute name="Index" type="xs:integer"/></xs:complexType>' % item)
 w('  <xs:complexType name="vector3d"><xs:sequence><xs:element name="point" type="b:point3d"/></xs:sequence></xs:complexType>')
 w('  <xs:complexType name="point3d"><xs:sequence><xs:element name="x" type="xs:integer" minOccurs="0"/><xs:element name="y" type="xs:integer" minOccurs="0"/><xs:element name="z" type="xs:integer" minOccurs="0"/></xs:sequence></xs:complexType>')
 w('  <xs:complexType name="netcon_colour"><xs:sequence><xs:element name="colour" type="b:colour_rgba"/></xs:sequence></xs:complexType>')
