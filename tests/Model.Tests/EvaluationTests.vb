@@ -186,4 +186,24 @@ Public Class RunAllSetsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ACrossingSidesResultsFollowTheDemandSetPicked()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
+        Dim crossing = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, file.TransytData.Network.PedestrianCrossings, True, True)
+        Dim performance = Function() crossing.Sides.First().Resultss(1).PedestrianSummary.PerformanceIndex
+
+        ' A value written under each set picked in the main window's demand set box.
+        For Each selected As Integer In {0, 1}
+            mainWindow.ctlDemandSets.SelectedIndex = selected
+            performance().Value = 5 + selected
+        Next
+        mainWindow.ctlDemandSets.SelectedIndex = 0
+
+        Assert.Equal(5.0, performance().Value)
+    End Sub
+
 End Class

@@ -30,6 +30,9 @@ Public Class Side
     Public ReadOnly Property PedestrianCrossingStyle As TransytResults.PedestrianCrossingSetting
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property PedestrianLookDirection As TransytResults.PedestrianLookSetting
+    ' The results of the other pairs of sets, as a stream's are kept.
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property EntryLink As EntryLink
     <Core.CollectionItem(True, False)>
@@ -58,6 +61,7 @@ Public Class Side
         _FirstVehicleDirection = New TransytResults.FirstVehicleDirectionSetting(Me, "FirstVehicleDirection")
         _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingSetting(Me, "PedestrianCrossingStyle")
         _PedestrianLookDirection = New TransytResults.PedestrianLookSetting(Me, "PedestrianLookDirection")
+        _ResultSetDataGroup = New DataTypes.ResultSetField(Me, "ResultSetDataGroup")
         _EntryLink = New EntryLink(Me, SetDefaults)
         _ExitLink = New ExitLink(Me, SetDefaults)
         _Modelling = New SideModelling(Me, SetDefaults)
@@ -82,6 +86,7 @@ Public Class Side
         _FirstVehicleDirection = New TransytResults.FirstVehicleDirectionSetting(Me, itemToClone._FirstVehicleDirection.Schema)
         _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingSetting(Me, itemToClone._PedestrianCrossingStyle.Schema)
         _PedestrianLookDirection = New TransytResults.PedestrianLookSetting(Me, itemToClone._PedestrianLookDirection.Schema)
+        _ResultSetDataGroup = New DataTypes.ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         _EntryLink = New EntryLink(Me, itemToClone._EntryLink)
         _ExitLink = New ExitLink(Me, itemToClone._ExitLink)
         _Modelling = New SideModelling(Me, itemToClone._Modelling)
@@ -91,9 +96,9 @@ Public Class Side
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _FirstVehicleDirection, _PedestrianCrossingStyle, _PedestrianLookDirection}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _FirstVehicleDirection, _PedestrianCrossingStyle, _PedestrianLookDirection, _ResultSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "FirstVehicleDirection", "PedestrianCrossingStyle", "PedestrianLookDirection"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "FirstVehicleDirection", "PedestrianCrossingStyle", "PedestrianLookDirection", "ResultSetDataGroup"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_EntryLink, _ExitLink, _Modelling}
