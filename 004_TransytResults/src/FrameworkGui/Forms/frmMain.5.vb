@@ -585,6 +585,9 @@ Partial Public Class frmMain
     End Sub
 
     Public Sub RefreshAllState()
+        ' Skipped while the form is being torn down (File > Exit disposes it, releasing its open
+        ' screens, which refresh it): its MDI area is gone then.
+        If Me.Disposing Then Exit Sub
         ' Layout is suspended so that the many list and state updates below lead to a single
         ' layout pass.
         Me.SuspendLayout()

@@ -347,9 +347,11 @@ Partial Public Class DataGridFileBound
     Private Sub ClearAddFieldMenu(ByVal parentMenu As ToolStripMenuItem)
         'List of possible methods to add.
         'Remove all of the toolstripmenuitems
-        If Not parentMenu Is Nothing Then
+        ' HasDropDownItems makes no drop-down where there is none (reading DropDownItems does): one
+        ' made while the main window is being disposed (File > Exit) fails under Mono.
+        If Not parentMenu Is Nothing AndAlso parentMenu.HasDropDownItems Then
             For Each toolStripMenuItem As ToolStripMenuItem In parentMenu.DropDownItems
-                If toolStripMenuItem.DropDownItems.Count > 0 Then
+                If toolStripMenuItem.HasDropDownItems Then
                     Me.ClearAddFieldMenu(toolStripMenuItem)
                 Else
                     ' Only leaf items were given a click handler, so only they are unhooked before
