@@ -144,9 +144,12 @@ Public Class RunAllSetsTests
         Dim file As DataFileTransyt = TwoJunctions.Load()
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
         Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        ' Each set added is selected, which makes it current; the first is picked again in the main window's demand set box.
         For Each added As Integer In {2, 3}
             Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
         Next
+        mainWindow.ctlDemandSets.SelectedIndex = 0
         ' The stream's initial queue made independent in the first demand set.
         Dim queue = Function(data As DataFileTransyt) data.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First().Modelling.Advanced.InitialQueue
         Dim globalQueue As Double = queue(file).Value.value
