@@ -15,6 +15,8 @@ Partial Public Class frmDataEditor
     Inherits FrameworkGui.Forms.frmTemplateMDIChild
 
     Private _currentItem As ActiveElement
+    ' The node whose fields are shown.
+    Private _shownNode As IModelObject
 
     Public Sub New(ByVal dataFileIn As DataFile)
         MyBase.New(dataFileIn)
@@ -63,9 +65,11 @@ Partial Public Class frmDataEditor
     Private Sub ShowFields()
         pnlFields.SuspendLayout()
         pnlFields.Controls.Clear()
+        _shownNode = Nothing
         If _currentItem Is Nothing OrElse Not _currentItem.Alive Then
             Me.Text = Localisation.Translator.Translate("Data Editor - No Item Selected")
         Else
+            _shownNode = _currentItem.DataNode
             Me.Text = String.Format(Localisation.Translator.Translate("Data Editor - {0}"), _currentItem.DataNode.Schema.DisplayName)
             For Each value As IXmlTextSerializable In DataModelUtilities.UtilDataModelExploring.GetValueProperties(_currentItem.DataNode)
                 Dim dataItem As IDataItem = TryCast(value, IDataItem)
@@ -84,14 +88,14 @@ Partial Public Class frmDataEditor
 
     ''' <summary>
     ''' A hard refresh can put a new node where the item stood (a demand set picked swaps in that
-    ''' set's results), so the item (kept by a locked padlock too) finds its node again and the
-    ''' fields are built on it.
+    ''' set's results), so the item (kept by a locked padlock too) finds its node again and, where
+    ''' that is another node, the fields are built on it.
     ''' </summary>
     Protected Overrides Sub OnRefresh(ByVal shouldActivate As Boolean, ByVal sender As Object)
         MyBase.OnRefresh(shouldActivate, sender)
         If shouldActivate AndAlso _currentItem IsNot Nothing AndAlso _currentItem.Alive Then
             _currentItem.Refresh()
-            ShowFields()
+            If Not _currentItem.Alive OrElse _currentItem.DataNode IsNot _shownNode Then ShowFields()
         End If
     End Sub
 
