@@ -399,11 +399,7 @@ Public Class DataScreenTests
         Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
         screen.TabFlows.SelectedTab = screen.tabOutput
         Dim grid As DataGridView = screen.dmFlowResultant.Controls.OfType(Of DataGridView)().Single()
-        ' The tab fills its grid when it refreshes.
-        Dim waited As Stopwatch = Stopwatch.StartNew()
-        Do
-            Application.DoEvents()
-        Loop While grid.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
+        WaitForRows(grid)
         Dim rows As List(Of List(Of String)) = grid.Rows.Cast(Of DataGridViewRow)().Select(Function(row) row.Cells.Cast(Of DataGridViewCell)().Select(Function(cell) CStr(cell.FormattedValue)).ToList()).ToList()
         ' A flow reads "12 (3)"; the corner adds up every flow.
         Dim flows = rows.Skip(1).Take(rows.Count - 2).SelectMany(Function(row) row.Skip(1).Take(row.Count - 2))
@@ -443,14 +439,17 @@ Public Class DataScreenTests
     Private Function OdEntryFlows() As App.MatrixView.Matrix_Control
         Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
         screen.TabFlows.SelectedTab = screen.tabInput
-        Dim view As DataGridView = screen.dmFlowEntry.Controls.OfType(Of DataGridView)().Single()
-        ' The tab fills its grid when it refreshes.
+        WaitForRows(screen.dmFlowEntry.Controls.OfType(Of DataGridView)().Single())
+        Return screen.dmFlowEntry
+    End Function
+
+    ''' <summary>The OD screen's tabs fill their grids when they refresh.</summary>
+    Private Shared Sub WaitForRows(ByVal view As DataGridView)
         Dim waited As Stopwatch = Stopwatch.StartNew()
         Do
             Application.DoEvents()
         Loop While view.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
-        Return screen.dmFlowEntry
-    End Function
+    End Sub
 
     <Fact>
     Public Sub OdEntryFlowsKeepTheirRowsThroughARefusedValue()
