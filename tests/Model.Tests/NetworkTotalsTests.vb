@@ -22,4 +22,25 @@ Public Class NetworkTotalsTests
         Assert.Equal(delayTimesFlow / flow, network.StopsAndDelays.MeanDelayPerPCU.Value.second, 6)
     End Sub
 
+    <Fact>
+    Public Sub TheSummaryOverTwoTimeSegmentsAveragesCapacityTakesTheWorstReserveAndQueueAndWeighsFuelEconomyByFlow()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2
+        file.RaiseRefresh(True, Nothing)
+        TwoJunctions.SetDemand(file, 600, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+
+        Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+        Dim summary = stream.Resultss(0)
+        Dim segments = {stream.Resultss(1), stream.Resultss(2)}
+        Dim capacities = segments.Select(Function(r) r.FlowsAndSignals.CalculatedCapacity.Value.hour).ToList()
+
+        Assert.True(capacities.Min() > 0)
+        Assert.Equal(capacities.Average(), summary.FlowsAndSignals.CalculatedCapacity.Value.hour, 6)
+        Assert.Equal(segments.Min(Function(r) r.FlowsAndSignals.PracticalReserveCapacity.Value), summary.FlowsAndSignals.PracticalReserveCapacity.Value, 6)
+        Assert.Equal(segments.Max(Function(r) CType(r.QueuesAndBlocking.MeanMaxQueue, DataTypes.DoubleField).Value), CType(summary.QueuesAndBlocking.MeanMaxQueue, DataTypes.DoubleField).Value, 6)
+        Dim fuelTimesFlow As Double = segments.Sum(Function(r) CType(r.FuelConsumption.FuelEconomyTotal, DataTypes.DoubleField).Value * r.FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour)
+        Assert.Equal(fuelTimesFlow / segments.Sum(Function(r) r.FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour), CType(summary.FuelConsumption.FuelEconomyTotal, DataTypes.DoubleField).Value, 6)
+    End Sub
+
 End Class

@@ -162,12 +162,27 @@ HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
 # Flows (PCU/h) add up over streams and are averaged over the (equal) time segments; so is a route's
 # journey time, the sum of its streams' and links' times.
 SUMMED_IN_SPACE = {'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS', 'RouteJourneyTime'}
-# Means per PCU are weighted by each stream's entering flow, the mean speed by its time spent
+# Means per PCU and fuel economies (as ResultWriter combines a stream's lanes) are weighted by each
+# stream's entering flow, the mean speed by its time spent
 # (distance over time); the weight paths are those the totaliser's weight lookup
 # (LevelOfServiceValueProvider.FindNode) answers from the stream's results.
 WEIGHTED = {'MeanDelayPerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS', 'MeanStopsPerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
             'MeanCruiseTimePerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS', 'JourneyTimePerPCU': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
-            'MeanJourneySpeed': 'TimeSpent'}
+            'MeanJourneySpeed': 'TimeSpent', 'FuelEconomyCruise': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
+            'FuelEconomyDelay': '../FlowsAndSignals/CalculatedFlowEnteringLTS', 'FuelEconomyStops': '../FlowsAndSignals/CalculatedFlowEnteringLTS',
+            'FuelEconomyTotal': '../FlowsAndSignals/CalculatedFlowEnteringLTS'}
+# Combined over the time segments only (a network total of them would mean nothing): capacities and
+# the other rates are averaged as the flows are, as are greens, wasted greens and factors per cycle;
+# queues, storage used, time to clear and the model's errors take the worst segment, as the degree of
+# saturation does, and the reserve capacity its lowest.
+OVER_TIME = dict(dict.fromkeys(['CalculatedCapacity', 'CalculatedSatFlow', 'FlowDiscrepancy', 'FlowOnRed', 'FlowDuringGreen',
+                                'FlowDuringAfterGreen', 'FlowDuringGapAccepting', 'FlowDuringBeforeGreen', 'ActualGreen',
+                                'EffectiveGreen', 'WastedTimeStarvation', 'WastedTimeBlockingBack', 'WastedTimeTotal',
+                                'PCUFactor'], 'Average'),
+                 **dict.fromkeys(['InitialQueue', 'MeanMaxQueue', 'MaxQueueStorage', 'UtilisedStorage', 'AverageLinkExcessQueue',
+                                  'AverageLimitExcessQueue', 'MaxEndOfGreenQueue', 'MaxEndOfRedQueue', 'MeanMaxQueueEoTS',
+                                  'MaxEndOfGreenQueueEoTS', 'MaxEndOfRedQueueEoTS', 'TxC', 'MeanModulusOfError',
+                                  'WarmedUpError', 'ConvergenceMeasure'], 'Highest'), PracticalReserveCapacity='Lowest')
 # Numbers the totaliser reads: these classes and those built on them (delays, flows, speeds...)
 PLAIN_NUMBERS = {'DataTypes.DoubleField', 'DataTypes.IntNode'}
 
@@ -355,6 +370,8 @@ for full, entry in complex_types.items():
             elif e['name'] in WEIGHTED:
                 e['extra']['b:spaceAggregateType'] = e['extra']['b:timeAggregateType'] = 'Weighted Average'
                 e['extra']['b:SpaceWeightedBy'] = e['extra']['b:TimeWeightedBy'] = WEIGHTED[e['name']]
+            elif e['name'] in OVER_TIME:
+                e['extra']['b:timeAggregateType'] = OVER_TIME[e['name']]
         if e['kind'] == 'leaf' and e['name'] in custom_marks.get(full, ()):
             e['extra']['b:hascustomdefault'] = 'true'
     for i, (n, t, x) in enumerate(entry['attributes']):
