@@ -143,7 +143,16 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # a stream's traffic cruises at 48 km/h (30 mph), as on an urban road; at the numbers' 1 km/h a
             # vehicle took 144 s over a 40 m stream, and the lane simulation, which holds a moving vehicle's
             # place in the stream it drives into, let a short stream pass only its storage per 144 s
-            'NormalCruiseSpeed': '48'}
+            'NormalCruiseSpeed': '48',
+            # a new OD path permits every flow type (normal, bus, tram, pedestrian) until the user unticks one: the
+            # allocation (AllocationPath.PermittedVehicleType), the OD screen's entry flow cells and its Paths tabs
+            # take only permitted paths, and nothing else sets the flag
+            'PermittedFlowType': 'true',
+            # an OD matrix's entry flows start empty: the OD screen shows its Buses and Trams tabs only for
+            # flows above 0 (frmODMatrixData.HasBusTraffic), and a path builds path segments only from 1 PCU/h
+            # (ConvertTrafficStreamsToPathSegments); at the numbers' 1 a pair nobody typed sent 1 PCU/h of every
+            # type, pedestrians too, down its paths
+            'NormalFlow': '0', 'BusFlow': '0', 'TramFlow': '0', 'PedestrianFlow': '0'}
 # Option groups that only say how results are shown (report and summary table): changing them
 # leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).
 NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults'}

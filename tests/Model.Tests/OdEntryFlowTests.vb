@@ -1,0 +1,51 @@
+Imports TRANSYT.DataFileNS
+Imports TRANSYTDataModel.TRANSYTData
+Imports RunMode = Animation2.ModelRunner.RunMode
+
+''' <summary>
+''' The program's starter network (File > New: the OD matrix calculates its paths between its two
+''' locations): flows typed into the OD matrix's entry flows reach its paths, the streams along
+''' them and a run.
+''' </summary>
+Public Class OdEntryFlowTests
+
+    ''' <summary>
+    ''' Types the flows into the entry flow cells between the two locations (the traffic type's tab,
+    ''' Buses and Trams), refreshes as the grid does after an edit, allocates them to the paths and
+    ''' streams as the refresh does before the demo fills random flows, and runs the file. Returns
+    ''' stream 1/1, on the path from location 2 to 1.
+    ''' </summary>
+    Private Shared Function TypeAndRun(file As DataFileTransyt, normal As Double, buses As Double, trams As Double) As TrafficStream
+        For Each element In file.TransytData.Network.ODMatrices.ODMatrixs.Single().FlowMatrix.Flowelements.Where(Function(e) e.FromLocation.Value <> e.ToLocation.Value)
+            element.FlowsAndResultss(1).NormalFlowss.Single().NormalFlow.Value = New ns179.FlowValue(normal, Cpdm.Units.Kind.Hours)
+            element.FlowsAndResultss(1).BusFlow.Value = New ns179.FlowValue(buses, Cpdm.Units.Kind.Hours)
+            element.FlowsAndResultss(1).TramFlow.Value = New ns179.FlowValue(trams, Cpdm.Units.Kind.Hours)
+        Next
+        file.RaiseRefresh(True, Nothing)
+        TransytFlowAllocation.FlowAllocationPathCalculation.CalculateODFlows(file, file.TransytData)
+        Transyt.CycleTiming.OdMatrixLinker.ProcessOdMatrices(file, 1)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+        Return file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+    End Function
+
+    <Fact>
+    Public Sub TypedEntryFlowsReachTheStreamsOfARun()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+
+        Assert.Equal(300, TypeAndRun(file, 300, 0, 0).Resultss(1).FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour, 3)
+        Assert.Equal(600, TypeAndRun(file, 600, 0, 0).Resultss(1).FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour, 3)
+    End Sub
+
+    <Fact>
+    Public Sub TypedBusAndTramFlowsReachTheStreamsBusAndTramResults()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+
+        Dim stream As TrafficStream = TypeAndRun(file, 300, 20, 10)
+        Assert.Equal(20, stream.GetBusResultAt(1).FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour, 3)
+        Assert.Equal(10, stream.GetTramResultAt(1).FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour, 3)
+        Assert.Equal(40, TypeAndRun(file, 300, 40, 10).GetBusResultAt(1).FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour, 3)
+    End Sub
+
+End Class
