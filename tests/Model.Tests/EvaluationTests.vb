@@ -210,4 +210,45 @@ Public Class RunAllSetsTests
         Assert.Equal(5.0, performance().Value)
     End Sub
 
+    <Fact>
+    Public Sub ACrossingGivenItsPhaseRunsInEachDemandSetWithItsSidesPedestrianResults()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
+        ' A crossing as the diagram's Crossing mode adds it, on phase A of controller 1 (Crossings > Signals).
+        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
+        Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
+        modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, crossing, False, True, False, True)
+        crossing.Signals.Phase.Value = "A"
+        ' Each side's degree of saturation and mean delay.
+        Dim results = Function() crossing.Sides.SelectMany(Function(side) {side.Resultss(1).PedestrianSummary.DegreeOfSaturation.Value, side.Resultss(1).PedestrianSummary.MeanDelayPerPCU.Value.second}).ToArray()
+        Dim kept As New Dictionary(Of String, Double())
+
+        ' Each set's pedestrians (200 an hour at each side in set 1, 600 in set 2) given after its refresh.
+        TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, RunMode.Background, New TwoJunctions.Worker(),
+            Function(working, mode, status)
+                Dim id As String = working.DemandSetManager.CurrentDataSet.ID.Value
+                For Each side In crossing.Sides
+                    side.EntryLink.GetFlow(1).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(If(id = "1", 200, 600), Cpdm.Units.Kind.Hours)
+                Next
+                Assert.True(working.Runner.ExecuteGuarded(True, mode, False, status, False))
+                kept(id) = results()
+                Return True
+            End Function)
+
+        Assert.Equal(2, kept.Count)
+        Assert.True(kept.Values.All(Function(values) values.All(Function(value) value > 0)))
+        Assert.True(kept("2")(0) > kept("1")(0))
+        ' Each set picked in the main window's demand set box shows its own results.
+        For Each selected As Integer In {1, 0}
+            mainWindow.ctlDemandSets.SelectedIndex = selected
+            Dim shown = results()
+            For index As Integer = 0 To shown.Length - 1
+                Assert.Equal(kept(file.DemandSetManager.CurrentDataSet.ID.Value)(index), shown(index), 3)
+            Next
+        Next
+    End Sub
+
 End Class

@@ -54,7 +54,13 @@ Partial Friend Class SignalModelBuilder
                 Dim upstreamLinks As New List(Of ILink)
                 Select Case node_source.SourceType.Value
                     Case TransytResults.SourceTypeProperty.SourceTypeKind.Link
-                        upstreamLinks.Add(transytdata.Network.FindLink(node_source.SourceLink.Value))
+                        If TypeOf link Is EntryLink Or TypeOf link Is ExitLink Then
+                            ' A crossing side's links are fed only by other sides' links (as the
+                            ' connection index matches them), which the network's links do not hold.
+                            upstreamLinks.AddRange(ilinks.Where(Function(upstream) (TypeOf upstream Is EntryLink Or TypeOf upstream Is ExitLink) AndAlso DirectCast(upstream, Core.IUniquelyIdentified).UniqueID.Value = node_source.SourceLink.Value))
+                        Else
+                            upstreamLinks.Add(transytdata.Network.FindLink(node_source.SourceLink.Value))
+                        End If
                     Case TransytResults.SourceTypeProperty.SourceTypeKind.TrafficStream
                         upstreamLinks.AddRange(FindStreamSourceLinks(transytdata, link, node_source.SourceTrafficStream.Value, ilinks))
                 End Select

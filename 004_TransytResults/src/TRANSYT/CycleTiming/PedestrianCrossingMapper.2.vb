@@ -13,6 +13,16 @@ Namespace Transyt.CycleTiming
         ''' </summary>
         Private Shared Sub SetupCrossing(ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt, ByVal ped_crossing As TRANSYTData.PedestrianCrossing, ByVal crossing_connector_dictionary As Dictionary(Of String, Dictionary(Of String, TRANSYTData.PedestrianCrossingConnector)))
             For Each side As TRANSYTData.Side In ped_crossing.Sides
+                ' Both links carry pedestrians. The entry link holds them at the kerb under the
+                ' crossing's signals; the exit link only receives them, as an exit arm does.
+                side.EntryLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                side.EntryLink.Signals.ControllerStream.Value = ped_crossing.Signals.ControllerStream.Value
+                side.EntryLink.Signals.Phase.Value = ped_crossing.Signals.Phase.Value
+                side.EntryLink.Signals.Phase2Enabled.Value = ped_crossing.Signals.Phase2Enabled.Value
+                side.EntryLink.Signals.Phase2.Value = ped_crossing.Signals.Phase2.Value
+                side.ExitLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian
+                side.ExitLink.IsSignalControlled.Value = False
+                side.ExitLink.HasRestrictedFlow.Value = False
 
                 For Each oldSource In New List(Of SourceItem3)(side.ExitLink.Sources.Sources)
                     If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link Then side.ExitLink.Sources.Sources.Remove(oldSource)

@@ -52,6 +52,10 @@ Partial Public Class ResultWriter
             For Each side As Side In crossing.Sides
                 WriteLinkResults(network, side.EntryLink, index)
                 WriteLinkResults(network, side.ExitLink, index)
+                ' The side's own results are its entry link's, where its pedestrians wait.
+                Dim sideApproach As Approach = model.FindLink(side.EntryLink)
+                If sideApproach Is Nothing Then Continue For
+                WriteIltsResults(sideApproach, side.Resultss(index), network(sideApproach).Results, network.Stoplines(sideApproach.Stopline).results)
             Next
         Next
 
