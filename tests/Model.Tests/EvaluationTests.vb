@@ -96,6 +96,32 @@ Public Class RefusedRunTests
         Assert.Contains(file.Validator.Errors, Function(issue) issue.Problem.Contains("less than 2 stages"))
     End Sub
 
+    <Fact>
+    Public Sub AFailedRunGivesItsErrorToTheProgramsErrorWindow()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
+        Dim crossing = modify.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, file.TransytData.Network.PedestrianCrossings, True, True)
+        crossing.Signals.Phase.Value = "A"
+        file.RaiseRefresh(True, Nothing)
+        ' After the refresh a side's link is held on a phase its controller lacks: the model cannot be built.
+        crossing.Sides.First().EntryLink.Signals.Phase.Value = "Z"
+        ' The program's error window, closed as it shows; its details.
+        Dim details As New List(Of String)
+        Using answer As New System.Windows.Forms.Timer() With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each window In System.Windows.Forms.Application.OpenForms.OfType(Of ns35.frmErrorLog)().ToList()
+                                            details.Add(window.lblInfo2.Text)
+                                            window.Close()
+                                        Next
+                                    End Sub
+            answer.Start()
+            ' The run command's run past the demo gate, in its progress window.
+            Assert.False(file.Runner.ExecuteGuarded(False, RunMode.Interactive, True, Nothing, False))
+        End Using
+
+        Assert.Equal("Details: TRANSYT Analysis Error" & vbNewLine & "The given key 'Z' was not present in the dictionary.", details.Single())
+    End Sub
+
 End Class
 
 Public Class RunAllSetsTests

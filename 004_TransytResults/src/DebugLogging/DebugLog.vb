@@ -8,6 +8,10 @@ Friend Class DebugLog
 	Private string_0 As String
 	Private streamWriter_0 As System.IO.StreamWriter
 	Private _sinks As New System.Collections.Generic.List(Of IStringProvider)()
+	' The application log of the thread that made this log: each thread's My.Application has a log
+	' of its own on the same file, and under Mono a second one cannot open the file while the first
+	' holds it (a run logs its error on its worker thread, the error log window on the main one).
+	Private ReadOnly applicationLog As Microsoft.VisualBasic.Logging.Log = My.Application.Log
 
 
 	Public Sub New(ByVal tempFolder As App.Utilities.TempDirectory, ByVal version As App.Utilities.AppVersion, ByVal description As String)
@@ -95,7 +99,7 @@ Friend Class DebugLog
 
 		If nonInteractiveBool = False Then
 			' Do this first as this can throw an Exception.
-			My.Application.Log.WriteEntry(logString)
+			Me.applicationLog.WriteEntry(logString)
 		End If
 
 		If nonInteractiveBool = False Or App.Common.AppState.DebugMode Then

@@ -153,8 +153,10 @@ Friend Class frmCalcProgress(Of T, U, V)
 
             Me.Close()
 
-            ' The dialog is closed first so it does not stay open while the error propagates.
-            Throw e.Error
+            ' The dialog is closed first so it does not stay open while the error is shown. The
+            ' error goes to the program's unhandled exception handler, as one thrown in the message
+            ' loop does (Mono drops an exception thrown here, in the worker's posted completion).
+            Application.OnThreadException(e.Error)
 
         Else
             ' Complete point.
