@@ -191,6 +191,49 @@ Public Class RunAllSetsTests
     End Sub
 
     <Fact>
+    Public Sub AnODEntryFlowMadeIndependentInADemandSetIsRunAndReopenedWithItsOwnValue()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
+        ' The entry flow (of the first traffic type) from the first path's origin to its destination.
+        Dim element = Function(data As DataFileTransyt) data.TransytData.Network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements.First(Function(e) e.FromLocation.Value = data.TransytData.Network.ODMatrices.ODMatrixs.First().Paths.Paths.First().FromLocation.Value AndAlso e.ToLocation.Value = data.TransytData.Network.ODMatrices.ODMatrixs.First().Paths.Paths.First().ToLocation.Value)
+        Dim entry = Function(data As DataFileTransyt) element(data).FlowsAndResultss(1).NormalFlowss.First().NormalFlow
+        ' 300 typed in set 1; in set 2, made independent, 500.
+        For Each selected As Integer In {0, 1}
+            mainWindow.ctlDemandSets.SelectedIndex = selected
+            If selected = 1 Then file.DemandSetManager.ActivateIndependence(entry(file))
+            entry(file).Value = New ns179.FlowValue(300 + 200 * selected, Cpdm.Units.Kind.Hours)
+        Next
+        ' Each set's run: the flow its allocation shares among the pair's paths.
+        Dim allocated As New Dictionary(Of String, Double)
+        TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, RunMode.Background, New TwoJunctions.Worker(),
+            Function(working, mode, status)
+                Dim ran As Boolean = working.Runner.ExecuteGuarded(True, mode, False, status, False)
+                Dim demand = TransytFlowAllocation.AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(working.TransytData, 1).ODMatrices.First().FlowMatrix.Single(Function(od) od.Origin.Id = element(working).FromLocation.Value AndAlso od.Destination.Id = element(working).ToLocation.Value)
+                allocated(working.DemandSetManager.CurrentDataSet.ID.Value) = DirectCast(demand, FlowAllocation2.IFlowAllocation).Flow(TRANSYTDataModel.Utilities.VehicleType.Kind0).pcu.hour
+                Return ran
+            End Function)
+        Assert.Equal({300.0, 500.0}, {allocated("1"), allocated("2")})
+        ' Saved as Save saves once past the demo gate, and reopened as File > Open opens it.
+        Dim path As String = ProgramServices.TempFileName()
+        file.PrepareSetsForSave()
+        file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
+        Try
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
+            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
+            For Each selected As Integer In {1, 0}
+                mainWindow.ctlDemandSets.SelectedIndex = selected
+                Assert.Equal(300 + 200 * selected, entry(opened).Value.hour)
+            Next
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ACrossingSidesResultsFollowTheDemandSetPicked()
         Dim file As DataFileTransyt = TwoJunctions.Load()
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)

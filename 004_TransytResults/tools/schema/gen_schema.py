@@ -317,6 +317,8 @@ for full, entry in complex_types.items():
         ds = [e for e in eligible if FLOWISH.search(e['name'])]
         if not ds:
             ds = eligible if not has['AnalysisSetDataGroup'] else eligible[:1]
+        # a matrix's entry flows are in the set whole: its FlowMatrix node (a composite set sums its Flowelements)
+        ds += [e for e in entry['elements'] if e['kind'] == 'node' and e['name'] == 'FlowMatrix']
     if has['AnalysisSetDataGroup']:
         mas = [e for e in eligible if e not in ds]
         if not mas and ds and len(ds) > 1:

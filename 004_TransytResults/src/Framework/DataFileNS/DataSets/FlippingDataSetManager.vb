@@ -79,7 +79,9 @@ Namespace Framework.DataFileNS.DataSets
             For Each group As ISimpleDataSource In GetDataItems()
                 For Each item As IHierarchyNode In GetSetItems(group)
                     Dim index As Integer = If(IsIndependent(group, item, dataSet.Index.Value), dataSet.Index.Value, GlobalIndex)
-                    If HasValue(group, index, item) Then LoadIntoItem(item, ParseXmlFragment(group.dataSimple(index)(item.Schema.Name)))
+                    ' An item already holding the value is left as it is: a node of the set (a matrix's
+                    ' FlowMatrix) loaded again is rebuilt, its elements replaced under the screens showing them.
+                    If HasValue(group, index, item) AndAlso group.dataSimple(index)(item.Schema.Name) <> ResultDataSetManager.GetItemXml(item) Then LoadIntoItem(item, ParseXmlFragment(group.dataSimple(index)(item.Schema.Name)))
                 Next
             Next
         End Sub
