@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
 
 ''' <summary>
-''' Printing the time-distance diagram and the flow graph, opened from the main window, through the program's
+''' Printing the time-distance diagram, the flow graph and the signals log, opened from the main window, through the program's
 ''' print path (behind the demo gate) to the CUPS printer PDF, which writes each job as a PDF into
 ''' the user's ~/PDF. The print dialogue is answered OK, a preview is closed once drawn.
 ''' </summary>
@@ -102,6 +102,30 @@ Public Class PrintTests
             Assert.InRange(ink.Min(Function(p) p.Y), 95, 135)
             Assert.InRange(ink.Max(Function(p) p.X), page.Width - 135, page.Width - 96)
             Assert.InRange(ink.Max(Function(p) p.Y), page.Height - 135, page.Height - 96)
+        End Using
+    End Sub
+
+    <Fact> Public Sub PrintedSignalsLogHasItsHeadingOnThePageAndItsPhasesBesideTheirBars()
+        RunNetwork.Load()
+        ' The starter network run by the lane simulation, each entry holding 500 PCU (no demo flow locks it up).
+        Dim file As New DataFileTransyt(True)
+        DirectCast(file.AnalysisSetManager.CurrentDataSet, TRANSYTDataModel.TRANSYTData.AnalysisSet).UseEntryLaneSimulation.Value = True
+        For Each entry In file.TransytData.Network.Arms.Arms.SelectMany(Function(a) a.TrafficStreams.TrafficStreams).Where(Function(s) s.IsSignalControlled.IsTrue)
+            entry.Modelling.MaxQueueStorage.Value = New MeasureModel.Occupancy(500)
+        Next
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False, New ProgressReporting.ProgressReporter(Nothing, 1), False))
+        ' Opened as Simulation > Signals log opens it.
+        Dim window = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(file, GetType(TRANSYT_GUI.Forms.frmSignalsCheck), True, True, True), TRANSYT_GUI.Forms.frmSignalsCheck)
+
+        Using page As Bitmap = PrintedPage(AddressOf window.Print)
+            ' The heading's black text ends with the file name and date at the right margin.
+            Dim black = Enumerable.Range(0, page.Width).Where(Function(x) Enumerable.Range(0, page.Height \ 4).Any(Function(y) page.GetPixel(x, y).GetBrightness() < 0.2))
+            Assert.InRange(black.Max(), page.Width - 135, page.Width - 96)
+            ' Each phase's white name, left of the bars, stands beside its row of bars (not on the grey page).
+            Dim named = Enumerable.Range(30, 70).Where(Function(y) Enumerable.Range(0, 28).Any(Function(x) page.GetPixel(x, y).R > 235)).ToList()
+            Assert.NotEmpty(named)
+            Assert.All(named, Sub(y) Assert.True(Enumerable.Range(30, 30).Any(Function(x) page.GetPixel(x, y).ToArgb() <> Color.LightGray.ToArgb()), "no bar beside the name at " & y))
         End Using
     End Sub
 

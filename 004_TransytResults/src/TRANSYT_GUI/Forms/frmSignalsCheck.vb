@@ -446,23 +446,26 @@ Partial Public Class frmSignalsCheck
     End Sub
 
     ''' <summary>
-    ''' This draws straight onto the printer Graphics instead of reusing the bitmap, so the flows
-    ''' are recalculated.
+    ''' This draws the page afresh instead of reusing the bitmap, so the flows are recalculated. The
+    ''' whole page, heading included, is drawn as a picture.
     ''' </summary>
     Public Sub OnPrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
-        e.Graphics.Clear(Color.LightGray)
+        PrintHelper.DrawAsPicture(e.Graphics, e.PageBounds, Sub(g, bounds)
+                                                                 g.Clear(Color.LightGray)
 
-        Dim controllerStream = (From cs In datafiletransyt.TransytData.Network.ControllerStreams.ControllerStreams
-                                Where cs.UniqueID.Value = txtController.Text
-                                Select cs).FirstOrDefault
-        If controllerStream IsNot Nothing Then
-            DrawControllerStream(controllerStream, e.Graphics)
-        End If
+                                                                 Dim controllerStream = (From cs In datafiletransyt.TransytData.Network.ControllerStreams.ControllerStreams
+                                                                                         Where cs.UniqueID.Value = txtController.Text
+                                                                                         Select cs).FirstOrDefault
+                                                                 If controllerStream IsNot Nothing Then
+                                                                     DrawControllerStream(controllerStream, g)
+                                                                 End If
 
-        If showFlows Then
-            DrawFlows(e.Graphics)
-        End If
-        PrintHelper.DrawLogo(e.Graphics, e.MarginBounds, DataFile, Translator.Translate("Signals log"), "")
+                                                                 If showFlows Then
+                                                                     DrawFlows(g)
+                                                                 End If
+                                                                 ' The heading stands at the top of the margin box.
+                                                                 PrintHelper.DrawLogo(g, New Rectangle(e.MarginBounds.Left, e.MarginBounds.Top + 40, e.MarginBounds.Width, e.MarginBounds.Height - 40), DataFile, Translator.Translate("Signals log"), "")
+                                                             End Sub)
     End Sub
 
     Private Sub txtController_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
