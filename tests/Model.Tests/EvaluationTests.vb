@@ -247,6 +247,8 @@ Public Class RunAllSetsTests
         file.PrepareSetsForSave()
         file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
         Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
+        ' The program holds at most 10 open files: the test's are closed as File > Close closes them.
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
         Try
             Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
             Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
@@ -254,6 +256,7 @@ Public Class RunAllSetsTests
                 mainWindow.ctlDemandSets.SelectedIndex = selected
                 Assert.Equal(300 + 200 * selected, entry(opened).Value.hour)
             Next
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
         Finally
             IO.File.Delete(path)
         End Try
@@ -318,6 +321,7 @@ Public Class RunAllSetsTests
                 Assert.Equal(kept(file.DemandSetManager.CurrentDataSet.ID.Value)(index), shown(index), 3)
             Next
         Next
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
     End Sub
 
 End Class
