@@ -380,6 +380,7 @@ Public Class DataScreenTests
         For Each path As ODMatrixPathsPath In matrix.Paths.Paths
             path.FlowsAndResultss(1).NormalCalculatedCost.Value = 0
         Next
+        Dim paths As List(Of ODMatrixPathsPath) = matrix.Paths.Paths.ToList()
         Dim messages As New List(Of String)
         Using answer As New Timer() With {.Interval = 200}
             AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(form) form.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(box)
@@ -392,6 +393,8 @@ Public Class DataScreenTests
         Assert.Empty(messages)
         Assert.Equal({"1>2", "2>1"}, matrix.Paths.Paths.Select(Function(path) path.FromLocation.Value & ">" & path.ToLocation.Value).OrderBy(Function(pair) pair))
         Assert.All(matrix.Paths.Paths, Sub(path) Assert.True(path.FlowsAndResultss(1).NormalCalculatedCost.Value > 0))
+        ' The paths the assignment holds, with their settings, are the matrix's paths after its refresh.
+        Assert.Equal(paths, matrix.Paths.Paths)
     End Sub
 
     <Fact>

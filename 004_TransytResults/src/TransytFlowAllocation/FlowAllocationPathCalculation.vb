@@ -14,13 +14,19 @@ Partial Friend Class FlowAllocationPathCalculation
     ''' the network's downstream connections, to an exit of another location. A route passes each
     ''' link, traffic stream or crossing side once; unless paths past exits are allowed it ends at
     ''' the first exit of the destination it reaches. With the number of paths limited, each origin
-    ''' and destination keeps the first routes found up to the limit.
+    ''' and destination keeps the first routes found up to the limit. A path already there for the
+    ''' same origin, destination and route is kept (the same object, with its settings), numbered
+    ''' in the order found as new paths are; paths whose route is gone are disposed.
     ''' </summary>
     Public Shared Sub CalculatePaths(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal transytData As TRANSYTDATA, ByVal matrix As ODMatrix)
         Dim items As Dictionary(Of String, IisConnectableObject) = ConnectableItems(transytData.Network)
         Dim limit As Integer = If(matrix.LimitPathsByNumber.Value, matrix.PathNumberLimit.Value, Integer.MaxValue)
 
-        matrix.Paths.Paths.Clear()
+        ' The paths are taken out without being disposed, so those whose route is found again go back.
+        Dim oldPaths As New List(Of ODMatrixPathsPath)(matrix.Paths.Paths)
+        For Each oldPath As ODMatrixPathsPath In oldPaths
+            DirectCast(matrix.Paths.Paths, UniqueIdCollection(Of ODMatrixPathsPath)).Remove(oldPath)
+        Next
         Dim pathNumber As Integer = 1
         For Each origin As ODMatrixLocationsLocation In matrix.Locations.Locations
             For Each destination As ODMatrixLocationsLocation In matrix.Locations.Locations
@@ -35,7 +41,8 @@ Partial Friend Class FlowAllocationPathCalculation
                 Next
 
                 For Each route As List(Of String) In routes
-                    Dim path As New ODMatrixPathsPath(matrix.Paths, True)
+                    Dim path As ODMatrixPathsPath = oldPaths.FirstOrDefault(Function(oldPath) oldPath.FromLocation.Value = origin.UniqueID.Value AndAlso oldPath.ToLocation.Value = destination.UniqueID.Value AndAlso oldPath.PathItems.ValueCsv.SequenceEqual(route))
+                    If path Is Nothing Then path = New ODMatrixPathsPath(matrix.Paths, True) Else oldPaths.Remove(path)
                     CType(path, IUniquelyIdentified).UniqueID.Value = pathNumber.ToString()
                     path.FromLocation.Value = origin.UniqueID.Value
                     path.ToLocation.Value = destination.UniqueID.Value
@@ -45,6 +52,9 @@ Partial Friend Class FlowAllocationPathCalculation
                     pathNumber += 1
                 Next
             Next
+        Next
+        For Each oldPath As ODMatrixPathsPath In oldPaths
+            oldPath.Dispose()
         Next
     End Sub
 
