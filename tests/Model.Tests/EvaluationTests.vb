@@ -126,6 +126,18 @@ End Class
 
 Public Class RunAllSetsTests
 
+    ''' <summary>
+    ''' The two junctions added as the main window's current file, with a second demand set.
+    ''' </summary>
+    Private Shared Function OpenWithTwoDemandSets() As DataFileTransyt
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        ProgramServices.MainWindow()
+        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
+        Return file
+    End Function
+
     <Fact>
     Public Sub RunningAllSetsKeepsTheStreamNetworkAndCollectionResultsOfEachDemandSet()
         Dim file As DataFileTransyt = TwoJunctions.Load()
@@ -218,11 +230,8 @@ Public Class RunAllSetsTests
 
     <Fact>
     Public Sub AnODEntryFlowMadeIndependentInADemandSetIsRunAndReopenedWithItsOwnValue()
-        Dim file As DataFileTransyt = TwoJunctions.Load()
-        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim file As DataFileTransyt = OpenWithTwoDemandSets()
         Dim mainWindow = ProgramServices.MainWindow()
-        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
-        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
         ' The entry flow (of the first traffic type) from the first path's origin to its destination.
         Dim element = Function(data As DataFileTransyt) data.TransytData.Network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements.First(Function(e) e.FromLocation.Value = data.TransytData.Network.ODMatrices.ODMatrixs.First().Paths.Paths.First().FromLocation.Value AndAlso e.ToLocation.Value = data.TransytData.Network.ODMatrices.ODMatrixs.First().Paths.Paths.First().ToLocation.Value)
         Dim entry = Function(data As DataFileTransyt) element(data).FlowsAndResultss(1).NormalFlowss.First().NormalFlow
@@ -264,11 +273,8 @@ Public Class RunAllSetsTests
 
     <Fact>
     Public Sub ACrossingSidesResultsFollowTheDemandSetPicked()
-        Dim file As DataFileTransyt = TwoJunctions.Load()
-        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim file As DataFileTransyt = OpenWithTwoDemandSets()
         Dim mainWindow = ProgramServices.MainWindow()
-        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
-        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
         Dim crossing = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, file.TransytData.Network.PedestrianCrossings, True, True)
         Dim performance = Function() crossing.Sides.First().Resultss(1).PedestrianSummary.PerformanceIndex
 
@@ -284,11 +290,8 @@ Public Class RunAllSetsTests
 
     <Fact>
     Public Sub ACrossingGivenItsPhaseRunsInEachDemandSetWithItsSidesPedestrianResults()
-        Dim file As DataFileTransyt = TwoJunctions.Load()
-        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim file As DataFileTransyt = OpenWithTwoDemandSets()
         Dim mainWindow = ProgramServices.MainWindow()
-        Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
-        Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
         ' A crossing as the diagram's Crossing mode adds it, on phase A of controller 1 (Crossings > Signals).
         Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
         Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
