@@ -138,6 +138,17 @@ Public Class RunAllSetsTests
         Return file
     End Function
 
+    ''' <summary>
+    ''' The file written to a new temporary path as Save writes it once past the demo gate.
+    ''' </summary>
+    Private Shared Function SaveAsSaveSaves(ByVal file As DataFileTransyt) As String
+        Dim path As String = ProgramServices.TempFileName()
+        file.PrepareSetsForSave()
+        file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
+        Return path
+    End Function
+
     <Fact>
     Public Sub RunningAllSetsKeepsTheStreamNetworkAndCollectionResultsOfEachDemandSet()
         Dim file As DataFileTransyt = TwoJunctions.Load()
@@ -200,11 +211,7 @@ Public Class RunAllSetsTests
                 kept(working.DemandSetManager.CurrentDataSet.ID.Value) = working.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value
                 Return ran
             End Function)
-        ' Saved as Save saves once past the demo gate.
-        Dim path As String = ProgramServices.TempFileName()
-        file.PrepareSetsForSave()
-        file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
-        Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
+        Dim path As String = SaveAsSaveSaves(file)
         Try
             ' The file fixer run on opening finds nothing to change in it.
             Dim document As New Xml.XmlDocument()
@@ -251,11 +258,8 @@ Public Class RunAllSetsTests
                 Return ran
             End Function)
         Assert.Equal({300.0, 500.0}, {allocated("1"), allocated("2")})
-        ' Saved as Save saves once past the demo gate, and reopened as File > Open opens it.
-        Dim path As String = ProgramServices.TempFileName()
-        file.PrepareSetsForSave()
-        file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
-        Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
+        Dim path As String = SaveAsSaveSaves(file)
+        ' Reopened as File > Open opens it.
         ' The program holds at most 10 open files: the test's are closed as File > Close closes them.
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
         Try
