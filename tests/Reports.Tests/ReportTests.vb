@@ -25,11 +25,23 @@ Public Class ReportTests
         reporting.ReportSections.ReportInput.LTSBasicData.Value = True
         reporting.ReportSections.ReportOutput.LTSResultSummary.Value = True
         reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
-        reporting.ReportSections.ReportNetCon.ReportNetConDiagram.Value = False
-        reporting.ReportSections.ReportNetCon.ReportNetConViews.Value = False
-        reporting.ReportSections.ReportSignals.ReportSignalsDiagrams.PhaseTimingsDiagram.Value = False
-        reporting.ReportSections.ReportSignals.ReportSignalsDiagrams.StageSequenceDiagram.Value = False
 
+        Dim html As String = WriteReport(file)
+
+        Assert.Contains("Traffic Streams", html)
+        Assert.Contains("Results", html)
+        Dim cycleTime As Integer = file.TransytData.Network.NetworkResultss(1).CycleTimeUsed.Value
+        Assert.True(cycleTime > 0)
+        Assert.Contains(">" & cycleTime & "<", html)
+    End Sub
+
+    ''' <summary>The report of the file's current sets, as the report window writes it, without its diagrams.</summary>
+    Private Shared Function WriteReport(file As DataFileTransyt) As String
+        Dim reporting = file.TransytData.Options.Reporting.ReportSections
+        reporting.ReportNetCon.ReportNetConDiagram.Value = False
+        reporting.ReportNetCon.ReportNetConViews.Value = False
+        reporting.ReportSignals.ReportSignalsDiagrams.PhaseTimingsDiagram.Value = False
+        reporting.ReportSignals.ReportSignalsDiagrams.StageSequenceDiagram.Value = False
         Dim report As New OpenReport()
         report.ProcessDataFile(file)
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportTests" & Guid.NewGuid().ToString("N"))
@@ -37,15 +49,9 @@ Public Class ReportTests
         Dim context As New ReportContext(report.CreateWriter().CloneEmpty(), New TimeSegmentOptions(True, True), New ReportFileTracker(folder, IO.Path.Combine(folder, "test_")), False)
         Dim group As New ComparisonGroup(New ComparisonFile(file, Drawing.Color.Black, file.AnalysisSetManager.CurrentDataSet, file.DemandSetManager.CurrentDataSet), New List(Of ComparisonFile))
         Using runSet As RunSetBuilder = RunSetBuilder.BuildRunSets(group, False, True)
-            Dim html As String = report.Write(runSet, context)
-
-            Assert.Contains("Traffic Streams", html)
-            Assert.Contains("Results", html)
-            Dim cycleTime As Integer = file.TransytData.Network.NetworkResultss(1).CycleTimeUsed.Value
-            Assert.True(cycleTime > 0)
-            Assert.Contains(">" & cycleTime & "<", html)
+            Return report.Write(runSet, context)
         End Using
-    End Sub
+    End Function
 
     <Fact> Public Sub ReportViewerSavesTheGeneratedReportAsPdf()
         Dim file As DataFileTransyt = RunNetwork.Load()
@@ -81,6 +87,60 @@ Public Class ReportTests
 
         For Each stream In streams
             Assert.Same(stream, xpath.SelectNode(file.Data, xpath.GetXPath(stream)))
+        Next
+    End Sub
+
+    ''' <summary>The rows of each report table whose title starts so, in order: each row as its cells' texts joined by |.</summary>
+    Private Shared Function Tables(html As String, title As String) As List(Of List(Of String))
+        Dim cells = Function(row As String) String.Join("|", From cell As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(row, "<td[^>]*>(.*?)</td>")
+                                                            Select Text.RegularExpressions.Regex.Replace(cell.Groups(1).Value, "<[^>]*>", "").Trim(ChrW(160), " "c))
+        Return (From table As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(html, ">" & Text.RegularExpressions.Regex.Escape(title) & "[^<]*</p><table.*?</table>")
+                Select (From row As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(table.Value, "<tr>.*?</tr>") Select cells(row.Value)).ToList()).ToList()
+    End Function
+
+    ''' <summary>
+    ''' The OD matrix's input flows table (File > New: two locations) shows in each cell the flow typed
+    ''' from that origin to that destination (PCU/h, in the report's PCU/min).
+    ''' </summary>
+    <Fact> Public Sub ReportInputFlowsTableShowsTheFlowTypedForEachOdPair()
+        RunNetwork.Load()
+        Dim file As New DataFileTransyt(True)
+        For Each element In file.TransytData.Network.ODMatrices.ODMatrixs.Single().FlowMatrix.Flowelements.Where(Function(e) e.FromLocation.Value <> e.ToLocation.Value)
+            element.FlowsAndResultss(1).NormalFlowss.Single().NormalFlow.Value = New ns179.FlowValue(If(element.FromLocation.Value = "1", 120, 360), Cpdm.Units.Kind.Hours)
+        Next
+        file.RaiseRefresh(True, Nothing)
+        file.TransytData.Options.Reporting.ReportSections.ReportInput.LocalMatrices.Value = True
+        file.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
+
+        Dim table = Tables(WriteReport(file), "Matrix 1 Input Flows").Single()
+
+        Assert.Equal({"1|0.00|2.00", "2|6.00|0.00"}, table.Skip(2))
+    End Sub
+
+    ''' <summary>
+    ''' After a run of two time segments the input report's Flows table of each segment, the summary
+    ''' first, shows each traffic stream's flows of that segment.
+    ''' </summary>
+    <Fact> Public Sub ReportFlowsTableOfEachTimeSegmentShowsTheStreamsFlowsOfThatSegment()
+        RunNetwork.Load()
+        Dim file As New DataFileTransyt(True)
+        file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2
+        file.RaiseRefresh(True, Nothing)
+        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        file.TransytData.Options.Reporting.ReportSections.ReportInput.LTSFlowData.Value = True
+        file.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
+        file.TransytData.Options.Reporting.ReportStyles.ShowTimeSegments.Value = True
+        file.TransytData.Options.Reporting.ReportStyles.ShowSummaryTimeSegments.Value = True
+
+        Dim flowTables = Tables(WriteReport(file), "Flows")
+
+        Assert.Equal(3, flowTables.Count)
+        For segment As Integer = 0 To 2
+            For Each arm In file.TransytData.Network.Arms.Arms
+                Dim stream = arm.TrafficStreams.TrafficStreams.Single()
+                Dim row = flowTables(segment).Single(Function(r) r.StartsWith(DirectCast(arm, Core.IUniquelyIdentified).UniqueID.Value & "|" & stream.UniqueID.Value & "|"))
+                Assert.Equal(stream.Flowss(segment).TotalFlowPCU.Value.minute.ToString("0.00"), row.Split("|"c)(3))
+            Next
         Next
     End Sub
 

@@ -84,6 +84,14 @@ Public Class FlowSummary
         HookChildren()
     End Sub
     ''' <summary>
+    ''' A row of the report's Flows table for one time segment: its cells are found by its path, which
+    ''' names the stream and this segment.
+    ''' </summary>
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStream, ByVal timeSegment As Integer)
+        Me.New(parentIn, True)
+        _AttTimesegment.Value = timeSegment
+    End Sub
+    ''' <summary>
     ''' Cloning constructor: the same structure and schemas as itemToClone, no values. Merge copies
     ''' the values in afterwards through AddChild.
     ''' </summary>

@@ -158,6 +158,11 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
 NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
+# List items with no ID, keyed by a pair of fields (a matrix's flow element by its origin and destination,
+# as the flow recalculator's key getters and the report's flow tables take them): b:compositeid puts both in
+# the item's path (XPathResolver), else every element's path leads to the first.
+COMPOSITE_IDS = {'TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement': {'FromLocation', 'ToLocation'},
+                 'TransytResults.FlowElement': {'FromLocation', 'ToLocation'}}
 # Result lists (b:result, inherited by their items) and how the totals (ResultsCalculator through
 # Totaliser) combine their plain number items over streams and links and over time segments.
 RESULT_LISTS = {'Results', 'NetworkResults', 'NormalResults', 'BusResults', 'TramResults'}
@@ -366,6 +371,8 @@ for full, entry in complex_types.items():
                 e['extra']['default'] = DEFAULTS[e['name']]
         if e['kind'] == 'leaf' and e['name'] in MAXIMA:
             e['extra']['b:max'] = MAXIMA[e['name']]
+        if e['kind'] == 'leaf' and e['name'] in COMPOSITE_IDS.get(full, ()):
+            e['extra']['b:compositeid'] = 'true'
         if e['kind'] == 'node' and e['name'] in NOT_AFFECTING_RESULTS:
             e['extra']['b:affectsResults'] = 'false'
         if e['kind'] == 'list' and e['name'] in RESULT_LISTS:
