@@ -508,4 +508,33 @@ Public Class DataScreenTests
         Assert.Equal(rows(0).Skip(1).Take(locations), rows.Skip(1).Take(locations).Select(Function(row) row(0)))
     End Sub
 
+    <Fact>
+    Public Sub OdEntryFlowsShowEachOriginsAndDestinationsTotalInEachTab()
+        ' Bus and tram flows, so that their tabs show.
+        For Each element As ODMatrixFlowMatrixFlowelement In _network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements
+            For Each flows In element.FlowsAndResultss
+                flows.BusFlow.Value = New ns179.FlowValue(60, Cpdm.Units.Kind.Hours)
+                flows.TramFlow.Value = New ns179.FlowValue(120, Cpdm.Units.Kind.Hours)
+            Next
+        Next
+        Dim grid As App.MatrixView.Matrix_Control = OdEntryFlows()
+        Dim screen = CType(grid.FindForm(), TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)
+        ' The normal traffic type's tab comes first.
+        For Each tab As TabPage In {screen.tabControlFlows.TabPages(0), screen.tabFlowsBuses, screen.tabFlowsTrams}
+            screen.tabControlFlows.SelectedTab = tab
+            Assert.Same(tab, screen.tabControlFlows.SelectedTab)
+            ' A typed flow (in the screen's units) rebuilds the grid.
+            grid.PasteFromText("7", True, 2, 1)
+            Dim rows As List(Of String()) = grid.Copy.Split({vbCrLf}, StringSplitOptions.None).Select(Function(row) row.Split(CChar(vbTab))).ToList()
+            Dim locations As Integer = rows.Count - 2
+            Dim flow = Function(origin As Integer, destination As Integer) CDbl(rows(origin)(destination))
+            For place As Integer = 1 To locations
+                Assert.Equal(Enumerable.Range(1, locations).Sum(Function(destination) flow(place, destination)), CDbl(rows(place)(locations + 1)), 1)
+                Assert.Equal(Enumerable.Range(1, locations).Sum(Function(origin) flow(origin, place)), CDbl(rows(locations + 1)(place)), 1)
+            Next
+            Assert.Equal(7, flow(1, 2))
+            Assert.Equal(Enumerable.Range(1, locations).Sum(Function(place) CDbl(rows(place)(locations + 1))), CDbl(rows(locations + 1)(locations + 1)), 1)
+        Next
+    End Sub
+
 End Class

@@ -168,10 +168,11 @@ Namespace Totalling
             End Sub
 
             ''' <summary>
-            ''' A schema that is not a result gives 0 with an empty display, whatever the mode.
+            ''' A schema that is not a result gives 0 with an empty display, unless it gives an aggregate
+            ''' type for the mode (an OD matrix's entry flows are summed).
             ''' </summary>
             Public Shared Function Total(dataFile As DataFile, schema As SchemaElement, mode As TotallingMode, nodes As ICollection(Of IXmlTextSerializable)) As Totaliser.DecimalResult
-                If Not schema.Result Then
+                If Not schema.Result AndAlso If(mode = Totaliser.TotallingMode.Time, schema.TotallingTimeAggregateType, schema.TotallingSpaceAggregateType) = Totaliser.AggregateType.NotApplicable Then
                     Return New Totaliser.DecimalResult(0.0, "")
                 End If
 
