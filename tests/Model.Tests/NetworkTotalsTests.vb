@@ -23,6 +23,24 @@ Public Class NetworkTotalsTests
     End Sub
 
     <Fact>
+    Public Sub AStreamShowsItsMeanDelayInSecondsAndNoPedestrianGapAcceptingPenaltyWithoutACrossing()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        TwoJunctions.SetDemand(file, 600, 1800)
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+
+        For Each stream In file.TransytData.Network.Arms.Arms.SelectMany(Function(a) a.TrafficStreams.TrafficStreams)
+            ' As the Traffic Streams screen's Results tab shows it.
+            Dim delay = stream.Resultss(1).VehicleSummary.MeanDelayPerPCU
+            Dim shown As String() = ItemEditors.DataItemEditorFactory.Create(file, delay).DisplayValueWithUnits.Split(" "c)
+            Assert.Equal("s", shown(1))
+            Assert.True(delay.Value.second > 0)
+            Assert.Equal(delay.Value.second, CDbl(shown(0)), 2)
+            Assert.All(stream.Resultss, Sub(results) Assert.Equal(0, results.Advanced.PedGapAcceptingPenalty.Value))
+        Next
+        Assert.Equal(0, file.TransytData.Network.NetworkResultss(1).Advanced.PedGapAcceptingPenalty.Value)
+    End Sub
+
+    <Fact>
     Public Sub TheSummaryOverTwoTimeSegmentsAveragesCapacityTakesTheWorstReserveAndQueueAndWeighsFuelEconomyByFlow()
         Dim file As DataFileTransyt = TwoJunctions.Load()
         file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2

@@ -44,7 +44,8 @@ DT_BY_CLASS = {
     'DataTypes.FlowPcuNode': 'dt:flow_pcu',
     'DataTypes.PcuFlowItem': 'dt:flow_pcu',
     'DataTypes.FlowNode': 'dt:flow_veh',
-    'DataTypes.VehicleFlowItem': 'dt:flow_veh',
+    # a mean delay per vehicle in seconds (AverageDelayPerVeh), shown in the average delay units
+    'DataTypes.VehicleFlowItem': 'dt:averagedelay_veh',
 }
 SIMPLE_BY_CLASS = {
     'DataTypes.DoubleField': 'xs:decimal',
@@ -152,7 +153,10 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # flows above 0 (frmODMatrixData.HasBusTraffic), and a path builds path segments only from 1 PCU/h
             # (ConvertTrafficStreamsToPathSegments); at the numbers' 1 a pair nobody typed sent 1 PCU/h of every
             # type, pedestrians too, down its paths
-            'NormalFlow': '0', 'BusFlow': '0', 'TramFlow': '0', 'PedestrianFlow': '0'}
+            'NormalFlow': '0', 'BusFlow': '0', 'TramFlow': '0', 'PedestrianFlow': '0',
+            # only a link's walk-on-red crossing has a pedestrian gap-accepting penalty (ResultWriter writes the
+            # links'); a stream's and the totals over streams start at none, not at the numbers' 1
+            'PedGapAcceptingPenalty': '0'}
 # Option groups that only say how results are shown (report and summary table): changing them
 # leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).
 NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults'}
@@ -226,7 +230,7 @@ def note_custom(cls_full, lookup, name):
 
 # ---------------------------------------------------------------- walk the classes from the root
 type_names = {}
-used_type_names = set(['distance', 'speed', 'flow_pcu', 'flow_veh', 'csv', 'vector3d', 'point3d', 'netcon_colour', 'colour_rgba'])
+used_type_names = set(['distance', 'speed', 'flow_pcu', 'flow_veh', 'averagedelay_veh', 'csv', 'vector3d', 'point3d', 'netcon_colour', 'colour_rgba'])
 complex_types = collections.OrderedDict()   # class full -> dict(elements=[...], attributes=[...])
 
 
@@ -417,7 +421,7 @@ for full, entry in complex_types.items():
         w('    <xs:attribute name="%s" type="%s"%s/>' % (n, t, attrs_text(x)))
     w('  </xs:complexType>')
 
-for name, base in [('distance', 'xs:decimal'), ('speed', 'xs:decimal'), ('flow_pcu', 'xs:decimal'), ('flow_veh', 'xs:decimal'), ('csv', 'xs:string')]:
+for name, base in [('distance', 'xs:decimal'), ('speed', 'xs:decimal'), ('flow_pcu', 'xs:decimal'), ('flow_veh', 'xs:decimal'), ('averagedelay_veh', 'xs:decimal'), ('csv', 'xs:string')]:
     w('  <xs:simpleType name="%s"><xs:restriction base="%s"/></xs:simpleType>' % (name, base))
 for name, vals in enumerations.items():
     w('  <xs:simpleType name="%s">' % name)
