@@ -292,8 +292,16 @@ Public Class RunAllSetsTests
         Assert.Equal(5.0, performance().Value)
     End Sub
 
-    <Fact>
-    Public Sub ACrossingGivenItsPhaseRunsInEachDemandSetWithItsSidesPedestrianResults()
+    ''' <summary>
+    ''' Each set's pedestrians, 200 an hour at each side of the crossing in set 1 and 600 in set 2, given either on the
+    ''' sides' entry links after each set's refresh, or through the OD matrix as the program offers it: its two locations
+    ''' on the crossing's two ends (OD Flows > Locations, as the diagram's Connect stores them) and the pedestrians between
+    ''' them typed on OD Flows > Pedestrians in each set (made independent in set 2).
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub ACrossingGivenItsPhaseRunsInEachDemandSetWithItsSidesPedestrianResults(throughTheOdMatrix As Boolean)
         Dim file As DataFileTransyt = OpenWithTwoDemandSets()
         Dim mainWindow = ProgramServices.MainWindow()
         ' A crossing as the diagram's Crossing mode adds it, on phase A of controller 1 (Crossings > Signals).
@@ -301,17 +309,35 @@ Public Class RunAllSetsTests
         Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
         modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, crossing, False, True, False, True)
         crossing.Signals.Phase.Value = "A"
+        Dim pedestrians = Function(id As String) New FrameworkModelUnits.Flow.UnitFlowPCU(If(id = "1", 200, 600), Cpdm.Units.Kind.Hours)
+        If throughTheOdMatrix Then
+            Dim matrix = file.TransytData.Network.ODMatrices.ODMatrixs.Single()
+            For Each location In matrix.Locations.Locations
+                location.Entries.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "E"}
+                location.Exits.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "X"}
+            Next
+            file.RaiseRefresh(True, Nothing)
+            For Each selected As Integer In {0, 1}
+                mainWindow.ctlDemandSets.SelectedIndex = selected
+                For Each element In matrix.FlowMatrix.Flowelements.Where(Function(e) e.FromLocation.Value <> e.ToLocation.Value)
+                    If selected = 1 Then file.DemandSetManager.ActivateIndependence(element.FlowsAndResultss(1).PedestrianFlow)
+                    element.FlowsAndResultss(1).PedestrianFlow.Value = pedestrians(file.DemandSetManager.CurrentDataSet.ID.Value)
+                Next
+                file.RaiseRefresh(True, Nothing)
+            Next
+        End If
         ' Each side's degree of saturation and mean delay.
         Dim results = Function() crossing.Sides.SelectMany(Function(side) {side.Resultss(1).PedestrianSummary.DegreeOfSaturation.Value, side.Resultss(1).PedestrianSummary.MeanDelayPerPCU.Value.second}).ToArray()
         Dim kept As New Dictionary(Of String, Double())
 
-        ' Each set's pedestrians (200 an hour at each side in set 1, 600 in set 2) given after its refresh.
         TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, RunMode.Background, New TwoJunctions.Worker(),
             Function(working, mode, status)
                 Dim id As String = working.DemandSetManager.CurrentDataSet.ID.Value
-                For Each side In crossing.Sides
-                    side.EntryLink.GetFlow(1).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(If(id = "1", 200, 600), Cpdm.Units.Kind.Hours)
-                Next
+                If Not throughTheOdMatrix Then
+                    For Each side In crossing.Sides
+                        side.EntryLink.GetFlow(1).TotalFlowPCU.Value = pedestrians(id)
+                    Next
+                End If
                 Assert.True(working.Runner.ExecuteGuarded(True, mode, False, status, False))
                 kept(id) = results()
                 Return True
@@ -320,6 +346,9 @@ Public Class RunAllSetsTests
         Assert.Equal(2, kept.Count)
         Assert.True(kept.Values.All(Function(values) values.All(Function(value) value > 0)))
         Assert.True(kept("2")(0) > kept("1")(0))
+        ' The set run last, still current, keeps its results up to date (as the status bar reads them) past the next refresh.
+        file.RaiseRefresh(True, Nothing)
+        Assert.True(file.ResultsUptoDate)
         ' Each set picked in the main window's demand set box shows its own results.
         For Each selected As Integer In {1, 0}
             mainWindow.ctlDemandSets.SelectedIndex = selected

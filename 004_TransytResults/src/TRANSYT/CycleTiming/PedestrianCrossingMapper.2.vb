@@ -8,8 +8,10 @@ Namespace Transyt.CycleTiming
         ''' Joins the sides of one crossing. A side is one kerb: its exit link takes the pedestrians
         ''' who entered at the crossing's other sides, at the crossing's cruise time and speed; its
         ''' entry link takes the pedestrians leaving every side that a connector joins to it (the
-        ''' "crossing:side" keys of the lookup), at that connector's cruise time and speed. Link
-        ''' sources set before are replaced.
+        ''' "crossing:side" keys of the lookup), at that connector's cruise time and speed. A link
+        ''' source already taking the same link is kept (the connection index built before this step
+        ''' holds it, and an unchanged crossing leaves the results up to date); other link sources
+        ''' are removed.
         ''' </summary>
         Private Shared Sub SetupCrossing(ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt, ByVal ped_crossing As TRANSYTData.PedestrianCrossing, ByVal crossing_connector_dictionary As Dictionary(Of String, Dictionary(Of String, TRANSYTData.PedestrianCrossingConnector)))
             For Each side As TRANSYTData.Side In ped_crossing.Sides
@@ -24,36 +26,50 @@ Namespace Transyt.CycleTiming
                 side.ExitLink.IsSignalControlled.Value = False
                 side.ExitLink.HasRestrictedFlow.Value = False
 
-                For Each oldSource In New List(Of SourceItem3)(side.ExitLink.Sources.Sources)
-                    If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link Then side.ExitLink.Sources.Sources.Remove(oldSource)
-                Next
+                Dim exitSources As New List(Of SourceItem3)
                 For Each otherSide As TRANSYTData.Side In ped_crossing.Sides
                     If otherSide Is side Then Continue For
-                    Dim exitSource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem3)(data_file, side.ExitLink.Sources, True, False)
+                    Dim exitSource = FindLinkSource(side.ExitLink.Sources.Sources, otherSide.EntryLink.UniqueID.Value)
+                    If exitSource Is Nothing Then exitSource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem3)(data_file, side.ExitLink.Sources, True, False)
+                    exitSources.Add(exitSource)
                     exitSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
                     exitSource.SourceLink.Value = otherSide.EntryLink.UniqueID.Value
                     exitSource.SourceTrafficStream.Value = ""
                     exitSource.CruiseTime.Value = ped_crossing.CruiseTime.Value
                     exitSource.CruiseSpeed.Value = ped_crossing.CruiseSpeed.Value
                 Next
-
-                For Each oldSource In New List(Of SourceItem2)(side.EntryLink.Sources.Sources)
-                    If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link Then side.EntryLink.Sources.Sources.Remove(oldSource)
+                For Each oldSource In New List(Of SourceItem3)(side.ExitLink.Sources.Sources)
+                    If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso Not exitSources.Contains(oldSource) Then side.ExitLink.Sources.Sources.Remove(oldSource)
                 Next
+
+                Dim entrySources As New List(Of SourceItem2)
                 Dim sideKey As String = side.DisplayID.ToString()
-                If Not crossing_connector_dictionary.ContainsKey(sideKey) Then Continue For
-                For Each joined As KeyValuePair(Of String, TRANSYTData.PedestrianCrossingConnector) In crossing_connector_dictionary(sideKey)
-                    Dim joinedSide As TRANSYTData.Side = FindSide(data_file, joined.Key)
-                    If joinedSide Is Nothing Then Continue For
-                    Dim entrySource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem2)(data_file, side.EntryLink.Sources, True, False)
-                    entrySource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
-                    entrySource.SourceLink.Value = joinedSide.ExitLink.UniqueID.Value
-                    entrySource.SourceTrafficStream.Value = ""
-                    entrySource.CruiseTime.Value = joined.Value.CruiseTime.Value
-                    entrySource.CruiseSpeed.Value = joined.Value.CruiseSpeed.Value
+                If crossing_connector_dictionary.ContainsKey(sideKey) Then
+                    For Each joined As KeyValuePair(Of String, TRANSYTData.PedestrianCrossingConnector) In crossing_connector_dictionary(sideKey)
+                        Dim joinedSide As TRANSYTData.Side = FindSide(data_file, joined.Key)
+                        If joinedSide Is Nothing Then Continue For
+                        Dim entrySource = FindLinkSource(side.EntryLink.Sources.Sources, joinedSide.ExitLink.UniqueID.Value)
+                        If entrySource Is Nothing Then entrySource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem2)(data_file, side.EntryLink.Sources, True, False)
+                        entrySources.Add(entrySource)
+                        entrySource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
+                        entrySource.SourceLink.Value = joinedSide.ExitLink.UniqueID.Value
+                        entrySource.SourceTrafficStream.Value = ""
+                        entrySource.CruiseTime.Value = joined.Value.CruiseTime.Value
+                        entrySource.CruiseSpeed.Value = joined.Value.CruiseSpeed.Value
+                    Next
+                End If
+                For Each oldSource In New List(Of SourceItem2)(side.EntryLink.Sources.Sources)
+                    If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso Not entrySources.Contains(oldSource) Then side.EntryLink.Sources.Sources.Remove(oldSource)
                 Next
             Next
         End Sub
+
+        ''' <summary>
+        ''' The link source among those given that takes the link whose ID is given, or Nothing.
+        ''' </summary>
+        Private Shared Function FindLinkSource(Of TSource As TRANSYTData.ILinkSource)(ByVal sources As IEnumerable(Of TSource), ByVal linkId As String) As TSource
+            Return sources.FirstOrDefault(Function(source) source.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso source.SourceLink.Value = linkId)
+        End Function
 
         ''' <summary>
         ''' The crossing side whose "crossing:side" ID is given, or Nothing.
