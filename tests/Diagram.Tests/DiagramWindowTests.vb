@@ -135,6 +135,50 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub OdLocationsAreDrawnWhereTheyStandAndConnectToACrossing()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim surface As System.Windows.Forms.Control = diagram.OpenGlControl.Controls.OfType(Of Panel)().First()
+        Dim camera = diagram.NetconData.Camera
+        ' The location right-clicked at the middle of the diagram, the camera over the given point.
+        Dim locationAt = Function(x As Double, y As Double)
+                             camera.Position = New Framework.GenericClasses.Geometry.Vector3D(x, y, camera.Position.z)
+                             diagram.OpenGlControl.Render()
+                             diagram.ctxODLocation.Tag = Nothing
+                             RightClickDiagram(surface.Width \ 2, surface.Height \ 2)
+                             Return TryCast(diagram.ctxODLocation.Tag, TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectLocalLocation)?.Location.ID
+                         End Function
+        Dim locations = _window.File.TransytData.Network.ODMatrices.ODMatrixs.Single().Locations.Locations
+        Dim starter = locations.First()
+
+        Assert.Equal(starter.UniqueID.Value, locationAt(starter.Netcon.Position.Value.x, starter.Netcon.Position.Value.y))
+
+        ' One added with Add a new... OD > New Local Location, away from the other tests' items.
+        camera.Position = New Framework.GenericClasses.Geometry.Vector3D(-7000, 7000, camera.Position.z)
+        diagram.OpenGlControl.Render()
+        Press(diagram.cmdAddODLocation)
+        ClickDiagram(surface.Width \ 2, surface.Height \ 2, MouseButtons.Left)
+        ClickDiagram(surface.Width \ 2, surface.Height \ 2, MouseButtons.Right)
+        Application.DoEvents()
+
+        Assert.Equal(locations.Last().UniqueID.Value, locationAt(-7000, 7000))
+        ' Connected (Manipulate > Connect: the location, then a crossing drawn above it), it takes the crossing's
+        ' nearer end as an entry and an exit.
+        DrawWithMode(diagram.cmdAddPedLink, 60)
+        diagram.OpenGlControl.Render()
+        Press(diagram.cmdConnectItems)
+        ClickDiagram(surface.Width \ 2, surface.Height \ 2, MouseButtons.Left)
+        For row As Integer = 60 To 90
+            If locations.Last().Entries.ValueCsv.Any() Then Exit For
+            ClickDiagram(300, row, MouseButtons.Left)
+        Next
+        ClickDiagram(300, 90, MouseButtons.Right)
+        Dim crossing As String = _window.File.TransytData.Network.PedestrianCrossings.PedestrianCrossings.Last().UniqueID.Value
+
+        Assert.Equal({crossing & ":2E"}, locations.Last().Entries.ValueCsv)
+        Assert.Equal({crossing & ":2X"}, locations.Last().Exits.ValueCsv)
+    End Sub
+
+    <Fact>
     Public Sub TrafficStreamMenuSetsTheStreamsControlTypeAndPhase()
         Dim diagram As frmNetcon = _window.Diagram
         ' The stream's right-click menu carries the stream's view in its Tag.

@@ -182,9 +182,21 @@ Public Class TransytNetwork
             Dim arm As New ArmDiagramItem(diagramDataIn, Me, xarm)
             Me._arms.Add(arm.ID, arm)
         Next
+        ' A local location may join a crossing's side, so the crossings are built before the matrices.
+        Me._pedestrians = New PedestrianCrossingWorld(diagramDataIn, Me, network)
         Me._localMatrices = New List(Of OdMatrixNode)
         For Each xodMatrix As TRANSYTDataModel.TRANSYTData.ODMatrix In network.ODMatrices.ODMatrixs
-            Me._localMatrices.Add(New OdMatrixNode(diagramDataIn, Me, xodMatrix))
+            Dim odMatrix As New OdMatrixNode(diagramDataIn, Me, xodMatrix)
+            ' Its locations, then each one's flow box (arrows to the others), are in place before the
+            ' assignment matrices look them up.
+            For Each xlocation As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation In xodMatrix.Locations.Locations
+                Dim location As New LocalLocation(diagramDataIn, odMatrix, xlocation)
+                odMatrix.Locations.Add(location.ID, location)
+            Next
+            For Each location As LocalLocation In odMatrix.Locations.Values
+                location.FlowInfoBoxObject = New DiagramModel.LocationFlowInfoBox(diagramDataIn, location)
+            Next
+            Me._localMatrices.Add(odMatrix)
         Next
         Me._wideAreaMatrices = New List(Of AssignmentMatrixNode)
         For Each xassignmentMatrix As TRANSYTDataModel.TRANSYTData.AssignmentMatrix In network.AssignmentMatrices.AssignmentMatrixs
@@ -205,7 +217,6 @@ Public Class TransytNetwork
             Dim crossroad As New CrossRoadNode(diagramDataIn, Me, xcrossroad)
             Me._priorityCrossroads.Add(crossroad.ID, crossroad)
         Next
-        Me._pedestrians = New PedestrianCrossingWorld(diagramDataIn, Me, network)
         Me._models = New List(Of LineNode)
         For Each xmodel As NetconModel In transytDataIn.Netcon.Models.Models
             Me._models.Add(New LineNode(diagramDataIn, Me, xmodel))
