@@ -135,6 +135,42 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub ConnectModeJoinsTwoDrawnCrossingsWithAConnectorDrawnBetweenThem()
+        Dim diagram As frmNetcon = _window.Diagram
+        Dim crossings = _window.File.TransytData.Network.PedestrianCrossings.PedestrianCrossings
+        Dim connectors = _window.File.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
+        Dim count As Integer = connectors.Count
+        ' Drawn and clicked in a top-down view of an empty part of the plane, whatever view the other tests left.
+        Dim camera = diagram.NetconDataTransyt.Camera
+        Dim position = camera.Position
+        Dim lookAt = camera.LookAt
+        camera.Position = New Framework.GenericClasses.Geometry.Vector3D(-5000, -5000, 90)
+        camera.LookAt = New Framework.GenericClasses.Geometry.Vector3D(0, 0, -1)
+        Try
+            DrawWithMode(diagram.cmdAddPedLink, 120)
+            DrawWithMode(diagram.cmdAddPedLink, 180)
+            Dim joined = crossings.Skip(crossings.Count - 2).ToList()
+
+            ' The connect mode: a click on each crossing's line, where it lies once its ends snap to the diagram's grid.
+            diagram.OpenGlControl.Render()
+            Press(diagram.cmdConnectItems)
+            ClickDiagram(300, 133, MouseButtons.Left)
+            ClickDiagram(300, 192, MouseButtons.Left)
+            Application.DoEvents()
+            diagram.OpenGlControl.Render()
+
+            Assert.Equal(count + 1, connectors.Count)
+            Dim connector = connectors.Last()
+            Assert.Equal(joined.Select(Function(crossing) crossing.UniqueID.Value).OrderBy(Function(id) id), {connector.PedestrianCrossing1.Value, connector.PedestrianCrossing2.Value}.Select(Function(value) value.Split(":"c)(0)).OrderBy(Function(id) id))
+            Dim view = diagram.NetconDataTransyt.ViewWorldTransyt.Pedestrians.PedestrianConnectors.Single(Function(drawn) drawn.Connection.XDataNodeItemConnectedCrossing Is connector)
+            Assert.Equal(joined, {view.CrossingA, view.CrossingB}.Select(Function(crossing) crossing.Crossing.XDataNodeItemPedestrianCrossing).OrderBy(Function(crossing) crossing.UniqueID.Value))
+        Finally
+            camera.Position = position
+            camera.LookAt = lookAt
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TrafficStreamMenuSetsTheStreamsControlTypeAndPhase()
         Dim diagram As frmNetcon = _window.Diagram
         ' The stream's right-click menu carries the stream's view in its Tag.

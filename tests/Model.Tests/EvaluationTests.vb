@@ -331,4 +331,41 @@ Public Class RunAllSetsTests
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
     End Sub
 
+    <Fact>
+    Public Sub TwoCrossingsJoinedByAConnectorRunAndTheConnectorKeepsItsLengthWhenReopened()
+        Dim file As DataFileTransyt = OpenWithTwoDemandSets()
+        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
+        ' Two crossings as the diagram's Crossing mode adds them, on phase A.
+        Dim crossings As New List(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
+        For Each added As Integer In {1, 2}
+            Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
+            modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, crossing, False, True, False, True)
+            crossing.Signals.Phase.Value = "A"
+            crossings.Add(crossing)
+        Next
+        ' The first's side 2 joined to the second's side 1 as the diagram's connect mode joins them, 35 m long.
+        Dim connector = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(file.TransytData.Network.PedestrianCrossingConnectors)
+        connector.PedestrianCrossing1.Value = crossings(1).UniqueID.Value & ":1"
+        connector.PedestrianCrossing2.Value = crossings(0).UniqueID.Value & ":2"
+        modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(file, connector, False, True, False, True)
+        connector.Length.Value = New FrameworkModelUnits.UnitDistance(35, Cpdm.Units.Phase.Metre)
+
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+        ' The run fed the second crossing's side 1 from the first's side 2 across the connector.
+        Assert.Contains(crossings(1).Sides.First().EntryLink.Sources.Sources, Function(source) source.SourceLink.Value = crossings(0).Sides.Last().ExitLink.UniqueID.Value)
+        Dim ends As String() = {connector.PedestrianCrossing1.Value, connector.PedestrianCrossing2.Value}
+        Dim path As String = SaveAsSaveSaves(file)
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
+        Try
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
+            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
+            Dim reopened = opened.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors.Single()
+            Assert.Equal(ends, {reopened.PedestrianCrossing1.Value, reopened.PedestrianCrossing2.Value})
+            Assert.Equal(35, reopened.Length.Value.metre, 6)
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
 End Class

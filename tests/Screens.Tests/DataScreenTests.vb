@@ -186,6 +186,24 @@ Public Class DataScreenTests
     End Sub
 
     <Fact>
+    Public Sub PedestrianDataAddsConnectorsListedOnItsConnectorsTab()
+        _file.SelectedItems.SetActiveDataNode(Nothing, _network.PedestrianCrossings.PedestrianCrossings.First())
+        Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
+        screen.tabControlMain.SelectedTab = screen.tabConnectors
+        Dim connectors = _network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
+        Dim count As Integer = connectors.Count
+
+        ' Two clicks: each new connector takes the next index.
+        screen.btnAddConnector.PerformClick()
+        screen.btnAddConnector.PerformClick()
+
+        Assert.Equal(count + 2, connectors.Count)
+        Dim view As DataGridView = screen.dgvConnectors.Controls.OfType(Of DataGridView)().Single()
+        WaitForRows(view)
+        Assert.Equal(count + 2, view.Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub TrafficStreamData()
         Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, stream)

@@ -1,6 +1,6 @@
 Namespace TransytResults
 ''' <summary>
-''' The connectors between pedestrian crossings, indexed by unique ID.
+''' The connectors between pedestrian crossings, keyed by their Index.
 ''' </summary>
 Public Class CrossingContainer
     Implements IDisposable, Core.IModelObject
@@ -20,9 +20,9 @@ Public Class CrossingContainer
     Public ReadOnly Property Schema As SchemaModel.SchemaElement Implements Core.IHierarchyNode.Schema
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
 
-    Private WithEvents _PedestrianCrossingConnectors As Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)
+    Private WithEvents _PedestrianCrossingConnectors As Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)
     <Core.CollectionItem(True, True)>
-    Public ReadOnly Property PedestrianCrossingConnectors As Core.IUniqueIndexed(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)
+    Public ReadOnly Property PedestrianCrossingConnectors As Core.ISortableList(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)
         Get
             Return _PedestrianCrossingConnectors
         End Get
@@ -38,7 +38,7 @@ Public Class CrossingContainer
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.Network, ByVal SetDefaults As Boolean)
         _Parent = parentIn
         _Schema = parentIn.Schema.Children("PedestrianCrossingConnectors")
-        _PedestrianCrossingConnectors = New Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(Me, "PedestrianCrossingConnector")
+        _PedestrianCrossingConnectors = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(Me, "PedestrianCrossingConnector")
         HookChildren()
     End Sub
     ''' <summary>
@@ -48,7 +48,7 @@ Public Class CrossingContainer
     Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.Network, ByVal itemToClone As CrossingContainer)
         _Parent = parentIn
         _Schema = itemToClone.Schema
-        _PedestrianCrossingConnectors = New Core.UniqueIdCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(Me, itemToClone._PedestrianCrossingConnectors.Schema)
+        _PedestrianCrossingConnectors = New Core.DataCollection(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(Me, itemToClone._PedestrianCrossingConnectors.Schema)
         HookChildren()
     End Sub
 
