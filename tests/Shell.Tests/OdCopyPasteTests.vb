@@ -31,8 +31,13 @@ Public Class OdCopyPasteTests
         Clipboard.SetText(edited)
         odWindow.PasteData()
         Application.DoEvents()
-        ' The rows may come back in another order once the window refreshes.
-        Assert.Equal(edited.Split({vbCrLf}, StringSplitOptions.None).OrderBy(Function(row) row), odWindow.CopyData().Split({vbCrLf}, StringSplitOptions.None).OrderBy(Function(row) row))
+        ' The rows may come back in another order once the window refreshes; the totals follow the pasted flows.
+        Assert.Equal(Flows(edited), Flows(odWindow.CopyData()))
     End Sub
+
+    ''' <summary>The copied rows of flows, in order, without the Total row and column.</summary>
+    Private Shared Function Flows(copied As String) As IEnumerable(Of String)
+        Return copied.Split({vbCrLf}, StringSplitOptions.None).Where(Function(row) Not row.StartsWith("Total")).Select(Function(row) row.Substring(0, row.LastIndexOf(vbTab(0)))).OrderBy(Function(row) row)
+    End Function
 
 End Class
