@@ -236,6 +236,44 @@ Public Class RunAllSetsTests
     End Sub
 
     <Fact>
+    Public Sub AFileSavedAfterRunningTwoTimeSegmentsReopensWithEachSetsSegmentAndSummaryResults()
+        Dim file As DataFileTransyt = OpenWithTwoDemandSets()
+        Dim mainWindow = ProgramServices.MainWindow()
+        file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2
+        file.RaiseRefresh(True, Nothing)
+        ' The network's performance index and the first stream's mean delay: summary, segment 1 and segment 2.
+        Dim results = Function(data As DataFileTransyt) data.TransytData.Network.NetworkResultss.Select(Function(r) r.PerformanceIndex.Value).Concat(
+            data.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First().Resultss.Select(Function(r) r.StopsAndDelays.MeanDelayPerPCU.Value.second)).ToArray()
+        Dim kept As New Dictionary(Of String, Double())
+        TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, RunMode.Background, New TwoJunctions.Worker(),
+            Function(working, mode, status)
+                Dim ran As Boolean = working.Runner.ExecuteGuarded(True, mode, False, status, False)
+                kept(working.DemandSetManager.CurrentDataSet.ID.Value) = results(working)
+                Return ran
+            End Function)
+        Assert.True(kept.Values.All(Function(values) values.Length = 6 AndAlso values(1) > 0 AndAlso values(2) > 0))
+        Assert.NotEqual(kept("1"), kept("2"))
+        Dim path As String = SaveAsSaveSaves(file)
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
+        Try
+            ' Reopened as File > Open opens it; each set picked in the main window's demand set box.
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
+            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
+            Assert.NotSame(file, opened)
+            For Each selected As Integer In {1, 0}
+                mainWindow.ctlDemandSets.SelectedIndex = selected
+                Dim shown = results(opened)
+                For index As Integer = 0 To shown.Length - 1
+                    Assert.Equal(kept(opened.DemandSetManager.CurrentDataSet.ID.Value)(index), shown(index), 3)
+                Next
+            Next
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AnODEntryFlowMadeIndependentInADemandSetIsRunAndReopenedWithItsOwnValue()
         Dim file As DataFileTransyt = OpenWithTwoDemandSets()
         Dim mainWindow = ProgramServices.MainWindow()

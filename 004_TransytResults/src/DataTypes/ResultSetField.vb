@@ -98,13 +98,18 @@ Namespace DataTypes
                 If Not innerXML = "" Then
                     _resultSets.Add(index, New Dictionary(Of String, String))
                     ' InnerText has already undone the escaping, so the text parses as XML. Its
-                    ' element children are stored keyed by element name with their full markup.
-                    ' Two children with the same name make Add throw.
+                    ' element children are stored keyed by element name with their full markup;
+                    ' children with the same name (the items of a list, one for each time segment)
+                    ' are stored together under it, one after another, as GetXmlText wrote them.
                     Dim dxml As System.Xml.XmlNode = ParseXmlNode(innerXML)
 
                     ' "*" selects element children only; text and comments are skipped.
                     For Each dxmlIter As XmlNode In dxml.SelectNodes("*")
-                        _resultSets(index).Add(dxmlIter.Name, dxmlIter.OuterXml)
+                        If _resultSets(index).ContainsKey(dxmlIter.Name) Then
+                            _resultSets(index)(dxmlIter.Name) &= dxmlIter.OuterXml
+                        Else
+                            _resultSets(index).Add(dxmlIter.Name, dxmlIter.OuterXml)
+                        End If
                     Next
                 End If
             Next
