@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
 
 ''' <summary>
-''' An open data editor on the network results follows the demand set picked in the main window.
+''' Open screens on results follow the demand set picked in the main window and the runs.
 ''' </summary>
 Public Class ResultsDataEditorTests
 
@@ -38,6 +38,57 @@ Public Class ResultsDataEditorTests
         Dim field = fields.Single(Function(shown) shown.Name = "PerformanceIndex")
         Assert.Same(file.TransytData.Network.NetworkResultss(1).PerformanceIndex, field.Validator.DataItem)
         Assert.Equal(kept(file.DemandSetManager.CurrentDataSet.ID.Value), CDbl(field.InputBox.Text), 0.006)
+    End Sub
+
+    <Fact>
+    Public Sub ARunShowsItsResultsOnTheOpenOdPathsAndStreamResultsTabs()
+        ProgramServices.Start()
+        Dim file As New DataFileTransyt(True)
+        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Dim windows = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows
+        ' The first stream's screen on its Results tab, and the OD screen on its Paths tab.
+        Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+        file.SelectedItems.SetActiveDataNode(Nothing, stream)
+        mainWindow.cmdTrafficstreamsData.PerformClick()
+        Dim streamScreen = windows.OfType(Of ns33.frmTrafficStreamData)().Last()
+        streamScreen.tabControlMain.SelectedTab = streamScreen.tabResults
+        mainWindow.cmdOdmatrixData.PerformClick()
+        Dim odScreen = windows.OfType(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)().Last()
+        odScreen.TabFlows.SelectedTab = odScreen.tabPaths
+        Dim view As DataGridView = odScreen.dgvPaths.Controls.OfType(Of DataGridView)().Single()
+        Dim waited As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+        Loop While view.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
+        ' The program's error window, closed as it shows; its details.
+        Dim details As New List(Of String)
+        Using answer As New Timer() With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each window In Application.OpenForms.OfType(Of ns35.frmErrorLog)().ToList()
+                                            details.Add(window.lblInfo2.Text)
+                                            window.Close()
+                                        Next
+                                    End Sub
+            answer.Start()
+            ' Run as the main window's Run runs once past the demo gate, in its progress window.
+            Assert.True(file.Runner.ExecuteGuarded(False, Animation2.ModelRunner.RunMode.Interactive, True))
+            Application.DoEvents()
+        End Using
+
+        Assert.Empty(details)
+        ' The paths' cells and the stream's result fields show the items that hold the run's results.
+        Dim paths = file.TransytData.Network.ODMatrices.ODMatrixs.First().Paths.Paths.ToList()
+        Dim shown = view.Rows.Cast(Of DataGridViewRow)().SelectMany(Function(row) row.Cells.Cast(Of DataGridViewCell)()).Select(Function(cell) TryCast(cell.Tag, CellFormatting.ValidatedCellFormatter)).Where(Function(cell) cell IsNot Nothing).Select(Function(cell) cell.validator.DataItem).ToList()
+        For Each path In paths
+            Assert.Contains(path.FlowsAndResultss(1).CalculatedTotalFlowPCU, shown)
+            Assert.Contains(path.FlowsAndResultss(1).AvgJourneyTime, shown)
+        Next
+        Dim fields = streamScreen.tblResults1.Controls.OfType(Of ns135.XMLTextbox)().Concat(streamScreen.tblResults2.Controls.OfType(Of ns135.XMLTextbox)()).ToList()
+        Assert.NotEmpty(fields)
+        Assert.DoesNotContain(fields, Function(field) field.Validator Is Nothing OrElse field.Validator.DataItem.Parent Is Nothing)
+        App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
     End Sub
 
 End Class

@@ -74,11 +74,7 @@ Namespace Framework.DataFileNS.DataSets
                 Dim results As New Dictionary(Of String, String)
                 For Each element As SchemaModel.SchemaElement In GetResultElements(group)
                     If element.MinMaxPresent Then
-                        Dim text As New System.Text.StringBuilder()
-                        For Each item As IModelObject In GetResultList(group, element)
-                            text.Append(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(item))
-                        Next
-                        results(element.Name) = text.ToString()
+                        results(element.Name) = GetResultListXml(group, element)
                     Else
                         For Each item As IHierarchyNode In Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetChildrenByName(group.Parent, element.Name)
                             results(element.Name) = GetItemXml(item)
@@ -98,6 +94,10 @@ Namespace Framework.DataFileNS.DataSets
                 Dim results As Dictionary(Of String, String) = group.dataSimple(index.Value)
                 For Each element As SchemaModel.SchemaElement In GetResultElements(group)
                     If Not results.ContainsKey(element.Name) Then Continue For
+                    ' A list already holding the results is left as it is: loaded again, it is made anew,
+                    ' its items replaced under the screens showing them (each run selects the current
+                    ' sets again).
+                    If element.MinMaxPresent AndAlso results(element.Name) = GetResultListXml(group, element) Then Continue For
                     Dim document As New Xml.XmlDocument()
                     document.LoadXml("<Results>" & results(element.Name) & "</Results>")
                     If element.MinMaxPresent Then
@@ -123,6 +123,15 @@ Namespace Framework.DataFileNS.DataSets
         ''' <summary>The list beside group that holds the items of element.</summary>
         Private Shared Function GetResultList(ByVal group As ISimpleDataSource, ByVal element As SchemaModel.SchemaElement) As IList
             Return Global.Utilities.DataModelUtilities.UtilDataModelExploring.GetCollectionByName(group.Parent, element.Name)
+        End Function
+
+        ''' <summary>The outer XML of each item of the list beside group that holds element, one after another.</summary>
+        Private Shared Function GetResultListXml(ByVal group As ISimpleDataSource, ByVal element As SchemaModel.SchemaElement) As String
+            Dim text As New System.Text.StringBuilder()
+            For Each item As IModelObject In GetResultList(group, element)
+                text.Append(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(item))
+            Next
+            Return text.ToString()
         End Function
 
         ''' <summary>The outer XML of item, as kept in a data group.</summary>
