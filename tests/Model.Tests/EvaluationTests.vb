@@ -141,7 +141,7 @@ Public Class RunAllSetsTests
     ''' <summary>
     ''' The file written to a new temporary path as Save writes it once past the demo gate.
     ''' </summary>
-    Private Shared Function SaveAsSaveSaves(ByVal file As DataFileTransyt) As String
+    Friend Shared Function SaveAsSaveSaves(ByVal file As DataFileTransyt) As String
         Dim path As String = ProgramServices.TempFileName()
         file.PrepareSetsForSave()
         file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()

@@ -183,6 +183,12 @@ Public Class DataScreenTests
         Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
         TypeInto(screen, "LIST:LINK/Name", "School crossing")
         Assert.Equal("School crossing", crossing.Name.Value)
+        ' The Side 2 tab's saturation flow (in the file's flow unit) and share of pedestrians under 18.
+        Dim side As Side = crossing.Sides.ElementAt(1)
+        TypeInto(screen, "LIST:LINK/Side[ID='2']/SaturationFlow", "1500")
+        TypeInto(screen, "LIST:LINK/Side[ID='2']/PedestrianUnder18s", "20")
+        Assert.Equal(_file.UnitManager.FlowPcu.ToBaseValue(side.SaturationFlow, _file, 1500), side.SaturationFlow.Value.hour, 3)
+        Assert.Equal(20.0, side.PedestrianUnder18s.Value)
     End Sub
 
     <Fact>

@@ -13,6 +13,29 @@ Namespace Transyt.CycleTiming
         ''' </summary>
         Private Shared Sub SetupCrossing(ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt, ByVal ped_crossing As TRANSYTData.PedestrianCrossing, ByVal crossing_connector_dictionary As Dictionary(Of String, Dictionary(Of String, TRANSYTData.PedestrianCrossingConnector)))
             For Each side As TRANSYTData.Side In ped_crossing.Sides
+                ' Both links take the side's saturation flow, plain and cell (as a change to it reaches
+                ' both in the analysis sets), and its modelling, loaded by name from its XML.
+                For Each sideLink As TRANSYTData.ILink In New TRANSYTData.ILink() {side.EntryLink, side.ExitLink}
+                    sideLink.SaturationFlow.Value = side.SaturationFlow.Value
+                    sideLink.CellSaturationFlow.Value = side.SaturationFlow.Value
+                    Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(side.Modelling), sideLink.Modelling)
+                Next
+                ' The entry link's walk on red: allowed, its lanes, width, bunching and conflicts as
+                ' on the crossing; the pedestrians' direction, style, look and shares as on the side.
+                Dim walkOnRed As WalkOnRedSettings = side.EntryLink.WalkOnRedData
+                side.EntryLink.AllowWalkOnRed.Value = ped_crossing.AllowWalkOnRed.Value
+                walkOnRed.NumberOfLanes.Value = ped_crossing.NumberOfLanes.Value
+                walkOnRed.CrossingWidth.Value = ped_crossing.CrossingWidth.Value
+                walkOnRed.VehicleBunchingScalingFactor.Value = ped_crossing.VehicleBunchingScalingFactor.Value
+                walkOnRed.PedestrianTrafficDirection.Value = side.FirstVehicleDirection.Value
+                walkOnRed.PedestrianCrossingStyle.Value = side.PedestrianCrossingStyle.Value
+                walkOnRed.PedestrianLookDirection.Value = side.PedestrianLookDirection.Value
+                walkOnRed.PedestrianUnder18s.Value = side.PedestrianUnder18s.Value
+                walkOnRed.PedestrianOver60.Value = side.PedestrianOver60.Value
+                walkOnRed.PedestrianImpaired.Value = side.PedestrianImpaired.Value
+                ' The crossing's conflicts replace the link's: its loader takes their Conflict elements.
+                Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(ped_crossing.Conflicts), walkOnRed)
+
                 ' Both links carry pedestrians. The entry link holds them at the kerb under the
                 ' crossing's signals; the exit link only receives them, as an exit arm does.
                 side.EntryLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.Pedestrian

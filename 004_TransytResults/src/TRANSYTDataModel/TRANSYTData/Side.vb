@@ -30,6 +30,16 @@ Public Class Side
     Public ReadOnly Property PedestrianCrossingStyle As TransytResults.PedestrianCrossingSetting
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property PedestrianLookDirection As TransytResults.PedestrianLookSetting
+    ' A run gives the saturation flow to the side's entry and exit links and the shares to its
+    ' entry link's walk on red data (PedestrianCrossingMapper.SetupCrossing).
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property SaturationFlow As DataTypes.FlowPcuNode
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property PedestrianUnder18s As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property PedestrianOver60 As DataTypes.DoubleField
+    <Core.CollectionItem(True, False)>
+    Public ReadOnly Property PedestrianImpaired As DataTypes.DoubleField
     ' The results of the other pairs of sets, as a stream's are kept.
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property ResultSetDataGroup As DataTypes.ResultSetField
@@ -61,6 +71,10 @@ Public Class Side
         _FirstVehicleDirection = New TransytResults.FirstVehicleDirectionSetting(Me, "FirstVehicleDirection")
         _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingSetting(Me, "PedestrianCrossingStyle")
         _PedestrianLookDirection = New TransytResults.PedestrianLookSetting(Me, "PedestrianLookDirection")
+        _SaturationFlow = New DataTypes.FlowPcuNode(Me, "SaturationFlow")
+        _PedestrianUnder18s = New DataTypes.DoubleField(Me, "PedestrianUnder18s")
+        _PedestrianOver60 = New DataTypes.DoubleField(Me, "PedestrianOver60")
+        _PedestrianImpaired = New DataTypes.DoubleField(Me, "PedestrianImpaired")
         _ResultSetDataGroup = New DataTypes.ResultSetField(Me, "ResultSetDataGroup")
         _EntryLink = New EntryLink(Me, SetDefaults)
         _ExitLink = New ExitLink(Me, SetDefaults)
@@ -72,6 +86,10 @@ Public Class Side
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_FirstVehicleDirection)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianCrossingStyle)
             Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianLookDirection)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_SaturationFlow)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianUnder18s)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianOver60)
+            Global.Utilities.DataModelUtilities.UtilDataModel.InitializeFieldValue(_PedestrianImpaired)
         End If
         HookChildren()
     End Sub
@@ -86,6 +104,10 @@ Public Class Side
         _FirstVehicleDirection = New TransytResults.FirstVehicleDirectionSetting(Me, itemToClone._FirstVehicleDirection.Schema)
         _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingSetting(Me, itemToClone._PedestrianCrossingStyle.Schema)
         _PedestrianLookDirection = New TransytResults.PedestrianLookSetting(Me, itemToClone._PedestrianLookDirection.Schema)
+        _SaturationFlow = New DataTypes.FlowPcuNode(Me, itemToClone._SaturationFlow.Schema)
+        _PedestrianUnder18s = New DataTypes.DoubleField(Me, itemToClone._PedestrianUnder18s.Schema)
+        _PedestrianOver60 = New DataTypes.DoubleField(Me, itemToClone._PedestrianOver60.Schema)
+        _PedestrianImpaired = New DataTypes.DoubleField(Me, itemToClone._PedestrianImpaired.Schema)
         _ResultSetDataGroup = New DataTypes.ResultSetField(Me, itemToClone._ResultSetDataGroup.Schema)
         _EntryLink = New EntryLink(Me, itemToClone._EntryLink)
         _ExitLink = New ExitLink(Me, itemToClone._ExitLink)
@@ -96,9 +118,9 @@ Public Class Side
 
     ''' <summary>The value items, in the order of LeafNames.</summary>
     Private Function Leaves() As Core.IXmlTextSerializable()
-        Return New Core.IXmlTextSerializable() {_UniqueID, _FirstVehicleDirection, _PedestrianCrossingStyle, _PedestrianLookDirection, _ResultSetDataGroup}
+        Return New Core.IXmlTextSerializable() {_UniqueID, _FirstVehicleDirection, _PedestrianCrossingStyle, _PedestrianLookDirection, _SaturationFlow, _PedestrianUnder18s, _PedestrianOver60, _PedestrianImpaired, _ResultSetDataGroup}
     End Function
-    Private Shared ReadOnly LeafNames As String() = {"ID", "FirstVehicleDirection", "PedestrianCrossingStyle", "PedestrianLookDirection", "ResultSetDataGroup"}
+    Private Shared ReadOnly LeafNames As String() = {"ID", "FirstVehicleDirection", "PedestrianCrossingStyle", "PedestrianLookDirection", "SaturationFlow", "PedestrianUnder18s", "PedestrianOver60", "PedestrianImpaired", "ResultSetDataGroup"}
     ''' <summary>The child sections, in the order of NodeNames.</summary>
     Private Function Nodes() As Core.IModelObject()
         Return New Core.IModelObject() {_EntryLink, _ExitLink, _Modelling}

@@ -1,0 +1,97 @@
+Imports TRANSYT.DataFileNS
+Imports RunMode = Animation2.ModelRunner.RunMode
+
+''' <summary>
+''' A pedestrian crossing added to the two junctions as the diagram's Crossing mode adds it, on phase
+''' A of controller 1 (Crossings > Signals), with what the Crossings screen's Side tabs and walk on
+''' red settings hold.
+''' </summary>
+Public Class CrossingSideTests
+
+    Private Shared Function AddCrossing(ByVal file As DataFileTransyt) As TRANSYTDataModel.TRANSYTData.PedestrianCrossing
+        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
+        Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
+        modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, crossing, False, True, False, True)
+        crossing.Signals.Phase.Value = "A"
+        Return crossing
+    End Function
+
+    ''' <summary>
+    ''' Refreshes and runs the file with 600 PCU/h on every stream and 200 pedestrians an hour at each
+    ''' side (given after the refresh, which fills demo flows); each side's pedestrian results.
+    ''' </summary>
+    Private Shared Function Run(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As TransytResults.PedestrianSummary11()
+        file.RaiseRefresh(True, Nothing)
+        TwoJunctions.SetDemand(file, 600, 1800)
+        For Each side In crossing.Sides
+            side.EntryLink.GetFlow(1).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(200, Cpdm.Units.Kind.Hours)
+        Next
+        Assert.True(TwoJunctions.Run(file, RunMode.Background))
+        Return crossing.Sides.Select(Function(side) side.Resultss(1).PedestrianSummary).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ASidesSaturationFlowGivesItsDegreeOfSaturation()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim crossing = AddCrossing(file)
+
+        Dim saturation As New Dictionary(Of Double, Double())
+        For Each saturationFlow As Double In {1000, 3000}
+            For Each side In crossing.Sides
+                side.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(saturationFlow, Cpdm.Units.Kind.Hours)
+            Next
+            saturation(saturationFlow) = Run(file, crossing).Select(Function(results) results.DegreeOfSaturation.Value).ToArray()
+        Next
+
+        For index As Integer = 0 To 1
+            Assert.InRange(saturation(3000)(index), 0.01, 100)
+            Assert.True(saturation(1000)(index) > saturation(3000)(index))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub WalkingOnRedAcrossAStreamGivesEachSideAFlowDuringGapAccepting()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim crossing = AddCrossing(file)
+        For Each side In crossing.Sides
+            side.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(3000, Cpdm.Units.Kind.Hours)
+        Next
+        ' Allow walk on red ticked on the Crossings screen, its conflict on the second arm's stream (phase B).
+        crossing.AllowWalkOnRed.Value = True
+        Dim conflict = crossing.Conflicts.Conflicts.First()
+        conflict.ControllingType.Value = TransytResults.ControllingTypeSetting.ControllingType.TrafficStream
+        conflict.ControllingTrafficStream.Value = file.TransytData.Network.Arms.Arms.ElementAt(1).TrafficStreams.TrafficStreams.First().DisplayID.ToString()
+
+        For Each results In Run(file, crossing)
+            Assert.True(results.FlowDuringGapAccepting.Value.hour > 0)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ASidesSaturationFlowAndPedestrianSharesAreSavedAndReopened()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim crossing = AddCrossing(file)
+        Dim side = Function(data As DataFileTransyt, index As Integer) data.TransytData.Network.PedestrianCrossings.PedestrianCrossings.First().Sides.ElementAt(index)
+        For index As Integer = 0 To 1
+            side(file, index).SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(1000 + index, Cpdm.Units.Kind.Hours)
+            side(file, index).PedestrianUnder18s.Value = 20 + index
+            side(file, index).PedestrianOver60.Value = 10 + index
+            side(file, index).PedestrianImpaired.Value = 5 + index
+        Next
+        Dim path As String = RunAllSetsTests.SaveAsSaveSaves(file)
+        Try
+            ' Reopened as File > Open opens it (and closed as File > Close closes it).
+            ProgramServices.MainWindow()
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
+            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
+            For index As Integer = 0 To 1
+                Assert.Equal(1000 + index, side(opened, index).SaturationFlow.Value.hour, 3)
+                Assert.Equal({20.0 + index, 10.0 + index, 5.0 + index}, {side(opened, index).PedestrianUnder18s.Value, side(opened, index).PedestrianOver60.Value, side(opened, index).PedestrianImpaired.Value})
+            Next
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+End Class
