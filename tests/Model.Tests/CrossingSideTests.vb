@@ -8,7 +8,7 @@ Imports RunMode = Animation2.ModelRunner.RunMode
 ''' </summary>
 Public Class CrossingSideTests
 
-    Private Shared Function AddCrossing(ByVal file As DataFileTransyt) As TRANSYTDataModel.TRANSYTData.PedestrianCrossing
+    Friend Shared Function AddCrossing(ByVal file As DataFileTransyt) As TRANSYTDataModel.TRANSYTData.PedestrianCrossing
         Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
         Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
         modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, crossing, False, True, False, True)
@@ -65,6 +65,9 @@ Public Class CrossingSideTests
         For Each results In Run(file, crossing)
             Assert.True(results.FlowDuringGapAccepting.Value.hour > 0)
         Next
+        ' The conflicts, given to the entry links again on the next refresh, leave the results up to date.
+        file.RaiseRefresh(True, Nothing)
+        Assert.True(file.ResultsUptoDate)
     End Sub
 
     <Fact>

@@ -343,10 +343,7 @@ Public Class RunAllSetsTests
         Dim file As DataFileTransyt = OpenWithTwoDemandSets()
         Dim mainWindow = ProgramServices.MainWindow()
         ' A crossing as the diagram's Crossing mode adds it, on phase A of controller 1 (Crossings > Signals).
-        Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
-        Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
-        modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, crossing, False, True, False, True)
-        crossing.Signals.Phase.Value = "A"
+        Dim crossing = CrossingSideTests.AddCrossing(file)
         Dim pedestrians = Function(id As String) New FrameworkModelUnits.Flow.UnitFlowPCU(If(id = "1", 200, 600), Cpdm.Units.Kind.Hours)
         If throughTheOdMatrix Then
             Dim matrix = file.TransytData.Network.ODMatrices.ODMatrixs.Single()
@@ -405,10 +402,7 @@ Public Class RunAllSetsTests
         ' Two crossings as the diagram's Crossing mode adds them, on phase A.
         Dim crossings As New List(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
         For Each added As Integer In {1, 2}
-            Dim crossing = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file.TransytData.Network.PedestrianCrossings)
-            modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, crossing, False, True, False, True)
-            crossing.Signals.Phase.Value = "A"
-            crossings.Add(crossing)
+            crossings.Add(CrossingSideTests.AddCrossing(file))
         Next
         ' The first's side 2 joined to the second's side 1 as the diagram's connect mode joins them, 35 m long.
         Dim connector = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(file.TransytData.Network.PedestrianCrossingConnectors)

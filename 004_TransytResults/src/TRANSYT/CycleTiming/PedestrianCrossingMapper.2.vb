@@ -35,8 +35,10 @@ Namespace Transyt.CycleTiming
                 walkOnRed.PedestrianUnder18s.Value = side.PedestrianUnder18s.Value
                 walkOnRed.PedestrianOver60.Value = side.PedestrianOver60.Value
                 walkOnRed.PedestrianImpaired.Value = side.PedestrianImpaired.Value
-                ' The crossing's conflicts replace the link's: its loader takes their Conflict elements.
-                Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(ped_crossing.Conflicts), walkOnRed)
+                ' The crossing's conflicts replace the link's, where they differ: its loader takes their
+                ' Conflict elements, and makes the link's conflicts anew (marking the results changed).
+                Dim conflictsXml As String = Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(ped_crossing.Conflicts)
+                If Not HoldsConflicts(walkOnRed, conflictsXml) Then Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(conflictsXml, walkOnRed)
 
                 ' Both links carry pedestrians. The entry link holds them at the kerb under the
                 ' crossing's signals; the exit link only receives them, as an exit arm does.
@@ -86,6 +88,27 @@ Namespace Transyt.CycleTiming
                 Next
             Next
         End Sub
+
+        ''' <summary>
+        ''' Whether the walk on red settings hold a conflict for each Conflict element of the XML, in
+        ''' order, with the same values (of those that a link's conflict holds), and no other conflict.
+        ''' </summary>
+        Private Shared Function HoldsConflicts(ByVal walkOnRed As WalkOnRedSettings, ByVal conflictsXml As String) As Boolean
+            Dim wanted As New System.Xml.XmlDocument()
+            Dim held As New System.Xml.XmlDocument()
+            wanted.LoadXml(conflictsXml)
+            held.LoadXml(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(walkOnRed))
+            Dim wantedConflicts As System.Xml.XmlNodeList = wanted.DocumentElement.SelectNodes("Conflict")
+            Dim heldConflicts As System.Xml.XmlNodeList = held.DocumentElement.SelectNodes("Conflict")
+            If wantedConflicts.Count <> heldConflicts.Count Then Return False
+            For index As Integer = 0 To wantedConflicts.Count - 1
+                For Each value As System.Xml.XmlNode In wantedConflicts(index).SelectNodes("*")
+                    Dim heldValue As System.Xml.XmlNode = heldConflicts(index).SelectSingleNode(value.Name)
+                    If heldValue IsNot Nothing AndAlso heldValue.OuterXml <> value.OuterXml Then Return False
+                Next
+            Next
+            Return True
+        End Function
 
         ''' <summary>
         ''' The link source among those given that takes the link whose ID is given, or Nothing.
