@@ -81,20 +81,16 @@ Public Class CrossingSideTests
             side(file, index).PedestrianOver60.Value = 10 + index
             side(file, index).PedestrianImpaired.Value = 5 + index
         Next
-        Dim path As String = RunAllSetsTests.SaveAsSaveSaves(file)
-        Try
-            ' Reopened as File > Open opens it (and closed as File > Close closes it).
-            ProgramServices.MainWindow()
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
-            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
-            For index As Integer = 0 To 1
-                Assert.Equal(1000 + index, side(opened, index).SaturationFlow.Value.hour, 3)
-                Assert.Equal({20.0 + index, 10.0 + index, 5.0 + index}, {side(opened, index).PedestrianUnder18s.Value, side(opened, index).PedestrianOver60.Value, side(opened, index).PedestrianImpaired.Value})
-            Next
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
-        Finally
-            IO.File.Delete(path)
-        End Try
+        ' Open in the main window as File > New opens it, then reopened as File > Open opens it.
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        ProgramServices.MainWindow()
+        RunAllSetsTests.SaveAndReopen(file,
+            Sub(opened)
+                For index As Integer = 0 To 1
+                    Assert.Equal(1000 + index, side(opened, index).SaturationFlow.Value.hour, 3)
+                    Assert.Equal({20.0 + index, 10.0 + index, 5.0 + index}, {side(opened, index).PedestrianUnder18s.Value, side(opened, index).PedestrianOver60.Value, side(opened, index).PedestrianImpaired.Value})
+                Next
+            End Sub)
     End Sub
 
 End Class

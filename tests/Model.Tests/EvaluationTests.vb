@@ -149,6 +149,23 @@ Public Class RunAllSetsTests
         Return path
     End Function
 
+    ''' <summary>
+    ''' Saves the file as Save writes it, closes it and reopens it as File > Open opens it, hands the
+    ''' reopened file to check and closes it as File > Close does (the program holds at most 10 open files).
+    ''' </summary>
+    Friend Shared Sub SaveAndReopen(ByVal file As DataFileTransyt, ByVal check As Action(Of DataFileTransyt))
+        Dim path As String = SaveAsSaveSaves(file)
+        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
+        Try
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
+            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
+            check(opened)
+            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub RunningAllSetsKeepsTheStreamNetworkAndCollectionResultsOfEachDemandSet()
         Dim file As DataFileTransyt = TwoJunctions.Load()
@@ -253,24 +270,18 @@ Public Class RunAllSetsTests
             End Function)
         Assert.True(kept.Values.All(Function(values) values.Length = 6 AndAlso values(1) > 0 AndAlso values(2) > 0))
         Assert.NotEqual(kept("1"), kept("2"))
-        Dim path As String = SaveAsSaveSaves(file)
-        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
-        Try
-            ' Reopened as File > Open opens it; each set picked in the main window's demand set box.
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
-            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
-            Assert.NotSame(file, opened)
-            For Each selected As Integer In {1, 0}
-                mainWindow.ctlDemandSets.SelectedIndex = selected
-                Dim shown = results(opened)
-                For index As Integer = 0 To shown.Length - 1
-                    Assert.Equal(kept(opened.DemandSetManager.CurrentDataSet.ID.Value)(index), shown(index), 3)
+        ' Reopened, each set picked in the main window's demand set box.
+        SaveAndReopen(file,
+            Sub(opened)
+                Assert.NotSame(file, opened)
+                For Each selected As Integer In {1, 0}
+                    mainWindow.ctlDemandSets.SelectedIndex = selected
+                    Dim shown = results(opened)
+                    For index As Integer = 0 To shown.Length - 1
+                        Assert.Equal(kept(opened.DemandSetManager.CurrentDataSet.ID.Value)(index), shown(index), 3)
+                    Next
                 Next
-            Next
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
-        Finally
-            IO.File.Delete(path)
-        End Try
+            End Sub)
     End Sub
 
     <Fact>
@@ -296,21 +307,13 @@ Public Class RunAllSetsTests
                 Return ran
             End Function)
         Assert.Equal({300.0, 500.0}, {allocated("1"), allocated("2")})
-        Dim path As String = SaveAsSaveSaves(file)
-        ' Reopened as File > Open opens it.
-        ' The program holds at most 10 open files: the test's are closed as File > Close closes them.
-        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
-        Try
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
-            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
-            For Each selected As Integer In {1, 0}
-                mainWindow.ctlDemandSets.SelectedIndex = selected
-                Assert.Equal(300 + 200 * selected, entry(opened).Value.hour)
-            Next
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
-        Finally
-            IO.File.Delete(path)
-        End Try
+        SaveAndReopen(file,
+            Sub(opened)
+                For Each selected As Integer In {1, 0}
+                    mainWindow.ctlDemandSets.SelectedIndex = selected
+                    Assert.Equal(300 + 200 * selected, entry(opened).Value.hour)
+                Next
+            End Sub)
     End Sub
 
     <Fact>
@@ -415,18 +418,12 @@ Public Class RunAllSetsTests
         ' The run fed the second crossing's side 1 from the first's side 2 across the connector.
         Assert.Contains(crossings(1).Sides.First().EntryLink.Sources.Sources, Function(source) source.SourceLink.Value = crossings(0).Sides.Last().ExitLink.UniqueID.Value)
         Dim ends As String() = {connector.PedestrianCrossing1.Value, connector.PedestrianCrossing2.Value}
-        Dim path As String = SaveAsSaveSaves(file)
-        Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
-        Try
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.OpenFileByName(path, True, True)
-            Dim opened = DirectCast(Global.App.Common.AppState.FileManager.CurrentFile, DataFileTransyt)
-            Dim reopened = opened.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors.Single()
-            Assert.Equal(ends, {reopened.PedestrianCrossing1.Value, reopened.PedestrianCrossing2.Value})
-            Assert.Equal(35, reopened.Length.Value.metre, 6)
-            Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(opened, True, True)
-        Finally
-            IO.File.Delete(path)
-        End Try
+        SaveAndReopen(file,
+            Sub(opened)
+                Dim reopened = opened.TransytData.Network.PedestrianCrossingConnectors.PedestrianCrossingConnectors.Single()
+                Assert.Equal(ends, {reopened.PedestrianCrossing1.Value, reopened.PedestrianCrossing2.Value})
+                Assert.Equal(35, reopened.Length.Value.metre, 6)
+            End Sub)
     End Sub
 
 End Class
