@@ -144,7 +144,10 @@ Public Class RunAllSetsTests
     Friend Shared Function SaveAsSaveSaves(ByVal file As DataFileTransyt) As String
         Dim path As String = ProgramServices.TempFileName()
         file.PrepareSetsForSave()
+        ' Save stamps the version with updates off, so the stamp marks no results changed.
+        file.UpdatesEnabled = False
         file.Data.AttVersionLastSavedFrom.Value = Global.App.Common.AppHost2.ElvitroApplication.Version.VersionText()
+        file.UpdatesEnabled = True
         Framework.DataFileNS.DataFile.WriteFile(path, Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
         Return path
     End Function
@@ -198,6 +201,8 @@ Public Class RunAllSetsTests
             mainWindow.ctlDemandSets.SelectedIndex = selected
             Assert.Same(mainWindow.ctlDemandSets.Items(selected).Tag, file.DemandSetManager.CurrentDataSet)
             Dim id As String = file.DemandSetManager.CurrentDataSet.ID.Value
+            ' Its results up to date, as the status bar reads them (the later set's run left them so).
+            Assert.True(file.ResultsUptoDate)
             Dim shown = results()
             For index As Integer = 0 To 2
                 Assert.Equal(kept(id)(index), shown(index), 3)
@@ -276,6 +281,8 @@ Public Class RunAllSetsTests
                 Assert.NotSame(file, opened)
                 For Each selected As Integer In {1, 0}
                     mainWindow.ctlDemandSets.SelectedIndex = selected
+                    ' Up to date as saved, as the status bar reads them (set 1 was run before set 2).
+                    Assert.True(opened.ResultsUptoDate)
                     Dim shown = results(opened)
                     For index As Integer = 0 To shown.Length - 1
                         Assert.Equal(kept(opened.DemandSetManager.CurrentDataSet.ID.Value)(index), shown(index), 3)

@@ -157,9 +157,10 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             # only a link's walk-on-red crossing has a pedestrian gap-accepting penalty (ResultWriter writes the
             # links'); a stream's and the totals over streams start at none, not at the numbers' 1
             'PedGapAcceptingPenalty': '0'}
-# Option groups that only say how results are shown (report and summary table): changing them
+# Option groups that only say how results are shown (report and summary table), and a stream's path
+# segments, which each run builds anew from the paths and flows of the sets it runs: changing them
 # leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).
-NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults'}
+NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults', 'PathSegments', 'PathSegmentsFeeder'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 # List items with no ID, keyed by a pair of fields (a matrix's flow element by its origin and destination,

@@ -141,7 +141,10 @@ Partial Public Class DataFileTransyt
         ' The whole schema tree ("*") is the root for the new data object, both here and in
         ' CreateNewData.
         _transytData = New TRANSYTDataModel.TRANSYTData.TRANSYTDATA(App.Common.AppHost2.ElvitroApplication.Schema.FindSchemaNode("*"))
+        ' Loading is not an edit: the items read after the result sets mark none of them changed.
+        UpdatesEnabled = False
         Call Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXmlNode(xmlDocument.DocumentElement, _transytData)
+        UpdatesEnabled = True
     End Sub
 
     Protected Overrides Sub CreateNewData()
