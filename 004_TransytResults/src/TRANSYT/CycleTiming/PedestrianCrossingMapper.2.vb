@@ -54,14 +54,7 @@ Namespace Transyt.CycleTiming
                 Dim exitSources As New List(Of SourceItem3)
                 For Each otherSide As TRANSYTData.Side In ped_crossing.Sides
                     If otherSide Is side Then Continue For
-                    Dim exitSource = FindLinkSource(side.ExitLink.Sources.Sources, otherSide.EntryLink.UniqueID.Value)
-                    If exitSource Is Nothing Then exitSource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem3)(data_file, side.ExitLink.Sources, True, False)
-                    exitSources.Add(exitSource)
-                    exitSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
-                    exitSource.SourceLink.Value = otherSide.EntryLink.UniqueID.Value
-                    exitSource.SourceTrafficStream.Value = ""
-                    exitSource.CruiseTime.Value = ped_crossing.CruiseTime.Value
-                    exitSource.CruiseSpeed.Value = ped_crossing.CruiseSpeed.Value
+                    exitSources.Add(SetLinkSource(data_file, side.ExitLink.Sources, side.ExitLink.Sources.Sources, otherSide.EntryLink.UniqueID.Value, ped_crossing.CruiseTime, ped_crossing.CruiseSpeed))
                 Next
                 For Each oldSource In New List(Of SourceItem3)(side.ExitLink.Sources.Sources)
                     If oldSource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso Not exitSources.Contains(oldSource) Then side.ExitLink.Sources.Sources.Remove(oldSource)
@@ -73,14 +66,7 @@ Namespace Transyt.CycleTiming
                     For Each joined As KeyValuePair(Of String, TRANSYTData.PedestrianCrossingConnector) In crossing_connector_dictionary(sideKey)
                         Dim joinedSide As TRANSYTData.Side = FindSide(data_file, joined.Key)
                         If joinedSide Is Nothing Then Continue For
-                        Dim entrySource = FindLinkSource(side.EntryLink.Sources.Sources, joinedSide.ExitLink.UniqueID.Value)
-                        If entrySource Is Nothing Then entrySource = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of SourceItem2)(data_file, side.EntryLink.Sources, True, False)
-                        entrySources.Add(entrySource)
-                        entrySource.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
-                        entrySource.SourceLink.Value = joinedSide.ExitLink.UniqueID.Value
-                        entrySource.SourceTrafficStream.Value = ""
-                        entrySource.CruiseTime.Value = joined.Value.CruiseTime.Value
-                        entrySource.CruiseSpeed.Value = joined.Value.CruiseSpeed.Value
+                        entrySources.Add(SetLinkSource(data_file, side.EntryLink.Sources, side.EntryLink.Sources.Sources, joinedSide.ExitLink.UniqueID.Value, joined.Value.CruiseTime, joined.Value.CruiseSpeed))
                     Next
                 End If
                 For Each oldSource In New List(Of SourceItem2)(side.EntryLink.Sources.Sources)
@@ -111,10 +97,18 @@ Namespace Transyt.CycleTiming
         End Function
 
         ''' <summary>
-        ''' The link source among those given that takes the link whose ID is given, or Nothing.
+        ''' The link source among those of parent that takes the link whose ID is given (made on parent
+        ''' where there is none), taking it at the cruise time and speed given.
         ''' </summary>
-        Private Shared Function FindLinkSource(Of TSource As TRANSYTData.ILinkSource)(ByVal sources As IEnumerable(Of TSource), ByVal linkId As String) As TSource
-            Return sources.FirstOrDefault(Function(source) source.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso source.SourceLink.Value = linkId)
+        Private Shared Function SetLinkSource(Of TSource As TRANSYTData.ILinkSource)(ByVal data_file As TRANSYT.DataFileNS.DataFileTransyt, ByVal parent As Core.IModelObject, ByVal sources As IEnumerable(Of TSource), ByVal linkId As String, ByVal cruiseTime As DataTypes.DoubleField, ByVal cruiseSpeed As DataTypes.SpeedNode) As TSource
+            Dim source As TSource = sources.FirstOrDefault(Function(existing) existing.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link AndAlso existing.SourceLink.Value = linkId)
+            If source Is Nothing Then source = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TSource)(data_file, parent, True, False)
+            source.SourceType.Value = SourceTypeProperty.SourceTypeKind.Link
+            source.SourceLink.Value = linkId
+            source.SourceTrafficStream.Value = ""
+            source.CruiseTime.Value = cruiseTime.Value
+            source.CruiseSpeed.Value = cruiseSpeed.Value
+            Return source
         End Function
 
         ''' <summary>
