@@ -378,17 +378,7 @@ Partial Public Class frmSignalsCheck
         nonGlassGraphics.ReleaseHdc(hdc)
         nonGlassGraphics = Graphics.FromImage(m)
         nonGlassGraphics.Clear(Color.Black)
-
-        Dim controllerStream = (From cs In datafiletransyt.TransytData.Network.ControllerStreams.ControllerStreams
-                                Where cs.UniqueID.Value = txtController.Text
-                                Select cs).FirstOrDefault
-        If controllerStream IsNot Nothing Then
-            DrawControllerStream(controllerStream, nonGlassGraphics)
-        End If
-
-        If showFlows Then
-            DrawFlows(nonGlassGraphics)
-        End If
+        DrawLog(nonGlassGraphics)
 
         nonGlassGraphics.Dispose()
         ' The metafile's Graphics must be disposed before the metafile goes on the clipboard,
@@ -396,6 +386,23 @@ Partial Public Class frmSignalsCheck
         ' the clipboard call.
         ClipboardHelper.PutEnhMetafileOnClipboard(IntPtr.Zero, m)
         m.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Draws the log afresh, so the flows are recalculated: the controller stream named in the box
+    ''' (matched by UniqueID text; with no match, only the flows), then the flows if shown.
+    ''' </summary>
+    Private Sub DrawLog(ByVal g As Graphics)
+        Dim controllerStream = (From cs In datafiletransyt.TransytData.Network.ControllerStreams.ControllerStreams
+                                Where cs.UniqueID.Value = txtController.Text
+                                Select cs).FirstOrDefault
+        If controllerStream IsNot Nothing Then
+            DrawControllerStream(controllerStream, g)
+        End If
+
+        If showFlows Then
+            DrawFlows(g)
+        End If
     End Sub
 
     Private Sub CopyToClipboard()
@@ -452,17 +459,7 @@ Partial Public Class frmSignalsCheck
     Public Sub OnPrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         PrintHelper.DrawAsPicture(e.Graphics, e.PageBounds, Sub(g, bounds)
                                                                  g.Clear(Color.LightGray)
-
-                                                                 Dim controllerStream = (From cs In datafiletransyt.TransytData.Network.ControllerStreams.ControllerStreams
-                                                                                         Where cs.UniqueID.Value = txtController.Text
-                                                                                         Select cs).FirstOrDefault
-                                                                 If controllerStream IsNot Nothing Then
-                                                                     DrawControllerStream(controllerStream, g)
-                                                                 End If
-
-                                                                 If showFlows Then
-                                                                     DrawFlows(g)
-                                                                 End If
+                                                                 DrawLog(g)
                                                                  ' The heading stands at the top of the margin box.
                                                                  PrintHelper.DrawLogo(g, New Rectangle(e.MarginBounds.Left, e.MarginBounds.Top + 40, e.MarginBounds.Width, e.MarginBounds.Height - 40), DataFile, Translator.Translate("Signals log"), "")
                                                              End Sub)
