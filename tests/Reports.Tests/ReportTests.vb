@@ -53,6 +53,14 @@ Public Class ReportTests
         End Using
     End Function
 
+    ''' <summary>A new file's report with the reporting options as they start: its signals section holds no table.</summary>
+    <Fact> Public Sub ReportOfNewFileWithTheStartingOptionsIsWritten()
+        RunNetwork.Load()
+        Dim file As New DataFileTransyt(True)
+
+        Assert.Contains("Signals", WriteReport(file))
+    End Sub
+
     <Fact> Public Sub ReportViewerSavesTheGeneratedReportAsPdf()
         Dim file As DataFileTransyt = RunNetwork.Load()
         file.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True

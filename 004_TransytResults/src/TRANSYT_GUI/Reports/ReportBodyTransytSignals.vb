@@ -36,10 +36,10 @@ Namespace TRANSYT_GUI.Reports
 					SectionWriter.WriteTableHeader(context, String.Format(Translate("Controller Stream {0}"), stream.UniqueID.Value), 1, True)
 					WriteControllerStreams(context, runSetItem, New List(Of ControllerStream) From {stream})
 				Next
-				context._pageBreaks.EndSection()
 			Else
 				WriteControllerStreams(context, runSetItem, streams)
 			End If
+			context._pageBreaks.EndSection()
 		End Sub
 
 		''' <summary>
