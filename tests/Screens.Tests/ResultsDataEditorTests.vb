@@ -6,13 +6,20 @@ Imports TRANSYT.DataFileNS
 ''' </summary>
 Public Class ResultsDataEditorTests
 
-    <Fact>
-    Public Sub TheNetworkResultsEditorShowsThePickedSetsResults()
+    ''' <summary>A File > New file, opened in the main window as its current file.</summary>
+    Private Shared Function NewCurrentFile() As DataFileTransyt
         ProgramServices.Start()
         Dim file As New DataFileTransyt(True)
         App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
-        Dim mainWindow = ProgramServices.MainWindow()
+        ProgramServices.MainWindow()
         App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub TheNetworkResultsEditorShowsThePickedSetsResults()
+        Dim file As DataFileTransyt = NewCurrentFile()
+        Dim mainWindow = ProgramServices.MainWindow()
         ' A second demand set, as the demand set menu's Add makes it.
         Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
         Dim kept As New Dictionary(Of String, Double)
@@ -42,11 +49,8 @@ Public Class ResultsDataEditorTests
 
     <Fact>
     Public Sub ARunShowsItsResultsOnTheOpenOdPathsAndStreamResultsTabs()
-        ProgramServices.Start()
-        Dim file As New DataFileTransyt(True)
-        App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim file As DataFileTransyt = NewCurrentFile()
         Dim mainWindow = ProgramServices.MainWindow()
-        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
         Dim windows = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows
         ' The first stream's screen on its Results tab, and the OD screen on its Paths tab.
         Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
