@@ -36,7 +36,7 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>The report of the file's current sets, as the report window writes it, without its diagrams.</summary>
-    Private Shared Function WriteReport(file As DataFileTransyt) As String
+    Friend Shared Function WriteReport(file As DataFileTransyt) As String
         Dim reporting = file.TransytData.Options.Reporting.ReportSections
         reporting.ReportNetCon.ReportNetConDiagram.Value = False
         reporting.ReportNetCon.ReportNetConViews.Value = False
@@ -99,7 +99,7 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>The rows of each report table whose title starts so, in order: each row as its cells' texts joined by |.</summary>
-    Private Shared Function Tables(html As String, title As String) As List(Of List(Of String))
+    Friend Shared Function Tables(html As String, title As String) As List(Of List(Of String))
         Dim cells = Function(row As String) String.Join("|", From cell As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(row, "<td[^>]*>(.*?)</td>")
                                                             Select Text.RegularExpressions.Regex.Replace(cell.Groups(1).Value, "<[^>]*>", "").Trim(ChrW(160), " "c))
         Return (From table As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(html, ">" & Text.RegularExpressions.Regex.Escape(title) & "[^<]*</p><table.*?</table>")
@@ -125,11 +125,8 @@ Public Class ReportTests
         Assert.Equal({"1|0.00|2.00", "2|6.00|0.00"}, table.Skip(2))
     End Sub
 
-    ''' <summary>
-    ''' After a run of two time segments the input report's Flows table of each segment, the summary
-    ''' first, shows each traffic stream's flows of that segment.
-    ''' </summary>
-    <Fact> Public Sub ReportFlowsTableOfEachTimeSegmentShowsTheStreamsFlowsOfThatSegment()
+    ''' <summary>A new file run with two time segments, its report showing the Flows table of each segment, the summary first.</summary>
+    Friend Shared Function RunTwoSegments() As DataFileTransyt
         RunNetwork.Load()
         Dim file As New DataFileTransyt(True)
         file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2
@@ -139,6 +136,15 @@ Public Class ReportTests
         file.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
         file.TransytData.Options.Reporting.ReportStyles.ShowTimeSegments.Value = True
         file.TransytData.Options.Reporting.ReportStyles.ShowSummaryTimeSegments.Value = True
+        Return file
+    End Function
+
+    ''' <summary>
+    ''' After a run of two time segments the input report's Flows table of each segment, the summary
+    ''' first, shows each traffic stream's flows of that segment.
+    ''' </summary>
+    <Fact> Public Sub ReportFlowsTableOfEachTimeSegmentShowsTheStreamsFlowsOfThatSegment()
+        Dim file As DataFileTransyt = RunTwoSegments()
 
         Dim flowTables = Tables(WriteReport(file), "Flows")
 

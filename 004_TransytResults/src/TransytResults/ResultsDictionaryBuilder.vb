@@ -1361,6 +1361,21 @@ Friend Class ResultsDictionaryBuilder
             results.Add("TramJourneyDist", elem.TramJourneyDist)
             results.Add("PedestrianJourneyDist", elem.PedestrianJourneyDist)
             Return results
+        ElseIf TypeOf modelObject Is FlowSummary Then
+            ' A traffic stream's flows of one time segment, in the order FlowSummary holds them.
+            Dim results = New Dictionary(Of String, IXmlTextSerializable)
+            Dim elem = CType(modelObject, FlowSummary)
+            results.Add("TotalFlow", elem.TotalFlow)
+            results.Add("TotalFlowPCU", elem.TotalFlowPCU)
+            results.Add("TotalFlowVeh", elem.TotalFlowVeh)
+            results.Add("NormalFlowPCU", elem.NormalFlowPCU)
+            results.Add("NormalFlowVeh", elem.NormalFlowVeh)
+            results.Add("BusFlowPCU", elem.BusFlowPCU)
+            results.Add("BusFlowVeh", elem.BusFlowVeh)
+            results.Add("TramFlowPCU", elem.TramFlowPCU)
+            results.Add("TramFlowVeh", elem.TramFlowVeh)
+            results.Add("PCUFactor", elem.PCUFactor)
+            Return results
         ElseIf TypeOf modelObject Is TRANSYTDataModel.TRANSYTData.NetworkResults Then
             ' NetworkResults yields the same 112 keys, in the same order, as the CollectionResults
             ' branch: 12 bare network-level keys, then the 100 section keys.

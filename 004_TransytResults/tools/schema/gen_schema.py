@@ -181,7 +181,8 @@ HIGHEST = {'DegreeOfSaturation', 'HighestDOS'}
 # Flows (PCU/h) add up over streams and are averaged over the (equal) time segments; so is a route's
 # journey time, the sum of its streams' and links' times, and so are an OD matrix's entry flows (the OD
 # screen's Total row and column sum them per origin and destination through the totaliser).
-SUMMED_IN_SPACE = {'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS', 'RouteJourneyTime', 'NormalFlow', 'BusFlow', 'TramFlow', 'PedestrianFlow'}
+SUMMED_IN_SPACE = {'CalculatedFlowEnteringLTS', 'CalculatedFlowOutOfLTS', 'RouteJourneyTime', 'NormalFlow', 'BusFlow', 'TramFlow', 'PedestrianFlow',
+                   'TotalFlow', 'TotalFlowPCU', 'TotalFlowVeh', 'NormalFlowPCU', 'NormalFlowVeh', 'BusFlowPCU', 'BusFlowVeh', 'TramFlowPCU', 'TramFlowVeh'}
 # Means per PCU and fuel economies (as ResultWriter combines a stream's lanes) are weighted by each
 # stream's entering flow, the mean speed by its time spent
 # (distance over time); the weight paths are those the totaliser's weight lookup

@@ -415,6 +415,17 @@ Class TransytFlowRecalculator
          RandomFlowGenerator.FillRandomFlows(dataFileTransyt)
       End If
 
+      ' With several time segments each stream's summary (0) holds its flows over the modelled
+      ' period, combined from its segments' flows as they stand (random ones too) by the schema's
+      ' time aggregate for flows, as ResultsCalculator combines the results.
+      If dataFileTransyt.TimeSegmentManager.NumberOfTimeSegments > 1 Then
+         dataFile.UpdatesEnabled = False
+         For Each stream As TrafficStream In dataFileTransyt.TransytData.Network.GetAllTrafficStreams()
+            Totalling.TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt, stream.Flowss.Where(Function(flows) flows.AttTimesegment.Value > 0).Cast(Of Core.IModelObject)().ToList(), stream.GetFlowAt(0), Totalling.Totaliser.TotallingMode.Time)
+         Next
+         dataFile.UpdatesEnabled = True
+      End If
+
       ' The status text is only changed when a lane analysis runner exists; otherwise it is left
       ' as it was.
       If Not CType(dataFile, DataFileTransyt).LaneAnalysisRunner Is Nothing Then
