@@ -4,7 +4,7 @@ Imports TRANSYT.DataFileNS
 ''' <summary>
 ''' Open screens on results follow the demand set picked in the main window and the runs.
 ''' </summary>
-Public Class ResultsDataEditorTests
+Partial Public Class ResultsDataEditorTests
 
     ''' <summary>A File > New file, opened in the main window as its current file.</summary>
     Private Shared Function NewCurrentFile() As DataFileTransyt

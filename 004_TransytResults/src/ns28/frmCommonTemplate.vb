@@ -146,9 +146,13 @@ Partial Public Class frmCommonTemplate
     End Sub
 
     ''' <summary>
-    ''' Resolves a field tag to its data item, or Nothing when the path or its item is missing.
+    ''' Resolves a field tag to its data item, or Nothing when the path or its item is missing. A
+    ''' time segment named in the tag is read as the file's current time segment.
     ''' </summary>
     Private Function FindBoundItem(ByVal path As String) As IDataItem
+        Dim segmentPath As String = dataFile.TimeSegmentManager.ToCurrentTimeSegmentPath(path)
+        If segmentPath IsNot Nothing Then path = segmentPath
+
         If path.StartsWith("LIST:", StringComparison.OrdinalIgnoreCase) Then
             Dim keyAndPath As String = path.Substring("LIST:".Length)
             Dim slash As Integer = keyAndPath.IndexOf("/"c)

@@ -2742,9 +2742,8 @@ Partial Class frmLinkData
         Me.XmlTextbox8.ShowUnits = True
         Me.XmlTextbox8.Size = New System.Drawing.Size(307, 24)
         Me.XmlTextbox8.TabIndex = 5
-        ' Read as an XPath-style path, the predicate [@TimeSegment='1'] limits these result boxes
-        ' to the Results element whose TimeSegment attribute is '1'. No box on this tab reads any
-        ' other segment.
+        ' The binding reads the predicate [@TimeSegment='1'] as the file's current time segment,
+        ' so these result boxes show the segment picked in the main window.
         Me.XmlTextbox8.Tag = "LIST:LINK/Results[@TimeSegment='1']/VehicleSummary/PerformanceIndex"
         '
         'XmlTextbox9
