@@ -20,7 +20,7 @@ Public Class CrossingSideTests
     ''' Refreshes and runs the file with 600 PCU/h on every stream and 200 pedestrians an hour at each
     ''' side (given after the refresh, which fills demo flows); each side's pedestrian results.
     ''' </summary>
-    Private Shared Function Run(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As TransytResults.PedestrianSummary11()
+    Friend Shared Function Run(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As TransytResults.PedestrianSummary11()
         file.RaiseRefresh(True, Nothing)
         TwoJunctions.SetDemand(file, 600, 1800)
         For Each side In crossing.Sides
@@ -49,18 +49,25 @@ Public Class CrossingSideTests
         Next
     End Sub
 
-    <Fact>
-    Public Sub WalkingOnRedAcrossAStreamGivesEachSideAFlowDuringGapAccepting()
-        Dim file As DataFileTransyt = TwoJunctions.Load()
-        Dim crossing = AddCrossing(file)
+    ''' <summary>
+    ''' Sides of 3000 PCU/h, and Allow walk on red ticked on the Crossings screen, its conflict on the
+    ''' second arm's stream (phase B).
+    ''' </summary>
+    Friend Shared Sub WalkOnRedAcrossTheSecondArm(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
         For Each side In crossing.Sides
             side.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(3000, Cpdm.Units.Kind.Hours)
         Next
-        ' Allow walk on red ticked on the Crossings screen, its conflict on the second arm's stream (phase B).
         crossing.AllowWalkOnRed.Value = True
         Dim conflict = crossing.Conflicts.Conflicts.First()
         conflict.ControllingType.Value = TransytResults.ControllingTypeSetting.ControllingType.TrafficStream
         conflict.ControllingTrafficStream.Value = file.TransytData.Network.Arms.Arms.ElementAt(1).TrafficStreams.TrafficStreams.First().DisplayID.ToString()
+    End Sub
+
+    <Fact>
+    Public Sub WalkingOnRedAcrossAStreamGivesEachSideAFlowDuringGapAccepting()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim crossing = AddCrossing(file)
+        WalkOnRedAcrossTheSecondArm(file, crossing)
 
         For Each results In Run(file, crossing)
             Assert.True(results.FlowDuringGapAccepting.Value.hour > 0)

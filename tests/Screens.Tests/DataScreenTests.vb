@@ -78,7 +78,7 @@ Public Class DataScreenTests
         Return App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_file).windows.OfType(Of T)().Last()
     End Function
 
-    Private Shared Iterator Function Fields(ByVal container As System.Windows.Forms.Control) As IEnumerable(Of ns135.XMLControl)
+    Friend Shared Iterator Function Fields(ByVal container As System.Windows.Forms.Control) As IEnumerable(Of ns135.XMLControl)
         For Each child As System.Windows.Forms.Control In container.Controls
             If TypeOf child Is ns135.XMLControl Then
                 Yield CType(child, ns135.XMLControl)
@@ -91,7 +91,7 @@ Public Class DataScreenTests
     End Function
 
     ''' <summary>Types into the text field with the Tag path, as the user does, and leaves it.</summary>
-    Private Shared Sub TypeInto(ByVal screen As Form, ByVal tag As String, ByVal text As String)
+    Friend Shared Sub TypeInto(ByVal screen As Form, ByVal tag As String, ByVal text As String)
         TypeInto(Fields(screen).Single(Function(field) tag.Equals(field.Tag)), text)
     End Sub
 

@@ -23,14 +23,22 @@ Namespace Transyt.CycleTiming
                     Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.LoadFromXml(Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToString(side.Modelling), sideLink.Modelling)
                 Next
                 ' The entry link's walk on red: allowed, its lanes, width, bunching and conflicts as
-                ' on the crossing; the pedestrians' direction, style, look and shares as on the side.
+                ' on the crossing; the pedestrians' direction, look and shares as on the side; its
+                ' style from the kerb of this side to that of the other (a crossing that starts at
+                ' an island crosses from an island, as no style goes from island to island).
                 Dim walkOnRed As WalkOnRedSettings = side.EntryLink.WalkOnRedData
                 side.EntryLink.AllowWalkOnRed.Value = ped_crossing.AllowWalkOnRed.Value
                 walkOnRed.NumberOfLanes.Value = ped_crossing.NumberOfLanes.Value
                 walkOnRed.CrossingWidth.Value = ped_crossing.CrossingWidth.Value
                 walkOnRed.VehicleBunchingScalingFactor.Value = ped_crossing.VehicleBunchingScalingFactor.Value
                 walkOnRed.PedestrianTrafficDirection.Value = side.FirstVehicleDirection.Value
-                walkOnRed.PedestrianCrossingStyle.Value = side.PedestrianCrossingStyle.Value
+                If side.PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island Then
+                    walkOnRed.PedestrianCrossingStyle.Value = PedestrianCrossingSetting.PedestrianCrossingStyle.IslandToPavement
+                ElseIf ped_crossing.Sides.First(Function(other) other IsNot side).PedestrianCrossingStyle.Value = PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island Then
+                    walkOnRed.PedestrianCrossingStyle.Value = PedestrianCrossingSetting.PedestrianCrossingStyle.PavementToIsland
+                Else
+                    walkOnRed.PedestrianCrossingStyle.Value = PedestrianCrossingSetting.PedestrianCrossingStyle.PavementToPavement
+                End If
                 walkOnRed.PedestrianLookDirection.Value = side.PedestrianLookDirection.Value
                 walkOnRed.PedestrianUnder18s.Value = side.PedestrianUnder18s.Value
                 walkOnRed.PedestrianOver60.Value = side.PedestrianOver60.Value

@@ -26,8 +26,10 @@ Public Class Side
     Public ReadOnly Property UniqueID As Framework.DataModel.Types.MetaUniqueID Implements Core.IUniquelyIdentified.UniqueID
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property FirstVehicleDirection As TransytResults.FirstVehicleDirectionSetting
+    ' The kind of kerb at this end, pavement or island (the diagram's side menu); a run gives the
+    ' entry link the walk on red style from it to the other side's (PedestrianCrossingMapper.SetupCrossing).
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianCrossingStyle As TransytResults.PedestrianCrossingSetting
+    Public ReadOnly Property PedestrianCrossingStyle As TransytResults.PedestrianCrossingStyleProperty
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property PedestrianLookDirection As TransytResults.PedestrianLookSetting
     ' A run gives the saturation flow to the side's entry and exit links and the shares to its
@@ -69,7 +71,7 @@ Public Class Side
         _Schema = parentIn.Schema.Children("Side")
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, "ID")
         _FirstVehicleDirection = New TransytResults.FirstVehicleDirectionSetting(Me, "FirstVehicleDirection")
-        _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingSetting(Me, "PedestrianCrossingStyle")
+        _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingStyleProperty(Me, "PedestrianCrossingStyle")
         _PedestrianLookDirection = New TransytResults.PedestrianLookSetting(Me, "PedestrianLookDirection")
         _SaturationFlow = New DataTypes.FlowPcuNode(Me, "SaturationFlow")
         _PedestrianUnder18s = New DataTypes.DoubleField(Me, "PedestrianUnder18s")
@@ -102,7 +104,7 @@ Public Class Side
         _Schema = itemToClone.Schema
         _UniqueID = New Framework.DataModel.Types.MetaUniqueID(Me, itemToClone._UniqueID.Schema)
         _FirstVehicleDirection = New TransytResults.FirstVehicleDirectionSetting(Me, itemToClone._FirstVehicleDirection.Schema)
-        _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingSetting(Me, itemToClone._PedestrianCrossingStyle.Schema)
+        _PedestrianCrossingStyle = New TransytResults.PedestrianCrossingStyleProperty(Me, itemToClone._PedestrianCrossingStyle.Schema)
         _PedestrianLookDirection = New TransytResults.PedestrianLookSetting(Me, itemToClone._PedestrianLookDirection.Schema)
         _SaturationFlow = New DataTypes.FlowPcuNode(Me, itemToClone._SaturationFlow.Schema)
         _PedestrianUnder18s = New DataTypes.DoubleField(Me, itemToClone._PedestrianUnder18s.Schema)
