@@ -4,7 +4,7 @@ Imports RunMode = Animation2.ModelRunner.RunMode
 
 ''' <summary>
 ''' A crossing's sides as the Crossings screen's Side tabs and the diagram's side menu give them (the
-''' kind of kerb at each end), in the runs that follow.
+''' kind of kerb at each end), and two crossings joined by a connector, in the runs that follow.
 ''' </summary>
 Public Class CrossingKerbAndConnectorTests
 
@@ -24,6 +24,30 @@ Public Class CrossingKerbAndConnectorTests
 
         Assert.Equal({PedestrianCrossingSetting.PedestrianCrossingStyle.IslandToPavement, PedestrianCrossingSetting.PedestrianCrossingStyle.PavementToIsland}, styles())
         Assert.NotEqual(pavement, island)
+    End Sub
+
+    <Fact>
+    Public Sub AConnectorsLengthAndSpeedGiveTheFedSideItsCruiseTimeAndResults()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim connector = RunAllSetsTests.JoinTwoCrossings(file)
+        connector.CruiseSpeed.Value = New Cpdm.Units.Speed(5, Cpdm.Units.SpeedUnit.KilometresPerHour)
+        Dim crossings = file.TransytData.Network.PedestrianCrossings.PedestrianCrossings.ToList()
+        Dim fedSide = crossings(1).Sides.First()
+
+        For Each side In crossings.SelectMany(Function(crossing) crossing.Sides)
+            side.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(3000, Cpdm.Units.Kind.Hours)
+        Next
+
+        Dim delay As New Dictionary(Of Double, Double)
+        For Each metres As Double In {35, 350}
+            connector.Length.Value = New FrameworkModelUnits.UnitDistance(metres, Cpdm.Units.Phase.Metre)
+            delay(metres) = CrossingSideTests.Run(file, crossings(1)).First().MeanDelayPerPCU.Value.second
+            ' The walk along the connector at its speed: 35 m at 5 km/h takes 25.2 s.
+            Dim source = fedSide.EntryLink.Sources.Sources.Single(Function(joined) joined.SourceLink.Value = crossings(0).Sides.Last().ExitLink.UniqueID.Value)
+            Assert.Equal(metres / 1000 / 5 * 3600, source.CruiseTime.Value, 3)
+        Next
+
+        Assert.NotEqual(delay(35), delay(350))
     End Sub
 
 End Class

@@ -18,12 +18,13 @@ Public Class CrossingSideTests
 
     ''' <summary>
     ''' Refreshes and runs the file with 600 PCU/h on every stream and 200 pedestrians an hour at each
-    ''' side (given after the refresh, which fills demo flows); each side's pedestrian results.
+    ''' side of every crossing (given after the refresh, which fills demo flows); the crossing's sides'
+    ''' pedestrian results.
     ''' </summary>
     Friend Shared Function Run(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As TransytResults.PedestrianSummary11()
         file.RaiseRefresh(True, Nothing)
         TwoJunctions.SetDemand(file, 600, 1800)
-        For Each side In crossing.Sides
+        For Each side In file.TransytData.Network.PedestrianCrossings.PedestrianCrossings.SelectMany(Function(anyCrossing) anyCrossing.Sides)
             side.EntryLink.GetFlow(1).TotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(200, Cpdm.Units.Kind.Hours)
         Next
         Assert.True(TwoJunctions.Run(file, RunMode.Background))

@@ -405,21 +405,29 @@ Public Class RunAllSetsTests
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
     End Sub
 
-    <Fact>
-    Public Sub TwoCrossingsJoinedByAConnectorRunAndTheConnectorKeepsItsLengthWhenReopened()
-        Dim file As DataFileTransyt = OpenWithTwoDemandSets()
+    ''' <summary>
+    ''' Two crossings added as the diagram's Crossing mode adds them, on phase A, the first's side 2
+    ''' joined to the second's side 1 as the diagram's connect mode joins them, 35 m long.
+    ''' </summary>
+    Friend Shared Function JoinTwoCrossings(ByVal file As DataFileTransyt) As TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector
         Dim modify = Global.Utilities.DataModelUtilities.UtilDataModelModification
-        ' Two crossings as the diagram's Crossing mode adds them, on phase A.
         Dim crossings As New List(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)
         For Each added As Integer In {1, 2}
             crossings.Add(CrossingSideTests.AddCrossing(file))
         Next
-        ' The first's side 2 joined to the second's side 1 as the diagram's connect mode joins them, 35 m long.
         Dim connector = modify.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(file.TransytData.Network.PedestrianCrossingConnectors)
         connector.PedestrianCrossing1.Value = crossings(1).UniqueID.Value & ":1"
         connector.PedestrianCrossing2.Value = crossings(0).UniqueID.Value & ":2"
         modify.AttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossingConnector)(file, connector, False, True, False, True)
         connector.Length.Value = New FrameworkModelUnits.UnitDistance(35, Cpdm.Units.Phase.Metre)
+        Return connector
+    End Function
+
+    <Fact>
+    Public Sub TwoCrossingsJoinedByAConnectorRunAndTheConnectorKeepsItsLengthWhenReopened()
+        Dim file As DataFileTransyt = OpenWithTwoDemandSets()
+        Dim connector = JoinTwoCrossings(file)
+        Dim crossings = file.TransytData.Network.PedestrianCrossings.PedestrianCrossings.ToList()
 
         Assert.True(TwoJunctions.Run(file, RunMode.Background))
         ' The run fed the second crossing's side 1 from the first's side 2 across the connector.

@@ -74,6 +74,9 @@ Namespace Transyt.CycleTiming
                     For Each joined As KeyValuePair(Of String, TRANSYTData.PedestrianCrossingConnector) In crossing_connector_dictionary(sideKey)
                         Dim joinedSide As TRANSYTData.Side = FindSide(data_file, joined.Key)
                         If joinedSide Is Nothing Then Continue For
+                        ' The entry link is the walk along the connector: the cruise values of its link
+                        ' sources are converted over its length (CruiseSpeedConverter), as on any link.
+                        side.EntryLink.Length.Value = joined.Value.Length.Value
                         entrySources.Add(SetLinkSource(data_file, side.EntryLink.Sources, side.EntryLink.Sources.Sources, joinedSide.ExitLink.UniqueID.Value, joined.Value.CruiseTime, joined.Value.CruiseSpeed))
                     Next
                 End If
