@@ -91,7 +91,7 @@ Public Class DataScreenTests
     End Function
 
     ''' <summary>Types into the text field with the Tag path, as the user does, and leaves it.</summary>
-    Private Shared Sub TypeInto(ByVal screen As Form, ByVal tag As String, ByVal text As String)
+    Friend Shared Sub TypeInto(ByVal screen As Form, ByVal tag As String, ByVal text As String)
         TypeInto(Fields(screen).Single(Function(field) tag.Equals(field.Tag)), text)
     End Sub
 
