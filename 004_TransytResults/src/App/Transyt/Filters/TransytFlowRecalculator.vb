@@ -38,6 +38,8 @@ Class TransytFlowRecalculator
       ' Each matrix holds one element per ordered pair of its locations or phases.
       For Each m As ODMatrix In dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs
          Global.Utilities.ListSynchronizer(Of FlowMatrix, ODMatrixFlowMatrixFlowelement).SynchronizeStringPairs(FlowAllocation3.ReservedPlaceholder.GetMatrixFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf ODMatrixFlowMatrixFlowelementConstructor, AddressOf ODMatrixFlowMatrixFlowelementKeyGetter)
+         ' Elements made here for new locations come after PreUpdate, so they get their time segments here.
+         SyncTimeSegmentItems(m.FlowMatrix, dataFileTransyt.TimeSegmentManager.NumberOfTimeSegments)
       Next
       For Each m As AssignmentMatrix In dataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs
          Global.Utilities.ListSynchronizer(Of FlowMatrix2, FlowElement).SynchronizeStringPairs(FlowAllocation3.ReservedPlaceholder.GetFlowHeaders(m), m.FlowMatrix, m.FlowMatrix.Flowelements, AddressOf AssignmentMatrixFlowMatrixFlowelementConstructor, AddressOf AssignmentMatrixFlowMatrixFlowelementKeyGetter)
