@@ -18,30 +18,9 @@ Friend Class OdMatrixReferenceCleaner
     End Sub
 
     Private Shared Sub RemoveUnknownReferences(dataFile As DataFileTransyt, csv As Framework.DataModel.Types.MetaCSV)
-        Dim found As Boolean
-        Dim item As String
-
-        For Each valueCsv As String In csv.ValueCsv
-            item = valueCsv
-            found = False
-
-
-            ' Pedestrian side references end in E or X, which is stripped before lookup. A
-            ' pedestrian item with neither suffix is always dropped.
-            If PedestrianSideId.HasSeparator(item) Then
-                If (item.EndsWith("E") Or item.EndsWith("X")) Then
-                    Dim str As String = item.Substring(0, item.Length - 1)
-                    If dataFile.TransytData.Network.FindPedestrianCrossing(New PedestrianSideId(str)) IsNot Nothing Then found = True
-
-                End If
-            ElseIf ArmTrafficStreamId.HasSeparator(item) Then
-                If dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(item)) IsNot Nothing Then found = True
-            ElseIf (dataFile.TransytData.Network.FindLink(item) IsNot Nothing) Then
-                found = True
-            End If
-
-            ' Any item not matched above is removed, and the list is assigned back to ValueCsv.
-            If Not (found) Then
+        For Each item As String In csv.ValueCsv
+            ' Any item not matched is removed, and the list is assigned back to ValueCsv.
+            If Not IsKnownReference(dataFile, item) Then
 
                 Dim lst As List(Of String) = csv.ValueCsv
                 lst.Remove(item)
@@ -50,6 +29,30 @@ Friend Class OdMatrixReferenceCleaner
             End If
         Next
     End Sub
+
+    ''' <summary>
+    ''' Whether an OD location's entry or exit names a pedestrian crossing's side end, a traffic
+    ''' stream or a link of the network.
+    ''' </summary>
+    Friend Shared Function IsKnownReference(dataFile As DataFileTransyt, item As String) As Boolean
+        Dim found As Boolean = False
+
+        ' Pedestrian side references end in E or X, which is stripped before lookup. A
+        ' pedestrian item with neither suffix is never known.
+        If PedestrianSideId.HasSeparator(item) Then
+            If (item.EndsWith("E") Or item.EndsWith("X")) Then
+                Dim str As String = item.Substring(0, item.Length - 1)
+                If dataFile.TransytData.Network.FindPedestrianCrossing(New PedestrianSideId(str)) IsNot Nothing Then found = True
+
+            End If
+        ElseIf ArmTrafficStreamId.HasSeparator(item) Then
+            If dataFile.TransytData.Network.FindTrafficStream(New ArmTrafficStreamId(item)) IsNot Nothing Then found = True
+        ElseIf (dataFile.TransytData.Network.FindLink(item) IsNot Nothing) Then
+            found = True
+        End If
+
+        Return found
+    End Function
 
 End Class
 

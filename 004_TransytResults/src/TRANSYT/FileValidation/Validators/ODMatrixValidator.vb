@@ -6,7 +6,7 @@ Imports ValidationResults
 Namespace TRANSYT.FileValidation.Validators
 ''' <summary>
 ''' Checks each OD matrix: its values against the schema ranges, and that each entry and exit of
-''' its locations names a link or traffic stream of the network.
+''' its locations names a link, traffic stream or crossing side end of the network.
 ''' </summary>
 Public Class ODMatrixValidator
 
@@ -19,9 +19,9 @@ Public Class ODMatrixValidator
                 Dim ends As New List(Of String)(location.Entries.ValueCsv)
                 ends.AddRange(location.Exits.ValueCsv)
                 For Each endId As String In ends
-                    If network.FindLink(endId) Is Nothing AndAlso network.FindTrafficStream(endId) Is Nothing Then
+                    If Not Global.TRANSYT.CycleTiming.OdMatrixReferenceCleaner.IsKnownReference(dataFile, endId) Then
                         errors.AddIssue(dataFile, ViewMode.Warning, Translator.Translate("OD Matrix"),
-                                        String.Format(Translator.Translate("OD Matrix {0}, location {1}: entry or exit {2} is not a link or traffic stream of the network."),
+                                        String.Format(Translator.Translate("OD Matrix {0}, location {1}: entry or exit {2} is not a link, traffic stream or crossing side of the network."),
                                                       ValidatorChecks.ItemName(matrix), ValidatorChecks.ItemName(location), endId),
                                         "", location)
                     End If
