@@ -16,6 +16,22 @@ Public Class ResultsDataEditorTests
         Return file
     End Function
 
+    ''' <summary>The details of each program error window that shows while job runs, each closed as it shows.</summary>
+    Private Shared Function ErrorsWhile(ByVal job As Action) As List(Of String)
+        Dim details As New List(Of String)
+        Using answer As New Timer() With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each window In Application.OpenForms.OfType(Of ns35.frmErrorLog)().ToList()
+                                            details.Add(window.lblInfo2.Text)
+                                            window.Close()
+                                        Next
+                                    End Sub
+            answer.Start()
+            job()
+        End Using
+        Return details
+    End Function
+
     <Fact>
     Public Sub TheNetworkResultsEditorShowsThePickedSetsResults()
         Dim file As DataFileTransyt = NewCurrentFile()
@@ -66,20 +82,11 @@ Public Class ResultsDataEditorTests
         Do
             Application.DoEvents()
         Loop While view.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
-        ' The program's error window, closed as it shows; its details.
-        Dim details As New List(Of String)
-        Using answer As New Timer() With {.Interval = 200}
-            AddHandler answer.Tick, Sub()
-                                        For Each window In Application.OpenForms.OfType(Of ns35.frmErrorLog)().ToList()
-                                            details.Add(window.lblInfo2.Text)
-                                            window.Close()
-                                        Next
-                                    End Sub
-            answer.Start()
-            ' Run as the main window's Run runs once past the demo gate, in its progress window.
-            Assert.True(file.Runner.ExecuteGuarded(False, Animation2.ModelRunner.RunMode.Interactive, True))
-            Application.DoEvents()
-        End Using
+        ' Run as the main window's Run runs once past the demo gate, in its progress window.
+        Dim details = ErrorsWhile(Sub()
+                                      Assert.True(file.Runner.ExecuteGuarded(False, Animation2.ModelRunner.RunMode.Interactive, True))
+                                      Application.DoEvents()
+                                  End Sub)
 
         Assert.Empty(details)
         ' The paths' cells and the stream's result fields show the items that hold the run's results.

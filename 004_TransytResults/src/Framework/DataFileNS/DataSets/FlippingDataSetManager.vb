@@ -122,6 +122,15 @@ Namespace Framework.DataFileNS.DataSets
         ''' </summary>
         Protected Sub ActivateDeactivate(ByVal dataSet As T, ByVal activateIn As Boolean, ByVal omitEventLogging As Boolean)
             If dataSet Is Nothing Then Exit Sub
+            ' A switch on a worker (Run all Data Sets switches on its progress window's) is made on the
+            ' main window's thread, as a pick in its set box makes it and as the file's update refreshes
+            ' the diagram (TransytFlowRecalculator): it replaces items the open screens show, and they
+            ' refresh at once, on their own thread.
+            Dim mainForm As Windows.Forms.Form = App.Managers.AppManagers.MainForm
+            If mainForm IsNot Nothing AndAlso mainForm.IsHandleCreated AndAlso mainForm.InvokeRequired Then
+                mainForm.Invoke(New Action(Sub() ActivateDeactivate(dataSet, activateIn, omitEventLogging)))
+                Exit Sub
+            End If
             Dim updatesWereEnabled As Boolean = DataFile.UpdatesEnabled
             ' Switching is not an edit of the data, so the changes it makes are not passed on.
             DataFile.UpdatesEnabled = False

@@ -851,7 +851,11 @@ Public Class DataGrid
             Dim dgvCell As DataGridViewCell = Me._datagridview.Item(e.ColumnIndex, e.RowIndex)
             If dgvCell.Tag Is Nothing = False AndAlso TypeOf (dgvCell.Tag) Is ValidatedCellFormatter Then
                 Dim owner As ValidatedCellFormatter = dgvCell.Tag
-                If owner.validator.State.IsEditable AndAlso Not DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, owner.validator.DataItem) Then
+                ' A cell whose item has left the file is passed over before its state is asked for,
+                ' which needs the item's parents: a set switch replaces the items the cells show, and
+                ' the grid may paint before its timer rebuilds it (as when Run all Data Sets' progress
+                ' window closes over it).
+                If Not DataModelUtilities.UtilDataModel.IsOutsideDataRoot(Me._dataFile, owner.validator.DataItem) AndAlso owner.validator.State.IsEditable Then
                     Dim icon As Bitmap = ShellHelper.GetIconForKind(owner.validator.GetCurrentInfoIcon, True)
                     If Not icon Is Nothing Then
 
