@@ -12,28 +12,21 @@ Imports TRANSYTDataModel.TRANSYTData
 ''' crossing, so that every data screen has an item to show.
 ''' </summary>
 Public Class MainWindowFixture
-    Implements IDisposable
 
     Public ReadOnly MainWindow As TRANSYT_GUI.Forms.frmTRANSYT
     Public ReadOnly File As DataFileTransyt
 
     Public Sub New()
         ProgramServices.Start()
-        ' A user who has run the program before: no welcome wizard, no usage question.
-        App.Startup.AppState.settings.ShowWelcomeScreen = False
-        App.Startup.AppState.settings.UsageTrackingRunCount = -1
-        MainWindow = New TRANSYT_GUI.Forms.frmTRANSYT()
         File = New DataFileTransyt(True)
         Dim network As Network = File.TransytData.Network
         Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of Link)(File, network.Links, True)
         Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of PedestrianCrossing)(File, network.PedestrianCrossings, True)
         App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(File, True)
-        MainWindow.Show()
+        ' The program's one main window (closing it would leave the program's windows a closed parent).
+        MainWindow = ProgramServices.MainWindow()
+        App.Common.AppState.FileManager.SetCurrentFile(File, True, True)
         Application.DoEvents()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        MainWindow.Close()
     End Sub
 End Class
 
