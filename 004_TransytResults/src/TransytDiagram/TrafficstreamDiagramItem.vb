@@ -36,10 +36,10 @@ Public Class TrafficstreamDiagramItem
     Private _overlayBoxValue As Double
     Private _centreOffset As Double
     Private _phaseOrder As List(Of String)
-    Private _textA As FlowLabelFactory.DisplayResult
-    Private _textB As FlowLabelFactory.DisplayResult
-    Private _textC As FlowLabelFactory.DisplayResult
-    Private _textE As FlowLabelFactory.DisplayResult
+    Private _textA As FlowLabelFactory.DisplayResult = New FlowLabelFactory.DisplayResult("N/A", "N/A", Nothing, 0)
+    Private _textB As FlowLabelFactory.DisplayResult = New FlowLabelFactory.DisplayResult("N/A", "N/A", Nothing, 0)
+    Private _textC As FlowLabelFactory.DisplayResult = New FlowLabelFactory.DisplayResult("N/A", "N/A", Nothing, 0)
+    Private _textE As FlowLabelFactory.DisplayResult = New FlowLabelFactory.DisplayResult("N/A", "N/A", Nothing, 0)
     Private _sourceConnectors As ArrayList
     Private _colour As Colour
     Private _stoplineColour As Colour
