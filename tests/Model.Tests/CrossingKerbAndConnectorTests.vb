@@ -27,11 +27,12 @@ Public Class CrossingKerbAndConnectorTests
     End Sub
 
     <Fact>
-    Public Sub AConnectorsLengthAndSpeedGiveTheFedSideItsCruiseTimeAndResults()
+    Public Sub AConnectorsAndACrossingsLengthAndSpeedGiveTheirWalksCruiseTimesAndTheFedSideItsResults()
         Dim file As DataFileTransyt = TwoJunctions.Load()
         Dim connector = RunAllSetsTests.JoinTwoCrossings(file)
         connector.CruiseSpeed.Value = New Cpdm.Units.Speed(5, Cpdm.Units.SpeedUnit.KilometresPerHour)
         Dim crossings = file.TransytData.Network.PedestrianCrossings.PedestrianCrossings.ToList()
+        crossings(0).CruiseSpeed.Value = New Cpdm.Units.Speed(5, Cpdm.Units.SpeedUnit.KilometresPerHour)
         Dim fedSide = crossings(1).Sides.First()
 
         For Each side In crossings.SelectMany(Function(crossing) crossing.Sides)
@@ -41,10 +42,14 @@ Public Class CrossingKerbAndConnectorTests
         Dim delay As New Dictionary(Of Double, Double)
         For Each metres As Double In {35, 350}
             connector.Length.Value = New FrameworkModelUnits.UnitDistance(metres, Cpdm.Units.Phase.Metre)
+            crossings(0).Length.Value = New FrameworkModelUnits.UnitDistance(metres / 10, Cpdm.Units.Phase.Metre)
             delay(metres) = CrossingSideTests.Run(file, crossings(1)).First().MeanDelayPerPCU.Value.second
             ' The walk along the connector at its speed: 35 m at 5 km/h takes 25.2 s.
             Dim source = fedSide.EntryLink.Sources.Sources.Single(Function(joined) joined.SourceLink.Value = crossings(0).Sides.Last().ExitLink.UniqueID.Value)
             Assert.Equal(metres / 1000 / 5 * 3600, source.CruiseTime.Value, 3)
+            ' The walk across the first crossing, from its side 1 to its side 2, at its speed.
+            Dim across = crossings(0).Sides.Last().ExitLink.Sources.Sources.Single(Function(joined) joined.SourceLink.Value = crossings(0).Sides.First().EntryLink.UniqueID.Value)
+            Assert.Equal(metres / 10 / 1000 / 5 * 3600, across.CruiseTime.Value, 3)
         Next
 
         Assert.NotEqual(delay(35), delay(350))

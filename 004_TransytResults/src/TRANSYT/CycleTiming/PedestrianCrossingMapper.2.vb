@@ -59,6 +59,9 @@ Namespace Transyt.CycleTiming
                 side.ExitLink.IsSignalControlled.Value = False
                 side.ExitLink.HasRestrictedFlow.Value = False
 
+                ' The exit link is the walk across the crossing: the cruise values of its link
+                ' sources are converted over its length (CruiseSpeedConverter), as on any link.
+                side.ExitLink.Length.Value = ped_crossing.Length.Value
                 Dim exitSources As New List(Of SourceItem3)
                 For Each otherSide As TRANSYTData.Side In ped_crossing.Sides
                     If otherSide Is side Then Continue For
