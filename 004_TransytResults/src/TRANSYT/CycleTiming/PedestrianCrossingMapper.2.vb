@@ -78,6 +78,7 @@ Namespace Transyt.CycleTiming
         ''' <summary>
         ''' Whether the walk on red settings hold a conflict for each Conflict element of the XML, in
         ''' order, with the same values (of those that a link's conflict holds), and no other conflict.
+        ''' The analysis set group is no value: it stores each set's values, in its own class's fields.
         ''' </summary>
         Private Shared Function HoldsConflicts(ByVal walkOnRed As WalkOnRedSettings, ByVal conflictsXml As String) As Boolean
             Dim wanted As New System.Xml.XmlDocument()
@@ -88,7 +89,7 @@ Namespace Transyt.CycleTiming
             Dim heldConflicts As System.Xml.XmlNodeList = held.DocumentElement.SelectNodes("Conflict")
             If wantedConflicts.Count <> heldConflicts.Count Then Return False
             For index As Integer = 0 To wantedConflicts.Count - 1
-                For Each value As System.Xml.XmlNode In wantedConflicts(index).SelectNodes("*")
+                For Each value As System.Xml.XmlNode In wantedConflicts(index).SelectNodes("*[not(self::AnalysisSetDataGroup)]")
                     Dim heldValue As System.Xml.XmlNode = heldConflicts(index).SelectSingleNode(value.Name)
                     If heldValue IsNot Nothing AndAlso heldValue.OuterXml <> value.OuterXml Then Return False
                 Next
