@@ -78,7 +78,7 @@ Public Class DataScreenTests
         Return App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_file).windows.OfType(Of T)().Last()
     End Function
 
-    Private Shared Iterator Function Fields(ByVal container As System.Windows.Forms.Control) As IEnumerable(Of ns135.XMLControl)
+    Friend Shared Iterator Function Fields(ByVal container As System.Windows.Forms.Control) As IEnumerable(Of ns135.XMLControl)
         For Each child As System.Windows.Forms.Control In container.Controls
             If TypeOf child Is ns135.XMLControl Then
                 Yield CType(child, ns135.XMLControl)

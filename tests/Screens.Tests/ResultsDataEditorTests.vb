@@ -7,7 +7,7 @@ Imports TRANSYT.DataFileNS
 Public Class ResultsDataEditorTests
 
     ''' <summary>A File > New file, opened in the main window as its current file.</summary>
-    Private Shared Function NewCurrentFile() As DataFileTransyt
+    Friend Shared Function NewCurrentFile() As DataFileTransyt
         ProgramServices.Start()
         Dim file As New DataFileTransyt(True)
         App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)

@@ -164,9 +164,13 @@ Friend Class XMLTextbox
             InputBox.AcceptsReturn = True
             Return
         Else
-            ' A field docked to fill its cell keeps the cell's height: setting its own would undo
-            ' the parent's layout, whose next pass resizes it again, without end under Mono.
-            If Me.Dock <> DockStyle.Fill Then Me.Height = CInt(25 * scale / 100)
+            ' A field docked to fill its cell, or in a table row of fixed height, keeps the height
+            ' its cell gives: setting its own would undo the parent's layout, whose next pass
+            ' resizes it again, without end under Mono.
+            Dim table As TableLayoutPanel = TryCast(Me.Parent, TableLayoutPanel)
+            Dim row As Integer = If(table Is Nothing, -1, table.GetRow(Me))
+            Dim fixedRow As Boolean = row >= 0 AndAlso row < table.RowStyles.Count AndAlso table.RowStyles(row).SizeType = SizeType.Absolute
+            If Me.Dock <> DockStyle.Fill AndAlso Not fixedRow Then Me.Height = CInt(25 * scale / 100)
             Return
         End If
     End Sub
