@@ -7,6 +7,21 @@ Imports RunMode = Animation2.ModelRunner.RunMode
 ''' </summary>
 Public Class CrossingRunTests
 
+    ''' <summary>
+    ''' The OD matrix's two locations placed on the crossing's two ends (OD Flows > Locations: entries and
+    ''' exits "1:1E"/"1:1X", "1:2E"/"1:2X", as the diagram's Connect stores them), then the refresh that
+    ''' gives them their paths; the matrix.
+    ''' </summary>
+    Friend Shared Function PlaceLocationsOnTheCrossingsEnds(ByVal file As DataFileTransyt) As TRANSYTDataModel.TRANSYTData.ODMatrix
+        Dim matrix = file.TransytData.Network.ODMatrices.ODMatrixs.Single()
+        For Each location In matrix.Locations.Locations
+            location.Entries.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "E"}
+            location.Exits.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "X"}
+        Next
+        file.RaiseRefresh(True, Nothing)
+        Return matrix
+    End Function
+
     <Fact>
     Public Sub AFileWithACrossingIsUpToDateAfterTheRunButtonsRunAndItsSummaryResults()
         Dim file As DataFileTransyt = TwoJunctions.Load()
@@ -14,14 +29,8 @@ Public Class CrossingRunTests
         ProgramServices.MainWindow()
         Global.App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
         CrossingSideTests.AddCrossing(file)
-        ' Its pedestrians given through the OD matrix: a location on each of the crossing's ends (as the
-        ' diagram's Connect stores them), 200 an hour between them.
-        Dim matrix = file.TransytData.Network.ODMatrices.ODMatrixs.Single()
-        For Each location In matrix.Locations.Locations
-            location.Entries.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "E"}
-            location.Exits.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "X"}
-        Next
-        file.RaiseRefresh(True, Nothing)
+        ' Its pedestrians given through the OD matrix, 200 an hour between its locations on the crossing's ends.
+        Dim matrix = PlaceLocationsOnTheCrossingsEnds(file)
         For Each element In matrix.FlowMatrix.Flowelements.Where(Function(e) e.FromLocation.Value <> e.ToLocation.Value)
             element.FlowsAndResultss(1).PedestrianFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(200, Cpdm.Units.Kind.Hours)
         Next
@@ -30,6 +39,7 @@ Public Class CrossingRunTests
         Assert.True(file.Runner.ExecuteGuarded(False, RunMode.Interactive, True))
         Dim summary = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(file, GetType(ns28.frmSummaryResultsAPP), False, True, True)
 
+        ' Up to date, as the status bar and the Report button read it.
         Assert.True(file.ResultsUptoDate)
         summary.Close()
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)

@@ -356,12 +356,7 @@ Public Class RunAllSetsTests
         Dim crossing = CrossingSideTests.AddCrossing(file)
         Dim pedestrians = Function(id As String) New FrameworkModelUnits.Flow.UnitFlowPCU(If(id = "1", 200, 600), Cpdm.Units.Kind.Hours)
         If throughTheOdMatrix Then
-            Dim matrix = file.TransytData.Network.ODMatrices.ODMatrixs.Single()
-            For Each location In matrix.Locations.Locations
-                location.Entries.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "E"}
-                location.Exits.ValueCsv = New List(Of String) From {"1:" & location.UniqueID.Value & "X"}
-            Next
-            file.RaiseRefresh(True, Nothing)
+            Dim matrix = CrossingRunTests.PlaceLocationsOnTheCrossingsEnds(file)
             For Each selected As Integer In {0, 1}
                 mainWindow.ctlDemandSets.SelectedIndex = selected
                 For Each element In matrix.FlowMatrix.Flowelements.Where(Function(e) e.FromLocation.Value <> e.ToLocation.Value)
