@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
@@ -387,6 +388,49 @@ Public Class DiagramWindowTests
         Assert.Equal("EXPLODE_VIEW", diagram.NetconData.NetconModes.CurrentMode.EnumName)
         Press(diagram.cmdSelect)
     End Sub
+
+    <Fact>
+    Public Sub CrossingButtonShowsItsImageAsTheCursorOverTheDiagram()
+        Dim diagram As frmNetcon = _window.Diagram
+        Press(diagram.cmdAddPedLink)
+        ' The pointer onto the diagram, where the X server shows the cursor the mode set on it.
+        Cursor.Position = diagram.OpenGlControl.PointToScreen(New Drawing.Point(diagram.OpenGlControl.Width \ 2, diagram.OpenGlControl.Height \ 2))
+        Application.DoEvents()
+
+        ' The X server's cursor is the button's image: its size, see-through where the image is.
+        Dim image As New Drawing.Bitmap(diagram.cmdAddPedLink.Image)
+        Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        Dim shown As IntPtr = XFixesGetCursorImage(display)
+        Try
+            Dim width As Integer = Marshal.ReadInt16(shown, 4)
+            Assert.Equal({image.Width, image.Height}, {width, CInt(Marshal.ReadInt16(shown, 6))})
+            ' Its pixels (an unsigned long each, alpha in bits 24-31) after the header's serial.
+            Dim pixels As IntPtr = Marshal.ReadIntPtr(shown, 24)
+            Assert.Equal(Enumerable.Range(0, width * image.Height).Select(Function(i) image.GetPixel(i Mod width, i \ width).A >= 128),
+                         Enumerable.Range(0, width * image.Height).Select(Function(i) (Marshal.ReadInt64(pixels, i * 8) >> 24 And 255) >= 128))
+        Finally
+            XFree(shown)
+            XCloseDisplay(display)
+        End Try
+        Press(diagram.cmdSelect)
+    End Sub
+
+    <DllImport("libX11.so.6")>
+    Private Shared Function XOpenDisplay(ByVal name As IntPtr) As IntPtr
+    End Function
+
+    <DllImport("libX11.so.6")>
+    Private Shared Function XCloseDisplay(ByVal display As IntPtr) As Integer
+    End Function
+
+    <DllImport("libX11.so.6")>
+    Private Shared Function XFree(ByVal data As IntPtr) As Integer
+    End Function
+
+    ''' <summary>The cursor the X server shows, as an XFixesCursorImage.</summary>
+    <DllImport("libXfixes.so.3")>
+    Private Shared Function XFixesGetCursorImage(ByVal display As IntPtr) As IntPtr
+    End Function
 
     <Fact>
     Public Sub SavedThreeDViewChosenFromTheViewsMenuLoadsOntoThePerspectiveCamera()

@@ -38,7 +38,7 @@ Friend Class FlythroughCamera
         MyBase.New(netconDataIn)
         netconDataValue = netconDataIn
         panMode = New ButtonMode("CAMERA_PAN", New List(Of String) From {NetconData.OwnerForm.cmdPan.Name}, Level.Segment, Cursors.Hand)
-        zoomMode = New ButtonMode("CAMERA_ZOOM", New List(Of String) From {NetconData.OwnerForm.cmdZoom.Name}, Level.Segment, New Cursor(ResourceAccess3.Resources2.pic_Zoom.GetHicon()))
+        zoomMode = New ButtonMode("CAMERA_ZOOM", New List(Of String) From {NetconData.OwnerForm.cmdZoom.Name}, Level.Segment, ButtonMode.CursorFromImage(ResourceAccess3.Resources2.pic_Zoom))
 
         ' ResetView replaces the base default up vector with +y and looks along -z from height 1
         ' over the origin, a height from which the view can be fitted.

@@ -56,8 +56,28 @@ Public Class ButtonMode : Implements IDisposable
             If img IsNot Nothing Then Exit For
         Next
         If img Is Nothing Then Exit Sub
-        _cursor = New Cursor((New Bitmap(img)).GetHicon)
+        _cursor = CursorFromImage(img)
     End Sub
+    ''' <summary>
+    ''' A cursor of the image, its hot spot in the middle, as Windows makes one from the image's icon
+    ''' handle (GetHicon). Under Mono that handle is no X cursor, so the icon is written out and read
+    ''' back as a cursor; Mono writes the icon's AND mask (the last rows of its data, bottom row first)
+    ''' empty, so the image's transparent pixels are marked in it.
+    ''' </summary>
+    Public Shared Function CursorFromImage(ByVal img As Image) As Cursor
+        Dim bm As New Bitmap(img)
+        Dim data As New IO.MemoryStream()
+        Icon.FromHandle(bm.GetHicon).Save(data)
+        Dim bytes As Byte() = data.ToArray()
+        Dim maskRow As Integer = ((bm.Width + 31) \ 32) * 4
+        For y As Integer = 0 To bm.Height - 1
+            For x As Integer = 0 To bm.Width - 1
+                Dim i As Integer = bytes.Length - (y + 1) * maskRow + x \ 8
+                If bm.GetPixel(x, y).A < 128 Then bytes(i) = bytes(i) Or CByte(&H80 >> (x Mod 8))
+            Next
+        Next
+        Return New Cursor(New IO.MemoryStream(bytes))
+    End Function
     Private _enumName As String, _cursor As Cursor, _controlNames As New List(Of String)
     Private _checkingOnlyControlNames As New List(Of String)
     Private _controls As New List(Of ModeButton)

@@ -105,12 +105,10 @@ Public Class ModeButton
         If _control IsNot Nothing Then
             ' The control must have a BackgroundImage, because a Bitmap cannot be built from
             ' Nothing.
-            Dim bm As New Bitmap(_control.BackgroundImage)
-            Cursor.Current = New Cursor(bm.GetHicon)
+            Cursor.Current = ButtonMode.CursorFromImage(_control.BackgroundImage)
         End If
         If _tspitem IsNot Nothing Then
-            Dim bm As New Bitmap(_tspitem.Image)
-            Cursor.Current = New Cursor(bm.GetHicon)
+            Cursor.Current = ButtonMode.CursorFromImage(_tspitem.Image)
         End If
     End Sub
     Public Sub AddMode(ByVal newmode As ButtonMode)

@@ -52,7 +52,7 @@ Public Class RotateSelectionMode
         MyBase.New()
 
         netconView = netconDataIn
-        rotationButtonMode = New ButtonMode("ROTATION_VIEW", New List(Of String)(New String() {netconView.OwnerForm.cmdRotateView.Name}), Level.Segment, New Cursor(ResourceAssets.ico_rotation.Handle))
+        rotationButtonMode = New ButtonMode("ROTATION_VIEW", New List(Of String)(New String() {netconView.OwnerForm.cmdRotateView.Name}), Level.Segment, ButtonMode.CursorFromImage(ResourceAssets.ico_rotation.ToBitmap))
         netconDataIn.NetconModes.RegisterMode(rotationButtonMode)
     End Sub
 
