@@ -2,18 +2,23 @@ Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
 
 ''' <summary>
-''' The Crossings screen keeps showing its crossing when an edit shows fields it hid.
+''' The Crossings screen keeps showing its crossing when an edit shows fields it hid, and shows them.
 ''' </summary>
 Public Class CrossingsScreenTests
+
+    ''' <summary>The Crossings screen opened from the main window's side bar on the crossing.</summary>
+    Private Shared Function OpenOn(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As ns32.frmPedestrianData
+        file.SelectedItems.SetActiveDataNode(Nothing, crossing)
+        ProgramServices.MainWindow().cmdPedcrossingData.PerformClick()
+        Application.DoEvents()
+        Return App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of ns32.frmPedestrianData)().Last()
+    End Function
 
     <Fact>
     Public Sub TickingAllowWalkOnRedLeavesTheCrossingsScreenShowingItsCrossing()
         Dim file As DataFileTransyt = ResultsDataEditorTests.NewCurrentFile()
         Dim crossing = Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, file.TransytData.Network.PedestrianCrossings, True)
-        file.SelectedItems.SetActiveDataNode(Nothing, crossing)
-        ProgramServices.MainWindow().cmdPedcrossingData.PerformClick()
-        Application.DoEvents()
-        Dim screen = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of ns32.frmPedestrianData)().Last()
+        Dim screen = OpenOn(file, crossing)
         ' Each field's resizes; a field resized without end (the screen's events never settle, so it is
         ' never painted again) is hidden after 200, which ends the fight and the wait.
         Dim resizes As New Dictionary(Of String, Integer)
@@ -34,6 +39,45 @@ Public Class CrossingsScreenTests
         ' Its list keeps the crossing, the file's only one, selected.
         Assert.Equal(0, screen.lstCrossings.listbox1.SelectedIndex)
         Assert.True(screen.tabControlMain.Visible)
+        screen.Close()
+        App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
+    End Sub
+
+    <Fact>
+    Public Sub TickingAllowWalkOnRedShowsItsFieldsWhichTakeTypedValues()
+        Dim file As DataFileTransyt = ResultsDataEditorTests.NewCurrentFile()
+        Dim crossing = Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, file.TransytData.Network.PedestrianCrossings, True)
+        Dim screen = OpenOn(file, crossing)
+        Dim tags As String() = {"LIST:LINK/NumberOfLanes", "LIST:LINK/CrossingWidth", "LIST:LINK/VehicleBunchingScalingFactor"}
+        Dim fields = tags.Select(Function(tag) DataScreenTests.Fields(screen).Single(Function(field) tag.Equals(field.Tag))).ToList()
+
+        ' Allow walk on red ticked on the Crossing tab, as the user ticks it (Mono writes its X errors out).
+        Dim written As New IO.StringWriter()
+        Dim output As IO.TextWriter = Console.Out
+        Console.SetOut(written)
+        screen.chkLinkHasRestrictedFlow._check.Checked = True
+        Application.DoEvents()
+        Console.SetOut(output)
+
+        Assert.DoesNotContain("X11 Error", written.ToString())
+        ' Each of its fields is shown on the display where its table places it.
+        For Each field In fields
+            Assert.True(field.Visible)
+            Assert.Equal(screen.tblLinkGeneral2.PointToScreen(field.Location), field.PointToScreen(Drawing.Point.Empty))
+        Next
+        ' Values typed into them reach each side's entry link, which the run reads, on the next refresh.
+        DataScreenTests.TypeInto(screen, tags(0), "2")
+        DataScreenTests.TypeInto(screen, tags(1), "5")
+        DataScreenTests.TypeInto(screen, tags(2), "3")
+        file.RaiseRefresh(True, Nothing)
+        For Each side In crossing.Sides
+            Dim walkOnRed = side.EntryLink.WalkOnRedData
+            Assert.Equal({2.0, 5.0, 3.0}, {walkOnRed.NumberOfLanes.Value, walkOnRed.CrossingWidth.Value.metre, walkOnRed.VehicleBunchingScalingFactor.Value})
+        Next
+        ' Unticked, they are hidden again.
+        screen.chkLinkHasRestrictedFlow._check.Checked = False
+        Application.DoEvents()
+        Assert.DoesNotContain(fields, Function(field) field.Visible)
         screen.Close()
         App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
     End Sub

@@ -113,13 +113,15 @@ Friend Class XMLControl
     End Property
 
     ''' <summary>
-    ''' DPI is read once from the window handle and cached, and -1 means not yet read. The first
-    ''' read needs a window handle.
+    ''' DPI is read once from the display and cached, and -1 means not yet read. Reading it from the
+    ''' field's own window made that window while its data screen had none yet; Mono moves such a
+    ''' window into its parent's only if the field is visible when the parent is shown, so a hidden
+    ''' field never showed when made visible later.
     ''' </summary>
     Protected ReadOnly Property DpiY() As Double
         Get
             If _dpiY < 0 Then
-                Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromHwnd(Me.Handle)
+                Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromHwnd(IntPtr.Zero)
                 _dpiY = g.DpiY
             End If
             Return _dpiY
