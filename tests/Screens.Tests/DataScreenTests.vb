@@ -203,6 +203,30 @@ Public Class DataScreenTests
     End Sub
 
     <Fact>
+    Public Sub PedestrianDataDropDownListShowsItsRowsAndTakesAClickedRow()
+        Dim crossing As PedestrianCrossing = _network.PedestrianCrossings.PedestrianCrossings.First()
+        Dim side As Side = crossing.Sides.First()
+        _file.SelectedItems.SetActiveDataNode(Nothing, crossing)
+        Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
+        screen.tabControlMain.SelectedTab = screen.tabSide1
+        Application.DoEvents()
+        Dim combo As ComboBox = CType(Fields(screen).Single(Function(field) "LIST:LINK/Side[ID='1']/PedestrianCrossingStyle".Equals(field.Tag)), ns135.XMLDropdown)._combo
+        ' Mono draws the open list's rows ItemHeight high and leaves out a name that does not fit its row.
+        Assert.True(combo.ItemHeight >= combo.Font.Height, combo.ItemHeight & " px rows for a " & combo.Font.Height & " px font")
+
+        ' Island clicked in the open list, as the mouse releases it there.
+        Assert.NotEqual(TransytResults.PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island, side.PedestrianCrossingStyle.Value)
+        combo.DroppedDown = True
+        Dim list As System.Windows.Forms.Control = CType(GetType(ComboBox).GetField("listbox_ctrl", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(combo), System.Windows.Forms.Control)
+        Dim row As Integer = combo.Items.IndexOf("Island")
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 5, row * combo.ItemHeight + combo.ItemHeight \ 2, 0)
+        GetType(System.Windows.Forms.Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, {args})
+        Application.DoEvents()
+        Assert.False(combo.DroppedDown)
+        Assert.Equal(TransytResults.PedestrianCrossingStyleProperty.PedestrianCrossingStyleKind.Island, side.PedestrianCrossingStyle.Value)
+    End Sub
+
+    <Fact>
     Public Sub TrafficStreamData()
         Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, stream)

@@ -43,7 +43,6 @@ Partial Class XMLDropdown
         Me._combo.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._combo.FormattingEnabled = True
         Me._combo.IntegralHeight = False
-        Me._combo.ItemHeight = 11
         Me._combo.Location = New System.Drawing.Point(120, 4)
         Me._combo.Margin = New System.Windows.Forms.Padding(0)
         Me._combo.MaxDropDownItems = 15
