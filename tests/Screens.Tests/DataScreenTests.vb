@@ -227,6 +227,29 @@ Public Class DataScreenTests
     End Sub
 
     <Fact>
+    Public Sub LeftBarButtonsBringTheirOpenScreensForward()
+        Dim screens As New Dictionary(Of String, Type) From {
+            {"cmdCommonData", GetType(ns31.frmMainData)}, {"cmdOdmatrixData", GetType(TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)},
+            {"cmdTrafficstreamsData", GetType(ns33.frmTrafficStreamData)}, {"cmdLinksData", GetType(ns32.frmLinkData)},
+            {"cmdPedcrossingData", GetType(ns32.frmPedestrianData)}, {"cmdSignalsData", GetType(ns34.frmControllerStreamData)}}
+        ' Each data screen opened in turn, each over the last.
+        For Each button As String In screens.Keys
+            MainItem(button).PerformClick()
+            Application.DoEvents()
+        Next
+        ' Each button again, the first first: its screen, behind the others, comes to the front and
+        ' shows the item it showed.
+        For Each button As String In screens.Keys
+            Dim screen As Form = FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(_file, screens(button))
+            Dim title As String = screen.Text
+            MainItem(button).PerformClick()
+            Application.DoEvents()
+            Assert.Same(screen, _main.ActiveMdiChild)
+            Assert.Equal(title, screen.Text)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub TrafficStreamData()
         Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, stream)

@@ -114,7 +114,7 @@ Partial Public Class frmTemplateMDIChild
             End If
         End If
         If forceNewTab = False Then 'load file in existing form tab, give it focus
-            If focusWindow Then window.Focus()
+            If focusWindow Then window.Activate()
         Else 'need a new form (either no form of that type exists, or user demands new form)
             Dim anyOldWindow As frmTemplateMDIChild = Nothing
             ' This search must run before the new window is constructed, because the constructor
