@@ -161,6 +161,10 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
 # segments, which each run builds anew from the paths and flows of the sets it runs: changing them
 # leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).
 NOT_AFFECTING_RESULTS = {'Reporting', 'SummaryResults', 'PathSegments', 'PathSegmentsFeeder'}
+# The file's diagram (the root's Netcon: its views, windows, labels, backgrounds and drawing settings)
+# only says how the network is drawn, so it leaves them up to date too: each diagram window, those the
+# report draws its pictures in included, stores its camera as the "Zoom Out" view as it opens.
+NOT_AFFECTING_RESULTS_CLASSES = {'TransytResults.NetconRoot'}
 # Upper bounds the code checks values against (Schema.NumberMax).
 MAXIMA = {'ModelledTimePeriod': '1440'}
 # List items with no ID, keyed by a pair of fields (a matrix's flow element by its origin and destination,
@@ -380,7 +384,7 @@ for full, entry in complex_types.items():
             e['extra']['b:max'] = MAXIMA[e['name']]
         if e['kind'] == 'leaf' and e['name'] in COMPOSITE_IDS.get(full, ()):
             e['extra']['b:compositeid'] = 'true'
-        if e['kind'] == 'node' and e['name'] in NOT_AFFECTING_RESULTS:
+        if e['kind'] == 'node' and (e['name'] in NOT_AFFECTING_RESULTS or e['cls'] in NOT_AFFECTING_RESULTS_CLASSES):
             e['extra']['b:affectsResults'] = 'false'
         if e['kind'] == 'list' and e['name'] in RESULT_LISTS:
             e['extra']['b:result'] = 'true'
