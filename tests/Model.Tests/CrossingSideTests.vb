@@ -78,6 +78,22 @@ Public Class CrossingSideTests
         Assert.True(file.ResultsUptoDate)
     End Sub
 
+    ''' <summary>
+    ''' Allow walk on red ticked while the crossing's conflict is as it starts, a link share naming no
+    ''' link: the error the Errors and Warnings screen lists names the crossing, the conflict and what
+    ''' it lacks, in one sentence.
+    ''' </summary>
+    <Fact>
+    Public Sub WalkOnRedWithAConflictNamingNoLinkIsAnErrorNamingTheCrossingAndTheConflict()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        Dim crossing = AddCrossing(file)
+
+        crossing.AllowWalkOnRed.Value = True
+        file.Validator.Revalidate(False, Nothing)
+
+        Assert.Contains("Pedestrian Crossing " & crossing.UniqueID.Value & ": Conflict 1 is missing its controlling Link.", file.Validator.Errors.Select(Function(issue) issue.Problem))
+    End Sub
+
     <Fact>
     Public Sub ASidesSaturationFlowAndPedestrianSharesAreSavedAndReopened()
         Dim file As DataFileTransyt = TwoJunctions.Load()

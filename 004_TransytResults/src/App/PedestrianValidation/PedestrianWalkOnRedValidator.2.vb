@@ -15,11 +15,11 @@ Namespace App.PedestrianValidation
 			Select Case conflict.ControllingType.Value
 				Case TransytResults.ControllingTypeSetting.ControllingType.TrafficStream
 					If fileTransYT.TransytData.Network.FindTrafficStream(New App.TransytHelpers.ArmTrafficStreamId(conflict.ControllingTrafficStream.Value)) Is Nothing Then
-						validator.AddIssue(fileTransYT, ViewMode.Error2, Translator.Translate("Pedestrian Crossing Conflicts"), String.Format(Translator.Translate("Pedestrian Crossing {0}: Conflict {1} controlling Traffic Stream {2} is is missing is an error."), crossing.UniqueID.Value, conflict.Description.Value, conflict.ControllingTrafficStream.Value), String.Empty, conflict)
+						validator.AddIssue(fileTransYT, ViewMode.Error2, Translator.Translate("Pedestrian Crossing Conflicts"), String.Format(Translator.Translate("Pedestrian Crossing {0}: Conflict {1} is missing its controlling Traffic Stream."), crossing.UniqueID.Value, conflict.Index.Value), String.Empty, conflict)
 					End If
 				Case TransytResults.ControllingTypeSetting.ControllingType.LinkShare
 					If fileTransYT.TransytData.Network.FindLink(conflict.ControllingLink.Value) Is Nothing Then
-						validator.AddIssue(fileTransYT, ViewMode.Error2, Translator.Translate("Pedestrian Crossing Conflicts"), String.Format(Translator.Translate("Pedestrian Crossing {0}: Conflict {1} controlling Link {2} is is missing is an error."), crossing.UniqueID.Value, conflict.Description.Value, conflict.ControllingLink.Value), String.Empty, conflict)
+						validator.AddIssue(fileTransYT, ViewMode.Error2, Translator.Translate("Pedestrian Crossing Conflicts"), String.Format(Translator.Translate("Pedestrian Crossing {0}: Conflict {1} is missing its controlling Link."), crossing.UniqueID.Value, conflict.Index.Value), String.Empty, conflict)
 					End If
 			End Select
 		End Sub
