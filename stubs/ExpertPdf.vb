@@ -120,6 +120,8 @@ Namespace ExpertPdf.HtmlToPdf
             args.Add("--margin-right " & Millimetres(PdfDocumentOptions.RightMargin))
             If Not String.IsNullOrEmpty(PdfDocumentInfo.Title) Then args.Add("--title " & Quote(PdfDocumentInfo.Title))
             args.Add(If(ScriptsEnabled, "--enable-javascript", "--disable-javascript"))
+            ' A page's pictures are files beside it, which wkhtmltopdf 0.12.6 blocks unless told.
+            args.Add("--enable-local-file-access")
             If Not PdfDocumentOptions.JpegCompressionEnabled Then args.Add("--image-quality 100")
             If PdfDocumentOptions.ShowHeader Then
                 If PdfHeaderOptions.HeaderImage IsNot Nothing Then

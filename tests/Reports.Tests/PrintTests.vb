@@ -46,7 +46,7 @@ Public Class PrintTests
         Return IO.Directory.GetFiles(PdfFolder, "*.pdf").Except(before).ToList()
     End Function
 
-    Private Shared Function Run(program As String, arguments As String) As String
+    Friend Shared Function Run(program As String, arguments As String) As String
         Using process As Diagnostics.Process = Diagnostics.Process.Start(New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Dim output As String = process.StandardOutput.ReadToEnd()
             process.WaitForExit()

@@ -158,4 +158,47 @@ Public Class ReportTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The run network's report with its Network Diagrams section, made with the main window's Report button
+    ''' (as after the report was configured once); the report viewer it opens.
+    ''' </summary>
+    Private Shared Function ReportWithNetworkDiagram() As ns42.frmReportViewer
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        If App.Common.AppState.FileManager.CurrentFile IsNot file Then App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        file.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConDiagram.Value = True
+        file.ReportConfigurationInitialised = True
+        Dim reportButton = GetType(FrameworkGui.Forms.frmMain).GetProperty("cmdGenerateReport", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        DirectCast(reportButton.GetValue(mainWindow), Windows.Forms.ToolStripButton).PerformClick()
+        Return DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer)), ns42.frmReportViewer)
+    End Function
+
+    ''' <summary>The pictures the report's page names in its IMG tags.</summary>
+    Private Shared Function PictureNames(viewer As ns42.frmReportViewer) As List(Of String)
+        Return (From image As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(viewer.ReportPath), "<IMG [^>]*SRC=[""']([^""']*)[""']")
+                Select image.Groups(1).Value).ToList()
+    End Function
+
+    ''' <summary>
+    ''' Every picture the report's page names lies in the report's folder, and the report saved as PDF holds it
+    ''' (an image of its size).
+    ''' </summary>
+    <Fact> Public Sub ReportsPicturesLieInItsFolderAndShowInItsPdf()
+        Dim viewer = ReportWithNetworkDiagram()
+        Dim folder As String = IO.Path.GetDirectoryName(viewer.ReportPath)
+        Dim pdf As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportTests" & Guid.NewGuid().ToString("N") & ".pdf")
+
+        viewer.SavePdf(pdf)
+
+        Dim images As String = PrintTests.Run("pdfimages", "-list """ & pdf & """")
+        Assert.NotEmpty(PictureNames(viewer))
+        Assert.All(PictureNames(viewer), Sub(name)
+                                             Assert.True(IO.File.Exists(IO.Path.Combine(folder, name)), name)
+                                             Using picture As New Drawing.Bitmap(IO.Path.Combine(folder, name))
+                                                 Assert.Matches(" image +" & picture.Width & " +" & picture.Height & " ", images)
+                                             End Using
+                                         End Sub)
+    End Sub
+
 End Class

@@ -305,19 +305,15 @@ Namespace FrameworkGui.Reports
                 rootDirectory = My.Computer.FileSystem.GetParentPath(dataFile.FileName.FileName)
             End If
 
-            If Not rootDirectory.EndsWith("\") Then
-                rootDirectory = rootDirectory + "\"
-            End If
-
             'test if we can create a file there.
-            Dim tempFilename As String = rootDirectory & "temp.txt"
+            Dim tempFilename As String = IO.Path.Combine(rootDirectory, "temp.txt")
             Try
                 My.Computer.FileSystem.OpenTextFileWriter(tempFilename, True).Close()
                 My.Computer.FileSystem.DeleteFile(tempFilename)
             Catch
                 'if not, put it in the temp directory
                 MsgBox(String.Format(Translator.Translate("Unable to create report in folder {0} - using temporary folder instead."), rootDirectory), MsgBoxStyle.Exclamation, AppHost2.ElvitroApplication.ApplicationDisplayName)
-                rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp & "\"
+                rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp
             End Try
 
             Dim fileNameNoExtension As String = "Untitled"
@@ -325,7 +321,7 @@ Namespace FrameworkGui.Reports
 
             Dim reportName As String = String.Format("{0}_{1} Report", fileNameNoExtension, My.Application.Info.Title)
 
-            rootDirectory = rootDirectory & reportName & "\"
+            rootDirectory = IO.Path.Combine(rootDirectory, reportName)
             Dim strFileName As String = IO.Path.Combine(rootDirectory, reportName & "_")
 
             If Not IsPathShortEnough(strFileName) Then
@@ -333,7 +329,7 @@ Namespace FrameworkGui.Reports
                 Dim originalDirectory As String = strFileName
 
                 'try again with a temporary folder
-                rootDirectory = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & reportName & "\"
+                rootDirectory = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, reportName)
                 strFileName = IO.Path.Combine(rootDirectory, reportName & "_")
 
                 If IsPathShortEnough(strFileName) Then
