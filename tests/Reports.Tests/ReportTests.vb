@@ -181,6 +181,23 @@ Public Class ReportTests
     End Function
 
     ''' <summary>
+    ''' The report's whole-network picture (the first of its Network Diagrams section) shows the whole network as
+    ''' the diagram window's Fit shows it: its streams drawn, clear of the picture's sides.
+    ''' </summary>
+    <Fact> Public Sub ReportsWholeNetworkPictureShowsTheWholeNetwork()
+        Dim viewer = ReportWithNetworkDiagram()
+
+        Using picture As New Drawing.Bitmap(IO.Path.Combine(IO.Path.GetDirectoryName(viewer.ReportPath), PictureNames(viewer).First()))
+            ' The columns that hold the streams' green.
+            Dim green = (From x In Enumerable.Range(0, picture.Width) From y In Enumerable.Range(0, picture.Height)
+                         Let colour = picture.GetPixel(x, y) Where colour.G > 100 AndAlso colour.R < 100 AndAlso colour.B < 100 Select x).ToList()
+            Assert.NotEmpty(green)
+            Assert.InRange(green.Min(), 1, picture.Width \ 2)
+            Assert.InRange(green.Max(), picture.Width \ 2, picture.Width - 2)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Every picture the report's page names lies in the report's folder, and the report saved as PDF holds it
     ''' (an image of its size).
     ''' </summary>

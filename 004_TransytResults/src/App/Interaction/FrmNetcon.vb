@@ -580,15 +580,21 @@ Public Class FrmNetcon
 
     ''' <summary>
     ''' Saves the diagram at imageSize to fileName. fitWholeNetwork first fits the camera to the
-    ''' whole network; otherwise the current camera (for example a saved view) is kept. EMF is
-    ''' drawn into a metafile so it stays a vector picture; every other format is a bitmap.
+    ''' whole network in a picture of that size; otherwise the current camera (for example a saved
+    ''' view) is kept. EMF is drawn into a metafile so it stays a vector picture; every other
+    ''' format is a bitmap.
     ''' </summary>
     Public Sub SaveImage(ByVal format As Imaging.ImageFormat, ByVal fileName As String, ByVal imageSize As Size, ByVal fitWholeNetwork As Boolean)
-        If fitWholeNetwork Then
-            _netconData.Camera.FitToViewBounds()
-        End If
         Dim width As Integer = Math.Max(imageSize.Width, 1)
         Dim height As Integer = Math.Max(imageSize.Height, 1)
+        If fitWholeNetwork Then
+            ' The fit reads the items' bounds and the view of the last frame drawn, so a frame is
+            ' drawn at the picture's size first (the export below lays the control out at it too).
+            OpenGlControl.Dock = DockStyle.None
+            OpenGlControl.Bounds = New Rectangle(0, 0, width, height)
+            _netconData.OpenGLView.InitializeView(False)
+            _netconData.Camera.FitToViewBounds()
+        End If
         If format.Equals(Imaging.ImageFormat.Emf) Then
             Using reference As System.Drawing.Graphics = CreateGraphics()
                 Dim hdc As IntPtr = reference.GetHdc()
