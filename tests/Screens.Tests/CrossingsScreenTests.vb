@@ -82,4 +82,21 @@ Public Class CrossingsScreenTests
         App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
     End Sub
 
+    <Fact>
+    Public Sub TheCrossingTypeListsNearsideAndFarsideAndAPickReachesTheCrossing()
+        Dim file As DataFileTransyt = ResultsDataEditorTests.NewCurrentFile()
+        Dim crossing = Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, file.TransytData.Network.PedestrianCrossings, True)
+        Dim screen = OpenOn(file, crossing)
+        Dim combo = DataScreenTests.Fields(screen).OfType(Of ns135.XMLDropdown)().Single(Function(field) "LIST:LINK/CrossingType".Equals(field.Tag))._combo
+
+        ' The Crossing tab's Crossing type offers both types and shows the new crossing's, farside.
+        Assert.Equal({"Nearside", "Farside"}, combo.Items.Cast(Of String)())
+        Assert.Equal("Farside", combo.Text)
+        ' Nearside picked, as the user picks it, is the crossing's type (Intergreens adds 3 s for it).
+        CrossingSideFieldsTests.Pick(screen, "LIST:LINK/CrossingType", "Nearside")
+        Assert.Equal(TransytResults.CrossingTypeProperty.CrossingTypeKind.Nearside, crossing.CrossingType.Value)
+        screen.Close()
+        App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)
+    End Sub
+
 End Class

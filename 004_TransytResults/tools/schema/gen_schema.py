@@ -156,7 +156,10 @@ DEFAULTS = {'NetworkCycleTime': '90', 'CycleTime': '90', 'FileChangedForDemoRuns
             'NormalFlow': '0', 'BusFlow': '0', 'TramFlow': '0', 'PedestrianFlow': '0',
             # only a link's walk-on-red crossing has a pedestrian gap-accepting penalty (ResultWriter writes the
             # links'); a stream's and the totals over streams start at none, not at the numbers' 1
-            'PedGapAcceptingPenalty': '0'}
+            'PedGapAcceptingPenalty': '0',
+            # a crossing's pedestrian intergreen is its clearance time (Intergreens), with 3 s more only
+            # for a nearside crossing; nothing else sets a crossing's type
+            'CrossingType': 'Farside'}
 # Option groups that only say how results are shown (report and summary table), and a stream's path
 # segments, which each run builds anew from the paths and flows of the sets it runs: changing them
 # leaves the results up to date (DataChangeNotifier skips b:affectsResults="false" and its subtree).

@@ -29,8 +29,9 @@ Public Class PedestrianCrossing
     Public ReadOnly Property Description As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property TrafficNode As Framework.DataModel.Types.MetaString
+    ' Nearside or Farside: a nearside crossing's pedestrians take 3 s more to clear it (Intergreens).
     <Core.CollectionItem(True, False)>
-    Public ReadOnly Property CrossingType As Framework.DataModel.Types.MetaString
+    Public ReadOnly Property CrossingType As TransytResults.CrossingTypeProperty
     <Core.CollectionItem(True, False)>
     Public ReadOnly Property PedestrianCrossingLabel As Framework.DataModel.Types.MetaString
     <Core.CollectionItem(True, False)>
@@ -75,7 +76,7 @@ Public Class PedestrianCrossing
         _Name = New Framework.DataModel.Types.MetaString(Me, "Name")
         _Description = New Framework.DataModel.Types.MetaString(Me, "Description")
         _TrafficNode = New Framework.DataModel.Types.MetaString(Me, "TrafficNode")
-        _CrossingType = New Framework.DataModel.Types.MetaString(Me, "CrossingType")
+        _CrossingType = New TransytResults.CrossingTypeProperty(Me, "CrossingType")
         _PedestrianCrossingLabel = New Framework.DataModel.Types.MetaString(Me, "PedestrianCrossingLabel")
         _Length = New DataTypes.DistanceNode(Me, "Length")
         _CruiseTime = New DataTypes.DoubleField(Me, "CruiseTime")
@@ -124,7 +125,7 @@ Public Class PedestrianCrossing
         _Name = New Framework.DataModel.Types.MetaString(Me, itemToClone._Name.Schema)
         _Description = New Framework.DataModel.Types.MetaString(Me, itemToClone._Description.Schema)
         _TrafficNode = New Framework.DataModel.Types.MetaString(Me, itemToClone._TrafficNode.Schema)
-        _CrossingType = New Framework.DataModel.Types.MetaString(Me, itemToClone._CrossingType.Schema)
+        _CrossingType = New TransytResults.CrossingTypeProperty(Me, itemToClone._CrossingType.Schema)
         _PedestrianCrossingLabel = New Framework.DataModel.Types.MetaString(Me, itemToClone._PedestrianCrossingLabel.Schema)
         _Length = New DataTypes.DistanceNode(Me, itemToClone._Length.Schema)
         _CruiseTime = New DataTypes.DoubleField(Me, itemToClone._CruiseTime.Schema)
