@@ -249,6 +249,22 @@ Public Class DataScreenTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The toolbar's labelled run and report buttons are tall enough for their image and label and lie above the set
+    ''' row, and the screens' area starts under that row.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolbarLabelsLieAboveTheSetRow()
+        Dim setRow = CType(GetType(FrameworkGui.Forms.frmMain).GetProperty("pnlAnalysisSets", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_main), Panel)
+        Dim setRowTop As Integer = setRow.PointToScreen(System.Drawing.Point.Empty).Y
+        For Each button As ToolStripItem In {_main.cmdRunModelEvaluationTRANSYT, _main.cmdRunModelFullTRANSYT, _main.cmdConfigureReport}
+            Assert.True(button.Height >= button.GetPreferredSize(System.Drawing.Size.Empty).Height, button.Text)
+            Assert.True(button.Owner.PointToScreen(New System.Drawing.Point(0, button.Bounds.Bottom)).Y <= setRowTop, button.Text)
+        Next
+        Dim screensArea As MdiClient = _main.Controls.OfType(Of MdiClient)().Single()
+        Assert.True(screensArea.PointToScreen(System.Drawing.Point.Empty).Y >= setRowTop + setRow.Height)
+    End Sub
+
     <Fact>
     Public Sub TrafficStreamData()
         Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()

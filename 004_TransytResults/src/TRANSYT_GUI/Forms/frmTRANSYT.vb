@@ -1313,6 +1313,9 @@ Partial Class frmTRANSYT
         ' stored 27 px height. It is also the y of toolsTRANSYT below. Changing this padding
         ' without moving the toolbar makes the two strips overlap or leaves a gap.
         Me.mnuTRANSYT.Padding = New System.Windows.Forms.Padding(6, 4, 0, 4)
+        ' The stored height is kept as given: Mono sizes an auto-sized strip to its stored height
+        ' plus its padding, which would push the toolbar down.
+        Me.mnuTRANSYT.AutoSize = False
         Me.mnuTRANSYT.Size = New System.Drawing.Size(1279, 27)
         Me.mnuTRANSYT.TabIndex = 31
         Me.mnuTRANSYT.Text = "MenuStrip1"
@@ -1639,6 +1642,7 @@ Partial Class frmTRANSYT
         ' The toolbar height follows the same sum: the 34 px separator rows plus 5 px above and 5
         ' px below give the stored 44 px. The 31 px buttons fit inside that 34 px row.
         Me.toolsTRANSYT.Padding = New System.Windows.Forms.Padding(0, 5, 1, 5)
+        Me.toolsTRANSYT.AutoSize = False
         Me.toolsTRANSYT.Size = New System.Drawing.Size(1279, 44)
         Me.toolsTRANSYT.Stretch = True
         Me.toolsTRANSYT.TabIndex = 30
