@@ -390,6 +390,14 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub TopStripShowsMinimalOnceWithNoItemOverAnother()
+        Dim strip As ToolStrip = _window.Diagram.tspNetcon
+        Dim shown = strip.Items.OfType(Of ToolStripItem)().Where(Function(item) item.Placement = ToolStripItemPlacement.Main AndAlso item.Available).ToList()
+        Assert.True(shown.Contains(_window.Diagram.cmdToggleMinimal) OrElse _window.Diagram.cmdToggleMinimal.Placement = ToolStripItemPlacement.Overflow)
+        Assert.Empty(From a In shown From b In shown Where a IsNot b AndAlso a.Bounds.IntersectsWith(b.Bounds) Select a.Name & " over " & b.Name)
+    End Sub
+
+    <Fact>
     Public Sub CrossingButtonShowsItsImageAsTheCursorOverTheDiagram()
         Dim diagram As frmNetcon = _window.Diagram
         Press(diagram.cmdAddPedLink)

@@ -218,4 +218,35 @@ Public Class ReportTests
                                          End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The main window's Config report button opens the Report Configurator on the run network: its Generate
+    ''' Report and Close buttons and its layouts drop-down lie whole inside it, and Close closes it with no report.
+    ''' </summary>
+    <Fact> Public Sub ReportConfiguratorShowsItsFootWholeAndCloseMakesNoReport()
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        If App.Common.AppState.FileManager.CurrentFile IsNot file Then App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim mainWindow = ProgramServices.MainWindow()
+        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        ' A report page that an earlier test wrote is removed, so a page there now was written by this click.
+        Dim earlier = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer)), ns42.frmReportViewer)
+        If earlier?.ReportPath IsNot Nothing Then IO.File.Delete(earlier.ReportPath)
+        Dim outside As List(Of String) = Nothing
+        Using closer As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler closer.Tick, Sub()
+                                        Dim configurator = Windows.Forms.Application.OpenForms.OfType(Of ns28.frmReportConfigurator)().FirstOrDefault()
+                                        If configurator Is Nothing Then Return
+                                        closer.Stop()
+                                        outside = (From control As Windows.Forms.Control In {configurator.btnGenerateReport, configurator.btnClose, configurator.Panel1}
+                                                   Where Not configurator.ClientRectangle.Contains(control.Bounds) Select control.Name).ToList()
+                                        configurator.btnClose.PerformClick()
+                                    End Sub
+            closer.Start()
+            mainWindow.cmdConfigureReport.PerformClick()
+        End Using
+
+        Assert.Empty(outside)
+        Dim viewer = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer)), ns42.frmReportViewer)
+        Assert.False(viewer.ReportPath IsNot Nothing AndAlso IO.File.Exists(viewer.ReportPath))
+    End Sub
+
 End Class

@@ -60,7 +60,6 @@ Partial Class TRANED_FlowgroupSelect
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(238, 106)
-        Me.ControlBox = False
         Me.Controls.Add(Me.lstFlowGroups)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.cmdOK)
@@ -68,6 +67,8 @@ Partial Class TRANED_FlowgroupSelect
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "TRANED_FlowgroupSelect"
         Me.Text = "Select Flow Group"
+        ' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+        Me.ControlBox = False
         Me.ResumeLayout(False)
 
     End Sub

@@ -152,7 +152,6 @@ Partial Class frmComments_AuditTrail
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.btnCancel
         Me.ClientSize = New System.Drawing.Size(375, 325)
-        Me.ControlBox = False
         Me.Controls.Add(Me.chkPromptOnSaveFile)
         Me.Controls.Add(Me.btnSave)
         Me.Controls.Add(Me.btnCancel)
@@ -167,6 +166,8 @@ Partial Class frmComments_AuditTrail
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Audit Trail - File Status and Comments"
+        ' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+        Me.ControlBox = False
         Me.grpComments.ResumeLayout(False)
         Me.grpComments.PerformLayout()
         Me.ResumeLayout(False)

@@ -319,7 +319,6 @@ Partial Class frmReportConfigurator
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.ClientSize = New System.Drawing.Size(458, 415)
-        Me.ControlBox = False
         Me.Controls.Add(Me.llCustomDgViewManager)
         Me.Controls.Add(Me.tabReportControl)
         Me.Controls.Add(Me.Panel1)
@@ -333,6 +332,8 @@ Partial Class frmReportConfigurator
         Me.Name = "frmReportConfigurator"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Report Configurator"
+        ' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+        Me.ControlBox = False
         Me.tabReportControl.ResumeLayout(False)
         Me.tabReportSections.ResumeLayout(False)
         Me.tabOptions.ResumeLayout(False)

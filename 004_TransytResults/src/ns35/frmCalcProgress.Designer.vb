@@ -144,7 +144,6 @@ Partial Class frmCalcProgress(Of T, U, V)
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(271, 195)
-        Me.ControlBox = False
         Me.Controls.Add(Me.panelGraph)
         Me.Controls.Add(Me.panelCalc)
         Me.Controls.Add(Me.cmdStop)
@@ -156,6 +155,8 @@ Partial Class frmCalcProgress(Of T, U, V)
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
         Me.Text = "Running..."
+        ' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+        Me.ControlBox = False
         Me.panelCalc.ResumeLayout(False)
         Me.panelCalc.PerformLayout()
         Me.panelGraph.ResumeLayout(False)

@@ -314,7 +314,6 @@ Partial Class frmFileTemplate
         Me.BackColor = System.Drawing.Color.White
         Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(670, 316)
-        Me.ControlBox = False
         Me.Controls.Add(Me.TableLayoutPanel1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -323,6 +322,8 @@ Partial Class frmFileTemplate
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "Open File"
+        ' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+        Me.ControlBox = False
         Me.MainTabs.ResumeLayout(False)
         Me.tabFileLibrary.ResumeLayout(False)
         Me.SplitContainer1.Panel1.ResumeLayout(False)

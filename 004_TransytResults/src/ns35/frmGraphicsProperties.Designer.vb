@@ -94,7 +94,6 @@ Partial Class frmGraphicsProperties
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(282, 459)
-        Me.ControlBox = False
         Me.Controls.Add(Me.cmdCopy)
         Me.Controls.Add(Me.cmdOK)
         Me.Controls.Add(Me.lstOGLInfo)
@@ -103,6 +102,8 @@ Partial Class frmGraphicsProperties
         Me.Name = "frmGraphicsProperties"
         Me.ShowInTaskbar = False
         Me.Text = "Diagnostics"
+        ' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+        Me.ControlBox = False
         Me.ResumeLayout(False)
 
     End Sub

@@ -237,7 +237,6 @@ Partial Class frmSuppressableDialogueBox
 		Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
 		Me.CancelButton = Me.cmdNo
 		Me.ClientSize = New System.Drawing.Size(647, 157)
-		Me.ControlBox = False
 		Me.Controls.Add(Me.FlowLayoutPanel2)
 		Me.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.8!)
 		Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -246,6 +245,8 @@ Partial Class frmSuppressableDialogueBox
 		Me.ShowInTaskbar = False
 		Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
 		Me.Text = "[title]"
+		' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+		Me.ControlBox = False
 		CType(Me.picInfo, System.ComponentModel.ISupportInitialize).EndInit()
 		CType(Me.picQuestionmark, System.ComponentModel.ISupportInitialize).EndInit()
 		Me.FlowLayoutPanel1.ResumeLayout(False)

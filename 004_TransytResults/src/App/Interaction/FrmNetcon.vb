@@ -358,6 +358,15 @@ Public Class FrmNetcon
     End Sub
 
     ''' <summary>
+    ''' Mono lays a strip's overflow menu out with its old items when an item moves back onto the
+    ''' strip, which leaves that item at the menu's first place, drawn over the strip's first
+    ''' buttons; the strip's own layout, run again, puts the item back in its place.
+    ''' </summary>
+    Private Sub tspNetcon_LayoutCompleted(ByVal sender As Object, ByVal e As EventArgs) Handles tspNetcon.LayoutCompleted
+        tspNetcon.LayoutEngine.Layout(tspNetcon, New LayoutEventArgs(tspNetcon, Nothing))
+    End Sub
+
+    ''' <summary>
     ''' Lets a second item (such as a ribbon button) act as the item it is linked to: a click runs
     ''' the target, and the two keep the same tick.
     ''' </summary>

@@ -101,7 +101,6 @@ Partial Friend Class VissimCycletimeSelect
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(230, 314)
-        Me.ControlBox = False
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.lblCycleTime)
         Me.Controls.Add(Me.drpCycleTime)
@@ -113,6 +112,8 @@ Partial Friend Class VissimCycletimeSelect
         Me.Name = "VissimCycletimeSelect"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "Select Cycle Time"
+        ' After Text: Mono sizes a window whose border style is set with no control box and no title as having no title bar.
+        Me.ControlBox = False
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
