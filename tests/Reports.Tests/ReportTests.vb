@@ -163,14 +163,26 @@ Public Class ReportTests
     ''' (as after the report was configured once); the report viewer it opens.
     ''' </summary>
     Private Shared Function ReportWithNetworkDiagram() As ns42.frmReportViewer
-        Dim file As DataFileTransyt = RunNetwork.Load()
-        If App.Common.AppState.FileManager.CurrentFile IsNot file Then App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        Dim file As DataFileTransyt = RunNetworkInMainWindow()
         Dim mainWindow = ProgramServices.MainWindow()
-        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
         file.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConDiagram.Value = True
         file.ReportConfigurationInitialised = True
         Dim reportButton = GetType(FrameworkGui.Forms.frmMain).GetProperty("cmdGenerateReport", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         DirectCast(reportButton.GetValue(mainWindow), Windows.Forms.ToolStripButton).PerformClick()
+        Return OpenViewer(file)
+    End Function
+
+    ''' <summary>The run network, made the main window's current file.</summary>
+    Private Shared Function RunNetworkInMainWindow() As DataFileTransyt
+        Dim file As DataFileTransyt = RunNetwork.Load()
+        If App.Common.AppState.FileManager.CurrentFile IsNot file Then App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
+        ProgramServices.MainWindow()
+        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Return file
+    End Function
+
+    ''' <summary>The file's open report viewer, if any.</summary>
+    Private Shared Function OpenViewer(file As DataFileTransyt) As ns42.frmReportViewer
         Return DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer)), ns42.frmReportViewer)
     End Function
 
@@ -223,12 +235,9 @@ Public Class ReportTests
     ''' Report and Close buttons and its layouts drop-down lie whole inside it, and Close closes it with no report.
     ''' </summary>
     <Fact> Public Sub ReportConfiguratorShowsItsFootWholeAndCloseMakesNoReport()
-        Dim file As DataFileTransyt = RunNetwork.Load()
-        If App.Common.AppState.FileManager.CurrentFile IsNot file Then App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
-        Dim mainWindow = ProgramServices.MainWindow()
-        App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
+        Dim file As DataFileTransyt = RunNetworkInMainWindow()
         ' A report page that an earlier test wrote is removed, so a page there now was written by this click.
-        Dim earlier = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer)), ns42.frmReportViewer)
+        Dim earlier = OpenViewer(file)
         If earlier?.ReportPath IsNot Nothing Then IO.File.Delete(earlier.ReportPath)
         Dim outside As List(Of String) = Nothing
         Using closer As New Windows.Forms.Timer With {.Interval = 100}
@@ -241,11 +250,11 @@ Public Class ReportTests
                                         configurator.btnClose.PerformClick()
                                     End Sub
             closer.Start()
-            mainWindow.cmdConfigureReport.PerformClick()
+            ProgramServices.MainWindow().cmdConfigureReport.PerformClick()
         End Using
 
         Assert.Empty(outside)
-        Dim viewer = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer)), ns42.frmReportViewer)
+        Dim viewer = OpenViewer(file)
         Assert.False(viewer.ReportPath IsNot Nothing AndAlso IO.File.Exists(viewer.ReportPath))
     End Sub
 
