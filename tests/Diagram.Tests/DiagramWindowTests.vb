@@ -398,6 +398,67 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub HideToolbarsIsTickedOnlyWhileTheToolbarsAreHidden()
+        Dim diagram As frmNetcon = _window.Diagram
+        Assert.False(diagram.mnuHideToolbars.Checked)
+        diagram.mnuHideToolbars.PerformClick()
+        Assert.True(diagram.mnuHideToolbars.Checked AndAlso Not diagram.tspNetcon.Visible)
+        diagram.mnuHideToolbars.PerformClick()
+        Assert.False(diagram.mnuHideToolbars.Checked)
+    End Sub
+
+    ''' <summary>
+    ''' A choice from a submenu of the diagram's overflow menu closes the overflow menu, and closing the window with
+    ''' it open leaves the program's next click to the program: Mono's own message loop, which a modal window runs,
+    ''' sends a click to the last menu opened until that menu is closed.
+    ''' </summary>
+    <Fact>
+    Public Sub OverflowMenuClosesOnAChoiceFromItsSubmenuAndWithItsWindow()
+        _window.MainWindow.cmdNetcon.PerformClick()
+        Application.DoEvents()
+        Dim diagram As frmNetcon = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_window.File).windows.OfType(Of frmNetcon)().Last()
+        Assert.NotSame(_window.Diagram, diagram)
+        diagram.Width = 500
+        Application.DoEvents()
+        Assert.Equal(ToolStripItemPlacement.Overflow, diagram.mnuView.Placement)
+        Dim overflow As ToolStripOverflowButton = diagram.tspNetcon.OverflowButton
+        Dim compass = diagram.NetconDataTransyt.GraphicsOptions.CompassSetting
+        Dim shown As Boolean = compass.Value
+        overflow.ShowDropDown()
+        diagram.mnuView.ShowDropDown()
+        diagram.mnuNorthIndicator.PerformClick()
+        Assert.NotEqual(shown, compass.Value)
+        Assert.False(overflow.DropDown.Visible)
+
+        overflow.ShowDropDown()
+        diagram.Close()
+        Dim modal As New Form With {.ClientSize = New Drawing.Size(100, 100)}
+        Dim timer As New Timer With {.Interval = 300}
+        Dim clicked As Boolean = False
+        ' A click on the modal window, and on the next tick its closing.
+        AddHandler timer.Tick,
+            Sub()
+                If clicked Then
+                    timer.Stop()
+                    modal.Close()
+                    Return
+                End If
+                clicked = True
+                Cursor.Position = modal.PointToScreen(New Drawing.Point(50, 50))
+                Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+                XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
+                XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+                XCloseDisplay(display)
+            End Sub
+        timer.Start()
+        modal.ShowDialog()
+    End Sub
+
+    <DllImport("libXtst.so.6")>
+    Private Shared Function XTestFakeButtonEvent(ByVal display As IntPtr, ByVal button As UInteger, ByVal isPress As Boolean, ByVal delay As IntPtr) As Integer
+    End Function
+
+    <Fact>
     Public Sub CrossingButtonShowsItsImageAsTheCursorOverTheDiagram()
         Dim diagram As frmNetcon = _window.Diagram
         Press(diagram.cmdAddPedLink)

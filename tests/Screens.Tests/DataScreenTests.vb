@@ -265,6 +265,24 @@ Public Class DataScreenTests
         Assert.True(screensArea.PointToScreen(System.Drawing.Point.Empty).Y >= setRowTop + setRow.Height)
     End Sub
 
+    ''' <summary>
+    ''' A repaint of part of a set box, as a menu closing over it gives, leaves the set's name standing in the rest of it.
+    ''' </summary>
+    <Fact>
+    Public Sub SetBoxKeepsItsNameThroughARepaintOfPartOfIt()
+        Dim box = CType(GetType(FrameworkGui.Forms.frmMain).GetProperty("ctlAnalysisSets", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_main), ns134.ColourComboBox)
+        box.Refresh()
+        box.Invalidate(New System.Drawing.Rectangle(box.Width \ 2, 0, box.Width - box.Width \ 2, box.Height))
+        box.Update()
+        Using shot As New System.Drawing.Bitmap(box.Width \ 2, box.Height)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(shot)
+                g.CopyFromScreen(box.PointToScreen(System.Drawing.Point.Empty), System.Drawing.Point.Empty, shot.Size)
+            End Using
+            ' The name's black text in the box's left half, which the repaint did not cover.
+            Assert.True(Enumerable.Range(0, shot.Width * shot.Height).Any(Function(i) shot.GetPixel(i Mod shot.Width, i \ shot.Width).GetBrightness() < 0.2))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TrafficStreamData()
         Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()

@@ -65,7 +65,7 @@ Public Class ColourComboBox
         pDir = False
     End Sub
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-        Dim g As Graphics = Me.CreateGraphics()
+        Dim g As Graphics = e.Graphics
         If ItemHeight <> 17 Then ItemHeight = 17
 
         g.Clear(BackColor)
@@ -100,7 +100,7 @@ Public Class ColourComboBox
         buttonPoint(1).Y = buttonPoint(0).Y
         buttonPoint(2).X = buttonPoint(0).X - 4
         buttonPoint(2).Y = buttonPoint(0).Y + 4
-        Me.CreateGraphics.FillPolygon(Brushes.Black, buttonPoint)
+        g.FillPolygon(Brushes.Black, buttonPoint)
 
         With Me
             ' DRAWS TEXT AFTER DRAGGING CLICK

@@ -295,7 +295,8 @@ Public Class FrmNetcon
         mnuShowKey.Checked = _netconData.GraphicsOptions.KeySetting.Value
         mnuNorthIndicator.Checked = _netconData.GraphicsOptions.CompassSetting.Value
         mnuFloatingInfo.Checked = _netconData.GraphicsOptions.TooltipsSetting.Value
-        mnuHideToolbars.Checked = Not tspNetcon.Visible
+        ' The strip's own Visible reads False until the window is shown, though the strip is not hidden.
+        mnuHideToolbars.Checked = Me.Visible AndAlso Not tspNetcon.Visible
     End Sub
 
     Public Overridable Sub RefreshOpenGLView()
@@ -347,6 +348,45 @@ Public Class FrmNetcon
         If _netconData IsNot Nothing Then
             _netconData.OpenGLView.RefreshSurface(True)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A choice from a strip's menu closes the strip's overflow menu too; Mono closes a choice's menus only up to the
+    ''' strip, which left the overflow menu open, out of reach of Escape and of a click elsewhere.
+    ''' </summary>
+    Private Sub FrmNetcon_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        For Each strip As ToolStrip In Panel1.Controls.OfType(Of ToolStrip)()
+            For Each dropDownItem As ToolStripDropDownItem In strip.Items.OfType(Of ToolStripDropDownItem)()
+                AddHandler dropDownItem.DropDown.Closed,
+                    Sub(menu As Object, closed As ToolStripDropDownClosedEventArgs)
+                        If closed.CloseReason = ToolStripDropDownCloseReason.ItemClicked Then strip.OverflowButton.HideDropDown()
+                    End Sub
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The menus of a strip, each open one before the menu or strip it opened from.
+    ''' </summary>
+    Private Shared Function OpenMenus(ByVal items As ToolStripItemCollection) As IEnumerable(Of ToolStrip)
+        Return items.OfType(Of ToolStripDropDownItem)().Where(Function(item) item.HasDropDownItems AndAlso item.DropDown.Visible).
+            SelectMany(Function(item) OpenMenus(item.DropDownItems).Concat({item.DropDown}))
+    End Function
+
+    ''' <summary>
+    ''' Closing the window closes its open menus, as Escape pressed in each, and then in its strip, does. Mono's close
+    ''' button leaves them open, and Mono's message loop sends every key and click to the last menu opened until Escape,
+    ''' a click elsewhere or a choice dismisses it (hiding it does not), so once that menu was disposed with the window
+    ''' the next click or key press raised ObjectDisposedException and ended the program. Under Mono the window's
+    ''' controls are gone by FormClosed.
+    ''' </summary>
+    Private Sub FrmNetcon_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        For Each strip As ToolStrip In Panel1.Controls.OfType(Of ToolStrip)()
+            For Each menu As ToolStrip In OpenMenus(strip.Items).Concat({strip.OverflowButton.DropDown}).Where(Function(m) m.Visible).Concat({strip}).ToList()
+                Dim escape As Message = Message.Create(menu.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero)
+                menu.PreProcessMessage(escape)
+            Next
+        Next
     End Sub
 
     Private Sub FrmNetcon_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
