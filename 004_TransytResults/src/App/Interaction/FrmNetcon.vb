@@ -383,6 +383,7 @@ Public Class FrmNetcon
     Private Sub FrmNetcon_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         For Each strip As ToolStrip In Panel1.Controls.OfType(Of ToolStrip)()
             For Each menu As ToolStrip In OpenMenus(strip.Items).Concat({strip.OverflowButton.DropDown}).Where(Function(m) m.Visible).Concat({strip}).ToList()
+                ' &H100 is WM_KEYDOWN.
                 Dim escape As Message = Message.Create(menu.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero)
                 menu.PreProcessMessage(escape)
             Next
