@@ -85,6 +85,15 @@ Public Class DiagramWindowTests
         Return -1
     End Function
 
+    ''' <summary>A second diagram window on the file, which the main window's Diagram button opens.</summary>
+    Private Function OpenAnotherDiagram() As frmNetcon
+        _window.MainWindow.cmdNetcon.PerformClick()
+        Application.DoEvents()
+        Dim diagram As frmNetcon = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_window.File).windows.OfType(Of frmNetcon)().Last()
+        Assert.NotSame(_window.Diagram, diagram)
+        Return diagram
+    End Function
+
     ''' <summary>Draws a two-point item with the editor mode behind a button: click, click, right click.</summary>
     Private Sub DrawWithMode(ByVal modeButton As ToolStripItem, ByVal y As Integer)
         ' Clicks are placed through the view the last frame drew.
@@ -164,15 +173,15 @@ Public Class DiagramWindowTests
         Assert.Equal(locations.Last().UniqueID.Value, locationAt(-7000, 7000))
         ' Connected (Manipulate > Connect: the location, then a crossing drawn above it), it takes the crossing's
         ' nearer end as an entry and an exit.
-        DrawWithMode(diagram.cmdAddPedLink, 60)
+        DrawWithMode(diagram.cmdAddPedLink, 43)
         diagram.OpenGlControl.Render()
         Press(diagram.cmdConnectItems)
         ClickDiagram(surface.Width \ 2, surface.Height \ 2, MouseButtons.Left)
-        For row As Integer = 60 To 90
+        For row As Integer = 43 To 73
             If locations.Last().Entries.ValueCsv.Any() Then Exit For
             ClickDiagram(300, row, MouseButtons.Left)
         Next
-        ClickDiagram(300, 90, MouseButtons.Right)
+        ClickDiagram(300, 73, MouseButtons.Right)
         Dim crossing As String = _window.File.TransytData.Network.PedestrianCrossings.PedestrianCrossings.Last().UniqueID.Value
 
         Assert.Equal({crossing & ":2E"}, locations.Last().Entries.ValueCsv)
@@ -192,15 +201,15 @@ Public Class DiagramWindowTests
         camera.Position = New Framework.GenericClasses.Geometry.Vector3D(-5000, -5000, 90)
         camera.LookAt = New Framework.GenericClasses.Geometry.Vector3D(0, 0, -1)
         Try
-            DrawWithMode(diagram.cmdAddPedLink, 120)
-            DrawWithMode(diagram.cmdAddPedLink, 180)
+            DrawWithMode(diagram.cmdAddPedLink, 111)
+            DrawWithMode(diagram.cmdAddPedLink, 166)
             Dim joined = crossings.Skip(crossings.Count - 2).ToList()
 
             ' The connect mode: a click on each crossing's line, where it lies once its ends snap to the diagram's grid.
             diagram.OpenGlControl.Render()
             Press(diagram.cmdConnectItems)
-            ClickDiagram(300, 133, MouseButtons.Left)
-            ClickDiagram(300, 192, MouseButtons.Left)
+            ClickDiagram(300, 123, MouseButtons.Left)
+            ClickDiagram(300, 177, MouseButtons.Left)
             Application.DoEvents()
             diagram.OpenGlControl.Render()
 
@@ -398,13 +407,16 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
-    Public Sub HideToolbarsIsTickedOnlyWhileTheToolbarsAreHidden()
+    Public Sub HideToolbarsIsTickedAndInReachOnlyWhileTheToolbarsAreHidden()
         Dim diagram As frmNetcon = _window.Diagram
         Assert.False(diagram.mnuHideToolbars.Checked)
         diagram.mnuHideToolbars.PerformClick()
         Assert.True(diagram.mnuHideToolbars.Checked AndAlso Not diagram.tspNetcon.Visible)
+        ' Its View menu stands on a strip that is still shown, so the user can click it again.
+        Assert.True(diagram.mnuView.Owner.Visible)
         diagram.mnuHideToolbars.PerformClick()
         Assert.False(diagram.mnuHideToolbars.Checked)
+        Assert.True(diagram.tspNetcon.Visible AndAlso diagram.tspTRANSYT1.Visible AndAlso diagram.ToolStrip1.Visible)
     End Sub
 
     ''' <summary>
@@ -414,20 +426,15 @@ Public Class DiagramWindowTests
     ''' </summary>
     <Fact>
     Public Sub OverflowMenuClosesOnAChoiceFromItsSubmenuAndWithItsWindow()
-        _window.MainWindow.cmdNetcon.PerformClick()
-        Application.DoEvents()
-        Dim diagram As frmNetcon = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_window.File).windows.OfType(Of frmNetcon)().Last()
-        Assert.NotSame(_window.Diagram, diagram)
+        Dim diagram As frmNetcon = OpenAnotherDiagram()
         diagram.Width = 500
         Application.DoEvents()
-        Assert.Equal(ToolStripItemPlacement.Overflow, diagram.mnuView.Placement)
+        Assert.Equal(ToolStripItemPlacement.Overflow, diagram.cmdOverlays.Placement)
         Dim overflow As ToolStripOverflowButton = diagram.tspNetcon.OverflowButton
-        Dim compass = diagram.NetconDataTransyt.GraphicsOptions.CompassSetting
-        Dim shown As Boolean = compass.Value
         overflow.ShowDropDown()
-        diagram.mnuView.ShowDropDown()
-        diagram.mnuNorthIndicator.PerformClick()
-        Assert.NotEqual(shown, compass.Value)
+        diagram.cmdOverlays.ShowDropDown()
+        diagram.cmdErrorOverlayTool.PerformClick()
+        Assert.Equal(TransytResults.OverlayBoxOption.OverlayBoxType.ErrorOverlay, diagram.NetconDataTransyt.GraphicsOptionsTransyt.OverlayBoxBinding.Value)
         Assert.False(overflow.DropDown.Visible)
 
         overflow.ShowDropDown()
@@ -452,6 +459,20 @@ Public Class DiagramWindowTests
             End Sub
         timer.Start()
         modal.ShowDialog()
+    End Sub
+
+    <Fact>
+    Public Sub RightClickMenuClosesWithItsWindow()
+        Dim diagram As frmNetcon = OpenAnotherDiagram()
+        ' A right click on empty space at the diagram's corner opens its default menu.
+        Dim surface As System.Windows.Forms.Control = diagram.OpenGlControl.Controls.OfType(Of Panel)().First()
+        For Each handler As String In {"OnMouseDown", "OnMouseUp"}
+            GetType(System.Windows.Forms.Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(surface, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+        Next
+        Dim menu As ContextMenuStrip = diagram.GetDefaultContextMenu()
+        Assert.True(menu.Visible)
+        diagram.Close()
+        Assert.False(menu.Visible)
     End Sub
 
     <DllImport("libXtst.so.6")>

@@ -47,6 +47,15 @@ Public Class ContextMenuTool
    End Property
 
    ''' <summary>
+   ''' The menu the last right click showed: the pending menu it took, or else the default menu.
+   ''' </summary>
+   Public ReadOnly Property ShownContextMenu() As ContextMenuStrip
+      Get
+         Return If(menuToDraw, DefaultContextMenu)
+      End Get
+   End Property
+
+   ''' <summary>
    ''' The pending menu is used for the next drop only.
    ''' </summary>
    Public Sub SetPendingContextMenu(ByVal contextMenuIn As ContextMenuStrip)

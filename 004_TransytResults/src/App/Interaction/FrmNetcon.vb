@@ -7,9 +7,9 @@ Namespace App.Interaction
 ''' Base form of a diagram window. It holds the OpenGL control with the view data the derived
 ''' form gives it (SetCommandStrategy), the status strip, a tool strip with the mode buttons
 ''' (select, rectangle select, pan, zoom, rectangle zoom, rotate, explode, fit, print zone, grid,
-''' backgrounds, options, label, overlays, minimal mode) and the View, Tools, Copy, Export and Views
-''' menus, and it runs the copy, export and print jobs. The derived form adds its own strips to
-''' Panel1 and fills the hooks.
+''' backgrounds, options, label, overlays, minimal mode), a menu strip with the View, Tools, Copy,
+''' Export and Views menus, which stays when the toolbars are hidden, and it runs the copy, export and
+''' print jobs. The derived form adds its own strips to Panel1 and fills the hooks.
 ''' </summary>
 Public Class FrmNetcon
     Inherits FrameworkGui.Forms.frmTemplateMDIChild
@@ -23,6 +23,7 @@ Public Class FrmNetcon
     Friend WithEvents StatusStrip1 As StatusStrip
     Friend WithEvents ToolStripStatusLabel1 As ToolStripStatusLabel
     Friend WithEvents tspNetcon As ToolStrip
+    Friend WithEvents mnuNetcon As MenuStrip
 
     Public WithEvents cmdSelect As ToolStripButton
     Public WithEvents cmdSelectRect As ToolStripButton
@@ -46,23 +47,23 @@ Public Class FrmNetcon
     Friend WithEvents cmdValueComparisonTool As ToolStripMenuItem
     Friend WithEvents cmdBarsSeparator As ToolStripSeparator
 
-    Friend WithEvents mnuView As ToolStripDropDownButton
+    Friend WithEvents mnuView As ToolStripMenuItem
     Friend WithEvents mnuShowKey As ToolStripMenuItem
     Friend WithEvents mnuNorthIndicator As ToolStripMenuItem
     Friend WithEvents mnuFloatingInfo As ToolStripMenuItem
     Friend WithEvents mnuAlignNow As ToolStripMenuItem
     Friend WithEvents mnuMaximise As ToolStripMenuItem
     Friend WithEvents mnuHideToolbars As ToolStripMenuItem
-    Friend WithEvents mnuTools As ToolStripDropDownButton
+    Friend WithEvents mnuTools As ToolStripMenuItem
     Friend WithEvents mnuPrint As ToolStripMenuItem
     Friend WithEvents mnuPrintPreview As ToolStripMenuItem
-    Friend WithEvents mnuCopy As ToolStripDropDownButton
+    Friend WithEvents mnuCopy As ToolStripMenuItem
     Friend WithEvents mnuCopyPicture As ToolStripMenuItem
-    Friend WithEvents mnuExport As ToolStripDropDownButton
+    Friend WithEvents mnuExport As ToolStripMenuItem
     Friend WithEvents mnuExportDxf As ToolStripMenuItem
     Friend WithEvents mnuExportSvg As ToolStripMenuItem
     Friend WithEvents mnuExportPicture As ToolStripMenuItem
-    Friend WithEvents mnuViews As ToolStripDropDownButton
+    Friend WithEvents mnuViews As ToolStripMenuItem
     Friend WithEvents StoreViewToolStripMenuItem As ToolStripMenuItem
 
     Friend WithEvents ctxDefault As ContextMenuStrip
@@ -146,7 +147,7 @@ Public Class FrmNetcon
         cmdBarsSeparator = New ToolStripSeparator With {.Name = "cmdBarsSeparator"}
         cmdOverlays.DropDownItems.AddRange(New ToolStripItem() {cmdNoOverlayBoxes, cmdErrorOverlayTool, cmdFlowConsistencyChecker, cmdValueComparisonTool, cmdBarsSeparator})
 
-        mnuView = NewDropDown("mnuView", "View")
+        mnuView = NewItem("mnuView", "View")
         mnuShowKey = NewItem("mnuShowKey", "Key")
         mnuNorthIndicator = NewItem("mnuNorthIndicator", "North indicator")
         mnuFloatingInfo = NewItem("mnuFloatingInfo", "Floating information")
@@ -155,29 +156,31 @@ Public Class FrmNetcon
         mnuHideToolbars = NewItem("mnuHideToolbars", "Hide toolbars")
         mnuView.DropDownItems.AddRange(New ToolStripItem() {mnuShowKey, mnuNorthIndicator, mnuFloatingInfo, New ToolStripSeparator, mnuAlignNow, mnuMaximise, mnuHideToolbars})
 
-        mnuTools = NewDropDown("mnuTools", "Tools")
+        mnuTools = NewItem("mnuTools", "Tools")
         mnuPrint = NewItem("mnuPrint", "Print...")
         mnuPrintPreview = NewItem("mnuPrintPreview", "Print preview...")
         mnuTools.DropDownItems.AddRange(New ToolStripItem() {mnuPrint, mnuPrintPreview})
 
-        mnuCopy = NewDropDown("mnuCopy", "Copy")
+        mnuCopy = NewItem("mnuCopy", "Copy")
         mnuCopyPicture = NewItem("mnuCopyPicture", "Copy picture")
         mnuCopy.DropDownItems.Add(mnuCopyPicture)
 
-        mnuExport = NewDropDown("mnuExport", "Export")
+        mnuExport = NewItem("mnuExport", "Export")
         mnuExportDxf = NewItem("mnuExportDxf", "DXF...")
         mnuExportSvg = NewItem("mnuExportSvg", "SVG...")
         mnuExportPicture = NewItem("mnuExportPicture", "Picture...")
         mnuExport.DropDownItems.AddRange(New ToolStripItem() {mnuExportDxf, mnuExportSvg, mnuExportPicture})
 
-        mnuViews = NewDropDown("mnuViews", "Views")
+        mnuViews = NewItem("mnuViews", "Views")
         StoreViewToolStripMenuItem = NewItem("StoreViewToolStripMenuItem", "Store view...")
         mnuViews.DropDownItems.Add(StoreViewToolStripMenuItem)
 
         tspNetcon = New ToolStrip With {.Name = "tspNetcon", .Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden}
         tspNetcon.Items.AddRange(New ToolStripItem() {cmdSelect, cmdSelectRect, cmdPan, cmdZoom, cmdZoomRect, cmdRotateView, cmdFitToScreen, New ToolStripSeparator,
-                                                      cmdPrintZone, cmdToggleGrid, cmdBackgrounds, cmdAddLabel, cmdOverlays, cmdToggleMinimal, cmdOptions, New ToolStripSeparator,
-                                                      mnuView, mnuTools, mnuCopy, mnuExport, mnuViews})
+                                                      cmdPrintZone, cmdToggleGrid, cmdBackgrounds, cmdAddLabel, cmdOverlays, cmdToggleMinimal, cmdOptions})
+        ' The child's menu strip is not merged into the main window's menu.
+        mnuNetcon = New MenuStrip With {.Name = "mnuNetcon", .Dock = DockStyle.Top, .AllowMerge = False}
+        mnuNetcon.Items.AddRange(New ToolStripItem() {mnuView, mnuTools, mnuCopy, mnuExport, mnuViews})
 
         StatusStrip1 = New StatusStrip With {.Name = "StatusStrip1"}
         ToolStripStatusLabel1 = New ToolStripStatusLabel With {.Name = "ToolStripStatusLabel1"}
@@ -191,6 +194,7 @@ Public Class FrmNetcon
 
         Panel1.Controls.Add(OpenGlControl)
         Panel1.Controls.Add(tspNetcon)
+        Panel1.Controls.Add(mnuNetcon)
         Me.Controls.Add(Panel1)
         Me.Controls.Add(StatusStrip1)
         Me.ClientSize = New Size(860, 600)
@@ -378,15 +382,22 @@ Public Class FrmNetcon
     ''' button leaves them open, and Mono's message loop sends every key and click to the last menu opened until Escape,
     ''' a click elsewhere or a choice dismisses it (hiding it does not), so once that menu was disposed with the window
     ''' the next click or key press raised ObjectDisposedException and ended the program. Under Mono the window's
-    ''' controls are gone by FormClosed.
+    ''' controls are gone by FormClosed. The diagram's open right-click menu, which is not the window's own, is closed
+    ''' the same way, so no item of a closed diagram can be chosen.
     ''' </summary>
     Private Sub FrmNetcon_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        Dim menus As New List(Of ToolStrip)
+        If _netconData IsNot Nothing Then
+            Dim contextMenu As ContextMenuStrip = _netconData.ContextMenu.ShownContextMenu
+            menus.AddRange(OpenMenus(contextMenu.Items).Concat({contextMenu}).Where(Function(m) m.Visible))
+        End If
         For Each strip As ToolStrip In Panel1.Controls.OfType(Of ToolStrip)()
-            For Each menu As ToolStrip In OpenMenus(strip.Items).Concat({strip.OverflowButton.DropDown}).Where(Function(m) m.Visible).Concat({strip}).ToList()
-                ' &H100 is WM_KEYDOWN.
-                Dim escape As Message = Message.Create(menu.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero)
-                menu.PreProcessMessage(escape)
-            Next
+            menus.AddRange(OpenMenus(strip.Items).Concat({strip.OverflowButton.DropDown}).Where(Function(m) m.Visible).Concat({strip}))
+        Next
+        For Each menu As ToolStrip In menus
+            ' &H100 is WM_KEYDOWN.
+            Dim escape As Message = Message.Create(menu.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero)
+            menu.PreProcessMessage(escape)
         Next
     End Sub
 
