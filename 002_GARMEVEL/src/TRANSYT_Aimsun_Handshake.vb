@@ -30,7 +30,7 @@ Public Class TRANSYT_Aimsun_Handshake
         Dim experiments As String = ""
         For Each experiment In handshake.experiments
             ' Apostrophes would end the single-quoted attribute, so they become "x".
-            experiments += String.Format("<experiment id='{0}' name='{1}'/>", AIMSUN_eventhandler.X_str(experiment.id), experiment.name.Replace("'", "x"))
+            experiments += String.Format("<experiment id='{0}' name='{1}'/>", AIMSUN_eventhandler.X_str(experiment.id), System.Security.SecurityElement.Escape(experiment.name.Replace("'", "x")))
         Next
         Dim controlplans As String = ""
         For Each controlplan In handshake.controlplans
@@ -38,7 +38,7 @@ Public Class TRANSYT_Aimsun_Handshake
             For Each cycletime In controlplan.cycletimes
                 cycletimes += String.Format("<cycletime value='{0}'/>", AIMSUN_eventhandler.X_str(cycletime))
             Next
-            controlplans += String.Format("<controlplan id='{0}' name='{1}'>{2}</controlplan>", AIMSUN_eventhandler.X_str(controlplan.id), controlplan.name.Replace("'", "x"), cycletimes)
+            controlplans += String.Format("<controlplan id='{0}' name='{1}'>{2}</controlplan>", AIMSUN_eventhandler.X_str(controlplan.id), System.Security.SecurityElement.Escape(controlplan.name.Replace("'", "x")), cycletimes)
         Next
         Return String.Format("<handshake>{0}{1}</handshake>", experiments, controlplans)
     End Function

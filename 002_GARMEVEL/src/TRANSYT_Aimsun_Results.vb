@@ -23,7 +23,7 @@ Public Class TRANSYT_Aimsun_Results
         Dim items As String = ""
         For Each result In results.results
             ' Apostrophes would end the single-quoted attribute, so they become "x".
-            items += String.Format("<result name='{0}' display_name='{1}' value='{2}'/>", result.name.Replace("'", "x"), result.display_name.Replace("'", "x"), AIMSUN_eventhandler.X_str(result.value))
+            items += String.Format("<result name='{0}' display_name='{1}' value='{2}'/>", System.Security.SecurityElement.Escape(result.name.Replace("'", "x")), System.Security.SecurityElement.Escape(result.display_name.Replace("'", "x")), AIMSUN_eventhandler.X_str(result.value))
         Next
         Return String.Format("<results>{0}</results>", items)
     End Function

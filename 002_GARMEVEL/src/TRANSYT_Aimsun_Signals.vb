@@ -49,9 +49,9 @@ Public Class TRANSYT_Aimsun_Signals
                 ' Apostrophes would end the single-quoted attribute, so they become "x". A name
                 ' containing one therefore does not read back unchanged.
                 Dim name = grp.name.Replace("'", "x")
-                groups += String.Format("<signalgroup id='{0}' name='{1}'>{2}{3}</signalgroup>", grp.id, name, gp, hd)
+                groups += String.Format("<signalgroup id='{0}' name='{1}'>{2}{3}</signalgroup>", grp.id, System.Security.SecurityElement.Escape(name), gp, hd)
             Next
-            nodes += String.Format("<junction id='{0}' name='{1}'>{2}</junction>", AIMSUN_eventhandler.X_str(junction.id), junction.name, groups)
+            nodes += String.Format("<junction id='{0}' name='{1}'>{2}</junction>", AIMSUN_eventhandler.X_str(junction.id), System.Security.SecurityElement.Escape(junction.name), groups)
         Next
         Dim result As String = String.Format("<signalcontrollers controlplan_id='{0}' cycletime='{1}'>{2}</signalcontrollers>", signals.controlplan_id, signals.cycletime, nodes)
         Return result

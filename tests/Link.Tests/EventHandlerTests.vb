@@ -190,6 +190,16 @@ Public Class EventHandlerTests
     End Sub
 
     <Fact>
+    Public Sub Signals_WithAmpersandOrBracketInTheirNamesReadBack()
+        Dim groups As New List(Of TRANSYT_Aimsun_SignalGroup) From {
+            New TRANSYT_Aimsun_SignalGroup("1", "Main & Side", New List(Of TRANSYT_Aimsun_GreenPeriod) From {New TRANSYT_Aimsun_GreenPeriod(0, 40)}, New List(Of TRANSYT_Aimsun_SignalHead))}
+        Dim xml As New XmlDocument
+        xml.LoadXml(TRANSYT_Aimsun_Signals.ConvertToXML(New TRANSYT_Aimsun_Signals(5, 60, New List(Of TRANSYT_Aimsun_Node) From {New TRANSYT_Aimsun_Node(101, "High St & <A1>", groups)})))
+        Dim node = TRANSYT_Aimsun_Signals.ConvertFromXML(xml).nodes.Single
+        Assert.Equal("High St & <A1>|Main & Side", node.name & "|" & node.signal_groups.Single.name)
+    End Sub
+
+    <Fact>
     Public Sub Commands_ReachTheHostAndAreAcknowledged()
         Authenticate()
 
