@@ -122,7 +122,7 @@ Namespace ActiveDataNavigation
 
             If f_DataNode Is Nothing Then
                 f_DataNode = DataModelUtilities.UtilDataModelXPathHelper.FindNode(DataFile, _xPath)
-                If (f_DataNode IsNot Nothing) AndAlso ((_lockType) And (f_DataNode.Schema.Name <> _schema.Name)) Then
+                If (f_DataNode IsNot Nothing) AndAlso ((_lockType) AndAlso (_schema IsNot Nothing) AndAlso (f_DataNode.Schema.Name <> _schema.Name)) Then
                     f_DataNode = Nothing
                 End If
                 ' A path lookup counts as a change even when the same node comes back, so callers
