@@ -171,6 +171,10 @@ Public Class SimulationClock
     End Sub
 
     Public Sub Dispose()
+        If Me._timer IsNot Nothing Then
+            Me._timer.Stop()
+            Me._timer.Dispose()
+        End If
         Me._timer = Nothing
         Me._dataFile = Nothing
     End Sub
