@@ -18,7 +18,7 @@ Friend Class TimeSegmentAligner
         End If
 
         If setTo1 Then
-            largestTimeSegPoss = -1
+            largestTimeSegPoss = 0
             smallestTimeSegPoss = 0
         End If
 
