@@ -147,6 +147,7 @@ Public Class TimeSegmentManager2
         Dim pathEnd As String = path.Substring(attributeIndex)
 
         pathEnd = pathEnd.Substring(pathEnd.IndexOf("]") + 1)
+        pathEnd = pathEnd.Replace("[@TimeSegment=]", String.Format("[@TimeSegment='{0}']", query))
 
         ' construct string
         Dim newPath As String = String.Format("{0}[@TimeSegment='{1}']{2}", pathStart, query, pathEnd)
