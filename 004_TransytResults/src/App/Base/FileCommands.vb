@@ -129,8 +129,11 @@ Friend Class FileCommands
 
             If msgRes = MsgBoxResult.Yes Then
                 ' Yes saves, prompting for a name if the file has none, and then continues to
-                ' close; No closes without saving.
+                ' close once saved; No closes without saving.
                 SaveFile(dataFile, False)
+                If dataFile.Dirty = True Then
+                    Return True
+                End If
             End If
             If msgRes = MsgBoxResult.Cancel Then
                 ' Cancel returns before closing, so the file stays open.
