@@ -44,7 +44,7 @@ Friend Class ShellHelper
         Else ' If the file doesn't exist, just open the folder.
             ' The file is missing, so its Path is passed to Explorer instead.
             filename = dataFile.FileName.Path
-            Call System.Diagnostics.Process.Start("explorer.exe", "/select," & filename)
+            Call System.Diagnostics.Process.Start("explorer.exe", filename)
         End If
 
     End Sub
