@@ -33,7 +33,7 @@ Friend Class CheckedDropDownButton
             e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             ' Subtracting one keeps the outline inside the bounds. A 100x24 button draws to 99,23.
             Dim rectSize As Rectangle = New System.Drawing.Rectangle(0, 0, Width - 1, Height - 1)
-            e.Graphics.DrawRectangle(New Pen(Color.DodgerBlue), rectSize)
+            e.Graphics.DrawRectangle(Pens.DodgerBlue, rectSize)
         End If
     End Sub
 End Class
