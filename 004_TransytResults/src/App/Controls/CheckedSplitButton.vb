@@ -27,7 +27,9 @@ Friend Class CheckedSplitButton
          e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
          ' ButtonBounds leaves out the drop-down arrow part. Height minus one keeps the bottom
          ' edge inside the item.
-         e.Graphics.DrawRectangle(New Pen(Color.DodgerBlue), New Rectangle(0, 0, Me.ButtonBounds.Width, Me.ButtonBounds.Height - 1))
+         Using framePen As New Pen(Color.DodgerBlue)
+            e.Graphics.DrawRectangle(framePen, New Rectangle(0, 0, Me.ButtonBounds.Width, Me.ButtonBounds.Height - 1))
+         End Using
       End If
    End Sub
 End Class
