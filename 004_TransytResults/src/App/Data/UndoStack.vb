@@ -93,6 +93,9 @@ Public Class UndoStack(Of T As IDisposable)
             End While
 
         End If
+        For Each redoPoint As NamedData(Of T) In Me._redoStack
+            redoPoint.data.Dispose()
+        Next
         Me._redoStack.Clear()
     End Sub
 
@@ -124,6 +127,12 @@ Public Class UndoStack(Of T As IDisposable)
     End Function
 
     Public Overridable Sub Reset()
+        For Each undoPoint As NamedData(Of T) In Me._undoStack
+            undoPoint.data.Dispose()
+        Next
+        For Each redoPoint As NamedData(Of T) In Me._redoStack
+            redoPoint.data.Dispose()
+        Next
         Me._undoStack.Clear()
         Me._redoStack.Clear()
     End Sub
