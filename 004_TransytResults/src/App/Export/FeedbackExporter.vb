@@ -119,7 +119,7 @@ Friend Class FeedbackExporter
     ''' </summary>
     Public Shared Function FormatBuffer(ByVal buffer As IAudioBuffer) As String
         Dim text = ""
-        For i = 0 To buffer.BufferCount
+        For i = 0 To buffer.BufferCount - 1
 
             text &= CStr(buffer.Buffer(i)) & ","
         Next
