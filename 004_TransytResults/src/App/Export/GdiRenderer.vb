@@ -98,6 +98,7 @@ Friend Class GdiRenderer
 						Dim img As Image = CreateTexturedImage(Bmp, v, rect, alpha)
 
 						targetGraphics.DrawImage(img, rect)
+						img.Dispose()
 					Catch
 
 					End Try
@@ -155,6 +156,7 @@ Friend Class GdiRenderer
 		maskGraphics.DrawImage(textureRot, points)
 
 		maskGraphics.Dispose()
+		textureRot.Dispose()
 
 		Return bmpMask
 	End Function
@@ -301,6 +303,7 @@ Friend Class GdiRenderer
 					End If
 				Next
 			Next
+			g.Dispose()
 			Return bmp
 		End Function
 
