@@ -37,9 +37,9 @@ Class PdfReportExporter
         Dim pdfConverter As New HtmlToPdf.PdfConverter(WebPageWidth, WebPageHeight)
         pdfConverter.PdfDocumentOptions.PdfPageSize = HtmlToPdf.PdfPageSize.A4
         If Portrait Then
-            pdfConverter.PdfDocumentOptions.PdfPageOrientation = HtmlToPdf.PDFPageOrientation.Landscape
-        Else
             pdfConverter.PdfDocumentOptions.PdfPageOrientation = HtmlToPdf.PDFPageOrientation.Portrait
+        Else
+            pdfConverter.PdfDocumentOptions.PdfPageOrientation = HtmlToPdf.PDFPageOrientation.Landscape
         End If
 
 
@@ -88,8 +88,8 @@ Class PdfReportExporter
         pdfConverter.PdfFooterOptions.TextArea = New HtmlToPdf.TextArea(0, 20, "&p;", New System.Drawing.Font(New System.Drawing.FontFamily("Arial"), 8, System.Drawing.GraphicsUnit.Point))
         pdfConverter.PdfFooterOptions.TextArea.TextAlign = HtmlToPdf.HorizontalTextAlign.Right
 
-        ' Passing Compression = True turns JPEG compression off.
-        pdfConverter.PdfDocumentOptions.JpegCompressionEnabled = Not Compression
+        ' Passing Compression = True turns JPEG compression on.
+        pdfConverter.PdfDocumentOptions.JpegCompressionEnabled = Compression
 
         Return pdfConverter
     End Function
