@@ -305,7 +305,10 @@ Friend Class PolylineGeometry
         Dim lastIndex As Integer = (count - 1)
         Dim i As Integer = 0
         Do While (i <= lastIndex)
-            Dim fraction As Double = (CDbl(i) / CDbl((count - 1)))
+            Dim fraction As Double = 0
+            If (count > 1) Then
+                fraction = (CDbl(i) / CDbl((count - 1)))
+            End If
             list.Add(PolylineGeometry.GetPointAtFraction(points, fraction))
             i += 1
         Loop
@@ -396,8 +399,13 @@ Friend Class PolylineGeometry
         Dim angle As Double
         If (x2 = 0) Then
             ' -2*Atan(1) is -pi/2, used for a vertical first segment where y2/x2 has no finite
-            ' value. CSng rounds the angle to single precision.
-            angle = CSng((-2 * Math.Atan(1)))
+            ' value; when point 2 is below point 1 the turn is +pi/2 instead, so x2 stays
+            ' positive. CSng rounds the angle to single precision.
+            If (y2 < 0) Then
+                angle = CSng((2 * Math.Atan(1)))
+            Else
+                angle = CSng((-2 * Math.Atan(1)))
+            End If
         Else
             angle = CSng(-(Math.Atan((y2 / x2))))
         End If
