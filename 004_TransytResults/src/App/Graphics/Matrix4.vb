@@ -76,7 +76,7 @@ Class Matrix4
         tmp.Float(2) = vec.z
         tmp.Float(3) = 1
         ' multiply it - this may not be too fast...
-        tmp = tmp * m1
+        tmp = m1 * tmp
 
         Return New Vector3D(tmp.Float(0), tmp.Float(1), tmp.Float(2))
     End Operator
