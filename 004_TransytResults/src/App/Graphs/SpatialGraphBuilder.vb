@@ -162,14 +162,14 @@ Namespace App.Graphs
                 If showStoplines Then
                     Dim Link_MAX = New ScatterSeries(Choice.Line, "")
                     ' GetQueues never returns Nothing. The index below needs one entry per time
-                    ' step, so an empty list fails there.
+                    ' step, so an empty list falls back to the zero-length segment.
                     Dim QueueArray As IList(Of QueueRange) = GetQueues(dataFile(linkID), sltin, linkID)
                     For t = 0 To TransytNetworkIn.TimeSteps - 1
                         Dim tt As Integer = t + TimestepStart
                         Dim ttt As Integer = tt
                         ttt = ttt Mod TransytNetworkIn.TimeSteps
 
-                        If QueueArray IsNot Nothing Then
+                        If QueueArray IsNot Nothing AndAlso QueueArray.Count > 0 Then
                             Dim q = QueueArray(ttt)
 
                             ' The queue start and end are converted to the same distance axis as
