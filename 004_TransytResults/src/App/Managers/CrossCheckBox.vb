@@ -13,8 +13,10 @@ Partial Friend Class CrossCheckBox
     'If the checkbox is ticked then show a cross...
     If Checked Then
       Dim r As New Rectangle(e.ClipRectangle.X + 1, e.ClipRectangle.Y + 2, 11, 12)
-      e.Graphics.DrawLine(New Pen(Color.Red, 3), r.X, r.Y, r.Width, r.Height)
-      e.Graphics.DrawLine(New Pen(Color.Red, 3), r.X, r.Height, r.Width, r.Y)
+      Using p As New Pen(Color.Red, 3)
+        e.Graphics.DrawLine(p, r.X, r.Y, r.Width, r.Height)
+        e.Graphics.DrawLine(p, r.X, r.Height, r.Width, r.Y)
+      End Using
     End If
   End Sub
 End Class
