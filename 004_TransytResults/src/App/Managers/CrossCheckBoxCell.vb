@@ -44,8 +44,10 @@ Friend Class CrossCheckBoxCell
         ' 31) and a box from (113, 24) to (124, 36).
         Dim r As New Vector3D(cellBounds.X + cellBounds.Width / 2, cellBounds.Y + cellBounds.Height / 2)
         Dim rect As Rectangle = New Rectangle(CInt(r.x) - 7, CInt(r.y) - 7, 11, 12)
-        graphics.DrawLine(New Pen(Color.Red, 3), rect.X, rect.Y, rect.X + rect.Width, rect.Y + rect.Height)
-        graphics.DrawLine(New Pen(Color.Red, 3), rect.X, rect.Y + rect.Height, rect.X + rect.Width, rect.Y)
+        Using crossPen As New Pen(Color.Red, 3)
+          graphics.DrawLine(crossPen, rect.X, rect.Y, rect.X + rect.Width, rect.Y + rect.Height)
+          graphics.DrawLine(crossPen, rect.X, rect.Y + rect.Height, rect.X + rect.Width, rect.Y)
+        End Using
       End If
     End If
   End Sub
