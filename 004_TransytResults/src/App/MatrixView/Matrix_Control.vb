@@ -485,6 +485,7 @@ Partial Friend Class Matrix_Control
         End If
 
         graphics.Dispose()
+        font.Dispose()
 
         cellSize = New Size(Math.Max(cellSize.Width, 18), Math.Max(cellSize.Height, 18))
 
@@ -586,11 +587,11 @@ FOUND:
         ' from the last row back to row 1, which skips the header row and column. With 5 columns,
         ' (4, 2) moves to (1, 3).
         i += 1
-        If i >= _datagridview.Columns.Count Then
+        If i >= _datagridview.Columns.Count OrElse Not TypeOf (_datagridview.Item(i, j).Tag) Is ValidatedCellFormatter Then
 
             i = 1
             j += 1
-            If j >= _datagridview.Rows.Count Then j = 1
+            If j >= _datagridview.Rows.Count OrElse Not TypeOf (_datagridview.Item(i, j).Tag) Is ValidatedCellFormatter Then j = 1
         End If
 
         _datagridview.ClearSelection()
