@@ -110,9 +110,9 @@ Public Class ModeManager
             If Not btn Is Nothing Then Return btn
          Next
       End If
-      ' MenuStrip and ContextMenuStrip are ToolStrips too, so this branch also searches their
-      ' items.
-      If TypeOf target Is ToolStrip Then
+      ' ContextMenuStrip is a ToolStrip too, so this branch also searches its items; MenuStrip
+      ' has its own branch below.
+      If TypeOf target Is ToolStrip AndAlso Not TypeOf target Is MenuStrip Then
          Dim strip As ToolStrip = DirectCast(target, ToolStrip)
          If strip.Items.ContainsKey(controlName) Then
             Return New ModeButton(netcon, strip.Items(controlName))
@@ -157,7 +157,7 @@ Public Class ModeManager
          If mainMenu.Items.ContainsKey(controlName) Then
             Return New ModeButton(netcon, mainMenu.Items(controlName))
          End If
-         For Each item As ToolStripMenuItem In mainMenu.Items
+         For Each item As ToolStripItem In mainMenu.Items
             Dim btn As ModeButton = ControlNameToButton(item, newMode, controlName)
             If Not btn Is Nothing Then Return btn
          Next
@@ -176,10 +176,12 @@ Public Class ModeManager
          For Each controlName As String In newMode.ControlNames
             Dim button As ModeButton = Nothing
             ' Buttons are shared through the cache, so one control can serve several modes. Its
-            ' ButtonClicked handler is attached only when the wrapper is first created, so each
+            ' ButtonClicked handler is attached at most once per wrapper, so each
             ' click reaches ButtonClick once.
             If ControlNameToButtonDictionary.ContainsKey(controlName) Then
                button = ControlNameToButtonDictionary(controlName)
+               RemoveHandler button.ButtonClicked, AddressOf ButtonClick
+               AddHandler button.ButtonClicked, AddressOf ButtonClick
             Else
                ' The owner form is searched before the default context menu. A name found in
                ' neither is skipped without error.
@@ -274,7 +276,11 @@ Public Class ModeManager
       Next
       ' Compared by EnumName, and done while the mode is still in the dictionary.
       If CurrentMode.EnumName = modeBase.EnumName Then
-         ApplyDefaultMode()
+         If GetMode(DefaultModeName).EnumName = modeBase.EnumName Then
+            CurrentMode = NORMALMode
+         Else
+            ApplyDefaultMode()
+         End If
       End If
       modeDictionary.Remove(modeBase.EnumName)
       modeBase.Dispose()
