@@ -74,7 +74,7 @@ Friend Class ControllingLinkValidator
                     Return
                 End If
                 If ownLinkID IsNot Nothing AndAlso controllingLinkID = ownLinkID Then
-                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Give-Way Data"), New Object() {}), String.Format(Localisation.Translator.Translate("{0}: Controlling Link cannot refer to link {0} as it is the same link."), description, link), "", conflict)
+                    issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Give-Way Data"), New Object() {}), String.Format(Localisation.Translator.Translate("{0}: Controlling Link cannot refer to link {1} as it is the same link."), description, controllingLinkID), "", conflict)
                 End If
                 ' Only the LinkShare kind requires a major link; a plain Link kind may name a
                 ' minor link without an error here. A non-Nothing MajorLinkObj marks the link as
