@@ -97,6 +97,7 @@ Friend Class GiveWayConflictChecks
             Select Case trafficStream.GiveWayData.OpposedTraffic.Value
                 Case TRANSYTDataModel.TRANSYTData.MetaEnumerationGiveWayDataMovementType.MetaEnumGiveWayDataMovementType.Movement
                     For Each movement In trafficStream.GiveWayData.Movements
+                        MapObjectToListOfConflicts.Clear()
                         For Each conflict In movement.Conflicts
                             Dim controllingObject As Object = Nothing
                             Select Case conflict.ControllingType.Value
