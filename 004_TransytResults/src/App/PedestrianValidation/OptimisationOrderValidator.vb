@@ -23,12 +23,14 @@ Friend Class OptimisationOrderValidator
         If nList.Count > 200 Then
             issues.AddIssue(dataFile, ValidationResults.ViewMode.Error2, String.Format(Localisation.Translator.Translate("Optimisation Order"), New Object(-1) {}), String.Format(Localisation.Translator.Translate("Too many Controller Streams in optimisation order, (Max: {0} Currently: {1})"), 200, nList.Count), "", orderCsv.Parent)
         End If
+        Dim position As Integer = -1
         For Each current As String In nList
+            position += 1
             ' The flag stays True only if this entry and every entry after it are prefixed. That
-            ' means a grouped entry with no parent after it. IndexOf finds the first occurrence,
-            ' so a repeated ID is scanned from its first position.
+            ' means a grouped entry with no parent after it. The scan starts from this entry's own
+            ' position, so a repeated ID is checked where it appears.
             Dim flag As Boolean = True
-            For i As Integer = nList.IndexOf(current) To nList.Count - 1
+            For i As Integer = position To nList.Count - 1
                 If Not nList(i).StartsWith("-") Then
                     flag = False
                     Exit For
