@@ -461,7 +461,7 @@ Class LayoutCatalog
                                     "False")), _
                             New XElement(XName.Get("Field", ""), _
                                 New XElement(XName.Get("Name", ""), _
-                                    "ClearanceTime"), _
+                                    "ClearanceTimes"), _
                                 New XElement(XName.Get("Value", ""), _
                                     "True")), _
                             New XElement(XName.Get("Field", ""), _
