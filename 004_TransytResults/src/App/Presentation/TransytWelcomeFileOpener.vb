@@ -14,7 +14,7 @@ Namespace App.Presentation
                 ' file.
                 Return MyBase.CreateNewFile(showWelcomeScreen, automatedTest)
             Else
-                Dim welcomeDialog As New ns35.frmFileTemplate
+                Using welcomeDialog As New ns35.frmFileTemplate
                 Dim dr As System.Windows.Forms.DialogResult
                 ' The dialog is modal and owned by the main form, so no file is created until the
                 ' user picks a template or cancels.
@@ -114,6 +114,7 @@ Namespace App.Presentation
                     ' Nothing means no file. OpenNewFile then opens nothing.
                     Return Nothing
                 End If
+                End Using
             End If
         End Function
 
