@@ -62,7 +62,11 @@ Namespace App.Results
                 End If
             ElseIf schemaNode.Name = "FlareComponents" Then
                 ' Copies the first item's text unchanged instead of totalling.
-                result = New MetaStringResult(CType(items.ElementAtOrDefault(0), MetaString).Value)
+                If items.Count = 0 Then
+                    result = New MetaStringResult("N/A")
+                Else
+                    result = New MetaStringResult(CType(items.ElementAtOrDefault(0), MetaString).Value)
+                End If
             Else
                 result = Nothing
             End If
