@@ -149,6 +149,7 @@ Namespace App.Results
             TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allElementsForLevels, ColResults, Totaliser.TotallingMode.Space)
 
             'Contrller Penalties For Collection
+            Dim colContPen As Double = 0
             For Each contArmID As String In collection_0.ResultantControllerStreams.ValueCsv
                 Dim contPen As Double = 0
                 For Each contStream_loopVariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
@@ -160,8 +161,11 @@ Namespace App.Results
                 ' The penalties are added after TotalChildren so that totalling does not overwrite
                 ' them.
                 ColResults.Advanced.PerformanceIndex.Value += contPen
+                colContPen += contPen
             Next
             UpdateCollectionSummary(dataFileTransyt_0, ColResults, allElementsForPenalities)
+            ' The penalty field reports only the controller streams listed in the collection.
+            ColResults.Advanced.ControllerStreamPenalties.Value = colContPen
         End Sub
 
         Private Shared Sub TotalTimeSegments(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt)
@@ -446,8 +450,13 @@ Namespace App.Results
 
             Dim segIndex As Integer = collectionResults_0.AttTimesegment.Value
             UpdateRunTimes(collectionResults_0, RunFinishtime)
-            ' Every collection segment gets the demand set start time, with no per-segment offset.
-            collectionResults_0.ModellingStartTime.Value = StartDateTime
+            ' Segment k starts (k - 1) segment lengths after the demand set start, as in the
+            ' network summary.
+            If segIndex = 0 Then
+                collectionResults_0.ModellingStartTime.Value = StartDateTime
+            Else
+                collectionResults_0.ModellingStartTime.Value = StartDateTime + (New TimeSpan(0, dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value * (segIndex - 1), 0))
+            End If
             collectionResults_0.CycleTimeUsed.Value = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value
             collectionResults_0.TotalNetworkDelay.Value = collectionResults_0.StopsAndDelays.UniformDelay.Value + collectionResults_0.StopsAndDelays.RandomPlusOversatDelay.Value
             collectionResults_0.HighestDOS.Value = collectionResults_0.FlowsAndSignals.DegreeOfSaturation.Value
@@ -567,14 +576,6 @@ Namespace App.Results
             End If
 
             collectionResults_0.PerformanceIndex.Value = collectionResults_0.Advanced.PerformanceIndex.Value
-            Dim contrStreamCost As Double = 0
-            For Each contstream_loopvariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
-                ' This sums the penalties of every controller stream in the network for this
-                ' segment, not only those listed in the collection.
-                contrStreamCost += contstream_loopvariable.getResultObj(segIndex).CostOfPenalties.Value
-            Next
-
-            collectionResults_0.Advanced.ControllerStreamPenalties.Value = contrStreamCost
         End Sub
 
 #End Region
