@@ -22,7 +22,7 @@ Friend Class TrafficHelpers
 
     Public Shared Function GetRectanglesForRange(vertex0 As PointF, vertex4 As PointF, saturationFlowPeriodMinimum As Double, saturationFlowPeriodMaximum As Double, xAxisMaximum As Double, Optional lineWidth As Integer = 1) As IEnumerable(Of RectangleF)
         Dim result As New List(Of RectangleF)
-        For Each item As Tuple(Of Double, Double) In SplitRange(saturationFlowPeriodMinimum, saturationFlowPeriodMaximum, vertex4.X - vertex0.X)
+        For Each item As Tuple(Of Double, Double) In SplitRange(saturationFlowPeriodMinimum, saturationFlowPeriodMaximum, xAxisMaximum)
             Dim distance As Double = vertex4.X - vertex0.X
             ' Example: vertex0.X 10, vertex4.X 110, xAxisMaximum 100 and piece (20, 50) give x 30
             ' and width 30. CInt rounds, and an xAxisMaximum of zero makes CInt throw
