@@ -79,6 +79,7 @@ Namespace App.SignalDefaults
                     Else
                         gainAmount = max
                     End If
+                    gainAmountRelative = Math.Max(0, gainAmount - intergreen)
                 End If
 
                 Dim phaseDelay As GainingDelay = DelayCalculator.FindGainingDelay(signalManip, phase.Id, oldStage.LibraryStageID, newStage.LibraryStageID)
@@ -489,8 +490,9 @@ Namespace App.SignalDefaults
             resultantStageList.Remove(stage)
 
             ' The id is reinserted at the index nextStage holds once stage is removed, which
-            ' places it directly before nextStage. Only StageIDs is written back.
-            Ids.Insert(resultantStageList.IndexOf(nextStage), stageIdTemp)
+            ' places it directly before nextStage, or directly after it when nextStage directly
+            ' followed stage. Only StageIDs is written back.
+            Ids.Insert(resultantStageList.IndexOf(nextStage) + If(resultantStageList.IndexOf(nextStage) = signalManip.ResultantStages.IndexOf(stage), 1, 0), stageIdTemp)
 
             xsequence.StageIDs.ValueCsv = Ids
             signalManip.ApplyStageSequence(xsequence)
@@ -848,8 +850,8 @@ Namespace App.SignalDefaults
                     ' constraint time. Lengths and gaps are unchanged.
                     Dim change As Integer = signalManip.WrapToCycle(constraint.StageWithConstraint.StartTime - constraint.StartConstraintTime)
                     For Each guiStage As TransytSignals.Model.GuiResultantStage In signalManip.ResultantStages
-                        guiStage.EndTime -= change
-                        guiStage.StartTime -= change
+                        guiStage.EndTime = signalManip.WrapToCycle(guiStage.EndTime - change)
+                        guiStage.StartTime = signalManip.WrapToCycle(guiStage.StartTime - change)
                     Next
                 End If
                 ' If a stage locked at both ends received its full span, its end already lands on
@@ -857,8 +859,8 @@ Namespace App.SignalDefaults
                 If constraint.HasEndConstraint Then
                     Dim change As Integer = signalManip.WrapToCycle(constraint.StageWithConstraint.EndTime - constraint.EndConstraintTime)
                     For Each guiStage As TransytSignals.Model.GuiResultantStage In signalManip.ResultantStages
-                        guiStage.EndTime -= change
-                        guiStage.StartTime -= change
+                        guiStage.EndTime = signalManip.WrapToCycle(guiStage.EndTime - change)
+                        guiStage.StartTime = signalManip.WrapToCycle(guiStage.StartTime - change)
                     Next
                 End If
             End If
@@ -875,9 +877,9 @@ Namespace App.SignalDefaults
         Private Shared Sub DistributeExtraFrames(extraFrames As Integer, fixedStages As List(Of TransytSignals.Model.GuiResultantStage), ByVal signalManip As SignalControllerModel, toAdd As Dictionary(Of TransytSignals.Model.GuiResultantStage, Integer), multipleCycleFactor As Integer)
             Dim baseStages As IList(Of TransytSignals.Model.GuiResultantStage) = signalManip.ResultantStages
 
-            ' CInt rounds a half to the even integer, so 31 frames over a factor of 2 gives 16 per
+            ' Integer division drops any remainder, so 31 frames over a factor of 2 gives 15 per
             ' block. The share is reset from the same value at the end of each block.
-            Dim extraModulusFrames As Integer = CInt(extraFrames / multipleCycleFactor)
+            Dim extraModulusFrames As Integer = extraFrames \ multipleCycleFactor
             Dim stageCountValue As Integer = CInt(signalManip.ResultantStages.Count / multipleCycleFactor)
             For i As Integer = 1 To multipleCycleFactor
                 Dim stageStartIndex As Integer = stageCountValue * (i - 1)
@@ -898,7 +900,7 @@ Namespace App.SignalDefaults
                     ' instead of looping forever.
                     If Not addedFrame Then Exit While
                 End While
-                extraModulusFrames = CInt(extraFrames / multipleCycleFactor)
+                extraModulusFrames = extraFrames \ multipleCycleFactor
             Next
 
         End Sub
