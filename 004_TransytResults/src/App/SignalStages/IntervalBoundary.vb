@@ -91,7 +91,7 @@ Namespace App.SignalStages
             For Each boundary As IntervalBoundary In list
                 For Each nextBoundary As IntervalBoundary In IntervalBoundary.GetAtSameTime(list, boundary.FindNextOfType(list, Polarity.Rising))
                     If (boundary.BoundaryType = Polarity.Falling And nextBoundary.BoundaryType = Polarity.Rising) AndAlso (boundary.GreenPeriod IsNot Nothing And nextBoundary.GreenPeriod IsNot Nothing) AndAlso boundary.GreenPeriod.Phase = nextBoundary.GreenPeriod.Phase Then
-                        list2.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", nextBoundary.GreenPeriod.EndTime, boundary.GreenPeriod.StartTime))
+                        list2.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", boundary.GreenPeriod.EndTime, nextBoundary.GreenPeriod.StartTime))
                     End If
                 Next
 
@@ -128,14 +128,14 @@ Namespace App.SignalStages
                 Dim item2 As SignalModel.PhaseGreenPeriod = pair.Item2
                 periods.Remove(item)
                 periods.Remove(item2)
-                Dim startTime As Integer = item2.StartTime
-                Dim endTime As Integer = item2.EndTime
+                Dim startTime As Integer = item.StartTime
+                Dim endTime As Integer = item.EndTime
                 If CircularRangeMath.IsBetweenWrapping(item.StartTime, item2.StartTime, item2.EndTime) Then
-                    startTime = item.StartTime
+                    startTime = item2.StartTime
                 End If
 
                 If CircularRangeMath.IsBetweenWrapping(item.EndTime, item2.StartTime, item2.EndTime) Then
-                    endTime = item.EndTime
+                    endTime = item2.EndTime
                 End If
 
                 periods.Add(New SignalModel.PhaseGreenPeriod(model, "DUMMY!", startTime, endTime))
