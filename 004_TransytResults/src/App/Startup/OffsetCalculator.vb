@@ -9,10 +9,11 @@ Friend Class OffsetCalculator
         ' a 10-unit margin. Example: existing max x 100 and a placed set spanning 0 to 40 give 100
         ' + 20 + 10 = 130.
         Dim target As Vector3D = Vector3DBounds.BoundsCenter(existingPoints) + (Vector3DBounds.MaxCorner(existingPoints) - Vector3DBounds.BoundsCenter(existingPoints)) + (Vector3DBounds.BoundsCenter(pointsToPlace) - Vector3DBounds.MinCorner(pointsToPlace)) + New Vector3D(10, 10, 0)
-        ' The directions scale the target itself, so -1 mirrors it through the origin on that
-        ' axis.
-        target.x *= xDirection
-        target.y *= yDirection
+        ' The directions scale the target's offset from the existing centre, so -1 places it
+        ' beside the existing set's min edge on that axis.
+        Dim existingCenter As Vector3D = Vector3DBounds.BoundsCenter(existingPoints)
+        target.x = existingCenter.x + (target.x - existingCenter.x) * xDirection
+        target.y = existingCenter.y + (target.y - existingCenter.y) * yDirection
         Return ComputeDisplacement(pointsToPlace, target)
     End Function
 
