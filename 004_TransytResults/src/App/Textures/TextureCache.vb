@@ -100,6 +100,7 @@ Public Class TextureCache
         ' The image is stretched over the whole square, one pixel past each edge; the ratios keep
         ' the original aspect.
         canvas.DrawImage(source, 0, 0, scaled.Width + 1, scaled.Height + 1)
+        canvas.Dispose()
         ' The source is disposed here, so callers must not use it afterwards.
         source.Dispose()
         Return New ScaledBitmap(scaled, widthRatio, heightRatio)
