@@ -201,7 +201,7 @@ Namespace App.Traffic.Analysis
                 rollingDepartures += tiinfo.RollingDepartures
                 RollingStops += tiinfo.RollingStops
 
-                If Math.Abs(tiinfo.CurrentConvergence) > currentConvergence Then currentConvergence = tiinfo.CurrentConvergence
+                If Math.Abs(tiinfo.CurrentConvergence) > currentConvergence Then currentConvergence = Math.Abs(tiinfo.CurrentConvergence)
                 If Not tiinfo.Converged Then hasConverged = False
             Next
 
