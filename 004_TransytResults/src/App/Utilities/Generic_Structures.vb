@@ -29,7 +29,12 @@ Public Class TwoWayMap(Of T, U)
 
     Public Sub Add(ByVal key As T, ByVal value As U)
         forwardMap.Add(key, value)
-        backwardMap.Add(value, key)
+        Try
+            backwardMap.Add(value, key)
+        Catch
+            forwardMap.Remove(key)
+            Throw
+        End Try
     End Sub
 End Class
 
