@@ -376,11 +376,17 @@ Friend Class CommaSeparatedList
     Public Sub New(data As String, Optional sort As Boolean = False)
         Me.New(New List(Of String)(), sort)
         AddFromString(data)
+        If sort Then
+            _items.Sort()
+        End If
     End Sub
 
     Public Sub New(xnode As XmlNode, Optional sort As Boolean = False)
         Me.New(New List(Of String)(), sort)
         AddFromString(xnode.InnerText)
+        If sort Then
+            _items.Sort()
+        End If
     End Sub
 
     ''' <summary>
@@ -787,8 +793,12 @@ Public Class SortableBindingList(Of T)
 
         Private Function CompareAscending(xValue As Object, yValue As Object) As Integer
             Dim result As Integer
-            If TypeOf xValue Is IComparable Then
+            If xValue Is Nothing Then
+                result = If(yValue Is Nothing, 0, -1)
+            ElseIf TypeOf xValue Is IComparable Then
                 result = DirectCast(xValue, IComparable).CompareTo(yValue)
+            ElseIf yValue Is Nothing Then
+                result = 1
             ElseIf xValue.Equals(yValue) Then
                 result = 0
             Else
