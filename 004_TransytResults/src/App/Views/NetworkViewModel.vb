@@ -360,7 +360,7 @@ Namespace App.Views
             For Each vo As MatrixViewObject In AssignmentMatrices
                 vo.Dispose()
             Next
-            _localMatrices = Nothing
+            _WAMatrices = Nothing
 
             For Each vo As ViewObjectArm In Arms
                 vo.Dispose()
