@@ -542,7 +542,7 @@ Namespace App.Views
             Me._utilisedStorageColours.Add(New RangeBand(Nothing, 75.0R, AppState.DefaultTextColor, alpha, String.Format(Localisation.Translator.Translate("<=75%")), True, False))
             Me._practicalReservedCapacityColours = New List(Of RangeBand)()
             Me._practicalReservedCapacityColours.Add(New RangeBand(Nothing, 0.0R, AppState.TitleTextColor, alpha, String.Format(Localisation.Translator.Translate("<=0")), True, False))
-            Me._practicalReservedCapacityColours.Add(New RangeBand(0.0R, 10.0R, AppState.LabelTextColor, alpha, String.Format(Localisation.Translator.Translate("> and <10")), False, False))
+            Me._practicalReservedCapacityColours.Add(New RangeBand(0.0R, 10.0R, AppState.LabelTextColor, alpha, String.Format(Localisation.Translator.Translate(">0 and <10")), False, False))
             Me._practicalReservedCapacityColours.Add(New RangeBand(10.0R, Nothing, AppState.DefaultTextColor, alpha, String.Format(Localisation.Translator.Translate(">=10")), False, True))
             Me._meanDelayPerVehicleColours = New List(Of RangeBand)()
             Me._meanDelayPerVehicleColours.Add(New RangeBand(80.0R, Nothing, New Colour(100.0R, 0.0R, 0.0R), Math.Min(1.0R, alpha * 1.75), Localisation.Translator.Translate(">80s"), False, False))
