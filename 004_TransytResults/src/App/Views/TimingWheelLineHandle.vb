@@ -117,9 +117,8 @@ Friend Class TimingWheelLineHandle
         Me.dragStartTime = Me.TimingWheelLine.CurrentStageTime
         Dim xOffset = Me.ParentTimingWheel.timingwheel.position.RawValue.x - pickInput.IntersectPoint.x
         Dim yOffset = Me.ParentTimingWheel.timingwheel.position.RawValue.y - pickInput.IntersectPoint.y
-        Me.startAngle = Math.Atan2(yOffset, xOffset)
-        Me.startAngle = Me.NormaliseAngle(Me.dragAngle)
-        Me.startAngle = (Math.PI * 2) - Me.startAngle
+        Me.startAngle = Math.Atan2(yOffset, xOffset) + (Math.PI / 2)
+        Me.startAngle = Me.NormaliseAngle(Me.startAngle)
         isDragging = True
         ' The audit entry is written once, at drag start. Reference lines write none.
         Select Case Me.TimingWheelLine.DialType
