@@ -279,7 +279,7 @@ Friend Class TimingWheelLineHandle
             angleIn = 360 - angleIn
         ElseIf angleIn < 0 Then
             angleIn = -angleIn
-        ElseIf (angleIn < 180 And angleIn > 90) Then
+        ElseIf (angleIn < 180 And angleIn >= 90) Then
             angleIn = 360 - angleIn
         ElseIf (angleIn < 90 And angleIn > 0) Then
             angleIn = 360 - angleIn

@@ -148,7 +148,7 @@ Friend Class TimingWheelStageHandle
     End Sub
     ''' <summary>
     ''' Converts radians to degrees, remaps them, and converts back. For the Atan2 + π/2 input range
-    ''' (-90°, 270°], the result lies in [0°, 360°). Exact values of 0°, 90° and 180° pass through
+    ''' (-90°, 270°], the result lies in [0°, 360°). Exact values of 0° and 180° pass through
     ''' unchanged. For example, 57.3° becomes 302.7° and -30° becomes 30°.
     ''' </summary>
     Private Function NormaliseAngle(angleIn As Double) As Double
@@ -158,7 +158,7 @@ Friend Class TimingWheelStageHandle
             angleIn = 360 - angleIn
         ElseIf angleIn < 0 Then
             angleIn = -angleIn
-        ElseIf (angleIn < 180 And angleIn > 90) Then
+        ElseIf (angleIn < 180 And angleIn >= 90) Then
             angleIn = 360 - angleIn
         ElseIf (angleIn < 90 And angleIn > 0) Then
             angleIn = 360 - angleIn
