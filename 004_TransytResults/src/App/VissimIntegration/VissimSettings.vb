@@ -358,13 +358,14 @@ Friend Class VissimSettings
             If nodeResultItems.Multiplier.Value <> 0.0 Then
                 Dim jtsName As String = nodeResultItems.Name.Value
                 ' Every ':'-separated part of the result is tested. Example: "45.2:0:38" gives one
-                ' warning for this section. CDbl raises an exception on an empty or non-numeric
-                ' part.
+                ' warning for this section. An empty or non-numeric part counts as zero.
                 Dim timeArray As Array = nodeResultItems.Result.Value.Split(":".ToCharArray)
 
                 Dim zeroFound As Boolean = False
                 For Each timeStr As String In timeArray
-                    If CDbl(timeStr) = 0 Then
+                    Dim timeValue As Double = 0
+                    Double.TryParse(timeStr, timeValue)
+                    If timeValue = 0 Then
                         zeroFound = True
                     End If
                 Next
