@@ -61,8 +61,6 @@ Namespace App.WideAreaAllocation
                 ' List.Contains uses Equals, which OdFlowEntry does not override, so this only
                 ' catches the same object being added twice.
                 Throw New InvalidOperationException()
-            Else
-                blistFlows.Add(FlowsIn)
             End If
 
             ' Add the flows to the flow matrix
@@ -77,6 +75,7 @@ Namespace App.WideAreaAllocation
                 Throw New InvalidOperationException()
             Else
                 bdictFlows(FlowsIn.Origin).Add(FlowsIn.Destination, FlowsIn)
+                blistFlows.Add(FlowsIn)
             End If
         End Sub
 
