@@ -285,7 +285,14 @@ Namespace App.WideAreaAllocation
                         ' The path takes a percentage of the summed OD flow for this vehicle type,
                         ' in pcu/h, and keeps its own PCU factor. For example, 25 percent of 400
                         ' pcu/h gives 100 pcu/h.
-                        newPath.flow = New FlowRate(New UnitFlowPCU(path.Path.NormalFlows.Percentage.Value * total / 100.0, Kind.Hours), newPath.flow.PcuFactor)
+                        Select Case vehType
+                            Case VehicleType.Kind0
+                                newPath.flow = New FlowRate(New UnitFlowPCU(path.Path.NormalFlows.Percentage.Value * total / 100.0, Kind.Hours), newPath.flow.PcuFactor)
+                            Case VehicleType.Kind1
+                                newPath.flow = New FlowRate(New UnitFlowPCU(path.Path.BusFlows.Percentage.Value * total / 100.0, Kind.Hours), newPath.flow.PcuFactor)
+                            Case VehicleType.Kind2
+                                newPath.flow = New FlowRate(New UnitFlowPCU(path.Path.TramFlows.Percentage.Value * total / 100.0, Kind.Hours), newPath.flow.PcuFactor)
+                        End Select
                     End If
                     If newPath.AllocationType = MetaEnumerationAllocationType.MetaEnumAllocationType.Fixed Then
                         ' Types other than Kind0, Kind1 and Kind2 keep their flow unchanged here.
