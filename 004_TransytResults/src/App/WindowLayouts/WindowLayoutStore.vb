@@ -192,7 +192,7 @@ Friend Class WindowLayoutStore
 		Dim currentLayoutsNode As XmlNode = layoutsDocument.SelectNodes("Layouts").Item(0)
 
 		For Each newLayout As XmlNode In newLayoutsListOfLayout
-			Dim newLayoutName As String = newLayout.SelectSingleNode("Name").InnerText
+			Dim newLayoutName As String = newLayout.SelectSingleNode("Name").InnerText.Replace("'", String.Empty)
 			Dim nameAttempt = newLayoutName
 			Dim unique As Integer = 0
 			' A number is added until the name is free. For example, if "Plan" and "Plan (1)"
@@ -202,6 +202,10 @@ Friend Class WindowLayoutStore
 				nameAttempt = String.Format("{0} ({1})", newLayoutName, unique)
 			End While
 			newLayout.SelectSingleNode("Name").InnerText = nameAttempt ' should be unique now
+			Dim newDefault As XmlNode = newLayout.SelectSingleNode("Default")
+			If newDefault IsNot Nothing AndAlso currentLayoutsNode.SelectSingleNode("Layout[Default='true']") IsNot Nothing Then
+				newDefault.InnerText = "false"
+			End If
 			' The renamed node is added by re-parsing the appended text. That is why its name is
 			' set before this line.
 			currentLayoutsNode.InnerXml &= newLayout.OuterXml
