@@ -219,7 +219,7 @@ Namespace ArrowStyling
                     Return False
                 End If
             Next
-            Return True
+            Return False
         End Function
     End Class
 End Namespace
