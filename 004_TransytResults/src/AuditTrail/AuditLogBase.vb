@@ -234,7 +234,7 @@ Namespace AuditTrail
 
 
         Private Sub LogStartStop()
-            If IsConstructed = False Then
+            If IsConstructed = True Then
                 Dim StartStop As String = CStr(IIf(StopLogging, _
                                                    Translator.Translate("Stop"), _
                                                    Translator.Translate("Start")))
