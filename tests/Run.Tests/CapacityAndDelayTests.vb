@@ -47,6 +47,16 @@ Namespace Run.Tests
             Assert.True(classicHigh > classicLow)
         End Sub
 
+        <Fact>
+        Public Sub AQueueDrainingThroughAShortPeriodAveragesItsStartAndEndQueues()
+            ' Below capacity, an initial queue of 20 falls at one rate through the whole 36 s period.
+            Dim period As New Duration(0.01, Kind.Hours)
+            Dim mean As Double = DelayCalculator2.ComputeRandomDelay(1.0, New ns179.FlowRate2(900.0, Kind.Hours), New ns179.FlowRate2(450.0, Kind.Hours), period, New Fraction(20.0)).hour.hour
+            Dim final As Double = DelayCalculator2.ComputeRandomQueue(1.0, New ns179.FlowRate2(900.0, Kind.Hours), New ns179.FlowRate2(450.0, Kind.Hours), period, New Fraction(20.0)).value
+            Assert.True(final < 20.0)
+            Assert.Equal((20.0 + final) / 2, mean, 6)
+        End Sub
+
     End Class
 
 End Namespace

@@ -214,7 +214,7 @@ Class DelayCalculator2
                 Dim gamma As Double
 
                 If randomFactor > 0.0000001 Then
-                    gamma = 1
+                    gamma = (-meanQueue + (meanQueue ^ 2 + 4 * meanQueue * randomFactor) ^ 0.5) / (2 * randomFactor)
                 Else
                     gamma = (meanQueue + 1 - ((meanQueue + 1) ^ 2 - 4 * meanQueue * (1 - randomFactor)) ^ 0.5) / (2 * (1 - randomFactor))
                 End If
