@@ -312,6 +312,7 @@ Namespace CellFormatting
             Dim totalStyle As MarkerStyle = Me._totalStyle
             If (totalStyle = MarkerStyle.Average) Then
                 Dim sum As Double = 0
+                Dim validatedCount As Integer = 0
                 Dim averageEnumerator As List(Of CellFormatter).Enumerator = Nothing
                 Try
                     averageEnumerator = Me._totallingCells.GetEnumerator
@@ -319,15 +320,20 @@ Namespace CellFormatting
                         Dim current As CellFormatter = averageEnumerator.Current
                         If (TypeOf current Is ValidatedCellFormatter) Then
                             sum += CDbl(DirectCast(current, ValidatedCellFormatter).validator.DisplayValue)
+                            validatedCount += 1
                         End If
                     Loop
                 Finally
                     averageEnumerator.Dispose()
                 End Try
 
-                ' The divisor counts every entry in the list, not only validated ones. Two
-                ' validated values 4 and 6 in a three-entry list give 10 / 3 = 3.33 with "0.00".
-                Dim average As Double = (sum / CDbl(Me._totallingCells.Count))
+                ' The divisor counts only validated entries. Two validated values 4 and 6 in a
+                ' three-entry list give 10 / 2 = 5.00 with "0.00".
+                If (validatedCount = 0) Then
+                    Me.SetCellText(cell, "N/A")
+                    Return
+                End If
+                Dim average As Double = (sum / CDbl(validatedCount))
                 Me.SetCellText(cell, average.ToString(format))
             ElseIf (totalStyle = MarkerStyle.Sum) Then
                 Dim total As Double = 0
