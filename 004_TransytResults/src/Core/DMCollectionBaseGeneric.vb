@@ -279,7 +279,7 @@ Namespace Core
 
         Private Function IList_Add(ByVal value As Object) As Integer Implements IList.Add
             Add(CType(value, T))
-            Return 0
+            Return _items.Count - 1
         End Function
 
         Private Sub IList_Clear() Implements IList.Clear
