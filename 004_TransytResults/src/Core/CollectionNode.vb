@@ -270,9 +270,6 @@ Namespace Core
         Protected Overridable Sub Dispose(disposing As Boolean)
             If Not _isDisposed Then
                 If disposing Then
-                    For Each item As T In _items
-                        item.Dispose()
-                    Next
                     Clear()
                 End If
             End If

@@ -435,10 +435,6 @@ Namespace Core
             If Not _disposed Then
                 If (disposing) Then
 
-                    For Each element As T In _items
-                        element.Dispose()
-                    Next
-
                     Clear()
                 End If
             End If

@@ -202,7 +202,7 @@ Namespace Core
         Private Function AddObject(ByVal value As Object) As Integer Implements System.Collections.IList.Add
             Add(CType(value, T))
 
-            Return 0
+            Return _list.Count - 1
         End Function
 
         Private Sub ClearList() Implements System.Collections.IList.Clear
@@ -322,8 +322,8 @@ Namespace Core
             If Not _disposed Then
                 If disposing Then
                     ' get rid of managed resources
-                    For Each itm In _list
-                        itm.Dispose()
+                    For Each itm In New List(Of T)(_list)
+                        RemoveAndDispose(itm)
                     Next
                     Clear()
                 End If
