@@ -115,10 +115,10 @@ Namespace Core
                 Throw New Exception("This Item is already in a collection - you must remove it from its current collection before adding it to a new one!")
             End If
 
-            _items.Add(item)
             ' Only items with an index are keyed (some collections hold items without one). Adding
             ' a second item with an index already in use makes Dictionary.Add throw.
             If TypeOf item Is Framework.DataModel.IHasIndex Then _itemsByIndex.Add(DirectCast(item, Framework.DataModel.IHasIndex).Index.Value, item)
+            _items.Add(item)
 
             'Register a DataChanged Event on this new element 
             AddHandler item.DataChangedEvent, AddressOf Item_DataChanged
@@ -222,8 +222,8 @@ Namespace Core
                 Throw New NotSupportedException("This Item is already in a collection - you must remove it from its current collection before adding it to a new one!")
             End If
 
-            _items.Insert(index, item)
             If TypeOf item Is Framework.DataModel.IHasIndex Then _itemsByIndex.Add(DirectCast(item, Framework.DataModel.IHasIndex).Index.Value, item)
+            _items.Insert(index, item)
 
             'Register a DataChanged Event on this new element 
             AddHandler item.DataChangedEvent, AddressOf Item_DataChanged
@@ -403,14 +403,15 @@ Namespace Core
             ' collection are ignored.
             Dim genericObj As T = DirectCast(movedItem, T)
             If _items.Contains(genericObj) Then
+                ' Throws before any key is removed if another item already holds the new index.
+                If TypeOf genericObj Is Framework.DataModel.IHasIndex AndAlso _itemsByIndex.ContainsKey(DirectCast(genericObj, Framework.DataModel.IHasIndex).Index.Value) AndAlso Not _itemsByIndex(DirectCast(genericObj, Framework.DataModel.IHasIndex).Index.Value).Equals(genericObj) Then Throw New ArgumentException("An item with the same index is already in the collection.")
                 For Each dictionaryIteration As KeyValuePair(Of Integer, T) In New List(Of KeyValuePair(Of Integer, T))(Me._itemsByIndex)
                     If dictionaryIteration.Value.Equals(genericObj) Then
                         Me._itemsByIndex.Remove(dictionaryIteration.Key)
                     End If
                 Next
 
-                ' The item is re-keyed under its current index. If another item already holds that
-                ' index, Add throws and the moved item is left out of the dictionary.
+                ' The item is re-keyed under its current index.
                 If TypeOf genericObj Is Framework.DataModel.IHasIndex Then _itemsByIndex.Add(DirectCast(genericObj, Framework.DataModel.IHasIndex).Index.Value, genericObj)
             End If
         End Sub

@@ -61,8 +61,8 @@ Namespace Core
         ''' </summary>
         Public Sub Add(ByVal item As T) Implements ICollection(Of T).Add
             If item.IsInCollection = True Then Throw New Exception("This Item is already in a collection - you must remove it from its current collection before adding it to a new one!")
-            _list.Add(item)
             _dictionary.Add(CType(item, ITimeSegmentItem).AttTimesegment.Value, item)
+            _list.Add(item)
             ' Subscribing here is what lets item edits reach the owner. DetachItem removes the
             ' same handler.
             AddHandler item.DataChangedEvent, AddressOf dataChange
@@ -150,8 +150,8 @@ Namespace Core
         Private Sub Insert(ByVal index As Integer, ByVal item As T) Implements IList(Of T).Insert
             ' Insert keeps the same rules as Add, except that it throws NotSupportedException.
             If item.IsInCollection = True Then Throw New NotSupportedException("This Item is already in a collection - you must remove it from its current collection before adding it to a new one!")
-            _list.Insert(index, item)
             _dictionary.Add(CType(item, ITimeSegmentItem).AttTimesegment.Value, item)
+            _list.Insert(index, item)
             AddHandler item.DataChangedEvent, AddressOf Me.dataChange
             item.IsInCollection = True
             RaiseEvent DataChangedEvent(item.Parent, New ItemAddedChange(Of T)(item))
@@ -297,15 +297,16 @@ Namespace Core
         Public Sub RefreshIndex(ByVal aParam As IModelObject) Implements IInterface3Processor.RefreshIndex
             Dim item = CType(aParam, T)
             If _list.Contains(item) = True Then
+                ' The new key comes from IHasIndex.Index, and the item must implement IHasIndex.
+                Dim index = CType(item, Framework.DataModel.IHasIndex).Index
+                ' Throws before any key is removed if another item already holds that key.
+                If _dictionary.ContainsKey(index.Value) AndAlso Not _dictionary(index.Value).Equals(item) Then Throw New ArgumentException("An item with the same index is already in the collection.")
                 For Each dict In New List(Of KeyValuePair(Of Integer, T))(_dictionary)
                     Dim itm = dict.Value
                     If itm.Equals(item) = True Then
                         _dictionary.Remove(dict.Key)
                     End If
                 Next
-                ' The new key comes from IHasIndex.Index, and the item must implement IHasIndex.
-                ' Add throws if another item already holds that key.
-                Dim index = CType(item, Framework.DataModel.IHasIndex).Index
                 _dictionary.Add(index.Value, item)
             End If
         End Sub

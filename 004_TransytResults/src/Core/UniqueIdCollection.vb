@@ -62,8 +62,8 @@ Namespace Core
         ''' </summary>
         Public Sub Add(ByVal item As T) Implements ICollection(Of T).Add
             If item.IsInCollection = True Then Throw New Exception("This Item is already in a collection - you must remove it from its current collection before adding it to a new one!")
-            _list.Add(item)
             _dictionary.Add(CType(item, IUniquelyIdentified).UniqueID.Value, item)
+            _list.Add(item)
             ' Subscribing here is what lets item edits reach the owner. DetachItem removes the
             ' same handler.
             AddHandler item.DataChangedEvent, AddressOf dataChange
@@ -151,8 +151,8 @@ Namespace Core
         Private Sub Insert(ByVal index As Integer, ByVal item As T) Implements IList(Of T).Insert
             ' Insert keeps the same rules as Add, except that it throws NotSupportedException.
             If item.IsInCollection = True Then Throw New NotSupportedException("This Item is already in a collection - you must remove it from its current collection before adding it to a new one!")
-            _list.Insert(index, item)
             _dictionary.Add(CType(item, IUniquelyIdentified).UniqueID.Value, item)
+            _list.Insert(index, item)
             AddHandler item.DataChangedEvent, AddressOf dataChange
             item.IsInCollection = True
             RaiseEvent DataChangedEvent(item.Parent, New ItemAddedChange(Of T)(item))
@@ -203,7 +203,7 @@ Namespace Core
         Private Function AddObject(ByVal value As Object) As Integer Implements System.Collections.IList.Add
             Add(CType(value, T))
 
-            Return 0
+            Return _list.Count - 1
         End Function
 
         Private Sub ClearList() Implements System.Collections.IList.Clear
@@ -298,14 +298,15 @@ Namespace Core
         Public Sub RefreshIndex(ByVal aParam As IModelObject) Implements IInterface3Processor.RefreshIndex
             Dim item = CType(aParam, T)
             If _list.Contains(item) = True Then
+                Dim index = CType(item, IUniquelyIdentified).UniqueID
+                ' Throws before any key is removed if another item already holds the new identifier.
+                If _dictionary.ContainsKey(index.Value) AndAlso Not _dictionary(index.Value).Equals(item) Then Throw New ArgumentException("An item with the same UniqueID is already in the collection.")
                 For Each dict In New List(Of KeyValuePair(Of String, T))(_dictionary)
                     Dim itm = dict.Value
                     If itm.Equals(item) = True Then
                         _dictionary.Remove(dict.Key)
                     End If
                 Next
-                Dim index = CType(item, IUniquelyIdentified).UniqueID
-                ' Add throws if another item already holds the new identifier.
                 _dictionary.Add(index.Value, item)
             End If
         End Sub
@@ -322,8 +323,8 @@ Namespace Core
             If Not _disposed Then
                 If disposing Then
                     ' get rid of managed resources
-                    For Each itm In _list
-                        itm.Dispose()
+                    For Each itm In New List(Of T)(_list)
+                        RemoveAndDispose(itm)
                     Next
                     Clear()
                 End If
