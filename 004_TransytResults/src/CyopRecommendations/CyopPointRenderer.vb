@@ -73,6 +73,7 @@ Friend Class CyopPointRenderer
                                             CInt(barTop), _
                                             CInt(width + 1), _
                                             CInt(baseY) - CInt(barTop))
+                    pen.Dispose()
 
                 End If
 
