@@ -48,10 +48,11 @@ Public Class FilteredGridItems
             Return _filterItems
         End Get
         Set(value As IList(Of IModelObject))
-            ' Clear runs before AddRange, so assigning back the list this getter returned leaves
-            ' it empty.
+            ' The incoming items are copied before Clear runs, so assigning back the list this
+            ' getter returned keeps its contents.
+            Dim items As New List(Of IModelObject)(value)
             Me._filterItems.Clear()
-            Me._filterItems.AddRange(value)
+            Me._filterItems.AddRange(items)
             Me.ApplyFilter()
         End Set
     End Property
