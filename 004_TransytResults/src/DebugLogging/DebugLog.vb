@@ -63,8 +63,8 @@ Friend Class DebugLog
 		Dim debug_info As New System.DateTime(1970, 1, 1, 0, 0, 0)
 
 		debug_info = debug_info.AddSeconds(CDbl(second))
-		' Only the whole-hour part of the local offset is added, so a +5:30 zone adds 5 hours.
-		debug_info = debug_info.AddHours(System.TimeZone.CurrentTimeZone.GetUtcOffset(debug_info).Hours)
+		' The full local offset is added, including any minutes, so a +5:30 zone adds 5:30.
+		debug_info = debug_info.Add(System.TimeZone.CurrentTimeZone.GetUtcOffset(debug_info))
 
 		Return debug_info
 	End Function
@@ -119,11 +119,13 @@ Friend Class DebugLog
 		End If
 
 		Dim targetInfo As String = ""
+		If exception.TargetSite IsNot Nothing Then
 		targetInfo = targetInfo & exception.TargetSite.Module.Name
 
 		targetInfo = targetInfo & " - " & exception.TargetSite.Name
+		End If
 
-		Me.WriteEntry(vbCrLf & vbTab & innerText & ": " & exception.Message & vbCrLf & vbTab & "Source: " & exception.Source & vbCrLf & vbTab & "Assembly: " & exception.TargetSite.Module.Assembly.FullName & vbCrLf & vbTab & "Module: " & exception.TargetSite.Module.Name & vbCrLf & vbTab & "Method: " & exception.TargetSite.Name & vbCrLf & vbTab & "Stack Trace: " & exception.StackTrace & vbCrLf & vbTab & "Target Info: " & targetInfo & vbCrLf & vbCrLf, False)
+		Me.WriteEntry(vbCrLf & vbTab & innerText & ": " & exception.Message & vbCrLf & vbTab & "Source: " & exception.Source & vbCrLf & vbTab & "Assembly: " & If(exception.TargetSite Is Nothing, "", exception.TargetSite.Module.Assembly.FullName) & vbCrLf & vbTab & "Module: " & If(exception.TargetSite Is Nothing, "", exception.TargetSite.Module.Name) & vbCrLf & vbTab & "Method: " & If(exception.TargetSite Is Nothing, "", exception.TargetSite.Name) & vbCrLf & vbTab & "Stack Trace: " & exception.StackTrace & vbCrLf & vbTab & "Target Info: " & targetInfo & vbCrLf & vbCrLf, False)
 
 		If exception.InnerException IsNot Nothing Then
 			Me.LogException(exception.InnerException, True)
