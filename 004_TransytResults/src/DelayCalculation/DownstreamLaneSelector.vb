@@ -45,7 +45,7 @@ Namespace DelayCalculation
                 If list.Count = 1 Then
                     returnLane = list(0)
                 ElseIf list.Count > 0 Then
-                    returnLane = list(CInt(randomSource.NextDoubleClosed() * (list.Count - 1)))
+                    returnLane = list(System.Math.Min(list.Count - 1, CInt(System.Math.Floor(randomSource.NextDoubleClosed() * list.Count))))
                 Else
                     returnLane = Nothing
                 End If

@@ -427,9 +427,9 @@ Namespace LaneSimulationModel.Vehicles
 
             If lower = 0 Then Return False
 
-            ' Conversion to Integer rounds to the nearest value, so a draw between 0 and 1 gives
-            ' an index from 0 to Count - 1. With 3 items, a draw of 0.3 gives 0.6 and index 1.
-            Dim nextIndex As Integer = Me.random.NextDoubleClosed() * (lower - 1)
+            ' Each index from 0 to Count - 1 is equally likely. With 3 items, a draw of 0.3 gives
+            ' 0.9 and index 0.
+            Dim nextIndex As Integer = System.Math.Min(lower - 1, CInt(System.Math.Floor(Me.random.NextDoubleClosed() * lower)))
 
             Me.current = list(nextIndex)
 
