@@ -183,7 +183,7 @@ Partial Friend Class FieldSelectionMenu
             For Each possibleXMLSchema In propertyGridEntry.Items
                 If identifierXMLSchema.Lookup.StartsWith(possibleXMLSchema.Lookup) Then
                     If propertyGridEntry.XPathStorage IsNot Nothing Then
-                        propertyGridEntry.XPathStorage.Value = identifierXMLSchema.Lookup
+                        propertyGridEntry.XPathStorage.Value = possibleXMLSchema.Lookup
                     End If
                     If propertyGridEntry.XPathShow IsNot Nothing Then
                         propertyGridEntry.XPathShow.Value = True
