@@ -335,6 +335,7 @@ Public Class Segment
 
     Public Function GetOffsetPosition(ByVal position As Double, ByVal anchor As PositionMode, ByVal cornerRadius As Double) As LineFrame
         Dim f As LineFrame = Me.GetPositionAt(position, anchor)
+        If f Is Nothing Then Return Nothing
         Dim startPerpendicular As Vector3D = f.PerpendicularVector
         ' A positive cornerRadius moves along VectorPerpendicular, and a negative one moves to the
         ' other side. This needs a frame, and GetPositionAt can return Nothing.
