@@ -332,9 +332,9 @@ Namespace DiagramNodes
 
 
         ''' <summary>
-        ''' Goes through the context cache, which is keyed on the description alone. Image is read
-        ''' only the first time a description is seen, and later calls return that bitmap until
-        ''' ClearBitmapCache.
+        ''' Goes through the context cache, which is keyed on the description and image together.
+        ''' Image is read only the first time that pair is seen, and later calls return that bitmap
+        ''' until ClearBitmapCache.
         ''' </summary>
         Public ReadOnly Property Picture As Bitmap
             Get
@@ -983,12 +983,12 @@ Namespace DiagramNodes
         Private _pictureCache As New Dictionary(Of String, Bitmap)
         ''' <summary>
         ''' Default property, so a context can be indexed directly as context(description, image).
-        ''' The key is the description only. A failed load throws before anything is cached, and a
-        ''' null description fails in the dictionary lookup.
+        ''' The key combines the description and the image path. A failed load throws before
+        ''' anything is cached.
         ''' </summary>
         Default Public ReadOnly Property GetPicture(description As String, image As String) As Bitmap
             Get
-                Dim key As String = description
+                Dim key As String = description & vbNullChar & image
                 If _pictureCache.ContainsKey(key) Then
                     Return _pictureCache(key)
                 Else
