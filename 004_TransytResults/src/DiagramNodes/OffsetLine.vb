@@ -182,9 +182,11 @@ Public Class OffsetLine
     ''' <remarks></remarks>
     Public Function GetPointsBetween(ByVal fromPos As Double, ByVal toPos As Double) As List(Of Vector3D)
 
-        ' Only negatives and NaN are corrected here; values above 1 are kept.
+        ' Values below 0, values above 1 and NaN are corrected here.
         If fromPos < 0 Then fromPos = 0
         If toPos < 0 Then toPos = 0
+        If fromPos > 1 Then fromPos = 1
+        If toPos > 1 Then toPos = 1
 
         ' NaN fails the < 0 test above, so it needs its own check.
         If Double.IsNaN(fromPos) Then fromPos = 0
