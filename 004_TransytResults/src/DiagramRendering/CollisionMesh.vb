@@ -82,9 +82,9 @@ Friend Class CollisionMesh
                     ' a texture to bind for that material.
                     If Not IO.File.Exists(c.Material.TextureFileName) Then
                         img = New Bitmap(500, 500)
-                        Drawing.Graphics _
-                            .FromImage(img) _
-                            .Clear(Color.Gray)
+                        Using g As Drawing.Graphics = Drawing.Graphics.FromImage(img)
+                            g.Clear(Color.Gray)
+                        End Using
                     Else
                         img = New Bitmap(c.Material.TextureFileName)
                     End If
@@ -131,6 +131,7 @@ Friend Class CollisionMesh
         ' objects. MinOriginal and MaxOriginal lose their depth after the first call.
         edgeStart.z = 0
         edgeEnd.z = 0
+        If _minOriginal Is Nothing OrElse _maxOriginal Is Nothing Then Return
         _minOriginal.z = 0
         _maxOriginal.z = 0
 
