@@ -323,7 +323,7 @@ Public Class NetconScale
                 Else
                     ' Both values are rounded to 2 places for the log entry, which is written
                     ' before the scale changes.
-                    Dim message As String = String.Format(Translator.Translate("Scale length changed from {0} to {1}."), CStr(Math.Round(currentLength, 2)), CStr(Math.Round(newDisplayLength, 2)))
+                    Dim message As String = String.Format(Translator.Translate("Scale length changed from {0} to {1}."), CStr(Math.Round(displayLength, 2)), CStr(Math.Round(newDisplayLength, 2)))
                     EventLogHelper.LogEvent(Me.NetconData.DataFile, message, Translator.Translate("Diagram - Scale"), Framework.DataFileNS.EventLogging.EnumEventType.None)
                     ' The new scale keeps the bar's graphical length fixed, so the bar now reads
                     ' the entered length. For example, graphical length 200 and new length 50 give
