@@ -76,7 +76,7 @@ Namespace FlowAllocation
         ''' Columns are counted from the first row only.
         ''' </summary>
         Private Function CompareMatrices(ByVal list_0 As List(Of List(Of Single)), ByVal list_1 As List(Of List(Of Single))) As Single
-            If list_0.Count <> list_1.Count Or list_0.First.Count <> list_1.Count Then
+            If list_0.Count <> list_1.Count Or list_0.First.Count <> list_1.First.Count Then
                 Throw New ArgumentException("Can't compare matrices of different dimensions")
             End If
             If list_0.Count = 0 Or list_1.Count = 0 Then
