@@ -144,9 +144,6 @@ Public Class OdFlowMatrix
         ' rejects a second flow for an origin and destination pair that is already present.
         If _flows.Contains(flowIn) Then Throw New InvalidOperationException("The flow matrix already contains this flow element.")
 
-        'add to list
-        _flows.Add(flowIn)
-
         'check that origin set exists
         If Not _flowsByOrigin.ContainsKey(flowIn.Origin) Then
             ' The first flow for an origin creates that origin's destination dictionary.
@@ -156,6 +153,9 @@ Public Class OdFlowMatrix
         'add destination elements
         If _flowsByOrigin(flowIn.Origin).ContainsKey(flowIn.Destination) Then Throw New InvalidOperationException
         _flowsByOrigin(flowIn.Origin).Add(flowIn.Destination, flowIn)
+
+        'add to list
+        _flows.Add(flowIn)
 
     End Sub
 
