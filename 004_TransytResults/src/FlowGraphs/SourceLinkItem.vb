@@ -96,6 +96,7 @@ Class SourceLinkItem
 
         ' The font is created on each call, so it is released here.
         f.Dispose()
+        sf.Dispose()
 
     End Sub
 
