@@ -102,6 +102,8 @@ Class StoplineBar
         gfx.DrawLine(Pens.Black, _endPoint.getPoint, _endPoint.getPoint + New SizeF(Width, 0))
         gfx.DrawLine(Pens.Black, _startPoint.getPoint, _startPoint.getPoint + New SizeF(0, Height))
         gfx.DrawLine(Pens.Black, _startPoint.getPoint + New SizeF(Width, 0), _startPoint.getPoint + New SizeF(Width, Height))
+        brushGreen.Dispose()
+        brushRed.Dispose()
     End Sub
 End Class
 End Namespace
