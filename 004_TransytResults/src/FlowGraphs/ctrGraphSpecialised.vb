@@ -99,6 +99,7 @@ Partial Friend Class ctrGraphSpecialised
         ' it in place. Without the reset, repeated renders would keep shrinking the plot.
         rectangle_0 = picGraph.ClientRectangle
         DrawGraph(titleText, xAxisLabel, yAxisLabel, graphLists, startTime, endTime, infoBoxIn, gfx, timeStepLength)
+        gfx.Dispose()
 
         vmethod_9(image_0)
         ' picGraph shows image_1, which CommitImage in this class points at the same bitmap as
@@ -169,7 +170,9 @@ Partial Friend Class ctrGraphSpecialised
         ' skipped when the area has collapsed.
         If rectangle_0.Height = 0 Or rectangle_0.Width = 0 Then Return
 
-        gfx.FillRectangle(New SolidBrush(Color.FromArgb(240, 240, 240)), GraphRectangle)
+        Using backBrush As New SolidBrush(Color.FromArgb(240, 240, 240))
+            gfx.FillRectangle(backBrush, GraphRectangle)
+        End Using
         ' Half a timestep column. Ticks are drawn at column centres, so with 5 px columns each
         ' tick sits 2.5 px right of the column's left edge.
         vector3D_5 = New Framework.GenericClasses.Geometry.Vector3D(SignalStateWidth / 2, 0, 0)
@@ -302,7 +305,9 @@ Partial Friend Class ctrGraphSpecialised
             DrawStoplineBar(gfx, pixelsPerUnit, UseEffectiveGreens)
         End If
 
-        gfx.DrawString(XLabel, New Font("Tahoma", 9, FontStyle.Bold), Brushes.Black, labelPoint.X, CSng(XLabelYPosition), sf)
+        Using labelFont As New Font("Tahoma", 9, FontStyle.Bold)
+            gfx.DrawString(XLabel, labelFont, Brushes.Black, labelPoint.X, CSng(XLabelYPosition), sf)
+        End Using
     End Sub
 
     ''' <summary>
