@@ -297,6 +297,7 @@ Namespace FlowOverlay
         Public Overrides Sub Dispose()
             MyBase.Dispose()
 
+            netconModes = Nothing
             transytNetconData = Nothing
         End Sub
 
@@ -478,6 +479,7 @@ Namespace FlowOverlay
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ODMATRIX.EnumName Then create_odmatrix(currentPick.IntersectPoint)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_ODLOCATION.EnumName Then create_odlocation(currentPick.IntersectPoint)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_WIDEAREAMATRIX.EnumName Then create_wideareamatrix(currentPick.IntersectPoint)
+            If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_WIDEAREA_LOCATION.EnumName Then create_widearealocation(currentPick.IntersectPoint)
             If currentMouseMode IsNot Nothing AndAlso currentMouseMode.EnumName = m_ADD_DRAG_TEMPLATE.EnumName Then create_template(currentPick.IntersectPoint)
 
             'Set the base mode
@@ -1385,7 +1387,7 @@ Namespace FlowOverlay
         Private Sub UpdateConnectCursor(ByVal startPick As PickInput, ByVal currentPick As PickInput)
             Dim hit = SpatialQueries.FindNearestHit(NetconData.Octree, currentPick)
 
-            If hit Is Nothing Then
+            If hit Is Nothing OrElse Not TypeOf hit Is DiagramElement Then
                 NetconData.OpenGLView.OpenGLSurface.Cursor = NetconData.NetconModes.CurrentMode.Cursor
                 Return
             End If
@@ -1879,7 +1881,7 @@ Namespace FlowOverlay
             ElseIf TypeOf origin Is ViewObjectLocalLocation Then
                 Return connect_location(False, origin, target)
             ElseIf TypeOf origin Is LocationViewObject Then
-                Return connect_location(False, target, origin)
+                Return connect_widearealocation(False, origin, target)
             ElseIf TypeOf origin Is ViewObjectConnectedLink Then
                 Return False
             ElseIf TypeOf origin Is ViewObjectConnectedStream Then
