@@ -192,6 +192,7 @@ Friend Class frmNetconFlythroughs
                     'reached end of playback 
                     'need to restart from beginning of recording
                     Me.ResetPlaybackPosition()
+                    Me.intCoordinate = 1
                     If Not Me.chkRepeat.Checked Then
                         'on end
                         Me.Playback = False
@@ -249,9 +250,9 @@ Friend Class frmNetconFlythroughs
 
     Public Function HasSavedFrames() As Boolean
         Try
-            ' A stored value that splits into one entry or fewer counts as no recording. Any
+            ' An empty stored value counts as no recording. Any
             ' exception also counts as no recording.
-            Return (Me.currentFlythrough.Points.Value.Split(CChar(";")).ToList.Count > 1)
+            Return (Me.currentFlythrough.Points.Value.Length > 0)
         Catch
             Return False
         End Try
