@@ -723,9 +723,11 @@ Namespace Framework.DataFileNS
                     ' during the retry shows the "not possible" message instead of offering the
                     ' retry again, so the recursion stops at one level.
                     Me._retryingSave = True
+                    ' The nested Save clears the dirty flag only once the file has been written.
+                    Me._dirty = True
 
                     Me.Save(hard)
-                    MsgBox(Translator.Translate("File saved.  If the file is subsequently loaded, you will need to regenerate results."), MsgBoxStyle.Information)
+                    If Not Me._dirty Then MsgBox(Translator.Translate("File saved.  If the file is subsequently loaded, you will need to regenerate results."), MsgBoxStyle.Information)
                 End If
 
             Catch ex As Exception
