@@ -21,12 +21,14 @@ Public Class DataFileTests
     Public Sub NewFileSavedAndOpenedAgainHoldsTheSameData()
         Dim created As New DataFileTransyt(False)
         created.TransytData.FileDescription.Title.Value = "Saved & opened <again>"
+        created.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OptimisationOrder.Value = "A&B,<C>"
         Dim path As String = ProgramServices.TempFileName()
         Try
             WriteBehindTheDemoGate(created, path)
             Dim opened As New DataFileTransyt(path, True)
 
             Assert.Equal("Saved & opened <again>", opened.TransytData.FileDescription.Title.Value)
+            Assert.Equal("A&B,<C>", opened.TransytData.Network.NetworkOptions.OptimisationOptions.Advanced.OptimisationOrder.Value)
             Assert.Equal(created.SerialiseToXml().OuterXml, opened.SerialiseToXml().OuterXml)
             Assert.False(opened.Dirty)
         Finally

@@ -111,7 +111,7 @@ Public Class MetaCSV
     ''' <summary>create an xml representation of elements data</summary>
     ''' <remarks></remarks>
     Public Function WriteXml() As String Implements IDataItem.GetXmlText
-        Return Me.value_
+        Return System.Security.SecurityElement.Escape(Me.value_)
     End Function
 
     ''' <summary>get the data from the inputted object and copy to this one.</summary>
