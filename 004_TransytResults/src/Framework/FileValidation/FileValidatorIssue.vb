@@ -38,9 +38,12 @@ Namespace Framework.FileValidation
 		''' </summary>
 		Private Function CreateSwatch(ByVal colour As System.Drawing.Color) As System.Drawing.Bitmap
 			Dim swatch As New System.Drawing.Bitmap(16, 16)
-			Dim graphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(swatch)
-			graphics.FillRectangle(New System.Drawing.SolidBrush(colour), 0, 0, 16, 16)
-			graphics.DrawRectangle(System.Drawing.Pens.Black, 0, 0, 15, 15)
+			Using graphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(swatch)
+				Using brush As New System.Drawing.SolidBrush(colour)
+					graphics.FillRectangle(brush, 0, 0, 16, 16)
+				End Using
+				graphics.DrawRectangle(System.Drawing.Pens.Black, 0, 0, 15, 15)
+			End Using
 			Return swatch
 		End Function
 
