@@ -549,6 +549,27 @@ Public Class DiagramWindowTests
     End Sub
 
     <Fact>
+    Public Sub ViewNamedLikeAnExistingOneOnceSlashesAreRemovedIsRefusedAndLeavesItAlone()
+        Dim data = _window.Diagram.NetconDataTransyt
+        Dim views = data.DiagramDataInternal.ViewManager
+        data.Camera.Position = New Framework.GenericClasses.Geometry.Vector3D(1, 2, 3)
+        views.AddView("North AB", data.Camera)
+        data.Camera.Position = New Framework.GenericClasses.Geometry.Vector3D(7, 8, 9)
+        Assert.ThrowsAny(Of Exception)(Sub() views.AddView("North A/B", data.Camera))
+        views.AddView("North C", data.Camera)
+        Assert.ThrowsAny(Of Exception)(Sub() views.RenameView("North C", "North A/B"))
+
+        data.Camera.Position = New Framework.GenericClasses.Geometry.Vector3D(0, 0, 0)
+        views.LoadView(data.Camera, "North AB")
+        Assert.Equal({1.0, 2.0, 3.0}, {data.Camera.Position.x, data.Camera.Position.y, data.Camera.Position.z})
+        Assert.Single(views.AllViews.Where(Function(name) name = "North AB"))
+        views.DeleteView("North AB")
+        views.DeleteView("North C")
+        data.Camera.ResetView()
+        data.Camera.FitToViewBounds()
+    End Sub
+
+    <Fact>
     Public Sub ThreeDModelFromTheOptionsWindowIsLoadedIntoTheDiagram()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "diagram-test-model.dae")
         IO.File.WriteAllText(path,

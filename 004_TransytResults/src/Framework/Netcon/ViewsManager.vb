@@ -105,12 +105,13 @@ Namespace Framework.Netcon
         End Function
 
         ''' <summary>
-        ''' The duplicate check uses the name as given. The length limit of 1 to 50 is checked only
+        ''' The duplicate check uses the name as given and the name after special characters are
+        ''' removed. The length limit of 1 to 50 is checked only
         ''' after special characters are removed.
         ''' </summary>
         Public Sub AddView(ByVal viewName As String, ByVal view As ICameraHost)
             'Check name not in use
-            If GetView(viewName) IsNot Nothing Then
+            If GetView(viewName) IsNot Nothing OrElse GetView(UtilDataModelId.SanitiseId(viewName, False)) IsNot Nothing Then
                 Throw New System.Exception(Translate("Duplicate View Name"))
             End If
             viewName = UtilDataModelId.SanitiseId(viewName, False)
@@ -206,7 +207,7 @@ Namespace Framework.Netcon
         Public Sub RenameView(ByVal oldName As String, ByVal newName As String)
             'Check view exists
             Dim frameworkView As IFrameworkView = GetView(oldName)
-            Dim frameworkView2 As IFrameworkView = GetView(newName)
+            Dim frameworkView2 As IFrameworkView = If(GetView(newName), GetView(UtilDataModelId.SanitiseId(newName, False)))
             If frameworkView Is Nothing Then
                 Throw New System.Exception(Translate("Missing NetCon View"))
             End If
