@@ -104,6 +104,9 @@ Namespace Framework.SummaryResults
 
                     ' Do we need to cancel?
                     If progressForm.CancellationPending Then
+                        context.DataFile.AnalysisSetManager.SelectAnalysisSet(analysisSet_original, True, False)
+                        context.DataFile.DemandSetManager.SelectDemandSet(demandSet_original, True, False)
+                        context.DataFile.RefreshSystem(True, Nothing, False)
                         Return allModelResults
                     End If
 
