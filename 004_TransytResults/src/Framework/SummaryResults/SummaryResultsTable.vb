@@ -311,7 +311,7 @@ Namespace Framework.SummaryResults
 
                 If columnTitles.Length > 0 Then
                     Dim startIndexOf_td = columnTitles.LastIndexOf("<TD")
-                    If startIndexOf_td > 0 Then
+                    If startIndexOf_td >= 0 Then
                         ' Mid only overwrites as many characters as the replacement has, so the
                         ' last "<TD" becomes "<ZZ". Replace then turns that single marker into a
                         ' cell with the thicker right border, closing off this time period's
@@ -388,6 +388,8 @@ Namespace Framework.SummaryResults
 
                                 For Each column In columns
 
+                                    If Not column._isVisible Then Continue For
+
                                     Dim cell As CellValue = Nothing
 
                                     If elementResults IsNot Nothing AndAlso elementResults._results.ContainsKey(column) Then
@@ -409,12 +411,12 @@ Namespace Framework.SummaryResults
                                             ' A Detail cell spans only the rows of the current
                                             ' row key.
                                             cellRowSpan = rowDefinitions.Count
-                                            If column Is columns.Last() Then lastColumnSpansGroup = True
+                                            If column Is columns.Last(Function(c) c._isVisible) Then lastColumnSpansGroup = True
                                         Case ResultKind.Header
                                             ' A Header cell spans every row of the scenario block,
                                             ' as counted above for all row keys.
                                             cellRowSpan = col_4_base_count
-                                            If column Is columns.Last() Then lastColumnSpansTable = True
+                                            If column Is columns.Last(Function(c) c._isVisible) Then lastColumnSpansTable = True
                                     End Select
 
                                     ' Spanning cells are emitted once, in the first row they
