@@ -99,6 +99,8 @@ Public Class DataGrid
     ''' -1 means not measured yet.
     ''' </summary>
     Private _dpiY As Double = -1
+    Private _gridHeaderFont As Font
+    Private _gridCellFont As Font
 
     ''' <summary>
     ''' X and y are client coordinates, not indexes. They must fall on a cell, because a hit on a
@@ -226,7 +228,7 @@ Public Class DataGrid
         Dim rows As List(Of String) = Split(pasteText, vbCrLf, -1, CompareMethod.Text).ToList
         While rows.Count > 0
             If rows.Last = "" Then
-                rows.Remove(rows.Last)
+                rows.RemoveAt(rows.Count - 1)
             Else
                 Exit While
             End If
@@ -327,7 +329,7 @@ Public Class DataGrid
                                         Exit For
                                     End If
                                 Next
-                                If FoundIt = False Then
+                                If FoundIt = False OrElse x > UBound(thisrowCells) Then
                                     Continue For
                                 End If
                                 Dim str As String = thisrowCells(x)
@@ -562,7 +564,7 @@ Public Class DataGrid
                         fldValidators0.Add(ValFLD)
                     End If
                 Next
-                streetfld.Add(dfc, New TotalCellFormatter(Me._dataFile, ColumnTotalling, fldValidators0))
+                streetfld.Add(dfc, New TotalCellFormatter(Me._dataFile, RowTotalling, fldValidators0))
 
             Next
             mNewState.Add(rwvd, streetfld)
@@ -689,6 +691,7 @@ Public Class DataGrid
                 Me._pendingRefresh = False
             End If
         End If
+        Me._updatingGrid = False
         Me.NoClickChange = False
         Me.Timer_Inactive = False
     End Sub
@@ -722,7 +725,7 @@ Public Class DataGrid
     ''' </summary>
     Protected Sub RestoreCurrentCell()
         If Me._datagridview.RowCount = 0 Or Me._datagridview.ColumnCount = 0 Then Exit Sub
-        If Me._datagridview.CurrentLocation.Y > Me._datagridview.RowCount Or Me._datagridview.CurrentLocation.X > Me._datagridview.ColumnCount Then Exit Sub
+        If Me._datagridview.CurrentLocation.Y >= Me._datagridview.RowCount Or Me._datagridview.CurrentLocation.X >= Me._datagridview.ColumnCount Then Exit Sub
         Try
             Me._suppressSelection = True
             Me._datagridview.CurrentCell = Me._datagridview.Item(Me._datagridview.CurrentLocation.X, Me._datagridview.CurrentLocation.Y)
@@ -981,7 +984,6 @@ Public Class DataGrid
                 ' Table and matrix layouts scan from column 1 and row 1, skipping the title column
                 ' and the first row. In table mode a match selects its whole column, and only the
                 ' first validated cell of each column is tested.
-                Me._datagridview.ClearSelection()
                 If Me._datagridview.Columns.Count > 2 Then
                     For c As Integer = 1 To Me._datagridview.Columns.Count - 1
                         For rw As Integer = 1 To Me._datagridview.Rows.Count - 1
@@ -1351,17 +1353,23 @@ Public Class DataGrid
     ''' </summary>
     Private Sub FormatDataGrid()
         Dim fntbld As Boolean = AppHost2.SettingsFramework.WindowFontBold
+        Dim oldHeaderFont As Font = Me._gridHeaderFont
+        Dim oldCellFont As Font = Me._gridCellFont
         If Me._useDefaultFont Then
             Dim FontSize As Integer = 8
             If AppHost2.SettingsFramework.WindowFontScheme = 0 Then
                 FontSize = 7
             End If
-            Me._datagridview.ColumnHeadersDefaultCellStyle.Font = New Font(("Tahoma"), 7, If(fntbld, FontStyle.Bold, FontStyle.Regular))
-            Me._datagridview.Font = New Font(("Tahoma"), FontSize, FontStyle.Regular)
+            Me._gridHeaderFont = New Font(("Tahoma"), 7, If(fntbld, FontStyle.Bold, FontStyle.Regular))
+            Me._gridCellFont = New Font(("Tahoma"), FontSize, FontStyle.Regular)
         Else
-            Me._datagridview.ColumnHeadersDefaultCellStyle.Font = New Font(("Tahoma"), Me._defaultFontSize, If(fntbld, FontStyle.Bold, FontStyle.Regular))
-            Me._datagridview.Font = New Font(("Tahoma"), Me._defaultFontSize, FontStyle.Regular)
+            Me._gridHeaderFont = New Font(("Tahoma"), Me._defaultFontSize, If(fntbld, FontStyle.Bold, FontStyle.Regular))
+            Me._gridCellFont = New Font(("Tahoma"), Me._defaultFontSize, FontStyle.Regular)
         End If
+        Me._datagridview.ColumnHeadersDefaultCellStyle.Font = Me._gridHeaderFont
+        Me._datagridview.Font = Me._gridCellFont
+        If oldHeaderFont IsNot Nothing Then oldHeaderFont.Dispose()
+        If oldCellFont IsNot Nothing Then oldCellFont.Dispose()
     End Sub
 
     Public Sub SetReadOnlyState(ByVal OnOFF As Boolean)
@@ -1725,8 +1733,13 @@ Public Class DataGrid
         End If
         Dim sivthrc As Boolean = Me.IncludeTotalsInCopyPaste
         Me.IncludeTotalsInCopyPaste = True
-        Clipboard.SetText(Copy(cells))
+        Dim copied As String = Copy(cells)
         Me.IncludeTotalsInCopyPaste = sivthrc
+        If copied = "" Then
+            Clipboard.Clear()
+        Else
+            Clipboard.SetText(copied)
+        End If
 
     End Sub
 
@@ -1881,12 +1894,16 @@ Public Class DataGrid
         Dialog.StartPosition = FormStartPosition.CenterParent
         Dialog.FormBorderStyle = FormBorderStyle.FixedToolWindow
 
-        If Dialog.ShowDialog(Me.ParentForm) = DialogResult.OK Then
-            If CheckBx.CheckState <> CheckState.Indeterminate Then
-                Return CheckBx.Checked
-            End If
+        Try
+            If Dialog.ShowDialog(Me.ParentForm) = DialogResult.OK Then
+                If CheckBx.CheckState <> CheckState.Indeterminate Then
+                    Return CheckBx.Checked
+                End If
 
-        End If
+            End If
+        Finally
+            Dialog.Dispose()
+        End Try
         Return Nothing
     End Function
     ''' <summary>
@@ -1937,12 +1954,16 @@ Public Class DataGrid
         Dialog.StartPosition = FormStartPosition.CenterParent
         Dialog.FormBorderStyle = FormBorderStyle.FixedToolWindow
 
-        If Dialog.ShowDialog(Me.ParentForm) = DialogResult.OK Then
+        Try
+            If Dialog.ShowDialog(Me.ParentForm) = DialogResult.OK Then
 
-            Return ((ComoBoxes.SelectedItem).ToString)
-        Else
-            Return String.Empty
-        End If
+                Return ((ComoBoxes.SelectedItem).ToString)
+            Else
+                Return String.Empty
+            End If
+        Finally
+            Dialog.Dispose()
+        End Try
 
     End Function
     ''' <summary>
