@@ -526,11 +526,13 @@ Partial Public Class DataGridFileBound
                     Me.ShowRowContextMenu(firstEntry3, e)
                 End If
             Else
-                ' The row index is used directly as an index into ActiveDataItems, so grid rows
-                ' are expected to be in the same order as that list.
+                ' The clicked item is read from the row's own DataNodeRow tag, so grid rows need
+                ' not follow the order of ActiveDataItems.
                 If hti.Type = DataGridViewHitTestType.RowHeader Then
                     'Get the originating item
-                    Dim firstEntry3 As IModelObject = Me._currentItemSet.FilteredItems.ActiveDataItems(hti.RowIndex).DataNode
+                    Dim clickedRow As DataNodeRow = TryCast(DirectCast(sender, DataGridView).Rows(hti.RowIndex).Tag, DataNodeRow)
+                    If clickedRow Is Nothing OrElse clickedRow._dataNode Is Nothing Then Exit Sub
+                    Dim firstEntry3 As IModelObject = clickedRow._dataNode
                     'Is this part of a multiple section?
                     Dim list As New List(Of IModelObject)
                     For Each row As DataGridViewRow In DirectCast(sender, DataGridView).SelectedRows
