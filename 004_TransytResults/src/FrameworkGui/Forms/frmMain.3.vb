@@ -337,8 +337,8 @@ Partial Public Class frmMain
         If AppHost2.ElvitroApplication.Licences.Registered = RegisterState.Trial Then
             If Not _currentFileManager Is Nothing Then
                 e.Cancel = FileCommands.CloseAllFiles(True)
+                If Not e.Cancel Then _currentFileManager.Dispose()
             End If
-            _currentFileManager.Dispose()
         End If
     End Sub
 
