@@ -27,6 +27,7 @@ Partial Public Class frmMain
     Private Sub ValidateFolderFiles(sender As Object, e As System.EventArgs) Handles mnuDebugListFilesWithErrors.Click
 
         Dim path As String = InputBox("Choose folder")
+        If String.IsNullOrEmpty(path) Then Return
         Dim ext As String = InputBox("File extension (e.g '.t14')")
 
         ' Starts as a single space rather than empty because Clipboard.SetText throws on an empty
@@ -124,7 +125,9 @@ Partial Public Class frmMain
             ' With no resolver, DTDs or external entities referenced by the file are not fetched
             ' while loading.
             doc.XmlResolver = Nothing
-            doc.Load(DataFile.OpenFileStream(path))
+            Using fileStream As Stream = DataFile.OpenFileStream(path)
+                doc.Load(fileStream)
+            End Using
 
 
             ' Uses the same temp.xml as the unfiltered view, so each view overwrites the other's
