@@ -27,6 +27,7 @@ Partial Public Class frmMain
     Private Sub UpdateCommandStates()
         cmdPrint.Enabled = False
         mnuPrint.Enabled = False
+        mnuCopyPasteall.Enabled = False
         cmdPrintPreview.Enabled = False
         mnuPrintPreview.Enabled = False
         cmdCopy.Enabled = False
@@ -393,8 +394,9 @@ Partial Public Class frmMain
             If Not ds Is Nothing Then
                 ' The file's first selected item is used when its node type matches the grid's
                 ' current item. Otherwise the grid's own item is used.
-                If Me.CurrentFile.SelectedItems.ActiveDataItems.First.DataNode.GetType Is ds.DataNode.GetType Then
-                    ds = Me.CurrentFile.SelectedItems.ActiveDataItems.First
+                Dim firstSelected As ActiveElement = Me.CurrentFile.SelectedItems.ActiveDataItems.FirstOrDefault
+                If firstSelected IsNot Nothing AndAlso firstSelected.DataNode.GetType Is ds.DataNode.GetType Then
+                    ds = firstSelected
                 End If
                 frmEditor.SetCurrentItem(ds)
             End If
@@ -488,7 +490,9 @@ Partial Public Class frmMain
             ' Other items get only the base rendering.
             If TypeOf e.Item Is ToolStripButton AndAlso _targetButtons.Contains(CType(e.Item, ToolStripButton)) Then
                 Dim rc As New Rectangle(Point.Empty, e.Item.Size)
-                e.Graphics.FillRectangle(New SolidBrush(CType(e.Item, ToolStripButton).BackColor), rc)
+                Using brush As New SolidBrush(CType(e.Item, ToolStripButton).BackColor)
+                    e.Graphics.FillRectangle(brush, rc)
+                End Using
             End If
             MyBase.OnRenderButtonBackground(e)
         End Sub
