@@ -272,18 +272,19 @@ Partial Public Class frmTemplateMDIChild
     Private _titlewrongsetBefore As Boolean = False
     Private _trueTitleHold As String
     ''' <summary>
-    ''' The title is captured only once per refresh, on the first start event. Overrides must call
+    ''' The hold starts only once per refresh, on the first start event. Overrides must call
     ''' the base method, or SetTitle keeps writing straight to Text during the refresh.
     ''' </summary>
     Protected Overridable Sub OnRefreshStart(ByVal shouldActivate As Boolean, ByVal sender As Object) Handles _dataFile.RefreshFileDataStart
         If _titlewrongsetBefore = False Then
-            _trueTitleHold = Me.Text
+            _trueTitleHold = Nothing
             _titlewrongsetBefore = True
         End If
     End Sub
 
     Protected Overridable Sub OnRefreshEnd(ByVal shouldActivate As Boolean, ByVal sender As Object) Handles _dataFile.RefreshFileDataEnd
         ' Clearing the flag makes SetTitle write straight to Text again.
+        If _titlewrongsetBefore AndAlso _trueTitleHold IsNot Nothing Then Me.Text = _trueTitleHold
         _titlewrongsetBefore = False ' MLSW#741
 
     End Sub
@@ -531,8 +532,9 @@ Partial Public Class frmTemplateMDIChild
                 If pos.Y > anyOldWindow.ParentForm.Height - 250 Or pos.X > anyOldWindow.ParentForm.Width - 150 Then
                     pos = New Drawing.Point(20, 20)
                 End If
-                If focusWindow AndAlso Not window.IsDisposed Then window.ShowDialog()
                 window.Location = pos
+                If focusWindow AndAlso Not window.IsDisposed Then window.ShowDialog()
+                Return window
             End If
         End If
         If focusWindow AndAlso Not window.IsDisposed Then window.ShowDialog()
