@@ -33,4 +33,17 @@ Public Class UnitsTests
         Assert.Equal(1800.0, Double.Parse(ItemEditors.DataItemEditorFactory.Create(file, saturationFlow).DisplayValue, Globalization.CultureInfo.InvariantCulture))
     End Sub
 
+    <Fact>
+    Public Sub ChosenMilesPerGallonShowsTheStoredFuelEconomy()
+        Dim file As New DataFileTransyt(True)
+        file.TransytData.Options.Units.FuelEconomyUnits.Value = FuelEconomyUnitsSetting.FuelEconomyUnit.MilesPerGallon
+        file.RaiseRefresh(True, Nothing)
+        Dim milesPerGallon As FuelEconomyUnits.VolumeDistanceUnitsBase = file.UnitManager.VolumeDistance
+
+        ' 40 miles per UK gallon is stored as about 0.0706 litres per kilometre.
+        Dim stored As Double = milesPerGallon.ToInternalValue(Nothing, 40)
+        Assert.Equal(0.0706, stored, 4)
+        Assert.Equal(40.0, milesPerGallon.ToDisplayValue(Nothing, stored), 1)
+    End Sub
+
 End Class

@@ -30,7 +30,9 @@ Namespace FuelEconomyUnits
 
         Public Overloads Overrides Function ToDisplayValue(ByVal source As IXmlTextSerializable, ByVal decIn As Double) As Double
 
-            Return Round(1.0 / decIn * (VolumeDistanceUnitsBase.GallonsPerLitre / VolumeDistanceUnitsBase.MilesPerKilometre), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
+            ' Zero stays zero instead of becoming infinity from 1 / 0.
+            If decIn = 0 Then Return 0
+            Return Round(1.0 / decIn * (VolumeDistanceUnitsBase.MilesPerKilometre / VolumeDistanceUnitsBase.GallonsPerLitre), App.Common.AppHost2.ElvitroApplication.DecimalPlacesDataFileInternal)
 
         End Function
 
