@@ -17,7 +17,7 @@ Namespace GapAnalysis
             If startIndex < 0 Or startIndex > flows.Length Then
                 Throw New ArgumentException()
             End If
-            If endIndex < 0 Or endIndex > flows.Length Then
+            If endIndex < 0 Or endIndex >= flows.Length Then
                 Throw New ArgumentException()
             End If
             ' Equal indexes would make span zero, so one sample would be scanned instead of a full
