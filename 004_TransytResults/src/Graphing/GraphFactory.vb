@@ -569,7 +569,7 @@ Module GraphFactory
         If YParameterIn.XSchemaNode.NumberFormatPresent Then Yformatting = YParameterIn.XSchemaNode.NumberFormat
 
         'Adds in the point.
-        graphListIn.Add(New DataPoint(New Framework.GenericClasses.Geometry.Vector3D(DPX, DPY, 0), DPX.ToString(Xformatting), DPY.ToString(Yformatting), True, New Colour(YParameterIn.Colour)))
+        graphListIn.Add(New DataPoint(New Framework.GenericClasses.Geometry.Vector3D(DPX, DPY, 0), DPX.ToString(Xformatting), DPY.ToString(Yformatting), allPointsValidIn, New Colour(YParameterIn.Colour)))
 
         Dim returnValue As New GraphFactory.PointResult(DPX, DPY, allPointsValidIn, graphListIn)
         Return returnValue
