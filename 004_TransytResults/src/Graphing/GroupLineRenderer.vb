@@ -83,6 +83,8 @@ Friend Class GroupLineRenderer
             num1 += 1
         Next
         brush1.Dispose()
+        pen1.Dispose()
+        pen2.Dispose()
     End Sub
 End Class
 End Namespace
