@@ -68,6 +68,10 @@ Public Class InfoBox
 
         Next
 
+        FontInfoNormal.Dispose()
+        FontInfoBold.Dispose()
+        Drawing.Dispose()
+
     End Sub
 
 End Class
