@@ -57,6 +57,8 @@ Friend Class PointLineRenderer
             flag1 = entry.ValidPoint
         Next
         brush1.Dispose()
+        pen1.Dispose()
+        pen2.Dispose()
     End Sub
 End Class
 End Namespace
