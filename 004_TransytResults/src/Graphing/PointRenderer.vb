@@ -44,10 +44,12 @@ Friend MustInherit Class PointRenderer
         points.Add(backLeft.getPoint)
         points.Add(topMiddle.getPoint)
         points.Add(backRight.getPoint)
-        Dim brush As New SolidBrush(Color.White)
-        graphics.FillPolygon(brush, points.ToArray)
-        Dim pen As New Pen(Color.White, CInt(width / 4))
-        graphics.DrawLine(pen, start.getPoint, shaftEnd.getPoint)
+        Using brush As New SolidBrush(Color.White)
+            graphics.FillPolygon(brush, points.ToArray)
+        End Using
+        Using pen As New Pen(Color.White, CInt(width / 4))
+            graphics.DrawLine(pen, start.getPoint, shaftEnd.getPoint)
+        End Using
     End Sub
 
     ' Properties
