@@ -48,9 +48,10 @@ Friend Class ctrGraphBar
         ' A Bitmap cannot have a zero dimension, so a collapsed control is skipped.
         If picGraph.Width = 0 Or picGraph.Height = 0 Then Exit Sub
         image_0 = New Bitmap(picGraph.Width, picGraph.Height)
-        Dim canvas As Graphics = Graphics.FromImage(image_0)
-        rectangle_0 = picGraph.ClientRectangle
-        DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, canvas)
+        Using canvas As Graphics = Graphics.FromImage(image_0)
+            rectangle_0 = picGraph.ClientRectangle
+            DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, canvas)
+        End Using
         vmethod_9(image_0)
         picGraph.Image = image_1
     End Sub
@@ -82,7 +83,9 @@ Friend Class ctrGraphBar
         If rectangle_0.Height = 0 Or rectangle_0.Width = 0 Then
             Exit Sub
         End If
-        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), rectangle_0)
+        Using fillBrush As New SolidBrush(class574_1.GetColor)
+            gfx.FillRectangle(fillBrush, rectangle_0)
+        End Using
         Dim minX As Double = 0
         Dim minY As Double = 0
         Dim maxX As Double = 0
@@ -124,7 +127,10 @@ Friend Class ctrGraphBar
             basePoint.X += CInt(index * pitch)
             Dim tickLength As Integer = 7
             If showLabels Then
-                Dim labelWidth As Double = gfx.MeasureString(node.Name, New Font(fontFamily_0, 8.5)).Width
+                Dim labelWidth As Double
+                Using measureFont As New Font(fontFamily_0, 8.5)
+                    labelWidth = gfx.MeasureString(node.Name, measureFont).Width
+                End Using
                 Dim labelOrigin As New Vector3D(basePoint.X, basePoint.Y)
                 gfx.TranslateTransform(CInt(labelOrigin.x), CInt(labelOrigin.y))
                 ' After the -90 turn, negative X points down the screen and Y points right. So
@@ -137,7 +143,9 @@ Friend Class ctrGraphBar
                 labelRect.Y = 0
                 labelRect.Height = CSng(barwidth)
 
-                gfx.DrawString(node.Name, New Font(fontFamily_0, 8), Brushes.Black, labelRect, labelFormat)
+                Using labelFont As New Font(fontFamily_0, 8)
+                    gfx.DrawString(node.Name, labelFont, Brushes.Black, labelRect, labelFormat)
+                End Using
                 gfx.DrawRectangle(Pens.Silver, labelRect.X, labelRect.Y, labelRect.Width, labelRect.Height)
                 ' Transforms add up, so they must be reset before the next label is placed.
                 gfx.ResetTransform()
@@ -263,6 +271,7 @@ Friend Class ctrGraphBar
         ElseIf graphPoint.x > CInt(MinAxisScale.x) And graphPoint.x < CInt(MaxAxisScale.x) Then
             canvas.DrawLine(Pens.DarkBlue, CSng(e.X), CSng(top), CSng(e.X), CSng(bottom))
         End If
+        canvas.Dispose()
         picGraph.Image = image_1
     End Sub
 
