@@ -13,12 +13,15 @@ Namespace GridControls
             ' An empty formatted value keeps the stored colour text from being drawn under the
             ' swatch.
             MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, "", errorText, cellStyle, advancedBorderStyle, paintParts)
+            If value Is Nothing Then Return
 
             Dim fillColor As Color = App.Serialization.XmlHelpers.UtilXmlIO.ConvertStringToColour(value.ToString).GetColor
             ' Shrinks the fill by 2 pixels on each side so the cell border and selection remain
             ' visible.
             cellBounds.Inflate(-2, -2)
-            graphics.FillRectangle(New SolidBrush(fillColor), cellBounds)
+            Using fillBrush As New SolidBrush(fillColor)
+                graphics.FillRectangle(fillBrush, cellBounds)
+            End Using
         End Sub
 
         Private Function CurrentColor() As Color
