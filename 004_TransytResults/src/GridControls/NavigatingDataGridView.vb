@@ -50,7 +50,7 @@ Namespace GridControls
         Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
             ' Applies only while no whole rows are selected; otherwise the keys keep their normal
             ' behaviour.
-            If (((keyData = Keys.Return) Or (keyData = Keys.Down)) AndAlso (MyBase.SelectedRows.Count = 0)) Then
+            If (((keyData = Keys.Return) Or (keyData = Keys.Down)) AndAlso (MyBase.SelectedRows.Count = 0) AndAlso (MyBase.CurrentCell IsNot Nothing)) Then
                 Me.MoveToNextCell()
                 Return True
             End If
@@ -112,7 +112,9 @@ Namespace GridControls
             ' Cells whose state is not visible show only background and border; their content is
             ' not painted.
             If ((Not state Is Nothing) AndAlso Not state.IsVisible) Then
-                e.Graphics.FillRectangle(New SolidBrush(e.CellStyle.BackColor), e.CellBounds)
+                Using backBrush As New SolidBrush(e.CellStyle.BackColor)
+                    e.Graphics.FillRectangle(backBrush, e.CellBounds)
+                End Using
                 e.Paint(e.ClipBounds, DataGridViewPaintParts.Border)
                 e.Handled = True
             End If
