@@ -35,25 +35,25 @@ Namespace GridControls
             Dim text1 As String = CStr(cell1.Value)
             Dim text2 As String = CStr(cell2.Value)
             If (TypeOf cell1.Tag Is CellFormatting.TotalCellFormatter) Then
-                Return 1
+                Return If(TypeOf cell2.Tag Is CellFormatting.TotalCellFormatter, 0, 1)
             End If
             If (TypeOf cell2.Tag Is CellFormatting.TotalCellFormatter) Then
                 Return -1
             End If
             If (TypeOf cell1.Tag Is CellFormatting.NoteCellFormatter) Then
-                Return 1
+                Return If(TypeOf cell2.Tag Is CellFormatting.NoteCellFormatter, 0, 1)
             End If
             If (TypeOf cell2.Tag Is CellFormatting.NoteCellFormatter) Then
                 Return -1
             End If
             If row1.Tag Is Nothing Then
-                Return 1
+                Return If(row2.Tag Is Nothing, 0, 1)
             End If
             If row2.Tag Is Nothing Then
                 Return -1
             End If
             If (text1 Is Nothing) Then
-                Return 1
+                Return If(text2 Is Nothing, 0, 1)
             End If
             If (text2 Is Nothing) Then
                 Return -1
