@@ -202,6 +202,7 @@ Friend Class TableRowMerger
         Dim currentCell As XmlNode = Nothing
 
         For Each cell As XmlNode In cells
+            Dim isKeyCell As Boolean = False
 
             If cell IsNot Nothing Then
                 ' The column is picked by its position in the row, so every row is assumed to have
@@ -215,9 +216,10 @@ Friend Class TableRowMerger
                     If keyCell.Attributes("IsKeyColumn") IsNot Nothing Then
 
                         If keyCell.Attributes("IsKeyColumn").InnerText = "True" Then
+                            isKeyCell = True
 
-                            ' A run breaks only on changed text. Rows whose cell here is missing
-                            ' or not a key column are skipped without ending the run.
+                            ' A run breaks on changed text. Rows whose cell here is missing
+                            ' or not a key column end the run.
                             If keyCell.InnerText <> currentText Or currentCell Is Nothing Then
 
                                 If currentCell IsNot Nothing Then
@@ -233,6 +235,12 @@ Friend Class TableRowMerger
                         End If
                     End If
                 End If
+            End If
+
+            If Not isKeyCell AndAlso currentCell IsNot Nothing Then
+                groups.Add(currentGroup)
+                currentGroup = New List(Of XmlNode)
+                currentCell = Nothing
             End If
         Next
 
