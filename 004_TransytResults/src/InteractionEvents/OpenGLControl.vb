@@ -787,9 +787,9 @@ Partial Public Class OpenGLControl
         Return IntersectionTests.ProjectToZPlane(IntersectionTests.GetPickRay(pt))
     End Function
     Private Function ClientToOpenGL(ByVal screenPT As Vector3D) As Vector3D
-        ' The y flip uses the control's full height, which includes the horizontal scroll bar when
-        ' shown. For example, Height 161 and y 10 give 151.
-        Return New Vector3D(screenPT.x, Me.Height - screenPT.y, screenPT.z)
+        ' The y flip uses the render panel's height, which excludes the horizontal scroll bar when
+        ' shown. For example, a panel height of 161 and y 10 give 151.
+        Return New Vector3D(screenPT.x, _renderPanel.Height - screenPT.y, screenPT.z)
     End Function
 
 #End Region
@@ -917,6 +917,19 @@ Partial Public Class OpenGLControl
             SetStyle(ControlStyles.UserPaint, True)
 
         End Sub
+
+        ''' <summary>
+        ''' Sets the window class styles needed for an OpenGL device context on the panel.
+        ''' </summary>
+        Protected Overrides ReadOnly Property CreateParams() As CreateParams
+            Get
+                Dim cp As CreateParams = MyBase.CreateParams
+                'CS_VREDRAW, CS_HREDRAW and CS_OWNDC
+                cp.ClassStyle = cp.ClassStyle Or &H1 Or &H2 Or &H20
+
+                Return cp
+            End Get
+        End Property
 
         ''' <summary>
         ''' Background erasing is suppressed so GDI does not paint over the GL frame.
