@@ -434,7 +434,7 @@ Namespace ItemEditors
                 If Me._hasMinimum = True And Me._hasMaximum = True Then
                     ' These arguments are strings already formatted with _numberFormat, so the
                     ' ":0.0" specifiers have no effect on them.
-                    Return String.Format(Localisation.Translator.Translate("Range: {0:0.0} - {2:0.0}; Default: {4:0.0} {5}"), Me.DisplayMinValue, Me.UnitsSuffix, Me.DisplayMaxValue, Me.UnitsSuffix, Me.DisplayDefaultValue, Me.UnitsSuffix)
+                    Return String.Format(Localisation.Translator.Translate("Range: {0:0.0} {1} - {2:0.0} {3}; Default: {4:0.0} {5}"), Me.DisplayMinValue, Me.UnitsSuffix, Me.DisplayMaxValue, Me.UnitsSuffix, Me.DisplayDefaultValue, Me.UnitsSuffix)
                 ElseIf Me._hasMinimum = True Then
                     Return String.Format(Localisation.Translator.Translate("Range: {0:0.0} {1} - Infinity; Default: {2:0.0} {3}"), Me.DisplayMinValue, Me.UnitsSuffix, Me.DisplayDefaultValue, Me.UnitsSuffix)
                 ElseIf Me._hasMaximum = True Then
