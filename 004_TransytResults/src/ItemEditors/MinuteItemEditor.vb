@@ -81,6 +81,8 @@ Friend Class MinuteItemEditor
 
             Dim date_Start As DateTime = Me._dataFile.DemandSetManager.CurrentDataSet.StartTime.Value
             Dim tspan_Diff As System.TimeSpan = date_Given.Subtract(date_Start)
+            ' A clock time more than 12 hours before the start is read as falling after midnight.
+            If tspan_Diff.TotalHours < -12 AndAlso tspan_Diff.TotalDays > -1 Then tspan_Diff = tspan_Diff.Add(System.TimeSpan.FromDays(1))
             ' Throw away microsecond precision. Will always be on the minute.
             Dim int_In As Integer = tspan_Diff.TotalMinutes
 
