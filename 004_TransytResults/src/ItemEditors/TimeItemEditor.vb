@@ -27,9 +27,8 @@ Friend Class TimeItemEditor
 
     Public Overrides ReadOnly Property DisplayDefaultValue() As String
         Get
-            ' Returns a DateTime through implicit string conversion, so it is not in the HH:mm
-            ' form that DisplayValue uses.
-            Return Me._defaultTime
+            ' Returns the default in the HH:mm form that DisplayValue uses.
+            Return Format(Me._defaultTime, "HH:mm")
         End Get
     End Property
     Public Overrides ReadOnly Property DisplayValue() As String
