@@ -256,13 +256,13 @@ Public Class Lane
 
         delay = 0.0
         counted = 0
-        ' Sums the stop weights of tracked queued vehicles. With an even queue count it stops
-        ' after half the queue; for example, a queue of 6 stops after 3 counted vehicles.
+        ' Sums the stop weights of tracked queued vehicles. It stops once every queued vehicle
+        ' has been counted.
         For Each queuedVeh As Vehicle In Queue
             If _vehicleDelays.Keys.Contains(queuedVeh) Then
                 delay += DelayWeight(_vehicleDelays(queuedVeh))
                 counted += 1
-                If counted = Queue.Count / 2 Then
+                If counted = Queue.Count Then
                     Exit For
                 End If
             End If
