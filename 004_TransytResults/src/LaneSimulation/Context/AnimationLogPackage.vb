@@ -194,7 +194,7 @@ Namespace LaneSimulation.Context
 
                         Dim vehicleLogData(lastIndex) As AnimationSnapshot
 
-                        For j = 0 To lastIndex - 1
+                        For j = 0 To lastIndex
 
                             vehicleLogData(j) = New AnimationSnapshot(ld.Timesegments(i).TimeSegments(j))
 
