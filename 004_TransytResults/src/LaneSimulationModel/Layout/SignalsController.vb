@@ -159,6 +159,9 @@ Public Class SignalStage
                 If stgCheck.Counter Mod stgCheck.Period <> 0 Then
                     'not running this cycle
                     stgCheck = stgCheck.NextStage
+                    count += 1
+                    If count > 100 Then Throw New WindowException("Problem with stage probabilities!")
+                    Continue While
                 End If
             End If
             'if running then randomly select this stage, otherwise switch to another stage to consider
