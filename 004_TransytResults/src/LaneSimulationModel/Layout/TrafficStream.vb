@@ -303,9 +303,9 @@ Public Class TrafficStream
                     ' Needs BuildPathsByMovement to have run first. Each downstream lane's window
                     ' must be a VehicleWindow.
                     For Each p In PathsByMovement(m)
-                        ' The movement's flow is scaled by that stream's lane count: 0.4 with 2
-                        ' lanes of B sets 0.8 on each of B's downstream lanes.
-                        If lnk.ParentStream.Paths.Contains(p) Then CType(lnk.DepartingVehsWindowForControllingFlow, VehicleWindow).SetPathFlow(FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(_unitFlowPCUByMovement(m), _laneCountsByPath(p)(lnk.ParentStream)), p)
+                        ' The movement's flow is shared over that stream's lane count: 0.4 with 2
+                        ' lanes of B sets 0.2 on each of B's downstream lanes.
+                        If lnk.ParentStream.Paths.Contains(p) Then CType(lnk.DepartingVehsWindowForControllingFlow, VehicleWindow).SetPathFlow(FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(_unitFlowPCUByMovement(m), 1.0 / _laneCountsByPath(p)(lnk.ParentStream)), p)
                     Next
                 Next
             Next
