@@ -104,6 +104,8 @@ Namespace LaneSimulationModel.Maths
 		End Sub
 
 		Public Sub New(ByVal fileName As String)
+			mag01(0) = 0
+			mag01(1) = MATRIX_A
 			Call LoadState(fileName)
 		End Sub
 
@@ -149,11 +151,12 @@ Namespace LaneSimulationModel.Maths
 			Try
 				'Read the serialised state from a file
 				Dim serialzer = New XmlSerializer(GetType(MTState))
-				Dim myStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
-				' Replaces the whole state, mti included, so generation resumes at the saved
-				' position.
-				state = CType(serialzer.Deserialize(myStream), MTState)
-				myStream.Close()
+				Using myStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+					' Replaces the whole state, mti included, so generation resumes at the saved
+					' position.
+					state = CType(serialzer.Deserialize(myStream), MTState)
+					myStream.Close()
+				End Using
 			Catch ex As Exception
 
 				Throw New LoadStateException(ex.Message, Environment.StackTrace)
