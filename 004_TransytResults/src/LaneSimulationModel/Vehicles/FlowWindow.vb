@@ -94,6 +94,7 @@ Namespace LaneSimulationModel.Vehicles
             ' Holds the removals still due; ApplyQueue drops each one as it fires.
             _pendingRemovals.Add(removal)
             RaiseEvent FlowChanged(context, currentTime, "")
+            RaiseEvent IFlowSource_FlowChanged(context, currentTime, "")
         End Sub
 
         Public Sub ApplyQueue(ByVal context As SimulationContext, ByVal currentTime As SimulationStep, ByVal removal As RemoveFromWindowEvent) Implements IFlowSource.ApplyQueue
@@ -104,6 +105,7 @@ Namespace LaneSimulationModel.Vehicles
             _flows(removal._vehicle.Movement) -= vehicleFlow
             _pendingRemovals.Remove(removal)
             RaiseEvent FlowChanged(context, currentTime, "")
+            RaiseEvent IFlowSource_FlowChanged(context, currentTime, "")
         End Sub
 
         Public Overrides Function ToString() As String
