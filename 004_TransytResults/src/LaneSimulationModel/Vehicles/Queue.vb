@@ -372,13 +372,13 @@ Namespace LaneSimulationModel.Vehicles
 
         Private Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
 
-            Return New RandomOrderEnumerator(Of T)(random, Me.list)
+            Return New RandomOrderEnumerator(Of T)(random, New Generic.List(Of T)(Me.list))
 
         End Function
 
         Private Function IEnumerable_GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
 
-            Return New RandomOrderEnumerator(Of T)(random, Me.list)
+            Return New RandomOrderEnumerator(Of T)(random, New Generic.List(Of T)(Me.list))
 
         End Function
 
