@@ -626,6 +626,10 @@ Namespace Control
 
                 Next
 
+            Else
+
+                DisplaySignal(runItems, currentTime)
+
             End If
 
         End Sub
