@@ -59,6 +59,7 @@ Partial Friend Class cntLaneSimulationAnimationControlTRANSYT
         'release links to data file and animator
         _dataFile = Nothing
         _animator = Nothing
+        MyBase.Dispose()
     End Sub
 
     ''' <summary>
