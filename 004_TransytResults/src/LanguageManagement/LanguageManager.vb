@@ -391,12 +391,13 @@ Namespace LanguageManagement
 
             Dim localisationService As New LocalisationServiceClients.LocalisationServiceClient()
 
+            Try
             Dim latestTranslations = localisationService.GetTranslations(applicationGuid, newLanguageString)
 
             For Each latestTranslaion In latestTranslations
 
                 Dim English = latestTranslaion.ItemKey.Trim
-                Dim translation = latestTranslaion.Value.Trim
+                Dim translation = latestTranslaion.Value?.Trim
                 Dim updatedBy = latestTranslaion.UpdatedBy
                 Dim deleted = latestTranslaion.Deleted
 
@@ -415,6 +416,10 @@ Namespace LanguageManagement
             Next
 
             localisationService.Close()
+            Catch
+                localisationService.Abort()
+                Throw
+            End Try
 
             updatedTranslationsPrivate = previousTranslations
 
@@ -433,6 +438,7 @@ Namespace LanguageManagement
 
             Dim localisationService As New LocalisationServiceClients.LocalisationServiceClient()
 
+            Try
             Dim webTranslations = localisationService.GetTranslations(applicationGuid, newLanguageString)
 
             ' A copy, so keys found on the service can be removed from it.
@@ -506,6 +512,10 @@ Namespace LanguageManagement
             Next
             localisationService.SetTranslations(applicationGuid, newLanguageString, newWebTranslations.ToArray)
             localisationService.Close()
+            Catch
+                localisationService.Abort()
+                Throw
+            End Try
 
 
             updatedTranslationsPrivate.Clear()
@@ -526,6 +536,7 @@ Namespace LanguageManagement
 
             Dim UpdateHistory = ""
 
+            Try
             Dim history = localisationService.GetTranslationHistory(applicationGuid, newLanguageString, New String() {key})
 
             For Each oldHistory In history
@@ -553,6 +564,10 @@ Namespace LanguageManagement
             Next
 
             localisationService.Close()
+            Catch
+                localisationService.Abort()
+                Throw
+            End Try
 
 
             Return UpdateHistory
