@@ -125,6 +125,7 @@ Public Class Legend
         Next
 
         gfx.DrawRectangle(Pens.Black, rectangle1)
+        font1.Dispose()
         ' Stored after drawing so callers can find where the legend landed.
         _x = left
         _y = top
@@ -138,6 +139,7 @@ Public Class Legend
         For Each item As LegendItem In Items
             val = Math.Max(gfx.MeasureString(item.Name, font1).Width, val)
         Next
+        font1.Dispose()
         Return val
     End Function
 
@@ -151,6 +153,7 @@ Public Class Legend
         For Each item As LegendItem In Items
             val = Math.Max(gfx.MeasureString(item.Name, font1).Height, val) + 13
         Next
+        font1.Dispose()
         Return val - 3
     End Function
 
