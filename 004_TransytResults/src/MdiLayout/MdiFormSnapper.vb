@@ -104,7 +104,7 @@ Friend Class MdiFormSnapper
             Dim form As Form = DirectCast(e.Control, Form)
             lstForms.Remove(form)
             RemoveHandler form.Move, AddressOf Me.form_moved
-            RemoveHandler form.Resize, AddressOf Me.form_resized
+            RemoveHandler form.SizeChanged, AddressOf Me.form_resized
         End If
     End Sub
 #End Region
