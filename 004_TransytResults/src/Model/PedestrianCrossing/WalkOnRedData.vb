@@ -132,10 +132,10 @@ Namespace Model.PedestrianCrossing
                     If timestepIndex = pedestrianStopline.InputData._network.TimeSteps - 1 Then
 
                         ' The shares telescope, so bunchedTotal equals 1 minus the latest bunched
-                        ' probability. The last step therefore takes all the probability still
-                        ' left beyond the loop, and the same holds for the delayed share.
-                        m_1_Next = 1 - bunchedTotal
-                        m_2_Next = 1 - delayedTotal
+                        ' probability. The last step therefore adds all the probability still
+                        ' left beyond the loop to its own share, and the same holds for the delayed share.
+                        m_1_Next += 1 - bunchedTotal
+                        m_2_Next += 1 - delayedTotal
 
                     End If
                     Dim waitingShare As Double = m_1_Next * crossingProbability
