@@ -174,6 +174,9 @@ Namespace NetworkModel
                 Next
             Next
 
+            For Each network_ In Me._networks
+                network_.Dispose()
+            Next
             Me._networks.Clear()
             totalQueuingNetwork.Dispose()
             Return fachNames_
