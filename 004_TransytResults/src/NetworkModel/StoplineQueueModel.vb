@@ -51,9 +51,14 @@ Namespace NetworkModel
             ' there are none.
             If stopline._flares.Count > 0 Then walkOnGreenFlow = stoplineWalkOnGreen(stopline).hour
             ' Storage scales by (flow + walk-on-green) / flow, e.g. (1800 + 360) / 1800 = 1.2.
-            ' With zero flow the double ratio is not finite.
-            Me._totalSegmentStorage = New Occupancy(Me._segmentStorage.value * (flow + walkOnGreenFlow) / flow)
-            Me._dischargeFlow = UnitFlowPCU.Divide(UnitFlowPCU.Multiply(_approachFlow, (flow + walkOnGreenFlow)), flow)
+            ' With zero flow the ratio is not finite, so no scaling is applied.
+            If flow > 0 Then
+                Me._totalSegmentStorage = New Occupancy(Me._segmentStorage.value * (flow + walkOnGreenFlow) / flow)
+                Me._dischargeFlow = UnitFlowPCU.Divide(UnitFlowPCU.Multiply(_approachFlow, (flow + walkOnGreenFlow)), flow)
+            Else
+                Me._totalSegmentStorage = New Occupancy(Me._segmentStorage.value)
+                Me._dischargeFlow = UnitFlowPCU.Add(_approachFlow, New UnitFlowPCU(walkOnGreenFlow, Kind.Hours))
+            End If
             Me._delayFactor = Me._approachFlow.hour / stopline.AverageCruiseSpeed.kph * (1 / (minimumQueuingLength - singleVehicleHeadwayInHours))
             ' Not (x > 0) is also True for NaN, so a zero, negative or NaN speed-times-flow gives
             ' a delay factor of 0.
