@@ -26,7 +26,7 @@ Class UpdateInfo
 
     ''' <summary>
     ''' Raises SetUpdateResult once at once with a placeholder. It raises it again when the worker
-    ''' finishes, unless the call fails for a non-silent request.
+    ''' finishes.
     ''' </summary>
     Public Sub CheckForUpdates(ByVal appname As String, ByVal currentVersion As Version, ByVal demo As Boolean, ByVal showNewsInfo As Boolean)
         m_appname = appname
@@ -104,9 +104,8 @@ Class UpdateInfo
             ' message.
             UpdateMessage(ParseUpdateInfo(res))
         Else
-            ' The failure text is raised only for silent requests, that is, when showNewsInfo was
-            ' False.
-            If res.Arg.Silent Then UpdateMessage(New NewsInfo("Unable to connect to Contoso update info server."))
+            ' The failure text is raised for every request, silent or not.
+            UpdateMessage(New NewsInfo("Unable to connect to Contoso update info server."))
         End If
     End Sub
 
