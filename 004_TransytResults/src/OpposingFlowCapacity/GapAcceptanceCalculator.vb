@@ -105,7 +105,7 @@ Class GapAcceptanceCalculator
         Dim uderiv As Double = 1
         Const smallnumber = 0.000000001
 
-        If pj < smallnumber Then
+        If pj < smallnumber Or Math.Abs((flowJ_sec_veh * flowJ_hour_veh) - 1) < smallnumber Then
             prob = 0
 
         Else
