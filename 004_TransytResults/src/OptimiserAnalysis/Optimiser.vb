@@ -91,7 +91,7 @@ Friend Class Optimiser
                       ' Relative error in percent: target 200 with 190 achieved adds 5. A zero
                       ' target adds the absolute difference instead, which avoids dividing by
                       ' zero.
-                      penalty += (Math.Abs(target.Achieved - target.Target) / target.Target) * 100
+                      penalty += (Math.Abs(target.Achieved - target.Target) / Math.Abs(target.Target)) * 100
                     Else
                       penalty += Math.Abs(target.Achieved - target.Target)
                     End If
