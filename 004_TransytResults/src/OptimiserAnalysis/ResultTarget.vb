@@ -29,6 +29,7 @@ Public Class ResultTarget
      ._high = _high, _
      ._current = _current, _
      ._target = _target, _
+     ._achieved = _achieved, _
      ._colour = _colour, _
      ._captureMin = _captureMin, _
      ._captureMax = _captureMax}
