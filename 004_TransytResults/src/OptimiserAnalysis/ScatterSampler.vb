@@ -41,7 +41,7 @@ Friend Class ScatterSampler
       Next
       If writeToFile Then stringWriter.WriteLine(headings2) : stringWriter.WriteLine("")
 
-      For i = 0 To num
+      For i = 0 To num - 1
 
 
         Dim s As String = ""
@@ -94,7 +94,7 @@ Friend Class ScatterSampler
                 valid = False
               End If
             Else
-              s &= "*ERROR*"
+              s &= "*ERROR*" & vbTab
             End If
           Next
         End If
