@@ -72,6 +72,8 @@ Friend Class TimeGraphBuilder
               Else
                 points.Add(New TimeGraphPoint(array(i), 0, "&nbsp;"))
               End If
+            Else
+              points.Add(New TimeGraphPoint(array(i), 0, "&nbsp;"))
             End If
           End If
         Next
