@@ -139,7 +139,13 @@ Namespace PerformanceCalculation
             End If
 
             ' Results are written from the full network set, not the simplified one.
-            WriteResults(dataFileTransyt, signalPlan, fullNetworkSet, performanceIndexAccurate)
+            Try
+                WriteResults(dataFileTransyt, signalPlan, fullNetworkSet, performanceIndexAccurate)
+            Finally
+                If Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.GeneratePDMProfileData.Value Then
+                    fullNetworkSet.Dispose()
+                End If
+            End Try
         End Sub
 
         Private Shared Sub RunOptimiser(optimise As Boolean,
@@ -260,7 +266,13 @@ Namespace PerformanceCalculation
                 Dim signalPlan As SignalPlan = TransytModelBuilder.BuildNetwork(dataFileTransyt.TransytData)
                 Dim networkSet = BuildModelRuns(dataFileTransyt, signalPlan, False)
                 Dim performanceIndex = networkSet.ComputeTotalFlow(0.0, False)
-                WriteResults(dataFileTransyt, signalPlan, networkSet, performanceIndex)
+                Try
+                    WriteResults(dataFileTransyt, signalPlan, networkSet, performanceIndex)
+                Finally
+                    If Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.GeneratePDMProfileData.Value Then
+                        networkSet.Dispose()
+                    End If
+                End Try
             End If
         End Sub
 
