@@ -101,6 +101,7 @@ Namespace PerformanceCalculation
             sw.WriteLine(text)
             sw.Close()
             sw.Dispose()
+            If File.Exists(xmlFile) Then File.Delete(xmlFile)
 
             ' The text from vmethod_2 is used only to name the controller in error messages.
             If RunOSCADYPROLauncher(DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, signalController, True, True)) = True Then
@@ -124,10 +125,18 @@ Namespace PerformanceCalculation
             Dim procOscadyPROLauncher As New Process
             procOscadyPROLauncher.StartInfo = startInfo
             procOscadyPROLauncher.Start()
+            procOscadyPROLauncher.BeginErrorReadLine()
 
             Dim reader As StreamReader = procOscadyPROLauncher.StandardOutput
             Dim hasLauncherTimedOut As Boolean = True
             Dim firstTime As Date = Date.Now
+            Dim launcherTimer As New Threading.Timer(Sub(state)
+                                                         hasLauncherTimedOut = False
+                                                         Try
+                                                             procOscadyPROLauncher.Kill()
+                                                         Catch
+                                                         End Try
+                                                     End Sub, Nothing, 20000, Threading.Timeout.Infinite)
             ' If the launcher prints nothing, this default makes the run count as success.
             Dim line As String = "1"        ' Default Return Code is 1 (No Error)
 
@@ -137,13 +146,22 @@ Namespace PerformanceCalculation
                 line = reader.ReadLine
                 Threading.Thread.Yield()
                 Dim timeout As TimeSpan = Date.Now.Subtract(firstTime)
-                If timeout.Seconds > 20 Then
+                If timeout.TotalSeconds > 20 Then
                     ' hasLauncherTimedOut is set to False when the time limit is hit. False means
                     ' the launcher was abandoned.
                     hasLauncherTimedOut = False
                     Exit While
                 End If
             End While
+
+            launcherTimer.Dispose()
+            If hasLauncherTimedOut = False Then
+                Try
+                    procOscadyPROLauncher.Kill()
+                Catch
+                End Try
+            End If
+            procOscadyPROLauncher.Dispose()
 
             ' With returnNoResults set, an abandoned launcher is not reported here, and whatever
             ' line was last read is still parsed.
@@ -154,10 +172,11 @@ Namespace PerformanceCalculation
             Dim errCode As Integer = 1
 
             Try
-                ' A line that does not parse leaves errCode at 1, so that output counts as
-                ' success.
+                ' A line that does not parse sets errCode to 0, which is reported as an unknown
+                ' error.
                 errCode = Integer.Parse(line)
             Catch
+                errCode = 0
             End Try
 
             If Not errCode = 1 Then
@@ -607,10 +626,10 @@ Namespace PerformanceCalculation
                 Mid(line, 21, 5) = Format(saturationFlow, "00000")
                 Mid(line, 33, 3) = "090"
                 Mid(line, 36, 5) = Format(0, "00000")
-                Dim initialQueue As Integer = CInt(GetInitialQueue(arm))
-                ' CInt rounds the initial queue before it is scaled by 100, so 3 is written as
+                Dim initialQueue As Integer = CInt(GetInitialQueue(arm) * 100)
+                ' The initial queue is scaled by 100 before CInt rounds it, so 3 is written as
                 ' "00300".
-                Mid(line, 56, 5) = Format(initialQueue * 100, "00000")
+                Mid(line, 56, 5) = Format(initialQueue, "00000")
                 Mid(line, 62, 4) = "0100"
                 Mid(line, 70, 1) = "V"
                 Mid(line, 72, 4) = "0000"
