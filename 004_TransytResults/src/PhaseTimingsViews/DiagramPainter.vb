@@ -144,7 +144,10 @@ Friend Class DiagramPainter
         Next
 
         ' The red line marks cycle time 0, which moves with CycleOffset.
-        g.DrawLine(New Pen(Color.Red, 2.0!), GetXForCycleTime(0), Bounds.Bottom, GetXForCycleTime(0), Bounds.Top)
+        Dim redPen As Pen = New Pen(Color.Red, 2.0!)
+        g.DrawLine(redPen, GetXForCycleTime(0), Bounds.Bottom, GetXForCycleTime(0), Bounds.Top)
+        redPen.Dispose()
+        font.Dispose()
     End Sub
 
     ''' <summary>
@@ -420,6 +423,7 @@ Friend Class DiagramPainter
                         isDummy = False
                         ' With phase types shown, each non-dummy period gets a fresh brush for its
                         ' type. Dummy phases use the hatch brushes instead.
+                        If brush IsNot Nothing Then brush.Dispose()
                         brush = GetPhaseTypeBrush(phaseType)
                     End If
                 End If
@@ -687,8 +691,12 @@ Friend Class DiagramPainter
             brush7.Dispose()
         End If
 
+        font.Dispose()
         font2.Dispose()
         font3.Dispose()
+        font4.Dispose()
+        font5.Dispose()
+        brush2.Dispose()
         brush.Dispose()
         brush3.Dispose()
         brush4.Dispose()
@@ -828,13 +836,17 @@ Friend Class DiagramPainter
             Dim hdc As IntPtr = gr.GetHdc()
             Dim metafile As Metafile = New Metafile(fileName, hdc, Bounds, MetafileFrameUnit.Pixel)
             gr.ReleaseHdc(hdc)
+            gr.Dispose()
             gr = Graphics.FromImage(metafile)
             Render(gr)
+            gr.Dispose()
             metafile.Dispose()
         Else
             Render(gr)
             image.Save(fileName, format)
+            gr.Dispose()
         End If
+        image.Dispose()
     End Sub
 
     ''' <summary>
@@ -863,7 +875,7 @@ Friend Class DiagramPainter
         Bounds.X += LabelWidth
         Bounds.Y += Margin
         ' No room is left for the diagram once labels, margins and legend are removed.
-        If Bounds.Height = 0 Or Bounds.Width = 0 Then Return
+        If Bounds.Height <= 0 Or Bounds.Width <= 0 Then Return
         g.FillRectangle(New SolidBrush(Color.FromArgb(240, 240, 240)), Bounds)
         ' DrawPeriods builds Columns and must run before the other drawing steps that read row
         ' positions.
@@ -929,16 +941,19 @@ Friend Class DiagramPainter
     Public Sub CopyMetafileToClipboard()
         Dim num As Integer = Bitmap.Width
         Dim num2 As Integer = Bitmap.Height
-        Dim gr As Graphics = Graphics.FromImage(New Bitmap(num, num2))
+        Dim refImage As Bitmap = New Bitmap(num, num2)
+        Dim gr As Graphics = Graphics.FromImage(refImage)
         Dim hdc As IntPtr = gr.GetHdc()
         Dim rectangleF As RectangleF = New RectangleF(0.0F, 0.0F, num, num2)
         Dim metafile As Metafile = New Metafile(hdc, rectangleF, MetafileFrameUnit.Pixel)
         gr.ReleaseHdc(hdc)
+        gr.Dispose()
         gr = Graphics.FromImage(metafile)
         Draw(gr, Rectangle.Round(rectangleF))
         gr.Dispose()
         ClipboardHelper.PutEnhMetafileOnClipboard(IntPtr.Zero, metafile)
         metafile.Dispose()
+        refImage.Dispose()
     End Sub
 
     ''' <summary>
@@ -950,6 +965,7 @@ Friend Class DiagramPainter
         Draw(gr, Rectangle.Round(image.GetBounds(GraphicsUnit.Display)))
         Clipboard.Clear()
         Clipboard.SetImage(image)
+        gr.Dispose()
     End Sub
 
 #Region "Fields"
@@ -1157,9 +1173,11 @@ Friend Class DiagramPainter
                     If amberStart < 0 Then
                         amberStart = Controller.Cycletime + amberStart
                     End If
-                    For Each region In GetTimeRegions(amberStart, period.StartTime, GetRowTop(item), GetRowBottom(item))
-                        list.Add(New PickRegion(region, New AmberPeriodTag(period, AmberType.StartAmber), ""))
-                    Next
+                    If phase.StartingRedWithAmber <> 0 Then
+                        For Each region In GetTimeRegions(amberStart, period.StartTime, GetRowTop(item), GetRowBottom(item))
+                            list.Add(New PickRegion(region, New AmberPeriodTag(period, AmberType.StartAmber), ""))
+                        Next
+                    End If
                 Case AmberType.EndAmber
                     ' A zero or negative amber adds no region.
                     If phase.Amber > 0 Then
