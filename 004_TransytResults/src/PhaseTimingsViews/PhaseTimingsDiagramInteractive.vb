@@ -91,12 +91,18 @@ Friend Class PhaseTimingsDiagramInteractive
 
         If bmp IsNot Nothing Then
 
-            _timings.Draw(Graphics.FromImage(bmp), Rectangle.Round(bmp.GetBounds(GraphicsUnit.Display)))
+            Using g As Graphics = Graphics.FromImage(bmp)
+                _timings.Draw(g, Rectangle.Round(bmp.GetBounds(GraphicsUnit.Display)))
+            End Using
 
             ' Make a copy of this background image for moving around when we move from stage to stage.
+            Dim oldCopy As Image = _timings.Bitmap
             _timings.Bitmap = New Bitmap(CType(bmp, Image))
+            If oldCopy IsNot Nothing Then oldCopy.Dispose()
 
+            Dim oldBackground As Image = Me.BackgroundImage
             Me.BackgroundImage = bmp
+            If oldBackground IsNot Nothing Then oldBackground.Dispose()
         End If
 
     End Sub
