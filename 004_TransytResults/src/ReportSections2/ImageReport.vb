@@ -114,11 +114,11 @@ Namespace ReportSections2
         ' page.
         Dim fileNameToReference As String = My.Computer.FileSystem.GetName(imageFileName)
 
-        'NEED TO REPLACE AN APOSTROPHE WITH THE PROPER VALUE
-        fileNameToReference = Replace(fileNameToReference, "'", "&#39;")
-
         'NEED TO REPLACE AN AMPERSAND WITH THE PROPER VALUE
         fileNameToReference = Replace(fileNameToReference, "&", "&amp;")
+
+        'NEED TO REPLACE AN APOSTROPHE WITH THE PROPER VALUE
+        fileNameToReference = Replace(fileNameToReference, "'", "&#39;")
 
         ' EMF is embedded as VML shape markup; every other format becomes an IMG tag.
         If imageFormat IsNot Drawing.Imaging.ImageFormat.Emf Then
