@@ -138,7 +138,11 @@ Class frmTSCATS
 
         ' String.Format returns the text unchanged when it has no '{0}' token, so an unchanged
         ' result means the controller ID could not be inserted.
-        e.Cancel = (_txtFileFormat.Text = String.Format(_txtFileFormat.Text, "1234"))
+        Try
+            e.Cancel = (_txtFileFormat.Text = String.Format(_txtFileFormat.Text, "1234"))
+        Catch ex As FormatException
+            e.Cancel = True
+        End Try
         If e.Cancel Then
             MessageBox.Show(Translator.Translate("The filename format you entered was not recognised. In order for " &
                             "the files in the selected folder to me mapped to Controller Streams, the " &
@@ -150,11 +154,12 @@ Class frmTSCATS
 
     Private Sub btnSelectDumpFile_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
-        Dim fbd = New OpenFileDialog
-        Dim f = fbd.ShowDialog
-        If f = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
+        Using fbd = New OpenFileDialog
+            Dim f = fbd.ShowDialog
+            If f = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
 
-        txtDumpFilePath.Text = fbd.FileName
+            txtDumpFilePath.Text = fbd.FileName
+        End Using
 
     End Sub
 End Class
