@@ -634,7 +634,7 @@ Public Class SchemaElement
 
     ''' <summary>
     ''' A child holds data when its type is built-in or an enumeration and it is not hidden. The
-    ''' type attribute must be present here, as in IsOutlineElement. b:debug_hide_element only hides
+    ''' type attribute must be present here. b:debug_hide_element only hides
     ''' outside debug mode.
     ''' </summary>
     Private Function IsDataElement(ByVal xschemaNodeIn As System.Xml.XmlNode) As Boolean
@@ -674,6 +674,9 @@ Public Class SchemaElement
         End If
 
         'check basic type
+        If xschemaNodeIn.Attributes("type") Is Nothing Then
+            Return False
+        End If
         If xschemaNodeIn.Attributes("type").InnerText.StartsWith("b:") And Not xschemaNodeIn.Attributes("type").InnerText.StartsWith("b:Enumeration") Then
             Return IsVisibleElement(xschemaNodeIn)
         End If
