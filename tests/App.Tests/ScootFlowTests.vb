@@ -59,5 +59,10 @@ Public Class ScootFlowTests
         Assert.Equal(identified, ScootMessage.IsM02Message(line))
     End Sub
 
+    <Fact> Public Sub AnyFaultCountMarksTheMessageFaulty()
+        Assert.True(New ScootMessage("  N04144D  PERIOD    300  STP     582  DLY*10     25  FLO     723 CONG      0 RAW     12 FLTS      2").Flt)
+        Assert.False(New ScootMessage("  N04144D  PERIOD    300  STP     582  DLY*10     25  FLO     723 CONG      0 RAW     12 FLTS      0").Flt)
+    End Sub
+
 End Class
 End Namespace

@@ -78,11 +78,11 @@ Friend Class ScootMessage
             Throw New ArgumentException(Localisation.Translator.Translate("Cannot parse M02 message - one or more values are not present. This may indicate that the line entry is malformed"))
         End If
 
-        ' Example: "A M02 1 2 3 4 5 6 7" gives link "A", period 1, flow 4 and no fault, because
-        ' only a seventh value of exactly 1 sets the flag.
+        ' Example: "M02 A 1 2 3 4 5 6 0" gives link "A", period 1, flow 4 and no fault, because
+        ' any seventh value above 0 sets the flag.
         _pd = numbers.Item(0)
         _flow = numbers.Item(3)
-        _flt = numbers.Item(6) = 1
+        _flt = numbers.Item(6) > 0
     End Sub
 
 #End Region
