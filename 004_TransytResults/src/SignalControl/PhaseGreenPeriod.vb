@@ -109,8 +109,8 @@ Public Class PhaseGreenPeriod
         End If
 
         actualState = TypeA.Normal
-        ' Same start and end stage means green for the whole cycle, matching ActualDuration.
-        If StartStage.Equals(EndStage) Then actualState = TypeA.AlwaysActive
+        ' Equal actual start and end times mean green for the whole cycle, matching ActualDuration.
+        If actualStart = actualEnd Then actualState = TypeA.AlwaysActive
 
     End Sub
 
