@@ -1188,7 +1188,7 @@ Namespace SignalModel
                         End If
                     End If
                 Else
-                    Me._clearanceTimes(toPhase)(fromPhase) = -1
+                    Me._clearanceTimes(fromPhase)(toPhase) = -1
                 End If
             End If
         End Sub
