@@ -701,7 +701,7 @@ Friend Class AnnealingOptimiser
             selectedStages.ShiftStages(amount)
             If Not selectedStages.ValidateStreams(False) Then
                 selectedStages.RestoreStartTimes(lastState)
-                Return True
+                Return False
             End If
         End If
 
