@@ -20,13 +20,15 @@ Namespace SignalOptimisation
         ''' is undone when the computed value exceeds startingDelay.
         ''' </summary>
         Public Sub AdjustStreamOffsets()
-            Dim startingDelay As Double = 9999999
+            Dim startingDelay As Double = Me.network.ComputeValue(0, True)
             For Each current As ControllerStream2 In Me.signalPlan.ControllerStreams.Values
                 Dim dictionary As Dictionary(Of Integer, Integer) = current.GetStartTimes()
                 current.ShiftStages(1)
                 Dim newDelay = Me.network.ComputeValue(0, True)
                 If newDelay > startingDelay Then
                     current.RestoreStartTimes(dictionary)
+                Else
+                    startingDelay = newDelay
                 End If
             Next
         End Sub
@@ -35,7 +37,7 @@ Namespace SignalOptimisation
         ''' startingDelay. Kept shifts accumulate.
         ''' </summary>
         Public Sub AdjustStageOffsets()
-            Dim startingDelay As Double = 9999999
+            Dim startingDelay As Double = Me.network.ComputeValue(0, True)
             For Each current As ControllerStream2 In Me.signalPlan.ControllerStreams.Values
                 For Each current2 As Stage In current.TRANSYTStages.Values
                     Dim dictionary As Dictionary(Of Integer, Integer) = current.GetStartTimes()
@@ -48,6 +50,8 @@ Namespace SignalOptimisation
                         Dim newDelay = Me.network.ComputeValue(0, True)
                         If newDelay > startingDelay Then
                             current.RestoreStartTimes(dictionary)
+                        Else
+                            startingDelay = newDelay
                         End If
                     End If
 
