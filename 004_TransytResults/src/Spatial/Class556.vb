@@ -87,7 +87,7 @@ Public Class SpatialTree
     End Function
 
     Public Sub Clear()
-        Me._root.Draw()
+        Me._root = New OctreeNode(New Framework.GenericClasses.Geometry.Vector3D(0, 0, 0), New Framework.GenericClasses.Geometry.Vector3D(100000, 100000, 100000), 0)
     End Sub
 End Class
 
