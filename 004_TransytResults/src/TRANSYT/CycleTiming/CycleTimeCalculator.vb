@@ -65,10 +65,11 @@ Class CycleTimeCalculator
 
                 Case CycleTimeSetting.CycleTimeSource.ControllerStream
                     Dim linkControllerStream As ControllerStream = dataFile.TransytData.Network.GetControllerStream(cs.CycleTimeControllerStream.Value)
-                    ' This is a single pass in list order, so the copied value is whatever the
+                    ' This is a single pass in list order. A referenced stream on the network
+                    ' default gives the network time; otherwise the copied value is whatever the
                     ' referenced stream holds at this point. A stream naming itself keeps its
                     ' current value.
-                    If linkControllerStream IsNot Nothing AndAlso linkControllerStream.UniqueID.Value <> cs.UniqueID.Value Then cs.CycleTime.Value = linkControllerStream.CycleTime.Value
+                    If linkControllerStream IsNot Nothing AndAlso linkControllerStream.UniqueID.Value <> cs.UniqueID.Value Then cs.CycleTime.Value = If(linkControllerStream.CycleTimeSource.Value = CycleTimeSetting.CycleTimeSource.NetworkDefault, networkCycleTime, linkControllerStream.CycleTime.Value)
 
             End Select
 
