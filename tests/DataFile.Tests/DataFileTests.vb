@@ -37,6 +37,22 @@ Public Class DataFileTests
     End Sub
 
     <Fact>
+    Public Sub ATemplatePictureIsKeptWhenTheFileIsOpenedAndUpdated()
+        Dim created As New DataFileTransyt(False)
+        created.TransytData.FileDescription.TemplateImage.Value = "picture"
+        Dim path As String = ProgramServices.TempFileName()
+        Try
+            WriteBehindTheDemoGate(created, path)
+            Dim opened As New DataFileTransyt(path, True)
+            DataFileRules.RuleRegistry.DataFileUpdater.Update(opened, False)
+
+            Assert.Equal("picture", opened.TransytData.FileDescription.TemplateImage.Value)
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SaveIsRefusedInDemoMode()
         Dim created As New DataFileTransyt(False)
         Dim path As String = ProgramServices.TempFileName()

@@ -106,8 +106,6 @@ Friend Class DisplaySettingsApplier
         End Select
 
         GlobalSettings.ModelRecord = utdfSort.DataSetGrouping
-        ' The template image is cleared on every apply, so the loaded file no longer carries one.
-        dataFile.TransytData.FileDescription.TemplateImage.Value = ""
     End Sub
 
 
