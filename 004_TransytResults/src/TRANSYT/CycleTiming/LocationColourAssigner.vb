@@ -17,7 +17,7 @@ Class LocationColourAssigner
 
           For Each locationID In location.Entries.ValueCsv.Concat(location.Exits.ValueCsv)
             ' IsExit stays True only when every entry and exit ID carries a pedestrian separator.
-            If PedestrianSideId.HasSeparator(locationID) Then Continue For
+            If PedestrianSideId.HasSeparator(locationID) Then IsEntry = True : Continue For
 
             IsExit = False
             Exit For
