@@ -32,14 +32,14 @@ Friend Class TransytXmlUpgrader
         Next
 
         If version <> "" Then
-            ' Reads the second and third dot-separated parts, and throws on fewer than three parts
-            ' or on non-numeric parts. Example: "14.0.2" and "14.1.0" pass, while "14.0.3" does
+            ' Reads the first three dot-separated parts, and throws on fewer than three parts or on
+            ' non-numeric parts. Example: "13.2.0" and "14.0.2" pass, while "14.0.3" and "14.1.0" do
             ' not.
             Dim splitVersion = version.Split(New Char() {"."c})
             Dim versionMajor As Integer = splitVersion(1)
             Dim versionMinor As Integer = splitVersion(2)
 
-            If (versionMajor = 0 And versionMinor < 3) Or versionMajor > 0 Then
+            If CInt(splitVersion(0)) < 14 Or (CInt(splitVersion(0)) = 14 And versionMajor = 0 And versionMinor < 3) Then
                 For Each xmlNode2 As XmlNode In node.SelectNodes("//TRANSYTNetwork/Arms/Arm")
                     Dim netconNode As XmlNode = xmlNode2.SelectSingleNode("NetCon")
 
