@@ -325,7 +325,10 @@ Namespace TRANSYT.ImportExport
 
                         stageData = getControllerStreamStageData(eachReportRead._table.Elements)
 
-                        If stageData Is Nothing Then Exit For
+                        If stageData Is Nothing Then
+                            transytFile.AnalysisSetManager.SelectAnalysisSet(oldAnalysisSet, False, False)
+                            Continue For
+                        End If
 
                         ' Groups consecutive rows by their first cell into {stream label, stage
                         ' IDs, stage end times}, each a comma list, and leaves out rows whose
@@ -473,7 +476,7 @@ Namespace TRANSYT.ImportExport
             End If
 
 
-            ' Each set is also pinned to the demand set named in its Scenario heading.
+            ' Each set is also pinned to the demand set named in its Scenario heading, when one is named.
             For reportReadIndex As Integer = 1 To linSigReportReads.Count
 
                 Dim currentAnalysisSet As IFrameworkAnalysisSet = transytFile.AnalysisSetManager.GetDataSetByIndex(reportReadIndex)
@@ -481,8 +484,10 @@ Namespace TRANSYT.ImportExport
 
                 currentAnalysisSet.ID.Value = currentLinSigReportRead._analysisSetId
                 currentAnalysisSet.Name.Value = currentLinSigReportRead._analysisSetName
-                currentAnalysisSet.UseSpecificDemandSet.Value = True
-                currentAnalysisSet.DemandSet.Value = currentLinSigReportRead.UsedDemandSet
+                If currentLinSigReportRead.UsedDemandSet IsNot Nothing Then
+                    currentAnalysisSet.UseSpecificDemandSet.Value = True
+                    currentAnalysisSet.DemandSet.Value = currentLinSigReportRead.UsedDemandSet
+                End If
 
             Next
 
@@ -514,14 +519,17 @@ Namespace TRANSYT.ImportExport
             Dim flowGroupKey As Tuple(Of String, String) = Nothing
             Dim analysisSetKey As Tuple(Of String, String, String) = Nothing
 
-            ' Collects every table from the heading onward into one list, so a section split
+            ' Collects the first table after the heading, before the next section heading, and those
+            ' following it into one list, so a section split
             ' across several RTF tables is merged. Collection stops after a table when the element
             ' jumpPastRedundantRows positions later is not a table or lies past the end. The
             ' controller, flow-group and scenario keys are recomputed for each table, so the last
             ' table collected decides them.
-            While documentEndFound = False
+            While documentEndFound = False AndAlso currentDocumentIndex < eachParsedElement.Elements.Count
 
-                If TypeOf eachParsedElement.Elements(currentDocumentIndex) Is RtfTable Then
+                If currentTable.Count = 0 AndAlso currentDocumentIndex > startDocumentIndex AndAlso TypeOf eachParsedElement.Elements(currentDocumentIndex) Is RtfParagraph AndAlso templateObjectsDict.Keys.Any(Function(k) eachParsedElement.Elements(currentDocumentIndex).InnerText.StartsWith(k)) Then
+                    documentEndFound = True
+                ElseIf TypeOf eachParsedElement.Elements(currentDocumentIndex) Is RtfTable Then
 
                     Dim lastDocumentIndex As Integer = eachParsedElement.Elements.Count - 1
 
@@ -995,9 +1003,9 @@ Namespace TRANSYT.ImportExport
 
                     Dim rowContent As List(Of String) = controllerHeadersAndUnderlying(rowIndex)
 
-                    ' Key is the first digit of cell 0 followed by all digits of cell 3; e.g. "C1"
+                    ' Key is the first run of digits of cell 0 followed by all digits of cell 3; e.g. "C1"
                     ' and "2" give "12".
-                    Dim groupNameString As String = Regex.Match(rowContent(0), "\d").Value
+                    Dim groupNameString As String = Regex.Match(rowContent(0), "\d+").Value
                     Dim groupingString As String = Regex.Match(rowContent(3), "\d+").Value
 
                     Dim controllerID As String = groupNameString & groupingString
