@@ -108,7 +108,7 @@ Public Class DiagramObjectTimingWheel
         End If
 
         Me.m_position = New PositionVector(xtimingWheelIn.Netcon.Position, parentIn.ParentWorld.Grid)
-        ' This fixed radius is what ComputeTimeFromAngle divides by.
+        ' This radius is fixed.
         Me.m_radius = 10.0
         For Each item In Me.ControllerStream.SignalData.ResultantStages
             Me.m_endStageLines.Add(New TimingWheelStageLine(diagramDataIn, Me, item.LibraryStageID, item.EndTime, DialType.StageEnd, item.Index, item.IsBaseStage))
@@ -176,16 +176,25 @@ Public Class DiagramObjectTimingWheel
         End If
 
         Me.m_offsetBend = Nothing
+        If Me.m_resizeBend IsNot Nothing Then
+            Me.m_resizeBend.Dispose()
+        End If
+
+        Me.m_resizeBend = Nothing
         Me.m_animationDial.Dispose()
         Me.m_animationDial = Nothing
     End Sub
 
     ''' <summary>
-    ''' Only the horizontal offset is used, so points mirrored about the centre's x axis give the
-    ''' same time. An offset beyond the radius makes Math.Acos return NaN.
+    ''' The angle is measured from +y toward +x, as in GetPointOnCircle, so the distance of the
+    ''' point from the centre does not matter.
     ''' </summary>
     Public Function ComputeTimeFromAngle(centre As Framework.GenericClasses.Geometry.Vector3D, point As Framework.GenericClasses.Geometry.Vector3D) As Double
-        Return Math.Acos((point.x - centre.x) / Me.m_radius) * (Me.xControllerstream.CycleTime.Value / 360.0)
+        Dim angle As Double = Math.Atan2(point.x - centre.x, point.y - centre.y)
+        If angle < 0.0 Then
+            angle += 6.283185307179586
+        End If
+        Return angle * (Me.xControllerstream.CycleTime.Value / 6.283185307179586)
     End Function
 
     ''' <summary>
