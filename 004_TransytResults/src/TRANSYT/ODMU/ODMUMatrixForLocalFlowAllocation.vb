@@ -126,7 +126,10 @@ Partial Public Class ODMUMatrixForLocalFlowAllocation
         ' Rebuilt on every call so streams dropped from the observed flows do not carry over.
         Me._pathItemsWithObservedFlows = New List(Of String)
         For Each flowObserved In odmatrix_TransytNetwork.ObservedFlows.ObservedFlowss
-            Me._pathItemsWithObservedFlows.Add(flowObserved.TrafficStream.Value)
+            Dim streamId As String = flowObserved.TrafficStream.Value
+            If odmatrix.Paths.Any(Function(p) p.PathItems.Any(Function(i) i.Id = streamId)) Then
+                Me._pathItemsWithObservedFlows.Add(streamId)
+            End If
         Next
     End Sub
 
