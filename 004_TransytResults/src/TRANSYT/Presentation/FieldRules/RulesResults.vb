@@ -77,7 +77,8 @@ Public Class RulesResults
         'This block is to highlight results cells (LTS and collection) which are >= DOS threshold in the network options
         If Binder.Equals(FlowsAndSignalsResults.DegreeOfSaturation) Or Binder.Equals(VehicleSummaryResults.DegreeOfSaturation) Or
              Binder.Equals(PedestrianSummaryResults.DegreeOfSaturation) Then
-            Dim CurrentDOS As Double = FlowsAndSignalsResults.DegreeOfSaturation.Value
+            Dim CurrentDOS As Double = If(Binder.Equals(VehicleSummaryResults.DegreeOfSaturation), VehicleSummaryResults.DegreeOfSaturation.Value,
+                If(Binder.Equals(PedestrianSummaryResults.DegreeOfSaturation), PedestrianSummaryResults.DegreeOfSaturation.Value, FlowsAndSignalsResults.DegreeOfSaturation.Value))
             Dim DOSThreshold As Double = DataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.DOSThreshold.Value
             ' Equality counts as exceeding, so a degree of saturation of 90 against a threshold of
             ' 90 is shown in red.
