@@ -119,7 +119,7 @@ Partial Public Class AutomaticNamer
         Next
 
         ' The y midpoint is the box midpoint, e.g. y from 10 to 30 gives 20.
-        Return New Vector3D((maxX - minX) / 2.1 + minX, (maxY - minY) / 2 + minY)
+        Return New Vector3D((maxX - minX) / 2 + minX, (maxY - minY) / 2 + minY)
 
     End Function
 
@@ -145,7 +145,7 @@ Partial Public Class AutomaticNamer
             Next
         Next
 
-        Return New Vector3D((maxX - minX) / 2.1 + minX, (maxY - minY) / 2 + minY)
+        Return New Vector3D((maxX - minX) / 2 + minX, (maxY - minY) / 2 + minY)
 
     End Function
 
