@@ -139,13 +139,7 @@ Namespace PerformanceCalculation
             End If
 
             ' Results are written from the full network set, not the simplified one.
-            Try
-                WriteResults(dataFileTransyt, signalPlan, fullNetworkSet, performanceIndexAccurate)
-            Finally
-                If Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.GeneratePDMProfileData.Value Then
-                    fullNetworkSet.Dispose()
-                End If
-            End Try
+            WriteResults(dataFileTransyt, signalPlan, fullNetworkSet, performanceIndexAccurate)
         End Sub
 
         Private Shared Sub RunOptimiser(optimise As Boolean,
@@ -266,13 +260,7 @@ Namespace PerformanceCalculation
                 Dim signalPlan As SignalPlan = TransytModelBuilder.BuildNetwork(dataFileTransyt.TransytData)
                 Dim networkSet = BuildModelRuns(dataFileTransyt, signalPlan, False)
                 Dim performanceIndex = networkSet.ComputeTotalFlow(0.0, False)
-                Try
-                    WriteResults(dataFileTransyt, signalPlan, networkSet, performanceIndex)
-                Finally
-                    If Not dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.GeneratePDMProfileData.Value Then
-                        networkSet.Dispose()
-                    End If
-                End Try
+                WriteResults(dataFileTransyt, signalPlan, networkSet, performanceIndex)
             End If
         End Sub
 
@@ -285,20 +273,26 @@ Namespace PerformanceCalculation
         ''' <param name="performanceIndex"></param>
         Private Shared Sub WriteResults(dataFileTransyt As DataFileTransyt, signalPlan As SignalPlan,
             networkSet As ModelNetworkSet, performanceIndex As Double)
-            ' The plan's timings are written back first, and then the per-segment results with the
-            ' performance index.
-            TransytModelBuilder.WriteResultsBack(signalPlan, dataFileTransyt.TransytData)
-            ResultWriter.WriteTimeSegments(networkSet, dataFileTransyt.TransytData, performanceIndex)
+            Dim storeSet As Boolean = dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.GeneratePDMProfileData.Value
+            Try
+                ' The plan's timings are written back first, and then the per-segment results with the
+                ' performance index.
+                TransytModelBuilder.WriteResultsBack(signalPlan, dataFileTransyt.TransytData)
+                ResultWriter.WriteTimeSegments(networkSet, dataFileTransyt.TransytData, performanceIndex)
 
-            If dataFileTransyt.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.GeneratePDMProfileData.Value Then
-                ' Resets the runs before storing the set, and only when PDM profile data
-                ' generation is enabled.
-                networkSet.ResetAll()
-                dataFileTransyt.StoreNetworkModel(networkSet)
-            End If
+                If storeSet Then
+                    ' Resets the runs before storing the set, and only when PDM profile data
+                    ' generation is enabled.
+                    networkSet.ResetAll()
+                    dataFileTransyt.StoreNetworkModel(networkSet)
+                End If
 
-            ' Runs last in every case, after any network model has been stored.
-            dataFileTransyt.ClearPathSegmentResults()
+                ' Runs last in every case, after any network model has been stored.
+                dataFileTransyt.ClearPathSegmentResults()
+            Finally
+                ' A set that is not stored is released, also when writing fails.
+                If Not storeSet Then networkSet.Dispose()
+            End Try
         End Sub
 
 #End Region

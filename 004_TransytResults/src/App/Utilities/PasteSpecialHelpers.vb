@@ -382,11 +382,7 @@ Friend Class CommaSeparatedList
     End Sub
 
     Public Sub New(xnode As XmlNode, Optional sort As Boolean = False)
-        Me.New(New List(Of String)(), sort)
-        AddFromString(xnode.InnerText)
-        If sort Then
-            _items.Sort()
-        End If
+        Me.New(xnode.InnerText, sort)
     End Sub
 
     ''' <summary>
