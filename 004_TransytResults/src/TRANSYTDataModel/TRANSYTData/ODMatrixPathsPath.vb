@@ -555,14 +555,15 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         ''' <summary>
         ''' Returns a new list on every call, so adding to or removing from it does not change the
-        ''' path. It holds NormalFlows, BusFlows and TramFlows in that order.
+        ''' path. It holds NormalFlows, BusFlows, TramFlows and PedestrianFlows in that order.
         ''' </summary>
         Public Function GetAllFlows() As IList(Of IOdpathFlows)
 
             Return New List(Of IOdpathFlows)() From {
                 NormalFlows,
                 BusFlows,
-                TramFlows
+                TramFlows,
+                PedestrianFlows
             }
 
         End Function
