@@ -111,10 +111,9 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             strText &= String.Format(Localisation.Translator.Translate("Source: {0} (Link: {1})"), ConnectedLink.Index, ParentLink.link.ID)
             strText &= vbNewLine & vbNewLine
             Dim part1 As String = ValidationIssueFormatter.FormatIssues(NetconData.DataFile.Validator.GetIssuesForNode(ConnectedLink.XDataNodeItem))
-            ' When the validator reports issues, they replace the whole description rather than
-            ' being appended to it.
+            ' When the validator reports issues, they are appended to the description.
             If (part1 <> "") Then
-                strText = part1
+                strText &= part1
             End If
             Return strText
         End Function
