@@ -168,11 +168,11 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
             _netconDataTransyt = netconDataIn
 
-            _line = New BendingLine(netconDataIn, Me, doConnectionIn.Line)
-
             If NetconDataTransyt.GraphicsOptionsTransyt IsNot Nothing AndAlso
                 NetconDataTransyt.GraphicsOptionsTransyt.AlwaysStraightConnectors.Value Then
                 _line = New BendingLine(netconDataIn, Me, doConnectionIn.SecondaryLine)
+            Else
+                _line = New BendingLine(netconDataIn, Me, doConnectionIn.Line)
             End If
         End Sub
 
@@ -518,7 +518,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     NetconDataTransyt.GraphicsOptionsFileTransyt.LinkConnectorWidth.Value
                 Dim radius As Double = 2.8
 
-                DrawOrnateConnectorStubEnd(radius, width, segment)
+                DrawOrnateConnectorStubEnd(radius, width, segment, False)
             End If
 
         End Sub
@@ -548,11 +548,16 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
         ''' throws.
         ''' </summary>
         Private Sub DrawOrnateConnectorStubEnd(radius As Double, width As Double, segment As NetconLineSegment)
+            DrawOrnateConnectorStubEnd(radius, width, segment, segment.EndBend.EndSegment Is Nothing)
+        End Sub
+
+        Private Sub DrawOrnateConnectorStubEnd(radius As Double, width As Double, segment As NetconLineSegment,
+                                               atEnd As Boolean)
             Dim back As Vector3D = Nothing
 
             Dim ctrlPos As Vector3D = Nothing
 
-            If segment.EndBend.EndSegment Is Nothing Then
+            If atEnd AndAlso segment.EndBend.EndSegment Is Nothing Then
                 ' At the free end, the stub reaches back by radius along the segment. If the
                 ' segment is shorter than that, the stub is clamped to the segment's other vertex.
                 ' For example, a segment 2 long with radius 2.8 gets a stub covering the whole
@@ -564,7 +569,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                     (segment.VertexEnd - segment.VertexStart).Length() Then
                     back = segment.VertexStart
                 End If
-            ElseIf segment.StartBend.StartSegment Is Nothing Then
+            ElseIf Not atEnd AndAlso segment.StartBend.StartSegment Is Nothing Then
 
                 back = segment.VertexStart + segment.VectorDirection * radius
                 ctrlPos = segment.VertexStart
