@@ -610,7 +610,7 @@ Partial Public Class frmNetcon
         Me.cmdToggleGridR.ImageTransparentColor = System.Drawing.Color.Magenta
         Me.cmdToggleGridR.Name = "cmdToggleGridR"
         Me.cmdToggleGridR.Size = New System.Drawing.Size(208, 22)
-        Me.cmdToggleGridR.Text = "Connectors"
+        Me.cmdToggleGridR.Text = "Grid"
         '
         'cmdScale
         '
