@@ -233,11 +233,12 @@ Partial Public Class frmNetcon
         ' InputBox returns an empty string on Cancel as well as on blank input, so both leave the
         ' spacing untouched and nothing is logged.
         If lSpacingAdjustPercent = "" Then Exit Sub 'Abort
+        If Not IsNumeric(lSpacingAdjustPercent) Then Exit Sub
 
         EventLogHelper.LogEvent(dataFile, Translator.Translate("Adjust Link/Arm Spacing"), "", EnumEventType.None)
 
         ' The entry is a percentage. For example 150 gives a factor of 1.5, 50 gives 0.5 and 100
-        ' gives 1.0, which changes nothing. Non-numeric text makes CDbl throw here, after the
+        ' gives 1.0, which changes nothing. Non-numeric text has already left above, before the
         ' event was logged and before any scaling.
         Dim lAdjustFactor = CDbl(lSpacingAdjustPercent) / 100
 
@@ -252,6 +253,7 @@ Partial Public Class frmNetcon
 
 
         If lSpacingAdjustPercent = "" Then Exit Sub 'Abort
+        If Not IsNumeric(lSpacingAdjustPercent) Then Exit Sub
 
         EventLogHelper.LogEvent(dataFile, Translator.Translate("Adjust Network Spacing"), "", EnumEventType.None)
 
