@@ -161,8 +161,8 @@ Partial Public Class frmNetcon
             mnuDisableCellBlades.Checked = NetconDataTransyt.GraphicsOptionsTransyt.CtmCellBoxes3D.Value = LinkDisplayOption.LinkDisplayMode.None
             mnuShow3DModelsAppliesIn2DModeAsWell.Checked = NetconDataTransyt.GraphicsOptionsTransyt.Show3DModels.Value
             mnuShow3DMMQ.Checked = NetconDataTransyt.GraphicsOptionsTransyt.LinkMmq3D.Value
-            ' Options is ticked only while its form exists and is not being disposed.
-            cmdOptions.Checked = _netconOptionsForm IsNot Nothing AndAlso Not _netconOptionsForm.Disposing
+            ' Options is ticked only while its form exists and is neither disposed nor being disposed.
+            cmdOptions.Checked = _netconOptionsForm IsNot Nothing AndAlso Not _netconOptionsForm.IsDisposed AndAlso Not _netconOptionsForm.Disposing
             mnuSwitchTo3D.Checked = NetconDataTransyt.Camera.Is3D
             ' Flythroughs are available only in 3D.
             mnuFlythroughs.Enabled = NetconDataTransyt.Camera.Is3D
