@@ -313,7 +313,7 @@ Partial Public Class frmNetconOptions
 
         If firstLinkwitsource IsNot Nothing Then
             Dim sf = firstLinkwitsource.Sources.Sources.FirstOrDefault()
-            strLinkTextConnectorName.Text = Rendering.FlowLabelFactory.GetDisplayValueForPath(dataFile, firstLink, gr.LinkTextConnectorXPath.Value)
+            strLinkTextConnectorName.Text = Rendering.FlowLabelFactory.GetDisplayValueForPath(dataFile, sf, gr.LinkTextConnectorXPath.Value)
         Else
             strLinkTextConnectorName.Text = "N/A"
         End If
