@@ -152,6 +152,7 @@ Partial Public Class frmNetconOptions
         Dim managerTexts As New ns267.frmManageTexts(NetconTextsRegistry.NetconTextsManager, DataFileTransyt) _
             With {.StartPosition = FormStartPosition.CenterParent}
         managerTexts.ShowDialog()
+        managerTexts.Dispose()
         ' Sets may have been added, renamed or deleted in the dialog, so the list is rebuilt from
         ' the manager.
         PopulateTextSets()
@@ -160,7 +161,7 @@ Partial Public Class frmNetconOptions
     Private Sub OnSelect3DModelFolder(sender As Object, e As EventArgs) Handles cmdSet3DModelsFolder.Click
         Dim folderDialog As FolderBrowserDialog = New System.Windows.Forms.FolderBrowserDialog
         folderDialog.ShowNewFolderButton = True
-        folderDialog.SelectedPath = AppState.LastMessage
+        folderDialog.SelectedPath = AppHost2.SettingsFramework.FolderFor3DModels
         folderDialog.Description = Localisation.Translator.Translate("Select the folder where 3D models are stored.")
         Dim result As DialogResult = folderDialog.ShowDialog
         ' Any result other than Cancel stores the chosen path, including an unchanged one.
