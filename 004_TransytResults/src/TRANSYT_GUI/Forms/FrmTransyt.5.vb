@@ -111,6 +111,7 @@ Namespace TRANSYT_GUI.Forms
         Private Sub OnMakeChildTransparentClicked(sender As Object, e As EventArgs) _
             Handles mnuAlterForm.Click
             Dim frm = ActiveMdiChild
+            If frm Is Nothing Then Return
             ' Opacity only takes effect on a top-level window, which clearing MdiParent on the
             ' next line makes this child.
             frm.Opacity = 0.5
