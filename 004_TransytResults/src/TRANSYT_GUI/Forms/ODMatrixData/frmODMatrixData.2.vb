@@ -159,7 +159,7 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
             Dim selectedMatrices As List(Of ODMatrix) = BuildMatrixList(bUserAllSelectedItems)
 
             ' Splits only on CRLF, so a lone LF stays inside a row. An empty clipboard gives one
-            ' empty row, no block forms, and .First below throws.
+            ' empty row, and nothing is pasted.
             Dim pastedRawText As List(Of String) = Clipboard.GetText.Split(New String() {vbCrLf}, StringSplitOptions.None).ToList
 
             Dim cliboardMatrices As New List(Of List(Of String))
@@ -175,6 +175,15 @@ Namespace TRANSYT_GUI.Forms.ODMatrixData
                     cliboardMatrices.Last.Add(rowText)
                 End If
             Next
+
+            ' With no backslash row, all non-blank rows form a single block.
+            If cliboardMatrices.Count = 0 Then
+                Dim plainRows As List(Of String) = pastedRawText.Where(Function(r) r <> "").ToList
+                If plainRows.Count = 0 Then
+                    Return
+                End If
+                cliboardMatrices.Add(plainRows)
+            End If
 
             Dim cliboardMatricess As New Dictionary(Of ODMatrix, String)
 
