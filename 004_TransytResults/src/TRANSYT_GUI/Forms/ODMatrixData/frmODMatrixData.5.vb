@@ -156,6 +156,7 @@ Partial Public Class frmODMatrixData
             Next
         Catch ex As Exception
             MessageBox.Show(Localisation.Translator.Translate("Estimation failed: " + ex.Message), Localisation.Translator.Translate("OD Matrix Estimation"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
         End Try
 
         ' Raises the refresh for the whole data file so that other open views pick up the
