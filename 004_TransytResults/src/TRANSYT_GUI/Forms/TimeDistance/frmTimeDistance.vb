@@ -132,7 +132,7 @@ Public Class frmTimeDistance
         cboNumberOfCycles.SelectedIndex = 0
 
         ' isLoaded is still False, so TextChanged does not re-parse this text or redraw.
-        txtFlowThreshold.Text = CStr(ctlGraph.FlowThreshold)
+        txtFlowThreshold.Text = Convert.ToString(ctlGraph.FlowThreshold, Globalization.CultureInfo.InvariantCulture)
 
 
         ' The offset slider spans one network cycle, in the same units as NetworkCycleTime.
@@ -611,8 +611,8 @@ Public Class frmTimeDistance
         Dim threshold As Double
 
         ' Any text that fails to parse, including an empty box, a lone "." or "n", sets the
-        ' threshold to 0. TryParse follows the current culture.
-        If Double.TryParse(txtFlowThreshold.Text, threshold) Then
+        ' threshold to 0. TryParse uses the invariant culture, so "." is the decimal separator.
+        If Double.TryParse(txtFlowThreshold.Text, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, threshold) Then
             ctlGraph.FlowThreshold = threshold
         Else
             ctlGraph.FlowThreshold = 0
