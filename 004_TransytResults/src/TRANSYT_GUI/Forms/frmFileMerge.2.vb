@@ -77,6 +77,7 @@ Partial Public Class frmFileMerge
         Dim fileTemplateForm As New ns35.frmFileTemplate()
 
         If fileTemplateForm.ShowDialog <> DialogResult.OK Then
+            fileTemplateForm.Dispose()
             Me.Close()
             Return
         End If
@@ -129,6 +130,8 @@ Partial Public Class frmFileMerge
             Me.MergePositionButtonGrid1.RightDisplacement = 1
             MergePositionButtonGrid1.UpDisplacement = 1
             MergePositionButtonGrid1.DownDisplacement = -1
+        Else
+            fileTemplateForm.Dispose()
         End If
     End Sub
 
