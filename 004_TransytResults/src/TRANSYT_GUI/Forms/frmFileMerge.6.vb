@@ -183,6 +183,7 @@ Namespace TRANSYT_GUI.Forms
                 (Not chkCopyCrossroads.Checked OrElse CheckIdLength(lstCrossroadIDs3, Translator.Translate("Priority Crossroads"))) And
                 (Not chkCopyOdmatrices.Checked OrElse CheckIdLength(lstOdmatrixIDs3, Translator.Translate("Local Matrices"))) And
                 (Not chkCopyWamatrices.Checked OrElse CheckIdLength(lstWamatrixIDs3, Translator.Translate("Wide-Area Matrices"))) And
+                (Not chkCopyCrossings.Checked OrElse CheckIdLength(lstCrossingIDs3, Translator.Translate("PedestrianCrossings"))) And
                 (Not chkCopyNodes.Checked OrElse CheckDuplicateIds(lstControllerIDs2, Translator.Translate("Controller Stream"),
                     Translator.Translate("Controller Streams"))) And
                 (Not chkCopyTrafficnodes.Checked OrElse CheckDuplicateIds(lstTrafficnodeIDs2, Translator.Translate("Traffic Node"),
@@ -205,57 +206,57 @@ Namespace TRANSYT_GUI.Forms
                     Translator.Translate("Wide-Area Matrices"))) And
                 (Not chkCopyCrossings.Checked OrElse CheckDuplicateIds(lstCrossingIDs2, Translator.Translate("PedestrianCrossing"),
                     Translator.Translate("PedestrianCrossings"))) And
-                (Not chkCopyNodes.Checked Or CheckMaxOccurs(
+                (Not chkCopyNodes.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.ControllerStreams.ControllerStreams,
                     dataFileTransyt.TransytData.Network.ControllerStreams.ControllerStreams,
                     dataFileTransyt.TransytData.Network.ControllerStreams.Schema.Children("ControllerStream"),
                     Translator.Translate("Controller Streams"))) And
-                (Not chkCopyTrafficnodes.Checked Or CheckMaxOccurs(
+                (Not chkCopyTrafficnodes.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.TrafficNodes.TrafficNodes,
                     dataFileTransyt.TransytData.Network.TrafficNodes.TrafficNodes,
                     dataFileTransyt.TransytData.Network.TrafficNodes.Schema.Children("TrafficNode"),
                     Translator.Translate("Traffic Nodes"))) And
-                (Not chkCopyLinks.Checked Or CheckMaxOccurs(
+                (Not chkCopyLinks.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.Links.Links,
                     dataFileTransyt.TransytData.Network.Links.Links,
                     dataFileTransyt.TransytData.Network.Links.Schema.Children("Link"),
                     Translator.Translate("Links"))) And
-                (Not chkCopyRoutes.Checked Or CheckMaxOccurs(
+                (Not chkCopyRoutes.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.Collections.Collections,
                     dataFileTransyt.TransytData.Network.Collections.Collections,
                     dataFileTransyt.TransytData.Network.Collections.Schema.Children("Collection"),
                     Translator.Translate("Collections"))) And
-                (Not chkCopyArms.Checked Or CheckMaxOccurs(
+                (Not chkCopyArms.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.Arms.Arms,
                     dataFileTransyt.TransytData.Network.Arms.Arms,
                     dataFileTransyt.TransytData.Network.Arms.Schema.Children("Arm"),
                     Translator.Translate("Arms"))) And
-                (Not chkCopyTjunctions.Checked Or CheckMaxOccurs(
+                (Not chkCopyTjunctions.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.Priority.TJunctions.TJunctions,
                     dataFileTransyt.TransytData.Network.Priority.TJunctions.TJunctions,
                     dataFileTransyt.TransytData.Network.Priority.TJunctions.Schema.Children("TJunction"),
                     Translator.Translate("Priority T-Junctions"))) And
-                (Not chkCopyRoundabouts.Checked Or CheckMaxOccurs(
+                (Not chkCopyRoundabouts.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.Priority.Roundabouts.Roundabouts,
                     dataFileTransyt.TransytData.Network.Priority.Roundabouts.Roundabouts,
                     dataFileTransyt.TransytData.Network.Priority.Roundabouts.Schema.Children("Roundabout"),
                     Translator.Translate("Priority Roundabouts"))) And
-                (Not chkCopyCrossroads.Checked Or CheckMaxOccurs(
+                (Not chkCopyCrossroads.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.Priority.CrossRoads.CrossRoads,
                     dataFileTransyt.TransytData.Network.Priority.CrossRoads.CrossRoads,
                     dataFileTransyt.TransytData.Network.Priority.CrossRoads.Schema.Children("CrossRoad"),
                     Translator.Translate("Priority Crossroads"))) And
-                (Not chkCopyOdmatrices.Checked Or CheckMaxOccurs(
+                (Not chkCopyOdmatrices.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.ODMatrices.ODMatrixs,
                     dataFileTransyt.TransytData.Network.ODMatrices.ODMatrixs,
                     dataFileTransyt.TransytData.Network.ODMatrices.Schema.Children("ODMatrix"),
                     Translator.Translate("Local Matrices"))) And
-                (Not chkCopyWamatrices.Checked Or CheckMaxOccurs(
+                (Not chkCopyWamatrices.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.AssignmentMatrices.AssignmentMatrixs,
                     dataFileTransyt.TransytData.Network.AssignmentMatrices.AssignmentMatrixs,
                     dataFileTransyt.TransytData.Network.AssignmentMatrices.Schema.Children("AssignmentMatrix"),
                     Translator.Translate("Wide-Area Matrices"))) And
-                (Not chkCopyCrossings.Checked Or CheckMaxOccurs(
+                (Not chkCopyCrossings.Checked OrElse CheckMaxOccurs(
                     _transytDataFile.TransytData.Network.PedestrianCrossings.PedestrianCrossings,
                     dataFileTransyt.TransytData.Network.PedestrianCrossings.PedestrianCrossings,
                     dataFileTransyt.TransytData.Network.PedestrianCrossings.Schema.Children("PedestrianCrossing"),
