@@ -192,14 +192,20 @@ Friend MustInherit Class frmGraphSpecialised
 
     Public Overrides Sub Print()
         AddHandler App.Common.AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
-        App.FileLoading.PrintHelper.PrintDirect()
-        RemoveHandler App.Common.AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        Try
+            App.FileLoading.PrintHelper.PrintDirect()
+        Finally
+            RemoveHandler App.Common.AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        End Try
     End Sub
 
     Public Overrides Sub PrintPreview()
         AddHandler App.Common.AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
-        App.FileLoading.PrintHelper.PrintPreview()
-        RemoveHandler App.Common.AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        Try
+            App.FileLoading.PrintHelper.PrintPreview()
+        Finally
+            RemoveHandler App.Common.AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        End Try
     End Sub
 
     Private Sub OnPrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)

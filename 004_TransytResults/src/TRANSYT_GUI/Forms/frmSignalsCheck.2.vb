@@ -62,6 +62,7 @@ Partial Public Class frmSignalsCheck
         Next
 
         yOrigin = PhaseUnit + ComputeDiagramHeight(controllerStream)
+        font.Dispose()
     End Sub
 
 End Class

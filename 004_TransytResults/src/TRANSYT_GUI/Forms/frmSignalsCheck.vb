@@ -109,8 +109,9 @@ Partial Public Class frmSignalsCheck
         If controllerStream IsNot Nothing Then
             totalHeight += ComputeDiagramHeight(controllerStream)
         End If
-        ' Bitmap needs a positive width, so the time segments must total at least one second.
-        signalsBitmap = New Bitmap(Math.Min(5000, totalSeconds * spacing), totalHeight + checkedMovementCount * 200)
+        ' Bitmap width allows for the 30 px left offset of the columns and the final second.
+        Dim oldBitmap As Bitmap = signalsBitmap
+        signalsBitmap = New Bitmap(Math.Min(5000, 30 + (totalSeconds + 1) * spacing), totalHeight + checkedMovementCount * 200)
 
         Dim g As Graphics = Graphics.FromImage(signalsBitmap)
         g.Clear(Color.Black)
@@ -126,8 +127,9 @@ Partial Public Class frmSignalsCheck
         End If
 
         PictureBox1.Image = signalsBitmap
-        ' Only the Graphics is disposed. The bitmap stays referenced for display and for copying.
+        ' The Graphics and the previous bitmap are disposed. The new bitmap stays referenced for display and for copying.
         g.Dispose()
+        If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
     End Sub
 
     ''' <summary>
@@ -316,6 +318,8 @@ Partial Public Class frmSignalsCheck
             g.DrawString("Queue", legendFont, Brushes.Lime, xLegend, yLegend)
             yLegend += legendFontHeight
         End If
+        font.Dispose()
+        legendFont.Dispose()
     End Sub
 
     ''' <summary>
@@ -371,11 +375,14 @@ Partial Public Class frmSignalsCheck
         Dim height As Integer = signalsBitmap.Height
         ' The temporary bitmap's device context only sets the reference resolution and pixel frame
         ' for the metafile. The context is released before drawing into the metafile.
-        Dim nonGlassGraphics As Graphics = Graphics.FromImage(New Bitmap(width, height))
+        Dim referenceBitmap As New Bitmap(width, height)
+        Dim nonGlassGraphics As Graphics = Graphics.FromImage(referenceBitmap)
         Dim hdc As IntPtr = nonGlassGraphics.GetHdc()
         Dim rect As Rectangle = New Rectangle(0, 0, width, height)
         Dim m As Imaging.Metafile = New Imaging.Metafile(hdc, rect, Imaging.MetafileFrameUnit.Pixel)
         nonGlassGraphics.ReleaseHdc(hdc)
+        nonGlassGraphics.Dispose()
+        referenceBitmap.Dispose()
         nonGlassGraphics = Graphics.FromImage(m)
         nonGlassGraphics.Clear(Color.Black)
         DrawLog(nonGlassGraphics)
@@ -442,14 +449,20 @@ Partial Public Class frmSignalsCheck
     ''' </summary>
     Public Overrides Sub PrintPreview()
         AddHandler AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
-        PrintHelper.PrintPreview()
-        RemoveHandler AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        Try
+            PrintHelper.PrintPreview()
+        Finally
+            RemoveHandler AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        End Try
     End Sub
 
     Public Overrides Sub Print()
         AddHandler AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
-        PrintHelper.PrintDirect()
-        RemoveHandler AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        Try
+            PrintHelper.PrintDirect()
+        Finally
+            RemoveHandler AppState.PrintDocument.PrintPage, AddressOf OnPrintPage
+        End Try
     End Sub
 
     ''' <summary>
@@ -535,7 +548,7 @@ Partial Public Class frmSignalsCheck
 
     ''' <summary>
     ''' Checked rows with no source are unchecked, with a message for each. If no valid row remains,
-    ''' the saved list is left unchanged.
+    ''' the saved list is cleared.
     ''' </summary>
     Private Sub setFlowMovements()
         Dim listFms As New List(Of String)
@@ -554,7 +567,7 @@ Partial Public Class frmSignalsCheck
                 End If
             End If
         Next
-        If listFms.Count > 0 Then datafiletransyt.TransytData.Options.LaneSimulationOptions.FlowSamplingMovements.ValueCsv =
+        datafiletransyt.TransytData.Options.LaneSimulationOptions.FlowSamplingMovements.ValueCsv =
             listFms
     End Sub
 

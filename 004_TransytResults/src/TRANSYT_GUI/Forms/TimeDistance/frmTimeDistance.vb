@@ -487,9 +487,11 @@ Public Class frmTimeDistance
         ' instance, so the new delegate removes the one added.
         AddHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
 
-        App.FileLoading.PrintHelper.PrintDirect()
-
-        RemoveHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
+        Try
+            App.FileLoading.PrintHelper.PrintDirect()
+        Finally
+            RemoveHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
+        End Try
 
     End Sub
 
@@ -502,9 +504,11 @@ Public Class frmTimeDistance
         ' Same attach-and-detach pattern as Print, around the preview call.
         AddHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
 
-        App.FileLoading.PrintHelper.PrintPreview()
-
-        RemoveHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
+        Try
+            App.FileLoading.PrintHelper.PrintPreview()
+        Finally
+            RemoveHandler App.Common.AppState.PrintDocument.PrintPage, New System.Drawing.Printing.PrintPageEventHandler(AddressOf OnPrintPage)
+        End Try
 
     End Sub
 
