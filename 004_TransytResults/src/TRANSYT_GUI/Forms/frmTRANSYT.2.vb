@@ -59,9 +59,10 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub ShowRegressionControl()
-        Dim regressionForm As frmRegressionControl = New frmRegressionControl()
-        ' The dialog is modal and owned by this window.
-        regressionForm.ShowDialog(Me)
+        Using regressionForm As frmRegressionControl = New frmRegressionControl()
+            ' The dialog is modal and owned by this window.
+            regressionForm.ShowDialog(Me)
+        End Using
     End Sub
 
     ''' <summary>
@@ -93,8 +94,9 @@ Partial Public Class frmTRANSYT
         ' The welcome wizard is shown once. The flag is cleared and saved right after the dialog
         ' closes, so it does not return on the next start.
         If App.Startup.AppState.settings.ShowWelcomeScreen Then
-            Dim wtest As frmWelcomeWizard = New frmWelcomeWizard()
-            wtest.ShowDialog()
+            Using wtest As frmWelcomeWizard = New frmWelcomeWizard()
+                wtest.ShowDialog()
+            End Using
             App.Startup.AppState.settings.ShowWelcomeScreen = False
             App.Startup.AppState.settings.Save()
         End If
@@ -104,9 +106,10 @@ Partial Public Class frmTRANSYT
         ' and later starts leave the value unchanged.
         Dim val As Integer = App.Startup.AppState.settings.UsageTrackingRunCount
         If val = 2 Then
-            Dim p As frmUsageTrackingPrompt = New frmUsageTrackingPrompt()
-            p.ClearSelections()
-            p.ShowDialog()
+            Using p As frmUsageTrackingPrompt = New frmUsageTrackingPrompt()
+                p.ClearSelections()
+                p.ShowDialog()
+            End Using
             App.Startup.AppState.settings.UsageTrackingRunCount = -1
             App.Startup.AppState.settings.Save()
         ElseIf val >= 0 Then

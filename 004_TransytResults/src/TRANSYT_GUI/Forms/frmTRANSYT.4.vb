@@ -314,8 +314,9 @@ Partial Public Class frmTRANSYT
 #Region "Tools Menu"
 
     Private Sub ShowWelcomeWizard(sender As System.Object, e As System.EventArgs) Handles mnuWizardScreen.Click
-        Dim welcomeWizard As New ns28.frmWelcomeWizard
-        welcomeWizard.ShowDialog()
+        Using welcomeWizard As New ns28.frmWelcomeWizard
+            welcomeWizard.ShowDialog()
+        End Using
     End Sub
 
     Protected Overrides Sub OnHidden()
@@ -479,8 +480,9 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub ShowUsageTrackingPrompt(sender As System.Object, e As System.EventArgs) Handles mnuFeatureUsageTracking.Click
-        Dim ut As New ns28.frmUsageTrackingPrompt
-        ut.ShowDialog()
+        Using ut As New ns28.frmUsageTrackingPrompt
+            ut.ShowDialog()
+        End Using
     End Sub
 
     Private Sub OpenSimulation(sender As System.Object, e As System.EventArgs) Handles btnQSIM.Click
