@@ -550,6 +550,7 @@ Partial Public Class frmTRANSYT
         ' shown. The window is disposed as soon as the bitmap is taken, and the image is stored in
         ' the file description as a Base64 string.
         templateFile.Data.FileDescription.TemplateImage.Value = FileIo.BitmapTo64String(bMap)
+        bMap.Dispose()
     End Sub
 
     ''' <summary>
