@@ -24,7 +24,7 @@ Public Class TransytToScats
         ' Imported flows are always written to the flow period at this index.
         Dim firstPeriodIndex As Integer = 1
 
-        Dim frm As New frmTSCATS
+        Using frm As New frmTSCATS
         If frm.ShowDialog() <> DialogResult.Cancel Then
             Dim timePeak As Duration = frm.PeakStart
             Dim peakLength As Duration = frm.PeakLength
@@ -47,6 +47,7 @@ Public Class TransytToScats
 
             MsgBox(msgResult.Item1, msgResult.Item2, Translator.Translate("SCATS Flow Import"))
         End If
+        End Using
     End Sub
 
     ''' <summary>
@@ -62,6 +63,7 @@ Public Class TransytToScats
         Dim wordNums As New Dictionary(Of String, Dictionary(Of Integer, String))
         Dim detectorName As Boolean = False
         Dim column As Integer = 0
+        Try
         While Not reader.EndOfStream
             Dim line As String = reader.ReadLine()
             Dim words As String() = DelimitedSplitter.SplitCollapsingRepeats(line, " "c)
@@ -113,7 +115,9 @@ Public Class TransytToScats
                 End If
             End If
         End While
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
         ' This is the number of minutes covered by each slot, e.g. a 60 minute peak with 4 slots
         ' gives 15. If no line falls in the peak, the division is by zero and CInt throws
