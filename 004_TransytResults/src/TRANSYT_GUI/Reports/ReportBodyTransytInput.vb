@@ -424,9 +424,11 @@ Namespace TRANSYT_GUI.Reports
 
 				End If
 
-				' When the modelling block above has run, gridCols holds Arm and Traffic Stream
-				' here. Otherwise it still holds Arm, Traffic Stream and Lane from the Lanes grid.
-				' The flow summaries and the signals grid below use whichever set is present.
+				' The flow summaries and the signals grid below are keyed by Arm and Traffic
+				' Stream, whether or not the modelling block above has run.
+				gridCols.Clear()
+				gridCols.Add(col1)
+				gridCols.Add(col2)
 				If (transytDataFile.TransytData.Options.Reporting.ReportSections.ReportInput.LTSFlowData.Value) Then
 
 					For Each timeSegmentIndex As Integer In context._timeSegments.TimeSegments
