@@ -66,7 +66,7 @@ Namespace TRANSYT_GUI.Utilities
             Inherits System.Windows.Forms.Design.FileNameEditor
 
             Public Overrides Function EditValue(context As ComponentModel.ITypeDescriptorContext, provider As IServiceProvider, value As Object) As Object
-                Dim dialog As New OpenFileDialog()
+                Using dialog As New OpenFileDialog()
                 Dim CurrentPath As String = CType(value, String)
                 Dim CurrentDirectory = ""
                 Try
@@ -85,6 +85,7 @@ Namespace TRANSYT_GUI.Utilities
                 Else
                     Return CurrentPath
                 End If
+                End Using
             End Function
         End Class
 
@@ -132,6 +133,7 @@ Namespace TRANSYT_GUI.Utilities
                 clear_external_settings()
                 Exit Sub
             End Try
+            Try
             Dim xlayout = doc.SelectSingleNode("//setting[@name='Grid_Layouts']/value")
             If xlayout IsNot Nothing Then
                 xlayout.InnerXml = xlayout.InnerText 'Need to force the innertext to xml (otherwise it converts the xml into text)
@@ -146,6 +148,12 @@ Namespace TRANSYT_GUI.Utilities
             Else
                 Me.ReportConfigurator_Layouts_External = CStr(Me.Properties("ReportConfigurator_Layouts_External").DefaultValue) 'This resets the value of the setting to from the defult one stored in app.config
             End If
+            Catch ex As XmlException
+                MsgBox(Localisation.Translator.Translate(
+                       "Warning: Unable to import settings from external file. Please check that the external settings file location is correct under User Preferences.  Please see the User Guide for details."), MsgBoxStyle.Exclamation)
+                clear_external_settings()
+                Exit Sub
+            End Try
             'Need to add the imported setting to the user preferences file;
             'otherwise these parameters will not be loaded into the program
             For Each prop As Configuration.SettingsProperty In Me.Properties
