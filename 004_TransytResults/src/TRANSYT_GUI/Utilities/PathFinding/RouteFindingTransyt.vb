@@ -250,7 +250,7 @@ Public Class RouteFindingTransyt
 
     ''' <summary>
     ''' Downstreams of a crossing entry are entry links that take it as a Link source, and OD
-    ''' locations listing its UniqueID in Entries.
+    ''' locations listing its UniqueID in Exits.
     ''' </summary>
     Private Shared Function GetPedestrianEntryDownstreams(entry As EntryLink, dijkstraNetwork As RoutingGraph) As List(Of IModelObject)
         Dim result As New List(Of IModelObject)
@@ -271,7 +271,7 @@ Public Class RouteFindingTransyt
 
         Dim odLocationInfos = ReportPartialHelpers.GetODMatrixLocations(dijkstraNetwork.Network)
         For Each lcation As ODMatrixLocationsLocation In odLocationInfos
-            For Each entryInside In lcation.Entries.ValueCsv
+            For Each entryInside In lcation.Exits.ValueCsv
                 If (entryInside = displayId) Then
                     result.Add(lcation)
                 End If
