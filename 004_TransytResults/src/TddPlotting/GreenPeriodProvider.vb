@@ -247,7 +247,7 @@ Friend Class GreenPeriodProvider
             Case SignalSource.ControllerStream
                 'Read from TRANSYT
 
-                If Not Me.mSignals.ControllerStreams.ContainsKey(controllerStream) Then
+                If Me.mSignals Is Nothing OrElse Not Me.mSignals.ControllerStreams.ContainsKey(controllerStream) Then
                     'No stream? No green
                     Return New System.Collections.Generic.List(Of TddPlotting.TimeWindow)
                 End If
