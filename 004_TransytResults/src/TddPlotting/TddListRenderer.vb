@@ -95,25 +95,27 @@ Class TddListRenderer
 
             ' A line with both ends at or left of the edge is drawn once. Otherwise it is drawn
             ' where it is and then repeated leftwards like a quad.
+            Using linePen As New Pen(brush.Color)
             If Not (point1.x > originStart.x) AndAlso point2.x <= originStart.x Then
                 'if both on left side, is easy
-                If point1.x <= originStart.x AndAlso point2.x <= originStart.x Then canvas.DrawLine(New Pen(brush.Color), point1.getPoint, point2.getPoint)
+                If point1.x <= originStart.x AndAlso point2.x <= originStart.x Then canvas.DrawLine(linePen, point1.getPoint, point2.getPoint)
             Else
 
                 'if working across the right to left, need to draw it up to where to hit the left side.
-                canvas.DrawLine(New Pen(brush.Color), point1.getPoint, point2.getPoint)
+                canvas.DrawLine(linePen, point1.getPoint, point2.getPoint)
                 ' The same one-cycle shift as the quad case, applied to only the two line ends.
                 vector3D1Temp = New Vector3D(point1.x - (originStart.x - offsetStart.x), point1.y)
                 vector3D2Temp = New Vector3D(point2.x - (originStart.x - offsetStart.x), point2.y)
-                canvas.DrawLine(New Pen(brush.Color), vector3D1Temp.getPoint, vector3D2Temp.getPoint)
+                canvas.DrawLine(linePen, vector3D1Temp.getPoint, vector3D2Temp.getPoint)
 
                 'Next until left edge
                 Do While vector3D1Temp.x > originStart.x OrElse vector3D2Temp.x > originStart.x
                     vector3D1Temp = (vector3D1Temp - New Vector3D(originStart.x - offsetStart.x, 0))
                     vector3D2Temp = (vector3D2Temp - New Vector3D(originStart.x - offsetStart.x, 0))
-                    canvas.DrawLine(New Pen(brush.Color), vector3D1Temp.getPoint, vector3D2Temp.getPoint)
+                    canvas.DrawLine(linePen, vector3D1Temp.getPoint, vector3D2Temp.getPoint)
                 Loop
             End If
+            End Using
         End If
 
     End Sub
