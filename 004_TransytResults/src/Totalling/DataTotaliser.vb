@@ -244,8 +244,10 @@ Namespace Totalling
                             denominatorResult += denominatorValue
                         Next
 
-                        numeratorResult /= nodes.Count
-                        denominatorResult /= nodes.Count
+                        If nodes.Count > 0 Then
+                            numeratorResult /= nodes.Count
+                            denominatorResult /= nodes.Count
+                        End If
                         Return New Totaliser.DecimalResult(numeratorResult, denominatorResult)
 
                     Case Totaliser.AggregateType.Maximum
