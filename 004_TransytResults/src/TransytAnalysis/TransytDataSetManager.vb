@@ -42,6 +42,8 @@ Class TransytDataSetManager
 
         If IsDirty Then Return
 
+        Try
+
 
         If item.Schema.Name = "SaturationFlow" Then
             If TypeOf item.Parent Is TrafficStreamLanesLane Then
@@ -160,8 +162,10 @@ Class TransytDataSetManager
             Next
         End If
 
-        ' Cleared so the next top-level change is processed.
-        IsDirty = False
+        Finally
+            ' Cleared so the next top-level change is processed.
+            IsDirty = False
+        End Try
 
     End Sub
 End Class
