@@ -167,6 +167,7 @@ Namespace TransytAnalysis
                 End Select
 
             Catch ex As Exception
+                Throw
             End Try
         End Sub
 
