@@ -58,7 +58,7 @@ Public Class TransytSimulationClock
 
     Private Function GetTimestepIndex(ByVal cycleTime As Int32, ByVal offset As Int32) As Int32
         Dim steps As Int32 = NumberOfTimesteps(cycleTime)
-        Dim position As Double = Me.CurrentTimeStepPercentage(cycleTime)
+        Dim position As Double = (CurrentTime.second Mod cycleTime) / cycleTime
         position *= steps
         position = Math.Floor(position)
         position += offset
@@ -139,11 +139,9 @@ Public Class TransytSimulationClock
         End Get
         Set(ByVal value As Duration)
             _CurrentTimeInModelledPeriodOffset = value
-            ' Uses a strict greater-than, unlike the CurrentTime setter.
-            If Math.Abs(Me.CurrentTime.second - Me._lastUpdateTime.second) > NotifyStepSize.second Then
-                _lastUpdateTime = CurrentTime
-                OnDisplayedParameterChanged()
-            End If
+            ' Notifies on every set, since the shown time in the modelled period moves with the offset.
+            _lastUpdateTime = CurrentTime
+            OnDisplayedParameterChanged()
         End Set
     End Property
 
