@@ -156,13 +156,6 @@ Public Class LinkSourceConnector
         _parentLink = Nothing
         _linkSource = Nothing
 
-        If _upstreamLink IsNot Nothing Then
-            _upstreamLink.Dispose()
-        End If
-        If _upstreamTrafficStream IsNot Nothing Then
-            _upstreamTrafficStream.Dispose()
-        End If
-
         _upstreamLink = Nothing
         _upstreamTrafficStream = Nothing
 

@@ -168,14 +168,7 @@ Public MustInherit Class SourceConnector
         _secondaryLine = Nothing
 
 
-        If _upstreamLink IsNot Nothing Then
-            _upstreamLink.Dispose()
-        End If
         _upstreamLink = Nothing
-
-        If _upstreamTrafficStream IsNot Nothing Then
-            _upstreamTrafficStream.Dispose()
-        End If
         _upstreamTrafficStream = Nothing
 
     End Sub
