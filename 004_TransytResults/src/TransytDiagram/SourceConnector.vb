@@ -146,6 +146,7 @@ Public MustInherit Class SourceConnector
         MyBase.New()
 
         _line = New DiagramNodes.BendLine(diagramDataIn, Me, xsource.Bends, Nothing, bends)
+        _secondaryLine = New DiagramNodes.BendLine(diagramDataIn, Me, xsource.Bends, Nothing, True)
         vectorBezierStartPosition = bends(0)
         vectorBezierStartProjection = bends(0)
         vectorBezierEndPosition = bends.Last()
