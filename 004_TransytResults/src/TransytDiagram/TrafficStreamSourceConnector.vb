@@ -114,13 +114,6 @@ Public Class TrafficStreamSourceConnector
         _parentTrafficstream = Nothing
         _trafficStreamSource = Nothing
 
-        If _upstreamLink IsNot Nothing Then
-            _upstreamLink.Dispose()
-        End If
-        If _upstreamTrafficStream IsNot Nothing Then
-            _upstreamTrafficStream.Dispose()
-        End If
-
         _upstreamLink = Nothing
         _upstreamTrafficStream = Nothing
 
