@@ -287,6 +287,28 @@ Public Class TransytNetwork
             Next
         End If
         Me._models = Nothing
+        If Me._priorityJunctions IsNot Nothing Then
+            For Each current8 As JunctionNodeBase In Me._priorityJunctions.Values
+                current8.Dispose()
+            Next
+        End If
+        Me._priorityJunctions = Nothing
+        If Me._priorityRoundabouts IsNot Nothing Then
+            For Each current9 As JunctionNodeBase In Me._priorityRoundabouts.Values
+                current9.Dispose()
+            Next
+        End If
+        Me._priorityRoundabouts = Nothing
+        If Me._priorityCrossroads IsNot Nothing Then
+            For Each current10 As JunctionNodeBase In Me._priorityCrossroads.Values
+                current10.Dispose()
+            Next
+        End If
+        Me._priorityCrossroads = Nothing
+        If Me._pedestrians IsNot Nothing Then
+            Me._pedestrians.Dispose()
+        End If
+        Me._pedestrians = Nothing
     End Sub
 
     Public Function FindControllerStream(id As String) As SignalControllerNode
