@@ -350,7 +350,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
                 Case VehicleInServiceSetting.VehicleInServiceType.Automatic
 
                     ' Global Automatic returns here, so the local setting is never consulted.
-                    If (Not hasRestrictedFlow And Not isGiveWay And isGiveWay) Then
+                    If (Not isSignalControlled And Not hasRestrictedFlow And isGiveWay) Then
                         Return True
                     Else
                         Return False
@@ -367,7 +367,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
                 Case VehicleInServiceSetting.VehicleInServiceType.ForceToAutomatic
 
                     ' ForceToAutomatic also returns at once, ignoring the local setting.
-                    If (Not hasRestrictedFlow And Not isGiveWay And isGiveWay) Then
+                    If (Not isSignalControlled And Not hasRestrictedFlow And isGiveWay) Then
                         Return True
                     Else
                         Return False
@@ -397,7 +397,7 @@ Namespace TransytFlowAllocation.AllocationNetwork.ModelParameters
 
                     Case VehicleInServiceSetting2.VehicleInServiceType.Automatic
 
-                        If (Not hasRestrictedFlow And Not isGiveWay And isGiveWay) Then
+                        If (Not isSignalControlled And Not hasRestrictedFlow And isGiveWay) Then
                             Return True
                         Else
                             Return False
