@@ -62,6 +62,7 @@ Friend Class CardFileReader
         If readerStream.EndOfStream Then
             bFlagRead = True
             mstrNextLine = ""
+            mintLineNumber += 1
         Else
             mstrNextLine = readerStream.ReadLine
             '  Incremented even when "Next line" is read just in case the end of one line
@@ -156,7 +157,7 @@ Friend Class CardFileReader
     End Function
 
     Public Function GetPreviousRecordCode() As String
-        If mstrPreviousLine.Length < 5 Then Return ""
+        If Len(mstrPreviousLine) < 5 Then Return ""
         Return Trim(Left(mstrPreviousLine, 5))
     End Function
 
