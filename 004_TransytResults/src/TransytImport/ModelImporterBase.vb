@@ -364,6 +364,7 @@ Namespace TransytImport
             Else
                 Dim workingLabels As TransytResults.LabelList = _dataFile.TransytData.Netcon.Labels
                 Dim newLabel As New TransytResults.Label15(workingLabels)
+                newLabel.Index.Value = index
                 workingLabels.Labels.Add(newLabel)
 
                 Utilities.DataModelUtilities.UtilDataModelGenericModification.SetIndexes(workingLabels.Labels, 0)

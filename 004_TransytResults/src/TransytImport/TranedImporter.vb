@@ -782,7 +782,7 @@ Namespace TransytImport
         End Sub
 
         Private Sub ReadLabelCard()
-            Dim labelIndex As Integer = _dataFile.TransytData.Netcon.Labels.Labels.Count
+            Dim labelIndex As Integer = _dataFile.TransytData.Netcon.Labels.Labels.Count + 1
             Dim label As Label15 = GetOrAddLabel(labelIndex)
 
             Dim pointA As New Vector3D(_importSettings.GetIntField(16, 5) * _coordinateScale, _importSettings.GetIntField(26, 5) * -_coordinateScale)
