@@ -67,10 +67,12 @@ Friend Class SignalPlanBuilder
             End If
             If (Not firstBaseStage Is Nothing) Then
                 Dim currentStage As TransytSignals.Model.GuiResultantStage = firstBaseStage
-                Do While currentStage.IsBaseStage
-                    baseStageIds.Add(currentStage.LibraryStageID)
+                Do
+                    If currentStage.IsBaseStage Then
+                        baseStageIds.Add(currentStage.LibraryStageID)
+                    End If
                     currentStage = currentStage.FindNextStage(signalController.ResultantStages)
-                    ' Stops after one full lap, so an all-base sequence does not loop forever.
+                    ' Stops after one full lap, so base stages of every run are collected.
                     If currentStage.Equals(firstBaseStage) Then
                         Exit Do
                     End If
@@ -78,10 +80,12 @@ Friend Class SignalPlanBuilder
             End If
             If (Not firstExtraStage Is Nothing) Then
                 Dim currentStage As TransytSignals.Model.GuiResultantStage = firstExtraStage
-                Do While Not currentStage.IsBaseStage
-                    extraStageIds.Add(currentStage.LibraryStageID)
+                Do
+                    If Not currentStage.IsBaseStage Then
+                        extraStageIds.Add(currentStage.LibraryStageID)
+                    End If
                     currentStage = currentStage.FindNextStage(signalController.ResultantStages)
-                    ' Stops after one full lap round the sequence.
+                    ' Stops after one full lap round the sequence, so extra stages of every run are collected.
                     If currentStage.Equals(firstExtraStage) Then
                         Exit Do
                     End If
@@ -279,8 +283,10 @@ Friend Class SignalPlanBuilder
             End If
             If (Not firstBaseStage Is Nothing) Then
                 Dim currentStage As TransytSignals.Model.GuiResultantStage = firstBaseStage
-                Do While currentStage.IsBaseStage
-                    baseStageIds.Add(currentStage.LibraryStageID)
+                Do
+                    If currentStage.IsBaseStage Then
+                        baseStageIds.Add(currentStage.LibraryStageID)
+                    End If
                     currentStage = currentStage.FindNextStage(signalController.ResultantStages)
                     If currentStage.Equals(firstBaseStage) Then
                         Exit Do
@@ -289,8 +295,10 @@ Friend Class SignalPlanBuilder
             End If
             If (Not firstExtraStage Is Nothing) Then
                 Dim currentStage As TransytSignals.Model.GuiResultantStage = firstExtraStage
-                Do While Not currentStage.IsBaseStage
-                    extraStageIds.Add(currentStage.LibraryStageID)
+                Do
+                    If Not currentStage.IsBaseStage Then
+                        extraStageIds.Add(currentStage.LibraryStageID)
+                    End If
                     currentStage = currentStage.FindNextStage(signalController.ResultantStages)
                     If currentStage.Equals(firstExtraStage) Then
                         Exit Do
