@@ -163,6 +163,7 @@ Namespace TransytImport
             Dim flowgroupIndex As Integer = 0
             If names.Count > 0 Then flowgroupIndex = ImportUtilityHolder.UtilImport.SelectFlowGroup(names)
 
+            _importSettings.CloseReader()
             _importSettings = New CardFileReader(fileName)
             ' The choice is 0-based and flowgroups are counted from 1. With no FLOWG cards the
             ' first flowgroup is kept.
@@ -588,7 +589,7 @@ Namespace TransytImport
                 End Select
 
                 If _importSettings.IsAtEnd Then
-                    Exit Sub
+                    Exit Do
                 End If
             Loop
 
