@@ -72,7 +72,7 @@ Namespace TransytImport
         Public Function GetItems() As List(Of XpathChange) Implements IDataFileStore.GetItems
             Return New List(Of XpathChange) From {
                 New XpathChange("/ReportOutput/Collections", "/ReportCollections/Collections", "ReportSections"),
-                New XpathChange("/ReportOutput/IncludeNonCollectionItems", "ReportCollections/IncludeNonCollectionItems", "ReportSections")
+                New XpathChange("/ReportOutput/IncludeNonCollectionItems", "/ReportCollections/IncludeNonCollectionItems", "ReportSections")
             }
         End Function
 
