@@ -122,7 +122,7 @@ Friend Class TransytFileConverter
             New XpathChange("TRANSYTNetwork/NetworkOptions/DisplayEndOfGreenAmber", "Options/ModelAndResults/DisplayEndOfGreenAmber"),
             New XpathChange("/ReportSignalsOutput/ResultantClearanceTime", "/ReportSignalsInput/ClearanceTimes", "ReportSections"),
             New XpathChange("/ReportOutput/Collections", "/ReportCollections/Collections", "ReportSections"),
-            New XpathChange("/ReportOutput/IncludeNonCollectionItems", "ReportCollections/IncludeNonCollectionItems", "ReportSections")
+            New XpathChange("/ReportOutput/IncludeNonCollectionItems", "/ReportCollections/IncludeNonCollectionItems", "ReportSections")
         }
     End Function
 
