@@ -50,8 +50,7 @@ Namespace TransytIntergreenCalculator.Intergreens.Model
 
 					If Not crossPoint Is Nothing Then
 						Dim x = (crossPoint - my_segment.Item1).Length() / lengthPerSecond
-						total_distance += New UnitDistance(x, Cpdm.Units.Phase.Metre)
-						d = total_distance
+						d = total_distance + New UnitDistance(x, Cpdm.Units.Phase.Metre)
 
 					End If
 
