@@ -106,7 +106,7 @@ Namespace TransytModel.TrafficModel.Results.Utilities
                         ElseIf TypeOf val Is Int32 Then
                             totalValue += CType(val, Int32) * weight
                         ElseIf TypeOf val Is Occupancy Then
-                            totalValue += (DirectCast(val, Occupancy)).value
+                            totalValue += (DirectCast(val, Occupancy)).value * weight
                         Else
                             ' Any new result type returned by a getValue accessor must be added to
                             ' this chain, or Sum throws.
@@ -128,8 +128,10 @@ Namespace TransytModel.TrafficModel.Results.Utilities
                     Next
                     aggregationValue = totalValue
                 Case Shape.Min
+                    Dim isFirst As Boolean = True
                     For Each link As IStoplineResults In results
-                        If totalValue = 0 Then totalValue = CDbl(getValue(link))
+                        If isFirst Then totalValue = CDbl(getValue(link))
+                        isFirst = False
                         totalValue = Math.Min(totalValue, CDbl(getValue(link)))
                     Next
                     aggregationValue = totalValue
@@ -146,9 +148,9 @@ Namespace TransytModel.TrafficModel.Results.Utilities
                         Next
                         totalValue += CDbl(getValue(link)) * fractionalWeight
                     Next
-                    ' The divisor is the link count whether or not repeats are given. An empty
-                    ' collection gives 0 / 0, which is NaN.
-                    aggregationValue = totalValue / results.Count
+                    ' The divisor is the link count when no repeats are given; with repeats the
+                    ' weights already sum to one. An empty collection gives 0 / 0, which is NaN.
+                    aggregationValue = If(repeatsGetValue.Length = 0, totalValue / results.Count, totalValue)
             End Select
             Return aggregationValue
         End Function
