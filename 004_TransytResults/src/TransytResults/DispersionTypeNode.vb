@@ -11,7 +11,7 @@ Namespace TransytResults
 Public Class DispersionTypeNode
     Inherits StringNodeBase
 
-    Private _value As DispersionKind
+    Private _value As DispersionKind = DispersionKind.NetworkDefault
 
     ''' <summary>
     ''' Occurs if one of the data values belonging to this element change
@@ -91,8 +91,8 @@ Public Class DispersionTypeNode
     Public Delegate Sub DispersionChangedHandler(item As IHierarchyNode, eventArgs As IDataChangeArgs)
 
     ''' <summary>
-    ''' The member None is 109, not 0. The unset field holds 0, which names no member and makes
-    ''' Format throw.
+    ''' The member None is 109, not 0. The field starts as NetworkDefault, since 0 names no member
+    ''' and makes Format throw.
     ''' </summary>
     Public Enum DispersionKind As Integer
         NetworkDefault = 107
