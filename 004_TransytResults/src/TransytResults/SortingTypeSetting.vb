@@ -77,7 +77,9 @@ Public Class SortingTypeSetting
             If [Enum].IsDefined(GetType(SortingType), newValue) = False Then Throw New Exception("This in the wrong type!")
             ' Setting the current value again raises no event.
             If _value.Equals(newValue) = False Then
-                RaiseEvent DataChangedEvent(Me, New ValueChange(Of SortingType)(_value, newValue))
+                Dim oldValue As SortingType = _value
+                _value = newValue
+                RaiseEvent DataChangedEvent(Me, New ValueChange(Of SortingType)(oldValue, newValue))
             End If
             _value = newValue
         End Set
