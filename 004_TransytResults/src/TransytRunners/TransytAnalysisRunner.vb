@@ -68,10 +68,10 @@ Friend Class TransytAnalysisRunner
             result = TryRunCore(transytDataFile, silentIn, calculationMode, reportProgress)
         Else
             If transytDataFile.UseEntryLaneSimulation Then
-                ' This path returns at once, so neither offsets nor the HELM rerun are applied to
-                ' it.
-                Return TryRunCore(transytDataFile, silentIn, RunMode.Background, reportProgress)
-            End If
+                ' This path runs directly, without the progress window.
+                calculationMode = RunMode.Background
+                result = TryRunCore(transytDataFile, silentIn, calculationMode, reportProgress)
+            Else
 
             Dim runCalculateParams = New RunParameters(transytDataFile, silentIn, calculationMode)
             Dim progressForm = New ns35.frmCalcProgress(Of RunParameters, Object, Boolean)(runCalculateParams)
@@ -89,6 +89,7 @@ Friend Class TransytAnalysisRunner
             progressForm.Dispose()
 
             result = resultIn
+            End If
         End If
 
         ' Totals and offsets only follow a successful run.
