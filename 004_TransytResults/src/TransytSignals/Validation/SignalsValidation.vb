@@ -92,9 +92,9 @@ Public Class SignalsValidation
                             ' For example, with 3 base stages, cycle 1 and stage 2 read entry 2 +
                             ' 1 * 3 = 5. A non-numeric entry makes CInt throw.
                             Dim multipleEnd As Integer = CInt(multipleStageEnds.Item(stageIndex + (cycleIndex * stageEnds.Count)))
-                            ' Each end in an extra cycle must lie exactly one sub-cycle after its
-                            ' base end, e.g. 45s for a 90s double-cycled plan.
-                            If (CircularRangeMath.GetWrappedLength(CInt(stageEnds.Item(stageIndex)), multipleEnd, model.Cycletime) <> multipleCycleLength) Then
+                            ' Each end in an extra cycle must lie exactly cycleIndex + 1 sub-cycles
+                            ' after its base end, e.g. 45s for a 90s double-cycled plan.
+                            If (CircularRangeMath.GetWrappedLength(CInt(stageEnds.Item(stageIndex)), multipleEnd, model.Cycletime) <> multipleCycleLength * (cycleIndex + 1)) Then
                                 ' There is no early exit. Any number of mismatches gives a single
                                 ' warning.
                                 lengthMismatch = True
