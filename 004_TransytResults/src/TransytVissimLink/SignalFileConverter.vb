@@ -367,11 +367,16 @@ Friend Class SignalFileConverter
 
         ' Populate sequence with cmds
         Dim sqCurrentState As SignalTimingPoint = signalGroupSequence.SignalTimingInfoFirst
+        Dim firstCmd As Boolean = True
         For Each sigCmdXNode As Xml.XmlNode In cmdsXNode.SelectNodes("cmd")
             Dim displayNumber As Integer = sigCmdXNode.Attributes("display").InnerText
             Dim dispBegin As Integer = sigCmdXNode.Attributes("begin").InnerText
             ' Cmds are matched in file order by walking forward from the last matched point, so a
             ' cmd always lands on a later point than the one before it.
+            If Not firstCmd Then
+                sqCurrentState = signalGroupSequence.GetNext(sqCurrentState)
+            End If
+            firstCmd = False
             While sqCurrentState.SignalDisplay.id <> displayNumber
                 sqCurrentState = signalGroupSequence.GetNext(sqCurrentState)
             End While
