@@ -188,8 +188,8 @@ Namespace Utilities
             If IsNumeric(str_NumberEntered) Then
                 Dim numberToCreate As Integer = CInt(str_NumberEntered)
 
-                ' Counts all descendants with this name, not just direct children.
-                Dim existingCount As Integer = DataModelUtilities.UtilDataModelExploring.FindDescendantsByName(parent, schema.Name).Count
+                ' Counts direct children with this name only.
+                Dim existingCount As Integer = DataModelUtilities.UtilDataModelExploring.GetChildObjectsByName(parent, schema.Name).Count
 
                 If numberToCreate < 1 Or numberToCreate > int_MaxElements Then
                     MsgBox(String.Format(Localisation.Translator.Translate("Number of {0} must be between 1 and {1}"), displayName, CStr(int_MaxElements)), MsgBoxStyle.Exclamation, String.Format(Localisation.Translator.Translate("Create new {0}"), displayName))
@@ -249,7 +249,7 @@ Namespace Utilities
             End If
 
             Dim numberToCreate As Integer = 1
-            ' Unlike CreateNodesWithPrompt, this counts direct children only and offers no option
+            ' Like CreateNodesWithPrompt, this counts direct children only, but it offers no option
             ' to replace existing items.
             Dim existingCount As Integer = DataModelUtilities.UtilDataModelExploring.GetChildObjectsByName(parent, schema.Name).Count
             If existingCount + 1 > maxElements Then
