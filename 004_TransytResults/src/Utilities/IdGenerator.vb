@@ -164,7 +164,7 @@ Namespace Utilities
             If id.Length > 1 Then
                 If id.Substring(id.Length - 1, 1) = "Z" Then
                     ' A trailing "Z" rolls over into the previous character, e.g. "AZ" gives "BA".
-                    Return id.Substring(0, id.Length - 2) & Chr(Asc(id.Substring(id.Length - 2, 1)) + 1) & "A"
+                    Return IncrementAlphabeticId(id.Substring(0, id.Length - 1)) & "A"
                 End If
                 Return id.Substring(0, id.Length - 1) & Chr(Asc(id.Substring(id.Length - 1, 1)) + 1)
             Else
