@@ -530,7 +530,7 @@ Namespace Utilities
 
                     If InStr(stringWork, "[ID=") > 0 Then
                         If IsNumeric(idText) = False Then GoTo continue_
-                        Dim parentNode As IModelObject = Me.SelectNode(dataFile.Data, CombinePath(parentPath, baseName, ""))
+                        Dim parentNode As IModelObject = Me.SelectNode(dataFile.Data, CombinePath(parentPath, baseName, childPath))
                         If parentNode Is Nothing Then GoTo continue_
 
                         found = parentNode
@@ -569,7 +569,7 @@ continue_:
 
                     Dim lastStep As String = Right(parentPath, parentPath.Length - (parentPath.LastIndexOf("/") + 1))
 
-                    Return FindNodeRecursive(dataFile, nonTerminalNodes, lastStep, "")
+                    Return FindNodeRecursive(dataFile, nonTerminalNodes, lastStep, CombinePath(stepName, childPath, ""))
                 End If
             End If
         End Function
