@@ -250,14 +250,14 @@ Public Class VissimConnector
             For Each loSignalGroup As Object In loController.SGs
                 ' Every signal head is scanned for every group, so the cost per controller is
                 ' groups times heads. A head matches only if both its group number and its
-                ' controller number agree. Lane 1 is always passed, so each marker is offset to
-                ' lane 1 whatever lane the head is on.
+                ' controller number agree. The head's own lane is passed, so each marker is offset
+                ' to the lane the head is on.
                 For Each loSignalHead As Object In vissimApp.Net.SignalHeads
                     Dim liGroupNo As Integer = loSignalGroup.AttValue("No")
                     If CInt(loSignalGroup.AttValue("No")) = CInt(loSignalHead.SG.AttValue("No")) AndAlso loSignalHead.SG.SC.AttValue("No") = liControllerNo Then
                         Dim liLinkNo As Integer = loSignalHead.Lane.Link.AttValue("No")
                         Dim ldPosition As Double = loSignalHead.AttValue("Pos")
-                        Dim loGeometry As StopBarGeometry = GetStopBarGeometry(vissimApp, liLinkNo, ldPosition, 1)
+                        Dim loGeometry As StopBarGeometry = GetStopBarGeometry(vissimApp, liLinkNo, ldPosition, CInt(loSignalHead.Lane.AttValue("No")))
                         If loGeometry IsNot Nothing Then
                             ' The marker runs from one Direction length upstream of the stop point
                             ' to the stop point itself.
@@ -292,12 +292,12 @@ Public Class VissimConnector
             If loLastPoint IsNot Nothing Then
                 ldDistance += (loVector - loLastPoint).Length()
             End If
-            If ldDistance > position Then
+            If ldDistance > position * 5 Then
                 ' This is the fraction of the current segment at which the stop line lies.
                 ' Example: the segment spans 20 to 30 and the position is 24, so the fraction is
                 ' 0.4. Because the test above uses a strict >, a position exactly on a vertex
                 ' lands at the start of the following segment.
-                Dim ldFraction As Double = (position - ldPreviousDistance) / (ldDistance - ldPreviousDistance)
+                Dim ldFraction As Double = (position * 5 - ldPreviousDistance) / (ldDistance - ldPreviousDistance)
                 Dim loSegment As Vector3D = loVector - loLastPoint
                 Dim loStopPoint As Vector3D = loLastPoint + loSegment * ldFraction
                 ' Crossing the segment (x, y, 0) with the unit Z vector gives (y, -x, 0), a
@@ -413,9 +413,8 @@ Public Class VissimConnector
                 Throw New Exception(String.Format("Signal Controller {0} missing in VISSIM.{1}Ensure VISSIM and TRANSYT networks are consistent and reconnect to VISSIM if required.", lsControllerId.Trim(), vbCrLf))
             End Try
             If VissimFileHelper.ParseVersionNumber(vissimApp) >= 5.2 Then
-                ' Every controller is written with the cycle time of the first stream in the plan,
-                ' not the cycle time of its own stream.
-                WriteControllerTimings(loStream, loVissimController, signalPlan.ControllerStreams.First().Value.CycleTime)
+                ' Every controller is written with the cycle time of its own stream.
+                WriteControllerTimings(loStream, loVissimController, loStream.CycleTime)
             Else
                 Throw New Exception(String.Format("Cannot set signals in your version of VISSIM.  VISSIM 5.2 or later is required.", lsControllerId.Trim(), vbCrLf))
             End If
