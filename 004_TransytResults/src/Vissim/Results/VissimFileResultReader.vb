@@ -20,7 +20,7 @@ Friend Class VissimFileResultReader
 
         Try
 
-            Dim reader As StreamReader = New StreamReader(filePath)
+            Using reader As StreamReader = New StreamReader(filePath)
             If reader.EndOfStream Then
                 Throw New Exception("File appears to be empty.")
             End If
@@ -42,6 +42,7 @@ Friend Class VissimFileResultReader
             Loop While Not reader.EndOfStream
 
             reader.Close()
+            End Using
 
         Catch ex As Exception
 
@@ -66,7 +67,7 @@ Friend Class VissimFileResultReader
 
         Try
 
-            Dim reader As StreamReader = New StreamReader(filePath)
+            Using reader As StreamReader = New StreamReader(filePath)
             If reader.EndOfStream Then
                 Throw New Exception("File appears to be empty.")
             End If
@@ -120,6 +121,7 @@ Friend Class VissimFileResultReader
 
             End If
             reader.Close()
+            End Using
 
         Catch ex As Exception
 
@@ -146,7 +148,7 @@ Friend Class VissimFileResultReader
 
             ' There is no empty-file check here. An empty file fails inside FindTokenLine when it
             ' reads past the end, and the read returns Nothing.
-            Dim reader As StreamReader = New StreamReader(filePath)
+            Using reader As StreamReader = New StreamReader(filePath)
             Dim searchToken As String = "$VEHICLETRAVELTIMEMEASUREMENTEVALUATION:"
             Dim lst As String() = FindTokenLine(reader, searchToken).Replace(searchToken, "").Split(";"c)
             Dim num As Double = 0
@@ -207,6 +209,7 @@ Friend Class VissimFileResultReader
                 results("TRAVTM(ALL)").Value = num2 / rowCount
 
             End If
+            End Using
 
         Catch ex As Exception
 
