@@ -51,6 +51,7 @@ Friend MustInherit Class VissimResultReaderBase
             Dim reader As StreamReader = New StreamReader(filePath)
             If reader.EndOfStream Then
 
+                reader.Close()
                 Return results
 
             Else
@@ -68,7 +69,7 @@ Friend MustInherit Class VissimResultReaderBase
                             str = str.Replace("(remain:", "")
                             str = str.Replace("vehicles).", "")
                             str = str.Trim()
-                            num += ParseResultValue(str, reportMessages)
+                            num += ParseResultValue(str, True)
 
                         Catch exception1 As Exception
 
@@ -103,10 +104,11 @@ Friend MustInherit Class VissimResultReaderBase
     Public Function GetMessagesA(ByVal reportMessages As Boolean, Optional filePath As String = "") As Dictionary(Of String, ResultValue) Implements IMessageCollector.GetMessagesA
 
         Dim results As Dictionary(Of String, ResultValue) = New Dictionary(Of String, ResultValue)()
+        Dim reader As StreamReader = Nothing
 
         Try
 
-            Dim reader As StreamReader = New StreamReader(filePath)
+            reader = New StreamReader(filePath)
             If reader.EndOfStream Then
                 Throw New Exception("File appears to be empty.")
             End If
@@ -136,6 +138,7 @@ Friend MustInherit Class VissimResultReaderBase
 
         Catch ex As Exception
 
+            If reader IsNot Nothing Then reader.Close()
             If reportMessages Then
                 VissimFileHelper.AddResultMessage("Network Evaluation File", 0, ex.Message, Me.DiscoveredMessages)
             End If
