@@ -33,6 +33,8 @@ Public Class File_List_Control
 
         Private WithEvents _fileManager As OpenFileManager
 
+        Private Shared ReadOnly _buttonFont As New Font("Tahoma", 8.0!, FontStyle.Bold)
+
         Public Sub New(ByVal fileManagerIn As OpenFileManager, ByVal dataFileIn As DataFile)
 
             _dataFile = Nothing
@@ -69,7 +71,7 @@ Public Class File_List_Control
                 Me.Text = _dataFile.FileName.GetAbbreviatedFileName(60)
             End If
 
-            Me.Font = New Font("Tahoma", 8.0!, FontStyle.Bold)
+            Me.Font = _buttonFont
             Me.Cursor = Cursors.Hand
 
             If Not (flatStyleMode = 0) Then
@@ -165,12 +167,17 @@ Public Class File_List_Control
 
         ' Detach clears the WithEvents fields, which unhooks the button from the file and manager
         ' events. Without it, removed buttons would keep calling refresh.
+        Dim removedButtons As New List(Of OpenFileButton)
         For Each associatedControl As OpenFileButton In picOpenFiles.Controls
 
             associatedControl.Detach()
+            removedButtons.Add(associatedControl)
 
         Next
         picOpenFiles.Controls.Clear()
+        For Each removedButton As OpenFileButton In removedButtons
+            removedButton.Dispose()
+        Next
 
     End Sub
 
@@ -234,7 +241,7 @@ Public Class File_List_Control
             Try
                 DataFileUtilities.UtilDataFile.OpenFileByName(lastFile.FileName, False, False)
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message)
             End Try
         End If
 
@@ -360,6 +367,7 @@ Public Class File_List_Control
 
         ' Clearing the WithEvents field unhooks this control from the manager's events.
         _currentFileManager = Nothing
+        _lastFileList = Nothing
 
     End Sub
 
