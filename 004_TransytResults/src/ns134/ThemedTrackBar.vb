@@ -94,7 +94,7 @@ Friend Class ThemedTrackBar
         ' Value units per pixel. For example, range 0..100 over 184 px gives about 0.543, so value
         ' 50 puts the thumb's left edge at 8 - 5 + 92 = 95.
         Dim stepWidth As Double = (Me.Maximum - Me.Minimum) / TrackRect.Width
-        ThumbRect.X = TrackRect.X - ThumbRect.Width / 2 + (Me.Value - Me.Minimum) / stepWidth
+        ThumbRect.X = TrackRect.X - ThumbRect.Width / 2 + If(Me.Maximum = Me.Minimum, 0, (Me.Value - Me.Minimum) / stepWidth)
 
         If Me.Small Then
             ThumbRect.Height = 12
