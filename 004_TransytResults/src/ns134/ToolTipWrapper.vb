@@ -186,6 +186,7 @@ Friend Class ToolTipWrapper
             ptr = Marshal.AllocHGlobal(toolInfoValue.Size)
             Marshal.StructureToPtr(Of ToolInfo)(toolInfoValue, ptr, False)
             retVal = ToolTipWrapper.SendMessage(hwnd, msg, wParam, ptr)
+            Marshal.DestroyStructure(Of ToolInfo)(ptr)
         Finally
             If IntPtr.Zero <> ptr Then
                 Marshal.FreeHGlobal(ptr)
@@ -231,7 +232,7 @@ Friend Class ToolTipWrapper
 
 
     Friend Shared Function SetDelayTime(ByVal hwnd As IntPtr, ByVal delay As Integer) As Integer
-        Return ToolTipWrapper.SendMessage(hwnd, 1048, 0, New IntPtr(delay))
+        Return ToolTipWrapper.SendMessage(hwnd, 1027, 2, New IntPtr(delay))
     End Function
     ''' <summary>
     ''' Field order and types must stay as declared, since Sequential layout defines the bytes the
