@@ -74,9 +74,9 @@ Friend Class XNodeList
         Next
 
         'Restore view to pre-edit position if edit made so selected item not visible
-        Dim visibleNoItems = CInt(Me.listbox1.ClientSize.Height / Me.listbox1.ItemHeight)
-        ' For example, a height of 150 and an ItemHeight of 13 give CInt(11.54) = 12 visible rows.
-        If Me.listbox1.SelectedIndex < lastFirstIndex Or Me.listbox1.SelectedIndex > lastFirstIndex + visibleNoItems Then
+        Dim visibleNoItems = Me.listbox1.ClientSize.Height \ Me.listbox1.ItemHeight
+        ' For example, a height of 150 and an ItemHeight of 13 give 150 \ 13 = 11 fully visible rows.
+        If Me.listbox1.SelectedIndex < lastFirstIndex Or Me.listbox1.SelectedIndex >= lastFirstIndex + visibleNoItems Then
             Me.listbox1.TopIndex = Me.listbox1.SelectedIndex
         Else
             Me.listbox1.TopIndex = lastFirstIndex
