@@ -60,9 +60,9 @@ Friend Class XMLCheckbox
 
     End Sub
     Protected Overrides Sub RefreshState()
-        ' When read-only the swatch is only disabled, and its colour is not re-read from the
-        ' model.
+        ' When read-only the swatch shows the bound colour and is disabled.
         If Me.IsReadOnly Then
+            PictureBox1.BackColor = GetColor()
             PictureBox1.Enabled = False
         Else
             Dim state As FieldDisplayState = Validator.State
