@@ -447,6 +447,11 @@ Friend Class XMLControl
         _datafile = Nothing
     End Sub
 
+    Private Sub XMLControl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        _standardFont.Dispose()
+        _compactFont.Dispose()
+    End Sub
+
     Private Sub Icon_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _icon.Click
         ' Clicks act only on clickable icons. Analysis icons add the item to the analysis set,
         ' demand icons add it to the demand set, and any other icon does nothing.

@@ -25,6 +25,12 @@ Friend Class XMLDropdown
     Private _regularFont As Font = New Font("Tahoma", 8, FontStyle.Regular)
     Private _smallFont As Font = New Font("Tahoma", 7, FontStyle.Regular)
 
+    Private Sub XMLDropdown_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyClass.Disposed
+        _regularFont.Dispose()
+        _smallFont.Dispose()
+
+    End Sub
+
     Protected Overrides Sub EnableInput()
         _combo.Enabled = True
 
