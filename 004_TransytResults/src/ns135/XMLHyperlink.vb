@@ -76,6 +76,7 @@ Friend Class XMLHyperlink
     End Function
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If Not LinkLabel1.Enabled Then Exit Sub
         ' InputBox returns "" on Cancel, so an empty entry counts as cancel and the link can't be
         ' cleared here.
         Dim input As String = InputBox(Translator.Translate("Enter URL"), "", LinkLabel1.Text)
