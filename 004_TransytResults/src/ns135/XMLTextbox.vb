@@ -318,5 +318,10 @@ Friend Class XMLTextbox
         End If
     End Sub
 
+    Private Sub XMLTextbox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        _singleLineFont.Dispose()
+        _multiLineFont.Dispose()
+    End Sub
+
 End Class
 End Namespace
