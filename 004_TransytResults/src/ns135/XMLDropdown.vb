@@ -75,6 +75,9 @@ Friend Class XMLDropdown
     Protected Overrides Sub RefreshState()
         If IsReadOnly Then
             _combo.Enabled = False
+            _nullDisplayText = Validator.State.GetDisplayText(Validator.DisplayValue)
+            If Not _combo.Items.Contains(_nullDisplayText) Then _combo.Items.Add(_nullDisplayText)
+            _combo.SelectedItem = _nullDisplayText
 
         Else
 

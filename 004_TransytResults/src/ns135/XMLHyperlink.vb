@@ -42,8 +42,9 @@ Friend Class XMLHyperlink
     End Sub
 
     Protected Overrides Sub RefreshState()
-        ' Read-only exits early, so the text and height aren't refreshed.
+        ' Read-only loads the text and exits early, so the height isn't refreshed.
         If IsReadOnly Then
+            LinkLabel1.Text = Validator.State.GetDisplayText(Validator.DisplayValue)
             LinkLabel1.Enabled = False
             Exit Sub
         End If

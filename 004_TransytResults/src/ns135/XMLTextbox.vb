@@ -177,6 +177,7 @@ Friend Class XMLTextbox
 
     Protected Overrides Sub RefreshState()
         If Me.IsReadOnly Then
+            InputBox.Text = Validator.State.GetDisplayText(Validator.DisplayValue)
             InputBox.Enabled = False
         Else
             Dim x As FieldDisplayState = Validator.State

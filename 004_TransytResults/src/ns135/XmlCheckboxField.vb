@@ -51,8 +51,10 @@ Friend Class XmlCheckboxField
 
     End Sub
     Protected Overrides Sub RefreshState()
-        ' Read-only only disables the box, so Checked and the text keep their last values.
+        ' Read-only disables the box; Checked and the text are still loaded from the model.
         If IsReadOnly Then
+            _check.Checked = CBool(Validator.DisplayValue)
+            _check.Text = Validator.State.GetDisplayText("")
             _check.Enabled = False
 
         Else
