@@ -195,8 +195,8 @@ Public Class Dockable_Form
         If style <> DockStyle.None Then   ' when dock=dockstyle.none it is set
             ' Undocking restores whatever size was saved by the most recent docking call. For
             ' example, a 300x200 form docked to Fill comes back at 300x200. Docking again while
-            ' already docked saves the docked size instead.
-            Me.Size_whenDocked = Me.Size
+            ' already docked keeps the size saved before the form was first docked.
+            If Me.Dock = DockStyle.None Then Me.Size_whenDocked = Me.Size
             dockingPan.UpdateDock(Me, targetPanel, style, index)
             If focusForm Then Me.Focus()
         Else                                     'when dock <> dockstyle.none IT IS RESET
