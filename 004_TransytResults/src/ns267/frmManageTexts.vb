@@ -44,6 +44,13 @@ Class frmManageTexts
         LoadBindingInfo()
     End Sub
 
+    ''' <summary>
+    ''' Clearing the WithEvents field unhooks LayoutsChanged from the shared manager.
+    ''' </summary>
+    Private Sub frmManageTexts_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        _textsManager = Nothing
+    End Sub
+
     Private Sub LoadBindingInfo()
         Dim bindingSets As New SortableBindingList(Of TextSetRow)
 
