@@ -152,7 +152,7 @@ Partial Friend Class frmBatchRunner
 
         Dim dataFile = DirectCast(file, DataFileNS.DataFileTransyt)
 
-        If dataFile Is Nothing Or Not dataFile.Validator.Valid Or dataFile.AllowsHardRefresh(True) Then
+        If dataFile Is Nothing OrElse Not dataFile.Validator.Valid OrElse dataFile.AllowsHardRefresh(True) Then
             ReportError(Path.GetFileName(FullFileName), "Invalid File")
             Return True
         End If
