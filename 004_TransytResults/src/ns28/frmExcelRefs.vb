@@ -297,7 +297,9 @@ Partial Friend Class frmExcelRefs
             End If
         Else
             SetDefaultRef(strCellRef)
-            SetDataValueRefForCurrentElement(strCellRef)
+            If chkAutoSetRefs.Checked Then
+                SetDataValueRefForCurrentElement(strCellRef)
+            End If
         End If
     End Sub
 
