@@ -123,8 +123,8 @@ Friend Class frmReportConfigurator
 
         Me.gdView.ReadOnly = True
 
-        Me.gdView.DefaultCellStyle.Font = New System.Drawing.Font("Tahoma", 8)
-        Me.gdView.ColumnHeadersDefaultCellStyle.Font = New System.Drawing.Font("Tahoma", 9, FontStyle.Bold)
+        Me.gdView.DefaultCellStyle.Font = _gridCellFont
+        Me.gdView.ColumnHeadersDefaultCellStyle.Font = _gridHeaderFont
 
         Me.gdView.DataSource = tempScenario
         Me.gdView.RowTemplate.Height = 18
@@ -293,6 +293,8 @@ Friend Class frmReportConfigurator
     Private WithEvents _reportConfiguratorLayoutManager As ReportLayouts
     Private _isLoading As Boolean = True
     Private _viewsManager As Framework.Netcon.ViewsManager
+    Private Shared ReadOnly _gridCellFont As New System.Drawing.Font("Tahoma", 8)
+    Private Shared ReadOnly _gridHeaderFont As New System.Drawing.Font("Tahoma", 9, FontStyle.Bold)
 
 
     ''' <summary>
@@ -313,6 +315,7 @@ Friend Class frmReportConfigurator
                 Case 2
                     CheckBoxRenderer.DrawCheckBox(tmpGrphs, New Point(0, 1), CheckBoxState.MixedNormal)
             End Select
+            tmpGrphs.Dispose()
 
             icl.Images.Add(checkImage)
         Next
@@ -624,7 +627,8 @@ Friend Class frmReportConfigurator
         ' Only the custom grids node reacts to a double click. It inverts its check and opens the
         ' grid layout manager.
         If Me.tvReportSections.SelectedNode IsNot Nothing AndAlso CType(Me.tvReportSections.SelectedNode, ReportTreeNode).datafileobject Is _dataFile.TransytData.Options.Reporting.ReportSections.ReportCustomGrids Then
-            CType(Me.tvReportSections.SelectedNode, ReportTreeNode).Checked = Not CType(Me.tvReportSections.SelectedNode, ReportTreeNode).Checked
+            SetNodeChecked(Me.tvReportSections.SelectedNode, Not Me.tvReportSections.SelectedNode.Checked)
+            UpdateNodeStates("", Me.tvReportSections.Nodes(0))
             llCustomDgViewManager_Click(Me, Nothing)
         End If
     End Sub
