@@ -136,6 +136,7 @@ Friend Class frmWelcomeWizard
         txtCostUnit.Text = App.Startup.AppState.settings.CostUnit
         chkSCATSSplitTime.Checked = App.Startup.AppState.settings.SCATSSplitTime
         chkShowTxCValue.Checked = App.Startup.AppState.settings.ShowTxValues
+        chkUseChileanPDM.Checked = App.Startup.AppState.settings.EnableChileanPdmOption
         txtLibraryFiles.Text = App.Startup.AppState.settings.LibraryFileFolderPath
 
         Select Case App.Startup.AppState.settings.PhaseIDFormat
