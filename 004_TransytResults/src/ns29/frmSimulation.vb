@@ -348,6 +348,7 @@ Friend Class frmSimulation
             MsgBox(Translator.Translate("The simulation must be stopped before closing the Lane Analysis Window"), MsgBoxStyle.OkOnly, Translator.Translate("Lane Analysis Running"))
             ' Cancelling the close while running leaves the runner and this window in step.
             e.Cancel = True
+            Exit Sub
         End If
 
         ' The animator is switched off only when no animation control window is open for the same
