@@ -170,9 +170,10 @@ Friend Class frmFuelParameters
         ' pResult still holds the full year text, e.g. "2020", not the offset. TryParse has
         ' already accepted it, so CInt gets a valid integer.
         Dim pFuelParamTable As EmissionsModel = EmissionsModel.ForYear(CInt(pResult))
-        ' Only the first FuelParameters entry is updated. First throws when the collection is
-        ' empty, whereas SetupDataGrid allows that case.
-        Dim pFuelParam As FuelParameters = System.Linq.Enumerable.First(Of FuelParameters)(dataFileTransyt.TransytData.Network.NetworkOptions.FuelConsumption.FuelParameterss)
+        ' Only the first FuelParameters entry is updated. With none, nothing is changed, as
+        ' SetupDataGrid also allows that case.
+        Dim pFuelParam As FuelParameters = System.Linq.Enumerable.FirstOrDefault(Of FuelParameters)(dataFileTransyt.TransytData.Network.NetworkOptions.FuelConsumption.FuelParameterss)
+        If pFuelParam Is Nothing Then Exit Sub
         pFuelParam.Description.Value = String.Format(Localisation.Translator.Translate("Year {0} extrapolated from {1} base figures (WebTAG, October 2013)"), pResult, "2010")
 
         For Each pFuelParamRow As VehicleClassCoefficients In pFuelParamTable.CoefficientsByClass.Values
