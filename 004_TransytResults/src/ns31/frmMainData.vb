@@ -85,10 +85,10 @@ Partial Friend Class frmMainData
         Const stdHeight As Integer = 380
 
         Dim ScaleY As Single = 1
-        ' Every DPI above 96 uses the same 1.33 factor, so 120 and 144 DPI both give 380 -> 505
-        ' and 490 -> 652. The result is not proportional to the real DPI.
+        ' Every DPI above 96 scales by DpiY / 96, so 120 DPI gives 380 -> 475 and 144 DPI gives
+        ' 380 -> 570. The result is proportional to the real DPI.
         If DpiY > 96 Then
-            ScaleY = 1.33
+            ScaleY = CSng(DpiY / 96)
         End If
 
         ' Advanced mode needs the taller layout. Heights are set before the Chilean PDM check,
@@ -150,8 +150,8 @@ Partial Friend Class frmMainData
         Else
             chkUseChileanPDM.Visible = True
             ' Grows the form only while it is at the standard height, which is never true in
-            ' advanced mode. At 120 DPI that is CInt(380 * 1.33) = 505, and the extra CInt(35 *
-            ' 1.33) = 47 gives 552. Any other height, such as a later refresh that has already
+            ' advanced mode. At 120 DPI that is CInt(380 * 1.25) = 475, and the extra CInt(35 *
+            ' 1.25) = 44 gives 519. Any other height, such as a later refresh that has already
             ' grown it, is left as it is.
             If Me.Height = CInt(stdHeight * ScaleY) Then
                 Me.Height += CInt(35 * ScaleY)
