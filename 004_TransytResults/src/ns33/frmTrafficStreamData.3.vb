@@ -156,6 +156,9 @@ Partial Friend Class frmTrafficStreamData
     End Property
 
     Private Sub OpenArmEditor(sender As System.Object, e As System.EventArgs) Handles btnArm.Click
+        If _primaryStreamData Is Nothing OrElse _primaryStreamData.DataNode Is Nothing Then
+            Return
+        End If
         ' The arm is taken as the stream's grandparent in the data tree.
         Dim arm As TRANSYTDataModel.TRANSYTData.Arm = CType(_primaryStreamData.DataNode, TRANSYTDataModel.TRANSYTData.TrafficStream).Parent.Parent
         Me.dataFile.SelectedItems.SetActiveDataNode(Me, arm)
