@@ -97,7 +97,7 @@ Friend Class frmCalcProgress(Of T, U, V)
             Dim intProgress As Integer = CInt(e.Percent)
             ' The bar runs 0 to 1000 for one decimal of precision. For example, 42 % gives 420,
             ' and 150 % is clamped to 1000.
-            Dim intProgress10 As Integer = Me.Limit0_1000(intProgress * 10)
+            Dim intProgress10 As Integer = Me.Limit0_1000(CInt(e.Percent * 10))
 
             Me.labelRunStatus.Text = e.Message
             Me.labelRunPercent.Text = String.Format("{0} %", Math.Round(CDec(intProgress)))
