@@ -182,7 +182,7 @@ Friend Class frmCompareFiles
         Dim bm As BindingManagerBase = DataGridViewFiles.BindingContext(DataGridViewFiles.DataSource, DataGridViewFiles.DataMember)
         ' Only the colour column reacts. The row edited is the binding's current item, which the
         ' double-click has just made current.
-        If Not bm.IsBindingSuspended AndAlso DataGridViewFiles.Columns(e.ColumnIndex).Name = "Colour" Then
+        If e.RowIndex >= 0 AndAlso Not bm.IsBindingSuspended AndAlso DataGridViewFiles.Columns(e.ColumnIndex).Name = "Colour" Then
             Dim reportingFile As ComparisonEntry = CType(bm.Current, ComparisonEntry)
             Dim c As New ColorDialog
             c.Color = reportingFile.Colour
