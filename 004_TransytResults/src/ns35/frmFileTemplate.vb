@@ -67,9 +67,9 @@ Class frmFileTemplate
         Else
             Dim filter As String = ""
             ' Matching is on the full path, lower-cased on both sides, so "ab" becomes "*ab*" and
-            ' matches "C:\Lib\Crab.ext" and also any folder name containing "ab". Like treats ?, #
-            ' and [ ] as pattern characters.
-            filter = "*" + txtFilter.Text.ToLower + "*"
+            ' matches "C:\Lib\Crab.ext" and also any folder name containing "ab". Like treats ? and
+            ' # as pattern characters; a [ is matched as itself.
+            filter = "*" + txtFilter.Text.ToLower.Replace("[", "[[]") + "*"
             files = GetLibraryFiles().Where(Function(x) x.Filename.FileName.ToLower Like filter).ToList
         End If
 
@@ -243,7 +243,9 @@ Class frmFileTemplate
         ' Each entry builds its thumbnail once and keeps it.
         Dim thumbnail As Drawing.Bitmap = DirectCast(listLibraryfiles.SelectedItem, frmFileTemplate.TemplateFileEntry).GetThumbnail()
         Me.PictureBox1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
+        Dim oldImage As Drawing.Image = Me.PictureBox1.Image
         Me.PictureBox1.Image = Me.ResizeImage(thumbnail, Me.PictureBox1.Size)
+        If oldImage IsNot Nothing Then oldImage.Dispose()
     End Sub
 
     Private Sub btnBrowseFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseFiles.Click
@@ -375,7 +377,9 @@ Class frmFileTemplate
                 Dim xmlDoc As New Xml.XmlDocument
                 ' With no resolver, external DTDs and entities in the file are not fetched.
                 xmlDoc.XmlResolver = Nothing
-                xmlDoc.Load(DataFile.OpenFileStream(Me.Filename.FileName))
+                Using fileStream As IO.Stream = DataFile.OpenFileStream(Me.Filename.FileName)
+                    xmlDoc.Load(fileStream)
+                End Using
                 ' The root element may have any name. A missing node gives Nothing, and the
                 ' resulting exception falls into the Catch below.
                 Dim path As String = xmlDoc.SelectSingleNode("*/FileDescription/TemplateImage").InnerText
