@@ -104,9 +104,9 @@ Friend Class frmGlossary
 
     Private Sub UpdateZoom()
         Try
-            ' The TrackBar range is 60 to 150, so a value of 120 writes "zoom=120%". Errors are
+            ' The TrackBar range is 60 to 150, so a value of 120 writes "zoom:120%". Errors are
             ' ignored, for example when there is no body yet.
-            WebBrowser1.Document.Body.Style = "zoom=" & TrackBar1.Value & "%"
+            WebBrowser1.Document.Body.Style = "zoom:" & TrackBar1.Value & "%"
         Catch
         End Try
 
@@ -118,17 +118,17 @@ Friend Class frmGlossary
         ' page while one is already in progress.
         Static inUpdate As Boolean
 
-        ' The active field is recorded even while the window is locked. Unlocking therefore shows
-        ' nothing new until a different item becomes active.
-        If lastDataField Is dataFile.SelectedItems.ActiveDataField Then
-            Exit Sub
-        End If
-        lastDataField = dataFile.SelectedItems.ActiveDataField
-
+        ' The active field is not recorded while the window is locked. Unlocking therefore shows
+        ' the item that is active at that time.
         If isLocked = True Then
 
             Exit Sub
         End If
+
+        If lastDataField Is dataFile.SelectedItems.ActiveDataField Then
+            Exit Sub
+        End If
+        lastDataField = dataFile.SelectedItems.ActiveDataField
 
         If inUpdate Then Exit Sub
         inUpdate = True
@@ -189,7 +189,8 @@ Friend Class frmGlossary
         ' Keeps the page already written by UpdateGuiInternal up to its closing body tag, so the
         ' topic sections below are appended after the item summary. The call order in
         ' OnActiveFieldChanged depends on this.
-        s = Mid(s, 1, InStr(s, "</BODY>") - 7)
+        Dim bodyEnd As Integer = InStr(s, "</BODY>")
+        If bodyEnd > 0 Then s = Mid(s, 1, bodyEnd - 1)
 
         s = s + "<HR>"
         s = s + "<DIV  style='font-family:Verdana;font-size:8pt;'> "
@@ -311,6 +312,7 @@ Friend Class frmGlossary
         ' This waits only while the control reports Loading after the write.
         If WebBrowser1.Document?.Body IsNot Nothing Then
             Do
+                Application.DoEvents()
             Loop While WebBrowser1.ReadyState = WebBrowserReadyState.Loading
         End If
 
