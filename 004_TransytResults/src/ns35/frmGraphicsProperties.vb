@@ -26,6 +26,8 @@ Friend Class frmGraphicsProperties
         ' Unhooking stops the timer's Refresh calls and the GL callbacks once the form starts
         ' closing.
         RemoveHandler tmrLevel.Tick, AddressOf timer_Tick
+        tmrLevel.Stop()
+        tmrLevel.Dispose()
 
         RemoveHandler oglLogo.GLInitialiseEvent, AddressOf SetupGlState
         RemoveHandler oglLogo.GLResizeEvent, AddressOf oglLogo_GLResize
@@ -80,7 +82,8 @@ Friend Class frmGraphicsProperties
         Dim srchComp As New System.Management.ManagementObjectSearcher("SELECT * FROM Win32_ComputerSystem")
         Dim srchOs As New System.Management.ManagementObjectSearcher("SELECT * FROM Win32_OperatingSystem")
 
-        For Each os As System.Management.ManagementObject In srchOs.Get
+        Dim osResults As System.Management.ManagementObjectCollection = srchOs.Get
+        For Each os As System.Management.ManagementObject In osResults
 
             ' The WMI Name property joins caption, Windows folder and boot partition with "|".
             ' Only the first part, the caption, is kept.
@@ -92,13 +95,16 @@ Friend Class frmGraphicsProperties
             dictionary.Add(Localisation.Translator.Translate("Operating System Version:"), os("version").ToString)
 
         Next os
+        osResults.Dispose()
+        srchOs.Dispose()
 
         dictionary.Add(Localisation.Translator.Translate("Operating System Service Pack:"), Environment.OSVersion.ServicePack.ToString)
         ' Spacer rows need distinct keys because Dictionary.Add throws on a repeated key. That is
         ' why this row uses two spaces and the later one uses one.
         dictionary.Add("  ", "")
 
-        For Each comp As System.Management.ManagementObject In srchComp.Get
+        Dim compResults As System.Management.ManagementObjectCollection = srchComp.Get
+        For Each comp As System.Management.ManagementObject In compResults
 
             dictionary.Add(Localisation.Translator.Translate("Computer Manufacturer:"), comp("manufacturer").ToString)
             dictionary.Add(Localisation.Translator.Translate("Computer Model:"), comp("model").ToString)
@@ -119,6 +125,8 @@ Friend Class frmGraphicsProperties
             dictionary.Add(Localisation.Translator.Translate("Total Physical Memory:"), totalMbTxt)
 
         Next comp
+        compResults.Dispose()
+        srchComp.Dispose()
 
         ' Second spacer row. Its key is a single space so it does not collide with the earlier
         ' one.
