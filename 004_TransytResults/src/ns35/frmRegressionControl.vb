@@ -303,6 +303,7 @@ Friend Class frmRegressionControl
     Private Sub btnRunTests_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRunTests.Click
         ' Each run starts from an empty dictionary, so results from an earlier run are discarded.
         testResults = New Dictionary(Of System.IO.FileInfo, List(Of FileCheckResult))
+        selectedFile = Nothing
         PopulateTree(treeTestResults, updateFiles.ProcessedFiles)
         ' These must be set before RunWorkerAsync. ReportProgress and CancelAsync throw
         ' InvalidOperationException if they are off.
@@ -367,6 +368,9 @@ Friend Class frmRegressionControl
         ' This removes the percentage suffix that ProgressChanged added.
         btnRunTests.Text = String.Format("Run Tests")
         UpdateControlState()
+        If e.Error IsNot Nothing Then
+            MsgBox(String.Format("An error occured running the tests: {0}", e.Error.GetBaseException().Message))
+        End If
     End Sub
 
     Private Sub btnStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStop.Click
