@@ -321,7 +321,7 @@ Friend Class frmTranslator
 
         ' InputBox returns "" on Cancel, so an empty entry is treated as Cancel and can never
         ' clear a translation.
-        If newTranslation.Length <> 0 Then
+        If newTranslation.Trim().Length <> 0 Then
             TranslationManager.LanguageManager.SetTranslation(englishString, newTranslation.Trim())
             loadData()
         End If
@@ -460,7 +460,7 @@ Friend Class frmTranslator
 
         If res = DialogResult.OK Then
 
-            Dim myOutput As New IO.StreamWriter(nameOfFile)
+            Using myOutput As New IO.StreamWriter(nameOfFile)
 
             For Each englishStringTemp In TranslationManager.LanguageManager.AllStrings
                 Dim ts = TranslationManager.LanguageManager.GetEntry(englishStringTemp)
@@ -472,7 +472,7 @@ Friend Class frmTranslator
                 End If
             Next
 
-            myOutput.Close()
+            End Using
         End If
     End Sub
 End Class
