@@ -22,6 +22,8 @@ Friend Class frmUpgradeMsgBox
 
         ' Read after ShowDialog returns, so it holds whichever button closed the dialog.
         FileNewUseRes = MyFileNewUseRes.DialogResult
+        MyFileNewUseRes.picIcon.Image.Dispose()
+        MyFileNewUseRes.Dispose()
     End Function
 
     Private Sub New(message As String, title As String, buttons As MsgBoxStyle, icon As Icon, clipErrorsDataListIn As XmlDocumentNormalizer.ChangeLog, upgradeReportStringIn As String)
