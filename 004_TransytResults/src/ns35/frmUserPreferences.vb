@@ -42,9 +42,11 @@ Class frmUserPreferences
 
     Private Sub cmdOK_Click(sender As System.Object, e As System.EventArgs) Handles cmdOK.Click
         Try
-            ' A failed save is ignored and the dialog still closes, with no message to the user.
+            ' A failed save is reported to the user. The dialog still closes, because the OK
+            ' button's DialogResult closes it.
             App.Common.AppHost2.SettingsFramework.Save()
-        Catch
+        Catch ex As Exception
+            MsgBox(Localisation.Translator.Translate("The settings could not be saved.") & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
         End Try
         Me.Close()
     End Sub
