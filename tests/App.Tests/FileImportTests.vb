@@ -61,6 +61,18 @@ Public Class FileImportTests
         Assert.Equal(New String() {"101", "102"}, controller.Phases.Phases.Select(Function(p) p.UniqueID.Value).ToArray())
         Assert.Equal(New String() {"101"}, controller.getLibraryStageObjByID("1").PhasesInStage.ValueCsv.ToArray())
         Assert.Equal(2, controller.IntergreenMatrix.IGelements.Where(Function(element) element.FromPhase.Value <> element.ToPhase.Value).Count())
+        ' Each LABEL card gives a label of its own, numbered in file order.
+        Assert.Equal(New String() {"Main road", "Side road"}, network.Parent.Netcon.Labels.Labels.ToSortedList.Select(Function(l) l.Description.Value).ToArray())
+    End Sub
+
+    <Fact> Public Sub TranedGiveWayLinkAtTheEndOfTheFileHasItsConflictsFixedUp()
+        Dim network As Network = WithoutDialogues(Function() OpenByExtension("traned-give-way-last.tnd"))
+
+        ' Link 201's cards end the file. Its PRCTL card names no first controlling link, so its
+        ' second (102, slope 0.30) moves up into the first conflict and the empty one goes.
+        Dim conflicts = network.FindLink("201").GiveWayData.Conflicts
+        Assert.Equal(New String() {"102"}, conflicts.Select(Function(c) c.ControllingLink.Value).ToArray())
+        Assert.Equal(0.3, conflicts.Single().SlopeCoefficient.Value, 3)
     End Sub
 
     <Fact> Public Sub Transyt7FFileGivesLinksStagesSequenceAndStandardLayoutMovements()

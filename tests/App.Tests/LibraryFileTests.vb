@@ -40,6 +40,11 @@ Public Class LibraryFileTests
                 ' A file without a picture would show an empty (transparent) one.
                 Assert.Equal(255, CInt(centre.A))
                 Assert.Equal("Two links", templateScreen.listLibraryfiles.SelectedItem.ToString())
+
+                ' The filter box finds a file by the bracketed part of its name.
+                IO.File.Copy(IO.Path.Combine(folder, "Two links.t16"), IO.Path.Combine(folder, "Two links [AM].t16"))
+                templateScreen.txtFilter.Text = "[am"
+                Assert.Equal({"Two links [AM]"}, templateScreen.listLibraryfiles.Items.Cast(Of Object)().Select(Function(item) item.ToString()))
             End Using
         Finally
             settings.LibraryFileFolderPath = libraryFolder

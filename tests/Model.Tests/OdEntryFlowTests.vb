@@ -48,4 +48,25 @@ Public Class OdEntryFlowTests
         Assert.Equal(40, TypeAndRun(file, 300, 40, 10).GetBusResultAt(1).FlowsAndSignals.CalculatedFlowEnteringLTS.Value.hour, 3)
     End Sub
 
+    ''' <summary>
+    ''' With the network's vehicle-in-service type Automatic, the allocation counts the vehicles of
+    ''' an unsignalled, unrestricted give-way stream as in service, and those of a signalled one not.
+    ''' </summary>
+    <Fact>
+    Public Sub AutomaticVehicleInServiceHoldsForAnUnsignalledUnrestrictedGiveWayStreamOnly()
+        Dim file As DataFileTransyt = TwoJunctions.Load()
+        file.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TypeOfVehicleInService.Value = TransytResults.VehicleInServiceSetting.VehicleInServiceType.Automatic
+        Dim streams = file.TransytData.Network.Arms.Arms.Select(Function(a) a.TrafficStreams.TrafficStreams.First()).Take(2).ToList()
+        For Each stream In streams
+            stream.IsGiveWay.Value = True
+            stream.HasRestrictedFlow.Value = False
+        Next
+        streams(0).IsSignalControlled.Value = False
+        streams(1).IsSignalControlled.Value = True
+
+        Dim items = TransytFlowAllocation.AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(file.TransytData, 1).PathItems
+        Assert.True(items.Single(Function(item) item.Id = streams(0).DisplayID.ToString()).VehicleInService)
+        Assert.False(items.Single(Function(item) item.Id = streams(1).DisplayID.ToString()).VehicleInService)
+    End Sub
+
 End Class

@@ -412,6 +412,26 @@ Public Class DataScreenTests
     End Sub
 
     <Fact>
+    Public Sub GlossaryFollowsTheActiveField()
+        ' The glossary first asks whether to follow the data editor; the box is answered by closing it.
+        Dim glossary As ns35.frmGlossary
+        Using answer As New Timer() With {.Interval = 200}
+            AddHandler answer.Tick, Sub()
+                                        For Each window As Form In Application.OpenForms.OfType(Of ns35.frmSuppressableDialogueBox)().ToList()
+                                            window.Close()
+                                        Next
+                                    End Sub
+            answer.Start()
+            glossary = Open(Of ns35.frmGlossary)("cmdGlossary")
+        End Using
+        ' A field taking focus makes it the file's active field; the glossary rewrites its page for each.
+        _file.SelectedItems.SetActiveDataField(Nothing, _file.TransytData.FileDescription.Title)
+        _file.SelectedItems.SetActiveDataField(Nothing, _network.NetworkOptions.NetworkTimings.ModelledTimePeriod)
+        Application.DoEvents()
+        Assert.False(glossary.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub DataFieldFinderOpensTheFoundFieldInTheEditor()
         Dim finder As ns40.frmDataFieldFinder = Open(Of ns40.frmDataFieldFinder)("mnuHelpDataFieldFinder")
         finder.txtSearch.Text = "Title"
@@ -462,6 +482,25 @@ Public Class DataScreenTests
             GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(merge.cmdOK, {EventArgs.Empty})
         End Using
         Assert.Equal(2 * arms, _network.Arms.Arms.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SignalsLogForgetsTheMovementOfARowThatIsUnticked()
+        Dim movements = _file.TransytData.Options.LaneSimulationOptions.FlowSamplingMovements
+        Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
+        movements.ValueCsv = New List(Of String) From {CType(stream, Core.IUniquelyIdentified).UniqueID.Value}
+        ' Opened as the simulation window's Signals log button opens it; the saved movement ticks row 1.
+        Dim window = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(_file, GetType(TRANSYT_GUI.Forms.frmSignalsCheck), True, True, True), TRANSYT_GUI.Forms.frmSignalsCheck)
+        Try
+            Assert.True(window.chkTs1.Checked)
+            ' The box does not tick itself; its click handler unticks it, as a click does.
+            GetType(CheckBox).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window.chkTs1, {EventArgs.Empty})
+            Assert.False(window.chkTs1.Checked)
+            Assert.Empty(movements.ValueCsv)
+        Finally
+            window.Close()
+            movements.ValueCsv = New List(Of String)
+        End Try
     End Sub
 
     <Fact>

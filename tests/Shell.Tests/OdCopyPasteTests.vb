@@ -3,7 +3,7 @@ Imports TRANSYT.DataFileNS
 
 ''' <summary>
 ''' Edit > Copy and Paste on the OD flows window (behind the demo gate, which refuses both): the
-''' entry flows copied from the window paste back into it.
+''' entry flows and the locations copied from the window paste back into it.
 ''' </summary>
 Public Class OdCopyPasteTests
 
@@ -33,6 +33,16 @@ Public Class OdCopyPasteTests
         Application.DoEvents()
         ' The rows may come back in another order once the window refreshes; the totals follow the pasted flows.
         Assert.Equal(Flows(edited), Flows(odWindow.CopyData()))
+
+        ' The Locations tab's copy has no "From \ To" row; it pastes back as one block.
+        odWindow.TabFlows.SelectedTab = odWindow.tabLocations
+        Application.DoEvents()
+        Dim locations As String = odWindow.CopyData().Replace(vbCrLf & "1" & vbTab & vbTab, vbCrLf & "1" & vbTab & "North" & vbTab)
+        Assert.Contains("North", locations)
+        Clipboard.SetText(locations)
+        odWindow.PasteData()
+        Application.DoEvents()
+        Assert.Equal(locations, odWindow.CopyData())
     End Sub
 
     ''' <summary>The copied rows of flows, in order, without the Total row and column.</summary>

@@ -82,6 +82,11 @@ Public Class VissimLinkTests
         Dim greenOne = stream.Phases.Phases.First().GreenPeriods.GreenPeriods.Single()
         Assert.Equal({2, 22}, {greenOne.StartTime.Value, greenOne.EndTime.Value})
         Assert.Equal(2, network.Links.Links.Count)
+        ' Group 1's stop bar ends at its head, 185 m along link 1's 190 m from (0, 200) to (0, 10),
+        ' in diagram units of 5 to the metre.
+        Dim stopBarEnd = dataFile.VissimConnector.GetSignalStopBars().Single(Function(bar) bar.Item2 = 1).Item4
+        Assert.Equal(0.0, stopBarEnd.x, 6)
+        Assert.Equal(75.0, stopBarEnd.y, 6)
 
         ' Stage 2 starts 8 s later (a longer green for group 1), written to the signal file; the
         ' simulator reads it back and measures less delay on link 1.
@@ -94,6 +99,33 @@ Public Class VissimLinkTests
         Assert.Equal({2000, 30000}, {readBack.GreenStartMs, readBack.GreenEndMs})
         Assert.True(GroupOneDelay(networkFile) < delayBefore)
         IO.Directory.Delete(IO.Path.GetDirectoryName(networkFile), True)
+    End Sub
+
+    ''' <summary>
+    ''' With a second controller (a copy of the first in a signal file of its own) whose stream is
+    ''' given a 90 s cycle, each controller's signal file gets its own stream's cycle time.
+    ''' </summary>
+    <Fact>
+    Public Sub EachControllerIsWrittenWithItsOwnStreamsCycleTime()
+        Dim networkFile As String = CopySample()
+        Dim folder As String = IO.Path.GetDirectoryName(networkFile)
+        IO.File.WriteAllText(IO.Path.Combine(folder, "Second.sig"), IO.File.ReadAllText(IO.Path.Combine(folder, "Junction.sig")).Replace("<sc id=""1"">", "<sc id=""2"">"))
+        Dim network As New Xml.XmlDocument
+        network.Load(networkFile)
+        Dim second As Xml.XmlElement = DirectCast(network.SelectSingleNode("/network/signalControllers/signalController").CloneNode(True), Xml.XmlElement)
+        second.SetAttribute("No", "2")
+        second.SetAttribute("SupplyFile1", "Second.sig")
+        second.SetAttribute("SupplyFile2", "Second.sig")
+        network.SelectSingleNode("/network/signalControllers").AppendChild(second)
+        network.Save(networkFile)
+
+        Dim dataFile As DataFileTransyt = ImportSample(networkFile)
+        dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single(Function(stream) stream.UniqueID.Value = "2").CycleTime.Value = 90
+        GetType(VissimConnector).Assembly.GetType("App.VissimIntegration.VissimImporter").GetMethod("ExportSignalsNoCatch", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {dataFile})
+        Dim reader As New VissimConnector
+        reader.ConnectAndLoadNetwork(networkFile)
+        Assert.Equal({60000, 90000}, reader.GetFixedTimeSignalPlans().OrderBy(Function(controller) controller.Id).Select(Function(controller) controller.CycleTime).ToArray())
+        IO.Directory.Delete(folder, True)
     End Sub
 
     <Fact>
