@@ -60,13 +60,12 @@ Friend Class XMLCheckbox
 
     End Sub
     Protected Overrides Sub RefreshState()
-        ' When read-only the swatch shows the bound colour and is disabled.
+        ' The swatch shows the bound colour; when read-only it is disabled.
+        PictureBox1.BackColor = GetColor()
         If Me.IsReadOnly Then
-            PictureBox1.BackColor = GetColor()
             PictureBox1.Enabled = False
         Else
             Dim state As FieldDisplayState = Validator.State
-            PictureBox1.BackColor = GetColor()
             PictureBox1.Enabled = state.IsEditable
         End If
 

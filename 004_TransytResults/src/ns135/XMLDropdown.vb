@@ -73,11 +73,9 @@ Friend Class XMLDropdown
     Private _nullDisplayText As String = ""
 
     Protected Overrides Sub RefreshState()
+        Dim state As FieldDisplayState = Validator.State
         If IsReadOnly Then
             _combo.Enabled = False
-            _nullDisplayText = Validator.State.GetDisplayText(Validator.DisplayValue)
-            If Not _combo.Items.Contains(_nullDisplayText) Then _combo.Items.Add(_nullDisplayText)
-            _combo.SelectedItem = _nullDisplayText
 
         Else
 
@@ -97,7 +95,7 @@ Friend Class XMLDropdown
                 Next
             End If
 
-            With Validator.State
+            With state
 
                 If .IsResult Then
                     _isNullValue = True
@@ -110,17 +108,17 @@ Friend Class XMLDropdown
                     _combo.BackColor = Color.Empty
                 End If
 
-                Dim displayText As String = .GetDisplayText(Validator.DisplayValue)
-                ' A DropDownList combo can only select an item in its list, so the current text is
-                ' added when the rules don't list it.
-                If Not _combo.Items.Contains(displayText) Then _combo.Items.Add(displayText)
-                ' This holds the last refreshed text, not only an empty value. Both snap-back
-                ' handlers restore it.
-                _nullDisplayText = displayText
-                _combo.SelectedItem = displayText
-
             End With
         End If
+
+        Dim displayText As String = state.GetDisplayText(Validator.DisplayValue)
+        ' A DropDownList combo can only select an item in its list, so the current text is
+        ' added when the rules don't list it.
+        If Not _combo.Items.Contains(displayText) Then _combo.Items.Add(displayText)
+        ' This holds the last refreshed text, not only an empty value. Both snap-back
+        ' handlers restore it.
+        _nullDisplayText = displayText
+        _combo.SelectedItem = displayText
 
         UpdateLayout()
 

@@ -42,14 +42,13 @@ Friend Class XMLHyperlink
     End Sub
 
     Protected Overrides Sub RefreshState()
-        ' Read-only loads the text and exits early, so the height isn't refreshed.
-        If IsReadOnly Then
-            LinkLabel1.Text = Validator.State.GetDisplayText(Validator.DisplayValue)
-            LinkLabel1.Enabled = False
-            Exit Sub
-        End If
         With Validator.State
             LinkLabel1.Text = .GetDisplayText(Validator.DisplayValue)
+            ' Read-only exits early, so the height isn't refreshed.
+            If IsReadOnly Then
+                LinkLabel1.Enabled = False
+                Exit Sub
+            End If
             LinkLabel1.Enabled = .IsEditable
         End With
 

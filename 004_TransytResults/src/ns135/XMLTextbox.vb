@@ -176,14 +176,13 @@ Friend Class XMLTextbox
     End Sub
 
     Protected Overrides Sub RefreshState()
+        Dim x As FieldDisplayState = Validator.State
+
+        'Read out the formatted text to the control
+        InputBox.Text = x.GetDisplayText(Validator.DisplayValue)
         If Me.IsReadOnly Then
-            InputBox.Text = Validator.State.GetDisplayText(Validator.DisplayValue)
             InputBox.Enabled = False
         Else
-            Dim x As FieldDisplayState = Validator.State
-
-            'Read out the formatted text to the control
-            InputBox.Text = x.GetDisplayText(Validator.DisplayValue)
             Me.InputBox.SelectionStart = 0
             Me.InputBox.SelectionLength = 0
 

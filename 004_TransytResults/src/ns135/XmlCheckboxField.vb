@@ -51,19 +51,18 @@ Friend Class XmlCheckboxField
 
     End Sub
     Protected Overrides Sub RefreshState()
-        ' Read-only disables the box; Checked and the text are still loaded from the model.
+        Dim state As DataEditorFields.FieldDisplayState = Validator.State
+        ' CBool throws unless DisplayValue converts to Boolean, as "True" or "False" do.
+        ' Setting Checked raises CheckedChanged when the value differs, which writes it
+        ' back through ValidateValue.
+        _check.Checked = CBool(Validator.DisplayValue)
+        _check.Text = state.GetDisplayText("")
+        ' Read-only only disables the box.
         If IsReadOnly Then
-            _check.Checked = CBool(Validator.DisplayValue)
-            _check.Text = Validator.State.GetDisplayText("")
             _check.Enabled = False
 
         Else
-            With Validator.State
-                ' CBool throws unless DisplayValue converts to Boolean, as "True" or "False" do.
-                ' Setting Checked raises CheckedChanged when the value differs, which writes it
-                ' back through ValidateValue.
-                _check.Checked = CBool(Validator.DisplayValue)
-                _check.Text = .GetDisplayText("")
+            With state
                 If .IsResult Then
                     _check.Enabled = False
                 Else
