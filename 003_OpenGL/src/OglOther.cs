@@ -51,7 +51,7 @@ namespace OpenGL
             IntPtr window;
             if (hwnd == IntPtr.Zero)
             {
-                window = Module1.XDefaultRootWindow(display);
+                window = NativeMethods.XDefaultRootWindow(display);
             }
             else
             {
@@ -81,7 +81,7 @@ namespace OpenGL
             }
             if (dc.VisualInfo != IntPtr.Zero)
             {
-                Module1.XFree(dc.VisualInfo);
+                NativeMethods.XFree(dc.VisualInfo);
             }
             GCHandle.FromIntPtr(hdc).Free();
             return 1;
@@ -104,30 +104,30 @@ namespace OpenGL
             {
                 Environment.SetEnvironmentVariable("LIBGL_ALWAYS_SOFTWARE", "1");
             }
-            Module1.XWindowAttributes attributes;
-            if (Module1.XGetWindowAttributes(dc.Display, dc.Window, out attributes) == 0)
+            NativeMethods.XWindowAttributes attributes;
+            if (NativeMethods.XGetWindowAttributes(dc.Display, dc.Window, out attributes) == 0)
             {
                 return false;
             }
-            Module1.XVisualInfo template = new Module1.XVisualInfo();
-            template.visualid = Module1.XVisualIDFromVisual(attributes.visual);
+            NativeMethods.XVisualInfo template = new NativeMethods.XVisualInfo();
+            template.visualid = NativeMethods.XVisualIDFromVisual(attributes.visual);
             int count;
             // 1 = VisualIDMask
-            IntPtr visualInfo = Module1.XGetVisualInfo(dc.Display, (IntPtr)1, ref template, out count);
+            IntPtr visualInfo = NativeMethods.XGetVisualInfo(dc.Display, (IntPtr)1, ref template, out count);
             if (visualInfo == IntPtr.Zero)
             {
                 return false;
             }
             int useGL;
             // 1 = GLX_USE_GL
-            if (Module1.glXGetConfig(dc.Display, visualInfo, 1, out useGL) != 0 || useGL == 0)
+            if (NativeMethods.glXGetConfig(dc.Display, visualInfo, 1, out useGL) != 0 || useGL == 0)
             {
-                Module1.XFree(visualInfo);
+                NativeMethods.XFree(visualInfo);
                 return false;
             }
             if (dc.VisualInfo != IntPtr.Zero)
             {
-                Module1.XFree(dc.VisualInfo);
+                NativeMethods.XFree(dc.VisualInfo);
             }
             dc.VisualInfo = visualInfo;
             return true;
@@ -138,7 +138,7 @@ namespace OpenGL
             DeviceContext dc = FromHandle(hdc);
             if (dc != null)
             {
-                Module1.glXSwapBuffers(dc.Display, dc.Window);
+                NativeMethods.glXSwapBuffers(dc.Display, dc.Window);
             }
         }
 
@@ -158,7 +158,7 @@ namespace OpenGL
         /// </summary>
         public unsafe static OutlineData useFontOutlines(Font font, uint first, int count, float deviation, bool lines)
         {
-            uint listBase = Module1.glGenLists(count);
+            uint listBase = NativeMethods.glGenLists(count);
             if (listBase == 0)
             {
                 return null;
@@ -171,28 +171,28 @@ namespace OpenGL
             StringFormat format = (StringFormat)StringFormat.GenericTypographic.Clone();
             format.FormatFlags |= StringFormatFlags.MeasureTrailingSpaces;
             List<GCHandle> points = new List<GCHandle>();
-            TessBeginCallback begin = delegate (uint type) { Module1.glBegin(type); };
+            TessBeginCallback begin = delegate (uint type) { NativeMethods.glBegin(type); };
             TessVertexCallback vertex = delegate (IntPtr data)
             {
                 TessPoint point = (TessPoint)GCHandle.FromIntPtr(data).Target;
-                Module1.glVertex3d(point.x, point.y, point.z);
+                NativeMethods.glVertex3d(point.x, point.y, point.z);
             };
-            TessEndCallback end = delegate () { Module1.glEnd(); };
+            TessEndCallback end = delegate () { NativeMethods.glEnd(); };
             TessCombineCallback combine = delegate (double* coords, IntPtr* vertexData, float* weight, IntPtr* outData)
             {
                 GCHandle handle = GCHandle.Alloc(new TessPoint(coords[0], coords[1], coords[2]));
                 points.Add(handle);
                 *outData = GCHandle.ToIntPtr(handle);
             };
-            IntPtr tess = Module1.gluNewTess();
+            IntPtr tess = NativeMethods.gluNewTess();
             // 100100.. = GLU_TESS_BEGIN, VERTEX, END, COMBINE; 100140 = GLU_TESS_WINDING_RULE,
             // 100131 = GLU_TESS_WINDING_NONZERO.
-            Module1.gluTessCallback(tess, 100100, Marshal.GetFunctionPointerForDelegate(begin));
-            Module1.gluTessCallback(tess, 100101, Marshal.GetFunctionPointerForDelegate(vertex));
-            Module1.gluTessCallback(tess, 100102, Marshal.GetFunctionPointerForDelegate(end));
-            Module1.gluTessCallback(tess, 100105, Marshal.GetFunctionPointerForDelegate(combine));
-            Module1.gluTessProperty(tess, 100140, 100131);
-            Module1.gluTessNormal(tess, 0, 0, 1);
+            NativeMethods.gluTessCallback(tess, 100100, Marshal.GetFunctionPointerForDelegate(begin));
+            NativeMethods.gluTessCallback(tess, 100101, Marshal.GetFunctionPointerForDelegate(vertex));
+            NativeMethods.gluTessCallback(tess, 100102, Marshal.GetFunctionPointerForDelegate(end));
+            NativeMethods.gluTessCallback(tess, 100105, Marshal.GetFunctionPointerForDelegate(combine));
+            NativeMethods.gluTessProperty(tess, 100140, 100131);
+            NativeMethods.gluTessNormal(tess, 0, 0, 1);
             using (Font pixelFont = new Font(family, emSize, font.Style, GraphicsUnit.Pixel))
             using (Bitmap bitmap = new Bitmap(1, 1))
             using (Graphics graphics = Graphics.FromImage(bitmap))
@@ -203,8 +203,8 @@ namespace OpenGL
                     string character = ((char)(first + i)).ToString();
                     float advance = graphics.MeasureString(character, pixelFont, 100000, format).Width / emSize;
                     float height = 0;
-                    Module1.glNewList(listBase + (uint)i, 4864);
-                    Module1.glNormal3f(0, 0, 1);
+                    NativeMethods.glNewList(listBase + (uint)i, 4864);
+                    NativeMethods.glNormal3f(0, 0, 1);
                     using (GraphicsPath path = new GraphicsPath())
                     {
                         path.AddString(character, family, (int)font.Style, emSize, new PointF(0, 0), format);
@@ -225,7 +225,7 @@ namespace OpenGL
                             {
                                 if (!lines)
                                 {
-                                    Module1.gluTessBeginPolygon(tess, IntPtr.Zero);
+                                    NativeMethods.gluTessBeginPolygon(tess, IntPtr.Zero);
                                 }
                                 for (int j = 0; j < pathPoints.Length; j++)
                                 {
@@ -233,29 +233,29 @@ namespace OpenGL
                                     {
                                         if (j > 0)
                                         {
-                                            if (lines) { Module1.glEnd(); } else { Module1.gluTessEndContour(tess); }
+                                            if (lines) { NativeMethods.glEnd(); } else { NativeMethods.gluTessEndContour(tess); }
                                         }
-                                        if (lines) { Module1.glBegin(2); } else { Module1.gluTessBeginContour(tess); }
+                                        if (lines) { NativeMethods.glBegin(2); } else { NativeMethods.gluTessBeginContour(tess); }
                                     }
                                     if (lines)
                                     {
-                                        Module1.glVertex3d(coords[j * 3], coords[j * 3 + 1], 0);
+                                        NativeMethods.glVertex3d(coords[j * 3], coords[j * 3 + 1], 0);
                                     }
                                     else
                                     {
                                         GCHandle handle = GCHandle.Alloc(new TessPoint(coords[j * 3], coords[j * 3 + 1], 0));
                                         points.Add(handle);
-                                        Module1.gluTessVertex(tess, location + j * 3, GCHandle.ToIntPtr(handle));
+                                        NativeMethods.gluTessVertex(tess, location + j * 3, GCHandle.ToIntPtr(handle));
                                     }
                                 }
                                 if (lines)
                                 {
-                                    Module1.glEnd();
+                                    NativeMethods.glEnd();
                                 }
                                 else
                                 {
-                                    Module1.gluTessEndContour(tess);
-                                    Module1.gluTessEndPolygon(tess);
+                                    NativeMethods.gluTessEndContour(tess);
+                                    NativeMethods.gluTessEndPolygon(tess);
                                 }
                             }
                             foreach (GCHandle handle in points)
@@ -265,13 +265,13 @@ namespace OpenGL
                             points.Clear();
                         }
                     }
-                    Module1.glTranslatef(advance, 0, 0);
-                    Module1.glEndList();
+                    NativeMethods.glTranslatef(advance, 0, 0);
+                    NativeMethods.glEndList();
                     widths.Add(advance);
                     heights.Add(height);
                 }
             }
-            Module1.gluDeleteTess(tess);
+            NativeMethods.gluDeleteTess(tess);
             GC.KeepAlive(begin);
             GC.KeepAlive(vertex);
             GC.KeepAlive(end);

@@ -10,18 +10,18 @@ namespace OpenGL
         {
             // Passing IntPtr.Zero as hdrc releases the thread's current context. false means the
             // switch failed.
-            return OpenGL.Module1.wglMakeCurrent((HDC__*)hdc.ToPointer(), (HGLRC__*)hdrc.ToPointer()) != 0;
+            return OpenGL.NativeMethods.wglMakeCurrent((HDC__*)hdc.ToPointer(), (HGLRC__*)hdrc.ToPointer()) != 0;
 		}
 			
 		public unsafe static IntPtr WGLCreateContext(IntPtr device_context)
         {
             // IntPtr.Zero means creation failed.
-            return (IntPtr)OpenGL.Module1.wglCreateContext((HDC__*)device_context.ToPointer());
+            return (IntPtr)OpenGL.NativeMethods.wglCreateContext((HDC__*)device_context.ToPointer());
         }
 			
 		public unsafe static void WGLDeleteContext(IntPtr rendering_context)
         {
-            OpenGL.Module1.wglDeleteContext((HGLRC__*)rendering_context.ToPointer());
+            OpenGL.NativeMethods.wglDeleteContext((HGLRC__*)rendering_context.ToPointer());
         }
 	}
 }

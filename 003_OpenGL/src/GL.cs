@@ -146,245 +146,245 @@ namespace OpenGL
         // OpenGL functions
         public static void GLTranslated(double x, double y, double z)
         {
-            OpenGL.Module1.glTranslated(x, y, z);
+            OpenGL.NativeMethods.glTranslated(x, y, z);
         }
 
         public static void GLTranslatef(float x, float y, float z)
         {
-            OpenGL.Module1.glTranslatef(x, y, z);
+            OpenGL.NativeMethods.glTranslatef(x, y, z);
         }
 
         public static void GLPushAttrib(int bit)
         {
             // The int-to-uint cast is unchecked, so a negative argument wraps (-1 becomes
             // 4294967295); every cast here behaves the same. Match each push with GLPopAttrib.
-            OpenGL.Module1.glPushAttrib((uint)bit);
+            OpenGL.NativeMethods.glPushAttrib((uint)bit);
         }
 
         public static void GLPopAttrib()
         {
-            OpenGL.Module1.glPopAttrib();
+            OpenGL.NativeMethods.glPopAttrib();
         }
 
         public static void GLPushMatrix()
         {
             // Works on the stack of the current matrix mode. Pushing past its depth sets
             // gl_STACK_OVERFLOW, and popping an empty stack sets gl_STACK_UNDERFLOW.
-            OpenGL.Module1.glPushMatrix();
+            OpenGL.NativeMethods.glPushMatrix();
         }
 
         public static void GLPopMatrix()
         {
-            OpenGL.Module1.glPopMatrix();
+            OpenGL.NativeMethods.glPopMatrix();
         }
 
         public static void GLBegin(int mode)
         {
             // Between this and GLEnd only vertex, color, normal and texture-coordinate calls are
             // valid. Most other calls there set gl_INVALID_OPERATION.
-            OpenGL.Module1.glBegin((uint)mode);
+            OpenGL.NativeMethods.glBegin((uint)mode);
         }
 
         public static void GLEnd()
         {
-            OpenGL.Module1.glEnd();
+            OpenGL.NativeMethods.glEnd();
         }
 
         public static void GLColor4d(double r, double g, double b, double a)
         {
-            OpenGL.Module1.glColor4d(r, g, b, a);
+            OpenGL.NativeMethods.glColor4d(r, g, b, a);
         }
 
         public static void GLColor4f(float r, float g, float b, float a)
         {
-            OpenGL.Module1.glColor4f(r, g, b, a);
+            OpenGL.NativeMethods.glColor4f(r, g, b, a);
         }
 
         public static void GLColor3d(double r, double g, double b)
         {
-            OpenGL.Module1.glColor3d(r, g, b);
+            OpenGL.NativeMethods.glColor3d(r, g, b);
         }
 
         public static void GLColor3f(float r, float g, float b)
         {
-            OpenGL.Module1.glColor3f(r, g, b);
+            OpenGL.NativeMethods.glColor3f(r, g, b);
         }
 
         public static void GLNormal3d(double x, double y, double z)
         {
-            OpenGL.Module1.glNormal3d(x, y, z);
+            OpenGL.NativeMethods.glNormal3d(x, y, z);
         }
 
         public static void GLNormal3f(float x, float y, float z)
         {
-            OpenGL.Module1.glNormal3f(x, y, z);
+            OpenGL.NativeMethods.glNormal3f(x, y, z);
         }
 
         public static void GLScaled(double x, double y, double z)
         {
-            OpenGL.Module1.glScaled(x, y, z);
+            OpenGL.NativeMethods.glScaled(x, y, z);
         }
 
         public static void GLScalef(float x, float y, float z)
         {
-            OpenGL.Module1.glScalef(x, y, z);
+            OpenGL.NativeMethods.glScalef(x, y, z);
         }
 
         public static void GLVertex3d(double x, double y, double z)
         {
-            OpenGL.Module1.glVertex3d(x, y, z);
+            OpenGL.NativeMethods.glVertex3d(x, y, z);
         }
 
         public static void GLVertex3f(float x, float y, float z)
         {
-            OpenGL.Module1.glVertex3f(x, y, z);
+            OpenGL.NativeMethods.glVertex3f(x, y, z);
         }
 
         public static void GLVertex2d(double x, double y)
         {
-            OpenGL.Module1.glVertex2d(x, y);
+            OpenGL.NativeMethods.glVertex2d(x, y);
         }
 
         public static void GLVertex2f(float x, float y)
         {
-            OpenGL.Module1.glVertex2f(x, y);
+            OpenGL.NativeMethods.glVertex2f(x, y);
         }
 
         public static void GLRotated(double angle, double x, double y, double z)
         {
-            OpenGL.Module1.glRotated(angle, x, y, z);
+            OpenGL.NativeMethods.glRotated(angle, x, y, z);
         }
 
         public static void GLRotatef(float angle, float x, float y, float z)
         {
-            OpenGL.Module1.glRotatef(angle, x, y, z);
+            OpenGL.NativeMethods.glRotatef(angle, x, y, z);
         }
 
         public static void GLBlendFunc(int sfactor, int dfactor)
         {
-            OpenGL.Module1.glBlendFunc((uint)sfactor, (uint)dfactor);
+            OpenGL.NativeMethods.glBlendFunc((uint)sfactor, (uint)dfactor);
         }
 
         public static void GLBindTexture(int target, uint texture)
         {
-            OpenGL.Module1.glBindTexture((uint)target, texture);
+            OpenGL.NativeMethods.glBindTexture((uint)target, texture);
         }
 
         public static void GLPolygonMode(int face, int mode)
         {
-            OpenGL.Module1.glPolygonMode((uint)face, (uint)mode);
+            OpenGL.NativeMethods.glPolygonMode((uint)face, (uint)mode);
         }
 
         public static void GLEnable(int mode)
         {
-            OpenGL.Module1.glEnable((uint)mode);
+            OpenGL.NativeMethods.glEnable((uint)mode);
         }
 
         public static void GLDisable(int mode)
         {
-            OpenGL.Module1.glDisable((uint)mode);
+            OpenGL.NativeMethods.glDisable((uint)mode);
         }
 
         public static void GLTexCoord2d(double s, double t)
         {
-            OpenGL.Module1.glTexCoord2d(s, t);
+            OpenGL.NativeMethods.glTexCoord2d(s, t);
         }
 
         public static void GLTexCoord2f(float s, float t)
         {
-            OpenGL.Module1.glTexCoord2f(s, t);
+            OpenGL.NativeMethods.glTexCoord2f(s, t);
         }
 
         public static void GLClear(int mask)
         {
-            OpenGL.Module1.glClear((uint)mask);
+            OpenGL.NativeMethods.glClear((uint)mask);
         }
 
         public static void GLClearColor(float r, float b, float g, float a)
         {
-            OpenGL.Module1.glClearColor(r, b, g, a);
+            OpenGL.NativeMethods.glClearColor(r, b, g, a);
         }
 
         public static void GLClearDepth(double depth)
         {
-            OpenGL.Module1.glClearDepth(depth);
+            OpenGL.NativeMethods.glClearDepth(depth);
         }
 
         public static void GLDepthFunc(int func)
         {
-            OpenGL.Module1.glDepthFunc((uint)func);
+            OpenGL.NativeMethods.glDepthFunc((uint)func);
         }
 
         public static void GLHint(int target, int mode)
         {
-            OpenGL.Module1.glHint((uint)target, (uint)mode);
+            OpenGL.NativeMethods.glHint((uint)target, (uint)mode);
         }
 
         public static void GLLineWidth(float width)
         {
-            OpenGL.Module1.glLineWidth(width);
+            OpenGL.NativeMethods.glLineWidth(width);
         }
 
         public static void GLLoadIdentity()
         {
-            OpenGL.Module1.glLoadIdentity();
+            OpenGL.NativeMethods.glLoadIdentity();
         }
 
         public static void GLMatrixMode(int mode)
         {
-            OpenGL.Module1.glMatrixMode((uint)mode);
+            OpenGL.NativeMethods.glMatrixMode((uint)mode);
         }
 
         public static void GLShadeModel(int mode)
         {
-            OpenGL.Module1.glShadeModel((uint)mode);
+            OpenGL.NativeMethods.glShadeModel((uint)mode);
         }
 
         public static void GLViewport(int x, int y, int width, int height)
         {
-            OpenGL.Module1.glViewport(x, y, width, height);
+            OpenGL.NativeMethods.glViewport(x, y, width, height);
         }
 
         public static void GLLightf(int light, int item, float param)
         {
             // Takes scalar items only, such as the attenuation constants. Vector items like
             // gl_POSITION or gl_DIFFUSE give gl_INVALID_ENUM here.
-            OpenGL.Module1.glLightf((uint)light, (uint)item, param);
+            OpenGL.NativeMethods.glLightf((uint)light, (uint)item, param);
         }
 
         public static uint GLGenLists(int range)
         {
             // Reserves range consecutive list names and returns the first. range must be positive,
             // and 0 means none could be reserved.
-            return OpenGL.Module1.glGenLists(range);
+            return OpenGL.NativeMethods.glGenLists(range);
         }
 
         public static void GLNewList(uint list, int mode)
         {
             // Use gl_COMPILE or gl_COMPILE_AND_EXECUTE. Lists can't nest, so close each one with
             // GLEndList before opening another.
-            OpenGL.Module1.glNewList(list, (uint)mode);
+            OpenGL.NativeMethods.glNewList(list, (uint)mode);
         }
 
         public static void GLEndList()
         {
-            OpenGL.Module1.glEndList();
+            OpenGL.NativeMethods.glEndList();
         }
 
         public static void GLCallList(uint list)
         {
-            OpenGL.Module1.glCallList(list);
+            OpenGL.NativeMethods.glCallList(list);
         }
 
         public static void GLDeleteLists(uint list, int range)
         {
-            OpenGL.Module1.glDeleteLists(list, range);
+            OpenGL.NativeMethods.glDeleteLists(list, range);
         }
 
         public static void GLListBase(uint _base)
         {
             // This offset is added to names passed to glCallLists only; GLCallList ignores it.
-            OpenGL.Module1.glListBase(_base);
+            OpenGL.NativeMethods.glListBase(_base);
         }
 
         public unsafe static void GLTexImage2D(int target, int level, int internalformat, int width, int height, int border, int format, int type, IntPtr pixels)
@@ -392,55 +392,55 @@ namespace OpenGL
             // pixels must hold width × height texels while the call runs; 256 × 256 in gl_RGBA
             // with gl_UNSIGNED_BYTE needs 262144 bytes. IntPtr.Zero allocates storage without
             // filling it.
-            OpenGL.Module1.glTexImage2D((uint)target, level, internalformat, width, height, border, (uint)format, (uint)type, pixels.ToPointer());
+            OpenGL.NativeMethods.glTexImage2D((uint)target, level, internalformat, width, height, border, (uint)format, (uint)type, pixels.ToPointer());
         }
 
         public static void GLTexParameteri(int target, int pname, int param)
         {
-            OpenGL.Module1.glTexParameteri((uint)target, (uint)pname, param);
+            OpenGL.NativeMethods.glTexParameteri((uint)target, (uint)pname, param);
         }
 
         public unsafe static void GLReadPixels(int x, int y, int width, int height, int format, int type, IntPtr pixels)
         {
             // Rows are padded to 4 bytes by default, so 5 gl_RGB byte pixels take 15 bytes, padded
             // to 16 per row.
-            OpenGL.Module1.glReadPixels(x, y, width, height, (uint)format, (uint)type, pixels.ToPointer());
+            OpenGL.NativeMethods.glReadPixels(x, y, width, height, (uint)format, (uint)type, pixels.ToPointer());
         }
 
         public static void GLDepthMask(int flag)
         {
             // Only the low 8 bits survive the byte cast, so 256 becomes 0. Pass gl_TRUE or
             // gl_FALSE.
-            OpenGL.Module1.glDepthMask((byte)flag);
+            OpenGL.NativeMethods.glDepthMask((byte)flag);
         }
 
         public static void GLPassThrough(float token)
         {
-            OpenGL.Module1.glPassThrough(token);
+            OpenGL.NativeMethods.glPassThrough(token);
         }
 
         public static void GLFinish()
         {
-            OpenGL.Module1.glFinish();
+            OpenGL.NativeMethods.glFinish();
         }
 
         public static int GLGetError()
         {
             // Each call returns one recorded error and clears it; loop until gl_NO_ERROR to drain
             // them all.
-            return (int)OpenGL.Module1.glGetError();
+            return (int)OpenGL.NativeMethods.glGetError();
         }
 
         public static void GLOrtho(double left, double right, double bottom, double top, double zNear, double zFar)
         {
-            OpenGL.Module1.glOrtho(left, right, bottom, top, zNear, zFar);
+            OpenGL.NativeMethods.glOrtho(left, right, bottom, top, zNear, zFar);
         }
 
         public static int GLRenderMode(int mode)
         {
             // On leaving gl_FEEDBACK, returns the number of values written to the feedback buffer,
             // or a negative number if it overflowed.
-            int result = OpenGL.Module1.glRenderMode((uint)mode);
+            int result = OpenGL.NativeMethods.glRenderMode((uint)mode);
             if (mode != gl_FEEDBACK && _feedbackBuffer.IsAllocated)
             {
                 _feedbackBuffer.Free();
@@ -459,14 +459,14 @@ namespace OpenGL
                 _feedbackBuffer.Free();
             }
             _feedbackBuffer = GCHandle.Alloc(buffer, GCHandleType.Pinned);
-            OpenGL.Module1.glFeedbackBuffer(size, (uint)type, (float*)_feedbackBuffer.AddrOfPinnedObject());
+            OpenGL.NativeMethods.glFeedbackBuffer(size, (uint)type, (float*)_feedbackBuffer.AddrOfPinnedObject());
         }
 
         public unsafe static void GLGenTextures(int n, uint[] textures)
         {
             fixed (uint* p = textures)
             {
-                OpenGL.Module1.glGenTextures(n, p);
+                OpenGL.NativeMethods.glGenTextures(n, p);
             }
         }
 
@@ -474,7 +474,7 @@ namespace OpenGL
         {
             fixed (uint* p = textures)
             {
-                OpenGL.Module1.glDeleteTextures(n, p);
+                OpenGL.NativeMethods.glDeleteTextures(n, p);
             }
         }
 
@@ -482,7 +482,7 @@ namespace OpenGL
         {
             fixed (int* p = data)
             {
-                OpenGL.Module1.glGetIntegerv((uint)pname, p);
+                OpenGL.NativeMethods.glGetIntegerv((uint)pname, p);
             }
         }
 
@@ -490,7 +490,7 @@ namespace OpenGL
         {
             fixed (double* p = data)
             {
-                OpenGL.Module1.glGetDoublev((uint)pname, p);
+                OpenGL.NativeMethods.glGetDoublev((uint)pname, p);
             }
         }
 
@@ -498,20 +498,20 @@ namespace OpenGL
         {
             fixed (float* p = param)
             {
-                OpenGL.Module1.glLightfv((uint)light, (uint)pname, p);
+                OpenGL.NativeMethods.glLightfv((uint)light, (uint)pname, p);
             }
         }
 
         public static void GLFrontFace(int mode)
         {
-            OpenGL.Module1.glFrontFace((uint)mode);
+            OpenGL.NativeMethods.glFrontFace((uint)mode);
         }
 
         public unsafe static string GLGetString(int mode)
         {
             // new string(sbyte*) reads bytes up to the first zero using the system ANSI code page.
             // A null result, such as with no current context, gives an empty string.
-            return new string((sbyte*)OpenGL.Module1.glGetString((uint)mode));
+            return new string((sbyte*)OpenGL.NativeMethods.glGetString((uint)mode));
         }
     }
 

@@ -21,7 +21,7 @@ namespace OpenGL
     /// (libGL.so.1, libGLU.so.1); the wgl functions are written over GLX on the X11 window behind
     /// a device context made by OglOther.getDC.
     /// </summary>
-    internal static unsafe class Module1
+    internal static unsafe class NativeMethods
     {
         private const string LibGL = "libGL.so.1";
         private const string LibGLU = "libGLU.so.1";
