@@ -18,7 +18,7 @@ namespace OpenGL
         public unsafe static void GLUBuild2DMipmaps(int target, int components, int width, int height, int format, int type, IntPtr pixels)
         {
             // Rescales non-power-of-two images and loads every mipmap level.
-            OpenGL.NativeMethods.gluBuild2DMipmaps((uint)target, (int)components, (int)width, (int)height, (uint)format, (uint)type, pixels.ToPointer());
+            OpenGL.NativeMethods.gluBuild2DMipmaps((uint)target, components, width, height, (uint)format, (uint)type, pixels.ToPointer());
         }
 
         public unsafe static void GLUProject(double objX, double objY, double objZ, double[] model, double[] proj, int[] view, double[] winX, double[] winY, double[] winZ)
