@@ -203,7 +203,7 @@ namespace OpenGL
                     string character = ((char)(first + i)).ToString();
                     float advance = graphics.MeasureString(character, pixelFont, 100000, format).Width / emSize;
                     float height = 0;
-                    NativeMethods.glNewList(listBase + (uint)i, 4864);
+                    NativeMethods.glNewList(listBase + (uint)i, (uint)GL.gl_COMPILE);
                     NativeMethods.glNormal3f(0, 0, 1);
                     using (GraphicsPath path = new GraphicsPath())
                     {
@@ -229,13 +229,13 @@ namespace OpenGL
                                 }
                                 for (int j = 0; j < pathPoints.Length; j++)
                                 {
-                                    if ((types[j] & 7) == 0)
+                                    if (((PathPointType)types[j] & PathPointType.PathTypeMask) == PathPointType.Start)
                                     {
                                         if (j > 0)
                                         {
                                             if (lines) { NativeMethods.glEnd(); } else { NativeMethods.gluTessEndContour(tess); }
                                         }
-                                        if (lines) { NativeMethods.glBegin(2); } else { NativeMethods.gluTessBeginContour(tess); }
+                                        if (lines) { NativeMethods.glBegin((uint)GL.gl_LINE_LOOP); } else { NativeMethods.gluTessBeginContour(tess); }
                                     }
                                     if (lines)
                                     {
