@@ -59,11 +59,11 @@ Public Class CytaFenManager
         _tickperiod_ms = tickperiod_ms
     End Sub
 
-    Public Sub Manage(icon As ITRLConnection)
-        _port = icon.port
-        _ip = icon.ip
+    Public Sub Manage(connection As ITRLConnection)
+        _port = connection.port
+        _ip = connection.ip
         ' Must run before send or close, which throw until a worker exists.
-        _worker_thread = New WorkerThread(icon, _tickperiod_ms, _externalprogram)
+        _worker_thread = New WorkerThread(connection, _tickperiod_ms, _externalprogram)
 
 
     End Sub

@@ -10,7 +10,7 @@ Imports System.Xml
 Public Class WorkerThread
     Implements IDisposable
 
-    Private _icon As ITRLConnection
+    Private _connection As ITRLConnection
     Private _tickperiod_ms As Integer
     Private _externalprogram As String
 
@@ -25,12 +25,12 @@ Public Class WorkerThread
 
     Public Event progress_updated()
 
-    Public Sub New(icon As ITRLConnection, tickperiod_ms As Integer, externalprogram As String)
-        _icon = icon
+    Public Sub New(connection As ITRLConnection, tickperiod_ms As Integer, externalprogram As String)
+        _connection = connection
         _tickperiod_ms = tickperiod_ms
         _externalprogram = externalprogram
-        _icon.ticktime = tickperiod_ms
-        _status = New LockedConnectionStatus(icon.status)
+        _connection.ticktime = tickperiod_ms
+        _status = New LockedConnectionStatus(connection.status)
 
         'events go back to the creating thread (the default context runs them on the thread pool)
         _context = If(SynchronizationContext.Current, New SynchronizationContext)
@@ -77,8 +77,8 @@ Public Class WorkerThread
     End Sub
 
     Private Sub tick()
-        _icon.reviewstatus(False)
-        _status.data = _icon.status
+        _connection.reviewstatus(False)
+        _status.data = _connection.status
         If _status.data <> connection_status.connected Then Exit Sub
 
         'send the queued messages in order
@@ -88,11 +88,11 @@ Public Class WorkerThread
                 If _send_queue.Count = 0 Then Exit Do
                 message = _send_queue.Dequeue
             End SyncLock
-            _icon.send(message)
+            _connection.send(message)
         Loop
 
         'keep the received messages from the external program
-        Dim received As String = _icon.recieve
+        Dim received As String = _connection.recieve
         Do While received <> ""
             Dim doc As New XmlDocument
             Try
@@ -101,7 +101,7 @@ Public Class WorkerThread
             Catch ex As XmlException
                 'not a whole XML message: dropped
             End Try
-            received = _icon.recieve
+            received = _connection.recieve
         Loop
     End Sub
 
@@ -116,8 +116,8 @@ Public Class WorkerThread
     Public Sub Dispose() Implements IDisposable.Dispose
         _stopping = True
         _thread.Join()
-        Dim disposable_icon As IDisposable = TryCast(_icon, IDisposable)
-        If disposable_icon IsNot Nothing Then disposable_icon.Dispose()
+        Dim disposable_connection As IDisposable = TryCast(_connection, IDisposable)
+        If disposable_connection IsNot Nothing Then disposable_connection.Dispose()
     End Sub
 
 End Class
