@@ -62,20 +62,16 @@ Public MustInherit Class AIMSUN_eventhandler
     End Sub
 
     Public Sub startLink(load_transyt As Boolean)
-        Dim port As String
-
         ' Only one link may exist at a time; stopLink clears CytaFen so a new one can start.
         If CytaFen IsNot Nothing Then
             MsgBox(String.Format("Error, {0} is already running!", _app_name))
             Exit Sub
         End If
 
-        port = CStr(_settings.Port)
-
         'create TRANSYT link
         CytaFen = New CytaFen.ELVITROProductLink.CytaFenManager("AIMSUN", "TRANSYT", 3)
         ' The connection is made to the local machine only, on the port held in the settings.
-        Dim srv As New CytaFen.ELVITROProductLink.ELVITROServer(New CytaFen.ELVITROProductLink.connectiondata("127.0.0.1", port, System.Text.Encoding.UTF8))
+        Dim srv As New CytaFen.ELVITROProductLink.ELVITROServer(New CytaFen.ELVITROProductLink.connectiondata("127.0.0.1", _settings.Port, System.Text.Encoding.UTF8))
         srv.connect()
         CytaFen.Manage(srv)
 

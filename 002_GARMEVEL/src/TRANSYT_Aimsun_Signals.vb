@@ -53,8 +53,7 @@ Public Class TRANSYT_Aimsun_Signals
             Next
             nodes += String.Format("<junction id='{0}' name='{1}'>{2}</junction>", AIMSUN_eventhandler.X_str(junction.id), System.Security.SecurityElement.Escape(junction.name), groups)
         Next
-        Dim result As String = String.Format("<signalcontrollers controlplan_id='{0}' cycletime='{1}'>{2}</signalcontrollers>", signals.controlplan_id, signals.cycletime, nodes)
-        Return result
+        Return String.Format("<signalcontrollers controlplan_id='{0}' cycletime='{1}'>{2}</signalcontrollers>", signals.controlplan_id, signals.cycletime, nodes)
     End Function
 
     ''' <summary>
@@ -85,8 +84,7 @@ Public Class TRANSYT_Aimsun_Signals
                     Dim str_pos_Y As Double = AIMSUN_eventhandler.X_dbl(n.Attributes("start_pos_y").InnerText)
                     Dim end_pos_X As Double = AIMSUN_eventhandler.X_dbl(n.Attributes("end_pos_x").InnerText)
                     Dim end_pos_Y As Double = AIMSUN_eventhandler.X_dbl(n.Attributes("end_pos_y").InnerText)
-                    Dim sig_head As New TRANSYT_Aimsun_SignalHead(str_pos_X, str_pos_Y, end_pos_X, end_pos_Y)
-                    signal_heads.Add(sig_head)
+                    signal_heads.Add(New TRANSYT_Aimsun_SignalHead(str_pos_X, str_pos_Y, end_pos_X, end_pos_Y))
                 Next
 
                 Dim grp_id As String = grp.Attributes("id").InnerText
