@@ -31,7 +31,7 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' File > Exit with a data screen open ends the program (issue 23): disposing the main window
+    ''' File > Exit with a data screen open ends the program: disposing the main window
     ''' releases the screen, whose release refreshed the main window and cleared its grid's menu,
     ''' both failing under Mono before Application.Exit was reached.
     ''' </summary>
