@@ -300,9 +300,9 @@ namespace OpenGL
             OpenGL.NativeMethods.glClear((uint)mask);
         }
 
-        public static void GLClearColor(float r, float b, float g, float a)
+        public static void GLClearColor(float r, float g, float b, float a)
         {
-            OpenGL.NativeMethods.glClearColor(r, b, g, a);
+            OpenGL.NativeMethods.glClearColor(r, g, b, a);
         }
 
         public static void GLClearDepth(double depth)
