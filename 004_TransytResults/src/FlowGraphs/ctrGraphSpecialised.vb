@@ -18,10 +18,10 @@ Partial Friend Class ctrGraphSpecialised
 
     Public Overrides Property GraphRectangle() As Rectangle
         Get
-            Return rectangle_1
+            Return _graphRectangle
         End Get
         Set(ByVal value As Rectangle)
-            rectangle_1 = value
+            _graphRectangle = value
         End Set
     End Property
 
@@ -29,7 +29,7 @@ Partial Friend Class ctrGraphSpecialised
     ''' This instance is replaced on every draw by BuildSourceLinks, so the rectangle passed here
     ''' only matters before the first draw.
     ''' </summary>
-    Private _flowSeries As New FlowSeries(rectangle_0)
+    Private _flowSeries As New FlowSeries(_clientRect)
     Public Property AutomaticYScale As Boolean = True
 #Region "Graph List"
     ''' <summary>
@@ -93,18 +93,18 @@ Partial Friend Class ctrGraphSpecialised
 
     Private _infoBox As Graphing.InfoBox
     Public Sub RenderToImage(ByVal titleText As String, ByVal xAxisLabel As String, ByVal yAxisLabel As String, ByVal graphLists As Graphing.GraphListCollection2, ByVal startTime As Integer, ByVal endTime As Integer, ByVal infoBoxIn As Graphing.InfoBox, ByVal timeStepLength As Double)
-        image_0 = New Bitmap(picGraph.Width, picGraph.Height, Imaging.PixelFormat.Format32bppPArgb)
-        Dim gfx As Graphics = Graphics.FromImage(image_0)
-        ' rectangle_0 is reset to the full picture box before each draw because DrawGraph shrinks
+        _drawnImage = New Bitmap(picGraph.Width, picGraph.Height, Imaging.PixelFormat.Format32bppPArgb)
+        Dim gfx As Graphics = Graphics.FromImage(_drawnImage)
+        ' _clientRect is reset to the full picture box before each draw because DrawGraph shrinks
         ' it in place. Without the reset, repeated renders would keep shrinking the plot.
-        rectangle_0 = picGraph.ClientRectangle
+        _clientRect = picGraph.ClientRectangle
         DrawGraph(titleText, xAxisLabel, yAxisLabel, graphLists, startTime, endTime, infoBoxIn, gfx, timeStepLength)
         gfx.Dispose()
 
-        vmethod_9(image_0)
-        ' picGraph shows image_1, which CommitImage in this class points at the same bitmap as
-        ' image_0.
-        picGraph.Image = image_1
+        vmethod_9(_drawnImage)
+        ' picGraph shows _displayedImage, which CommitImage in this class points at the same bitmap as
+        ' _drawnImage.
+        picGraph.Image = _displayedImage
     End Sub
 
     Public Sub DrawGraph(ByVal titleText As String, ByVal xAxisLabel As String, ByVal yAxisLabel As String, ByVal graphLists As Graphing.GraphListCollection2, ByVal startTime As Integer, ByVal endTime As Integer, ByVal infoBoxIn As Graphing.InfoBox, ByVal gfx As Graphics, ByVal timeStepLength As Double)
@@ -112,10 +112,10 @@ Partial Friend Class ctrGraphSpecialised
         ' An empty or missing collection leaves every stored title, time and info box value from
         ' the previous draw untouched.
         If graphLists Is Nothing OrElse graphLists.Items.Count = 0 Then Exit Sub
-        double_0 = timeStepLength
-        string_1 = titleText
-        string_2 = xAxisLabel
-        string_3 = yAxisLabel
+        _timeStepLength = timeStepLength
+        _title = titleText
+        _xLabel = xAxisLabel
+        _yLabel = yAxisLabel
         class776_0 = graphLists
         _startTime = startTime
         _endTime = endTime
@@ -127,11 +127,11 @@ Partial Friend Class ctrGraphSpecialised
         If _infoBox.Items.Count = 0 Then
             ' Shrinks the area by 88 px on each side horizontally and 55 px vertically, then moves
             ' it 40 px right. For example, 451x222 becomes 275x112.
-            rectangle_0.Inflate(-88, -55)
-            rectangle_0.Offset(40, 0)
+            _clientRect.Inflate(-88, -55)
+            _clientRect.Offset(40, 0)
         Else
-            rectangle_0.Inflate(-88, -55)
-            rectangle_0.Offset(40, 0)
+            _clientRect.Inflate(-88, -55)
+            _clientRect.Offset(40, 0)
         End If
 
         Dim graphTop As Double
@@ -147,11 +147,11 @@ Partial Friend Class ctrGraphSpecialised
 
         If _flowSeries.Items.Count > 0 Then
             ' The plot starts one bar height below the last source bar. Its height is reduced by
-            ' the same amount, so its bottom stays at rectangle_0.Top + ClientRect.Height.
+            ' the same amount, so its bottom stays at _clientRect.Top + ClientRect.Height.
             graphTop = _flowSeries.EndPoint.y + SignalStateBarHeight
-            GraphRectangle = New Rectangle(ClientRect.X, CInt(graphTop), ClientRect.Width, ClientRect.Height + rectangle_0.Top - CInt(SignalStateBarHeight) - CInt(_flowSeries.EndPoint.y))
+            GraphRectangle = New Rectangle(ClientRect.X, CInt(graphTop), ClientRect.Width, ClientRect.Height + _clientRect.Top - CInt(SignalStateBarHeight) - CInt(_flowSeries.EndPoint.y))
         Else
-            graphTop = rectangle_0.Top
+            graphTop = _clientRect.Top
             GraphRectangle = New Rectangle(ClientRect.Location, ClientRect.Size)
         End If
 
@@ -168,7 +168,7 @@ Partial Friend Class ctrGraphSpecialised
 
         ' The bars, key and info box are already drawn at this point; only the plot itself is
         ' skipped when the area has collapsed.
-        If rectangle_0.Height = 0 Or rectangle_0.Width = 0 Then Return
+        If _clientRect.Height = 0 Or _clientRect.Width = 0 Then Return
 
         Using backBrush As New SolidBrush(Color.FromArgb(240, 240, 240))
             gfx.FillRectangle(backBrush, GraphRectangle)
@@ -177,17 +177,17 @@ Partial Friend Class ctrGraphSpecialised
         ' tick sits 2.5 px right of the column's left edge.
         vector3D_5 = New Framework.GenericClasses.Geometry.Vector3D(SignalStateWidth / 2, 0, 0)
         Dim xRange As Graphing.AxisRange
-        xRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.const_0, graphLists.Min.x, graphLists.Max.x)
+        xRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.Horizontal, graphLists.Min.x, graphLists.Max.x)
         Dim yRange As Graphing.AxisRange
         ' A fixed y range from _defaultX/_defaultY is used whenever those two differ; otherwise
         ' the range follows the data.
         If Not graphLists._defaultX = graphLists._defaultY Then
-            yRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.const_1, graphLists._defaultX, graphLists._defaultY)
+            yRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.Vertical, graphLists._defaultX, graphLists._defaultY)
         Else
-            yRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.const_1, graphLists.Min.y, graphLists.Max.y)
+            yRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.Vertical, graphLists.Min.y, graphLists.Max.y)
         End If
-        method_16(Graphing.ctrGraphBase.AxisKind.const_0, xRange)
-        method_16(Graphing.ctrGraphBase.AxisKind.const_1, yRange)
+        method_16(Graphing.ctrGraphBase.AxisKind.Horizontal, xRange)
+        method_16(Graphing.ctrGraphBase.AxisKind.Vertical, yRange)
         Call DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
         Call method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
         method_14(gfx)
@@ -200,17 +200,17 @@ Partial Friend Class ctrGraphSpecialised
     ''' <summary>
     ''' The x range is snapped to whole timesteps and its maximum is extended by _startTime /
     ''' TimeSteps. For example, a max of 59.2 with _startTime 30 and 60 timesteps gives
-    ''' Ceiling(59.7) = 60. The x scale step is one timestep (double_0), so labels fall every ten
+    ''' Ceiling(59.7) = 60. The x scale step is one timestep (_timeStepLength), so labels fall every ten
     ''' timesteps. The y range is only rounded when AutomaticYScale is off.
     ''' </summary>
     Protected Overrides Function CreateAxisScale(ByVal axis As Graphing.ctrGraphBase.AxisKind, ByVal minValue As Double, ByVal maxValue As Double) As Graphing.AxisRange
         Dim range As Graphing.AxisRange = MyBase.CreateAxisScale(axis, minValue, maxValue)
 
-        If axis = Graphing.ctrGraphBase.AxisKind.const_0 Then
+        If axis = Graphing.ctrGraphBase.AxisKind.Horizontal Then
             range.Min = Math.Floor(minValue)
             range.Max = Math.Ceiling(maxValue + _startTime / _network.TimeSteps)
-            range.Interval = double_0
-        ElseIf axis = Graphing.ctrGraphBase.AxisKind.const_1 Then
+            range.Interval = _timeStepLength
+        ElseIf axis = Graphing.ctrGraphBase.AxisKind.Vertical Then
             If Not AutomaticYScale Then
                 range.Min = Math.Floor(minValue)
                 range.Max = Math.Ceiling(maxValue)
@@ -274,12 +274,12 @@ Partial Friend Class ctrGraphSpecialised
                 If i <> 0 Then
                     gfx.DrawLine(Pens.Silver, tickPoint, tickPoint + New Size(0, -GraphRectangle.Height))
                 End If
-                If bool_8 Then
+                If _showMinorTicks Then
                     If showTicks Then
                         gfx.DrawLine(Pens.Black, tickPoint, tickPoint + New Size(0, -tickLength))
                     End If
                 End If
-            ElseIf bool_8 Then
+            ElseIf _showMinorTicks Then
                 If showTicks Then
                     tickLength = 2
                     gfx.DrawLine(Pens.Black, tickPoint, tickPoint + New Size(0, -2))
@@ -312,11 +312,11 @@ Partial Friend Class ctrGraphSpecialised
 
     ''' <summary>
     ''' For an Approach the bar shows its stopline; for a CtmLink the link itself is shown. Any
-    ''' other object draws no bar. The bar sits along the bottom of rectangle_0 and is rotated by
+    ''' other object draws no bar. The bar sits along the bottom of _clientRect and is rotated by
     ''' _endTime.
     ''' </summary>
     Private Sub DrawStoplineBar(ByVal gfx As Graphics, ByVal pixelsPerUnit As Double, ByVal effectiveGreens As Boolean)
-        Dim barStart As New Framework.GenericClasses.Geometry.Vector3D(rectangle_0.Left, rectangle_0.Top + rectangle_0.Height)
+        Dim barStart As New Framework.GenericClasses.Geometry.Vector3D(_clientRect.Left, _clientRect.Top + _clientRect.Height)
         If TypeOf toGraphObject Is NetworkModel.Approach Then
             Dim stoplineIn As NetworkModel.CtmLink = DirectCast(toGraphObject, NetworkModel.Approach).Stopline
             Dim stoplineBar As New StoplineBar(stoplineIn, barStart, New Framework.GenericClasses.Geometry.Vector3D(barStart.getPoint + New SizeF(0, SignalStateBarHeight)), ClientRect.Width, SignalStateBarHeight, _endTime)
@@ -336,9 +336,9 @@ Partial Friend Class ctrGraphSpecialised
     ''' </summary>
     Private Sub BuildSourceLinks(ByVal gfx As Graphics)
         'First Sort out source links
-        Dim origin As New Framework.GenericClasses.Geometry.Vector3D(rectangle_0.Left, rectangle_0.Top)
+        Dim origin As New Framework.GenericClasses.Geometry.Vector3D(_clientRect.Left, _clientRect.Top)
         Dim position As New Framework.GenericClasses.Geometry.Vector3D(origin)
-        _flowSeries = New FlowSeries(rectangle_0)
+        _flowSeries = New FlowSeries(_clientRect)
         If TypeOf toGraphObject Is NetworkModel.CtmLink Then
             ' For a link, sources are merged by their upstream stopline so each stopline gets one
             ' row with the summed flow.
@@ -361,10 +361,10 @@ Partial Friend Class ctrGraphSpecialised
 
                 If OffsetSourceLinksByCruiseTime Then
                     cruiseTime = kvp.Value.CruiseTime.second
-                    ' double_0 holds the timestep length stored by DrawGraph, which converts
+                    ' _timeStepLength holds the timestep length stored by DrawGraph, which converts
                     ' seconds into timesteps. For example, 12 s at 2 s per step shifts the bar
                     ' back 6 steps. CInt rounds halves to even, so 13 s gives 6.
-                    offset -= CInt(cruiseTime / double_0)
+                    offset -= CInt(cruiseTime / _timeStepLength)
                 End If
 
                 Dim StoplineSignal1 As New SourceLinkItem(Nothing, kvp.Key, kvp.Value.Flow, position, New Framework.GenericClasses.Geometry.Vector3D(position.getPoint + New SizeF(0, SignalStateBarHeight)), ClientRect.Width, SignalStateBarHeight, offset, cruiseTime)
@@ -381,7 +381,7 @@ Partial Friend Class ctrGraphSpecialised
 
                 If OffsetSourceLinksByCruiseTime Then
                     cruiseTime = source._cruiseTime.second
-                    offset -= CInt(cruiseTime / double_0)
+                    offset -= CInt(cruiseTime / _timeStepLength)
                 End If
 
                 Dim StoplineSignal1 As New SourceLinkItem(source._upstreamLink, source._upstreamLink.Stopline, New ns179.FlowRate(source.AverageFlow, 1), position, New Framework.GenericClasses.Geometry.Vector3D(position.getPoint + New SizeF(0, SignalStateBarHeight)), ClientRect.Width, SignalStateBarHeight, offset, cruiseTime)
@@ -405,8 +405,8 @@ Partial Friend Class ctrGraphSpecialised
         rectD.Height = 21
         rectD.Width = 55
 
-        rectHist.X = rectangle_0.Left
-        rectHist.Y = rectangle_0.Bottom + 45
+        rectHist.X = _clientRect.Left
+        rectHist.Y = _clientRect.Bottom + 45
         rectHist.Width = _infoBox.Items.Count * rectD.Width
 
         rectD.X = rectHist.X
@@ -435,11 +435,11 @@ Partial Friend Class ctrGraphSpecialised
     End Sub
 
     ''' <summary>
-    ''' image_1 becomes the same bitmap as image_0, so no second buffer is kept.
+    ''' _displayedImage becomes the same bitmap as _drawnImage, so no second buffer is kept.
     ''' </summary>
     Public Overrides Sub CommitImage()
         'Effectively diables double buffering.
-        image_1 = image_0
+        _displayedImage = _drawnImage
     End Sub
 
     Public Overrides Sub DrawCachedImage(ByVal gfx As Graphics, ByVal cachedImage As Image)
@@ -458,13 +458,13 @@ Partial Friend Class ctrGraphSpecialised
     End Sub
     Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Rectangle? = Nothing)
         If Not area.HasValue Then
-            ' rectangle_0 is reset here because DrawGraph shrinks it. The values replayed are
+            ' _clientRect is reset here because DrawGraph shrinks it. The values replayed are
             ' those stored by the last DrawGraph call.
-            rectangle_0 = picGraph.ClientRectangle
+            _clientRect = picGraph.ClientRectangle
         Else
-            rectangle_0 = area.Value
+            _clientRect = area.Value
         End If
-        DrawGraph(Title, XLabel, YLabel, GraphListCollection, _startTime, _endTime, _infoBox, gfx, double_0)
+        DrawGraph(Title, XLabel, YLabel, GraphListCollection, _startTime, _endTime, _infoBox, gfx, _timeStepLength)
     End Sub
 
     Private _network As NetworkModel.SignalizedNetwork = Nothing

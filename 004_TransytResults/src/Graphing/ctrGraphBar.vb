@@ -15,10 +15,10 @@ Friend Class ctrGraphBar
 
     Public Overrides Property GraphRectangle As Rectangle
         Get
-            Return rectangle_0
+            Return _clientRect
         End Get
         Set(ByVal value As Rectangle)
-            rectangle_0 = value
+            _clientRect = value
         End Set
     End Property
 
@@ -47,13 +47,13 @@ Friend Class ctrGraphBar
     Public Overridable Sub RenderGraph(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal seriesList As GraphSeriesList)
         ' A Bitmap cannot have a zero dimension, so a collapsed control is skipped.
         If picGraph.Width = 0 Or picGraph.Height = 0 Then Exit Sub
-        image_0 = New Bitmap(picGraph.Width, picGraph.Height)
-        Using canvas As Graphics = Graphics.FromImage(image_0)
-            rectangle_0 = picGraph.ClientRectangle
+        _drawnImage = New Bitmap(picGraph.Width, picGraph.Height)
+        Using canvas As Graphics = Graphics.FromImage(_drawnImage)
+            _clientRect = picGraph.ClientRectangle
             DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, canvas)
         End Using
-        vmethod_9(image_0)
-        picGraph.Image = image_1
+        vmethod_9(_drawnImage)
+        picGraph.Image = _displayedImage
     End Sub
 
     Public Sub DrawWithItem(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal series As GroupedSeries, ByVal gfx As Graphics)
@@ -69,22 +69,22 @@ Friend Class ctrGraphBar
         If seriesList Is Nothing OrElse seriesList.Items.Count = 0 Then
             Exit Sub
         End If
-        string_1 = graphTitle
-        string_2 = xAxisTitle
-        string_3 = yAxisTitle
+        _title = graphTitle
+        _xLabel = xAxisTitle
+        _yLabel = yAxisTitle
         class776_0 = seriesList
         gfx.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         gfx.Clear(class574_0.GetColor)
-        ' This shrinks rectangle_0 in place, so rectangle_0 must be reset to the client area
+        ' This shrinks _clientRect in place, so _clientRect must be reset to the client area
         ' before each draw, as RenderGraph and RenderToGraphics do.
         ApplyLegendLayout(gfx, ShowKey)
         If ShowKey Then method_8(gfx)
         ' The legend margins can leave no plot area; nothing more is drawn then.
-        If rectangle_0.Height = 0 Or rectangle_0.Width = 0 Then
+        If _clientRect.Height = 0 Or _clientRect.Width = 0 Then
             Exit Sub
         End If
         Using fillBrush As New SolidBrush(class574_1.GetColor)
-            gfx.FillRectangle(fillBrush, rectangle_0)
+            gfx.FillRectangle(fillBrush, _clientRect)
         End Using
         Dim minX As Double = 0
         Dim minY As Double = 0
@@ -95,10 +95,10 @@ Friend Class ctrGraphBar
         If seriesList.Min IsNot Nothing Then minY = seriesList.Min.y
         If seriesList.Max IsNot Nothing Then maxX = seriesList.Max.x
         If seriesList.Max IsNot Nothing Then maxY = seriesList.Max.y
-        Dim xRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.const_0, minX, maxX)
-        Dim yRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.const_1, minY, maxY)
-        method_16(ctrGraphBase.AxisKind.const_0, xRange)
-        method_16(ctrGraphBase.AxisKind.const_1, yRange)
+        Dim xRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.Horizontal, minX, maxX)
+        Dim yRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.Vertical, minY, maxY)
+        method_16(ctrGraphBase.AxisKind.Horizontal, xRange)
+        method_16(ctrGraphBase.AxisKind.Vertical, yRange)
         DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
         method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, False, True, False)
         method_9(gfx)
@@ -172,7 +172,7 @@ Friend Class ctrGraphBar
         gfx.ExcludeClip(gfx.Clip)
         ' Bars are clipped to the plot rectangle so they cannot spill over the labels or legend.
         ' ResetClip at the end puts the full surface back.
-        gfx.SetClip(rectangle_0)
+        gfx.SetClip(_clientRect)
 
         Dim maxData As Integer = 0
         For Each dataseriesList As GraphSeries In GraphListCollection.Items
@@ -189,7 +189,7 @@ Friend Class ctrGraphBar
         ' division defined.
         vector3D_4 = New Vector3D(GraphRectangle.Width / maxX, GraphRectangle.Height / diffY)
         vector3D_5 = New Vector3D(0, 0)
-        If bool_10 Then
+        If _yAxisUpward Then
             vector3D_3 = New Vector3D(GraphRectangle.Left - minScale.x * vector3D_4.x, GraphRectangle.Top + GraphRectangle.Height + minScale.y * vector3D_4.y)
         Else
             vector3D_3 = New Vector3D(GraphRectangle.Left - minScale.x * vector3D_4.x, GraphRectangle.Top + minScale.y * vector3D_4.y)
@@ -215,7 +215,7 @@ Friend Class ctrGraphBar
                 Throw New Exception("This graph type is not supported")
             End If
             ' Bars in a group sit side by side, pitch apart, starting half a group back. With
-            ' groupwidth 100, pitch 10 and 3 series, the offsets are -65, -55 and -45. For const_0
+            ' groupwidth 100, pitch 10 and 3 series, the offsets are -65, -55 and -45. For Choice.Line
             ' the pitch is 0, so every series starts at the same x.
             Dim seriesOffset As New Vector3D(vector3D_5.x - groupwidth / 2 - pitch * GraphListCollection.Items.Count * 0.5 + pitch * i, vector3D_5.y)
             dataseriesList.Draw(gfx, vector3D_3, vector3D_4, seriesOffset, minScale, barwidth * (BlockWidthValue / 100), maxScale)
@@ -241,11 +241,11 @@ Friend Class ctrGraphBar
         ' The scale stays zero until DrawBars has run, so no cursor is drawn before the first
         ' render.
         If vector3D_4.x = 0 Or vector3D_4.y = 0 Then Exit Sub
-        Dim canvas As Graphics = Graphics.FromImage(image_0)
+        Dim canvas As Graphics = Graphics.FromImage(_drawnImage)
 
         Dim top As Double, bottom As Double
 
-        If bool_10 Then
+        If _yAxisUpward Then
             top = vector3D_3.y - (MinAxisScale.y * vector3D_4.y)
             bottom = (vector3D_3.y - (MaxAxisScale.y * vector3D_4.y))
         Else
@@ -259,7 +259,7 @@ Friend Class ctrGraphBar
         ' The whole graph is redrawn first so the previous cursor line is erased before the new
         ' one is drawn.
         RenderToGraphics(canvas, Nothing)
-        vmethod_9(image_0)
+        vmethod_9(_drawnImage)
 
         If Not class69_0 Is Nothing Then
 
@@ -272,7 +272,7 @@ Friend Class ctrGraphBar
             canvas.DrawLine(Pens.DarkBlue, CSng(e.X), CSng(top), CSng(e.X), CSng(bottom))
         End If
         canvas.Dispose()
-        picGraph.Image = image_1
+        picGraph.Image = _displayedImage
     End Sub
 
     Protected Overrides Sub ApplyLegendLayout(ByVal gfx As Graphics, ByVal showLegend As Boolean)
@@ -281,38 +281,38 @@ Friend Class ctrGraphBar
                 Case ctrGraphBase.LegendPosition.Left
                     ' With a key 100 px wide, each side shrinks by 106 and the area moves right by
                     ' 50. That leaves 156 px on the left and 56 px on the right.
-                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
-                    rectangle_0.Offset(CInt(GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
+                    _clientRect.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
+                    _clientRect.Offset(CInt(GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
                 Case ctrGraphBase.LegendPosition.Right
-                    rectangle_0.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
-                    rectangle_0.Offset(CInt(-GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
+                    _clientRect.Inflate(CInt(-56 - GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -78)
+                    _clientRect.Offset(CInt(-GraphListCollection.Key.MeasureWidth(gfx, fontFamily_0) * 0.5), -30)
                 Case ctrGraphBase.LegendPosition.Top
                     Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0))
                     Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
                     ' This is half the key height less one line, never negative. For a 60 px key
                     ' with 3 items, that is 30 - 20 = 10.
                     Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
-                    rectangle_0.Inflate(-55, CInt(-78.1 - shift))
-                    rectangle_0.Offset(0, CInt(shift - 30))
+                    _clientRect.Inflate(-55, CInt(-78.1 - shift))
+                    _clientRect.Offset(0, CInt(shift - 30))
                 Case ctrGraphBase.LegendPosition.Bottom
                     Dim keyHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0))
                     Dim lineHeight As Double = CInt(GraphListCollection.Key.MeasureHeight(gfx, fontFamily_0)) / GraphListCollection.Key.Items.Count
                     Dim shift As Double = Math.Max(keyHeight * 0.5 - lineHeight, 0)
-                    rectangle_0.Inflate(-55, CInt(-78.1 - shift))
-                    rectangle_0.Offset(0, -CInt(shift + 30))
+                    _clientRect.Inflate(-55, CInt(-78.1 - shift))
+                    _clientRect.Offset(0, -CInt(shift + 30))
             End Select
         Else
             ' Without a legend the margins are 55 px on each side and 77 px top and bottom, with
             ' the area moved up 30 px.
-            rectangle_0.Inflate(-55, -77)
-            rectangle_0.Offset(0, -30)
+            _clientRect.Inflate(-55, -77)
+            _clientRect.Offset(0, -30)
         End If
     End Sub
 
     Protected Overrides Function CreateAxisScale(ByVal axis As ctrGraphBase.AxisKind, ByVal minValue As Double, ByVal maxValue As Double) As AxisRange
         Dim obj As AxisRange = MyBase.CreateAxisScale(axis, minValue, maxValue)
         Select Case axis
-            Case ctrGraphBase.AxisKind.const_0
+            Case ctrGraphBase.AxisKind.Horizontal
                 ' The x axis always runs from 0 to the number of groups, so data x values do not
                 ' set its range.
                 obj.Min = 0
@@ -322,18 +322,18 @@ Friend Class ctrGraphBar
     End Function
 
     Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Nullable(Of Rectangle) = Nothing)
-        rectangle_0 = picGraph.ClientRectangle
+        _clientRect = picGraph.ClientRectangle
         Me.DrawGraph(Title, XLabel, YLabel, DirectCast(GraphListCollection, GraphSeriesList), gfx)
         picGraph.Refresh()
     End Sub
 
     Public Overrides Sub CommitImage()
-        ' This shares the reference, so later drawing on image_0 shows in image_1 as well.
-        image_1 = image_0
+        ' This shares the reference, so later drawing on _drawnImage shows in _displayedImage as well.
+        _displayedImage = _drawnImage
     End Sub
 
     Public Overrides Sub DrawCachedImage(ByVal gfx As Graphics, ByVal newImage As Image)
-        image_1 = newImage
+        _displayedImage = newImage
     End Sub
 
     Protected Overrides Sub DrawOverlay(ByVal gfx As Graphics)

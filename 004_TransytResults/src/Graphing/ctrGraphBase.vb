@@ -3,20 +3,20 @@ Imports App.Utilities
 
 Namespace Graphing
 ''' <summary>
-''' Base of the graph controls. A subclass draws the graph into image_0 (rectangle_0 is the plot
+''' Base of the graph controls. A subclass draws the graph into _drawnImage (_clientRect is the plot
 ''' area, shrunk in place for margins and the key), then hands it to vmethod_9, which builds the
-''' displayed image_1 through the overridable hooks. The scale set by DrawBars maps graph values to
+''' _displayedImage through the overridable hooks. The scale set by DrawBars maps graph values to
 ''' pixels: screen = vector3D_3 + vector3D_5 + value * vector3D_4, with y flipped.
 ''' </summary>
 Friend MustInherit Class ctrGraphBase
     Inherits UserControl
 
     ''' <summary>
-    ''' The two axes of the graph: const_0 is the horizontal (x) axis, const_1 the vertical (y).
+    ''' The two axes of the graph: Horizontal is the x axis, Vertical the y axis.
     ''' </summary>
     Public Enum AxisKind
-        const_0
-        const_1
+        Horizontal
+        Vertical
     End Enum
 
     ''' <summary>
@@ -30,11 +30,11 @@ Friend MustInherit Class ctrGraphBase
     End Enum
 
     ''' <summary>
-    ''' Clipboard copy formats: const_0 a metafile, const_1 a bitmap.
+    ''' Clipboard copy formats: a metafile or a bitmap.
     ''' </summary>
     Public Enum Enum5
-        const_0
-        const_1
+        Metafile
+        Bitmap
     End Enum
 
     Protected WithEvents picGraph As PictureBox
@@ -42,16 +42,16 @@ Friend MustInherit Class ctrGraphBase
     Private _toolTip As New ToolTip()
 
     ''' <summary>The plot area; drawing shrinks it in place for margins and key.</summary>
-    Protected rectangle_0 As Rectangle
-    ''' <summary>A separate plot rectangle for subclasses that keep one apart from rectangle_0.</summary>
-    Protected rectangle_1 As Rectangle
+    Protected _clientRect As Rectangle
+    ''' <summary>A separate plot rectangle for subclasses that keep one apart from _clientRect.</summary>
+    Protected _graphRectangle As Rectangle
     ''' <summary>The drawn graph.</summary>
-    Protected image_0 As Image
+    Protected _drawnImage As Image
     ''' <summary>The displayed image.</summary>
-    Protected image_1 As Image
-    Protected string_1 As String
-    Protected string_2 As String
-    Protected string_3 As String
+    Protected _displayedImage As Image
+    Protected _title As String
+    Protected _xLabel As String
+    Protected _yLabel As String
     Protected class776_0 As GraphListBase
     ''' <summary>Background colour of the whole control.</summary>
     Protected class574_0 As New Colour(Color.White)
@@ -68,13 +68,13 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>Screen offset added to every point.</summary>
     Protected vector3D_5 As New Vector3D(0, 0)
     ''' <summary>Minor ticks are drawn between labelled ticks.</summary>
-    Protected bool_8 As Boolean = True
+    Protected _showMinorTicks As Boolean = True
     ''' <summary>Values grow up the screen (the origin is the bottom of the plot area).</summary>
-    Protected bool_10 As Boolean = True
+    Protected _yAxisUpward As Boolean = True
     ''' <summary>The point nearest the mouse.</summary>
     Protected class69_0 As GraphPoint
     ''' <summary>Length of one timestep, in the units of the x axis.</summary>
-    Protected double_0 As Double = 1
+    Protected _timeStepLength As Double = 1
 
     Private _minAxisScale As New Vector3D(0, 0)
     Private _maxAxisScale As New Vector3D(10, 10)
@@ -86,35 +86,35 @@ Friend MustInherit Class ctrGraphBase
         picGraph.BackColor = Color.White
         Controls.Add(picGraph)
         contextMenuStrip_0 = New ContextMenuStrip()
-        contextMenuStrip_0.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) vmethod_5(Enum5.const_1))
+        contextMenuStrip_0.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) vmethod_5(Enum5.Bitmap))
     End Sub
 
 #Region "Properties"
 
     Public Property Title As String
         Get
-            Return string_1
+            Return _title
         End Get
         Set(value As String)
-            string_1 = value
+            _title = value
         End Set
     End Property
 
     Public Property XLabel As String
         Get
-            Return string_2
+            Return _xLabel
         End Get
         Set(value As String)
-            string_2 = value
+            _xLabel = value
         End Set
     End Property
 
     Public Property YLabel As String
         Get
-            Return string_3
+            Return _yLabel
         End Get
         Set(value As String)
-            string_3 = value
+            _yLabel = value
         End Set
     End Property
 
@@ -153,10 +153,10 @@ Friend MustInherit Class ctrGraphBase
 
     Public Property ClientRect As Rectangle
         Get
-            Return rectangle_0
+            Return _clientRect
         End Get
         Set(value As Rectangle)
-            rectangle_0 = value
+            _clientRect = value
         End Set
     End Property
 
@@ -165,10 +165,10 @@ Friend MustInherit Class ctrGraphBase
     ''' </summary>
     Public Overridable Property GraphRectangle As Rectangle
         Get
-            Return rectangle_0
+            Return _clientRect
         End Get
         Set(value As Rectangle)
-            rectangle_0 = value
+            _clientRect = value
         End Set
     End Property
 
@@ -200,29 +200,29 @@ Friend MustInherit Class ctrGraphBase
     Protected MustOverride Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Nullable(Of Rectangle) = Nothing)
 
     ''' <summary>
-    ''' Shrinks rectangle_0 to leave room for axis labels and, when shown, the key.
+    ''' Shrinks _clientRect to leave room for axis labels and, when shown, the key.
     ''' </summary>
     Protected Overridable Sub ApplyLegendLayout(ByVal gfx As Graphics, ByVal showLegend As Boolean)
-        rectangle_0.Inflate(-55, -45)
-        rectangle_0.Offset(0, -10)
+        _clientRect.Inflate(-55, -45)
+        _clientRect.Offset(0, -10)
         If showLegend AndAlso class776_0 IsNot Nothing AndAlso class776_0.Key.Items.Count > 0 Then
             Select Case enum6_0
                 Case LegendPosition.Left
                     Dim width As Integer = CInt(class776_0.Key.MeasureWidth(gfx, fontFamily_0)) + 10
-                    rectangle_0.Width -= width
-                    rectangle_0.X += width
+                    _clientRect.Width -= width
+                    _clientRect.X += width
                 Case LegendPosition.Right
-                    rectangle_0.Width -= CInt(class776_0.Key.MeasureWidth(gfx, fontFamily_0)) + 10
+                    _clientRect.Width -= CInt(class776_0.Key.MeasureWidth(gfx, fontFamily_0)) + 10
                 Case LegendPosition.Top
                     Dim height As Integer = CInt(class776_0.Key.MeasureHeight(gfx, fontFamily_0)) + 5
-                    rectangle_0.Height -= height
-                    rectangle_0.Y += height
+                    _clientRect.Height -= height
+                    _clientRect.Y += height
                 Case LegendPosition.Bottom
-                    rectangle_0.Height -= CInt(class776_0.Key.MeasureHeight(gfx, fontFamily_0)) + 5
+                    _clientRect.Height -= CInt(class776_0.Key.MeasureHeight(gfx, fontFamily_0)) + 5
             End Select
         End If
-        If rectangle_0.Width < 0 Then rectangle_0.Width = 0
-        If rectangle_0.Height < 0 Then rectangle_0.Height = 0
+        If _clientRect.Width < 0 Then _clientRect.Width = 0
+        If _clientRect.Height < 0 Then _clientRect.Height = 0
     End Sub
 
     ''' <summary>
@@ -230,7 +230,7 @@ Friend MustInherit Class ctrGraphBase
     ''' ten of them). A predefined scale for the axis is used as it is.
     ''' </summary>
     Protected Overridable Function CreateAxisScale(ByVal axis As AxisKind, ByVal minValue As Double, ByVal maxValue As Double) As AxisRange
-        Dim preDefined As AxisRange = If(axis = AxisKind.const_0, PreDefinedHorizontalScale, PreDefinedVerticalScale)
+        Dim preDefined As AxisRange = If(axis = AxisKind.Horizontal, PreDefinedHorizontalScale, PreDefinedVerticalScale)
         If preDefined IsNot Nothing Then Return New AxisRange(preDefined.Min, preDefined.Max, preDefined.Interval)
         If maxValue < minValue Then
             Dim swap As Double = maxValue
@@ -282,7 +282,7 @@ Friend MustInherit Class ctrGraphBase
         If spanX = 0 Then spanX = 10
         If spanY = 0 Then spanY = 10
         vector3D_4 = New Vector3D(plot.Width / spanX, plot.Height / spanY)
-        If bool_10 Then
+        If _yAxisUpward Then
             vector3D_3 = New Vector3D(plot.Left - minScale.x * vector3D_4.x, plot.Bottom + minScale.y * vector3D_4.y)
         Else
             vector3D_3 = New Vector3D(plot.Left - minScale.x * vector3D_4.x, plot.Top + minScale.y * vector3D_4.y)
@@ -322,14 +322,14 @@ Friend MustInherit Class ctrGraphBase
     End Sub
 
     ''' <summary>
-    ''' Builds the displayed image from the drawn one: image_1 gets a copy of image_0, then the
+    ''' Builds the displayed image from the drawn one: _displayedImage gets a copy of _drawnImage, then the
     ''' background, overlay and foreground hooks draw on it.
     ''' </summary>
     Public Overridable Sub vmethod_9(ByVal drawnImage As Image)
         CommitImage()
-        If image_1 Is Nothing Then Return
-        Using gfx As Graphics = Graphics.FromImage(image_1)
-            If image_1 IsNot drawnImage Then DrawCachedImage(gfx, drawnImage)
+        If _displayedImage Is Nothing Then Return
+        Using gfx As Graphics = Graphics.FromImage(_displayedImage)
+            If _displayedImage IsNot drawnImage Then DrawCachedImage(gfx, drawnImage)
             DrawBackground(gfx)
             DrawOverlay(gfx)
             DrawForeground(gfx)
@@ -337,11 +337,11 @@ Friend MustInherit Class ctrGraphBase
     End Sub
 
     ''' <summary>
-    ''' Makes image_1 a new image the size of image_0, ready for vmethod_9 to draw on.
+    ''' Makes _displayedImage a new image the size of _drawnImage, ready for vmethod_9 to draw on.
     ''' </summary>
     Public Overridable Sub CommitImage()
-        If image_0 Is Nothing Then Return
-        image_1 = New Bitmap(image_0.Width, image_0.Height)
+        If _drawnImage Is Nothing Then Return
+        _displayedImage = New Bitmap(_drawnImage.Width, _drawnImage.Height)
     End Sub
 
     Public Overridable Sub DrawCachedImage(ByVal gfx As Graphics, ByVal cachedImage As Image)
@@ -366,13 +366,13 @@ Friend MustInherit Class ctrGraphBase
             contextMenuStrip_0.Show(picGraph, e.Location)
             Return
         End If
-        If image_1 Is Nothing OrElse vector3D_4.x = 0 OrElse vector3D_4.y = 0 Then Return
+        If _displayedImage Is Nothing OrElse vector3D_4.x = 0 OrElse vector3D_4.y = 0 Then Return
         Dim pointType As Choice
         class69_0 = method_28(New Vector3D(e.X, e.Y), pointType)
         If ShowMousePositionVerticalLine Then
-            Dim frame As New Bitmap(image_1.Width, image_1.Height)
+            Dim frame As New Bitmap(_displayedImage.Width, _displayedImage.Height)
             Using gfx As Graphics = Graphics.FromImage(frame)
-                DrawCachedImage(gfx, image_1)
+                DrawCachedImage(gfx, _displayedImage)
                 If GraphRectangle.Contains(e.Location) Then gfx.DrawLine(Pens.DarkBlue, e.X, GraphRectangle.Top, e.X, GraphRectangle.Bottom)
             End Using
             picGraph.Image = frame
@@ -394,7 +394,7 @@ Friend MustInherit Class ctrGraphBase
     ''' Sets the axis range that later drawing uses.
     ''' </summary>
     Protected Sub method_16(ByVal axis As AxisKind, ByVal range As AxisRange)
-        If axis = AxisKind.const_0 Then
+        If axis = AxisKind.Horizontal Then
             _minAxisScale.x = range.Min
             _maxAxisScale.x = range.Max
             vector3D_2.x = range.Interval
@@ -418,7 +418,7 @@ Friend MustInherit Class ctrGraphBase
         Dim count As Integer = CInt(Math.Round((maxScale.y - minScale.y) / scaleStep.y))
         For i As Integer = 0 To count
             Dim value As Double = minScale.y + i * scaleStep.y
-            Dim y As Single = CSng(If(bool_10, plot.Bottom - (value - minScale.y) * pixelsPerUnit, plot.Top + (value - minScale.y) * pixelsPerUnit))
+            Dim y As Single = CSng(If(_yAxisUpward, plot.Bottom - (value - minScale.y) * pixelsPerUnit, plot.Top + (value - minScale.y) * pixelsPerUnit))
             If showGrid AndAlso ShowHorizontalGridLines AndAlso i <> 0 Then gfx.DrawLine(Pens.Silver, plot.Left, y, plot.Right, y)
             If showTicks Then gfx.DrawLine(Pens.Black, plot.Left, y, plot.Left + 5, y)
             If showLabels AndAlso ShowVerticalAxisScale Then gfx.DrawString(value.ToString(If(String.IsNullOrEmpty(YAxisNumberFormat), "0.##", YAxisNumberFormat)), labelFont, Brushes.Black, plot.Left - 3, y, format)
@@ -481,13 +481,13 @@ Friend MustInherit Class ctrGraphBase
         Dim height As Double = key.MeasureHeight(gfx, fontFamily_0)
         Select Case enum6_0
             Case LegendPosition.Left
-                key.Draw(2, rectangle_0.Top + (rectangle_0.Height - height) / 2, gfx, fontFamily_0)
+                key.Draw(2, _clientRect.Top + (_clientRect.Height - height) / 2, gfx, fontFamily_0)
             Case LegendPosition.Right
-                key.Draw(rectangle_0.Right + 10, rectangle_0.Top + (rectangle_0.Height - height) / 2, gfx, fontFamily_0)
+                key.Draw(_clientRect.Right + 10, _clientRect.Top + (_clientRect.Height - height) / 2, gfx, fontFamily_0)
             Case LegendPosition.Top
-                key.Draw(rectangle_0.Left + (rectangle_0.Width - width) / 2, rectangle_0.Top - height - 2, gfx, fontFamily_0)
+                key.Draw(_clientRect.Left + (_clientRect.Width - width) / 2, _clientRect.Top - height - 2, gfx, fontFamily_0)
             Case LegendPosition.Bottom
-                key.Draw(rectangle_0.Left + (rectangle_0.Width - width) / 2, picGraph.Height - height - 2, gfx, fontFamily_0)
+                key.Draw(_clientRect.Left + (_clientRect.Width - width) / 2, picGraph.Height - height - 2, gfx, fontFamily_0)
         End Select
     End Sub
 
@@ -591,7 +591,7 @@ Friend MustInherit Class ctrGraphBase
 
     Private Sub picGraph_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles picGraph.MouseLeave
         _toolTip.Hide(picGraph)
-        If image_1 IsNot Nothing Then picGraph.Image = image_1
+        If _displayedImage IsNot Nothing Then picGraph.Image = _displayedImage
     End Sub
 
     ''' <summary>
@@ -600,12 +600,12 @@ Friend MustInherit Class ctrGraphBase
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
         MyBase.OnResize(e)
         If class776_0 Is Nothing OrElse picGraph Is Nothing OrElse picGraph.Width <= 0 OrElse picGraph.Height <= 0 Then Return
-        image_0 = New Bitmap(picGraph.Width, picGraph.Height)
-        Using gfx As Graphics = Graphics.FromImage(image_0)
+        _drawnImage = New Bitmap(picGraph.Width, picGraph.Height)
+        Using gfx As Graphics = Graphics.FromImage(_drawnImage)
             RenderToGraphics(gfx)
         End Using
-        vmethod_9(image_0)
-        picGraph.Image = image_1
+        vmethod_9(_drawnImage)
+        picGraph.Image = _displayedImage
     End Sub
 
 End Class

@@ -9,32 +9,32 @@ Friend Class ctrGraphXY
     Public Sub RenderGraph(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal seriesList As GraphListCollection2)
         ' A Bitmap cannot have a zero dimension, so a collapsed control is skipped.
         If picGraph.Width = 0 Or picGraph.Height = 0 Then Exit Sub
-        image_0 = New Bitmap(picGraph.Width, picGraph.Height)
-        Using gfx As Graphics = Graphics.FromImage(image_0)
-            rectangle_0 = picGraph.ClientRectangle
+        _drawnImage = New Bitmap(picGraph.Width, picGraph.Height)
+        Using gfx As Graphics = Graphics.FromImage(_drawnImage)
+            _clientRect = picGraph.ClientRectangle
             DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, gfx)
         End Using
-        vmethod_9(image_0)
-        picGraph.Image = image_1
+        vmethod_9(_drawnImage)
+        picGraph.Image = _displayedImage
     End Sub
 
     Public Sub DrawGraph(ByVal graphTitle As String, ByVal xAxisTitle As String, ByVal yAxisTitle As String, ByVal seriesList As GraphListBase, ByVal gfx As Graphics)
         If seriesList Is Nothing Then Exit Sub
-        string_1 = graphTitle
-        string_2 = xAxisTitle
-        string_3 = yAxisTitle
+        _title = graphTitle
+        _xLabel = xAxisTitle
+        _yLabel = yAxisTitle
         class776_0 = seriesList
         gfx.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         gfx.Clear(class574_0.GetColor)
         ApplyLegendLayout(gfx, ShowKey)
         If ShowKey Then method_8(gfx)
-        If rectangle_0.Height = 0 Or rectangle_0.Width = 0 Then Exit Sub
-        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), rectangle_0)
+        If _clientRect.Height = 0 Or _clientRect.Width = 0 Then Exit Sub
+        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), _clientRect)
         ' With no series holding a counted point, Min and Max are Nothing and the axes run from 0.
         Dim minimum As Framework.GenericClasses.Geometry.Vector3D = If(seriesList.Min, New Framework.GenericClasses.Geometry.Vector3D(0, 0))
         Dim maximum As Framework.GenericClasses.Geometry.Vector3D = If(seriesList.Max, New Framework.GenericClasses.Geometry.Vector3D(10, 10))
-        method_16(AxisKind.const_0, CreateAxisScale(AxisKind.const_0, minimum.x, maximum.x))
-        method_16(AxisKind.const_1, CreateAxisScale(AxisKind.const_1, Math.Min(0, minimum.y), maximum.y))
+        method_16(AxisKind.Horizontal, CreateAxisScale(AxisKind.Horizontal, minimum.x, maximum.x))
+        method_16(AxisKind.Vertical, CreateAxisScale(AxisKind.Vertical, Math.Min(0, minimum.y), maximum.y))
         DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
         method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
         method_9(gfx)
@@ -45,7 +45,7 @@ Friend Class ctrGraphXY
     End Sub
 
     Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Nullable(Of Rectangle) = Nothing)
-        rectangle_0 = If(area.HasValue, area.Value, picGraph.ClientRectangle)
+        _clientRect = If(area.HasValue, area.Value, picGraph.ClientRectangle)
         DrawGraph(Title, XLabel, YLabel, class776_0, gfx)
     End Sub
 

@@ -91,12 +91,12 @@ Friend Class TddControl
     ''' </summary>
     Public Sub method_35()
         If _dataFile Is Nothing OrElse picGraph.Width <= 0 OrElse picGraph.Height <= 0 Then Return
-        image_0 = New Bitmap(picGraph.Width, picGraph.Height)
-        Using gfx As Graphics = Graphics.FromImage(image_0)
+        _drawnImage = New Bitmap(picGraph.Width, picGraph.Height)
+        Using gfx As Graphics = Graphics.FromImage(_drawnImage)
             RenderToGraphics(gfx)
         End Using
-        vmethod_9(image_0)
-        picGraph.Image = image_1
+        vmethod_9(_drawnImage)
+        picGraph.Image = _displayedImage
     End Sub
 
     ''' <summary>
@@ -131,11 +131,11 @@ Friend Class TddControl
             Case Anchor2.BottomRight
                 turned.RotateFlip(RotateFlipType.Rotate270FlipNone)
         End Select
-        image_1 = turned
+        _displayedImage = turned
     End Sub
 
     Protected Overrides Sub RenderToGraphics(ByVal gfx As Graphics, Optional ByVal area As Nullable(Of Rectangle) = Nothing)
-        rectangle_0 = If(area.HasValue, area.Value, picGraph.ClientRectangle)
+        _clientRect = If(area.HasValue, area.Value, picGraph.ClientRectangle)
         gfx.Clear(class574_0.GetColor)
         If _dataFile Is Nothing Then Return
         DisplayMessage = Nothing
@@ -162,25 +162,25 @@ Friend Class TddControl
         End If
 
         ' Margins for the time labels below and the item IDs to the left.
-        rectangle_0.Inflate(-40, -30)
-        rectangle_0.Offset(20, -5)
-        If rectangle_0.Width <= 0 OrElse rectangle_0.Height <= 0 Then Return
-        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), rectangle_0)
-        _graphSize = New Vector3D(rectangle_0.Width, rectangle_0.Height * Math.Max(1, BitmapScale))
+        _clientRect.Inflate(-40, -30)
+        _clientRect.Offset(20, -5)
+        If _clientRect.Width <= 0 OrElse _clientRect.Height <= 0 Then Return
+        gfx.FillRectangle(New SolidBrush(class574_1.GetColor), _clientRect)
+        _graphSize = New Vector3D(_clientRect.Width, _clientRect.Height * Math.Max(1, BitmapScale))
 
         Dim cycles As Integer = Math.Max(1, numberOfCyclesToDisplay)
-        method_16(AxisKind.const_0, New Graphing.AxisRange(0, cycles * cycle, cycle / 10.0))
-        method_16(AxisKind.const_1, New Graphing.AxisRange(0, Math.Max(1, totalDistance), Math.Max(1, totalDistance)))
+        method_16(AxisKind.Horizontal, New Graphing.AxisRange(0, cycles * cycle, cycle / 10.0))
+        method_16(AxisKind.Vertical, New Graphing.AxisRange(0, Math.Max(1, totalDistance), Math.Max(1, totalDistance)))
         ' The band renderer adds distance times the scale to the origin, so the scale is negative to
         ' draw distance up the plot.
-        vector3D_4 = New Vector3D(rectangle_0.Width / (cycles * cycle), -_graphSize.y / Math.Max(1, totalDistance))
-        vector3D_3 = New Vector3D(rectangle_0.Left, rectangle_0.Bottom + VerticalOffset)
+        vector3D_4 = New Vector3D(_clientRect.Width / (cycles * cycle), -_graphSize.y / Math.Max(1, totalDistance))
+        vector3D_3 = New Vector3D(_clientRect.Left, _clientRect.Bottom + VerticalOffset)
         vector3D_5 = New Vector3D(0, 0)
 
         DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
-        gfx.DrawLine(Pens.Black, rectangle_0.Left, rectangle_0.Top, rectangle_0.Left, rectangle_0.Bottom)
+        gfx.DrawLine(Pens.Black, _clientRect.Left, _clientRect.Top, _clientRect.Left, _clientRect.Bottom)
 
-        gfx.SetClip(rectangle_0)
+        gfx.SetClip(_clientRect)
         If class776_0 IsNot Nothing Then
             For Each series As Graphing.GraphSeries In class776_0.Items
                 ' One copy per cycle shown, plus one so a negative offset still fills the right.
@@ -192,14 +192,14 @@ Friend Class TddControl
         End If
         For Each row As KeyValuePair(Of Double, String) In _rowLabels
             Dim y As Single = CSng(vector3D_3.y + row.Key * vector3D_4.y)
-            gfx.DrawLine(Pens.Silver, rectangle_0.Left, y, rectangle_0.Right, y)
+            gfx.DrawLine(Pens.Silver, _clientRect.Left, y, _clientRect.Right, y)
         Next
         gfx.ResetClip()
 
         Dim labelFormat As New StringFormat With {.Alignment = StringAlignment.Far, .LineAlignment = StringAlignment.Center}
         For Each row As KeyValuePair(Of Double, String) In _rowLabels
             Dim y As Single = CSng(vector3D_3.y + row.Key * vector3D_4.y)
-            If y >= rectangle_0.Top - 1 AndAlso y <= rectangle_0.Bottom + 1 Then gfx.DrawString(row.Value, New Font(fontFamily_0, 8), Brushes.Black, rectangle_0.Left - 3, y, labelFormat)
+            If y >= _clientRect.Top - 1 AndAlso y <= _clientRect.Bottom + 1 Then gfx.DrawString(row.Value, New Font(fontFamily_0, 8), Brushes.Black, _clientRect.Left - 3, y, labelFormat)
         Next
         method_9(gfx)
     End Sub

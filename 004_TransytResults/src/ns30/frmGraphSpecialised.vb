@@ -174,7 +174,7 @@ Friend MustInherit Class frmGraphSpecialised
     End Property
 
     Public Overrides Function CopyData(Optional ByVal copyAllDemandSets As Boolean = False) As String
-        ctlGraph.vmethod_5(Graphing.ctrGraphBase.Enum5.const_1)
+        ctlGraph.vmethod_5(Graphing.ctrGraphBase.Enum5.Bitmap)
         Return ""
     End Function
 
