@@ -4,17 +4,17 @@ Public Class MatrixForODMU
     Implements FlowAllocation.ILinkFlowSource
 
     Private dataFileTransyt_0 As TRANSYT.DataFileNS.DataFileTransyt
-    Private odmatrix_0 As TRANSYTDataModel.TRANSYTData.ODMatrix
+    Private _odMatrix As TRANSYTDataModel.TRANSYTData.ODMatrix
 
-    Private list_0 As New List(Of LinkPathIndex)
-    Private list_1 As New List(Of PathChoiceProportion)
-    Private list_2 As New List(Of LinkFlowProportion)
+    Private _linkPathIndexes As New List(Of LinkPathIndex)
+    Private _pathChoiceProportions As New List(Of PathChoiceProportion)
+    Private _linkFlowProportions As New List(Of LinkFlowProportion)
 
-    Private dictionary_0 As New Dictionary(Of String, FrameworkModelUnits.Flow.UnitFlowPCU)
-    Private dictionary_1 As New Dictionary(Of String, Single)
+    Private _linkFlows As New Dictionary(Of String, FrameworkModelUnits.Flow.UnitFlowPCU)
+    Private _linkFlowRatios As New Dictionary(Of String, Single)
 
-    Private list_3 As New List(Of List(Of Single))
-    Private list_4 As New List(Of String)
+    Private _flowValues As New List(Of List(Of Single))
+    Private _uniqueLinks As New List(Of String)
 
     ''' <summary>
     ''' One entry per origin-destination pair, path and link. The index is 1 when the path uses the
@@ -85,7 +85,7 @@ Public Class MatrixForODMU
                    odMatrixIn As TRANSYTDataModel.TRANSYTData.ODMatrix)
 
         dataFileTransyt_0 = dataFileIn
-        odmatrix_0 = odMatrixIn
+        _odMatrix = odMatrixIn
 
         ' Builds the results up front, so the properties are filled from construction.
         Rebuild(dataFileIn.TimeSegmentManager.CurrentTimeSegment)
@@ -122,7 +122,7 @@ Public Class MatrixForODMU
     End Sub
 
     Public Sub SetFlowValues(linkValuesIn As List(Of List(Of Single))) Implements FlowAllocation.ILinkFlowSource.SetFlowValues
-        For Each flowElement As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement In odmatrix_0.FlowMatrix.Flowelements
+        For Each flowElement As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement In _odMatrix.FlowMatrix.Flowelements
 
             ' Location names are parsed as 1-based numbers, so "3" reads row or column 2 of the
             ' incoming matrix.
@@ -152,7 +152,7 @@ Public Class MatrixForODMU
         Get
             GetLinkFlowProportionFor = New Dictionary(Of String, Single)
 
-            For Each linkPair As LinkFlowProportion In list_2
+            For Each linkPair As LinkFlowProportion In _linkFlowProportions
                 If linkPair.Origin = originIn AndAlso linkPair.Destination = destinationIn Then
                     GetLinkFlowProportionFor.Add(linkPair.LinkName, linkPair.ProportionValue)
                 End If
@@ -166,7 +166,7 @@ Public Class MatrixForODMU
     ''' </summary>
     Public ReadOnly Property FlowValues As List(Of List(Of Single)) Implements FlowAllocation.ILinkFlowSource.FlowValues
         Get
-            Return list_3
+            Return _flowValues
         End Get
     End Property
 
@@ -178,7 +178,7 @@ Public Class MatrixForODMU
             PathItemsWithObservedFlows = New List(Of String)
 
             Dim observedFlowsColl As Core.ISchemaList(Of TRANSYTDataModel.TRANSYTData.ObservedFlowsObservedFlows) = _
-                        odmatrix_0.ObservedFlows.ObservedFlowss
+                        _odMatrix.ObservedFlows.ObservedFlowss
 
             For Each observedFlow As TRANSYTDataModel.TRANSYTData.ObservedFlowsObservedFlows In observedFlowsColl
                 PathItemsWithObservedFlows.Add(observedFlow.TrafficStream.Value)
@@ -191,24 +191,24 @@ Public Class MatrixForODMU
     ''' </summary>
     Public ReadOnly Property LinkFlowRatios As Dictionary(Of String, Single) Implements FlowAllocation.ILinkFlowSource.LinkFlowRatios
         Get
-            Return dictionary_1
+            Return _linkFlowRatios
         End Get
     End Property
 
     Public ReadOnly Property LinkFlows As Dictionary(Of String, FrameworkModelUnits.Flow.UnitFlowPCU) Implements FlowAllocation.ILinkFlowSource.LinkFlows
         Get
-            Return dictionary_0
+            Return _linkFlows
         End Get
     End Property
 
     Private Sub BuildFromTos()
-        list_3.Clear()
+        _flowValues.Clear()
 
         ' The matrix is taken to be square, so the node count is the square root of the element
         ' count: 16 elements give 4 nodes. Locations must be named "1" to "n" as plain decimals,
         ' because they are matched against the loop counters as strings; Single throws unless
         ' exactly one element matches each pair.
-        Dim numberOfNodes As Integer = CInt(Math.Sqrt(odmatrix_0.FlowMatrix.Flowelements.Count))
+        Dim numberOfNodes As Integer = CInt(Math.Sqrt(_odMatrix.FlowMatrix.Flowelements.Count))
 
         '' Create space
         For originIndex As Integer = 1 To numberOfNodes
@@ -217,7 +217,7 @@ Public Class MatrixForODMU
 
                 Dim flowValue As Double = _
                         (From element As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement
-                                In odmatrix_0.FlowMatrix.Flowelements
+                                In _odMatrix.FlowMatrix.Flowelements
                                 Where element.FromLocation.Value = originIndex.ToString _
                                     And element.ToLocation.Value = destinationIndex.ToString _
                                 Select element.GetFlowsAndResult(dataFileTransyt_0.TimeSegmentManager.CurrentTimeSegment) _
@@ -226,25 +226,25 @@ Public Class MatrixForODMU
                 linkList.Add(CType(flowValue, Single))
             Next
 
-            list_3.Add(linkList)
+            _flowValues.Add(linkList)
         Next
     End Sub
 
     Private Sub BuildLinkPathIndexes()
-        list_0.Clear()
+        _linkPathIndexes.Clear()
 
         For Each flowElement As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement In _
-                    odmatrix_0.FlowMatrix.Flowelements
+                    _odMatrix.FlowMatrix.Flowelements
 
-            For Each path As TRANSYTDataModel.TRANSYTData.ODMatrixPathsPath In odmatrix_0.Paths.Paths
+            For Each path As TRANSYTDataModel.TRANSYTData.ODMatrixPathsPath In _odMatrix.Paths.Paths
                 If path.FromLocation.Value = flowElement.FromLocation.Value AndAlso _
                             path.ToLocation.Value = flowElement.ToLocation.Value Then
 
-                    For Each link As String In list_4
+                    For Each link As String In _uniqueLinks
                         If path.PathItems.ValueCsv.Contains(link) Then
-                            list_0.Add(New LinkPathIndex(flowElement, path, link, 1))
+                            _linkPathIndexes.Add(New LinkPathIndex(flowElement, path, link, 1))
                         Else
-                            list_0.Add(New LinkPathIndex(flowElement, path, link, 0))
+                            _linkPathIndexes.Add(New LinkPathIndex(flowElement, path, link, 0))
                         End If
                     Next
                 End If
@@ -253,13 +253,13 @@ Public Class MatrixForODMU
     End Sub
 
     Private Sub BuildLinkPathProportions(ByVal intervalIn As Integer)
-        list_1.Clear()
+        _pathChoiceProportions.Clear()
 
         For Each flowElement As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement In _
-                    odmatrix_0.FlowMatrix.Flowelements
+                    _odMatrix.FlowMatrix.Flowelements
 
             For Each path As TRANSYTDataModel.TRANSYTData.ODMatrixPathsPath In _
-                        odmatrix_0.Paths.Paths
+                        _odMatrix.Paths.Paths
 
                 If path.FromLocation.Value = flowElement.FromLocation.Value AndAlso _
                             path.ToLocation.Value = flowElement.ToLocation.Value Then
@@ -275,33 +275,33 @@ Public Class MatrixForODMU
                     Dim pcuOption As Double = _
                             path.GetFlowsAndResultsItem(intervalIn).CalculatedTotalFlowPCU.Value.hour
 
-                    list_1.Add(New PathChoiceProportion(flowElement, path, CSng(pcuOption / pcuFlow)))
+                    _pathChoiceProportions.Add(New PathChoiceProportion(flowElement, path, CSng(pcuOption / pcuFlow)))
                 End If
             Next
         Next
     End Sub
 
     Private Sub BuildLinkFlowProportions()
-        list_2.Clear()
+        _linkFlowProportions.Clear()
 
         For Each flowElement As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement In _
-                    odmatrix_0.FlowMatrix.Flowelements
+                    _odMatrix.FlowMatrix.Flowelements
 
-            For Each path As TRANSYTDataModel.TRANSYTData.ODMatrixPathsPath In odmatrix_0.Paths.Paths
+            For Each path As TRANSYTDataModel.TRANSYTData.ODMatrixPathsPath In _odMatrix.Paths.Paths
                 If path.FromLocation.Value = flowElement.FromLocation.Value AndAlso _
                             path.ToLocation.Value = flowElement.ToLocation.Value Then
 
                     ' Path IDs must be unique within a pair, or Single throws.
-                    Dim thisFlowProportion As Single = (From pathFlow As PathChoiceProportion In list_1
+                    Dim thisFlowProportion As Single = (From pathFlow As PathChoiceProportion In _pathChoiceProportions
                                                             Where pathFlow.Origin = flowElement.FromLocation.Value _
                                                                 And pathFlow.Destination = flowElement.ToLocation.Value _
                                                                 And pathFlow.PathName = path.UniqueID.Value() _
                                                             Select pathFlow.ProportionValue).Single()
 
-                    For Each linkName As String In list_4
+                    For Each linkName As String In _uniqueLinks
                         If path.PathItems.ValueCsv.Contains(linkName) Then
                             Dim linkIndex As Integer = (From linkIndexElement As LinkPathIndex
-                                                            In list_0
+                                                            In _linkPathIndexes
                                                         Where linkIndexElement.Origin = flowElement.FromLocation.Value _
                                                             And linkIndexElement.Destination = flowElement.ToLocation.Value _
                                                             And linkIndexElement.PathName = path.UniqueID.Value() _
@@ -309,7 +309,7 @@ Public Class MatrixForODMU
                                                         Select linkIndexElement.IndexValue).Single()
                             ' Within this branch the index is always 1, so the path's proportion
                             ' passes through unchanged.
-                            list_2.Add(New LinkFlowProportion(flowElement, linkName, thisFlowProportion * linkIndex))
+                            _linkFlowProportions.Add(New LinkFlowProportion(flowElement, linkName, thisFlowProportion * linkIndex))
                         End If
                     Next
                 End If
@@ -321,10 +321,10 @@ Public Class MatrixForODMU
         '' Some of the paths will take on exactly the same link, so that the contributions need to be aggregated.
         Dim tempList As New List(Of LinkFlowProportion)
         For Each flowElement As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement In _
-                    odmatrix_0.FlowMatrix.Flowelements
-            For Each linkName In list_4
+                    _odMatrix.FlowMatrix.Flowelements
+            For Each linkName In _uniqueLinks
                 Dim proportions As IEnumerable(Of Single) = (From linkProportionElement As LinkFlowProportion
-                    In list_2
+                    In _linkFlowProportions
                                                                 Where linkProportionElement.Origin = flowElement.FromLocation.Value _
                                                                     And linkProportionElement.Destination = flowElement.ToLocation.Value _
                                                                     And linkProportionElement.LinkName = linkName _
@@ -335,20 +335,20 @@ Public Class MatrixForODMU
                 tempList.Add(New LinkFlowProportion(flowElement, linkName, proportions.ToArray().Sum()))
             Next
         Next
-        list_2 = tempList
+        _linkFlowProportions = tempList
     End Sub
 
     Private Sub UpdateAllLinkFlows(ByVal intervalIn As Integer)
-        dictionary_0.Clear()
+        _linkFlows.Clear()
 
         For Each flowElement As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelement In _
-                    odmatrix_0.FlowMatrix.Flowelements
+                    _odMatrix.FlowMatrix.Flowelements
 
             Dim pcuFlowUnit As FrameworkModelUnits.Flow.UnitFlowPCU = _
                         flowElement.FlowsAndResultss(intervalIn).NormalFlowPCU.Value
             Dim pcuFlow As Double = pcuFlowUnit.hour
-            For Each linkName In list_4
-                Dim linkProportion As Single = (From linkProportionElement As LinkFlowProportion In list_2
+            For Each linkName In _uniqueLinks
+                Dim linkProportion As Single = (From linkProportionElement As LinkFlowProportion In _linkFlowProportions
                                                     Where linkProportionElement.Origin = flowElement.FromLocation.Value _
                                                         And linkProportionElement.Destination = flowElement.ToLocation.Value _
                                                         And linkProportionElement.LinkName = linkName _
@@ -356,11 +356,11 @@ Public Class MatrixForODMU
 
                 ' Totals build up across all origin-destination pairs. A link taking 0.5 of 200
                 ' and 1.0 of 100 ends at 200.
-                If dictionary_0.Keys.Contains(linkName) = True Then
-                    dictionary_0(linkName) = New FrameworkModelUnits.Flow.UnitFlowPCU(
-                                dictionary_0(linkName).hour + linkProportion * pcuFlow, Cpdm.Units.Kind.Hours)
+                If _linkFlows.Keys.Contains(linkName) = True Then
+                    _linkFlows(linkName) = New FrameworkModelUnits.Flow.UnitFlowPCU(
+                                _linkFlows(linkName).hour + linkProportion * pcuFlow, Cpdm.Units.Kind.Hours)
                 Else
-                    dictionary_0.Add(linkName,
+                    _linkFlows.Add(linkName,
                                      New FrameworkModelUnits.Flow.UnitFlowPCU(linkProportion * pcuFlow, Cpdm.Units.Kind.Hours))
                 End If
             Next
@@ -368,14 +368,14 @@ Public Class MatrixForODMU
     End Sub
 
     Private Sub UpdateAllLinkFlowRatios()
-        dictionary_1.Clear()
+        _linkFlowRatios.Clear()
 
         Dim observedFlowsColl As Core.ISchemaList(Of TRANSYTDataModel.TRANSYTData.ObservedFlowsObservedFlows) = _
-                    odmatrix_0.ObservedFlows.ObservedFlowss
+                    _odMatrix.ObservedFlows.ObservedFlowss
         Dim internalFlows As New Dictionary(Of String, Double)
-        For Each link As String In list_4
+        For Each link As String In _uniqueLinks
             ' Links with no observed flow keep a ratio of 1.
-            dictionary_1.Add(link, 1.0F)
+            _linkFlowRatios.Add(link, 1.0F)
         Next
 
         For Each observedFlow As TRANSYTDataModel.TRANSYTData.ObservedFlowsObservedFlows In observedFlowsColl
@@ -392,20 +392,20 @@ Public Class MatrixForODMU
             ' Item throws when an observed traffic stream is not a link on any path. A zero
             ' modelled flow gives infinity or NaN rather than an error. Observed 300 against
             ' modelled 250 gives 1.2.
-            Dim calculatedFlowValue As Double = dictionary_0.Item(observedFlowKey).hour
-            dictionary_1.Item(observedFlowKey) = CType(observedFlowValue / calculatedFlowValue, Single)
+            Dim calculatedFlowValue As Double = _linkFlows.Item(observedFlowKey).hour
+            _linkFlowRatios.Item(observedFlowKey) = CType(observedFlowValue / calculatedFlowValue, Single)
         Next
     End Sub
 
     Private Sub FindUniqueLinks()
-        list_4.Clear()
+        _uniqueLinks.Clear()
 
         For Each path As TRANSYTDataModel.TRANSYTData.ODMatrixPathsPath In _
-                    odmatrix_0.Paths.Paths
+                    _odMatrix.Paths.Paths
             For Each pathItem As String In path.PathItems.ValueCsv
                 ' Links are kept in first-seen order, which sets the key order of LinkFlows and
                 ' LinkFlowRatios.
-                If list_4.Contains(pathItem) = False Then list_4.Add(pathItem)
+                If _uniqueLinks.Contains(pathItem) = False Then _uniqueLinks.Add(pathItem)
             Next
         Next
     End Sub
