@@ -30,52 +30,52 @@ Namespace TRANSYTNetcon.Netcon
         ''' ".../TrafficStream/TotalFlowVeh" becomes ".../TrafficStream/TotalFlowPCU", while
         ''' ".../TrafficStream/TotalFlowPCU" is returned unchanged.
         ''' </summary>
-        Private Function ToActiveFlowUnitPath(ByVal string_1 As String) As String
+        Private Function ToActiveFlowUnitPath(ByVal flowPath As String) As String
 
             ' A null path throws here.
-            If string_1.StartsWith("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/") Then
+            If flowPath.StartsWith("*/TRANSYTNetwork/Arms/Arm/TrafficStreams/TrafficStream/") Then
 
                 ' Each pair of checks tests opposite FlowType values, so a path switched by the
                 ' first check is never switched back by the second. And does not short-circuit, so
                 ' both operands are always evaluated. Replace acts on every occurrence of the
                 ' text, not only on the ending that EndsWith matched.
-                If string_1.EndsWith("/TotalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
-                    string_1 = string_1.Replace("/TotalFlowVeh", "/TotalFlowPCU")
+                If flowPath.EndsWith("/TotalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
+                    flowPath = flowPath.Replace("/TotalFlowVeh", "/TotalFlowPCU")
                 End If
 
-                If string_1.EndsWith("/TotalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
-                    string_1 = string_1.Replace("/TotalFlowPCU", "/TotalFlowVeh")
+                If flowPath.EndsWith("/TotalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
+                    flowPath = flowPath.Replace("/TotalFlowPCU", "/TotalFlowVeh")
 
                 End If
 
 
-                If string_1.EndsWith("/NormalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
-                    string_1 = string_1.Replace("/NormalFlowVeh", "/NormalFlowPCU")
+                If flowPath.EndsWith("/NormalFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
+                    flowPath = flowPath.Replace("/NormalFlowVeh", "/NormalFlowPCU")
                 End If
 
-                If string_1.EndsWith("/NormalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
-                    string_1 = string_1.Replace("/NormalFlowPCU", "/NormalFlowVeh")
+                If flowPath.EndsWith("/NormalFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
+                    flowPath = flowPath.Replace("/NormalFlowPCU", "/NormalFlowVeh")
                 End If
 
-                If string_1.EndsWith("/BusFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
-                    string_1 = string_1.Replace("/BusFlowVeh", "/BusFlowPCU")
+                If flowPath.EndsWith("/BusFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
+                    flowPath = flowPath.Replace("/BusFlowVeh", "/BusFlowPCU")
                 End If
 
-                If string_1.EndsWith("/BusFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
-                    string_1 = string_1.Replace("/BusFlowPCU", "/BusFlowVeh")
+                If flowPath.EndsWith("/BusFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
+                    flowPath = flowPath.Replace("/BusFlowPCU", "/BusFlowVeh")
                 End If
 
-                If string_1.EndsWith("/TramFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
-                    string_1 = string_1.Replace("/TramFlowVeh", "/TramFlowPCU")
+                If flowPath.EndsWith("/TramFlowVeh") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles Then
+                    flowPath = flowPath.Replace("/TramFlowVeh", "/TramFlowPCU")
                 End If
 
-                If string_1.EndsWith("/TramFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
-                    string_1 = string_1.Replace("/TramFlowPCU", "/TramFlowVeh")
+                If flowPath.EndsWith("/TramFlowPCU") And DataFileTransyt.UnitManager.TrafficResults.FlowType = TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits Then
+                    flowPath = flowPath.Replace("/TramFlowPCU", "/TramFlowVeh")
                 End If
 
             End If
 
-            Return string_1
+            Return flowPath
 
         End Function
 
@@ -152,8 +152,8 @@ Namespace TRANSYTNetcon.Netcon
 
         End Sub
 
-        Protected Overrides Sub OnDataObjectSet(ByVal object_0 As Object)
-            MyBase.OnDataObjectSet(object_0)
+        Protected Overrides Sub OnDataObjectSet(ByVal dataObject As Object)
+            MyBase.OnDataObjectSet(dataObject)
 
             Me.RebuildTextsMenu()
         End Sub
@@ -402,9 +402,9 @@ Namespace TRANSYTNetcon.Netcon
 
         End Sub
 
-        Private Sub SetDeleteSelectionVisible(ByVal bool_5 As Boolean)
-            mnuDeleteSelection.Visible = bool_5
-            tssDeleteSelection.Visible = bool_5
+        Private Sub SetDeleteSelectionVisible(ByVal visible As Boolean)
+            mnuDeleteSelection.Visible = visible
+            tssDeleteSelection.Visible = visible
         End Sub
 
         ''' <summary>
@@ -412,8 +412,8 @@ Namespace TRANSYTNetcon.Netcon
         ''' mnuAddToExistingCollection is hidden here, but on the visible path its state is left to
         ''' RebuildAddToCollectionMenu.
         ''' </summary>
-        Private Sub SetCollectionMenuVisible(ByVal bool_5 As Boolean)
-            If (NetconDataTransyt.DataFile.Data.Mode.AdvancedMode.Value And bool_5) Then
+        Private Sub SetCollectionMenuVisible(ByVal visible As Boolean)
+            If (NetconDataTransyt.DataFile.Data.Mode.AdvancedMode.Value And visible) Then
                 Me.mnuStoreNewCollection.Visible = True
                 tssStoreCollection.Visible = True
                 Me.RebuildAddToCollectionMenu()
@@ -432,14 +432,14 @@ Namespace TRANSYTNetcon.Netcon
         ''' stream 1/2, and any upstream connection of stream 1/2 whose UpstreamTrafficStream or
         ''' Link is link 1. An empty outer list gives an empty collection.
         ''' </summary>
-        Private Function CollectSelectedConnectedItems(ByVal list_0 As List(Of List(Of String))) As ICollection(Of DiagramElement)
+        Private Function CollectSelectedConnectedItems(ByVal chains As List(Of List(Of String))) As ICollection(Of DiagramElement)
             Dim items As List(Of DiagramElement) = New List(Of DiagramElement)()
             Dim viewObject As DiagramElement
-            For Each list_1 As List(Of String) In list_0
+            For Each chain As List(Of String) In chains
                 ' Reset for each chain, so the first ID of a chain never picks up a connector to
                 ' the last element of the previous chain.
                 viewObject = Nothing
-                For Each current As String In list_1
+                For Each current As String In chain
 
                     If ArmTrafficStreamId.HasSeparator(current) Then
 
@@ -612,14 +612,14 @@ Namespace TRANSYTNetcon.Netcon
 
         End Sub
 
-        Public Sub UpdateLinkControlMenu(link_0 As Link)
+        Public Sub UpdateLinkControlMenu(link As Link)
 
-            Dim hasRestrictedFlowLink As Boolean = link_0.HasRestrictedFlow.Value
-            Dim isGiveWayLink As Boolean = link_0.IsGiveWay.Value
-            Dim isSignalisedLink As Boolean = link_0.IsSignalControlled.Value
+            Dim hasRestrictedFlowLink As Boolean = link.HasRestrictedFlow.Value
+            Dim isGiveWayLink As Boolean = link.IsGiveWay.Value
+            Dim isSignalisedLink As Boolean = link.IsSignalControlled.Value
 
             ' Controlling phases can only be chosen for a signal-controlled link.
-            mnuLinkControllingPhases.Enabled = link_0.IsSignalControlled.Value
+            mnuLinkControllingPhases.Enabled = link.IsSignalControlled.Value
 
             For Each item In From i In mnuLinkControlType.DropDownItems.Cast(Of Object)() Where TypeOf (i) Is ToolStripMenuItem
                 DirectCast(item, ToolStripMenuItem).Checked = False
