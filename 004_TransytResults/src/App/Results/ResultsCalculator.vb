@@ -43,9 +43,9 @@ Namespace App.Results
             Next
         End Sub
 
-        Private Shared Sub TotalNetworkSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal int_0 As Integer)
+        Private Shared Sub TotalNetworkSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal segmentIndex As Integer)
             'Network Result
-            Dim NetResults As NetworkResults = dataFileTransyt_0.TransytData.Network.NetworkResultss(int_0)
+            Dim NetResults As NetworkResults = dataFileTransyt_0.TransytData.Network.NetworkResultss(segmentIndex)
 
             'Total Penalities
             Dim allElements As New List(Of IModelObject)
@@ -55,13 +55,13 @@ Namespace App.Results
                 Dim traffic As Boolean = link_loopVariable.TrafficType.Value
                 If exclude = True Then
                 Else
-                    allElements.Add(link_loopVariable.GetResult(int_0))
+                    allElements.Add(link_loopVariable.GetResult(segmentIndex))
                 End If
             Next
             For Each arm_loopVariable As Arm In dataFileTransyt_0.TransytData.Network.Arms.Arms
                 For Each ts_loopVariable As TrafficStream In arm_loopVariable.TrafficStreams.TrafficStreams
                     If ts_loopVariable.Modelling.ExcludeFromResultsCalculation.Value = False Then
-                        allElements.Add(ts_loopVariable.GetResultAt(int_0))
+                        allElements.Add(ts_loopVariable.GetResultAt(segmentIndex))
                     End If
                 Next
             Next
@@ -71,7 +71,7 @@ Namespace App.Results
                     ' exclusion flag.
                     If side_loopVariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
                     Else
-                        allElements.Add(side_loopVariable.Resultss(int_0))
+                        allElements.Add(side_loopVariable.Resultss(segmentIndex))
                     End If
                 Next
             Next
@@ -82,7 +82,7 @@ Namespace App.Results
 
             Dim ContPenalities As Double = 0
             For Each contStream_loopVariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
-                ContPenalities += contStream_loopVariable.getResultObj(int_0).CostOfPenalties.Value
+                ContPenalities += contStream_loopVariable.getResultObj(segmentIndex).CostOfPenalties.Value
             Next
             ' Controller streams are not totalled as children. Their penalty costs are added
             ' directly to the already totalled performance index.
@@ -100,9 +100,9 @@ Namespace App.Results
             Next
         End Sub
 
-        Private Shared Sub TotalCollectionSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal collection_0 As Collection, ByVal int_0 As Integer)
+        Private Shared Sub TotalCollectionSegment(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal collection As Collection, ByVal segmentIndex As Integer)
             'Collection Result
-            Dim ColResults As CollectionResults = collection_0.Resultss(int_0)
+            Dim ColResults As CollectionResults = collection.Resultss(segmentIndex)
 
             'Total Penalites 
             Dim allElementsForLevels As New List(Of IModelObject)
@@ -112,7 +112,7 @@ Namespace App.Results
             Dim allElementsForPenalities As New List(Of IModelObject)
 
             'Links
-            For Each link_loopVariable As String In collection_0.CollectionItems.ValueCsv
+            For Each link_loopVariable As String In collection.CollectionItems.ValueCsv
                 'Is Traffic Stream
                 If ArmTrafficStreamId.HasSeparator(link_loopVariable) = True Then
                     Dim tsKey As New ArmTrafficStreamId(link_loopVariable)
@@ -120,19 +120,19 @@ Namespace App.Results
                     allElementsForPenalities.Add(tsObj)
                     If tsObj.Modelling.ExcludeFromResultsCalculation.Value Then
                     Else
-                        allElementsForLevels.Add(tsObj.GetResultAt(int_0))
+                        allElementsForLevels.Add(tsObj.GetResultAt(segmentIndex))
                     End If
                 Else
                     Dim LinkObj As Link = dataFileTransyt_0.TransytData.Network.FindLink(link_loopVariable)
                     allElementsForPenalities.Add(LinkObj)
                     If LinkObj.Modelling.ExcludeFromResultsCalculation.Value Then
                     Else
-                        allElementsForLevels.Add(LinkObj.GetResult(int_0))
+                        allElementsForLevels.Add(LinkObj.GetResult(segmentIndex))
                     End If
                 End If
             Next
             'Side
-            For Each side_loopVariable As String In collection_0.ResultantPedCrossings.ValueCsv
+            For Each side_loopVariable As String In collection.ResultantPedCrossings.ValueCsv
                 ' Each entry identifies a crossing, and all sides of that crossing are added, not
                 ' just one side.
                 Dim pedCodeKey As New PedestrianSideId(side_loopVariable)
@@ -141,7 +141,7 @@ Namespace App.Results
                     allElementsForPenalities.Add(siden_loopvariable)
                     If siden_loopvariable.Modelling.ExcludeFromResultsCalculation.Value Or dataFileTransyt_0.TransytData.Network.NetworkOptions.TrafficOptions.Advanced.ExcludePedestrianLinks.Value = True Then
                     Else
-                        allElementsForLevels.Add(siden_loopvariable.Resultss(int_0))
+                        allElementsForLevels.Add(siden_loopvariable.Resultss(segmentIndex))
                     End If
                 Next
             Next
@@ -150,11 +150,11 @@ Namespace App.Results
 
             'Contrller Penalties For Collection
             Dim colContPen As Double = 0
-            For Each contArmID As String In collection_0.ResultantControllerStreams.ValueCsv
+            For Each contArmID As String In collection.ResultantControllerStreams.ValueCsv
                 Dim contPen As Double = 0
                 For Each contStream_loopVariable As ControllerStream In dataFileTransyt_0.TransytData.Network.ControllerStreams.ControllerStreams
                     If contStream_loopVariable.UniqueID.Value = contArmID Then
-                        contPen += contStream_loopVariable.getResultObj(int_0).CostOfPenalties.Value
+                        contPen += contStream_loopVariable.getResultObj(segmentIndex).CostOfPenalties.Value
                     End If
                 Next
 
@@ -169,14 +169,14 @@ Namespace App.Results
         End Sub
 
         Private Shared Sub TotalTimeSegments(ByVal dataFileTransyt_0 As DataFileNS.DataFileTransyt)
-            Dim int_0 As Integer = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
+            Dim segmentCount As Integer = dataFileTransyt_0.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value
             ' With a single segment there is nothing to total into index 0.
-            If int_0 = 1 Then Exit Sub
+            If segmentCount = 1 Then Exit Sub
             For Each link_loopVariable As Link In dataFileTransyt_0.TransytData.Network.Links.Links
                 Dim LinkResULT0 As LinkResults = link_loopVariable.GetResult(0)
                 Dim allSegments As New List(Of IModelObject)
                 ' Segments 1..N are combined in Time mode into the result at index 0.
-                For x As Integer = 1 To int_0
+                For x As Integer = 1 To segmentCount
                     allSegments.Add(link_loopVariable.GetResult(x))
                 Next
                 TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allSegments, LinkResULT0, Totaliser.TotallingMode.Time)
@@ -186,7 +186,7 @@ Namespace App.Results
                 For Each tS_loopVariable As TrafficStream In arm_loopVariable.TrafficStreams.TrafficStreams
                     Dim TrafficStreamResult0 As TrafficStreamResults = tS_loopVariable.GetResultAt(0)
                     Dim allSegments1 As New List(Of IModelObject)
-                    For x As Integer = 1 To int_0
+                    For x As Integer = 1 To segmentCount
                         allSegments1.Add(tS_loopVariable.GetResultAt(x))
                     Next
                     TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allSegments1, TrafficStreamResult0, Totaliser.TotallingMode.Time)
@@ -195,21 +195,21 @@ Namespace App.Results
                     ' totalled on its own into index 0.
                     Dim segreg0 As NormalResults = tS_loopVariable.GetNormalResultAt(0)
                     Dim allsegReg0 As New List(Of IModelObject)
-                    For x As Integer = 1 To int_0
+                    For x As Integer = 1 To segmentCount
                         allsegReg0.Add(tS_loopVariable.GetNormalResultAt(x))
                     Next
                     TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegReg0, segreg0, Totaliser.TotallingMode.Time)
 
                     Dim segCoord0 As BusResults = tS_loopVariable.GetBusResultAt(0)
                     Dim allsegcoor0 As New List(Of IModelObject)
-                    For x As Integer = 1 To int_0
+                    For x As Integer = 1 To segmentCount
                         allsegcoor0.Add(tS_loopVariable.GetBusResultAt(x))
                     Next
                     TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegcoor0, segCoord0, Totaliser.TotallingMode.Time)
 
                     Dim segIas0 As TramResults = tS_loopVariable.GetTramResultAt(0)
                     Dim allsegIas0 As New List(Of IModelObject)
-                    For x As Integer = 1 To int_0
+                    For x As Integer = 1 To segmentCount
                         allsegIas0.Add(tS_loopVariable.GetTramResultAt(x))
                     Next
                     TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegIas0, segIas0, Totaliser.TotallingMode.Time)
@@ -220,7 +220,7 @@ Namespace App.Results
                 For Each sidee_loopVariable As Side In pedcross_loopvariable.Sides
                     Dim Side0 As SideResults = sidee_loopVariable.Resultss(0)
                     Dim allside0 As New List(Of IModelObject)
-                    For x As Integer = 1 To int_0
+                    For x As Integer = 1 To segmentCount
                         allside0.Add(sidee_loopVariable.Resultss(x))
                     Next
                     TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allside0, Side0, Totaliser.TotallingMode.Time)
@@ -231,7 +231,7 @@ Namespace App.Results
                 Dim contstreamRES As ControllerStreamResults = contstream_loopvariable.getResultObj(0)
 
                 Dim allsegcont0 As New List(Of IModelObject)
-                For x As Integer = 1 To int_0
+                For x As Integer = 1 To segmentCount
                     allsegcont0.Add(contstream_loopvariable.getResultObj(x))
                 Next
                 TotaliserHolder.DataTotaliser.TotalChildren(dataFileTransyt_0, allsegcont0, contstreamRES, Totaliser.TotallingMode.Time)
@@ -437,7 +437,7 @@ Namespace App.Results
 
         End Sub
 
-        Private Shared Sub UpdateCollectionSummary(dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal collectionResults_0 As CollectionResults, ilist_0 As IList(Of IModelObject))
+        Private Shared Sub UpdateCollectionSummary(dataFileTransyt_0 As DataFileNS.DataFileTransyt, ByVal collectionResults_0 As CollectionResults, elements As IList(Of IModelObject))
             ' This is read per call, so each collection segment gets its own finish time.
             Dim RunFinishtime As DateTime = Now
 
@@ -474,7 +474,7 @@ Namespace App.Results
             Dim LowestUNSigLTS As String = ""
 
             'CALCULATE The network DOS
-            For Each item_loopVariable As IModelObject In ilist_0
+            For Each item_loopVariable As IModelObject In elements
                 Dim DOS As Double = -1
                 Dim LinkPrc As Double = -1
                 Dim uniqueid As String

@@ -26,7 +26,7 @@ Public Class VissimConnector
     ''' An empty list means every check passed. The checks on model data still run when the
     ''' connection is lost.
     ''' </summary>
-    Public Function ValidateNetwork(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA) As List(Of String)
+    Public Function ValidateNetwork(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA) As List(Of String)
         Dim ls As New List(Of String)
 
         ' Reading VERSION probes the COM connection. If it throws, the reference is dropped, so
@@ -42,7 +42,7 @@ Public Class VissimConnector
         End If
 
         Dim bHasResultItems As Boolean = False
-        With transytdata_0.Network.NetworkOptions.TrafficOptions.VISSIM
+        With transytData.Network.NetworkOptions.TrafficOptions.VISSIM
             bHasResultItems = bHasResultItems Or _
                               HasValidResultItems(.RunSettings.VResults.VNetworkResults) Or _
                               HasValidResultItems(.RunSettings.VResults.VJourneyTimeResults) Or _
@@ -55,7 +55,7 @@ Public Class VissimConnector
 
         ' Adds one message per phase with more than 2 greens, so the same text can appear several
         ' times.
-        For Each loControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream In transytdata_0.Network.ControllerStreams.ControllerStreams
+        For Each loControllerStream As TRANSYTDataModel.TRANSYTData.ControllerStream In transytData.Network.ControllerStreams.ControllerStreams
 
             For Each loPhase As TRANSYTDataModel.TRANSYTData.SignalPhase In loControllerStream.Phases.Phases
                 If loPhase.GreenPeriods.GreenPeriods.Count > 2 Then
@@ -66,7 +66,7 @@ Public Class VissimConnector
         Return ls
     End Function
 
-    Public Sub Refresh(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
+    Public Sub Refresh(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
     End Sub
 
     Public Function IsConnected() As Boolean
@@ -81,7 +81,7 @@ Public Class VissimConnector
         vissimApp = Nothing
     End Sub
 
-    Public Sub ConnectAndLoadNetwork(string_0 As String)
+    Public Sub ConnectAndLoadNetwork(vissimFilename As String)
         Try
             ' Creates the simulator through late-bound COM, and any failure there is replaced by a
             ' setup message.
@@ -92,7 +92,7 @@ Public Class VissimConnector
 
         Try
             ' A load failure keeps the simulator's own message after a blank line.
-            vissimApp.LoadNet(string_0, 0)
+            vissimApp.LoadNet(vissimFilename, 0)
         Catch ex As Exception
             Throw New Exception(String.Format("Error loading VISSIM file.{0}{1}", vbCrLf & vbCrLf, ex.Message))
         End Try
@@ -153,7 +153,7 @@ Public Class VissimConnector
         vissimApp.Net.DynamicAssignment.Attvalue("UseMatrices") = "0"
     End Sub
 
-    Public Sub ApplySimulationSettings(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
+    Public Sub ApplySimulationSettings(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
 
         ' Converts the simulator's seconds to minutes and clamps them. 3600 gives 60, and 600
         ' gives 10, which is raised to 15.
@@ -162,10 +162,10 @@ Public Class VissimConnector
         Dim liSimulationSpeed As Integer = Clamp(CInt(vissimApp.Simulation.AttValue("SimSpeed")), 0, 1000)
         Dim liRandomSeed As Integer = Clamp(CInt(vissimApp.Simulation.AttValue("RandSeed")), 0, 5000)
 
-        Dim loRunSettings As RunSettings = transytdata_0.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings
-        Dim loPostRunSettings As PostRunSettings = transytdata_0.Network.NetworkOptions.TrafficOptions.VISSIM.PostRunSettings
+        Dim loRunSettings As RunSettings = transytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings
+        Dim loPostRunSettings As PostRunSettings = transytData.Network.NetworkOptions.TrafficOptions.VISSIM.PostRunSettings
 
-        transytdata_0.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value = liTrafficSimulationPeriod
+        transytData.Network.NetworkOptions.NetworkTimings.TimeSegmentLength.Value = liTrafficSimulationPeriod
 
         'RunSettings
         loRunSettings.Resolution.Value = liResolution
@@ -452,14 +452,14 @@ Public Class VissimConnector
         SignalFileConverter.SaveSignalController(lsExeFolder, lsWorkingFolder, lsSupplyFile1, lsSupplyFile2, loController, liProgramNo)
     End Sub
 
-    Public Function RunAveragedPerformance(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA, checkResult As Boolean) As Double
-        Return RunAllSeeds(transytdata_0, checkResult)
+    Public Function RunAveragedPerformance(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA, checkResult As Boolean) As Double
+        Return RunAllSeeds(transytData, checkResult)
     End Function
 
-    Private Function RunAllSeeds(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA, checkResult As Boolean) As Double
+    Private Function RunAllSeeds(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA, checkResult As Boolean) As Double
         Dim liSeeds As New List(Of Integer)
         ' Seeds that do not convert to Integer are skipped without notice.
-        For Each lsSeed As String In transytdata_0.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.Seeds.ValueCsv
+        For Each lsSeed As String In transytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings.Seeds.ValueCsv
             Try
                 liSeeds.Add(CInt(lsSeed))
             Catch
@@ -467,10 +467,10 @@ Public Class VissimConnector
         Next
         ' Results are cleared once before the loop, so each item's result text collects one value
         ' per seed.
-        ClearAllResults(transytdata_0)
+        ClearAllResults(transytData)
         Dim ldTotal As Double = 0
         For Each liSeed As Integer In liSeeds
-            ldTotal += RunSimulation(transytdata_0, liSeed, False, checkResult)
+            ldTotal += RunSimulation(transytData, liSeed, False, checkResult)
         Next
         ' This is the mean over the seeds that parsed; totals of 120 and 130 give 125. If no seed
         ' parsed, this is 0 / 0 and the result is NaN.
@@ -535,9 +535,9 @@ Public Class VissimConnector
         End If
     End Sub
 
-    Private Function RunSimulation(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA, seed As Integer, discoveryRun As Boolean, checkResult As Boolean) As Double
-        Dim loRunSettings As RunSettings = transytdata_0.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings
-        Dim loPostRunSettings As PostRunSettings = transytdata_0.Network.NetworkOptions.TrafficOptions.VISSIM.PostRunSettings
+    Private Function RunSimulation(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA, seed As Integer, discoveryRun As Boolean, checkResult As Boolean) As Double
+        Dim loRunSettings As RunSettings = transytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings
+        Dim loPostRunSettings As PostRunSettings = transytData.Network.NetworkOptions.TrafficOptions.VISSIM.PostRunSettings
         Dim loNetworkResults As NetworkResults2 = loRunSettings.VResults.VNetworkResults
         Dim loJourneyTimeResults As JourneyTimeResults = loRunSettings.VResults.VJourneyTimeResults
         Dim loErrorResults As ErrorResultSet = loRunSettings.VResults.VErrorResults
@@ -612,14 +612,14 @@ Public Class VissimConnector
         Return False
     End Function
 
-    Public Sub ShowDiscoveredMessages(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
+    Public Sub ShowDiscoveredMessages(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
         If vissimApp Is Nothing Then
             Throw New Exception("VISSIM Connection Lost")
         End If
         discoveredMessages.Clear()
         ' Uses fixed seed 42 with a short discovery run, which the zero-result check skips.
         ' Nothing is shown when no messages were collected.
-        RunSimulation(transytdata_0, 42, True, True)
+        RunSimulation(transytData, 42, True, True)
         Dim lsMessage As String
         If discoveredMessages.Count > 0 Then
             lsMessage = "Discover Result Items Status:"
@@ -743,8 +743,8 @@ Public Class VissimConnector
         Return resultItem
     End Function
 
-    Private Sub ClearAllResults(transytdata_0 As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
-        Dim loRunSettings As RunSettings = transytdata_0.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings
+    Private Sub ClearAllResults(transytData As TRANSYTDataModel.TRANSYTData.TRANSYTDATA)
+        Dim loRunSettings As RunSettings = transytData.Network.NetworkOptions.TrafficOptions.VISSIM.RunSettings
         ClearResults(loRunSettings.VResults.VNetworkResults)
         ClearResults(loRunSettings.VResults.VJourneyTimeResults)
         ClearResults(loRunSettings.VResults.VErrorResults)
