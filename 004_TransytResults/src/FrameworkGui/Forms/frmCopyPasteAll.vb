@@ -217,9 +217,9 @@ Public Class frmCopyPasteAll
             Return
         End If
 
-        Dim num1 As Integer = 0
-        Dim num2 As Integer = 0
-        Dim collection_0 As List(Of List(Of String)) = New List(Of List(Of String))()
+        Dim maxFieldCount As Integer = 0
+        Dim maxLineCount As Integer = 0
+        Dim setLines As List(Of List(Of String)) = New List(Of List(Of String))()
         For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
             Dim str1 As String = String.Concat(String.Concat("", "DEMAND SET: ", PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(dataFile_0, iFrameworkDemandSet).Heading), vbCrLf & vbCrLf & vbCrLf)
             dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
@@ -227,31 +227,31 @@ Public Class frmCopyPasteAll
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
             ' blocks from method_2. It is split into lines so the sets can be laid out in parallel
             ' columns.
-            Dim collection_0_ As List(Of String) = (str1 & Me.method_2()).Split(New String() {vbCrLf}, StringSplitOptions.None).ToList()
-            collection_0.Add(collection_0_)
-            For Each str2 As String In collection_0_
-                ' num1 is the widest tab-split line and num2 the longest line list over all sets.
+            Dim lines As List(Of String) = (str1 & Me.method_2()).Split(New String() {vbCrLf}, StringSplitOptions.None).ToList()
+            setLines.Add(lines)
+            For Each line As String In lines
+                ' maxFieldCount is the widest tab-split line and maxLineCount the longest line list over all sets.
                 ' Together they size the side-by-side grid built below.
-                num1 = System.Math.Max(num1, str2.Split(New [Char]() {Chr(9)}).Count)
+                maxFieldCount = System.Math.Max(maxFieldCount, line.Split(New [Char]() {Chr(9)}).Count)
             Next
-            num2 = System.Math.Max(num2, collection_0_.Count)
+            maxLineCount = System.Math.Max(maxLineCount, lines.Count)
         Next
 
         Dim text As String = ""
-        For i As Integer = 0 To num2 - 1
+        For i As Integer = 0 To maxLineCount - 1
             Dim str1 As String
-            For Each list As List(Of String) In collection_0
+            For Each list As List(Of String) In setLines
                 str1 = ""
                 If (i < list.Count) Then
                     str1 = list(i)
                 End If
 
                 text = text & str1
-                Dim num3 As Integer = str1.Split(New [Char]() {Chr(9)}).Count
-                ' Pad each set's line to num1 fields and add one empty separator field, so every
-                ' set takes num1 + 1 columns. With num1 = 4, "a<tab>b" gets 2 padding tabs plus 2
+                Dim fieldCount As Integer = str1.Split(New [Char]() {Chr(9)}).Count
+                ' Pad each set's line to maxFieldCount fields and add one empty separator field, so every
+                ' set takes maxFieldCount + 1 columns. With maxFieldCount = 4, "a<tab>b" gets 2 padding tabs plus 2
                 ' more, 5 tabs in all.
-                For j As Integer = 1 To num1 - num3
+                For j As Integer = 1 To maxFieldCount - fieldCount
                     text = text & Chr(9)
                 Next
                 text = text & Chr(9) & Chr(9)
@@ -276,7 +276,7 @@ Public Class frmCopyPasteAll
                 Dim text As String = Clipboard.GetText()
                 Dim transYTInputFileDataInActiveForm As String = Me.frmTemplateMDIChild_0.CopyData(True)
                 Dim stringReader As IO.StringReader = New IO.StringReader(transYTInputFileDataInActiveForm)
-                Dim collection_0 As List(Of Integer) = New List(Of Integer)()
+                Dim itemLineCounts As List(Of Integer) = New List(Of Integer)()
                 Dim text1 As String = stringReader.ReadLine()
                 ' For each item, count the screen's lines up to the next line containing "Local
                 ' Matrix ID", or to the end. These counts set how many clipboard rows each item
@@ -286,25 +286,25 @@ Public Class frmCopyPasteAll
                         text1 = stringReader.ReadLine()
                         text1 = stringReader.ReadLine()
                     End If
-                    Dim num1 As Integer = 0
+                    Dim lineCount As Integer = 0
                     Do While Not (text1 Is Nothing)
                         If (Not text1.Contains("Local Matrix ID")) Then
-                            num1 += 1
+                            lineCount += 1
                             text1 = stringReader.ReadLine()
                         Else
                             Exit Do
                         End If
                     Loop
-                    collection_0.Add(num1)
+                    itemLineCounts.Add(lineCount)
                 Next
                 Dim stringReader2 As IO.StringReader = New IO.StringReader(text)
                 ' Skip the row of demand set headers and the two blank rows written under it.
                 stringReader2.ReadLine()
                 stringReader2.ReadLine()
                 stringReader2.ReadLine()
-                Dim collection_ As Integer = 1
+                Dim timeSegment As Integer = 1
                 Do
-                    Dim dictionary_ As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)()
+                    Dim setRows As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)()
                     ' Each segment block starts with its name line and a blank line.
                     stringReader2.ReadLine()
                     stringReader2.ReadLine()
@@ -315,8 +315,8 @@ Public Class frmCopyPasteAll
                             stringReader2.ReadLine()
                         End If
 
-                        Dim num2 As Integer = collection_0(i)
-                        For j As Integer = 1 To num2
+                        Dim itemLineCount As Integer = itemLineCounts(i)
+                        For j As Integer = 1 To itemLineCount
                             Dim str1 As String = stringReader2.ReadLine()
 
                             ' Running out of clipboard lines is the only way out of this loop. A
@@ -326,30 +326,30 @@ Public Class frmCopyPasteAll
                                 Exit Do
                             End If
 
-                            Dim collection_0_ As List(Of String) = str1.Split(New [Char]() {Chr(9)}).ToList()
-                            Dim num3 As Integer = 0
+                            Dim fields As List(Of String) = str1.Split(New [Char]() {Chr(9)}).ToList()
+                            Dim fieldIndex As Integer = 0
                             For Each iFrameworkDemandSet As IFrameworkDemandSet In DataModelUtilities.UtilDataModelGenericModification.SortNodesForDisplay(Of IFrameworkDemandSet)(dataFile_0.Data.DemandSets.DemandSet, Nothing)
                                 Dim str2 As String = ""
-                                Dim num4 As Integer = collection_0(i)
-                                For num5 As Integer = 1 To num4
-                                    str2 = str2 & collection_0_(num3) & Chr(9)
-                                    num3 = num3 + 1
+                                Dim itemFieldCount As Integer = itemLineCounts(i)
+                                For num5 As Integer = 1 To itemFieldCount
+                                    str2 = str2 & fields(fieldIndex) & Chr(9)
+                                    fieldIndex = fieldIndex + 1
                                 Next
 
                                 ' Every demand set's block on a row is taken as (largest item row
                                 ' count + 1) fields wide. With counts {3, 5}, item 0 reads 3
                                 ' fields and then skips 5 - 3 + 1 = 3, so the next set starts 6
                                 ' fields later.
-                                Dim index_ As Integer = collection_0.OrderByDescending(Function(item) item).First()
+                                Dim maxItemLineCount As Integer = itemLineCounts.OrderByDescending(Function(item) item).First()
 
-                                num3 = num3 + (index_ - collection_0(i) + 1)
+                                fieldIndex = fieldIndex + (maxItemLineCount - itemLineCounts(i) + 1)
 
-                                If Not dictionary_.ContainsKey(iFrameworkDemandSet.Index.Value) Then
-                                    dictionary_.Add(iFrameworkDemandSet.Index.Value, "")
+                                If Not setRows.ContainsKey(iFrameworkDemandSet.Index.Value) Then
+                                    setRows.Add(iFrameworkDemandSet.Index.Value, "")
                                 End If
                                 ' Rows are gathered per demand set, keyed by AttIndex, as
                                 ' tab-separated lines with a trailing tab.
-                                dictionary_(iFrameworkDemandSet.Index.Value) = dictionary_(iFrameworkDemandSet.Index.Value) & str2 & vbCrLf
+                                setRows(iFrameworkDemandSet.Index.Value) = setRows(iFrameworkDemandSet.Index.Value) & str2 & vbCrLf
                             Next
                         Next
                     Next
@@ -361,16 +361,16 @@ Public Class frmCopyPasteAll
                         dataFile_0.RaiseRefresh(False, Me)
                         AppState.StatusManager.ShowStatus("Pasting.", True)
                         ' Blocks for segments beyond NumberOfTimeSegments are read but not pasted.
-                        If (collection_ <= dataFile_0.TimeSegmentManager.NumberOfTimeSegments) Then
-                            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(collection_)
+                        If (timeSegment <= dataFile_0.TimeSegmentManager.NumberOfTimeSegments) Then
+                            dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(timeSegment)
                             dataFile_0.RaiseRefresh(False, Me)
                             AppState.StatusManager.ShowStatus("Pasting...", True)
-                            Clipboard.SetText(dictionary_(iFrameworkDemandSet.Index.Value))
+                            Clipboard.SetText(setRows(iFrameworkDemandSet.Index.Value))
                             Me.frmTemplateMDIChild_0.PasteData(True)
                         End If
 
                     Next
-                    collection_ += 1
+                    timeSegment += 1
                 Loop
 
                 MsgBox(Localisation.Translator.Translate("Data has been pasted."), MsgBoxStyle.Information, Nothing)
