@@ -27,7 +27,7 @@ Namespace TransytAnalysis
         End Function
 
         Protected Overrides Sub ApplyToMatchedNodes(xmlNode_0 As XmlNode,
-                                                    ilist_0 As IList(Of XmlNode))
+                                                    targetNodes As IList(Of XmlNode))
             Try
                 Select Case xmlNode_0.LocalName
                     Case "NormalJourneyDist", "NormalJourneyTime", "AvgJourneyDist", "AvgJourneyTime", "BusJourneyDist",
@@ -40,26 +40,26 @@ Namespace TransytAnalysis
                          "TramFlowInPCU", "NormalFlowInPCU", "TotalFlowInVeh", "TotalFlowInPCU",
                          "NormalCalculatedFlowVeh", "NormalCalculatedFlowPCU", "PedestrianCalculatedFlow"
                         Dim myTotal As Double = 0
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                     Case "TotalFlowOutVeh", "TotalFlowOutPCU", "NormalFlowOutVeh", "NormalFlowOutPCU", "BusFlowOutVeh",
                          "BusFlowOutPCU", "TramFlowOutVeh", "TramFlowOutPCU", "PedestrianFlowOut",
                          "BusCalculatedFlowVeh", "BusCalculatedFlowPCU", "TramCalculatedFlowVeh", "TramCalculatedFlowPCU"
                         Dim myTotal As Double = 0
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                     Case "SourceFlow", "TotalFlow", "UniformFlow", "TotalFlowVeh", "TotalFlowPCU"
                         Dim myTotal As Double = 0
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                         ' Plain sum across the source demand sets. Example: 100 and 250 give 350.
                         xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "FixedFlowVeh", "FixedFlowPCU"
                         Dim myTotal As Double = 0
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                         Next
                         xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
@@ -68,7 +68,7 @@ Namespace TransytAnalysis
                         ' composite's value is left as it is.
                         If xmlNode_0.ParentNode.ParentNode.Name = "Flowelement" Then
                             Dim myTotal As Double = 0
-                            For Each node As XmlNode In ilist_0
+                            For Each node As XmlNode In targetNodes
                                 myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                             Next
                             xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
@@ -78,7 +78,7 @@ Namespace TransytAnalysis
                         ' flows, hence the extra ParentNode.
                         If xmlNode_0.ParentNode.ParentNode.ParentNode.Name = "Flowelement" Then
                             Dim myTotal As Double = 0
-                            For Each node As XmlNode In ilist_0
+                            For Each node As XmlNode In targetNodes
                                 myTotal += XmlHelpers.UtilXmlIO.ReadDouble(node)
                             Next
                             xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
@@ -86,13 +86,13 @@ Namespace TransytAnalysis
                     Case "FlowMatrix", "FromLocation", "ToLocation"
                         ' Takes the first source's text only. With no sources the composite keeps
                         ' its own value.
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             xmlNode_0.InnerText = node.InnerText
                             Exit For
                         Next
                     Case "DIRECTFlows"
                         Dim myTotal As New List(Of Double)
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             Dim flowList As New CommaSeparatedList(node, False)
                             Dim i As Integer = 0
                             For Each item As String In flowList.Items
@@ -118,7 +118,7 @@ Namespace TransytAnalysis
                         'true only if all are true
                         Dim myAuto As Boolean = True
                         ' Starts true, so an empty set of sources also gives true.
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             If Not XmlHelpers.UtilXmlIO.ReadBoolean(node) Then
                                 myAuto = False
                             End If
@@ -139,13 +139,13 @@ Namespace TransytAnalysis
                         Dim myTotal As Double = 0
                         ' Starts at 0, so an empty list or all-negative queues give 0. Example: 3,
                         ' 7 and 5 give 7.
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             myTotal = Math.Max(XmlHelpers.UtilXmlIO.ReadDouble(node), myTotal)
                         Next
                         xmlNode_0.InnerText = XmlHelpers.UtilXmlIO.WriteDouble(myTotal)
                     Case "UniformFlowName"
                         Dim names As New List(Of String)
-                        For Each node As XmlNode In ilist_0
+                        For Each node As XmlNode In targetNodes
                             ' Keeps distinct names in first-seen order, joined with " / ".
                             ' Example: "A", "B", "A" gives "A / B"; no sources give an empty name.
                             If Not names.Contains(node.InnerText) Then

@@ -9,22 +9,22 @@ Namespace App.TransytDisplayRules
         ''' <summary>
         ''' Adjusts the heading and visibility of a report section that belongs to a link
         ''' </summary>
-        Public Shared Function FormatLinkLabel(dataFile_0 As Framework.DataFileNS.DataFile, link_0 As TRANSYTDataModel.TRANSYTData.Link, interface3_0 As Core.IModelObject, class695_0 As DataEditorFields.ReportSection) As DataEditorFields.ReportSection
+        Public Shared Function FormatLinkLabel(dataFile_0 As Framework.DataFileNS.DataFile, link As TRANSYTDataModel.TRANSYTData.Link, interface3_0 As Core.IModelObject, class695_0 As DataEditorFields.ReportSection) As DataEditorFields.ReportSection
             ' Whole-link headings only change for bus, tram and pedestrian links. Every other
             ' traffic type keeps its heading as it is.
             If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.Link Then
 
                 ' CType throws InvalidCastException unless the data file is a DataFileTransyt.
                 ' Both names are read before the Select, even for pedestrian links.
-                Dim text As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
-                Dim text2 As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
-                Select Case link_0.TrafficType.Value
+                Dim busName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
+                Dim tramName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
+                Select Case link.TrafficType.Value
                     Case TransytResults.TrafficTypeSetting2.TrafficType.Bus
                         ' The suffix is the vehicle name set in the network options, so a heading
                         ' "1/1" with bus name "Buses" becomes "1/1 (Buses)".
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, text)
+                        class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, busName)
                     Case TransytResults.TrafficTypeSetting2.TrafficType.Tram
-                        class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, text2)
+                        class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, tramName)
                     Case TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian
                         class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} (Pedestrian)"), class695_0.Heading)
                 End Select
@@ -35,20 +35,20 @@ Namespace App.TransytDisplayRules
             If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkModelling Then
 
                 ' This suffix is not translated and shows the value's own text.
-                class695_0.Heading &= String.Format(" ({0})", link_0.Modelling.TrafficModelActive.Value)
+                class695_0.Heading &= String.Format(" ({0})", link.Modelling.TrafficModelActive.Value)
 
             End If
 
 
             If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkSignals Then
 
-                If link_0.Signals.Phase2Enabled.Value Then
+                If link.Signals.Phase2Enabled.Value Then
                     ' &= appends to the incoming heading, so formatting the same section twice
                     ' repeats the suffix. For example, stream 1, phase A and phase 2 B give " (1,
                     ' A/B)".
-                    class695_0.Heading &= String.Format(" ({0}, {1}/{2})", link_0.Signals.ControllerStream.Value, link_0.Signals.Phase.Value, link_0.Signals.Phase2.Value)
+                    class695_0.Heading &= String.Format(" ({0}, {1}/{2})", link.Signals.ControllerStream.Value, link.Signals.Phase.Value, link.Signals.Phase2.Value)
                 Else
-                    class695_0.Heading &= String.Format(" ({0}, {1})", link_0.Signals.ControllerStream.Value, link_0.Signals.Phase.Value)
+                    class695_0.Heading &= String.Format(" ({0}, {1})", link.Signals.ControllerStream.Value, link.Signals.Phase.Value)
                 End If
             End If
 
@@ -56,7 +56,7 @@ Namespace App.TransytDisplayRules
             If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkSourcesEntry Then
 
                 ' The sources entry section stays visible only while the link has no sources.
-                If link_0.Sources.Sources.Count > 0 Then
+                If link.Sources.Sources.Count > 0 Then
                     class695_0.VisibleInReport = False
                 End If
             End If
@@ -66,7 +66,7 @@ Namespace App.TransytDisplayRules
             ' two blocks can run in either order.
             If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkSignals Then
 
-                If Not link_0.IsSignalControlled.Value Then
+                If Not link.IsSignalControlled.Value Then
                     class695_0.VisibleInReport = False
                 End If
 
@@ -75,7 +75,7 @@ Namespace App.TransytDisplayRules
 
             If TypeOf interface3_0 Is TRANSYTDataModel.TRANSYTData.LinkGiveWayData Then
 
-                If Not link_0.IsGiveWay.Value Then
+                If Not link.IsGiveWay.Value Then
                     class695_0.VisibleInReport = False
                 End If
             End If
@@ -85,7 +85,7 @@ Namespace App.TransytDisplayRules
                 ' And evaluates both sides. The section is hidden only when the link is not signal
                 ' controlled and has no flares, so existing flares on an unsignalised link keep it
                 ' visible.
-                If Not link_0.IsSignalControlled.Value And link_0.Flares.Flares.Count = 0 Then
+                If Not link.IsSignalControlled.Value And link.Flares.Flares.Count = 0 Then
                     'Only allow flares for signal controlled junctions
                     class695_0.VisibleInReport = False
                 End If
@@ -102,14 +102,14 @@ Namespace App.TransytDisplayRules
             ' Vehicle and pedestrian summaries are mutually exclusive, so each link shows exactly
             ' one of them.
             If TypeOf interface3_0 Is TransytResults.VehicleSummaryResults Then
-                If link_0.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
+                If link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
                     class695_0.VisibleInReport = False
                 End If
             End If
 
 
             If TypeOf interface3_0 Is TransytResults.PedestrianSummary8 Then
-                If link_0.TrafficType.Value <> TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
+                If link.TrafficType.Value <> TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
                     class695_0.VisibleInReport = False
                 End If
             End If
@@ -132,15 +132,15 @@ Namespace App.TransytDisplayRules
                         Throw New NotImplementedException("Unknown Source Type")
                 End Select
                 'Rewrite the traffic name into the text
-                If link_0.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.BySource Then
-                    Dim text As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
-                    Dim text2 As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
+                If link.TrafficType.Value = TransytResults.TrafficTypeSetting2.TrafficType.BySource Then
+                    Dim busName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.BusParameters.Name.Value
+                    Dim tramName As String = (CType(dataFile_0, Global.TRANSYT.DataFileNS.DataFileTransyt)).TransytData.Network.NetworkOptions.TrafficOptions.Advanced.TramParameters.Name.Value
 
                     Select Case linkSourcesSource.SourceTrafficType.Value
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
-                            class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, text)
+                            class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, busName)
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Trams
-                            class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, text2)
+                            class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} ({1})"), class695_0.Heading, tramName)
                         Case TRANSYTDataModel.TRANSYTData.MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Pedestrian
                             class695_0.Heading = String.Format(Localisation.Translator.Translate("{0} (Pedestrian)"), class695_0.Heading)
                     End Select
@@ -172,8 +172,8 @@ Namespace App.TransytDisplayRules
                 ' This assigns the visibility directly instead of only hiding, so it can make a
                 ' hidden section visible again. It is visible only when the link is not minor
                 ' shared, uses RR67 and has restricted flow.
-                If (Not link_0.IsMinorShared.Value = True) Then
-                    class695_0.VisibleInReport = link_0.UseRR67.Value And link_0.HasRestrictedFlow.Value
+                If (Not link.IsMinorShared.Value = True) Then
+                    class695_0.VisibleInReport = link.UseRR67.Value And link.HasRestrictedFlow.Value
                 Else
                     class695_0.VisibleInReport = False
                 End If
