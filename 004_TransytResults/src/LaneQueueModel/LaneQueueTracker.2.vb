@@ -19,14 +19,14 @@ Namespace LaneQueueModel
             Dim events As IList(Of TimedEvent) = resultsSnapshot_0.Animation.Events
 
             If buildSchedule Then
-                If trafficStream_0 Is Nothing AndAlso lane_0 IsNot Nothing Then trafficStream_0 = lane_0.Parent.Parent
+                If trafficStream_0 Is Nothing AndAlso _lane IsNot Nothing Then trafficStream_0 = _lane.Parent.Parent
                 For eventIndex As Integer = 0 To events.Count - 1
                     If ConcernsThisLane(events(eventIndex)) Then scheduledTimes_0.Add(eventIndex)
                 Next
                 Exit Sub
             End If
 
-            If Not initialised_0 Then Initialise()
+            If Not _initialised Then Initialise()
 
             ' Time running backwards (a rewind or a new loop of the animation) replays from the
             ' first event.
@@ -54,7 +54,7 @@ Namespace LaneQueueModel
         ''' </summary>
         Private ReadOnly Property LaneId As String
             Get
-                Return (trafficStream_0.Lanes.Lanes.IndexOf(lane_0) + 1).ToString()
+                Return (trafficStream_0.Lanes.Lanes.IndexOf(_lane) + 1).ToString()
             End Get
         End Property
 
@@ -87,21 +87,21 @@ Namespace LaneQueueModel
                         If pending IsNot Nothing Then pendingArrivals_0.Remove(pending)
                         Dim joined As QueueEntry = If(pending, NewEntry(queueEvent))
                         joined.EndTime = queueEvent.Time
-                        queue_0.Enqueue(joined)
+                        _queue.Enqueue(joined)
                     Case QueueEvent.QueueEventType.Leave
-                        Dim remaining = queue_0.Where(Function(entry) entry.VehicleId <> queueEvent.VehicleId).ToList()
-                        queue_0.Clear()
+                        Dim remaining = _queue.Where(Function(entry) entry.VehicleId <> queueEvent.VehicleId).ToList()
+                        _queue.Clear()
                         For Each entry In remaining
-                            queue_0.Enqueue(entry)
+                            _queue.Enqueue(entry)
                         Next
                 End Select
-                QueueTotal = Math.Max(queueEvent.BackOfQueuePcu, queue_0.Count)
+                QueueTotal = Math.Max(queueEvent.BackOfQueuePcu, _queue.Count)
 
             ElseIf TypeOf timedEvent Is GreenEvent Then
                 Dim greenEvent As GreenEvent = DirectCast(timedEvent, GreenEvent)
                 signalsActualGreen_0 = greenEvent.ActualGreen
                 signalsEffectiveGreen_0 = greenEvent.EffectiveGreen
-                If crossingID_0 = "" Then QueueTotal = Math.Max(greenEvent.BackOfQueuePcu, queue_0.Count)
+                If crossingID_0 = "" Then QueueTotal = Math.Max(greenEvent.BackOfQueuePcu, _queue.Count)
 
             ElseIf TypeOf timedEvent Is StageEvent Then
                 Dim stageEvent As StageEvent = DirectCast(timedEvent, StageEvent)

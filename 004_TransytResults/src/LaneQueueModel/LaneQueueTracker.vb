@@ -2,9 +2,9 @@ Namespace LaneQueueModel
     Partial Public Class LaneQueueTracker
         Dim parentNetconData_0 As DiagramRendering.NetconDataBase
         Dim resultsSnapshot_0 As App.Traffic.Analysis.SimulationResults
-        Dim controller_0 As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream
+        Dim _trafficStreamView As TRANSYTNetcon.Netcon.ViewDataNS.ViewObjectTrafficStream
         Dim trafficStream_0 As TRANSYTDataModel.TRANSYTData.TrafficStream
-        Dim lane_0 As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane
+        Dim _lane As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane
         Public DisplayName As String
         Dim crossingID_0 As String
         Dim controllerID_0 As String
@@ -16,7 +16,7 @@ Namespace LaneQueueModel
         Dim nextScheduledTime_0 As Integer = 0
         Dim scheduledTimes_0 As New List(Of Integer)
         Dim scheduleIndex_0 As Integer = 0
-        Dim queue_0 As New System.Collections.Generic.Queue(Of QueueEntry)
+        Dim _queue As New System.Collections.Generic.Queue(Of QueueEntry)
         Dim pendingArrivals_0 As New List(Of QueueEntry)
         Dim currentTime_0 As Cpdm.Units.Duration = Cpdm.Units.Duration.Zero
         Dim signalsActualGreen_0 As Boolean = False
@@ -28,10 +28,10 @@ Namespace LaneQueueModel
         Dim flowMax_0 As ns179.FlowRate
         Dim flowLongTerm_0 As ns179.FlowRate
         Dim drawingSettings_0 As SimulationSettings.DrawingStyleSettings
-        Dim initialised_0 As Boolean = False
+        Dim _initialised As Boolean = False
         Public ReadOnly Property Queue As System.Collections.Generic.Queue(Of QueueEntry)
             Get
-                Return queue_0
+                Return _queue
             End Get
         End Property
         Public ReadOnly Property QueuePendingArrivals As List(Of QueueEntry)
@@ -92,12 +92,12 @@ Namespace LaneQueueModel
             End Get
         End Property
         ''' <summary>
-        ''' Only stores references and IDs. The queue stays empty and initialised_0 stays False
+        ''' Only stores references and IDs. The queue stays empty and _initialised stays False
         ''' until Initialise runs. Crossing and movement default to empty strings.
         ''' </summary>
         Public Sub New(ByVal xLane As TRANSYTDataModel.TRANSYTData.TrafficStreamLanesLane, resultsSnapshotIn As App.Traffic.Analysis.SimulationResults, controllerIDIn As String, Optional crossingID As String = "", Optional movementStringIn As String = "")
 
-            lane_0 = xLane
+            _lane = xLane
             resultsSnapshot_0 = resultsSnapshotIn
 
             crossingID_0 = crossingID
@@ -113,7 +113,7 @@ Namespace LaneQueueModel
             scheduledTimes_0.Clear()
             scheduleIndex_0 = 0
             Update(New Cpdm.Units.Duration(9999, Cpdm.Units.Kind.Hours), Nothing, Nothing, True)
-            initialised_0 = True
+            _initialised = True
             ResetQueue()
         End Sub
         ''' <summary>
@@ -121,7 +121,7 @@ Namespace LaneQueueModel
         ''' scheduledTimes_0 itself is kept, so after a reset the same times are replayed.
         ''' </summary>
         Private Sub ResetQueue()
-            queue_0.Clear()
+            _queue.Clear()
             pendingArrivals_0.Clear()
             QueueTotal = 0
             nextScheduledTime_0 = 0
