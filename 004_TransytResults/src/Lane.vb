@@ -546,7 +546,7 @@ Public Class Lane
 
         Dim nextLaneGroup As TrafficStream = vehicle.DesiredNextTrafficStream
         Dim newLaneGroup As Lane = Nothing
-        Dim bool_4 As Boolean = False
+        Dim downstreamBlocked As Boolean = False
         Dim departingVeh As Vehicle
         Dim recordDeparture As Boolean
 
@@ -555,7 +555,7 @@ Public Class Lane
             For Each nextLane As Lane In nextLaneGroup.Lanes
                 If Not nextLane.HasSpaceFor(vehicle) Then
                     nextLaneGroup = Nothing
-                    bool_4 = True
+                    downstreamBlocked = True
                 End If
             Next
         ElseIf ParentStream.Parameters IsNot Nothing Then
@@ -563,7 +563,7 @@ Public Class Lane
             newLaneGroup = ParentStream.Parameters.RouteIncomingVehicle(context, vehicle, timeStep)
             If newLaneGroup Is Nothing Then
                 nextLaneGroup = Nothing
-                bool_4 = True
+                downstreamBlocked = True
             Else
                 nextLaneGroup = newLaneGroup.ParentStream
             End If
@@ -571,7 +571,7 @@ Public Class Lane
 
         ' When the downstream lanes are blocked, the vehicle stays at the front of the queue. Its
         ' identity is remembered for the give-way state calculation.
-        If bool_4 Then
+        If downstreamBlocked Then
             arrivalMode_ = PathType.Immediate
             expectedArrivingVeh_ = vehicle
             Signals_corresponding_to_expectedArrivingVeh = False

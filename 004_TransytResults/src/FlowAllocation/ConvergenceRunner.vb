@@ -75,19 +75,19 @@ Namespace FlowAllocation
         ''' Returns the largest absolute cell difference. Rows 1,2 against 1,2.004 give 0.004.
         ''' Columns are counted from the first row only.
         ''' </summary>
-        Private Function CompareMatrices(ByVal list_0 As List(Of List(Of Single)), ByVal list_1 As List(Of List(Of Single))) As Single
-            If list_0.Count <> list_1.Count Or list_0.First.Count <> list_1.First.Count Then
+        Private Function CompareMatrices(ByVal previousFlows As List(Of List(Of Single)), ByVal currentFlows As List(Of List(Of Single))) As Single
+            If previousFlows.Count <> currentFlows.Count Or previousFlows.First.Count <> currentFlows.First.Count Then
                 Throw New ArgumentException("Can't compare matrices of different dimensions")
             End If
-            If list_0.Count = 0 Or list_1.Count = 0 Then
+            If previousFlows.Count = 0 Or currentFlows.Count = 0 Then
                 Throw New ArgumentException("Matrices can't be empty")
             End If
-            Dim rowCount As Integer = list_0.Count - 1
-            Dim columnCount As Integer = list_0.First.Count - 1
+            Dim rowCount As Integer = previousFlows.Count - 1
+            Dim columnCount As Integer = previousFlows.First.Count - 1
             Dim maxDifference As Single = 0
             For i As Integer = 0 To rowCount
                 For j As Integer = 0 To columnCount
-                    Dim difference As Single = Math.Abs(list_1.Item(i).Item(j) - list_0.Item(i).Item(j))
+                    Dim difference As Single = Math.Abs(currentFlows.Item(i).Item(j) - previousFlows.Item(i).Item(j))
                     maxDifference = If(difference > maxDifference, difference, maxDifference)
                 Next
 

@@ -63,8 +63,8 @@ Public Class SignalPhase2
         '  at the time displacement
         '******************************************************************
 
-        For Each sub_1 As PhaseGreenPeriod In periodList
-            If sub_1.IsEffectiveAt(time) Then
+        For Each period As PhaseGreenPeriod In periodList
+            If period.IsEffectiveAt(time) Then
                 Return True
             End If
         Next

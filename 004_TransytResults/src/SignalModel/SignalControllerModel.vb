@@ -295,18 +295,18 @@ Namespace SignalModel
         ''' Both matrices exist before LoadIntergreens reads them through DeriveClearance. Banned
         ''' changes are sized after the stages, so placeholders get rows.
         ''' </summary>
-        Public Sub ApplyStageLists(ByVal ilist_0 As IList(Of String), ByVal ilist_1 As IList(Of String), ByVal ilist_2 As IList(Of String), ByVal ilist_3 As IList(Of String))
+        Public Sub ApplyStageLists(ByVal stageIds As IList(Of String), ByVal stageEnds As IList(Of String), ByVal cyclingStageIds As IList(Of String), ByVal cyclingStageEnds As IList(Of String))
             Me.LoadLibraryStages()
 
             ' Base stage count, used to offset the stored objects of cycling stages.
-            Dim num As Integer = ilist_0.Count
+            Dim baseStageCount As Integer = stageIds.Count
 
-            Me.LoadBaseStages(ilist_0, ilist_1)
-            Me.LoadMultipleCyclingStages(ilist_2, ilist_3, num)
+            Me.LoadBaseStages(stageIds, stageEnds)
+            Me.LoadMultipleCyclingStages(cyclingStageIds, cyclingStageEnds, baseStageCount)
 
             ' Falls back to 0 when there are no stage ends or the first stage has no stored
             ' object.
-            If ilist_1.Count > 0 AndAlso Me.ResultantStages.First().XResultantStage IsNot Nothing Then
+            If stageEnds.Count > 0 AndAlso Me.ResultantStages.First().XResultantStage IsNot Nothing Then
                 _firstStageStart = Me.ResultantStages.First().XResultantStage.StageStart.Value
             Else
                 _firstStageStart = 0

@@ -15,22 +15,22 @@ Namespace Cpdm.Cycles
         ''' comes last so it wins when both are zero.
         ''' </summary>
         Protected Overrides Function ComputeDemandRatio() As Double
-            Dim m_0 As Double = 0.0
+            Dim total As Double = 0.0
             Dim avgDepRate As Double = 0.0
 
             For i As Integer = 0 To Me._network.InputData.TimeSteps - 1
-                m_0 += Me.Timesteps(i).FlowSum
+                total += Me.Timesteps(i).FlowSum
             Next
-            avgDepRate = m_0 / Me._network.InputData.CycleLength.second
+            avgDepRate = total / Me._network.InputData.CycleLength.second
 
-            m_0 = 0.0
+            total = 0.0
             Dim intTotalTimeSteps As Integer = Me._network.InputData.TimeSteps
             For Each obj As Cpdm.Approaches.GivewayController In Me.LinksPdm
                 For j As Integer = 0 To intTotalTimeSteps - 1
-                    m_0 += obj.States(j).Inflow
+                    total += obj.States(j).Inflow
                 Next
             Next
-            Dim avgQueueRate As Double = m_0 / Me._network.InputData.CycleLength.second
+            Dim avgQueueRate As Double = total / Me._network.InputData.CycleLength.second
             Dim PRR_Average As Double = avgQueueRate / avgDepRate
             If avgQueueRate = 0 Then PRR_Average = 0.0
             If avgDepRate = 0 Then PRR_Average = 999999D

@@ -454,12 +454,12 @@ Namespace Model.PedestrianCrossing
         ''' </summary>
         Private Shared Function ComputeAverageTime(stopline As Cpdm.Stoplines.Approach) As Duration
             Dim timeSteps As Integer = stopline.InputData._network.TimeSteps
-            Dim m_0 As Duration = New Duration(0, Kind.Seconds)
+            Dim enabledTime As Duration = New Duration(0, Kind.Seconds)
 
             Dim periodCount As Integer = 0
             For i As Integer = 0 To timeSteps - 1
                 If stopline.Timesteps(i).Input._isEnabled Then
-                    m_0 = Duration.Add(m_0, stopline.InputData._network.TimestepLength)
+                    enabledTime = Duration.Add(enabledTime, stopline.InputData._network.TimestepLength)
                     Dim nextIndex As Integer = Cpdm.Timing.ModuloWrapper.WrapIntoRange(i + 1, timeSteps)
                     If Not stopline.Timesteps(nextIndex).Input._isEnabled Then
                         periodCount += 1
@@ -471,7 +471,7 @@ Namespace Model.PedestrianCrossing
                 'the end of the InterGreen is the default value
                 Return Duration.Zero
             Else
-                Return Duration.Divide(m_0, periodCount)
+                Return Duration.Divide(enabledTime, periodCount)
             End If
 
         End Function
