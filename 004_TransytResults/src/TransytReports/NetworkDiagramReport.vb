@@ -34,17 +34,17 @@ Friend Class NetworkDiagramReport
         class827_0._pageBreaks.EndSection()
     End Sub
 
-    Private Shared Sub RenderDiagrams(dataFile_0 As Framework.DataFileNS.DataFile, list_0 As List(Of ImageReport.ImageOutput), view_0 As View)
+    Private Shared Sub RenderDiagrams(dataFile_0 As Framework.DataFileNS.DataFile, fileDetails As List(Of ImageReport.ImageOutput), view As View)
         Dim firstView As Boolean = True
-        For Each item As ImageReport.ImageOutput In list_0
+        For Each item As ImageReport.ImageOutput In fileDetails
             Dim isEMF As Boolean = item.Format Is ImageFormat.Emf
             ' A fresh form is built for each output because the EMF choice is fixed when the form
             ' is created. Each form is disposed once its image is saved.
             Dim frmNetcon As New frmNetcon(dataFile_0, isEMF)
             ' Only the whole-network drawing passes True to SaveImage; a saved view passes False.
-            If view_0 IsNot Nothing Then
+            If view IsNot Nothing Then
                 firstView = False
-                Framework.Netcon.ViewsManager.CopyViewToCamera(view_0, frmNetcon.NetconData.Camera)
+                Framework.Netcon.ViewsManager.CopyViewToCamera(view, frmNetcon.NetconData.Camera)
             End If
             frmNetcon.SaveImage(item.Format, item.FileName, item.Size, firstView)
             frmNetcon.Dispose()

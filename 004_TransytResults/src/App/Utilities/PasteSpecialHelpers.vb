@@ -1070,11 +1070,11 @@ Public Class PassThroughAdjuster
 
     Public Sub New()
     End Sub
-    Overrides Function ToBaseValue(interface22_0 As Core.IXmlTextSerializable, dataFile_0 As Framework.DataFileNS.DataFile, double_0 As Double) As Double
-        Return double_0
+    Overrides Function ToBaseValue(interface22_0 As Core.IXmlTextSerializable, dataFile_0 As Framework.DataFileNS.DataFile, value As Double) As Double
+        Return value
     End Function
-    Overrides Function ToDisplayValue(interface22_0 As Core.IXmlTextSerializable, dataFile_0 As Framework.DataFileNS.DataFile, double_0 As Double) As Double
-        Return double_0
+    Overrides Function ToDisplayValue(interface22_0 As Core.IXmlTextSerializable, dataFile_0 As Framework.DataFileNS.DataFile, value As Double) As Double
+        Return value
     End Function
 
     Protected Overrides Function UnitLabel() As String

@@ -443,17 +443,17 @@ Public Class PedestrianCrossingConnector2
     ''' Accepts the connector itself, or one of its segments or bends. It returns Nothing for any
     ''' other object, for Nothing, and for lines whose parent is not a connector.
     ''' </summary>
-    Public Shared Function FindConnector(object_0 As Object) As PedestrianCrossingConnector2
-        If TypeOf object_0 Is PedestrianCrossingConnector2 Then Return CType(object_0, PedestrianCrossingConnector2)
+    Public Shared Function FindConnector(diagramObject As Object) As PedestrianCrossingConnector2
+        If TypeOf diagramObject Is PedestrianCrossingConnector2 Then Return CType(diagramObject, PedestrianCrossingConnector2)
 
         Dim oParentLine As BendingLine = Nothing
 
-        If TypeOf object_0 Is NetconLineSegment Then
-            oParentLine = CType(object_0, NetconLineSegment).ParentLine
+        If TypeOf diagramObject Is NetconLineSegment Then
+            oParentLine = CType(diagramObject, NetconLineSegment).ParentLine
         End If
 
-        If TypeOf object_0 Is DiagramRendering.NetconBend Then
-            oParentLine = CType(object_0, DiagramRendering.NetconBend).ParentLine
+        If TypeOf diagramObject Is DiagramRendering.NetconBend Then
+            oParentLine = CType(diagramObject, DiagramRendering.NetconBend).ParentLine
         End If
 
         If oParentLine Is Nothing Then Return Nothing

@@ -419,13 +419,13 @@ Namespace App.Views
                 unitP = unitP.Cross(New Vector3D(0, 0, 1))
                 unitP = unitP.Normalized()
 
-                Dim d_ As Vector3D = perpendicularIn - unitP * halfRedBlueWidth
-                Dim d_2 As Vector3D = perpendicularIn + unitP * halfRedBlueWidth
+                Dim baseStart As Vector3D = perpendicularIn - unitP * halfRedBlueWidth
+                Dim baseEnd As Vector3D = perpendicularIn + unitP * halfRedBlueWidth
                 colourIn.ApplyGlColorWithAlpha(0.1)
 
                 GL.GLBegin(GL.gl_TRIANGLES)
-                GL.GLVertex3d(d_.x, d_.y, d_.z)
-                GL.GLVertex3d(d_2.x, d_2.y, d_2.z)
+                GL.GLVertex3d(baseStart.x, baseStart.y, baseStart.z)
+                GL.GLVertex3d(baseEnd.x, baseEnd.y, baseEnd.z)
                 colourIn.ApplyGlColorWithAlpha(0.1)
                 GL.GLVertex3d(offsetIn.x, offsetIn.y, offsetIn.z)
                 GL.GLEnd()

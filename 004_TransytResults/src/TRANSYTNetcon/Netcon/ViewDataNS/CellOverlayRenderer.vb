@@ -1398,12 +1398,12 @@ Partial Public Class CellOverlayRenderer
     ''' Fills all triangles in one GL_TRIANGLES batch at alpha 0.8, then outlines each one in the
     ''' second colour at full alpha.
     ''' </summary>
-    Private Shared Sub DrawArrowList(list_0 As List(Of BoundingTriangle), Colour0 As Colour _
+    Private Shared Sub DrawArrowList(arrowheads As List(Of BoundingTriangle), Colour0 As Colour _
         , Colour1 As Colour)
 
         Colour0.ApplyGlColorWithAlpha(0.8)
         OpenGL.GL.GLBegin(OpenGL.GL.gl_TRIANGLES)
-        For Each arrowhead As BoundingTriangle In list_0
+        For Each arrowhead As BoundingTriangle In arrowheads
             OpenGL.GL.GLVertex3d(arrowhead.point0.x, arrowhead.point0.y, arrowhead.point0.z)
             OpenGL.GL.GLVertex3d(arrowhead.point1.x, arrowhead.point1.y, arrowhead.point1.z)
             OpenGL.GL.GLVertex3d(arrowhead.point2.x, arrowhead.point2.y, arrowhead.point2.z)
@@ -1415,7 +1415,7 @@ Partial Public Class CellOverlayRenderer
         Colour1.ApplyGlColorWithAlpha(1)
         If AppState.ShowHiddenItems = True Then Exit Sub
 
-        For Each arrowhead As BoundingTriangle In list_0
+        For Each arrowhead As BoundingTriangle In arrowheads
             OpenGL.GL.GLBegin(OpenGL.GL.gl_LINE_LOOP)
             OpenGL.GL.GLVertex3d(arrowhead.point0.x, arrowhead.point0.y, arrowhead.point0.z)
             OpenGL.GL.GLVertex3d(arrowhead.point1.x, arrowhead.point1.y, arrowhead.point1.z)
