@@ -5,7 +5,7 @@ Namespace DebugLogging
 ''' </summary>
 Friend Class DebugLog
 
-	Private string_0 As String
+	Private _logFileName As String
 	Private streamWriter_0 As System.IO.StreamWriter
 	Private _sinks As New System.Collections.Generic.List(Of IStringProvider)()
 	' The application log of the thread that made this log: each thread's My.Application has a log
@@ -15,19 +15,19 @@ Friend Class DebugLog
 
 
 	Public Sub New(ByVal tempFolder As App.Utilities.TempDirectory, ByVal version As App.Utilities.AppVersion, ByVal description As String)
-		Me.string_0 = tempFolder.TempFolder & String.Format("\{0}_log.txt", My.Application.Info.Title)
+		Me._logFileName = tempFolder.TempFolder & String.Format("\{0}_log.txt", My.Application.Info.Title)
 
 		'Delete the log file if it exists
 		Try
 			' Errors deleting an earlier log are ignored; the StreamWriter below overwrites the
 			' file in any case.
-			System.IO.File.Delete(Me.string_0)
+			System.IO.File.Delete(Me._logFileName)
 		Catch
 		End Try
 
 		Dim smodDescription As String = App.FileLoading.SystemInfo.PlatformDescription()
 
-		Me.streamWriter_0 = New System.IO.StreamWriter(Me.string_0)
+		Me.streamWriter_0 = New System.IO.StreamWriter(Me._logFileName)
 		Me.streamWriter_0.WriteLine(String.Format("{0} {1} Debug Log File", My.Application.Info.Title, smodDescription))
 		Me.streamWriter_0.WriteLine(String.Format("Log Created On: {0}", System.DateTime.Now.ToString()))
 		Me.streamWriter_0.WriteLine(String.Format("Application Version: {0}", version))
@@ -40,7 +40,7 @@ Friend Class DebugLog
 
 	Public ReadOnly Property LogFileName() As String
 		Get
-			Return Me.string_0
+			Return Me._logFileName
 		End Get
 	End Property
 
@@ -80,7 +80,7 @@ Friend Class DebugLog
 		Me.streamWriter_0.Close()
 
 		Try
-			System.IO.File.Delete(Me.string_0)
+			System.IO.File.Delete(Me._logFileName)
 		Catch
 		End Try
 	End Sub

@@ -98,11 +98,11 @@ Namespace TransytResults
         End Sub
 
 #Region "IDisposable Support"
-        Private bool_0 As Boolean ' To detect redundant calls
+        Private _IsDisposed As Boolean ' To detect redundant calls
 
         Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed
             Get
-                Return Me.bool_0
+                Return Me._IsDisposed
             End Get
         End Property
 
@@ -112,7 +112,7 @@ Namespace TransytResults
         ''' a later Dispose(True) skips cleanup.
         ''' </summary>
         Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
-            If Not Me.bool_0 AndAlso disposing Then
+            If Not Me._IsDisposed AndAlso disposing Then
                 Me._AttTimeSegment.Dispose()
                 Me._AttTimeSegment = Nothing
                 Me._VehicleSummary.Dispose()
@@ -135,7 +135,7 @@ Namespace TransytResults
                 Me._Advanced = Nothing
                 Me.trafficStream_0 = Nothing
             End If
-            Me.bool_0 = True
+            Me._IsDisposed = True
         End Sub
 
         ' This code added by Visual Basic to correctly implement the disposable pattern.

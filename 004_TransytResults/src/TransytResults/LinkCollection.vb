@@ -7,15 +7,15 @@ Public Class LinkCollection
 	Implements IDisposable, IModelObject
 
 	Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
-	Private network_0 As Network
+	Private _Parent As Network
 	Public ReadOnly Property Parent As Network 
 		Get 
-			Return network_0
+			Return _Parent
 		End Get
 	End Property
 	Private ReadOnly Property InterfaceParent As IModelObject Implements IHierarchyNode.Parent
 		Get
-			Return network_0
+			Return _Parent
 		End Get
 	End Property
 	Private ReadOnly schemaElement_0 As SchemaElement
@@ -37,12 +37,12 @@ Public Class LinkCollection
 	End Sub
 	Public Sub New(parentIn As Network, SetDefaults As Boolean)
 		MyBase.New()
-		network_0 = parentIn
-		schemaElement_0 = network_0.Schema.Children("Links")
+		_Parent = parentIn
+		schemaElement_0 = _Parent.Schema.Children("Links")
 		_Links = New UniqueIdCollection(Of Link)(Me, "Link")
 	End Sub
 	Public Sub New(parentIn As Network, itemToClone As LinkCollection)
-		network_0 = parentIn
+		_Parent = parentIn
 		schemaElement_0 = itemToClone.Schema
 		_Links = New UniqueIdCollection(Of Link)(Me, itemToClone._Links.Schema)
 	End Sub
@@ -61,7 +61,7 @@ Public Class LinkCollection
 				Next
 				_Links.Clear()
 				_Links = Nothing
-				network_0 = Nothing
+				_Parent = Nothing
 			End If
 		End If
 		' Set on every call, so later calls do nothing.

@@ -10,15 +10,15 @@ Namespace TransytResults
 Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
     Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
-    Private network_0 As Network
+    Private _Parent As Network
     Public ReadOnly Property Parent As Network
         Get
-            Return network_0
+            Return _Parent
         End Get
     End Property
     Private ReadOnly Property Core_IHierarchyNode_Parent As Core.IModelObject Implements Core.IHierarchyNode.Parent
         Get
-            Return network_0
+            Return _Parent
         End Get
     End Property
 
@@ -40,17 +40,17 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
         Me.New(parentIn, True)
     End Sub
     Public Sub New(ByVal parentIn As Network, ByVal SetDefaults As Boolean)
-        network_0 = parentIn
+        _Parent = parentIn
 
         'Set schema
-        class706_0 = network_0.Schema.Children("ODMatrices")
+        class706_0 = _Parent.Schema.Children("ODMatrices")
 
         'Instantiate ODMatrix lists
         Me._ODMatrixs = New Core.UniqueIdCollection(Of ODMatrix)(Me, "ODMatrix")
     End Sub
 
     Public Sub New(ByVal parentIn As Network, ByVal itemToClone As NetworkOdMatrices)
-        network_0 = parentIn
+        _Parent = parentIn
 
         'Set schema
         class706_0 = itemToClone.Schema
@@ -60,11 +60,11 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
     End Sub
 
 #Region "IDisposable Support"
-    Private bool_0 As Boolean ' To detect redundant calls
+    Private _IsDisposed As Boolean ' To detect redundant calls
 
     ' IDisposable
     Protected Overridable Sub Dispose(disposing As Boolean)
-        If Not Me.bool_0 Then
+        If Not Me._IsDisposed Then
             If disposing Then
                 'Dispose dependents
                 For Each item As ODMatrix In Me._ODMatrixs
@@ -78,17 +78,17 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
                 Me._ODMatrixs = Nothing
 
                 'Set parent to nothing
-                network_0 = Nothing
+                _Parent = Nothing
 
             End If
         End If
         ' This is set even when disposing is False, so any later call does nothing.
-        Me.bool_0 = True
+        Me._IsDisposed = True
     End Sub
 
     Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed
         Get
-            Return Me.bool_0
+            Return Me._IsDisposed
         End Get
     End Property
 
