@@ -7,15 +7,15 @@ Partial Class XmlCheckboxField
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
-            If Not (icontainer_1 Is Nothing) Then
-                icontainer_1.Dispose()
+            If Not (components Is Nothing) Then
+                components.Dispose()
             End If
         End If
         MyBase.Dispose(disposing)
     End Sub
 
     'Required by the Windows Form Designer
-    Private icontainer_1 As System.ComponentModel.IContainer
+    Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
