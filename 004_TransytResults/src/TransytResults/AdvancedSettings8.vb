@@ -25,7 +25,7 @@ Public Class AdvancedSettings8
         End Get
     End Property
 
-    Private ReadOnly Property Interface4_Parent As IModelObject Implements IHierarchyNode.Parent
+    Private ReadOnly Property IHierarchyNode_Parent As IModelObject Implements IHierarchyNode.Parent
         Get
             Return mParent
         End Get

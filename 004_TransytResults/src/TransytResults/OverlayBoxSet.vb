@@ -32,7 +32,7 @@ Public Class OverlayBoxSet
             Return m_Parent
         End Get
     End Property
-    Private ReadOnly Property IInterface4_Parent() As IModelObject Implements IHierarchyNode.Parent
+    Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
         Get
             Return m_Parent
         End Get

@@ -139,7 +139,7 @@ Public Class SignalsSettings
         End Get
     End Property
 
-    Private ReadOnly Property Interface4_Parent() As IModelObject Implements IHierarchyNode.Parent
+    Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
         Get
             Return mParent
         End Get

@@ -19,7 +19,7 @@ Public Class TextSet
             Return m_Parent
         End Get
     End Property
-    Private ReadOnly Property IInterface4_Parent() As IModelObject Implements IHierarchyNode.Parent
+    Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
         Get
             Return m_Parent
         End Get

@@ -33,7 +33,7 @@ Public Class ControllerStream
     ''' This is the same parent object, exposed under the IModelObject type that IHierarchyNode
     ''' requires.
     ''' </summary>
-    Private ReadOnly Property Interface4Parent() As IModelObject Implements IHierarchyNode.Parent
+    Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
         Get
             Return _parent
         End Get
