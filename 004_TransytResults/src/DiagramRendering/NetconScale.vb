@@ -156,7 +156,7 @@ Public Class NetconScale
     Private Sub RecalculateBendCollision(ByVal bend As NetconBend, ByVal circle As BoundingCircle) Handles _scaleLine.BendRecalculateCollisionModel
         circle.sphereCenter = bend.Bend.Position.Value
 
-        ' The pick circle's radius is twice double_2.
+        ' The pick circle's radius is twice ControlPointRadius.
         circle.Radius = NetconData.GraphicsOptions.ControlPointRadius * 2
 
         bend.CollisionObject.IsDisabled = Not NetconData.GraphicsOptions.ScaleSetting.Value

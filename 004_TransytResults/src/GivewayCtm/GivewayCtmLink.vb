@@ -124,7 +124,7 @@ Public Class GivewayCtmLink
 
     ''' <summary>
     ''' Upstream-fed links only; entry links always count as stable. Compares the summed per-lane
-    ''' double_2 average with the link's average FlowSum and fails when it is more than 1% higher:
+    ''' _outFlow average with the link's average FlowSum and fails when it is more than 1% higher:
     ''' 0.506 against 0.5 gives 1.012 and fails.
     ''' </summary>
     Public Function IsFlowStable() As Boolean
@@ -324,9 +324,9 @@ Public Class GivewayCtmLink
     End Sub
 
     ''' <summary>
-    ''' Entry links only. Splits each lane's total queue, double_5 plus double_6, between the two
+    ''' Entry links only. Splits each lane's total queue, _totalQueue plus _cumulativeFlow, between the two
     ''' fields so that the queue that steady excess demand would have built so far is kept in
-    ''' double_5 where possible.
+    ''' _totalQueue where possible.
     ''' </summary>
     Public Sub ScaleCellFlows(ByVal cycleNumber As Integer)
 
@@ -374,7 +374,7 @@ Public Class GivewayCtmLink
 
 
             ' With a ratio of 999999 (demand but no link flow) this branch is taken only when
-            ' LinkIsOversaturated is False. Here double_6 is added into double_5; double_6 itself
+            ' LinkIsOversaturated is False. Here _cumulativeFlow is added into _totalQueue; _cumulativeFlow itself
             ' keeps its value.
             If ratio < 1 Or Not LinkIsOversaturated Then
 
@@ -439,8 +439,8 @@ Public Class GivewayCtmLink
                         ' A zero total would give 0/0; zero is used instead.
                         If totals(timestep) > 0 Then
                             ' Each lane's part is its share of the link total. Example: lane
-                            ' totals 3 and 1 with an excess of 2 give double_5 of 1.5 and 0.5 and
-                            ' double_6 of 1.5 and 0.5.
+                            ' totals 3 and 1 with an excess of 2 give _totalQueue of 1.5 and 0.5 and
+                            ' _cumulativeFlow of 1.5 and 0.5.
                             queuedPart = excess(timestep) * queue / totals(timestep)
                         Else
                             queuedPart = 0
@@ -517,9 +517,9 @@ Public Class GivewayCtmLink
 
     End Function
     ''' <summary>
-    ''' Returns an amount per step, not per second. Above the struct26_3 occupancy it is the free
-    ''' space in the cell times double_0, never negative; otherwise it is the saturation flow times
-    ''' the step length. Example: maximum 10, occupancy 7 and double_0 0.5 give 1.5.
+    ''' Returns an amount per step, not per second. Above the _vehicleOccupancy occupancy it is the free
+    ''' space in the cell times _delayFactor, never negative; otherwise it is the saturation flow times
+    ''' the step length. Example: maximum 10, occupancy 7 and _delayFactor 0.5 give 1.5.
     ''' </summary>
     Public Function ComputeCellDemand(ByVal cell As Integer) As Double
 
@@ -823,7 +823,7 @@ Public Class GivewayCtmLink
 #Region "Private Methods"
 
     ''' <summary>
-    ''' Releases the queues held in double_6 into the first cell, limited by cell 0's demand less
+    ''' Releases the queues held in _cumulativeFlow into the first cell, limited by cell 0's demand less
     ''' the inflow already arriving this step. If everything fits each queue is emptied; otherwise
     ''' each lane gets its share of the space. Example: space 4 with queues 6 and 2 moves 3 and 1,
     ''' leaving 3 and 1.
@@ -1084,7 +1084,7 @@ Public Class GivewayCtmLink
 
 
         ' The same blend again, this time between the result above and the unopposed capacity
-        ' unitFlowPCU_1, weighted by double_0.
+        ' unopposedCapacity, weighted by PercentOpposed.
         Dim finalCapa_unoppposed = New FrameworkModelUnits.Flow.UnitFlowPCU(1 / (opposedRatio / flow_remainingFlow.hour + unopposedRatio / unopposedCapacity.hour), Kind.Hours)
         If flow_remainingFlow.hour = 0 And (opposedRatio <> 0) Then
             finalCapa_unoppposed = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
@@ -1111,7 +1111,7 @@ Public Class GivewayCtmLink
     ''' Both running capacities start from the intercept unitFlowPCU_0. A conflict counts as blocked
     ''' only when flow remains on its opposing stopline and a downstream merge stopline reports a
     ''' State above zero for it. Blocked conflicts update opposed through ComputeBlockedCapacity;
-    ''' the others update oppposed1 from the conflict flow and Offsets.double_1. The value reached
+    ''' the others update oppposed1 from the conflict flow and Offsets.Slope. The value reached
     ''' after the first conflict in the list becomes the second result.
     ''' </summary>
     Private Function ComputeGivewayCapacities(ByVal giveWay As StoplineBase, ByRef opposingFlowRemaining As Boolean) As GivewayCapacities
@@ -1197,7 +1197,7 @@ Public Class GivewayCtmLink
 
     ''' <summary>
     ''' Capacity against one opposing approach while it is blocked. The slope is the flow-weighted
-    ''' mean of Offsets.double_1 over this give-way's conflicts with that approach: flows of 300 and
+    ''' mean of Offsets.Slope over this give-way's conflicts with that approach: flows of 300 and
     ''' 100 per hour with 0.6 and 0.2 give (180 + 20) / 400 = 0.5.
     ''' </summary>
     Private Function ComputeBlockedCapacity(ByVal giveWay As StoplineBase, ByVal oppCon As Conflict2) As FrameworkModelUnits.Flow.UnitFlowPCU
@@ -1427,7 +1427,7 @@ Public Class GivewayCtmLink
                 queuedDemand = Occupancy.Add(queuedDemand, New Occupancy(lane._cellStates(timestep)._totalQueue))
             Next
             ' For an oversaturated entry link, the queue from the cell scan is replaced by the
-            ' summed double_5 plus partialQueue.
+            ' summed _totalQueue plus partialQueue.
             If isEntryLink And isOversaturated Then
                 queue = Occupancy.Add(queuedDemand, partialQueue)
             End If
@@ -1494,7 +1494,7 @@ Public Class GivewayCtmLink
     End Sub
 
     ''' <summary>
-    ''' Entry lanes use their mean double_2 and other lanes their mean class1980_1 inflow; the lane
+    ''' Entry lanes use their mean _outFlow and other lanes their mean _firstCell inflow; the lane
     ''' means are summed as a per-second flow.
     ''' </summary>
     Private Function ComputeAverageInflow() As FrameworkModelUnits.Flow.UnitFlowPCU

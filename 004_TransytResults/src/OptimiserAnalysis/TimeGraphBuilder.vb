@@ -2,7 +2,7 @@ Imports Framework
 
 Namespace OptimiserAnalysis
 ''' <summary>
-''' Shows the chosen targets across time segments. Graph choices const_0 and const_1 give a grouped
+''' Shows the chosen targets across time segments. Graph choices Bar and Line give a grouped
 ''' graph; any other choice gives an HTML table.
 ''' </summary>
 Friend Class TimeGraphBuilder

@@ -355,7 +355,7 @@ Namespace Cpdm.Approaches
             For Each listLaneCurrentAccel As SignalizedLinkSource In MyBase._upstreamSources
                 Dim previousFlow As Double = Me.PreviousState.LinkFlows(listLaneCurrentAccel)
                 Dim flow As Double
-                ' bool_1 chooses dispersion over the window. Otherwise exponential smoothing is
+                ' UseChileanPdm chooses dispersion over the window. Otherwise exponential smoothing is
                 ' used.
                 If Me._network.InputData.UseChileanPdm Then
                     flow = Me.ComputeDispersedFlow(listLaneCurrentAccel, previousFlow)
@@ -587,8 +587,8 @@ Namespace TransytModel.TrafficModel.TRANSYT
             Me._downstreams = downstreamsIn
             Dim lengths As New Dictionary(Of VbFlareInternal, Double)()
             For Each flare As VbFlareInternal In Me.Downstreams
-                ' A flare that has children is not ranked itself. Each child with bool_2 set is
-                ' ranked by its own struct26_0 plus its parent's. Every downstream flare's
+                ' A flare that has children is not ranked itself. Each child with _isSignalControlled set is
+                ' ranked by its own _linkCapacity plus its parent's. Every downstream flare's
                 ' Downstreams must already be set, or Count throws.
                 If flare.Downstreams.Count > 0 Then
                     For Each child As VbFlareInternal In flare.Downstreams

@@ -20,7 +20,7 @@ Namespace App.RouteCreation
 
             ' Needs to be upgraded.
             Select Case App.Serialization.UpgradeMessages2.CompareVersions(attVersionSavedFrom, "15.5.1.0")
-                ' Only the const_0 and const_1 results trigger the upgrade. Any other result
+                ' Only the Change and Warning results trigger the upgrade. Any other result
                 ' leaves the file as saved.
                 Case App.Serialization.UpgradeMessages2.MessageLevel.Change, App.Serialization.UpgradeMessages2.MessageLevel.Warning
                     '16.4.3.1 - Align bus and tram accel defaults, if equal previous default change to new default

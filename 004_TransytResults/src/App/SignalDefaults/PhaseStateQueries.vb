@@ -56,7 +56,7 @@ Friend Class PhaseStateQueries
     End Function
 
     ''' <summary>
-    ''' Only the first green period's effective state is read. If that state is const_2 or const_1,
+    ''' Only the first green period's effective state is read. If that state is FullCycle or Zero,
     ''' the result is returned without looking at displayTime.
     ''' </summary>
     Public Shared Function GetEffectivePhaseState(model As SignalControllerModel, phase As String, displayTime As Integer) As Status

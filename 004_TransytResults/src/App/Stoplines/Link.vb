@@ -17,7 +17,7 @@ Namespace App.Stoplines
 
     ''' <summary>
     ''' Base for one stopline's simulation state. It keeps one StoplineFlowBase per timestep in
-    ''' _stoplineStates, indexed 0 to int_0 - 1. Once BeginTimestep has run, _currentState points at
+    ''' _stoplineStates, indexed 0 to TimeSteps - 1. Once BeginTimestep has run, _currentState points at
     ''' the entry for the clock's current timestep.
     ''' </summary>
     Public MustInherit Class StoplineBase
@@ -125,7 +125,7 @@ Namespace App.Stoplines
         End Sub
 
         ''' <summary>
-        ''' Clock.CurrentTimestep must lie in 0 to int_0 - 1, the bounds of _stoplineStates.
+        ''' Clock.CurrentTimestep must lie in 0 to TimeSteps - 1, the bounds of _stoplineStates.
         ''' Subclasses call this first so that _currentState is set before their own state pointers.
         ''' </summary>
         Public Overridable Sub BeginTimestep()
@@ -140,7 +140,7 @@ Namespace App.Stoplines
 
         ''' <summary>
         ''' Zeroes every timestep's flows, including the previous values kept by SavePrevious.
-        ''' Assumes _stoplineStates holds int_0 entries, as the subclass constructor allocates.
+        ''' Assumes _stoplineStates holds TimeSteps entries, as the subclass constructor allocates.
         ''' </summary>
         Public Sub ResetAllStates()
             Dim lastTimestep As Integer = (Me._network.InputData.TimeSteps - 1)
@@ -158,9 +158,9 @@ Namespace App.Stoplines
         ''' <summary>
         ''' Decides whether this give-way movement may go in this step. SetGiveway must have been
         ''' called first. It returns True when there are no conflicts, or when no conflicting
-        ''' stopline has the class2007_0 flag set. Otherwise it returns True only if at least one
-        ''' conflict has Offsets.bool_0 and every such conflict passes all three checks below.
-        ''' Conflicts without Offsets.bool_0 are ignored in that second stage.
+        ''' stopline has the _isEnabled flag set. Otherwise it returns True only if at least one
+        ''' conflict has Offsets.UpstreamSignalsVisible and every such conflict passes all three checks below.
+        ''' Conflicts without Offsets.UpstreamSignalsVisible are ignored in that second stage.
         ''' </summary>
         Public Function CanGiveWay() As Boolean
             Dim noActiveConflicts As Boolean = True
@@ -220,12 +220,12 @@ Namespace App.Stoplines
             If (conflictStopline.InputData._modelType = NetworkModel.SideKind.Mixed) Then
                 If FeatureFlags.EnableFeature1 Then
                     For Each link As StoplineBase In conflictStopline.links
-                        ' Every link of a const_0 stopline must be a CtmStoplineState, or this
+                        ' Every link of a Mixed stopline must be a CtmStoplineState, or this
                         ' cast throws.
                         Dim cellState As CtmStoplineState = CType(link, CtmStoplineState)
                         Dim travelDistance As Double = ((conflictStopline.InputData.AverageCruiseSpeed.mps * Me._network.InputData.TimestepLength.second) * CType(conflictStopline, GivewayCtmLink).InputData.CtmParameters._travelSegments)
                         ' The weight scales each cell's occupancy by link length over the distance
-                        ' covered in CtmParameters.int_0 steps, per second of step. Example: 10
+                        ' covered in CtmParameters._travelSegments steps, per second of step. Example: 10
                         ' m/s, a 2 s step and 5 cells give 100 m. A 100 m link then weights each
                         ' cell by 100 / 100 / 2 = 0.5.
                         Dim weight As Double = ((conflictStopline.InputData._length.metre / travelDistance) / Me._network.InputData.TimestepLength.second)
@@ -428,7 +428,7 @@ Namespace App.CellTransmission
         End Sub
 
         ''' <summary>
-        ''' Allocates CtmParameters.int_0 cells per timestep. That count must be at least 1, or the
+        ''' Allocates CtmParameters._travelSegments cells per timestep. That count must be at least 1, or the
         ''' lookup of cell 0 throws. With one cell, _firstCell and _lastCell are the same object.
         ''' </summary>
         Public Overrides Sub Initialize()

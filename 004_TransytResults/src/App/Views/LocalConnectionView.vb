@@ -50,7 +50,7 @@ Friend Class LocalConnectionView
     Protected Overrides ReadOnly Property IsEntry As Boolean?
         Get
             ' This is never Nothing, so a local connection always draws a single arrow. Only
-            ' const_0 counts as an entry.
+            ' Entry counts as an entry.
             Return Me._direction = ConnectionDirection.Entry
         End Get
     End Property
@@ -148,7 +148,7 @@ Friend Class LocalConnectionView
 
         If (Me._link IsNot Nothing) Then
             ' For links and traffic streams, direction chooses the end. Any direction other than
-            ' const_0 or const_1 falls through and returns Nothing.
+            ' Entry or Exit falls through and returns Nothing.
             If Me._direction = ConnectionDirection.Entry Then
                 Return Me._link.line.StartBend.Position.Value
             ElseIf Me._direction = ConnectionDirection.[Exit] Then

@@ -427,7 +427,7 @@ Public Class PedestrianCrossingConnector2
     End Sub
 
     ''' <summary>
-    ''' Only const_1 maps to a colour; every other state returns Nothing.
+    ''' Only Green maps to a colour; every other state returns Nothing.
     ''' </summary>
     Protected Function GetStateColour(state As Status) As Colour
         Select Case state

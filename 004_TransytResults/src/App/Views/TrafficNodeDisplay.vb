@@ -541,7 +541,7 @@ Namespace App.Views
 
         ''' <summary>
         ''' Only the error overlay option draws anything. With no issue for this node the default
-        ''' severity ViewMode.const_4 sets the colour, and the disc radius is the node radius plus
+        ''' severity ViewMode.NoIssue sets the colour, and the disc radius is the node radius plus
         ''' box width, e.g. 4 + 2 = 6.
         ''' </summary>
         Private Sub DrawValidationOverlay()

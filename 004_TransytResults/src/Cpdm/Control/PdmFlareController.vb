@@ -219,7 +219,7 @@ Public Class PdmFlareController
                 If (pass = 1 And count0 > -1) Then
                     Dim sum As Double = 0.0
                     For k As Integer = 0 To count0
-                        ' Builds (λt)^k / k! with λt = periods * double_8 * struct24_2.second. For
+                        ' Builds (λt)^k / k! with λt = periods * CarryOverDelay * TimestepLength.second. For
                         ' k of 0 or 1 the factorial is 1, so no division is done.
                         Dim term As Double = Math.Pow(periods * stopline0.CurrentState.CarryOverDelay * _network.InputData.TimestepLength.second, CDbl(k))
                         If (k > 1) Then
@@ -743,7 +743,7 @@ Public Class PdmFlareController
             Next
             Return probabilities
         End If
-        ' Must run before the probability methods, which read CurrentState.double_8.
+        ' Must run before the probability methods, which read CurrentState.CarryOverDelay.
         UpdateStoplineDelayEstimates()
         For Each controller As GivewayController In LinksPdm
             ' Only signal-controlled stoplines are counted. Counts other than 2 or 3 give a
@@ -920,7 +920,7 @@ Public Class PdmFlareController
         For Each flare As VbFlareInternal In _cpdmFlare.Downstreams
             Dim rootStopline As StoplineModel = flare.RootStoplinePdm
             If rootStopline.InputData._isSignalControlled Then
-                ' For a stopped stopline, double_8 becomes the mean arrival rate in vehicles over
+                ' For a stopped stopline, CarryOverDelay becomes the mean arrival rate in vehicles over
                 ' a window. The window starts one cruise time before the queue start, no earlier
                 ' than 0, and runs through the current time.
                 If (rootStopline.CurrentFlow.ResultGoFlow < 0.000001) Then

@@ -64,7 +64,7 @@ Namespace Cpdm.Stoplines
 			network = networkIn
 			parent = parentIn
 			getReceivingCapacityAtTimestep = getReceivingCapacityAtTimestepIn
-			' An upper bound of int_0 gives int_0 + 1 slots, indexed by the current timestep.
+			' An upper bound of TimeSteps gives TimeSteps + 1 slots, indexed by the current timestep.
 			ReDim _timestepCapacities(parentIn.InputData._network.TimeSteps)
 			For t = 0 To parentIn.InputData._network.TimeSteps - 1
 				_timestepCapacities(t) = 0

@@ -58,7 +58,7 @@ Namespace App.Traffic.Flow
 
             '	Distribute the stopline flows, using the stopline vbmixed class
             If InputData._isGiveway Then
-                ' Each conflicting give-way link, and its upstream links when Offsets.bool_0 is
+                ' Each conflicting give-way link, and its upstream links when Offsets.UpstreamSignalsVisible is
                 ' set, is brought to the same timestep before this approach uses its flows.
                 For Each link As StoplineBase In links
                     For Each conflict As Conflict2 In link.GivewayData.Conflicts
@@ -276,7 +276,7 @@ Namespace App.Traffic.Flow
                 Dim stoplineGreenFlow As UnitFlowPCU = New UnitFlowPCU(results.ResultGoFlow, Kind.Seconds)
                 Dim actualGreenGoFlow As UnitFlowPCU = New UnitFlowPCU(results.FlowSum, Kind.Seconds)
                 Dim actualEffetiveGreen As New Occupancy(results.AccumulatedQueue)
-                ' i is always below int_0, so wrapped always equals i.
+                ' i is always below TimeSteps, so wrapped always equals i.
                 Dim wrapped As Integer = i Mod Me._network.InputData.TimeSteps
                 Dim isAdaptive As Boolean = Me.Timesteps(wrapped).Input._isLocked
                 Dim isFlarred As Boolean = Me.Timesteps(wrapped).Input._isEnabled
@@ -399,7 +399,7 @@ Namespace App.Traffic.Flow
             ' The queue position and every queued demand carry forward from the previous step.
             ' This must follow UpdateLinkTimesteps, which selects PreviousStep and CurrentStep.
             Me.CurrentStep.StartIndex = Me.PreviousStep.StartIndex
-            ' Copies int_0 entries, so both Demands arrays must hold at least int_0 entries.
+            ' Copies TimeSteps entries, so both Demands arrays must hold at least TimeSteps entries.
             ' InitializeRun sizes them to exactly that.
             Array.Copy(Me.PreviousStep.Demands, Me.CurrentStep.Demands, Me._network.InputData.TimeSteps)
             For Each controller As GivewayController In LinkList
@@ -517,7 +517,7 @@ Namespace App.Traffic.Flow
 
             For Each Item As GivewayController In LinksPdm
                 Dim state As TimestepFlowState = Item.CurrentState
-                ' The queue changes by the difference between double_2 and double_0, taken over
+                ' The queue changes by the difference between _outFlow and _inFlow, taken over
                 ' the timestep length, for each link.
                 InternalLinksPDMFlow += (state._outFlow - state._inFlow) * Me._network.InputData.TimestepLength.second
             Next

@@ -997,7 +997,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Dim cuboidWidth As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingBaseSize3D.Value
                 Dim cuboidHeight As Double = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.QuantityScalingHeight3D.Value
                 GL.GLTranslated(0.0, cuboidWidth / 2.0 * direction, 0.0)
-                ' The cuboid height is TextE.double_0 times the height option. Its footprint is a
+                ' The cuboid height is TextE.NumericalValue times the height option. Its footprint is a
                 ' square of cuboidWidth.
                 GL.GLScaled(cuboidWidth, cuboidWidth, Me.Trafficstream.TextE.NumericalValue * cuboidHeight)
                 Me.NetconDataTransyt.TemplatesTransyt.CuboidDisplayList.Call()

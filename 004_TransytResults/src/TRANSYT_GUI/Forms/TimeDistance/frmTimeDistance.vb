@@ -153,7 +153,7 @@ Public Class frmTimeDistance
         ' settings raise return early instead of redrawing once per control.
         isLoaded = True
 
-        ' Index 4 is "Non-Cumulative Reset" (const_2) in the order the constructor builds
+        ' Index 4 is "Non-Cumulative Reset" (Weight.Normal) in the order the constructor builds
         ' plotModes, which matches the graph's designer FlowMode. Reordering that list changes the
         ' mode the window opens with.
         cboPlotMode.SelectedIndex = 4
@@ -308,7 +308,7 @@ Public Class frmTimeDistance
             UpdateControlsForPlotMode(CType(cboPlotMode.SelectedItem, frmTimeDistance.PlotModeItem).PlotMode)
 
             ' With no ValueMember set, SelectedValue is the PlotModeItem itself. Traffic mode
-            ' applies only to const_3 and const_4, the two Flow Mode entries.
+            ' applies only to Heavy and Heaviest, the two Flow Mode entries.
             If CType(cboPlotMode.SelectedValue, frmTimeDistance.PlotModeItem).PlotMode = TddPlotting.Weight.Heavy Or CType(cboPlotMode.SelectedValue, frmTimeDistance.PlotModeItem).PlotMode = TddPlotting.Weight.Heaviest Then
 
                 cboTrafficMode.Enabled = True
@@ -338,7 +338,7 @@ Public Class frmTimeDistance
 
         End If
 
-        ' Enabled first so that returning to const_0 brings them back. The orientation check below
+        ' Enabled first so that returning to TopLeft brings them back. The orientation check below
         ' turns them off again for rotated views.
         trkVerticalScale.Enabled = True
 
@@ -346,8 +346,8 @@ Public Class frmTimeDistance
 
         lblScale.Enabled = True
 
-        ' const_1 and const_4 accept a typed threshold. const_3 and const_4 show the threshold.
-        ' Only const_0 and const_2 reach Case Else, which allows dispersion.
+        ' Light and Heaviest accept a typed threshold. Heavy and Heaviest show the threshold.
+        ' Only Lightest and Normal reach Case Else, which allows dispersion.
         Select Case plotMode
 
             Case TddPlotting.Weight.Heavy
@@ -380,7 +380,7 @@ Public Class frmTimeDistance
 
         End Select
 
-        ' Any orientation but const_0 ("Normal (interactive)") disables vertical offset and scale,
+        ' Any orientation but TopLeft ("Normal (interactive)") disables vertical offset and scale,
         ' overriding the enabling at the top of this method.
         If Not currentOrientation = TddPlotting.Anchor2.TopLeft Then
 
@@ -863,7 +863,7 @@ Public Class frmTimeDistance
     End Sub
 
     ''' <summary>
-    ''' Starts at const_0 to match the designer Orientation and cboOrientation index 0.
+    ''' Starts at TopLeft to match the designer Orientation and cboOrientation index 0.
     ''' </summary>
     Private currentOrientation As TddPlotting.Anchor2 = TddPlotting.Anchor2.TopLeft
 
