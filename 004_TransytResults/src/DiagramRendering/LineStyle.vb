@@ -1,4 +1,4 @@
-Namespace ns133
+Namespace DiagramRendering
     Public Enum LineStyle
         AtoB
         BtoA
