@@ -11,13 +11,13 @@ Public Class Translator
     ''' Optional transform; when Nothing, text goes straight to the language manager or passes
     ''' through unchanged.
     ''' </summary>
-    Private Shared _appSpecificTranslations As ns6.IStringTransform
+    Private Shared _appSpecificTranslations As Localisation.IStringTransform
 
-    Public Shared Property AppSpecificTranslations As ns6.IStringTransform
+    Public Shared Property AppSpecificTranslations As Localisation.IStringTransform
         Get
             Return _appSpecificTranslations
         End Get
-        Set(ByVal value As ns6.IStringTransform)
+        Set(ByVal value As Localisation.IStringTransform)
             _appSpecificTranslations = value
         End Set
     End Property

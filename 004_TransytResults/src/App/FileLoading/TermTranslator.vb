@@ -7,13 +7,13 @@ Namespace App.FileLoading
 ''' Normalize, returns the text unchanged.
 ''' </summary>
 Friend Class TermTranslator
-    Implements ns6.IStringTransform
+    Implements Localisation.IStringTransform
 
-    Public Overridable Function Trim(text As String) As String Implements ns6.IStringTransform.Trim
+    Public Overridable Function Trim(text As String) As String Implements Localisation.IStringTransform.Trim
         Return text
     End Function
 
-    Public Overridable Function Encode(text As String) As String Implements ns6.IStringTransform.Encode
+    Public Overridable Function Encode(text As String) As String Implements Localisation.IStringTransform.Encode
 
         ' While rendering, text must not be Nothing, because Regex.Replace throws
         ' ArgumentNullException on a null input.
@@ -78,7 +78,7 @@ Friend Class TermTranslator
         Return text
     End Function
 
-    Public Function Normalize(text As String) As String Implements ns6.IStringTransform.Normalize
+    Public Function Normalize(text As String) As String Implements Localisation.IStringTransform.Normalize
         Return text
     End Function
 

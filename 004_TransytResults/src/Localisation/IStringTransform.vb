@@ -1,4 +1,4 @@
-Namespace ns6
+Namespace Localisation
     ''' <summary>
     ''' Three independent string steps; the interface sets no order between them.
     ''' </summary>
