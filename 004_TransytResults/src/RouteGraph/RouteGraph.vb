@@ -1,5 +1,4 @@
 Imports Core
-Imports ns9
 Imports TRANSYTDataModel.TRANSYTData
 
 Namespace RouteGraph

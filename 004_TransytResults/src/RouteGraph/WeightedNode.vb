@@ -5,27 +5,27 @@ Namespace RouteGraph
 ''' </summary>
 Friend Class WeightedNode(Of T As Core.IModelObject)
     Inherits RouteNode
-    Implements ns9.IGraphNode
+    Implements RouteGraph.IGraphNode
 
     Private _dataItem As T
     Private _weightFunction As Func(Of T, Double)
-    Private _dijkstraNode As ns9.DijkstraNodeData
+    Private _dijkstraNode As RouteGraph.DijkstraNodeData
 
     Public Sub New(ByVal dataItemIn As T, ByVal funcWeight As Func(Of T, Double))
         Me._dataItem = dataItemIn
         Me._weightFunction = funcWeight
     End Sub
 
-    Public Property DijkstraNode As ns9.DijkstraNodeData Implements ns9.IGraphNode.DijkstraNode
+    Public Property DijkstraNode As RouteGraph.DijkstraNodeData Implements RouteGraph.IGraphNode.DijkstraNode
         Get
             Return Me._dijkstraNode
         End Get
-        Set(ByVal value As ns9.DijkstraNodeData)
+        Set(ByVal value As RouteGraph.DijkstraNodeData)
             Me._dijkstraNode = value
         End Set
     End Property
 
-    Public ReadOnly Property Downstreams As IEnumerable(Of ns9.IGraphNode) Implements ns9.IGraphNode.Downstreams
+    Public ReadOnly Property Downstreams As IEnumerable(Of RouteGraph.IGraphNode) Implements RouteGraph.IGraphNode.Downstreams
         Get
             Return Me.DownstreamNodes
         End Get
@@ -34,7 +34,7 @@ Friend Class WeightedNode(Of T As Core.IModelObject)
     ''' <summary>
     ''' Not cached: the weight function is called on every read of Weight.
     ''' </summary>
-    Public ReadOnly Property Weight As Double Implements ns9.IGraphNode.Weight
+    Public ReadOnly Property Weight As Double Implements RouteGraph.IGraphNode.Weight
         Get
             Return Me._weightFunction(Me._dataItem)
         End Get
@@ -43,7 +43,7 @@ Friend Class WeightedNode(Of T As Core.IModelObject)
     ''' <summary>
     ''' Private, so it can only be reached through the IGraphNode interface.
     ''' </summary>
-    Private ReadOnly Property XNode As Core.IModelObject Implements ns9.IGraphNode.XNode
+    Private ReadOnly Property XNode As Core.IModelObject Implements RouteGraph.IGraphNode.XNode
         Get
             Return Me._dataItem
         End Get

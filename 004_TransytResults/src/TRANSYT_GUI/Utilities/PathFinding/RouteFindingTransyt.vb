@@ -1,6 +1,5 @@
 Imports App.TransytHelpers
 Imports Core
-Imports ns9
 Imports RouteGraph
 Imports TransytResults
 Imports TRANSYTDataModel

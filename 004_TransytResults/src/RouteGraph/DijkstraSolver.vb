@@ -1,4 +1,4 @@
-Namespace ns9
+Namespace RouteGraph
 ''' <summary>
 ''' Dijkstra's shortest paths over IGraphNode. The cost of a path is the sum of the weights of all
 ''' its nodes, origin and destination included; weights must not be negative.

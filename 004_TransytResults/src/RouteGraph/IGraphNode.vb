@@ -1,4 +1,4 @@
-Namespace ns9
+Namespace RouteGraph
 ''' <summary>
 ''' A node of a route graph. Weight is the cost of passing through the node (a link's length);
 ''' DijkstraNode holds the node's state in the last shortest path search.

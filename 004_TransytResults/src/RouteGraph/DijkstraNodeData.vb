@@ -1,4 +1,4 @@
-Namespace ns9
+Namespace RouteGraph
 ''' <summary>
 ''' A node's state in a shortest path search from Origin: the cost of the best path found to it from the
 ''' origin (its own weight included), the node before it on that path, and whether that cost is
