@@ -1,6 +1,5 @@
 Imports Framework.GenericClasses.Geometry
 Imports DiagramRendering
-Imports ns94
 Imports Spatial
 
 Namespace Flythrough

@@ -5,7 +5,7 @@ Imports Utilities.DataModelUtilities
 Imports Framework.FrameworkData
 Imports Framework.GenericClasses.Geometry
 Imports BendContracts
-Imports ns94
+Imports Flythrough
 Imports App.Common
 Imports Localisation.Translator
 

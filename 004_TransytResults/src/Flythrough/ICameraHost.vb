@@ -1,6 +1,6 @@
 Imports Framework.GenericClasses.Geometry
 
-Namespace ns94
+Namespace Flythrough
     ''' <summary>
     ''' A camera whose view can be stored and loaded by name: its position, look direction and 3D
     ''' flag, raising FlythroughTick before each frame is drawn.
