@@ -2,7 +2,7 @@ Imports FrameworkModelUnits.Flow
 Imports TRANSYTDataModel.TRANSYTData
 Imports TransytFlowAllocation.AllocationNetwork.ModelParameters
 Imports TransytResults
-Imports ns220
+Imports FlowParameters
 
 Namespace FlowAccessors
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 Imports FrameworkModelUnits.Flow
 Imports FlowAllocation2
-Imports ns220
+Imports FlowParameters
 
 Namespace FlowBuilders
     Friend Class LinkInfoBuilder

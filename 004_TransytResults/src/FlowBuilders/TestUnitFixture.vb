@@ -7,7 +7,7 @@ Friend Class LinkFlowBuilder
     Public Shared Function CreateEntryLinkFlow(
                 entryLink As TRANSYTDataModel.TRANSYTData.EntryLink,
                 trafficNodes As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.TrafficNode),
-                parameters As ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink)) _
+                parameters As FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink)) _
                     As FlowAllocation2.EntryLinkPathItem
 
 
@@ -40,7 +40,7 @@ Friend Class LinkFlowBuilder
     Public Shared Function CreateExitLinkFlow(
                 exitLink As TRANSYTDataModel.TRANSYTData.ExitLink,
                 trafficNodes As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.TrafficNode),
-                parameters As ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink)) _
+                parameters As FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink)) _
                    As FlowAllocation2.ExitLinkPathItem
 
 
@@ -78,7 +78,7 @@ Friend Class TrafficStreamFlowBuilder
     Public Shared Function CreateTrafficStreamFlow(
                 trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream,
                 trafficNodes As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.TrafficNode),
-                parameters As ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream)) As FlowAllocation2.TrafficStreamPathItem
+                parameters As FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream)) As FlowAllocation2.TrafficStreamPathItem
 
         Dim saturationFlow As FrameworkModelUnits.Flow.UnitFlowPCU = parameters.CalculateOutFlow(trafficStream)
         Dim capacity As FrameworkModelUnits.Flow.UnitFlowPCU = parameters.CalculateEntryFlow(trafficStream)

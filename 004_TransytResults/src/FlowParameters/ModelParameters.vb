@@ -8,13 +8,13 @@ Namespace FlowParameters
 ''' constructor.
 ''' </summary>
 Friend Class LinkModelParameters
-    Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link)
+    Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link)
 
     'this could be made into an interface at some point!
     Private _vehicleInServiceGlobal As TransytResults.VehicleInServiceSetting.VehicleInServiceType
     Private _randomParameterGlobal As TransytResults.RandomModeSetting.RandomMode
 
-    Public Function CalculateEntryFlow(link As TRANSYTDataModel.TRANSYTData.Link) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateEntryFlow
+    Public Function CalculateEntryFlow(link As TRANSYTDataModel.TRANSYTData.Link) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateEntryFlow
         If link Is Nothing Then
             Throw New ArgumentNullException("item")
         End If
@@ -23,7 +23,7 @@ Friend Class LinkModelParameters
 
     End Function
 
-    Public Function CalculateOutFlow(link As TRANSYTDataModel.TRANSYTData.Link) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateOutFlow
+    Public Function CalculateOutFlow(link As TRANSYTDataModel.TRANSYTData.Link) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateOutFlow
         If link Is Nothing Then
             Throw New ArgumentNullException("item")
         End If
@@ -33,7 +33,7 @@ Friend Class LinkModelParameters
 
     End Function
 
-    Public Function CalculateDouble(link As TRANSYTDataModel.TRANSYTData.Link) As Double Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateDouble
+    Public Function CalculateDouble(link As TRANSYTDataModel.TRANSYTData.Link) As Double Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateDouble
         If link Is Nothing Then
             Throw New ArgumentNullException("item")
         End If
@@ -47,7 +47,7 @@ Friend Class LinkModelParameters
         Return ModelledParameters.RandomParameterFactor(Me._randomParameterGlobal, randomParameterType, randomParameter, isSignalControlled, hasRestrictedFlow, isGiveWay)
     End Function
 
-    Public Function CalculateFlag(link As TRANSYTDataModel.TRANSYTData.Link) As Boolean Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateFlag
+    Public Function CalculateFlag(link As TRANSYTDataModel.TRANSYTData.Link) As Boolean Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.Link).CalculateFlag
         If link Is Nothing Then
             Throw New ArgumentNullException("item")
         End If
@@ -78,26 +78,26 @@ Namespace FlowParameters
 ''' NotImplementedException, and CreateEntryLinkFlow calls only the flow methods.
 ''' </summary>
 Friend Class EntryLinkParameters
-    Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink)
+    Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink)
 
-    Public Function CalculateEntryFlow(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateEntryFlow
+    Public Function CalculateEntryFlow(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateEntryFlow
         ' Capacity comes from the link's stored saturation flow and the constant 0.5 through
         ' smethod_2, not from a modelled capacity calculation.
         Return FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(0.5, entryLink.SaturationFlow.Value)
     End Function
 
-    Public Function CalculateDouble(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As Double Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateDouble
+    Public Function CalculateDouble(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As Double Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateDouble
         Throw New NotImplementedException("Not done yet!!")
     End Function
 
     ''' <summary>
     ''' Saturation flow is the stored value as entered, with no modelled adjustment.
     ''' </summary>
-    Public Function CalculateOutFlow(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateOutFlow
+    Public Function CalculateOutFlow(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateOutFlow
         Return entryLink.SaturationFlow.Value
     End Function
 
-    Public Function CalculateFlag(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As Boolean Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateFlag
+    Public Function CalculateFlag(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As Boolean Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateFlag
         Throw New NotImplementedException("Not done yet!!")
     End Function
 
@@ -111,21 +111,21 @@ Namespace FlowParameters
 ''' Same limits as EntryLinkParameters: only CalculateEntryFlow and CalculateOutFlow can be called.
 ''' </summary>
 Friend Class ExitLinkParameters
-    Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink)
+    Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink)
 
-    Public Function CalculateEntryFlow(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateEntryFlow
+    Public Function CalculateEntryFlow(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateEntryFlow
         Return FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(0.5, exitLink.SaturationFlow.Value)
     End Function
 
-    Public Function CalculateDouble(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As Double Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateDouble
+    Public Function CalculateDouble(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As Double Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateDouble
         Throw New NotImplementedException("Not done yet!!")
     End Function
 
-    Public Function CalculateOutFlow(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateOutFlow
+    Public Function CalculateOutFlow(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateOutFlow
         Return exitLink.SaturationFlow.Value
     End Function
 
-    Public Function CalculateFlag(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As Boolean Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateFlag
+    Public Function CalculateFlag(exitLink As TRANSYTDataModel.TRANSYTData.ExitLink) As Boolean Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink).CalculateFlag
         Throw New NotImplementedException("Not done yet!!")
     End Function
 
@@ -141,19 +141,19 @@ Namespace FlowParameters
 ''' flow. All four methods work and throw ArgumentNullException for Nothing.
 ''' </summary>
 Friend Class TrafficStreamParameters
-    Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream)
+    Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream)
 
     Private _vehicleInServiceGlobal As TransytResults.VehicleInServiceSetting.VehicleInServiceType
     Private _randomParameterGlobal As TransytResults.RandomModeSetting.RandomMode
 
-    Public Function CalculateEntryFlow(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateEntryFlow
+    Public Function CalculateEntryFlow(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateEntryFlow
         If trafficStream Is Nothing Then
             Throw New ArgumentNullException("item")
         End If
         Return ModelledParameters.StreamCapacity(trafficStream)
     End Function
 
-    Public Function CalculateDouble(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As Double Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateDouble
+    Public Function CalculateDouble(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As Double Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateDouble
         If trafficStream Is Nothing Then
             Throw New ArgumentNullException("item")
         End If
@@ -167,7 +167,7 @@ Friend Class TrafficStreamParameters
         Return ModelledParameters.RandomParameterFactor(Me._randomParameterGlobal, randomParameterType, randomParameter, isSignalControlled, hasRestrictedFlow, isGiveWay)
     End Function
 
-    Public Function CalculateOutFlow(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As FrameworkModelUnits.Flow.UnitFlowPCU Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateOutFlow
+    Public Function CalculateOutFlow(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateOutFlow
         If trafficStream Is Nothing Then
             Throw New ArgumentNullException("item")
         End If
@@ -175,7 +175,7 @@ Friend Class TrafficStreamParameters
 
     End Function
 
-    Public Function CalculateFlag(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As Boolean Implements ns220.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateFlag
+    Public Function CalculateFlag(trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream) As Boolean Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream).CalculateFlag
         If trafficStream Is Nothing Then
             Throw New ArgumentNullException("item")
         End If

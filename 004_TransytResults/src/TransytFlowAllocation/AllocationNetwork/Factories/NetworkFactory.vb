@@ -3,7 +3,6 @@ Imports FlowAccessors
 Imports FlowAllocation2
 Imports FlowBuilders
 Imports FlowParameters
-Imports ns220
 Imports TransytResults
 
 Namespace TransytFlowAllocation.AllocationNetwork.Factories

@@ -1,4 +1,4 @@
-Namespace ns220
+Namespace FlowParameters
     ''' <summary>
     ''' T must be an IModelObject, so calculators work only on model items.
     ''' </summary>
