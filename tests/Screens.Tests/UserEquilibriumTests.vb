@@ -38,7 +38,7 @@ Public Class UserEquilibriumTests
 
     <Fact>
     Public Sub DemandIsSharedSoThatUsedPathsTakeTheSameTime()
-        Dim settings As New ns228.AllocationSettings(New Duration(60, Kind.Minutes), New Duration(90, Kind.Seconds))
+        Dim settings As New FlowAllocation.AllocationSettings(New Duration(60, Kind.Minutes), New Duration(90, Kind.Seconds))
         Dim shortRoad As New UELink(New RoadItem("1", 200, 600), settings)
         Dim longRoad As New UELink(New RoadItem("2", 400, 1800), settings)
         Dim origin As New WideAreaLocation("A")

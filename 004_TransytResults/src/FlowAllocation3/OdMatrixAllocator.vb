@@ -1,4 +1,4 @@
-Imports App.WideAreaAllocation, ProgressReporting, ns228, FlowAllocation.Output, FlowAllocation.Compute, PathFlowBalancing
+Imports App.WideAreaAllocation, ProgressReporting, FlowAllocation, FlowAllocation.Output, FlowAllocation.Compute, PathFlowBalancing
 
 Namespace FlowAllocation3
 Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS

@@ -134,7 +134,7 @@ Partial Friend Class FlowAllocationPathCalculation
     ''' </summary>
     Public Shared Sub CalculateAssignmentFlows(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal transytData As TRANSYTDATA)
         ' The period value is read as minutes and the cycle time as seconds, as on the OD screen.
-        Dim settings As New ns228.AllocationSettings(New Cpdm.Units.Duration(CDbl(transytData.Network.NetworkOptions.NetworkTimings.ModelledTimePeriod.Value), Cpdm.Units.Kind.Minutes), New Cpdm.Units.Duration(CDbl(transytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value), Cpdm.Units.Kind.Seconds))
+        Dim settings As New FlowAllocation.AllocationSettings(New Cpdm.Units.Duration(CDbl(transytData.Network.NetworkOptions.NetworkTimings.ModelledTimePeriod.Value), Cpdm.Units.Kind.Minutes), New Cpdm.Units.Duration(CDbl(transytData.Network.NetworkOptions.NetworkTimings.NetworkCycleTime.Value), Cpdm.Units.Kind.Seconds))
         Dim vehicleTypes As List(Of TRANSYTDataModel.Utilities.VehicleType) = App.TransytHelpers.VehicleTypeHelper.StreamVehicleTypes()
 
         For Each matrix As AssignmentMatrix In transytData.Network.AssignmentMatrices.AssignmentMatrixs

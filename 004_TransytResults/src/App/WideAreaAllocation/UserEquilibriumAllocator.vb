@@ -2,7 +2,7 @@ Imports App.TransytHelpers
 Imports Cpdm.Units
 Imports ns179
 Imports FlowAllocation2
-Imports ns228
+Imports FlowAllocation
 Imports ProgressReporting
 Imports TransytFlowAllocation.WideAreaAssignment.UserEquilibrium
 Imports TransytFlowAllocation.AllocationNetwork

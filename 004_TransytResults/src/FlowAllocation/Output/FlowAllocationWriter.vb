@@ -14,7 +14,7 @@ Namespace FlowAllocation.Output
         ''' <summary>
         ''' Allocates the flows of an OD matrix according to path costs
         ''' </summary>
-        Public Shared Sub Allocate(odMatrix As TransytFlowAllocation.AllocationNetwork.ODMatrix, assignment As RouteAssignment, index As Integer, pathItems As Dictionary(Of String, TransytFlowAllocation.AllocationNetwork.ODMatrixPathItem), settings As ns228.AllocationSettings, worker As ProgressReporting.IWorkerBase)
+        Public Shared Sub Allocate(odMatrix As TransytFlowAllocation.AllocationNetwork.ODMatrix, assignment As RouteAssignment, index As Integer, pathItems As Dictionary(Of String, TransytFlowAllocation.AllocationNetwork.ODMatrixPathItem), settings As FlowAllocation.AllocationSettings, worker As ProgressReporting.IWorkerBase)
 
             _pathItems = pathItems
             _odMatrices = New Dictionary(Of String, TransytFlowAllocation.AllocationNetwork.ODMatrix) From {{odMatrix.Id, odMatrix}}

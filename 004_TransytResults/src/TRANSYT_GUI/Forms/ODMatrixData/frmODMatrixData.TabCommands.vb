@@ -19,7 +19,7 @@ Imports ProgressReporting
 Imports App.RouteCreation
 Imports DataTypes
 Imports TransytResults
-Imports ns228
+Imports FlowAllocation
 
 #End Region
 

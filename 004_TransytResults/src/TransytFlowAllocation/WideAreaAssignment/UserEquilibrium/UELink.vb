@@ -9,10 +9,10 @@ Namespace TransytFlowAllocation.WideAreaAssignment.UserEquilibrium
     ''' </summary>
     Friend Class UELink
         Private ReadOnly _item As ODMatrixPathItem
-        Private ReadOnly _settings As ns228.AllocationSettings
+        Private ReadOnly _settings As FlowAllocation.AllocationSettings
         Private ReadOnly _paths As New List(Of UEPath)
 
-        Public Sub New(ByVal itemIn As ODMatrixPathItem, ByVal settingsIn As ns228.AllocationSettings)
+        Public Sub New(ByVal itemIn As ODMatrixPathItem, ByVal settingsIn As FlowAllocation.AllocationSettings)
             If itemIn Is Nothing Then Throw New ArgumentNullException("itemIn")
             _item = itemIn
             _settings = settingsIn

@@ -1,4 +1,4 @@
-Namespace ns228
+Namespace FlowAllocation
 ''' <summary>
 ''' The timings a flow allocation runs over: the modelled period and the network cycle time.
 ''' </summary>
