@@ -60,7 +60,7 @@ Partial Public Class DataFileTransyt
         End Get
     End Property
 
-    Private eventLogManager_ As New ns78.EventLogManagerImpl(Me)
+    Private eventLogManager_ As New TRANSYT.DataFileNS.EventLogManagerImpl(Me)
     Public Overrides ReadOnly Property EventLogManager As AuditTrail.AuditLogBase
         Get
             Return eventLogManager_

@@ -1,7 +1,7 @@
 Imports BendContracts
 Imports TransytResults
 
-Namespace ns78
+Namespace TRANSYT.DataFileNS
 ''' <summary>
 ''' Event log of a program data file. Events and status labels are kept in the audit trail of the
 ''' file's network, so they are saved with the file.
