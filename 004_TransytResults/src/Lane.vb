@@ -10,7 +10,6 @@ Imports LaneSimulation.Statistics
 Imports LaneSimulationModel.Vehicles
 Imports Localisation
 Imports MeasureModel
-Imports ns179
 
 ''' -------------------------------------------------------------------------------------------------
 ''' <summary>   Class representing a single traffic lane. </summary>

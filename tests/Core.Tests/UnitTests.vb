@@ -2,7 +2,6 @@ Imports Cpdm.Units
 Imports FrameworkModelUnits
 Imports FrameworkModelUnits.Flow
 Imports MeasureModel
-Imports ns179
 
 ''' <summary>
 ''' The unit value types the model computes with: flows per hour and per second, PCU and vehicles,

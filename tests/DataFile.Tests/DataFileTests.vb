@@ -176,7 +176,7 @@ Public Class DataFileTests
             Next
         Next
 
-        element.FlowsAndResultss(2).BusFlow.Value = New ns179.FlowValue(120, Cpdm.Units.Kind.Hours)
+        element.FlowsAndResultss(2).BusFlow.Value = New Cpdm.Units.FlowValue(120, Cpdm.Units.Kind.Hours)
         Dim flows As New TRANSYT.Utilities.MatrixResultantFlowsHelper(file)
         file.TimeSegmentManager.SetCurrentTimeSegment(2)
         file.RaiseRefresh(True, Nothing)

@@ -302,7 +302,7 @@ Public Class RunAllSetsTests
         For Each selected As Integer In {0, 1}
             mainWindow.ctlDemandSets.SelectedIndex = selected
             If selected = 1 Then file.DemandSetManager.ActivateIndependence(entry(file))
-            entry(file).Value = New ns179.FlowValue(300 + 200 * selected, Cpdm.Units.Kind.Hours)
+            entry(file).Value = New Cpdm.Units.FlowValue(300 + 200 * selected, Cpdm.Units.Kind.Hours)
         Next
         ' Each set's run: the flow its allocation shares among the pair's paths.
         Dim allocated As New Dictionary(Of String, Double)

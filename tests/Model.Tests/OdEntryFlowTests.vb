@@ -17,9 +17,9 @@ Public Class OdEntryFlowTests
     ''' </summary>
     Private Shared Function TypeAndRun(file As DataFileTransyt, normal As Double, buses As Double, trams As Double) As TrafficStream
         For Each element In file.TransytData.Network.ODMatrices.ODMatrixs.Single().FlowMatrix.Flowelements.Where(Function(e) e.FromLocation.Value <> e.ToLocation.Value)
-            element.FlowsAndResultss(1).NormalFlowss.Single().NormalFlow.Value = New ns179.FlowValue(normal, Cpdm.Units.Kind.Hours)
-            element.FlowsAndResultss(1).BusFlow.Value = New ns179.FlowValue(buses, Cpdm.Units.Kind.Hours)
-            element.FlowsAndResultss(1).TramFlow.Value = New ns179.FlowValue(trams, Cpdm.Units.Kind.Hours)
+            element.FlowsAndResultss(1).NormalFlowss.Single().NormalFlow.Value = New Cpdm.Units.FlowValue(normal, Cpdm.Units.Kind.Hours)
+            element.FlowsAndResultss(1).BusFlow.Value = New Cpdm.Units.FlowValue(buses, Cpdm.Units.Kind.Hours)
+            element.FlowsAndResultss(1).TramFlow.Value = New Cpdm.Units.FlowValue(trams, Cpdm.Units.Kind.Hours)
         Next
         file.RaiseRefresh(True, Nothing)
         TransytFlowAllocation.FlowAllocationPathCalculation.CalculateODFlows(file, file.TransytData)

@@ -42,7 +42,7 @@ Public Class OdLocationSegmentsTests
         ' Each segment's flow typed into the location's cells, kept through the refresh an edit starts.
         For Each segment As Integer In {1, 2}
             For Each element In elements
-                element.FlowsAndResultss(segment).NormalFlowss.Single().NormalFlow.Value = New ns179.FlowValue(100 * segment, Cpdm.Units.Kind.Hours)
+                element.FlowsAndResultss(segment).NormalFlowss.Single().NormalFlow.Value = New Cpdm.Units.FlowValue(100 * segment, Cpdm.Units.Kind.Hours)
             Next
         Next
         file.RaiseRefresh(True, Nothing)

@@ -114,7 +114,7 @@ Public Class ReportTests
         RunNetwork.Load()
         Dim file As New DataFileTransyt(True)
         For Each element In file.TransytData.Network.ODMatrices.ODMatrixs.Single().FlowMatrix.Flowelements.Where(Function(e) e.FromLocation.Value <> e.ToLocation.Value)
-            element.FlowsAndResultss(1).NormalFlowss.Single().NormalFlow.Value = New ns179.FlowValue(If(element.FromLocation.Value = "1", 120, 360), Cpdm.Units.Kind.Hours)
+            element.FlowsAndResultss(1).NormalFlowss.Single().NormalFlow.Value = New Cpdm.Units.FlowValue(If(element.FromLocation.Value = "1", 120, 360), Cpdm.Units.Kind.Hours)
         Next
         file.RaiseRefresh(True, Nothing)
         file.TransytData.Options.Reporting.ReportSections.ReportInput.LocalMatrices.Value = True

@@ -509,7 +509,7 @@ Public Class DataScreenTests
         _file.SelectedItems.SetActiveDataNode(Nothing, matrix)
         matrix.AllocationMode.Value = MetaEnumerationODMatrixallocationmode.MetaEnumODMatrixallocationmode.UserEquilibrium
         For Each element As ODMatrixFlowMatrixFlowelement In matrix.FlowMatrix.Flowelements
-            If element.FromLocation.Value <> element.ToLocation.Value Then element.FlowsAndResultss(1).NormalFlow.Value = New ns179.FlowValue(300, Cpdm.Units.Kind.Hours)
+            If element.FromLocation.Value <> element.ToLocation.Value Then element.FlowsAndResultss(1).NormalFlow.Value = New Cpdm.Units.FlowValue(300, Cpdm.Units.Kind.Hours)
         Next
         Dim screen = Open(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)("cmdOdmatrixData")
         ' In demo mode the file's refresh at the end randomises path flows; the costs the assignment
@@ -650,8 +650,8 @@ Public Class DataScreenTests
         ' Bus and tram flows, so that their tabs show.
         For Each element As ODMatrixFlowMatrixFlowelement In _network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements
             For Each flows In element.FlowsAndResultss
-                flows.BusFlow.Value = New ns179.FlowValue(60, Cpdm.Units.Kind.Hours)
-                flows.TramFlow.Value = New ns179.FlowValue(120, Cpdm.Units.Kind.Hours)
+                flows.BusFlow.Value = New Cpdm.Units.FlowValue(60, Cpdm.Units.Kind.Hours)
+                flows.TramFlow.Value = New Cpdm.Units.FlowValue(120, Cpdm.Units.Kind.Hours)
             Next
         Next
         Dim grid As App.MatrixView.Matrix_Control = OdEntryFlows()

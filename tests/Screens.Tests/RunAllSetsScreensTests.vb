@@ -23,7 +23,7 @@ Partial Public Class ResultsDataEditorTests
         For Each selected As Integer In {1, 0}
             mainWindow.ctlDemandSets.SelectedIndex = selected
             If selected = 1 Then file.DemandSetManager.ActivateIndependence(entry())
-            entry().Value = New ns179.FlowValue(300 + 200 * selected, Cpdm.Units.Kind.Hours)
+            entry().Value = New Cpdm.Units.FlowValue(300 + 200 * selected, Cpdm.Units.Kind.Hours)
         Next
         Dim windows = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows
         file.SelectedItems.SetActiveDataNode(Nothing, file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First())

@@ -1,6 +1,5 @@
 Imports App.WideAreaAllocation
 Imports Cpdm.Units
-Imports ns179
 Imports TransytFlowAllocation.WideAreaAssignment.UserEquilibrium
 Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel.Utilities

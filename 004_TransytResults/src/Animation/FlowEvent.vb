@@ -1,5 +1,4 @@
 Imports Cpdm.Units
-Imports ns179
 
 Namespace Animation
     Friend Class FlowEvent

@@ -13,13 +13,13 @@ Public Class PcuFlowItem
 
 #Region "Properties"
 
-	Public Overloads Property Value() As ns179.FlowValue
+	Public Overloads Property Value() As Cpdm.Units.FlowValue
 		Get
 			' The stored number is treated as an hourly rate, so a stored 600 reads back as 600
 			' per hour.
-			Return New ns179.FlowValue(MyBase.Value, Kind.Hours)
+			Return New Cpdm.Units.FlowValue(MyBase.Value, Kind.Hours)
 		End Get
-		Set(ByVal value As ns179.FlowValue)
+		Set(ByVal value As Cpdm.Units.FlowValue)
 			MyBase.Value = value.hour
 		End Set
 	End Property
@@ -63,11 +63,11 @@ Public Class PcuFlowItem
 	''' <param name="dataFile"></param>
 	''' <returns></returns>
 	''' <remarks></remarks>
-	Public Function GetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As ns179.FlowRate2
+	Public Function GetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile) As Cpdm.Units.FlowRate2
 		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If
-		Return New ns179.FlowRate2(MyBase.Value, Kind.Hours)
+		Return New Cpdm.Units.FlowRate2(MyBase.Value, Kind.Hours)
 	End Function
 #End Region
 
@@ -92,7 +92,7 @@ Public Class PcuFlowItem
 	''' <param name="dataFile"></param>
 	''' <param name="flowVeh"></param>
 	''' <remarks></remarks>
-	Public Sub SetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flowVeh As ns179.FlowRate2)
+	Public Sub SetVehFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flowVeh As Cpdm.Units.FlowRate2)
 		If (dataFile.UnitManager.TrafficInput.FlowType <> TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles) Then
 			Throw New Exception("This value is not in Veh so this function should NOT be called.")
 		End If
@@ -105,7 +105,7 @@ Public Class PcuFlowItem
 	''' <param name="dataFile"></param>
 	''' <param name="flow"></param>
 	''' <remarks></remarks>
-	Public Sub SetFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flow As ns179.FlowRate)
+	Public Sub SetFlow(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal flow As Cpdm.Units.FlowRate)
 		' The flow type selects which part of the flow is kept, so the same flow stores different
 		' numbers under Veh and PCU. Any other flow type throws and leaves the stored value
 		' unchanged.

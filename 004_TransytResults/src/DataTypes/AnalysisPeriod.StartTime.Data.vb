@@ -14,22 +14,22 @@ Friend Class FlowValueItem
 
 #Region "Properties"
 #Region "HHMMSS"
-	Public Overloads Property Value() As ns179.FlowValue
+	Public Overloads Property Value() As Cpdm.Units.FlowValue
 		Get
 			' A stored 450 reads back as 450 per hour.
-			Return New ns179.FlowValue(MyBase.Value, Kind.Hours)
+			Return New Cpdm.Units.FlowValue(MyBase.Value, Kind.Hours)
 		End Get
-		Set(ByVal value As ns179.FlowValue)
+		Set(ByVal value As Cpdm.Units.FlowValue)
 			MyBase.Value = value.hour
 		End Set
 	End Property
 #End Region
 
-	Public Property ValueFlow() As ns179.FlowValue
+	Public Property ValueFlow() As Cpdm.Units.FlowValue
 		Get
-			Return New ns179.FlowValue(MyBase.Value, Kind.Hours)
+			Return New Cpdm.Units.FlowValue(MyBase.Value, Kind.Hours)
 		End Get
-		Set(ByVal value As ns179.FlowValue)
+		Set(ByVal value As Cpdm.Units.FlowValue)
 			MyBase.Value = value.hour
 		End Set
 	End Property

@@ -10,11 +10,11 @@ Public Class FlowNode
     ''' The base double always holds the hourly rate. The setter takes value.hour and the getter
     ''' rebuilds it with Kind.Hours.
     ''' </summary>
-    Public Shadows Property Value() As ns179.FlowRate2
+    Public Shadows Property Value() As Cpdm.Units.FlowRate2
         Get
-            Return New ns179.FlowRate2(MyBase.Value, Kind.Hours)
+            Return New Cpdm.Units.FlowRate2(MyBase.Value, Kind.Hours)
         End Get
-        Set(value As ns179.FlowRate2)
+        Set(value As Cpdm.Units.FlowRate2)
             MyBase.Value = value.hour
         End Set
     End Property

@@ -1,6 +1,5 @@
 Imports Control
 Imports Cpdm.Units
-Imports ns179
 Imports FrameworkModelUnits.Flow
 Imports LaneSimulation.Context
 Imports LaneSimulation.Support

@@ -5,7 +5,6 @@ Imports LaneSimulation.Context
 Imports LaneSimulationModel.Layout
 Imports LaneSimulationModel.Vehicles
 Imports Localisation
-Imports ns179
 Imports ProgressReporting
 
 Namespace Events

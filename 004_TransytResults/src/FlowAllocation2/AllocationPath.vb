@@ -1,5 +1,4 @@
 Imports Cpdm.Units
-Imports ns179
 Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel.Utilities
 Imports TransytFlowAllocation.AllocationNetwork

@@ -1,7 +1,6 @@
 Imports FrameworkModelUnits
 Imports FrameworkModelUnits.Flow
 Imports Cpdm.Units
-Imports ns179
 Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel.Utilities
 Imports TransytFlowAllocation.AllocationNetwork

@@ -17,7 +17,7 @@ Namespace FlowAllocation2
         ''' type.
         ''' </summary>
         Default ReadOnly Property AllocationTypeFor(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As TRANSYTDataModel.TRANSYTData.MetaEnumerationAllocationType.MetaEnumAllocationType
-        ReadOnly Property FixedFlow(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As ns179.FlowRate
+        ReadOnly Property FixedFlow(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Cpdm.Units.FlowRate
         ReadOnly Property Percentage(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Double
         ReadOnly Property PermittedVehicleType(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Boolean
         ReadOnly Property PathID As String

@@ -29,7 +29,7 @@ Friend Class LinkPathItem
     End Sub
 
     'calls set item value on the relevant link object!!
-    Public Overrides Sub SetUniformFlow(flowIn As ns179.FlowRate, index As Integer, flowName As String)
+    Public Overrides Sub SetUniformFlow(flowIn As Cpdm.Units.FlowRate, index As Integer, flowName As String)
 
         Dim pcuFlow As FrameworkModelUnits.Flow.UnitFlowPCU = flowIn.pcu
 
@@ -59,9 +59,9 @@ Friend Class LinkPathItem
             ' other unit setting leaves it unchanged.
             Select Case _link.Parent.Parent.Parent.Options.Units.TrafficUnitsInput.Value
                 Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
-                    source(index).TotalFlow.Value = New ns179.FlowValue(source(index).TotalFlowVeh.Value.hour, Cpdm.Units.Kind.Hours)
+                    source(index).TotalFlow.Value = New Cpdm.Units.FlowValue(source(index).TotalFlowVeh.Value.hour, Cpdm.Units.Kind.Hours)
                 Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
-                    source(index).TotalFlow.Value = New ns179.FlowValue(source(index).TotalFlowPCU.Value.hour, Cpdm.Units.Kind.Hours)
+                    source(index).TotalFlow.Value = New Cpdm.Units.FlowValue(source(index).TotalFlowPCU.Value.hour, Cpdm.Units.Kind.Hours)
             End Select
 
         End If
@@ -113,9 +113,9 @@ Friend Class LinkPathItem
 
         Select Case _link.Parent.Parent.Parent.Options.Units.TrafficUnitsInput.Value
             Case TransytResults.TrafficUnitsSetting.TrafficUnit.Vehicles
-                _link.Flows.getFlowsObj(index).TotalFlow.Value = New ns179.FlowValue(Me._flow.TotalFlow.veh.hour, Cpdm.Units.Kind.Hours)
+                _link.Flows.getFlowsObj(index).TotalFlow.Value = New Cpdm.Units.FlowValue(Me._flow.TotalFlow.veh.hour, Cpdm.Units.Kind.Hours)
             Case TransytResults.TrafficUnitsSetting.TrafficUnit.PassengerCarUnits
-                _link.Flows.getFlowsObj(index).TotalFlow.Value = New ns179.FlowValue(Me._flow.TotalFlow.pcu.hour, Cpdm.Units.Kind.Hours)
+                _link.Flows.getFlowsObj(index).TotalFlow.Value = New Cpdm.Units.FlowValue(Me._flow.TotalFlow.pcu.hour, Cpdm.Units.Kind.Hours)
         End Select
 
 

@@ -47,10 +47,10 @@ Public Class OdFlow
 
         ' FlowSet takes its rates by position: normal, bus, tram, pedestrian. Reordering them
         ' moves flows between vehicle types.
-        _flow = New FlowSet(New ns179.FlowRate(_flowElement.NormalFlowPCU.Value, _flowElement.NormalFlowVeh.Value),
-                                    New ns179.FlowRate(_flowElement.BusFlowPCU.Value, _flowElement.BusFlowVeh.Value),
-                                    New ns179.FlowRate(_flowElement.TramFlowPCU.Value, _flowElement.TramFlowVeh.Value),
-                                    New ns179.FlowRate(_flowElement.PedestrianFlow.Value, 1))
+        _flow = New FlowSet(New Cpdm.Units.FlowRate(_flowElement.NormalFlowPCU.Value, _flowElement.NormalFlowVeh.Value),
+                                    New Cpdm.Units.FlowRate(_flowElement.BusFlowPCU.Value, _flowElement.BusFlowVeh.Value),
+                                    New Cpdm.Units.FlowRate(_flowElement.TramFlowPCU.Value, _flowElement.TramFlowVeh.Value),
+                                    New Cpdm.Units.FlowRate(_flowElement.PedestrianFlow.Value, 1))
         '1100953 changed to 1 so pedestrians are unaffected
         '1100953 if we move pedestrians into a separate matrix this might be different again
         'problem with the above is that it forces the matrix to make 3 separate elements when it can convert them internally!!
@@ -86,7 +86,7 @@ Public Class OdFlow
     ''' </summary>
     Public Sub ZeroFlow(vehicleTypes As List(Of TRANSYTDataModel.Utilities.VehicleType))
         For Each vechicleType As TRANSYTDataModel.Utilities.VehicleType In vehicleTypes
-            _flow(vechicleType) = ns179.FlowRate.Zero
+            _flow(vechicleType) = Cpdm.Units.FlowRate.Zero
         Next
     End Sub
 

@@ -37,7 +37,7 @@ Class SourceLinkItem
     ''' A Nothing sourceLink marks a merged row, which is then labelled with the stopline id. The
     ''' offset is passed to StoplineBar, which wraps it; CruiseTimeIn is only used in the label.
     ''' </summary>
-    Public Sub New(ByVal sourceLink As NetworkModel.Approach, ByVal sourceStoplineIn As NetworkModel.CtmLink, ByVal sourceFlowIn As ns179.FlowRate, ByVal StartPointIn As Framework.GenericClasses.Geometry.Vector3D, ByVal EndPointIn As Framework.GenericClasses.Geometry.Vector3D, ByVal WidthIn As Double, ByVal HeightIn As Double, ByVal OffsetAmountIn As Integer, Optional ByVal CruiseTimeIn As Integer = 0)
+    Public Sub New(ByVal sourceLink As NetworkModel.Approach, ByVal sourceStoplineIn As NetworkModel.CtmLink, ByVal sourceFlowIn As Cpdm.Units.FlowRate, ByVal StartPointIn As Framework.GenericClasses.Geometry.Vector3D, ByVal EndPointIn As Framework.GenericClasses.Geometry.Vector3D, ByVal WidthIn As Double, ByVal HeightIn As Double, ByVal OffsetAmountIn As Integer, Optional ByVal CruiseTimeIn As Integer = 0)
         _sourceLink = sourceLink
         _stopline = sourceStoplineIn
         _sourceFlow = sourceFlowIn
@@ -56,7 +56,7 @@ Class SourceLinkItem
     Private _cruiseTime As Integer
     Private _sourceLink As NetworkModel.Approach
     Private _stopline As NetworkModel.CtmLink
-    Private _sourceFlow As ns179.FlowRate
+    Private _sourceFlow As Cpdm.Units.FlowRate
     Public Sub DrawStopline(ByVal gfx As Graphics, ByVal effectiveGreens As Boolean)
         _stoplineBar.DrawTimesteps(gfx, effectiveGreens)
     End Sub

@@ -347,9 +347,9 @@ Partial Friend Class ctrGraphSpecialised
                 If stoplineFlows.ContainsKey(source._upstreamLink.Stopline) = False Then
                     ' Each stopline's entry is seeded once, so the addition below accumulates
                     ' across every source sharing that stopline.
-                    stoplineFlows.Add(source._upstreamLink.Stopline, New FlowEntry With {.Flow = New ns179.FlowRate(ns179.FlowRate2.Zero, 1)})
+                    stoplineFlows.Add(source._upstreamLink.Stopline, New FlowEntry With {.Flow = New Cpdm.Units.FlowRate(Cpdm.Units.FlowRate2.Zero, 1)})
                 End If
-                stoplineFlows(source._upstreamLink.Stopline).Flow += New ns179.FlowRate(source.AverageFlow, 1)
+                stoplineFlows(source._upstreamLink.Stopline).Flow += New Cpdm.Units.FlowRate(source.AverageFlow, 1)
                 ' The cruise time is overwritten for each source, so a merged row shows the cruise
                 ' time of the last source in the list.
                 stoplineFlows(source._upstreamLink.Stopline).CruiseTime = source._cruiseTime
@@ -384,7 +384,7 @@ Partial Friend Class ctrGraphSpecialised
                     offset -= CInt(cruiseTime / _timeStepLength)
                 End If
 
-                Dim StoplineSignal1 As New SourceLinkItem(source._upstreamLink, source._upstreamLink.Stopline, New ns179.FlowRate(source.AverageFlow, 1), position, New Framework.GenericClasses.Geometry.Vector3D(position.getPoint + New SizeF(0, SignalStateBarHeight)), ClientRect.Width, SignalStateBarHeight, offset, cruiseTime)
+                Dim StoplineSignal1 As New SourceLinkItem(source._upstreamLink, source._upstreamLink.Stopline, New Cpdm.Units.FlowRate(source.AverageFlow, 1), position, New Framework.GenericClasses.Geometry.Vector3D(position.getPoint + New SizeF(0, SignalStateBarHeight)), ClientRect.Width, SignalStateBarHeight, offset, cruiseTime)
                 _flowSeries.Add(StoplineSignal1)
                 position.x = origin.x
                 position.y = position.y + (SignalStateBarHeight * 1.25)
@@ -516,7 +516,7 @@ Partial Friend Class ctrGraphSpecialised
     ''' dictionary.
     ''' </summary>
     Private Class FlowEntry
-        Public Flow As ns179.FlowRate
+        Public Flow As Cpdm.Units.FlowRate
         Public CruiseTime As Cpdm.Units.Duration
     End Class
 

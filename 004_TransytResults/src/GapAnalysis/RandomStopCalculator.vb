@@ -1,6 +1,6 @@
 Namespace GapAnalysis
     Friend Class RandomStopCalculator
-        Public Shared Function CalculateRandomStops(network As NetworkModel.SignalizedNetwork, cycles As Integer, zeroWhenNoCycles As Boolean, flow As ns179.FlowRate, fraction As MeasureModel.Fraction) As Cpdm.Units.DelayResult
+        Public Shared Function CalculateRandomStops(network As NetworkModel.SignalizedNetwork, cycles As Integer, zeroWhenNoCycles As Boolean, flow As Cpdm.Units.FlowRate, fraction As MeasureModel.Fraction) As Cpdm.Units.DelayResult
             Dim result As Cpdm.Units.DelayResult
             Dim timeMinutes As Double = flow.veh.hour
             Dim pcuFlow As Double = flow.pcu.hour

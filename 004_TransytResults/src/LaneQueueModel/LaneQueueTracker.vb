@@ -23,10 +23,10 @@ Namespace LaneQueueModel
         Dim signalsEffectiveGreen_0 As Boolean = False
         Dim signalStageID_0 As String
         Dim signalStageStarted_0 As Cpdm.Units.Duration
-        Dim flowMeasured_0 As ns179.FlowRate
-        Dim flowResult_0 As ns179.FlowRate
-        Dim flowMax_0 As ns179.FlowRate
-        Dim flowLongTerm_0 As ns179.FlowRate
+        Dim flowMeasured_0 As Cpdm.Units.FlowRate
+        Dim flowResult_0 As Cpdm.Units.FlowRate
+        Dim flowMax_0 As Cpdm.Units.FlowRate
+        Dim flowLongTerm_0 As Cpdm.Units.FlowRate
         Dim drawingSettings_0 As SimulationSettings.DrawingStyleSettings
         Dim _initialised As Boolean = False
         Public ReadOnly Property Queue As System.Collections.Generic.Queue(Of QueueEntry)
@@ -49,22 +49,22 @@ Namespace LaneQueueModel
                 Return signalStageStarted_0
             End Get
         End Property
-        Public ReadOnly Property FlowMeasured As ns179.FlowRate
+        Public ReadOnly Property FlowMeasured As Cpdm.Units.FlowRate
             Get
                 Return flowMeasured_0
             End Get
         End Property
-        Public ReadOnly Property FlowResult As ns179.FlowRate
+        Public ReadOnly Property FlowResult As Cpdm.Units.FlowRate
             Get
                 Return flowResult_0
             End Get
         End Property
-        Public ReadOnly Property FlowMax As ns179.FlowRate
+        Public ReadOnly Property FlowMax As Cpdm.Units.FlowRate
             Get
                 Return flowMax_0
             End Get
         End Property
-        Public ReadOnly Property FlowLongTerm As ns179.FlowRate
+        Public ReadOnly Property FlowLongTerm As Cpdm.Units.FlowRate
             Get
                 Return flowLongTerm_0
             End Get

@@ -1,6 +1,5 @@
 Imports Cpdm.Units
 Imports FrameworkModelUnits.Flow
-Imports ns179
 
 Namespace MeasureModel
 ''' <summary>

@@ -50,9 +50,9 @@ Public Class Approach
         End Get
     End Property
 
-    Private _flow As ns179.FlowRate
+    Private _flow As Cpdm.Units.FlowRate
 
-    Public ReadOnly Property Flow() As ns179.FlowRate
+    Public ReadOnly Property Flow() As Cpdm.Units.FlowRate
         Get
             Return _flow
         End Get
@@ -116,7 +116,7 @@ Public Class Approach
     End Property
 
 
-    Public Sub New(networkIn As SignalizedNetwork, stoplineIn As CtmLink, idIn As String, flowIn As ns179.FlowRate, entryFlowPatternIn As FlowPattern, uniformFlowIn As FrameworkModelUnits.Flow.UnitFlowPCU, lengthIn As FrameworkModelUnits.UnitDistance, queueExcessLimitValueIn As Double, dosExcessLimitValueIn As Double, dosLowLimitValueIn As Double, includeInPiIn As Boolean, stopWeightingIn As Double, delayWeightingIn As Double, includeInTxCIn As Boolean, detectorDistanceIn As FrameworkModelUnits.UnitDistance)
+    Public Sub New(networkIn As SignalizedNetwork, stoplineIn As CtmLink, idIn As String, flowIn As Cpdm.Units.FlowRate, entryFlowPatternIn As FlowPattern, uniformFlowIn As FrameworkModelUnits.Flow.UnitFlowPCU, lengthIn As FrameworkModelUnits.UnitDistance, queueExcessLimitValueIn As Double, dosExcessLimitValueIn As Double, dosLowLimitValueIn As Double, includeInPiIn As Boolean, stopWeightingIn As Double, delayWeightingIn As Double, includeInTxCIn As Boolean, detectorDistanceIn As FrameworkModelUnits.UnitDistance)
         Network = networkIn
         Stopline = stoplineIn
         Id = idIn
@@ -192,7 +192,7 @@ Public Class Approach
     ''' </summary>
     Public Sub MergeFlow(other As Approach)
         _entryFlowPattern.AddPattern(other._entryFlowPattern)
-        Dim mergedFlow As ns179.FlowRate = _flow + other._flow
+        Dim mergedFlow As Cpdm.Units.FlowRate = _flow + other._flow
         _flow = mergedFlow
         _uniformFlow += other._uniformFlow
     End Sub

@@ -195,10 +195,10 @@ Partial Friend Class SignalModelBuilder
     Private Shared Function CreateApproach(ByVal network As SignalizedNetwork, ByVal link As ILink, ByVal stopline As CtmLink, ByVal timesegment As Integer) As Approach
         Dim modelling As TransytResults.ILinkTraffic = link.Modelling
 
-        Dim flow As ns179.FlowRate = ns179.FlowRate.Zero
+        Dim flow As Cpdm.Units.FlowRate = Cpdm.Units.FlowRate.Zero
         Dim flowInput As TransytResults.IFlowInput = GetFlowForTimeSegment(link, timesegment)
         If flowInput IsNot Nothing Then
-            flow = New ns179.FlowRate(flowInput.TotalFlowPCU.Value, flowInput.PCUFactor.Value)
+            flow = New Cpdm.Units.FlowRate(flowInput.TotalFlowPCU.Value, flowInput.PCUFactor.Value)
         End If
 
         Dim uniformFlow As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero

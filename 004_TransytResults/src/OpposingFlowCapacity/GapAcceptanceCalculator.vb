@@ -1,6 +1,5 @@
 Imports App.Common
 Imports Cpdm.Units
-Imports ns179
 
 Namespace OpposingFlowCapacity
 ''' <summary>

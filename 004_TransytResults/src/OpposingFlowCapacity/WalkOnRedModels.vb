@@ -1,4 +1,3 @@
-Imports ns179
 Imports Cpdm.Units
 Imports FrameworkModelUnits.Flow
 Imports FrameworkModelUnits

@@ -5,7 +5,7 @@ Imports System.Linq.Enumerable
 Imports FlowAllocation2
 Imports FlowAllocation.Apply
 Imports App.TransytHelpers
-Imports ns179
+Imports Cpdm.Units
 
 Namespace PathFlowBalancing
 Partial Friend Class OdMatrixBalancer

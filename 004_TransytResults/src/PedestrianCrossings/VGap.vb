@@ -1,7 +1,6 @@
 Imports FrameworkModelUnits
 Imports ConfigFlags
 Imports Cpdm.Units
-Imports ns179
 Imports MeasureModel
 
 Namespace PedestrianCrossings

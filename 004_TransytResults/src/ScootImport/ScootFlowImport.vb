@@ -52,7 +52,7 @@ Friend Class ScootFlowImport
                     End If
 
                     For Each nwLink In nwLinks
-                        nwLink.Flows.getFlowsObj(1).TotalFlow.Value = New ns179.FlowValue(LinkPeriodData(scootLink).Item3.hour, Cpdm.Units.Kind.Hours)
+                        nwLink.Flows.getFlowsObj(1).TotalFlow.Value = New Cpdm.Units.FlowValue(LinkPeriodData(scootLink).Item3.hour, Cpdm.Units.Kind.Hours)
                         ' This is added once per matched network link, so a SCOOT link mapped to
                         ' two TRANSYT links is listed twice.
                         ImportedLinks.Add(name)

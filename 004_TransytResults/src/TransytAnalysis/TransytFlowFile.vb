@@ -6,7 +6,7 @@ Imports App.Serialization
 Imports App.Utilities
 Imports TransytResults
 Imports DemandSets
-Imports ns179
+Imports Cpdm.Units
 
 Namespace TransytAnalysis
     Class TransytFlowFile

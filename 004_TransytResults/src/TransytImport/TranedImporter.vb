@@ -537,7 +537,7 @@ Namespace TransytImport
                         link.IsMinorShared.Value = True
                     Case "LFG" 'Link flowgroup. Must be last card.
                         '3DX,
-                        link.Flows.getFlowsObj(1).TotalFlow.Value = New ns179.FlowValue(CDbl(_importSettings.GetIntField(6, 5)), Cpdm.Units.Kind.Hours)
+                        link.Flows.getFlowsObj(1).TotalFlow.Value = New Cpdm.Units.FlowValue(CDbl(_importSettings.GetIntField(6, 5)), Cpdm.Units.Kind.Hours)
                         If _importSettings.GetIntField(16, 5) = 1 Then
                             link.Sources.Entry.SourceTrafficType.Value = MetaEnumerationSourceTrafficType.MetaEnumSourceTrafficType.Buses
                             link.Sources.Entry.FreeRunningSpeed.Value = New Cpdm.Units.Speed(CDbl(_importSettings.GetIntField(26, 5)), Cpdm.Units.SpeedUnit.KilometresPerHour)
@@ -623,7 +623,7 @@ Namespace TransytImport
                                 source.CruiseTime.Value = _importSettings.GetIntField(11, 5)
                             End If
                         End If
-                        source(1).TotalFlow.Value = New ns179.FlowValue(CDbl(_importSettings.GetIntField(26, 5)), Cpdm.Units.Kind.Hours)
+                        source(1).TotalFlow.Value = New Cpdm.Units.FlowValue(CDbl(_importSettings.GetIntField(26, 5)), Cpdm.Units.Kind.Hours)
 
                 End Select
 

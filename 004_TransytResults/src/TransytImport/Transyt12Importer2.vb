@@ -1115,7 +1115,7 @@ Namespace TransytImport
             Dim sourceLink As Link = GetOrAddLink(XmlHelpers.UtilXmlIO.WriteInteger(linkId))
             'Set source type
             sourceLink.TrafficType.Value = TrafficTypeSetting2.TrafficType.BySource
-            GetOrAddFlow(sourceLink, 1).TotalFlow.Value = New ns179.FlowValue(totalFlow, Cpdm.Units.Kind.Hours)
+            GetOrAddFlow(sourceLink, 1).TotalFlow.Value = New Cpdm.Units.FlowValue(totalFlow, Cpdm.Units.Kind.Hours)
 
             ' Each extra source takes 15 more columns, so a line of 35 to 49 columns gives one
             ' source and a line of 50 gives two. Integer division truncates toward zero, so a line
@@ -1165,7 +1165,7 @@ Namespace TransytImport
                     If sourceLinks(j - 1) <> 0 OrElse sourceFlows(j - 1).hour <> 0 Then 'Avoids sources that have no link and no flow
 
                         Dim source As LinkSourcesSource = GetOrAddLinkSource(sourceLink, sourceLinks(j - 1).ToString)
-                        GetOrAddSourceFlow(source, 1).TotalFlow.Value = New ns179.FlowValue(sourceFlows(j - 1).hour, Cpdm.Units.Kind.Hours)
+                        GetOrAddSourceFlow(source, 1).TotalFlow.Value = New Cpdm.Units.FlowValue(sourceFlows(j - 1).hour, Cpdm.Units.Kind.Hours)
                         If cruiseValues(j - 1) < 1000 Then
                             If _dataFile.TransytData.Network.NetworkOptions.TrafficOptions.CruiseTimesOrSpeeds.Value = CruiseModeSetting.CruiseMode.Times Then
                                 source.CruiseTime.Value = cruiseValues(j - 1)
@@ -1185,7 +1185,7 @@ Namespace TransytImport
             'Create the sink source
             If sinkFlow.hour > 0 Then
                 Dim sinkSource As LinkSourcesSource = GetOrAddSourceByType(sourceLink)
-                GetOrAddSourceFlow(sinkSource, 1).TotalFlow.Value = New ns179.FlowValue(sinkFlow.hour, Cpdm.Units.Kind.Hours)
+                GetOrAddSourceFlow(sinkSource, 1).TotalFlow.Value = New Cpdm.Units.FlowValue(sinkFlow.hour, Cpdm.Units.Kind.Hours)
             End If
 
         End Sub

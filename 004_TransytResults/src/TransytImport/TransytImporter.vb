@@ -963,7 +963,7 @@ Namespace TransytImport
             ' flow.
             link.SaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(CDbl(capacity), Cpdm.Units.Kind.Hours)
             link.CellSaturationFlow.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(CDbl(capacity), Cpdm.Units.Kind.Hours)
-            link.Flows.getFlowsObj(1).TotalFlow.Value = New ns179.FlowValue(CDbl(flow), Cpdm.Units.Kind.Hours)
+            link.Flows.getFlowsObj(1).TotalFlow.Value = New Cpdm.Units.FlowValue(CDbl(flow), Cpdm.Units.Kind.Hours)
             link.Modelling.QueueLimit.Value = New MeasureModel.Occupancy(maxStoreage)
             link.Modelling.HasQueueLimit.Value = hasStorage
             link.Modelling.Advanced.NormalDispersalType.Value = TransytResults.DispersionTypeNode.DispersionKind.Custom
@@ -1090,7 +1090,7 @@ Namespace TransytImport
                 End If
             Else
                 Dim toUpdate As TRANSYTDataModel.TRANSYTData.LinkSourcesSource = GetOrAddLinkSource(link, source.SourceLink)
-                toUpdate(1).TotalFlow.Value = New ns179.FlowValue(CDbl(source.SourceFlow), Cpdm.Units.Kind.Hours)
+                toUpdate(1).TotalFlow.Value = New Cpdm.Units.FlowValue(CDbl(source.SourceFlow), Cpdm.Units.Kind.Hours)
                 If _cruiseMode = CruiseMode.Time Then
                     toUpdate.CruiseTime.Value = source.SourceCruise
                 Else

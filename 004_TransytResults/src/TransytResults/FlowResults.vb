@@ -802,7 +802,7 @@ Public Class FlowResults
 	''' totals stay as loaded or copied until set directly. Example: setting Kind0 to 300 PCU leaves
 	''' TotalFlowInPCU unchanged.
 	''' </summary>
-	Public Sub SetFlowIn(vehicleType As TRANSYTDataModel.Utilities.VehicleType, flow As ns179.FlowRate)
+	Public Sub SetFlowIn(vehicleType As TRANSYTDataModel.Utilities.VehicleType, flow As Cpdm.Units.FlowRate)
 		Select Case vehicleType
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind0
 				NormalFlowInPCU.Value = flow.pcu
@@ -825,19 +825,19 @@ Public Class FlowResults
 	End Sub
 
 
-	Public Function GetFlowIn(vehicleType As TRANSYTDataModel.Utilities.VehicleType) As ns179.FlowRate
+	Public Function GetFlowIn(vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Cpdm.Units.FlowRate
 		Select Case vehicleType
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind0
-				Return New ns179.FlowRate(NormalFlowInPCU.Value, NormalFlowInVeh.Value)
+				Return New Cpdm.Units.FlowRate(NormalFlowInPCU.Value, NormalFlowInVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind1
-				Return New ns179.FlowRate(BusFlowInPCU.Value, BusFlowInVeh.Value)
+				Return New Cpdm.Units.FlowRate(BusFlowInPCU.Value, BusFlowInVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind2
-				Return New ns179.FlowRate(TramFlowInPCU.Value, TramFlowInVeh.Value)
+				Return New Cpdm.Units.FlowRate(TramFlowInPCU.Value, TramFlowInVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind3
 				' Kind3 keeps only a PCU figure, so the second value is always the constant 1.0
 				' and never stored data. After SetFlowIn(Kind3, a rate with pcu 120 and veh 40),
 				' this returns 120 and 1.0, not 40.
-				Return New ns179.FlowRate(PedestrianFlowIn.Value, 1.0)
+				Return New Cpdm.Units.FlowRate(PedestrianFlowIn.Value, 1.0)
 			Case Else
 				Throw New NotImplementedException("Unsupported vehicle type.")
 		End Select
@@ -848,7 +848,7 @@ Public Class FlowResults
 	''' Mirror of SetFlowIn for the outflow fields. The same Kind3 rule applies, and TotalFlowOutPCU
 	''' and TotalFlowOutVeh are not touched either.
 	''' </summary>
-	Public Sub SetFlowOut(vehicleType As TRANSYTDataModel.Utilities.VehicleType, flow As ns179.FlowRate)
+	Public Sub SetFlowOut(vehicleType As TRANSYTDataModel.Utilities.VehicleType, flow As Cpdm.Units.FlowRate)
 		Select Case vehicleType
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind0
 				NormalFlowOutPCU.Value = flow.pcu
@@ -867,18 +867,18 @@ Public Class FlowResults
 	End Sub
 
 
-	Public Function GetFlowOut(vehicleType As TRANSYTDataModel.Utilities.VehicleType) As ns179.FlowRate
+	Public Function GetFlowOut(vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Cpdm.Units.FlowRate
 		Select Case vehicleType
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind0
-				Return New ns179.FlowRate(NormalFlowOutPCU.Value, NormalFlowOutVeh.Value)
+				Return New Cpdm.Units.FlowRate(NormalFlowOutPCU.Value, NormalFlowOutVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind1
-				Return New ns179.FlowRate(BusFlowOutPCU.Value, BusFlowOutVeh.Value)
+				Return New Cpdm.Units.FlowRate(BusFlowOutPCU.Value, BusFlowOutVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind2
-				Return New ns179.FlowRate(TramFlowOutPCU.Value, TramFlowOutVeh.Value)
+				Return New Cpdm.Units.FlowRate(TramFlowOutPCU.Value, TramFlowOutVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind3
 				' As in GetFlowIn, Kind3 returns its stored PCU value with a fixed 1.0 in the
 				' vehicle slot.
-				Return New ns179.FlowRate(PedestrianFlowOut.Value, 1.0)
+				Return New Cpdm.Units.FlowRate(PedestrianFlowOut.Value, 1.0)
 			Case Else
 				Throw New NotImplementedException("Unsupported vehicle type.")
 		End Select

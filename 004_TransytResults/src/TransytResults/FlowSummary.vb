@@ -196,7 +196,7 @@ Public Class FlowSummary
     ''' Writes one traffic type's flow, in PCU and vehicles: normal, bus or tram. Pedestrians have
     ''' no flow of their own on a traffic stream, so they change nothing.
     ''' </summary>
-    Public Sub SetFlow(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType, ByVal flow As ns179.FlowRate)
+    Public Sub SetFlow(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType, ByVal flow As Cpdm.Units.FlowRate)
         Select Case vehicleType
             Case TRANSYTDataModel.Utilities.VehicleType.Kind0
                 NormalFlowPCU.Value = flow.pcu

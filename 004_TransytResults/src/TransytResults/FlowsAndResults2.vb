@@ -817,18 +817,18 @@ Public Class FlowsAndResults2
 	''' Builds the flow pair from the stored PCU and vehicle nodes. A vehicle type outside Kind0 to
 	''' Kind3 throws NotImplementedException.
 	''' </summary>
-	Public Function GetFlowPair(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As ns179.FlowRate
+	Public Function GetFlowPair(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType) As Cpdm.Units.FlowRate
 		Select Case vehicleType
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind0
-				Return New ns179.FlowRate(Me.NormalFlowPCU.Value, Me.NormalFlowVeh.Value)
+				Return New Cpdm.Units.FlowRate(Me.NormalFlowPCU.Value, Me.NormalFlowVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind1
-				Return New ns179.FlowRate(Me.BusFlowPCU.Value, Me.BusFlowVeh.Value)
+				Return New Cpdm.Units.FlowRate(Me.BusFlowPCU.Value, Me.BusFlowVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind2
-				Return New ns179.FlowRate(Me.TramFlowPCU.Value, Me.TramFlowVeh.Value)
+				Return New Cpdm.Units.FlowRate(Me.TramFlowPCU.Value, Me.TramFlowVeh.Value)
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind3
 				' PedestrianFlow is the only pedestrian flow field, so the vehicle part is fixed
 				' at 1.0 and not stored. For example, a stored 40 gives a pair of (40, 1.0).
-				Return New ns179.FlowRate(Me.PedestrianFlow.Value, 1.0)
+				Return New Cpdm.Units.FlowRate(Me.PedestrianFlow.Value, 1.0)
 			Case Else
 				Throw New NotImplementedException("Unsupported vehicle type.")
 		End Select
@@ -839,7 +839,7 @@ Public Class FlowsAndResults2
 	''' type outside Kind0 to Kind3 throws NotImplementedException, but only after the options have
 	''' been read.
 	''' </summary>
-	Public Sub SetFlowPair(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType, ByVal Flow As ns179.FlowRate)
+	Public Sub SetFlowPair(ByVal vehicleType As TRANSYTDataModel.Utilities.VehicleType, ByVal Flow As Cpdm.Units.FlowRate)
 		' Reads the input unit setting by walking six parents up to the project options. This
 		' throws if the node is not attached to a full hierarchy or has been disposed, because
 		' Dispose clears _Parent. When ui is True the entered value is stored in PCU; otherwise it
@@ -852,9 +852,9 @@ Public Class FlowsAndResults2
 					' NormalFlow, which SetFlowPair never writes. First() throws on an empty
 					' collection. The collection is empty after the clone constructor, and after
 					' loading XML that has no NormalFlows element.
-					Me.NormalFlowss.First().NormalFlow.Value = New ns179.FlowValue(Flow.pcu.hour, Cpdm.Units.Kind.Hours)
+					Me.NormalFlowss.First().NormalFlow.Value = New Cpdm.Units.FlowValue(Flow.pcu.hour, Cpdm.Units.Kind.Hours)
 				Else
-					Me.NormalFlowss.First().NormalFlow.Value = New ns179.FlowValue(Flow.veh.hour, Cpdm.Units.Kind.Hours)
+					Me.NormalFlowss.First().NormalFlow.Value = New Cpdm.Units.FlowValue(Flow.veh.hour, Cpdm.Units.Kind.Hours)
 				End If
 				' Both unit forms are always stored, whatever the input setting, so GetFlowPair
 				' can return the pair without converting.
@@ -862,17 +862,17 @@ Public Class FlowsAndResults2
 				Me.NormalFlowVeh.Value = Flow.veh
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind1
 				If ui Then
-					Me.BusFlow.Value = New ns179.FlowValue(Flow.pcu.hour, Cpdm.Units.Kind.Hours)
+					Me.BusFlow.Value = New Cpdm.Units.FlowValue(Flow.pcu.hour, Cpdm.Units.Kind.Hours)
 				Else
-					Me.BusFlow.Value = New ns179.FlowValue(Flow.veh.hour, Cpdm.Units.Kind.Hours)
+					Me.BusFlow.Value = New Cpdm.Units.FlowValue(Flow.veh.hour, Cpdm.Units.Kind.Hours)
 				End If
 				Me.BusFlowPCU.Value = Flow.pcu
 				Me.BusFlowVeh.Value = Flow.veh
 			Case TRANSYTDataModel.Utilities.VehicleType.Kind2
 				If ui Then
-					Me.TramFlow.Value = New ns179.FlowValue(Flow.pcu.hour, Cpdm.Units.Kind.Hours)
+					Me.TramFlow.Value = New Cpdm.Units.FlowValue(Flow.pcu.hour, Cpdm.Units.Kind.Hours)
 				Else
-					Me.TramFlow.Value = New ns179.FlowValue(Flow.veh.hour, Cpdm.Units.Kind.Hours)
+					Me.TramFlow.Value = New Cpdm.Units.FlowValue(Flow.veh.hour, Cpdm.Units.Kind.Hours)
 				End If
 				Me.TramFlowPCU.Value = Flow.pcu
 				Me.TramFlowVeh.Value = Flow.veh

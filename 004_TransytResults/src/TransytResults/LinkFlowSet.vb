@@ -281,12 +281,12 @@ Public Class LinkFlowSet
   ''' parent link's sources whose type is Uniform. Other sources are skipped, and if there are no
   ''' uniform sources the starting value is returned. index must be valid for every uniform source.
   ''' </summary>
-  Default ReadOnly Property getUniformFlow(ByVal index As Integer) As ns179.FlowRate
+  Default ReadOnly Property getUniformFlow(ByVal index As Integer) As Cpdm.Units.FlowRate
     Get
-      Dim Result As ns179.FlowRate = ns179.FlowRate.Zero
+      Dim Result As Cpdm.Units.FlowRate = Cpdm.Units.FlowRate.Zero
       For Each source As LinkSourcesSource In Me.Parent.Sources.Sources
         If source.SourceType.Value = SourceTypeProperty.SourceTypeKind.Uniform Then
-          Result = Result + New ns179.FlowRate(source(index).TotalFlowPCU.Value, source(index).TotalFlowVeh.Value)
+          Result = Result + New Cpdm.Units.FlowRate(source(index).TotalFlowPCU.Value, source(index).TotalFlowVeh.Value)
         End If
       Next
       Return Result

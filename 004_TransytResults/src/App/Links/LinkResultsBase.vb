@@ -365,7 +365,7 @@ Namespace App.Links
             End Get
         End Property
 
-        Public ReadOnly Property Flow As ns179.FlowRate Implements IStoplineResults.Flow
+        Public ReadOnly Property Flow As Cpdm.Units.FlowRate Implements IStoplineResults.Flow
             Get
                 Return _inputData.Flow
             End Get

@@ -166,7 +166,7 @@ Namespace App.Links
             _uniformStops = stopped / cycle.hour
             Dim cycles As Integer = CInt(Duration.Divide(Network.timeSegmentLength, cycle))
             Dim randomQueue As New QueueState(New Occupancy(_randomQueue), _inputData.PcuFactor)
-            _randomStops = GapAnalysis.RandomStopCalculator.CalculateRandomStops(Network, cycles, False, New ns179.FlowRate(_totalEntryFlow, _inputData.PcuFactor), randomQueue.veh).hour
+            _randomStops = GapAnalysis.RandomStopCalculator.CalculateRandomStops(Network, cycles, False, New Cpdm.Units.FlowRate(_totalEntryFlow, _inputData.PcuFactor), randomQueue.veh).hour
 
             _maxQueueStorage = _inputData._linkCapacity
             CalculateTimeToClear()
@@ -179,8 +179,8 @@ Namespace App.Links
         ''' </summary>
         Private Sub CalculateRandomPlusOversaturated()
             Dim period As Duration = Network.timeSegmentLength
-            Dim demand As New ns179.FlowRate2(_totalEntryFlow.hour, Kind.Hours)
-            Dim supply As New ns179.FlowRate2(_averageCapacity.hour, Kind.Hours)
+            Dim demand As New Cpdm.Units.FlowRate2(_totalEntryFlow.hour, Kind.Hours)
+            Dim supply As New Cpdm.Units.FlowRate2(_averageCapacity.hour, Kind.Hours)
             If Network.UseSimplifiedRandomPlusOversat Then
                 _randomQueue = DelayCalculator2.ComputeRandomPlusOversatQuantity(DelayCalculator2.DelayDistribution.Stochastic, period, demand, supply).value
                 _endRandomQueue = _randomQueue

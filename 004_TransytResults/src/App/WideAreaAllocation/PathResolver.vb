@@ -47,10 +47,10 @@ Namespace App.WideAreaAllocation
             For Each element As TransytResults.FlowElement In matrix.FlowMatrix.Flowelements
                 If Not locations.ContainsKey(element.FromLocation.Value) OrElse Not locations.ContainsKey(element.ToLocation.Value) Then Continue For
                 Dim result As TransytResults.AssignmentFlowResult = element.FlowsAndResultss(timeSegment)
-                Dim flowSet As New FlowSet(New ns179.FlowRate(result.NormalFlowPCU.Value, result.NormalFlowVeh.Value),
-                                           New ns179.FlowRate(result.BusFlowPCU.Value, result.BusFlowVeh.Value),
-                                           New ns179.FlowRate(result.TramFlowPCU.Value, result.TramFlowVeh.Value),
-                                           New ns179.FlowRate(result.PedestrianFlow.Value, 1))
+                Dim flowSet As New FlowSet(New Cpdm.Units.FlowRate(result.NormalFlowPCU.Value, result.NormalFlowVeh.Value),
+                                           New Cpdm.Units.FlowRate(result.BusFlowPCU.Value, result.BusFlowVeh.Value),
+                                           New Cpdm.Units.FlowRate(result.TramFlowPCU.Value, result.TramFlowVeh.Value),
+                                           New Cpdm.Units.FlowRate(result.PedestrianFlow.Value, 1))
                 flows.AddFlow(New OdFlowEntry(locations(element.FromLocation.Value), locations(element.ToLocation.Value), flowSet))
             Next
 

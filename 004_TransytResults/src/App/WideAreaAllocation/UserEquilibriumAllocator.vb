@@ -1,6 +1,5 @@
 Imports App.TransytHelpers
 Imports Cpdm.Units
-Imports ns179
 Imports FlowAllocation2
 Imports FlowAllocation
 Imports ProgressReporting

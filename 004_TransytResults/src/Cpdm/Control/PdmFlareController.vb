@@ -1,6 +1,5 @@
 Imports FrameworkModelUnits
 Imports Cpdm.Units
-Imports ns179
 Imports MeasureModel
 Imports Cpdm.Stoplines
 Imports App.Traffic.Flow

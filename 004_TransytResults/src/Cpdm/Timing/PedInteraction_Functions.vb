@@ -1,4 +1,3 @@
-Imports ns179
 Imports Core
 Imports System.Linq
 Imports FrameworkModelUnits.Flow

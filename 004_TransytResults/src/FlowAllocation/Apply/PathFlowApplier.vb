@@ -106,24 +106,24 @@ Namespace FlowAllocation.Apply
             ' Now, having OD-level flows set, calculate any controlled uniform inflows of odm path
             ' These are the inflows at path items caused by uniform arrivals of streams
 
-            Dim flow As ns179.FlowRate
+            Dim flow As Cpdm.Units.FlowRate
 
             ' The uniform flow is the item's total minus the summed flows of its upstream
             ' connections, e.g. 500 - (300 + 150) = 50.
             For Each routeItem As AllocationNetwork.ODMatrixPathItem In odMatrix.ItemsWithControlledUniformFlow
 
-                Dim sum As ns179.FlowRate = ns179.FlowRate.Zero
-                Dim flow2 As ns179.FlowRate = routeItem.Flow.TotalFlow
+                Dim sum As Cpdm.Units.FlowRate = Cpdm.Units.FlowRate.Zero
+                Dim flow2 As Cpdm.Units.FlowRate = routeItem.Flow.TotalFlow
 
                 For Each inFlow As PathConnection In routeItem.Upstreams
                     ' Upstream connections without a flow add nothing, so an item with no flowing
                     ' upstreams keeps its whole total.
                     If inFlow.Flow IsNot Nothing Then
-                        sum = ns179.FlowRate.Add(sum, inFlow.Flow.TotalFlow)
+                        sum = Cpdm.Units.FlowRate.Add(sum, inFlow.Flow.TotalFlow)
                     End If
                 Next
 
-                flow = ns179.FlowRate.Subtract(flow2, sum)
+                flow = Cpdm.Units.FlowRate.Subtract(flow2, sum)
 
                 ' Only a remainder above 1 PCU per hour is recorded. Smaller and negative
                 ' remainders are dropped.

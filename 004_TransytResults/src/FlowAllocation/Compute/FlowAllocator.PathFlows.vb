@@ -36,20 +36,20 @@ Namespace FlowAllocation.Compute
                         Dim usable = destination.Value.Where(Function(p) p.PermittedVehicleType(vehicleType) AndAlso p.AllocationTypeFor(vehicleType) <> MetaEnumerationAllocationType.MetaEnumAllocationType.Disabled).ToList()
                         If usable.Count = 0 Then Continue For
 
-                        Dim remaining As ns179.FlowRate = demand(vehicleType)
+                        Dim remaining As Cpdm.Units.FlowRate = demand(vehicleType)
                         For Each path In usable.Where(Function(p) p.AllocationTypeFor(vehicleType) = MetaEnumerationAllocationType.MetaEnumAllocationType.Fixed)
                             result(path)(vehicleType) = path.FixedFlow(vehicleType)
                             remaining = remaining - path.FixedFlow(vehicleType)
                         Next
-                        If remaining.pcu.hour < 0 Then remaining = ns179.FlowRate.Zero
+                        If remaining.pcu.hour < 0 Then remaining = Cpdm.Units.FlowRate.Zero
 
-                        Dim afterShares As ns179.FlowRate = remaining
+                        Dim afterShares As Cpdm.Units.FlowRate = remaining
                         For Each path In usable.Where(Function(p) p.AllocationTypeFor(vehicleType) = MetaEnumerationAllocationType.MetaEnumAllocationType.Percentage)
-                            Dim share As ns179.FlowRate = remaining * (path.Percentage(vehicleType) / 100.0)
+                            Dim share As Cpdm.Units.FlowRate = remaining * (path.Percentage(vehicleType) / 100.0)
                             result(path)(vehicleType) = share
                             afterShares = afterShares - share
                         Next
-                        If afterShares.pcu.hour < 0 Then afterShares = ns179.FlowRate.Zero
+                        If afterShares.pcu.hour < 0 Then afterShares = Cpdm.Units.FlowRate.Zero
 
                         Dim normalPaths = usable.Where(Function(p) p.AllocationTypeFor(vehicleType) = MetaEnumerationAllocationType.MetaEnumAllocationType.Normal).ToList()
                         For Each path In normalPaths

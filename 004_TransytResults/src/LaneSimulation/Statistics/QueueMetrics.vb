@@ -2,7 +2,6 @@ Imports App.Traffic.Analysis
 Imports Cpdm.Units
 Imports DelayMetrics
 Imports MeasureModel
-Imports ns179
 
 Namespace LaneSimulation.Statistics
     ''' <summary>

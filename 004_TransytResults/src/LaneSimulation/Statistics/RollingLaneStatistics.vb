@@ -7,7 +7,6 @@ Imports LaneSimulation.Context
 Imports LaneSimulation.Support
 Imports LaneSimulationModel.Vehicles
 Imports MeasureModel
-Imports ns179
 
 Namespace LaneSimulation.Statistics
 

@@ -6,7 +6,7 @@ Imports LaneSimulation.Context
 Imports LaneSimulation.Statistics
 Imports DelayMetrics
 Imports DelayCalculation
-Imports ns179
+Imports Cpdm.Units
 
 Namespace LaneSimulationModel.Layout
 ''' <summary>

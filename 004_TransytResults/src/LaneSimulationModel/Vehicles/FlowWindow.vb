@@ -1,7 +1,6 @@
 Imports Control
 Imports Cpdm.Units
 Imports Events
-Imports ns179
 Imports LaneSimulation.Context
 Imports MeasureModel
 

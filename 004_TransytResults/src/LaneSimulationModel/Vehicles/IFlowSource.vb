@@ -4,8 +4,8 @@ Namespace LaneSimulationModel.Vehicles
     ''' </summary>
     Public Interface IFlowSource
         Event FlowChanged As FlowChangedHandler
-        ReadOnly Property TotalFlow As ns179.FlowRate
-        ReadOnly Property Flow(ByVal movement As Global.Control.TrafficStreamPair, Optional ByVal currentTime As SimulationStep = Nothing) As ns179.FlowRate
+        ReadOnly Property TotalFlow As Cpdm.Units.FlowRate
+        ReadOnly Property Flow(ByVal movement As Global.Control.TrafficStreamPair, Optional ByVal currentTime As SimulationStep = Nothing) As Cpdm.Units.FlowRate
         Sub Pause(ByVal context As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep)
         Sub Unpause(ByVal context As LaneSimulation.Context.SimulationContext, ByVal currentTime As SimulationStep)
         ReadOnly Property Paused As Boolean

@@ -7,7 +7,6 @@ Imports LaneSimulation.Context
 Imports LaneSimulation.Support
 Imports LaneSimulationModel.Layout
 Imports LaneSimulationModel.Vehicles
-Imports ns179
 
 
 Namespace LaneSimulationModel.Vehicles

@@ -4,7 +4,6 @@ Imports MeasureModel
 Imports Events
 Imports Control
 Imports LaneSimulation.Context
-Imports ns179
 
 Namespace LaneSimulationModel.Vehicles
 

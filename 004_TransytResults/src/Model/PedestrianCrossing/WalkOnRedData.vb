@@ -89,8 +89,8 @@ Namespace Model.PedestrianCrossing
                 ' Each state is built from the previous one and stateOffset, so the steps must be
                 ' taken in order.
                 Dim nextOpposingTraffic As OpposingFlowCapacity.OpposingFlowState = OpposingFlowCapacity.OpposingFlowCalculator.NextOpposingFlowState(OpposingTraffic, pedestrianStopline, timestep, timestepIndex + 1, stateOffset)
-                Dim linkTimestep_Pedestrians As ns179.FlowRate2 = New ns179.FlowRate2(nextOpposingTraffic.OpposingVehicleSatFlowVehHour, Kind.Hours)
-                Dim linkTimestep24hr As ns179.FlowRate2 = New ns179.FlowRate2(nextOpposingTraffic.OpposingFlowVehHour, Kind.Hours)  'Long term intergreen average hourly arrivals
+                Dim linkTimestep_Pedestrians As Cpdm.Units.FlowRate2 = New Cpdm.Units.FlowRate2(nextOpposingTraffic.OpposingVehicleSatFlowVehHour, Kind.Hours)
+                Dim linkTimestep24hr As Cpdm.Units.FlowRate2 = New Cpdm.Units.FlowRate2(nextOpposingTraffic.OpposingFlowVehHour, Kind.Hours)  'Long term intergreen average hourly arrivals
                 ' Zero vehicle flow would divide by zero, so the value is forced to 1 in that
                 ' case.
                 Dim probNoOpposingTraffic As Double = nextOpposingTraffic.OpposingFlowPcuHour / nextOpposingTraffic.OpposingFlowVehHour
@@ -292,11 +292,11 @@ Namespace Model.PedestrianCrossing
             If pedestrianStopline.WalkOnRedData.Conflicts.Count = 0 Then 'No demand
                 ' With no conflicts, the flow is a fixed zero arrivals, 30 km/h and a saturation
                 ' of 1800 per hour.
-                Return New ApproachFlow(New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New ns179.FlowRate2(0, Kind.Hours)), New Speed(30, SpeedUnit.KilometresPerHour), New ns179.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New ns179.FlowRate2(1800, Kind.Hours)))
+                Return New ApproachFlow(New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, New Cpdm.Units.FlowRate2(0, Kind.Hours)), New Speed(30, SpeedUnit.KilometresPerHour), New Cpdm.Units.FlowRate(New FrameworkModelUnits.Flow.UnitFlowPCU(1800, Kind.Hours), New Cpdm.Units.FlowRate2(1800, Kind.Hours)))
             End If
 
-            Dim Arrivals_Tot As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
-            Dim Saturation_Tot As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
+            Dim Arrivals_Tot As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.FlowRate2.Zero)
+            Dim Saturation_Tot As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.FlowRate2.Zero)
 
             'Speed
             Dim linkTotalSpeed As Speed = New Speed(0, SpeedUnit.KilometresPerHour)
@@ -311,28 +311,28 @@ Namespace Model.PedestrianCrossing
                 ' even number.
                 offsetTimestep = Cpdm.Timing.ModuloWrapper.WrapIntoRange(timestep - CInt(Duration.Divide(obj.ApproachInput._clearanceTime, intergreenPeriodDataIn.TimestepLength)), timeSteps)
 
-                Dim arrivals_Part As ns179.FlowRate = New ns179.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, ns179.FlowRate2.Zero)
+                Dim arrivals_Part As Cpdm.Units.FlowRate = New Cpdm.Units.FlowRate(FrameworkModelUnits.Flow.UnitFlowPCU.Zero, Cpdm.Units.FlowRate2.Zero)
 
                 For Each configurationLink As App.Stoplines.StoplineBase In obj.Stopline.links
 
                     Dim configurationLinkHourlyArrivals As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                    Dim congurationLink24Pcu As ns179.FlowRate2 = ns179.FlowRate2.Zero
+                    Dim congurationLink24Pcu As Cpdm.Units.FlowRate2 = Cpdm.Units.FlowRate2.Zero
 
                     Select Case obj.ApproachInput._trafficDirection
                         Case NetworkModel.SignalState.OutOfJunction
                             configurationLinkHourlyArrivals = New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink._stoplineStates(offsetTimestep)._outFlow, Kind.Seconds)
                             ' Vehicle flow is pcu flow divided by the link's PcuFactor. For
                             ' example, 0.5 pcu/s at 1.25 gives 0.4 veh/s.
-                            congurationLink24Pcu = New ns179.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
+                            congurationLink24Pcu = New Cpdm.Units.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
                         Case NetworkModel.SignalState.IntoJunction
                             configurationLinkHourlyArrivals = New FrameworkModelUnits.Flow.UnitFlowPCU(configurationLink._stoplineStates(offsetTimestep).getSomeKindOfUnifiedResultOutFlow, Kind.Seconds)
-                            congurationLink24Pcu = New ns179.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
+                            congurationLink24Pcu = New Cpdm.Units.FlowRate2(configurationLinkHourlyArrivals.second / configurationLink.InputData.Flow.PcuFactor, Kind.Seconds)
                         Case Else
                             Throw New System.NotImplementedException("Unknown Traffic Direction")
                     End Select
 
                     'Adding part arrivals to all arrivals.
-                    arrivals_Part = ns179.FlowRate.Add(arrivals_Part, New ns179.FlowRate(configurationLinkHourlyArrivals, congurationLink24Pcu))
+                    arrivals_Part = Cpdm.Units.FlowRate.Add(arrivals_Part, New Cpdm.Units.FlowRate(configurationLinkHourlyArrivals, congurationLink24Pcu))
                     ' Speed is weighted by hourly vehicle flow. The plain sum on the next line is
                     ' kept as a fallback for when there is no flow.
                     linkTotalSpeed = Speed.Add(linkTotalSpeed, Speed.Multiply(configurationLink.InputData.CruiseSpeed, congurationLink24Pcu.hour))
@@ -341,24 +341,24 @@ Namespace Model.PedestrianCrossing
                 Next
 
                 Dim saturationPart As FrameworkModelUnits.Flow.UnitFlowPCU = FrameworkModelUnits.Flow.UnitFlowPCU.Zero
-                Dim saturationPart24Pcu As ns179.FlowRate2 = ns179.FlowRate2.Zero
+                Dim saturationPart24Pcu As Cpdm.Units.FlowRate2 = Cpdm.Units.FlowRate2.Zero
 
                 Select Case obj.ApproachInput._trafficDirection
                     Case NetworkModel.SignalState.OutOfJunction
                         saturationPart = obj.ApproachInput._conflictFlow
                         ' The conversion uses the PcuFactor of this conflict's summed arrivals,
                         ' not a single link's factor.
-                        saturationPart24Pcu = New ns179.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
+                        saturationPart24Pcu = New Cpdm.Units.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
                     Case NetworkModel.SignalState.IntoJunction
                         saturationPart = obj.Stopline.InputData._saturationFlow
-                        saturationPart24Pcu = New ns179.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
+                        saturationPart24Pcu = New Cpdm.Units.FlowRate2(saturationPart.second / arrivals_Part.PcuFactor, Kind.Seconds)
                     Case Else
                         Throw New System.NotImplementedException("Unknown Traffic Direction!")
                 End Select
 
-                Saturation_Tot = ns179.FlowRate.Add(Saturation_Tot, New ns179.FlowRate(saturationPart, saturationPart24Pcu))
+                Saturation_Tot = Cpdm.Units.FlowRate.Add(Saturation_Tot, New Cpdm.Units.FlowRate(saturationPart, saturationPart24Pcu))
                 'Adding part arrivals to the total arrivals.
-                Arrivals_Tot = ns179.FlowRate.Add(Arrivals_Tot, arrivals_Part)
+                Arrivals_Tot = Cpdm.Units.FlowRate.Add(Arrivals_Tot, arrivals_Part)
             Next
 
             ' Flow-weighted mean speed. It is computed first and replaced by the plain mean of
@@ -483,11 +483,11 @@ Namespace Model.PedestrianCrossing
     ''' </summary>
     ''' <remarks></remarks>
     Public Class ApproachFlow
-        Public ReadOnly Arrivals As ns179.FlowRate
+        Public ReadOnly Arrivals As Cpdm.Units.FlowRate
         Public ReadOnly AverageSpeed As Speed
-        Public ReadOnly SaturationFlow As ns179.FlowRate
+        Public ReadOnly SaturationFlow As Cpdm.Units.FlowRate
 
-        Public Sub New(flowIn As ns179.FlowRate, speedIn As Speed, saturationFlowIn As ns179.FlowRate)
+        Public Sub New(flowIn As Cpdm.Units.FlowRate, speedIn As Speed, saturationFlowIn As Cpdm.Units.FlowRate)
             Me.Arrivals = flowIn
             Me.AverageSpeed = speedIn
             Me.SaturationFlow = saturationFlowIn

@@ -1,6 +1,5 @@
 Imports System.Runtime.InteropServices
 Imports TRANSYT.DataFileNS
-Imports ns179
 Imports Cpdm.Units
 Imports TransytSorting
 Imports TransytResults

@@ -1701,7 +1701,7 @@ Namespace TRANSYT.ImportExport
                 transytFile.TransytData.Network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements
 
             For Each eachValue As String In rowData
-                matrixFlows(currentIndex).FlowsAndResultss(transytFile.TimeSegmentManager.CurrentTimeSegment).NormalFlowss.First().NormalFlow.Value = New ns179.FlowValue(CInt(eachValue), Cpdm.Units.Kind.Hours)
+                matrixFlows(currentIndex).FlowsAndResultss(transytFile.TimeSegmentManager.CurrentTimeSegment).NormalFlowss.First().NormalFlow.Value = New Cpdm.Units.FlowValue(CInt(eachValue), Cpdm.Units.Kind.Hours)
 
                 currentIndex += 1
             Next

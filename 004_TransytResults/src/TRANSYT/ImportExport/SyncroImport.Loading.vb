@@ -236,7 +236,7 @@ Namespace TRANSYT.ImportExport
             For Each streamVolume In volumes
                 Dim flow As TransytResults.FlowSummary = streamVolume.Key.Flowss(1)
                 If flow IsNot Nothing Then
-                    flow.TotalFlow.Value = New ns179.FlowValue(streamVolume.Value, Cpdm.Units.Kind.Hours)
+                    flow.TotalFlow.Value = New Cpdm.Units.FlowValue(streamVolume.Value, Cpdm.Units.Kind.Hours)
                 End If
             Next
 

@@ -135,7 +135,7 @@ Public Class MatrixForODMU
             Dim flowAndResults As TRANSYTDataModel.TRANSYTData.ODMatrixFlowMatrixFlowelementFlowsAndResultsNormalFlows = _
                         flowElement.GetFlowsAndResult(dataFileTransyt_0.TimeSegmentManager.CurrentTimeSegment) _
                         .NormalFlowss.First()
-            flowAndResults.NormalFlow.Value = New ns179.FlowValue(
+            flowAndResults.NormalFlow.Value = New Cpdm.Units.FlowValue(
                                     flow, Cpdm.Units.Kind.Hours)
         Next
 

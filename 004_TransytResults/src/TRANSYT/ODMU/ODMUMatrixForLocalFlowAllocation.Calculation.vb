@@ -35,7 +35,7 @@ Partial Public Class ODMUMatrixForLocalFlowAllocation
             Dim destinationIndex As Integer = _locationIds.IndexOf(element.ToLocation.Value)
             If originIndex < 0 OrElse destinationIndex < 0 Then Continue For
 
-            element.GetFlowsAndResult(timeSegment).NormalFlowss.First().NormalFlow.Value = New ns179.FlowValue(values(originIndex)(destinationIndex), Cpdm.Units.Kind.Hours)
+            element.GetFlowsAndResult(timeSegment).NormalFlowss.First().NormalFlow.Value = New Cpdm.Units.FlowValue(values(originIndex)(destinationIndex), Cpdm.Units.Kind.Hours)
         Next
 
         DataFileRules.RuleRegistry.DataFileUpdater.Update(dataFileTransyt, False)

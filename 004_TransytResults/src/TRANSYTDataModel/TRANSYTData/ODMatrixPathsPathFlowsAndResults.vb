@@ -834,7 +834,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		''' Each assignment goes through the field's Value property, so the change event is raised
 		''' through OnChildDataChanged.
 		''' </summary>
-		Public Sub SetCalculatedFlow(ByVal vehType As Utilities.VehicleType, ByVal value As ns179.FlowRate)
+		Public Sub SetCalculatedFlow(ByVal vehType As Utilities.VehicleType, ByVal value As Cpdm.Units.FlowRate)
 			Select Case vehType
 				Case TRANSYTDataModel.Utilities.VehicleType.Kind0
 					Me.NormalCalculatedFlowPCU.Value = value.pcu
@@ -862,16 +862,16 @@ Namespace TRANSYTDataModel.TRANSYTData
 		''' Builds a FlowRate with pcu first and veh second, the same order SetCalculatedFlow reads
 		''' them.
 		''' </summary>
-		Public Function GetCalculatedFlow(ByVal vehType As Utilities.VehicleType) As ns179.FlowRate
+		Public Function GetCalculatedFlow(ByVal vehType As Utilities.VehicleType) As Cpdm.Units.FlowRate
 			Select Case vehType
-				Case TRANSYTDataModel.Utilities.VehicleType.Kind0 : Return New ns179.FlowRate(Me.NormalCalculatedFlowPCU.Value, Me.NormalCalculatedFlowVeh.Value)
-				Case TRANSYTDataModel.Utilities.VehicleType.Kind1 : Return New ns179.FlowRate(Me.BusCalculatedFlowPCU.Value, Me.BusCalculatedFlowVeh.Value)
-				Case TRANSYTDataModel.Utilities.VehicleType.Kind2 : Return New ns179.FlowRate(Me.TramCalculatedFlowPCU.Value, Me.TramCalculatedFlowVeh.Value)
+				Case TRANSYTDataModel.Utilities.VehicleType.Kind0 : Return New Cpdm.Units.FlowRate(Me.NormalCalculatedFlowPCU.Value, Me.NormalCalculatedFlowVeh.Value)
+				Case TRANSYTDataModel.Utilities.VehicleType.Kind1 : Return New Cpdm.Units.FlowRate(Me.BusCalculatedFlowPCU.Value, Me.BusCalculatedFlowVeh.Value)
+				Case TRANSYTDataModel.Utilities.VehicleType.Kind2 : Return New Cpdm.Units.FlowRate(Me.TramCalculatedFlowPCU.Value, Me.TramCalculatedFlowVeh.Value)
 				' Kind3 returns a fixed veh part of 1.0, whatever was set. For example,
 				' SetCalculatedFlow(Kind3, pcu 120, veh 80) followed by GetCalculatedFlow(Kind3)
 				' gives pcu 120 and veh 1.0. So a set-and-get round trip keeps the veh part only
 				' for Kind0 to Kind2.
-				Case TRANSYTDataModel.Utilities.VehicleType.Kind3 : Return New ns179.FlowRate(Me.PedestrianCalculatedFlow.Value, 1.0R)
+				Case TRANSYTDataModel.Utilities.VehicleType.Kind3 : Return New Cpdm.Units.FlowRate(Me.PedestrianCalculatedFlow.Value, 1.0R)
 				Case Else
 					Throw New System.NotImplementedException("Unsupported vehicle type.")
 			End Select

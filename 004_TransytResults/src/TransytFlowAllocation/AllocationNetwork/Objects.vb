@@ -59,7 +59,7 @@ Namespace TransytFlowAllocation.AllocationNetwork
         Public MustOverride ReadOnly Property Flow As FlowAllocation2.FlowSet Implements FlowAllocation2.IFlowAllocation.Flow
         Public MustOverride Sub SetFlow(flowIn As FlowAllocation2.FlowSet) Implements FlowAllocation2.IFlowAllocation.SetFlow
         Public MustOverride Sub Clear() Implements FlowAllocation2.IFlowAllocation.Clear
-        Public MustOverride Sub SetUniformFlow(ByVal flowIn As ns179.FlowRate, ByVal index As Integer, ByVal flowName As String)
+        Public MustOverride Sub SetUniformFlow(ByVal flowIn As Cpdm.Units.FlowRate, ByVal index As Integer, ByVal flowName As String)
         Public MustOverride Sub SetIndex(index As Integer) Implements FlowAllocation2.IFlowAllocation.SetIndex
 
         Public ReadOnly Id As String

@@ -34,7 +34,7 @@ Namespace App.Stopline.Timesteps
         ReadOnly Property ExcessDosPenalty As Double
         ReadOnly Property PedGapAcceptingPenalty As Double
         ReadOnly Property AllPenalties As Double
-        ReadOnly Property Flow As ns179.FlowRate
+        ReadOnly Property Flow As Cpdm.Units.FlowRate
         ''' <summary>
         ''' Spelled timesteps here but Timesteps in the detailed results; VB names are not
         ''' case-sensitive.

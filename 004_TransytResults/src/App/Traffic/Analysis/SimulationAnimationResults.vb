@@ -1,7 +1,6 @@
 Imports Control
 Imports Cpdm.Units
 Imports DelayMetrics
-Imports ns179
 Imports FrameworkModelUnits.Flow
 Imports LaneSimulation.Statistics
 Imports LaneSimulationModel.Layout

@@ -6,7 +6,7 @@ Imports TransytFlowAllocation
 Imports TRANSYTDataModel.TRANSYTData
 Imports Localisation
 Imports TransytResults
-Imports ns179
+Imports Cpdm.Units
 Imports App.Traffic
 Imports App.Common
 Imports App.Managers

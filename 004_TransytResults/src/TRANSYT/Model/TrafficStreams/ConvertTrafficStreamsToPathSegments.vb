@@ -7,7 +7,6 @@ Imports TransytResults
 Imports Animation2
 Imports App.TransytHelpers
 Imports Cpdm.Units
-Imports ns179
 Imports MeasureModel
 
 Namespace TRANSYT.Model.TrafficStreams

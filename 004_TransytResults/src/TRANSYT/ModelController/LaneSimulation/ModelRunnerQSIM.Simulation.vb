@@ -122,9 +122,9 @@ Partial Public Class ModelRunnerQSIM
                 For segment As Integer = 0 To numberOfTimeSegments - 1
                     Dim flowsAndResults = dataPath.GetFlowsAndResultsItem(segment + 1)
                     If flowsAndResults Is Nothing Then
-                        path.Flows(segment) = ns179.FlowRate2.Zero
+                        path.Flows(segment) = Cpdm.Units.FlowRate2.Zero
                     Else
-                        path.Flows(segment) = New ns179.FlowRate2(flowsAndResults.CalculatedTotalFlowPCU.Value.hour, Kind.Hours)
+                        path.Flows(segment) = New Cpdm.Units.FlowRate2(flowsAndResults.CalculatedTotalFlowPCU.Value.hour, Kind.Hours)
                     End If
                 Next
 

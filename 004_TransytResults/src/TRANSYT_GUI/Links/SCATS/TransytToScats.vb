@@ -6,7 +6,6 @@ Imports Framework.DataFileNS
 Imports Framework.DataFileNS.EventLogging
 Imports FrameworkModelUnits.Flow
 Imports Localisation
-Imports ns179
 Imports ScatsVolumeImport
 Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData

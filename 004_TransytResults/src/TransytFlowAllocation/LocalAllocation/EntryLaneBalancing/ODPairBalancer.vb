@@ -1,6 +1,5 @@
 Imports FrameworkModelUnits.Flow
 Imports TransytFlowAllocation.AllocationNetwork
-Imports ns179
 Imports Cpdm.Units
 
 Namespace TransytFlowAllocation.LocalAllocation.EntryLaneBalancing

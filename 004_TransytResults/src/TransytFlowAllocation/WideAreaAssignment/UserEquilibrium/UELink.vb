@@ -1,5 +1,4 @@
 Imports Cpdm.Units
-Imports ns179
 Imports TransytFlowAllocation.AllocationNetwork
 
 Namespace TransytFlowAllocation.WideAreaAssignment.UserEquilibrium

@@ -1,4 +1,4 @@
-Imports ns179
+Imports Cpdm.Units
 Imports App.WideAreaAllocation
 Imports TRANSYTDataModel.TRANSYTData
 

@@ -2,7 +2,6 @@ Imports FrameworkModelUnits.Flow
 Imports Cpdm.Units
 Imports DelayMetrics
 Imports MeasureModel
-Imports ns179
 Imports App.Network2
 Imports App.Stopline.Timesteps
 Imports NetworkModel

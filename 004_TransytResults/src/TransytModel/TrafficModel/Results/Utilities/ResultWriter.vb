@@ -13,7 +13,6 @@ Imports DelayMetrics
 Imports Cpdm.Units
 Imports MeasureModel
 Imports DataTypes
-Imports ns179
 
 Namespace TransytModel.TrafficModel.Results.Utilities
 

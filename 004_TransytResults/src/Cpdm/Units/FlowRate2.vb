@@ -1,6 +1,6 @@
 Imports Cpdm.Units
 
-Namespace ns179
+Namespace Cpdm.Units
 ''' <summary>
 ''' A flow of vehicles per unit of time, held as vehicles per hour. Minutes and seconds are worked
 ''' out on each read.

@@ -1,7 +1,7 @@
 Imports Cpdm.Units
 Imports FrameworkModelUnits.Flow
 
-Namespace ns179
+Namespace Cpdm.Units
 ''' <summary>
 ''' A flow in PCU together with its vehicle flow and the factor linking them (PCU per vehicle). The
 ''' vehicle flow is always worked out as the PCU flow divided by the factor.

@@ -1,6 +1,6 @@
 Imports Cpdm.Units
 
-Namespace ns179
+Namespace Cpdm.Units
 ''' <summary>
 ''' A flow per unit of time, held per hour. For an input flow, whether it counts PCU or vehicles is
 ''' set by the data file's traffic input flow type, not by this value.
