@@ -97,7 +97,7 @@ Namespace App.Presentation
                     Return "TRANSYT_FORMS_SIGNALSCHECK"
                 Case GetType(ns28.frmBatchRunner)
                     Return "TRANSYT_FORM_BatchRun"
-                Case GetType(ns27.AnalysisForm)
+                Case GetType(TRANSYT_GUI.Forms.AnalysisForm)
                     Return "TRANSYT_FORM_AnalysisTRANSYT"
                 Case GetType(ns28.frmExcelRefs)
                     Return "TRANSYT_FORM_ExcelRefs"

@@ -9,7 +9,6 @@ Imports App.Common
 Imports App.FileLoading
 Imports App.RouteCreation
 Imports Utilities
-Imports ns27
 Imports ns28
 Imports ns29
 Imports ns35

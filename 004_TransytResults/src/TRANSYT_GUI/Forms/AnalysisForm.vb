@@ -1,6 +1,6 @@
 Imports Framework.DataFileNS
 
-Namespace ns27
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' The analyser as the program's tools menu opens it (the "X-Y Analyser").
 ''' </summary>
