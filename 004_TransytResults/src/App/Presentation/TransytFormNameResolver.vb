@@ -47,7 +47,7 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_GraphSpatial"
                 Case GetType(ns30.frmGraphSpecialised)
                     Return "TRANSYT_FORM_GraphSpecialised"
-                Case GetType(ns36.frmLinkFlowDiagram)
+                Case GetType(TRANSYT_GUI.Forms.frmLinkFlowDiagram)
                     Return "TRANSYT_FORM_FlowDiagram"
                 ' This summary results form has its own key, separate from the framework summary
                 ' results form mapped in the base.

@@ -1,4 +1,4 @@
-Namespace ns36
+Namespace TRANSYT_GUI.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmLinkFlowDiagram
     Inherits FrameworkGui.Forms.frmTemplateMDIChild

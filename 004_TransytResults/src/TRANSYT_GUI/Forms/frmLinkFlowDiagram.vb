@@ -9,7 +9,7 @@ Imports Core
 Imports App.FileLoading
 Imports App.TransytHelpers
 
-Namespace ns36
+Namespace TRANSYT_GUI.Forms
 Friend Class frmLinkFlowDiagram
     Inherits frmTemplateMDIChild
 
