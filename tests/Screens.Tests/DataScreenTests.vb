@@ -366,7 +366,7 @@ Public Class DataScreenTests
     Public Sub PhaseTimingsAndStageSequenceDiagramsShowTheControllerStream()
         ' Both diagrams only draw: they have no field to edit.
         Dim name As String = SelectFirstControllerStream().Name.Value
-        Assert.Contains(name, Open(Of ns37.frmPhaseTimingsDiagram)("cmdPhaseTimings").Text)
+        Assert.Contains(name, Open(Of TRANSYT_GUI.Forms.frmPhaseTimingsDiagram)("cmdPhaseTimings").Text)
         Assert.Contains(name, Open(Of TRANSYT_GUI.Forms.StageSequenceDiagram.frmStageSequenceDiagram)("cmdStageSequence").Text)
     End Sub
 
@@ -570,7 +570,7 @@ Public Class DataScreenTests
         ' other controller stream screens.
         ' Green starts are typed in only while the stream's timings are phase based.
         SelectFirstControllerStream().Advanced.SignalsManipulationMode.Value = BendContracts.ManipulationMode.ManipulationModeValue.PhaseBased
-        Dim screen = CType(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(_file, GetType(ns37.frmLinkTimingsGrid), True, True, True), ns37.frmLinkTimingsGrid)
+        Dim screen = CType(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(_file, GetType(TRANSYT_GUI.Forms.frmLinkTimingsGrid), True, True, True), TRANSYT_GUI.Forms.frmLinkTimingsGrid)
         PasteInto(screen.dgvTimings, "StartTime", 0, "11")
         Assert.Contains(_network.ControllerStreams.ControllerStreams.First().getGreenPeriodsObj(), Function(period) period.StartTime.Value = 11)
     End Sub

@@ -444,7 +444,7 @@ Partial Friend Class frmControllerStreamData
 
     Private Sub btnViewSignalTimings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnViewSignalTimings.Click
 
-        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(ns37.frmPhaseTimingsDiagram), True, True, True)
+        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(TRANSYT_GUI.Forms.frmPhaseTimingsDiagram), True, True, True)
 
     End Sub
 

@@ -31,9 +31,9 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_IntergreenMatrix"
                 ' The link timings grid deliberately returns the PhaseTimingsGrid key; changing it
                 ' moves the form to a different key.
-                Case GetType(ns37.frmLinkTimingsGrid)
+                Case GetType(TRANSYT_GUI.Forms.frmLinkTimingsGrid)
                     Return "TRANSYT_FORM_PhaseTimingsGrid"
-                Case GetType(ns37.frmPhaseTimingsDiagram)
+                Case GetType(TRANSYT_GUI.Forms.frmPhaseTimingsDiagram)
                     Return "TRANSYT_FORM_PhaseTimingsDiagram"
                 Case GetType(TRANSYT_GUI.Forms.StageSequenceDiagram.frmStageSequenceDiagram)
                     Return "TRANSYT_FORM_StageSequenceDiagram"

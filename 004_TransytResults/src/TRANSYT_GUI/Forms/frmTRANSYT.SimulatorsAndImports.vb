@@ -17,7 +17,6 @@ Imports ns32
 Imports ns33
 Imports ns34
 Imports ns35
-Imports ns37
 Imports ns38
 Imports ScootImport
 Imports TRANSYT.DataFileNS

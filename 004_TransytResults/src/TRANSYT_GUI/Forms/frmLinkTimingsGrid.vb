@@ -7,7 +7,7 @@ Imports DataGridFiltering
 Imports DataGridLayouts
 Imports Localisation
 
-Namespace ns37
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' The green periods of every phase of the selected controller stream, as an editable grid.
 ''' </summary>

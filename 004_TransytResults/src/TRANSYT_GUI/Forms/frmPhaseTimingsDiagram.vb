@@ -4,7 +4,7 @@ Imports App.Base
 Imports App.FileLoading
 Imports Localisation
 
-Namespace ns37
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' The phases of the selected controller stream, one row each, with their green periods drawn as
 ''' bars across the cycle.
