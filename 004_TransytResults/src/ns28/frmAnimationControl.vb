@@ -57,7 +57,7 @@ Friend Class frmAnimationControl
     ''' The animation stops when the last window using it closes.
     ''' </summary>
     Private Sub frmAnimationControl_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
-        If FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(dataFile, GetType(ns29.frmSimulation)) Is Nothing Then
+        If FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(dataFile, GetType(TRANSYT_GUI.Forms.frmSimulation)) Is Nothing Then
             CType(dataFile, DataFileTransyt).AnimatorTRANSYT.Active = False
         End If
     End Sub

@@ -89,7 +89,7 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_AutomaticNamingPreview"
                 Case GetType(TRANSYT_GUI.Forms.frmRunAllStageSequences)
                     Return "TRANSYT_FORM_RunAllStageSequences"
-                Case GetType(ns29.frmSimulation)
+                Case GetType(TRANSYT_GUI.Forms.frmSimulation)
                     Return "TRANSYT_FORM_LaneAnalysis"
                 Case GetType(TRANSYT_GUI.Forms.frmSignalsCheck)
                     ' This key does not follow the "TRANSYT_FORM_" pattern of the others; lookups

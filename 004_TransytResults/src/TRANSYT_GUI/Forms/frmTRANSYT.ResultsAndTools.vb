@@ -511,7 +511,7 @@ Partial Public Class frmTRANSYT
 
         End If
 
-        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(ns29.frmSimulation), False, True, True)
+        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(TRANSYT_GUI.Forms.frmSimulation), False, True, True)
 
     End Sub
 

@@ -10,7 +10,6 @@ Imports App.FileLoading
 Imports App.RouteCreation
 Imports Utilities
 Imports ns28
-Imports ns29
 Imports ns35
 Imports OptimiserAnalysis
 

@@ -1,4 +1,4 @@
-Namespace ns29
+Namespace TRANSYT_GUI.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Class frmSimulation
     Inherits FrameworkGui.Forms.frmTemplateMDIChild
 

@@ -11,7 +11,7 @@ Imports ns35
 Imports ns28
 Imports App.Traffic.Analysis
 
-Namespace ns29
+Namespace TRANSYT_GUI.Forms
 Friend Class frmSimulation
     Inherits frmTemplateMDIChild
 
