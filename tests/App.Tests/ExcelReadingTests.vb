@@ -55,7 +55,7 @@ Public Class ExcelReadingTests
         Dim flow = file.TransytData.Network.ODMatrices.ODMatrixs.First().FlowMatrix.Flowelements.First(Function(element) element.FromLocation.Value <> element.ToLocation.Value)
         file.SelectedItems.SetActiveDataNode(Nothing, file.TransytData.Network.ODMatrices.ODMatrixs.First())
         mainWindow.mnuReadFromExcel.PerformClick()
-        Dim window = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of ns28.frmExcelRefs)().Single()
+        Dim window = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYT_GUI.Forms.frmExcelRefs)().Single()
         ' A layout loop never lets DoEvents return; then the watchdog closes the window.
         Dim hung As Boolean = False
         Using watchdog As New Threading.Timer(Sub(state) mainWindow.BeginInvoke(Sub()

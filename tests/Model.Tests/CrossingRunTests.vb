@@ -37,7 +37,7 @@ Public Class CrossingRunTests
 
         ' The Run button's run once past the demo gate, then the Summary Results window it opens after a run.
         Assert.True(file.Runner.ExecuteGuarded(False, RunMode.Interactive, True))
-        Dim summary = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(file, GetType(ns28.frmSummaryResultsAPP), False, True, True)
+        Dim summary = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(file, GetType(TRANSYT_GUI.Forms.frmSummaryResultsAPP), False, True, True)
 
         ' Up to date, as the status bar and the Report button read it.
         Assert.True(file.ResultsUptoDate)

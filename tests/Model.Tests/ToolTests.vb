@@ -213,7 +213,7 @@ Public Class BatchRunTests
                                      Next
                                  End Sub
         chooser.Start()
-        Using runner As New ns28.frmBatchRunner
+        Using runner As New TRANSYT_GUI.Forms.frmBatchRunner
             runner.Show()
             Try
                 runner.btnSelectfiles.PerformClick()

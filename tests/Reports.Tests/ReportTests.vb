@@ -242,7 +242,7 @@ Public Class ReportTests
         Dim outside As List(Of String) = Nothing
         Using closer As New Windows.Forms.Timer With {.Interval = 100}
             AddHandler closer.Tick, Sub()
-                                        Dim configurator = Windows.Forms.Application.OpenForms.OfType(Of ns28.frmReportConfigurator)().FirstOrDefault()
+                                        Dim configurator = Windows.Forms.Application.OpenForms.OfType(Of TRANSYT_GUI.Forms.frmReportConfigurator)().FirstOrDefault()
                                         If configurator Is Nothing Then Return
                                         closer.Stop()
                                         outside = (From control As Windows.Forms.Control In {configurator.btnGenerateReport, configurator.btnClose, configurator.Panel1}

@@ -9,7 +9,7 @@ Public Class SummaryTableTests
     <Fact> Public Sub SummaryWindowShowsTheNetworksHighestDegreeOfSaturationAndItsStream()
         Dim file As DataFileTransyt = RunNetwork.Load()
 
-        Using window As New ns28.frmSummaryResultsAPP(file)
+        Using window As New TRANSYT_GUI.Forms.frmSummaryResultsAPP(file)
             ' Read after the collation: switching sets loads the network's results anew, as a stream's.
             Dim results = file.TransytData.Network.NetworkResultss(1)
             Assert.Contains(String.Format("{0}% ", Math.Round(results.HighestDOS.Value, 0)), window.Html)
@@ -29,7 +29,7 @@ Public Class SummaryTableTests
         App.Common.AppState.FileManager.SetCurrentFile(file, True, True)
 
         mainWindow.cmdSummaryResults.PerformClick()
-        Dim window = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns28.frmSummaryResultsAPP)), ns28.frmSummaryResultsAPP)
+        Dim window = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(TRANSYT_GUI.Forms.frmSummaryResultsAPP)), TRANSYT_GUI.Forms.frmSummaryResultsAPP)
         ' Its highest degree of saturation names no stream or link yet.
         Assert.Contains("Highest DOS", window.Html)
         Assert.DoesNotContain("(L )", window.Html)

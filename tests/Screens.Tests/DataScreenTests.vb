@@ -356,7 +356,7 @@ Public Class DataScreenTests
     <Fact>
     Public Sub IntergreenMatrix()
         SelectFirstControllerStream()
-        Dim screen As ns28.frmIntergreenMatrix = Open(Of ns28.frmIntergreenMatrix)("cmdIntergreenMatrix")
+        Dim screen As TRANSYT_GUI.Forms.frmIntergreenMatrix = Open(Of TRANSYT_GUI.Forms.frmIntergreenMatrix)("cmdIntergreenMatrix")
         Dim row As Integer = _network.ControllerStreams.ControllerStreams.First().IntergreenMatrix.IGelements.IndexOf(Intergreen("A", "B"))
         PasteInto(screen.dgvMatrix, Intergreen("A", "B").Value.Schema.DisplayName, row, "7")
         Assert.Equal(7, CInt(Intergreen("A", "B").Value.Value))

@@ -17,7 +17,7 @@ Public Class WelcomeWizardTests
         ' The wizard is modal: it is paged to its last page and finished once it shows.
         Dim finish As New Timer With {.Interval = 100}
         AddHandler finish.Tick, Sub()
-                                    For Each wizard As ns28.frmWelcomeWizard In Application.OpenForms.OfType(Of ns28.frmWelcomeWizard)().ToList()
+                                    For Each wizard As TRANSYT_GUI.Forms.frmWelcomeWizard In Application.OpenForms.OfType(Of TRANSYT_GUI.Forms.frmWelcomeWizard)().ToList()
                                         finish.Stop()
                                         Try
                                             Do While Not wizard.btnFinish.Visible

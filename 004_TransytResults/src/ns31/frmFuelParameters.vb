@@ -9,7 +9,7 @@ Imports AuditTrail
 
 Namespace ns31
 Friend Class frmFuelParameters
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Public ReadOnly Property dataFileTransyt() As TRANSYT.DataFileNS.DataFileTransyt
         Get

@@ -1,6 +1,6 @@
 Namespace ns31
 Partial Friend Class frmMainData
-	Inherits ns28.frmCommonTemplate
+	Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()

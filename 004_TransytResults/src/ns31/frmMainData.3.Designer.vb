@@ -1,6 +1,6 @@
 Namespace ns31
 Partial Class frmMainData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 End Class
 End Namespace

@@ -1,7 +1,7 @@
 Namespace ns31
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Friend Class frmMainData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer

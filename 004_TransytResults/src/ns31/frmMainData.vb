@@ -18,7 +18,7 @@ Imports TransytResults
 
 Namespace ns31
 Partial Friend Class frmMainData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Public WithEvents tabControlMain As ns134.HideableTabControl
 

@@ -1,6 +1,6 @@
 Namespace ns32
 Partial Friend Class frmLinkData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 End Class
 End Namespace

@@ -3,7 +3,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Namespace ns32
 Partial Class frmLinkData
 
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Public ReadOnly Property dataFileTransyt As TRANSYT.DataFileNS.DataFileTransyt
         Get

@@ -1,6 +1,6 @@
 Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel
-Imports ns28
+Imports TRANSYT_GUI.Forms
 Imports ns34
 Imports ns134
 Imports App.Base
@@ -12,7 +12,7 @@ Imports ActiveDataNavigation
 
 Namespace ns32
 Partial Class frmLinkData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Private Sub OpenControllerStream(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnViewControllerStream.Click
         If Not _selectionHolder Is Nothing AndAlso Not _selectionHolder.DataNode Is Nothing Then

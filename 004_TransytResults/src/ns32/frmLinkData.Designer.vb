@@ -1,7 +1,7 @@
 Namespace ns32
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Friend Class frmLinkData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Private _components As System.ComponentModel.IContainer
 

@@ -16,7 +16,7 @@ Imports Utilities
 
 Namespace ns32
 Partial Friend Class frmPedestrianData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     ''' <summary>
     ''' DirectCast throws an InvalidCastException if the form was built on a data file that is not a

@@ -1,7 +1,7 @@
 Namespace ns32
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Friend Partial Class frmPedestrianData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

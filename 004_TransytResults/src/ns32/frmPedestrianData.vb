@@ -1,6 +1,6 @@
 Namespace ns32
     Partial Friend Class frmPedestrianData
-        Inherits ns28.frmCommonTemplate
+        Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
         ''' <summary>
         ''' Builds the whole control tree for the screen in four phases: create every control,

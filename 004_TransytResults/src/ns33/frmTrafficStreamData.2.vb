@@ -16,7 +16,7 @@ Imports Utilities
 
 Namespace ns33
     Partial Friend Class frmTrafficStreamData
-        Inherits ns28.frmCommonTemplate
+        Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 #Region "New"
 

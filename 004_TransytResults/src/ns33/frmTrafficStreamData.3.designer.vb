@@ -1,6 +1,6 @@
 Namespace ns33
 Partial Class frmTrafficStreamData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 End Class
 End Namespace

@@ -1,6 +1,6 @@
 Namespace ns33
 Partial Friend Class frmTrafficStreamData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 #Region "Links"
     'Journey Times

@@ -1,7 +1,7 @@
 Namespace ns33
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class frmTrafficStreamData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer

@@ -3,7 +3,7 @@ Option Strict Off
 
 Namespace ns33
 Partial Friend Class frmTrafficStreamData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     ''' <summary>
     ''' Typed view of the loaded data file, so callers can reach the program's own data file members

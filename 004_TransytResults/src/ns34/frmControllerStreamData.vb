@@ -5,7 +5,7 @@ Imports TRANSYT
 
 Namespace ns34
 Partial Friend Class frmControllerStreamData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 
     ''' <summary>
@@ -439,7 +439,7 @@ Partial Friend Class frmControllerStreamData
     End Sub
 
     Private Sub btnViewIGMatrix_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnViewIGMatrix.Click
-        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(ns28.frmIntergreenMatrix), True, True, True)
+        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(TRANSYT_GUI.Forms.frmIntergreenMatrix), True, True, True)
     End Sub
 
     Private Sub btnViewSignalTimings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnViewSignalTimings.Click
@@ -553,7 +553,7 @@ Partial Friend Class frmControllerStreamData
     Private Sub btnShowInterstageMatrix_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowInterstageMatrix.Click
         ' Opens the same intergreen matrix form as btnViewIGMatrix, then calls method_16 on it.
         ' The cast assumes LoadForm returns that form type.
-        DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(ns28.frmIntergreenMatrix), True, True, True), ns28.frmIntergreenMatrix).ShowInterstageMatrix()
+        DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(TRANSYT_GUI.Forms.frmIntergreenMatrix), True, True, True), TRANSYT_GUI.Forms.frmIntergreenMatrix).ShowInterstageMatrix()
     End Sub
 
     ''' <summary>

@@ -104,11 +104,11 @@ Friend Class DataEditorDispatcher
     ''' the licence-check splash.
     ''' </summary>
     Public Overrides Function CreateAboutBox() As ns35.frmAboutBox
-        Return New ns28.frmAboutBoxTRANSYT(ns35.frmAboutBox.AboutMode.Standard)
+        Return New TRANSYT_GUI.Forms.frmAboutBoxTRANSYT(ns35.frmAboutBox.AboutMode.Standard)
     End Function
 
     Public Overrides Function CreateSplashBox() As ns35.frmAboutBox
-        Return New ns28.frmAboutBoxTRANSYT(ns35.frmAboutBox.AboutMode.LicenceCheck)
+        Return New TRANSYT_GUI.Forms.frmAboutBoxTRANSYT(ns35.frmAboutBox.AboutMode.LicenceCheck)
     End Function
 
 End Class

@@ -25,9 +25,9 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_FlowAllocationTool"
                 Case GetType(TRANSYT_GUI.Forms.frmFileMerge)
                     Return "TRANSYT_FORM_FileMerge"
-                Case GetType(ns28.frmAnimationControl)
+                Case GetType(TRANSYT_GUI.Forms.frmAnimationControl)
                     Return "TRANSYT_FORM_AnimationControl"
-                Case GetType(ns28.frmIntergreenMatrix)
+                Case GetType(TRANSYT_GUI.Forms.frmIntergreenMatrix)
                     Return "TRANSYT_FORM_IntergreenMatrix"
                 ' The link timings grid deliberately returns the PhaseTimingsGrid key; changing it
                 ' moves the form to a different key.
@@ -51,7 +51,7 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_FlowDiagram"
                 ' This summary results form has its own key, separate from the framework summary
                 ' results form mapped in the base.
-                Case GetType(ns28.frmSummaryResultsAPP)
+                Case GetType(TRANSYT_GUI.Forms.frmSummaryResultsAPP)
                     Return "TRANSYT_FORM_SummaryResults"
                 Case GetType(ns31.frmMainData)
                     Return "TRANSYT_FORM_MainData"
@@ -79,9 +79,9 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_AIMSUNSettings"
                 Case GetType(App.VissimIntegration.VissimSettings)
                     Return "TRANSYT_FORM_VISSIMSettings"
-                Case GetType(ns28.frmCommonTemplate)
+                Case GetType(TRANSYT_GUI.Forms.frmCommonTemplate)
                     Return "TRANSYT_FORM_INVISIBLE2"
-                Case GetType(ns28.frmReportConfigurator)
+                Case GetType(TRANSYT_GUI.Forms.frmReportConfigurator)
                     Return "TRANSYT_FORM_ReportConfigurator"
                 Case GetType(TRANSYT_GUI.Forms.frmAutomaticNamingTool)
                     Return "TRANSYT_FORM_AutomaticNamingTool"
@@ -95,11 +95,11 @@ Namespace App.Presentation
                     ' This key does not follow the "TRANSYT_FORM_" pattern of the others; lookups
                     ' must use it exactly as written.
                     Return "TRANSYT_FORMS_SIGNALSCHECK"
-                Case GetType(ns28.frmBatchRunner)
+                Case GetType(TRANSYT_GUI.Forms.frmBatchRunner)
                     Return "TRANSYT_FORM_BatchRun"
                 Case GetType(TRANSYT_GUI.Forms.AnalysisForm)
                     Return "TRANSYT_FORM_AnalysisTRANSYT"
-                Case GetType(ns28.frmExcelRefs)
+                Case GetType(TRANSYT_GUI.Forms.frmExcelRefs)
                     Return "TRANSYT_FORM_ExcelRefs"
 
                 Case Else

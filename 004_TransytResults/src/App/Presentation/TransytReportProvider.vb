@@ -27,7 +27,7 @@ Namespace App.Presentation
         End Function
 
         Public Overrides Function ShowConfigurator(dataFile As Framework.DataFileNS.DataFile) As Boolean
-            Dim _genericSettings As New ns28.frmReportConfigurator(CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt))
+            Dim _genericSettings As New TRANSYT_GUI.Forms.frmReportConfigurator(CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt))
             _genericSettings.ShowDialog()
             ' Only Cancel abandons the report; any other dialog result lets it proceed.
             If _genericSettings.DialogResult = DialogResult.Cancel Then Return False

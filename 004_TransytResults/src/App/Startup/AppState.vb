@@ -5,7 +5,7 @@ Namespace App.Startup
 ''' </summary>
 Friend Class AppState
 
-    Private Shared _reportConfiguratorLayoutManager As ns28.ReportLayouts
+    Private Shared _reportConfiguratorLayoutManager As TRANSYT_GUI.Forms.ReportLayouts
 
     Public Shared LinkArrowStyle As Framework.Utilities.App_Options.EnumLinkConnectorArrowType = Framework.Utilities.App_Options.EnumLinkConnectorArrowType.Movements
     Public Shared ArrowHelper As New TransytSorting.LinkSortComparer
@@ -20,7 +20,7 @@ Friend Class AppState
         End Get
     End Property
 
-    Public Shared ReadOnly Property ReportConfiguratorLayoutManager As ns28.ReportLayouts
+    Public Shared ReadOnly Property ReportConfiguratorLayoutManager As TRANSYT_GUI.Forms.ReportLayouts
         Get
             Return _reportConfiguratorLayoutManager
         End Get
@@ -32,7 +32,7 @@ Friend Class AppState
     ''' </summary>
     Public Shared Sub InitializeLayoutAndNetcon()
 
-        _reportConfiguratorLayoutManager = New ns28.ReportLayouts(settings)
+        _reportConfiguratorLayoutManager = New TRANSYT_GUI.Forms.ReportLayouts(settings)
         FlowOverlay.NetconTextsRegistry.NetconTextsManager = New FlowOverlay.NetconTextLayouts(settings)
 
     End Sub

@@ -1,5 +1,5 @@
 Imports Framework.GenericClasses.Geometry
-Imports ns28
+Imports TRANSYT_GUI.Forms
 
 Namespace App.Startup
 Friend Class OffsetCalculator

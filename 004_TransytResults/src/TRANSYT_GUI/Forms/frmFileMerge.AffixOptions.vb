@@ -7,7 +7,7 @@ Partial Public Class frmFileMerge
 End Class
 End Namespace
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' Plain option holder with no checks. Prefix and Suffix start as Nothing and both flags as False.
 ''' </summary>
@@ -51,7 +51,7 @@ Friend Class ItemTypeAffixOptions
 End Class
 End Namespace
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 Friend Module Vector3DBounds
     Public Function BoundsCenter(ByVal points As IEnumerable(Of Vector3D)) As Vector3D
         ' Sentinels start inverted so the first point sets both extremes, and a single point is

@@ -3,7 +3,6 @@ Imports App.Utilities
 Imports Framework.DataModel.Types
 Imports FrameworkGui.Forms
 Imports Localisation
-Imports ns28
 Imports SchemaModel
 Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel

@@ -12,7 +12,7 @@ Namespace TRANSYT_GUI.Forms
 ''' The green periods of every phase of the selected controller stream, as an editable grid.
 ''' </summary>
 Partial Public Class frmLinkTimingsGrid
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Private _controllerStream As ActiveElement
 

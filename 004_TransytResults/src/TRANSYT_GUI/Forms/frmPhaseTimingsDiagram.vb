@@ -10,7 +10,7 @@ Namespace TRANSYT_GUI.Forms
 ''' bars across the cycle.
 ''' </summary>
 Partial Public Class frmPhaseTimingsDiagram
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Private Const RowHeight As Integer = 24
     Private Const LabelWidth As Integer = 80

@@ -8,7 +8,6 @@ Imports App.Managers
 Imports FrameworkGui.Forms
 Imports App.Base
 Imports ns35
-Imports ns28
 Imports App.Traffic.Analysis
 
 Namespace TRANSYT_GUI.Forms

@@ -314,7 +314,7 @@ Partial Public Class frmTRANSYT
 #Region "Tools Menu"
 
     Private Sub ShowWelcomeWizard(sender As System.Object, e As System.EventArgs) Handles mnuWizardScreen.Click
-        Using welcomeWizard As New ns28.frmWelcomeWizard
+        Using welcomeWizard As New TRANSYT_GUI.Forms.frmWelcomeWizard
             welcomeWizard.ShowDialog()
         End Using
     End Sub
@@ -480,7 +480,7 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub ShowUsageTrackingPrompt(sender As System.Object, e As System.EventArgs) Handles mnuFeatureUsageTracking.Click
-        Using ut As New ns28.frmUsageTrackingPrompt
+        Using ut As New TRANSYT_GUI.Forms.frmUsageTrackingPrompt
             ut.ShowDialog()
         End Using
     End Sub
@@ -519,7 +519,7 @@ Partial Public Class frmTRANSYT
         If Global.App.Common.AppHost2.ElvitroApplication.Demo Then
             Global.App.Base.DemoMode.ShowDemoMessage()
         Else
-            Dim batchRunner As New ns28.frmBatchRunner
+            Dim batchRunner As New TRANSYT_GUI.Forms.frmBatchRunner
 
             batchRunner.ShowDialog()
 
@@ -527,7 +527,7 @@ Partial Public Class frmTRANSYT
     End Sub
 
     Private Sub OpenExcelRefs(sender As System.Object, e As System.EventArgs) Handles mnuReadFromExcel.Click
-        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(ns28.frmExcelRefs), False, True, True)
+        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(TRANSYT_GUI.Forms.frmExcelRefs), False, True, True)
         ' Usage is recorded after the form has been loaded.
         Global.App.Base.UtilityRegistry.UtilUsageTracking.TrackEvent("Excel form opened", Nothing, Nothing)
     End Sub

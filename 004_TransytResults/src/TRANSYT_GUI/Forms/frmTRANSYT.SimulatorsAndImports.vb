@@ -11,7 +11,6 @@ Imports Framework.DataFileNS
 Imports Framework.GenericClasses.Geometry
 Imports FrameworkGui.Forms
 Imports ItemEditors
-Imports ns28
 Imports ns31
 Imports ns32
 Imports ns33

@@ -9,7 +9,6 @@ Imports App.Common
 Imports App.FileLoading
 Imports App.RouteCreation
 Imports Utilities
-Imports ns28
 Imports ns35
 Imports OptimiserAnalysis
 

@@ -1,6 +1,6 @@
 Namespace TRANSYT_GUI.Forms.ODMatrixData
 Partial Class frmODMatrixData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Friend WithEvents padlockODMatrix As PadlockControls.PadlockControl
     Friend WithEvents lblNothingSelected As System.Windows.Forms.Label

@@ -3,7 +3,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Namespace TRANSYT_GUI.Forms.ODMatrixData
 
     Partial Public Class frmODMatrixData
-        Inherits ns28.frmCommonTemplate
+        Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
         Private _copyItemCount As Integer = 1
 

@@ -12,7 +12,7 @@ Imports ActiveDataNavigation
 Namespace TRANSYT_GUI.Forms.ODMatrixData
 
 Partial Public Class frmODMatrixData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 #Region "My methods"
 

@@ -6,7 +6,6 @@ Imports TRANSYTDataModel.TRANSYTData
 
 Imports TRANSYT.DataFileNS
 
-Imports ns28
 Imports Core
 Imports Utilities
 Imports App.Traffic

@@ -27,7 +27,7 @@ Imports FlowAllocation
 Namespace TRANSYT_GUI.Forms.ODMatrixData
 
 Partial Public Class frmODMatrixData
-   Inherits ns28.frmCommonTemplate
+   Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
 #Region " Declarations "
 

@@ -1,6 +1,6 @@
 Namespace TRANSYT_GUI.Forms.ODMatrixData
 Partial Class frmODMatrixData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  

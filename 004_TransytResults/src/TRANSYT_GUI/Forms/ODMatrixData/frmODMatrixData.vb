@@ -28,7 +28,7 @@ Imports FrameworkGui.FilesAndDirectories
 Namespace TRANSYT_GUI.Forms.ODMatrixData
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class frmODMatrixData
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer

@@ -10,7 +10,7 @@ Namespace TRANSYT_GUI.Forms.StageSequenceDiagram
 ''' drawn as one box per stage with the controller's links, streams and crossings in each.
 ''' </summary>
 Partial Public Class frmStageSequenceDiagram
-    Inherits ns28.frmCommonTemplate
+    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
     Private _controllerStream As ActiveElement
 

@@ -12,7 +12,7 @@ Imports DataTypes
 Imports Core
 Imports TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 Friend Class frmReportConfigurator
 
     Private Class ReportTreeNode

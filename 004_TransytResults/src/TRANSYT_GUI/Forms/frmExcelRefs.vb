@@ -14,7 +14,7 @@ Imports App.Base
 Imports App.Common
 Imports DataEditorFields
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 Partial Friend Class frmExcelRefs
     Inherits frmTemplateMDIChild
 

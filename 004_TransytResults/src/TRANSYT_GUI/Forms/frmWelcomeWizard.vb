@@ -1,7 +1,7 @@
 Imports Framework.Utilities.App_Options
 Imports TRANSYT.Utilities
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' A wizard to prompt a first time user for simple options and demonstrate the advanced options.
 ''' </summary>

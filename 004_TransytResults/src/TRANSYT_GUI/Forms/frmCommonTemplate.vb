@@ -3,7 +3,7 @@ Imports Core
 Imports ItemEditors
 Imports Utilities
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' Base of the data editing screens: an MDI child for one data file with a tips panel at the
 ''' bottom. Each refresh runs SetupControls once, then OnRefreshData, then binds every ns135 field

@@ -6,7 +6,7 @@ Imports DataGridFiltering
 Imports DataGridLayouts
 Imports Localisation
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' The intergreen matrix of the selected controller stream (its phase-to-phase intergreens), or
 ''' after ShowInterstageMatrix its stage-to-stage interstages, as an editable grid.

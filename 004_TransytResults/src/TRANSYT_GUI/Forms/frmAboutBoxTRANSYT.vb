@@ -1,7 +1,7 @@
 Imports App.Common
 Imports Licensing
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 Partial Class frmAboutBoxTRANSYT
 
     Public Sub New()

@@ -1,4 +1,4 @@
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 Friend Class frmFindBestRoute
 
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports Framework.DataFileNS
 Imports TRANSYT.DataFileNS
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' The TRANSYT summary results window: the network and the collections marked for reports, with
 ''' the columns and sets chosen in the file's summary results options.

@@ -1,4 +1,4 @@
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmBatchRunner
     Inherits System.Windows.Forms.Form

@@ -1,7 +1,7 @@
 Imports TRANSYT.DataFileNS
 Imports Cpdm.Units
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 Friend Class CycletimeAnimator
     Dim transytFile As DataFileTransyt
     Dim synchro As Boolean = False

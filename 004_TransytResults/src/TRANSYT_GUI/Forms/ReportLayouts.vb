@@ -3,7 +3,7 @@ Imports TRANSYT.Utilities
 Imports App.Presentation
 Imports Utilities
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' Holds all report layouts in one XmlDocument with root Layouts. Each Layout has Name, Default and
 ''' Fields, and may have an External element. Every public change saves the whole document to

@@ -1,7 +1,7 @@
 Imports Framework.DataFileNS
 Imports TRANSYT.DataFileNS
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' Plays the file's animation: the clock controls (speed, start, stop, time) and, for each cycle
 ''' time in the last run's signals, a slider over one cycle naming the controller streams that use

@@ -8,7 +8,7 @@ Imports App.FileLoading
 Imports App.Utilities
 Imports ItemEditors
 
-Namespace ns28
+Namespace TRANSYT_GUI.Forms
 Partial Friend Class frmBatchRunner
 
     Private TRANSYTResultsTable As SortableBindingList(Of RunResultRow)
