@@ -49,7 +49,7 @@ Public Class GraphTests
         Dim stream = network.InputData.signals.ControllerStreams(streamId)
         Dim before = stream.GetStartTimes()
 
-        Dim sweep = ns30.frmGraphPIOffset.SweepOffsets(file, streamId)
+        Dim sweep = TRANSYT_GUI.Forms.Graphs.frmGraphPIOffset.SweepOffsets(file, streamId)
 
         Assert.Equal(stream.CycleTime, sweep.Count)
         Assert.Equal(before, stream.GetStartTimes())

@@ -3,7 +3,6 @@ Imports App.TransytHelpers
 Imports Core
 Imports FrameworkGui.Reports.ReportInputs
 Imports Localisation
-Imports ns30
 Imports ReportOutput
 Imports ReportSections2
 Imports TRANSYT.DataFileNS

@@ -41,11 +41,11 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_CycletimeOptimiser"
                 Case GetType(TRANSYT_GUI.Forms.Graphs.frmGraphFlow)
                     Return "TRANSYT_FORM_GraphFlow"
-                Case GetType(ns30.frmGraphPIOffset)
+                Case GetType(TRANSYT_GUI.Forms.Graphs.frmGraphPIOffset)
                     Return "TRANSYT_FORM_GraphPIOffset"
                 Case GetType(TRANSYT_GUI.Forms.Graphs.frmGraphSpatial)
                     Return "TRANSYT_FORM_GraphSpatial"
-                Case GetType(ns30.frmGraphSpecialised)
+                Case GetType(TRANSYT_GUI.Forms.Graphs.frmGraphSpecialised)
                     Return "TRANSYT_FORM_GraphSpecialised"
                 Case GetType(TRANSYT_GUI.Forms.frmLinkFlowDiagram)
                     Return "TRANSYT_FORM_FlowDiagram"

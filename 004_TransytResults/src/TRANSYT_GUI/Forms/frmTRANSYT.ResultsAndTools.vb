@@ -167,7 +167,7 @@ Partial Public Class frmTRANSYT
 
     End Sub
     Private Sub OpenPIOffsetGraph(sender As System.Object, e As System.EventArgs) Handles mnuPIOffsetGraph.Click
-        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(ns30.frmGraphPIOffset), True, True, True)
+        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(CurrentFileManager.CurrentFile, GetType(TRANSYT_GUI.Forms.Graphs.frmGraphPIOffset), True, True, True)
     End Sub
 
 

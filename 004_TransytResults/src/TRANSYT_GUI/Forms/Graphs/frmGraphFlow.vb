@@ -7,7 +7,7 @@ Namespace TRANSYT_GUI.Forms.Graphs
 ''' one cycle, from the last run.
 ''' </summary>
 Friend Class frmGraphFlow
-    Inherits ns30.frmGraphSpecialised
+    Inherits TRANSYT_GUI.Forms.Graphs.frmGraphSpecialised
 
     ''' <summary>
     ''' The profile plotted.

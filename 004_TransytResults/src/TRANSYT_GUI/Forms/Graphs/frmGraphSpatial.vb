@@ -8,7 +8,7 @@ Namespace TRANSYT_GUI.Forms.Graphs
 ''' speed views.
 ''' </summary>
 Friend Class frmGraphSpatial
-    Inherits ns30.frmGraphSpecialised
+    Inherits TRANSYT_GUI.Forms.Graphs.frmGraphSpecialised
 
     ''' <summary>
     ''' The cell value shown.

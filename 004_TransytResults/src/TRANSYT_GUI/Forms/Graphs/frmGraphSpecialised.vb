@@ -3,7 +3,7 @@ Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData
 Imports NetworkModel
 
-Namespace ns30
+Namespace TRANSYT_GUI.Forms.Graphs
 ''' <summary>
 ''' Base of the graph windows that plot one link or traffic stream of the last run: the selected
 ''' item (or the first link) is found in the run's model network, the subclass builds the series,

@@ -2,7 +2,7 @@ Imports Framework.DataFileNS
 Imports Framework.GenericClasses.Geometry
 Imports TRANSYT.DataFileNS
 
-Namespace ns30
+Namespace TRANSYT_GUI.Forms.Graphs
 ''' <summary>
 ''' The PI / offset graph: the chosen controller stream's stages are moved through every offset of
 ''' the cycle, one second at a time, and the network performance index of the last run's model is
