@@ -61,7 +61,7 @@ Friend Class TimeGraphBuilder
               ' An element whose presented text is non-empty and not numeric still gets a point,
               ' with height 0 and a blank table cell.
               If str = "" Or IsNumeric(str) Then
-                Dim numberFormat As String = ns41.frmGraph.NumberFormatOf(target)
+                Dim numberFormat As String = OptimiserAnalysis.frmGraph.NumberFormatOf(target)
                 Dim value As Double = ParameterValueReader.ConvertValue(dataFile, element, ResultTarget.ReadValue(element))
                 Dim displayValue As String = value.ToString(numberFormat)
                 If Double.IsNaN(value) Or Double.IsInfinity(value) Then
@@ -124,7 +124,7 @@ Friend Class TimeGraphBuilder
       Next
 
 
-      Dim frm As ns41.frmTimeGraph = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(ns41.frmTimeGraph), True, True, True)
+      Dim frm As OptimiserAnalysis.frmTimeGraph = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(OptimiserAnalysis.frmTimeGraph), True, True, True)
       ' A floating window is detached from the MDI parent and shown at 60% opacity.
       If floating Then
         frm.MdiParent = Nothing

@@ -150,7 +150,7 @@ Public Class frmAnalyser
 
     Private Sub cmdGraph_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdGraph.Click
         If Not HaveInputsAndResults(True) Then Return
-        Dim graphWindow As ns41.frmGraph = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(ns41.frmGraph), True, True, True), ns41.frmGraph)
+        Dim graphWindow As OptimiserAnalysis.frmGraph = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(OptimiserAnalysis.frmGraph), True, True, True), OptimiserAnalysis.frmGraph)
         RunWithWaitCursor(Sub() graphWindow.ShowGraph(Graphing.GraphFactory.CreateGraph(New ProgressReporting.ProgressReporter(Nothing, 1), graphWindow.ClientSize, dataFile, _variables(0), _targets.ToList(), Graphing.Choice.Line)))
     End Sub
 

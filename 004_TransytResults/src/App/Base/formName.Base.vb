@@ -27,9 +27,9 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_WindowLayoutManager"
                 Case GetType(ns198.frmUpdate)
                     Return "FRAMEWORK_FORM_NewsFeeder"
-                Case GetType(ns41.frmGraph)
+                Case GetType(OptimiserAnalysis.frmGraph)
                     Return "FRAMEWORK_FORM_Graph"
-                Case GetType(ns41.frmTimeGraph)
+                Case GetType(OptimiserAnalysis.frmTimeGraph)
                     Return "FRAMEWORK_FORM_GroupGraph"
                 Case GetType(OptimiserAnalysis.frmAnalyser)
                     Return "FRAMEWORK_FORM_Optimiser"

@@ -1,6 +1,6 @@
 Imports Framework.DataFileNS
 
-Namespace ns41
+Namespace OptimiserAnalysis
 ''' <summary>
 ''' The analyser's graph window: shows a graph the graph factory built, of results against an input
 ''' swept over its range, or across the time segments.

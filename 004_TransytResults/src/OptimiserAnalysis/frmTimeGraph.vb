@@ -1,6 +1,6 @@
 Imports Framework.DataFileNS
 
-Namespace ns41
+Namespace OptimiserAnalysis
 ''' <summary>
 ''' The analyser's time graph: each target's value in every time segment, as grouped bars or lines.
 ''' </summary>
