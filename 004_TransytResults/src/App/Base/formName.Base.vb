@@ -25,7 +25,7 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_Glossary"
                 Case GetType(FrameworkGui.Forms.frmWindowLayoutManager)
                     Return "FRAMEWORK_FORM_WindowLayoutManager"
-                Case GetType(ns198.frmUpdate)
+                Case GetType(NewsUpdates.frmUpdate)
                     Return "FRAMEWORK_FORM_NewsFeeder"
                 Case GetType(OptimiserAnalysis.frmGraph)
                     Return "FRAMEWORK_FORM_Graph"

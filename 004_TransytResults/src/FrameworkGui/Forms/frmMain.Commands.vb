@@ -201,7 +201,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ShowNewsFeeder()
-        Dim news As New ns198.frmUpdate(AppHost2.ElvitroApplication.ApplicationNewsFeederName, AppHost2.ElvitroApplication.Version.Clone(), AppHost2.ElvitroApplication.Demo)
+        Dim news As New NewsUpdates.frmUpdate(AppHost2.ElvitroApplication.ApplicationNewsFeederName, AppHost2.ElvitroApplication.Version.Clone(), AppHost2.ElvitroApplication.Demo)
         news.StartPosition = FormStartPosition.CenterParent
         news.ShowDialog(Me)
     End Sub

@@ -1,4 +1,4 @@
-Namespace ns198
+Namespace NewsUpdates
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmUpdate
     Inherits System.Windows.Forms.Form

@@ -1,4 +1,4 @@
-Namespace ns198
+Namespace NewsUpdates
 Partial Class frmUpdate
     Inherits System.Windows.Forms.Form
 
