@@ -41,7 +41,7 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_TaskList"
                 Case GetType(ns35.frmSummaryResults)
                     Return "FRAMEWORK_FORM_SummaryResults"
-                Case GetType(ns142.frmComments_AuditTrail)
+                Case GetType(FrameworkGui.Forms.AuditTrail.frmComments_AuditTrail)
                     Return "FRAMEWORK_FORM_AuditTrail_Comments"
                 Case GetType(FrameworkGui.Forms.AuditTrail.frmEventLogAuditTrail)
                     Return "FRAMEWORK_FORM_AuditTrail_EventLog"

@@ -35,7 +35,7 @@ Partial Public Class frmTRANSYT
         Dim file As TRANSYT.DataFileNS.DataFileTransyt = CurrentFileManager.CurrentFile
         ' The comments dialog is modal, so export waits until it closes.
         If file.TransytData.Network.AuditTrail.ShowCommentScreenOnSave.Value Then
-            Dim frmAuditTrail As New ns142.frmComments_AuditTrail(file, file.TransytData.Network.AuditTrail)
+            Dim frmAuditTrail As New FrameworkGui.Forms.AuditTrail.frmComments_AuditTrail(file, file.TransytData.Network.AuditTrail)
             frmAuditTrail.ShowDialog()
         End If
     End Sub

@@ -1,4 +1,4 @@
-Namespace ns142
+Namespace FrameworkGui.Forms.AuditTrail
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmComments_AuditTrail
     Inherits System.Windows.Forms.Form

@@ -1,4 +1,4 @@
-Namespace ns142
+Namespace FrameworkGui.Forms.AuditTrail
 Friend Class frmComments_AuditTrail
 
 
@@ -61,7 +61,7 @@ Friend Class frmComments_AuditTrail
         Dim status As String = String.Format(Localisation.Translator.Translate("Status: {0}"), CStr(drpStatus.SelectedValue))
 
         'insert the log
-        AuditTrail.EventLogHelper.LogEventWithDetails(mdataFile, status, txtComments.Text,
+        Global.AuditTrail.EventLogHelper.LogEventWithDetails(mdataFile, status, txtComments.Text,
                                 Framework.DataFileNS.EventLogging.EnumEventType.Comment,
                                 EvLog_BaseName)
 
