@@ -433,7 +433,7 @@ Public Class DataScreenTests
 
     <Fact>
     Public Sub DataFieldFinderOpensTheFoundFieldInTheEditor()
-        Dim finder As ns40.frmDataFieldFinder = Open(Of ns40.frmDataFieldFinder)("mnuHelpDataFieldFinder")
+        Dim finder As FrameworkGui.Forms.frmDataFieldFinder = Open(Of FrameworkGui.Forms.frmDataFieldFinder)("mnuHelpDataFieldFinder")
         finder.txtSearch.Text = "Title"
         finder.lstResults.SelectedIndex = 0
         GetType(System.Windows.Forms.Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(finder.lstResults, {EventArgs.Empty})

@@ -17,7 +17,7 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_DataOutline"
                 Case GetType(FrameworkGui.Forms.DataGrid.frmDataGrid)
                     Return "FRAMEWORK_FORM_DataGrid"
-                Case GetType(ns40.frmDataFieldFinder)
+                Case GetType(FrameworkGui.Forms.frmDataFieldFinder)
                     Return "FRAMEWORK_FORM_DataFieldFinder"
                 Case GetType(ns35.frmGridLayoutManager)
                     Return "FRAMEWORK_FORM_GridLayourManager"

@@ -3,7 +3,7 @@ Imports App.Common
 Imports Core
 Imports Utilities
 
-Namespace ns40
+Namespace FrameworkGui.Forms
 ''' <summary>
 ''' Finds the data fields of the file whose name contains the text typed, and lists them by path.
 ''' A double click selects the item holding the field and opens it in the default editor.
