@@ -66,7 +66,7 @@ Public Class ReportTests
         file.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
         Dim pdf As String = IO.Path.Combine(IO.Path.GetTempPath(), "ReportTests" & Guid.NewGuid().ToString("N") & ".pdf")
 
-        Using viewer As New ns42.frmReportViewer(file)
+        Using viewer As New FrameworkGui.Forms.frmReportViewer(file)
             viewer.GenerateReport(False)
             Assert.True(IO.File.Exists(viewer.ReportPath))
             viewer.SavePdf(pdf)
@@ -162,7 +162,7 @@ Public Class ReportTests
     ''' The run network's report with its Network Diagrams section, made with the main window's Report button
     ''' (as after the report was configured once); the report viewer it opens.
     ''' </summary>
-    Private Shared Function ReportWithNetworkDiagram() As ns42.frmReportViewer
+    Private Shared Function ReportWithNetworkDiagram() As FrameworkGui.Forms.frmReportViewer
         Dim file As DataFileTransyt = RunNetworkInMainWindow()
         Dim mainWindow = ProgramServices.MainWindow()
         file.TransytData.Options.Reporting.ReportSections.ReportNetCon.ReportNetConDiagram.Value = True
@@ -182,12 +182,12 @@ Public Class ReportTests
     End Function
 
     ''' <summary>The file's open report viewer, if any.</summary>
-    Private Shared Function OpenViewer(file As DataFileTransyt) As ns42.frmReportViewer
-        Return DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer)), ns42.frmReportViewer)
+    Private Shared Function OpenViewer(file As DataFileTransyt) As FrameworkGui.Forms.frmReportViewer
+        Return DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(FrameworkGui.Forms.frmReportViewer)), FrameworkGui.Forms.frmReportViewer)
     End Function
 
     ''' <summary>The pictures the report's page names in its IMG tags.</summary>
-    Private Shared Function PictureNames(viewer As ns42.frmReportViewer) As List(Of String)
+    Private Shared Function PictureNames(viewer As FrameworkGui.Forms.frmReportViewer) As List(Of String)
         Return (From image As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(viewer.ReportPath), "<IMG [^>]*SRC=[""']([^""']*)[""']")
                 Select image.Groups(1).Value).ToList()
     End Function

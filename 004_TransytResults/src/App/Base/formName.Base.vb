@@ -35,7 +35,7 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_Optimiser"
                 Case GetType(OptimiserAnalysis.frmOptimiserResults)
                     Return "FRAMEWORK_FORM_OptimiserResults"
-                Case GetType(ns42.frmReportViewer)
+                Case GetType(FrameworkGui.Forms.frmReportViewer)
                     Return "FRAMEWORK_FORM_ReportViewer"
                 Case GetType(Tasks2.frmTaskList)
                     Return "FRAMEWORK_FORM_TaskList"

@@ -459,13 +459,13 @@ Partial Public Class frmMain
         If Not CanShowReport() Then Exit Sub
 
         'Report Viewer frmtemplate child for current file
-        Dim reportform As frmTemplateMDIChild = frmTemplateMDIChild.FindOpenForm(CurrentFile, GetType(ns42.frmReportViewer))
+        Dim reportform As frmTemplateMDIChild = frmTemplateMDIChild.FindOpenForm(CurrentFile, GetType(FrameworkGui.Forms.frmReportViewer))
         ' A report viewer already open for this file is reused instead of opening a second one.
         If reportform Is Nothing Then
-            reportform = frmTemplateMDIChild.LoadForm(CurrentFile, GetType(ns42.frmReportViewer), False, True, True)
+            reportform = frmTemplateMDIChild.LoadForm(CurrentFile, GetType(FrameworkGui.Forms.frmReportViewer), False, True, True)
         End If
 
-        CType(reportform, ns42.frmReportViewer).GenerateReport(True)
+        CType(reportform, FrameworkGui.Forms.frmReportViewer).GenerateReport(True)
 
     End Sub
 

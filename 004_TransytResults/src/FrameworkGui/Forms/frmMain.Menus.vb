@@ -15,7 +15,6 @@ Imports App.Base
 Imports App.Common
 Imports ns134
 Imports ns35
-Imports ns42
 Imports OptimiserAnalysis
 Imports DataEditorFields
 Imports DataFileRules

@@ -10,11 +10,11 @@ Partial Public Class frmTRANSYT
         ' Without a completed calculation the button does nothing and gives no message.
         If Global.App.Base.UtilityRegistry.UtilReport.HasCalculationOccurred(file) Then
             ' Reuses an open viewer for this file rather than loading a second one.
-            Dim reportViewer As FrameworkGui.Forms.frmTemplateMDIChild = FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(ns42.frmReportViewer))
+            Dim reportViewer As FrameworkGui.Forms.frmTemplateMDIChild = FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(file, GetType(FrameworkGui.Forms.frmReportViewer))
             If reportViewer Is Nothing Then
-                reportViewer = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(file, GetType(ns42.frmReportViewer), False, True, True)
+                reportViewer = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(file, GetType(FrameworkGui.Forms.frmReportViewer), False, True, True)
             End If
-            DirectCast(reportViewer, ns42.frmReportViewer).ShowConfigureReportDialog(True)
+            DirectCast(reportViewer, FrameworkGui.Forms.frmReportViewer).ShowConfigureReportDialog(True)
         End If
     End Sub
 

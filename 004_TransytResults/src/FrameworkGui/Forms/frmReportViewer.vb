@@ -3,7 +3,7 @@ Imports App.Base
 Imports App.RunSets
 Imports Localisation
 
-Namespace ns42
+Namespace FrameworkGui.Forms
 ''' <summary>
 ''' Configures, generates and shows the report of a file, or the comparison report of several
 ''' files. The report is written as HTML (and its pictures) into the report folder; the page is
