@@ -446,7 +446,7 @@ Public Class DataScreenTests
     Public Sub TaskListShowsAValueOutOfRange()
         _network.NetworkOptions.NetworkTimings.ModelledTimePeriod.Value = 2000
         Try
-            Dim tasks As Tasks2.frmTaskList = Open(Of Tasks2.frmTaskList)("cmdTaskList")
+            Dim tasks As FrameworkGui.Forms.frmTaskList = Open(Of FrameworkGui.Forms.frmTaskList)("cmdTaskList")
             tasks.btnValidate.PerformClick()
             Assert.Contains(tasks.lstIssues.Items.Cast(Of ListViewItem)(), Function(row) row.SubItems(3).Text.Contains("2000"))
         Finally

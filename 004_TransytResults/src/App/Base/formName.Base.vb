@@ -37,7 +37,7 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_OptimiserResults"
                 Case GetType(FrameworkGui.Forms.frmReportViewer)
                     Return "FRAMEWORK_FORM_ReportViewer"
-                Case GetType(Tasks2.frmTaskList)
+                Case GetType(FrameworkGui.Forms.frmTaskList)
                     Return "FRAMEWORK_FORM_TaskList"
                 Case GetType(ns35.frmSummaryResults)
                     Return "FRAMEWORK_FORM_SummaryResults"

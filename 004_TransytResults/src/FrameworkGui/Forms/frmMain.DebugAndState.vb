@@ -733,7 +733,7 @@ Partial Public Class frmMain
             Dim hasFile As Boolean = CurrentFile IsNot Nothing
             Dim outlineOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(ns35.frmDataOutline))
             Dim editorOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(ns35.frmDataEditor))
-            Dim taskListOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(Tasks2.frmTaskList))
+            Dim taskListOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(FrameworkGui.Forms.frmTaskList))
             Dim layoutManagerOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(frmWindowLayoutManager))
             Dim hasValidator As Boolean = hasFile AndAlso _currentFile.Validator IsNot Nothing
             Dim hasRunner As Boolean = hasFile AndAlso _currentFile.Runner IsNot Nothing

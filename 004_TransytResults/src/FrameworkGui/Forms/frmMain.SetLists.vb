@@ -2,7 +2,6 @@ Imports FrameworkGui.Forms.DataGrid
 Imports Framework.DataFileNS
 Imports Localisation
 Imports ns35
-Imports Tasks2
 Imports App.Base
 Imports DataEditorFields
 Imports App.Common

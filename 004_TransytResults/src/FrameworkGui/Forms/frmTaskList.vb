@@ -1,7 +1,7 @@
 Imports Framework.DataFileNS
 Imports Localisation
 
-Namespace Tasks2
+Namespace FrameworkGui.Forms
 ''' <summary>
 ''' The problems the file's validation found: severity, area, item and problem, one row each,
 ''' refreshed with the file. Validate runs the validation again.
