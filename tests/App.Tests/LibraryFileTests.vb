@@ -33,7 +33,7 @@ Public Class LibraryFileTests
             Framework.DataFileNS.DataFile.WriteFile(IO.Path.Combine(folder, "Two links.t16"), Global.Utilities.DataModelUtilities.UtilDataModelSerialisation.SerializeToStream(file.Data))
             settings.LibraryFileFolderPath = folder
 
-            Using templateScreen As New ns35.frmFileTemplate()
+            Using templateScreen As New FrameworkGui.Forms.frmFileTemplate()
                 templateScreen.Show()
                 Dim shown As Drawing.Bitmap = DirectCast(templateScreen.PictureBox1.Image, Drawing.Bitmap)
                 Dim centre As Drawing.Color = shown.GetPixel(shown.Width \ 2, shown.Height \ 2)

@@ -109,7 +109,7 @@ Public Class RefusedRunTests
         Dim details As New List(Of String)
         Using answer As New System.Windows.Forms.Timer() With {.Interval = 200}
             AddHandler answer.Tick, Sub()
-                                        For Each window In System.Windows.Forms.Application.OpenForms.OfType(Of ns35.frmErrorLog)().ToList()
+                                        For Each window In System.Windows.Forms.Application.OpenForms.OfType(Of FrameworkGui.Forms.frmErrorLog)().ToList()
                                             details.Add(window.lblInfo2.Text)
                                             window.Close()
                                         Next

@@ -313,7 +313,7 @@ Public Class DataScreenTests
         Try
             Using answer As New Timer() With {.Interval = 200}
                 AddHandler answer.Tick, Sub()
-                                            For Each window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(form) form.GetType().Name.Contains("MessageBox") OrElse TypeOf form Is ns35.frmErrorLog).ToList()
+                                            For Each window As Form In Application.OpenForms.Cast(Of Form)().Where(Function(form) form.GetType().Name.Contains("MessageBox") OrElse TypeOf form Is FrameworkGui.Forms.frmErrorLog).ToList()
                                                 windows.Add(window.GetType().Name)
                                                 window.Close()
                                             Next
@@ -374,19 +374,19 @@ Public Class DataScreenTests
     Public Sub DataEditor()
         Dim stream As TrafficStream = SelectFirstStream()
         LeftClick("cmdDataEditor")
-        TypeInto(FieldOf(OpenWindow(Of ns35.frmDataEditor)(), stream.Description), "Bus gate")
+        TypeInto(FieldOf(OpenWindow(Of FrameworkGui.Forms.frmDataEditor)(), stream.Description), "Bus gate")
         Assert.Equal("Bus gate", stream.Description.Value)
     End Sub
 
     <Fact>
     Public Sub DataOutlineSelectsTheItemTheEditorShows()
-        Dim outline As ns35.frmDataOutline = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_file).windows.OfType(Of ns35.frmDataOutline)().LastOrDefault()
-        If outline Is Nothing Then outline = Open(Of ns35.frmDataOutline)("cmdDataOutline")
+        Dim outline As FrameworkGui.Forms.frmDataOutline = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_file).windows.OfType(Of FrameworkGui.Forms.frmDataOutline)().LastOrDefault()
+        If outline Is Nothing Then outline = Open(Of FrameworkGui.Forms.frmDataOutline)("cmdDataOutline")
         LeftClick("cmdDataEditor")
         Dim controllerStream As ControllerStream = _network.ControllerStreams.ControllerStreams.First()
         outline.tvMain.SelectedNode = FindNode(outline.tvMain.Nodes, controllerStream)
         Application.DoEvents()
-        TypeInto(FieldOf(OpenWindow(Of ns35.frmDataEditor)(), controllerStream.Description), "Outline edit")
+        TypeInto(FieldOf(OpenWindow(Of FrameworkGui.Forms.frmDataEditor)(), controllerStream.Description), "Outline edit")
         Assert.Equal("Outline edit", controllerStream.Description.Value)
     End Sub
 
@@ -414,15 +414,15 @@ Public Class DataScreenTests
     <Fact>
     Public Sub GlossaryFollowsTheActiveField()
         ' The glossary first asks whether to follow the data editor; the box is answered by closing it.
-        Dim glossary As ns35.frmGlossary
+        Dim glossary As FrameworkGui.Forms.frmGlossary
         Using answer As New Timer() With {.Interval = 200}
             AddHandler answer.Tick, Sub()
-                                        For Each window As Form In Application.OpenForms.OfType(Of ns35.frmSuppressableDialogueBox)().ToList()
+                                        For Each window As Form In Application.OpenForms.OfType(Of FrameworkGui.Forms.frmSuppressableDialogueBox)().ToList()
                                             window.Close()
                                         Next
                                     End Sub
             answer.Start()
-            glossary = Open(Of ns35.frmGlossary)("cmdGlossary")
+            glossary = Open(Of FrameworkGui.Forms.frmGlossary)("cmdGlossary")
         End Using
         ' A field taking focus makes it the file's active field; the glossary rewrites its page for each.
         _file.SelectedItems.SetActiveDataField(Nothing, _file.TransytData.FileDescription.Title)
@@ -438,7 +438,7 @@ Public Class DataScreenTests
         finder.lstResults.SelectedIndex = 0
         GetType(System.Windows.Forms.Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(finder.lstResults, {EventArgs.Empty})
         Application.DoEvents()
-        TypeInto(FieldOf(OpenWindow(Of ns35.frmDataEditor)(), _file.TransytData.FileDescription.Title), "Found")
+        TypeInto(FieldOf(OpenWindow(Of FrameworkGui.Forms.frmDataEditor)(), _file.TransytData.FileDescription.Title), "Found")
         Assert.Equal("Found", _file.TransytData.FileDescription.Title.Value)
     End Sub
 

@@ -21,7 +21,7 @@ Partial Public Class ResultsDataEditorTests
         Dim details As New List(Of String)
         Using answer As New Timer() With {.Interval = 200}
             AddHandler answer.Tick, Sub()
-                                        For Each window In Application.OpenForms.OfType(Of ns35.frmErrorLog)().ToList()
+                                        For Each window In Application.OpenForms.OfType(Of FrameworkGui.Forms.frmErrorLog)().ToList()
                                             details.Add(window.lblInfo2.Text)
                                             window.Close()
                                         Next
@@ -50,7 +50,7 @@ Partial Public Class ResultsDataEditorTests
         ' Opened as a double click in the data outline opens it.
         App.Base.UtilityRegistry.UtilFormDisplayer.OpenItem(file, App.Common.AppHost2.SettingsFramework.DefaultEditor, file.TransytData.Network.NetworkResultss(1), Nothing)
         Application.DoEvents()
-        Dim editor = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of ns35.frmDataEditor)().Last()
+        Dim editor = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of FrameworkGui.Forms.frmDataEditor)().Last()
 
         mainWindow.ctlDemandSets.SelectedIndex = 1
         Application.DoEvents()

@@ -10,7 +10,7 @@ Friend Class WinFormsDialogueService
     End Sub
 
     Public Overrides Sub ShowMessageList(ByVal title As String, ByVal message As String, ByVal items As IList)
-        Dim messageList As New ns35.frmMessageList(items)
+        Dim messageList As New FrameworkGui.Forms.frmMessageList(items)
         messageList.SetTitleAndMessage(title, message)
         messageList.ShowDialog()
         ' Forms shown with ShowDialog are not disposed on close, hence the explicit Dispose.
@@ -18,7 +18,7 @@ Friend Class WinFormsDialogueService
     End Sub
 
     Public Overrides Function ConfirmSuppressable(ByVal dialogId As String, ByVal title As String, ByVal message As String) As Boolean
-        Dim dialogue As New ns35.frmSuppressableDialogueBox(dialogId, message, title, False, DialogResult.None, False, False)
+        Dim dialogue As New FrameworkGui.Forms.frmSuppressableDialogueBox(dialogId, message, title, False, DialogResult.None, False, False)
         Dim result As DialogResult = dialogue.ShowOrRecallResult()
         dialogue.Dispose()
         ' Only Yes counts as confirmation; No, Cancel or a recalled None all give False.

@@ -74,7 +74,7 @@ Friend Class TransytAnalysisRunner
             Else
 
             Dim runCalculateParams = New RunParameters(transytDataFile, silentIn, calculationMode)
-            Dim progressForm = New ns35.frmCalcProgress(Of RunParameters, Object, Boolean)(runCalculateParams)
+            Dim progressForm = New FrameworkGui.Forms.frmCalcProgress(Of RunParameters, Object, Boolean)(runCalculateParams)
             progressForm.StopEnabled = True
             ' The progress window raises this event to do the work; it is detached again before
             ' the form is disposed.

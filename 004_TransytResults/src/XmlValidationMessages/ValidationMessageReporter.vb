@@ -1,5 +1,5 @@
 Imports App.Serialization
-Imports ns35
+Imports FrameworkGui.Forms
 
 Namespace XmlValidationMessages
     Friend Class ValidationMessageReporter

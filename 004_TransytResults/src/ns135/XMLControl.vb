@@ -4,7 +4,6 @@ Imports Utilities
 Imports Framework.DataFileNS
 Imports App.FileLoading
 Imports App.Base
-Imports ns35
 Imports DataEditorFields
 Imports App.Common
 Imports FrameworkGui.Forms

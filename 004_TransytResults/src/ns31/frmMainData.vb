@@ -205,8 +205,8 @@ Partial Friend Class frmMainData
 
         ' Also opens the data outline, but only if none is already open for this file, so repeated
         ' clicks do not stack outlines.
-        If frmTemplateMDIChild.FindOpenForm(dataFile, GetType(ns35.frmDataOutline)) Is Nothing Then
-            frmTemplateMDIChild.LoadForm(dataFile, GetType(ns35.frmDataOutline), False, True, True)
+        If frmTemplateMDIChild.FindOpenForm(dataFile, GetType(FrameworkGui.Forms.frmDataOutline)) Is Nothing Then
+            frmTemplateMDIChild.LoadForm(dataFile, GetType(FrameworkGui.Forms.frmDataOutline), False, True, True)
         End If
 
     End Sub

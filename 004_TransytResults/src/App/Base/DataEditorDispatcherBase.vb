@@ -20,13 +20,13 @@ Friend Class DataEditorDispatcherBase
         If bSelectDataGridNode Or bSelectDataEditorNode Then App.Managers.AppManagers.WindowManagerManager.GetWindowManager(currentFile).FocusOrCreateDataGrid()
     End Sub
 
-    Public Overridable Function CreateAboutBox() As ns35.frmAboutBox
+    Public Overridable Function CreateAboutBox() As FrameworkGui.Forms.frmAboutBox
         ' Throws so that a derived dispatcher which does not override this fails on first use
         ' rather than returning Nothing.
         Throw New Exception("Override this to have a about box")
     End Function
 
-    Public Overridable Function CreateSplashBox() As ns35.frmAboutBox
+    Public Overridable Function CreateSplashBox() As FrameworkGui.Forms.frmAboutBox
         Throw New Exception("Override this to have a splash box")
     End Function
 

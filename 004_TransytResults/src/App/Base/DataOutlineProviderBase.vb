@@ -7,8 +7,8 @@ Friend Class DataOutlineProviderBase
     ''' <summary>
     ''' Default: no item appears in the outline unless a derived provider returns another level.
     ''' </summary>
-    Public Overridable Function GetOutlineLevel(ByVal currentFile As Framework.DataFileNS.DataFile, ByVal dataItem As Core.IModelObject) As ns35.frmDataOutline.OutlineLevel
-        Return ns35.frmDataOutline.OutlineLevel.None
+    Public Overridable Function GetOutlineLevel(ByVal currentFile As Framework.DataFileNS.DataFile, ByVal dataItem As Core.IModelObject) As FrameworkGui.Forms.frmDataOutline.OutlineLevel
+        Return FrameworkGui.Forms.frmDataOutline.OutlineLevel.None
     End Function
 
     ''' <summary>

@@ -11,17 +11,17 @@ Namespace App.Base
             ' As in derived resolvers, only the exact form type matches.
             Select Case i
 
-                Case GetType(ns35.frmDataEditor)
+                Case GetType(FrameworkGui.Forms.frmDataEditor)
                     Return "FRAMEWORK_FORM_DataEditor"
-                Case GetType(ns35.frmDataOutline)
+                Case GetType(FrameworkGui.Forms.frmDataOutline)
                     Return "FRAMEWORK_FORM_DataOutline"
                 Case GetType(FrameworkGui.Forms.DataGrid.frmDataGrid)
                     Return "FRAMEWORK_FORM_DataGrid"
                 Case GetType(FrameworkGui.Forms.frmDataFieldFinder)
                     Return "FRAMEWORK_FORM_DataFieldFinder"
-                Case GetType(ns35.frmGridLayoutManager)
+                Case GetType(FrameworkGui.Forms.frmGridLayoutManager)
                     Return "FRAMEWORK_FORM_GridLayourManager"
-                Case GetType(ns35.frmGlossary)
+                Case GetType(FrameworkGui.Forms.frmGlossary)
                     Return "FRAMEWORK_FORM_Glossary"
                 Case GetType(FrameworkGui.Forms.frmWindowLayoutManager)
                     Return "FRAMEWORK_FORM_WindowLayoutManager"
@@ -39,15 +39,15 @@ Namespace App.Base
                     Return "FRAMEWORK_FORM_ReportViewer"
                 Case GetType(FrameworkGui.Forms.frmTaskList)
                     Return "FRAMEWORK_FORM_TaskList"
-                Case GetType(ns35.frmSummaryResults)
+                Case GetType(FrameworkGui.Forms.frmSummaryResults)
                     Return "FRAMEWORK_FORM_SummaryResults"
                 Case GetType(FrameworkGui.Forms.AuditTrail.frmComments_AuditTrail)
                     Return "FRAMEWORK_FORM_AuditTrail_Comments"
                 Case GetType(FrameworkGui.Forms.AuditTrail.frmEventLogAuditTrail)
                     Return "FRAMEWORK_FORM_AuditTrail_EventLog"
-                Case GetType(ns35.frmTranslator)
+                Case GetType(FrameworkGui.Forms.frmTranslator)
                     Return "FRAMEWORK_FORM_Translator"
-                Case GetType(ns35.frmDataFileChangedDebug)
+                Case GetType(FrameworkGui.Forms.frmDataFileChangedDebug)
                     Return "FRAMEWORK_FORM_DataFileChangedDebug"
                 Case Else
                     ' Every form type must be mapped somewhere in the resolver chain. An unmapped

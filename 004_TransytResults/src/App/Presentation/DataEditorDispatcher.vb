@@ -103,12 +103,12 @@ Friend Class DataEditorDispatcher
     ''' Both boxes use the same form class. Only the mode argument separates the About dialog from
     ''' the licence-check splash.
     ''' </summary>
-    Public Overrides Function CreateAboutBox() As ns35.frmAboutBox
-        Return New TRANSYT_GUI.Forms.frmAboutBoxTRANSYT(ns35.frmAboutBox.AboutMode.Standard)
+    Public Overrides Function CreateAboutBox() As FrameworkGui.Forms.frmAboutBox
+        Return New TRANSYT_GUI.Forms.frmAboutBoxTRANSYT(FrameworkGui.Forms.frmAboutBox.AboutMode.Standard)
     End Function
 
-    Public Overrides Function CreateSplashBox() As ns35.frmAboutBox
-        Return New TRANSYT_GUI.Forms.frmAboutBoxTRANSYT(ns35.frmAboutBox.AboutMode.LicenceCheck)
+    Public Overrides Function CreateSplashBox() As FrameworkGui.Forms.frmAboutBox
+        Return New TRANSYT_GUI.Forms.frmAboutBoxTRANSYT(FrameworkGui.Forms.frmAboutBox.AboutMode.LicenceCheck)
     End Function
 
 End Class

@@ -14,7 +14,7 @@ Namespace App.Presentation
                 ' file.
                 Return MyBase.CreateNewFile(showWelcomeScreen, automatedTest)
             Else
-                Using welcomeDialog As New ns35.frmFileTemplate
+                Using welcomeDialog As New FrameworkGui.Forms.frmFileTemplate
                 Dim dr As System.Windows.Forms.DialogResult
                 ' The dialog is modal and owned by the main form, so no file is created until the
                 ' user picks a template or cancels.

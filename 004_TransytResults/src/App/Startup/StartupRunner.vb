@@ -160,7 +160,7 @@ Friend Class StartupRunner
 
         ' A form shown with ShowDialog is hidden, not disposed, on close, so it is disposed
         ' explicitly here.
-        Dim frmAbout As ns35.frmAboutBox = App.Base.UtilityRegistry.UtilFormDisplayer.CreateSplashBox()
+        Dim frmAbout As FrameworkGui.Forms.frmAboutBox = App.Base.UtilityRegistry.UtilFormDisplayer.CreateSplashBox()
 
         frmAbout.StartPosition = FormStartPosition.CenterScreen
         frmAbout.ShowDialog()

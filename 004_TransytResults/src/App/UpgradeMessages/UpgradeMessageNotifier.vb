@@ -10,10 +10,10 @@ Friend Class UpgradeMessageNotifier
 	''' </summary>
 	Public Overrides Sub ShowMessage(ByVal level As UpgradeMessages2.MessageLevel, ByVal source As String, ByVal message As String, ByVal changeLog As XmlDocumentNormalizer.ChangeLog)
 		If level = UpgradeMessages2.MessageLevel.Warning Then
-			ns35.frmUpgradeMsgBox.FileNewUseRes(message, My.Application.Info.Title, MsgBoxStyle.OkOnly, SystemIcons.Exclamation, changeLog, source)
+			FrameworkGui.Forms.frmUpgradeMsgBox.FileNewUseRes(message, My.Application.Info.Title, MsgBoxStyle.OkOnly, SystemIcons.Exclamation, changeLog, source)
 		End If
 		If level = UpgradeMessages2.MessageLevel.Change Or level = UpgradeMessages2.MessageLevel.Information Then
-			ns35.frmUpgradeMsgBox.FileNewUseRes(message, My.Application.Info.Title, MsgBoxStyle.OkOnly, SystemIcons.Information, changeLog, source)
+			FrameworkGui.Forms.frmUpgradeMsgBox.FileNewUseRes(message, My.Application.Info.Title, MsgBoxStyle.OkOnly, SystemIcons.Information, changeLog, source)
 		End If
 	End Sub
 End Class

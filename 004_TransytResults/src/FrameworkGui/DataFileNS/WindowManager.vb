@@ -3,7 +3,7 @@ Imports App.Managers
 Imports App.Utilities
 Imports Framework.DataFileNS
 Imports PadlockControls
-Imports ns35
+Imports FrameworkGui.Forms
 
 Namespace FrameworkGui.DataFileNS
 

@@ -71,7 +71,7 @@ Partial Public Class frmMain
         ' ApplyDefaultLayout is only called when both flags are False. The outline window opens
         ' only when it returns False.
         If forceChange = False AndAlso noDefaultWindow = False AndAlso AppManagers.WindowLayoutsManager.ApplyDefaultLayout(newFile) = False Then
-            frmTemplateMDIChild.LoadForm(newFile, GetType(ns35.frmDataOutline), False, True, True)
+            frmTemplateMDIChild.LoadForm(newFile, GetType(FrameworkGui.Forms.frmDataOutline), False, True, True)
         End If
 
         If Not newFile Is Nothing Then

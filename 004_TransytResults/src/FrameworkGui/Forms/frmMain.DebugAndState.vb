@@ -678,7 +678,7 @@ Partial Public Class frmMain
             End If
             ' Up and down follow the outline window open for this file. With no outline window
             ' open they stay disabled.
-            Dim outline As ns35.frmDataOutline = CType(frmTemplateMDIChild.FindOpenForm(_currentFile, GetType(ns35.frmDataOutline)), ns35.frmDataOutline)
+            Dim outline As FrameworkGui.Forms.frmDataOutline = CType(frmTemplateMDIChild.FindOpenForm(_currentFile, GetType(FrameworkGui.Forms.frmDataOutline)), FrameworkGui.Forms.frmDataOutline)
             If outline IsNot Nothing AndAlso outline.CanMoveUpDown Then
                 canMoveUpDown = True
             End If
@@ -716,10 +716,10 @@ Partial Public Class frmMain
             ' The child form is focused first and the control after it, so focus ends up on the
             ' control inside that form.
             _activeChildForm.Focus()
-            If TypeOf _activeChildForm Is ns35.frmDataEditor Then
+            If TypeOf _activeChildForm Is FrameworkGui.Forms.frmDataEditor Then
                 ' The data editor maps the control it had before the refresh to the one that now
                 ' stands in its place. That result may be Nothing, which is handled below.
-                _focusedControl = CType(_activeChildForm, ns35.frmDataEditor).FindFocusControl(_focusedControl)
+                _focusedControl = CType(_activeChildForm, FrameworkGui.Forms.frmDataEditor).FindFocusControl(_focusedControl)
             End If
             If _focusedControl IsNot Nothing Then
                 _focusedControl.Focus()
@@ -731,8 +731,8 @@ Partial Public Class frmMain
         ' If there is no file manager, all menu and toolbar states are left untouched.
         If _currentFileManager IsNot Nothing Then
             Dim hasFile As Boolean = CurrentFile IsNot Nothing
-            Dim outlineOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(ns35.frmDataOutline))
-            Dim editorOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(ns35.frmDataEditor))
+            Dim outlineOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(FrameworkGui.Forms.frmDataOutline))
+            Dim editorOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(FrameworkGui.Forms.frmDataEditor))
             Dim taskListOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(FrameworkGui.Forms.frmTaskList))
             Dim layoutManagerOpen As Boolean = hasFile AndAlso frmTemplateMDIChild.IsFormOpen(_currentFile, GetType(frmWindowLayoutManager))
             Dim hasValidator As Boolean = hasFile AndAlso _currentFile.Validator IsNot Nothing

@@ -14,7 +14,6 @@ Imports App.RunSets
 Imports App.Base
 Imports App.Common
 Imports ns134
-Imports ns35
 Imports OptimiserAnalysis
 Imports DataEditorFields
 Imports DataFileRules
@@ -365,7 +364,7 @@ Namespace FrameworkGui.Forms
     ''' Shows each product's licence state and registration mode.
     ''' </summary>
     Protected Sub ShowLicenceManager()
-      Using registrationManager As New ns35.frmRegistrationManager(_licenceManager)
+      Using registrationManager As New FrameworkGui.Forms.frmRegistrationManager(_licenceManager)
         registrationManager.ShowDialog(Me)
       End Using
     End Sub

@@ -1,7 +1,6 @@
 Imports FrameworkGui.Forms.DataGrid
 Imports Framework.DataFileNS
 Imports Localisation
-Imports ns35
 Imports App.Base
 Imports DataEditorFields
 Imports App.Common
@@ -459,7 +458,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub OpenTranslator(ByVal sender As Object, ByVal e As EventArgs) Handles mnuTranslator.Click
-        frmTemplateMDIChild.LoadForm(CType(Me._currentFileManager.CurrentFile, DataFile), GetType(ns35.frmTranslator), True, True, True)
+        frmTemplateMDIChild.LoadForm(CType(Me._currentFileManager.CurrentFile, DataFile), GetType(FrameworkGui.Forms.frmTranslator), True, True, True)
 
     End Sub
 

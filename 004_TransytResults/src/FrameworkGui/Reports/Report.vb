@@ -1,7 +1,7 @@
 Imports Core
 Imports Utilities
 Imports ValidationResults
-Imports ns35
+Imports FrameworkGui.Forms
 Imports App.Base
 Imports App.Common
 Imports ProgressReporting

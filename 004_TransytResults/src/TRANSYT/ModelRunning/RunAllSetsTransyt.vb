@@ -6,7 +6,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Imports Animation2
 Imports AuditTrail
 Imports ProgressReporting
-Imports ns35
+Imports FrameworkGui.Forms
 Imports App.Base
 Imports App.Utilities
 

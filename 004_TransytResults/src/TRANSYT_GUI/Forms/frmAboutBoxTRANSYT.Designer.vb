@@ -1,7 +1,7 @@
 Namespace TRANSYT_GUI.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmAboutBoxTRANSYT
-Inherits ns35.frmAboutBox
+Inherits FrameworkGui.Forms.frmAboutBox
 
 
     ''' <summary>

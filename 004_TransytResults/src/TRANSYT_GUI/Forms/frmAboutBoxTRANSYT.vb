@@ -5,10 +5,10 @@ Namespace TRANSYT_GUI.Forms
 Partial Class frmAboutBoxTRANSYT
 
     Public Sub New()
-        Me.New(ns35.frmAboutBox.AboutMode.Standard)
+        Me.New(FrameworkGui.Forms.frmAboutBox.AboutMode.Standard)
     End Sub 'New
 
-    Public Sub New(mode As ns35.frmAboutBox.AboutMode)
+    Public Sub New(mode As FrameworkGui.Forms.frmAboutBox.AboutMode)
         MyBase.New(mode)
         InitializeComponent_1()
         ' Runs after InitializeComponent_1 so the labels added here are translated too.

@@ -74,7 +74,7 @@ Partial Public Class frmFileMerge
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)
 
-        Dim fileTemplateForm As New ns35.frmFileTemplate()
+        Dim fileTemplateForm As New FrameworkGui.Forms.frmFileTemplate()
 
         If fileTemplateForm.ShowDialog <> DialogResult.OK Then
             fileTemplateForm.Dispose()

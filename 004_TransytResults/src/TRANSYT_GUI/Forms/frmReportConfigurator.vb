@@ -271,7 +271,7 @@ Friend Class frmReportConfigurator
     End Sub
 
     Private Sub llCustomDgViewManager_Click(ByVal sender As Object, ByVal e As EventArgs) Handles llCustomDgViewManager.Click
-        FrameworkGui.Forms.frmTemplateMDIChild.ShowForm(Me._dataFile, GetType(ns35.frmGridLayoutManager), True, True)
+        FrameworkGui.Forms.frmTemplateMDIChild.ShowForm(Me._dataFile, GetType(FrameworkGui.Forms.frmGridLayoutManager), True, True)
     End Sub
 
     Private _dataFile As TRANSYT.DataFileNS.DataFileTransyt

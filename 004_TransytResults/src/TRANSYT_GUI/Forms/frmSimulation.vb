@@ -7,7 +7,6 @@ Imports TRANSYT_GUI
 Imports App.Managers
 Imports FrameworkGui.Forms
 Imports App.Base
-Imports ns35
 Imports App.Traffic.Analysis
 
 Namespace TRANSYT_GUI.Forms

@@ -7,7 +7,7 @@ Namespace TRANSYT_GUI.Forms
 ''' the columns and sets chosen in the file's summary results options.
 ''' </summary>
 Friend Class frmSummaryResultsAPP
-    Inherits ns35.frmSummaryResults
+    Inherits FrameworkGui.Forms.frmSummaryResults
 
     Public Sub New(ByVal dataFileIn As DataFile)
         MyBase.New(dataFileIn)

@@ -337,7 +337,7 @@ Partial Public Class frmTRANSYT
 
             Dim message As String = Localisation.Translator.Translate("In Fast Mode, undo points are not stored (unless you press the 'Store' button) and the file will not be checked for Task List errors/warnings.")
 
-            Dim frmDialogueBox = New ns35.frmSuppressableDialogueBox("turn_on_fast_mode", message, "", True, System.Windows.Forms.DialogResult.None, False, False)
+            Dim frmDialogueBox = New FrameworkGui.Forms.frmSuppressableDialogueBox("turn_on_fast_mode", message, "", True, System.Windows.Forms.DialogResult.None, False, False)
 
             frmDialogueBox.ShowOrRecallResult()
 
@@ -539,7 +539,7 @@ Partial Public Class frmTRANSYT
         txtInstructionBox += "There is a special LinSig 3 report template which you should use for this." & vbNewLine & vbNewLine
         txtInstructionBox += "Click OK to save the template to your computer, which you can then open in LinSig 3." + vbNewLine + vbNewLine
 
-        Dim frmInstructionBox As New ns35.frmSuppressableDialogueBox("how_to_use_LinSig_import", txtInstructionBox, "", True, System.Windows.Forms.DialogResult.None, False, False)
+        Dim frmInstructionBox As New FrameworkGui.Forms.frmSuppressableDialogueBox("how_to_use_LinSig_import", txtInstructionBox, "", True, System.Windows.Forms.DialogResult.None, False, False)
 
         ' The instructions and the template save are offered only while the box is not suppressed.
         ' Once suppressed, the handler goes straight to picking the report.

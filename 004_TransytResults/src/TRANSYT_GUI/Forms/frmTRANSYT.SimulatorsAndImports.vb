@@ -15,7 +15,6 @@ Imports ns31
 Imports ns32
 Imports ns33
 Imports ns34
-Imports ns35
 Imports ns38
 Imports ScootImport
 Imports TRANSYT.DataFileNS

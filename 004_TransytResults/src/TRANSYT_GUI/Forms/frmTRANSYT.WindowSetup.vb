@@ -9,7 +9,6 @@ Imports App.Common
 Imports App.FileLoading
 Imports App.RouteCreation
 Imports Utilities
-Imports ns35
 Imports OptimiserAnalysis
 
 Namespace TRANSYT_GUI.Forms

@@ -505,7 +505,7 @@ Partial Public Class frmODMatrixData
 
             Dim assignment As RouteAssignment = BuildRouteAssignment(matrix, timeSegment)
 
-            Dim progressForm As New ns35.frmCalcProgress(Of RouteAssignment, Object, Object)(assignment)
+            Dim progressForm As New FrameworkGui.Forms.frmCalcProgress(Of RouteAssignment, Object, Object)(assignment)
             progressForm.StopEnabled = True
             AddHandler progressForm.RunCalculate, AddressOf RunAssignmentWithProgress
             progressForm.StartPosition = FormStartPosition.CenterParent
