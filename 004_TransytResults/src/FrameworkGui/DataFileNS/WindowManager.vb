@@ -22,7 +22,7 @@ Namespace FrameworkGui.DataFileNS
 
 
         Dim _windows As New List(Of Forms.frmTemplateMDIChild)
-        Dim preDiagnocticsSnapshot As List(Of ns25.DockPanel.DockedPanelInfo) = Nothing
+        Dim preDiagnocticsSnapshot As List(Of MdiLayout.DockPanel.DockedPanelInfo) = Nothing
 
         Public ReadOnly Property windows As ICollection(Of Forms.frmTemplateMDIChild)
             Get

@@ -25,9 +25,9 @@ Partial Public Class frmMain
     Protected Friend WithEvents mnuCopySignals As System.Windows.Forms.ToolStripMenuItem
     Protected Friend WithEvents mnuPasteSignals As System.Windows.Forms.ToolStripMenuItem
 
-    Private WithEvents _dockingHost As ns25.DockPanel
+    Private WithEvents _dockingHost As MdiLayout.DockPanel
 
-    Public ReadOnly Property DockingPanel() As ns25.DockPanel
+    Public ReadOnly Property DockingPanel() As MdiLayout.DockPanel
         Get
             Return Me._dockingHost
         End Get
@@ -133,7 +133,7 @@ Partial Public Class frmMain
             mnuQuickFileList.Visible = False
             FileListControl1.BindFileManager(Me._currentFileManager, mnuQuickFileList)
 
-            Me._dockingHost = New ns25.DockPanel
+            Me._dockingHost = New MdiLayout.DockPanel
             Me.Controls.Add(Me._dockingHost)
             Me._dockingHost.Dock = System.Windows.Forms.DockStyle.Fill
             Me._dockingHost.Attach(Me)

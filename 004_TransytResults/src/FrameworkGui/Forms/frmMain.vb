@@ -9,7 +9,6 @@ Imports Licensing
 Imports MdiLayout
 Imports NewsUpdates
 Imports ns134
-Imports ns25
 Imports UndoManagement
 
 Namespace FrameworkGui.Forms

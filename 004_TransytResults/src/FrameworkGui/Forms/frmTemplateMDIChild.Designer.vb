@@ -1,7 +1,7 @@
 Namespace FrameworkGui.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmTemplateMDIChild
-    Inherits ns25.Dockable_Form
+    Inherits MdiLayout.Dockable_Form
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

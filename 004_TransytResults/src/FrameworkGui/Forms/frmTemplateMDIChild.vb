@@ -4,7 +4,7 @@ Imports App.Managers
 Imports ActiveDataNavigation
 Imports Animation2
 Imports GridControls
-Imports ns25
+Imports MdiLayout
 Imports System.Xml
 
 Namespace FrameworkGui.Forms

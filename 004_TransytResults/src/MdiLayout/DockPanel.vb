@@ -2,7 +2,7 @@ Imports System.Xml
 Imports FrameworkGui.Forms
 Imports App.Utilities
 
-Namespace ns25
+Namespace MdiLayout
 ''' <summary>
 ''' Hosts the main form's MDI child windows and docks them to the sides of the MDI area. A docked
 ''' window stays an MDI child with its Dock set, so the MDI area lays it out along its side (or over

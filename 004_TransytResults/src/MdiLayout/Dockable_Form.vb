@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports FrameworkGui.Forms
 Imports App.Managers
 
-Namespace ns25
+Namespace MdiLayout
 Public Class Dockable_Form
 
     Private Size_whenDocked As Size = New System.Drawing.Size

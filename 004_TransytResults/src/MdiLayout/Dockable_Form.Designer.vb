@@ -1,4 +1,4 @@
-Namespace ns25
+Namespace MdiLayout
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Dockable_Form
     Inherits System.Windows.Forms.Form
