@@ -509,7 +509,7 @@ Namespace TRANSYTNetcon.Netcon
         Private Sub ShowHelpClick(sender As Object, e As EventArgs) Handles DMousekeyboardControlsToolStripMenuItem.Click
 
             ' A new non-modal help window, owned by this form, is opened on every click.
-            Dim newHelp As New ns267.frmBelvozo_TRANSYT_3D_help()
+            Dim newHelp As New TRANSYTNetcon.Netcon.frmBelvozo_TRANSYT_3D_help()
             newHelp.StartPosition = FormStartPosition.CenterParent
             newHelp.Show(Me)
 

@@ -149,7 +149,7 @@ Partial Public Class frmNetconOptions
                 "Netcon texts are not supported - if support is required then create a NetCon View Manager.")
         End If
 
-        Dim managerTexts As New ns267.frmManageTexts(NetconTextsRegistry.NetconTextsManager, DataFileTransyt) _
+        Dim managerTexts As New TRANSYTNetcon.Netcon.frmManageTexts(NetconTextsRegistry.NetconTextsManager, DataFileTransyt) _
             With {.StartPosition = FormStartPosition.CenterParent}
         managerTexts.ShowDialog()
         managerTexts.Dispose()

@@ -4,7 +4,7 @@ Imports App.Utilities
 Imports FlowOverlay
 Imports Annotations
 
-Namespace ns267
+Namespace TRANSYTNetcon.Netcon
 Class frmManageTexts
 
     ''' <summary>

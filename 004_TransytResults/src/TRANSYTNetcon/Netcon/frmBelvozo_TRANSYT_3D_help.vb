@@ -1,4 +1,4 @@
-Namespace ns267
+Namespace TRANSYTNetcon.Netcon
 Friend Class frmBelvozo_TRANSYT_3D_help
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click

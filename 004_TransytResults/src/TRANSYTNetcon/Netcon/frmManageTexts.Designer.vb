@@ -1,4 +1,4 @@
-Namespace ns267
+Namespace TRANSYTNetcon.Netcon
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmManageTexts
     Inherits System.Windows.Forms.Form

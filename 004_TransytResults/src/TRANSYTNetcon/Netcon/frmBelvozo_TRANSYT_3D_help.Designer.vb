@@ -1,4 +1,4 @@
-Namespace ns267
+Namespace TRANSYTNetcon.Netcon
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmBelvozo_TRANSYT_3D_help
     Inherits System.Windows.Forms.Form
