@@ -6,7 +6,7 @@
  * - GetAsyncKeyState (App/Base/DemoMode.vb): asks the X server which keys are down now (XQueryKeymap on
  *   $DISPLAY) and answers with the high bit set for a pressed key, as Windows does.
  * - WindowFromPoint, SendMessage (App/Utilities/Generic_Structures.vb, MdiLayout/Dockable_Form.vb,
- *   ns134/ToolTipWrapper.vb), CreateWindowEx, SetWindowPos, DestroyWindow (ns134/ToolTipWrapper.vb):
+ *   FrameworkGui/Controls/ToolTipWrapper.vb), CreateWindowEx, SetWindowPos, DestroyWindow (FrameworkGui/Controls/ToolTipWrapper.vb):
  *   there are no native Windows windows here, so no window is found or made and messages go nowhere
  *   (the mouse wheel filter then leaves the message to Mono's own handling).
  * - LoadLibraryA, GetProcAddress, FreeLibrary (PerformanceCalculation/PhaseOptimiser.vb): dlopen, dlsym,

@@ -270,7 +270,7 @@ Public Class DataScreenTests
     ''' </summary>
     <Fact>
     Public Sub SetBoxKeepsItsNameThroughARepaintOfPartOfIt()
-        Dim box = CType(GetType(FrameworkGui.Forms.frmMain).GetProperty("ctlAnalysisSets", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_main), ns134.ColourComboBox)
+        Dim box = CType(GetType(FrameworkGui.Forms.frmMain).GetProperty("ctlAnalysisSets", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_main), FrameworkGui.Controls.ColourComboBox)
         box.Refresh()
         box.Invalidate(New System.Drawing.Rectangle(box.Width \ 2, 0, box.Width - box.Width \ 2, box.Height))
         box.Update()

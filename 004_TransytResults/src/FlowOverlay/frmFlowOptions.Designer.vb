@@ -57,7 +57,7 @@ Partial Class frmFlowOptions
         Me.cmbToWA = New System.Windows.Forms.ComboBox()
         Me.Label6 = New System.Windows.Forms.Label()
         Me.cmbFromWA = New System.Windows.Forms.ComboBox()
-        Me.sldOverlayBoxWidth = New ns134.AdvancedSlider()
+        Me.sldOverlayBoxWidth = New FrameworkGui.Controls.AdvancedSlider()
         Me.pnlFilters = New System.Windows.Forms.Panel()
         Me.pnlFilterLocal = New System.Windows.Forms.Panel()
         Me.pnlFilterWA = New System.Windows.Forms.Panel()
@@ -549,7 +549,7 @@ Partial Class frmFlowOptions
     Friend WithEvents cmbToWA As System.Windows.Forms.ComboBox
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents cmbFromWA As System.Windows.Forms.ComboBox
-    Friend WithEvents sldOverlayBoxWidth As ns134.AdvancedSlider
+    Friend WithEvents sldOverlayBoxWidth As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents pnlFilters As System.Windows.Forms.Panel
     Friend WithEvents pnlDemandByPath As System.Windows.Forms.Panel
     Friend WithEvents pnlFilterLocal As System.Windows.Forms.Panel

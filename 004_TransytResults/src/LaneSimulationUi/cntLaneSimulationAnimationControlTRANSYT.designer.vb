@@ -34,8 +34,8 @@ Partial Class cntLaneSimulationAnimationControlTRANSYT
         Me.cmdSpdST = New System.Windows.Forms.Button()
         Me.cmdSpdP1 = New System.Windows.Forms.Button()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.sldSpeed = New ns134.ThemedTrackBar()
-        Me.tbTime = New ns134.ThemedTrackBar()
+        Me.sldSpeed = New FrameworkGui.Controls.ThemedTrackBar()
+        Me.tbTime = New FrameworkGui.Controls.ThemedTrackBar()
         CType(Me.sldSpeed, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.tbTime, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -187,7 +187,7 @@ Partial Class cntLaneSimulationAnimationControlTRANSYT
     Friend WithEvents cmdSpdST As Windows.Forms.Button
     Friend WithEvents cmdSpdP1 As Windows.Forms.Button
     Friend WithEvents Label2 As Windows.Forms.Label
-    Friend WithEvents sldSpeed As ns134.ThemedTrackBar
-    Friend WithEvents tbTime As ns134.ThemedTrackBar
+    Friend WithEvents sldSpeed As FrameworkGui.Controls.ThemedTrackBar
+    Friend WithEvents tbTime As FrameworkGui.Controls.ThemedTrackBar
 End Class
 End Namespace

@@ -21,7 +21,7 @@ Partial Friend Class frmMainData
     End Sub
 
     Friend WithEvents tabResults As TabPage
-    Friend WithEvents tabcontrolResults As ns134.HideableTabControl
+    Friend WithEvents tabcontrolResults As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents tabResultsSummary As TabPage
     Friend WithEvents TableLayoutPanel10 As TableLayoutPanel
     Friend WithEvents grpResults2 As GroupBox

@@ -2,7 +2,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYT.DataFileNS
 Imports Framework.DataFileNS
 Imports FrameworkGui.Forms
-Imports ns134
+Imports FrameworkGui.Controls
 Imports ns135
 Imports Core
 Imports Utilities
@@ -20,7 +20,7 @@ Namespace ns31
 Partial Friend Class frmMainData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
-    Public WithEvents tabControlMain As ns134.HideableTabControl
+    Public WithEvents tabControlMain As FrameworkGui.Controls.HideableTabControl
 
     Public Shadows ReadOnly Property dataFileTransyt() As DataFileTransyt
         Get

@@ -2,7 +2,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel
 Imports TRANSYT_GUI.Forms
 Imports ns34
-Imports ns134
+Imports FrameworkGui.Controls
 Imports App.Base
 Imports Core
 Imports Utilities

@@ -5,7 +5,7 @@ Partial Friend Class frmLinkData
 
     Private _components As System.ComponentModel.IContainer
 
-    Friend WithEvents tabControlMain As ns134.HideableTabControl
+    Friend WithEvents tabControlMain As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents tabFlares As System.Windows.Forms.TabPage
     Friend WithEvents tabSharedStoplines As System.Windows.Forms.TabPage
@@ -30,7 +30,7 @@ Partial Friend Class frmLinkData
     Friend WithEvents tblModelling As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents tabGiveway As System.Windows.Forms.TabPage
     Friend WithEvents tabGiveWayConflicts As System.Windows.Forms.TabControl
-    Friend WithEvents lstLinks As ns134.XNodeList
+    Friend WithEvents lstLinks As FrameworkGui.Controls.XNodeList
     Friend WithEvents grpModellingQueues As System.Windows.Forms.GroupBox
     Friend WithEvents txtLinkStopWeighting As ns135.XMLTextbox
     Friend WithEvents txtLinkDelayWeighting As ns135.XMLTextbox
@@ -88,7 +88,7 @@ Partial Friend Class frmLinkData
     Friend WithEvents XmlDropdown2 As ns135.XMLDropdown
     Friend WithEvents XmlCheckbox4 As ns135.XmlCheckboxField
     Friend WithEvents btnViewControllerStream As System.Windows.Forms.Button
-    Friend WithEvents tabControlFlows As ns134.HideableTabControl
+    Friend WithEvents tabControlFlows As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents tabFlowsFlows As System.Windows.Forms.TabPage
     Friend WithEvents dgvFlow As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents tabFlowsUpstream As System.Windows.Forms.TabPage

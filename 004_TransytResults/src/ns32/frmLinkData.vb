@@ -12,7 +12,7 @@ Partial Class frmLinkData
         ' This manager reads the resources compiled for frmLinkData. Only the padlock's background
         ' image is loaded through it.
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmLinkData))
-        Me.tabControlMain = New ns134.HideableTabControl
+        Me.tabControlMain = New FrameworkGui.Controls.HideableTabControl
         Me.tabGeneral = New System.Windows.Forms.TabPage
         Me.tblGeneral = New System.Windows.Forms.TableLayoutPanel
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
@@ -84,7 +84,7 @@ Partial Class frmLinkData
         Me.txtLinkDosLimit = New ns135.XMLTextbox
         Me.tabFlows = New System.Windows.Forms.TabPage
         Me.tblFlows = New System.Windows.Forms.TableLayoutPanel
-        Me.tabControlFlows = New ns134.HideableTabControl
+        Me.tabControlFlows = New FrameworkGui.Controls.HideableTabControl
         Me.tabFlowsFlows = New System.Windows.Forms.TabPage
         Me.dgvFlow = New FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
         Me.tabFlowsUpstream = New System.Windows.Forms.TabPage
@@ -175,7 +175,7 @@ Partial Class frmLinkData
         Me.lnkQueuesAndBlocking = New System.Windows.Forms.LinkLabel
         Me.Label14 = New System.Windows.Forms.Label
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer
-        Me.lstLinks = New ns134.XNodeList
+        Me.lstLinks = New FrameworkGui.Controls.XNodeList
         Me.PadlockControl1 = New PadlockControls.PadlockControl
         Me.lblNoLinks = New System.Windows.Forms.Label
         ' Layout is suspended on every container before any property is set, so each one is laid

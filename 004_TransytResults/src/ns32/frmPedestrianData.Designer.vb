@@ -18,14 +18,14 @@ Friend Partial Class frmPedestrianData
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer
 
-    Friend WithEvents tabControlMain As ns134.HideableTabControl
+    Friend WithEvents tabControlMain As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents tabGeneral As System.Windows.Forms.TabPage
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents padlockCrossing As PadlockControls.PadlockControl
     Friend WithEvents lblNoLinks As System.Windows.Forms.Label
     Friend WithEvents tabConflicts As System.Windows.Forms.TabPage
-    Friend WithEvents lstCrossings As ns134.XNodeList
+    Friend WithEvents lstCrossings As FrameworkGui.Controls.XNodeList
     Friend WithEvents Panel5 As System.Windows.Forms.Panel
     Friend WithEvents lblNotGiveWay2 As System.Windows.Forms.Label
     Friend WithEvents tabResults1 As System.Windows.Forms.TabPage

@@ -18,7 +18,7 @@ Namespace ns32
             ' the class or its namespace changes which embedded resources it finds. Only
             ' padlockCrossing's background image is read through it.
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmPedestrianData))
-            Me.tabControlMain = New ns134.HideableTabControl()
+            Me.tabControlMain = New FrameworkGui.Controls.HideableTabControl()
             Me.tabConnectors = New System.Windows.Forms.TabPage()
             Me.tblConnectors = New System.Windows.Forms.TableLayoutPanel()
             Me.btnAddConnector = New System.Windows.Forms.Button()
@@ -147,7 +147,7 @@ Namespace ns32
             Me.lnkSide2QueuesAndBlocking = New System.Windows.Forms.LinkLabel()
             Me.Label14 = New System.Windows.Forms.Label()
             Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
-            Me.lstCrossings = New ns134.XNodeList()
+            Me.lstCrossings = New FrameworkGui.Controls.XNodeList()
             Me.padlockCrossing = New PadlockControls.PadlockControl()
             Me.lblNoLinks = New System.Windows.Forms.Label()
             ' Every container that gets children below is suspended before any property is set.

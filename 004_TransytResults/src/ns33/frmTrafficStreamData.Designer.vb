@@ -21,7 +21,7 @@ Partial Class frmTrafficStreamData
     Friend WithEvents txtTrafficstreamName As ns135.XMLTextbox
     Friend WithEvents chkTrafficstreamIsGiveway As ns135.XmlCheckboxField
     Friend WithEvents txtTrafficstreamId As ns135.XMLTextbox
-    Friend WithEvents tabControlMain As ns134.HideableTabControl
+    Friend WithEvents tabControlMain As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents cboTrafficstreamSaturationFlowSource As ns135.XMLDropdown
     Friend WithEvents tabGiveway As System.Windows.Forms.TabPage
     Friend WithEvents tabLanes As System.Windows.Forms.TabPage
@@ -45,7 +45,7 @@ Partial Class frmTrafficStreamData
     Friend WithEvents tblModelling As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents grpModellingWeightsPenalties As System.Windows.Forms.GroupBox
     Friend WithEvents XmlDropdown1 As ns135.XMLDropdown
-    Friend WithEvents XNodeList1 As ns134.XNodeList
+    Friend WithEvents XNodeList1 As FrameworkGui.Controls.XNodeList
     Friend WithEvents Panel6 As System.Windows.Forms.Panel
     Friend WithEvents lblNotGiveWay2 As System.Windows.Forms.Label
     Friend WithEvents tblModellingStopDelayWeights As System.Windows.Forms.TableLayoutPanel
@@ -112,7 +112,7 @@ Partial Class frmTrafficStreamData
     Friend WithEvents tabGivewayConflicts As System.Windows.Forms.TabPage
     Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents dgvConflicts As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
-    Friend WithEvents lstMovements As ns134.XNodeList
+    Friend WithEvents lstMovements As FrameworkGui.Controls.XNodeList
     Friend WithEvents btnAddConflict As LinkLabel
     Friend WithEvents btnDelConflict As LinkLabel
     Friend WithEvents tblResults As System.Windows.Forms.TableLayoutPanel
@@ -186,7 +186,7 @@ Partial Class frmTrafficStreamData
     Friend WithEvents btnDelQuickFlare As Button
     Friend WithEvents dgvQuickFlares As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents btnAddQuickFlare As Button
-    Friend WithEvents tabControlFlows As ns134.HideableTabControl
+    Friend WithEvents tabControlFlows As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents tabFlowsFlows As TabPage
     Friend WithEvents cmdFlowAllocationTool As Button
     Friend WithEvents dgvFlowsMain As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound

@@ -81,7 +81,7 @@ Partial Class frmControllerStreamData
         Me.btnAutoGenerateSequences = New System.Windows.Forms.Button()
         Me.btnRunAllSequences = New System.Windows.Forms.Button()
         Me.tabResultant = New System.Windows.Forms.TabPage()
-        Me.tabControlResultant = New ns134.HideableTabControl()
+        Me.tabControlResultant = New FrameworkGui.Controls.HideableTabControl()
         Me.tabResultantStages = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel6 = New System.Windows.Forms.TableLayoutPanel()
         Me.dgvResultantStages = New FrameworkGui.Controls.DataGridFileBound.DataGridFileBound()
@@ -101,7 +101,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox6 = New ns135.XMLTextbox()
         Me.XmLCheckbox4234 = New ns135.XmlCheckboxField()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
-        Me.lstControllerStreams = New ns134.XNodeList()
+        Me.lstControllerStreams = New FrameworkGui.Controls.XNodeList()
         Me.padlockControllerStream = New PadlockControls.PadlockControl()
         Me.lblNoControllerStreams = New System.Windows.Forms.Label()
         Me.LinkLabel1 = New System.Windows.Forms.LinkLabel()
@@ -1522,7 +1522,7 @@ Partial Class frmControllerStreamData
     Friend WithEvents btnShowInterstageMatrix As System.Windows.Forms.Button
     Friend WithEvents btnRemoveAllDelays As System.Windows.Forms.Button
     Friend WithEvents tabResultant As System.Windows.Forms.TabPage
-    Friend WithEvents tabControlResultant As ns134.HideableTabControl
+    Friend WithEvents tabControlResultant As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents tabResultantStages As System.Windows.Forms.TabPage
     Friend WithEvents tabResultantGreenperiods As System.Windows.Forms.TabPage
     Friend WithEvents dgvResultantStages As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
@@ -1531,7 +1531,7 @@ Partial Class frmControllerStreamData
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents padlockControllerStream As PadlockControls.PadlockControl
     Friend WithEvents lblNoControllerStreams As System.Windows.Forms.Label
-    Friend WithEvents lstControllerStreams As ns134.XNodeList
+    Friend WithEvents lstControllerStreams As FrameworkGui.Controls.XNodeList
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents TableLayoutPanel7 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel

@@ -3,7 +3,7 @@ Imports App.FileLoading
 Imports App.Managers
 Imports Framework.DataFileNS
 Imports Localisation
-Imports ns134
+Imports FrameworkGui.Controls
 
 Namespace App.Base
 Friend Class FileCommands

@@ -13,7 +13,7 @@ Imports App.Serialization
 Imports App.RunSets
 Imports App.Base
 Imports App.Common
-Imports ns134
+Imports FrameworkGui.Controls
 Imports OptimiserAnalysis
 Imports DataEditorFields
 Imports DataFileRules

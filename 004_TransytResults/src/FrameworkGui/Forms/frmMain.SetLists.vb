@@ -8,7 +8,7 @@ Imports DataTypes
 Imports Utilities
 Imports App.Managers
 Imports App.FileManagement
-Imports ns134
+Imports FrameworkGui.Controls
 Imports Framework.FrameworkData
 Imports PadlockControls
 Imports ActiveDataNavigation

@@ -1,4 +1,4 @@
-Imports ns134
+Imports FrameworkGui.Controls
 
 Namespace FrameworkGui.Forms
 Partial Class frmMain

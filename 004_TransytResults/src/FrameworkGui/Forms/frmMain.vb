@@ -8,7 +8,7 @@ Imports Framework.DataFileNS
 Imports Licensing
 Imports MdiLayout
 Imports NewsUpdates
-Imports ns134
+Imports FrameworkGui.Controls
 Imports UndoManagement
 
 Namespace FrameworkGui.Forms

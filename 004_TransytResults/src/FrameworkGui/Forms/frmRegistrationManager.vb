@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports ns134
+Imports FrameworkGui.Controls
 Imports Licensing
 Imports App.FileLoading
 Imports App.Common

@@ -451,7 +451,7 @@ Friend Class frmTranslator
 
     Private Sub btnExportStrings_Click(sender As Object, e As EventArgs) Handles btnExportStrings.Click
 
-        Dim saveFileDialog As New ns134.SaveFileDialogHelper()
+        Dim saveFileDialog As New FrameworkGui.Controls.SaveFileDialogHelper()
         saveFileDialog.Filter = "Text File | *.txt"
         Dim res = saveFileDialog.ShowDialog()
         ' The filename is read before the dialog is disposed.

@@ -24,7 +24,7 @@ Partial Public Class frmNetconOptions
     Private _applyHandler As ApplyHandler
 
     Private _components As System.ComponentModel.IContainer
-    Friend WithEvents sldLinkQueueWidth As ns134.AdvancedSlider
+    Friend WithEvents sldLinkQueueWidth As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents tbLinkTextSize As System.Windows.Forms.TabPage
     Friend WithEvents cmdDefaultsTEXTSIZES As System.Windows.Forms.Button
     Friend WithEvents GroupBox14 As System.Windows.Forms.GroupBox
@@ -33,21 +33,21 @@ Partial Public Class frmNetconOptions
     ''' Text sizes are held per slot, with separate sliders for arm texts, link texts and connector
     ''' texts, so changing one slot's size leaves the others unchanged.
     ''' </summary>
-    Friend WithEvents sldArmTextSizeB As ns134.AdvancedSlider
-    Friend WithEvents sldArmTextSizeE As ns134.AdvancedSlider
-    Friend WithEvents sldArmTextSizeC As ns134.AdvancedSlider
-    Friend WithEvents sldArmTextSizeA As ns134.AdvancedSlider
-    Friend WithEvents sldConnectorTextSize As ns134.AdvancedSlider
+    Friend WithEvents sldArmTextSizeB As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldArmTextSizeE As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldArmTextSizeC As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldArmTextSizeA As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldConnectorTextSize As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents GroupBox13 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldLinkTextSizeA As ns134.AdvancedSlider
-    Friend WithEvents sldLinkTextSizeB As ns134.AdvancedSlider
-    Friend WithEvents sldLinkTextSizeD As ns134.AdvancedSlider
-    Friend WithEvents sldLinkTextSizeC As ns134.AdvancedSlider
+    Friend WithEvents sldLinkTextSizeA As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLinkTextSizeB As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLinkTextSizeD As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLinkTextSizeC As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents sldLinkTextSizeE As ns134.AdvancedSlider
+    Friend WithEvents sldLinkTextSizeE As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents cmdRemAllBkGnd As System.Windows.Forms.Button
     Friend WithEvents GroupBox18 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldSelectionHighlightAlpha As ns134.AdvancedSlider
+    Friend WithEvents sldSelectionHighlightAlpha As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents chkScaleBackgroundWithDiagram As System.Windows.Forms.CheckBox
     Friend WithEvents chkScale3DModelsWithDiagram As System.Windows.Forms.CheckBox
 

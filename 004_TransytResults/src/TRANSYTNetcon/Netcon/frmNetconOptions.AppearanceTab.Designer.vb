@@ -14,61 +14,61 @@ Partial Class frmNetconOptions
     Friend WithEvents FieldSelectContextMenu1 As Global.Diagram.Menus.FieldSelectionMenu
     Friend WithEvents tabControlAppearance As System.Windows.Forms.TabControl
     Friend WithEvents tabLinkGeneral As System.Windows.Forms.TabPage
-    Friend WithEvents clrForeground As ns134.AdvancedColour
+    Friend WithEvents clrForeground As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents GroupBox17 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldLocationIDSize As ns134.AdvancedSlider
-    Friend WithEvents sldLocationSize As ns134.AdvancedSlider
+    Friend WithEvents sldLocationIDSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLocationSize As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents GroupBox12 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldNodeSize As ns134.AdvancedSlider
-    Friend WithEvents sldNodeIDSize As ns134.AdvancedSlider
-    Friend WithEvents clrNodeSignalsCone As ns134.AdvancedColour
-    Friend WithEvents clrNodeTrafficCone As ns134.AdvancedColour
+    Friend WithEvents sldNodeSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldNodeIDSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents clrNodeSignalsCone As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents clrNodeTrafficCone As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldLinkTextSizeName As ns134.AdvancedSlider
+    Friend WithEvents sldLinkTextSizeName As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents chkLinkNameShow As System.Windows.Forms.CheckBox
-    Friend WithEvents sldLinkIDSize As ns134.AdvancedSlider
+    Friend WithEvents sldLinkIDSize As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents chkLinkIdShow As System.Windows.Forms.CheckBox
-    Friend WithEvents clrLinkID As ns134.AdvancedColour
-    Friend WithEvents clrBackground As ns134.AdvancedColour
+    Friend WithEvents clrLinkID As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents clrBackground As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldLinkWidth As ns134.AdvancedSlider
+    Friend WithEvents sldLinkWidth As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldArmWidth As ns134.AdvancedSlider
+    Friend WithEvents sldArmWidth As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents chkShowLanesOpaque As System.Windows.Forms.CheckBox
     Friend WithEvents chkShowLanesWhite As System.Windows.Forms.CheckBox
     Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
-    Friend WithEvents sldStoplineSize As ns134.AdvancedSlider
+    Friend WithEvents sldStoplineSize As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents chkStoplineColourOverride As System.Windows.Forms.CheckBox
-    Friend WithEvents clrStoplineOverride As ns134.AdvancedColour
+    Friend WithEvents clrStoplineOverride As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
-    Friend WithEvents clrLinkPedArrow As ns134.AdvancedColour
+    Friend WithEvents clrLinkPedArrow As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
     Friend WithEvents chkShowUserArrows As System.Windows.Forms.CheckBox
     Friend WithEvents cmdDefaultsAPPEARANCEGENERAL As System.Windows.Forms.Button
     Friend WithEvents tabLinkStreamConnectors As System.Windows.Forms.TabPage
     Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
-    Friend WithEvents clrLocationConnector As ns134.AdvancedColour
-    Friend WithEvents sldLocationConArrowSize As ns134.AdvancedSlider
-    Friend WithEvents sldLocationConWidth As ns134.AdvancedSlider
+    Friend WithEvents clrLocationConnector As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents sldLocationConArrowSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLocationConWidth As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents cmdDefaultsAPPEARANCELINKSCONNECTORS As System.Windows.Forms.Button
     Friend WithEvents GroupBox15 As System.Windows.Forms.GroupBox
-    Friend WithEvents clrLinkConnector As ns134.AdvancedColour
-    Friend WithEvents clrLinkConnectorStub As ns134.AdvancedColour
-    Friend WithEvents sldLinkConArrowSize As ns134.AdvancedSlider
-    Friend WithEvents sldLinkConTailSize As ns134.AdvancedSlider
-    Friend WithEvents sldLinkConWidth As ns134.AdvancedSlider
+    Friend WithEvents clrLinkConnector As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents clrLinkConnectorStub As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents sldLinkConArrowSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLinkConTailSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLinkConWidth As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents tabDataOverlays As System.Windows.Forms.TabPage
-    Friend WithEvents clrOtherOverlays As ns134.AdvancedColour
+    Friend WithEvents clrOtherOverlays As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents cmdDefaultsAPPEARANCEDATAOVERLAYS As System.Windows.Forms.Button
-    Friend WithEvents clr3dBars As ns134.AdvancedColour
-    Friend WithEvents sldLinkCtmFlowScaler As ns134.AdvancedSlider
-    Friend WithEvents sldOverlayBoxPowscaler As ns134.AdvancedSlider
-    Friend WithEvents sldOverlayBoxAlpha As ns134.AdvancedSlider
-    Friend WithEvents sld3dQuantityScalingHeight As ns134.AdvancedSlider
-    Friend WithEvents sldOverlayBoxWidth As ns134.AdvancedSlider
-    Friend WithEvents sldBladeWidth As ns134.AdvancedSlider
-    Friend WithEvents sldLinkCtmOccupancyScaler As ns134.AdvancedSlider
-    Friend WithEvents sld3dQuantityScalingBasesize As ns134.AdvancedSlider
+    Friend WithEvents clr3dBars As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents sldLinkCtmFlowScaler As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldOverlayBoxPowscaler As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldOverlayBoxAlpha As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sld3dQuantityScalingHeight As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldOverlayBoxWidth As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldBladeWidth As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldLinkCtmOccupancyScaler As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sld3dQuantityScalingBasesize As FrameworkGui.Controls.AdvancedSlider
     Friend WithEvents chkInterpolateValues As System.Windows.Forms.CheckBox
 End Class
 End Namespace

@@ -7,11 +7,11 @@ Partial Class frmNetconOptions
     Friend WithEvents tbArmGeneral As System.Windows.Forms.TabPage
     Friend WithEvents chkArmShowArrows As System.Windows.Forms.CheckBox
     Friend WithEvents chkArmShowID As System.Windows.Forms.CheckBox
-    Friend WithEvents sldArmArrowSize As ns134.AdvancedSlider
-    Friend WithEvents sldArmIDSize As ns134.AdvancedSlider
-    Friend WithEvents clrArmPedArrow As ns134.AdvancedColour
-    Friend WithEvents clrArmID As ns134.AdvancedColour
-    Friend WithEvents clrArmFlowConeColour As ns134.AdvancedColour
+    Friend WithEvents sldArmArrowSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents sldArmIDSize As FrameworkGui.Controls.AdvancedSlider
+    Friend WithEvents clrArmPedArrow As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents clrArmID As FrameworkGui.Controls.AdvancedColour
+    Friend WithEvents clrArmFlowConeColour As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents chkArmShowName As System.Windows.Forms.CheckBox
     Friend WithEvents ctxFieldSelector As System.Windows.Forms.ContextMenuStrip
     Private WithEvents cmdDropLinkTextAXpath As System.Windows.Forms.Button
@@ -38,7 +38,7 @@ Partial Class frmNetconOptions
     Friend WithEvents PictureBox4 As System.Windows.Forms.PictureBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents PictureBox3 As System.Windows.Forms.PictureBox
-    Friend WithEvents clrArmArrow As ns134.AdvancedColour
+    Friend WithEvents clrArmArrow As FrameworkGui.Controls.AdvancedColour
     Friend WithEvents chk3DLinkB As System.Windows.Forms.CheckBox
     Friend WithEvents chk3DLinkE As System.Windows.Forms.CheckBox
     Friend WithEvents chk3DLinkC As System.Windows.Forms.CheckBox

@@ -4,8 +4,8 @@ Namespace TRANSYTNetcon.Netcon
 
         Friend WithEvents TabControlMain As System.Windows.Forms.TabControl
         Friend WithEvents tabBackgrounds As System.Windows.Forms.TabPage
-        Friend WithEvents clrBackgroundTint As ns134.AdvancedColour
-        Friend WithEvents sldBackgroundAlpha As ns134.AdvancedSlider
+        Friend WithEvents clrBackgroundTint As FrameworkGui.Controls.AdvancedColour
+        Friend WithEvents sldBackgroundAlpha As FrameworkGui.Controls.AdvancedSlider
         Friend WithEvents Label3 As System.Windows.Forms.Label
         Friend WithEvents pictPrevBkGnd As System.Windows.Forms.PictureBox
         Friend WithEvents cmdRemBkGnd As System.Windows.Forms.Button
@@ -13,9 +13,9 @@ Namespace TRANSYTNetcon.Netcon
         Friend WithEvents listBkGnd As System.Windows.Forms.ListBox
         Friend WithEvents tabAppearance As System.Windows.Forms.TabPage
         Friend WithEvents cmdLinkTextDXpath As System.Windows.Forms.Button
-        Friend WithEvents clrLinkConFlowCone As ns134.AdvancedColour
-        Friend WithEvents clrLinkNormalArrow As ns134.AdvancedColour
-        Friend WithEvents sldLinkArrowSize As ns134.AdvancedSlider
+        Friend WithEvents clrLinkConFlowCone As FrameworkGui.Controls.AdvancedColour
+        Friend WithEvents clrLinkNormalArrow As FrameworkGui.Controls.AdvancedColour
+        Friend WithEvents sldLinkArrowSize As FrameworkGui.Controls.AdvancedSlider
         Friend WithEvents PictureBoxLinkTexts As System.Windows.Forms.PictureBox
         Friend WithEvents strLinkTextBName As System.Windows.Forms.TextBox
         Friend WithEvents cmdLinkTextBXpath As System.Windows.Forms.Button

@@ -85,7 +85,7 @@ Partial Public Class frmNetconOptions
     ''' searched further, and every other control is recursed into.
     ''' </summary>
     Private Sub ApplyTooltipsRecursive(ctrl As Windows.Forms.Control)
-        If TypeOf (ctrl) Is CheckBox Or TypeOf (ctrl) Is ns134.AdvancedSlider Or TypeOf (ctrl) Is ns134.AdvancedColour Then
+        If TypeOf (ctrl) Is CheckBox Or TypeOf (ctrl) Is FrameworkGui.Controls.AdvancedSlider Or TypeOf (ctrl) Is FrameworkGui.Controls.AdvancedColour Then
 
             For Each subcontrol As Windows.Forms.Control In ctrl.Controls
                 Me.ToolTip1.SetToolTip(subcontrol, Me.ToolTip1.GetToolTip(ctrl))
@@ -106,10 +106,10 @@ Partial Public Class frmNetconOptions
     Private Sub AttachValueHandlers(controlIn As Windows.Forms.Control)
 
         For Each childControl As Windows.Forms.Control In controlIn.Controls
-            If TypeOf (childControl) Is ns134.AdvancedSlider Then
-                AddHandler CType(childControl, ns134.AdvancedSlider).ValueChanged, AddressOf OnSliderOptionChanged
-            ElseIf TypeOf (childControl) Is ns134.AdvancedColour Then
-                AddHandler CType(childControl, ns134.AdvancedColour).ValueChanged, AddressOf OnColourOptionChanged
+            If TypeOf (childControl) Is FrameworkGui.Controls.AdvancedSlider Then
+                AddHandler CType(childControl, FrameworkGui.Controls.AdvancedSlider).ValueChanged, AddressOf OnSliderOptionChanged
+            ElseIf TypeOf (childControl) Is FrameworkGui.Controls.AdvancedColour Then
+                AddHandler CType(childControl, FrameworkGui.Controls.AdvancedColour).ValueChanged, AddressOf OnColourOptionChanged
             ElseIf TypeOf (childControl) Is CheckBox Then
                 AddHandler CType(childControl, CheckBox).CheckedChanged, AddressOf OnCheckboxOptionChanged
             Else
@@ -122,10 +122,10 @@ Partial Public Class frmNetconOptions
     Private Sub DetachValueHandlers(controlIn As Windows.Forms.Control)
 
         For Each childControl As Windows.Forms.Control In controlIn.Controls
-            If TypeOf (childControl) Is ns134.AdvancedSlider Then
-                RemoveHandler CType(childControl, ns134.AdvancedSlider).ValueChanged, AddressOf OnSliderOptionChanged
-            ElseIf TypeOf (childControl) Is ns134.AdvancedColour Then
-                RemoveHandler CType(childControl, ns134.AdvancedColour).ValueChanged, AddressOf OnColourOptionChanged
+            If TypeOf (childControl) Is FrameworkGui.Controls.AdvancedSlider Then
+                RemoveHandler CType(childControl, FrameworkGui.Controls.AdvancedSlider).ValueChanged, AddressOf OnSliderOptionChanged
+            ElseIf TypeOf (childControl) Is FrameworkGui.Controls.AdvancedColour Then
+                RemoveHandler CType(childControl, FrameworkGui.Controls.AdvancedColour).ValueChanged, AddressOf OnColourOptionChanged
             ElseIf TypeOf (childControl) Is CheckBox Then
                 RemoveHandler CType(childControl, CheckBox).CheckedChanged, AddressOf OnCheckboxOptionChanged
             Else

@@ -25,7 +25,7 @@ Namespace TRANSYT_GUI.Forms
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmSimulation))
         Me.lblTimeElapsed = New System.Windows.Forms.Label()
         Me.lblTotalTrials = New System.Windows.Forms.Label()
-        Me.TabControl1 = New ns134.HideableTabControl()
+        Me.TabControl1 = New FrameworkGui.Controls.HideableTabControl()
         Me.tabVisualisation = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.animationControl = New LaneSimulationUi.cntLaneSimulationAnimationControlTRANSYT()
@@ -44,7 +44,7 @@ Namespace TRANSYT_GUI.Forms
         Me.rbSinglePercentileQueues = New System.Windows.Forms.RadioButton()
         Me.rbShadedVariationQueues = New System.Windows.Forms.RadioButton()
         Me.rbAverageQueues = New System.Windows.Forms.RadioButton()
-        Me.sldQueuePercentile = New ns134.ThemedTrackBar()
+        Me.sldQueuePercentile = New FrameworkGui.Controls.ThemedTrackBar()
         Me.tabIndVehOptions = New System.Windows.Forms.TabPage()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.Label3 = New System.Windows.Forms.Label()
@@ -658,12 +658,12 @@ Namespace TRANSYT_GUI.Forms
     End Sub
     Friend WithEvents btnRunLaneAnalysis As System.Windows.Forms.Button
     Friend WithEvents btnStop As System.Windows.Forms.Button
-    Friend WithEvents TabControl1 As ns134.HideableTabControl
+    Friend WithEvents TabControl1 As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents tabVisualisation As System.Windows.Forms.TabPage
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents rbNone As System.Windows.Forms.RadioButton
     Friend WithEvents rbIndividualVehicles As System.Windows.Forms.RadioButton
-    Friend WithEvents sldQueuePercentile As ns134.ThemedTrackBar
+    Friend WithEvents sldQueuePercentile As FrameworkGui.Controls.ThemedTrackBar
     Friend WithEvents rbSinglePercentileQueues As System.Windows.Forms.RadioButton
     Friend WithEvents rbShadedVariationQueues As System.Windows.Forms.RadioButton
     Friend WithEvents rbAverageQueues As System.Windows.Forms.RadioButton

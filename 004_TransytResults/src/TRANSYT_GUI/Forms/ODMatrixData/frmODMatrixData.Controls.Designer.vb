@@ -9,7 +9,7 @@ Partial Class frmODMatrixData
     Friend WithEvents chkAutoCalculate As ns135.XmlCheckboxField
     Friend WithEvents lblNotAutoGenerate As Label
     Friend WithEvents SplitContainer1 As SplitContainer
-    Friend WithEvents TabFlows As ns134.HideableTabControl
+    Friend WithEvents TabFlows As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents tabInput As TabPage
     Friend WithEvents tabControlFlows As TabControl
     Friend WithEvents tabFlowsCars As TabPage
@@ -52,7 +52,7 @@ Partial Class frmODMatrixData
     Friend WithEvents PictureBox1 As PictureBox
     Friend WithEvents ImageList1 As ImageList
     Friend WithEvents cboAllocationMode As ns135.XMLDropdown
-    Friend WithEvents lstOdmatrix As ns134.XNodeList
+    Friend WithEvents lstOdmatrix As FrameworkGui.Controls.XNodeList
     Friend WithEvents XmlTextbox1 As ns135.XMLTextbox
     Friend WithEvents lblDestination As Label
     Friend WithEvents lblSource As Label

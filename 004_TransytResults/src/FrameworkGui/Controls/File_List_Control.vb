@@ -7,7 +7,7 @@ Imports App.FileManagement
 Imports App.Managers
 Imports App.Utilities
 
-Namespace ns134
+Namespace FrameworkGui.Controls
 ''' <summary>
 ''' Strip of one button per open file, plus the recent-files entries in the host menu.
 ''' </summary>

@@ -1,4 +1,4 @@
-Namespace ns134
+Namespace FrameworkGui.Controls
 Friend Class HideableTabControl
     Private allPages As List(Of TabPage) = Nothing
 

@@ -1,4 +1,4 @@
-Namespace ns134
+Namespace FrameworkGui.Controls
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class HideableTabControl
     Inherits System.Windows.Forms.TabControl

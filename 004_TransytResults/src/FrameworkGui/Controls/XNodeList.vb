@@ -3,7 +3,7 @@ Imports Core
 Imports Utilities
 Imports DataEditorFields
 
-Namespace ns134
+Namespace FrameworkGui.Controls
 ''' <summary>
 ''' Shows model items in a list. Picking one makes it the data file's active node and raises
 ''' SelectedIndexChanged. SetDataFile must be called before LoadItems or any pick.

@@ -1,6 +1,6 @@
 Option Explicit On
 Imports System.Windows.Forms.VisualStyles
-Namespace ns134
+Namespace FrameworkGui.Controls
 ''' <summary>
 ''' 	Displays trackbars with scales
 '''    that maintains VisualStyles under Windows XP or higher.

@@ -2,7 +2,7 @@ Option Explicit On
 Imports Licensing
 Imports Localisation
 
-Namespace ns134
+Namespace FrameworkGui.Controls
 ''' <summary>
 ''' Shows one ProductLicence as a single row. Every data change, licence type change or return from
 ''' licence management redraws the row through RefreshDisplay.

@@ -1,4 +1,4 @@
-Namespace ns134
+Namespace FrameworkGui.Controls
 Friend Class AdvancedSlider
 
     Public Delegate Sub ValueChangedHandler(sender As Object, name As String, value As Double)

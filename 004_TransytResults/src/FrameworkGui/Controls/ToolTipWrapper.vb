@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 
-Namespace ns134
+Namespace FrameworkGui.Controls
 ''' <summary>
 ''' Owns one native balloon tooltip window shown in tracking mode. Create must run before Show or
 ''' Hide, which otherwise throw.

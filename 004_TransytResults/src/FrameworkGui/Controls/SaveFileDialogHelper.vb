@@ -1,4 +1,4 @@
-Namespace ns134
+Namespace FrameworkGui.Controls
 ''' <summary>
 ''' Owns the wrapped dialog, so callers must call Dispose. After Dispose the helper cannot be
 ''' reused.

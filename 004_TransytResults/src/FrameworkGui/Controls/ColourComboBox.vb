@@ -1,4 +1,4 @@
-Namespace ns134
+Namespace FrameworkGui.Controls
 ''' <summary>
 ''' Owner-drawn drop-down list whose items must be ToolStripMenuItem objects. The closed box is
 ''' painted as a push button with a hand-drawn arrow, and open list rows take their colour from each

@@ -1,6 +1,6 @@
 Imports App.Utilities
 
-Namespace ns134
+Namespace FrameworkGui.Controls
 Friend Class AdvancedColour
     Public Delegate Sub ColourChangedOldHandler(sender As Object, value As Colour)
     Public Delegate Sub ColourChangedHandler(sender As Object, name As String, value As Colour)
