@@ -9,7 +9,7 @@ Public Class CrossingSideFieldsTests
 
     ''' <summary>Picks the item in the screen's drop-down with the Tag path, as the user does.</summary>
     Friend Shared Sub Pick(ByVal screen As Form, ByVal tag As String, ByVal item As String)
-        Dim combo As ComboBox = CType(DataScreenTests.Fields(screen).Single(Function(field) tag.Equals(field.Tag)), ns135.XMLDropdown)._combo
+        Dim combo As ComboBox = CType(DataScreenTests.Fields(screen).Single(Function(field) tag.Equals(field.Tag)), FrameworkGui.Controls.XmlFields.XMLDropdown)._combo
         Assert.True(combo.Enabled)
         Assert.Contains(item, combo.Items.Cast(Of String)())
         combo.SelectedItem = item

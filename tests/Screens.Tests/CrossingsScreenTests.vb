@@ -87,7 +87,7 @@ Public Class CrossingsScreenTests
         Dim file As DataFileTransyt = ResultsDataEditorTests.NewCurrentFile()
         Dim crossing = Utilities.DataModelUtilities.UtilDataModelModification.CreateAndAttachNode(Of TRANSYTDataModel.TRANSYTData.PedestrianCrossing)(file, file.TransytData.Network.PedestrianCrossings, True)
         Dim screen = OpenOn(file, crossing)
-        Dim combo = DataScreenTests.Fields(screen).OfType(Of ns135.XMLDropdown)().Single(Function(field) "LIST:LINK/CrossingType".Equals(field.Tag))._combo
+        Dim combo = DataScreenTests.Fields(screen).OfType(Of FrameworkGui.Controls.XmlFields.XMLDropdown)().Single(Function(field) "LIST:LINK/CrossingType".Equals(field.Tag))._combo
 
         ' The Crossing tab's Crossing type offers both types and shows the new crossing's, farside.
         Assert.Equal({"Nearside", "Farside"}, combo.Items.Cast(Of String)())

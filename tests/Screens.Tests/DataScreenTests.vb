@@ -71,10 +71,10 @@ Public Class DataScreenTests
         Return App.Managers.AppManagers.WindowManagerManager.GetWindowManager(_file).windows.OfType(Of T)().Last()
     End Function
 
-    Friend Shared Iterator Function Fields(ByVal container As System.Windows.Forms.Control) As IEnumerable(Of ns135.XMLControl)
+    Friend Shared Iterator Function Fields(ByVal container As System.Windows.Forms.Control) As IEnumerable(Of FrameworkGui.Controls.XmlFields.XMLControl)
         For Each child As System.Windows.Forms.Control In container.Controls
-            If TypeOf child Is ns135.XMLControl Then
-                Yield CType(child, ns135.XMLControl)
+            If TypeOf child Is FrameworkGui.Controls.XmlFields.XMLControl Then
+                Yield CType(child, FrameworkGui.Controls.XmlFields.XMLControl)
             Else
                 For Each field In Fields(child)
                     Yield field
@@ -88,8 +88,8 @@ Public Class DataScreenTests
         TypeInto(Fields(screen).Single(Function(field) tag.Equals(field.Tag)), text)
     End Sub
 
-    Private Shared Sub TypeInto(ByVal field As ns135.XMLControl, ByVal text As String)
-        Dim box As ns135.XMLTextbox = CType(field, ns135.XMLTextbox)
+    Private Shared Sub TypeInto(ByVal field As FrameworkGui.Controls.XmlFields.XMLControl, ByVal text As String)
+        Dim box As FrameworkGui.Controls.XmlFields.XMLTextbox = CType(field, FrameworkGui.Controls.XmlFields.XMLTextbox)
         Assert.NotNull(box.Validator)
         Assert.True(box.InputBox.Enabled)
         box.InputBox.Text = text
@@ -97,7 +97,7 @@ Public Class DataScreenTests
     End Sub
 
     ''' <summary>The text field of the data editor that shows the data item.</summary>
-    Private Shared Function FieldOf(ByVal screen As Form, ByVal item As Core.IHierarchyNode) As ns135.XMLControl
+    Private Shared Function FieldOf(ByVal screen As Form, ByVal item As Core.IHierarchyNode) As FrameworkGui.Controls.XmlFields.XMLControl
         Return Fields(screen).Single(Function(field) field.Validator IsNot Nothing AndAlso field.Validator.DataItem Is item)
     End Function
 
@@ -210,7 +210,7 @@ Public Class DataScreenTests
         Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
         screen.tabControlMain.SelectedTab = screen.tabSide1
         Application.DoEvents()
-        Dim combo As ComboBox = CType(Fields(screen).Single(Function(field) "LIST:LINK/Side[ID='1']/PedestrianCrossingStyle".Equals(field.Tag)), ns135.XMLDropdown)._combo
+        Dim combo As ComboBox = CType(Fields(screen).Single(Function(field) "LIST:LINK/Side[ID='1']/PedestrianCrossingStyle".Equals(field.Tag)), FrameworkGui.Controls.XmlFields.XMLDropdown)._combo
         ' Mono draws the open list's rows ItemHeight high and leaves out a name that does not fit its row.
         Assert.True(combo.ItemHeight >= combo.Font.Height, combo.ItemHeight & " px rows for a " & combo.Font.Height & " px font")
 
@@ -303,7 +303,7 @@ Public Class DataScreenTests
     Public Sub MainDataTakesAGoodValueAfterARefusedOne()
         Dim screen As ns31.frmMainData = Open(Of ns31.frmMainData)("cmdCommonData")
         Dim period = _network.NetworkOptions.NetworkTimings.ModelledTimePeriod
-        Dim box As TextBox = CType(FieldOf(screen, period), ns135.XMLTextbox).InputBox
+        Dim box As TextBox = CType(FieldOf(screen, period), FrameworkGui.Controls.XmlFields.XMLTextbox).InputBox
         ' The refusal shows a message box; a fault would show the program's error window, which
         ' Application.ThreadException feeds.
         Dim windows As New List(Of String)
@@ -342,7 +342,7 @@ Public Class DataScreenTests
         App.Common.AppState.DebugMode = True
         Try
             Dim screen As ns31.frmFuelParameters = Open(Of ns31.frmFuelParameters)("mnuFuelConsumption")
-            Dim enable As ns135.XmlCheckboxField = CType(Fields(screen).Single(Function(field) "*/Options/ModelAndResults/EnableFuelConsumption".Equals(field.Tag)), ns135.XmlCheckboxField)
+            Dim enable As FrameworkGui.Controls.XmlFields.XmlCheckboxField = CType(Fields(screen).Single(Function(field) "*/Options/ModelAndResults/EnableFuelConsumption".Equals(field.Tag)), FrameworkGui.Controls.XmlFields.XmlCheckboxField)
             Dim before As Boolean = _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value
             enable._check.Checked = Not enable._check.Checked
             ' The screen's grids show the change on their refresh.

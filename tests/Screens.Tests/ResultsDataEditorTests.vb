@@ -56,7 +56,7 @@ Partial Public Class ResultsDataEditorTests
         Application.DoEvents()
 
         ' Every field keeps its label (a field on a replaced node shows "<<No Validator>>") and shows the picked set's value.
-        Dim fields = editor.pnlFields.Controls.OfType(Of ns135.XMLTextbox)().ToList()
+        Dim fields = editor.pnlFields.Controls.OfType(Of FrameworkGui.Controls.XmlFields.XMLTextbox)().ToList()
         Assert.DoesNotContain(fields, Function(shown) shown.Validator Is Nothing)
         Dim field = fields.Single(Function(shown) shown.Name = "PerformanceIndex")
         Assert.Same(file.TransytData.Network.NetworkResultss(1).PerformanceIndex, field.Validator.DataItem)
@@ -96,7 +96,7 @@ Partial Public Class ResultsDataEditorTests
             Assert.Contains(path.FlowsAndResultss(1).CalculatedTotalFlowPCU, shown)
             Assert.Contains(path.FlowsAndResultss(1).AvgJourneyTime, shown)
         Next
-        Dim fields = streamScreen.tblResults1.Controls.OfType(Of ns135.XMLTextbox)().Concat(streamScreen.tblResults2.Controls.OfType(Of ns135.XMLTextbox)()).ToList()
+        Dim fields = streamScreen.tblResults1.Controls.OfType(Of FrameworkGui.Controls.XmlFields.XMLTextbox)().Concat(streamScreen.tblResults2.Controls.OfType(Of FrameworkGui.Controls.XmlFields.XMLTextbox)()).ToList()
         Assert.NotEmpty(fields)
         Assert.DoesNotContain(fields, Function(field) field.Validator Is Nothing OrElse field.Validator.DataItem.Parent Is Nothing)
         App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)

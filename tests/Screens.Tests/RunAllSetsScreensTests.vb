@@ -76,7 +76,7 @@ Partial Public Class ResultsDataEditorTests
         Dim shown = cells.Select(Function(cell) CType(cell.Tag, CellFormatting.ValidatedCellFormatter).validator.DataItem).ToList()
         Assert.Contains(If(tabName = "tabInput", entry(), CType(matrix().Paths.Paths.First().FlowsAndResultss(1).CalculatedTotalFlowPCU, Core.IDataItem)), shown)
         Assert.All(cells, Sub(cell) Assert.Equal(CType(cell.Tag, CellFormatting.ValidatedCellFormatter).validator.DisplayValue, CStr(cell.FormattedValue)))
-        Dim fields = streamScreen.tblResults1.Controls.OfType(Of ns135.XMLTextbox)().Concat(streamScreen.tblResults2.Controls.OfType(Of ns135.XMLTextbox)()).ToList()
+        Dim fields = streamScreen.tblResults1.Controls.OfType(Of FrameworkGui.Controls.XmlFields.XMLTextbox)().Concat(streamScreen.tblResults2.Controls.OfType(Of FrameworkGui.Controls.XmlFields.XMLTextbox)()).ToList()
         Assert.NotEmpty(fields)
         Assert.DoesNotContain(fields, Function(field) field.Validator Is Nothing OrElse Utilities.DataModelUtilities.UtilDataModel.IsOutsideDataRoot(file, field.Validator.DataItem))
         App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)

@@ -8,7 +8,7 @@ Imports TRANSYT.DataFileNS
 Partial Public Class ResultsDataEditorTests
 
     ''' <summary>The time segment whose results item holds the field's item.</summary>
-    Private Shared Function SegmentOf(ByVal field As ns135.XMLControl) As Integer
+    Private Shared Function SegmentOf(ByVal field As FrameworkGui.Controls.XmlFields.XMLControl) As Integer
         Dim node As Core.IModelObject = CType(field.Validator.DataItem, Core.IHierarchyNode).Parent
         While Not TypeOf node Is Core.ITimeSegmentItem
             node = node.Parent
@@ -47,8 +47,8 @@ Partial Public Class ResultsDataEditorTests
             Application.DoEvents()
             Assert.Equal(picked, file.TimeSegmentManager.CurrentTimeSegment)
             Assert.All(resultFields, Sub(field) Assert.Equal(picked, SegmentOf(field)))
-            Assert.Equal(stream.Resultss(picked).VehicleSummary.PerformanceIndex.Value, CDbl(CType(streamIndex, ns135.XMLTextbox).InputBox.Text), 0.006)
-            Assert.Equal(file.TransytData.Network.NetworkResultss(picked).VehicleSummary.PerformanceIndex.Value, CDbl(CType(networkIndex, ns135.XMLTextbox).InputBox.Text), 0.006)
+            Assert.Equal(stream.Resultss(picked).VehicleSummary.PerformanceIndex.Value, CDbl(CType(streamIndex, FrameworkGui.Controls.XmlFields.XMLTextbox).InputBox.Text), 0.006)
+            Assert.Equal(file.TransytData.Network.NetworkResultss(picked).VehicleSummary.PerformanceIndex.Value, CDbl(CType(networkIndex, FrameworkGui.Controls.XmlFields.XMLTextbox).InputBox.Text), 0.006)
             Assert.Same(stream.Name, name.Validator.DataItem)
         Next
         App.FileLoading.DataFileUtilities.UtilDataFile.CloseFile(file, True, True)

@@ -25,8 +25,8 @@ Partial Class frmFuelParameters
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.dgvFuelYear = New FrameworkGui.Controls.DataGrid.DataGrid
-        Me.txtDescription = New ns135.XMLTextbox
-        Me.DataEditorCheckbox1 = New ns135.XmlCheckboxField
+        Me.txtDescription = New FrameworkGui.Controls.XmlFields.XMLTextbox
+        Me.DataEditorCheckbox1 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField
         Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel
         Me.cmdExtrapolateFuelParameters = New System.Windows.Forms.Button
@@ -63,7 +63,7 @@ Partial Class frmFuelParameters
         Me.txtDescription.BackColor = System.Drawing.Color.Transparent
         Me.txtDescription.ControlBackColor = System.Drawing.Color.Transparent
         Me.txtDescription.ControlFontBold = False
-        Me.txtDescription.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.txtDescription.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.txtDescription.ControlForeColor = System.Drawing.Color.Black
         Me.txtDescription.DesignLabelText = "[Description]"
         Me.txtDescription.Dock = System.Windows.Forms.DockStyle.Fill
@@ -81,7 +81,7 @@ Partial Class frmFuelParameters
         Me.DataEditorCheckbox1.BackColor = System.Drawing.Color.Transparent
         Me.DataEditorCheckbox1.ControlBackColor = System.Drawing.Color.Transparent
         Me.DataEditorCheckbox1.ControlFontBold = True
-        Me.DataEditorCheckbox1.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.DataEditorCheckbox1.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.DataEditorCheckbox1.ControlForeColor = System.Drawing.Color.Black
         Me.DataEditorCheckbox1.DesignLabelText = "[Enable fuel consumption]"
         Me.DataEditorCheckbox1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -162,9 +162,9 @@ Partial Class frmFuelParameters
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents DataEditorCheckbox1 As ns135.XmlCheckboxField
+    Friend WithEvents DataEditorCheckbox1 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents dgvFuelYear As FrameworkGui.Controls.DataGrid.DataGrid
-    Friend WithEvents txtDescription As ns135.XMLTextbox
+    Friend WithEvents txtDescription As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents cmdExtrapolateFuelParameters As System.Windows.Forms.Button

@@ -26,53 +26,53 @@ Partial Friend Class frmMainData
     Friend WithEvents TableLayoutPanel10 As TableLayoutPanel
     Friend WithEvents grpResults2 As GroupBox
     Friend WithEvents tblResults2 As TableLayoutPanel
-    Friend WithEvents XmlTextbox12 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox19 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox20 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox21 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox25 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox23 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox12 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox19 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox20 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox21 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox25 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox23 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpResults1 As GroupBox
     Friend WithEvents tblResults1 As TableLayoutPanel
-    Friend WithEvents XmlCheckbox5 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox22 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox24 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox26 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox27 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox28 As ns135.XMLTextbox
+    Friend WithEvents XmlCheckbox5 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox22 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox24 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox26 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox27 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox28 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabResultsVeh As TabPage
     Friend WithEvents TableLayoutPanel7 As TableLayoutPanel
     Friend WithEvents grpVehicleSummaryResults2 As GroupBox
     Friend WithEvents TableLayoutPanel8 As TableLayoutPanel
-    Friend WithEvents XmlTextbox5 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox4 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox6 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox7 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox8 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox11 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox5 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox4 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox6 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox7 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox8 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox11 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpVehicleSummaryResults1 As GroupBox
     Friend WithEvents TableLayoutPanel9 As TableLayoutPanel
-    Friend WithEvents XmlTextbox13 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox14 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox17 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox18 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox29 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox30 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox13 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox14 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox17 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox18 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox29 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox30 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabResultsPed As TabPage
     Friend WithEvents tblSide1Results As TableLayoutPanel
     Friend WithEvents grpPedestrianSummaryResults2 As GroupBox
     Friend WithEvents TableLayoutPanel13 As TableLayoutPanel
-    Friend WithEvents XmlTextbox55 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox56 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox57 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox58 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox55 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox56 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox57 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox58 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpPedestrianSummaryResults1 As GroupBox
     Friend WithEvents TableLayoutPanel14 As TableLayoutPanel
-    Friend WithEvents XmlTextbox59 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox60 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox61 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox62 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox63 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox59 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox60 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox61 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox62 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox63 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabDemandSets As TabPage
     Friend WithEvents TableLayoutPanel6 As TableLayoutPanel
     Friend WithEvents btnDeleteDemandSet As Button
@@ -87,34 +87,34 @@ Partial Friend Class frmMainData
     Friend WithEvents tblMain As TableLayoutPanel
     Friend WithEvents GroupBox9 As GroupBox
     Friend WithEvents tblMainTrafficModel As TableLayoutPanel
-    Friend WithEvents XmlTextbox3 As ns135.XMLTextbox
-    Friend WithEvents XmLTextbox1228 As ns135.XMLTextbox
-    Friend WithEvents XmLDropdown322 As ns135.XMLDropdown
+    Friend WithEvents XmlTextbox3 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmLTextbox1228 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmLDropdown322 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents GroupBox7 As GroupBox
     Friend WithEvents tblMainOptimisation As TableLayoutPanel
-    Friend WithEvents XmLCheckbox2213 As ns135.XmlCheckboxField
-    Friend WithEvents XmlCheckbox1 As ns135.XmlCheckboxField
-    Friend WithEvents XmLDropdown1321 As ns135.XMLDropdown
+    Friend WithEvents XmLCheckbox2213 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlCheckbox1 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmLDropdown1321 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents lnkAdvancedOptimisation As LinkLabel
     Friend WithEvents GroupBox18 As GroupBox
     Friend WithEvents lnkSignalsAdvanced As LinkLabel
     Friend WithEvents tblSignalsOptions As TableLayoutPanel
-    Friend WithEvents XmlTextbox15 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox16 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox15 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox16 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents GroupBox5 As GroupBox
     Friend WithEvents tblMainGeneral As TableLayoutPanel
-    Friend WithEvents XmLTextbox3321 As ns135.XMLTextbox
-    Friend WithEvents XmLTextbox11321 As ns135.XMLTextbox
-    Friend WithEvents XmLTextbox1232 As ns135.XMLTextbox
-    Friend WithEvents XmLTextbox132 As ns135.XMLTextbox
+    Friend WithEvents XmLTextbox3321 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmLTextbox11321 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmLTextbox1232 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmLTextbox132 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents pnlTitle As Panel
     Friend WithEvents lnkFileDescription As LinkLabel
-    Friend WithEvents DataEditorTextbox1 As ns135.XMLTextbox
-    Friend WithEvents XmLCheckbox2214 As ns135.XmlCheckboxField
-    Friend WithEvents DataEditorDropdown1 As ns135.XMLDropdown
+    Friend WithEvents DataEditorTextbox1 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmLCheckbox2214 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents DataEditorDropdown1 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents lnkDispersion As LinkLabel
     Friend WithEvents lnkTrafficAdvanced As LinkLabel
-    Friend WithEvents chkUseChileanPDM As ns135.XmlCheckboxField
+    Friend WithEvents chkUseChileanPDM As FrameworkGui.Controls.XmlFields.XmlCheckboxField
 
 #Region " Member Variables "
 

@@ -3,7 +3,7 @@ Imports TRANSYT.DataFileNS
 Imports Framework.DataFileNS
 Imports FrameworkGui.Forms
 Imports FrameworkGui.Controls
-Imports ns135
+Imports FrameworkGui.Controls.XmlFields
 Imports Core
 Imports Utilities
 Imports SchemaModel

@@ -178,7 +178,7 @@ Partial Class frmLinkData
             Dim ctr As Integer = 0
             For Each summaryVar As Core.IDataItem In App.Base.UtilityRegistry.UtilDataEditor.CollectItems(dataFile, newSelectedLink.GetResult(dataFileTransyt.TimeSegmentManager.CurrentTimeSegment).VehicleSummary)
                 Dim summaryEditor As ItemEditors.DataItemEditor = ItemEditors.DataItemEditorFactory.Create(dataFile, summaryVar)
-                Dim cmNew As ns135.XMLControl = ns135.ControlFactory.CreateControl(dataFile, summaryEditor)
+                Dim cmNew As FrameworkGui.Controls.XmlFields.XMLControl = FrameworkGui.Controls.XmlFields.ControlFactory.CreateControl(dataFile, summaryEditor)
                 ' Splits the summary items across the two result tables using non-integer
                 ' division. With 7 items the limit is 3.5, so items 0 to 3 go into tblResults1 and
                 ' items 4 to 6 into tblResults2.

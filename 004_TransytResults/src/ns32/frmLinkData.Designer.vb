@@ -15,13 +15,13 @@ Partial Friend Class frmLinkData
     Friend WithEvents ListView1 As System.Windows.Forms.ListView
     Friend WithEvents picHelp As System.Windows.Forms.PictureBox
     Friend WithEvents dgvFlares As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
-    Friend WithEvents txtLinkMajorLink As ns135.XMLTextbox
-    Friend WithEvents chkIsMinorShared As ns135.XmlCheckboxField
+    Friend WithEvents txtLinkMajorLink As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkIsMinorShared As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents tabGeneral As System.Windows.Forms.TabPage
     Friend WithEvents tabModelling As System.Windows.Forms.TabPage
     Friend WithEvents tabFlows As System.Windows.Forms.TabPage
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
-    Friend WithEvents txtLinkFlowDetectors As ns135.XMLTextbox
+    Friend WithEvents txtLinkFlowDetectors As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents dgvFlowDefaultUpstream As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents dgvFlowUpstreams As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
@@ -32,18 +32,18 @@ Partial Friend Class frmLinkData
     Friend WithEvents tabGiveWayConflicts As System.Windows.Forms.TabControl
     Friend WithEvents lstLinks As FrameworkGui.Controls.XNodeList
     Friend WithEvents grpModellingQueues As System.Windows.Forms.GroupBox
-    Friend WithEvents txtLinkStopWeighting As ns135.XMLTextbox
-    Friend WithEvents txtLinkDelayWeighting As ns135.XMLTextbox
-    Friend WithEvents chkExcludeFromResults As ns135.XmlCheckboxField
+    Friend WithEvents txtLinkStopWeighting As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkDelayWeighting As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkExcludeFromResults As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents grpModellingDOS As System.Windows.Forms.GroupBox
-    Friend WithEvents chkLinkHasDosLimit As ns135.XmlCheckboxField
-    Friend WithEvents txtLinkDosLimit As ns135.XMLTextbox
-    Friend WithEvents txtLinkDosPenalty As ns135.XMLTextbox
-    Friend WithEvents txtLowDosPenalty As ns135.XMLTextbox
+    Friend WithEvents chkLinkHasDosLimit As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtLinkDosLimit As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkDosPenalty As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLowDosPenalty As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpQueues As System.Windows.Forms.GroupBox
-    Friend WithEvents chkLinkHasQueueLimit As ns135.XmlCheckboxField
-    Friend WithEvents txtLinkQueueLimit As ns135.XMLTextbox
-    Friend WithEvents txtExcessQueuePenalty As ns135.XMLTextbox
+    Friend WithEvents chkLinkHasQueueLimit As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtLinkQueueLimit As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtExcessQueuePenalty As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblFlows As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents btnAddFlare As System.Windows.Forms.Button
     Friend WithEvents Panel5 As System.Windows.Forms.Panel
@@ -60,33 +60,33 @@ Partial Friend Class frmLinkData
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox13 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingDispersion As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlDropdown7 As ns135.XMLDropdown
-    Friend WithEvents XmlTextbox50 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox51 As ns135.XMLTextbox
+    Friend WithEvents XmlDropdown7 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlTextbox50 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox51 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingQueues As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents txtTrafficstreamQueueLimit As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox31 As ns135.XMLTextbox
+    Friend WithEvents txtTrafficstreamQueueLimit As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox31 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents GroupBox14 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingRandomQandD As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox52 As ns135.XMLTextbox
-    Friend WithEvents XmlDropdown8 As ns135.XMLDropdown
-    Friend WithEvents XmlDropdown9 As ns135.XMLDropdown
-    Friend WithEvents XmlDropdown10 As ns135.XMLDropdown
+    Friend WithEvents XmlTextbox52 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlDropdown8 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlDropdown9 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlDropdown10 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents tabSignals As System.Windows.Forms.TabPage
     Friend WithEvents tblSignals As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
     Friend WithEvents tblGeneralSignals As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents chkLinkPhase2 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox1 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox1 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox2 As ns135.XMLTextbox
+    Friend WithEvents chkLinkPhase2 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox1 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox1 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox2 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents lblNotSignalled As System.Windows.Forms.Label
     Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingGeneral As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox32 As ns135.XMLTextbox
-    Friend WithEvents XmlDropdown2 As ns135.XMLDropdown
-    Friend WithEvents XmlCheckbox4 As ns135.XmlCheckboxField
+    Friend WithEvents XmlTextbox32 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlDropdown2 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlCheckbox4 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents btnViewControllerStream As System.Windows.Forms.Button
     Friend WithEvents tabControlFlows As FrameworkGui.Controls.HideableTabControl
     Friend WithEvents tabFlowsFlows As System.Windows.Forms.TabPage
@@ -98,23 +98,23 @@ Partial Friend Class frmLinkData
     Friend WithEvents tblGiveWay As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
     Friend WithEvents tblGivewayGeneral As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlCheckbox3 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox3 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox5 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox4 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox6 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox7 As ns135.XMLTextbox
+    Friend WithEvents XmlCheckbox3 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox3 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox5 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox4 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox6 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox7 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpGivewayVisibility As System.Windows.Forms.GroupBox
     Friend WithEvents tblGiveWayVisiblity As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents txtLinkVisibilityRestrictedByTrafficStream As ns135.XMLTextbox
-    Friend WithEvents txtLinkVisibilityRestrictedByLink As ns135.XMLTextbox
-    Friend WithEvents cboVisibilityRestrictedByType As ns135.XMLDropdown
-    Friend WithEvents chkLinkVisibilityRestricted As ns135.XmlCheckboxField
+    Friend WithEvents txtLinkVisibilityRestrictedByTrafficStream As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkVisibilityRestrictedByLink As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents cboVisibilityRestrictedByType As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents chkLinkVisibilityRestricted As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents grpGivewayGeneral As System.Windows.Forms.GroupBox
     Friend WithEvents tblGivewayRR67 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents txtLinkTurnRadius As ns135.XMLTextbox
-    Friend WithEvents txtLinkNumStorageSpaces As ns135.XMLTextbox
-    Friend WithEvents chkLinkUseRR67 As ns135.XmlCheckboxField
+    Friend WithEvents txtLinkTurnRadius As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkNumStorageSpaces As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkLinkUseRR67 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents tabLanes As System.Windows.Forms.TabPage
     Friend WithEvents tblLanes As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents btnDelLanes As System.Windows.Forms.Button
@@ -123,21 +123,21 @@ Partial Friend Class frmLinkData
     Friend WithEvents tblGeneral As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents tblLinkGeneral2 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlCheckbox5 As ns135.XmlCheckboxField
-    Friend WithEvents chkLinkHasRestrictedFlow As ns135.XmlCheckboxField
-    Friend WithEvents chkLinkIsGiveway As ns135.XmlCheckboxField
-    Friend WithEvents txtLinkCellSaturationFlow As ns135.XMLTextbox
-    Friend WithEvents txtLinkSaturationFlow As ns135.XMLTextbox
-    Friend WithEvents chkLinkIsSignalControlled As ns135.XmlCheckboxField
+    Friend WithEvents XmlCheckbox5 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents chkLinkHasRestrictedFlow As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents chkLinkIsGiveway As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtLinkCellSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkLinkIsSignalControlled As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
     Friend WithEvents tblLinkGeneral As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox30 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox29 As ns135.XMLTextbox
-    Friend WithEvents txtLinkId As ns135.XMLTextbox
-    Friend WithEvents txtLinkName As ns135.XMLTextbox
-    Friend WithEvents txtLinkDescription As ns135.XMLTextbox
-    Friend WithEvents cboLinkTraffictype As ns135.XMLDropdown
-    Friend WithEvents XmlTextbox33 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox30 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox29 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkId As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkName As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkDescription As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents cboLinkTraffictype As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlTextbox33 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabConflicts As System.Windows.Forms.TabPage
     Friend WithEvents TableLayoutPanel5 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents btnAddConflict As System.Windows.Forms.Button
@@ -148,20 +148,20 @@ Partial Friend Class frmLinkData
     Friend WithEvents tblResults As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents grpResults2 As System.Windows.Forms.GroupBox
     Friend WithEvents tblResults2 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox8 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox9 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox10 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox19 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox11 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox12 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox8 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox9 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox10 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox19 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox11 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox12 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpResults1 As System.Windows.Forms.GroupBox
     Friend WithEvents tblResults1 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox22 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox24 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox25 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox26 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox27 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox28 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox22 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox24 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox25 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox26 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox27 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox28 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblResultLinks As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents lnkFlowsAndSignals As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkStopsAndDelays As System.Windows.Forms.LinkLabel
@@ -169,8 +169,8 @@ Partial Friend Class frmLinkData
     Friend WithEvents lnkFlare As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkJourneyTimes As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkQueuesAndBlocking As System.Windows.Forms.LinkLabel
-    Friend WithEvents txtLinkRightTurnOnRedFlow As ns135.XMLTextbox
-    Friend WithEvents chkLinkIsTurnOnRed As ns135.XmlCheckboxField
+    Friend WithEvents txtLinkRightTurnOnRedFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkLinkIsTurnOnRed As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Private _selectionHolder As ActiveDataNavigation.ActiveElement
 
 End Class

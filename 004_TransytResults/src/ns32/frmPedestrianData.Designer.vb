@@ -33,25 +33,25 @@ Friend Partial Class frmPedestrianData
     Friend WithEvents tblSignals As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
     Friend WithEvents tblGeneralSignals As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents chkLinkPhase2 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox1 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox1 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox2 As ns135.XMLTextbox
+    Friend WithEvents chkLinkPhase2 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox1 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox1 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox2 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents lblNotSignalled As System.Windows.Forms.Label
     Friend WithEvents btnViewControllerStream As System.Windows.Forms.Button
     Friend WithEvents tblGeneral As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents tblLinkGeneral2 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents chkLinkHasRestrictedFlow As ns135.XmlCheckboxField
-    Friend WithEvents txtLinkCellSaturationFlow As ns135.XMLTextbox
-    Friend WithEvents txtLinkSaturationFlow As ns135.XMLTextbox
+    Friend WithEvents chkLinkHasRestrictedFlow As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtLinkCellSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
     Friend WithEvents tblLinkGeneral As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox29 As ns135.XMLTextbox
-    Friend WithEvents txtLinkId As ns135.XMLTextbox
-    Friend WithEvents txtLinkName As ns135.XMLTextbox
-    Friend WithEvents txtLinkDescription As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox8 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox29 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkId As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkName As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkDescription As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox8 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabSide1 As System.Windows.Forms.TabPage
     Friend WithEvents tblSide1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
@@ -61,8 +61,8 @@ Friend Partial Class frmPedestrianData
     Friend WithEvents btnAddConflict As System.Windows.Forms.Button
     Friend WithEvents btnDelConflict As System.Windows.Forms.Button
     Friend WithEvents dgvConflicts As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
-    Friend WithEvents XmlTextbox4 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox3 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox4 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox3 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabResults2 As System.Windows.Forms.TabPage
     Friend WithEvents tabConnectors As System.Windows.Forms.TabPage
     Friend WithEvents tblConnectors As System.Windows.Forms.TableLayoutPanel
@@ -72,17 +72,17 @@ Friend Partial Class frmPedestrianData
     Friend WithEvents tblSide2Results As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents grpSide2Results2 As System.Windows.Forms.GroupBox
     Friend WithEvents tblSide2Results2 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox16 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox30 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox31 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox32 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox16 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox30 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox31 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox32 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpSide2Results1 As System.Windows.Forms.GroupBox
     Friend WithEvents tblSide2Results1 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox33 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox35 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox37 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox38 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox39 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox33 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox35 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox37 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox38 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox39 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblSide2ResultsLinks As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents lnkSide2FlowsAndSignals As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkSide2StopsAndDelays As System.Windows.Forms.LinkLabel
@@ -90,66 +90,66 @@ Friend Partial Class frmPedestrianData
     Friend WithEvents lnkSide2JourneyTimes As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkSide2QueuesAndBlocking As System.Windows.Forms.LinkLabel
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlDropdown1 As ns135.XMLDropdown
-    Friend WithEvents XmlDropdown3 As ns135.XMLDropdown
-    Friend WithEvents XmlDropdown4 As ns135.XMLDropdown
-    Friend WithEvents XmlTextbox9 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox10 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox11 As ns135.XMLTextbox
+    Friend WithEvents XmlDropdown1 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlDropdown3 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlDropdown4 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlTextbox9 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox10 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox11 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblSide1Modelling As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox14 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox12 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox2 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox13 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox5 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox5 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox6 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox6 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox7 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox14 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox12 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox2 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox13 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox5 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox5 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox6 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox6 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox7 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
     Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlDropdown2 As ns135.XMLDropdown
-    Friend WithEvents XmlDropdown5 As ns135.XMLDropdown
-    Friend WithEvents XmlDropdown6 As ns135.XMLDropdown
-    Friend WithEvents XmlTextbox40 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox41 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox42 As ns135.XMLTextbox
+    Friend WithEvents XmlDropdown2 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlDropdown5 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlDropdown6 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlTextbox40 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox41 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox42 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
     Friend WithEvents TableLayoutPanel4 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox43 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox44 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox3 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox45 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox4 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox46 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox47 As ns135.XMLTextbox
-    Friend WithEvents XmlCheckbox7 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox48 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox43 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox44 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox3 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox45 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox4 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox46 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox47 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlCheckbox7 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox48 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblSide1Results As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents grpSide1Results2 As System.Windows.Forms.GroupBox
     Friend WithEvents TableLayoutPanel6 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox15 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox17 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox18 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox19 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox15 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox17 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox18 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox19 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpSide1Results1 As System.Windows.Forms.GroupBox
     Friend WithEvents TableLayoutPanel7 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox20 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox21 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox22 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox23 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox24 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox20 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox21 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox22 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox23 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox24 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents TableLayoutPanel8 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents lnkSide1FlowsAndSignals As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkSide1StopsAndDelays As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkSide1Advanced As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkSide1JourneyTimes As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkSide1QueuesAndBlocking As System.Windows.Forms.LinkLabel
-    Friend WithEvents XmlTextBox95 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox25 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox26 As ns135.XMLTextbox
-    Friend WithEvents DataEditorDropdown2 As ns135.XMLDropdown
+    Friend WithEvents XmlTextBox95 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox25 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox26 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents DataEditorDropdown2 As FrameworkGui.Controls.XmlFields.XMLDropdown
 
     Private _currentSelection As ActiveDataNavigation.ActiveElement
 

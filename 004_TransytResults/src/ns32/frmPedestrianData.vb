@@ -28,73 +28,73 @@ Namespace ns32
             Me.tblGeneral = New System.Windows.Forms.TableLayoutPanel()
             Me.GroupBox1 = New System.Windows.Forms.GroupBox()
             Me.tblLinkGeneral2 = New System.Windows.Forms.TableLayoutPanel()
-            Me.chkLinkHasRestrictedFlow = New ns135.XmlCheckboxField()
-            Me.XmlTextbox8 = New ns135.XMLTextbox()
-            Me.XmlTextbox26 = New ns135.XMLTextbox()
-            Me.txtLinkCellSaturationFlow = New ns135.XMLTextbox()
-            Me.txtLinkSaturationFlow = New ns135.XMLTextbox()
-            Me.XmlTextbox3 = New ns135.XMLTextbox()
-            Me.XmlTextbox4 = New ns135.XMLTextbox()
-            Me.DataEditorDropdown2 = New ns135.XMLDropdown()
+            Me.chkLinkHasRestrictedFlow = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox8 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox26 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.txtLinkCellSaturationFlow = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.txtLinkSaturationFlow = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox3 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox4 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.DataEditorDropdown2 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
             Me.GroupBox5 = New System.Windows.Forms.GroupBox()
             Me.tblLinkGeneral = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox29 = New ns135.XMLTextbox()
-            Me.txtLinkId = New ns135.XMLTextbox()
-            Me.txtLinkName = New ns135.XMLTextbox()
-            Me.txtLinkDescription = New ns135.XMLTextbox()
+            Me.XmlTextbox29 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.txtLinkId = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.txtLinkName = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.txtLinkDescription = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.tabSide1 = New System.Windows.Forms.TabPage()
             Me.tblSide1 = New System.Windows.Forms.TableLayoutPanel()
             Me.GroupBox2 = New System.Windows.Forms.GroupBox()
             Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextBox95 = New ns135.XMLTextbox()
-            Me.XmlDropdown1 = New ns135.XMLDropdown()
-            Me.XmlDropdown3 = New ns135.XMLDropdown()
-            Me.XmlDropdown4 = New ns135.XMLDropdown()
-            Me.XmlTextbox9 = New ns135.XMLTextbox()
-            Me.XmlTextbox10 = New ns135.XMLTextbox()
-            Me.XmlTextbox11 = New ns135.XMLTextbox()
+            Me.XmlTextBox95 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlDropdown1 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+            Me.XmlDropdown3 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+            Me.XmlDropdown4 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+            Me.XmlTextbox9 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox10 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox11 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.GroupBox9 = New System.Windows.Forms.GroupBox()
             Me.tblSide1Modelling = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox14 = New ns135.XMLTextbox()
-            Me.XmlTextbox12 = New ns135.XMLTextbox()
-            Me.XmlCheckbox2 = New ns135.XmlCheckboxField()
-            Me.XmlTextbox13 = New ns135.XMLTextbox()
-            Me.XmlCheckbox5 = New ns135.XmlCheckboxField()
-            Me.XmlTextbox5 = New ns135.XMLTextbox()
-            Me.XmlTextbox6 = New ns135.XMLTextbox()
-            Me.XmlCheckbox6 = New ns135.XmlCheckboxField()
-            Me.XmlTextbox7 = New ns135.XMLTextbox()
+            Me.XmlTextbox14 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox12 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlCheckbox2 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox13 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlCheckbox5 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox5 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox6 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlCheckbox6 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox7 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.tabSide2 = New System.Windows.Forms.TabPage()
             Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel()
             Me.GroupBox6 = New System.Windows.Forms.GroupBox()
             Me.TableLayoutPanel3 = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox25 = New ns135.XMLTextbox()
-            Me.XmlDropdown2 = New ns135.XMLDropdown()
-            Me.XmlDropdown5 = New ns135.XMLDropdown()
-            Me.XmlDropdown6 = New ns135.XMLDropdown()
-            Me.XmlTextbox40 = New ns135.XMLTextbox()
-            Me.XmlTextbox41 = New ns135.XMLTextbox()
-            Me.XmlTextbox42 = New ns135.XMLTextbox()
+            Me.XmlTextbox25 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlDropdown2 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+            Me.XmlDropdown5 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+            Me.XmlDropdown6 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+            Me.XmlTextbox40 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox41 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox42 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.GroupBox7 = New System.Windows.Forms.GroupBox()
             Me.TableLayoutPanel4 = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox43 = New ns135.XMLTextbox()
-            Me.XmlTextbox44 = New ns135.XMLTextbox()
-            Me.XmlCheckbox3 = New ns135.XmlCheckboxField()
-            Me.XmlTextbox45 = New ns135.XMLTextbox()
-            Me.XmlCheckbox4 = New ns135.XmlCheckboxField()
-            Me.XmlTextbox46 = New ns135.XMLTextbox()
-            Me.XmlTextbox47 = New ns135.XMLTextbox()
-            Me.XmlCheckbox7 = New ns135.XmlCheckboxField()
-            Me.XmlTextbox48 = New ns135.XMLTextbox()
+            Me.XmlTextbox43 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox44 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlCheckbox3 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox45 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlCheckbox4 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox46 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox47 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlCheckbox7 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox48 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.tabSignals = New System.Windows.Forms.TabPage()
             Me.tblSignals = New System.Windows.Forms.TableLayoutPanel()
             Me.GroupBox8 = New System.Windows.Forms.GroupBox()
             Me.tblGeneralSignals = New System.Windows.Forms.TableLayoutPanel()
-            Me.chkLinkPhase2 = New ns135.XMLTextbox()
+            Me.chkLinkPhase2 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.btnViewControllerStream = New System.Windows.Forms.Button()
-            Me.XmlTextbox1 = New ns135.XMLTextbox()
-            Me.XmlCheckbox1 = New ns135.XmlCheckboxField()
-            Me.XmlTextbox2 = New ns135.XMLTextbox()
+            Me.XmlTextbox1 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlCheckbox1 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+            Me.XmlTextbox2 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.lblNotSignalled = New System.Windows.Forms.Label()
             Me.tabConflicts = New System.Windows.Forms.TabPage()
             Me.Panel5 = New System.Windows.Forms.Panel()
@@ -107,17 +107,17 @@ Namespace ns32
             Me.tblSide1Results = New System.Windows.Forms.TableLayoutPanel()
             Me.grpSide1Results2 = New System.Windows.Forms.GroupBox()
             Me.TableLayoutPanel6 = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox15 = New ns135.XMLTextbox()
-            Me.XmlTextbox17 = New ns135.XMLTextbox()
-            Me.XmlTextbox18 = New ns135.XMLTextbox()
-            Me.XmlTextbox19 = New ns135.XMLTextbox()
+            Me.XmlTextbox15 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox17 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox18 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox19 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.grpSide1Results1 = New System.Windows.Forms.GroupBox()
             Me.TableLayoutPanel7 = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox20 = New ns135.XMLTextbox()
-            Me.XmlTextbox21 = New ns135.XMLTextbox()
-            Me.XmlTextbox22 = New ns135.XMLTextbox()
-            Me.XmlTextbox23 = New ns135.XMLTextbox()
-            Me.XmlTextbox24 = New ns135.XMLTextbox()
+            Me.XmlTextbox20 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox21 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox22 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox23 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox24 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.TableLayoutPanel8 = New System.Windows.Forms.TableLayoutPanel()
             Me.lnkSide1FlowsAndSignals = New System.Windows.Forms.LinkLabel()
             Me.lnkSide1StopsAndDelays = New System.Windows.Forms.LinkLabel()
@@ -128,17 +128,17 @@ Namespace ns32
             Me.tblSide2Results = New System.Windows.Forms.TableLayoutPanel()
             Me.grpSide2Results2 = New System.Windows.Forms.GroupBox()
             Me.tblSide2Results2 = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox16 = New ns135.XMLTextbox()
-            Me.XmlTextbox30 = New ns135.XMLTextbox()
-            Me.XmlTextbox31 = New ns135.XMLTextbox()
-            Me.XmlTextbox32 = New ns135.XMLTextbox()
+            Me.XmlTextbox16 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox30 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox31 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox32 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.grpSide2Results1 = New System.Windows.Forms.GroupBox()
             Me.tblSide2Results1 = New System.Windows.Forms.TableLayoutPanel()
-            Me.XmlTextbox33 = New ns135.XMLTextbox()
-            Me.XmlTextbox35 = New ns135.XMLTextbox()
-            Me.XmlTextbox37 = New ns135.XMLTextbox()
-            Me.XmlTextbox38 = New ns135.XMLTextbox()
-            Me.XmlTextbox39 = New ns135.XMLTextbox()
+            Me.XmlTextbox33 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox35 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox37 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox38 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+            Me.XmlTextbox39 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
             Me.tblSide2ResultsLinks = New System.Windows.Forms.TableLayoutPanel()
             Me.lnkSide2FlowsAndSignals = New System.Windows.Forms.LinkLabel()
             Me.lnkSide2StopsAndDelays = New System.Windows.Forms.LinkLabel()
@@ -441,7 +441,7 @@ Namespace ns32
             Me.chkLinkHasRestrictedFlow.BackColor = System.Drawing.Color.Transparent
             Me.chkLinkHasRestrictedFlow.ControlBackColor = System.Drawing.Color.Transparent
             Me.chkLinkHasRestrictedFlow.ControlFontBold = False
-            Me.chkLinkHasRestrictedFlow.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.chkLinkHasRestrictedFlow.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.chkLinkHasRestrictedFlow.ControlForeColor = System.Drawing.Color.Black
             Me.chkLinkHasRestrictedFlow.DesignLabelText = "[Allow walk on red]"
             Me.chkLinkHasRestrictedFlow.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -467,7 +467,7 @@ Namespace ns32
             Me.XmlTextbox8.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox8.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox8.ControlFontBold = False
-            Me.XmlTextbox8.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox8.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox8.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox8.DesignLabelText = "[Cruise time]"
             Me.XmlTextbox8.ForceVisible = False
@@ -493,7 +493,7 @@ Namespace ns32
             Me.XmlTextbox26.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox26.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox26.ControlFontBold = False
-            Me.XmlTextbox26.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox26.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox26.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox26.DesignLabelText = "VehicleBunchingScalingFactor"
             Me.XmlTextbox26.ForceVisible = False
@@ -515,7 +515,7 @@ Namespace ns32
             Me.txtLinkCellSaturationFlow.BackColor = System.Drawing.Color.Transparent
             Me.txtLinkCellSaturationFlow.ControlBackColor = System.Drawing.Color.Transparent
             Me.txtLinkCellSaturationFlow.ControlFontBold = False
-            Me.txtLinkCellSaturationFlow.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.txtLinkCellSaturationFlow.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.txtLinkCellSaturationFlow.ControlForeColor = System.Drawing.Color.Black
             Me.txtLinkCellSaturationFlow.DesignLabelText = "[Crossing width]"
             Me.txtLinkCellSaturationFlow.ForceVisible = False
@@ -536,7 +536,7 @@ Namespace ns32
             Me.txtLinkSaturationFlow.BackColor = System.Drawing.Color.Transparent
             Me.txtLinkSaturationFlow.ControlBackColor = System.Drawing.Color.Transparent
             Me.txtLinkSaturationFlow.ControlFontBold = False
-            Me.txtLinkSaturationFlow.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.txtLinkSaturationFlow.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.txtLinkSaturationFlow.ControlForeColor = System.Drawing.Color.Black
             Me.txtLinkSaturationFlow.DesignLabelText = "[Number of lanes]"
             Me.txtLinkSaturationFlow.ForceVisible = False
@@ -557,7 +557,7 @@ Namespace ns32
             Me.XmlTextbox3.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox3.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox3.ControlFontBold = False
-            Me.XmlTextbox3.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox3.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox3.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox3.DesignLabelText = "[Length]"
             Me.XmlTextbox3.ForceVisible = False
@@ -578,7 +578,7 @@ Namespace ns32
             Me.XmlTextbox4.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox4.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox4.ControlFontBold = False
-            Me.XmlTextbox4.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox4.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox4.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox4.DesignLabelText = "[Cruise speed]"
             Me.XmlTextbox4.ForceVisible = False
@@ -596,7 +596,7 @@ Namespace ns32
             Me.DataEditorDropdown2.BackColor = System.Drawing.Color.Transparent
             Me.DataEditorDropdown2.ControlBackColor = System.Drawing.Color.Transparent
             Me.DataEditorDropdown2.ControlFontBold = False
-            Me.DataEditorDropdown2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.DataEditorDropdown2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.DataEditorDropdown2.ControlForeColor = System.Drawing.Color.Black
             Me.DataEditorDropdown2.DesignLabelText = "[Crossing type]"
             Me.DataEditorDropdown2.ForceVisible = False
@@ -661,7 +661,7 @@ Namespace ns32
             Me.XmlTextbox29.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox29.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox29.ControlFontBold = False
-            Me.XmlTextbox29.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox29.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox29.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox29.DesignLabelText = "[Trafficnode]"
             Me.XmlTextbox29.ForceVisible = False
@@ -681,7 +681,7 @@ Namespace ns32
             Me.txtLinkId.BackColor = System.Drawing.Color.Transparent
             Me.txtLinkId.ControlBackColor = System.Drawing.Color.Transparent
             Me.txtLinkId.ControlFontBold = False
-            Me.txtLinkId.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.txtLinkId.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.txtLinkId.ControlForeColor = System.Drawing.Color.Black
             Me.txtLinkId.DesignLabelText = "[ID]"
             Me.txtLinkId.ForceVisible = False
@@ -703,7 +703,7 @@ Namespace ns32
             Me.txtLinkName.BackColor = System.Drawing.Color.Transparent
             Me.txtLinkName.ControlBackColor = System.Drawing.Color.Transparent
             Me.txtLinkName.ControlFontBold = False
-            Me.txtLinkName.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.txtLinkName.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.txtLinkName.ControlForeColor = System.Drawing.Color.Black
             Me.txtLinkName.DesignLabelText = "[Name]"
             Me.txtLinkName.ForceVisible = False
@@ -723,7 +723,7 @@ Namespace ns32
             Me.txtLinkDescription.BackColor = System.Drawing.Color.Transparent
             Me.txtLinkDescription.ControlBackColor = System.Drawing.Color.Transparent
             Me.txtLinkDescription.ControlFontBold = False
-            Me.txtLinkDescription.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.txtLinkDescription.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.txtLinkDescription.ControlForeColor = System.Drawing.Color.Black
             Me.txtLinkDescription.DesignLabelText = "[description]"
             Me.txtLinkDescription.ForceVisible = False
@@ -822,7 +822,7 @@ Namespace ns32
             Me.XmlTextBox95.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextBox95.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextBox95.ControlFontBold = False
-            Me.XmlTextBox95.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextBox95.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextBox95.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextBox95.DesignLabelText = "Label1"
             Me.XmlTextBox95.Dock = System.Windows.Forms.DockStyle.Top
@@ -846,7 +846,7 @@ Namespace ns32
             Me.XmlDropdown1.BackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown1.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown1.ControlFontBold = False
-            Me.XmlDropdown1.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlDropdown1.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlDropdown1.ControlForeColor = System.Drawing.Color.Black
             Me.XmlDropdown1.DesignLabelText = "Label1"
             Me.XmlDropdown1.Dock = System.Windows.Forms.DockStyle.Top
@@ -867,7 +867,7 @@ Namespace ns32
             Me.XmlDropdown3.BackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown3.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown3.ControlFontBold = False
-            Me.XmlDropdown3.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlDropdown3.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlDropdown3.ControlForeColor = System.Drawing.Color.Black
             Me.XmlDropdown3.DesignLabelText = "Label1"
             Me.XmlDropdown3.Dock = System.Windows.Forms.DockStyle.Top
@@ -886,7 +886,7 @@ Namespace ns32
             Me.XmlDropdown4.BackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown4.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown4.ControlFontBold = False
-            Me.XmlDropdown4.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlDropdown4.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlDropdown4.ControlForeColor = System.Drawing.Color.Black
             Me.XmlDropdown4.DesignLabelText = "Label1"
             Me.XmlDropdown4.Dock = System.Windows.Forms.DockStyle.Top
@@ -905,7 +905,7 @@ Namespace ns32
             Me.XmlTextbox9.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox9.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox9.ControlFontBold = False
-            Me.XmlTextbox9.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox9.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox9.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox9.DesignLabelText = "Label1"
             Me.XmlTextbox9.Dock = System.Windows.Forms.DockStyle.Top
@@ -926,7 +926,7 @@ Namespace ns32
             Me.XmlTextbox10.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox10.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox10.ControlFontBold = False
-            Me.XmlTextbox10.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox10.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox10.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox10.DesignLabelText = "Label1"
             Me.XmlTextbox10.Dock = System.Windows.Forms.DockStyle.Top
@@ -946,7 +946,7 @@ Namespace ns32
             Me.XmlTextbox11.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox11.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox11.ControlFontBold = False
-            Me.XmlTextbox11.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox11.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox11.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox11.DesignLabelText = "Label1"
             Me.XmlTextbox11.Dock = System.Windows.Forms.DockStyle.Top
@@ -1014,7 +1014,7 @@ Namespace ns32
             Me.XmlTextbox14.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox14.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox14.ControlFontBold = False
-            Me.XmlTextbox14.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox14.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox14.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox14.DesignLabelText = "Label1"
             Me.XmlTextbox14.Dock = System.Windows.Forms.DockStyle.Top
@@ -1036,7 +1036,7 @@ Namespace ns32
             Me.XmlTextbox12.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox12.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox12.ControlFontBold = False
-            Me.XmlTextbox12.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox12.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox12.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox12.DesignLabelText = "Label1"
             Me.XmlTextbox12.Dock = System.Windows.Forms.DockStyle.Top
@@ -1056,7 +1056,7 @@ Namespace ns32
             Me.XmlCheckbox2.BackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox2.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox2.ControlFontBold = False
-            Me.XmlCheckbox2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlCheckbox2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlCheckbox2.ControlForeColor = System.Drawing.Color.Black
             Me.XmlCheckbox2.DesignLabelText = "Label1"
             Me.XmlCheckbox2.Dock = System.Windows.Forms.DockStyle.Top
@@ -1069,7 +1069,7 @@ Namespace ns32
             Me.XmlCheckbox2.ShowUnits = True
             Me.XmlCheckbox2.Size = New System.Drawing.Size(300, 25)
             Me.XmlCheckbox2.TabIndex = 92
-            ' Checkboxes on this screen are ns135.XmlCheckboxField and are 1 px taller than the
+            ' Checkboxes on this screen are FrameworkGui.Controls.XmlFields.XmlCheckboxField and are 1 px taller than the
             ' text fields. Swapping one type for the other shifts every row below by that pixel.
             Me.XmlCheckbox2.Tag = "LIST:LINK/Side[ID='1']/Modelling/ExcludeFromResultsCalculation"
             '
@@ -1078,7 +1078,7 @@ Namespace ns32
             Me.XmlTextbox13.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox13.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox13.ControlFontBold = False
-            Me.XmlTextbox13.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox13.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox13.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox13.DesignLabelText = "Label1"
             Me.XmlTextbox13.Dock = System.Windows.Forms.DockStyle.Top
@@ -1098,7 +1098,7 @@ Namespace ns32
             Me.XmlCheckbox5.BackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox5.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox5.ControlFontBold = False
-            Me.XmlCheckbox5.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlCheckbox5.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlCheckbox5.ControlForeColor = System.Drawing.Color.Black
             Me.XmlCheckbox5.DesignLabelText = "Label1"
             Me.XmlCheckbox5.Dock = System.Windows.Forms.DockStyle.Top
@@ -1121,7 +1121,7 @@ Namespace ns32
             Me.XmlTextbox5.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox5.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox5.ControlFontBold = False
-            Me.XmlTextbox5.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox5.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox5.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox5.DesignLabelText = "Label1"
             Me.XmlTextbox5.Dock = System.Windows.Forms.DockStyle.Top
@@ -1141,7 +1141,7 @@ Namespace ns32
             Me.XmlTextbox6.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox6.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox6.ControlFontBold = False
-            Me.XmlTextbox6.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox6.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox6.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox6.DesignLabelText = "Label1"
             Me.XmlTextbox6.Dock = System.Windows.Forms.DockStyle.Top
@@ -1161,7 +1161,7 @@ Namespace ns32
             Me.XmlCheckbox6.BackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox6.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox6.ControlFontBold = False
-            Me.XmlCheckbox6.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlCheckbox6.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlCheckbox6.ControlForeColor = System.Drawing.Color.Black
             Me.XmlCheckbox6.DesignLabelText = "Label1"
             Me.XmlCheckbox6.Dock = System.Windows.Forms.DockStyle.Top
@@ -1181,7 +1181,7 @@ Namespace ns32
             Me.XmlTextbox7.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox7.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox7.ControlFontBold = False
-            Me.XmlTextbox7.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox7.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox7.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox7.DesignLabelText = "Label1"
             Me.XmlTextbox7.Dock = System.Windows.Forms.DockStyle.Top
@@ -1276,7 +1276,7 @@ Namespace ns32
             Me.XmlTextbox25.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox25.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox25.ControlFontBold = False
-            Me.XmlTextbox25.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox25.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox25.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox25.DesignLabelText = "Label1"
             Me.XmlTextbox25.Dock = System.Windows.Forms.DockStyle.Top
@@ -1296,7 +1296,7 @@ Namespace ns32
             Me.XmlDropdown2.BackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown2.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown2.ControlFontBold = False
-            Me.XmlDropdown2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlDropdown2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlDropdown2.ControlForeColor = System.Drawing.Color.Black
             Me.XmlDropdown2.DesignLabelText = "Label1"
             Me.XmlDropdown2.Dock = System.Windows.Forms.DockStyle.Top
@@ -1315,7 +1315,7 @@ Namespace ns32
             Me.XmlDropdown5.BackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown5.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown5.ControlFontBold = False
-            Me.XmlDropdown5.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlDropdown5.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlDropdown5.ControlForeColor = System.Drawing.Color.Black
             Me.XmlDropdown5.DesignLabelText = "Label1"
             Me.XmlDropdown5.Dock = System.Windows.Forms.DockStyle.Top
@@ -1334,7 +1334,7 @@ Namespace ns32
             Me.XmlDropdown6.BackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown6.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlDropdown6.ControlFontBold = False
-            Me.XmlDropdown6.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlDropdown6.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlDropdown6.ControlForeColor = System.Drawing.Color.Black
             Me.XmlDropdown6.DesignLabelText = "Label1"
             Me.XmlDropdown6.Dock = System.Windows.Forms.DockStyle.Top
@@ -1353,7 +1353,7 @@ Namespace ns32
             Me.XmlTextbox40.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox40.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox40.ControlFontBold = False
-            Me.XmlTextbox40.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox40.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox40.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox40.DesignLabelText = "Label1"
             Me.XmlTextbox40.Dock = System.Windows.Forms.DockStyle.Top
@@ -1373,7 +1373,7 @@ Namespace ns32
             Me.XmlTextbox41.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox41.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox41.ControlFontBold = False
-            Me.XmlTextbox41.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox41.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox41.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox41.DesignLabelText = "Label1"
             Me.XmlTextbox41.Dock = System.Windows.Forms.DockStyle.Top
@@ -1393,7 +1393,7 @@ Namespace ns32
             Me.XmlTextbox42.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox42.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox42.ControlFontBold = False
-            Me.XmlTextbox42.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox42.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox42.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox42.DesignLabelText = "Label1"
             Me.XmlTextbox42.Dock = System.Windows.Forms.DockStyle.Top
@@ -1460,7 +1460,7 @@ Namespace ns32
             Me.XmlTextbox43.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox43.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox43.ControlFontBold = False
-            Me.XmlTextbox43.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox43.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox43.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox43.DesignLabelText = "Label1"
             Me.XmlTextbox43.Dock = System.Windows.Forms.DockStyle.Top
@@ -1480,7 +1480,7 @@ Namespace ns32
             Me.XmlTextbox44.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox44.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox44.ControlFontBold = False
-            Me.XmlTextbox44.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox44.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox44.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox44.DesignLabelText = "Label1"
             Me.XmlTextbox44.Dock = System.Windows.Forms.DockStyle.Top
@@ -1500,7 +1500,7 @@ Namespace ns32
             Me.XmlCheckbox3.BackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox3.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox3.ControlFontBold = False
-            Me.XmlCheckbox3.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlCheckbox3.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlCheckbox3.ControlForeColor = System.Drawing.Color.Black
             Me.XmlCheckbox3.DesignLabelText = "Label1"
             Me.XmlCheckbox3.Dock = System.Windows.Forms.DockStyle.Top
@@ -1520,7 +1520,7 @@ Namespace ns32
             Me.XmlTextbox45.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox45.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox45.ControlFontBold = False
-            Me.XmlTextbox45.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox45.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox45.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox45.DesignLabelText = "Label1"
             Me.XmlTextbox45.Dock = System.Windows.Forms.DockStyle.Top
@@ -1540,7 +1540,7 @@ Namespace ns32
             Me.XmlCheckbox4.BackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox4.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox4.ControlFontBold = False
-            Me.XmlCheckbox4.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlCheckbox4.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlCheckbox4.ControlForeColor = System.Drawing.Color.Black
             Me.XmlCheckbox4.DesignLabelText = "Label1"
             Me.XmlCheckbox4.Dock = System.Windows.Forms.DockStyle.Top
@@ -1560,7 +1560,7 @@ Namespace ns32
             Me.XmlTextbox46.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox46.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox46.ControlFontBold = False
-            Me.XmlTextbox46.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox46.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox46.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox46.DesignLabelText = "Label1"
             Me.XmlTextbox46.Dock = System.Windows.Forms.DockStyle.Top
@@ -1580,7 +1580,7 @@ Namespace ns32
             Me.XmlTextbox47.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox47.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox47.ControlFontBold = False
-            Me.XmlTextbox47.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox47.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox47.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox47.DesignLabelText = "Label1"
             Me.XmlTextbox47.Dock = System.Windows.Forms.DockStyle.Top
@@ -1600,7 +1600,7 @@ Namespace ns32
             Me.XmlCheckbox7.BackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox7.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox7.ControlFontBold = False
-            Me.XmlCheckbox7.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlCheckbox7.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlCheckbox7.ControlForeColor = System.Drawing.Color.Black
             Me.XmlCheckbox7.DesignLabelText = "Label1"
             Me.XmlCheckbox7.Dock = System.Windows.Forms.DockStyle.Top
@@ -1620,7 +1620,7 @@ Namespace ns32
             Me.XmlTextbox48.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox48.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox48.ControlFontBold = False
-            Me.XmlTextbox48.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox48.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox48.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox48.DesignLabelText = "Label1"
             Me.XmlTextbox48.Dock = System.Windows.Forms.DockStyle.Top
@@ -1715,7 +1715,7 @@ Namespace ns32
             Me.chkLinkPhase2.BackColor = System.Drawing.Color.Transparent
             Me.chkLinkPhase2.ControlBackColor = System.Drawing.Color.Transparent
             Me.chkLinkPhase2.ControlFontBold = False
-            Me.chkLinkPhase2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.chkLinkPhase2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.chkLinkPhase2.ControlForeColor = System.Drawing.Color.Black
             Me.chkLinkPhase2.DesignLabelText = "Label1"
             Me.chkLinkPhase2.ForceVisible = False
@@ -1726,7 +1726,7 @@ Namespace ns32
             Me.chkLinkPhase2.ShowUnits = True
             Me.chkLinkPhase2.Size = New System.Drawing.Size(306, 24)
             Me.chkLinkPhase2.TabIndex = 7
-            ' Declared as ns135.XMLTextbox, not a checkbox type. Its Tag ties it to
+            ' Declared as FrameworkGui.Controls.XmlFields.XMLTextbox, not a checkbox type. Its Tag ties it to
             ' Signals/Phase2.
             Me.chkLinkPhase2.Tag = "LIST:LINK/Signals/Phase2"
             '
@@ -1753,7 +1753,7 @@ Namespace ns32
             Me.XmlTextbox1.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox1.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox1.ControlFontBold = False
-            Me.XmlTextbox1.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox1.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox1.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox1.DesignLabelText = "Label1"
             Me.XmlTextbox1.ForceVisible = False
@@ -1773,7 +1773,7 @@ Namespace ns32
             Me.XmlCheckbox1.BackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox1.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlCheckbox1.ControlFontBold = False
-            Me.XmlCheckbox1.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlCheckbox1.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlCheckbox1.ControlForeColor = System.Drawing.Color.Black
             Me.XmlCheckbox1.DesignLabelText = "Label1"
             Me.XmlCheckbox1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -1796,7 +1796,7 @@ Namespace ns32
             Me.XmlTextbox2.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox2.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox2.ControlFontBold = False
-            Me.XmlTextbox2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox2.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox2.DesignLabelText = "Label1"
             Me.XmlTextbox2.ForceVisible = False
@@ -1999,7 +1999,7 @@ Namespace ns32
             Me.XmlTextbox15.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox15.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox15.ControlFontBold = False
-            Me.XmlTextbox15.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox15.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox15.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox15.DesignLabelText = "Label1"
             Me.XmlTextbox15.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2024,7 +2024,7 @@ Namespace ns32
             Me.XmlTextbox17.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox17.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox17.ControlFontBold = False
-            Me.XmlTextbox17.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox17.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox17.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox17.DesignLabelText = "Label1"
             Me.XmlTextbox17.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2047,7 +2047,7 @@ Namespace ns32
             Me.XmlTextbox18.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox18.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox18.ControlFontBold = False
-            Me.XmlTextbox18.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox18.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox18.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox18.DesignLabelText = "Label1"
             Me.XmlTextbox18.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2069,7 +2069,7 @@ Namespace ns32
             Me.XmlTextbox19.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox19.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox19.ControlFontBold = False
-            Me.XmlTextbox19.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox19.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox19.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox19.DesignLabelText = "Label1"
             Me.XmlTextbox19.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2133,7 +2133,7 @@ Namespace ns32
             Me.XmlTextbox20.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox20.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox20.ControlFontBold = False
-            Me.XmlTextbox20.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox20.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox20.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox20.DesignLabelText = "Label1"
             Me.XmlTextbox20.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2155,7 +2155,7 @@ Namespace ns32
             Me.XmlTextbox21.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox21.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox21.ControlFontBold = False
-            Me.XmlTextbox21.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox21.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox21.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox21.DesignLabelText = "Label1"
             Me.XmlTextbox21.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2177,7 +2177,7 @@ Namespace ns32
             Me.XmlTextbox22.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox22.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox22.ControlFontBold = False
-            Me.XmlTextbox22.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox22.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox22.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox22.DesignLabelText = "Label1"
             Me.XmlTextbox22.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2199,7 +2199,7 @@ Namespace ns32
             Me.XmlTextbox23.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox23.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox23.ControlFontBold = False
-            Me.XmlTextbox23.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox23.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox23.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox23.DesignLabelText = "Label1"
             Me.XmlTextbox23.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2222,7 +2222,7 @@ Namespace ns32
             Me.XmlTextbox24.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox24.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox24.ControlFontBold = False
-            Me.XmlTextbox24.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox24.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox24.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox24.DesignLabelText = "Label1"
             Me.XmlTextbox24.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -2389,7 +2389,7 @@ Namespace ns32
             Me.XmlTextbox16.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox16.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox16.ControlFontBold = False
-            Me.XmlTextbox16.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox16.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox16.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox16.DesignLabelText = "Label1"
             Me.XmlTextbox16.ForceVisible = False
@@ -2410,7 +2410,7 @@ Namespace ns32
             Me.XmlTextbox30.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox30.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox30.ControlFontBold = False
-            Me.XmlTextbox30.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox30.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox30.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox30.DesignLabelText = "Label1"
             Me.XmlTextbox30.ForceVisible = False
@@ -2430,7 +2430,7 @@ Namespace ns32
             Me.XmlTextbox31.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox31.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox31.ControlFontBold = False
-            Me.XmlTextbox31.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox31.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox31.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox31.DesignLabelText = "Label1"
             Me.XmlTextbox31.ForceVisible = False
@@ -2451,7 +2451,7 @@ Namespace ns32
             Me.XmlTextbox32.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox32.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox32.ControlFontBold = False
-            Me.XmlTextbox32.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox32.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox32.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox32.DesignLabelText = "Label1"
             Me.XmlTextbox32.ForceVisible = False
@@ -2510,7 +2510,7 @@ Namespace ns32
             Me.XmlTextbox33.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox33.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox33.ControlFontBold = False
-            Me.XmlTextbox33.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox33.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox33.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox33.DesignLabelText = "Label1"
             Me.XmlTextbox33.ForceVisible = False
@@ -2531,7 +2531,7 @@ Namespace ns32
             Me.XmlTextbox35.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox35.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox35.ControlFontBold = False
-            Me.XmlTextbox35.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox35.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox35.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox35.DesignLabelText = "Label1"
             Me.XmlTextbox35.ForceVisible = False
@@ -2552,7 +2552,7 @@ Namespace ns32
             Me.XmlTextbox37.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox37.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox37.ControlFontBold = False
-            Me.XmlTextbox37.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox37.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox37.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox37.DesignLabelText = "Label1"
             Me.XmlTextbox37.ForceVisible = False
@@ -2573,7 +2573,7 @@ Namespace ns32
             Me.XmlTextbox38.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox38.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox38.ControlFontBold = False
-            Me.XmlTextbox38.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox38.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox38.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox38.DesignLabelText = "Label1"
             Me.XmlTextbox38.ForceVisible = False
@@ -2594,7 +2594,7 @@ Namespace ns32
             Me.XmlTextbox39.BackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox39.ControlBackColor = System.Drawing.Color.Transparent
             Me.XmlTextbox39.ControlFontBold = False
-            Me.XmlTextbox39.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+            Me.XmlTextbox39.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
             Me.XmlTextbox39.ControlForeColor = System.Drawing.Color.Black
             Me.XmlTextbox39.DesignLabelText = "Label1"
             Me.XmlTextbox39.ForceVisible = False

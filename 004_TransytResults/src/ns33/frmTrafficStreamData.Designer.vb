@@ -9,20 +9,20 @@ Partial Class frmTrafficStreamData
     Friend WithEvents Images As System.Windows.Forms.ImageList
     Friend WithEvents tabFlows As System.Windows.Forms.TabPage
     Friend WithEvents tabModelling As System.Windows.Forms.TabPage
-    Friend WithEvents chkTrafficstreamHasQueueLimit As ns135.XmlCheckboxField
-    Friend WithEvents chkTrafficstreamExcludeFromResults As ns135.XmlCheckboxField
-    Friend WithEvents txtTrafficstreamDelayWeighting As ns135.XMLTextbox
-    Friend WithEvents txtTrafficstreamStopWeighting As ns135.XMLTextbox
+    Friend WithEvents chkTrafficstreamHasQueueLimit As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents chkTrafficstreamExcludeFromResults As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamDelayWeighting As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtTrafficstreamStopWeighting As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabTrafficstream As System.Windows.Forms.TabPage
-    Friend WithEvents txtTrafficstreamCellSaturationFlow As ns135.XMLTextbox
-    Friend WithEvents chkTrafficstreamHasRestrictedFlow As ns135.XmlCheckboxField
-    Friend WithEvents txtTrafficstreamSaturationFlow As ns135.XMLTextbox
-    Friend WithEvents txtTrafficstreamDescription As ns135.XMLTextbox
-    Friend WithEvents txtTrafficstreamName As ns135.XMLTextbox
-    Friend WithEvents chkTrafficstreamIsGiveway As ns135.XmlCheckboxField
-    Friend WithEvents txtTrafficstreamId As ns135.XMLTextbox
+    Friend WithEvents txtTrafficstreamCellSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkTrafficstreamHasRestrictedFlow As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtTrafficstreamDescription As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtTrafficstreamName As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkTrafficstreamIsGiveway As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamId As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabControlMain As FrameworkGui.Controls.HideableTabControl
-    Friend WithEvents cboTrafficstreamSaturationFlowSource As ns135.XMLDropdown
+    Friend WithEvents cboTrafficstreamSaturationFlowSource As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents tabGiveway As System.Windows.Forms.TabPage
     Friend WithEvents tabLanes As System.Windows.Forms.TabPage
     Friend WithEvents dgvLanes As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
@@ -32,19 +32,19 @@ Partial Class frmTrafficStreamData
     Friend WithEvents padlockTrafficStream As PadlockControls.PadlockControl
     Friend WithEvents lblNoTrafficStreams As System.Windows.Forms.Label
     Friend WithEvents GroupBox9 As System.Windows.Forms.GroupBox
-    Friend WithEvents txtLinkId As ns135.XMLTextbox
-    Friend WithEvents txtLinkName As ns135.XMLTextbox
-    Friend WithEvents txtLinkDescription As ns135.XMLTextbox
-    Friend WithEvents txtLinkCellSaturationFlow As ns135.XMLTextbox
-    Friend WithEvents cboLinkTrafficmodel As ns135.XMLDropdown
-    Friend WithEvents txtLinkSaturationFlow As ns135.XMLTextbox
-    Friend WithEvents chkLinkHasRestrictedFlow As ns135.XmlCheckboxField
+    Friend WithEvents txtLinkId As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkName As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkDescription As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkCellSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents cboLinkTrafficmodel As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents txtLinkSaturationFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkLinkHasRestrictedFlow As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents tblTrafficstream As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox11 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModelling As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents grpModellingWeightsPenalties As System.Windows.Forms.GroupBox
-    Friend WithEvents XmlDropdown1 As ns135.XMLDropdown
+    Friend WithEvents XmlDropdown1 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents XNodeList1 As FrameworkGui.Controls.XNodeList
     Friend WithEvents Panel6 As System.Windows.Forms.Panel
     Friend WithEvents lblNotGiveWay2 As System.Windows.Forms.Label
@@ -53,62 +53,62 @@ Partial Class frmTrafficStreamData
     Friend WithEvents tblTrafficStreamGeneral As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingQueuePenalties As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox36 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox35 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox44 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox36 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox35 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox44 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents btnAddLanes As System.Windows.Forms.Button
     Friend WithEvents tblLanes As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents tabControlModelling As TabControl
     Friend WithEvents tabModellingWeights As TabPage
     Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingDosPenalty As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlCheckbox3 As ns135.XmlCheckboxField
-    Friend WithEvents XmlTextbox55 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox56 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox57 As ns135.XMLTextbox
+    Friend WithEvents XmlCheckbox3 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlTextbox55 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox56 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox57 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabNormalbusesnormal As System.Windows.Forms.TabPage
     Friend WithEvents tblModellingTraffic As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox14 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingTrafficRandomness As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox52 As ns135.XMLTextbox
-    Friend WithEvents XmlDropdown9 As ns135.XMLDropdown
-    Friend WithEvents XmlDropdown10 As ns135.XMLDropdown
+    Friend WithEvents XmlTextbox52 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlDropdown9 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlDropdown10 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents GroupBox13 As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingGeneral As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlDropdown7 As ns135.XMLDropdown
-    Friend WithEvents XmlTextbox50 As ns135.XMLTextbox
+    Friend WithEvents XmlDropdown7 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlTextbox50 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpModellingQueues As System.Windows.Forms.GroupBox
     Friend WithEvents tblModellingQueues As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents txtTrafficstreamQueueLimit As ns135.XMLTextbox
-    Friend WithEvents txtLinkInitialQueue As ns135.XMLTextbox
-    Friend WithEvents XmlDropdown8 As ns135.XMLDropdown
-    Friend WithEvents XmlCheckbox4 As ns135.XmlCheckboxField
-    Friend WithEvents XmlCheckbox1 As ns135.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamQueueLimit As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtLinkInitialQueue As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlDropdown8 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlCheckbox4 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlCheckbox1 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents tabSignals As System.Windows.Forms.TabPage
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents tblTrafficstreamSignals As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents txtTrafficstreamPhase2 As ns135.XMLTextbox
-    Friend WithEvents txtTrafficstreamControllerStream As ns135.XMLTextbox
-    Friend WithEvents chkTrafficstreamPhase2Enabled As ns135.XmlCheckboxField
-    Friend WithEvents txtTrafficstreamPhase As ns135.XMLTextbox
+    Friend WithEvents txtTrafficstreamPhase2 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents txtTrafficstreamControllerStream As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkTrafficstreamPhase2Enabled As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamPhase As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
     Friend WithEvents btnViewControllerStream As Button
-    Friend WithEvents XmlCheckbox5 As ns135.XmlCheckboxField
+    Friend WithEvents XmlCheckbox5 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents TableLayoutPanel2 As TableLayoutPanel
     Friend WithEvents LinkFlowDiagram1 As Diagrams.LinkFlowDiagram
     Friend WithEvents tabControlGivewayData As System.Windows.Forms.TabControl
     Friend WithEvents tabGivewaySomething As System.Windows.Forms.TabPage
     Friend WithEvents tblGiveWay As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents txtTrafficstreamVisibilityRestrictedByTrafficstream As ns135.XMLTextbox
-    Friend WithEvents chkTrafficstreamVisibilityRestricted As ns135.XmlCheckboxField
-    Friend WithEvents txtTrafficstreamVisibilityRestrictedByLink As ns135.XMLTextbox
-    Friend WithEvents cboTrafficstreamVisibilityRestrictedByType As ns135.XMLDropdown
+    Friend WithEvents txtTrafficstreamVisibilityRestrictedByTrafficstream As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkTrafficstreamVisibilityRestricted As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamVisibilityRestrictedByLink As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents cboTrafficstreamVisibilityRestrictedByType As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Friend WithEvents tblGivewayStepwise As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents txtTrafficstreamTurnRadius As ns135.XMLTextbox
-    Friend WithEvents chkTrafficstreamUseRR67 As ns135.XmlCheckboxField
-    Friend WithEvents txtTrafficstreamNumStorageSpaces As ns135.XMLTextbox
-    Friend WithEvents cboTrafficstreamOpposedTrafficType As ns135.XMLDropdown
+    Friend WithEvents txtTrafficstreamTurnRadius As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkTrafficstreamUseRR67 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamNumStorageSpaces As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents cboTrafficstreamOpposedTrafficType As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents tabGivewayConflicts As System.Windows.Forms.TabPage
     Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents dgvConflicts As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
@@ -118,19 +118,19 @@ Partial Class frmTrafficStreamData
     Friend WithEvents tblResults As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents grpResults2 As System.Windows.Forms.GroupBox
     Friend WithEvents tblResults2 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox1 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox2 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox19 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox3 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox4 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox1 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox2 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox19 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox3 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox4 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpResults1 As System.Windows.Forms.GroupBox
     Friend WithEvents tblResults1 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox22 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox24 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox25 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox26 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox27 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox28 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox22 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox24 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox25 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox26 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox27 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox28 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblResultLinks As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents lnkFlowsAndSignals As System.Windows.Forms.LinkLabel
     Friend WithEvents lnkStopsAndDelays As System.Windows.Forms.LinkLabel
@@ -143,20 +143,20 @@ Partial Class frmTrafficStreamData
     Friend WithEvents tblNormalbusesNormal As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents dgvNormalPerPath As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents XmlTextbox20 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox21 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox20 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox21 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblModellingWeights As TableLayoutPanel
-    Friend WithEvents XmlTextbox15 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox15 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents dgvBusPerPath As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
-    Friend WithEvents XmlTextbox14 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox13 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox14 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox13 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents Label1 As Label
     Friend WithEvents tblNormalbusesTrams As TableLayoutPanel
-    Friend WithEvents XmlTextbox18 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox18 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents dgvTramPerPath As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
-    Friend WithEvents XmlTextbox16 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox16 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents Label2 As Label
-    Friend WithEvents XmlTextbox17 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox17 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents btnDellane As Button
     Friend WithEvents btnAddPerPathNormal As Button
     Friend WithEvents btnDelPerPathNormal As Button
@@ -164,21 +164,21 @@ Partial Class frmTrafficStreamData
     Friend WithEvents btnDelPerPathBus As Button
     Friend WithEvents btnAddPerPathTram As Button
     Friend WithEvents btnDelPerPathTram As Button
-    Friend WithEvents XmlTextbox5 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox6 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox5 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox6 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents TableLayoutPanel6 As TableLayoutPanel
     Friend WithEvents tblMovement As TableLayoutPanel
-    Friend WithEvents XmlTextbox10 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox9 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox8 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox7 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox10 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox9 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox8 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox7 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tblAllMovement As TableLayoutPanel
-    Friend WithEvents XmlTextbox29 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox11 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox12 As ns135.XMLTextbox
-    Friend WithEvents chkUseConnectorTurningRadius As ns135.XmlCheckboxField
-    Friend WithEvents chkTrafficstreamIsRightTurnOnRed As ns135.XmlCheckboxField
-    Friend WithEvents txtTrafficstreamRightTurnOnRedFlow As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox29 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox11 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox12 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkUseConnectorTurningRadius As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents chkTrafficstreamIsRightTurnOnRed As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtTrafficstreamRightTurnOnRedFlow As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents Label4 As Label
     Friend WithEvents btnArm As Button
     Friend WithEvents tabQuickFlares As TabPage
@@ -193,7 +193,7 @@ Partial Class frmTrafficStreamData
     Friend WithEvents tabFlowsUpstream As TabPage
     Friend WithEvents dgvFlowsEntry As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents dgvFlowsUpstream As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
-    Friend WithEvents DataEditorCheckbox1 As ns135.XmlCheckboxField
+    Friend WithEvents DataEditorCheckbox1 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
 
     Private _primaryStreamData As ActiveDataNavigation.ActiveElement
     Private _secondaryStreamData As ActiveDataNavigation.ActiveElement

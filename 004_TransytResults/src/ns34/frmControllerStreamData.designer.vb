@@ -31,21 +31,21 @@ Partial Class frmControllerStreamData
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
         Me.TableLayoutPanel11 = New System.Windows.Forms.TableLayoutPanel()
         Me.lnkControllerProperties = New System.Windows.Forms.LinkLabel()
-        Me.XmLTextbox13 = New ns135.XMLTextbox()
-        Me.XmlTextbox3 = New ns135.XMLTextbox()
-        Me.XmlTextbox2 = New ns135.XMLTextbox()
+        Me.XmLTextbox13 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.XmlTextbox3 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.XmlTextbox2 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
         Me.grpCycletime = New System.Windows.Forms.GroupBox()
         Me.TableLayoutPanel12 = New System.Windows.Forms.TableLayoutPanel()
-        Me.XmlTextbox8 = New ns135.XMLTextbox()
-        Me.XmlTextbox7 = New ns135.XMLTextbox()
-        Me.XmlDropdown2 = New ns135.XMLDropdown()
+        Me.XmlTextbox8 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.XmlTextbox7 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.XmlDropdown2 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
         Me.GroupBox2 = New System.Windows.Forms.GroupBox()
         Me.TableLayoutPanel9 = New System.Windows.Forms.TableLayoutPanel()
         Me.lnkStageConstraints = New System.Windows.Forms.LinkLabel()
-        Me.XmlCheckbox1 = New ns135.XmlCheckboxField()
-        Me.XmlCheckbox2 = New ns135.XmlCheckboxField()
-        Me.XmlDropdown3 = New ns135.XMLDropdown()
-        Me.XmlCheckbox3 = New ns135.XmlCheckboxField()
+        Me.XmlCheckbox1 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+        Me.XmlCheckbox2 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+        Me.XmlDropdown3 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+        Me.XmlCheckbox3 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
         Me.GroupBox4 = New System.Windows.Forms.GroupBox()
         Me.TableLayoutPanel14 = New System.Windows.Forms.TableLayoutPanel()
         Me.btnRunOSC = New System.Windows.Forms.Button()
@@ -68,13 +68,13 @@ Partial Class frmControllerStreamData
         Me.btnDelDelay = New System.Windows.Forms.Button()
         Me.btnRemoveAllDelays = New System.Windows.Forms.Button()
         Me.btnAddDelay = New System.Windows.Forms.Button()
-        Me.XmlDropdown1 = New ns135.XMLDropdown()
+        Me.XmlDropdown1 = New FrameworkGui.Controls.XmlFields.XMLDropdown()
         Me.dgvDelays = New FrameworkGui.Controls.DataGridFileBound.DataGridFileBound()
         Me.tabStageSequences = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel4 = New System.Windows.Forms.TableLayoutPanel()
         Me.dgvSequences = New FrameworkGui.Controls.DataGridFileBound.DataGridFileBound()
         Me.btnAddStageSequence = New System.Windows.Forms.Button()
-        Me.XmlTextbox1 = New ns135.XMLTextbox()
+        Me.XmlTextbox1 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
         Me.btnDelStageSequence = New System.Windows.Forms.Button()
         Me.btnViewStageSequence = New System.Windows.Forms.Button()
         Me.btnViewSignalTimings = New System.Windows.Forms.Button()
@@ -94,12 +94,12 @@ Partial Class frmControllerStreamData
         Me.TableLayoutPanel13 = New System.Windows.Forms.TableLayoutPanel()
         Me.grpOffsets = New System.Windows.Forms.GroupBox()
         Me.TableLayoutPanel8 = New System.Windows.Forms.TableLayoutPanel()
-        Me.XmlCheckbox4 = New ns135.XmlCheckboxField()
+        Me.XmlCheckbox4 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.XmlTextbox5 = New ns135.XMLTextbox()
-        Me.XmlTextbox4 = New ns135.XMLTextbox()
-        Me.XmlTextbox6 = New ns135.XMLTextbox()
-        Me.XmLCheckbox4234 = New ns135.XmlCheckboxField()
+        Me.XmlTextbox5 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.XmlTextbox4 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.XmlTextbox6 = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.XmLCheckbox4234 = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.lstControllerStreams = New FrameworkGui.Controls.XNodeList()
         Me.padlockControllerStream = New PadlockControls.PadlockControl()
@@ -250,7 +250,7 @@ Partial Class frmControllerStreamData
         Me.XmLTextbox13.BackColor = System.Drawing.Color.Transparent
         Me.XmLTextbox13.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmLTextbox13.ControlFontBold = False
-        Me.XmLTextbox13.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmLTextbox13.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmLTextbox13.ControlForeColor = System.Drawing.Color.Black
         Me.XmLTextbox13.DesignLabelText = "[ID]"
         Me.XmLTextbox13.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -271,7 +271,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox3.BackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox3.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox3.ControlFontBold = False
-        Me.XmlTextbox3.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox3.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox3.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox3.DesignLabelText = "[description]"
         Me.XmlTextbox3.ForceVisible = False
@@ -291,7 +291,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox2.BackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox2.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox2.ControlFontBold = False
-        Me.XmlTextbox2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox2.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox2.DesignLabelText = "[name]"
         Me.XmlTextbox2.ForceVisible = False
@@ -344,7 +344,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox8.BackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox8.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox8.ControlFontBold = False
-        Me.XmlTextbox8.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox8.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox8.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox8.DesignLabelText = "[CycleTimeControllerStream]"
         Me.XmlTextbox8.ForceVisible = False
@@ -364,7 +364,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox7.BackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox7.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox7.ControlFontBold = False
-        Me.XmlTextbox7.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox7.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox7.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox7.DesignLabelText = "[cycle time]"
         Me.XmlTextbox7.ForceVisible = False
@@ -384,7 +384,7 @@ Partial Class frmControllerStreamData
         Me.XmlDropdown2.BackColor = System.Drawing.Color.Transparent
         Me.XmlDropdown2.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlDropdown2.ControlFontBold = False
-        Me.XmlDropdown2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlDropdown2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlDropdown2.ControlForeColor = System.Drawing.Color.Black
         Me.XmlDropdown2.DesignLabelText = "[Cycle time source]"
         Me.XmlDropdown2.ForceVisible = False
@@ -452,7 +452,7 @@ Partial Class frmControllerStreamData
         Me.XmlCheckbox1.BackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox1.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox1.ControlFontBold = False
-        Me.XmlCheckbox1.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlCheckbox1.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlCheckbox1.ControlForeColor = System.Drawing.Color.Black
         Me.XmlCheckbox1.DesignLabelText = "[Allow offset optimisation]"
         Me.XmlCheckbox1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -473,7 +473,7 @@ Partial Class frmControllerStreamData
         Me.XmlCheckbox2.BackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox2.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox2.ControlFontBold = False
-        Me.XmlCheckbox2.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlCheckbox2.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlCheckbox2.ControlForeColor = System.Drawing.Color.Black
         Me.XmlCheckbox2.DesignLabelText = "[allow green split optimisation]"
         Me.XmlCheckbox2.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -494,7 +494,7 @@ Partial Class frmControllerStreamData
         Me.XmlDropdown3.BackColor = System.Drawing.Color.Transparent
         Me.XmlDropdown3.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlDropdown3.ControlFontBold = False
-        Me.XmlDropdown3.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlDropdown3.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlDropdown3.ControlForeColor = System.Drawing.Color.Black
         Me.XmlDropdown3.DesignLabelText = "[optimisation level]"
         Me.XmlDropdown3.ForceVisible = False
@@ -514,7 +514,7 @@ Partial Class frmControllerStreamData
         Me.XmlCheckbox3.BackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox3.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox3.ControlFontBold = False
-        Me.XmlCheckbox3.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlCheckbox3.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlCheckbox3.ControlForeColor = System.Drawing.Color.Black
         Me.XmlCheckbox3.DesignLabelText = "[auto redistribute]"
         Me.XmlCheckbox3.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -858,7 +858,7 @@ Partial Class frmControllerStreamData
         Me.TableLayoutPanel1.SetColumnSpan(Me.XmlDropdown1, 3)
         Me.XmlDropdown1.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlDropdown1.ControlFontBold = False
-        Me.XmlDropdown1.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlDropdown1.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlDropdown1.ControlForeColor = System.Drawing.Color.Black
         Me.XmlDropdown1.DesignLabelText = "[gaining delay type]"
         Me.XmlDropdown1.Dock = System.Windows.Forms.DockStyle.Left
@@ -959,7 +959,7 @@ Partial Class frmControllerStreamData
         Me.TableLayoutPanel4.SetColumnSpan(Me.XmlTextbox1, 2)
         Me.XmlTextbox1.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox1.ControlFontBold = False
-        Me.XmlTextbox1.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox1.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox1.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox1.DesignLabelText = "[use sequence]"
         Me.XmlTextbox1.Dock = System.Windows.Forms.DockStyle.Left
@@ -1239,7 +1239,7 @@ Partial Class frmControllerStreamData
         Me.XmlCheckbox4.BackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox4.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlCheckbox4.ControlFontBold = False
-        Me.XmlCheckbox4.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlCheckbox4.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlCheckbox4.ControlForeColor = System.Drawing.Color.Black
         Me.XmlCheckbox4.DesignLabelText = "[enable controller offsets]"
         Me.XmlCheckbox4.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -1273,7 +1273,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox5.BackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox5.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox5.ControlFontBold = False
-        Me.XmlTextbox5.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox5.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox5.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox5.DesignLabelText = "[offset negative]"
         Me.XmlTextbox5.ForceVisible = False
@@ -1293,7 +1293,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox4.BackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox4.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox4.ControlFontBold = False
-        Me.XmlTextbox4.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox4.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox4.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox4.DesignLabelText = "[offset relative to]"
         Me.XmlTextbox4.ForceVisible = False
@@ -1313,7 +1313,7 @@ Partial Class frmControllerStreamData
         Me.XmlTextbox6.BackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox6.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmlTextbox6.ControlFontBold = False
-        Me.XmlTextbox6.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmlTextbox6.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmlTextbox6.ControlForeColor = System.Drawing.Color.Black
         Me.XmlTextbox6.DesignLabelText = "[offset positive]"
         Me.XmlTextbox6.ForceVisible = False
@@ -1333,7 +1333,7 @@ Partial Class frmControllerStreamData
         Me.XmLCheckbox4234.BackColor = System.Drawing.Color.Transparent
         Me.XmLCheckbox4234.ControlBackColor = System.Drawing.Color.Transparent
         Me.XmLCheckbox4234.ControlFontBold = False
-        Me.XmLCheckbox4234.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.XmLCheckbox4234.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.XmLCheckbox4234.ControlForeColor = System.Drawing.Color.Black
         Me.XmLCheckbox4234.DesignLabelText = "[offset valid]"
         Me.XmLCheckbox4234.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -1496,7 +1496,7 @@ Partial Class frmControllerStreamData
     End Sub
     Friend WithEvents tabControlMain As System.Windows.Forms.TabControl
     Friend WithEvents tabControllerStream As System.Windows.Forms.TabPage
-    Friend WithEvents XmLTextbox13 As ns135.XMLTextbox
+    Friend WithEvents XmLTextbox13 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents tabPhases As System.Windows.Forms.TabPage
     Friend WithEvents tabStageLibrary As System.Windows.Forms.TabPage
     Friend WithEvents dgvStageLibrary As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
@@ -1514,10 +1514,10 @@ Partial Class frmControllerStreamData
     Friend WithEvents btnViewIGMatrix As System.Windows.Forms.Button
     Friend WithEvents btnViewStageSequence As System.Windows.Forms.Button
     Friend WithEvents btnViewSignalTimings As System.Windows.Forms.Button
-    Friend WithEvents XmlTextbox1 As ns135.XMLTextbox
-    Friend WithEvents XmlDropdown1 As ns135.XMLDropdown
-    Friend WithEvents XmlTextbox3 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox2 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox1 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlDropdown1 As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents XmlTextbox3 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox2 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Protected Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
     Friend WithEvents btnShowInterstageMatrix As System.Windows.Forms.Button
     Friend WithEvents btnRemoveAllDelays As System.Windows.Forms.Button
@@ -1543,26 +1543,26 @@ Partial Class frmControllerStreamData
     Friend WithEvents TableLayoutPanel11 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents grpOffsets As System.Windows.Forms.GroupBox
     Friend WithEvents TableLayoutPanel8 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlCheckbox4 As ns135.XmlCheckboxField
+    Friend WithEvents XmlCheckbox4 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents XmlTextbox5 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox4 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox6 As ns135.XMLTextbox
-    Friend WithEvents XmLCheckbox4234 As ns135.XmlCheckboxField
+    Friend WithEvents XmlTextbox5 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox4 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox6 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmLCheckbox4234 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Friend WithEvents grpCycletime As System.Windows.Forms.GroupBox
     Friend WithEvents TableLayoutPanel12 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents XmlTextbox8 As ns135.XMLTextbox
-    Friend WithEvents XmlTextbox7 As ns135.XMLTextbox
-    Friend WithEvents XmlDropdown2 As ns135.XMLDropdown
+    Friend WithEvents XmlTextbox8 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlTextbox7 As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents XmlDropdown2 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
     Friend WithEvents TableLayoutPanel9 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents btnRunOSC As System.Windows.Forms.Button
     Friend WithEvents btnGenerateOSC As System.Windows.Forms.Button
-    Friend WithEvents XmlCheckbox3 As ns135.XmlCheckboxField
-    Friend WithEvents XmlCheckbox1 As ns135.XmlCheckboxField
-    Friend WithEvents XmlCheckbox2 As ns135.XmlCheckboxField
-    Friend WithEvents XmlDropdown3 As ns135.XMLDropdown
+    Friend WithEvents XmlCheckbox3 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlCheckbox1 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlCheckbox2 As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents XmlDropdown3 As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents tabResultantOffsets As System.Windows.Forms.TabPage
     Friend WithEvents TableLayoutPanel13 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox

@@ -24,20 +24,20 @@ Partial Class AIMSUN_settings
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.grpRunSettings = New System.Windows.Forms.GroupBox()
-        Me.xmlVisualisation = New ns135.XmlCheckboxField()
-        Me.xmlSeeds = New ns135.XMLTextbox()
-        Me.xmlResolution = New ns135.XMLTextbox()
+        Me.xmlVisualisation = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+        Me.xmlSeeds = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.xmlResolution = New FrameworkGui.Controls.XmlFields.XMLTextbox()
         Me.grpCommonSettings = New System.Windows.Forms.GroupBox()
-        Me.xmlOptimisationLevel = New ns135.XMLDropdown()
-        Me.xmlOptimisationType = New ns135.XMLDropdown()
-        Me.xmlCycletime = New ns135.XMLTextbox()
+        Me.xmlOptimisationLevel = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+        Me.xmlOptimisationType = New FrameworkGui.Controls.XmlFields.XMLDropdown()
+        Me.xmlCycletime = New FrameworkGui.Controls.XmlFields.XMLTextbox()
         Me.cmdDiscover = New System.Windows.Forms.Button()
         Me.cmdRunTRANSYT = New System.Windows.Forms.Button()
         Me.cmdExportSignalSettings = New System.Windows.Forms.Button()
         Me.dgResults = New FrameworkGui.Controls.DataGridFileBound.DataGridFileBound()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.tabResults = New System.Windows.Forms.TabControl()
-        Me.xmlEnableOptimisation = New ns135.XmlCheckboxField()
+        Me.xmlEnableOptimisation = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
         Me.grpRunSettings.SuspendLayout()
         Me.grpCommonSettings.SuspendLayout()
         Me.GroupBox1.SuspendLayout()
@@ -60,7 +60,7 @@ Partial Class AIMSUN_settings
         Me.xmlVisualisation.BackColor = System.Drawing.Color.Transparent
         Me.xmlVisualisation.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlVisualisation.ControlFontBold = True
-        Me.xmlVisualisation.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlVisualisation.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlVisualisation.ControlForeColor = System.Drawing.Color.DarkBlue
         Me.xmlVisualisation.DesignLabelText = "Label1"
         Me.xmlVisualisation.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -77,7 +77,7 @@ Partial Class AIMSUN_settings
         Me.xmlSeeds.BackColor = System.Drawing.Color.Transparent
         Me.xmlSeeds.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlSeeds.ControlFontBold = True
-        Me.xmlSeeds.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlSeeds.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlSeeds.ControlForeColor = System.Drawing.Color.DarkBlue
         Me.xmlSeeds.DesignLabelText = "Label1"
         Me.xmlSeeds.ForceVisible = False
@@ -93,7 +93,7 @@ Partial Class AIMSUN_settings
         Me.xmlResolution.BackColor = System.Drawing.Color.Transparent
         Me.xmlResolution.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlResolution.ControlFontBold = True
-        Me.xmlResolution.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlResolution.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlResolution.ControlForeColor = System.Drawing.Color.DarkBlue
         Me.xmlResolution.DesignLabelText = "Label1"
         Me.xmlResolution.ForceVisible = False
@@ -122,7 +122,7 @@ Partial Class AIMSUN_settings
         Me.xmlOptimisationLevel.BackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationLevel.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationLevel.ControlFontBold = True
-        Me.xmlOptimisationLevel.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlOptimisationLevel.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlOptimisationLevel.ControlForeColor = System.Drawing.Color.DarkBlue
         Me.xmlOptimisationLevel.DesignLabelText = "Label1"
         Me.xmlOptimisationLevel.ForceVisible = False
@@ -138,7 +138,7 @@ Partial Class AIMSUN_settings
         Me.xmlOptimisationType.BackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationType.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationType.ControlFontBold = True
-        Me.xmlOptimisationType.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlOptimisationType.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlOptimisationType.ControlForeColor = System.Drawing.Color.DarkBlue
         Me.xmlOptimisationType.DesignLabelText = "Label1"
         Me.xmlOptimisationType.ForceVisible = False
@@ -154,7 +154,7 @@ Partial Class AIMSUN_settings
         Me.xmlCycletime.BackColor = System.Drawing.Color.Transparent
         Me.xmlCycletime.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlCycletime.ControlFontBold = True
-        Me.xmlCycletime.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlCycletime.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlCycletime.ControlForeColor = System.Drawing.Color.DarkBlue
         Me.xmlCycletime.DesignLabelText = "Label1"
         Me.xmlCycletime.ForceVisible = False
@@ -244,7 +244,7 @@ Partial Class AIMSUN_settings
         Me.xmlEnableOptimisation.BackColor = System.Drawing.Color.Transparent
         Me.xmlEnableOptimisation.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlEnableOptimisation.ControlFontBold = True
-        Me.xmlEnableOptimisation.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlEnableOptimisation.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlEnableOptimisation.ControlForeColor = System.Drawing.Color.DarkBlue
         Me.xmlEnableOptimisation.DesignLabelText = "[enable optimisation]"
         Me.xmlEnableOptimisation.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -276,19 +276,19 @@ Partial Class AIMSUN_settings
 
     End Sub
     Friend WithEvents grpRunSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents xmlSeeds As ns135.XMLTextbox
-    Friend WithEvents xmlResolution As ns135.XMLTextbox
-    Friend WithEvents xmlVisualisation As ns135.XmlCheckboxField
+    Friend WithEvents xmlSeeds As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlResolution As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlVisualisation As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents grpCommonSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents xmlOptimisationType As ns135.XMLDropdown
-    Friend WithEvents xmlCycletime As ns135.XMLTextbox
+    Friend WithEvents xmlOptimisationType As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents xmlCycletime As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents cmdDiscover As System.Windows.Forms.Button
     Friend WithEvents cmdRunTRANSYT As System.Windows.Forms.Button
     Friend WithEvents cmdExportSignalSettings As System.Windows.Forms.Button
     Friend WithEvents dgResults As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents tabResults As System.Windows.Forms.TabControl
-    Friend WithEvents xmlOptimisationLevel As ns135.XMLDropdown
-    Friend WithEvents xmlEnableOptimisation As ns135.XmlCheckboxField
+    Friend WithEvents xmlOptimisationLevel As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents xmlEnableOptimisation As FrameworkGui.Controls.XmlFields.XmlCheckboxField
 End Class
 End Namespace

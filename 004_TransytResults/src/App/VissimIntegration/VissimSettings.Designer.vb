@@ -25,28 +25,28 @@ Partial Class VissimSettings
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.grpRunSettings = New System.Windows.Forms.GroupBox
-        Me.xmlVisualisation = New ns135.XmlCheckboxField
-        Me.xmlSeeds = New ns135.XMLTextbox
-        Me.xmlSpeed = New ns135.XMLTextbox
-        Me.xmlResolution = New ns135.XMLTextbox
-        Me.xmlTimePeriod = New ns135.XMLTextbox
+        Me.xmlVisualisation = New FrameworkGui.Controls.XmlFields.XmlCheckboxField
+        Me.xmlSeeds = New FrameworkGui.Controls.XmlFields.XMLTextbox
+        Me.xmlSpeed = New FrameworkGui.Controls.XmlFields.XMLTextbox
+        Me.xmlResolution = New FrameworkGui.Controls.XmlFields.XMLTextbox
+        Me.xmlTimePeriod = New FrameworkGui.Controls.XmlFields.XMLTextbox
         Me.grpPostRunSettings = New System.Windows.Forms.GroupBox
-        Me.xmlPVisualisation = New ns135.XmlCheckboxField
-        Me.xmlPSeed = New ns135.XMLTextbox
-        Me.xmlPSpeed = New ns135.XMLTextbox
-        Me.xmlPResolution = New ns135.XMLTextbox
-        Me.xmlPTimePeriod = New ns135.XMLTextbox
+        Me.xmlPVisualisation = New FrameworkGui.Controls.XmlFields.XmlCheckboxField
+        Me.xmlPSeed = New FrameworkGui.Controls.XmlFields.XMLTextbox
+        Me.xmlPSpeed = New FrameworkGui.Controls.XmlFields.XMLTextbox
+        Me.xmlPResolution = New FrameworkGui.Controls.XmlFields.XMLTextbox
+        Me.xmlPTimePeriod = New FrameworkGui.Controls.XmlFields.XMLTextbox
         Me.grpCommonSettings = New System.Windows.Forms.GroupBox
-        Me.xChkEnableOptimisation = New ns135.XmlCheckboxField
-        Me.xmlOptimisationLevel = New ns135.XMLDropdown
-        Me.xmlOptimisationType = New ns135.XMLDropdown
-        Me.xmlCycletime = New ns135.XMLTextbox
+        Me.xChkEnableOptimisation = New FrameworkGui.Controls.XmlFields.XmlCheckboxField
+        Me.xmlOptimisationLevel = New FrameworkGui.Controls.XmlFields.XMLDropdown
+        Me.xmlOptimisationType = New FrameworkGui.Controls.XmlFields.XMLDropdown
+        Me.xmlCycletime = New FrameworkGui.Controls.XmlFields.XMLTextbox
         Me.cmdDiscover = New System.Windows.Forms.Button
         Me.cmdRunTRANSYT = New System.Windows.Forms.Button
         Me.cmdExportSignalSettings = New System.Windows.Forms.Button
         Me.tabResults = New System.Windows.Forms.TabControl
-        Me.xmlResFilePresent = New ns135.XmlCheckboxField
-        Me.xmlResFilename = New ns135.XMLTextbox
+        Me.xmlResFilePresent = New FrameworkGui.Controls.XmlFields.XmlCheckboxField
+        Me.xmlResFilename = New FrameworkGui.Controls.XmlFields.XMLTextbox
         Me.dgResults = New FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
         Me.grpGridContainer = New System.Windows.Forms.GroupBox
         Me.grpRunSettings.SuspendLayout()
@@ -74,7 +74,7 @@ Partial Class VissimSettings
         Me.xmlVisualisation.BackColor = System.Drawing.Color.Transparent
         Me.xmlVisualisation.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlVisualisation.ControlFontBold = True
-        Me.xmlVisualisation.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlVisualisation.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlVisualisation.ControlForeColor = System.Drawing.Color.Black
         Me.xmlVisualisation.DesignLabelText = "Label1"
         Me.xmlVisualisation.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -91,7 +91,7 @@ Partial Class VissimSettings
         Me.xmlSeeds.BackColor = System.Drawing.Color.Transparent
         Me.xmlSeeds.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlSeeds.ControlFontBold = True
-        Me.xmlSeeds.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlSeeds.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlSeeds.ControlForeColor = System.Drawing.Color.Black
         Me.xmlSeeds.DesignLabelText = "Label1"
         Me.xmlSeeds.ForceVisible = False
@@ -107,7 +107,7 @@ Partial Class VissimSettings
         Me.xmlSpeed.BackColor = System.Drawing.Color.Transparent
         Me.xmlSpeed.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlSpeed.ControlFontBold = True
-        Me.xmlSpeed.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlSpeed.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlSpeed.ControlForeColor = System.Drawing.Color.Black
         Me.xmlSpeed.DesignLabelText = "Label1"
         Me.xmlSpeed.ForceVisible = False
@@ -123,7 +123,7 @@ Partial Class VissimSettings
         Me.xmlResolution.BackColor = System.Drawing.Color.Transparent
         Me.xmlResolution.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlResolution.ControlFontBold = True
-        Me.xmlResolution.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlResolution.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlResolution.ControlForeColor = System.Drawing.Color.Black
         Me.xmlResolution.DesignLabelText = "Label1"
         Me.xmlResolution.ForceVisible = False
@@ -139,7 +139,7 @@ Partial Class VissimSettings
         Me.xmlTimePeriod.BackColor = System.Drawing.Color.Transparent
         Me.xmlTimePeriod.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlTimePeriod.ControlFontBold = True
-        Me.xmlTimePeriod.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlTimePeriod.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlTimePeriod.ControlForeColor = System.Drawing.Color.Black
         Me.xmlTimePeriod.DesignLabelText = "Label1"
         Me.xmlTimePeriod.ForceVisible = False
@@ -169,7 +169,7 @@ Partial Class VissimSettings
         Me.xmlPVisualisation.BackColor = System.Drawing.Color.Transparent
         Me.xmlPVisualisation.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlPVisualisation.ControlFontBold = True
-        Me.xmlPVisualisation.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlPVisualisation.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlPVisualisation.ControlForeColor = System.Drawing.Color.Black
         Me.xmlPVisualisation.DesignLabelText = "Label1"
         Me.xmlPVisualisation.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -186,7 +186,7 @@ Partial Class VissimSettings
         Me.xmlPSeed.BackColor = System.Drawing.Color.Transparent
         Me.xmlPSeed.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlPSeed.ControlFontBold = True
-        Me.xmlPSeed.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlPSeed.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlPSeed.ControlForeColor = System.Drawing.Color.Black
         Me.xmlPSeed.DesignLabelText = "Label1"
         Me.xmlPSeed.ForceVisible = False
@@ -202,7 +202,7 @@ Partial Class VissimSettings
         Me.xmlPSpeed.BackColor = System.Drawing.Color.Transparent
         Me.xmlPSpeed.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlPSpeed.ControlFontBold = True
-        Me.xmlPSpeed.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlPSpeed.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlPSpeed.ControlForeColor = System.Drawing.Color.Black
         Me.xmlPSpeed.DesignLabelText = "Label1"
         Me.xmlPSpeed.ForceVisible = False
@@ -218,7 +218,7 @@ Partial Class VissimSettings
         Me.xmlPResolution.BackColor = System.Drawing.Color.Transparent
         Me.xmlPResolution.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlPResolution.ControlFontBold = True
-        Me.xmlPResolution.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlPResolution.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlPResolution.ControlForeColor = System.Drawing.Color.Black
         Me.xmlPResolution.DesignLabelText = "Label1"
         Me.xmlPResolution.ForceVisible = False
@@ -234,7 +234,7 @@ Partial Class VissimSettings
         Me.xmlPTimePeriod.BackColor = System.Drawing.Color.Transparent
         Me.xmlPTimePeriod.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlPTimePeriod.ControlFontBold = True
-        Me.xmlPTimePeriod.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlPTimePeriod.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlPTimePeriod.ControlForeColor = System.Drawing.Color.Black
         Me.xmlPTimePeriod.DesignLabelText = "Label1"
         Me.xmlPTimePeriod.ForceVisible = False
@@ -263,7 +263,7 @@ Partial Class VissimSettings
         Me.xChkEnableOptimisation.BackColor = System.Drawing.Color.Transparent
         Me.xChkEnableOptimisation.ControlBackColor = System.Drawing.Color.Transparent
         Me.xChkEnableOptimisation.ControlFontBold = True
-        Me.xChkEnableOptimisation.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xChkEnableOptimisation.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xChkEnableOptimisation.ControlForeColor = System.Drawing.Color.Black
         Me.xChkEnableOptimisation.DesignLabelText = "Label1"
         Me.xChkEnableOptimisation.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -280,7 +280,7 @@ Partial Class VissimSettings
         Me.xmlOptimisationLevel.BackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationLevel.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationLevel.ControlFontBold = True
-        Me.xmlOptimisationLevel.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlOptimisationLevel.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlOptimisationLevel.ControlForeColor = System.Drawing.Color.Black
         Me.xmlOptimisationLevel.DesignLabelText = "Label1"
         Me.xmlOptimisationLevel.ForceVisible = False
@@ -296,7 +296,7 @@ Partial Class VissimSettings
         Me.xmlOptimisationType.BackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationType.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlOptimisationType.ControlFontBold = True
-        Me.xmlOptimisationType.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlOptimisationType.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlOptimisationType.ControlForeColor = System.Drawing.Color.Black
         Me.xmlOptimisationType.DesignLabelText = "Label1"
         Me.xmlOptimisationType.ForceVisible = False
@@ -312,7 +312,7 @@ Partial Class VissimSettings
         Me.xmlCycletime.BackColor = System.Drawing.Color.Transparent
         Me.xmlCycletime.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlCycletime.ControlFontBold = True
-        Me.xmlCycletime.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlCycletime.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlCycletime.ControlForeColor = System.Drawing.Color.Black
         Me.xmlCycletime.DesignLabelText = "Label1"
         Me.xmlCycletime.ForceVisible = False
@@ -376,7 +376,7 @@ Partial Class VissimSettings
         Me.xmlResFilePresent.BackColor = System.Drawing.Color.Transparent
         Me.xmlResFilePresent.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlResFilePresent.ControlFontBold = True
-        Me.xmlResFilePresent.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlResFilePresent.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlResFilePresent.ControlForeColor = System.Drawing.Color.Black
         Me.xmlResFilePresent.DesignLabelText = "Label1"
         Me.xmlResFilePresent.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -395,7 +395,7 @@ Partial Class VissimSettings
         Me.xmlResFilename.BackColor = System.Drawing.Color.Transparent
         Me.xmlResFilename.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlResFilename.ControlFontBold = True
-        Me.xmlResFilename.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlResFilename.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlResFilename.ControlForeColor = System.Drawing.Color.Black
         Me.xmlResFilename.DesignLabelText = "Label1"
         Me.xmlResFilename.ForceVisible = False
@@ -459,28 +459,28 @@ Partial Class VissimSettings
     End Sub
     Friend WithEvents grpRunSettings As System.Windows.Forms.GroupBox
     Friend WithEvents grpPostRunSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents xmlSeeds As ns135.XMLTextbox
-    Friend WithEvents xmlSpeed As ns135.XMLTextbox
-    Friend WithEvents xmlResolution As ns135.XMLTextbox
-    Friend WithEvents xmlVisualisation As ns135.XmlCheckboxField
-    Friend WithEvents xmlPVisualisation As ns135.XmlCheckboxField
-    Friend WithEvents xmlPSeed As ns135.XMLTextbox
-    Friend WithEvents xmlPSpeed As ns135.XMLTextbox
-    Friend WithEvents xmlPResolution As ns135.XMLTextbox
+    Friend WithEvents xmlSeeds As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlSpeed As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlResolution As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlVisualisation As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents xmlPVisualisation As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents xmlPSeed As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlPSpeed As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlPResolution As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents grpCommonSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents xmlOptimisationType As ns135.XMLDropdown
-    Friend WithEvents xmlCycletime As ns135.XMLTextbox
+    Friend WithEvents xmlOptimisationType As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents xmlCycletime As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents cmdDiscover As System.Windows.Forms.Button
     Friend WithEvents cmdRunTRANSYT As System.Windows.Forms.Button
     Friend WithEvents cmdExportSignalSettings As System.Windows.Forms.Button
     Friend WithEvents tabResults As System.Windows.Forms.TabControl
-    Friend WithEvents xmlResFilePresent As ns135.XmlCheckboxField
-    Friend WithEvents xmlResFilename As ns135.XMLTextbox
+    Friend WithEvents xmlResFilePresent As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents xmlResFilename As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents dgResults As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
-    Friend WithEvents xmlTimePeriod As ns135.XMLTextbox
-    Friend WithEvents xmlPTimePeriod As ns135.XMLTextbox
-    Friend WithEvents xmlOptimisationLevel As ns135.XMLDropdown
-    Friend WithEvents xChkEnableOptimisation As ns135.XmlCheckboxField
+    Friend WithEvents xmlTimePeriod As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlPTimePeriod As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlOptimisationLevel As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents xChkEnableOptimisation As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents grpGridContainer As System.Windows.Forms.GroupBox
 End Class
 End Namespace

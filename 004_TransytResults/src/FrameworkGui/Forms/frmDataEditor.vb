@@ -76,7 +76,7 @@ Partial Public Class frmDataEditor
                 If dataItem Is Nothing Then Continue For
                 Dim editor As DataItemEditor = DataItemEditorFactory.Create(dataFile, dataItem)
                 If editor Is Nothing Then Continue For
-                Dim field As ns135.XMLControl = ns135.ControlFactory.CreateControl(dataFile, editor)
+                Dim field As FrameworkGui.Controls.XmlFields.XMLControl = FrameworkGui.Controls.XmlFields.ControlFactory.CreateControl(dataFile, editor)
                 If field Is Nothing Then Continue For
                 field.LabelWidth = 200
                 field.Size = New System.Drawing.Size(360, 24)
@@ -124,7 +124,7 @@ Partial Public Class frmDataEditor
     Public Shared Function CurrentSelectedControlDataLeaf(ByVal dataFileIn As DataFile) As IHierarchyNode
         Dim editor As frmDataEditor = CType(FrameworkGui.Forms.frmTemplateMDIChild.FindOpenForm(dataFileIn, GetType(frmDataEditor)), frmDataEditor)
         If editor Is Nothing Then Return Nothing
-        For Each field As ns135.XMLControl In editor.pnlFields.Controls
+        For Each field As FrameworkGui.Controls.XmlFields.XMLControl In editor.pnlFields.Controls
             If field.ContainsFocus AndAlso field.Validator IsNot Nothing Then Return field.Validator.DataItem
         Next
         Return Nothing

@@ -6,7 +6,7 @@ Imports Utilities
 Namespace TRANSYT_GUI.Forms
 ''' <summary>
 ''' Base of the data editing screens: an MDI child for one data file with a tips panel at the
-''' bottom. Each refresh runs SetupControls once, then OnRefreshData, then binds every ns135 field
+''' bottom. Each refresh runs SetupControls once, then OnRefreshData, then binds every FrameworkGui.Controls.XmlFields field
 ''' control to the data named by its Tag, then SetupAfterLoad. A Tag "LIST:KEY/path" is resolved
 ''' under the item last given to SetSelectedItem for KEY; a Tag "*/..." is resolved from the root of
 ''' the data file. A field whose item is missing is unbound and disabled.
@@ -14,7 +14,7 @@ Namespace TRANSYT_GUI.Forms
 Partial Public Class frmCommonTemplate
 
     Private ReadOnly _selectedItemsByKey As New Dictionary(Of String, IModelObject)(StringComparer.OrdinalIgnoreCase)
-    Private ReadOnly _fieldsShowingTips As New List(Of ns135.XMLControl)
+    Private ReadOnly _fieldsShowingTips As New List(Of FrameworkGui.Controls.XmlFields.XMLControl)
     Private _controlsSetUp As Boolean = False
     Private _refreshing As Boolean = False
 
@@ -110,7 +110,7 @@ Partial Public Class frmCommonTemplate
 
     Private Sub BindFields(ByVal container As System.Windows.Forms.Control, ByVal tagPrefix As String)
         For Each child As System.Windows.Forms.Control In container.Controls
-            Dim field As ns135.XMLControl = TryCast(child, ns135.XMLControl)
+            Dim field As FrameworkGui.Controls.XmlFields.XMLControl = TryCast(child, FrameworkGui.Controls.XmlFields.XMLControl)
             If field Is Nothing Then
                 BindFields(child, tagPrefix)
                 Continue For
@@ -124,7 +124,7 @@ Partial Public Class frmCommonTemplate
         Next
     End Sub
 
-    Private Sub BindField(ByVal field As ns135.XMLControl, ByVal dataItem As IDataItem)
+    Private Sub BindField(ByVal field As FrameworkGui.Controls.XmlFields.XMLControl, ByVal dataItem As IDataItem)
         If dataItem Is Nothing Then
             ' A bound field is unbound, which disables it; one never bound is just disabled.
             If field.Validator IsNot Nothing Then
@@ -178,7 +178,7 @@ Partial Public Class frmCommonTemplate
     ''' Shows the name, description and range of the field that has the focus.
     ''' </summary>
     Private Sub OnFieldReceivedFocus(ByVal sender As Object)
-        Dim field As ns135.XMLControl = TryCast(sender, ns135.XMLControl)
+        Dim field As FrameworkGui.Controls.XmlFields.XMLControl = TryCast(sender, FrameworkGui.Controls.XmlFields.XMLControl)
         If field Is Nothing OrElse field.Validator Is Nothing Then Return
 
         lblTips.Text = field.Validator.DataItem.Schema.DisplayName & ": " & field.Validator.DisplayTooltip

@@ -34,7 +34,7 @@ Partial Class frmExcelRefs
         Me.btnBrowseFile = New System.Windows.Forms.Button()
         Me.lblConnected = New System.Windows.Forms.Label()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
-        Me.xmlExcelFile = New ns135.XMLTextbox()
+        Me.xmlExcelFile = New FrameworkGui.Controls.XmlFields.XMLTextbox()
         Me.panelBottomMenu = New System.Windows.Forms.Panel()
         Me.btnShowAll = New System.Windows.Forms.Button()
         Me.chkAutoSetRefs = New System.Windows.Forms.CheckBox()
@@ -52,15 +52,15 @@ Partial Class frmExcelRefs
         Me.TableLayoutOptions = New System.Windows.Forms.TableLayoutPanel()
         Me.grpDemandSet = New System.Windows.Forms.GroupBox()
         Me.tableLayoutPanelDemandSetOptions = New System.Windows.Forms.TableLayoutPanel()
-        Me.xmlUseExcel = New ns135.XmlCheckboxField()
-        Me.xmlTimeSegmentOffsetY = New ns135.XMLTextbox()
-        Me.xmlTimeSegmentOffsetX = New ns135.XMLTextbox()
-        Me.xmlSheetForDemandSet = New ns135.XMLTextbox()
-        Me.xmlTimeSegments = New ns135.XMLDropdown()
+        Me.xmlUseExcel = New FrameworkGui.Controls.XmlFields.XmlCheckboxField()
+        Me.xmlTimeSegmentOffsetY = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.xmlTimeSegmentOffsetX = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.xmlSheetForDemandSet = New FrameworkGui.Controls.XmlFields.XMLTextbox()
+        Me.xmlTimeSegments = New FrameworkGui.Controls.XmlFields.XMLDropdown()
         Me.picHelpDemandSheets = New System.Windows.Forms.PictureBox()
         Me.picHelpTimeSegmentsSource = New System.Windows.Forms.PictureBox()
         Me.picHelpTimeSegmentSheets = New System.Windows.Forms.PictureBox()
-        Me.xmlTimeSegmentSheets = New ns135.XMLTextbox()
+        Me.xmlTimeSegmentSheets = New FrameworkGui.Controls.XmlFields.XMLTextbox()
         Me.tableLayoutPanelUtilities = New System.Windows.Forms.TableLayoutPanel()
         Me.lblClearAllRefs = New System.Windows.Forms.LinkLabel()
         Me.LinkLabelCopyIntoOtherDemandSets = New System.Windows.Forms.LinkLabel()
@@ -216,7 +216,7 @@ Partial Class frmExcelRefs
         Me.xmlExcelFile.BackColor = System.Drawing.Color.Transparent
         Me.xmlExcelFile.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlExcelFile.ControlFontBold = true
-        Me.xmlExcelFile.ControlFontSize = ns135.XMLControl.FontSizeMode.Standard
+        Me.xmlExcelFile.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Standard
         Me.xmlExcelFile.ControlForeColor = System.Drawing.Color.Black
         Me.xmlExcelFile.DesignLabelText = "Excel file:"
         Me.xmlExcelFile.Dock = System.Windows.Forms.DockStyle.Fill
@@ -465,7 +465,7 @@ Partial Class frmExcelRefs
         Me.xmlUseExcel.BackColor = System.Drawing.Color.Transparent
         Me.xmlUseExcel.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlUseExcel.ControlFontBold = false
-        Me.xmlUseExcel.ControlFontSize = ns135.XMLControl.FontSizeMode.Compact
+        Me.xmlUseExcel.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Compact
         Me.xmlUseExcel.ControlForeColor = System.Drawing.Color.Black
         Me.xmlUseExcel.DesignLabelText = "xmlUseExcel"
         Me.xmlUseExcel.Dock = System.Windows.Forms.DockStyle.Fill
@@ -484,7 +484,7 @@ Partial Class frmExcelRefs
         Me.xmlTimeSegmentOffsetY.BackColor = System.Drawing.Color.Transparent
         Me.xmlTimeSegmentOffsetY.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlTimeSegmentOffsetY.ControlFontBold = false
-        Me.xmlTimeSegmentOffsetY.ControlFontSize = ns135.XMLControl.FontSizeMode.Compact
+        Me.xmlTimeSegmentOffsetY.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Compact
         Me.xmlTimeSegmentOffsetY.ControlForeColor = System.Drawing.Color.Black
         Me.xmlTimeSegmentOffsetY.DesignLabelText = "Y"
         Me.xmlTimeSegmentOffsetY.Dock = System.Windows.Forms.DockStyle.Fill
@@ -502,7 +502,7 @@ Partial Class frmExcelRefs
         Me.xmlTimeSegmentOffsetX.BackColor = System.Drawing.Color.Transparent
         Me.xmlTimeSegmentOffsetX.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlTimeSegmentOffsetX.ControlFontBold = false
-        Me.xmlTimeSegmentOffsetX.ControlFontSize = ns135.XMLControl.FontSizeMode.Compact
+        Me.xmlTimeSegmentOffsetX.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Compact
         Me.xmlTimeSegmentOffsetX.ControlForeColor = System.Drawing.Color.Black
         Me.xmlTimeSegmentOffsetX.DesignLabelText = "X"
         Me.xmlTimeSegmentOffsetX.Dock = System.Windows.Forms.DockStyle.Fill
@@ -521,7 +521,7 @@ Partial Class frmExcelRefs
         Me.tableLayoutPanelDemandSetOptions.SetColumnSpan(Me.xmlSheetForDemandSet, 3)
         Me.xmlSheetForDemandSet.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlSheetForDemandSet.ControlFontBold = false
-        Me.xmlSheetForDemandSet.ControlFontSize = ns135.XMLControl.FontSizeMode.Compact
+        Me.xmlSheetForDemandSet.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Compact
         Me.xmlSheetForDemandSet.ControlForeColor = System.Drawing.Color.Black
         Me.xmlSheetForDemandSet.DesignLabelText = "xmlSheetForDemandSet"
         Me.xmlSheetForDemandSet.Dock = System.Windows.Forms.DockStyle.Fill
@@ -539,7 +539,7 @@ Partial Class frmExcelRefs
         Me.xmlTimeSegments.BackColor = System.Drawing.Color.Transparent
         Me.xmlTimeSegments.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlTimeSegments.ControlFontBold = false
-        Me.xmlTimeSegments.ControlFontSize = ns135.XMLControl.FontSizeMode.Compact
+        Me.xmlTimeSegments.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Compact
         Me.xmlTimeSegments.ControlForeColor = System.Drawing.Color.Black
         Me.xmlTimeSegments.DesignLabelText = "xmlTimeSegments"
         Me.xmlTimeSegments.Dock = System.Windows.Forms.DockStyle.Fill
@@ -591,7 +591,7 @@ Partial Class frmExcelRefs
         Me.tableLayoutPanelDemandSetOptions.SetColumnSpan(Me.xmlTimeSegmentSheets, 3)
         Me.xmlTimeSegmentSheets.ControlBackColor = System.Drawing.Color.Transparent
         Me.xmlTimeSegmentSheets.ControlFontBold = false
-        Me.xmlTimeSegmentSheets.ControlFontSize = ns135.XMLControl.FontSizeMode.Compact
+        Me.xmlTimeSegmentSheets.ControlFontSize = FrameworkGui.Controls.XmlFields.XMLControl.FontSizeMode.Compact
         Me.xmlTimeSegmentSheets.ControlForeColor = System.Drawing.Color.Black
         Me.xmlTimeSegmentSheets.DesignLabelText = "xmlTimeSegmentSheets"
         Me.xmlTimeSegmentSheets.Dock = System.Windows.Forms.DockStyle.Fill
@@ -708,25 +708,25 @@ End Sub
     Friend WithEvents chkAutoShowInExcel As System.Windows.Forms.CheckBox
     Friend WithEvents chkAutoProgress As System.Windows.Forms.CheckBox
     Friend WithEvents btnBrowseFile As System.Windows.Forms.Button
-    Friend WithEvents xmlExcelFile As ns135.XMLTextbox
-    Friend WithEvents xmlSheetForDemandSet As ns135.XMLTextbox
-    Friend WithEvents xmlTimeSegments As ns135.XMLDropdown
-    Friend WithEvents xmlTimeSegmentSheets As ns135.XMLTextbox
+    Friend WithEvents xmlExcelFile As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlSheetForDemandSet As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlTimeSegments As FrameworkGui.Controls.XmlFields.XMLDropdown
+    Friend WithEvents xmlTimeSegmentSheets As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents lblConnected As System.Windows.Forms.Label
     Friend WithEvents picConnected As System.Windows.Forms.PictureBox
     Friend WithEvents btnClearShowAll As System.Windows.Forms.Button
     Friend WithEvents lblClearAllRefs As System.Windows.Forms.LinkLabel
     Friend WithEvents trackbarColWidth As System.Windows.Forms.TrackBar
     Friend WithEvents LinkLabelCopyIntoOtherDemandSets As System.Windows.Forms.LinkLabel
-    Friend WithEvents xmlUseExcel As ns135.XmlCheckboxField
+    Friend WithEvents xmlUseExcel As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents picHelpDemandSheets As System.Windows.Forms.PictureBox
     Friend WithEvents picHelpTimeSegmentsSource As System.Windows.Forms.PictureBox
     Friend WithEvents grpDemandSet As System.Windows.Forms.GroupBox
     Friend WithEvents tableLayoutPanelDemandSetOptions As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents picHelpTimeSegmentSheets As System.Windows.Forms.PictureBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents xmlTimeSegmentOffsetY As ns135.XMLTextbox
-    Friend WithEvents xmlTimeSegmentOffsetX As ns135.XMLTextbox
+    Friend WithEvents xmlTimeSegmentOffsetY As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents xmlTimeSegmentOffsetX As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents linkLabelUseCurrentRef As System.Windows.Forms.LinkLabel
     Friend WithEvents panelDemandGrid As System.Windows.Forms.Panel
     Friend WithEvents panelBottomMenu As System.Windows.Forms.Panel

@@ -97,7 +97,7 @@ Partial Friend Class frmExcelRefs
     ''' <summary>
     ''' A field already showing the item keeps its editor, which refreshes itself with the file.
     ''' </summary>
-    Private Sub BindField(ByVal field As ns135.XMLControl, ByVal dataItem As Core.IDataItem)
+    Private Sub BindField(ByVal field As FrameworkGui.Controls.XmlFields.XMLControl, ByVal dataItem As Core.IDataItem)
         If field.Validator Is Nothing OrElse field.Validator.DataItem IsNot dataItem Then
             field.Validator = DataItemEditorFactory.Create(dataFile, dataItem)
         End If

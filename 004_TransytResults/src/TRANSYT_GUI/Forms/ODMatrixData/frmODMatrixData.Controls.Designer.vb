@@ -6,7 +6,7 @@ Partial Class frmODMatrixData
     Friend WithEvents lblNothingSelected As System.Windows.Forms.Label
     Friend WithEvents lblAutoGenerate As Label
     Friend WithEvents tooltip As ToolTip
-    Friend WithEvents chkAutoCalculate As ns135.XmlCheckboxField
+    Friend WithEvents chkAutoCalculate As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents lblNotAutoGenerate As Label
     Friend WithEvents SplitContainer1 As SplitContainer
     Friend WithEvents TabFlows As FrameworkGui.Controls.HideableTabControl
@@ -36,10 +36,10 @@ Partial Class frmODMatrixData
     Friend WithEvents tabPathsTrams As TabPage
     Friend WithEvents dgvPaths As FrameworkGui.Controls.DataGridFileBound.DataGridFileBound
     Friend WithEvents tabGeneral As TabPage
-    Friend WithEvents txtOdmatrixID As ns135.XMLTextbox
-    Friend WithEvents chkAllowLoopOnTrafficNodes As ns135.XmlCheckboxField
-    Friend WithEvents chkAllowLoopOnArms As ns135.XmlCheckboxField
-    Friend WithEvents chkAllowPathsPastExit As ns135.XmlCheckboxField
+    Friend WithEvents txtOdmatrixID As FrameworkGui.Controls.XmlFields.XMLTextbox
+    Friend WithEvents chkAllowLoopOnTrafficNodes As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents chkAllowLoopOnArms As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents chkAllowPathsPastExit As FrameworkGui.Controls.XmlFields.XmlCheckboxField
     Friend WithEvents grpGeneral As GroupBox
     Friend WithEvents FlowLayoutPanel1 As FlowLayoutPanel
     Friend WithEvents lblNoODMatrix As Label
@@ -51,9 +51,9 @@ Partial Class frmODMatrixData
     Friend WithEvents TrackBar1 As TrackBar
     Friend WithEvents PictureBox1 As PictureBox
     Friend WithEvents ImageList1 As ImageList
-    Friend WithEvents cboAllocationMode As ns135.XMLDropdown
+    Friend WithEvents cboAllocationMode As FrameworkGui.Controls.XmlFields.XMLDropdown
     Friend WithEvents lstOdmatrix As FrameworkGui.Controls.XNodeList
-    Friend WithEvents XmlTextbox1 As ns135.XMLTextbox
+    Friend WithEvents XmlTextbox1 As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents lblDestination As Label
     Friend WithEvents lblSource As Label
     Friend WithEvents drpDestination As ComboBox
@@ -62,7 +62,7 @@ Partial Class frmODMatrixData
     Friend WithEvents tabJourneyTimePeds As TabPage
     Friend WithEvents tabPathsPeds As TabPage
     Friend WithEvents Label1 As Label
-    Friend WithEvents chkLimitPathsByLength As ns135.XmlCheckboxField
-    Friend WithEvents txtPathLengthLimitMultiplier As ns135.XMLTextbox
+    Friend WithEvents chkLimitPathsByLength As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtPathLengthLimitMultiplier As FrameworkGui.Controls.XmlFields.XMLTextbox
 End Class
 End Namespace

@@ -33,15 +33,15 @@ Partial Public Class frmODMatrixData
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer
 
-    Friend WithEvents chkLimitPathsByNumber As ns135.XmlCheckboxField
-    Friend WithEvents txtPathNumberLimit As ns135.XMLTextbox
+    Friend WithEvents chkLimitPathsByNumber As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtPathNumberLimit As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents FlowLayoutPanel2 As System.Windows.Forms.FlowLayoutPanel
-    Friend WithEvents chkCopyFlows As ns135.XmlCheckboxField
-    Friend WithEvents txtMatrixToCopyFlowsFrom As ns135.XMLTextbox
+    Friend WithEvents chkCopyFlows As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtMatrixToCopyFlowsFrom As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents UECalculate As System.Windows.Forms.Button
     Friend WithEvents tabJourneyDist As System.Windows.Forms.TabPage
     Friend WithEvents dmJourneyDist As App.MatrixView.Matrix_Control
@@ -51,8 +51,8 @@ Partial Public Class frmODMatrixData
     Friend WithEvents tabJourneyDistBuses As System.Windows.Forms.TabPage
     Friend WithEvents tabJourneyDistTrams As System.Windows.Forms.TabPage
     Friend WithEvents tabJourneyDistPeds As System.Windows.Forms.TabPage
-    Friend WithEvents chkLimitPathsByFlow As ns135.XmlCheckboxField
-    Friend WithEvents txtLowPathFlowThreshold As ns135.XMLTextbox
+    Friend WithEvents chkLimitPathsByFlow As FrameworkGui.Controls.XmlFields.XmlCheckboxField
+    Friend WithEvents txtLowPathFlowThreshold As FrameworkGui.Controls.XmlFields.XMLTextbox
     Friend WithEvents ODMUEstimate As System.Windows.Forms.Button
     Friend WithEvents lblWarningForUE As System.Windows.Forms.Label
 

@@ -2,7 +2,7 @@ Imports Framework.DataFileNS
 Imports ItemEditors
 Imports SchemaModel
 
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 ''' <summary>
 ''' Picks the field type from the schema's presentation type and reuses a matching control from the
 ''' pool when one exists.

@@ -2,7 +2,7 @@ Imports App.FileLoading
 Imports ItemEditors
 Imports Localisation
 
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 ''' <summary>
 ''' URL field. The link text is the stored value, edited through the "..." button and opened when
 ''' clicked.

@@ -4,7 +4,7 @@ Imports App.Base
 Imports App.FileLoading
 Imports ItemEditors
 
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 ''' <summary>
 ''' Provides an XML Control that a user may use to enter text into
 ''' </summary>

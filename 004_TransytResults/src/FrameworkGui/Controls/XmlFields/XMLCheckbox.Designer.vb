@@ -1,4 +1,4 @@
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class XMLCheckbox
     Inherits XMLControl

@@ -2,7 +2,7 @@ Imports App.Base
 Imports App.FileLoading
 Imports ItemEditors
 
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 ''' <summary>
 ''' Boolean field shown as a checkbox. Each toggle is written to the model at once, not only on
 ''' Validating.

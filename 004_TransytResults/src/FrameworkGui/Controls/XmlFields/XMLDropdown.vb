@@ -4,7 +4,7 @@ Imports DataEditorFields
 Imports ItemEditors
 Imports SchemaModel
 
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 Friend Class XMLDropdown
 
     Public Sub New()

@@ -4,7 +4,7 @@ Imports App.Serialization.XmlHelpers
 Imports App.Base
 
 
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 ''' <summary>
 ''' Colour field editor. The swatch shows the bound value, and clicking it opens a colour dialog
 ''' whose result is written back through the Validator.

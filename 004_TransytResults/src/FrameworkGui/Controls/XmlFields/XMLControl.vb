@@ -9,7 +9,7 @@ Imports App.Common
 Imports FrameworkGui.Forms
 Imports Localisation
 
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 ''' <summary>
 ''' Base for data-bound field editors: a label with units, an info icon and a tooltip bound to a
 ''' DataItemEditor. Subclasses must override ControlEnabled, UpdateLayout, RefreshState, EnableInput

@@ -1,7 +1,7 @@
-Namespace ns135
+Namespace FrameworkGui.Controls.XmlFields
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class XMLTextbox
-    Inherits ns135.XMLControl
+    Inherits FrameworkGui.Controls.XmlFields.XMLControl
 
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
