@@ -178,7 +178,7 @@ Public Class AimsunLinkTests
                                     For Each form As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
                                         If form.GetType().Name = "MessageBoxForm" AndAlso {"TRANSYT-Aimsun", "Import Signal Timings"}.Contains(form.Text) Then
                                             form.Controls.OfType(Of System.Windows.Forms.Button)().Single(Function(b) b.Text = "OK" OrElse b.Text = "Yes").PerformClick()
-                                        ElseIf TypeOf form Is ns38.AimsunExperimentSelect Then
+                                        ElseIf TypeOf form Is Aimsun.AimsunExperimentSelect Then
                                             DirectCast(form.Controls.Find("comboCycletimes", True).Single(), System.Windows.Forms.ComboBox).SelectedIndex = 1
                                             DirectCast(form.Controls.Find("btnOK", True).Single(), System.Windows.Forms.Button).PerformClick()
                                         End If
@@ -198,7 +198,7 @@ Public Class AimsunLinkTests
     ''' </summary>
     <Fact>
     Public Sub TheImportBuildsADataFileFromTheSimulatorsSignals()
-        Dim dataFile = AnsweringTheImportWindows(AddressOf ns38.AimsunImporter.Connect)
+        Dim dataFile = AnsweringTheImportWindows(AddressOf Aimsun.AimsunImporter.Connect)
 
         Dim network = dataFile.TransytData.Network
         Assert.Equal(TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN, network.NetworkOptions.TrafficOptions.TrafficModel.Value)
@@ -216,7 +216,7 @@ Public Class AimsunLinkTests
         App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(dataFile, True)
         ProgramServices.MainWindow()
         Try
-            Dim settings As New ns38.AIMSUN_settings(dataFile)
+            Dim settings As New Aimsun.AIMSUN_settings(dataFile)
             settings.Show()
             DirectCast(settings.Controls.Find("cmdDiscover", True).Single(), System.Windows.Forms.Button).PerformClick()
             Dim tabs = DirectCast(settings.Controls.Find("tabResults", True).Single(), System.Windows.Forms.TabControl)
@@ -232,11 +232,11 @@ Public Class AimsunLinkTests
     ''' </summary>
     <Fact>
     Public Sub TheReconnectKeepsTheFilesControllerStreams()
-        Dim dataFile = AnsweringTheImportWindows(AddressOf ns38.AimsunImporter.Connect)
+        Dim dataFile = AnsweringTheImportWindows(AddressOf Aimsun.AimsunImporter.Connect)
         Dim highStreet = dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single(Function(s) s.UniqueID.Value = "101")
         highStreet.Description.Value = "kept"
         AnsweringTheImportWindows(Function()
-                                      ns38.AimsunImporter.ReconnectAimsun(dataFile)
+                                      Aimsun.AimsunImporter.ReconnectAimsun(dataFile)
                                       Return True
                                   End Function)
         Assert.Same(highStreet, dataFile.TransytData.Network.ControllerStreams.ControllerStreams.Single(Function(s) s.UniqueID.Value = "101"))

@@ -75,7 +75,7 @@ Namespace App.Presentation
                     Return "TRANSYT_FORM_NetconFlythroughs"
                 Case GetType(FlowOverlay.frmFlowOptions)
                     Return "TRANSYT_FORM_FlowOptions"
-                Case GetType(ns38.AIMSUN_settings)
+                Case GetType(Aimsun.AIMSUN_settings)
                     Return "TRANSYT_FORM_AIMSUNSettings"
                 Case GetType(App.VissimIntegration.VissimSettings)
                     Return "TRANSYT_FORM_VISSIMSettings"

@@ -13,7 +13,7 @@ Namespace App.Presentation
             ' TRANSYT data file.
             Select Case CType(dataFile, Global.TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.TrafficModel.Value
                 Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.AIMSUN
-                    Return New ns38.ReportBodyAimsun
+                    Return New Aimsun.ReportBodyAimsun
                 Case TRANSYTDataModel.TRANSYTData.MetaEnumerationTrafficModel.MetaEnumTrafficModel.VISSIM
                     Return New App.VissimIntegration.TransytReportBody
                 Case Else

@@ -15,7 +15,7 @@ Imports ns31
 Imports ns32
 Imports ns33
 Imports ns34
-Imports ns38
+Imports Aimsun
 Imports ScootImport
 Imports TRANSYT.DataFileNS
 Imports TRANSYT.ModelRunning

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports GARMEVEL
 
-Namespace ns38
+Namespace Aimsun
 Friend Class AimsunExperimentSelect
 
     Private handshakeResults As TRANSYT_Aimsun_Handshake = Nothing

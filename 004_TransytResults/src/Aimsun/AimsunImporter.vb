@@ -15,7 +15,7 @@ Imports TransytDiagram
 Imports TransytResults
 Imports Utilities
 
-Namespace ns38
+Namespace Aimsun
 Friend Class AimsunImporter
 
     ''' <summary>

@@ -1,4 +1,4 @@
-Namespace ns38
+Namespace Aimsun
 Partial Friend Class AIMSUN_settings
     Inherits FrameworkGui.Forms.frmTemplateMDIChild
 

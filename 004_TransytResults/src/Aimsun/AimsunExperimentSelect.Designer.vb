@@ -1,4 +1,4 @@
-Namespace ns38
+Namespace Aimsun
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class AimsunExperimentSelect
     Inherits System.Windows.Forms.Form

@@ -1,7 +1,7 @@
 Imports TransytResults
 Imports Core
 
-Namespace ns38
+Namespace Aimsun
 Friend Class frmCalcPIFromAimsun
 
 

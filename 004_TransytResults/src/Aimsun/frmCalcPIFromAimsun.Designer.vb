@@ -1,4 +1,4 @@
-Namespace ns38
+Namespace Aimsun
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmCalcPIFromAimsun
     Inherits System.Windows.Forms.Form
