@@ -1,6 +1,0 @@
-Namespace ns31
-Partial Class frmMainData
-    Inherits TRANSYT_GUI.Forms.frmCommonTemplate
-
-End Class
-End Namespace
