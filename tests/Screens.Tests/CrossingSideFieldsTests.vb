@@ -24,7 +24,7 @@ Public Class CrossingSideFieldsTests
         file.SelectedItems.SetActiveDataNode(Nothing, crossing)
         ProgramServices.MainWindow().cmdPedcrossingData.PerformClick()
         Application.DoEvents()
-        Dim screen = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of ns32.frmPedestrianData)().Last()
+        Dim screen = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)().Last()
 
         ' The Side 1 tab: another look and direction, a value in each number field, and its end an
         ' island (the diagram's side menu offers Pavement and Island).

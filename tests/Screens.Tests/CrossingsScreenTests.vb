@@ -7,11 +7,11 @@ Imports TRANSYT.DataFileNS
 Public Class CrossingsScreenTests
 
     ''' <summary>The Crossings screen opened from the main window's side bar on the crossing.</summary>
-    Private Shared Function OpenOn(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As ns32.frmPedestrianData
+    Private Shared Function OpenOn(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As TRANSYT_GUI.Forms.DataEntry.frmPedestrianData
         file.SelectedItems.SetActiveDataNode(Nothing, crossing)
         ProgramServices.MainWindow().cmdPedcrossingData.PerformClick()
         Application.DoEvents()
-        Return App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of ns32.frmPedestrianData)().Last()
+        Return App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows.OfType(Of TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)().Last()
     End Function
 
     <Fact>

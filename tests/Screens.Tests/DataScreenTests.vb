@@ -148,14 +148,14 @@ Public Class DataScreenTests
 
     <Fact>
     Public Sub MainData()
-        Dim screen As ns31.frmMainData = Open(Of ns31.frmMainData)("cmdCommonData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmMainData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmMainData)("cmdCommonData")
         TypeInto(screen, "*/FileDescription/Title", "Town centre")
         Assert.Equal("Town centre", _file.TransytData.FileDescription.Title.Value)
     End Sub
 
     <Fact>
     Public Sub ControllerStreamData()
-        Dim screen As ns34.frmControllerStreamData = Open(Of ns34.frmControllerStreamData)("cmdSignalsData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData)("cmdSignalsData")
         TypeInto(screen, "LIST:CONTROLLERSTREAM/Name", "High St junction")
         Assert.Contains(_network.ControllerStreams.ControllerStreams, Function(stream) stream.Name.Value = "High St junction")
     End Sub
@@ -164,7 +164,7 @@ Public Class DataScreenTests
     Public Sub LinkData()
         Dim link As Link = _network.Links.Links.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, link)
-        Dim screen As ns32.frmLinkData = Open(Of ns32.frmLinkData)("cmdLinksData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmLinkData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmLinkData)("cmdLinksData")
         TypeInto(screen, "LIST:LINK/Name", "Station Rd")
         Assert.Equal("Station Rd", link.Name.Value)
     End Sub
@@ -173,7 +173,7 @@ Public Class DataScreenTests
     Public Sub PedestrianData()
         Dim crossing As PedestrianCrossing = _network.PedestrianCrossings.PedestrianCrossings.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, crossing)
-        Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmPedestrianData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)("cmdPedcrossingData")
         TypeInto(screen, "LIST:LINK/Name", "School crossing")
         Assert.Equal("School crossing", crossing.Name.Value)
         ' The Side 2 tab's saturation flow (in the file's flow unit) and share of pedestrians under 18.
@@ -187,7 +187,7 @@ Public Class DataScreenTests
     <Fact>
     Public Sub PedestrianDataAddsConnectorsListedOnItsConnectorsTab()
         _file.SelectedItems.SetActiveDataNode(Nothing, _network.PedestrianCrossings.PedestrianCrossings.First())
-        Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmPedestrianData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)("cmdPedcrossingData")
         screen.tabControlMain.SelectedTab = screen.tabConnectors
         Dim connectors = _network.PedestrianCrossingConnectors.PedestrianCrossingConnectors
         Dim count As Integer = connectors.Count
@@ -207,7 +207,7 @@ Public Class DataScreenTests
         Dim crossing As PedestrianCrossing = _network.PedestrianCrossings.PedestrianCrossings.First()
         Dim side As Side = crossing.Sides.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, crossing)
-        Dim screen As ns32.frmPedestrianData = Open(Of ns32.frmPedestrianData)("cmdPedcrossingData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmPedestrianData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)("cmdPedcrossingData")
         screen.tabControlMain.SelectedTab = screen.tabSide1
         Application.DoEvents()
         Dim combo As ComboBox = CType(Fields(screen).Single(Function(field) "LIST:LINK/Side[ID='1']/PedestrianCrossingStyle".Equals(field.Tag)), FrameworkGui.Controls.XmlFields.XMLDropdown)._combo
@@ -229,9 +229,9 @@ Public Class DataScreenTests
     <Fact>
     Public Sub LeftBarButtonsBringTheirOpenScreensForward()
         Dim screens As New Dictionary(Of String, Type) From {
-            {"cmdCommonData", GetType(ns31.frmMainData)}, {"cmdOdmatrixData", GetType(TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)},
-            {"cmdTrafficstreamsData", GetType(ns33.frmTrafficStreamData)}, {"cmdLinksData", GetType(ns32.frmLinkData)},
-            {"cmdPedcrossingData", GetType(ns32.frmPedestrianData)}, {"cmdSignalsData", GetType(ns34.frmControllerStreamData)}}
+            {"cmdCommonData", GetType(TRANSYT_GUI.Forms.DataEntry.frmMainData)}, {"cmdOdmatrixData", GetType(TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)},
+            {"cmdTrafficstreamsData", GetType(TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData)}, {"cmdLinksData", GetType(TRANSYT_GUI.Forms.DataEntry.frmLinkData)},
+            {"cmdPedcrossingData", GetType(TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)}, {"cmdSignalsData", GetType(TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData)}}
         ' Each data screen opened in turn, each over the last.
         For Each button As String In screens.Keys
             MainItem(button).PerformClick()
@@ -287,7 +287,7 @@ Public Class DataScreenTests
     Public Sub TrafficStreamData()
         Dim stream As TrafficStream = _network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
         _file.SelectedItems.SetActiveDataNode(Nothing, stream)
-        Dim screen As ns33.frmTrafficStreamData = Open(Of ns33.frmTrafficStreamData)("cmdTrafficstreamsData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData)("cmdTrafficstreamsData")
         TypeInto(screen, "LIST:TRAFFICSTREAM/Name", "Northbound")
         Assert.Equal("Northbound", stream.Name.Value)
     End Sub
@@ -301,7 +301,7 @@ Public Class DataScreenTests
 
     <Fact>
     Public Sub MainDataTakesAGoodValueAfterARefusedOne()
-        Dim screen As ns31.frmMainData = Open(Of ns31.frmMainData)("cmdCommonData")
+        Dim screen As TRANSYT_GUI.Forms.DataEntry.frmMainData = Open(Of TRANSYT_GUI.Forms.DataEntry.frmMainData)("cmdCommonData")
         Dim period = _network.NetworkOptions.NetworkTimings.ModelledTimePeriod
         Dim box As TextBox = CType(FieldOf(screen, period), FrameworkGui.Controls.XmlFields.XMLTextbox).InputBox
         ' The refusal shows a message box; a fault would show the program's error window, which
@@ -341,7 +341,7 @@ Public Class DataScreenTests
         ' With the program's debug flag, whose grids mark the cells the schema hides outside debug.
         App.Common.AppState.DebugMode = True
         Try
-            Dim screen As ns31.frmFuelParameters = Open(Of ns31.frmFuelParameters)("mnuFuelConsumption")
+            Dim screen As TRANSYT_GUI.Forms.DataEntry.frmFuelParameters = Open(Of TRANSYT_GUI.Forms.DataEntry.frmFuelParameters)("mnuFuelConsumption")
             Dim enable As FrameworkGui.Controls.XmlFields.XmlCheckboxField = CType(Fields(screen).Single(Function(field) "*/Options/ModelAndResults/EnableFuelConsumption".Equals(field.Tag)), FrameworkGui.Controls.XmlFields.XmlCheckboxField)
             Dim before As Boolean = _file.TransytData.Options.ModelAndResults.EnableFuelConsumption.Value
             enable._check.Checked = Not enable._check.Checked

@@ -28,7 +28,7 @@ Partial Public Class ResultsDataEditorTests
         Dim windows = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows
         file.SelectedItems.SetActiveDataNode(Nothing, file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First())
         mainWindow.cmdTrafficstreamsData.PerformClick()
-        Dim streamScreen = windows.OfType(Of ns33.frmTrafficStreamData)().Last()
+        Dim streamScreen = windows.OfType(Of TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData)().Last()
         streamScreen.tabControlMain.SelectedTab = streamScreen.tabResults
         mainWindow.cmdOdmatrixData.PerformClick()
         Dim odScreen = windows.OfType(Of TRANSYT_GUI.Forms.ODMatrixData.frmODMatrixData)().Last()

@@ -30,9 +30,9 @@ Partial Public Class ResultsDataEditorTests
         mainWindow.cmdCommonData.PerformClick()
         Application.DoEvents()
         Dim windows = App.Managers.AppManagers.WindowManagerManager.GetWindowManager(file).windows
-        Dim streamScreen = windows.OfType(Of ns33.frmTrafficStreamData)().Last()
+        Dim streamScreen = windows.OfType(Of TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData)().Last()
         streamScreen.tabControlMain.SelectedTab = streamScreen.tabResults
-        Dim mainScreen = windows.OfType(Of ns31.frmMainData)().Last()
+        Dim mainScreen = windows.OfType(Of TRANSYT_GUI.Forms.DataEntry.frmMainData)().Last()
         ' Every result field of the two screens, and the stream's typed name.
         Dim resultFields = DataScreenTests.Fields(streamScreen).Concat(DataScreenTests.Fields(mainScreen)).Where(Function(field) CStr(field.Tag).Contains("@TimeSegment=")).ToList()
         Dim streamIndex = DataScreenTests.Fields(streamScreen).Single(Function(field) "LIST:TRAFFICSTREAM/Results[@TimeSegment='1']/VehicleSummary/PerformanceIndex".Equals(field.Tag))

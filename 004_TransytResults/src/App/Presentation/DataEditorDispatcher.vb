@@ -58,7 +58,7 @@ Friend Class DataEditorDispatcher
                    (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TRANSYTDataModel.TRANSYTData.NetworkResults)(dataItem) IsNot Nothing) Then
                     ' DirectCast requires LoadForm to return an instance of the requested form
                     ' type, or an InvalidCastException is thrown.
-                    Dim childForm As ns31.frmMainData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns31.frmMainData), False, True, True), ns31.frmMainData)
+                    Dim childForm As TRANSYT_GUI.Forms.DataEntry.frmMainData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(TRANSYT_GUI.Forms.DataEntry.frmMainData), False, True, True), TRANSYT_GUI.Forms.DataEntry.frmMainData)
                     childForm.SyncSelection(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
                 ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.NetworkOdMatrices)(dataItem) IsNot Nothing) Then
@@ -71,19 +71,19 @@ Friend Class DataEditorDispatcher
                     childForm.SelectNode(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
                 ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.ControllerStreamContainer)(dataItem) IsNot Nothing) Then
-                    Dim childForm As ns34.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns34.frmControllerStreamData), False, True, True), ns34.frmControllerStreamData)
+                    Dim childForm As TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData), False, True, True), TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData)
                     childForm.NavigateToDataNode(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
                 ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.LinkCollection)(dataItem) IsNot Nothing) Then
-                    Dim childForm As ns32.frmLinkData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns32.frmLinkData), False, True, True), ns32.frmLinkData)
+                    Dim childForm As TRANSYT_GUI.Forms.DataEntry.frmLinkData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(TRANSYT_GUI.Forms.DataEntry.frmLinkData), False, True, True), TRANSYT_GUI.Forms.DataEntry.frmLinkData)
                     childForm.SelectTabForItem(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
                 ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.Approach)(dataItem) IsNot Nothing) Then
-                    Dim childForm As ns33.frmTrafficStreamData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns33.frmTrafficStreamData), False, True, True), ns33.frmTrafficStreamData)
+                    Dim childForm As TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData), False, True, True), TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData)
                     childForm.SelectTabForObject(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
                 ElseIf (Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of TransytResults.NetworkPedestrianCrossings)(dataItem) IsNot Nothing) Then
-                    Dim childForm As ns32.frmPedestrianData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(ns32.frmPedestrianData), False, True, True), ns32.frmPedestrianData)
+                    Dim childForm As TRANSYT_GUI.Forms.DataEntry.frmPedestrianData = DirectCast(frmTemplateMDIChild.LoadForm(currentFile, GetType(TRANSYT_GUI.Forms.DataEntry.frmPedestrianData), False, True, True), TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)
                     childForm.SelectPedestrianItem(dataItem, specificDataInterface) 'Just select the correct node in the tree here
 
                 Else

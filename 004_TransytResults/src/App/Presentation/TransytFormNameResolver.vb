@@ -53,17 +53,17 @@ Namespace App.Presentation
                 ' results form mapped in the base.
                 Case GetType(TRANSYT_GUI.Forms.frmSummaryResultsAPP)
                     Return "TRANSYT_FORM_SummaryResults"
-                Case GetType(ns31.frmMainData)
+                Case GetType(TRANSYT_GUI.Forms.DataEntry.frmMainData)
                     Return "TRANSYT_FORM_MainData"
-                Case GetType(ns31.frmFuelParameters)
+                Case GetType(TRANSYT_GUI.Forms.DataEntry.frmFuelParameters)
                     Return "TRANSYT_FORM_FuelParameters"
-                Case GetType(ns32.frmLinkData)
+                Case GetType(TRANSYT_GUI.Forms.DataEntry.frmLinkData)
                     Return "TRANSYT_FORM_LinksData"
-                Case GetType(ns34.frmControllerStreamData)
+                Case GetType(TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData)
                     Return "TRANSYT_FORM_SignalsData"
-                Case GetType(ns33.frmTrafficStreamData)
+                Case GetType(TRANSYT_GUI.Forms.DataEntry.frmTrafficStreamData)
                     Return "TRANSYT_FORM_TrafficStreamData"
-                Case GetType(ns32.frmPedestrianData)
+                Case GetType(TRANSYT_GUI.Forms.DataEntry.frmPedestrianData)
                     Return "TRANSYT_FORM_PedestrianData"
                 Case GetType(TRANSYT_GUI.Forms.TimeDistance.frmTimeDistance)
                     Return "TRANSYT_FORM_TimeDistanceDiagram"

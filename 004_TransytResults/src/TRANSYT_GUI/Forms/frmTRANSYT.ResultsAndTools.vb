@@ -401,7 +401,7 @@ Partial Public Class frmTRANSYT
 
     Private Sub OpenFuelParameters(sender As System.Object, e As System.EventArgs) Handles mnuFuelConsumption.Click
 
-        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(DirectCast(CurrentFileManager.CurrentFile, TRANSYT.DataFileNS.DataFileTransyt), GetType(ns31.frmFuelParameters), True, True, True)
+        FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(DirectCast(CurrentFileManager.CurrentFile, TRANSYT.DataFileNS.DataFileTransyt), GetType(TRANSYT_GUI.Forms.DataEntry.frmFuelParameters), True, True, True)
 
     End Sub
 

@@ -11,10 +11,7 @@ Imports Framework.DataFileNS
 Imports Framework.GenericClasses.Geometry
 Imports FrameworkGui.Forms
 Imports ItemEditors
-Imports ns31
-Imports ns32
-Imports ns33
-Imports ns34
+Imports TRANSYT_GUI.Forms.DataEntry
 Imports Aimsun
 Imports ScootImport
 Imports TRANSYT.DataFileNS

@@ -1,4 +1,4 @@
-Namespace ns33
+Namespace TRANSYT_GUI.Forms.DataEntry
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class frmTrafficStreamData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate

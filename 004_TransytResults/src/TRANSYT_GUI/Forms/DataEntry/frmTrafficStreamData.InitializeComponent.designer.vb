@@ -1,4 +1,4 @@
-Namespace ns33
+Namespace TRANSYT_GUI.Forms.DataEntry
 Partial Friend Class frmTrafficStreamData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 

@@ -1,4 +1,4 @@
-Namespace ns34
+Namespace TRANSYT_GUI.Forms.DataEntry
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmControllerStreamData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate

@@ -1,4 +1,4 @@
-Namespace ns31
+Namespace TRANSYT_GUI.Forms.DataEntry
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmFuelParameters
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate

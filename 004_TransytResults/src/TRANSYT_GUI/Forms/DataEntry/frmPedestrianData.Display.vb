@@ -14,7 +14,7 @@ Imports DataGridLayouts
 Imports SchemaModel
 Imports Utilities
 
-Namespace ns32
+Namespace TRANSYT_GUI.Forms.DataEntry
 Partial Friend Class frmPedestrianData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
@@ -261,7 +261,7 @@ Partial Friend Class frmPedestrianData
                 ' can take it up as the current item.
                 Me.dataFile.SelectedItems.SetActiveDataNode(Me, selectedCrossing.ControllerStreamObj)
 
-                Dim aFormCsData As ns34.frmControllerStreamData = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(ns34.frmControllerStreamData), False, True, True)
+                Dim aFormCsData As TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData = FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData), False, True, True)
 
             End If
 

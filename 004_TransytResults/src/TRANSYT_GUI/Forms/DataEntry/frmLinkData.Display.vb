@@ -1,6 +1,6 @@
 Imports TRANSYTDataModel.TRANSYTData
 
-Namespace ns32
+Namespace TRANSYT_GUI.Forms.DataEntry
 Partial Class frmLinkData
 
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
@@ -100,7 +100,7 @@ Partial Class frmLinkData
     Private Sub EditCurrentDataNode(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         If _selectionHolder IsNot Nothing Then
 
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, _selectionHolder.DataNode, False)
+            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, _selectionHolder.DataNode, False)
 
         End If
 
@@ -119,20 +119,20 @@ Partial Class frmLinkData
         Dim links As TransytResults.LinkCollection = dataFileTransyt.TransytData.Network.Links
         Dim linksSchema As SchemaModel.SchemaElement = links.Links.Schema
 
-        Dim newID As String = Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(links, linksSchema)
+        Dim newID As String = Global.Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(links, linksSchema)
 
         If newID IsNot Nothing Then
 
             Dim nextCable As TRANSYTDataModel.TRANSYTData.Link = Nothing
 
             If link Is Nothing Then
-                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.Link)(links)
+                nextCable = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of TRANSYTDataModel.TRANSYTData.Link)(links)
             Else
-                nextCable = Utilities.DataModelUtilities.UtilDataModelModification.CopyNode(Of TRANSYTDataModel.TRANSYTData.Link)(link)
+                nextCable = Global.Utilities.DataModelUtilities.UtilDataModelModification.CopyNode(Of TRANSYTDataModel.TRANSYTData.Link)(link)
             End If
             ' The new ID is set after copying so the copy does not keep the source link's ID.
             nextCable.UniqueID.Value = newID
-            Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, nextCable, False, False, True, True)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of TRANSYTDataModel.TRANSYTData.Link)(dataFile, nextCable, False, False, True, True)
 
         End If
 

@@ -1,4 +1,4 @@
-Namespace ns31
+Namespace TRANSYT_GUI.Forms.DataEntry
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Friend Class frmMainData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate

@@ -1,4 +1,4 @@
-Namespace ns32
+Namespace TRANSYT_GUI.Forms.DataEntry
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Friend Partial Class frmPedestrianData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate

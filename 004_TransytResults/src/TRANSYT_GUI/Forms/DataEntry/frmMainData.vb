@@ -16,7 +16,7 @@ Imports App.Common
 Imports App.Startup
 Imports TransytResults
 
-Namespace ns31
+Namespace TRANSYT_GUI.Forms.DataEntry
 Partial Friend Class frmMainData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 

@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict Off
 
-Namespace ns33
+Namespace TRANSYT_GUI.Forms.DataEntry
 Partial Friend Class frmTrafficStreamData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 

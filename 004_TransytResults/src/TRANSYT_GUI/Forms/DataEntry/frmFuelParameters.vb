@@ -7,7 +7,7 @@ Imports Utilities
 Imports ItemEditors
 Imports AuditTrail
 
-Namespace ns31
+Namespace TRANSYT_GUI.Forms.DataEntry
 Friend Class frmFuelParameters
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 

@@ -14,7 +14,7 @@ Imports App.FileLoading
 Imports App.TransytHelpers
 Imports Utilities
 
-Namespace ns33
+Namespace TRANSYT_GUI.Forms.DataEntry
     Partial Friend Class frmTrafficStreamData
         Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
@@ -593,7 +593,7 @@ Namespace ns33
                         ' opens on that stream.
                         Me.dataFile.SelectedItems.SetActiveDataNode(Me, stream.ControllerStreamObj)
 
-                        Dim csf As ns34.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(ns34.frmControllerStreamData), False, True, True), ns34.frmControllerStreamData)
+                        Dim csf As TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData = DirectCast(frmTemplateMDIChild.LoadForm(Me.dataFile, GetType(TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData), False, True, True), TRANSYT_GUI.Forms.DataEntry.frmControllerStreamData)
                     End If
                 End If
             End If

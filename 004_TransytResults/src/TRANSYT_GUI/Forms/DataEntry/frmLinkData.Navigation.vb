@@ -1,7 +1,6 @@
 Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel
 Imports TRANSYT_GUI.Forms
-Imports ns34
 Imports FrameworkGui.Controls
 Imports App.Base
 Imports Core
@@ -10,7 +9,7 @@ Imports TransytResults
 Imports App.Common
 Imports ActiveDataNavigation
 
-Namespace ns32
+Namespace TRANSYT_GUI.Forms.DataEntry
 Partial Class frmLinkData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 

@@ -1,4 +1,4 @@
-Namespace ns32
+Namespace TRANSYT_GUI.Forms.DataEntry
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Friend Class frmLinkData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate

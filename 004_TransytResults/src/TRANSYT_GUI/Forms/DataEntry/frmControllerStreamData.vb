@@ -3,7 +3,7 @@ Option Strict Off
 Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYT
 
-Namespace ns34
+Namespace TRANSYT_GUI.Forms.DataEntry
 Partial Friend Class frmControllerStreamData
     Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
@@ -157,7 +157,7 @@ Partial Friend Class frmControllerStreamData
 
         Dim controllerStream As ControllerStream = Nothing
         ' controllerStream stays Nothing when there is no active element.
-        If Not _activeController Is Nothing Then controllerStream = Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of ControllerStream)(_activeController.DataNode)
+        If Not _activeController Is Nothing Then controllerStream = Global.Utilities.DataModelUtilities.UtilDataModel.FindAncestorByType(Of ControllerStream)(_activeController.DataNode)
 
         ' The list is reloaded on every refresh with the current stream marked, using GetNodeName
         ' for the labels.
@@ -343,20 +343,20 @@ Partial Friend Class frmControllerStreamData
         Dim controllerStreams As TransytResults.ControllerStreamContainer = Me.dataFileTransyt.TransytData.Network.ControllerStreams
 
         Dim controllerStreamSchema As SchemaModel.SchemaElement = controllerStreams.ControllerStreams.Schema
-        Dim controllerStreamId As String = Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(controllerStreams, controllerStreamSchema)
+        Dim controllerStreamId As String = Global.Utilities.DataModelUtilities.UtilDataModelId.PromptForNewId(controllerStreams, controllerStreamSchema)
 
         If Not (controllerStreamId Is Nothing) Then
 
             Dim newUniquesignalController As ControllerStream = Nothing
             If (controllerStream Is Nothing) Then
-                newUniquesignalController = Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ControllerStream)(controllerStreams)
+                newUniquesignalController = Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateChildNode(Of ControllerStream)(controllerStreams)
             Else
-                newUniquesignalController = Utilities.DataModelUtilities.UtilDataModelModification.CopyNode(Of ControllerStream)(controllerStream)
+                newUniquesignalController = Global.Utilities.DataModelUtilities.UtilDataModelModification.CopyNode(Of ControllerStream)(controllerStream)
             End If
 
             newUniquesignalController.UniqueID.Value = controllerStreamId
 
-            Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of ControllerStream)(Me.dataFile, newUniquesignalController, False, False, True, True)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.AttachNode(Of ControllerStream)(Me.dataFile, newUniquesignalController, False, False, True, True)
 
         End If
     End Sub
@@ -374,7 +374,7 @@ Partial Friend Class frmControllerStreamData
 
     Private Sub lnkDeleteControllerStream_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
         If Not Me._activeController Is Nothing Then
-            Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, _activeController.DataNode, False)
+            Global.Utilities.DataModelUtilities.UtilDataModelGenericModification.RemoveNode(dataFile, _activeController.DataNode, False)
         End If
     End Sub
 
@@ -546,7 +546,7 @@ Partial Friend Class frmControllerStreamData
         If Not Me._activeController Is Nothing Then
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
             ' Removes every delay of the active stream without a confirmation prompt in this form.
-            Utilities.DataModelUtilities.UtilDataModelModification.DeleteAllOfType(Me.dataFile, "Delays", controllerStream.Delays, controllerStream.Delays.Delays.Schema, False, True)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.DeleteAllOfType(Me.dataFile, "Delays", controllerStream.Delays, controllerStream.Delays.Delays.Schema, False, True)
         End If
     End Sub
 
@@ -598,7 +598,7 @@ Partial Friend Class frmControllerStreamData
         If Not Me._activeController Is Nothing Then
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
-            Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Phases"), controllerStream.Phases, controllerStream.Phases.Phases.Schema)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Phases"), controllerStream.Phases, controllerStream.Phases.Phases.Schema)
         End If
     End Sub
 
@@ -608,13 +608,13 @@ Partial Friend Class frmControllerStreamData
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
 
             ' method_12 gives the selected phase, or Nothing when there is none.
-            Dim tmpPhase As TRANSYTDataModel.TRANSYTData.SignalPhase = Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me.dataFile)
+            Dim tmpPhase As TRANSYTDataModel.TRANSYTData.SignalPhase = Global.Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me.dataFile)
             If Not tmpPhase Is Nothing Then
 
                 ' Phase sits under Phases, which sits under ControllerStream. A phase selected in
                 ' another stream is therefore not deleted.
                 If tmpPhase.Parent.Parent.Equals(controllerStream) Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Phase"), tmpPhase, False, True)
+                    Global.Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Phase"), tmpPhase, False, True)
                 End If
             End If
         End If
@@ -624,7 +624,7 @@ Partial Friend Class frmControllerStreamData
         If Not Me._activeController Is Nothing Then
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
-            Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Library Stages"), controllerStream.StageLibrary, controllerStream.StageLibrary.LibraryStages.Schema)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Library Stages"), controllerStream.StageLibrary, controllerStream.StageLibrary.LibraryStages.Schema)
         End If
     End Sub
 
@@ -634,13 +634,13 @@ Partial Friend Class frmControllerStreamData
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
 
-            Dim tmpNode As TRANSYTDataModel.TRANSYTData.LibraryStage = Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.dataFile)
+            Dim tmpNode As TRANSYTDataModel.TRANSYTData.LibraryStage = Global.Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.LibraryStage)(Me.dataFile)
             If Not tmpNode Is Nothing Then
 
                 ' Same guard as for phases: only library stages belonging to the active stream are
                 ' deleted.
                 If tmpNode.Parent.Parent.Equals(controllerStream) Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Library Stage"), tmpNode, False, True)
+                    Global.Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Library Stage"), tmpNode, False, True)
                 End If
             End If
         End If
@@ -650,7 +650,7 @@ Partial Friend Class frmControllerStreamData
         If Not Me._activeController Is Nothing Then
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
-            Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Delays"), controllerStream.Delays, controllerStream.Delays.Delays.Schema)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Delays"), controllerStream.Delays, controllerStream.Delays.Delays.Schema)
         End If
     End Sub
 
@@ -659,12 +659,12 @@ Partial Friend Class frmControllerStreamData
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
 
-            Dim tmpNode As TRANSYTDataModel.TRANSYTData.PhaseDelay = Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(Me.dataFile)
+            Dim tmpNode As TRANSYTDataModel.TRANSYTData.PhaseDelay = Global.Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.PhaseDelay)(Me.dataFile)
             If Not tmpNode Is Nothing Then
                 ' A delay selected under another stream is left alone.
                 If tmpNode.Parent.Parent.Equals(controllerStream) Then
 
-                    Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Delay"), tmpNode, False, True)
+                    Global.Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Delay"), tmpNode, False, True)
 
                 End If
             End If
@@ -675,7 +675,7 @@ Partial Friend Class frmControllerStreamData
         If Not Me._activeController Is Nothing Then
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
-            Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Stage Sequences"), controllerStream.StageSequences, controllerStream.StageSequences.StageSequences.Schema)
+            Global.Utilities.DataModelUtilities.UtilDataModelModification.CreateNodesWithPrompt(Me.dataFile, Localisation.Translator.Translate("Stage Sequences"), controllerStream.StageSequences, controllerStream.StageSequences.StageSequences.Schema)
 
         End If
     End Sub
@@ -685,11 +685,11 @@ Partial Friend Class frmControllerStreamData
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
 
-            Dim tmpNode As TRANSYTDataModel.TRANSYTData.StageSequence = Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.StageSequence)(Me.dataFile)
+            Dim tmpNode As TRANSYTDataModel.TRANSYTData.StageSequence = Global.Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.StageSequence)(Me.dataFile)
             If Not tmpNode Is Nothing Then
                 ' Only sequences of the active stream are deleted.
                 If tmpNode.Parent.Parent.Equals(controllerStream) Then
-                    Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Stage Sequence"), tmpNode, False, True)
+                    Global.Utilities.DataModelUtilities.UtilDataModelModification.DeleteNode(Me.dataFile, Localisation.Translator.Translate("Stage Sequence"), tmpNode, False, True)
                 End If
             End If
         End If

@@ -1,4 +1,4 @@
-Namespace ns32
+Namespace TRANSYT_GUI.Forms.DataEntry
     Partial Friend Class frmPedestrianData
         Inherits TRANSYT_GUI.Forms.frmCommonTemplate
 
@@ -14,7 +14,7 @@ Namespace ns32
             ' The container is created here even though nothing in this method adds a component to
             ' it. Code that later registers components for disposal expects it to exist.
             Me._components = New System.ComponentModel.Container()
-            ' The resource lookup is keyed on the full type name, ns32.frmPedestrianData. Renaming
+            ' The resource lookup is keyed on the full type name, TRANSYT_GUI.Forms.DataEntry.frmPedestrianData. Renaming
             ' the class or its namespace changes which embedded resources it finds. Only
             ' padlockCrossing's background image is read through it.
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmPedestrianData))
