@@ -12,7 +12,7 @@ Partial Public Class DiagramWindowTests
         Global.App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
         Try
             ' The Run button's run, called behind the demo gate.
-            Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+            Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation.ModelRunner.RunMode.Background, False))
 
             _window.MainWindow.cmdNetcon.PerformClick()
             Application.DoEvents()

@@ -41,7 +41,7 @@ Public Class LaneSimulationTests
             path.FlowsAndResultss(1).CalculatedTotalFlowPCU.Value = New FrameworkModelUnits.Flow.UnitFlowPCU(flowPerHour, Kind.Hours)
         Next
 
-        Assert.True(file.Runner.ExecuteGuarded(False, Animation2.ModelRunner.RunMode.Background, False, New Worker(), False))
+        Assert.True(file.Runner.ExecuteGuarded(False, Animation.ModelRunner.RunMode.Background, False, New Worker(), False))
         Assert.Equal("", file.LastRunLaneAnalysisResults.SimulationMessage)
         Return entries.Select(Function(s) s.Resultss(1)).ToList()
     End Function

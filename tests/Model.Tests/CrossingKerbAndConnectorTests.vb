@@ -1,6 +1,6 @@
 Imports TRANSYT.DataFileNS
 Imports TransytResults
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 
 ''' <summary>
 ''' A crossing's sides as the Crossings screen's Side tabs and the diagram's side menu give them (the

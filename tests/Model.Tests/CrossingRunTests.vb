@@ -1,5 +1,5 @@
 Imports TRANSYT.DataFileNS
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 
 ''' <summary>
 ''' A file with a crossing, run as the main window's Run button runs it, with what the main window

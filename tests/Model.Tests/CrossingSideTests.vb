@@ -1,5 +1,5 @@
 Imports TRANSYT.DataFileNS
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 
 ''' <summary>
 ''' A pedestrian crossing added to the two junctions as the diagram's Crossing mode adds it, on phase

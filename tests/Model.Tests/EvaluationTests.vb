@@ -1,5 +1,5 @@
 Imports TRANSYT.DataFileNS
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 
 ' The program's registries and caches are shared and single-threaded: the tests take turns.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>

@@ -1,5 +1,5 @@
 Imports TRANSYT.DataFileNS
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 
 Public Class NetworkTotalsTests
 

@@ -1,6 +1,6 @@
 Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 
 ''' <summary>
 ''' The program's starter network (File > New: the OD matrix calculates its paths between its two

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 Imports TRANSYT.DataFileNS
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 
 Public Class CycleTimeOptimisationTests
 

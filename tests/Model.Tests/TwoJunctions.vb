@@ -89,7 +89,7 @@ Friend Module TwoJunctions
     End Sub
 
     ''' <summary>Runs the file as the program's run command does once past the demo gate.</summary>
-    Public Function Run(file As DataFileTransyt, mode As Global.Animation2.ModelRunner.RunMode) As Boolean
+    Public Function Run(file As DataFileTransyt, mode As Global.Animation.ModelRunner.RunMode) As Boolean
         Return file.Runner.ExecuteGuarded(True, mode, False, New Worker(), False)
     End Function
 

@@ -10,7 +10,7 @@ Public Class CompareReportTests
         Dim other As New DataFileTransyt(True)
         other.TransytData.Network.ControllerStreams.ControllerStreams.First().CycleTime.Value = 60
         For Each file As DataFileTransyt In {basis, other}
-            Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+            Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation.ModelRunner.RunMode.Background, False))
         Next
         basis.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
 

@@ -114,7 +114,7 @@ Public Class PrintTests
             entry.Modelling.MaxQueueStorage.Value = New MeasureModel.Occupancy(500)
         Next
         App.FileLoading.DataFileUtilities.UtilDataFile.AddExistingFile(file, True)
-        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False, New ProgressReporting.ProgressReporter(Nothing, 1), False))
+        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation.ModelRunner.RunMode.Background, False, New ProgressReporting.ProgressReporter(Nothing, 1), False))
         ' Opened as Simulation > Signals log opens it.
         Dim window = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(file, GetType(TRANSYT_GUI.Forms.frmSignalsCheck), True, True, True), TRANSYT_GUI.Forms.frmSignalsCheck)
 

@@ -131,7 +131,7 @@ Public Class ReportTests
         Dim file As New DataFileTransyt(True)
         file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2
         file.RaiseRefresh(True, Nothing)
-        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation.ModelRunner.RunMode.Background, False))
         file.TransytData.Options.Reporting.ReportSections.ReportInput.LTSFlowData.Value = True
         file.TransytData.Options.Reporting.ReportSections.ReportOutput.NetworkResultSummary.Value = True
         file.TransytData.Options.Reporting.ReportStyles.ShowTimeSegments.Value = True

@@ -20,7 +20,7 @@ Friend Module RunNetwork
         App.Startup.AppState.settings.UsageTrackingRunCount = -1
         _mainWindow = New Global.TRANSYT_GUI.Forms.frmTRANSYT()
         _file = New DataFileTransyt(True)
-        Assert.True(_file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        Assert.True(_file.Runner.ExecuteGuarded(False, Global.Animation.ModelRunner.RunMode.Background, False))
         Return _file
     End Function
 End Module

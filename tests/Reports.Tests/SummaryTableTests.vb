@@ -34,7 +34,7 @@ Public Class SummaryTableTests
         Assert.Contains("Highest DOS", window.Html)
         Assert.DoesNotContain("(L )", window.Html)
 
-        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation2.ModelRunner.RunMode.Background, False))
+        Assert.True(file.Runner.ExecuteGuarded(False, Global.Animation.ModelRunner.RunMode.Background, False))
         Dim highest As String = file.TransytData.Network.NetworkResultss(1).LTSWithHighestDOS.Value
         Dim link = Text.RegularExpressions.Regex.Match(window.Html, "CLICK_XPATH=""([^""]*)"">\(TS " & highest & "\)")
         Assert.True(link.Success, window.Html)

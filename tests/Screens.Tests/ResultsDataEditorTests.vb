@@ -40,7 +40,7 @@ Partial Public Class ResultsDataEditorTests
         Utilities.DataModelUtilities.UtilDataModelGenericModification.CreateAndAddNode(file, file.Data.DemandSets, file.DemandSetManager.CurrentDataSet.Schema, False, True)
         Dim kept As New Dictionary(Of String, Double)
         ' Each pair of sets run behind the demo gate (the demo refresh gives each set its own random flows).
-        TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, Animation2.ModelRunner.RunMode.Background, New ProgressReporting.ProgressReporter(Nothing, 1, ""),
+        TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, Animation.ModelRunner.RunMode.Background, New ProgressReporting.ProgressReporter(Nothing, 1, ""),
             Function(working, mode, status)
                 Dim ran As Boolean = working.Runner.ExecuteGuarded(True, mode, False, status, False)
                 kept(working.DemandSetManager.CurrentDataSet.ID.Value) = working.TransytData.Network.NetworkResultss(1).PerformanceIndex.Value
@@ -84,7 +84,7 @@ Partial Public Class ResultsDataEditorTests
         Loop While view.Rows.Count = 0 AndAlso waited.ElapsedMilliseconds < 5000
         ' Run as the main window's Run runs once past the demo gate, in its progress window.
         Dim details = ErrorsWhile(Sub()
-                                      Assert.True(file.Runner.ExecuteGuarded(False, Animation2.ModelRunner.RunMode.Interactive, True))
+                                      Assert.True(file.Runner.ExecuteGuarded(False, Animation.ModelRunner.RunMode.Interactive, True))
                                       Application.DoEvents()
                                   End Sub)
 

@@ -48,7 +48,7 @@ Partial Public Class ResultsDataEditorTests
             Sub()
                 file.AutoRecalculate = False
                 Using progress As New FrameworkGui.Forms.frmCalcProgress(Of Object, Object, Boolean)(Nothing) With {.StopEnabled = True}, stuck As New Timer() With {.Interval = 60000}
-                    AddHandler progress.RunCalculate, Sub(worker, payload) TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, Animation2.ModelRunner.RunMode.Interactive, worker,
+                    AddHandler progress.RunCalculate, Sub(worker, payload) TRANSYT.ModelRunning.RunAllSetsTransyt.RunSets(file, True, Animation.ModelRunner.RunMode.Interactive, worker,
                                                           Function(working, mode, status) working.Runner.ExecuteGuarded(True, mode, False, status, False))
                     ' A progress window still open a minute on (the end of its run lost under an error window) is closed, so that the test ends.
                     AddHandler stuck.Tick, Sub()

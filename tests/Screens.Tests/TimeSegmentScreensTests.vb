@@ -23,7 +23,7 @@ Partial Public Class ResultsDataEditorTests
         file.TransytData.Network.NetworkOptions.NetworkTimings.NumberOfTimeSegments.Value = 2
         file.RaiseRefresh(True, Nothing)
         ' Run behind the demo gate.
-        Assert.True(file.Runner.ExecuteGuarded(True, Animation2.ModelRunner.RunMode.Background, False, New ProgressReporting.ProgressReporter(Nothing, 1, ""), False))
+        Assert.True(file.Runner.ExecuteGuarded(True, Animation.ModelRunner.RunMode.Background, False, New ProgressReporting.ProgressReporter(Nothing, 1, ""), False))
         Dim stream = file.TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First()
         file.SelectedItems.SetActiveDataNode(Nothing, stream)
         mainWindow.cmdTrafficstreamsData.PerformClick()

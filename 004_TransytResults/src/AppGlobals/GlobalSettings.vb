@@ -25,7 +25,7 @@ Friend Class GlobalSettings
     Public Shared ModelDefaultsOne As TransytSorting.LinkSortComparer = New TransytSorting.LinkSortComparer()
     Public Shared ModelDefaultsTwo As TransytSorting.ControllerStreamComparer = New TransytSorting.ControllerStreamComparer()
     Public Shared ModelDefaultsThree As TransytSorting.NodeIndexComparer = New TransytSorting.NodeIndexComparer()
-    Public Shared DrivingSideChoice As Animation2.YesNoChoice = Animation2.YesNoChoice.No
+    Public Shared DrivingSideChoice As Animation.YesNoChoice = Animation.YesNoChoice.No
 
     Public Shared ReadOnly Property settings As TRANSYT.Utilities.App_Options_TRANSYT
         Get

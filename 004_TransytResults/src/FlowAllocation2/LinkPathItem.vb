@@ -46,7 +46,7 @@ Friend Class LinkPathItem
             ' A source with no item for this index gets its time-segment items created first, so
             ' the writes below have a target.
             If source(index) Is Nothing Then
-                Animation2.TimeSegmentAligner.SyncTimeSegmentItems(Of TransytResults.FlowsElement)(source, index, True, False)
+                Animation.TimeSegmentAligner.SyncTimeSegmentItems(Of TransytResults.FlowsElement)(source, index, True, False)
             End If
             source.SourceType.Value = TransytResults.SourceTypeProperty.SourceTypeKind.Uniform
 

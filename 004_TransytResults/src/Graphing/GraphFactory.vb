@@ -507,7 +507,7 @@ Module GraphFactory
 
                 ' A failed run does not stop the sweep; points are still read from the clone for
                 ' this X.
-                If Not dataFileClone.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, swTransyt, True) Then
+                If Not dataFileClone.Runner.Execute(True, Animation.ModelRunner.RunMode.Interactive, False, swTransyt, True) Then
                     allPointsValid = False
                 End If
 

@@ -17,7 +17,7 @@ Partial Friend Class cntLaneSimulationAnimationControlTRANSYT
 
 
     'vars for lane animator
-    Private WithEvents _animator As Animation2.SimulationClock
+    Private WithEvents _animator As Animation.SimulationClock
     ''' <summary>
     ''' Holds Nothing before Initialize and after Dispose, so every handler that uses it needs
     ''' Initialize to have run. The stored clock is converted to TransytSimulationClock on each
@@ -42,7 +42,7 @@ Partial Friend Class cntLaneSimulationAnimationControlTRANSYT
         Me.sldSpeed.Maximum = SpeedToSliderValue(250)
     End Sub
 
-    Public Sub Initialize(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal aAnimatorIn As Animation2.SimulationClock)
+    Public Sub Initialize(ByVal dataFileIn As Framework.DataFileNS.DataFile, ByVal aAnimatorIn As Animation.SimulationClock)
         'assign values
         _dataFile = dataFileIn
         _animator = aAnimatorIn
@@ -151,13 +151,13 @@ Partial Friend Class cntLaneSimulationAnimationControlTRANSYT
     Public Sub RefreshDisplay()
         'do when animator advances in time or while changing speed
         'update button
-        chkPause.Checked = Me.TRANSYTAnimator.CurrentTimeState = Animation2.SimulationClock.TimeState.Suspended
+        chkPause.Checked = Me.TRANSYTAnimator.CurrentTimeState = Animation.SimulationClock.TimeState.Suspended
 
         'update animation speed
         sldSpeed.Value = SpeedToSliderValue(Me.TRANSYTAnimator.CurrentTimeSpeed)
 
         'update animation speed text
-        If Me.TRANSYTAnimator.CurrentTimeState = Animation2.SimulationClock.TimeState.Suspended Then
+        If Me.TRANSYTAnimator.CurrentTimeState = Animation.SimulationClock.TimeState.Suspended Then
             ' The format string is translated before formatting, so translations must keep the {0}
             ' placeholder.
             lblAnimationSpeed.Text = String.Format(Txt("{0}x  [Paused]"), Format(Me.TRANSYTAnimator.CurrentTimeSpeed, "0.0"))

@@ -8,7 +8,7 @@ Namespace OptimiserAnalysis
 Friend Class Optimiser
 
   Public Shared Sub RunOptimisation(ByVal dataFile As Framework.DataFileNS.DataFile, ByVal variables As Generic.IList(Of XParameter), ByVal targets As Generic.IList(Of ResultTarget), ByVal accuracy As Integer, ByVal worker As ProgressReporting.IWorkerBase)
-    RunOptimisation(dataFile, variables, targets, accuracy, worker, Function(working, progress) working.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, progress, True))
+    RunOptimisation(dataFile, variables, targets, accuracy, worker, Function(working, progress) working.Runner.Execute(True, Animation.ModelRunner.RunMode.Interactive, False, progress, True))
   End Sub
 
   ''' <summary>The optimisation with the run made at each trial given.</summary>

@@ -77,7 +77,7 @@ Friend Class ScatterSampler
         workingFile.RefreshSystem(False, Nothing, False)
         If workingFile.Validator.Valid Then
           valid = True
-          Dim triedRun As Boolean = workingFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, frm, True)
+          Dim triedRun As Boolean = workingFile.Runner.Execute(True, Animation.ModelRunner.RunMode.Interactive, False, frm, True)
 
           For Each target As ResultTarget In targets
             Dim element As Core.IXmlTextSerializable = Utilities.DataModelUtilities.UtilDataModelXPathHelper.SelectValue(workingFile.Data, target.XPath)

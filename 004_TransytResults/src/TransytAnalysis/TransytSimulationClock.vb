@@ -3,7 +3,7 @@ Imports Framework.DataFileNS
 Imports Cpdm.Units
 Imports Framework.DataFileNS.DataSets
 Imports Core
-Imports Animation2
+Imports Animation
 Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData
 Imports MethodExtensions = Framework.MethodExtensions

@@ -48,7 +48,7 @@ Partial Friend Class FlowAllocationPathCalculation
                     path.ToLocation.Value = destination.UniqueID.Value
                     path.PathItems.ValueCsv = route
                     matrix.Paths.Paths.Add(path)
-                    Animation2.TimeSegmentAligner.SyncTimeSegmentItems(Of ODMatrixPathsPathFlowsAndResults)(path, dataFile.TimeSegmentManager.NumberOfTimeSegments, True)
+                    Animation.TimeSegmentAligner.SyncTimeSegmentItems(Of ODMatrixPathsPathFlowsAndResults)(path, dataFile.TimeSegmentManager.NumberOfTimeSegments, True)
                     pathNumber += 1
                 Next
             Next

@@ -2,7 +2,7 @@ Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData
 Imports Localisation
 Imports ProgressReporting
-Imports RunMode = Animation2.ModelRunner.RunMode
+Imports RunMode = Animation.ModelRunner.RunMode
 Imports OffsetAfterRun = TransytResults.OffsetAfterRunSetting.OffsetAfterRun
 
 Namespace TransytRunners

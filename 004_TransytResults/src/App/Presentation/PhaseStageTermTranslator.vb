@@ -30,7 +30,7 @@ Friend Class PhaseStageTermTranslator
 
         ' Only an exact match of the whole text is swapped. The ElseIf keeps one swap from undoing
         ' the other.
-        If AppGlobals.GlobalSettings.DrivingSideChoice = Animation2.YesNoChoice.Yes Then
+        If AppGlobals.GlobalSettings.DrivingSideChoice = Animation.YesNoChoice.Yes Then
             If text = "Left Carriageway Width" Then
                 text = "Right Carriageway Width"
             ElseIf text = "Right Carriageway Width" Then

@@ -3,7 +3,7 @@ Imports App.Common.AppState
 Imports App.Utilities
 Imports TransytImport
 Imports ProgressReporting
-Imports Animation2
+Imports Animation
 Imports TransytResults
 Imports MeasureModel
 Imports TRANSYT.DataFileNS

@@ -150,7 +150,7 @@ Friend Class TimingWheelLineHandle
 
         ' Colour is chosen by state 0, or by the animator running anything other than Halted.
         ' Otherwise the line is black, lightened in state 1.
-        If Me.HasState(0, Nothing) Or Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeState <> Animation2.SimulationClock.TimeState.Halted Then
+        If Me.HasState(0, Nothing) Or Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeState <> Animation.SimulationClock.TimeState.Halted Then
 
             If Me.TimingWheelLine.DialType = TransytDiagram.DialType.Reference Then
                 OpenGL.GL.GLColor3f(0, 0, 1)
@@ -163,7 +163,7 @@ Friend Class TimingWheelLineHandle
 
 
                 End If
-            ElseIf Me.TimingWheelLine.DialType <> TransytDiagram.DialType.Reference And Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeState = Animation2.SimulationClock.TimeState.Suspended Then
+            ElseIf Me.TimingWheelLine.DialType <> TransytDiagram.DialType.Reference And Me.NetconDataTransyt.DataFileTransyt.AnimatorTRANSYT.CurrentTimeState = Animation.SimulationClock.TimeState.Suspended Then
                 OpenGL.GL.GLColor3f(0, 0, 0)
             End If
 

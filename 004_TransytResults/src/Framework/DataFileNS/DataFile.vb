@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Xml
 Imports ActiveDataNavigation
-Imports Animation2
+Imports Animation
 Imports App.Common
 Imports App.FileLoading
 Imports App.Serialization

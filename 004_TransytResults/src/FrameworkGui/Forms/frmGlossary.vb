@@ -6,7 +6,7 @@ Imports ItemEditors
 Imports Utilities
 Imports App.Common
 Imports App.FileLoading
-Imports Animation2
+Imports Animation
 
 Namespace FrameworkGui.Forms
 Friend Class frmGlossary

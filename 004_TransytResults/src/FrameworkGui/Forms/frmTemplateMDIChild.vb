@@ -2,7 +2,7 @@ Imports Framework.DataFileNS
 Imports App.Common
 Imports App.Managers
 Imports ActiveDataNavigation
-Imports Animation2
+Imports Animation
 Imports GridControls
 Imports MdiLayout
 Imports System.Xml

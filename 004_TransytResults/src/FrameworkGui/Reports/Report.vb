@@ -5,7 +5,7 @@ Imports FrameworkGui.Forms
 Imports App.Base
 Imports App.Common
 Imports ProgressReporting
-Imports Animation2
+Imports Animation
 Imports ReportOutput
 Imports ReportSections
 Imports App.RunResults

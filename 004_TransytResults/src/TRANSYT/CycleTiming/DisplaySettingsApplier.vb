@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports TransytSorting
-Imports Animation2
+Imports Animation
 Imports TRANSYT.DataFileNS
 Imports App.SignalDefaults
 Imports TransytResults

@@ -52,11 +52,11 @@ Partial Public Class DataFileTransyt
             Return DirectCast(DiagramData, TransytDiagram.TransytDiagramData)
         End Get
     End Property
-    Public Overrides ReadOnly Property DrivingSide As Animation2.YesNoChoice
+    Public Overrides ReadOnly Property DrivingSide As Animation.YesNoChoice
         Get
             ' Only a Left setting maps to No; any other driving side value gives Yes.
-            If _transytData.FileDescription.DrivingSide.Value = TransytResults.DrivingSideSetting.DrivingSide.Left Then Return Animation2.YesNoChoice.No
-            Return Animation2.YesNoChoice.Yes
+            If _transytData.FileDescription.DrivingSide.Value = TransytResults.DrivingSideSetting.DrivingSide.Left Then Return Animation.YesNoChoice.No
+            Return Animation.YesNoChoice.Yes
         End Get
     End Property
 
@@ -99,7 +99,7 @@ Partial Public Class DataFileTransyt
     Function RunEvaluationIfValid() As Boolean
         If AllowsHardRefresh(False) Then Return False
         Call App.Common.AppState.StatusManager.ShowStatus(Localisation.Translator.Translate("Running Evaluation Run..."), True)
-        Dim result = Runner.Execute(False, Animation2.ModelRunner.RunMode.Background, True, Nothing, True)
+        Dim result = Runner.Execute(False, Animation.ModelRunner.RunMode.Background, True, Nothing, True)
         Return result
     End Function
 

@@ -3,7 +3,7 @@ Imports Framework.FrameworkData
 Imports Localisation
 Imports TRANSYT.DataFileNS
 Imports TRANSYTDataModel.TRANSYTData
-Imports Animation2
+Imports Animation
 Imports AuditTrail
 Imports ProgressReporting
 Imports FrameworkGui.Forms

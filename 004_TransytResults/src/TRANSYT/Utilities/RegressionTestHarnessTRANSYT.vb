@@ -25,9 +25,9 @@ Namespace TRANSYT.Utilities
             ' This match is case-sensitive. Only descriptions containing "MUST OPTIMISE" run in
             ' Interactive mode.
             If transyt.TransytData.FileDescription.Description.Value.Contains("MUST OPTIMISE") Then
-                Return dataFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, True, New ProgressReporting.ProgressReporter(Nothing, 1, ""), True)
+                Return dataFile.Runner.Execute(True, Animation.ModelRunner.RunMode.Interactive, True, New ProgressReporting.ProgressReporter(Nothing, 1, ""), True)
             Else
-                Return dataFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Background, True, New ProgressReporting.ProgressReporter(Nothing, 1, ""), True)
+                Return dataFile.Runner.Execute(True, Animation.ModelRunner.RunMode.Background, True, New ProgressReporting.ProgressReporter(Nothing, 1, ""), True)
             End If
         End Function
 

@@ -166,7 +166,7 @@ Partial Friend Class frmBatchRunner
 
         ' The file runs the full model (with optimisation) if its own options enable optimisation,
         ' and only evaluates (Background) otherwise.
-        Dim runMode = If(network.NetworkOptions.OptimisationOptions.EnableOptimisation.IsTrue, Animation2.ModelRunner.RunMode.Interactive, Animation2.ModelRunner.RunMode.Background)
+        Dim runMode = If(network.NetworkOptions.OptimisationOptions.EnableOptimisation.IsTrue, Animation.ModelRunner.RunMode.Interactive, Animation.ModelRunner.RunMode.Background)
 
         ' Cancellation is checked before success, so a cancelled run is not reported as a failure.
         Dim success As Boolean = ModelRunning.RunAllSetsTransyt.RunAllSets(dataFile, True, runMode)

@@ -41,7 +41,7 @@ Partial Public Class frmRunAllStageSequences
         End Get
     End Property
 
-    Public Sub RunAllSequences(ByVal runType As Animation2.ModelRunner.RunMode)
+    Public Sub RunAllSequences(ByVal runType As Animation.ModelRunner.RunMode)
         lstResults.Items.Clear()
         Dim timeSegment As Integer = dataFile.TimeSegmentManager.CurrentTimeSegment
         Dim sequenceInUse As String = ActiveControllerStream.UseSequence.Value

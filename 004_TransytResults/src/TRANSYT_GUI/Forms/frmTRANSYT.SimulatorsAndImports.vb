@@ -1,5 +1,5 @@
 Imports AppGlobals
-Imports Animation2
+Imports Animation
 Imports App.Base
 Imports App.Common
 Imports App.FileLoading

@@ -457,7 +457,7 @@ Class TransytFlowRecalculator
          End If
       Next
       For Each itemType As Type In itemTypes
-         GetType(Animation2.TimeSegmentAligner).GetMethod("SyncTimeSegmentItems").MakeGenericMethod(itemType).Invoke(Nothing, New Object() {modelObject, numberOfTimeSegments, True, False})
+         GetType(Animation.TimeSegmentAligner).GetMethod("SyncTimeSegmentItems").MakeGenericMethod(itemType).Invoke(Nothing, New Object() {modelObject, numberOfTimeSegments, True, False})
       Next
    End Sub
 

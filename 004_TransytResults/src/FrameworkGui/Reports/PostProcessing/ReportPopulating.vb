@@ -11,7 +11,7 @@ Imports DataEditorFields
 Imports App.FileLoading
 Imports App.Common
 Imports ProgressReporting
-Imports Animation2
+Imports Animation
 Imports DataTypes
 
 Namespace FrameworkGui.Reports.PostProcessing
@@ -109,7 +109,7 @@ Public Class ReportPopulating
                 ' The model is rerun only when this check returns True; otherwise the values come
                 ' from the current results.
                 If App.Base.UtilityRegistry.UtilReport.NeedsResultsRefresh(dataFilesAndValues, file.DataFile) Then
-                    file.DataFile.Runner.Execute(True, Animation2.ModelRunner.RunMode.Background, False, runsProgress, True)
+                    file.DataFile.Runner.Execute(True, Animation.ModelRunner.RunMode.Background, False, runsProgress, True)
                 Else
 
                     'We do nothing? No, set the text in the runsProgress to blank

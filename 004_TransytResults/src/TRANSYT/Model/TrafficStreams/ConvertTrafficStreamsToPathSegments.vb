@@ -4,7 +4,7 @@ Imports FrameworkModelUnits
 Imports FrameworkModelUnits.Flow
 Imports Utilities
 Imports TransytResults
-Imports Animation2
+Imports Animation
 Imports App.TransytHelpers
 Imports Cpdm.Units
 Imports MeasureModel

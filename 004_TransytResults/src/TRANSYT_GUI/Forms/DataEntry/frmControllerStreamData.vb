@@ -741,7 +741,7 @@ Partial Friend Class frmControllerStreamData
         cmsChooseRunType.Show(btnRunAllSequences, 0, btnRunAllSequences.Height)
     End Sub
 
-    Private Sub RunAllSequences(ByVal runType As Animation2.ModelRunner.RunMode)
+    Private Sub RunAllSequences(ByVal runType As Animation.ModelRunner.RunMode)
 
         If App.Common.AppHost2.ElvitroApplication.Demo Then
             App.Base.DemoMode.ShowDemoMessage()
@@ -764,11 +764,11 @@ Partial Friend Class frmControllerStreamData
     End Sub
 
     Private Sub RunAllSequencesEvaluate_Click(sender As Object, e As EventArgs) Handles RunAllSequencesEvaluate.Click
-        RunAllSequences(Animation2.ModelRunner.RunMode.Background)
+        RunAllSequences(Animation.ModelRunner.RunMode.Background)
     End Sub
 
     Private Sub RunAllSequencesOptimise_Click(sender As Object, e As EventArgs) Handles RunAllSequencesOptimise.Click
-        RunAllSequences(Animation2.ModelRunner.RunMode.Interactive)
+        RunAllSequences(Animation.ModelRunner.RunMode.Interactive)
     End Sub
 
     ''' <summary>

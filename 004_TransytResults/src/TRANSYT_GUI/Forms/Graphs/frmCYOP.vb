@@ -83,7 +83,7 @@ Friend Class frmCYOP
     ''' oversaturated.
     ''' </summary>
     Public Shared Function SweepCycleTimes(ByVal file As DataFileTransyt, ByVal first As Integer, ByVal last As Integer, ByVal stepSize As Integer, ByVal percentageOversaturated As Dictionary(Of Integer, Double)) As CycleRunSet
-        Return SweepCycleTimes(file, first, last, stepSize, percentageOversaturated, Function(working) working.Runner.Execute(True, Animation2.ModelRunner.RunMode.Interactive, False, Nothing, True))
+        Return SweepCycleTimes(file, first, last, stepSize, percentageOversaturated, Function(working) working.Runner.Execute(True, Animation.ModelRunner.RunMode.Interactive, False, Nothing, True))
     End Function
 
     ''' <summary>The sweep with the run made at each cycle time given.</summary>

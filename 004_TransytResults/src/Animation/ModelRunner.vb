@@ -5,7 +5,7 @@ Imports FileRunnerProviders
 Imports AuditTrail
 Imports Localisation
 
-Namespace Animation2
+Namespace Animation
 ''' <summary>
 ''' Checks the data file and runs the traffic model either in the background or at the user's
 ''' request.

@@ -1,7 +1,7 @@
 Imports Core
 Imports Utilities
 
-Namespace Animation2
+Namespace Animation
 Friend Class TimeSegmentAligner
     'set the total number of timesegments
     Public Shared Sub SyncTimeSegmentItems(Of T As {ITimeSegmentItem, IModelObject})(ByVal collectionParent As IModelObject, ByVal NumTimeSegments As Integer, ByVal smallestTimeSegment0Index As Boolean, Optional ByVal setTo1 As Boolean = False)

@@ -1,7 +1,7 @@
 Imports Framework.DataFileNS
 Imports Cpdm.Units
 
-Namespace Animation2
+Namespace Animation
 ''' <summary>
 ''' Drives signal animation from a 30 ms UI timer. Each tick advances CurrentTime by real elapsed
 ''' time times CurrentTimeSpeed, and HeartbeatTime by real elapsed time times two.

@@ -4,7 +4,7 @@ Imports Core
 Imports Localisation
 
 
-Namespace Animation2
+Namespace Animation
 Public Class TimeSegmentManager2
 
     ''' <summary>

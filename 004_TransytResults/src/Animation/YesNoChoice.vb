@@ -1,6 +1,6 @@
 Imports Framework.DataModel.Types
 
-Namespace Animation2
+Namespace Animation
 
     ''' <summary>
     ''' No is 0, so a default-initialised value reads as No.
