@@ -310,7 +310,7 @@ Public Class RunAllSetsTests
             Function(working, mode, status)
                 Dim ran As Boolean = working.Runner.ExecuteGuarded(True, mode, False, status, False)
                 Dim demand = TransytFlowAllocation.AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(working.TransytData, 1).ODMatrices.First().FlowMatrix.Single(Function(od) od.Origin.Id = element(working).FromLocation.Value AndAlso od.Destination.Id = element(working).ToLocation.Value)
-                allocated(working.DemandSetManager.CurrentDataSet.ID.Value) = DirectCast(demand, FlowAllocation2.IFlowAllocation).Flow(TRANSYTDataModel.Utilities.VehicleType.Kind0).pcu.hour
+                allocated(working.DemandSetManager.CurrentDataSet.ID.Value) = DirectCast(demand, FlowAllocation.Paths.IFlowAllocation).Flow(TRANSYTDataModel.Utilities.VehicleType.Kind0).pcu.hour
                 Return ran
             End Function)
         Assert.Equal({300.0, 500.0}, {allocated("1"), allocated("2")})

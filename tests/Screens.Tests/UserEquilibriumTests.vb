@@ -20,12 +20,12 @@ Public Class UserEquilibriumTests
             MyBase.New(New FrameworkModelUnits.Flow.UnitFlowPCU(2 * capacityPcuPerHour, Kind.Hours), New FrameworkModelUnits.Flow.UnitFlowPCU(capacityPcuPerHour, Kind.Hours), False, New FrameworkModelUnits.UnitDistance(metres, Phase.Metre), New Speed(36, SpeedUnit.KilometresPerHour), 0.5, False, id, Nothing, 1.0)
         End Sub
 
-        Public Overrides ReadOnly Property Flow As FlowAllocation2.FlowSet
+        Public Overrides ReadOnly Property Flow As FlowAllocation.Paths.FlowSet
             Get
-                Return New FlowAllocation2.FlowSet()
+                Return New FlowAllocation.Paths.FlowSet()
             End Get
         End Property
-        Public Overrides Sub SetFlow(ByVal flowIn As FlowAllocation2.FlowSet)
+        Public Overrides Sub SetFlow(ByVal flowIn As FlowAllocation.Paths.FlowSet)
         End Sub
         Public Overrides Sub Clear()
         End Sub

@@ -12,7 +12,7 @@ Partial Friend Class OdMatrixAllocator
         For Each matrix As ODMatrix In transytData.Network.ODMatrices.ODMatrixs
             If Not matrix.AutoCalculate.Value Then Continue For
             Dim matrixId As String = CType(matrix, Core.IUniquelyIdentified).UniqueID.Value
-            Dim network As FlowAllocation2.OdMatrixSet = TransytFlowAllocation.AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
+            Dim network As FlowAllocation.Paths.OdMatrixSet = TransytFlowAllocation.AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
             DispatchAllocation(network.ODMatrices.Single(Function(allocationMatrix) allocationMatrix.Id = matrixId), timeSegment)
         Next
     End Sub

@@ -24,11 +24,11 @@ Partial Friend Class OdMatrixAllocator
             ByVal earliestProfileIndex As Integer)
 
         For Each location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation In odmatrix.Locations.Locations
-            Dim inFlows As New FlowAllocation2.LocationInFlows(location)
+            Dim inFlows As New FlowAllocation.Paths.LocationInFlows(location)
             inFlows.Clear()
             inFlows.SetIndex(earliestProfileIndex)
 
-            Dim outFlows As New FlowAllocation2.LocationOutFlows(location)
+            Dim outFlows As New FlowAllocation.Paths.LocationOutFlows(location)
             outFlows.Clear()
             outFlows.SetIndex(earliestProfileIndex)
         Next

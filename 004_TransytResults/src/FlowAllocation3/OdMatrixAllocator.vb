@@ -274,7 +274,7 @@ Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
         For Each odmatrixPath As TRANSYTDataModel.TRANSYTData.ODMatrixPathsPath In _
             odmatrix.Paths.Paths
 
-            Dim oddata As New FlowAllocation2.AllocationPath(odmatrixPath, earliestProfileIndex)
+            Dim oddata As New FlowAllocation.Paths.AllocationPath(odmatrixPath, earliestProfileIndex)
             oddata.Instantiate()
 
             ' Each path is cleared once per class. A class whose allocation type is Disabled on

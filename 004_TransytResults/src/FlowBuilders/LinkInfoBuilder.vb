@@ -1,6 +1,6 @@
 Imports System.Collections.Generic
 Imports FrameworkModelUnits.Flow
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports FlowParameters
 
 Namespace FlowBuilders

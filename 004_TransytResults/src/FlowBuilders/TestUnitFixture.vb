@@ -8,7 +8,7 @@ Friend Class LinkFlowBuilder
                 entryLink As TRANSYTDataModel.TRANSYTData.EntryLink,
                 trafficNodes As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.TrafficNode),
                 parameters As FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink)) _
-                    As FlowAllocation2.EntryLinkPathItem
+                    As FlowAllocation.Paths.EntryLinkPathItem
 
 
         ' Only the link is checked. Nothing for trafficNodes or parameters fails on first use.
@@ -33,7 +33,7 @@ Friend Class LinkFlowBuilder
             trafficNode = trafficNodes(trafficNodeName)
         End If
 
-        Return New FlowAllocation2.EntryLinkPathItem(entryLink, saturationFlow, capacity, entryLink.Length.Value,
+        Return New FlowAllocation.Paths.EntryLinkPathItem(entryLink, saturationFlow, capacity, entryLink.Length.Value,
                         entryLink.Sources.Entry.CruiseSpeed.Value, trafficNode)
     End Function
 
@@ -41,7 +41,7 @@ Friend Class LinkFlowBuilder
                 exitLink As TRANSYTDataModel.TRANSYTData.ExitLink,
                 trafficNodes As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.TrafficNode),
                 parameters As FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.ExitLink)) _
-                   As FlowAllocation2.ExitLinkPathItem
+                   As FlowAllocation.Paths.ExitLinkPathItem
 
 
         If exitLink Is Nothing Then
@@ -62,7 +62,7 @@ Friend Class LinkFlowBuilder
             trafficNode = trafficNodes(trafficNodeName)
         End If
 
-        Return New FlowAllocation2.ExitLinkPathItem(exitLink, saturationFlow, capacity, exitLink.Length.Value,
+        Return New FlowAllocation.Paths.ExitLinkPathItem(exitLink, saturationFlow, capacity, exitLink.Length.Value,
                         exitLink.Sources.Entry.CruiseSpeed.Value, trafficNode)
     End Function
 End Class
@@ -78,7 +78,7 @@ Friend Class TrafficStreamFlowBuilder
     Public Shared Function CreateTrafficStreamFlow(
                 trafficStream As TRANSYTDataModel.TRANSYTData.TrafficStream,
                 trafficNodes As Dictionary(Of String, TRANSYTDataModel.TRANSYTData.TrafficNode),
-                parameters As FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream)) As FlowAllocation2.TrafficStreamPathItem
+                parameters As FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.TrafficStream)) As FlowAllocation.Paths.TrafficStreamPathItem
 
         Dim saturationFlow As FrameworkModelUnits.Flow.UnitFlowPCU = parameters.CalculateOutFlow(trafficStream)
         Dim capacity As FrameworkModelUnits.Flow.UnitFlowPCU = parameters.CalculateEntryFlow(trafficStream)
@@ -98,7 +98,7 @@ Friend Class TrafficStreamFlowBuilder
 
         ' The ID comes from ArmTrafficStreamId and must not be empty, because the base constructor
         ' rejects empty IDs.
-        Return New FlowAllocation2.TrafficStreamPathItem(trafficStream, saturationFlow, capacity, isConstrainedEntry,
+        Return New FlowAllocation.Paths.TrafficStreamPathItem(trafficStream, saturationFlow, capacity, isConstrainedEntry,
                            trafficStream.Length.Value, trafficStream.Sources.Entry.NormalCruiseSpeed.Value, randomness,
                            vehicleInService, trafficStream.DisplayID.ToString(), trafficNode)
     End Function

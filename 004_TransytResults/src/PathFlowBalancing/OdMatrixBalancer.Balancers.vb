@@ -1,7 +1,7 @@
 Imports TransytFlowAllocation.AllocationNetwork
 Imports TransytFlowAllocation.LocalAllocation
 Imports TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports App.TransytHelpers
 Imports TRANSYTDataModel.Utilities
 

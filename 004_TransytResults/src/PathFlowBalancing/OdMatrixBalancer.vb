@@ -2,7 +2,7 @@ Imports TransytFlowAllocation.AllocationNetwork
 Imports TransytFlowAllocation.LocalAllocation
 Imports TransytFlowAllocation.LocalAllocation.EntryLaneBalancing
 Imports System.Linq.Enumerable
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports FlowAllocation.Apply
 Imports App.TransytHelpers
 Imports Cpdm.Units

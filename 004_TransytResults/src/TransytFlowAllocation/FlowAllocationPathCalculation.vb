@@ -120,7 +120,7 @@ Partial Friend Class FlowAllocationPathCalculation
             CalculatePaths(dataFile, transytData, matrix)
             Dim matrixId As String = CType(matrix, IUniquelyIdentified).UniqueID.Value
             For timeSegment As Integer = 1 To dataFile.TimeSegmentManager.NumberOfTimeSegments
-                Dim network As FlowAllocation2.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
+                Dim network As FlowAllocation.Paths.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
                 FlowAllocation3.OdMatrixAllocator.DispatchAllocation(network.ODMatrices.Single(Function(allocationMatrix) allocationMatrix.Id = matrixId), timeSegment)
             Next
         Next
@@ -140,7 +140,7 @@ Partial Friend Class FlowAllocationPathCalculation
         For Each matrix As AssignmentMatrix In transytData.Network.AssignmentMatrices.AssignmentMatrixs
             If Not matrix.AutoCalculate.Value Then Continue For
             For timeSegment As Integer = 1 To dataFile.TimeSegmentManager.NumberOfTimeSegments
-                Dim network As FlowAllocation2.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
+                Dim network As FlowAllocation.Paths.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
                 Dim resolver As New App.WideAreaAllocation.PathResolver(network.PathItems.ToDictionary(Function(pathItem) pathItem.Id), network.ODMatrices.ToDictionary(Function(allocationMatrix) allocationMatrix.Id))
                 Dim assignment As App.WideAreaAllocation.RouteAssignment = resolver.BuildRouteAssignment(matrix, transytData, timeSegment)
 
@@ -149,7 +149,7 @@ Partial Friend Class FlowAllocationPathCalculation
                     Dim result As AssignmentMatrixPathsPathFlowsAndResults = DirectCast(pathCost.Key.Path, AssignmentMatrixPathsPath).GetFlowsAndResultsAt(timeSegment)
                     If result Is Nothing Then Continue For
 
-                    Dim flows As FlowAllocation2.FlowSet = pathCost.Value.VehicleFlows
+                    Dim flows As FlowAllocation.Paths.FlowSet = pathCost.Value.VehicleFlows
                     result.NormalCalculatedFlowPCU.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind0).pcu
                     result.NormalCalculatedFlowVeh.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind0).veh
                     result.BusCalculatedFlowPCU.Value = flows(TRANSYTDataModel.Utilities.VehicleType.Kind1).pcu

@@ -1,4 +1,4 @@
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports FlowAllocation3
 Imports TransytResults
 Imports TransytFlowAllocation.AllocationNetwork
@@ -125,7 +125,7 @@ Namespace App.WideAreaAllocation
         ''' Every flow element receives the same FlowSet and numberOfPaths. The vehicle types used
         ''' are the argument, not the PermittedVehicleTypes field.
         ''' </summary>
-        Public Overridable Sub AllocateFlows(flows As FlowAllocation2.FlowSet, numberOfPaths As Integer, permittedVehicleTypesIn As List(Of VehicleType))
+        Public Overridable Sub AllocateFlows(flows As FlowAllocation.Paths.FlowSet, numberOfPaths As Integer, permittedVehicleTypesIn As List(Of VehicleType))
             For Each flowItem As OdFlow In mFlowElements
                 flowItem.ApplyFlow(flows, numberOfPaths, permittedVehicleTypesIn)
             Next

@@ -10,7 +10,7 @@ Namespace App.WideAreaAllocation
         ''' </summary>
         Private mOrigin As WideAreaLocation
         Private mDestination As WideAreaLocation
-        Private mFlows As FlowAllocation2.FlowSet
+        Private mFlows As FlowAllocation.Paths.FlowSet
 #End Region
 
 #Region "Constructors"
@@ -20,7 +20,7 @@ Namespace App.WideAreaAllocation
         ''' <param name="originIn">The origin.</param>
         ''' <param name="destinationIn">The destination.</param>
         ''' <param name="flowsIn">The flows.</param>
-        Public Sub New(ByVal originIn As WideAreaLocation, ByVal destinationIn As WideAreaLocation, ByVal flowsIn As FlowAllocation2.FlowSet)
+        Public Sub New(ByVal originIn As WideAreaLocation, ByVal destinationIn As WideAreaLocation, ByVal flowsIn As FlowAllocation.Paths.FlowSet)
 
             ' All three arguments are required. A Nothing argument throws ArgumentNullException
             ' naming that parameter, so Origin, Destination and Flows are never Nothing once
@@ -70,7 +70,7 @@ Namespace App.WideAreaAllocation
         ''' <value>
         ''' The flows.
         ''' </value>
-        Public ReadOnly Property Flows As FlowAllocation2.FlowSet
+        Public ReadOnly Property Flows As FlowAllocation.Paths.FlowSet
             Get
                 Return mFlows
             End Get

@@ -1,7 +1,7 @@
 Imports TransytFlowAllocation.AllocationNetwork
 Imports App.WideAreaAllocation
 Imports TransytFlowAllocation
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports TRANSYTDataModel
 Imports TRANSYTDataModel.Utilities
 

@@ -1,4 +1,4 @@
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports TransytFlowAllocation.AllocationNetwork
 Imports TRANSYTDataModel
 

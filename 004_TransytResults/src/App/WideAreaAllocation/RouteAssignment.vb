@@ -1,6 +1,6 @@
 Imports TransytFlowAllocation
 Imports TransytFlowAllocation.AllocationNetwork
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 
 Namespace App.WideAreaAllocation
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports App.TransytHelpers
 Imports Cpdm.Units
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports FlowAllocation
 Imports ProgressReporting
 Imports TransytFlowAllocation.WideAreaAssignment.UserEquilibrium

@@ -1,5 +1,5 @@
 Imports TransytFlowAllocation
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports TRANSYTDataModel.TRANSYTData
 
 Namespace FlowAllocation.Apply

@@ -1,5 +1,5 @@
 Imports TransytFlowAllocation
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 
 Namespace FlowAllocation.Compute
     Partial Class FlowAllocator

@@ -1,4 +1,4 @@
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports App.WideAreaAllocation
 
 Namespace FlowAllocation.Output

@@ -14,7 +14,7 @@ Partial Public Class ODMUMatrixForLocalFlowAllocation
     ''' <summary>
     ''' The normal PCU flow (per hour) each allocated path carries down its items.
     ''' </summary>
-    Private _pathFlows As Dictionary(Of FlowAllocation2.IPathAllocation, Double)
+    Private _pathFlows As Dictionary(Of FlowAllocation.Paths.IPathAllocation, Double)
 
     Public Sub New(dataFileIn As DataFileNS.DataFileTransyt, odMatrixIn As TModel.ODMatrix)
         dataFileTransyt = dataFileIn
@@ -89,8 +89,8 @@ Partial Public Class ODMUMatrixForLocalFlowAllocation
     ''' path carries that flow.
     ''' </summary>
     Private Sub CalculateDownStreamPathFlows()
-        _pathFlows = New Dictionary(Of FlowAllocation2.IPathAllocation, Double)
-        For Each path As FlowAllocation2.IPathAllocation In odmatrix.Paths
+        _pathFlows = New Dictionary(Of FlowAllocation.Paths.IPathAllocation, Double)
+        For Each path As FlowAllocation.Paths.IPathAllocation In odmatrix.Paths
             _pathFlows.Add(path, path.Flow(Util.VehicleType.Kind0).pcu.hour)
         Next
     End Sub

@@ -1,4 +1,4 @@
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 
 Namespace TransytFlowAllocation.AllocationNetwork
     ''' <summary>

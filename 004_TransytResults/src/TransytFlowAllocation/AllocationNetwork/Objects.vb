@@ -6,23 +6,23 @@ Namespace TransytFlowAllocation.AllocationNetwork
     ''' an item with no upstream and no downstream is a path from the origin location to the destination location. 
     ''' </remarks>
     Public MustInherit Class ODMatrixPathItem
-        Implements FlowAllocation2.IFlowAllocation
+        Implements FlowAllocation.Paths.IFlowAllocation
 
         ''' <summary>
         ''' These return the live lists, so callers add connections and paths to them directly. They
         ''' are never Nothing once the object is constructed.
         ''' </summary>
-        Public Overridable ReadOnly Property Upstreams As ICollection(Of FlowAllocation2.PathConnection)
+        Public Overridable ReadOnly Property Upstreams As ICollection(Of FlowAllocation.Paths.PathConnection)
             Get
                 Return _upstreams
             End Get
         End Property
-        Public Overridable ReadOnly Property Downstreams As ICollection(Of FlowAllocation2.PathConnection)
+        Public Overridable ReadOnly Property Downstreams As ICollection(Of FlowAllocation.Paths.PathConnection)
             Get
                 Return _downstreams
             End Get
         End Property
-        Public Overridable ReadOnly Property Paths As ICollection(Of FlowAllocation2.IPathAllocation)
+        Public Overridable ReadOnly Property Paths As ICollection(Of FlowAllocation.Paths.IPathAllocation)
             Get
                 Return _paths
             End Get
@@ -56,18 +56,18 @@ Namespace TransytFlowAllocation.AllocationNetwork
         ''' Subclasses own the flow storage. SetUniformFlow is the only abstract member that is not
         ''' part of IFlowAllocation.
         ''' </summary>
-        Public MustOverride ReadOnly Property Flow As FlowAllocation2.FlowSet Implements FlowAllocation2.IFlowAllocation.Flow
-        Public MustOverride Sub SetFlow(flowIn As FlowAllocation2.FlowSet) Implements FlowAllocation2.IFlowAllocation.SetFlow
-        Public MustOverride Sub Clear() Implements FlowAllocation2.IFlowAllocation.Clear
+        Public MustOverride ReadOnly Property Flow As FlowAllocation.Paths.FlowSet Implements FlowAllocation.Paths.IFlowAllocation.Flow
+        Public MustOverride Sub SetFlow(flowIn As FlowAllocation.Paths.FlowSet) Implements FlowAllocation.Paths.IFlowAllocation.SetFlow
+        Public MustOverride Sub Clear() Implements FlowAllocation.Paths.IFlowAllocation.Clear
         Public MustOverride Sub SetUniformFlow(ByVal flowIn As Cpdm.Units.FlowRate, ByVal index As Integer, ByVal flowName As String)
-        Public MustOverride Sub SetIndex(index As Integer) Implements FlowAllocation2.IFlowAllocation.SetIndex
+        Public MustOverride Sub SetIndex(index As Integer) Implements FlowAllocation.Paths.IFlowAllocation.SetIndex
 
         Public ReadOnly Id As String
         Public ReadOnly TrafficNode As TRANSYTDataModel.TRANSYTData.TrafficNode
         Public ReadOnly SaturationFlow As FrameworkModelUnits.Flow.UnitFlowPCU
-        Private _downstreams As List(Of FlowAllocation2.PathConnection)
-        Private _upstreams As List(Of FlowAllocation2.PathConnection)
-        Private _paths As List(Of FlowAllocation2.IPathAllocation)
+        Private _downstreams As List(Of FlowAllocation.Paths.PathConnection)
+        Private _upstreams As List(Of FlowAllocation.Paths.PathConnection)
+        Private _paths As List(Of FlowAllocation.Paths.IPathAllocation)
         Private _allocationPaths As List(Of TransytFlowAllocation.LocalAllocation.BalancingPath)
         Public ReadOnly Length As FrameworkModelUnits.UnitDistance
         Public ReadOnly CruiseSpeed As Cpdm.Units.Speed
@@ -91,9 +91,9 @@ Namespace TransytFlowAllocation.AllocationNetwork
         ''' </summary>
         Public Sub New(ByVal saturationFlowIn As FrameworkModelUnits.Flow.UnitFlowPCU, ByVal capacityIn As FrameworkModelUnits.Flow.UnitFlowPCU, ByVal isConstrainedEntryIn As Boolean, ByVal lengthIn As FrameworkModelUnits.UnitDistance, ByVal cruiseSpeedIn As Cpdm.Units.Speed, ByVal randomnessIn As Double, ByVal vehicleInServiceIn As Boolean, ByVal idIn As String, ByVal trafficNodeIn As TRANSYTDataModel.TRANSYTData.TrafficNode, ByVal AssignmentDelayWeightIn As Double)
 
-            _downstreams = New List(Of FlowAllocation2.PathConnection)
-            _upstreams = New List(Of FlowAllocation2.PathConnection)
-            _paths = New List(Of FlowAllocation2.IPathAllocation)
+            _downstreams = New List(Of FlowAllocation.Paths.PathConnection)
+            _upstreams = New List(Of FlowAllocation.Paths.PathConnection)
+            _paths = New List(Of FlowAllocation.Paths.IPathAllocation)
             _allocationPaths = New List(Of TransytFlowAllocation.LocalAllocation.BalancingPath)
 
             If idIn Is Nothing Then Throw New ArgumentNullException("idIn")
@@ -127,9 +127,9 @@ Namespace TransytFlowAllocation.AllocationNetwork
         ''' <summary>
         ''' InFlows and OutFlows are set only by the three-argument constructor.
         ''' </summary>
-        Public ReadOnly Property InFlows As FlowAllocation2.LocationInFlows
+        Public ReadOnly Property InFlows As FlowAllocation.Paths.LocationInFlows
 
-        Public ReadOnly Property OutFlows As FlowAllocation2.LocationOutFlows
+        Public ReadOnly Property OutFlows As FlowAllocation.Paths.LocationOutFlows
 
         Public ReadOnly Id As String
 
@@ -160,7 +160,7 @@ Namespace TransytFlowAllocation.AllocationNetwork
             Id = idin
         End Sub
 
-        Public Sub New(ByVal idIn As String, ByVal locationInFlowsIn As FlowAllocation2.LocationInFlows, ByVal locationOutFlowsIn As FlowAllocation2.LocationOutFlows)
+        Public Sub New(ByVal idIn As String, ByVal locationInFlowsIn As FlowAllocation.Paths.LocationInFlows, ByVal locationOutFlowsIn As FlowAllocation.Paths.LocationOutFlows)
             If idIn Is Nothing Then Throw New ArgumentNullException("idIn")
             If idIn.Equals(String.Empty) Then Throw New ArgumentException("The local location ID may not be the empty string ("").")
             Id = idIn
@@ -178,7 +178,7 @@ Namespace TransytFlowAllocation.AllocationNetwork
 
 End Namespace
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 ''' <summary>
 ''' Flow entering a location, accumulated across SetFlow calls and written to the location's result
 ''' for one time index.
@@ -186,13 +186,13 @@ Namespace FlowAllocation2
 Public Class LocationInFlows
     Implements IFlowAllocation
 
-    Public ReadOnly Property Flow As FlowAllocation2.FlowSet Implements IFlowAllocation.Flow
+    Public ReadOnly Property Flow As FlowAllocation.Paths.FlowSet Implements IFlowAllocation.Flow
         Get
             Return _flow
         End Get
 
     End Property
-    Private _flow As FlowAllocation2.FlowSet
+    Private _flow As FlowAllocation.Paths.FlowSet
 
     Private _location As TRANSYTDataModel.TRANSYTData.ODMatrixLocationsLocation
 
@@ -206,7 +206,7 @@ Public Class LocationInFlows
     ''' </summary>
     ''' <param name="flowIn"></param>
     ''' <remarks></remarks>
-    Public Sub SetFlow(flowIn As FlowAllocation2.FlowSet) Implements FlowAllocation2.IFlowAllocation.SetFlow
+    Public Sub SetFlow(flowIn As FlowAllocation.Paths.FlowSet) Implements FlowAllocation.Paths.IFlowAllocation.SetFlow
         ' Each call adds to the stored flow. Clear resets it between allocation passes.
         _flow = FlowSet.Combine(_flow, flowIn)
 
@@ -215,7 +215,7 @@ Public Class LocationInFlows
     ''' The index selects the time-period result through GetFlowsAndResultsAt. Each call overwrites that
     ''' result's in-flow values.
     ''' </summary>
-    Public Sub SetIndex(index As Integer) Implements FlowAllocation2.IFlowAllocation.SetIndex
+    Public Sub SetIndex(index As Integer) Implements FlowAllocation.Paths.IFlowAllocation.SetIndex
         'go straight to the time period object - much simpler code
         Dim results As TransytResults.FlowResults = _location.GetFlowsAndResultsAt(index)
         results.SetFlowIn(TRANSYTDataModel.Utilities.VehicleType.Kind0, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind0))
@@ -230,7 +230,7 @@ Public Class LocationInFlows
 
     End Sub
 
-    Public Sub Clear() Implements FlowAllocation2.IFlowAllocation.Clear
+    Public Sub Clear() Implements FlowAllocation.Paths.IFlowAllocation.Clear
         _flow = New FlowSet
 
     End Sub

@@ -2,7 +2,7 @@ Option Strict Off
 
 Imports TransytFlowAllocation.AllocationNetwork
 Imports FlowAllocation
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports TransytResults
 Imports App.WideAreaAllocation
 Imports App.Common

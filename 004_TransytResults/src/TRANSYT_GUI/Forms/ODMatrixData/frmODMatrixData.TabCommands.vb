@@ -10,7 +10,7 @@ Imports Utilities
 Imports ItemEditors
 Imports CellFormatting
 Imports Cpdm.Units
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports FlowAllocation3
 Imports App.WideAreaAllocation
 Imports App.Base
@@ -499,7 +499,7 @@ Partial Public Class frmODMatrixData
 
         Try
             Dim timeSegment As Integer = Me.dataFile.TimeSegmentManager.CurrentTimeSegment
-            Dim network As FlowAllocation2.OdMatrixSet = NetworkFactory.BuildAllocationWithSides(dataFileTransyt.TransytData, timeSegment)
+            Dim network As FlowAllocation.Paths.OdMatrixSet = NetworkFactory.BuildAllocationWithSides(dataFileTransyt.TransytData, timeSegment)
             _matricesByKey = network.ODMatrices.ToDictionary(Function(allocationMatrix) allocationMatrix.Id)
             _pathItemsByKey = network.PathItems.ToDictionary(Function(pathItem) pathItem.Id)
 
@@ -540,7 +540,7 @@ Partial Public Class frmODMatrixData
         Dim flows As New OdFlowSet()
         For Each element As ODMatrixFlowMatrixFlowelement In matrix.FlowMatrix.Flowelements
             Dim elementFlows As FlowsAndResults2 = element.FlowsAndResultss(timeSegment)
-            Dim flowSet As New FlowAllocation2.FlowSet(elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind0), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind1), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind2), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind3))
+            Dim flowSet As New FlowAllocation.Paths.FlowSet(elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind0), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind1), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind2), elementFlows.GetFlowPair(TRANSYTDataModel.Utilities.VehicleType.Kind3))
             flows.AddFlow(New OdFlowEntry(locations(element.FromLocation.Value), locations(element.ToLocation.Value), flowSet))
         Next
 

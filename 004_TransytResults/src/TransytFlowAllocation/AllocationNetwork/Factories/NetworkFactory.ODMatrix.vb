@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 
 Namespace TransytFlowAllocation.AllocationNetwork.Factories
 

@@ -1,6 +1,6 @@
 Imports System.Collections.Generic
 Imports FlowAccessors
-Imports FlowAllocation2
+Imports FlowAllocation.Paths
 Imports FlowBuilders
 Imports FlowParameters
 Imports TransytResults

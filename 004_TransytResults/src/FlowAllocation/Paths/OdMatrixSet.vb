@@ -1,6 +1,6 @@
 Imports TransytFlowAllocation.AllocationNetwork
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
     ''' <summary>
     ''' Groups the path items and OD matrices used for one allocation.
     ''' </summary>

@@ -1,4 +1,4 @@
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
     ''' <summary>
     ''' A flow allocation tied to an origin and destination, with settings per vehicle type.
     ''' </summary>

@@ -1,4 +1,4 @@
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
     Public Interface IFlowAllocation
         Sub SetFlow(ByVal flow As FlowSet)
         Sub Clear()

@@ -1,6 +1,6 @@
 Imports TransytFlowAllocation.AllocationNetwork
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 ''' <summary>
 ''' One origin-destination pair's flow, backed by a FlowsAndResults2 element. The FlowSet starts
 ''' from the element's stored flows and is written back to it per vehicle type.
@@ -102,7 +102,7 @@ Public Class OdFlow
 End Class
 End Namespace
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 ''' <summary>
 ''' Keeps each flow twice: in a list in insertion order for enumeration, and in an
 ''' origin-to-destination lookup for FindFlow. AddFlow updates both, so add flows only through it.

@@ -2,7 +2,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel.Utilities
 Imports TransytFlowAllocation.AllocationNetwork
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 
     ''' <summary>
     ''' The join of two path items through one source of the downstream item. Paths running from

@@ -1,7 +1,7 @@
 Imports TransytFlowAllocation.LocalAllocation
 Imports TransytFlowAllocation.AllocationNetwork
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 ''' <summary>
 ''' Counterpart of LocationInFlows for flow leaving a location. It writes the out-flow fields of the
 ''' same per-index result object.
@@ -9,7 +9,7 @@ Namespace FlowAllocation2
 Public Class LocationOutFlows
     Implements IFlowAllocation
 
-    Public ReadOnly Property Flow As FlowAllocation2.FlowSet Implements IFlowAllocation.Flow
+    Public ReadOnly Property Flow As FlowAllocation.Paths.FlowSet Implements IFlowAllocation.Flow
         Get
             Return _flow
         End Get
@@ -23,13 +23,13 @@ Public Class LocationOutFlows
         _location = locationIn
     End Sub
 
-    Public Sub SetFlow(flowIn As FlowAllocation2.FlowSet) Implements FlowAllocation2.IFlowAllocation.SetFlow
+    Public Sub SetFlow(flowIn As FlowAllocation.Paths.FlowSet) Implements FlowAllocation.Paths.IFlowAllocation.SetFlow
         ' Each call adds to the stored flow. Clear resets it between allocation passes.
         _flow = FlowSet.Combine(_flow, flowIn)
 
     End Sub
 
-    Public Sub Clear() Implements FlowAllocation2.IFlowAllocation.Clear
+    Public Sub Clear() Implements FlowAllocation.Paths.IFlowAllocation.Clear
         _flow = New FlowSet
 
     End Sub
@@ -37,7 +37,7 @@ Public Class LocationOutFlows
     ''' The index selects the time-period result through GetFlowsAndResultsAt. All four kinds are written first,
     ''' then the totals from TotalFlow.
     ''' </summary>
-    Public Sub SetIndex(index As Integer) Implements FlowAllocation2.IFlowAllocation.SetIndex
+    Public Sub SetIndex(index As Integer) Implements FlowAllocation.Paths.IFlowAllocation.SetIndex
         Dim results As TransytResults.FlowResults = _location.GetFlowsAndResultsAt(index)
         results.SetFlowOut(TRANSYTDataModel.Utilities.VehicleType.Kind0, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind0))
         results.SetFlowOut(TRANSYTDataModel.Utilities.VehicleType.Kind1, _flow(TRANSYTDataModel.Utilities.VehicleType.Kind1))

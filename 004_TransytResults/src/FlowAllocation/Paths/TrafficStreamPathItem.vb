@@ -6,7 +6,7 @@ Imports TRANSYTDataModel.Utilities
 Imports TransytFlowAllocation.AllocationNetwork
 Imports App.TransytHelpers
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 
     Friend Class TrafficStreamPathItem : Inherits ODMatrixPathItem
         Private _trafficStream As TrafficStream

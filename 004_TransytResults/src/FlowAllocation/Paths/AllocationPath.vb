@@ -3,7 +3,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTDataModel.Utilities
 Imports TransytFlowAllocation.AllocationNetwork
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 
     ''' <summary>
     ''' This class wraps the passed path object.  It adds the extra fields needed during allocation.

@@ -6,7 +6,7 @@ Imports TRANSYTDataModel.Utilities
 Imports TransytFlowAllocation.AllocationNetwork
 Imports TransytResults
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 
     Friend Class EntryLinkPathItem : Inherits ODMatrixPathItem
         Private _entryLink As EntryLink

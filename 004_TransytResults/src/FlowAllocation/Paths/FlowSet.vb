@@ -1,7 +1,7 @@
 Imports Cpdm.Units
 Imports TRANSYTDataModel.Utilities
 
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 
     ''' <summary>
     ''' The FlowSet class holds the flow of each vehicle type.

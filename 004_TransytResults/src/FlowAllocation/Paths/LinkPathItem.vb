@@ -1,4 +1,4 @@
-Namespace FlowAllocation2
+Namespace FlowAllocation.Paths
 ''' <summary>
 ''' Path item for a Link. Its accumulated flow is written to the link's Flows for a time index, and
 ''' SetUniformFlow maintains the link's uniform source.
@@ -6,13 +6,13 @@ Namespace FlowAllocation2
 Friend Class LinkPathItem
     Inherits TransytFlowAllocation.AllocationNetwork.ODMatrixPathItem
 
-    Public Overrides ReadOnly Property Flow As FlowAllocation2.FlowSet
+    Public Overrides ReadOnly Property Flow As FlowAllocation.Paths.FlowSet
         Get
             Return _flow
         End Get
     End Property
 
-    Private _flow As FlowAllocation2.FlowSet
+    Private _flow As FlowAllocation.Paths.FlowSet
 
     Public Sub New(ByVal linkIn As TRANSYTDataModel.TRANSYTData.Link, ByVal saturationFlowIn As FrameworkModelUnits.Flow.UnitFlowPCU, ByVal capacityIn As FrameworkModelUnits.Flow.UnitFlowPCU, ByVal isConstrainedEntryIn As Boolean, ByVal lengthIn As FrameworkModelUnits.UnitDistance, ByVal cruiseSpeedIn As Cpdm.Units.Speed, ByVal randomnessIn As Double, ByVal vehicleInServiceIn As Boolean, ByVal idIn As String, ByVal trafficNodeIn As TRANSYTDataModel.TRANSYTData.TrafficNode)
         ' The link stores delay weighting as a percentage, so a setting of 25 becomes a weight of
@@ -23,7 +23,7 @@ Friend Class LinkPathItem
         End If
         Me._link = linkIn
     End Sub
-    Public Overrides Sub SetFlow(ByVal flowIn As FlowAllocation2.FlowSet)
+    Public Overrides Sub SetFlow(ByVal flowIn As FlowAllocation.Paths.FlowSet)
         _flow = FlowSet.Combine(_flow, flowIn)
 
     End Sub
