@@ -121,7 +121,7 @@ Partial Friend Class FlowAllocationPathCalculation
             Dim matrixId As String = CType(matrix, IUniquelyIdentified).UniqueID.Value
             For timeSegment As Integer = 1 To dataFile.TimeSegmentManager.NumberOfTimeSegments
                 Dim network As FlowAllocation.Paths.OdMatrixSet = AllocationNetwork.Factories.NetworkFactory.BuildAllocationWithSides(transytData, timeSegment)
-                FlowAllocation3.OdMatrixAllocator.DispatchAllocation(network.ODMatrices.Single(Function(allocationMatrix) allocationMatrix.Id = matrixId), timeSegment)
+                FlowAllocation.OdMatrixAllocator.DispatchAllocation(network.ODMatrices.Single(Function(allocationMatrix) allocationMatrix.Id = matrixId), timeSegment)
             Next
         Next
     End Sub

@@ -1,5 +1,5 @@
 Imports FlowAllocation.Paths
-Imports FlowAllocation3
+Imports FlowAllocation
 Imports TransytResults
 Imports TransytFlowAllocation.AllocationNetwork
 Imports TRANSYTDataModel

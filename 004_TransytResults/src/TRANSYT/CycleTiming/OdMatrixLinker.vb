@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports TRANSYT.DataFileNS
-Imports FlowAllocation3
+Imports FlowAllocation
 Imports TRANSYTDataModel
 
 Namespace Transyt.CycleTiming

@@ -81,7 +81,7 @@ Partial Public Class ODMUMatrixForLocalFlowAllocation
         ' Order matters: GetLinkFlows reads path item flows after allocation, and
         ' CalculateLinkFlowRatio needs both the observed path list and the link flows.
         GetPathsWithObservedFlows()                                             'Get a list of the paths with observed flows 
-        FlowAllocation3.OdMatrixAllocator.DispatchAllocation(Me.odmatrix, dataFileTransyt.TimeSegmentManager.CurrentTimeSegment)                                                    'Allocate the odmatrix
+        FlowAllocation.OdMatrixAllocator.DispatchAllocation(Me.odmatrix, dataFileTransyt.TimeSegmentManager.CurrentTimeSegment)                                                    'Allocate the odmatrix
         CalculateDownStreamPathFlows()                                    'Calculate the downstream path flows for each path with flows
         GetLinkFlows()                                              'Get Linkflows
         CalculateLinkFlowRatio()                            'Calculate the flow ratio for each link

@@ -14,7 +14,7 @@ Imports App.Traffic
 Imports App.Common
 Imports ReportOutput
 Imports ReportSections2
-Imports FlowAllocation3
+Imports FlowAllocation
 Imports OutlineGrouping
 Imports DataTypes
 Imports TransytResults

@@ -17,7 +17,7 @@ Imports CellFormatting
 Imports DataGridLayouts
 Imports DataTypes
 Imports TransytResults
-Imports FlowAllocation3
+Imports FlowAllocation
 
 
 Namespace TRANSYT_GUI.Forms.ODMatrixData

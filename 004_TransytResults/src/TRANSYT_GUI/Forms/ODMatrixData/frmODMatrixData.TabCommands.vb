@@ -11,7 +11,6 @@ Imports ItemEditors
 Imports CellFormatting
 Imports Cpdm.Units
 Imports FlowAllocation.Paths
-Imports FlowAllocation3
 Imports App.WideAreaAllocation
 Imports App.Base
 Imports App.Common

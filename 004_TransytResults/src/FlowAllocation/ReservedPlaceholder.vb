@@ -1,6 +1,6 @@
-Namespace FlowAllocation3
+Namespace FlowAllocation
     ''' <summary>
-    ''' Declares the FlowAllocation3 namespace that AssignedPath imports, and gives the column
+    ''' Declares the FlowAllocation namespace that AssignedPath imports, and gives the column
     ''' headings of the flow matrices and the locations the OD matrix screen lists.
     ''' </summary>
     Friend Class ReservedPlaceholder

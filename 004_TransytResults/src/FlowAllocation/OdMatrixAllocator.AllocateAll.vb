@@ -1,6 +1,6 @@
 Imports TRANSYTDataModel.TRANSYTData
 
-Namespace FlowAllocation3
+Namespace FlowAllocation
 Partial Friend Class OdMatrixAllocator
 
     ''' <summary>

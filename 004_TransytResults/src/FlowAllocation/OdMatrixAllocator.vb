@@ -1,6 +1,6 @@
 Imports App.WideAreaAllocation, ProgressReporting, FlowAllocation, FlowAllocation.Output, FlowAllocation.Compute, PathFlowBalancing
 
-Namespace FlowAllocation3
+Namespace FlowAllocation
 Partial Friend Class OdMatrixAllocator 'ODMATRIX ALLOCATIONS
 
     ' ******************************************************************************************************************************

@@ -1,4 +1,4 @@
-Namespace FlowAllocation3
+Namespace FlowAllocation
 Partial Friend Class OdMatrixAllocator
 
     ''' <summary>
