@@ -84,7 +84,7 @@ Friend Class ReportBodyAimsun
 
     Private Shared Sub WriteAimsunSettings(ByVal context As ReportOutput.ReportContext, ByVal runSetItem As FrameworkGui.Reports.ReportInputs.ReportRunSetItem)
         Dim aimsunData As AimsunSettings = CType(runSetItem.MasterFile.DataFile, TRANSYT.DataFileNS.DataFileTransyt).TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN
-        ReportSections2.SectionWriter.WriteSectionHeader(context, Localisation.Translator.Translate("Aimsun Settings"))
+        ReportSections.SectionWriter.WriteSectionHeader(context, Localisation.Translator.Translate("Aimsun Settings"))
         FrameworkGui.Reports.ReportWriters.GridWriter.WriteNode(context, runSetItem, "", aimsunData.RunSettings, Nothing, Nothing, Nothing, Nothing, False, False, 4, FrameworkGui.Reports.ReportWriters.BasicTableWriter.TableSectionMode.Full, "", False, False)
     End Sub
 
@@ -94,7 +94,7 @@ Friend Class ReportBodyAimsun
         Dim dataFile As TRANSYT.DataFileNS.DataFileTransyt = CType(runSetItem.MasterFile.DataFile, TRANSYT.DataFileNS.DataFileTransyt)
         Dim aimsunData As AimsunSettings = dataFile.TransytData.Network.NetworkOptions.TrafficOptions.AIMSUN
 
-        ReportSections2.SectionWriter.WriteSectionHeader(context, Localisation.Translator.Translate("Aimsun Results"))
+        ReportSections.SectionWriter.WriteSectionHeader(context, Localisation.Translator.Translate("Aimsun Results"))
 
 
         Dim runSettings As ResultsSection = aimsunData.RunSettings.AResults

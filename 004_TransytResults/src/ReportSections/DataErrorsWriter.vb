@@ -15,7 +15,7 @@ Friend Class DataErrorsWriter
     Dim sDescription As String = Translator.Translate("Description")
 
     Dim sID As String = String.Format("<tr><td width='5%' class='columntitlesResults'>{0}</td><td width='15%' class='columntitlesResults'>{1}</td><td width='15%' class='columntitlesResults'>{2}</td><td class='columntitlesResults'>{3}</td></tr>", sSeverity, sArea, sItem, sDescription)
-    ReportSections2.SectionWriter.WriteTableHeader(Info, Translator.Translate("Data Errors and Warnings"), 1, True)
+    ReportSections.SectionWriter.WriteTableHeader(Info, Translator.Translate("Data Errors and Warnings"), 1, True)
     F.Validator.Revalidate(True, Nothing)
     'so have to call each time - otherwise just use most recent when writing the validation report
     Dim s As String = DataErrorsWriter.BuildIssueRows(rs)

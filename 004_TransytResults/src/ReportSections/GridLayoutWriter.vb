@@ -17,7 +17,7 @@ Friend Class GridLayoutWriter
   Public Shared Sub WriteLayouts(ByVal Info As ReportOutput.ReportContext, ByVal rs As FrameworkGui.Reports.ReportInputs.ReportRunSetItem, ByVal icomparer As IComparer(Of Core.IModelObject))
     Dim F As DataFile = rs.MasterFile.DataFile
 
-    Dim y = ReportSections2.TimeSegmentColumnFactory.CreateTimeSegmentColumn(Info, rs, False)
+    Dim y = ReportSections.TimeSegmentColumnFactory.CreateTimeSegmentColumn(Info, rs, False)
     Dim LocationsColumn As GridWriter.GridColumn = y.Column
     Dim NameKey As String = y.XPathSelect
 
@@ -28,7 +28,7 @@ Friend Class GridLayoutWriter
 
         Info._pageBreaks.BeginSection()
         'Section Heading
-        ReportSections2.SectionWriter.WriteSectionHeader(Info, LayoutKey)
+        ReportSections.SectionWriter.WriteSectionHeader(Info, LayoutKey)
 
         'Get location walk for the given layout, and the columns for that location walk.
         Dim Location_Walk As String = App.Managers.AppManagers.GridLayoutManager.GetXPath(LayoutKey)

@@ -4,7 +4,7 @@ Imports Core
 Imports FrameworkGui.Reports.ReportInputs
 Imports Localisation
 Imports ReportOutput
-Imports ReportSections2
+Imports ReportSections
 Imports TRANSYT.DataFileNS
 Imports TRANSYT_GUI.Forms.Graphs
 Imports TRANSYTDataModel.TRANSYTData

@@ -7,7 +7,7 @@ Imports Framework.Utilities
 Imports Localisation
 Imports FrameworkGui.Reports.ReportInputs
 Imports ReportOutput
-Imports ReportSections2
+Imports ReportSections
 Imports PhaseTimingsViews
 Imports SignalModel
 Imports App.Startup

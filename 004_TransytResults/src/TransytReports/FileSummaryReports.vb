@@ -9,7 +9,6 @@ Imports Localisation
 Imports TRANSYT.DataFileNS
 Imports ReportOutput
 Imports ReportSections
-Imports ReportSections2
 Imports App.Common
 Namespace TransytReports
 Friend Class FileSummaryReports

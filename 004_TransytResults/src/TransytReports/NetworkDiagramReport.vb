@@ -1,6 +1,6 @@
 Imports System.Drawing.Imaging
 Imports ReportOutput
-Imports ReportSections2
+Imports ReportSections
 Imports TRANSYTDataModel.TRANSYTData
 Imports TRANSYTNetcon.Netcon
 Namespace TransytReports

@@ -1,4 +1,4 @@
-Imports ReportSections2
+Imports ReportSections
 Imports ReportOutput
 Imports FrameworkGui.Reports.ReportWriters
 Imports FrameworkGui.Reports.ReportInputs

@@ -11,7 +11,7 @@ Imports App.Common
 Imports App.RunSets
 Imports ProgressReporting
 Imports ReportOutput
-Imports ReportSections2
+Imports ReportSections
 
 Namespace TRANSYT_GUI.Reports
 	''' <summary>

@@ -8,7 +8,7 @@ Imports Localisation.Translator
 Imports Core
 Imports App.Common
 Imports ReportOutput
-Imports ReportSections2
+Imports ReportSections
 Imports TransytResults
 
 Namespace TRANSYT_GUI.Reports

@@ -13,7 +13,7 @@ Imports Utilities
 Imports App.Traffic
 Imports App.Common
 Imports ReportOutput
-Imports ReportSections2
+Imports ReportSections
 Imports FlowAllocation
 Imports OutlineGrouping
 Imports DataTypes

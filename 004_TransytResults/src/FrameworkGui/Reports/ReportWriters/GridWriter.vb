@@ -1,6 +1,6 @@
 Imports Core
 Imports Utilities
-Imports ReportSections2
+Imports ReportSections
 Imports App.Base
 Imports App.Common
 Imports DataEditorFields
@@ -468,7 +468,7 @@ Namespace FrameworkGui.Reports.ReportWriters
   End Class
 End Namespace
 
-Namespace ReportSections2
+Namespace ReportSections
   Friend Class TimeSegmentColumnFactory
     ''' <summary>
     ''' With one time segment the rows are filtered to segment 1. With several, they are filtered to

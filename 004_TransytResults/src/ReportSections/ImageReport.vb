@@ -1,7 +1,7 @@
 Imports System.IO
 Imports ReportOutput
 
-Namespace ReportSections2
+Namespace ReportSections
   Friend Class ImageReport
 
     Public Shared DefaultSize As New System.Drawing.Size(400, 250)

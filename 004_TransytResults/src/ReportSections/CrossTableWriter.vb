@@ -19,7 +19,7 @@ Imports FrameworkGui.Reports
 Imports FrameworkGui.Reports.ReportWriters
 Imports FrameworkGui.Reports.ReportInputs
 
-Namespace ReportSections2
+Namespace ReportSections
 Friend Class CrossTableWriter
 
     Public Shared Sub WriteCrossTable(context As ReportContext, runSetItem As ReportRunSetItem, title As String, keys As List(Of String), values As Dictionary(Of String, Dictionary(Of String, IXmlTextSerializable)), Optional level As Integer = 2)

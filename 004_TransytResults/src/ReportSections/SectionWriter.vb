@@ -7,7 +7,7 @@ Imports RangeSelectors
 Imports RangeSelectors.Classes
 Imports FrameworkGui.Reports.ReportInputs
 
-Namespace ReportSections2
+Namespace ReportSections
 Friend Class SectionWriter
 
     Shared tableCount As Integer

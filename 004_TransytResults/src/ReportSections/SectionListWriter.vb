@@ -18,7 +18,7 @@ Imports FrameworkGui.Reports.ReportWriters
 Imports FrameworkGui.Reports.ReportInputs
 Imports Framework.DataFileNS
 
-Namespace ReportSections2
+Namespace ReportSections
 Friend Class SectionListWriter
 
     Private Class SectionEntry
