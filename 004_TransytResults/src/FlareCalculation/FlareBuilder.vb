@@ -1,7 +1,7 @@
 Imports FrameworkModelUnits.Flow
 Imports Cpdm.Units
 Imports MeasureModel
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stopline.Timesteps
 Imports App.Links
 Imports App.TransytHelpers

@@ -1,7 +1,7 @@
 Imports FrameworkModelUnits
 Imports Cpdm.Units
 Imports DelayMetrics
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stopline.Timesteps
 Imports App.Serialization
 Imports App.TransytHelpers

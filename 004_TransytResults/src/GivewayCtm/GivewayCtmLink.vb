@@ -1,5 +1,5 @@
 Imports App.CellTransmission
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stoplines
 Imports Cpdm.Sources
 Imports Cpdm.Stoplines

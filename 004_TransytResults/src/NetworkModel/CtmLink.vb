@@ -2,7 +2,7 @@ Imports FrameworkModelUnits
 Imports FrameworkModelUnits.Flow
 Imports Cpdm.Units
 Imports MeasureModel
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports GapAnalysis
 Imports NetworkModel
 Imports SignalControl

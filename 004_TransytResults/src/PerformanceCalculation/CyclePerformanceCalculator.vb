@@ -1,5 +1,5 @@
 Imports TRANSYT.Model.TrafficStreams
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports ModelNetworks
 Imports NetworkModel
 Imports SignalControl

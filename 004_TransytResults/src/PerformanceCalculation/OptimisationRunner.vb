@@ -1,5 +1,5 @@
 Imports App.Base
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports Aimsun.Session
 Imports ModelNetworks
 Imports NetworkModel

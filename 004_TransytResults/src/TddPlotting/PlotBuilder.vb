@@ -3,7 +3,7 @@ Imports Core
 Imports ns16
 Imports MeasureModel
 Imports Graphing
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports ns243
 Imports App.Stopline.Timesteps
 Imports ns250

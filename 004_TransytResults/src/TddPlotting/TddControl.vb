@@ -60,7 +60,7 @@ Friend Class TddControl
     ''' </summary>
     Public ReadOnly Property NumberOfSteps As Integer
         Get
-            Dim network As App.Network2.INetwork = If(_dataFile Is Nothing, Nothing, _dataFile(CurrentTimeSegment))
+            Dim network As App.NetworkSimulation.INetwork = If(_dataFile Is Nothing, Nothing, _dataFile(CurrentTimeSegment))
             If network IsNot Nothing AndAlso network.InputData.networks.Count > 0 Then Return network.InputData.networks.First().TimeSteps
             Return Math.Max(1, NetworkCycleTime)
         End Get
@@ -143,7 +143,7 @@ Friend Class TddControl
         _rowLabels.Clear()
 
         Dim timeSegment As Integer = CurrentTimeSegment
-        Dim network As App.Network2.INetwork = _dataFile(timeSegment)
+        Dim network As App.NetworkSimulation.INetwork = _dataFile(timeSegment)
         Dim cycle As Integer = Math.Max(1, NetworkCycleTime)
         Dim totalDistance As Double = 0
         If network Is Nothing Then

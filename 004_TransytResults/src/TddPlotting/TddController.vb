@@ -81,7 +81,7 @@ Friend Class TddController
     ''' One group per item, with the approaches of the model that carry it. Items the model does
     ''' not hold get no approaches.
     ''' </summary>
-    Public Function BuildLinkGroups(ByVal network As App.Network2.INetwork) As List(Of LinkGroup)
+    Public Function BuildLinkGroups(ByVal network As App.NetworkSimulation.INetwork) As List(Of LinkGroup)
         Dim groups As New List(Of LinkGroup)
         For Each item As ControlItem In _items
             Dim approaches As New List(Of NetworkModel.Approach)

@@ -322,7 +322,7 @@ Friend Class TransytAnalysisRunner
 
             'Offset Stoplines and Links
             For timeSegmentIndex As Integer = 1 To transytDataFile.TimeSegmentManager.NumberOfTimeSegments
-                Dim timeSegmentNetwork As App.Network2.INetwork = transytDataFile(timeSegmentIndex)
+                Dim timeSegmentNetwork As App.NetworkSimulation.INetwork = transytDataFile(timeSegmentIndex)
                 For Each stopline As NetworkModel.CtmLink In timeSegmentNetwork.InputData.stoplines
                     ' Stopline timesteps and results use the negated amount, the opposite sign to
                     ' the stage shift.

@@ -1,5 +1,5 @@
 Imports App.Links
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stopline.Timesteps
 Imports App.Utilities
 Imports AppGlobals

@@ -1,5 +1,5 @@
 Imports App.CellTransmission
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stopline.Timesteps
 Imports App.Stoplines
 Imports App.Traffic.Flow

@@ -5,7 +5,7 @@ Imports TRANSYTNetcon.Netcon
 Imports TRANSYTNetcon.Netcon.ViewDataNS
 Imports App.Common
 Imports App.Links
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stopline.Timesteps
 Imports App.Utilities
 Imports LaneOccupancy

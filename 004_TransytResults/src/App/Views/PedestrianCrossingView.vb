@@ -20,7 +20,7 @@ Imports AppGlobals
 Imports SignalModel
 Imports ActiveDataNavigation
 Imports LaneQueueModel
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stopline.Timesteps
 Imports App.Links
 Imports LaneOccupancy

@@ -4,7 +4,7 @@ Imports MeasureModel
 Imports Cpdm.Stoplines
 Imports App.Traffic.Flow
 Imports Cpdm.Cycles
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stoplines
 Imports Cpdm.Approaches
 Imports Cpdm.Sources

@@ -9,7 +9,7 @@ Namespace Cpdm.Control
         Public PreviousState As StoplineState
         Public CurrentState As StoplineState
 
-        Public Sub New(networkIn As App.Network2.NetworkSimulator, inputDataIn As NetworkModel.CtmLink)
+        Public Sub New(networkIn As App.NetworkSimulation.NetworkSimulator, inputDataIn As NetworkModel.CtmLink)
             MyBase.New(networkIn, inputDataIn)
 
             ' The distributor gets this link's queue outflow by calling ComputeQueueOutFlow

@@ -1,7 +1,7 @@
 Namespace Cpdm.Cycles
     Public Class StoplineSaturation
         Inherits App.Traffic.Flow.GivewayLinkModel
-        Public Sub New(networkIn As App.Network2.NetworkSimulator, inputDataIn As NetworkModel.CtmLink)
+        Public Sub New(networkIn As App.NetworkSimulation.NetworkSimulator, inputDataIn As NetworkModel.CtmLink)
             MyBase.New(networkIn, inputDataIn)
         End Sub
 

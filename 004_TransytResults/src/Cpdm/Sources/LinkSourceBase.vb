@@ -7,8 +7,8 @@ Public MustInherit Class LinkSourceBase
     Public ReadOnly InputData As NetworkModel.LinkSource
     Public ReadOnly UpstreamLink As App.Stoplines.StoplineBase
     Public ReadOnly DownstreamLink As App.Stoplines.StoplineBase
-    Protected Network As App.Network2.NetworkSimulator
-    Public Sub New(ByVal networkIn As App.Network2.NetworkSimulator, ByVal inputDataIn As NetworkModel.LinkSource, ByVal upstreamLinkIn As App.Stoplines.StoplineBase, ByVal downstreamLinkIn As App.Stoplines.StoplineBase)
+    Protected Network As App.NetworkSimulation.NetworkSimulator
+    Public Sub New(ByVal networkIn As App.NetworkSimulation.NetworkSimulator, ByVal inputDataIn As NetworkModel.LinkSource, ByVal upstreamLinkIn As App.Stoplines.StoplineBase, ByVal downstreamLinkIn As App.Stoplines.StoplineBase)
         Network = networkIn
         InputData = inputDataIn
         UpstreamLink = upstreamLinkIn

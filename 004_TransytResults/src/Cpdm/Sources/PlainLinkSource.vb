@@ -4,7 +4,7 @@ Namespace Cpdm.Sources
 ''' </summary>
 Friend Class PlainLinkSource
     Inherits Cpdm.Sources.LinkSourceBase
-    Public Sub New(ByVal networkIn As App.Network2.NetworkSimulator, ByVal sourceIn As NetworkModel.LinkSource, ByVal upstreamLinkIn As App.Stoplines.StoplineBase, ByVal downstreamLinkIn As App.Stoplines.StoplineBase)
+    Public Sub New(ByVal networkIn As App.NetworkSimulation.NetworkSimulator, ByVal sourceIn As NetworkModel.LinkSource, ByVal upstreamLinkIn As App.Stoplines.StoplineBase, ByVal downstreamLinkIn As App.Stoplines.StoplineBase)
         MyBase.New(networkIn, sourceIn, upstreamLinkIn, downstreamLinkIn)
     End Sub
 End Class

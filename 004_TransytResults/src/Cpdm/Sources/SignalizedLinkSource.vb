@@ -3,7 +3,7 @@ Public Class SignalizedLinkSource
     Inherits Cpdm.Sources.LinkSourceBase
     Public ReadOnly DownstreamSignal As Cpdm.Approaches.GivewayController
     Public ReadOnly UpstreamSignal As Cpdm.Approaches.GivewayController
-    Public Sub New(ByVal networkIn As App.Network2.NetworkSimulator, ByVal sourceIn As NetworkModel.LinkSource, ByVal upstreamLinkIn As App.Stoplines.StoplineBase, ByVal downstreamLinkIn As App.Stoplines.StoplineBase)
+    Public Sub New(ByVal networkIn As App.NetworkSimulation.NetworkSimulator, ByVal sourceIn As NetworkModel.LinkSource, ByVal upstreamLinkIn As App.Stoplines.StoplineBase, ByVal downstreamLinkIn As App.Stoplines.StoplineBase)
         MyBase.New(networkIn, sourceIn, upstreamLinkIn, downstreamLinkIn)
         UpstreamSignal = Nothing
         ' Throws InvalidCastException unless the downstream link is a GivewayController.

@@ -1,4 +1,4 @@
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stoplines
 Imports Cpdm.Sources
 Imports GivewayCtm

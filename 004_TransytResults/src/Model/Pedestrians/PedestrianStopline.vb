@@ -23,7 +23,7 @@ Namespace Model.Pedestrians
         End Property
 
         ' == Constructors ==
-        Public Sub New(networkIn As App.Network2.NetworkSimulator, inputDataIn As NetworkModel.CtmLink)
+        Public Sub New(networkIn As App.NetworkSimulation.NetworkSimulator, inputDataIn As NetworkModel.CtmLink)
             MyBase.New(networkIn, inputDataIn)
             ' Stays Nothing until SetConflicts is given a group. The opposing cache is built only
             ' then.

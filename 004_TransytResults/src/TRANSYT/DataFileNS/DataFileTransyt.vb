@@ -347,12 +347,12 @@ Partial Public Class DataFileTransyt
     ''' <summary>
     ''' Returns Nothing when no model is stored or when the element at index is not an INetwork.
     ''' </summary>
-    Default Public ReadOnly Property LastRunNetworkModel(ByVal index As Integer) As App.Network2.INetwork
+    Default Public ReadOnly Property LastRunNetworkModel(ByVal index As Integer) As App.NetworkSimulation.INetwork
         Get
             Dim networkModel = EntireLastRunNetworkModel
             If networkModel Is Nothing Then Return Nothing
-            If TypeOf networkModel(index) Is App.Network2.INetwork Then
-                Return DirectCast(networkModel(index), App.Network2.INetwork)
+            If TypeOf networkModel(index) Is App.NetworkSimulation.INetwork Then
+                Return DirectCast(networkModel(index), App.NetworkSimulation.INetwork)
             End If
             Return Nothing
         End Get

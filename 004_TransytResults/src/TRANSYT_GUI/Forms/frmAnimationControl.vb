@@ -23,7 +23,7 @@ Friend Class frmAnimationControl
         layout.Controls.Add(animationControl)
 
         Dim file As DataFileTransyt = CType(dataFileIn, DataFileTransyt)
-        Dim network As App.Network2.INetwork = file(file.TimeSegmentManager.CurrentTimeSegment)
+        Dim network As App.NetworkSimulation.INetwork = file(file.TimeSegmentManager.CurrentTimeSegment)
         If network IsNot Nothing AndAlso network.InputData.signals IsNot Nothing Then
             Dim cycles = network.InputData.signals.ControllerStreams.GroupBy(Function(pair) pair.Value.CycleTime).OrderBy(Function(group) group.Key).ToList()
             Dim longest As Integer = If(cycles.Count = 0, 1, cycles.Max(Function(group) group.Key))

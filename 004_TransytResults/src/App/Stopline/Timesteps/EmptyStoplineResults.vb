@@ -2,7 +2,7 @@ Imports FrameworkModelUnits.Flow
 Imports Cpdm.Units
 Imports DelayMetrics
 Imports MeasureModel
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports NetworkModel
 
 Namespace App.Stopline.Timesteps

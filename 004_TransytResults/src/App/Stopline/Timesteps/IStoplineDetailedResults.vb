@@ -47,7 +47,7 @@ Namespace App.Stopline.Timesteps
         ''' </summary>
         ReadOnly Property TxCValid As Boolean
         Function IsGreenPhase(ByVal timestep As Integer) As Boolean
-        Sub SetResults(ByVal simulator As App.Network2.NetworkSimulator, ByVal warmUp As Boolean)
+        Sub SetResults(ByVal simulator As App.NetworkSimulation.NetworkSimulator, ByVal warmUp As Boolean)
         Sub Dispose()
         ''' <summary>
         ''' Named SetTimesegment here but SetTimestep in IStoplineResults.

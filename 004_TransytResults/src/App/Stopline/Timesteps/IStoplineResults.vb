@@ -49,7 +49,7 @@ Namespace App.Stopline.Timesteps
         ''' Needs the simulator and a scale factor, so these results alone do not give flows per
         ''' timestep.
         ''' </summary>
-        Function GetFlowsByTimestep(ByVal simulator As App.Network2.NetworkSimulator, ByVal scale As Double) As FrameworkModelUnits.Flow.UnitFlowPCU()
+        Function GetFlowsByTimestep(ByVal simulator As App.NetworkSimulation.NetworkSimulator, ByVal scale As Double) As FrameworkModelUnits.Flow.UnitFlowPCU()
         ''' <summary>
         ''' Declared directly, not through IDisposable.
         ''' </summary>

@@ -1,4 +1,4 @@
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports Cpdm.Approaches
 Imports Cpdm.Sources
 Imports NetworkModel

@@ -8,9 +8,9 @@ Friend Class FlareTreeBuilder
     ''' Children are built and ranked before the parent returns. There is no visited check, so
     ''' downstreams must form a tree.
     ''' </summary>
-    Public Shared Function BuildFlareTree(ByVal idictstoplineobject As System.Collections.Generic.Dictionary(Of NetworkModel.CtmLink, Cpdm.Stoplines.Approach), ByVal istoplineinputdat As NetworkModel.StoplineNode) As App.Network2.StoplineFlare
+    Public Shared Function BuildFlareTree(ByVal idictstoplineobject As System.Collections.Generic.Dictionary(Of NetworkModel.CtmLink, Cpdm.Stoplines.Approach), ByVal istoplineinputdat As NetworkModel.StoplineNode) As App.NetworkSimulation.StoplineFlare
         Dim objParent As Cpdm.Stoplines.Approach = idictstoplineobject.Item(istoplineinputdat.stopline)
-        Dim flare As New App.Network2.StoplineFlare(objParent)
+        Dim flare As New App.NetworkSimulation.StoplineFlare(objParent)
         Dim list As New System.Collections.Generic.List(Of TransytModel.TrafficModel.TRANSYT.VbFlareInternal)()
         For Each downstream As NetworkModel.StoplineNode In istoplineinputdat.downstreams
             list.Add(Transyt.Network.Builders.FlareTreeBuilder.BuildFlareNode(idictstoplineobject, downstream))

@@ -4,10 +4,10 @@ Friend Class StoplineGroupBuilder
     ''' Groups stoplines into junctions, where entries feed exits. A stopline with no upstreams
     ''' cannot be claimed as an exit, and one with no downstreams cannot seed a group.
     ''' </summary>
-    Public Shared Function BuildStoplineGroups(ByVal objectsList As System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)) As System.Collections.Generic.List(Of App.Network2.StoplineGroup)
+    Public Shared Function BuildStoplineGroups(ByVal objectsList As System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)) As System.Collections.Generic.List(Of App.NetworkSimulation.StoplineGroup)
         Dim entryCandidates As New System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)(objectsList)
         Dim exitCandidates As New System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)(objectsList)
-        Dim groups As New System.Collections.Generic.List(Of App.Network2.StoplineGroup)()
+        Dim groups As New System.Collections.Generic.List(Of App.NetworkSimulation.StoplineGroup)()
         Dim entries As System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)
         Dim exits As System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)
         Dim entries2 As System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)
@@ -20,14 +20,14 @@ Friend Class StoplineGroupBuilder
                 exits.Add(startingObject)
                 ' One-sided groups like this never pass the final filter. Their only effect is the
                 ' removal from the candidate list above.
-                groups.Add(New App.Network2.StoplineGroup(entries, exits))
+                groups.Add(New App.NetworkSimulation.StoplineGroup(entries, exits))
             End If
             If Not startingObject.InputData.HasDownstreams Then
                 entries2 = New System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)()
                 exits2 = New System.Collections.Generic.List(Of Cpdm.Stoplines.Approach)()
                 entryCandidates.Remove(startingObject)
                 entries2.Add(startingObject)
-                groups.Add(New App.Network2.StoplineGroup(entries2, exits2))
+                groups.Add(New App.NetworkSimulation.StoplineGroup(entries2, exits2))
             End If
         Next
         ' The guard is needed because Do…Loop While runs once before testing. Item(0) on an empty
@@ -42,11 +42,11 @@ Friend Class StoplineGroupBuilder
                 ' as entries, and so on. A stopline joins at most one group as entry and at most
                 ' one as exit.
                 Transyt.Network.Builders.StoplineGroupBuilder.CollectGroup(entryCandidates, exitCandidates, entries3, exits3, startingObject2, True)
-                groups.Add(New App.Network2.StoplineGroup(entries3, exits3))
+                groups.Add(New App.NetworkSimulation.StoplineGroup(entries3, exits3))
             Loop While entryCandidates.Count > 0
         End If
-        Dim list As System.Collections.Generic.List(Of App.Network2.StoplineGroup) = New System.Collections.Generic.List(Of App.Network2.StoplineGroup)()
-        For Each item As App.Network2.StoplineGroup In groups
+        Dim list As System.Collections.Generic.List(Of App.NetworkSimulation.StoplineGroup) = New System.Collections.Generic.List(Of App.NetworkSimulation.StoplineGroup)()
+        For Each item As App.NetworkSimulation.StoplineGroup In groups
             ' Drops groups that lack an entry or an exit, such as an entry whose downstream
             ' stoplines were all claimed already.
             If item.EntryStoplines.Count > 0 And item.ExitStoplines.Count > 0 Then

@@ -9,7 +9,7 @@ Friend Class StoplineLinkBuilder
     ''' to. Any stopline named in a group must also be in ilinks, or Dictionary.Item throws
     ''' KeyNotFoundException.
     ''' </summary>
-    Public Shared Function BuildStoplineLinks(ByVal ilinks As System.Collections.Generic.ICollection(Of Cpdm.Stoplines.Approach), ByVal ilanetransitions As System.Collections.Generic.ICollection(Of App.Network2.StoplineGroup)) As System.Collections.Generic.Dictionary(Of Cpdm.Stoplines.Approach, System.Collections.Generic.List(Of Cpdm.Stoplines.Approach))
+    Public Shared Function BuildStoplineLinks(ByVal ilinks As System.Collections.Generic.ICollection(Of Cpdm.Stoplines.Approach), ByVal ilanetransitions As System.Collections.Generic.ICollection(Of App.NetworkSimulation.StoplineGroup)) As System.Collections.Generic.Dictionary(Of Cpdm.Stoplines.Approach, System.Collections.Generic.List(Of Cpdm.Stoplines.Approach))
         Dim dictionary As New System.Collections.Generic.Dictionary(Of Cpdm.Stoplines.Approach, System.Collections.Generic.List(Of Cpdm.Stoplines.Approach))()
         For Each linkioin As Cpdm.Stoplines.Approach In ilinks
             dictionary.Add(linkioin, New System.Collections.Generic.List(Of Cpdm.Stoplines.Approach))
@@ -17,7 +17,7 @@ Friend Class StoplineLinkBuilder
             ' again when it appears in its own group.
             dictionary.Item(linkioin).Add(linkioin)
         Next
-        For Each nodeioin As App.Network2.StoplineGroup In ilanetransitions
+        For Each nodeioin As App.NetworkSimulation.StoplineGroup In ilanetransitions
             For Each entry As Cpdm.Stoplines.Approach In nodeioin.EntryStoplines
                 For Each otherEntry As Cpdm.Stoplines.Approach In nodeioin.EntryStoplines
                     If Not dictionary.Item(entry).Contains(otherEntry) Then
@@ -49,12 +49,12 @@ Friend Class StoplineLinkBuilder
     ''' Maps each stopline to the groups it is an entry or exit of. A stopline that is both entry
     ''' and exit of one group still gets that group once.
     ''' </summary>
-    Public Shared Function BuildStoplineGroupMap(ByVal ilinks As System.Collections.Generic.ICollection(Of Cpdm.Stoplines.Approach), ByVal ilanetransitions As System.Collections.Generic.ICollection(Of App.Network2.StoplineGroup)) As System.Collections.Generic.Dictionary(Of Cpdm.Stoplines.Approach, System.Collections.Generic.List(Of App.Network2.StoplineGroup))
-        Dim dictionary As New System.Collections.Generic.Dictionary(Of Cpdm.Stoplines.Approach, System.Collections.Generic.List(Of App.Network2.StoplineGroup))()
+    Public Shared Function BuildStoplineGroupMap(ByVal ilinks As System.Collections.Generic.ICollection(Of Cpdm.Stoplines.Approach), ByVal ilanetransitions As System.Collections.Generic.ICollection(Of App.NetworkSimulation.StoplineGroup)) As System.Collections.Generic.Dictionary(Of Cpdm.Stoplines.Approach, System.Collections.Generic.List(Of App.NetworkSimulation.StoplineGroup))
+        Dim dictionary As New System.Collections.Generic.Dictionary(Of Cpdm.Stoplines.Approach, System.Collections.Generic.List(Of App.NetworkSimulation.StoplineGroup))()
         For Each linkioin As Cpdm.Stoplines.Approach In ilinks
-            dictionary.Add(linkioin, New System.Collections.Generic.List(Of App.Network2.StoplineGroup))
+            dictionary.Add(linkioin, New System.Collections.Generic.List(Of App.NetworkSimulation.StoplineGroup))
         Next
-        For Each transitionIn As App.Network2.StoplineGroup In ilanetransitions
+        For Each transitionIn As App.NetworkSimulation.StoplineGroup In ilanetransitions
             For Each link As Cpdm.Stoplines.Approach In transitionIn.EntryStoplines
                 If Not dictionary.Item(link).Contains(transitionIn) Then
                     dictionary.Item(link).Add(transitionIn)

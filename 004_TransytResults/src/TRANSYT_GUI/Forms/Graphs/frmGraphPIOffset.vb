@@ -41,7 +41,7 @@ Friend Class frmGraphPIOffset
     ''' </summary>
     Public Shared Function SweepOffsets(ByVal file As DataFileTransyt, ByVal controllerStreamId As String) As SortedDictionary(Of Integer, Double)
         Dim values As New SortedDictionary(Of Integer, Double)
-        Dim network As App.Network2.INetwork = file(file.TimeSegmentManager.CurrentTimeSegment)
+        Dim network As App.NetworkSimulation.INetwork = file(file.TimeSegmentManager.CurrentTimeSegment)
         If network Is Nothing OrElse network.InputData.signals Is Nothing Then Return values
         If Not network.InputData.signals.ControllerStreams.ContainsKey(controllerStreamId) Then Return values
         Dim stream As SignalControl.ControllerStream2 = network.InputData.signals.ControllerStreams(controllerStreamId)

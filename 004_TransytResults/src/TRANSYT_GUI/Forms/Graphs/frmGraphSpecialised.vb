@@ -79,7 +79,7 @@ Friend MustInherit Class frmGraphSpecialised
     ''' </summary>
     Public Sub RedrawGraph()
         If _element Is Nothing OrElse ctlGraph.Width <= 0 OrElse ctlGraph.Height <= 0 Then Return
-        Dim network As App.Network2.INetwork = TransytFile(_timeSegment)
+        Dim network As App.NetworkSimulation.INetwork = TransytFile(_timeSegment)
         If network Is Nothing Then Return
         Dim model As SignalizedNetwork = Nothing
         Dim graphObject As Object = FindGraphObject(network, model)
@@ -108,7 +108,7 @@ Friend MustInherit Class frmGraphSpecialised
     ''' The Approach of a link, or the CtmLink of a traffic stream, in whichever model network holds
     ''' it.
     ''' </summary>
-    Private Function FindGraphObject(ByVal network As App.Network2.INetwork, ByRef model As SignalizedNetwork) As Object
+    Private Function FindGraphObject(ByVal network As App.NetworkSimulation.INetwork, ByRef model As SignalizedNetwork) As Object
         For Each candidate As SignalizedNetwork In network.InputData.networks
             Dim found As Object = Nothing
             If TypeOf _element Is Link Then

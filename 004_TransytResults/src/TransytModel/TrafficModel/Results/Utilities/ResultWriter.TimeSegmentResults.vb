@@ -1,5 +1,5 @@
 Imports TRANSYTDataModel.TRANSYTData
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Stopline.Timesteps
 Imports Aimsun.Session
 Imports NetworkModel

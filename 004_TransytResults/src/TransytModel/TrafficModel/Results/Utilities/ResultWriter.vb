@@ -2,7 +2,7 @@ Imports TRANSYTDataModel.TRANSYTData
 Imports FrameworkModelUnits.Flow
 Imports Localisation
 Imports ModelNetworks
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports Aimsun.Session
 Imports Vissim.Results
 Imports App.Stopline.Timesteps

@@ -21,7 +21,7 @@ Imports TransytModel.TrafficModel.TRANSYT
 
 #End Region
 
-Namespace App.Network2
+Namespace App.NetworkSimulation
 ''' <summary>
 ''' Owns one simulation model per stopline and per link of a SignalizedNetwork and evaluates the
 ''' network performance index. Once built, each call to ComputeTotalPerformance re-simulates either

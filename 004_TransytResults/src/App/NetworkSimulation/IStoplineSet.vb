@@ -1,4 +1,4 @@
-Namespace App.Network2
+Namespace App.NetworkSimulation
     Public Interface IStoplineSet
         ReadOnly Property InputData As NetworkModel.Approach
         ''' <summary>

@@ -6,7 +6,7 @@ Imports Cpdm.Stoplines
 Imports GivewayCtm
 Imports Model.Pedestrians
 
-Namespace App.Network2
+Namespace App.NetworkSimulation
     ''' <summary>
     ''' Tracks which stoplines must be recalculated. The constructor sets the seed set, and
     ''' PropagateUpstream and PropagateDownstream grow it through the dependency trees.

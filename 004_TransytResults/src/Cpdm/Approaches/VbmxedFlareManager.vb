@@ -1,7 +1,7 @@
 Imports Cpdm.Units
 Imports MeasureModel
 Imports Cpdm.Control
-Imports App.Network2
+Imports App.NetworkSimulation
 Imports App.Links
 Imports App.Stoplines
 Imports Cpdm.Approaches
@@ -11,7 +11,7 @@ Imports FeatureToggles
 Imports NetworkModel
 Imports TransytModel.TrafficModel.TRANSYT
 
-Namespace App.Network2
+Namespace App.NetworkSimulation
 
     Friend Class StoplineFlare
         Inherits VbFlare

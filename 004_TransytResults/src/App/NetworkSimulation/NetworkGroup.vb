@@ -3,7 +3,7 @@ Imports FeatureToggles
 Imports ModelNetworks
 Imports NetworkModel
 
-Namespace App.Network2
+Namespace App.NetworkSimulation
     ''' <summary>
     ''' Runs several signalized networks as one system, passing flows across their connections until
     ''' the boundary flows settle.

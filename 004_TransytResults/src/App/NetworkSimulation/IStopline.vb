@@ -1,4 +1,4 @@
-Namespace App.Network2
+Namespace App.NetworkSimulation
     Public Interface IStopline
         ReadOnly Property InputData As NetworkModel.CtmLink
         ReadOnly Property Network As INetwork

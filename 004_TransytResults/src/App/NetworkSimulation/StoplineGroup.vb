@@ -1,4 +1,4 @@
-Namespace App.Network2
+Namespace App.NetworkSimulation
 ''' <summary>
 ''' A junction: the stoplines feeding it and the stoplines it feeds. The lists are held by
 ''' reference, not copied.

@@ -1,4 +1,4 @@
-Namespace App.Network2
+Namespace App.NetworkSimulation
     ''' <summary>
     ''' A simulation runner that keeps one model per stopline and per approach, so its results can
     ''' be read back stopline by stopline.
