@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System
 
-Namespace ResourceAccess
+Namespace FrameworkGui
     
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
