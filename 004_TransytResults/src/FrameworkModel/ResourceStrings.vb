@@ -1,4 +1,4 @@
-Namespace ResourceAccess2
+Namespace FrameworkModel
 
 <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
  Global.Microsoft.VisualBasic.HideModuleName(),  _
