@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System
 
-Namespace ResourceAccess3
+Namespace FrameworkNetcon
     
     '''<summary>
     '''  Une classe de ressource fortement typée destinée, entre autres, à la consultation des chaînes localisées.
