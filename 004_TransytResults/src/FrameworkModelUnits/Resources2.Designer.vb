@@ -1,4 +1,4 @@
-Namespace ResourceAccess4
+Namespace FrameworkModelUnits
 
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
