@@ -1,4 +1,4 @@
-Namespace ResourceAccess5
+Namespace TRANSYTDataModel
 
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
