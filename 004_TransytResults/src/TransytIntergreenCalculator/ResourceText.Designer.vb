@@ -1,4 +1,4 @@
-Namespace ResourceAccess6
+Namespace TransytIntergreenCalculator
 
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
