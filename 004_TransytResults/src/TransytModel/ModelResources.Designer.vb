@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Namespace ResourceAccess7
+Namespace TransytModel
     
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
