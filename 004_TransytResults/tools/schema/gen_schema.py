@@ -1,4 +1,4 @@
-"""Writes the data file schema (TRANSYT_Schema, src/ResourceAccess8/TRANSYT_Schema.xsd) from the
+"""Writes the data file schema (TRANSYT_Schema, src/TRANSYT/TRANSYT_Schema.xsd) from the
 data-model classes: one complex type per class with the children its constructor builds, in that
 order; lists as repeated elements; b: attributes for unique IDs, defaults, enumerations (the values
 of the *Setting classes) and the analysis, demand and result set markers. Run after changing the
@@ -456,7 +456,7 @@ w('  <xs:complexType name="colour_rgba"><xs:sequence><xs:element name="r" type="
 w('</xs:schema>')
 
 if __name__ == '__main__':
-    target = sys.argv[1] if len(sys.argv) > 1 else os.path.join(ROOT, 'ResourceAccess8', 'TRANSYT_Schema.xsd')
+    target = sys.argv[1] if len(sys.argv) > 1 else os.path.join(ROOT, 'TRANSYT', 'TRANSYT_Schema.xsd')
     open(target, 'w').write('\n'.join(out) + '\n')
     print(len(complex_types), 'complex types;', len(enumerations), 'enumerations')
     for p in sorted(set(problems)):

@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Namespace ResourceAccess8
+Namespace TRANSYT
     
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
