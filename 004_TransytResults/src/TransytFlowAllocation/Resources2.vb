@@ -2,7 +2,7 @@ Option Explicit On
 Option Infer Off
 Option Strict On
 
-Namespace ResourceAccess9
+Namespace TransytFlowAllocation
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
     '''</summary>
