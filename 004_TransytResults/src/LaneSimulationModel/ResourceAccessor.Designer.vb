@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Namespace Resources2
+Namespace LaneSimulationModel
     '''<summary>
     '''  A strongly-typed resource class, for looking up localized strings, etc.
     '''</summary>
