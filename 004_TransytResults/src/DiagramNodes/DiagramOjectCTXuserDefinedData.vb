@@ -5,7 +5,6 @@ Imports ItemEditors
 Imports BendContracts
 Imports Positioning
 Imports Rendering
-Imports ns82
 Imports App.Graphics
 Imports App.FileLoading
 Imports App.Common

@@ -1,12 +1,9 @@
 Imports App.Utilities
 Imports Core
-Imports ns16
 Imports MeasureModel
 Imports Graphing
 Imports App.NetworkSimulation
-Imports ns243
 Imports App.Stopline.Timesteps
-Imports ns250
 Imports NetworkModel
 Imports App.Links
 Imports App.FileLoading

@@ -5,7 +5,6 @@ Imports Framework.GenericClasses.Geometry
 Imports Framework.DataFileNS.EventLogging
 Imports App.Utilities
 Imports DiagramRendering
-Imports ns169
 Imports App.Traffic.Analysis
 Imports App.Common
 Imports AppGlobals
