@@ -28,9 +28,9 @@ Public Class frmCopyPasteAll
 
     ''' <summary>
     ''' Pastes the clipboard into every demand set of the current time segment, using the layout
-    ''' method_1 writes.
+    ''' CopyAllDemandSets writes.
     ''' </summary>
-    Private Sub method_0()
+    Private Sub PasteAllDemandSets()
         If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
@@ -93,7 +93,7 @@ Public Class frmCopyPasteAll
     ''' Copies the active screen for every demand set into one clipboard text. Each set gets a
     ''' "DEMAND SET:" line, a blank line, the data, then three line breaks.
     ''' </summary>
-    Private Sub method_1()
+    Private Sub CopyAllDemandSets()
         If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
@@ -119,7 +119,7 @@ Public Class frmCopyPasteAll
     ''' screen's copy for that segment and three line breaks. It leaves the last segment selected.
     ''' Returns an empty string when there is no child form.
     ''' </summary>
-    Private Function method_2() As String
+    Private Function BuildAllTimeSegmentsText() As String
         Dim str As String = "", _
             timeSegmentShortName_ As String
         If Not Me.frmTemplateMDIChild_0 Is Nothing Then
@@ -138,23 +138,23 @@ Public Class frmCopyPasteAll
         Return str
     End Function
 
-    Private Sub method_3()
+    Private Sub CopyAllTimeSegments()
         If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
         End If
 
-        Clipboard.SetText(Me.method_2())
-        ' method_2 leaves the last time segment selected, so go back to segment 1.
+        Clipboard.SetText(Me.BuildAllTimeSegmentsText())
+        ' BuildAllTimeSegmentsText leaves the last time segment selected, so go back to segment 1.
         dataFile_0.TimeSegmentManager.SetCurrentTimeSegment(1)
         dataFile_0.RaiseRefresh(True, Me)
     End Sub
 
     ''' <summary>
     ''' Pastes the clipboard into every time segment of the current demand set, using the layout
-    ''' method_2 writes.
+    ''' BuildAllTimeSegmentsText writes.
     ''' </summary>
-    Private Sub method_4()
+    Private Sub PasteAllTimeSegments()
         If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
@@ -211,7 +211,7 @@ Public Class frmCopyPasteAll
     ''' Copies every demand set and time segment, placing each demand set in its own column block
     ''' side by side on the same rows.
     ''' </summary>
-    Private Sub method_5()
+    Private Sub CopyEverything()
         If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
@@ -225,9 +225,9 @@ Public Class frmCopyPasteAll
             dataFile_0.DemandSetManager.SelectDemandSet(iFrameworkDemandSet, False, False)
             dataFile_0.RaiseRefresh(False, Me)
             ' Each set's text is its "DEMAND SET:" line, two blank lines, then the per-segment
-            ' blocks from method_2. It is split into lines so the sets can be laid out in parallel
+            ' blocks from BuildAllTimeSegmentsText. It is split into lines so the sets can be laid out in parallel
             ' columns.
-            Dim lines As List(Of String) = (str1 & Me.method_2()).Split(New String() {vbCrLf}, StringSplitOptions.None).ToList()
+            Dim lines As List(Of String) = (str1 & Me.BuildAllTimeSegmentsText()).Split(New String() {vbCrLf}, StringSplitOptions.None).ToList()
             setLines.Add(lines)
             For Each line As String In lines
                 ' maxFieldCount is the widest tab-split line and maxLineCount the longest line list over all sets.
@@ -262,10 +262,10 @@ Public Class frmCopyPasteAll
     End Sub
 
     ''' <summary>
-    ''' Pastes the layout written by method_5. Each time segment is one block of clipboard rows,
+    ''' Pastes the layout written by CopyEverything. Each time segment is one block of clipboard rows,
     ''' split by columns into one paste per demand set.
     ''' </summary>
-    Private Sub method_6()
+    Private Sub PasteEverything()
         If AppHost2.ElvitroApplication.Demo Then
             DemoMode.ShowDemoMessage()
             Return
@@ -386,11 +386,11 @@ Public Class frmCopyPasteAll
         AppState.StatusManager.ResetStatus()
     End Sub
 
-    Private Sub method_7(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         MyBase.Close()
     End Sub
 
-    Private Sub method_8(sender As Object, e As EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Dim flag As Boolean = True
         ' Disabled while an action runs so the buttons cannot be clicked again.
         Me.Enabled = False
@@ -401,20 +401,20 @@ Public Class frmCopyPasteAll
 
                 If Me.chkDemandsets.Checked Then
                     If (Me.frmTemplateMDIChild_0.CanPasteAllDemandSets) Then
-                        Me.method_0()
+                        Me.PasteAllDemandSets()
                         flag = False
                     End If
                 Else
                     If Me.chkTimeSegments.Checked Then
                         If (Me.frmTemplateMDIChild_0.CanPasteAllTimeSegments) Then
-                            Me.method_4()
+                            Me.PasteAllTimeSegments()
                             flag = False
                         End If
                     Else
                         ' The combined option needs the screen to allow both demand-set and
                         ' time-segment pasting.
                         If Me.chkEverything.Checked AndAlso (Me.frmTemplateMDIChild_0.CanPasteAllDemandSets And Me.frmTemplateMDIChild_0.CanPasteAllTimeSegments) Then
-                            Me.method_6()
+                            Me.PasteEverything()
                             flag = False
                         End If
                     End If
@@ -424,18 +424,18 @@ Public Class frmCopyPasteAll
 
             If Me.chkDemandsets.Checked Then
                 If (Me.frmTemplateMDIChild_0.CanCopyAllDemandSets) Then
-                    Me.method_1()
+                    Me.CopyAllDemandSets()
                     flag = False
                 End If
             Else
                 If Me.chkTimeSegments.Checked Then
                     If (Me.frmTemplateMDIChild_0.CanCopyAllTimeSegments) Then
-                        Me.method_3()
+                        Me.CopyAllTimeSegments()
                         flag = False
                     End If
                 Else
                     If (Me.chkEverything.Checked AndAlso (Me.frmTemplateMDIChild_0.CanCopyAllDemandSets And Me.frmTemplateMDIChild_0.CanCopyAllTimeSegments)) Then
-                        Me.method_5()
+                        Me.CopyEverything()
                         flag = False
                     End If
                 End If
