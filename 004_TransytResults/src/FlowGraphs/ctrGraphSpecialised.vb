@@ -101,7 +101,7 @@ Partial Friend Class ctrGraphSpecialised
         DrawGraph(titleText, xAxisLabel, yAxisLabel, graphLists, startTime, endTime, infoBoxIn, gfx, timeStepLength)
         gfx.Dispose()
 
-        vmethod_9(_drawnImage)
+        BuildDisplayImage(_drawnImage)
         ' picGraph shows _displayedImage, which CommitImage in this class points at the same bitmap as
         ' _drawnImage.
         picGraph.Image = _displayedImage
@@ -186,12 +186,12 @@ Partial Friend Class ctrGraphSpecialised
         Else
             yRange = CreateAxisScale(Graphing.ctrGraphBase.AxisKind.Vertical, graphLists.Min.y, graphLists.Max.y)
         End If
-        method_16(Graphing.ctrGraphBase.AxisKind.Horizontal, xRange)
-        method_16(Graphing.ctrGraphBase.AxisKind.Vertical, yRange)
+        SetAxisRange(Graphing.ctrGraphBase.AxisKind.Horizontal, xRange)
+        SetAxisRange(Graphing.ctrGraphBase.AxisKind.Vertical, yRange)
         Call DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
-        Call method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
-        method_14(gfx)
-        Call method_9(gfx)
+        Call DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
+        DrawYAxisLabel(gfx)
+        Call DrawTitle(gfx)
         DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
 
     End Sub
@@ -235,7 +235,7 @@ Partial Friend Class ctrGraphSpecialised
         Dim numberFormat As String
         Dim minX As Double = minScale.x
         Dim maxX As Double = maxScale.x
-        pixelsPerUnit = method_11(minX, maxX)
+        pixelsPerUnit = GetXPixelsPerUnit(minX, maxX)
         stepValue = scaleStep.x
         ' Labels appear every ten scale steps. A fractional interval switches to XAxisNumberFormat
         ' so labels are not rounded to the same integer.

@@ -52,7 +52,7 @@ Friend Class ctrGraphBar
             _clientRect = picGraph.ClientRectangle
             DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, canvas)
         End Using
-        vmethod_9(_drawnImage)
+        BuildDisplayImage(_drawnImage)
         picGraph.Image = _displayedImage
     End Sub
 
@@ -78,7 +78,7 @@ Friend Class ctrGraphBar
         ' This shrinks _clientRect in place, so _clientRect must be reset to the client area
         ' before each draw, as RenderGraph and RenderToGraphics do.
         ApplyLegendLayout(gfx, ShowKey)
-        If ShowKey Then method_8(gfx)
+        If ShowKey Then DrawKey(gfx)
         ' The legend margins can leave no plot area; nothing more is drawn then.
         If _clientRect.Height = 0 Or _clientRect.Width = 0 Then
             Exit Sub
@@ -97,16 +97,16 @@ Friend Class ctrGraphBar
         If seriesList.Max IsNot Nothing Then maxY = seriesList.Max.y
         Dim xRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.Horizontal, minX, maxX)
         Dim yRange As AxisRange = CreateAxisScale(ctrGraphBase.AxisKind.Vertical, minY, maxY)
-        method_16(ctrGraphBase.AxisKind.Horizontal, xRange)
-        method_16(ctrGraphBase.AxisKind.Vertical, yRange)
+        SetAxisRange(ctrGraphBase.AxisKind.Horizontal, xRange)
+        SetAxisRange(ctrGraphBase.AxisKind.Vertical, yRange)
         DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
-        method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, False, True, False)
-        method_9(gfx)
-        method_22(gfx)
-        method_6(gfx)
-        method_14(gfx)
+        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, False, True, False)
+        DrawTitle(gfx)
+        DrawXAxisLabel(gfx)
+        DrawFootnote(gfx)
+        DrawYAxisLabel(gfx)
         DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
-        method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, False, False, True, True)
+        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, False, False, True, True)
     End Sub
 
     Protected Overrides Sub DrawXAxis(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal origin As Vector3D, Optional ByVal showGridLines As Boolean = True, Optional ByVal showTicks As Boolean = True, Optional ByVal showAxis As Boolean = True, Optional ByVal showLabels As Boolean = True)
@@ -236,7 +236,7 @@ Friend Class ctrGraphBar
         End If
 
         Dim screenPoint As New Vector3D(e.X, e.Y)
-        Dim graphPoint As Vector3D = Me.method_24(screenPoint)
+        Dim graphPoint As Vector3D = Me.ScreenToGraph(screenPoint)
 
         ' The scale stays zero until DrawBars has run, so no cursor is drawn before the first
         ' render.
@@ -254,12 +254,12 @@ Friend Class ctrGraphBar
         End If
 
         Dim pointType As Choice
-        class69_0 = Me.method_28(screenPoint, pointType)
+        class69_0 = Me.FindNearestPoint(screenPoint, pointType)
 
         ' The whole graph is redrawn first so the previous cursor line is erased before the new
         ' one is drawn.
         RenderToGraphics(canvas, Nothing)
-        vmethod_9(_drawnImage)
+        BuildDisplayImage(_drawnImage)
 
         If Not class69_0 Is Nothing Then
 

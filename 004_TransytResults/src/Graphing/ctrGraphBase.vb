@@ -4,7 +4,7 @@ Imports App.Utilities
 Namespace Graphing
 ''' <summary>
 ''' Base of the graph controls. A subclass draws the graph into _drawnImage (_clientRect is the plot
-''' area, shrunk in place for margins and the key), then hands it to vmethod_9, which builds the
+''' area, shrunk in place for margins and the key), then hands it to BuildDisplayImage, which builds the
 ''' _displayedImage through the overridable hooks. The scale set by DrawBars maps graph values to
 ''' pixels: screen = vector3D_3 + vector3D_5 + value * vector3D_4, with y flipped.
 ''' </summary>
@@ -86,7 +86,7 @@ Friend MustInherit Class ctrGraphBase
         picGraph.BackColor = Color.White
         Controls.Add(picGraph)
         contextMenuStrip_0 = New ContextMenuStrip()
-        contextMenuStrip_0.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) vmethod_5(Enum5.Bitmap))
+        contextMenuStrip_0.Items.Add(Localisation.Translator.Translate("Copy"), Nothing, Sub(sender, e) CopyToClipboard(Enum5.Bitmap))
     End Sub
 
 #Region "Properties"
@@ -257,7 +257,7 @@ Friend MustInherit Class ctrGraphBase
     Protected Overridable Sub DrawXAxis(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal scaleStep As Vector3D, Optional ByVal showGrid As Boolean = True, Optional ByVal showTicks As Boolean = True, Optional ByVal showLabels As Boolean = True, Optional ByVal showLine As Boolean = True)
         Dim plot As Rectangle = GraphRectangle
         If scaleStep.x <= 0 OrElse maxScale.x <= minScale.x Then Return
-        Dim pixelsPerUnit As Double = method_11(minScale.x, maxScale.x)
+        Dim pixelsPerUnit As Double = GetXPixelsPerUnit(minScale.x, maxScale.x)
         Dim format As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Near}
         Dim labelFont As New Font(fontFamily_0, 8)
         Dim count As Integer = CInt(Math.Round((maxScale.x - minScale.x) / scaleStep.x))
@@ -325,7 +325,7 @@ Friend MustInherit Class ctrGraphBase
     ''' Builds the displayed image from the drawn one: _displayedImage gets a copy of _drawnImage, then the
     ''' background, overlay and foreground hooks draw on it.
     ''' </summary>
-    Public Overridable Sub vmethod_9(ByVal drawnImage As Image)
+    Public Overridable Sub BuildDisplayImage(ByVal drawnImage As Image)
         CommitImage()
         If _displayedImage Is Nothing Then Return
         Using gfx As Graphics = Graphics.FromImage(_displayedImage)
@@ -337,7 +337,7 @@ Friend MustInherit Class ctrGraphBase
     End Sub
 
     ''' <summary>
-    ''' Makes _displayedImage a new image the size of _drawnImage, ready for vmethod_9 to draw on.
+    ''' Makes _displayedImage a new image the size of _drawnImage, ready for BuildDisplayImage to draw on.
     ''' </summary>
     Public Overridable Sub CommitImage()
         If _drawnImage Is Nothing Then Return
@@ -368,7 +368,7 @@ Friend MustInherit Class ctrGraphBase
         End If
         If _displayedImage Is Nothing OrElse vector3D_4.x = 0 OrElse vector3D_4.y = 0 Then Return
         Dim pointType As Choice
-        class69_0 = method_28(New Vector3D(e.X, e.Y), pointType)
+        class69_0 = FindNearestPoint(New Vector3D(e.X, e.Y), pointType)
         If ShowMousePositionVerticalLine Then
             Dim frame As New Bitmap(_displayedImage.Width, _displayedImage.Height)
             Using gfx As Graphics = Graphics.FromImage(frame)
@@ -393,7 +393,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' Sets the axis range that later drawing uses.
     ''' </summary>
-    Protected Sub method_16(ByVal axis As AxisKind, ByVal range As AxisRange)
+    Protected Sub SetAxisRange(ByVal axis As AxisKind, ByVal range As AxisRange)
         If axis = AxisKind.Horizontal Then
             _minAxisScale.x = range.Min
             _maxAxisScale.x = range.Max
@@ -408,7 +408,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' Ticks, grid lines and labels up the left side of the plot area.
     ''' </summary>
-    Protected Sub method_13(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal scaleStep As Vector3D, ByVal showGrid As Boolean, ByVal showTicks As Boolean, ByVal showLabels As Boolean, ByVal showLine As Boolean)
+    Protected Sub DrawYAxis(ByVal gfx As Graphics, ByVal minScale As Vector3D, ByVal maxScale As Vector3D, ByVal scaleStep As Vector3D, ByVal showGrid As Boolean, ByVal showTicks As Boolean, ByVal showLabels As Boolean, ByVal showLine As Boolean)
         Dim plot As Rectangle = GraphRectangle
         If showLine Then gfx.DrawLine(Pens.Black, plot.Left, plot.Top, plot.Left, plot.Bottom)
         If scaleStep.y <= 0 OrElse maxScale.y <= minScale.y OrElse plot.Height = 0 Then Return
@@ -428,7 +428,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' The graph title, with GraphTitle above it when set, centred over the plot area.
     ''' </summary>
-    Protected Sub method_9(ByVal gfx As Graphics)
+    Protected Sub DrawTitle(ByVal gfx As Graphics)
         Dim format As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Far}
         Dim centre As Single = CSng(GraphRectangle.Left + GraphRectangle.Width / 2)
         Dim text As String = Title
@@ -443,7 +443,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' The x axis label, below the axis labels.
     ''' </summary>
-    Protected Sub method_22(ByVal gfx As Graphics)
+    Protected Sub DrawXAxisLabel(ByVal gfx As Graphics)
         If Not ShowHorizontalAxisLabel OrElse String.IsNullOrEmpty(XLabel) Then Return
         Dim format As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Near}
         gfx.DrawString(XLabel, New Font(fontFamily_0, 9, FontStyle.Bold), Brushes.Black, CSng(GraphRectangle.Left + GraphRectangle.Width / 2), CSng(GraphRectangle.Bottom + 18 + OffsetXAxisLabel), format)
@@ -452,7 +452,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' The footnote, in the bottom left corner of the control.
     ''' </summary>
-    Protected Sub method_6(ByVal gfx As Graphics)
+    Protected Sub DrawFootnote(ByVal gfx As Graphics)
         If String.IsNullOrEmpty(Footnote) Then Return
         gfx.DrawString(Footnote, New Font(fontFamily_0, 7), Brushes.Gray, 2, CSng(picGraph.Height - 14))
     End Sub
@@ -460,7 +460,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' The y axis label, turned to read upwards, left of the axis labels.
     ''' </summary>
-    Protected Sub method_14(ByVal gfx As Graphics)
+    Protected Sub DrawYAxisLabel(ByVal gfx As Graphics)
         If Not ShowVerticalAxisLabel OrElse String.IsNullOrEmpty(YLabel) Then Return
         Dim state = gfx.Save()
         gfx.TranslateTransform(CSng(GraphRectangle.Left - 45 - OffsetYAxisLabel), CSng(GraphRectangle.Top + GraphRectangle.Height / 2))
@@ -473,7 +473,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' The key, on the side KeyPosition names.
     ''' </summary>
-    Protected Sub method_8(ByVal gfx As Graphics)
+    Protected Sub DrawKey(ByVal gfx As Graphics)
         If class776_0 Is Nothing Then Return
         Dim key = class776_0.Key
         If key.Items.Count = 0 Then Return
@@ -494,7 +494,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' Pixels per unit along the x axis of the plot area.
     ''' </summary>
-    Protected Function method_11(ByVal minValue As Double, ByVal maxValue As Double) As Double
+    Protected Function GetXPixelsPerUnit(ByVal minValue As Double, ByVal maxValue As Double) As Double
         If maxValue = minValue Then Return 0
         Return GraphRectangle.Width / (maxValue - minValue)
     End Function
@@ -502,7 +502,7 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' The graph value under a screen position.
     ''' </summary>
-    Protected Function method_24(ByVal screenPoint As Vector3D) As Vector3D
+    Protected Function ScreenToGraph(ByVal screenPoint As Vector3D) As Vector3D
         If vector3D_4.x = 0 OrElse vector3D_4.y = 0 Then Return New Vector3D(0, 0)
         Return New Vector3D((screenPoint.x - vector3D_3.x - vector3D_5.x) / vector3D_4.x, (vector3D_3.y - vector3D_5.y - screenPoint.y) / vector3D_4.y)
     End Function
@@ -511,7 +511,7 @@ Friend MustInherit Class ctrGraphBase
     ''' The drawn point nearest the screen position along x, within 5 pixels, and the type of its
     ''' series; Nothing when none is that close.
     ''' </summary>
-    Protected Function method_28(ByVal screenPoint As Vector3D, ByRef pointType As Choice) As GraphPoint
+    Protected Function FindNearestPoint(ByVal screenPoint As Vector3D, ByRef pointType As Choice) As GraphPoint
         Dim nearest As GraphPoint = Nothing
         Dim nearestDistance As Double = 5
         If class776_0 Is Nothing Then Return Nothing
@@ -532,14 +532,14 @@ Friend MustInherit Class ctrGraphBase
     ''' <summary>
     ''' Draws the graph into gfx within area, as for printing.
     ''' </summary>
-    Public Sub method_18(ByVal gfx As Graphics, ByVal area As Rectangle)
+    Public Sub RenderToArea(ByVal gfx As Graphics, ByVal area As Rectangle)
         RenderToGraphics(gfx, area)
     End Sub
 
     ''' <summary>
     ''' Copies the graph to the clipboard as a picture the size of the control.
     ''' </summary>
-    Public Overridable Sub vmethod_5(ByVal format As Enum5)
+    Public Overridable Sub CopyToClipboard(ByVal format As Enum5)
         If picGraph.Width = 0 OrElse picGraph.Height = 0 Then Return
         Dim copy As New Bitmap(picGraph.Width, picGraph.Height)
         Using gfx As Graphics = Graphics.FromImage(copy)
@@ -604,7 +604,7 @@ Friend MustInherit Class ctrGraphBase
         Using gfx As Graphics = Graphics.FromImage(_drawnImage)
             RenderToGraphics(gfx)
         End Using
-        vmethod_9(_drawnImage)
+        BuildDisplayImage(_drawnImage)
         picGraph.Image = _displayedImage
     End Sub
 

@@ -14,7 +14,7 @@ Friend Class ctrGraphXY
             _clientRect = picGraph.ClientRectangle
             DrawGraph(graphTitle, xAxisTitle, yAxisTitle, seriesList, gfx)
         End Using
-        vmethod_9(_drawnImage)
+        BuildDisplayImage(_drawnImage)
         picGraph.Image = _displayedImage
     End Sub
 
@@ -27,20 +27,20 @@ Friend Class ctrGraphXY
         gfx.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         gfx.Clear(class574_0.GetColor)
         ApplyLegendLayout(gfx, ShowKey)
-        If ShowKey Then method_8(gfx)
+        If ShowKey Then DrawKey(gfx)
         If _clientRect.Height = 0 Or _clientRect.Width = 0 Then Exit Sub
         gfx.FillRectangle(New SolidBrush(class574_1.GetColor), _clientRect)
         ' With no series holding a counted point, Min and Max are Nothing and the axes run from 0.
         Dim minimum As Framework.GenericClasses.Geometry.Vector3D = If(seriesList.Min, New Framework.GenericClasses.Geometry.Vector3D(0, 0))
         Dim maximum As Framework.GenericClasses.Geometry.Vector3D = If(seriesList.Max, New Framework.GenericClasses.Geometry.Vector3D(10, 10))
-        method_16(AxisKind.Horizontal, CreateAxisScale(AxisKind.Horizontal, minimum.x, maximum.x))
-        method_16(AxisKind.Vertical, CreateAxisScale(AxisKind.Vertical, Math.Min(0, minimum.y), maximum.y))
+        SetAxisRange(AxisKind.Horizontal, CreateAxisScale(AxisKind.Horizontal, minimum.x, maximum.x))
+        SetAxisRange(AxisKind.Vertical, CreateAxisScale(AxisKind.Vertical, Math.Min(0, minimum.y), maximum.y))
         DrawXAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
-        method_13(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
-        method_9(gfx)
-        method_22(gfx)
-        method_14(gfx)
-        method_6(gfx)
+        DrawYAxis(gfx, MinAxisScale, MaxAxisScale, vector3D_2, True, True, True, True)
+        DrawTitle(gfx)
+        DrawXAxisLabel(gfx)
+        DrawYAxisLabel(gfx)
+        DrawFootnote(gfx)
         DrawBars(gfx, MinAxisScale, MaxAxisScale, vector3D_2)
     End Sub
 

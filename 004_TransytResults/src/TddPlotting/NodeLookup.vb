@@ -11,7 +11,7 @@ Friend Class NodeLookup
     ''' The source of the downstream link or traffic stream (named by its ID, "arm/stream" for a
     ''' stream) that takes traffic from the upstream one; Nothing when they are not joined.
     ''' </summary>
-    Public Shared Function smethod_0(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal downstreamId As String, ByVal upstreamId As String) As Core.IModelObject
+    Public Shared Function FindSource(ByVal dataFile As TRANSYT.DataFileNS.DataFileTransyt, ByVal downstreamId As String, ByVal upstreamId As String) As Core.IModelObject
         If ArmTrafficStreamId.HasSeparator(downstreamId) Then
             Dim stream As TrafficStream = ArmTrafficStreamId.GetTrafficStream(dataFile.TransytData, New ArmTrafficStreamId(downstreamId))
             If stream Is Nothing Then Return Nothing

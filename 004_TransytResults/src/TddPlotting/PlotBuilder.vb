@@ -317,7 +317,7 @@ Friend Class PlotBuilder
             ' The first group only seeds firstItem. Bands are drawn from the second group on, each
             ' between the previous group (upstream) and this one.
             If firstItem Is Nothing = False Then
-                Dim link As IModelObject = NodeLookup.smethod_0(_dataFile, item.ID, firstItem.ID)
+                Dim link As IModelObject = NodeLookup.FindSource(_dataFile, item.ID, firstItem.ID)
                 ' Continue For here also skips the update of firstItem and secondItem at the loop
                 ' end. The next group is then matched against the same upstream item, and the
                 ' drawing height does not advance.
@@ -333,7 +333,7 @@ Friend Class PlotBuilder
                     tmpList = displist__
                 Else
 
-                    Dim upstreamLink As IModelObject = NodeLookup.smethod_0(_dataFile, firstItem.ID, secondItem.ID)
+                    Dim upstreamLink As IModelObject = NodeLookup.FindSource(_dataFile, firstItem.ID, secondItem.ID)
                     Dim upstreamOffset As Double = DelayCalculator.GetSourceCruiseTimeFactor(_dataFile, firstItem.LinkLength, upstreamLink)
                     If projectPhaseWindows = True Then
                         For Each x In _dispersionTimesList
@@ -401,7 +401,7 @@ Friend Class PlotBuilder
                         If usePhaseIntervals = True Then
                             extraStartEndDispersion = True
                         End If
-                        tddMinorDispersionRects.method_1(BuildDispersionQuads(item, extraStartEndDispersion, firstItem, time, period, c4, c5, c6, c7))
+                        tddMinorDispersionRects.AddQuads(BuildDispersionQuads(item, extraStartEndDispersion, firstItem, time, period, c4, c5, c6, c7))
 
 
 
@@ -438,7 +438,7 @@ Friend Class PlotBuilder
         Dim startPoint As New Framework.GenericClasses.Geometry.Vector3D(period.StartDispersionTime, time)
         Dim endPoint As New Framework.GenericClasses.Geometry.Vector3D(period.EndDispersionTime, time)
         Dim node As IModelObject = item.DataNode
-        Dim link As IModelObject = NodeLookup.smethod_0(_dataFile, item.ID, upstreamItem.ID)
+        Dim link As IModelObject = NodeLookup.FindSource(_dataFile, item.ID, upstreamItem.ID)
         period.StartDispersionTime = DelayCalculator.GetTravelTimeOffset(_dataFile, node, link, period.StartDispersionTime)
         period.EndDispersionTime = DelayCalculator.CalculateDispersionDelay(_dataFile, node, link, period.EndDispersionTime, durationSteps)
         Dim c5 As New Framework.GenericClasses.Geometry.Vector3D(period.StartDispersionTime, time + item(_dataFile))

@@ -28,7 +28,7 @@ Class PlotSeries
     ''' <summary>
     ''' Adds every quad of the array.
     ''' </summary>
-    Public Sub method_1(ByVal quads As IEnumerable(Of ColouredQuad))
+    Public Sub AddQuads(ByVal quads As IEnumerable(Of ColouredQuad))
         For Each quad As ColouredQuad In quads
             Add(quad)
         Next

@@ -77,25 +77,25 @@ Friend Class TddControl
     ''' <summary>
     ''' Sets the data file the diagram is drawn from.
     ''' </summary>
-    Public Sub method_33(ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt)
+    Public Sub SetDataFile(ByVal dataFileIn As TRANSYT.DataFileNS.DataFileTransyt)
         _dataFile = dataFileIn
         _itemController = New TddController(dataFileIn)
     End Sub
 
     Private Sub OnItemsChanged() Handles _itemController.ItemsChanged
-        method_35()
+        RedrawDiagram()
     End Sub
 
     ''' <summary>
     ''' Rebuilds the diagram and shows it.
     ''' </summary>
-    Public Sub method_35()
+    Public Sub RedrawDiagram()
         If _dataFile Is Nothing OrElse picGraph.Width <= 0 OrElse picGraph.Height <= 0 Then Return
         _drawnImage = New Bitmap(picGraph.Width, picGraph.Height)
         Using gfx As Graphics = Graphics.FromImage(_drawnImage)
             RenderToGraphics(gfx)
         End Using
-        vmethod_9(_drawnImage)
+        BuildDisplayImage(_drawnImage)
         picGraph.Image = _displayedImage
     End Sub
 
@@ -103,25 +103,25 @@ Friend Class TddControl
     ''' Redraws after the scale changed, bringing the vertical offset back inside the diagram when
     ''' resetOffset is set.
     ''' </summary>
-    Public Sub method_42(ByVal resetOffset As Boolean)
-        method_35()
+    Public Sub RedrawAfterScaleChange(ByVal resetOffset As Boolean)
+        RedrawDiagram()
         If resetOffset AndAlso VerticalOffset > _graphSize.y Then
             VerticalOffset = 0
-            method_35()
+            RedrawDiagram()
         End If
     End Sub
 
     ''' <summary>
     ''' Redraws after an offset changed.
     ''' </summary>
-    Public Overridable Sub vmethod_8()
-        method_35()
+    Public Overridable Sub RedrawAfterOffsetChange()
+        RedrawDiagram()
     End Sub
 
     ''' <summary>
     ''' The displayed picture is the drawn one turned to the chosen orientation.
     ''' </summary>
-    Public Overrides Sub vmethod_9(ByVal drawnImage As Image)
+    Public Overrides Sub BuildDisplayImage(ByVal drawnImage As Image)
         Dim turned As New Bitmap(drawnImage)
         Select Case Orientation
             Case Anchor2.TopRight
@@ -169,8 +169,8 @@ Friend Class TddControl
         _graphSize = New Vector3D(_clientRect.Width, _clientRect.Height * Math.Max(1, BitmapScale))
 
         Dim cycles As Integer = Math.Max(1, numberOfCyclesToDisplay)
-        method_16(AxisKind.Horizontal, New Graphing.AxisRange(0, cycles * cycle, cycle / 10.0))
-        method_16(AxisKind.Vertical, New Graphing.AxisRange(0, Math.Max(1, totalDistance), Math.Max(1, totalDistance)))
+        SetAxisRange(AxisKind.Horizontal, New Graphing.AxisRange(0, cycles * cycle, cycle / 10.0))
+        SetAxisRange(AxisKind.Vertical, New Graphing.AxisRange(0, Math.Max(1, totalDistance), Math.Max(1, totalDistance)))
         ' The band renderer adds distance times the scale to the origin, so the scale is negative to
         ' draw distance up the plot.
         vector3D_4 = New Vector3D(_clientRect.Width / (cycles * cycle), -_graphSize.y / Math.Max(1, totalDistance))
@@ -201,7 +201,7 @@ Friend Class TddControl
             Dim y As Single = CSng(vector3D_3.y + row.Key * vector3D_4.y)
             If y >= _clientRect.Top - 1 AndAlso y <= _clientRect.Bottom + 1 Then gfx.DrawString(row.Value, New Font(fontFamily_0, 8), Brushes.Black, _clientRect.Left - 3, y, labelFormat)
         Next
-        method_9(gfx)
+        DrawTitle(gfx)
     End Sub
 
 End Class

@@ -42,7 +42,7 @@ Friend Class TddController
     ''' Replaces the items with those of the selected elements: links, traffic streams and path
     ''' segments as they are, and the items of a path in path order.
     ''' </summary>
-    Public Sub method_1(ByVal elements As List(Of ActiveDataNavigation.ActiveElement), ByVal timeSegmentIn As Integer)
+    Public Sub SetItems(ByVal elements As List(Of ActiveDataNavigation.ActiveElement), ByVal timeSegmentIn As Integer)
         _items.Clear()
         _timeSegment = timeSegmentIn
         For Each element As ActiveDataNavigation.ActiveElement In elements

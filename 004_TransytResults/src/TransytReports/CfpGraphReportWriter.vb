@@ -44,7 +44,7 @@ Friend Class CfpGraphReportWriter
 			End If
 			If graphForm IsNot Nothing Then
 				Dim activeElement As New ActiveElement(dataFileTransyt, item, False)
-				graphForm.method_22(activeElement, timeSegment, current.FileName, current.Format, current.Size)
+				graphForm.SaveGraphImage(activeElement, timeSegment, current.FileName, current.Format, current.Size)
 				graphForm.Dispose()
 				graphForm = Nothing
 			End If

@@ -8,7 +8,7 @@ Namespace TRANSYT_GUI.Forms.Graphs
 ''' Base of the graph windows that plot one link or traffic stream of the last run: the selected
 ''' item (or the first link) is found in the run's model network, the subclass builds the series,
 ''' and the graph shows them with the item's signal and source bars. The report saves the same
-''' picture through method_22.
+''' picture through SaveGraphImage.
 ''' </summary>
 Friend MustInherit Class frmGraphSpecialised
     Inherits FrameworkGui.Forms.frmTemplateMDIChild
@@ -65,7 +65,7 @@ Friend MustInherit Class frmGraphSpecialised
     ''' <summary>
     ''' Draws the graph of the element for the time segment and saves it to fileName at size.
     ''' </summary>
-    Public Sub method_22(ByVal element As ActiveDataNavigation.ActiveElement, ByVal timeSegmentIn As Integer, ByVal fileName As String, ByVal format As Imaging.ImageFormat, ByVal size As Size)
+    Public Sub SaveGraphImage(ByVal element As ActiveDataNavigation.ActiveElement, ByVal timeSegmentIn As Integer, ByVal fileName As String, ByVal format As Imaging.ImageFormat, ByVal size As Size)
         _element = FindPlottable(element.DataNode)
         _timeSegment = timeSegmentIn
         ctlGraph.Dock = DockStyle.None
@@ -174,7 +174,7 @@ Friend MustInherit Class frmGraphSpecialised
     End Property
 
     Public Overrides Function CopyData(Optional ByVal copyAllDemandSets As Boolean = False) As String
-        ctlGraph.vmethod_5(Graphing.ctrGraphBase.Enum5.Bitmap)
+        ctlGraph.CopyToClipboard(Graphing.ctrGraphBase.Enum5.Bitmap)
         Return ""
     End Function
 
@@ -212,7 +212,7 @@ Friend MustInherit Class frmGraphSpecialised
         ' The heading and, below it, the graph are drawn within the margins, as a picture.
         App.FileLoading.PrintHelper.DrawAsPicture(e.Graphics, e.MarginBounds, Sub(gfx, bounds)
                                                                                   Dim graph As New Rectangle(0, 40, bounds.Width, bounds.Height - 40)
-                                                                                  ctlGraph.method_18(gfx, graph)
+                                                                                  ctlGraph.RenderToArea(gfx, graph)
                                                                                   App.FileLoading.PrintHelper.DrawLogo(gfx, graph, dataFile, GraphName, ElementName())
                                                                               End Sub)
     End Sub

@@ -141,7 +141,7 @@ Public Class frmTimeDistance
 
         UpdateSelection()
 
-        ctlGraph.method_42(True)
+        ctlGraph.RedrawAfterScaleChange(True)
 
         ' Record and reload the Traffic Green setting after restarting
         ctlGraph.UseEffectiveGreens = App.Startup.AppState.settings.UseEffectiveGreensInGraphs
@@ -243,7 +243,7 @@ Public Class frmTimeDistance
         For Each item In Me.dataFile.SelectedItems.ActiveDataItems
 
             ' Each item is tested against all three kind groups, with pdlMain passed along to
-            ' method_0.
+            ' ResolveSelection.
             Dim typeTypeList As List(Of App.FileLoading.DataItemKind) = New List(Of App.FileLoading.DataItemKind) From {App.FileLoading.DataItemKind.Link, App.FileLoading.DataItemKind.PathSegment}
 
             If App.Base.UtilityRegistry.UtilSelection.ResolveSelection(Me.dataFile, item, pdlMain, typeTypeList) IsNot Nothing Then
@@ -282,20 +282,20 @@ Public Class frmTimeDistance
         ' links and path segments. One item can land in more than one list.
         If list3.Count > 0 Then
 
-            ctlGraph.ItemController.method_1(list3, timeSegment)
+            ctlGraph.ItemController.SetItems(list3, timeSegment)
 
         ElseIf list2.Count > 0 Then
 
-            Me.ctlGraph.ItemController.method_1(list2, timeSegment)
+            Me.ctlGraph.ItemController.SetItems(list2, timeSegment)
 
         ElseIf list.Count > 0 Then
 
-            Me.ctlGraph.ItemController.method_1(list, timeSegment)
+            Me.ctlGraph.ItemController.SetItems(list, timeSegment)
 
         Else
 
-            ' method_1 is called on every path, with an empty list when nothing matches.
-            Me.ctlGraph.ItemController.method_1(New List(Of ActiveDataNavigation.ActiveElement), timeSegment)
+            ' SetItems is called on every path, with an empty list when nothing matches.
+            Me.ctlGraph.ItemController.SetItems(New List(Of ActiveDataNavigation.ActiveElement), timeSegment)
 
         End If
 
@@ -323,7 +323,7 @@ Public Class frmTimeDistance
 
             ctlGraph.FlowMode = CType(cboPlotMode.SelectedItem, frmTimeDistance.PlotModeItem).PlotMode
 
-            ctlGraph.method_35()
+            ctlGraph.RedrawDiagram()
 
         End If
 
@@ -389,7 +389,7 @@ Public Class frmTimeDistance
             lblScale.Enabled = False
 
         End If
-        ctlGraph.method_35()
+        ctlGraph.RedrawDiagram()
 
     End Sub
 
@@ -469,7 +469,7 @@ Public Class frmTimeDistance
     ''' <version>04.03.00</version>
     Public Overrides Function CopyData(Optional copyAll As Boolean = False) As String
 
-        ctlGraph.vmethod_5(Graphing.ctrGraphBase.Enum5.Bitmap)
+        ctlGraph.CopyToClipboard(Graphing.ctrGraphBase.Enum5.Bitmap)
 
         ' No text is returned. The copy is made by the graph call above.
         Return ""
@@ -525,7 +525,7 @@ Public Class frmTimeDistance
 
         Dim rectangle2 As Rectangle = e.MarginBounds
         ' The graph is drawn within the margins, as a picture.
-        App.FileLoading.PrintHelper.DrawAsPicture(e.Graphics, rectangle2, AddressOf Me.ctlGraph.method_18)
+        App.FileLoading.PrintHelper.DrawAsPicture(e.Graphics, rectangle2, AddressOf Me.ctlGraph.RenderToArea)
 
     End Sub
 
@@ -547,7 +547,7 @@ Public Class frmTimeDistance
         ctlGraph.ShowDispersion = chkShowDispersion.Checked
 
         ' And redraw the graph to reflect the changes...
-        ctlGraph.method_35()
+        ctlGraph.RedrawDiagram()
 
     End Sub
 
@@ -623,7 +623,7 @@ Public Class frmTimeDistance
         End If
 
 
-        ctlGraph.method_35()
+        ctlGraph.RedrawDiagram()
 
     End Sub
 
@@ -660,7 +660,7 @@ Public Class frmTimeDistance
 
         ctlGraph.HorizontalOffset = -trkHorizontalOffset.Value
 
-        ctlGraph.vmethod_8()
+        ctlGraph.RedrawAfterOffsetChange()
 
         ' Shows the size of the offset in seconds to one decimal, so an offset of -30 shows
         ' "30.0s".
@@ -674,7 +674,7 @@ Public Class frmTimeDistance
         Me.offsetToolTip.Show(tipText, trkHorizontalOffset, tipX, 35)
 
 
-        Me.ctlGraph.method_35()
+        Me.ctlGraph.RedrawDiagram()
 
         Refresh()
 
@@ -690,7 +690,7 @@ Public Class frmTimeDistance
         ' The slider range is negative up to 0 (set by the scale handler), so Abs gives a
         ' non-negative offset. Before the first scale change, the designer range 0..100 applies.
         ctlGraph.VerticalOffset = Math.Abs(trkVerticalOffset.Value)
-        ctlGraph.vmethod_8()
+        ctlGraph.RedrawAfterOffsetChange()
 
         Refresh()
 
@@ -705,7 +705,7 @@ Public Class frmTimeDistance
 
         ctlGraph.BitmapScale = trkVerticalScale.Value
 
-        ctlGraph.method_42(True)
+        ctlGraph.RedrawAfterScaleChange(True)
 
         ' The range runs from minus the rounded graph height up to 0, so a height of 352.3 gives a
         ' Minimum of -353.
@@ -722,7 +722,7 @@ Public Class frmTimeDistance
             ' the index.
             ctlGraph.ItemController.TrafficMode = CType(cboTrafficMode.SelectedItem, frmTimeDistance.TrafficModeItem).TrafficMode
 
-            ctlGraph.method_35()
+            ctlGraph.RedrawDiagram()
 
         End If
 
@@ -734,7 +734,7 @@ Public Class frmTimeDistance
 
             ' SelectedValue is the Integer itself, taken from the array 1 to 4.
             ctlGraph.numberOfCyclesToDisplay = CInt(cboNumberOfCycles.SelectedValue)
-            ctlGraph.method_35()
+            ctlGraph.RedrawDiagram()
 
         End If
 
@@ -751,7 +751,7 @@ Public Class frmTimeDistance
             ctlGraph.LockedTimeSegmentNumber = Me.dataFile.TimeSegmentManager.CurrentTimeSegment
 
         End If
-        ctlGraph.method_35()
+        ctlGraph.RedrawDiagram()
 
     End Sub
 
@@ -764,7 +764,7 @@ Public Class frmTimeDistance
             ' Record the Traffic Green setting so that it is reloaded after restarting
             App.Startup.AppState.settings.UseEffectiveGreensInGraphs = ctlGraph.UseEffectiveGreens
 
-            ctlGraph.method_35()
+            ctlGraph.RedrawDiagram()
 
 
         End If
@@ -789,7 +789,7 @@ Public Class frmTimeDistance
 
             End If
 
-            ctlGraph.method_42(True)
+            ctlGraph.RedrawAfterScaleChange(True)
             ' currentOrientation must be updated before UpdateControlsForPlotMode, which reads it
             ' to decide whether the scale and vertical offset controls stay enabled.
             currentOrientation = ctlGraph.Orientation
@@ -858,7 +858,7 @@ Public Class frmTimeDistance
         cboNumberOfCycles.DataSource = New Integer() {1, 2, 3, 4}
 
         ' dataFileIn must be a DataFileTransyt, or CType throws InvalidCastException.
-        ctlGraph.method_33(CType(dataFileIn, DataFileTransyt))
+        ctlGraph.SetDataFile(CType(dataFileIn, DataFileTransyt))
 
     End Sub
 
