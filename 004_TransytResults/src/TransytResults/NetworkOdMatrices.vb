@@ -73,7 +73,7 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
 
                 'Remove event handler
                 Me._ODMatrixs.Clear()
-                ' Setting the WithEvents field to Nothing detaches method_0. After disposal,
+                ' Setting the WithEvents field to Nothing detaches OnChildDataChanged. After disposal,
                 ' members that touch the collection throw NullReferenceException.
                 Me._ODMatrixs = Nothing
 
@@ -149,7 +149,7 @@ Public Class NetworkOdMatrices : Implements IDisposable, Core.IModelObject
     End Sub
 #End Region
 
-    Private Sub method_0(ByVal interface4_0 As Core.IHierarchyNode, ByVal interface25_0 As Core.IDataChangeArgs) Handles _ODMatrixs.DataChangedEvent
+    Private Sub OnChildDataChanged(ByVal interface4_0 As Core.IHierarchyNode, ByVal interface25_0 As Core.IDataChangeArgs) Handles _ODMatrixs.DataChangedEvent
         RaiseEvent DataChangedEvent(interface4_0, interface25_0)
     End Sub
 

@@ -8,7 +8,7 @@ Namespace TRANSYT_GUI.SummaryResults
         ''' The table row of a results summary: the network, or the collection the results belong
         ''' to. The row header leads to the results.
         ''' </summary>
-        Private Function method_4(ByVal dataFile As DataFile, ByVal summary As TransytResults.IRunSummary) As NetworkElementDefinition
+        Private Function BuildRowDefinition(ByVal dataFile As DataFile, ByVal summary As TransytResults.IRunSummary) As NetworkElementDefinition
             Dim owner As Core.IModelObject = summary.Parent
             Dim name As String = Localisation.Translator.Translate("Network")
             If TypeOf owner Is Core.IUniquelyIdentified AndAlso TypeOf owner Is TRANSYTDataModel.TRANSYTData.Collection Then

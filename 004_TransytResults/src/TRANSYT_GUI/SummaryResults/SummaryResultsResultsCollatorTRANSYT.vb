@@ -160,7 +160,7 @@ Namespace TRANSYT_GUI.SummaryResults
 
                 Next result
 
-                lNetworkElementResults.Add(New NetworkElementResults(method_4(context.DataFile, summaryResultsFreeway), newDictionary))
+                lNetworkElementResults.Add(New NetworkElementResults(BuildRowDefinition(context.DataFile, summaryResultsFreeway), newDictionary))
 
 
             Next
