@@ -19,7 +19,7 @@ Partial Class ctrGraphSpecialised
     'NOTE: Its OK for this to be edited using the designer we just need to ensure that the following methods are not overridden
     'and are called in the New sub of the custom class
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub InitializeComponent_1()
+    Private Sub InitializeComponent()
         Me.SuspendLayout()
         '
         'ctrGraphSpecialised

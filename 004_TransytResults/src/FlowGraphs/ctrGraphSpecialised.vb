@@ -3,12 +3,12 @@ Partial Friend Class ctrGraphSpecialised
     Inherits Graphing.ctrGraphBase
 
     ''' <summary>
-    ''' InitializeComponent_1 must run here; the designer file says it is not to be overridden and
+    ''' InitializeComponent must run here; the designer file says it is not to be overridden and
     ''' must be called from New.
     ''' </summary>
     Public Sub New()
         ' This call is required by the designer.
-        Me.InitializeComponent_1()
+        Me.InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
 

@@ -22,7 +22,7 @@ Partial Class Matrix_Control
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub InitializeComponent_1()
+    Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.SuspendLayout()
         '

@@ -27,7 +27,7 @@ Partial Friend Class Matrix_Control
 
     Public Sub New()
         ' This call is required by the designer.
-        InitializeComponent_1()
+        InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
 

@@ -20,7 +20,7 @@ Partial Class frmTemplateMDIChild
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub InitializeComponent_1()
+    Private Sub InitializeComponent()
         Me.SuspendLayout()
         '
         'frmTemplateMDIChild

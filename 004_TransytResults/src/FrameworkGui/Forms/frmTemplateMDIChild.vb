@@ -204,7 +204,7 @@ Partial Public Class frmTemplateMDIChild
 
     Public Sub New()
         ' This call is required by the Windows Form Designer.
-        InitializeComponent_1()
+        InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
         If AppHost2.ElvitroApplication IsNot Nothing Then
@@ -213,7 +213,7 @@ Partial Public Class frmTemplateMDIChild
     End Sub
 
     Public Sub New(ByVal dataFileIn As DataFile)
-        ' The window is registered with the file's window manager before InitializeComponent_1
+        ' The window is registered with the file's window manager before InitializeComponent
         ' runs. Managers searched during construction therefore already list it.
         MyBase.New(AppManagers.MainForm.DockingPanel)
         If dataFileIn Is Nothing Then Throw New Exception("No XML File!")
@@ -221,7 +221,7 @@ Partial Public Class frmTemplateMDIChild
         _animator = _dataFile.Animator
         _selectedItems = _dataFile.SelectedItems
         AppManagers.WindowManagerManager.GetWindowManager(dataFile).AddWindow(Me)
-        InitializeComponent_1()
+        InitializeComponent()
         If AppHost2.ElvitroApplication IsNot Nothing Then
             Try
                 Me.MdiParent = AppManagers.MainForm

@@ -22,7 +22,7 @@ Partial Class frmTranslator
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub InitializeComponent_2()
+    Private Sub InitializeComponent()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.tabs = New System.Windows.Forms.TabControl()
         Me.tabALL = New System.Windows.Forms.TabPage()

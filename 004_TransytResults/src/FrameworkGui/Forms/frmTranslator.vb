@@ -14,7 +14,7 @@ Friend Class frmTranslator
     Public Sub New(ByVal dataFileIn As Framework.DataFileNS.DataFile)
         MyBase.New(dataFileIn)
 
-        InitializeComponent_2()
+        InitializeComponent()
 
         dataGridViewAll.DataSource = dataBindingSourceAll
 

@@ -23,7 +23,7 @@ Inherits FrameworkGui.Forms.frmAboutBox
 
 
     <System.Diagnostics.DebuggerStepThrough()> _
-Private Sub InitializeComponent_1()
+Private Sub InitializeComponent()
         Me.lblLicenceAimsunLink = New System.Windows.Forms.Label()
         Me.lblLicenceARCADY = New System.Windows.Forms.Label()
         Me.lblLicencePICADY = New System.Windows.Forms.Label()

@@ -10,8 +10,8 @@ Partial Class frmAboutBoxTRANSYT
 
     Public Sub New(mode As FrameworkGui.Forms.frmAboutBox.AboutMode)
         MyBase.New(mode)
-        InitializeComponent_1()
-        ' Runs after InitializeComponent_1 so the labels added here are translated too.
+        InitializeComponent()
+        ' Runs after InitializeComponent so the labels added here are translated too.
         Localisation.Translator.TranslateFormAndComponents(Me, components)
     End Sub
 

@@ -22,7 +22,7 @@ Partial Class frmLinkFlowDiagram
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub InitializeComponent_2()
+    Private Sub InitializeComponent()
         Me.FlowDiagram1 = New Diagrams.LinkFlowDiagram
         Me.SuspendLayout()
         '

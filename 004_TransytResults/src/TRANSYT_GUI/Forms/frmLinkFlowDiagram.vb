@@ -18,7 +18,7 @@ Friend Class frmLinkFlowDiagram
         MyBase.new(dataFileIn)
 
         ' This call is required by the Windows Form Designer.
-        InitializeComponent_2()
+        InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
         Me.FlowDiagram1.SetDataFile(dataFileIn)

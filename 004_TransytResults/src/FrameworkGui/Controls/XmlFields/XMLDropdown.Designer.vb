@@ -21,7 +21,7 @@ Partial Class XMLDropdown
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub InitializeComponent_1()
+    Private Sub InitializeComponent()
         Me._combo = New System.Windows.Forms.ComboBox()
         Me.SuspendLayout()
         '

@@ -11,7 +11,7 @@ Friend Class XMLDropdown
         MyBase.new()
 
         'The InitializeComponent() call is required by the Windows Form Designer.
-        InitializeComponent_1()
+        InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call.
 

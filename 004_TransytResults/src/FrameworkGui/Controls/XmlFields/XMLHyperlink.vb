@@ -13,7 +13,7 @@ Friend Class XMLHyperlink
         MyBase.new()
 
         'This call is required by the Windows Form Designer.
-        InitializeComponent_1()
+        InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call.
 
