@@ -237,7 +237,7 @@ Class DelayCalculator2
     ''' NaN or infinity from the closed form becomes an exception, so callers never receive either.
     ''' </summary>
     Private Shared Function CalculateDelay2(randomFactor As Double, flowRatio As Double, capacityFlow As Double, demandFlow As Double, elapsed As Double) As Double
-        Dim calc As Double = CalcQueueAndDelay_2(randomFactor, flowRatio, capacityFlow, demandFlow, elapsed)
+        Dim calc As Double = CalcDelay2(randomFactor, flowRatio, capacityFlow, demandFlow, elapsed)
         If Double.IsNaN(calc) Then : Throw New Exception("Error in Delay Calculation") : End If
         If Double.IsInfinity(calc) Then : Throw New Exception("Error in Delay Calculation") : End If
         Return calc
@@ -247,7 +247,7 @@ Class DelayCalculator2
     ''' Returns the root of q^2 + b*q - c/4 = 0 at elapsed hours. t1 is fixed at 0, so its terms
     ''' drop out.
     ''' </summary>
-    Private Shared Function CalcQueueAndDelay_2(randomFactor As Double, flowRatio As Double, capacityFlow As Double, demandFlow As Double, elapsed As Double) As Double
+    Private Shared Function CalcDelay2(randomFactor As Double, flowRatio As Double, capacityFlow As Double, demandFlow As Double, elapsed As Double) As Double
         Dim calc As Double
         Dim t1 As Double = 0
         Dim b As Double = 0
@@ -294,17 +294,17 @@ Class DelayCalculator2
     End Function
 
     Private Shared Function CalculateQueueAndDelay3(randomFactor As Double, flowRatio As Double, capacityFlow As Double, demandFlow As Double, elapsed As Double) As Double
-        Dim calc As Double = CalcQueueAndDelay_3(randomFactor, flowRatio, capacityFlow, demandFlow, elapsed)
+        Dim calc As Double = CalcQueueAndDelay3(randomFactor, flowRatio, capacityFlow, demandFlow, elapsed)
         If Double.IsNaN(calc) Then : Throw New Exception("Error in Delay Calculation") : End If
         If Double.IsInfinity(calc) Then : Throw New Exception("Error in Delay Calculation") : End If
         Return calc
     End Function
 
     ''' <summary>
-    ''' Same root shape as CalcQueueAndDelay_2. Capacity 0, demand 190, randomFactor 0.5 and one
+    ''' Same root shape as CalcDelay2. Capacity 0, demand 190, randomFactor 0.5 and one
     ''' hour give b = -190, a = 0 and 0.5*(0 + 190) = 95.
     ''' </summary>
-    Private Shared Function CalcQueueAndDelay_3(randomFactor As Double, flowRatio As Double, capacityFlow As Double, demandFlow As Double, elapsed As Double) As Double
+    Private Shared Function CalcQueueAndDelay3(randomFactor As Double, flowRatio As Double, capacityFlow As Double, demandFlow As Double, elapsed As Double) As Double
         Dim calc As Double
         If Math.Abs((capacityFlow * elapsed + 2 * (1 - randomFactor))) > 0.00001 Then
             Dim t1 As Double = 0
