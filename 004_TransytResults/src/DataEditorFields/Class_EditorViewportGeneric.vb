@@ -72,7 +72,7 @@ Namespace DataEditorFields
             Dim demandSetLocked As Boolean = False
             Dim analysisSetLocked As Boolean = False
             Dim currentDS As IFrameworkDemandSet = dataFile.DemandSetManager.CurrentDataSet
-            ' Composite and locked stay False unless method_5 returns False for the current set.
+            ' Composite and locked stay False unless IsDetachedFromRoot returns False for the current set.
             If Not Utilities.DataModelUtilities.UtilDataModel.IsDetachedFromRoot(dataFile, currentDS) Then
                 demandSetComposite = currentDS.Composite.Value
                 demandSetLocked = currentDS.Locked.Value

@@ -269,7 +269,7 @@ Public Class NetconLabel
         doubleAngleDeg = vectorLabelNodes.SignedAngleX(New Vector3D(0, 1, 0))
 
         If NetconData.Camera.IsFacing(vectorLabelNodes) Then
-            ' When method_3 returns true for this direction, the text turns half a turn.
+            ' When IsFacing returns true for this direction, the text turns half a turn.
             doubleAngleDeg += Math.PI
         End If
     End Sub

@@ -146,7 +146,7 @@ Public Class NetconScale
         CollisionObject.IsActive = Not CollisionObject.IsDisabled
         CollisionObject.RecalculateBounds()
 
-        ' Copied after method_4 so the line's collision object agrees with this object's.
+        ' Copied after RecalculateBounds so the line's collision object agrees with this object's.
         Me.ScaleLine.CollisionObject.IsDisabled = Me.CollisionObject.IsDisabled
         Me.ScaleLine.CollisionObject.IsActive = Me.CollisionObject.IsActive
     End Sub

@@ -126,7 +126,7 @@ Public Class NetconSegment
         Me.CollisionObject.RecalculateBounds()
     End Sub
     Protected Overrides Sub ComputeLayout()
-        ' The angle is measured from +Y. When the camera's method_3 reports the direction, the
+        ' The angle is measured from +Y. When the camera's IsFacing reports the direction, the
         ' label turns by π and TextFlip becomes -1. For example, 0.5 rad becomes about 3.64 rad.
         Me.TextAngle = Me.VectorDirection.SignedAngleX(New Vector3D(0, 1, 0))
         If Me.NetconData.Camera.IsFacing(Me.VectorDirection) = True Then

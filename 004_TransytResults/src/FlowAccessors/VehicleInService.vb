@@ -120,7 +120,7 @@ Namespace FlowAccessors
 
                 ' 9999999999 pcu/hour is the value StreamSaturationFlow assigns to unrestricted
                 ' streams that are not give-way. A calculated capacity above it is replaced by
-                ' smethod_2 applied to 2.0 and StreamCapacity.
+                ' UnitFlowPCU.Multiply applied to 2.0 and StreamCapacity.
                 If (trafficStreamResults.FlowsAndSignals.CalculatedCapacity.Value.hour > 9999999999.0R) Then
                     Return UnitFlowPCU.Multiply(2.0R, ModelledParameters.StreamCapacity(item))
                 Else

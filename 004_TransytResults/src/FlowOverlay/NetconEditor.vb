@@ -2010,7 +2010,7 @@ Namespace FlowOverlay
 #Region "Add Connections"
         ''' <summary>
         ''' Connecting the same two links a second time passes the existing connection to
-        ''' UtilDataModelGenericModification.method_5 and stops, so no duplicate source is added.
+        ''' UtilDataModelGenericModification.RemoveNode and stops, so no duplicate source is added.
         ''' </summary>
         Private Sub connect(ByVal origLink As ViewObjectLink, ByVal destLink As ViewObjectLink)
             If destLink.Equals(origLink) Then
@@ -2136,7 +2136,7 @@ Namespace FlowOverlay
 
         ''' <summary>
         ''' As with links, connecting the same pair of streams twice passes the existing connection
-        ''' to method_5 instead of adding a source.
+        ''' to RemoveNode instead of adding a source.
         ''' </summary>
         Private Sub connect(ByVal origStream As ViewObjectTrafficStream, ByVal destStream As ViewObjectTrafficStream)
             If destStream.Equals(origStream) Then

@@ -82,7 +82,7 @@ Friend Class EntryLinkParameters
 
     Public Function CalculateEntryFlow(entryLink As TRANSYTDataModel.TRANSYTData.EntryLink) As FrameworkModelUnits.Flow.UnitFlowPCU Implements FlowParameters.IUnitFlowCalculator(Of TRANSYTDataModel.TRANSYTData.EntryLink).CalculateEntryFlow
         ' Capacity comes from the link's stored saturation flow and the constant 0.5 through
-        ' smethod_2, not from a modelled capacity calculation.
+        ' UnitFlowPCU.Multiply, not from a modelled capacity calculation.
         Return FrameworkModelUnits.Flow.UnitFlowPCU.Multiply(0.5, entryLink.SaturationFlow.Value)
     End Function
 

@@ -46,7 +46,7 @@ Friend Class ColourItemEditor
         _defaultColour = App.Serialization.XmlHelpers.UtilXmlIO.ConvertStringToColour(App.Serialization.XmlHelpers.UtilXml.GetIdValue(_dataItem))
     End Sub
     ''' <summary>
-    ''' Text that method_13 cannot turn into a colour changes nothing and returns False. The message
+    ''' Text that ConvertStringToColour cannot turn into a colour changes nothing and returns False. The message
     ''' box appears only when bIgnoreErrors is False.
     ''' </summary>
     Public Overloads Overrides Function ParseAndSet(ByVal strIn As String, ByVal bIgnoreErrors As Boolean, ByVal bNoAsk As Boolean, ByVal bDoSelectChild As Boolean, Optional ByVal logModeIn As ChangeLogMode = ChangeLogMode.Automatic, Optional ByVal bNeverAllowSetToDefault As Boolean = False) As Boolean
@@ -73,7 +73,7 @@ Friend Class ColourItemEditor
         Dim strOld As String = App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(cOld)
         Dim strNew As String = App.Serialization.XmlHelpers.UtilXmlIO.ConvertColourToString(colourNew)
 
-        ' The two colours are compared by their method_11 text, not as Colour values. Two colours
+        ' The two colours are compared by their ConvertColourToString text, not as Colour values. Two colours
         ' that give the same text count as no change: nothing is logged or notified, and True is
         ' returned.
         If strOld = strNew Then Return True

@@ -35,7 +35,7 @@ Friend Class TimeGraphBuilder
     Dim i As Integer
     Dim ints As Integer = dataFile.TimeSegmentManager.NumberOfTimeSegments
     ' Sized ints + 1 so that indices 1 to ints match segment numbers; index 0 is unused. Entries
-    ' for segments where vmethod_0 is false stay Nothing.
+    ' for segments where ShouldShowSegment is false stay Nothing.
     Dim array As String() = New String(ints) {}
     Dim dictionary As New Generic.Dictionary(Of String, Generic.List(Of TimeGraphPoint))
 

@@ -103,7 +103,7 @@ Namespace PerformanceCalculation
             sw.Dispose()
             If File.Exists(xmlFile) Then File.Delete(xmlFile)
 
-            ' The text from vmethod_2 is used only to name the controller in error messages.
+            ' The text from GetAncestorDisplayPath is used only to name the controller in error messages.
             If RunOSCADYPROLauncher(DataModelUtilities.UtilDataModelDisplay.GetAncestorDisplayPath(dataFile, signalController, True, True)) = True Then
 
                 ' Read the XML file and change the signals of the controller

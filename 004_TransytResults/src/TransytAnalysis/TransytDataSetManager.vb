@@ -140,7 +140,7 @@ Class TransytDataSetManager
                 ' First throws when SlopeAndIntercepts is empty. Only the first entry's children
                 ' are refreshed.
                 For Each interfaceSlope As Core.IXmlTextSerializable In Utilities.DataModelUtilities.UtilDataModelExploring.GetValueProperties(System.Linq.Enumerable.First(Of TJunctionSlopeAndIntercept)(junction.SlopeAndIntercepts))
-                    ' method_18 is called directly because this block only runs when toEntry is
+                    ' ActivateIndependence is called directly because this block only runs when toEntry is
                     ' True.
                     ActivateIndependence(interfaceSlope)
                 Next

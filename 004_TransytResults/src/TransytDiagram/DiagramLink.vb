@@ -585,7 +585,7 @@ Public Class DiagramLink
                 Dim connector As LinkSourceConnector = DirectCast(enumerator.Current, LinkSourceConnector)
                 connector.ResolveSource()
                 ' A link-to-link connector is recorded on both ends. A trafficstream connector is
-                ' recorded on this link and passed to the trafficstream through method_7.
+                ' recorded on this link and passed to the trafficstream through AddDownstreamConnection.
                 If connector.UpstreamLink IsNot Nothing Then
                     connector.ParentLink.AddUpstreamConnection(connector)
                     connector.UpstreamLink.AddDownstreamConnection(connector)

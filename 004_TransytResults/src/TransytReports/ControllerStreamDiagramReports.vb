@@ -22,7 +22,7 @@ Friend Class ControllerStreamDiagramReports
     Public Shared Sub WritePhaseTimingsDiagram(ByVal context As ReportContext, ByVal runSetItem As ReportRunSetItem, ByVal stream As ControllerStream)
 
         Dim transytFile As DataFileTransyt = CType(runSetItem.MasterFile.DataFile, DataFileTransyt)
-        ' The section opens with method_0 and closes with method_1 below, so anything added to it
+        ' The section opens with BeginSection and closes with EndSection below, so anything added to it
         ' belongs between the two calls.
         context._pageBreaks.BeginSection()
 

@@ -112,7 +112,7 @@ Namespace ValidationResults
         End Function
 
         ''' <summary>
-        ''' Unlike GetIssue, this scans every issue and matches nodes with method_3, returning all
+        ''' Unlike GetIssue, this scans every issue and matches nodes with IsDescendantOf, returning all
         ''' matches ordered errors, warnings, informations.
         ''' </summary>
         Public Function GetIssuesForNode(ByVal dataNode As Core.IModelObject) As System.Collections.Generic.IList(Of Framework.FileValidation.FileValidatorIssue)

@@ -1,7 +1,7 @@
 Namespace App.Base
 
     ''' <summary>
-    ''' Default collector. Derived collectors add to or remove from the collection that method_2
+    ''' Default collector. Derived collectors add to or remove from the collection that CollectItems
     ''' returns.
     ''' </summary>
     Friend Class DataItemCollectorBase

@@ -57,7 +57,7 @@ Friend Class ItemSelectionResolver
 					If Not activeElement Is Nothing Then
 						modelObject = DataFileUtilities.UtilItemFinding.FindEquivalentItem(activeElement.DataNode, modelObject)
 					End If
-					' If method_3 gives no element, the lock drops to Unlocked and the item is
+					' If FindEquivalentItem gives no element, the lock drops to Unlocked and the item is
 					' chosen as in the unlocked case.
 					If modelObject Is Nothing Then
 						If Not padlockControl Is Nothing Then
@@ -77,7 +77,7 @@ Friend Class ItemSelectionResolver
 					End If
 				End If
 			Else
-				' In the unlocked case the item comes from method_0, and both controls are reset
+				' In the unlocked case the item comes from FindItem, and both controls are reset
 				' to unlocked.
 				modelObject = DataFileUtilities.UtilItemFinding.FindItem(dataFile, activeElement, itemKinds, False)
 				If (Not padlockControl Is Nothing) Then

@@ -66,7 +66,7 @@ Namespace App.Interaction
                 Exit Sub
             End If
 
-            ' All vectors move before any method_0 call, so each call sees every move. A vector
+            ' All vectors move before any Rebuild call, so each call sees every move. A vector
             ' listed twice gets both deltas, so run Merge first.
             For Each request As MoveRequest In requests
                 With request._vector

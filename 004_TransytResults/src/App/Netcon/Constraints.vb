@@ -106,7 +106,7 @@ Namespace App.Netcon
 
                         Dim element As DiagramElement = CType(pickable, DiagramElement)
 
-                        ' Elements for which method_4(1) returns True are left out of the
+                        ' Elements for which HasState(1) returns True are left out of the
                         ' selection.
                         If Not CType(pickable, DiagramElement).HasState(1) Then
                             elements.Add(element)
@@ -456,7 +456,7 @@ Namespace App.Netcon
                     Dim alpha As Double = _hoverTooltip.Alpha
 
                     ' Alpha 0 or Nothing text skips all drawing, including the matrix push and the
-                    ' method_10/method_11 pair.
+                    ' BeginOrtho2D/EndOrtho2D pair.
                     If alpha <> 0 AndAlso text IsNot Nothing Then
 
                         ' Only CRLF splits lines; a bare LF stays inside one line.

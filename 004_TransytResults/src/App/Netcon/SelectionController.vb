@@ -70,8 +70,8 @@ Namespace App.Netcon
         End Function
 
         ''' <summary>
-        ''' With replace, only elements that leave the selection get imethod_2. Kept elements get
-        ''' imethod_1 again. Nothing entries are skipped and duplicates are added once.
+        ''' With replace, only elements that leave the selection get DeselectElement. Kept elements get
+        ''' SelectElement again. Nothing entries are skipped and duplicates are added once.
         ''' </summary>
         Public Sub SetSelection(elements As ICollection(Of DiagramElement), Optional selectFlag As Boolean = False, Optional replace As Boolean = True)
             If replace Then

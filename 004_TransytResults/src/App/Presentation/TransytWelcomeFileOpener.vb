@@ -34,7 +34,7 @@ Namespace App.Presentation
                         ' clean the file name if coming from library 
                         newFile.FileName.FileName = Nothing
 
-                        ' The enumerator is passed through method_4 and written back. The
+                        ' The enumerator is passed through GetIdValue and written back. The
                         ' acceleration values below use the same pattern followed by
                         ' UtilXmlIO.ParseDouble.
                         newFile.TransytData.FileDescription.Enumerator.Value = App.Serialization.XmlHelpers.UtilXml.GetIdValue(newFile.TransytData.FileDescription.Enumerator)

@@ -592,7 +592,7 @@ Partial Public Class LaneDiagramObject
             ' Add that multiplied by clamped fractional part
             Dim interpolatedDensity As MeasureModel.Occupancy = MeasureModel.Occupancy.Add(currentDensity, MeasureModel.Occupancy.Multiply(densityDiff, ClampedFractionalPart))
 
-            ' When smethod_11 holds for the new value against the previous one, the previous value
+            ' When Occupancy.IsLessThan holds for the new value against the previous one, the previous value
             ' is reused, and that band is drawn with zero extent.
             If MeasureModel.Occupancy.IsLessThan(interpolatedDensity, oldPrevDensity) Then
                 interpolatedDensity = oldPrevDensity
@@ -666,7 +666,7 @@ Partial Public Class LaneDiagramObject
             Dim col As Drawing.Color = cellInfo.DisplayColor
             If _netconDataTransyt.DataFileTransyt._reportConfiguration.Animation = ReportSettings.AnimationStyle.Fade Then
                 ' In Fade style the colour moves from yellow towards red by 10 green steps per
-                ' second of the duration from smethod_7, reaching full red at 25.5 s. For example,
+                ' second of the duration from Duration.Subtract, reaching full red at 25.5 s. For example,
                 ' 12 s gives (255,135,0).
                 Dim diff As Cpdm.Units.Duration = Cpdm.Units.Duration.Subtract(CurrentTime, cellInfo.EndTime)
                 Dim green As Integer = Min(255, CInt(diff.second * 10))

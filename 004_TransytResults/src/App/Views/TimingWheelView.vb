@@ -471,7 +471,7 @@ Public Class TimingWheelView
     End Sub
 
     Private Sub DisplayCycleTime()
-        ' When method_4(1) is True, the disc and cycle time text are left out entirely, whereas
+        ' When HasState(1) is True, the disc and cycle time text are left out entirely, whereas
         ' other parts are only blended with white.
         If Me.HasState(1) = False Then
             GL.GLPushMatrix()

@@ -220,7 +220,7 @@ Namespace App.Views
         End Function
 
         ''' <summary>
-        ''' Each OD location for which method_11(Me) is true gets moved. The matrix itself moves
+        ''' Each OD location for which IsAtTrafficNode(Me) is true gets moved. The matrix itself moves
         ''' only when every one of its locations passes that check and at least one exists, so an
         ''' empty matrix, or one shared with other nodes, stays where it is.
         ''' </summary>
@@ -408,7 +408,7 @@ Namespace App.Views
                 ' show through.
                 GL.GLBlendFunc(GL.gl_SRC_ALPHA, GL.gl_ONE_MINUS_SRC_ALPHA)
 
-                ' When method_4(1, Nothing) is true the colour is blended with white; the node
+                ' When HasState(1, Nothing) is true the colour is blended with white; the node
                 ' label is also skipped in that case.
                 If HasState(1, Nothing) Then colourIn = colourIn.BlendWithWhite()
 

@@ -94,7 +94,7 @@ Public Class TrafficStreamFlareView
 
     ''' <summary>
     ''' The box sits at the end bend of the parent arm's line, pushed sideways by this stream's
-    ''' offset from method_9, and runs one direction vector along the segment. Flares are stacked
+    ''' offset from GetCachedDistance, and runs one direction vector along the segment. Flares are stacked
     ''' across the stream, each one half-thickness wide.
     ''' </summary>
     Protected Overrides Sub ComputeLayout()
@@ -120,7 +120,7 @@ Public Class TrafficStreamFlareView
     Protected Overrides Sub DrawDisplayList2D()
 
         ' The fill is a pale tint of the stream colour, and it is blended further toward white
-        ' when method_4(1, Nothing) holds.
+        ' when HasState(1, Nothing) holds.
         Dim fillColour As Colour = ParentTrafficStream.Trafficstream.Colour.BlendWithWhite(90.0)
         If Me.HasState(1, Nothing) Then
             fillColour = fillColour.BlendWithWhite()

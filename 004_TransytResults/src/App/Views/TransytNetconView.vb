@@ -219,7 +219,7 @@ Public Class TransytNetconView
 
     ''' <summary>
     ''' Collects the items of the directional path and passes each one MessageColour through
-    ''' method_1. The items from vmethod_4 always come first. If the start object is not found, or
+    ''' SetSelectionColour. The items from FindViewElements always come first. If the start object is not found, or
     ''' selectedObject matches no case, only those items are returned.
     ''' </summary>
     Private Function GetDirectionalPathItems(ByVal InterfaceIn As IModelObject, ByVal selectedObject As ControllingTypeSetting.ControllingType, ByVal fromString As [String], ByVal toString As [String], ByVal DirectionType As FirstVehicleDirectionSetting.FirstVehicleDirection) As List(Of DiagramElement)
@@ -253,7 +253,7 @@ Public Class TransytNetconView
                             Lists.Add(Item)
                         Next
                     Case Else
-                        ' Thrown only after method_1 has already been called on the start item and
+                        ' Thrown only after SetSelectionColour has already been called on the start item and
                         ' it has been added to the list.
                         Throw New NotImplementedException("Unknown Item")
                 End Select
@@ -281,7 +281,7 @@ Public Class TransytNetconView
                                 Lists.Add(Item)
                             Next
                         Case Else
-                            ' Thrown only after method_1 has been called on the links handled so
+                            ' Thrown only after SetSelectionColour has been called on the links handled so
                             ' far.
                             Throw New NotImplementedException("Unknown Item")
                     End Select
@@ -296,8 +296,8 @@ Public Class TransytNetconView
 
 
     ''' <summary>
-    ''' Collects the items for a controlling kind, each passed MessageColour through method_1. The
-    ''' vmethod_4 items always come first. A start object that is not found leaves only those items.
+    ''' Collects the items for a controlling kind, each passed MessageColour through SetSelectionColour. The
+    ''' FindViewElements items always come first. A start object that is not found leaves only those items.
     ''' </summary>
     Private Function GetControllingPathItems(ByVal InterfaceIn As IModelObject, ByVal selectedObject As ControllingTypeNode.ControllingKind, ByVal fromString As [String], ByVal toString As [String], ByVal PedestrianCrossing As String, ByVal ControlLink As String) As List(Of DiagramElement)
 

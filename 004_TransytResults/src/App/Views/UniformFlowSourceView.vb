@@ -147,7 +147,7 @@ Public Class UniformFlowSourceView
             Me._arrowHeadRight = Me._basePosition + (Me._perpendicular * sideScale - Me._direction * alongScale)
 
             Me._labelAngle = Me._direction.SignedAngleX(New Framework.GenericClasses.Geometry.Vector3D(0, 1, 0))
-            ' When Camera.method_3 is true for the direction, the label is turned half a turn and
+            ' When Camera.IsFacing is true for the direction, the label is turned half a turn and
             ' moved to the other side.
             If Me.NetconData.Camera.IsFacing(Me._direction) Then
                 _labelSide = -1
@@ -164,7 +164,7 @@ Public Class UniformFlowSourceView
         If Me.HasState(1) Then
             foreColour = foreColour.BlendWithWhite()
         End If
-        ' This check comes after the method_4(1) blend, so when both hold, red wins.
+        ' This check comes after the HasState(1) blend, so when both hold, red wins.
         If Me.HasState(0) Then
             foreColour = New Colour(255, 0, 0)
         End If

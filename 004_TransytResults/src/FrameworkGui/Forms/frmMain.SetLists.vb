@@ -311,7 +311,7 @@ Partial Public Class frmMain
         Dim current As Object = Nothing
         If Me._currentFile IsNot Nothing Then
             current = Me._currentFile.TimeSegmentManager.CurrentTimeSegment
-            ' The loop includes NumberOfTimeSegments itself. Only indexes for which vmethod_0
+            ' The loop includes NumberOfTimeSegments itself. Only indexes for which ShouldShowSegment
             ' returns True are listed.
             For i As Integer = 0 To Me._currentFile.TimeSegmentManager.NumberOfTimeSegments
                 If Me._currentFile.TimeSegmentManager.ShouldShowSegment(i) Then

@@ -149,7 +149,7 @@ Public Class RotateSelectionMode
 
 
             End If
-            ' Returning to Idle before method_4 lets the next OnDragStart begin a new drag.
+            ' Returning to Idle before ApplyDefaultMode lets the next OnDragStart begin a new drag.
             currentDragPhase = DragPhase.Idle
             NetconData.NetconModes.ApplyDefaultMode()
 

@@ -670,7 +670,7 @@ Namespace TRANSYTNetcon.Netcon
         ''' <summary>
         ''' Every branch assigns all three flags, so no value from the previous control type is
         ''' kept. The event is logged with the link's UniqueID before the flags change. A sender
-        ''' matching none of the items still logs and calls method_5.
+        ''' matching none of the items still logs and calls RaiseRefresh.
         ''' </summary>
         Private Sub ControlTypeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles mnuLinkSignalised.Click, mnuLinkSignalisedGiveway.Click, mnuLinkGivewayBottleneck.Click, mnuLinkGiveway.Click, mnuLinkBottleneck.Click, mnuLinkUnrestricted.Click
 

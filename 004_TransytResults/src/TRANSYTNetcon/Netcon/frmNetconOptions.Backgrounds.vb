@@ -101,7 +101,7 @@ Partial Public Class frmNetconOptions
                                                                  "Enter a name for new Text Set.  It will then be saved in your personal user preferences and can be applied to any file."),
                                                              Localisation.Translator.Translate("Add Text Set"),
                                                              Localisation.Translator.Translate("New Text Set")), False)
-        ' The name goes through UtilDataModelId.method_7 before this check, and the new set is
+        ' The name goes through UtilDataModelId.SanitiseId before this check, and the new set is
         ' built from the current file's texts.
         If newName IsNot String.Empty Then
             NetconTextsRegistry.NetconTextsManager.AddLayout(newName, DataFileTransyt.TransytData.Netcon.Settings.Texts)

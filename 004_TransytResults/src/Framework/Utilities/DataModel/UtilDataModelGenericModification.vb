@@ -200,7 +200,7 @@ Public Class UtilDataModelGenericModification
 
     ''' <summary>
     ''' Always returns a new list. An explicit comparer sorts everything. Otherwise, unless the sort
-    ''' mode is the one the File Order setting selects (Alphabetic), the items method_0 marks as unsortable are appended unsorted after the
+    ''' mode is the one the File Order setting selects (Alphabetic), the items SplitByLookupValue marks as unsortable are appended unsorted after the
     ''' sorted ones. List.Sort is not stable. items is enumerated twice.
     ''' </summary>
     Public Function SortNodesForDisplay(Of T As Core.IModelObject)(ByVal items As IEnumerable(Of T), Optional ByVal comparer As IComparer(Of Core.IModelObject) = Nothing) As List(Of T)

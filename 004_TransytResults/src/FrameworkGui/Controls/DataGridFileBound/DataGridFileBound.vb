@@ -139,8 +139,8 @@ Partial Public Class DataGridFileBound
         Dim addNewItem As ToolStripItem = Me._contextMenuRowHeader.Items.Item("ctx_AddNew")
         Dim list As New List(Of IModelObject)()
         For Each entry3_Node As IModelObject In nodes
-            ' Each node is replaced by the last entry vmethod_1 returns, as in the single-row
-            ' menu. Nodes with an empty result, or that method_1 rejects, are left out.
+            ' Each node is replaced by the last entry GetAncestorChain returns, as in the single-row
+            ' menu. Nodes with an empty result, or that CanRemove rejects, are left out.
             Dim list2 As List(Of IModelObject) = DataModelUtilities.UtilDataModelDisplay.GetAncestorChain(entry3_Node, False)
             If list2.Count > 0 Then
                 Dim entry3_Node2 As IModelObject = list2.Item(list2.Count - 1)
@@ -193,7 +193,7 @@ Partial Public Class DataGridFileBound
 
         Dim entry3_Schema As SchemaElement = entry3_Node.Schema
         Dim text As String = DataModelUtilities.UtilDataModelDisplay.GetSectionPresentationStyle(Me._dataFile, entry3_Node, True)
-        ' Both add items depend on method_0; only delete uses method_1.
+        ' Both add items depend on CanAdd; only delete uses CanRemove.
         Dim copies_ok As Boolean = RuleRegistry.AddRemoveRules.CanAdd(Me._dataFile, entry3_Node)
         Dim flag As Boolean = RuleRegistry.AddRemoveRules.CanRemove(Me._dataFile, entry3_Node)
         'Add a copy menu item

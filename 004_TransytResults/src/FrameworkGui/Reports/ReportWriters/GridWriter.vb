@@ -86,7 +86,7 @@ Namespace FrameworkGui.Reports.ReportWriters
       For Each d As IModelObject In lDataNodes
 
         If PresentationRulesProvider.SectionPresentationStyleRules.BuildItemNode(pDataFile, d).VisibleInReport Then
-          ' Only nodes for which method_1 returns more than one item are written; a node with one
+          ' Only nodes for which GetValueProperties returns more than one item are written; a node with one
           ' or none is skipped.
           If DataModelUtilities.UtilDataModelExploring.GetValueProperties(d).Count > 1 Then
             ' All column lists are Nothing, so the columns are built from the node's schema.
@@ -283,7 +283,7 @@ Namespace FrameworkGui.Reports.ReportWriters
           '-------  Get Values TO Render
           Dim listOfRowsOfDataToRender As New List(Of System.Collections.Generic.List(Of BasicTableWriter.CellItemBase))
 
-          ' True only while the first written row is built; it is passed to vmethod_7 for each of
+          ' True only while the first written row is built; it is passed to GetColumnStyle for each of
           ' that row's cells.
           Dim firstInvalidDataRow As Boolean = True
 
@@ -335,7 +335,7 @@ Namespace FrameworkGui.Reports.ReportWriters
 
           'Write out grid if there is anything in it
           If listOfRowsOfDataToRender.Count <> 0 Then
-            ' method_0 and method_1 bracket the written output and must stay paired.
+            ' BeginSection and EndSection bracket the written output and must stay paired.
             dataset._pageBreaks.BeginSection()
 
             ' Contains rather than equality is used, so a prefixed caption such as "Section: NONE"
@@ -394,7 +394,7 @@ Namespace FrameworkGui.Reports.ReportWriters
     End Function
 
     ''' <summary>
-    ''' Builds one column per schema element chosen by vmethod_5, each addressed by a path relative
+    ''' Builds one column per schema element chosen by GetIncludedChildren, each addressed by a path relative
     ''' to d.
     ''' </summary>
     Public Shared Function BuildColumnsFromSchema(ByVal pDataFile As Framework.DataFileNS.DataFile, ByVal d As IModelObject, ByVal includeEverything As Boolean) As List(Of GridColumn)

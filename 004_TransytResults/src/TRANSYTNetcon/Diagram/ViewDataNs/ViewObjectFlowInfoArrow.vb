@@ -138,7 +138,7 @@ Namespace TRANSYTNetcon.Diagram.ViewDataNs
             Dim arrowText_rotationFlip As Integer = 1
 
             Dim textBox As Vector3D = arrowPt1 + flowBoxDirectionInvert * 0.5
-            ' When method_3 returns True, the label turns a further 180 degrees and prints with
+            ' When IsFacing returns True, the label turns a further 180 degrees and prints with
             ' flip -1.
             If NetconData.Camera.IsFacing(flowBoxDirectionInvert) = True Then
                 arrowText_rotationFlip = -1

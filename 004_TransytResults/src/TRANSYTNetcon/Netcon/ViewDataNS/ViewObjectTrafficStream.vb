@@ -521,7 +521,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
         Public Sub UpdateSignalState()
 
-            ' Nothing is updated while method_4(1, Nothing) is true, when no controller view has
+            ' Nothing is updated while HasState(1, Nothing) is true, when no controller view has
             ' been resolved, or when the stream is not signal controlled.
             If Not Me.HasState(1, Nothing) AndAlso Me.SignalController IsNot Nothing AndAlso Me.Trafficstream.xDataNodeItemTrafficstream.IsSignalControlled.Value Then
 
@@ -969,7 +969,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
             Dim segment As NetconSegment = Me._line.GetSegmentAtPosition(1.0)
 
             If Me.NetconDataTransyt.GraphicsOptionsTransyt.LinkStoplines.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextE3D.Value AndAlso Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmTextE3D.Value Then
-                ' When Camera.method_3 is false, the cuboid is turned a half turn and shifted to
+                ' When Camera.IsFacing is false, the cuboid is turned a half turn and shifted to
                 ' the opposite side, so it stays on the same screen side of the stopline.
                 Dim angle As Double = segment.VectorPerpendicular.SignedAngleX(New Vector3D(0.0, 1.0, 0.0))
                 Dim direction As Integer = 0
@@ -1116,7 +1116,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
 
         ''' <summary>
         ''' alignX and alignY accept only -1, 0 or 1. Any other value throws. Nothing is drawn while
-        ''' method_4(1, Nothing) is true.
+        ''' HasState(1, Nothing) is true.
         ''' </summary>
         Private Sub DrawText(position As Vector3D, angle As Double, textScale As Double, text As String, alignX As Integer, alignY As Integer, Optional colourIn As Colour = Nothing)
             If Not Me.HasState(1, Nothing) Then
@@ -1163,7 +1163,7 @@ Namespace TRANSYTNetcon.Netcon.ViewDataNS
                 Dim textColour As Colour = Nothing
                 textColour = Me.NetconDataTransyt.GraphicsOptionsFileTransyt.ArmIdColour.Value
                 ' A passed colour overrides the option colour, and is still blended with white
-                ' when method_4(1, Nothing) is true.
+                ' when HasState(1, Nothing) is true.
                 If colourIn IsNot Nothing Then
                     textColour = colourIn
                 End If

@@ -335,7 +335,7 @@ Partial Friend Class frmControllerStreamData
 
     ''' <summary>
     ''' If no new ID is returned, nothing is changed. With Nothing a new stream is created;
-    ''' otherwise method_4 is applied to the given stream. Either way the result gets the new ID and
+    ''' otherwise CopyNode is applied to the given stream. Either way the result gets the new ID and
     ''' is saved.
     ''' </summary>
     Private Sub UpdateControllerStreamID(ByVal controllerStream As ControllerStream)
@@ -551,7 +551,7 @@ Partial Friend Class frmControllerStreamData
     End Sub
 
     Private Sub btnShowInterstageMatrix_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowInterstageMatrix.Click
-        ' Opens the same intergreen matrix form as btnViewIGMatrix, then calls method_16 on it.
+        ' Opens the same intergreen matrix form as btnViewIGMatrix, then calls ShowInterstageMatrix on it.
         ' The cast assumes LoadForm returns that form type.
         DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(dataFile, GetType(TRANSYT_GUI.Forms.frmIntergreenMatrix), True, True, True), TRANSYT_GUI.Forms.frmIntergreenMatrix).ShowInterstageMatrix()
     End Sub
@@ -607,7 +607,7 @@ Partial Friend Class frmControllerStreamData
 
             Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
 
-            ' method_12 gives the selected phase, or Nothing when there is none.
+            ' GetSelectedNode gives the selected phase, or Nothing when there is none.
             Dim tmpPhase As TRANSYTDataModel.TRANSYTData.SignalPhase = Global.Utilities.DataModelUtilities.UtilDataModelModification.GetSelectedNode(Of TRANSYTDataModel.TRANSYTData.SignalPhase)(Me.dataFile)
             If Not tmpPhase Is Nothing Then
 
@@ -750,7 +750,7 @@ Partial Friend Class frmControllerStreamData
 
 
         ' The form is loaded without showing it. ActiveControllerStream is set before Show and
-        ' method_10, so both see the selected stream.
+        ' RunAllSequences, so both see the selected stream.
         Dim frmRunAllStageSequences = DirectCast(FrameworkGui.Forms.frmTemplateMDIChild.LoadForm(Me.dataFileTransyt, GetType(TRANSYT_GUI.Forms.frmRunAllStageSequences), False, True, True), TRANSYT_GUI.Forms.frmRunAllStageSequences)
         ' This reads _activeController.DataNode with no Nothing check of its own.
         Dim controllerStream = DirectCast(Me._activeController.DataNode, TRANSYTDataModel.TRANSYTData.ControllerStream)
