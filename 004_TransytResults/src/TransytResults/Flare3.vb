@@ -30,7 +30,7 @@ Namespace TransytResults
         ''' <summary>
         ''' Exposes the same FlareGroup parent through the interface, typed as IModelObject.
         ''' </summary>
-        Private ReadOnly Property Parent_I3() As IModelObject Implements IHierarchyNode.Parent
+        Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
             Get
                 Return _Parent
             End Get

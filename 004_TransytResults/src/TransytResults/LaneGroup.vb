@@ -25,7 +25,7 @@ Namespace TransytResults
             End Get
         End Property
         Private _Parent As Link2
-        Private ReadOnly Property Parent_I3() As IModelObject Implements IHierarchyNode.Parent
+        Private ReadOnly Property IHierarchyNode_Parent() As IModelObject Implements IHierarchyNode.Parent
             Get
                 Return _Parent
             End Get
@@ -37,7 +37,7 @@ Namespace TransytResults
         End Property
         Private ReadOnly _Schema As SchemaElement
 
-        Private ReadOnly Property Lane_I133() As ISchemaEnumerable(Of ILane) Implements ILaneOwner.Lane
+        Private ReadOnly Property ILaneOwner_Lane() As ISchemaEnumerable(Of ILane) Implements ILaneOwner.Lane
             Get
                 Return _Lanes
             End Get

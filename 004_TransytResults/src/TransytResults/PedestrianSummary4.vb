@@ -22,7 +22,7 @@ Namespace TransytResults
         End Property
 
         ' Provide access to the parent entity through the interface
-        Private ReadOnly Property Parent_Interface3() As Core.IModelObject Implements Core.IHierarchyNode.Parent
+        Private ReadOnly Property IHierarchyNode_Parent() As Core.IModelObject Implements Core.IHierarchyNode.Parent
             Get
                 Return dataParentm
             End Get
