@@ -69,7 +69,7 @@ Namespace TransytResults
             Me._FuelConsumption = New FuelEconomyResults(Me, SetDefaults)
             Me._JourneyTimes = New JourneyTimesResult(Me, SetDefaults)
             Me._Flare = New FlareResult(Me, SetDefaults)
-            Me._Advanced = New AdvancedResults5(Me, SetDefaults)
+            Me._Advanced = New BusAdvancedResults(Me, SetDefaults)
             ' Only the time segment gets its defaults here. Each group was already handed
             ' SetDefaults in its own constructor.
             If SetDefaults Then
@@ -94,7 +94,7 @@ Namespace TransytResults
             Me._FuelConsumption = New FuelEconomyResults(Me, itemToClone._FuelConsumption)
             Me._JourneyTimes = New JourneyTimesResult(Me, itemToClone._JourneyTimes)
             Me._Flare = New FlareResult(Me, itemToClone._Flare)
-            Me._Advanced = New AdvancedResults5(Me, itemToClone._Advanced)
+            Me._Advanced = New BusAdvancedResults(Me, itemToClone._Advanced)
         End Sub
 
 #Region "IDisposable Support"
@@ -397,14 +397,14 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _Advanced As AdvancedResults5
+        Private WithEvents _Advanced As BusAdvancedResults
         Private ReadOnly Property ILTSResultsAdvanced() As TRANSYTDataModel.TRANSYTData.IResultsAdvanced Implements TRANSYTDataModel.TRANSYTData.ILTSResults.Advanced
             Get
                 Return Me._Advanced
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property Advanced As AdvancedResults5
+        <CollectionItem(True, False)> Public ReadOnly Property Advanced As BusAdvancedResults
             Get
                 Return Me._Advanced
             End Get

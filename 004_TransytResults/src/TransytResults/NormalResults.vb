@@ -80,7 +80,7 @@ Namespace TransytResults
             _FuelConsumption = New FuelResults(Me, SetDefaults)
             _JourneyTimes = New JourneyTimesResults2(Me, SetDefaults)
             _Flare = New FlareResults3(Me, SetDefaults)
-            _Advanced = New AdvancedResults4(Me, SetDefaults)
+            _Advanced = New NormalAdvancedResults(Me, SetDefaults)
 
 
 
@@ -113,7 +113,7 @@ Namespace TransytResults
             _FuelConsumption = New FuelResults(Me, itemToClone._FuelConsumption)
             _JourneyTimes = New JourneyTimesResults2(Me, itemToClone._JourneyTimes)
             _Flare = New FlareResults3(Me, itemToClone._Flare)
-            _Advanced = New AdvancedResults4(Me, itemToClone._Advanced)
+            _Advanced = New NormalAdvancedResults(Me, itemToClone._Advanced)
 
         End Sub
 
@@ -391,13 +391,13 @@ Namespace TransytResults
                 Return _Flare
             End Get
         End Property
-        Private WithEvents _Advanced As AdvancedResults4
+        Private WithEvents _Advanced As NormalAdvancedResults
         Private ReadOnly Property ILTSResults_Advanced As IResultsAdvanced Implements ILTSResults.Advanced
             Get
                 Return _Advanced
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property Advanced As AdvancedResults4
+        <CollectionItem(True, False)> Public ReadOnly Property Advanced As NormalAdvancedResults
             Get
                 Return _Advanced
             End Get

@@ -21,7 +21,7 @@ Namespace TransytResults
         Private WithEvents _FuelConsumption As FuelMetrics
         Private WithEvents _JourneyTimes As JourneyTimesResults
         Private WithEvents _Flare As FlareResults2
-        Private WithEvents _Advanced As AdvancedResults3
+        Private WithEvents _Advanced As FeederPathSegmentAdvancedResults
         Private m_IsDisposed As Boolean
 
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
@@ -178,7 +178,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property Advanced As AdvancedResults3
+        Public ReadOnly Property Advanced As FeederPathSegmentAdvancedResults
             Get
                 Return _Advanced
             End Get
@@ -206,7 +206,7 @@ Namespace TransytResults
             _FuelConsumption = New FuelMetrics(Me, SetDefaults)
             _JourneyTimes = New JourneyTimesResults(Me, SetDefaults)
             _Flare = New FlareResults2(Me, SetDefaults)
-            _Advanced = New AdvancedResults3(Me, SetDefaults)
+            _Advanced = New FeederPathSegmentAdvancedResults(Me, SetDefaults)
             ' Only the time segment's defaults are applied here, because each section receives
             ' SetDefaults in its own constructor.
             If SetDefaults Then
@@ -233,7 +233,7 @@ Namespace TransytResults
             _FuelConsumption = New FuelMetrics(Me, itemToClone._FuelConsumption)
             _JourneyTimes = New JourneyTimesResults(Me, itemToClone._JourneyTimes)
             _Flare = New FlareResults2(Me, itemToClone._Flare)
-            _Advanced = New AdvancedResults3(Me, itemToClone._Advanced)
+            _Advanced = New FeederPathSegmentAdvancedResults(Me, itemToClone._Advanced)
         End Sub
 
         Public ReadOnly Property IsDisposed As Boolean Implements Core.IModelObject.IsDisposed

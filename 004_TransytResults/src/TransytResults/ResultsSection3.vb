@@ -31,7 +31,7 @@ Public Class ResultsSection3
         Me._FuelConsumption = New FuelResults3(Me, SetDefaults)
         Me._JourneyTimes = New JourneyTimesResults5(Me, SetDefaults)
         Me._Flare = New FlareResults7(Me, SetDefaults)
-        Me._Advanced = New AdvancedResults8(Me, SetDefaults)
+        Me._Advanced = New EntryLinkAdvancedResults(Me, SetDefaults)
 
         ' Only the time segment gets its defaults here. Each result group got the same flag in its
         ' own constructor above.
@@ -58,7 +58,7 @@ Public Class ResultsSection3
         Me._FuelConsumption = New FuelResults3(Me, itemToClone._FuelConsumption)
         Me._JourneyTimes = New JourneyTimesResults5(Me, itemToClone._JourneyTimes)
         Me._Flare = New FlareResults7(Me, itemToClone._Flare)
-        Me._Advanced = New AdvancedResults8(Me, itemToClone._Advanced)
+        Me._Advanced = New EntryLinkAdvancedResults(Me, itemToClone._Advanced)
 
     End Sub
 
@@ -435,14 +435,14 @@ Public Class ResultsSection3
         End Get
     End Property
 
-    Private WithEvents _Advanced As AdvancedResults8
+    Private WithEvents _Advanced As EntryLinkAdvancedResults
     Private ReadOnly Property ILTSResults_Advanced() As IResultsAdvanced Implements ILTSResults.Advanced
         Get
             Return _Advanced
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property Advanced As AdvancedResults8
+    <CollectionItem(True, False)> Public ReadOnly Property Advanced As EntryLinkAdvancedResults
         Get
             Return _Advanced
         End Get

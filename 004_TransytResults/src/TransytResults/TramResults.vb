@@ -67,7 +67,7 @@ Public Class TramResults
         _FuelConsumption = New FuelResultsModel(Me, SetDefaults)
         _JourneyTimes = New JourneyTimesResults3(Me, SetDefaults)
         _Flare = New FlareResults4(Me, SetDefaults)
-        _Advanced = New AdvancedResults6(Me, SetDefaults)
+        _Advanced = New TramAdvancedResults(Me, SetDefaults)
 
         ' Only the time segment receives defaults here. Each section gets SetDefaults and handles
         ' its own defaults.
@@ -95,7 +95,7 @@ Public Class TramResults
         _FuelConsumption = New FuelResultsModel(Me, itemToClone._FuelConsumption)
         _JourneyTimes = New JourneyTimesResults3(Me, itemToClone._JourneyTimes)
         _Flare = New FlareResults4(Me, itemToClone._Flare)
-        _Advanced = New AdvancedResults6(Me, itemToClone._Advanced)
+        _Advanced = New TramAdvancedResults(Me, itemToClone._Advanced)
     End Sub
 
 
@@ -387,14 +387,14 @@ Public Class TramResults
         End Get
     End Property
 
-    Private WithEvents _Advanced As AdvancedResults6
+    Private WithEvents _Advanced As TramAdvancedResults
     Private ReadOnly Property ILTSResults_Advanced() As TRANSYTDataModel.TRANSYTData.IResultsAdvanced Implements ILTSResults.Advanced
         Get
             Return _Advanced
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property Advanced() As AdvancedResults6
+    Public ReadOnly Property Advanced() As TramAdvancedResults
         Get
             Return _Advanced
         End Get

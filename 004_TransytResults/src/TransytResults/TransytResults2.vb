@@ -201,7 +201,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " Advanced property : "
-    Private WithEvents _Advanced As AdvancedResults9
+    Private WithEvents _Advanced As ExitLinkAdvancedResults
     Private ReadOnly Property Interface_ILTSResults_Advanced As TRANSYTDataModel.TRANSYTData.IResultsAdvanced Implements TRANSYTDataModel.TRANSYTData.ILTSResults.Advanced
         Get
             Return _Advanced
@@ -209,7 +209,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property Advanced() As AdvancedResults9
+    Public ReadOnly Property Advanced() As ExitLinkAdvancedResults
         Get
             Return _Advanced
         End Get
@@ -241,7 +241,7 @@ Public Class TransytResults2
         _FuelConsumption = New FuelMetrics2(Me, SetDefaults)
         _JourneyTimes = New JourneyTimesResults6(Me, SetDefaults)
         _Flare = New FlareResults8(Me, SetDefaults)
-        _Advanced = New AdvancedResults9(Me, SetDefaults)
+        _Advanced = New ExitLinkAdvancedResults(Me, SetDefaults)
 
         If SetDefaults Then
             ' Set any attributes with a default value:
@@ -271,7 +271,7 @@ Public Class TransytResults2
         _FuelConsumption = New FuelMetrics2(Me, itemToClone._FuelConsumption)
         _JourneyTimes = New JourneyTimesResults6(Me, itemToClone._JourneyTimes)
         _Flare = New FlareResults8(Me, itemToClone._Flare)
-        _Advanced = New AdvancedResults9(Me, itemToClone._Advanced)
+        _Advanced = New ExitLinkAdvancedResults(Me, itemToClone._Advanced)
     End Sub
 
 #Region " IDisposable Support "

@@ -207,7 +207,7 @@ Namespace TransytResults
         End Property
 
 
-        Private WithEvents _Advanced As AdvancedResults2
+        Private WithEvents _Advanced As PathSegmentAdvancedResults
 
         Private ReadOnly Property IResultsAdvanced_Advanced() As TRANSYTDataModel.TRANSYTData.IResultsAdvanced Implements ILTSResults.Advanced
             Get
@@ -216,7 +216,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property Advanced() As AdvancedResults2
+        Public ReadOnly Property Advanced() As PathSegmentAdvancedResults
             Get
                 Return _Advanced
             End Get
@@ -251,7 +251,7 @@ Namespace TransytResults
             _FuelConsumption = New FuelConsumptionResults(Me, SetDefaults)
             _JourneyTimes = New ResultsJourneyTimes(Me, SetDefaults)
             _Flare = New ResultsFlare(Me, SetDefaults)
-            _Advanced = New AdvancedResults2(Me, SetDefaults)
+            _Advanced = New PathSegmentAdvancedResults(Me, SetDefaults)
 
             ' With SetDefaults False, the time segment keeps whatever ReportedIntField starts
             ' with. The same flag is passed to every child section above.
@@ -279,7 +279,7 @@ Namespace TransytResults
             _FuelConsumption = New FuelConsumptionResults(Me, itemToClone._FuelConsumption)
             _JourneyTimes = New ResultsJourneyTimes(Me, itemToClone._JourneyTimes)
             _Flare = New ResultsFlare(Me, itemToClone._Flare)
-            _Advanced = New AdvancedResults2(Me, itemToClone._Advanced)
+            _Advanced = New PathSegmentAdvancedResults(Me, itemToClone._Advanced)
 
         End Sub
 

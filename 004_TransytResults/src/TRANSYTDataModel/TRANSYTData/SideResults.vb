@@ -212,7 +212,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         ''' <exclude/> Private 
-        Private WithEvents m_Advanced As AdvancedResults10
+        Private WithEvents m_Advanced As SideAdvancedResults
         ''' <exclude/> ILTSResults.Advanced
         Private ReadOnly Property ILTSResults_Advanced() As IResultsAdvanced Implements ILTSResults.Advanced
             Get
@@ -220,7 +220,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property Advanced() As AdvancedResults10
+        Public ReadOnly Property Advanced() As SideAdvancedResults
             Get
                 Return m_Advanced
             End Get
@@ -255,7 +255,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_FuelConsumption = New FuelResults4(Me, SetDefaults)
             m_JourneyTimes = New JourneyTimesResults7(Me, SetDefaults)
             m_Flare = New FlareResults9(Me, SetDefaults)
-            m_Advanced = New AdvancedResults10(Me, SetDefaults)
+            m_Advanced = New SideAdvancedResults(Me, SetDefaults)
 
             ' Each child block already received SetDefaults in its own constructor. Only the
             ' attribute needs defaults applied here.
@@ -285,7 +285,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_FuelConsumption = New FuelResults4(Me, itemToClone.m_FuelConsumption)
             m_JourneyTimes = New JourneyTimesResults7(Me, itemToClone.m_JourneyTimes)
             m_Flare = New FlareResults9(Me, itemToClone.m_Flare)
-            m_Advanced = New AdvancedResults10(Me, itemToClone.m_Advanced)
+            m_Advanced = New SideAdvancedResults(Me, itemToClone.m_Advanced)
 
         End Sub
 

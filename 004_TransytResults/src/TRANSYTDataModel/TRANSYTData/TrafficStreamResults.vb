@@ -24,7 +24,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		Private WithEvents _FuelConsumption As TransytResults.FuelResults2
 		Private WithEvents _JourneyTimes As TransytResults.JourneyTimesResults4
 		Private WithEvents _Flare As TransytResults.FlareResults5
-		Private WithEvents _Advanced As TransytResults.AdvancedResults7
+		Private WithEvents _Advanced As TransytResults.TrafficStreamAdvancedResults
 
 		Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
 
@@ -177,7 +177,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property Advanced() As TransytResults.AdvancedResults7
+		Public ReadOnly Property Advanced() As TransytResults.TrafficStreamAdvancedResults
 			Get
 				Return _Advanced
 			End Get
@@ -207,7 +207,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 			_FuelConsumption = New TransytResults.FuelResults2(Me, SetDefaults)
 			_JourneyTimes = New TransytResults.JourneyTimesResults4(Me, SetDefaults)
 			_Flare = New TransytResults.FlareResults5(Me, SetDefaults)
-			_Advanced = New TransytResults.AdvancedResults7(Me, SetDefaults)
+			_Advanced = New TransytResults.TrafficStreamAdvancedResults(Me, SetDefaults)
 
 			' Only the time segment gets its defaults here. Each section received SetDefaults in
 			' its own constructor.
@@ -234,7 +234,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 			_FuelConsumption = New TransytResults.FuelResults2(Me, itemToClone._FuelConsumption)
 			_JourneyTimes = New TransytResults.JourneyTimesResults4(Me, itemToClone._JourneyTimes)
 			_Flare = New TransytResults.FlareResults5(Me, itemToClone._Flare)
-			_Advanced = New TransytResults.AdvancedResults7(Me, itemToClone._Advanced)
+			_Advanced = New TransytResults.TrafficStreamAdvancedResults(Me, itemToClone._Advanced)
 		End Sub
 
 		Private disposedValue As Boolean ' To detect redundant calls

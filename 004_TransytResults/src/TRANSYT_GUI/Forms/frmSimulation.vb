@@ -379,7 +379,7 @@ Friend Class frmSimulation
 
         ' First() throws InvalidOperationException if the network has no arms or the first arm has
         ' no traffic streams.
-        Dim advanced As TransytResults.AdvancedResults7 = DirectCast(dataFile, DataFileTransyt).TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First().GetResultAt(1).Advanced
+        Dim advanced As TransytResults.TrafficStreamAdvancedResults = DirectCast(dataFile, DataFileTransyt).TransytData.Network.Arms.Arms.First().TrafficStreams.TrafficStreams.First().GetResultAt(1).Advanced
         dataFile.SelectedItems.SetActiveDataNode(Me, advanced)
     End Sub
 End Class

@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' schema element. It can clone them onto a new parent, load them from XML, and write them as XML
 ''' text.
 ''' </summary>
-Public Class AdvancedResults3
+Public Class FeederPathSegmentAdvancedResults
     Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsAdvanced
 
 
@@ -204,7 +204,7 @@ Public Class AdvancedResults3
     ''' Takes the schema from itemToClone rather than looking it up under parentIn. It copies no
     ''' values and applies no defaults; Merge copies the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As AdvancedResults3)
+    Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As FeederPathSegmentAdvancedResults)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
@@ -296,7 +296,7 @@ Public Class AdvancedResults3
     Public Function Merge(newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         Dim ITEM_parent As ResultsNode = DirectCast(newParent, ResultsNode)
 
-        Dim ITEM As New AdvancedResults3(ITEM_parent, Me)
+        Dim ITEM As New FeederPathSegmentAdvancedResults(ITEM_parent, Me)
         ITEM.AddChild(Me)
 
         Return ITEM
@@ -304,11 +304,11 @@ Public Class AdvancedResults3
 
     ''' <summary>
     ''' Despite the name, nothing is added as a child. All sixteen values are copied from source
-    ''' into this instance's existing fields, overwriting them. source must be an AdvancedResults3,
+    ''' into this instance's existing fields, overwriting them. source must be an FeederPathSegmentAdvancedResults,
     ''' or DirectCast throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim ITEM As AdvancedResults3 = DirectCast(source, AdvancedResults3)
+        Dim ITEM As FeederPathSegmentAdvancedResults = DirectCast(source, FeederPathSegmentAdvancedResults)
 
         _DegreeOfSaturationPenalty.CopyFrom(ITEM._DegreeOfSaturationPenalty)
         _PedGapAcceptingPenalty.CopyFrom(ITEM._PedGapAcceptingPenalty)

@@ -10,7 +10,7 @@ Namespace TransytResults
 ''' objects, creates them in its constructors and disposes them in Dispose. It reports any field
 ''' change upward through DataChangedEvent.
 ''' </summary>
-Public Class AdvancedResults6
+Public Class TramAdvancedResults
     Implements IDisposable
     Implements IModelObject
     Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
@@ -217,7 +217,7 @@ Public Class AdvancedResults6
     ''' no defaults. Call AddChild with itemToClone afterwards to carry the values across, as Merge
     ''' does.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As AdvancedResults6)
+    Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As TramAdvancedResults)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _DegreeOfSaturationPenalty = New DoubleField(Me, itemToClone._DegreeOfSaturationPenalty.Schema)
@@ -314,18 +314,18 @@ Public Class AdvancedResults6
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim Parent As TramResults = DirectCast(parentIn, TramResults)
-        Dim result As New AdvancedResults6(Parent, Me)
+        Dim result As New TramAdvancedResults(Parent, Me)
         result.AddChild(Me)
         Return result
     End Function
 
     ''' <summary>
     ''' Overwrites every field of this object with the matching field of source; it does not attach
-    ''' source as a child. source must be an AdvancedResults6, or DirectCast throws
+    ''' source as a child. source must be an TramAdvancedResults, or DirectCast throws
     ''' InvalidCastException. Merge relies on this to fill a clone.
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim item As AdvancedResults6 = DirectCast(source, AdvancedResults6)
+        Dim item As TramAdvancedResults = DirectCast(source, TramAdvancedResults)
         _DegreeOfSaturationPenalty.CopyFrom(item._DegreeOfSaturationPenalty)
         _PedGapAcceptingPenalty.CopyFrom(item._PedGapAcceptingPenalty)
         _WarmedUp.CopyFrom(item._WarmedUp)

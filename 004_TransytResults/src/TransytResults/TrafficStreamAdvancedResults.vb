@@ -12,7 +12,7 @@ Namespace TransytResults
     ''' AddChild, WriteXml, WriteText and the handler list of OnItemDataChanged. A field added or
     ''' renamed in one of these places must be changed in all of them.
     ''' </summary>
-    Public Class AdvancedResults7
+    Public Class TrafficStreamAdvancedResults
         Implements IDisposable
         Implements IModelObject
         Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
@@ -89,7 +89,7 @@ Namespace TransytResults
         ''' Clone constructor. It reuses the source's schema elements but copies no values, and
         ''' InitializeFieldValue is not called. Merge follows it with AddChild to bring the values across.
         ''' </summary>
-        Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, ByVal itemToClone As AdvancedResults7)
+        Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, ByVal itemToClone As TrafficStreamAdvancedResults)
             parentResults = parentIn
             ' The schema element is taken from the source, not looked up through parentIn, so
             ' parentIn's schema is not consulted here.
@@ -197,7 +197,7 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim streamResults As TRANSYTDataModel.TRANSYTData.TrafficStreamResults = CType(newParent, TRANSYTDataModel.TRANSYTData.TrafficStreamResults)
-            Dim copy As New AdvancedResults7(streamResults, Me)
+            Dim copy As New TrafficStreamAdvancedResults(streamResults, Me)
             ' The constructor above only set up the schema; this call copies the values from Me
             ' into the copy.
             copy.AddChild(Me)
@@ -206,10 +206,10 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Copies node's values over this object's, one field at a time. node must be an
-        ''' AdvancedResults7, or CType throws.
+        ''' TrafficStreamAdvancedResults, or CType throws.
         ''' </summary>
         Public Sub AddChild(ByVal node As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim source As AdvancedResults7 = CType(node, AdvancedResults7)
+            Dim source As TrafficStreamAdvancedResults = CType(node, TrafficStreamAdvancedResults)
 
             _DegreeOfSaturationPenalty.CopyFrom(source._DegreeOfSaturationPenalty)
             _PedGapAcceptingPenalty.CopyFrom(source._PedGapAcceptingPenalty)

@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' in WriteText and listed in the event handler. A new field must be added to all of these places,
 ''' or it will be lost on merge, load or save.
 ''' </summary>
-Public Class AdvancedResults2
+Public Class PathSegmentAdvancedResults
 	Implements System.IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsAdvanced
 
 
@@ -108,7 +108,7 @@ Public Class AdvancedResults2
 	''' fields start at whatever their constructors give. Merge fills in the values afterwards
 	''' through AddChild. parentIn need not be the parent of itemToClone.
 	''' </summary>
-	Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As AdvancedResults2)
+	Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As PathSegmentAdvancedResults)
 		m_ParentResults = parentIn
 		m_Schema = itemToClone.Schema
 
@@ -222,17 +222,17 @@ Public Class AdvancedResults2
 	''' </summary>
 	Public Function Merge(parent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 		Dim parentCast As ResultsSection2 = DirectCast(parent, ResultsSection2)
-		Dim newItem As AdvancedResults2 = New AdvancedResults2(parentCast, Me)
+		Dim newItem As PathSegmentAdvancedResults = New PathSegmentAdvancedResults(parentCast, Me)
 		newItem.AddChild(Me)
 		Return newItem
 	End Function
 
 	''' <summary>
 	''' Overwrites all sixteen values with those of item. It does not add or accumulate them. An
-	''' InvalidCastException is thrown if item is not an AdvancedResults2.
+	''' InvalidCastException is thrown if item is not an PathSegmentAdvancedResults.
 	''' </summary>
 	Public Sub AddChild(item As IHierarchyNode) Implements IHierarchyNode.AddChild
-		Dim itemCast As AdvancedResults2 = DirectCast(item, AdvancedResults2)
+		Dim itemCast As PathSegmentAdvancedResults = DirectCast(item, PathSegmentAdvancedResults)
 		_DegreeOfSaturationPenalty.CopyFrom(itemCast._DegreeOfSaturationPenalty)
 		_PedGapAcceptingPenalty.CopyFrom(itemCast._PedGapAcceptingPenalty)
 		_WarmedUp.CopyFrom(itemCast._WarmedUp)

@@ -7,7 +7,7 @@ Namespace TransytResults
 ''' Holds sixteen advanced result values. Each is a field owned by this object: it is created in the
 ''' constructor and released in Dispose.
 ''' </summary>
-Public Class AdvancedResults9
+Public Class ExitLinkAdvancedResults
     Implements IDisposable, Core.IModelObject, _
                      TRANSYTDataModel.TRANSYTData.IResultsAdvanced
 
@@ -225,7 +225,7 @@ Public Class AdvancedResults9
     ''' Builds fields that share the schemas of itemToClone but copies no values; Merge follows this
     ''' with AddChild to do that. The schema here comes from itemToClone, not from parentIn.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As AdvancedResults9)
+    Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As ExitLinkAdvancedResults)
 
         _Parent = parentIn
         Me._Schema = itemToClone.Schema
@@ -256,19 +256,19 @@ Public Class AdvancedResults9
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         Dim TypedParent As TransytResults2 = DirectCast(parentIn, TransytResults2)
-        Dim NewClone As AdvancedResults9 = New AdvancedResults9(TypedParent, Me)
+        Dim NewClone As ExitLinkAdvancedResults = New ExitLinkAdvancedResults(TypedParent, Me)
         NewClone.AddChild(Me)
         Return NewClone
     End Function
 
     ''' <summary>
     ''' Overwrites all sixteen values of this object with those of itemToCloneIn. Nothing is added.
-    ''' itemToCloneIn must be an AdvancedResults9, or DirectCast throws InvalidCastException.
+    ''' itemToCloneIn must be an ExitLinkAdvancedResults, or DirectCast throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCloneIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
         'Set ourself to look like the other guy cause we're cloning him
-        Dim itemToClone As AdvancedResults9 = DirectCast(itemToCloneIn, AdvancedResults9)
+        Dim itemToClone As ExitLinkAdvancedResults = DirectCast(itemToCloneIn, ExitLinkAdvancedResults)
 
         _DegreeOfSaturationPenalty.CopyFrom(itemToClone._DegreeOfSaturationPenalty)
         _PedGapAcceptingPenalty.CopyFrom(itemToClone._PedGapAcceptingPenalty)

@@ -4,7 +4,7 @@ Namespace TransytResults
     ''' Dispose, AddChild, the XML reader, the text writer and the Handles list of OnDataChanged. A
     ''' field added to one of these places needs adding to all of them.
     ''' </summary>
-    Public Class AdvancedResults4
+    Public Class NormalAdvancedResults
         Implements System.IDisposable
         Implements Core.IModelObject
         Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
@@ -258,7 +258,7 @@ Namespace TransytResults
         ''' the parent's schema differs. No values are copied here and no defaults are applied; the
         ''' caller is expected to copy them afterwards.
         ''' </summary>
-        Public Sub New(parentIn As NormalResults, itemToClone As AdvancedResults4)
+        Public Sub New(parentIn As NormalResults, itemToClone As NormalAdvancedResults)
             Me.m_Parent = parentIn
 
             ' Shares the schema object with itemToClone rather than looking it up again from
@@ -360,7 +360,7 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
             Dim parentTyped As NormalResults = DirectCast(parentIn, NormalResults)
-            Dim newAdvancedResults As New AdvancedResults4(parentTyped, Me)
+            Dim newAdvancedResults As New NormalAdvancedResults(parentTyped, Me)
             newAdvancedResults.AddChild(Me)
             Return newAdvancedResults
         End Function
@@ -368,12 +368,12 @@ Namespace TransytResults
         ''' <summary>
         ''' Despite its name, this copies values rather than adding a node: every field takes its
         ''' value from the matching field of itemToCloneAs. DirectCast throws InvalidCastException
-        ''' if the argument is not an AdvancedResults4. Both objects must be undisposed, since
+        ''' if the argument is not an NormalAdvancedResults. Both objects must be undisposed, since
         ''' disposal sets every field to Nothing.
         ''' </summary>
         Public Sub AddChild(itemToCloneAs As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            ' DirectCast to AdvancedResults4 is needed to reach the other object's private fields.
-            Dim itemToClone As AdvancedResults4 = DirectCast(itemToCloneAs, AdvancedResults4)
+            ' DirectCast to NormalAdvancedResults is needed to reach the other object's private fields.
+            Dim itemToClone As NormalAdvancedResults = DirectCast(itemToCloneAs, NormalAdvancedResults)
             Me._DegreeOfSaturationPenalty.CopyFrom(itemToClone._DegreeOfSaturationPenalty)
             Me._PedGapAcceptingPenalty.CopyFrom(itemToClone._PedGapAcceptingPenalty)
             Me._WarmedUp.CopyFrom(itemToClone._WarmedUp)

@@ -15,7 +15,7 @@ Namespace TransytResults
     ''' as owner, has its change events forwarded upward, and is read and written under an XML
     ''' element with the same name as the field.
     ''' </summary>
-    Public Class AdvancedResults10
+    Public Class SideAdvancedResults
         Implements IDisposable
         Implements IModelObject
         Implements IResultsAdvanced
@@ -256,7 +256,7 @@ Namespace TransytResults
         ''' shares the source's schema for this node. Values are copied afterwards by AddChild, as
         ''' Merge does.
         ''' </summary>
-        Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As AdvancedResults10)
+        Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As SideAdvancedResults)
 
             _Parent = parentIn
             ' The schema node is taken from the source object, not looked up again through the new
@@ -337,7 +337,7 @@ Namespace TransytResults
             Dim cloneParent As SideResults = parentIn
             ' The clone must be built before values are copied, because AddChild copies into
             ' fields that already exist.
-            Dim myClone As New AdvancedResults10(cloneParent, Me)
+            Dim myClone As New SideAdvancedResults(cloneParent, Me)
             ' Finish copying by reference.
             myClone.AddChild(Me)
             Return myClone
@@ -345,11 +345,11 @@ Namespace TransytResults
 
         ''' <summary>
         ''' This does not attach a child. It copies the value of every field from another
-        ''' AdvancedResults10 into this one. The argument must be an AdvancedResults10, or the
+        ''' SideAdvancedResults into this one. The argument must be an SideAdvancedResults, or the
         ''' conversion throws.
         ''' </summary>
         Public Sub AddChild(ByVal takeRefFromThis As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim copyFromThis As AdvancedResults10 = takeRefFromThis
+            Dim copyFromThis As SideAdvancedResults = takeRefFromThis
 
             ' Both objects must be undisposed. Dispose sets every field to Nothing, so a disposed
             ' source or target fails here with NullReferenceException.

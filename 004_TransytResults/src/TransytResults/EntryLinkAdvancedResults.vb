@@ -14,7 +14,7 @@ Namespace TransytResults
     ''' forwards their change events to its own listeners. It can be cloned under a new parent,
     ''' loaded from an XML node and written out as XML text.
     ''' </summary>
-    Public Class AdvancedResults8
+    Public Class EntryLinkAdvancedResults
         Implements IDisposable
         Implements IModelObject
         Implements TRANSYTData.IResultsAdvanced
@@ -217,7 +217,7 @@ Namespace TransytResults
         ''' Copies only the schemas of the source, never its values, and applies no defaults. Merge
         ''' fills in the values afterwards through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As AdvancedResults8)
+        Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As EntryLinkAdvancedResults)
             _Parent = parentIn
             _Schema = itemToClone.Schema
 
@@ -313,15 +313,15 @@ Namespace TransytResults
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             ' The clone constructor shares the schemas, and AddChild then copies the values. Both
             ' steps are needed, because the constructor copies no values.
-            Dim Result As New AdvancedResults8(DirectCast(parentIn, ResultsSection3), Me)
+            Dim Result As New EntryLinkAdvancedResults(DirectCast(parentIn, ResultsSection3), Me)
             Result.AddChild(Me)
             Return Result
         End Function
         Public Sub AddChild(ByVal itemToCloneIn As IHierarchyNode) Implements IHierarchyNode.AddChild
             ' Despite its name, this method copies all sixteen values from another
-            ' AdvancedResults8 rather than adding a child. Any other node type throws
+            ' EntryLinkAdvancedResults rather than adding a child. Any other node type throws
             ' InvalidCastException.
-            Dim itemToClone As AdvancedResults8 = DirectCast(itemToCloneIn, AdvancedResults8)
+            Dim itemToClone As EntryLinkAdvancedResults = DirectCast(itemToCloneIn, EntryLinkAdvancedResults)
 
             _DegreeOfSaturationPenalty.CopyFrom(itemToClone._DegreeOfSaturationPenalty)
             _PedGapAcceptingPenalty.CopyFrom(itemToClone._PedGapAcceptingPenalty)

@@ -4,7 +4,7 @@ Namespace TransytResults
 ''' each through a read-only property; the field objects are replaced only by the constructors and
 ''' by Dispose.
 ''' </summary>
-Public Class AdvancedResults5
+Public Class BusAdvancedResults
     Implements IDisposable
     Implements Core.IModelObject
     Implements TRANSYTDataModel.TRANSYTData.IResultsAdvanced
@@ -196,7 +196,7 @@ Public Class AdvancedResults5
     ''' through the parent, so the new parent's schema is never read. No values are copied and no
     ''' defaults are applied here; Merge fills the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As BusResults, itemToClone As AdvancedResults5)
+    Public Sub New(parentIn As BusResults, itemToClone As BusAdvancedResults)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _DegreeOfSaturationPenalty = New DataTypes.DoubleField(Me, itemToClone._DegreeOfSaturationPenalty.Schema)
@@ -298,18 +298,18 @@ Public Class AdvancedResults5
         Dim parentObjectForClone = DirectCast(clonesParent, BusResults)
         ' The clone starts with the same schemas as this object, so both objects' fields accept
         ' the same values when AddChild copies them across.
-        Dim clonedItem As New AdvancedResults5(parentObjectForClone, Me)
+        Dim clonedItem As New BusAdvancedResults(parentObjectForClone, Me)
         clonedItem.AddChild(Me)
         Return clonedItem
     End Function
 
     ''' <summary>
     ''' Despite its name, this adds no child. It overwrites every field of this object with the
-    ''' values of itemToCloneFrom, which must be an AdvancedResults5. Nothing or another type makes
+    ''' values of itemToCloneFrom, which must be an BusAdvancedResults. Nothing or another type makes
     ''' the first CopyFrom or the DirectCast throw.
     ''' </summary>
     Public Sub AddChild(itemToCloneFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim itemToCloneFromType = DirectCast(itemToCloneFrom, AdvancedResults5)
+        Dim itemToCloneFromType = DirectCast(itemToCloneFrom, BusAdvancedResults)
         _DegreeOfSaturationPenalty.CopyFrom(itemToCloneFromType._DegreeOfSaturationPenalty)
         _PedGapAcceptingPenalty.CopyFrom(itemToCloneFromType._PedGapAcceptingPenalty)
         _WarmedUp.CopyFrom(itemToCloneFromType._WarmedUp)
