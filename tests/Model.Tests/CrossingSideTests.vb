@@ -21,7 +21,7 @@ Public Class CrossingSideTests
     ''' side of every crossing (given after the refresh, which fills demo flows); the crossing's sides'
     ''' pedestrian results.
     ''' </summary>
-    Friend Shared Function Run(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As TransytResults.PedestrianSummary11()
+    Friend Shared Function Run(ByVal file As DataFileTransyt, ByVal crossing As TRANSYTDataModel.TRANSYTData.PedestrianCrossing) As TransytResults.SidePedestrianSummary()
         file.RaiseRefresh(True, Nothing)
         TwoJunctions.SetDemand(file, 600, 1800)
         For Each side In file.TransytData.Network.PedestrianCrossings.PedestrianCrossings.SelectMany(Function(anyCrossing) anyCrossing.Sides)

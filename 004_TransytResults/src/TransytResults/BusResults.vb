@@ -61,8 +61,8 @@ Namespace TransytResults
             ' be Nothing.
             Me.class706_0 = Me.trafficStream_0.Schema.Children.Item("BusResults")
             Me._AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
-            Me._VehicleSummary = New VehicleSummary5(Me, SetDefaults)
-            Me._PedestrianSummary = New PedestrianSummary5(Me, SetDefaults)
+            Me._VehicleSummary = New BusVehicleSummary(Me, SetDefaults)
+            Me._PedestrianSummary = New BusPedestrianSummary(Me, SetDefaults)
             Me._FlowsAndSignals = New FlowsAndSignals3(Me, SetDefaults)
             Me._StopsAndDelays = New StopsAndDelaysResults(Me, SetDefaults)
             Me._QueuesAndBlocking = New QueuesAndBlockingResults(Me, SetDefaults)
@@ -86,8 +86,8 @@ Namespace TransytResults
             Me.trafficStream_0 = parentIn
             Me.class706_0 = itemToClone.Schema
             Me._AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
-            Me._VehicleSummary = New VehicleSummary5(Me, itemToClone._VehicleSummary)
-            Me._PedestrianSummary = New PedestrianSummary5(Me, itemToClone._PedestrianSummary)
+            Me._VehicleSummary = New BusVehicleSummary(Me, itemToClone._VehicleSummary)
+            Me._PedestrianSummary = New BusPedestrianSummary(Me, itemToClone._PedestrianSummary)
             Me._FlowsAndSignals = New FlowsAndSignals3(Me, itemToClone._FlowsAndSignals)
             Me._StopsAndDelays = New StopsAndDelaysResults(Me, itemToClone._StopsAndDelays)
             Me._QueuesAndBlocking = New QueuesAndBlockingResults(Me, itemToClone._QueuesAndBlocking)
@@ -289,7 +289,7 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _VehicleSummary As VehicleSummary5
+        Private WithEvents _VehicleSummary As BusVehicleSummary
         ''' <summary>
         ''' The ILTSResults members are private and return the same instances as the public typed
         ''' properties, so both views always see the same data.
@@ -300,20 +300,20 @@ Namespace TransytResults
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property VehicleSummary As VehicleSummary5
+        <CollectionItem(True, False)> Public ReadOnly Property VehicleSummary As BusVehicleSummary
             Get
                 Return Me._VehicleSummary
             End Get
         End Property
 
-        Private WithEvents _PedestrianSummary As PedestrianSummary5
+        Private WithEvents _PedestrianSummary As BusPedestrianSummary
         Private ReadOnly Property ILTSResultsPedestrianSummary() As TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary Implements TRANSYTDataModel.TRANSYTData.ILTSResults.PedestrianSummary
             Get
                 Return Me._PedestrianSummary
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianSummary As PedestrianSummary5
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianSummary As BusPedestrianSummary
             Get
                 Return Me._PedestrianSummary
             End Get

@@ -72,8 +72,8 @@ Namespace TransytResults
 
 
             'Conditional Children
-            _VehicleSummary = New VehicleSummary4(Me, SetDefaults)
-            _PedestrianSummary = New PedestrianSummary4(Me, SetDefaults)
+            _VehicleSummary = New NormalVehicleSummary(Me, SetDefaults)
+            _PedestrianSummary = New NormalPedestrianSummary(Me, SetDefaults)
             _FlowsAndSignals = New FlowsAndSignalsData2(Me, SetDefaults)
             _StopsAndDelays = New StopsAndDelays4(Me, SetDefaults)
             _QueuesAndBlocking = New QueuesAndBlocking2(Me, SetDefaults)
@@ -105,8 +105,8 @@ Namespace TransytResults
             _AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
 
 
-            _VehicleSummary = New VehicleSummary4(Me, itemToClone._VehicleSummary)
-            _PedestrianSummary = New PedestrianSummary4(Me, itemToClone._PedestrianSummary)
+            _VehicleSummary = New NormalVehicleSummary(Me, itemToClone._VehicleSummary)
+            _PedestrianSummary = New NormalPedestrianSummary(Me, itemToClone._PedestrianSummary)
             _FlowsAndSignals = New FlowsAndSignalsData2(Me, itemToClone._FlowsAndSignals)
             _StopsAndDelays = New StopsAndDelays4(Me, itemToClone._StopsAndDelays)
             _QueuesAndBlocking = New QueuesAndBlocking2(Me, itemToClone._QueuesAndBlocking)
@@ -303,24 +303,24 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _VehicleSummary As VehicleSummary4
+        Private WithEvents _VehicleSummary As NormalVehicleSummary
         Private ReadOnly Property ILTSResults_VehicleSummary As IResultsVehicleSummary Implements ILTSResults.VehicleSummary
             Get
                 Return _VehicleSummary
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property VehicleSummary As VehicleSummary4
+        <CollectionItem(True, False)> Public ReadOnly Property VehicleSummary As NormalVehicleSummary
             Get
                 Return _VehicleSummary
             End Get
         End Property
-        Private WithEvents _PedestrianSummary As PedestrianSummary4
+        Private WithEvents _PedestrianSummary As NormalPedestrianSummary
         Private ReadOnly Property ILTSResults_PedestrianSummary As IResultsPedestrianSummary Implements ILTSResults.PedestrianSummary
             Get
                 Return _PedestrianSummary
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property PedestrianSummary As PedestrianSummary4
+        <CollectionItem(True, False)> Public ReadOnly Property PedestrianSummary As NormalPedestrianSummary
             Get
                 Return _PedestrianSummary
             End Get

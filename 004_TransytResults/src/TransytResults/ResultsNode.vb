@@ -13,8 +13,8 @@ Namespace TransytResults
         Private ReadOnly m_Schema As SchemaModel.SchemaElement
         Private m_IsInCollection As Boolean
         Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
-        Private WithEvents _VehicleSummary As VehicleSummary3
-        Private WithEvents _PedestrianSummary As PedestrianSummary3
+        Private WithEvents _VehicleSummary As FeederPathSegmentVehicleSummary
+        Private WithEvents _PedestrianSummary As FeederPathSegmentPedestrianSummary
         Private WithEvents _FlowsAndSignals As FlowsAndSignals2
         Private WithEvents _StopsAndDelays As StopsAndDelays3
         Private WithEvents _QueuesAndBlocking As QueuesAndBlockingData2
@@ -74,7 +74,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property VehicleSummary As VehicleSummary3
+        Public ReadOnly Property VehicleSummary As FeederPathSegmentVehicleSummary
             Get
                 Return _VehicleSummary
             End Get
@@ -87,7 +87,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property PedestrianSummary As PedestrianSummary3
+        Public ReadOnly Property PedestrianSummary As FeederPathSegmentPedestrianSummary
             Get
                 Return _PedestrianSummary
             End Get
@@ -198,8 +198,8 @@ Namespace TransytResults
             ' instance built through this constructor shares that schema element.
             m_Schema = m_Parent.Schema.Children("Results")
             _AttTimeSegment = New DataTypes.ReportedIntField(CType(Me, Core.IModelObject), "TimeSegment")
-            _VehicleSummary = New VehicleSummary3(Me, SetDefaults)
-            _PedestrianSummary = New PedestrianSummary3(Me, SetDefaults)
+            _VehicleSummary = New FeederPathSegmentVehicleSummary(Me, SetDefaults)
+            _PedestrianSummary = New FeederPathSegmentPedestrianSummary(Me, SetDefaults)
             _FlowsAndSignals = New FlowsAndSignals2(Me, SetDefaults)
             _StopsAndDelays = New StopsAndDelays3(Me, SetDefaults)
             _QueuesAndBlocking = New QueuesAndBlockingData2(Me, SetDefaults)
@@ -225,8 +225,8 @@ Namespace TransytResults
             m_Parent = parentIn
             m_Schema = itemToClone.Schema
             _AttTimeSegment = New DataTypes.ReportedIntField(CType(Me, Core.IModelObject), itemToClone._AttTimeSegment.Schema)
-            _VehicleSummary = New VehicleSummary3(Me, itemToClone._VehicleSummary)
-            _PedestrianSummary = New PedestrianSummary3(Me, itemToClone._PedestrianSummary)
+            _VehicleSummary = New FeederPathSegmentVehicleSummary(Me, itemToClone._VehicleSummary)
+            _PedestrianSummary = New FeederPathSegmentPedestrianSummary(Me, itemToClone._PedestrianSummary)
             _FlowsAndSignals = New FlowsAndSignals2(Me, itemToClone._FlowsAndSignals)
             _StopsAndDelays = New StopsAndDelays3(Me, itemToClone._StopsAndDelays)
             _QueuesAndBlocking = New QueuesAndBlockingData2(Me, itemToClone._QueuesAndBlocking)

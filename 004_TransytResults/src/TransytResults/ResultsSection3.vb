@@ -23,8 +23,8 @@ Public Class ResultsSection3
         ' Because the fields are declared WithEvents, assigning them here hooks ChildChanged to
         ' each child's DataChangedEvent.
         Me._AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
-        Me._VehicleSummary = New VehicleSummary8(Me, SetDefaults)
-        Me._PedestrianSummary = New PedestrianSummary9(Me, SetDefaults)
+        Me._VehicleSummary = New EntryLinkVehicleSummary(Me, SetDefaults)
+        Me._PedestrianSummary = New EntryLinkPedestrianSummary(Me, SetDefaults)
         Me._FlowsAndSignals = New FlowsAndSignalsData3(Me, SetDefaults)
         Me._StopsAndDelays = New StopsAndDelays5(Me, SetDefaults)
         Me._QueuesAndBlocking = New QueuesAndBlockingResults3(Me, SetDefaults)
@@ -50,8 +50,8 @@ Public Class ResultsSection3
         m_Schema = itemToClone.Schema
 
         Me._AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
-        Me._VehicleSummary = New VehicleSummary8(Me, itemToClone._VehicleSummary)
-        Me._PedestrianSummary = New PedestrianSummary9(Me, itemToClone._PedestrianSummary)
+        Me._VehicleSummary = New EntryLinkVehicleSummary(Me, itemToClone._VehicleSummary)
+        Me._PedestrianSummary = New EntryLinkPedestrianSummary(Me, itemToClone._PedestrianSummary)
         Me._FlowsAndSignals = New FlowsAndSignalsData3(Me, itemToClone._FlowsAndSignals)
         Me._StopsAndDelays = New StopsAndDelays5(Me, itemToClone._StopsAndDelays)
         Me._QueuesAndBlocking = New QueuesAndBlockingResults3(Me, itemToClone._QueuesAndBlocking)
@@ -327,7 +327,7 @@ Public Class ResultsSection3
 
 #Region "Element Objects"
 
-    Private WithEvents _VehicleSummary As VehicleSummary8
+    Private WithEvents _VehicleSummary As EntryLinkVehicleSummary
     ''' <summary>
     ''' The private interface members expose each group through its ILTSResults interface type. The
     ''' public properties below return the concrete types.
@@ -338,20 +338,20 @@ Public Class ResultsSection3
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property VehicleSummary As VehicleSummary8
+    <CollectionItem(True, False)> Public ReadOnly Property VehicleSummary As EntryLinkVehicleSummary
         Get
             Return _VehicleSummary
         End Get
     End Property
 
-    Private WithEvents _PedestrianSummary As PedestrianSummary9
+    Private WithEvents _PedestrianSummary As EntryLinkPedestrianSummary
     Private ReadOnly Property ILTSResults_PedestrianSummary() As IResultsPedestrianSummary Implements ILTSResults.PedestrianSummary
         Get
             Return _PedestrianSummary
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property PedestrianSummary As PedestrianSummary9
+    <CollectionItem(True, False)> Public ReadOnly Property PedestrianSummary As EntryLinkPedestrianSummary
         Get
             Return _PedestrianSummary
         End Get

@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' Holds the pedestrian results of one side. The schema is taken from the parent SideResults and
 ''' each value is a child node that raises DataChangedEvent.
 ''' </summary>
-Public Class PedestrianSummary11
+Public Class SidePedestrianSummary
     Implements IDisposable, IModelObject, IResultsPedestrianSummary
 
     Public Sub New(ByVal parentIn As SideResults)
@@ -60,7 +60,7 @@ Public Class PedestrianSummary11
     ''' This only rebuilds the fields from the schemas of itemToClone and copies no values. Merge
     ''' follows it with AddChild to bring the values over.
     ''' </summary>
-    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As PedestrianSummary11)
+    Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As SidePedestrianSummary)
         _Parent = parentIn
         _Schema = itemToClone.Schema
 
@@ -156,17 +156,17 @@ Public Class PedestrianSummary11
     ''' </summary>
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim newTypedParent As SideResults = DirectCast(parentIn, SideResults)
-        Dim newItem As New PedestrianSummary11(newTypedParent, Me)
+        Dim newItem As New SidePedestrianSummary(newTypedParent, Me)
         newItem.AddChild(Me)
         Return newItem
     End Function
 
     ''' <summary>
     ''' This copies all nine values from sourceObj onto the existing fields and adds no new node.
-    ''' sourceObj must be a PedestrianSummary11, or DirectCast throws InvalidCastException.
+    ''' sourceObj must be a SidePedestrianSummary, or DirectCast throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(ByVal sourceObj As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim sourceTypedObj As PedestrianSummary11 = DirectCast(sourceObj, PedestrianSummary11)
+        Dim sourceTypedObj As SidePedestrianSummary = DirectCast(sourceObj, SidePedestrianSummary)
 
         Me._DegreeOfSaturation.CopyFrom(sourceTypedObj._DegreeOfSaturation)
         Me._CalculatedFlowEnteringLTS.CopyFrom(sourceTypedObj._CalculatedFlowEnteringLTS)

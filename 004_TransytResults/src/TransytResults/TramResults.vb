@@ -59,8 +59,8 @@ Public Class TramResults
 
         ' Create all member variables
         _AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
-        _VehicleSummary = New VehicleSummary6(Me, SetDefaults)
-        _PedestrianSummary = New PedestrianSummary6(Me, SetDefaults)
+        _VehicleSummary = New TramVehicleSummary(Me, SetDefaults)
+        _PedestrianSummary = New TramPedestrianSummary(Me, SetDefaults)
         _FlowsAndSignals = New FlowsAndSignals4(Me, SetDefaults)
         _StopsAndDelays = New StopsAndDelaysResults2(Me, SetDefaults)
         _QueuesAndBlocking = New QueuesAndBlocking3(Me, SetDefaults)
@@ -87,8 +87,8 @@ Public Class TramResults
 
         ' Create all member variables
         _AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
-        _VehicleSummary = New VehicleSummary6(Me, itemToClone._VehicleSummary)
-        _PedestrianSummary = New PedestrianSummary6(Me, itemToClone._PedestrianSummary)
+        _VehicleSummary = New TramVehicleSummary(Me, itemToClone._VehicleSummary)
+        _PedestrianSummary = New TramPedestrianSummary(Me, itemToClone._PedestrianSummary)
         _FlowsAndSignals = New FlowsAndSignals4(Me, itemToClone._FlowsAndSignals)
         _StopsAndDelays = New StopsAndDelaysResults2(Me, itemToClone._StopsAndDelays)
         _QueuesAndBlocking = New QueuesAndBlocking3(Me, itemToClone._QueuesAndBlocking)
@@ -279,7 +279,7 @@ Public Class TramResults
     End Property
 
 
-    Private WithEvents _VehicleSummary As VehicleSummary6
+    Private WithEvents _VehicleSummary As TramVehicleSummary
     ''' <summary>
     ''' Gives the interface access to the same object that the public VehicleSummary property
     ''' returns. The same pattern is used for each section below.
@@ -290,20 +290,20 @@ Public Class TramResults
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property VehicleSummary() As VehicleSummary6
+    Public ReadOnly Property VehicleSummary() As TramVehicleSummary
         Get
             Return _VehicleSummary
         End Get
     End Property
 
-    Private WithEvents _PedestrianSummary As PedestrianSummary6
+    Private WithEvents _PedestrianSummary As TramPedestrianSummary
     Private ReadOnly Property ILTSResults_PedestrianSummary() As TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary Implements ILTSResults.PedestrianSummary
         Get
             Return _PedestrianSummary
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianSummary() As PedestrianSummary6
+    Public ReadOnly Property PedestrianSummary() As TramPedestrianSummary
         Get
             Return _PedestrianSummary
         End Get

@@ -69,7 +69,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " VehicleSummary property : "
-    Private WithEvents _VehicleSummary As VehicleSummary9
+    Private WithEvents _VehicleSummary As ExitLinkVehicleSummary
     ''' <summary>
     ''' Reached only through ILTSResults, and returns the same object as the public property. The
     ''' other Interface_ILTSResults_ properties follow this pattern.
@@ -81,7 +81,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property VehicleSummary() As VehicleSummary9
+    Public ReadOnly Property VehicleSummary() As ExitLinkVehicleSummary
         Get
             Return _VehicleSummary
         End Get
@@ -89,7 +89,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " PedestrianSummary property : "
-    Private WithEvents _PedestrianSummary As PedestrianSummary10
+    Private WithEvents _PedestrianSummary As ExitLinkPedestrianSummary
     Private ReadOnly Property Interface_ILTSResults_PedestrianSummary As TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary Implements TRANSYTDataModel.TRANSYTData.ILTSResults.PedestrianSummary
         Get
             Return _PedestrianSummary
@@ -97,7 +97,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property PedestrianSummary() As PedestrianSummary10
+    Public ReadOnly Property PedestrianSummary() As ExitLinkPedestrianSummary
         Get
             Return _PedestrianSummary
         End Get
@@ -233,8 +233,8 @@ Public Class TransytResults2
         ' Initialise a child object for each of the data retrieval modes:
         _AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
 
-        _VehicleSummary = New VehicleSummary9(Me, SetDefaults)
-        _PedestrianSummary = New PedestrianSummary10(Me, SetDefaults)
+        _VehicleSummary = New ExitLinkVehicleSummary(Me, SetDefaults)
+        _PedestrianSummary = New ExitLinkPedestrianSummary(Me, SetDefaults)
         _FlowsAndSignals = New FlowsAndSignalsData4(Me, SetDefaults)
         _StopsAndDelays = New StopsAndDelays6(Me, SetDefaults)
         _QueuesAndBlocking = New QueuesAndBlocking5(Me, SetDefaults)
@@ -263,8 +263,8 @@ Public Class TransytResults2
         ' Initialise a child object for each of the data retrieval modes:
         _AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
 
-        _VehicleSummary = New VehicleSummary9(Me, itemToClone._VehicleSummary)
-        _PedestrianSummary = New PedestrianSummary10(Me, itemToClone._PedestrianSummary)
+        _VehicleSummary = New ExitLinkVehicleSummary(Me, itemToClone._VehicleSummary)
+        _PedestrianSummary = New ExitLinkPedestrianSummary(Me, itemToClone._PedestrianSummary)
         _FlowsAndSignals = New FlowsAndSignalsData4(Me, itemToClone._FlowsAndSignals)
         _StopsAndDelays = New StopsAndDelays6(Me, itemToClone._StopsAndDelays)
         _QueuesAndBlocking = New QueuesAndBlocking5(Me, itemToClone._QueuesAndBlocking)

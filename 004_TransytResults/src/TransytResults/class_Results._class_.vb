@@ -74,7 +74,7 @@ Namespace TransytResults
         End Property
 
 
-        Private WithEvents _VehicleSummary As VehicleSummary2
+        Private WithEvents _VehicleSummary As PathSegmentVehicleSummary
 
         ''' <summary>
         ''' Each ILTSResults member is implemented privately and returns the same object as the
@@ -88,14 +88,14 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property VehicleSummary() As VehicleSummary2
+        Public ReadOnly Property VehicleSummary() As PathSegmentVehicleSummary
             Get
                 Return _VehicleSummary
             End Get
         End Property
 
 
-        Private WithEvents _PedestrianSummary As PedestrianSummary2
+        Private WithEvents _PedestrianSummary As PathSegmentPedestrianSummary
 
         Private ReadOnly Property IResultsPedestrianSummary_PedestrianSummary() As TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary Implements ILTSResults.PedestrianSummary
             Get
@@ -104,7 +104,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property PedestrianSummary() As PedestrianSummary2
+        Public ReadOnly Property PedestrianSummary() As PathSegmentPedestrianSummary
             Get
                 Return _PedestrianSummary
             End Get
@@ -243,8 +243,8 @@ Namespace TransytResults
             _AttTimeSegment = New DataTypes.ReportedIntField(Me, "TimeSegment")
 
             'constructor bypassing the add member methods.  That is for performance and so that the Undo names are nice.
-            _VehicleSummary = New VehicleSummary2(Me, SetDefaults)
-            _PedestrianSummary = New PedestrianSummary2(Me, SetDefaults)
+            _VehicleSummary = New PathSegmentVehicleSummary(Me, SetDefaults)
+            _PedestrianSummary = New PathSegmentPedestrianSummary(Me, SetDefaults)
             _FlowsAndSignals = New FlowsAndSignalsData(Me, SetDefaults)
             _StopsAndDelays = New StopsAndDelays2(Me, SetDefaults)
             _QueuesAndBlocking = New QueuesAndBlockingData(Me, SetDefaults)
@@ -271,8 +271,8 @@ Namespace TransytResults
 
             'clone all member attributes and children
             _AttTimeSegment = New DataTypes.ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
-            _VehicleSummary = New VehicleSummary2(Me, itemToClone._VehicleSummary)
-            _PedestrianSummary = New PedestrianSummary2(Me, itemToClone._PedestrianSummary)
+            _VehicleSummary = New PathSegmentVehicleSummary(Me, itemToClone._VehicleSummary)
+            _PedestrianSummary = New PathSegmentPedestrianSummary(Me, itemToClone._PedestrianSummary)
             _FlowsAndSignals = New FlowsAndSignalsData(Me, itemToClone._FlowsAndSignals)
             _StopsAndDelays = New StopsAndDelays2(Me, itemToClone._StopsAndDelays)
             _QueuesAndBlocking = New QueuesAndBlockingData(Me, itemToClone._QueuesAndBlocking)

@@ -80,10 +80,10 @@ Namespace App.Results
                 ' entering flow. Every other node in an LTS result uses its sibling calculated
                 ' flow.
                 If path = "../FlowsAndSignals/CalculatedFlowEnteringLTS" Then
-                    If TypeOf node Is PedestrianSummary7 Then
+                    If TypeOf node Is TrafficStreamPedestrianSummary Then
                         Return Nothing
                     End If
-                    If TypeOf node Is VehicleSummaryResults2 Then
+                    If TypeOf node Is SideVehicleSummary Then
                         Return Nothing
                     End If
                     If TypeOf node Is JourneyTimesResults7 Then

@@ -17,7 +17,7 @@ Namespace App.TransytDisplayRules
             End If
 
             ' Vehicle summaries never apply to a pedestrian crossing.
-            If TypeOf interface3_0 Is TransytResults.VehicleSummaryResults2 Then
+            If TypeOf interface3_0 Is TransytResults.SideVehicleSummary Then
                 class695_0.VisibleInReport = False
             End If
 

@@ -108,7 +108,7 @@ Namespace App.TransytDisplayRules
             End If
 
 
-            If TypeOf interface3_0 Is TransytResults.PedestrianSummary8 Then
+            If TypeOf interface3_0 Is TransytResults.LinkPedestrianSummary Then
                 If link.TrafficType.Value <> TransytResults.TrafficTypeSetting2.TrafficType.Pedestrian Then
                     class695_0.VisibleInReport = False
                 End If

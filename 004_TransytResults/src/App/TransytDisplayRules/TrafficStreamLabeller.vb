@@ -74,7 +74,7 @@ Namespace App.TransytDisplayRules
             If TypeOf item Is TrafficStreamSignals AndAlso Not stream.IsSignalControlled.Value Then section.VisibleInReport = False
             If TypeOf item Is TrafficStreamGiveWayData AndAlso Not stream.IsGiveWay.Value Then section.VisibleInReport = False
 
-            If TypeOf item Is PedestrianSummary7 Then section.VisibleInReport = False
+            If TypeOf item Is TrafficStreamPedestrianSummary Then section.VisibleInReport = False
 
             ' The entry section is shown only while the stream has no sources.
             If TypeOf item Is TrafficStreamSourcesEntry Then
@@ -157,7 +157,7 @@ Namespace App.TransytDisplayRules
                 If Not stream.TrafficType.TramPermitted Then section.VisibleInReport = False
             End If
 
-            If TypeOf item Is PedestrianSummary4 Or TypeOf item Is PedestrianSummary5 Or TypeOf item Is PedestrianSummary6 Then
+            If TypeOf item Is NormalPedestrianSummary Or TypeOf item Is BusPedestrianSummary Or TypeOf item Is TramPedestrianSummary Then
                 section.VisibleInReport = False
             End If
 

@@ -21,7 +21,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 
         Private WithEvents _AttTimeSegment As ReportedIntField
         Private WithEvents _VehicleSummary As VehicleSummaryResults
-        Private WithEvents _PedestrianSummary As PedestrianSummary8
+        Private WithEvents _PedestrianSummary As LinkPedestrianSummary
         Private WithEvents _FlowsAndSignals As LinkFlowsAndSignals
         Private WithEvents _StopsAndDelays As LinkStopsAndDelays
         Private WithEvents _QueuesAndBlocking As QueuesAndBlocking4
@@ -86,7 +86,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)>
-        Public ReadOnly Property PedestrianSummary As PedestrianSummary8
+        Public ReadOnly Property PedestrianSummary As LinkPedestrianSummary
             Get
                 Return _PedestrianSummary
             End Get
@@ -196,7 +196,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
 
             Me._VehicleSummary = New VehicleSummaryResults(Me, SetDefaults)
-            Me._PedestrianSummary = New PedestrianSummary8(Me, SetDefaults)
+            Me._PedestrianSummary = New LinkPedestrianSummary(Me, SetDefaults)
             Me._FlowsAndSignals = New LinkFlowsAndSignals(Me, SetDefaults)
             Me._StopsAndDelays = New LinkStopsAndDelays(Me, SetDefaults)
             Me._QueuesAndBlocking = New QueuesAndBlocking4(Me, SetDefaults)
@@ -219,7 +219,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             _Schema = itemToClone.Schema
             _AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
             Me._VehicleSummary = New VehicleSummaryResults(Me, itemToClone._VehicleSummary)
-            Me._PedestrianSummary = New PedestrianSummary8(Me, itemToClone._PedestrianSummary)
+            Me._PedestrianSummary = New LinkPedestrianSummary(Me, itemToClone._PedestrianSummary)
             Me._FlowsAndSignals = New LinkFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
             Me._StopsAndDelays = New LinkStopsAndDelays(Me, itemToClone._StopsAndDelays)
             Me._QueuesAndBlocking = New QueuesAndBlocking4(Me, itemToClone._QueuesAndBlocking)

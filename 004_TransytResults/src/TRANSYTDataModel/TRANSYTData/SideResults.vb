@@ -92,7 +92,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 #Region " Elements "
 
         ''' <exclude/> Private 
-        Private WithEvents m_VehicleSummary As VehicleSummaryResults2
+        Private WithEvents m_VehicleSummary As SideVehicleSummary
         ''' <exclude/> ILTSResults.VehicleSummary
         Private ReadOnly Property ILTSResults_VehicleSummary() As IResultsVehicleSummary Implements ILTSResults.VehicleSummary
             Get
@@ -100,14 +100,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property VehicleSummary() As VehicleSummaryResults2
+        Public ReadOnly Property VehicleSummary() As SideVehicleSummary
             Get
                 Return m_VehicleSummary
             End Get
         End Property
 
         ''' <exclude/> Private 
-        Private WithEvents m_PedestrianSummary As PedestrianSummary11
+        Private WithEvents m_PedestrianSummary As SidePedestrianSummary
         ''' <exclude/> ILTSResults.PedestrianSummary
         Private ReadOnly Property ILTSResults_PedestrianSummary() As IResultsPedestrianSummary Implements ILTSResults.PedestrianSummary
             Get
@@ -115,7 +115,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property PedestrianSummary() As PedestrianSummary11
+        Public ReadOnly Property PedestrianSummary() As SidePedestrianSummary
             Get
                 Return m_PedestrianSummary
             End Get
@@ -247,8 +247,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             m_AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
 
-            m_VehicleSummary = New VehicleSummaryResults2(Me, SetDefaults)
-            m_PedestrianSummary = New PedestrianSummary11(Me, SetDefaults)
+            m_VehicleSummary = New SideVehicleSummary(Me, SetDefaults)
+            m_PedestrianSummary = New SidePedestrianSummary(Me, SetDefaults)
             m_FlowsAndSignals = New FlowsAndSignalsModel(Me, SetDefaults)
             m_StopsAndDelays = New StopsAndDelaysResults4(Me, SetDefaults)
             m_QueuesAndBlocking = New QueuesAndBlocking6(Me, SetDefaults)
@@ -277,8 +277,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 
             m_AttTimeSegment = New ReportedIntField(Me, itemToClone.m_AttTimeSegment.Schema)
 
-            m_VehicleSummary = New VehicleSummaryResults2(Me, itemToClone.m_VehicleSummary)
-            m_PedestrianSummary = New PedestrianSummary11(Me, itemToClone.m_PedestrianSummary)
+            m_VehicleSummary = New SideVehicleSummary(Me, itemToClone.m_VehicleSummary)
+            m_PedestrianSummary = New SidePedestrianSummary(Me, itemToClone.m_PedestrianSummary)
             m_FlowsAndSignals = New FlowsAndSignalsModel(Me, itemToClone.m_FlowsAndSignals)
             m_StopsAndDelays = New StopsAndDelaysResults4(Me, itemToClone.m_StopsAndDelays)
             m_QueuesAndBlocking = New QueuesAndBlocking6(Me, itemToClone.m_QueuesAndBlocking)

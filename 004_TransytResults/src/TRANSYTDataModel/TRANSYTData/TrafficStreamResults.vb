@@ -16,8 +16,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 		Private inCollection As Boolean = False
 
 		Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
-		Private WithEvents _VehicleSummary As TransytResults.VehicleSummary7
-		Private WithEvents _PedestrianSummary As TransytResults.PedestrianSummary7
+		Private WithEvents _VehicleSummary As TransytResults.TrafficStreamVehicleSummary
+		Private WithEvents _PedestrianSummary As TransytResults.TrafficStreamPedestrianSummary
 		Private WithEvents _FlowsAndSignals As TransytResults.FlowsAndSignalsSet
 		Private WithEvents _StopsAndDelays As TransytResults.StopsAndDelaysResults3
 		Private WithEvents _QueuesAndBlocking As TransytResults.QueuesAndBlockingResults2
@@ -73,7 +73,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property VehicleSummary() As TransytResults.VehicleSummary7
+		Public ReadOnly Property VehicleSummary() As TransytResults.TrafficStreamVehicleSummary
 			Get
 				Return _VehicleSummary
 			End Get
@@ -86,7 +86,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property PedestrianSummary() As TransytResults.PedestrianSummary7
+		Public ReadOnly Property PedestrianSummary() As TransytResults.TrafficStreamPedestrianSummary
 			Get
 				Return _PedestrianSummary
 			End Get
@@ -199,8 +199,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 
 			_AttTimeSegment = New DataTypes.ReportedIntField(Me, "TimeSegment")
 
-			_VehicleSummary = New TransytResults.VehicleSummary7(Me, SetDefaults)
-			_PedestrianSummary = New TransytResults.PedestrianSummary7(Me, SetDefaults)
+			_VehicleSummary = New TransytResults.TrafficStreamVehicleSummary(Me, SetDefaults)
+			_PedestrianSummary = New TransytResults.TrafficStreamPedestrianSummary(Me, SetDefaults)
 			_FlowsAndSignals = New TransytResults.FlowsAndSignalsSet(Me, SetDefaults)
 			_StopsAndDelays = New TransytResults.StopsAndDelaysResults3(Me, SetDefaults)
 			_QueuesAndBlocking = New TransytResults.QueuesAndBlockingResults2(Me, SetDefaults)
@@ -226,8 +226,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 			' value afterwards through AddChild.
 			_AttTimeSegment = New DataTypes.ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
 
-			_VehicleSummary = New TransytResults.VehicleSummary7(Me, itemToClone._VehicleSummary)
-			_PedestrianSummary = New TransytResults.PedestrianSummary7(Me, itemToClone._PedestrianSummary)
+			_VehicleSummary = New TransytResults.TrafficStreamVehicleSummary(Me, itemToClone._VehicleSummary)
+			_PedestrianSummary = New TransytResults.TrafficStreamPedestrianSummary(Me, itemToClone._PedestrianSummary)
 			_FlowsAndSignals = New TransytResults.FlowsAndSignalsSet(Me, itemToClone._FlowsAndSignals)
 			_StopsAndDelays = New TransytResults.StopsAndDelaysResults3(Me, itemToClone._StopsAndDelays)
 			_QueuesAndBlocking = New TransytResults.QueuesAndBlockingResults2(Me, itemToClone._QueuesAndBlocking)

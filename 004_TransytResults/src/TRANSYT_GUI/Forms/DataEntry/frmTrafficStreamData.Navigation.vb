@@ -83,7 +83,7 @@ Partial Friend Class frmTrafficStreamData
             tabControlMain.SelectedTab = tabGiveway
             tabControlGivewayData.SelectedTab = tabGivewayConflicts
         ElseIf TypeOf item Is TRANSYTDataModel.TRANSYTData.TrafficStreamResults _
-            Or TypeOf item Is TransytResults.VehicleSummary7 Then
+            Or TypeOf item Is TransytResults.TrafficStreamVehicleSummary Then
             tabControlMain.SelectedTab = Me.tabResults
         Else
             Me.tabControlMain.SelectedTab = Me.tabTrafficstream

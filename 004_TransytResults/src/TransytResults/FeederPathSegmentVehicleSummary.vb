@@ -14,7 +14,7 @@ Namespace TransytResults
     ''' in every constructor, in Dispose, AddChild, WriteXml, WriteText and the Handles list, so a
     ''' field added or removed must be changed in all of them.
     ''' </summary>
-    Public Class VehicleSummary3
+    Public Class FeederPathSegmentVehicleSummary
         Implements IDisposable, IModelObject, IResultsVehicleSummary
 
         Private m_Parent As ResultsNode
@@ -188,7 +188,7 @@ Namespace TransytResults
         ''' defaults; Merge copies the values afterwards. itemToClone must not be disposed, because
         ''' its fields are Nothing after Dispose.
         ''' </summary>
-        Public Sub New(parentIn As ResultsNode, itemToClone As VehicleSummary3)
+        Public Sub New(parentIn As ResultsNode, itemToClone As FeederPathSegmentVehicleSummary)
             m_Parent = parentIn
             m_Schema = itemToClone.Schema
             _SignalledLoS = New MetaString(Me, itemToClone._SignalledLoS.Schema)
@@ -262,7 +262,7 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentNode As ResultsNode = CType(newParent, ResultsNode)
-            Dim clone As New VehicleSummary3(parentNode, Me)
+            Dim clone As New FeederPathSegmentVehicleSummary(parentNode, Me)
             ' Without this step, the clone would hold empty fields, since its constructor copies
             ' schemas only.
             clone.AddChild(Me)
@@ -271,10 +271,10 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Overwrites every field with the matching field of source rather than adding anything.
-        ''' Source must be a VehicleSummary3, or CType throws InvalidCastException.
+        ''' Source must be a FeederPathSegmentVehicleSummary, or CType throws InvalidCastException.
         ''' </summary>
         Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim other As VehicleSummary3 = CType(source, VehicleSummary3)
+            Dim other As FeederPathSegmentVehicleSummary = CType(source, FeederPathSegmentVehicleSummary)
             _SignalledLoS.CopyFrom(other._SignalledLoS)
             _DegreeOfSaturation.CopyFrom(other._DegreeOfSaturation)
             _PracticalReserveCapacity.CopyFrom(other._PracticalReserveCapacity)

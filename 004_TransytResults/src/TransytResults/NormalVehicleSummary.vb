@@ -8,7 +8,7 @@ Imports SchemaModel
 Imports DataTypes
 Imports Utilities
 Namespace TransytResults
-Public Class VehicleSummary4
+Public Class NormalVehicleSummary
     Implements IDisposable,
                Core.IModelObject,
                TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
@@ -168,7 +168,7 @@ Public Class VehicleSummary4
     ''' Shares the schema objects of itemToClone but copies none of its values and applies no
     ''' defaults. The fields stay unset until values are copied in, as Merge does with AddChild.
     ''' </summary>
-    Public Sub New(parentIn As TransytResults.NormalResults, itemToClone As TransytResults.VehicleSummary4)
+    Public Sub New(parentIn As TransytResults.NormalResults, itemToClone As TransytResults.NormalVehicleSummary)
         MyBase.New()
         m_parent = parentIn
         m_schema = itemToClone.Schema
@@ -250,17 +250,17 @@ Public Class VehicleSummary4
         Dim typedParent As TransytResults.NormalResults = CType(parentIn, TransytResults.NormalResults)
         ' The clone constructor copies only schemas and applies no defaults, so the AddChild call
         ' below is what carries the values across.
-        Dim newItem As TransytResults.VehicleSummary4 = New TransytResults.VehicleSummary4(typedParent, Me)
+        Dim newItem As TransytResults.NormalVehicleSummary = New TransytResults.NormalVehicleSummary(typedParent, Me)
         newItem.AddChild(Me)
         Merge = newItem
     End Function
     ''' <summary>
     ''' Despite its name, this adds nothing to a collection. It overwrites every field of this
-    ''' summary with the values of itemToCopy, which must be a VehicleSummary4, or the cast throws
+    ''' summary with the values of itemToCopy, which must be a NormalVehicleSummary, or the cast throws
     ''' InvalidCastException.
     ''' </summary>
     Sub AddChild(itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim typedItemToCopy As TransytResults.VehicleSummary4 = CType(itemToCopy, TransytResults.VehicleSummary4)
+        Dim typedItemToCopy As TransytResults.NormalVehicleSummary = CType(itemToCopy, TransytResults.NormalVehicleSummary)
         _SignalledLoS.CopyFrom(typedItemToCopy._SignalledLoS)
         _DegreeOfSaturation.CopyFrom(typedItemToCopy._DegreeOfSaturation)
         _PracticalReserveCapacity.CopyFrom(typedItemToCopy._PracticalReserveCapacity)

@@ -13,7 +13,7 @@ Namespace TransytResults
   ''' Pedestrian summary results under a ResultsSection2. There is one child field per result, and
   ''' each is created, defaulted, copied, loaded, written and disposed in the same fixed order.
   ''' </summary>
-  Public Class PedestrianSummary2
+  Public Class PathSegmentPedestrianSummary
     Implements IModelObject, IResultsPedestrianSummary
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -82,7 +82,7 @@ Namespace TransytResults
     ''' This builds an empty shell that shares the schema objects of itemToClone. Values are not
     ''' copied and defaults are not applied; Merge copies the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As ResultsSection2, itemToClone As PedestrianSummary2)
+    Public Sub New(parentIn As ResultsSection2, itemToClone As PathSegmentPedestrianSummary)
       MyBase.New()
 
       _parent = parentIn
@@ -224,14 +224,14 @@ Namespace TransytResults
     ''' </summary>
     Public Function Merge(Parent As IModelObject) As IModelObject Implements IModelObject.Merge
       Dim newParent As ResultsSection2 = Parent
-      Dim newItem As PedestrianSummary2 = New PedestrianSummary2(newParent, Me)
+      Dim newItem As PathSegmentPedestrianSummary = New PathSegmentPedestrianSummary(newParent, Me)
       newItem.AddChild(Me)
       Return newItem
     End Function
     Public Sub AddChild(itemToCopyFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
-      ' itemToCopyFrom must be a PedestrianSummary2, or the conversion fails before anything is
+      ' itemToCopyFrom must be a PathSegmentPedestrianSummary, or the conversion fails before anything is
       ' copied.
-      Dim otherItem As PedestrianSummary2 = itemToCopyFrom
+      Dim otherItem As PathSegmentPedestrianSummary = itemToCopyFrom
       _DegreeOfSaturation.CopyFrom(otherItem._DegreeOfSaturation)
       _CalculatedFlowEnteringLTS.CopyFrom(otherItem._CalculatedFlowEnteringLTS)
       _CalculatedSatFlow.CopyFrom(otherItem._CalculatedSatFlow)

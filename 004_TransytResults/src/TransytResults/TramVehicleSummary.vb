@@ -5,7 +5,7 @@ Namespace TransytResults
     ''' touching both full constructors, Dispose, AddChild, WriteText, WriteXml, the field list, a
     ''' pass-through property and the Handles list of DataChangedHandler.
     ''' </summary>
-    Public Class VehicleSummary6
+    Public Class TramVehicleSummary
         Implements System.IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
 #Region "Interface implementation 'ICloneableEx'"
@@ -69,7 +69,7 @@ Namespace TransytResults
         ' This should create the new class instance, including the parent connection and all value contents
         ' For instantiating Singular children use the default constructor with SetDefaults = False 
         ' This sets parent to the intended new parent, and ensures that contents are not set to defaults
-        Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As VehicleSummary6)
+        Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As TramVehicleSummary)
 
             ' This constructor builds the fields but copies no values into them. Merge fills them
             ' in by calling AddChild straight afterwards, so anyone calling this constructor
@@ -182,7 +182,7 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
             ' Call the constructor version that accepts an itemToClone
-            Dim retVal As VehicleSummary6 = New VehicleSummary6(DirectCast(newParent, TramResults), Me)
+            Dim retVal As TramVehicleSummary = New TramVehicleSummary(DirectCast(newParent, TramResults), Me)
             ' The values come from this instance, which is only read from. The returned object is
             ' new and is attached to newParent.
             retVal.AddChild(Me)
@@ -191,12 +191,12 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Despite the name, nothing is added as a child. Each field's value is copied from the
-        ''' given instance into this one, field by field. The argument must be a VehicleSummary6, or
+        ''' given instance into this one, field by field. The argument must be a TramVehicleSummary, or
         ''' DirectCast throws.
         ''' </summary>
         Public Sub AddChild(ByVal itemToCloneBaseIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             'cast our parameter to the actual type of this class
-            Dim itemToClone As VehicleSummary6 = DirectCast(itemToCloneBaseIn, VehicleSummary6)
+            Dim itemToClone As TramVehicleSummary = DirectCast(itemToCloneBaseIn, TramVehicleSummary)
 
             'clone dependent things - MetaData type things
             _SignalledLoS.CopyFrom(itemToClone._SignalledLoS)

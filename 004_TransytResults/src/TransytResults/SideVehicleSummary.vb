@@ -5,7 +5,7 @@ Namespace TransytResults
     ''' added, it must also be added to both constructors, Dispose, AddChild, WriteXml, WriteText
     ''' and the Handles list of onDataChanged.
     ''' </summary>
-    Public Class VehicleSummaryResults2
+    Public Class SideVehicleSummary
         Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
 
@@ -162,7 +162,7 @@ Namespace TransytResults
         ''' Clone constructor. It copies no values, so callers must follow it with AddChild, as
         ''' Merge does. parentIn is stored but never dereferenced here.
         ''' </summary>
-        Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.SideResults, ByVal itemToClone As VehicleSummaryResults2)
+        Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.SideResults, ByVal itemToClone As SideVehicleSummary)
             m_Parent = parentIn
             ' The schemas are taken from itemToClone instead of being looked up by name. This
             ' means the copy keeps the same schema objects even if parentIn's schema differs.
@@ -251,19 +251,19 @@ Namespace TransytResults
         ''' SideResults, or DirectCast throws InvalidCastException.
         ''' </summary>
         Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-            Dim newItem As VehicleSummaryResults2 = New VehicleSummaryResults2(DirectCast(parentIn, TRANSYTDataModel.TRANSYTData.SideResults), Me)
+            Dim newItem As SideVehicleSummary = New SideVehicleSummary(DirectCast(parentIn, TRANSYTDataModel.TRANSYTData.SideResults), Me)
             ' Passing Me makes the new item copy its values from this one; the order is new item
             ' first, then copy, because AddChild needs the fields to exist.
             newItem.AddChild(Me)
             Return newItem
         End Function
         ''' <summary>
-        ''' Copies every field's value from another VehicleSummaryResults2 into the matching field
+        ''' Copies every field's value from another SideVehicleSummary into the matching field
         ''' here. Any other IHierarchyNode type makes DirectCast throw. It replaces existing values
         ''' and adds no child node, whatever the interface name suggests.
         ''' </summary>
         Public Sub AddChild(ByVal itemToCloneFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            Dim itemToCloneFrom1 As VehicleSummaryResults2 = DirectCast(itemToCloneFrom, VehicleSummaryResults2)
+            Dim itemToCloneFrom1 As SideVehicleSummary = DirectCast(itemToCloneFrom, SideVehicleSummary)
             Me._SignalledLoS.CopyFrom(itemToCloneFrom1._SignalledLoS)
             Me._DegreeOfSaturation.CopyFrom(itemToCloneFrom1._DegreeOfSaturation)
             Me._PracticalReserveCapacity.CopyFrom(itemToCloneFrom1._PracticalReserveCapacity)

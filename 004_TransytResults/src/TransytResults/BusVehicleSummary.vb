@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' One vehicle summary of results, held under a BusResults parent. Each value lives in its own
 ''' field object with its own schema, and a change to any of them is raised again from this object.
 ''' </summary>
-Public Class VehicleSummary5
+Public Class BusVehicleSummary
     Implements IModelObject, IDisposable, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
     ''' <summary>
@@ -170,7 +170,7 @@ Public Class VehicleSummary5
     ''' Builds an empty copy that reuses the schema elements of itemToClone but copies no values and
     ''' applies no defaults. Merge fills in the values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(parentIn As BusResults, itemToClone As VehicleSummary5)
+    Public Sub New(parentIn As BusResults, itemToClone As BusVehicleSummary)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
@@ -270,7 +270,7 @@ Public Class VehicleSummary5
     Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim typedParent As BusResults = DirectCast(newParent, BusResults)
 
-        Dim newChild As New VehicleSummary5(typedParent, Me)
+        Dim newChild As New BusVehicleSummary(typedParent, Me)
         newChild.AddChild(Me)
 
         Return newChild
@@ -290,10 +290,10 @@ Public Class VehicleSummary5
 
     ''' <summary>
     ''' Copies every field's value from templateItem rather than attaching a new node. templateItem
-    ''' must be a VehicleSummary5, otherwise DirectCast throws InvalidCastException.
+    ''' must be a BusVehicleSummary, otherwise DirectCast throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(templateItem As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim typedTemplateItem = DirectCast(templateItem, VehicleSummary5)
+        Dim typedTemplateItem = DirectCast(templateItem, BusVehicleSummary)
 
         _SignalledLoS.CopyFrom(typedTemplateItem._SignalledLoS)
         _DegreeOfSaturation.CopyFrom(typedTemplateItem._DegreeOfSaturation)

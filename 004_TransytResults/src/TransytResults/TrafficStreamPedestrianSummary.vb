@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' Pedestrian summary results of one traffic stream. Each value is a separate node, and this object
 ''' passes on the change notices of all of them through its own DataChangedEvent.
 ''' </summary>
-Public Class PedestrianSummary7
+Public Class TrafficStreamPedestrianSummary
     Implements IModelObject, TRANSYTData.IResultsPedestrianSummary, IDisposable
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -149,7 +149,7 @@ Public Class PedestrianSummary7
     ''' Builds the same nine value nodes with the schema elements of itemToClone, but copies none of
     ''' its values.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TRANSYTData.TrafficStreamResults, ByVal itemToClone As PedestrianSummary7)
+    Public Sub New(ByVal parentIn As TRANSYTData.TrafficStreamResults, ByVal itemToClone As TrafficStreamPedestrianSummary)
         m_Parent = parentIn
         m_Schema = itemToClone.Schema
 
@@ -233,17 +233,17 @@ Public Class PedestrianSummary7
         Dim p As TRANSYTData.TrafficStreamResults = parent
         ' The clone constructor only reuses the schema elements, so the values still have to be
         ' copied in next.
-        Dim o As New PedestrianSummary7(p, Me)
+        Dim o As New TrafficStreamPedestrianSummary(p, Me)
         o.AddChild(Me)
         Return o
     End Function
 
     ''' <summary>
     ''' Copies every value from source into this object's existing nodes; nothing is attached as a
-    ''' child. Source must be a PedestrianSummary7, or the conversion throws.
+    ''' child. Source must be a TrafficStreamPedestrianSummary, or the conversion throws.
     ''' </summary>
     Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim s As PedestrianSummary7 = source
+        Dim s As TrafficStreamPedestrianSummary = source
 
         DegreeOfSaturation.CopyFrom(s.DegreeOfSaturation)
 

@@ -6,7 +6,7 @@ Namespace TransytResults
     ''' in the constructors, filled from XML or from another instance, written out as XML, and
     ''' released in Dispose. Each field's change notice is passed upward through DataChangedEvent.
     ''' </summary>
-    Public Class PedestrianSummary4
+    Public Class NormalPedestrianSummary
         Implements Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary
         Public Event DataChangedEvent As Core.IHierarchyNode.DataChangedHandler Implements Core.IHierarchyNode.DataChangedEvent
         ''' <summary>
@@ -182,7 +182,7 @@ Namespace TransytResults
         ''' across.
         ''' </summary>
         Public Sub New(ByVal parentIn As NormalResults, _
-            ByVal itemToClone As PedestrianSummary4)
+            ByVal itemToClone As NormalPedestrianSummary)
 
             dataParentm = parentIn
             ' This is the same schema instance as the source, shared and not duplicated, so the
@@ -278,7 +278,7 @@ Namespace TransytResults
             Dim parentConcrete As NormalResults = Parent
             ' The values must be copied after construction, because the cloning constructor only
             ' creates empty fields with matching schemas.
-            Dim newClone As New PedestrianSummary4(parentConcrete, Me)
+            Dim newClone As New NormalPedestrianSummary(parentConcrete, Me)
             newClone.AddChild(Me)
             Return newClone
         End Function
@@ -286,9 +286,9 @@ Namespace TransytResults
         ' Copy the values of another PedestrianSummary object into this one
         Public Sub AddChild(ByVal item As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
             ' This overwrites all nine values of this object with those of item, and adds no
-            ' child. Any type other than PedestrianSummary4 throws InvalidCastException on this
+            ' child. Any type other than NormalPedestrianSummary throws InvalidCastException on this
             ' conversion.
-            Dim itemConcrete As PedestrianSummary4 = item
+            Dim itemConcrete As NormalPedestrianSummary = item
 
             'DegreeOfSaturation
             _DegreeOfSaturation.CopyFrom(itemConcrete._DegreeOfSaturation)

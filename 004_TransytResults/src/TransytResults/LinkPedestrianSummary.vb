@@ -9,7 +9,7 @@ Imports Utilities
 Imports SchemaModel
 
 Namespace TransytResults
-Public Class PedestrianSummary8
+Public Class LinkPedestrianSummary
     Implements IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary  ' implements common data object interface
 
     ' events
@@ -147,7 +147,7 @@ Public Class PedestrianSummary8
     ''' by name. It neither applies defaults nor copies values; Merge copies the values afterwards
     ''' through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkResults, ByVal itemToClone As PedestrianSummary8)
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.LinkResults, ByVal itemToClone As LinkPedestrianSummary)
         linkResults_0 = parentIn
         schemaElement_0 = itemToClone.Schema
         _DegreeOfSaturation = New DoubleField(Me, itemToClone._DegreeOfSaturation.Schema)
@@ -217,15 +217,15 @@ Public Class PedestrianSummary8
         Dim parentResults As TRANSYTDataModel.TRANSYTData.LinkResults = CType(newParent, TRANSYTDataModel.TRANSYTData.LinkResults)
         ' The new item takes this item's schema but hangs under newParent. newParent must be a
         ' LinkResults, or CType throws InvalidCastException.
-        Dim newItem As PedestrianSummary8 = New PedestrianSummary8(parentResults, Me)
+        Dim newItem As LinkPedestrianSummary = New LinkPedestrianSummary(parentResults, Me)
         newItem.AddChild(Me)
         Return newItem
     End Function
     ' copies data from the given node to this node
     Public Sub AddChild(ByVal sourceNode As IHierarchyNode) Implements IHierarchyNode.AddChild
-        ' The source must be a PedestrianSummary8, or CType throws. This only copies field values
+        ' The source must be a LinkPedestrianSummary, or CType throws. This only copies field values
         ' into the existing fields; no node is attached.
-        Dim source As PedestrianSummary8 = CType(sourceNode, PedestrianSummary8)
+        Dim source As LinkPedestrianSummary = CType(sourceNode, LinkPedestrianSummary)
 
         _DegreeOfSaturation.CopyFrom(source._DegreeOfSaturation)
         _CalculatedFlowEnteringLTS.CopyFrom(source._CalculatedFlowEnteringLTS)

@@ -11,7 +11,7 @@ Namespace TransytResults
     ''' Pedestrian summary results under a ResultsSection3: nine result fields, each raising
     ''' DataChanged through this object, with cloning, copying, XML reading and XML text output.
     ''' </summary>
-    Public Class PedestrianSummary9
+    Public Class EntryLinkPedestrianSummary
         Implements IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary
 
         Private _parent As ResultsSection3
@@ -153,7 +153,7 @@ Namespace TransytResults
         ''' and no defaults are applied, so the new fields stay as freshly constructed. Merge calls
         ''' AddChild afterwards to bring the values over.
         ''' </summary>
-        Public Sub New(parentIn As ResultsSection3, itemToClone As PedestrianSummary9)
+        Public Sub New(parentIn As ResultsSection3, itemToClone As EntryLinkPedestrianSummary)
             _parent = parentIn
             _schema = itemToClone.Schema
             _DegreeOfSaturation = New DoubleField(Me, itemToClone._DegreeOfSaturation.Schema)
@@ -219,17 +219,17 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentSection As ResultsSection3 = DirectCast(newParent, ResultsSection3)
-            Dim copy As New PedestrianSummary9(parentSection, Me)
+            Dim copy As New EntryLinkPedestrianSummary(parentSection, Me)
             copy.AddChild(Me)
             Return copy
         End Function
 
         ''' <summary>
         ''' Overwrites every field with the matching field of source rather than adding to it.
-        ''' source must be a PedestrianSummary9, or DirectCast throws InvalidCastException.
+        ''' source must be a EntryLinkPedestrianSummary, or DirectCast throws InvalidCastException.
         ''' </summary>
         Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim other As PedestrianSummary9 = DirectCast(source, PedestrianSummary9)
+            Dim other As EntryLinkPedestrianSummary = DirectCast(source, EntryLinkPedestrianSummary)
             _DegreeOfSaturation.CopyFrom(other._DegreeOfSaturation)
             _CalculatedFlowEnteringLTS.CopyFrom(other._CalculatedFlowEnteringLTS)
             _CalculatedSatFlow.CopyFrom(other._CalculatedSatFlow)

@@ -3,7 +3,7 @@ Namespace TransytResults
 ''' Results record for one vehicle stream. It holds twelve fields, each a child node created against
 ''' this object, and re-raises their changes as its own DataChangedEvent.
 ''' </summary>
-Public Class VehicleSummary2
+Public Class PathSegmentVehicleSummary
     Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
 #Region "Data Change events"
@@ -253,7 +253,7 @@ Public Class VehicleSummary2
     ''' not copied here and no defaults are applied. Merge fills the values afterwards through
     ''' AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As VehicleSummary2)
+    Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As PathSegmentVehicleSummary)
 
         parent_ = parentIn
 
@@ -342,7 +342,7 @@ Public Class VehicleSummary2
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim newData = New VehicleSummary2(CType(parentIn, ResultsSection2), Me)
+        Dim newData = New PathSegmentVehicleSummary(CType(parentIn, ResultsSection2), Me)
         ' This step must follow construction, because the cloning constructor only builds fields
         ' with the source's schemas and no values.
         newData.AddChild(Me)
@@ -351,11 +351,11 @@ Public Class VehicleSummary2
 
     ''' <summary>
     ''' Overwrites every field of this record with the matching field of itemToCloneIn, and nothing
-    ''' is appended. itemToCloneIn must be a VehicleSummary2, or the CType throws
+    ''' is appended. itemToCloneIn must be a PathSegmentVehicleSummary, or the CType throws
     ''' InvalidCastException.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCloneIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim itemToClone As VehicleSummary2 = CType(itemToCloneIn, VehicleSummary2)
+        Dim itemToClone As PathSegmentVehicleSummary = CType(itemToCloneIn, PathSegmentVehicleSummary)
 
         _SignalledLoS.CopyFrom(itemToClone._SignalledLoS)
 

@@ -5,7 +5,7 @@ Namespace TransytResults
 ''' One pedestrian summary result set under a TransytResults2 owner. Each value lives in its own
 ''' field object, and that field's change notices are passed on through DataChangedEvent.
 ''' </summary>
-Public Class PedestrianSummary10
+Public Class ExitLinkPedestrianSummary
     Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary
 
 
@@ -148,7 +148,7 @@ Public Class PedestrianSummary10
     ''' Copies only the schemas of the source and its fields, not their values. Merge fills in the
     ''' values afterwards through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As PedestrianSummary10)
+    Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As ExitLinkPedestrianSummary)
         parentItem = parentIn
         Me.Schema_ = itemToClone.Schema
         Me._DegreeOfSaturation = New DataTypes.DoubleField(Me, itemToClone._DegreeOfSaturation.Schema)
@@ -210,7 +210,7 @@ Public Class PedestrianSummary10
 
 
     ''' <summary>
-    ''' Builds a new PedestrianSummary10 under parentIn, then copies this object's values into it.
+    ''' Builds a new ExitLinkPedestrianSummary under parentIn, then copies this object's values into it.
     ''' This object is left unchanged.
     ''' </summary>
     Public Overloads Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
@@ -219,7 +219,7 @@ Public Class PedestrianSummary10
         ' InvalidCastException.
         Dim interfaceParent As TransytResults2 = parentIn
 
-        Dim returnVal As New PedestrianSummary10(interfaceParent, Me)
+        Dim returnVal As New ExitLinkPedestrianSummary(interfaceParent, Me)
         ' The order matters. The clone constructor creates empty fields first, and AddChild then
         ' fills them with this object's values.
         returnVal.AddChild(Me)
@@ -228,12 +228,12 @@ Public Class PedestrianSummary10
 
     End Function
     ''' <summary>
-    ''' Despite its name, this copies values field by field from another PedestrianSummary10 into
+    ''' Despite its name, this copies values field by field from another ExitLinkPedestrianSummary into
     ''' this one's existing fields. It adds no child.
     ''' </summary>
     Public Overloads Sub AddChild(ByVal fromItem As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        ' fromItem must be a PedestrianSummary10, or the conversion throws.
-        Dim itemToCopy As PedestrianSummary10 = fromItem
+        ' fromItem must be a ExitLinkPedestrianSummary, or the conversion throws.
+        Dim itemToCopy As ExitLinkPedestrianSummary = fromItem
 
 
         ' The existing field objects are kept, so their event handlers stay attached. Any change

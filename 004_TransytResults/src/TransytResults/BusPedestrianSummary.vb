@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' and the Handles list of _PassThruDataChangedEvent, or it is left unset, unreleased, uncopied,
 ''' unread, unwritten or unreported.
 ''' </summary>
-Public Class PedestrianSummary5
+Public Class BusPedestrianSummary
     Implements System.IDisposable
     Implements Core.IModelObject
     Implements TransytData.IResultsPedestrianSummary
@@ -83,7 +83,7 @@ Public Class PedestrianSummary5
     ''' Builds fields from the source's schemas without copying values or applying defaults. Merge
     ''' follows this with AddChild to copy the values across.
     ''' </summary>
-    Public Sub New(ByVal parentIn As BusResults, ByVal itemToClone As PedestrianSummary5)
+    Public Sub New(ByVal parentIn As BusResults, ByVal itemToClone As BusPedestrianSummary)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _DegreeOfSaturation = New DataTypes.DoubleField(Me, itemToClone._DegreeOfSaturation.Schema)
@@ -160,7 +160,7 @@ Public Class PedestrianSummary5
         ' The clone constructor only builds fields that share this item's schemas and carry no
         ' values. The values arrive through AddChild on the next line, so the two calls must stay
         ' together.
-        Dim NewItem As New PedestrianSummary5(NewParent, Me)
+        Dim NewItem As New BusPedestrianSummary(NewParent, Me)
         NewItem.AddChild(Me)
         Return NewItem
     End Function
@@ -172,10 +172,10 @@ Public Class PedestrianSummary5
     ''' <remarks>used when updating a data schema or copy of the item</remarks>
     Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
-        ' itemToCopy must be a PedestrianSummary5, because the conversion throws
+        ' itemToCopy must be a BusPedestrianSummary, because the conversion throws
         ' InvalidCastException for any other node type. A Nothing argument fails at the first
         ' CopyFrom.
-        Dim itemtocopyCasted As PedestrianSummary5 = itemToCopy
+        Dim itemtocopyCasted As BusPedestrianSummary = itemToCopy
 
 
         _DegreeOfSaturation.CopyFrom(itemtocopyCasted._DegreeOfSaturation)

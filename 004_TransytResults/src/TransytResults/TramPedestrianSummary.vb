@@ -9,7 +9,7 @@ Namespace TransytResults
 ''' Pedestrian results summary held under a TramResults parent. Each of the nine values is a child
 ''' node that raises its change notices through this object.
 ''' </summary>
-Public Class PedestrianSummary6
+Public Class TramPedestrianSummary
 	Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsPedestrianSummary
 
     Private ReadOnly m_oSchema As SchemaModel.SchemaElement
@@ -152,7 +152,7 @@ Public Class PedestrianSummary6
     End Sub
 
     ' Use this constructor to create an identical copy of itemToClone except with a different parent...
-    Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As PedestrianSummary6)
+    Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As TramPedestrianSummary)
 
         ' This copy shares the schema objects of itemToClone but takes none of its values and
         ' applies no defaults. Merge fills the values afterwards through AddChild.
@@ -234,9 +234,9 @@ Public Class PedestrianSummary6
     ''' </summary>
     Public Function Merge(ByVal newParent As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
 
-        Dim oNewResultsPedestrianSummary As PedestrianSummary6 = Nothing
+        Dim oNewResultsPedestrianSummary As TramPedestrianSummary = Nothing
         Dim ParentCast As TramResults = CType(newParent, TramResults)
-        oNewResultsPedestrianSummary = New PedestrianSummary6(ParentCast, Me)
+        oNewResultsPedestrianSummary = New TramPedestrianSummary(ParentCast, Me)
         ' The copy must be built before values are copied into it, because AddChild writes into
         ' the new object's own fields. Here AddChild copies from Me into the new copy.
         oNewResultsPedestrianSummary.AddChild(Me)
@@ -247,7 +247,7 @@ Public Class PedestrianSummary6
 
         ' Despite the name, this copies the nine values from itemToCopyFrom into this object. It
         ' fails with InvalidCastException for any other type.
-        Dim oCastItem As PedestrianSummary6 = CType(itemToCopyFrom, PedestrianSummary6)
+        Dim oCastItem As TramPedestrianSummary = CType(itemToCopyFrom, TramPedestrianSummary)
         Me._DegreeOfSaturation.CopyFrom(oCastItem._DegreeOfSaturation)
         Me._CalculatedFlowEnteringLTS.CopyFrom(oCastItem._CalculatedFlowEnteringLTS)
         Me._CalculatedSatFlow.CopyFrom(oCastItem._CalculatedSatFlow)

@@ -6,7 +6,7 @@ Imports SchemaModel
 Imports Framework.DataModel.Types
 
 Namespace TransytResults
-Public Class VehicleSummary9
+Public Class ExitLinkVehicleSummary
   Implements IDisposable, IModelObject, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
   Private _Parent As TransytResults2
@@ -170,7 +170,7 @@ Public Class VehicleSummary9
   ''' </summary>
   Public Sub New(
     ByVal parentIn As TransytResults2,
-    ByVal itemToClone As VehicleSummary9)
+    ByVal itemToClone As ExitLinkVehicleSummary)
 
     Me._Parent = parentIn
     ' The schema is taken from the source item, not looked up from parentIn, so parentIn's schema
@@ -255,7 +255,7 @@ Public Class VehicleSummary9
     Dim parentNode As TransytResults2 = CType(newParent, TransytResults2)
     ' The clone constructor shares the schemas but not the values and applies no defaults, so
     ' AddChild below is what gives the copy this object's results.
-    Dim copy As VehicleSummary9 = New VehicleSummary9(parentNode, Me)
+    Dim copy As ExitLinkVehicleSummary = New ExitLinkVehicleSummary(parentNode, Me)
     ' AddChild copies values into the copy from Me; it does not attach Me as a child node.
     copy.AddChild(Me)
     Return copy
@@ -265,9 +265,9 @@ Public Class VehicleSummary9
     ByVal sourceElement As IHierarchyNode) _
     Implements IHierarchyNode.AddChild
 
-    ' The source must be a VehicleSummary9, or the cast throws; its private fields are read
+    ' The source must be a ExitLinkVehicleSummary, or the cast throws; its private fields are read
     ' directly, so both objects must be undisposed.
-    With CType(sourceElement, VehicleSummary9)
+    With CType(sourceElement, ExitLinkVehicleSummary)
       Me._SignalledLoS.CopyFrom(._SignalledLoS)
       Me._DegreeOfSaturation.CopyFrom(._DegreeOfSaturation)
       Me._PracticalReserveCapacity.CopyFrom(._PracticalReserveCapacity)

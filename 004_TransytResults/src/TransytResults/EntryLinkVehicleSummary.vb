@@ -5,7 +5,7 @@ Namespace TransytResults
   ''' Holds one set of vehicle results as twelve child fields, each created with this object as its
   ''' owner. Field changes are passed on through DataChangedEvent.
   ''' </summary>
-  Public Class VehicleSummary8 : Implements System.IDisposable
+  Public Class EntryLinkVehicleSummary : Implements System.IDisposable
     Implements Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsVehicleSummary
 
 #Region " IHierarchyNode "
@@ -94,7 +94,7 @@ Namespace TransytResults
     ''' parentIn is never dereferenced and may be Nothing. Only the structure is built here; values
     ''' are copied by AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As VehicleSummary8)
+    Public Sub New(ByVal parentIn As ResultsSection3, ByVal itemToClone As EntryLinkVehicleSummary)
       _Parent = parentIn
       _ObjectXmlSchema = itemToClone.Schema
 
@@ -178,16 +178,16 @@ Namespace TransytResults
     Public Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
       ' The new object hangs under parentIn. The DirectCast throws InvalidCastException if
       ' parentIn is some other model object, but Nothing passes through.
-      Dim newVehicleSummary As New VehicleSummary8(DirectCast(parentIn, ResultsSection3), Me)
+      Dim newVehicleSummary As New EntryLinkVehicleSummary(DirectCast(parentIn, ResultsSection3), Me)
       ' Values are copied from this instance into the new one, so the result is an independent
       ' copy with the same values.
       Call newVehicleSummary.AddChild(Me)
       Return newVehicleSummary
     End Function
     Public Sub AddChild(ByVal itemIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-      ' Throws InvalidCastException unless itemIn is a VehicleSummary8. Every field is overwritten
+      ' Throws InvalidCastException unless itemIn is a EntryLinkVehicleSummary. Every field is overwritten
       ' from objIn, so this replaces values rather than adding to them.
-      Dim objIn As VehicleSummary8 = DirectCast(itemIn, VehicleSummary8)
+      Dim objIn As EntryLinkVehicleSummary = DirectCast(itemIn, EntryLinkVehicleSummary)
 
       Call _SignalledLoS.CopyFrom(objIn._SignalledLoS)
       Call _DegreeOfSaturation.CopyFrom(objIn._DegreeOfSaturation)

@@ -17,7 +17,7 @@ Namespace TransytResults
 ''' created together, copied together and written in a fixed order, so a new field needs adding to
 ''' every method below.
 ''' </summary>
-Public Class PedestrianSummary3
+Public Class FeederPathSegmentPedestrianSummary
     Implements IDisposable, IModelObject, IResultsPedestrianSummary
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -152,7 +152,7 @@ Public Class PedestrianSummary3
     ''' This copies only the schemas from itemToClone. Values are neither copied nor defaulted here,
     ''' so callers such as Merge must copy them afterwards.
     ''' </summary>
-    Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As PedestrianSummary3)
+    Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As FeederPathSegmentPedestrianSummary)
         _parent = parentIn
         _schema = itemToClone.Schema
 
@@ -222,17 +222,17 @@ Public Class PedestrianSummary3
     ''' </summary>
     Public Function Merge(newParent As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim parentNode As ResultsNode = CType(newParent, ResultsNode)
-        Dim copy As New PedestrianSummary3(parentNode, Me)
+        Dim copy As New FeederPathSegmentPedestrianSummary(parentNode, Me)
         copy.AddChild(Me)
         Return copy
     End Function
 
     ''' <summary>
     ''' This copies the values of every child from source rather than adding a node. Source must be
-    ''' a PedestrianSummary3, or the cast throws InvalidCastException.
+    ''' a FeederPathSegmentPedestrianSummary, or the cast throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(source As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim other As PedestrianSummary3 = CType(source, PedestrianSummary3)
+        Dim other As FeederPathSegmentPedestrianSummary = CType(source, FeederPathSegmentPedestrianSummary)
         _DegreeOfSaturation.CopyFrom(other._DegreeOfSaturation)
         _CalculatedFlowEnteringLTS.CopyFrom(other._CalculatedFlowEnteringLTS)
         _CalculatedSatFlow.CopyFrom(other._CalculatedSatFlow)

@@ -11,7 +11,7 @@ Namespace TransytResults
 	''' touching all six lists in this class: the field, both constructors, Dispose, AddChild,
 	''' WriteXml and WriteText, plus the Handles clause of OnChildDataChanged.
 	''' </summary>
-	Public Class VehicleSummary7
+	Public Class TrafficStreamVehicleSummary
 		Implements IModelObject, IDisposable, IResultsVehicleSummary
 
 		Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -188,7 +188,7 @@ Namespace TransytResults
 		''' Copy constructor used by Merge. It reuses the source's schema objects but copies no
 		''' values and applies no defaults; AddChild fills in the values afterwards.
 		''' </summary>
-		Public Sub New(ByVal parentIn As TrafficStreamResults, ByVal itemToClone As VehicleSummary7)
+		Public Sub New(ByVal parentIn As TrafficStreamResults, ByVal itemToClone As TrafficStreamVehicleSummary)
 			Me._parent = parentIn
 			Me._schema = itemToClone.Schema
 
@@ -274,17 +274,17 @@ Namespace TransytResults
 		''' </summary>
 		Public Function Merge(ByVal newParentObject As IModelObject) As IModelObject Implements IModelObject.Merge
 			Dim NewParent As TrafficStreamResults = CType(newParentObject, TrafficStreamResults)
-			Dim Clone As VehicleSummary7 = New VehicleSummary7(NewParent, Me)
+			Dim Clone As TrafficStreamVehicleSummary = New TrafficStreamVehicleSummary(NewParent, Me)
 			Clone.AddChild(Me)
 			Return Clone
 		End Function
 
 		''' <summary>
 		''' Despite its name, this overwrites every field with the values of the source rather than
-		''' adding a child. The source must be a VehicleSummary7, or the cast throws.
+		''' adding a child. The source must be a TrafficStreamVehicleSummary, or the cast throws.
 		''' </summary>
 		Public Sub AddChild(ByVal sourceNode As IHierarchyNode) Implements IHierarchyNode.AddChild
-			Dim itemToClone As VehicleSummary7 = CType(sourceNode, VehicleSummary7)
+			Dim itemToClone As TrafficStreamVehicleSummary = CType(sourceNode, TrafficStreamVehicleSummary)
 			Me._SignalledLoS.CopyFrom(itemToClone._SignalledLoS)
 			Me._DegreeOfSaturation.CopyFrom(itemToClone._DegreeOfSaturation)
 			Me._PracticalReserveCapacity.CopyFrom(itemToClone._PracticalReserveCapacity)
