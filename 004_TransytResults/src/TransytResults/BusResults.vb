@@ -63,7 +63,7 @@ Namespace TransytResults
             Me._AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
             Me._VehicleSummary = New BusVehicleSummary(Me, SetDefaults)
             Me._PedestrianSummary = New BusPedestrianSummary(Me, SetDefaults)
-            Me._FlowsAndSignals = New FlowsAndSignals3(Me, SetDefaults)
+            Me._FlowsAndSignals = New BusFlowsAndSignals(Me, SetDefaults)
             Me._StopsAndDelays = New StopsAndDelaysResults(Me, SetDefaults)
             Me._QueuesAndBlocking = New QueuesAndBlockingResults(Me, SetDefaults)
             Me._FuelConsumption = New FuelEconomyResults(Me, SetDefaults)
@@ -88,7 +88,7 @@ Namespace TransytResults
             Me._AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
             Me._VehicleSummary = New BusVehicleSummary(Me, itemToClone._VehicleSummary)
             Me._PedestrianSummary = New BusPedestrianSummary(Me, itemToClone._PedestrianSummary)
-            Me._FlowsAndSignals = New FlowsAndSignals3(Me, itemToClone._FlowsAndSignals)
+            Me._FlowsAndSignals = New BusFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
             Me._StopsAndDelays = New StopsAndDelaysResults(Me, itemToClone._StopsAndDelays)
             Me._QueuesAndBlocking = New QueuesAndBlockingResults(Me, itemToClone._QueuesAndBlocking)
             Me._FuelConsumption = New FuelEconomyResults(Me, itemToClone._FuelConsumption)
@@ -319,14 +319,14 @@ Namespace TransytResults
             End Get
         End Property
 
-        Private WithEvents _FlowsAndSignals As FlowsAndSignals3
+        Private WithEvents _FlowsAndSignals As BusFlowsAndSignals
         Private ReadOnly Property ILTSResultsFlowsAndSignals() As TRANSYTDataModel.TRANSYTData.IResultsFlowsAndSignals Implements TRANSYTDataModel.TRANSYTData.ILTSResults.FlowsAndSignals
             Get
                 Return Me._FlowsAndSignals
             End Get
         End Property
 
-        <CollectionItem(True, False)> Public ReadOnly Property FlowsAndSignals As FlowsAndSignals3
+        <CollectionItem(True, False)> Public ReadOnly Property FlowsAndSignals As BusFlowsAndSignals
             Get
                 Return Me._FlowsAndSignals
             End Get

@@ -74,9 +74,9 @@ Namespace TransytResults
             'Conditional Children
             _VehicleSummary = New NormalVehicleSummary(Me, SetDefaults)
             _PedestrianSummary = New NormalPedestrianSummary(Me, SetDefaults)
-            _FlowsAndSignals = New FlowsAndSignalsData2(Me, SetDefaults)
-            _StopsAndDelays = New StopsAndDelays4(Me, SetDefaults)
-            _QueuesAndBlocking = New QueuesAndBlocking2(Me, SetDefaults)
+            _FlowsAndSignals = New NormalFlowsAndSignals(Me, SetDefaults)
+            _StopsAndDelays = New NormalStopsAndDelays(Me, SetDefaults)
+            _QueuesAndBlocking = New NormalQueuesAndBlocking(Me, SetDefaults)
             _FuelConsumption = New FuelResults(Me, SetDefaults)
             _JourneyTimes = New JourneyTimesResults2(Me, SetDefaults)
             _Flare = New FlareResults3(Me, SetDefaults)
@@ -107,9 +107,9 @@ Namespace TransytResults
 
             _VehicleSummary = New NormalVehicleSummary(Me, itemToClone._VehicleSummary)
             _PedestrianSummary = New NormalPedestrianSummary(Me, itemToClone._PedestrianSummary)
-            _FlowsAndSignals = New FlowsAndSignalsData2(Me, itemToClone._FlowsAndSignals)
-            _StopsAndDelays = New StopsAndDelays4(Me, itemToClone._StopsAndDelays)
-            _QueuesAndBlocking = New QueuesAndBlocking2(Me, itemToClone._QueuesAndBlocking)
+            _FlowsAndSignals = New NormalFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
+            _StopsAndDelays = New NormalStopsAndDelays(Me, itemToClone._StopsAndDelays)
+            _QueuesAndBlocking = New NormalQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
             _FuelConsumption = New FuelResults(Me, itemToClone._FuelConsumption)
             _JourneyTimes = New JourneyTimesResults2(Me, itemToClone._JourneyTimes)
             _Flare = New FlareResults3(Me, itemToClone._Flare)
@@ -325,35 +325,35 @@ Namespace TransytResults
                 Return _PedestrianSummary
             End Get
         End Property
-        Private WithEvents _FlowsAndSignals As FlowsAndSignalsData2
+        Private WithEvents _FlowsAndSignals As NormalFlowsAndSignals
         Private ReadOnly Property ILTSResults_FlowsAndSignals As IResultsFlowsAndSignals Implements ILTSResults.FlowsAndSignals
             Get
                 Return _FlowsAndSignals
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property FlowsAndSignals As FlowsAndSignalsData2
+        <CollectionItem(True, False)> Public ReadOnly Property FlowsAndSignals As NormalFlowsAndSignals
             Get
                 Return _FlowsAndSignals
             End Get
         End Property
-        Private WithEvents _StopsAndDelays As StopsAndDelays4
+        Private WithEvents _StopsAndDelays As NormalStopsAndDelays
         Private ReadOnly Property ILTSResults_StopsAndDelays As IResultsStopsAndDelays Implements ILTSResults.StopsAndDelays
             Get
                 Return _StopsAndDelays
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property StopsAndDelays As StopsAndDelays4
+        <CollectionItem(True, False)> Public ReadOnly Property StopsAndDelays As NormalStopsAndDelays
             Get
                 Return _StopsAndDelays
             End Get
         End Property
-        Private WithEvents _QueuesAndBlocking As QueuesAndBlocking2
+        Private WithEvents _QueuesAndBlocking As NormalQueuesAndBlocking
         Private ReadOnly Property ILTSResults_QueuesAndBlocking As IResultsQueuesAndBlocking Implements ILTSResults.QueuesAndBlocking
             Get
                 Return _QueuesAndBlocking
             End Get
         End Property
-        <CollectionItem(True, False)> Public ReadOnly Property QueuesAndBlocking As QueuesAndBlocking2
+        <CollectionItem(True, False)> Public ReadOnly Property QueuesAndBlocking As NormalQueuesAndBlocking
             Get
                 Return _QueuesAndBlocking
             End Get

@@ -15,9 +15,9 @@ Namespace TransytResults
         Private WithEvents _AttTimeSegment As DataTypes.ReportedIntField
         Private WithEvents _VehicleSummary As FeederPathSegmentVehicleSummary
         Private WithEvents _PedestrianSummary As FeederPathSegmentPedestrianSummary
-        Private WithEvents _FlowsAndSignals As FlowsAndSignals2
-        Private WithEvents _StopsAndDelays As StopsAndDelays3
-        Private WithEvents _QueuesAndBlocking As QueuesAndBlockingData2
+        Private WithEvents _FlowsAndSignals As FeederPathSegmentFlowsAndSignals
+        Private WithEvents _StopsAndDelays As FeederPathSegmentStopsAndDelays
+        Private WithEvents _QueuesAndBlocking As FeederPathSegmentQueuesAndBlocking
         Private WithEvents _FuelConsumption As FuelMetrics
         Private WithEvents _JourneyTimes As JourneyTimesResults
         Private WithEvents _Flare As FlareResults2
@@ -100,7 +100,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property FlowsAndSignals As FlowsAndSignals2
+        Public ReadOnly Property FlowsAndSignals As FeederPathSegmentFlowsAndSignals
             Get
                 Return _FlowsAndSignals
             End Get
@@ -113,7 +113,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property StopsAndDelays As StopsAndDelays3
+        Public ReadOnly Property StopsAndDelays As FeederPathSegmentStopsAndDelays
             Get
                 Return _StopsAndDelays
             End Get
@@ -126,7 +126,7 @@ Namespace TransytResults
         End Property
 
         <Core.CollectionItem(True, False)>
-        Public ReadOnly Property QueuesAndBlocking As QueuesAndBlockingData2
+        Public ReadOnly Property QueuesAndBlocking As FeederPathSegmentQueuesAndBlocking
             Get
                 Return _QueuesAndBlocking
             End Get
@@ -200,9 +200,9 @@ Namespace TransytResults
             _AttTimeSegment = New DataTypes.ReportedIntField(CType(Me, Core.IModelObject), "TimeSegment")
             _VehicleSummary = New FeederPathSegmentVehicleSummary(Me, SetDefaults)
             _PedestrianSummary = New FeederPathSegmentPedestrianSummary(Me, SetDefaults)
-            _FlowsAndSignals = New FlowsAndSignals2(Me, SetDefaults)
-            _StopsAndDelays = New StopsAndDelays3(Me, SetDefaults)
-            _QueuesAndBlocking = New QueuesAndBlockingData2(Me, SetDefaults)
+            _FlowsAndSignals = New FeederPathSegmentFlowsAndSignals(Me, SetDefaults)
+            _StopsAndDelays = New FeederPathSegmentStopsAndDelays(Me, SetDefaults)
+            _QueuesAndBlocking = New FeederPathSegmentQueuesAndBlocking(Me, SetDefaults)
             _FuelConsumption = New FuelMetrics(Me, SetDefaults)
             _JourneyTimes = New JourneyTimesResults(Me, SetDefaults)
             _Flare = New FlareResults2(Me, SetDefaults)
@@ -227,9 +227,9 @@ Namespace TransytResults
             _AttTimeSegment = New DataTypes.ReportedIntField(CType(Me, Core.IModelObject), itemToClone._AttTimeSegment.Schema)
             _VehicleSummary = New FeederPathSegmentVehicleSummary(Me, itemToClone._VehicleSummary)
             _PedestrianSummary = New FeederPathSegmentPedestrianSummary(Me, itemToClone._PedestrianSummary)
-            _FlowsAndSignals = New FlowsAndSignals2(Me, itemToClone._FlowsAndSignals)
-            _StopsAndDelays = New StopsAndDelays3(Me, itemToClone._StopsAndDelays)
-            _QueuesAndBlocking = New QueuesAndBlockingData2(Me, itemToClone._QueuesAndBlocking)
+            _FlowsAndSignals = New FeederPathSegmentFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
+            _StopsAndDelays = New FeederPathSegmentStopsAndDelays(Me, itemToClone._StopsAndDelays)
+            _QueuesAndBlocking = New FeederPathSegmentQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
             _FuelConsumption = New FuelMetrics(Me, itemToClone._FuelConsumption)
             _JourneyTimes = New JourneyTimesResults(Me, itemToClone._JourneyTimes)
             _Flare = New FlareResults2(Me, itemToClone._Flare)

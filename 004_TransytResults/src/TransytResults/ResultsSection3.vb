@@ -25,9 +25,9 @@ Public Class ResultsSection3
         Me._AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
         Me._VehicleSummary = New EntryLinkVehicleSummary(Me, SetDefaults)
         Me._PedestrianSummary = New EntryLinkPedestrianSummary(Me, SetDefaults)
-        Me._FlowsAndSignals = New FlowsAndSignalsData3(Me, SetDefaults)
-        Me._StopsAndDelays = New StopsAndDelays5(Me, SetDefaults)
-        Me._QueuesAndBlocking = New QueuesAndBlockingResults3(Me, SetDefaults)
+        Me._FlowsAndSignals = New EntryLinkFlowsAndSignals(Me, SetDefaults)
+        Me._StopsAndDelays = New EntryLinkStopsAndDelays(Me, SetDefaults)
+        Me._QueuesAndBlocking = New EntryLinkQueuesAndBlocking(Me, SetDefaults)
         Me._FuelConsumption = New FuelResults3(Me, SetDefaults)
         Me._JourneyTimes = New JourneyTimesResults5(Me, SetDefaults)
         Me._Flare = New FlareResults7(Me, SetDefaults)
@@ -52,9 +52,9 @@ Public Class ResultsSection3
         Me._AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
         Me._VehicleSummary = New EntryLinkVehicleSummary(Me, itemToClone._VehicleSummary)
         Me._PedestrianSummary = New EntryLinkPedestrianSummary(Me, itemToClone._PedestrianSummary)
-        Me._FlowsAndSignals = New FlowsAndSignalsData3(Me, itemToClone._FlowsAndSignals)
-        Me._StopsAndDelays = New StopsAndDelays5(Me, itemToClone._StopsAndDelays)
-        Me._QueuesAndBlocking = New QueuesAndBlockingResults3(Me, itemToClone._QueuesAndBlocking)
+        Me._FlowsAndSignals = New EntryLinkFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
+        Me._StopsAndDelays = New EntryLinkStopsAndDelays(Me, itemToClone._StopsAndDelays)
+        Me._QueuesAndBlocking = New EntryLinkQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
         Me._FuelConsumption = New FuelResults3(Me, itemToClone._FuelConsumption)
         Me._JourneyTimes = New JourneyTimesResults5(Me, itemToClone._JourneyTimes)
         Me._Flare = New FlareResults7(Me, itemToClone._Flare)
@@ -357,40 +357,40 @@ Public Class ResultsSection3
         End Get
     End Property
 
-    Private WithEvents _FlowsAndSignals As FlowsAndSignalsData3
+    Private WithEvents _FlowsAndSignals As EntryLinkFlowsAndSignals
     Private ReadOnly Property ILTSResults_FlowsAndSignals() As IResultsFlowsAndSignals Implements ILTSResults.FlowsAndSignals
         Get
             Return _FlowsAndSignals
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property FlowsAndSignals As FlowsAndSignalsData3
+    <CollectionItem(True, False)> Public ReadOnly Property FlowsAndSignals As EntryLinkFlowsAndSignals
         Get
             Return _FlowsAndSignals
         End Get
     End Property
 
-    Private WithEvents _StopsAndDelays As StopsAndDelays5
+    Private WithEvents _StopsAndDelays As EntryLinkStopsAndDelays
     Private ReadOnly Property ILTSResults_StopsAndDelays() As IResultsStopsAndDelays Implements ILTSResults.StopsAndDelays
         Get
             Return _StopsAndDelays
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property StopsAndDelays As StopsAndDelays5
+    <CollectionItem(True, False)> Public ReadOnly Property StopsAndDelays As EntryLinkStopsAndDelays
         Get
             Return _StopsAndDelays
         End Get
     End Property
 
-    Private WithEvents _QueuesAndBlocking As QueuesAndBlockingResults3
+    Private WithEvents _QueuesAndBlocking As EntryLinkQueuesAndBlocking
     Private ReadOnly Property ILTSResults_QueuesAndBlocking() As IResultsQueuesAndBlocking Implements ILTSResults.QueuesAndBlocking
         Get
             Return _QueuesAndBlocking
         End Get
     End Property
 
-    <CollectionItem(True, False)> Public ReadOnly Property QueuesAndBlocking As QueuesAndBlockingResults3
+    <CollectionItem(True, False)> Public ReadOnly Property QueuesAndBlocking As EntryLinkQueuesAndBlocking
         Get
             Return _QueuesAndBlocking
         End Get

@@ -61,9 +61,9 @@ Public Class TramResults
         _AttTimeSegment = New ReportedIntField(Me, "TimeSegment")
         _VehicleSummary = New TramVehicleSummary(Me, SetDefaults)
         _PedestrianSummary = New TramPedestrianSummary(Me, SetDefaults)
-        _FlowsAndSignals = New FlowsAndSignals4(Me, SetDefaults)
-        _StopsAndDelays = New StopsAndDelaysResults2(Me, SetDefaults)
-        _QueuesAndBlocking = New QueuesAndBlocking3(Me, SetDefaults)
+        _FlowsAndSignals = New TramFlowsAndSignals(Me, SetDefaults)
+        _StopsAndDelays = New TramStopsAndDelays(Me, SetDefaults)
+        _QueuesAndBlocking = New TramQueuesAndBlocking(Me, SetDefaults)
         _FuelConsumption = New FuelResultsModel(Me, SetDefaults)
         _JourneyTimes = New JourneyTimesResults3(Me, SetDefaults)
         _Flare = New FlareResults4(Me, SetDefaults)
@@ -89,9 +89,9 @@ Public Class TramResults
         _AttTimeSegment = New ReportedIntField(Me, itemToClone._AttTimeSegment.Schema)
         _VehicleSummary = New TramVehicleSummary(Me, itemToClone._VehicleSummary)
         _PedestrianSummary = New TramPedestrianSummary(Me, itemToClone._PedestrianSummary)
-        _FlowsAndSignals = New FlowsAndSignals4(Me, itemToClone._FlowsAndSignals)
-        _StopsAndDelays = New StopsAndDelaysResults2(Me, itemToClone._StopsAndDelays)
-        _QueuesAndBlocking = New QueuesAndBlocking3(Me, itemToClone._QueuesAndBlocking)
+        _FlowsAndSignals = New TramFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
+        _StopsAndDelays = New TramStopsAndDelays(Me, itemToClone._StopsAndDelays)
+        _QueuesAndBlocking = New TramQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
         _FuelConsumption = New FuelResultsModel(Me, itemToClone._FuelConsumption)
         _JourneyTimes = New JourneyTimesResults3(Me, itemToClone._JourneyTimes)
         _Flare = New FlareResults4(Me, itemToClone._Flare)
@@ -309,40 +309,40 @@ Public Class TramResults
         End Get
     End Property
 
-    Private WithEvents _FlowsAndSignals As FlowsAndSignals4
+    Private WithEvents _FlowsAndSignals As TramFlowsAndSignals
     Private ReadOnly Property ILTSResults_FlowsAndSignals() As TRANSYTDataModel.TRANSYTData.IResultsFlowsAndSignals Implements ILTSResults.FlowsAndSignals
         Get
             Return _FlowsAndSignals
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowsAndSignals() As FlowsAndSignals4
+    Public ReadOnly Property FlowsAndSignals() As TramFlowsAndSignals
         Get
             Return _FlowsAndSignals
         End Get
     End Property
 
-    Private WithEvents _StopsAndDelays As StopsAndDelaysResults2
+    Private WithEvents _StopsAndDelays As TramStopsAndDelays
     Private ReadOnly Property ILTSResults_StopsAndDelays() As TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays Implements ILTSResults.StopsAndDelays
         Get
             Return _StopsAndDelays
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property StopsAndDelays() As StopsAndDelaysResults2
+    Public ReadOnly Property StopsAndDelays() As TramStopsAndDelays
         Get
             Return _StopsAndDelays
         End Get
     End Property
 
-    Private WithEvents _QueuesAndBlocking As QueuesAndBlocking3
+    Private WithEvents _QueuesAndBlocking As TramQueuesAndBlocking
     Private ReadOnly Property ILTSResults_QueuesAndBlocking() As TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking Implements ILTSResults.QueuesAndBlocking
         Get
             Return _QueuesAndBlocking
         End Get
     End Property
     <CollectionItem(True, False)>
-    Public ReadOnly Property QueuesAndBlocking() As QueuesAndBlocking3
+    Public ReadOnly Property QueuesAndBlocking() As TramQueuesAndBlocking
         Get
             Return _QueuesAndBlocking
         End Get

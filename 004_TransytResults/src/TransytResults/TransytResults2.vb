@@ -105,7 +105,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " FlowsAndSignals property : "
-    Private WithEvents _FlowsAndSignals As FlowsAndSignalsData4
+    Private WithEvents _FlowsAndSignals As ExitLinkFlowsAndSignals
     Private ReadOnly Property Interface_ILTSResults_FlowsAndSignals As TRANSYTDataModel.TRANSYTData.IResultsFlowsAndSignals Implements TRANSYTDataModel.TRANSYTData.ILTSResults.FlowsAndSignals
         Get
             Return _FlowsAndSignals
@@ -113,7 +113,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property FlowsAndSignals() As FlowsAndSignalsData4
+    Public ReadOnly Property FlowsAndSignals() As ExitLinkFlowsAndSignals
         Get
             Return _FlowsAndSignals
         End Get
@@ -121,7 +121,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " StopsAndDelays property : "
-    Private WithEvents _StopsAndDelays As StopsAndDelays6
+    Private WithEvents _StopsAndDelays As ExitLinkStopsAndDelays
     Private ReadOnly Property Interface_ILTSResults_StopsAndDelays As TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays Implements TRANSYTDataModel.TRANSYTData.ILTSResults.StopsAndDelays
         Get
             Return _StopsAndDelays
@@ -129,7 +129,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property StopsAndDelays() As StopsAndDelays6
+    Public ReadOnly Property StopsAndDelays() As ExitLinkStopsAndDelays
         Get
             Return _StopsAndDelays
         End Get
@@ -137,7 +137,7 @@ Public Class TransytResults2
 #End Region
 
 #Region " QueuesAndBlocking property : "
-    Private WithEvents _QueuesAndBlocking As QueuesAndBlocking5
+    Private WithEvents _QueuesAndBlocking As ExitLinkQueuesAndBlocking
     Private ReadOnly Property Interface_ILTSResults_QueuesAndBlocking As TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking Implements TRANSYTDataModel.TRANSYTData.ILTSResults.QueuesAndBlocking
         Get
             Return _QueuesAndBlocking
@@ -145,7 +145,7 @@ Public Class TransytResults2
     End Property
 
     <CollectionItem(True, False)>
-    Public ReadOnly Property QueuesAndBlocking() As QueuesAndBlocking5
+    Public ReadOnly Property QueuesAndBlocking() As ExitLinkQueuesAndBlocking
         Get
             Return _QueuesAndBlocking
         End Get
@@ -235,9 +235,9 @@ Public Class TransytResults2
 
         _VehicleSummary = New ExitLinkVehicleSummary(Me, SetDefaults)
         _PedestrianSummary = New ExitLinkPedestrianSummary(Me, SetDefaults)
-        _FlowsAndSignals = New FlowsAndSignalsData4(Me, SetDefaults)
-        _StopsAndDelays = New StopsAndDelays6(Me, SetDefaults)
-        _QueuesAndBlocking = New QueuesAndBlocking5(Me, SetDefaults)
+        _FlowsAndSignals = New ExitLinkFlowsAndSignals(Me, SetDefaults)
+        _StopsAndDelays = New ExitLinkStopsAndDelays(Me, SetDefaults)
+        _QueuesAndBlocking = New ExitLinkQueuesAndBlocking(Me, SetDefaults)
         _FuelConsumption = New FuelMetrics2(Me, SetDefaults)
         _JourneyTimes = New JourneyTimesResults6(Me, SetDefaults)
         _Flare = New FlareResults8(Me, SetDefaults)
@@ -265,9 +265,9 @@ Public Class TransytResults2
 
         _VehicleSummary = New ExitLinkVehicleSummary(Me, itemToClone._VehicleSummary)
         _PedestrianSummary = New ExitLinkPedestrianSummary(Me, itemToClone._PedestrianSummary)
-        _FlowsAndSignals = New FlowsAndSignalsData4(Me, itemToClone._FlowsAndSignals)
-        _StopsAndDelays = New StopsAndDelays6(Me, itemToClone._StopsAndDelays)
-        _QueuesAndBlocking = New QueuesAndBlocking5(Me, itemToClone._QueuesAndBlocking)
+        _FlowsAndSignals = New ExitLinkFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
+        _StopsAndDelays = New ExitLinkStopsAndDelays(Me, itemToClone._StopsAndDelays)
+        _QueuesAndBlocking = New ExitLinkQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
         _FuelConsumption = New FuelMetrics2(Me, itemToClone._FuelConsumption)
         _JourneyTimes = New JourneyTimesResults6(Me, itemToClone._JourneyTimes)
         _Flare = New FlareResults8(Me, itemToClone._Flare)

@@ -127,7 +127,7 @@ Namespace TransytResults
         End Property
 
 
-        Private WithEvents _StopsAndDelays As StopsAndDelays2
+        Private WithEvents _StopsAndDelays As PathSegmentStopsAndDelays
 
         Private ReadOnly Property IResultsStopsAndDelays_StopsAndDelays() As TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays Implements ILTSResults.StopsAndDelays
             Get
@@ -136,7 +136,7 @@ Namespace TransytResults
         End Property
 
         <CollectionItem(True, False)>
-        Public ReadOnly Property StopsAndDelays() As StopsAndDelays2
+        Public ReadOnly Property StopsAndDelays() As PathSegmentStopsAndDelays
             Get
                 Return _StopsAndDelays
             End Get
@@ -246,7 +246,7 @@ Namespace TransytResults
             _VehicleSummary = New PathSegmentVehicleSummary(Me, SetDefaults)
             _PedestrianSummary = New PathSegmentPedestrianSummary(Me, SetDefaults)
             _FlowsAndSignals = New FlowsAndSignalsData(Me, SetDefaults)
-            _StopsAndDelays = New StopsAndDelays2(Me, SetDefaults)
+            _StopsAndDelays = New PathSegmentStopsAndDelays(Me, SetDefaults)
             _QueuesAndBlocking = New QueuesAndBlockingData(Me, SetDefaults)
             _FuelConsumption = New FuelConsumptionResults(Me, SetDefaults)
             _JourneyTimes = New ResultsJourneyTimes(Me, SetDefaults)
@@ -274,7 +274,7 @@ Namespace TransytResults
             _VehicleSummary = New PathSegmentVehicleSummary(Me, itemToClone._VehicleSummary)
             _PedestrianSummary = New PathSegmentPedestrianSummary(Me, itemToClone._PedestrianSummary)
             _FlowsAndSignals = New FlowsAndSignalsData(Me, itemToClone._FlowsAndSignals)
-            _StopsAndDelays = New StopsAndDelays2(Me, itemToClone._StopsAndDelays)
+            _StopsAndDelays = New PathSegmentStopsAndDelays(Me, itemToClone._StopsAndDelays)
             _QueuesAndBlocking = New QueuesAndBlockingData(Me, itemToClone._QueuesAndBlocking)
             _FuelConsumption = New FuelConsumptionResults(Me, itemToClone._FuelConsumption)
             _JourneyTimes = New ResultsJourneyTimes(Me, itemToClone._JourneyTimes)

@@ -64,7 +64,7 @@ Namespace App.TransytDisplayRules
                 class695_0.VisibleInReport = False
             End If
             ' Outside advanced mode these result sections are hidden.
-            If TypeOf interface3_0 Is TransytResults.FlowsAndSignalsModel Or TypeOf interface3_0 Is TransytResults.StopsAndDelaysResults4 Or TypeOf interface3_0 Is TransytResults.QueuesAndBlocking6 Or TypeOf interface3_0 Is TransytResults.FlareResults9 Then
+            If TypeOf interface3_0 Is TransytResults.FlowsAndSignalsModel Or TypeOf interface3_0 Is TransytResults.SideStopsAndDelays Or TypeOf interface3_0 Is TransytResults.SideQueuesAndBlocking Or TypeOf interface3_0 Is TransytResults.FlareResults9 Then
                 If Not dataFile_0.Data.Mode.AdvancedMode.Value Then
                     class695_0.VisibleInReport = False
                 End If

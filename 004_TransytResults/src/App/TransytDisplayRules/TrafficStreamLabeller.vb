@@ -172,7 +172,7 @@ Namespace App.TransytDisplayRules
                 End If
             End If
 
-            If TypeOf item Is FlowsAndSignalsSet Or TypeOf item Is StopsAndDelaysResults3 Or TypeOf item Is QueuesAndBlockingResults2 Or TypeOf item Is FlareResults5 Then
+            If TypeOf item Is FlowsAndSignalsSet Or TypeOf item Is TrafficStreamStopsAndDelays Or TypeOf item Is TrafficStreamQueuesAndBlocking Or TypeOf item Is FlareResults5 Then
                 ' These result sets are shown only in advanced mode.
                 If Not dataFile.Data.Mode.AdvancedMode.Value Then
                     section.VisibleInReport = False

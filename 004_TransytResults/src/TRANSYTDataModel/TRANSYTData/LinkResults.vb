@@ -24,7 +24,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         Private WithEvents _PedestrianSummary As LinkPedestrianSummary
         Private WithEvents _FlowsAndSignals As LinkFlowsAndSignals
         Private WithEvents _StopsAndDelays As LinkStopsAndDelays
-        Private WithEvents _QueuesAndBlocking As QueuesAndBlocking4
+        Private WithEvents _QueuesAndBlocking As LinkQueuesAndBlocking
         Private WithEvents _FuelConsumption As LinkFuelResults
         Private WithEvents _JourneyTimes As JourneyTimeResults2
         Private WithEvents _Flare As FlareResults6
@@ -122,7 +122,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)>
-        Public ReadOnly Property QueuesAndBlocking As QueuesAndBlocking4
+        Public ReadOnly Property QueuesAndBlocking As LinkQueuesAndBlocking
             Get
                 Return _QueuesAndBlocking
             End Get
@@ -199,7 +199,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._PedestrianSummary = New LinkPedestrianSummary(Me, SetDefaults)
             Me._FlowsAndSignals = New LinkFlowsAndSignals(Me, SetDefaults)
             Me._StopsAndDelays = New LinkStopsAndDelays(Me, SetDefaults)
-            Me._QueuesAndBlocking = New QueuesAndBlocking4(Me, SetDefaults)
+            Me._QueuesAndBlocking = New LinkQueuesAndBlocking(Me, SetDefaults)
             Me._FuelConsumption = New LinkFuelResults(Me, SetDefaults)
             Me._JourneyTimes = New JourneyTimeResults2(Me, SetDefaults)
             Me._Flare = New FlareResults6(Me, SetDefaults)
@@ -222,7 +222,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             Me._PedestrianSummary = New LinkPedestrianSummary(Me, itemToClone._PedestrianSummary)
             Me._FlowsAndSignals = New LinkFlowsAndSignals(Me, itemToClone._FlowsAndSignals)
             Me._StopsAndDelays = New LinkStopsAndDelays(Me, itemToClone._StopsAndDelays)
-            Me._QueuesAndBlocking = New QueuesAndBlocking4(Me, itemToClone._QueuesAndBlocking)
+            Me._QueuesAndBlocking = New LinkQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
             Me._FuelConsumption = New LinkFuelResults(Me, itemToClone._FuelConsumption)
             Me._JourneyTimes = New JourneyTimeResults2(Me, itemToClone._JourneyTimes)
             Me._Flare = New FlareResults6(Me, itemToClone._Flare)

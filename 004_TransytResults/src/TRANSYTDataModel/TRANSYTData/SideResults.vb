@@ -137,7 +137,7 @@ Namespace TRANSYTDataModel.TRANSYTData
         End Property
 
         ''' <exclude/> Private 
-        Private WithEvents m_StopsAndDelays As StopsAndDelaysResults4
+        Private WithEvents m_StopsAndDelays As SideStopsAndDelays
         ''' <exclude/> ILTSResults.StopsAndDelays
         Private ReadOnly Property ILTSResults_StopsAndDelays() As IResultsStopsAndDelays Implements ILTSResults.StopsAndDelays
             Get
@@ -145,14 +145,14 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property StopsAndDelays() As StopsAndDelaysResults4
+        Public ReadOnly Property StopsAndDelays() As SideStopsAndDelays
             Get
                 Return m_StopsAndDelays
             End Get
         End Property
 
         ''' <exclude/> Private 
-        Private WithEvents m_QueuesAndBlocking As QueuesAndBlocking6
+        Private WithEvents m_QueuesAndBlocking As SideQueuesAndBlocking
         ''' <exclude/> ILTSResults.QueuesAndBlocking
         Private ReadOnly Property ILTSResults_QueuesAndBlocking() As IResultsQueuesAndBlocking Implements ILTSResults.QueuesAndBlocking
             Get
@@ -160,7 +160,7 @@ Namespace TRANSYTDataModel.TRANSYTData
             End Get
         End Property
         <CollectionItem(True, False)> _
-        Public ReadOnly Property QueuesAndBlocking() As QueuesAndBlocking6
+        Public ReadOnly Property QueuesAndBlocking() As SideQueuesAndBlocking
             Get
                 Return m_QueuesAndBlocking
             End Get
@@ -250,8 +250,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_VehicleSummary = New SideVehicleSummary(Me, SetDefaults)
             m_PedestrianSummary = New SidePedestrianSummary(Me, SetDefaults)
             m_FlowsAndSignals = New FlowsAndSignalsModel(Me, SetDefaults)
-            m_StopsAndDelays = New StopsAndDelaysResults4(Me, SetDefaults)
-            m_QueuesAndBlocking = New QueuesAndBlocking6(Me, SetDefaults)
+            m_StopsAndDelays = New SideStopsAndDelays(Me, SetDefaults)
+            m_QueuesAndBlocking = New SideQueuesAndBlocking(Me, SetDefaults)
             m_FuelConsumption = New FuelResults4(Me, SetDefaults)
             m_JourneyTimes = New JourneyTimesResults7(Me, SetDefaults)
             m_Flare = New FlareResults9(Me, SetDefaults)
@@ -280,8 +280,8 @@ Namespace TRANSYTDataModel.TRANSYTData
             m_VehicleSummary = New SideVehicleSummary(Me, itemToClone.m_VehicleSummary)
             m_PedestrianSummary = New SidePedestrianSummary(Me, itemToClone.m_PedestrianSummary)
             m_FlowsAndSignals = New FlowsAndSignalsModel(Me, itemToClone.m_FlowsAndSignals)
-            m_StopsAndDelays = New StopsAndDelaysResults4(Me, itemToClone.m_StopsAndDelays)
-            m_QueuesAndBlocking = New QueuesAndBlocking6(Me, itemToClone.m_QueuesAndBlocking)
+            m_StopsAndDelays = New SideStopsAndDelays(Me, itemToClone.m_StopsAndDelays)
+            m_QueuesAndBlocking = New SideQueuesAndBlocking(Me, itemToClone.m_QueuesAndBlocking)
             m_FuelConsumption = New FuelResults4(Me, itemToClone.m_FuelConsumption)
             m_JourneyTimes = New JourneyTimesResults7(Me, itemToClone.m_JourneyTimes)
             m_Flare = New FlareResults9(Me, itemToClone.m_Flare)

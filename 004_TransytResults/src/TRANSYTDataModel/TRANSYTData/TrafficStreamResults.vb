@@ -19,8 +19,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 		Private WithEvents _VehicleSummary As TransytResults.TrafficStreamVehicleSummary
 		Private WithEvents _PedestrianSummary As TransytResults.TrafficStreamPedestrianSummary
 		Private WithEvents _FlowsAndSignals As TransytResults.FlowsAndSignalsSet
-		Private WithEvents _StopsAndDelays As TransytResults.StopsAndDelaysResults3
-		Private WithEvents _QueuesAndBlocking As TransytResults.QueuesAndBlockingResults2
+		Private WithEvents _StopsAndDelays As TransytResults.TrafficStreamStopsAndDelays
+		Private WithEvents _QueuesAndBlocking As TransytResults.TrafficStreamQueuesAndBlocking
 		Private WithEvents _FuelConsumption As TransytResults.FuelResults2
 		Private WithEvents _JourneyTimes As TransytResults.JourneyTimesResults4
 		Private WithEvents _Flare As TransytResults.FlareResults5
@@ -112,7 +112,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property StopsAndDelays() As TransytResults.StopsAndDelaysResults3
+		Public ReadOnly Property StopsAndDelays() As TransytResults.TrafficStreamStopsAndDelays
 			Get
 				Return _StopsAndDelays
 			End Get
@@ -125,7 +125,7 @@ Namespace TRANSYTDataModel.TRANSYTData
 		End Property
 
 		<Core.CollectionItem(True, False)>
-		Public ReadOnly Property QueuesAndBlocking() As TransytResults.QueuesAndBlockingResults2
+		Public ReadOnly Property QueuesAndBlocking() As TransytResults.TrafficStreamQueuesAndBlocking
 			Get
 				Return _QueuesAndBlocking
 			End Get
@@ -202,8 +202,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 			_VehicleSummary = New TransytResults.TrafficStreamVehicleSummary(Me, SetDefaults)
 			_PedestrianSummary = New TransytResults.TrafficStreamPedestrianSummary(Me, SetDefaults)
 			_FlowsAndSignals = New TransytResults.FlowsAndSignalsSet(Me, SetDefaults)
-			_StopsAndDelays = New TransytResults.StopsAndDelaysResults3(Me, SetDefaults)
-			_QueuesAndBlocking = New TransytResults.QueuesAndBlockingResults2(Me, SetDefaults)
+			_StopsAndDelays = New TransytResults.TrafficStreamStopsAndDelays(Me, SetDefaults)
+			_QueuesAndBlocking = New TransytResults.TrafficStreamQueuesAndBlocking(Me, SetDefaults)
 			_FuelConsumption = New TransytResults.FuelResults2(Me, SetDefaults)
 			_JourneyTimes = New TransytResults.JourneyTimesResults4(Me, SetDefaults)
 			_Flare = New TransytResults.FlareResults5(Me, SetDefaults)
@@ -229,8 +229,8 @@ Namespace TRANSYTDataModel.TRANSYTData
 			_VehicleSummary = New TransytResults.TrafficStreamVehicleSummary(Me, itemToClone._VehicleSummary)
 			_PedestrianSummary = New TransytResults.TrafficStreamPedestrianSummary(Me, itemToClone._PedestrianSummary)
 			_FlowsAndSignals = New TransytResults.FlowsAndSignalsSet(Me, itemToClone._FlowsAndSignals)
-			_StopsAndDelays = New TransytResults.StopsAndDelaysResults3(Me, itemToClone._StopsAndDelays)
-			_QueuesAndBlocking = New TransytResults.QueuesAndBlockingResults2(Me, itemToClone._QueuesAndBlocking)
+			_StopsAndDelays = New TransytResults.TrafficStreamStopsAndDelays(Me, itemToClone._StopsAndDelays)
+			_QueuesAndBlocking = New TransytResults.TrafficStreamQueuesAndBlocking(Me, itemToClone._QueuesAndBlocking)
 			_FuelConsumption = New TransytResults.FuelResults2(Me, itemToClone._FuelConsumption)
 			_JourneyTimes = New TransytResults.JourneyTimesResults4(Me, itemToClone._JourneyTimes)
 			_Flare = New TransytResults.FlareResults5(Me, itemToClone._Flare)

@@ -11,7 +11,7 @@ Namespace TransytResults
     ''' bound to its own schema element, and any change to an item is passed on through
     ''' DataChangedEvent.
     ''' </summary>
-    Public Class QueuesAndBlocking6
+    Public Class SideQueuesAndBlocking
         Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
         ''' <summary>
@@ -210,7 +210,7 @@ Namespace TransytResults
         ''' It copies no values and applies no defaults. Merge fills in the values through AddChild
         ''' once the items exist.
         ''' </summary>
-        Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As QueuesAndBlocking6)
+        Public Sub New(ByVal parentIn As SideResults, ByVal itemToClone As SideQueuesAndBlocking)
             Me.m_Parent = parentIn
             Me.m_Schema = itemToClone.Schema
 
@@ -279,17 +279,17 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentResults As SideResults = DirectCast(parentIn, SideResults)
-            Dim cloned As New QueuesAndBlocking6(parentResults, Me)
+            Dim cloned As New SideQueuesAndBlocking(parentResults, Me)
             cloned.AddChild(Me)
             Return cloned
         End Function
         ''' <summary>
         ''' Copies every item's value from the argument into this object, one item at a time in a
-        ''' fixed order. The argument is only read. It must be a QueuesAndBlocking6, or DirectCast
+        ''' fixed order. The argument is only read. It must be a SideQueuesAndBlocking, or DirectCast
         ''' throws InvalidCastException.
         ''' </summary>
         Public Sub AddChild(ByVal clonedTo As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim otherQueuesAndBlocking As QueuesAndBlocking6 = DirectCast(clonedTo, QueuesAndBlocking6)
+            Dim otherQueuesAndBlocking As SideQueuesAndBlocking = DirectCast(clonedTo, SideQueuesAndBlocking)
             Me._InitialQueue.CopyFrom(otherQueuesAndBlocking._InitialQueue)
             Me._MeanMaxQueue.CopyFrom(otherQueuesAndBlocking._MeanMaxQueue)
             Me._MaxQueueStorage.CopyFrom(otherQueuesAndBlocking._MaxQueueStorage)

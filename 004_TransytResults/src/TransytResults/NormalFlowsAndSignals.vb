@@ -13,7 +13,7 @@ Namespace TransytResults
 	''' Dispose. Any place that is missed silently drops that field from copying, loading, saving,
 	''' change notification or cleanup.
 	''' </summary>
-	Public Class FlowsAndSignalsData2
+	Public Class NormalFlowsAndSignals
 		Implements IDisposable
 		Implements IModelObject
 		Implements IResultsFlowsAndSignals
@@ -59,7 +59,7 @@ Namespace TransytResults
 		End Property
 
 #End Region
-#Region " FlowsAndSignalsData2 data objects "
+#Region " NormalFlowsAndSignals data objects "
 
 
 #Region " Data object - CalculatedFlowEnteringLTS "
@@ -348,7 +348,7 @@ Namespace TransytResults
 		''' values in.
 		''' </summary>
 		Public Sub New(ByVal parentIn As NormalResults, _
-				ByVal itemToClone As FlowsAndSignalsData2)
+				ByVal itemToClone As NormalFlowsAndSignals)
 
 			_Parent = parentIn
 			_Schema = itemToClone.Schema
@@ -402,7 +402,7 @@ Namespace TransytResults
 			' The clone constructor only builds empty children from the source's schemas. The
 			' values arrive on the next line, so the new object is incomplete until AddChild has
 			' run.
-			Dim result As New FlowsAndSignalsData2(parentData, Me)
+			Dim result As New NormalFlowsAndSignals(parentData, Me)
 			' AddChild copies from its argument into the instance it is called on. Here result is
 			' the target and Me is the source, so the original stays unchanged.
 			result.AddChild(Me)
@@ -414,14 +414,14 @@ Namespace TransytResults
 
 		''' <summary>
 		''' The data flows from the argument into Me, whatever the parameter name suggests. The
-		''' argument must be a FlowsAndSignalsData2, or CType throws before anything is copied.
+		''' argument must be a NormalFlowsAndSignals, or CType throws before anything is copied.
 		''' </summary>
 		Public Sub AddChild(ByVal itemToCopyTo As _
 			IHierarchyNode) _
 				 Implements IHierarchyNode.AddChild
 
 			' Deal with the Data Objects
-			With CType(itemToCopyTo, FlowsAndSignalsData2)
+			With CType(itemToCopyTo, NormalFlowsAndSignals)
 				Me._CalculatedFlowEnteringLTS.CopyFrom(._CalculatedFlowEnteringLTS)
 				Me._CalculatedFlowOutOfLTS.CopyFrom(._CalculatedFlowOutOfLTS)
 				Me._FlowDiscrepancy.CopyFrom(._FlowDiscrepancy)

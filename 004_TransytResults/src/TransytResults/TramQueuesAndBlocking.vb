@@ -8,7 +8,7 @@ Namespace TransytResults
 ''' and disposes them, and it passes their change notices on. Values are copied between instances
 ''' through AddChild, and loaded from or written to a `&lt;QueuesAndBlocking&gt;` element.
 ''' </summary>
-Public Class QueuesAndBlocking3
+Public Class TramQueuesAndBlocking
     Implements IDisposable, Core.IModelObject, IResultsQueuesAndBlocking
 
     ''' <summary>
@@ -77,7 +77,7 @@ Public Class QueuesAndBlocking3
     ''' parentIn is only stored, so it may be Nothing. No values are copied here; AddChild must
     ''' follow to copy them.
     ''' </summary>
-    Sub New(ByVal parentIn As TramResults, ByVal itemToClone As QueuesAndBlocking3)
+    Sub New(ByVal parentIn As TramResults, ByVal itemToClone As TramQueuesAndBlocking)
         f_Parent = parentIn
         f_Schema = itemToClone.Schema
 
@@ -106,7 +106,7 @@ Public Class QueuesAndBlocking3
 
         ' Building the copy and then calling AddChild is the order that matters: the cloning
         ' constructor sets no values, so skipping AddChild would leave every field unset.
-        Dim NewObject As QueuesAndBlocking3 = New QueuesAndBlocking3(ParentToUse, Me)
+        Dim NewObject As TramQueuesAndBlocking = New TramQueuesAndBlocking(ParentToUse, Me)
 
         NewObject.AddChild(Me)
 
@@ -114,12 +114,12 @@ Public Class QueuesAndBlocking3
     End Function
 
     ''' <summary>
-    ''' Copies every field value from another QueuesAndBlocking3. Any other type throws
+    ''' Copies every field value from another TramQueuesAndBlocking. Any other type throws
     ''' InvalidCastException. A disposed source has Nothing fields and fails with
     ''' NullReferenceException.
     ''' </summary>
     Public Sub AddChild(ByVal objectToCloneFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim itemToCloneFrom As QueuesAndBlocking3 = CType(objectToCloneFrom, QueuesAndBlocking3)
+        Dim itemToCloneFrom As TramQueuesAndBlocking = CType(objectToCloneFrom, TramQueuesAndBlocking)
 
         ' ScalarNode fields copy with Initialise, while DoubleField and BoolDataItem fields use
         ' CopyFrom. Keep each pair on the call its type provides.

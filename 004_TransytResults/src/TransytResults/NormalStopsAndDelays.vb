@@ -8,7 +8,7 @@ Namespace TransytResults
 ''' own field object created with this item as owner, and a change in any of them is raised again
 ''' from this item.
 ''' </summary>
-Public Class StopsAndDelays4
+Public Class NormalStopsAndDelays
 Implements Core.IModelObject
 Implements System.IDisposable
 Implements IResultsStopsAndDelays
@@ -215,7 +215,7 @@ Implements IResultsStopsAndDelays
     ''' values and applies no defaults. Merge calls AddChild afterwards to fill in the values.
     ''' itemToClone must not be disposed, since its value fields would be Nothing by then.
     ''' </summary>
-    Public Sub New(ByVal parentIn As NormalResults, ByVal itemToClone As StopsAndDelays4)
+    Public Sub New(ByVal parentIn As NormalResults, ByVal itemToClone As NormalStopsAndDelays)
         parentItem = parentIn
         schemaElement = itemToClone.Schema
         _MeanCruiseTimePerPCU = New DataTypes.DoubleField(Me, itemToClone._MeanCruiseTimePerPCU.Schema)
@@ -314,18 +314,18 @@ Implements IResultsStopsAndDelays
 
         ' The item has to be built before AddChild runs, because AddChild copies into value
         ' objects that the constructor creates.
-        Dim returnValue As New StopsAndDelays4(parentTemp, Me)
+        Dim returnValue As New NormalStopsAndDelays(parentTemp, Me)
         returnValue.AddChild(Me)
         Return returnValue
 
     End Function
     ''' <summary>
     ''' Overwrites all fourteen values from Source rather than adding anything below this item.
-    ''' Source must be a StopsAndDelays4, or DirectCast throws InvalidCastException. Any change
+    ''' Source must be a NormalStopsAndDelays, or DirectCast throws InvalidCastException. Any change
     ''' notifications that CopyFrom raises reach listeners through OnChildDataChanged.
     ''' </summary>
     Public Sub AddChild(ByVal Source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim itemToCloneFrom As StopsAndDelays4 = DirectCast(Source, StopsAndDelays4)
+        Dim itemToCloneFrom As NormalStopsAndDelays = DirectCast(Source, NormalStopsAndDelays)
         _MeanCruiseTimePerPCU.CopyFrom(itemToCloneFrom._MeanCruiseTimePerPCU)
         _SignalledLoS.CopyFrom(itemToCloneFrom._SignalledLoS)
         _MeanDelayPerPCU.CopyFrom(itemToCloneFrom._MeanDelayPerPCU)

@@ -10,7 +10,7 @@ Namespace TransytResults
 ''' constructors, AddChild, Dispose, WriteText, WriteXml and the Handles list of Item_DataChanged in
 ''' step.
 ''' </summary>
-Public Class StopsAndDelaysResults3
+Public Class TrafficStreamStopsAndDelays
      Implements Core.IModelObject, IDisposable, TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays
 
     Public ReadOnly Property Parent As TRANSYTDataModel.TRANSYTData.TrafficStreamResults
@@ -101,7 +101,7 @@ Public Class StopsAndDelaysResults3
     ''' This reuses itemToClone's schema elements and builds fresh fields on them, but it copies no
     ''' values itself and applies no defaults. Merge follows it with AddChild to fill the values in.
     ''' </summary>
-    Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, itemToClone As StopsAndDelaysResults3)
+    Public Sub New(parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, itemToClone As TrafficStreamStopsAndDelays)
         _Parent = parentIn
         _Schema = itemToClone.Schema
         _MeanCruiseTimePerPCU = New DoubleField(Me, itemToClone._MeanCruiseTimePerPCU.Schema)
@@ -126,17 +126,17 @@ Public Class StopsAndDelaysResults3
     ''' </summary>
     Public Function Merge(parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
         Dim typedParent As TRANSYTDataModel.TRANSYTData.TrafficStreamResults = parentIn
-        Dim res As New StopsAndDelaysResults3(typedParent, Me)
+        Dim res As New TrafficStreamStopsAndDelays(typedParent, Me)
         res.AddChild(Me)
         Return res
     End Function
     ''' <summary>
     ''' This copies every one of the fourteen fields from other into this object rather than adding
-    ''' a child. other must be a StopsAndDelaysResults3 or the implicit conversion throws
+    ''' a child. other must be a TrafficStreamStopsAndDelays or the implicit conversion throws
     ''' InvalidCastException, and Nothing passes the conversion but fails on the first field.
     ''' </summary>
     Public Sub AddChild(other As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim typedItem As StopsAndDelaysResults3 = other
+        Dim typedItem As TrafficStreamStopsAndDelays = other
         _MeanCruiseTimePerPCU.CopyFrom(typedItem._MeanCruiseTimePerPCU)
         _SignalledLoS.CopyFrom(typedItem._SignalledLoS)
         _MeanDelayPerPCU.CopyFrom(typedItem._MeanDelayPerPCU)

@@ -6,7 +6,7 @@ Namespace TransytResults
 	''' Handles list of OnDataChanged. A field added or removed in one place must be changed in all
 	''' of them, or copies, saved text and change notices drift apart.
 	''' </summary>
-	Public Class QueuesAndBlockingData2
+	Public Class FeederPathSegmentQueuesAndBlocking
 		Implements IDisposable
 		Implements Core.IModelObject
 		Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking
@@ -217,7 +217,7 @@ Namespace TransytResults
 		''' itemToClone's parent. The defaults step is skipped, so copied values are not
 		''' overwritten.
 		''' </summary>
-		Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As QueuesAndBlockingData2)
+		Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As FeederPathSegmentQueuesAndBlocking)
 			MyBase.New()
 			
 			' Save the parent of this item
@@ -315,7 +315,7 @@ Namespace TransytResults
 		''' ResultsNode or Nothing, or CType throws InvalidCastException.
 		''' </summary>
 		Public Function Merge(ByVal parentTRANSYT As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-			Dim newQueuesAndBlocking As New QueuesAndBlockingData2(CType(parentTRANSYT, ResultsNode), Me)
+			Dim newQueuesAndBlocking As New FeederPathSegmentQueuesAndBlocking(CType(parentTRANSYT, ResultsNode), Me)
 			
 			' AddChild copies values from its argument into the receiver. Here it fills the new
 			' object from this one and adds nothing to a hierarchy.
@@ -325,12 +325,12 @@ Namespace TransytResults
 		End Function
 		
 		''' <summary>
-		''' The argument must be a QueuesAndBlockingData2, or CType throws. Nothing, or a disposed
+		''' The argument must be a FeederPathSegmentQueuesAndBlocking, or CType throws. Nothing, or a disposed
 		''' instance whose fields are Nothing, fails with NullReferenceException on the first
 		''' CopyFrom. Both objects need all thirteen fields built.
 		''' </summary>
 		Public Sub AddChild(ByVal QueuesAndBlockingToClone As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            Dim o As QueuesAndBlockingData2 = CType(QueuesAndBlockingToClone, QueuesAndBlockingData2)
+            Dim o As FeederPathSegmentQueuesAndBlocking = CType(QueuesAndBlockingToClone, FeederPathSegmentQueuesAndBlocking)
 
             Me._InitialQueue.CopyFrom(o._InitialQueue)
             Me._MeanMaxQueue.CopyFrom(o._MeanMaxQueue)

@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' constructors and disposes them in Dispose. Values move between instances only through the Merge
 ''' and AddChild pair.
 ''' </summary>
-Public Class FlowsAndSignals4
+Public Class TramFlowsAndSignals
     Implements Core.IModelObject, _
                Core.IHierarchyNode, _
                IResultsFlowsAndSignals, _
@@ -353,18 +353,18 @@ Public Class FlowsAndSignals4
     '## Data Class End [Property_il EffectiveGreen]
 
     '## Entity Logic Start [_Constructor_il_1]
-    '' Initialises a new instance of the <see cref="FlowsAndSignals4" /> class.
+    '' Initialises a new instance of the <see cref="TramFlowsAndSignals" /> class.
     '' </summary>
-    '' <param name="parentIn">The TramResults to which this <see cref="FlowsAndSignals4" /> belongs.</param>
+    '' <param name="parentIn">The TramResults to which this <see cref="TramFlowsAndSignals" /> belongs.</param>
     Public Sub New(ByVal parentIn As TramResults)
         ' Every item receives its schema default.
         Me.New(parentIn, True)
     End Sub
 
     '' <summary>
-    '' Initialises a new instance of the <see cref="FlowsAndSignals4" /> class.
+    '' Initialises a new instance of the <see cref="TramFlowsAndSignals" /> class.
     '' </summary>
-    '' <param name="parentIn">The TramResults to which this <see cref="FlowsAndSignals4" /> belongs.</param>
+    '' <param name="parentIn">The TramResults to which this <see cref="TramFlowsAndSignals" /> belongs.</param>
     '' <param name="SetDefaults">Set to <c>true</c> to initialise the
     '' default values for properties bound to the Data Model that have defaults.
     '' If <c>false</c>, all properties bound to the Data Model will have
@@ -441,7 +441,7 @@ Public Class FlowsAndSignals4
     ''' no values are copied and no defaults are applied. Merge fills in the values afterwards
     ''' through AddChild.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As FlowsAndSignals4)
+    Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As TramFlowsAndSignals)
         MyBase.New()
 
         ' The parent is the new owner passed in, not itemToClone's parent. The schema comes from
@@ -498,7 +498,7 @@ Public Class FlowsAndSignals4
         End Get
     End Property
 
-    ' Releases the data items held by this FlowsAndSignals4.
+    ' Releases the data items held by this TramFlowsAndSignals.
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         'This method can be called multiple times
         If Not m_Disposed Then
@@ -568,7 +568,7 @@ Public Class FlowsAndSignals4
         ' copy is made.
         Dim parentIn As TramResults = DirectCast(parentItem, TramResults)
         ' Perform shallow copy.
-        Dim copy As FlowsAndSignals4 = New FlowsAndSignals4(parentIn, Me)
+        Dim copy As TramFlowsAndSignals = New TramFlowsAndSignals(parentIn, Me)
         ' Perform deep copy.
         Dim node As Core.IHierarchyNode = copy
         ' Despite its name, AddChild here copies every item's value from Me into the new copy;
@@ -580,13 +580,13 @@ Public Class FlowsAndSignals4
         Return copy
     End Function
 
-    ' Copies the data related information from another FlowsAndSignals4 object to 'Me'
+    ' Copies the data related information from another TramFlowsAndSignals object to 'Me'
     ' </summary>
-    ' <param name="source">The FlowsAndSignals4 from which to copy</param>
+    ' <param name="source">The TramFlowsAndSignals from which to copy</param>
     Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
         ' Call the clone methods. 
-        Dim other As FlowsAndSignals4 = DirectCast(source, FlowsAndSignals4)
-        ' DirectCast throws InvalidCastException if source is not a FlowsAndSignals4. Values are
+        Dim other As TramFlowsAndSignals = DirectCast(source, TramFlowsAndSignals)
+        ' DirectCast throws InvalidCastException if source is not a TramFlowsAndSignals. Values are
         ' copied item by item in this order, so an exception part-way leaves the earlier items
         ' already overwritten. Any DataChangedEvent an item raises while copying is passed on by
         ' this object.

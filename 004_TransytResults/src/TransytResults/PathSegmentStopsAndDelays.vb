@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' Holds one set of stop and delay results under a ResultsSection2 and passes any field's change on
 ''' through its own DataChangedEvent.
 ''' </summary>
-Public Class StopsAndDelays2
+Public Class PathSegmentStopsAndDelays
     Implements IModelObject, IDisposable, TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays
 
     Public Event DataChangedEvent As IHierarchyNode.DataChangedHandler Implements IHierarchyNode.DataChangedEvent
@@ -166,7 +166,7 @@ Public Class StopsAndDelays2
     ''' Each field is rebuilt from the schema of the matching field in itemToClone. Values are not
     ''' copied here and defaults are not applied.
     ''' </summary>
-    Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As StopsAndDelays2)
+    Public Sub New(ByVal parentIn As ResultsSection2, ByVal itemToClone As PathSegmentStopsAndDelays)
         Me.mParent = parentIn
 
         Me.myschema = itemToClone.Schema
@@ -215,16 +215,16 @@ Public Class StopsAndDelays2
     Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
         ' The clone hangs under parentIn, not under this object's parent, and no defaults are
         ' applied to it.
-        Dim newClone As New StopsAndDelays2(CType(parentIn, ResultsSection2), Me)
+        Dim newClone As New PathSegmentStopsAndDelays(CType(parentIn, ResultsSection2), Me)
         newClone.AddChild(Me)
         Return newClone
     End Function
     ''' <summary>
     ''' This copies field values from itemToCopy, field by field. It adds no child. Anything other
-    ''' than a StopsAndDelays2 makes CType throw.
+    ''' than a PathSegmentStopsAndDelays makes CType throw.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim d As StopsAndDelays2 = CType(itemToCopy, StopsAndDelays2)
+        Dim d As PathSegmentStopsAndDelays = CType(itemToCopy, PathSegmentStopsAndDelays)
         Me._MeanCruiseTimePerPCU.CopyFrom(d._MeanCruiseTimePerPCU) : Me._SignalledLoS.CopyFrom(d._SignalledLoS)
         Me._MeanDelayPerPCU.CopyFrom(d._MeanDelayPerPCU) : Me._UniformDelay.CopyFrom(d._UniformDelay) : Me._RandomPlusOversatDelay.CopyFrom(d._RandomPlusOversatDelay) : Me._TotalDelay.CopyFrom(d._TotalDelay) : Me._UnweightedCostOfDelay.CopyFrom(d._UnweightedCostOfDelay) : Me._WeightedCostOfDelay.CopyFrom(d._WeightedCostOfDelay)
         Me._MeanStopsPerPCU.CopyFrom(d._MeanStopsPerPCU) : Me._UniformStops.CopyFrom(d._UniformStops) : Me._RandomStops.CopyFrom(d._RandomStops) : Me._TotalStops.CopyFrom(d._TotalStops) : Me._UnweightedCostOfStops.CopyFrom(d._UnweightedCostOfStops) : Me._WeightedCostOfStops.CopyFrom(d._WeightedCostOfStops)

@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' Holds one set of queue and blocking results under a NormalResults parent. Each field is a child
 ''' node whose change events are passed up through DataChangedEvent.
 ''' </summary>
-Public Class QueuesAndBlocking2
+Public Class NormalQueuesAndBlocking
     Implements IModelObject, IDisposable, IResultsQueuesAndBlocking
 
     ''' <summary>
@@ -194,7 +194,7 @@ Public Class QueuesAndBlocking2
     ''' parentIn's schema is never consulted here. Field values are not copied; callers such as
     ''' Merge must follow with AddChild.
     ''' </summary>
-    Public Sub New(parentIn As NormalResults, itemToClone As QueuesAndBlocking2)
+    Public Sub New(parentIn As NormalResults, itemToClone As NormalQueuesAndBlocking)
 
         _parent = parentIn
         classSchema = itemToClone.Schema
@@ -292,20 +292,20 @@ Public Class QueuesAndBlocking2
         ' The clone constructor copies only the schemas. The values are copied by the AddChild
         ' call that follows, so both steps are needed for a full copy. CType throws if the new
         ' parent is not a NormalResults.
-        Dim newObject As New QueuesAndBlocking2(newParent, Me)
+        Dim newObject As New NormalQueuesAndBlocking(newParent, Me)
         newObject.AddChild(Me)
 
         Return newObject
     End Function
 
     ''' <summary>
-    ''' This copies every field value from another QueuesAndBlocking2 in place. It does not add a
+    ''' This copies every field value from another NormalQueuesAndBlocking in place. It does not add a
     ''' child object. CType throws if the argument is of any other type. ScalarNode fields use
     ''' Assign, while DoubleField and BoolDataItem fields use CopyFrom.
     ''' </summary>
     Public Sub AddChild(itemToCopy As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        Dim itemIn As QueuesAndBlocking2 = CType(itemToCopy, QueuesAndBlocking2)
+        Dim itemIn As NormalQueuesAndBlocking = CType(itemToCopy, NormalQueuesAndBlocking)
 
         _InitialQueue.CopyFrom(itemIn._InitialQueue)
         _MeanMaxQueue.CopyFrom(itemIn._MeanMaxQueue)

@@ -12,7 +12,7 @@ Namespace TransytResults
     ''' XML reading and writing methods and the Handles list of OnChildDataChanged, or it will be
     ''' silently left out of that step.
     ''' </summary>
-    Public Class QueuesAndBlockingResults2
+    Public Class TrafficStreamQueuesAndBlocking
         Implements System.IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking
 
         Private _parent As TRANSYTDataModel.TRANSYTData.TrafficStreamResults
@@ -109,7 +109,7 @@ Namespace TransytResults
         '------------------------------------------------------------------------        
         ' copy constructor (item, but no parent)
         '------------------------------------------------------------------------
-        Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, ByVal itemToClone As QueuesAndBlockingResults2)
+        Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.TrafficStreamResults, ByVal itemToClone As TrafficStreamQueuesAndBlocking)
             ' The parent comes from parentIn, not from itemToClone, so the new object sits under
             ' whichever branch the caller supplies. Only schemas are taken from the source here,
             ' and the parent's schema is not consulted; values are copied later by AddChild.
@@ -356,7 +356,7 @@ Namespace TransytResults
             ' The copy constructor only builds empty fields from the source's schemas and applies
             ' no defaults. The values come solely from the AddChild call that follows, so without
             ' it the clone would carry no data.
-            Dim vNewInstance As New QueuesAndBlockingResults2(vParent, Me)
+            Dim vNewInstance As New TrafficStreamQueuesAndBlocking(vParent, Me)
 
             'The result is an exact clone
             vNewInstance.AddChild(Me)
@@ -370,10 +370,10 @@ Namespace TransytResults
         '------------------------------------------------------------------------
         Public Sub AddChild(ByVal itemToCopy As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
-            ' itemToCopy must be a QueuesAndBlockingResults2, or CType throws
+            ' itemToCopy must be a TrafficStreamQueuesAndBlocking, or CType throws
             ' InvalidCastException. Values are copied into the existing fields, so this object
             ' keeps its own parent, schemas and event wiring.
-            Dim vItemToCopyFrom As QueuesAndBlockingResults2 = CType(itemToCopy, QueuesAndBlockingResults2)
+            Dim vItemToCopyFrom As TrafficStreamQueuesAndBlocking = CType(itemToCopy, TrafficStreamQueuesAndBlocking)
             _InitialQueue.CopyFrom(vItemToCopyFrom._InitialQueue)
             _MeanMaxQueue.CopyFrom(vItemToCopyFrom._MeanMaxQueue)
             _MaxQueueStorage.CopyFrom(vItemToCopyFrom._MaxQueueStorage)

@@ -6,7 +6,7 @@ Namespace TransytResults
 ''' is named in the constructors, Dispose, AddChild, WriteXml, WriteText and the Handles list of
 ''' Child_DataChanged, so a new field has to be added in all of these places.
 ''' </summary>
-Public Class FlowsAndSignalsData3
+Public Class EntryLinkFlowsAndSignals
     Implements IDisposable
     Implements Core.IModelObject
     Implements IResultsFlowsAndSignals
@@ -243,7 +243,7 @@ Public Class FlowsAndSignalsData3
     ''' must follow it with AddChild, as Merge does.
     ''' </summary>
     Public Sub New(ByVal parentIn As ResultsSection3, _
-                   ByVal itemToClone As FlowsAndSignalsData3)
+                   ByVal itemToClone As EntryLinkFlowsAndSignals)
         parentPrivate = parentIn
         ' The schema comes from itemToClone and not from parentIn. A clone therefore keeps the
         ' same schema elements even when it is placed under a different parent.
@@ -353,7 +353,7 @@ Public Class FlowsAndSignalsData3
     ''' DirectCast throws InvalidCastException.
     ''' </summary>
     Public Overloads Function Merge(ByVal parentIn As Core.IModelObject) As Core.IModelObject Implements Core.IModelObject.Merge
-        Dim newItem As FlowsAndSignalsData3 = New FlowsAndSignalsData3(DirectCast(parentIn, ResultsSection3), Me)
+        Dim newItem As EntryLinkFlowsAndSignals = New EntryLinkFlowsAndSignals(DirectCast(parentIn, ResultsSection3), Me)
         ' The clone constructor only creates empty children with matching schemas. The values are
         ' filled in by this AddChild call, so it must come after construction.
         newItem.AddChild(Me)
@@ -362,10 +362,10 @@ Public Class FlowsAndSignalsData3
 
     ''' <summary>
     ''' Overwrites every value here with the one from sourceIn. sourceIn must be a
-    ''' FlowsAndSignalsData3, otherwise DirectCast throws InvalidCastException.
+    ''' EntryLinkFlowsAndSignals, otherwise DirectCast throws InvalidCastException.
     ''' </summary>
     Public Overloads Sub AddChild(ByVal sourceIn As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-        Dim source As FlowsAndSignalsData3 = DirectCast(sourceIn, FlowsAndSignalsData3)
+        Dim source As EntryLinkFlowsAndSignals = DirectCast(sourceIn, EntryLinkFlowsAndSignals)
 
         _CalculatedFlowEnteringLTS.CopyFrom(source._CalculatedFlowEnteringLTS)
         _CalculatedFlowOutOfLTS.CopyFrom(source._CalculatedFlowOutOfLTS)

@@ -8,7 +8,7 @@ Namespace TransytResults
     ''' with this instance as its owner. Value changes from any of them are passed on through
     ''' DataChangedEvent.
     ''' </summary>
-    Public Class StopsAndDelays3
+    Public Class FeederPathSegmentStopsAndDelays
         Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays
 
         Private m_Parent As ResultsNode
@@ -207,7 +207,7 @@ Namespace TransytResults
         ''' objects, but no values are copied here. Merge copies the values afterwards through
         ''' AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As StopsAndDelays3)
+        Public Sub New(ByVal parentIn As ResultsNode, ByVal itemToClone As FeederPathSegmentStopsAndDelays)
             m_Parent = parentIn
             ' The schema is shared with itemToClone, not looked up again from parentIn.
             m_Schema = itemToClone.Schema
@@ -289,7 +289,7 @@ Namespace TransytResults
             Dim parentNode As ResultsNode = CType(newParent, ResultsNode)
             ' This creates the fields with matching schemas first. The step below depends on those
             ' fields already existing.
-            Dim copy As New StopsAndDelays3(parentNode, Me)
+            Dim copy As New FeederPathSegmentStopsAndDelays(parentNode, Me)
             ' This fills the new fields from this instance. Without it, Merge would return an
             ' empty set.
             copy.AddChild(Me)
@@ -297,11 +297,11 @@ Namespace TransytResults
         End Function
 
         ''' <summary>
-        ''' source must be a StopsAndDelays3 or CType throws InvalidCastException. A Nothing source
+        ''' source must be a FeederPathSegmentStopsAndDelays or CType throws InvalidCastException. A Nothing source
         ''' fails on the first field access.
         ''' </summary>
         Public Sub AddChild(ByVal source As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
-            Dim other As StopsAndDelays3 = CType(source, StopsAndDelays3)
+            Dim other As FeederPathSegmentStopsAndDelays = CType(source, FeederPathSegmentStopsAndDelays)
             ' Each field is passed its counterpart in source, pair by pair. There is no
             ' cross-field step, so the order here does not matter.
             _MeanCruiseTimePerPCU.CopyFrom(other._MeanCruiseTimePerPCU)

@@ -9,7 +9,7 @@ Namespace TransytResults
     ''' the change handler's Handles list and a property, under the same element name. A field added
     ''' in only some of these places will be skipped by copying, loading or output.
     ''' </summary>
-    Public Class FlowsAndSignalsData4
+    Public Class ExitLinkFlowsAndSignals
         Implements IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsFlowsAndSignals
 
         Private _Parent As TransytResults2
@@ -82,7 +82,7 @@ Namespace TransytResults
 
         'Note that parentIn may not be the same as itemToClone.Parent, if itemToClone is being copied or cloned from a different parent
         ' it could even be Nothing, if this instance is being created prior to being added to a parent collection.
-        Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As FlowsAndSignalsData4)
+        Public Sub New(ByVal parentIn As TransytResults2, ByVal itemToClone As ExitLinkFlowsAndSignals)
             _Parent = parentIn
             ' The schema is taken from itemToClone rather than from parentIn, so this constructor
             ' still works when parentIn is Nothing. itemToClone itself must not be Nothing.
@@ -212,7 +212,7 @@ Namespace TransytResults
             Dim newParent As TransytResults2 = CType(parentIn, TransytResults2)
             ' The duplicate must be built before AddChild runs, because AddChild copies into
             ' children that the constructor creates.
-            Dim duplicate As New FlowsAndSignalsData4(newParent, Me)
+            Dim duplicate As New ExitLinkFlowsAndSignals(newParent, Me)
             ' Copies this instance's values into the duplicate, so the result matches this object
             ' but is attached to newParent.
             Call duplicate.AddChild(Me)
@@ -221,12 +221,12 @@ Namespace TransytResults
         End Function
 
         ''' <summary>
-        ''' fromItem must be a FlowsAndSignalsData4, or the cast throws. Values are copied into the
+        ''' fromItem must be a ExitLinkFlowsAndSignals, or the cast throws. Values are copied into the
         ''' existing children, so each child keeps its own schema and parent.
         ''' </summary>
         Public Sub AddChild(ByVal fromItem As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
-            Dim itemToUse As FlowsAndSignalsData4 = CType(fromItem, FlowsAndSignalsData4)
+            Dim itemToUse As ExitLinkFlowsAndSignals = CType(fromItem, ExitLinkFlowsAndSignals)
             'NOTE - the relevant parts of the structure (the parts that should be allocated memory because they are 'owned') are allocated and set in the Constructor, not here.
 
             _CalculatedFlowEnteringLTS.CopyFrom(itemToUse._CalculatedFlowEnteringLTS)

@@ -11,7 +11,7 @@ Namespace TransytResults
     ''' Each of the fourteen result values is a separate field object. This class creates the
     ''' fields, copies them, loads and writes them, and forwards their change events.
     ''' </summary>
-    Public Class StopsAndDelays6
+    Public Class ExitLinkStopsAndDelays
         Implements IDisposable
         Implements IModelObject
         Implements TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays
@@ -86,7 +86,7 @@ Namespace TransytResults
         ''' schema of the matching field in itemToClone rather than looking it up by name again. The
         ''' values only arrive when AddChild is called afterwards, as Merge does.
         ''' </summary>
-        Public Sub New(parentIn As TransytResults2, itemToClone As StopsAndDelays6)
+        Public Sub New(parentIn As TransytResults2, itemToClone As ExitLinkStopsAndDelays)
 
             _Parent = parentIn
             _Schema = itemToClone.Schema
@@ -295,7 +295,7 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim parentResults As TransytResults2 = CType(parentIn, TransytResults2)
-            Dim retVal As StopsAndDelays6 = New StopsAndDelays6(parentResults, Me)
+            Dim retVal As ExitLinkStopsAndDelays = New ExitLinkStopsAndDelays(parentResults, Me)
             retVal.AddChild(Me)
 
             Return retVal
@@ -303,11 +303,11 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Despite its name, this copies all fourteen values from itemToCloneFrom into this
-        ''' object's existing fields. It adds no child. The argument must be a StopsAndDelays6, or
+        ''' object's existing fields. It adds no child. The argument must be a ExitLinkStopsAndDelays, or
         ''' the cast throws.
         ''' </summary>
         Public Sub AddChild(itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim item As StopsAndDelays6 = CType(itemToCloneFrom, StopsAndDelays6)
+            Dim item As ExitLinkStopsAndDelays = CType(itemToCloneFrom, ExitLinkStopsAndDelays)
 
             _MeanCruiseTimePerPCU.CopyFrom(item._MeanCruiseTimePerPCU)
             _SignalledLoS.CopyFrom(item._SignalledLoS)

@@ -11,7 +11,7 @@ Namespace TransytResults
     ''' writing and event handling) names all of them. A field added to one list must be added to
     ''' the others, or it will silently be skipped by that operation.
     ''' </summary>
-    Public Class QueuesAndBlockingResults3
+    Public Class EntryLinkQueuesAndBlocking
         Implements IDisposable
         Implements IModelObject
         Implements TRANSYTDataModel.TRANSYTData.IResultsQueuesAndBlocking
@@ -86,7 +86,7 @@ Namespace TransytResults
         ''' values. Values are copied separately through AddChild, as Merge does. itemToClone must
         ''' not be disposed, because its fields are Nothing after disposal.
         ''' </summary>
-        Public Sub New(ByVal ParentIn As ResultsSection3, ByVal itemToClone As QueuesAndBlockingResults3)
+        Public Sub New(ByVal ParentIn As ResultsSection3, ByVal itemToClone As EntryLinkQueuesAndBlocking)
             MyBase.New()
             mParent = ParentIn
             Schema = itemToClone.Schema
@@ -169,17 +169,17 @@ Namespace TransytResults
             Dim parentObject As ResultsSection3 = DirectCast(parentIn, ResultsSection3)
             ' The clone constructor copies only the schemas. The AddChild call below supplies the
             ' values.
-            Dim out As QueuesAndBlockingResults3 = New QueuesAndBlockingResults3(parentObject, Me)
+            Dim out As EntryLinkQueuesAndBlocking = New EntryLinkQueuesAndBlocking(parentObject, Me)
             out.AddChild(Me)
             Return out
         End Function
         ''' <summary>
         ''' Despite the name, this adds no child. It overwrites all thirteen values with those of
-        ''' UpdateObject, which must be a QueuesAndBlockingResults3, or the DirectCast throws. Each
+        ''' UpdateObject, which must be a EntryLinkQueuesAndBlocking, or the DirectCast throws. Each
         ''' copied field may raise DataChanged, which is passed up through OnDataChanged.
         ''' </summary>
         Public Sub AddChild(ByVal UpdateObject As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim updateObjectin As QueuesAndBlockingResults3 = DirectCast(UpdateObject, QueuesAndBlockingResults3)
+            Dim updateObjectin As EntryLinkQueuesAndBlocking = DirectCast(UpdateObject, EntryLinkQueuesAndBlocking)
             InitialQueue.CopyFrom(updateObjectin.InitialQueue)
             MeanMaxQueue.CopyFrom(updateObjectin.MeanMaxQueue)
             MaxQueueStorage.CopyFrom(updateObjectin.MaxQueueStorage)

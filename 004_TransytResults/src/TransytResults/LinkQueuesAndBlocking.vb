@@ -13,7 +13,7 @@ Namespace TransytResults
 ''' Holds the thirteen queue and blocking results of one link. This object creates each value,
 ''' passes on its changes and disposes it.
 ''' </summary>
-Public Class QueuesAndBlocking4
+Public Class LinkQueuesAndBlocking
 Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
 
@@ -76,7 +76,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   ''' Copies only structure from itemToClone: the same schema for this object and for each value. No
   ''' values and no defaults are carried over. Merge fills the values afterwards through AddChild.
   ''' </summary>
-  Public Sub New(ByVal parentIn As LinkResults, ByVal itemToClone As QueuesAndBlocking4)
+  Public Sub New(ByVal parentIn As LinkResults, ByVal itemToClone As LinkQueuesAndBlocking)
     MyBase.New()
     m_Parent = parentIn
     m_Schema = itemToClone.Schema
@@ -153,7 +153,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
   Public Function Merge(ByVal parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
     Dim newParent As LinkResults = DirectCast(parentIn, LinkResults)
     ' The clone has the same schemas as this object but no values yet.
-    Dim clone As New QueuesAndBlocking4(newParent, Me)
+    Dim clone As New LinkQueuesAndBlocking(newParent, Me)
     ' Copies this object's values into the clone.
     clone.AddChild(Me)
     Return clone
@@ -161,11 +161,11 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
   ''' <summary>
   ''' Overwrites every value of this object with the matching value of source. Nothing is added or
-  ''' combined. If source is not a QueuesAndBlocking4, DirectCast throws InvalidCastException. A
+  ''' combined. If source is not a LinkQueuesAndBlocking, DirectCast throws InvalidCastException. A
   ''' disposed source fails with NullReferenceException because its values are Nothing.
   ''' </summary>
   Public Sub AddChild(ByVal source As IHierarchyNode) Implements IHierarchyNode.AddChild
-    Dim sourceTyped As QueuesAndBlocking4 = DirectCast(source, QueuesAndBlocking4)
+    Dim sourceTyped As LinkQueuesAndBlocking = DirectCast(source, LinkQueuesAndBlocking)
     Me._InitialQueue.CopyFrom(sourceTyped._InitialQueue)
     Me._MeanMaxQueue.CopyFrom(sourceTyped._MeanMaxQueue)
     Me._MaxQueueStorage.CopyFrom(sourceTyped._MaxQueueStorage)
@@ -424,7 +424,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
 #Disable Warning BC42301 ' XML comment is not allowed here.
   ''' <summary>
-  ''' Gets the <see cref="SchemaElement"/> that defines this <see cref="QueuesAndBlocking4"/>.
+  ''' Gets the <see cref="SchemaElement"/> that defines this <see cref="LinkQueuesAndBlocking"/>.
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   Public ReadOnly Property Schema() As SchemaElement Implements IHierarchyNode.Schema
@@ -704,7 +704,7 @@ Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
 
 #Disable Warning BC42301 ' XML comment is not allowed here.
   ''' <summary>
-  ''' Gets whether this <see cref="QueuesAndBlocking4"/> has been disposed.
+  ''' Gets whether this <see cref="LinkQueuesAndBlocking"/> has been disposed.
   ''' </summary>
 #Enable Warning BC42301 ' XML comment is not allowed here.
   Public ReadOnly Property IsDisposed() As Boolean Implements IModelObject.IsDisposed

@@ -11,7 +11,7 @@ Namespace TransytResults
 ''' object. Any new field has to be added to both constructors, Dispose, AddChild, WriteXml,
 ''' WriteText and the Handles list of DoDataChanged.
 ''' </summary>
-Public Class FlowsAndSignals2
+Public Class FeederPathSegmentFlowsAndSignals
     Implements IDisposable, IModelObject, IResultsFlowsAndSignals
 
 
@@ -230,7 +230,7 @@ Public Class FlowsAndSignals2
     ''' child's schema, but no values are copied and no defaults are applied. Merge follows this
     ''' with AddChild to fill in the values.
     ''' </summary>
-    Public Sub New(parentIn As ResultsNode, itemToClone As FlowsAndSignals2)
+    Public Sub New(parentIn As ResultsNode, itemToClone As FeederPathSegmentFlowsAndSignals)
 
         Parent = parentIn
 
@@ -345,17 +345,17 @@ Public Class FlowsAndSignals2
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
         Dim newParent = CType(parentIn, ResultsNode)
-        Dim result = New FlowsAndSignals2(newParent, Me)
+        Dim result = New FeederPathSegmentFlowsAndSignals(newParent, Me)
         result.AddChild(Me)
         Return result
     End Function
     ''' <summary>
     ''' Replaces all seventeen field values of Me with those in Other. Each field is overwritten,
-    ''' not combined. Other must be a FlowsAndSignals2, or the CType throws InvalidCastException.
+    ''' not combined. Other must be a FeederPathSegmentFlowsAndSignals, or the CType throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(Other As IHierarchyNode) Implements IHierarchyNode.AddChild
 
-        Dim i = CType(Other, FlowsAndSignals2)
+        Dim i = CType(Other, FeederPathSegmentFlowsAndSignals)
 
         Me._CalculatedFlowEnteringLTS.CopyFrom(i._CalculatedFlowEnteringLTS)
         Me._CalculatedFlowOutOfLTS.CopyFrom(i._CalculatedFlowOutOfLTS)

@@ -15,7 +15,7 @@ Namespace TransytResults
 ''' values, and the EstimatedBlocking flag. This section owns the field objects and disposes them in
 ''' Dispose.
 ''' </summary>
-Public Class QueuesAndBlocking5
+Public Class ExitLinkQueuesAndBlocking
     Implements IDisposable, IModelObject, IResultsQueuesAndBlocking
     Private Parent_ As TransytResults2
     Public ReadOnly Property Parent As TransytResults2
@@ -166,7 +166,7 @@ Public Class QueuesAndBlocking5
     ''' applies no defaults, because Merge copies every value in straight afterwards through
     ''' AddChild.
     ''' </summary>
-    Public Sub New(parentIn As TransytResults2, itemToClone As QueuesAndBlocking5)
+    Public Sub New(parentIn As TransytResults2, itemToClone As ExitLinkQueuesAndBlocking)
         Parent_ = parentIn
         Schema_ = itemToClone.Schema
         _InitialQueue = New ScalarNode(Me, itemToClone._InitialQueue.Schema)
@@ -189,17 +189,17 @@ Public Class QueuesAndBlocking5
     ''' throws.
     ''' </summary>
     Public Function Merge(prntThisItem As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim NewSection As New QueuesAndBlocking5(CType(prntThisItem, TransytResults2), Me)
+        Dim NewSection As New ExitLinkQueuesAndBlocking(CType(prntThisItem, TransytResults2), Me)
         NewSection.AddChild(Me)
         Return NewSection
     End Function
     ''' <summary>
     ''' Despite its name this copies values and adds no node. Each field of this section takes the
-    ''' value of the matching field of itemToClone. The argument must be a QueuesAndBlocking5, or
+    ''' value of the matching field of itemToClone. The argument must be a ExitLinkQueuesAndBlocking, or
     ''' CType throws InvalidCastException.
     ''' </summary>
     Public Sub AddChild(itemToClone As IHierarchyNode) Implements IHierarchyNode.AddChild
-        Dim sectionToClone As QueuesAndBlocking5 = CType(itemToClone, QueuesAndBlocking5)
+        Dim sectionToClone As ExitLinkQueuesAndBlocking = CType(itemToClone, ExitLinkQueuesAndBlocking)
         _InitialQueue.CopyFrom(sectionToClone._InitialQueue)
         _MeanMaxQueue.CopyFrom(sectionToClone._MeanMaxQueue)
         _MaxQueueStorage.CopyFrom(sectionToClone._MaxQueueStorage)

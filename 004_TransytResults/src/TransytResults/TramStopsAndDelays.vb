@@ -13,7 +13,7 @@ Namespace TransytResults
     ''' child fields, forwards their change events, copies values between instances, loads from XML
     ''' child elements and writes itself as an XML text fragment.
     ''' </summary>
-    Public Class StopsAndDelaysResults2
+    Public Class TramStopsAndDelays
         Implements IDisposable, IModelObject, IResultsStopsAndDelays
 
 #Region " Members "
@@ -215,7 +215,7 @@ Namespace TransytResults
         ''' matching field in itemToClone, but no values are copied and no defaults are applied.
         ''' Merge fills in the values afterwards through AddChild.
         ''' </summary>
-        Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As StopsAndDelaysResults2)
+        Public Sub New(ByVal parentIn As TramResults, ByVal itemToClone As TramStopsAndDelays)
             _parent = parentIn
             ' Taken from itemToClone, not looked up under parentIn, so the copy keeps the source's
             ' schema even under a different parent.
@@ -315,7 +315,7 @@ Namespace TransytResults
         ''' </summary>
         Public Function Merge(ByVal newParent As IModelObject) As IModelObject Implements IModelObject.Merge
             Dim newParentAsResults As TramResults = CType(newParent, TramResults)
-            Dim cv As New StopsAndDelaysResults2(newParentAsResults, Me)
+            Dim cv As New TramStopsAndDelays(newParentAsResults, Me)
             ' Must run after the clone constructor, because that constructor only creates empty
             ' fields and AddChild fills them.
             cv.AddChild(Me)
@@ -325,11 +325,11 @@ Namespace TransytResults
 
         ''' <summary>
         ''' Replaces every field's value with the matching field of itemIn; nothing is accumulated.
-        ''' itemIn must be a StopsAndDelaysResults2, or CType throws. If it is Nothing, the first
+        ''' itemIn must be a TramStopsAndDelays, or CType throws. If it is Nothing, the first
         ''' CopyFrom line throws NullReferenceException.
         ''' </summary>
         Public Sub AddChild(ByVal itemIn As IHierarchyNode) Implements IHierarchyNode.AddChild
-            Dim source As StopsAndDelaysResults2 = CType(itemIn, StopsAndDelaysResults2)
+            Dim source As TramStopsAndDelays = CType(itemIn, TramStopsAndDelays)
             _MeanCruiseTimePerPCU.CopyFrom(source._MeanCruiseTimePerPCU)
             _SignalledLoS.CopyFrom(source._SignalledLoS)
             _MeanDelayPerPCU.CopyFrom(source._MeanDelayPerPCU)

@@ -12,7 +12,7 @@ Namespace TransytResults
 ''' Each field is created with this object as owner and a schema name, then disposed together with
 ''' it.
 ''' </summary>
-Public Class StopsAndDelays5
+Public Class EntryLinkStopsAndDelays
     Implements IDisposable, IModelObject, IResultsStopsAndDelays
 
     ''' <summary>
@@ -235,7 +235,7 @@ Public Class StopsAndDelays5
     ''' parentIn's schema is never read. It copies no values; Merge follows it with AddChild for
     ''' that. itemToClone must not be disposed, because its fields would then be Nothing.
     ''' </summary>
-    Public Sub New(parentIn As ResultsSection3, itemToClone As StopsAndDelays5)
+    Public Sub New(parentIn As ResultsSection3, itemToClone As EntryLinkStopsAndDelays)
         _Parent = parentIn
 
         Schema = itemToClone.Schema
@@ -355,7 +355,7 @@ Public Class StopsAndDelays5
     ''' InvalidCastException.
     ''' </summary>
     Public Function Merge(parentIn As IModelObject) As IModelObject Implements IModelObject.Merge
-        Dim newItem As New StopsAndDelays5(parentIn, Me)
+        Dim newItem As New EntryLinkStopsAndDelays(parentIn, Me)
 
         newItem.AddChild(Me)
 
@@ -363,9 +363,9 @@ Public Class StopsAndDelays5
     End Function
 
     Public Sub AddChild(item As IHierarchyNode) Implements IHierarchyNode.AddChild
-        ' Any item that is not a StopsAndDelays5 fails this conversion with InvalidCastException.
+        ' Any item that is not a EntryLinkStopsAndDelays fails this conversion with InvalidCastException.
         ' Each field's value is overwritten from the item, so nothing is appended.
-        Dim newItem As StopsAndDelays5 = item
+        Dim newItem As EntryLinkStopsAndDelays = item
 
         _MeanCruiseTimePerPCU.CopyFrom(newItem._MeanCruiseTimePerPCU)
 

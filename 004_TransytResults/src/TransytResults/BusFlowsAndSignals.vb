@@ -12,7 +12,7 @@ Namespace TransytResults
   ''' nodes as a fixed set. A new value must be added in the same way to both constructors, the load
   ''' and write methods, the Handles list, Dispose and AddChild.
   ''' </summary>
-  Public Class FlowsAndSignals3
+  Public Class BusFlowsAndSignals
     Implements IDisposable
     Implements IModelObject
     Implements IResultsFlowsAndSignals
@@ -81,7 +81,7 @@ Namespace TransytResults
     ''' copied values; use Merge or AddChild to copy values. This avoids a lookup on the new
     ''' parent's schema.
     ''' </summary>
-    Public Sub New(parentIn As BusResults, itemToClone As FlowsAndSignals3)
+    Public Sub New(parentIn As BusResults, itemToClone As BusFlowsAndSignals)
       MyBase.New()
 
       _Parent = parentIn
@@ -494,19 +494,19 @@ Namespace TransytResults
       ' The cloning constructor creates fresh fields that share the source's schemas but carry no
       ' values. The copy in AddChild is what fills them. newParent must be a BusResults, or CType
       ' throws InvalidCastException.
-      Dim tmp As New FlowsAndSignals3(CType(newParent, BusResults), Me)
+      Dim tmp As New BusFlowsAndSignals(CType(newParent, BusResults), Me)
 
       tmp.AddChild(Me)
       Return tmp
     End Function
 
     ''' <summary>
-    ''' The source must be a FlowsAndSignals3, or CType throws InvalidCastException. Values are
+    ''' The source must be a BusFlowsAndSignals, or CType throws InvalidCastException. Values are
     ''' copied into the existing fields rather than the fields being replaced, so the WithEvents
     ''' handlers stay attached and copying raises change notifications through this record.
     ''' </summary>
     Public Sub AddChild(itemToCloneFrom As IHierarchyNode) Implements IHierarchyNode.AddChild
-      Dim tmpItem As FlowsAndSignals3 = CType(itemToCloneFrom, FlowsAndSignals3)
+      Dim tmpItem As BusFlowsAndSignals = CType(itemToCloneFrom, BusFlowsAndSignals)
 
       _CalculatedFlowEnteringLTS.CopyFrom(tmpItem._CalculatedFlowEnteringLTS)
       _CalculatedFlowOutOfLTS.CopyFrom(tmpItem._CalculatedFlowOutOfLTS)

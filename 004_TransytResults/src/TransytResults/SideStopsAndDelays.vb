@@ -12,10 +12,10 @@ Namespace TransytResults
 ''' field object, created with this instance as its owner, and their change events are passed on
 ''' through DataChangedEvent.
 ''' </summary>
-Public Class StopsAndDelaysResults4
+Public Class SideStopsAndDelays
     Implements System.IDisposable, Core.IModelObject, TRANSYTDataModel.TRANSYTData.IResultsStopsAndDelays
 
-#Region "StopsAndDelaysResults4 members"
+#Region "SideStopsAndDelays members"
 
     ' Containing TRANSYTDataModel.TRANSYTData.SideResults object
     Private mParent As TRANSYTDataModel.TRANSYTData.SideResults
@@ -250,7 +250,7 @@ Public Class StopsAndDelaysResults4
     ''' applied. Merge calls AddChild afterwards to copy the values, so use this constructor on its
     ''' own only if empty fields are wanted.
     ''' </summary>
-    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.SideResults, ByVal itemToClone As StopsAndDelaysResults4)
+    Public Sub New(ByVal parentIn As TRANSYTDataModel.TRANSYTData.SideResults, ByVal itemToClone As SideStopsAndDelays)
 
         mParent = parentIn
 
@@ -353,18 +353,18 @@ Public Class StopsAndDelaysResults4
         Dim parent2 As TRANSYTDataModel.TRANSYTData.SideResults = parent
         ' The fields must exist before AddChild copies into them, so construction has to come
         ' first.
-        Dim newInstance As New StopsAndDelaysResults4(parent2, Me)
+        Dim newInstance As New SideStopsAndDelays(parent2, Me)
         newInstance.AddChild(Me)
         Return newInstance
     End Function
     ''' <summary>
     ''' Despite the name, this copies values into the existing fields and adds no child. The fields
     ''' keep their identity, so their WithEvents handlers stay attached. The argument must be a
-    ''' StopsAndDelaysResults4, or the implicit conversion throws.
+    ''' SideStopsAndDelays, or the implicit conversion throws.
     ''' </summary>
     Public Sub AddChild(ByVal itemToCloneFrom As Core.IHierarchyNode) Implements Core.IHierarchyNode.AddChild
 
-        Dim typedItemToCloneFrom As StopsAndDelaysResults4 = itemToCloneFrom
+        Dim typedItemToCloneFrom As SideStopsAndDelays = itemToCloneFrom
 
         Me._MeanCruiseTimePerPCU.CopyFrom(typedItemToCloneFrom._MeanCruiseTimePerPCU)
         Me._SignalledLoS.CopyFrom(typedItemToCloneFrom._SignalledLoS)
